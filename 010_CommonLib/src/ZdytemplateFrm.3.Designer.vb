@@ -1,0 +1,53 @@
+Partial Class ZdytemplateFrm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents btnAddXmtz As Button
+    Friend WithEvents btnMoveDown As Button
+    Friend WithEvents btnMoveUp As Button
+    Friend WithEvents btnExport As Button
+    Friend WithEvents btnImport As Button
+    Friend WithEvents gcXmtz As DevExpress.XtraGrid.GridControl
+    Friend WithEvents gvXmtz As DevExpress.XtraGrid.Views.Grid.GridView
+    Friend WithEvents gcXmtzId As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents gccXmtzOrderId As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents gccXmtzFxno As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents gccXmtzName As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents gccXmtzNr As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents cbxQingdan As DevExpress.XtraEditors.Repository.RepositoryItemComboBox
+    Friend WithEvents RepositoryItemButtonEdit1 As DevExpress.XtraEditors.Repository.RepositoryItemButtonEdit
+    Friend WithEvents gccFxno As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents btnCloseAll As Button
+    Friend WithEvents btnExpandAll As Button
+    Friend WithEvents GridColumn4 As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents GridColumn5 As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents btnImportExcel As Button
+    Friend WithEvents TabControl1 As TabControl
+    Friend WithEvents TabPage1 As TabPage
+    Friend WithEvents TabPage2 As TabPage
+    Friend WithEvents Label1 As Label
+    Friend WithEvents BtnCheck As Button
+    Friend WithEvents Button1 As Button
+    Friend WithEvents btnXmtzDown As Button
+    Friend WithEvents btnXmtzUp As Button
+    Friend WithEvents RepositoryItemImageComboBox1 As DevExpress.XtraEditors.Repository.RepositoryItemImageComboBox
+    Friend WithEvents SplitContainer4 As SplitContainer
+    Friend WithEvents SplitContainer5 As SplitContainer
+    Friend WithEvents MemoEdit1 As DevExpress.XtraEditors.MemoEdit
+    Friend WithEvents BtnxmtzOk As Button
+    Friend WithEvents TreeList1 As DevExpress.XtraTreeList.TreeList
+    Friend WithEvents TreeListColumn3 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Friend WithEvents ContextMenuStrip1 As ContextMenuStrip
+    Friend WithEvents MemoEditXmtzContext As DevExpress.XtraEditors.Repository.RepositoryItemMemoEdit
+    Friend WithEvents GroupBox3 As GroupBox
+    Friend WithEvents GroupBox4 As GroupBox
+    Friend WithEvents Button2 As Button
+    Friend WithEvents RepositoryItemComboBox1 As DevExpress.XtraEditors.Repository.RepositoryItemComboBox
+    Friend WithEvents TreeListColumn4 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Friend WithEvents cbxAddstr As DevExpress.XtraEditors.Repository.RepositoryItemPopupContainerEdit
+    Friend WithEvents btnXmtzCopy As Button
+    Friend WithEvents btnXmtzCall As Button
+    Friend WithEvents gccXmtzIsCheck As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents riceIsCheck As DevExpress.XtraEditors.Repository.RepositoryItemCheckEdit
+    Friend WithEvents RepositoryItemTextEdit1 As DevExpress.XtraEditors.Repository.RepositoryItemTextEdit
+    Friend WithEvents RepositoryItemTextEdit2 As DevExpress.XtraEditors.Repository.RepositoryItemTextEdit
+End Class

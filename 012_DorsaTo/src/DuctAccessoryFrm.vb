@@ -1,0 +1,67 @@
+Imports System.Drawing
+''' <summary>
+''' Thumbnails come from the "风管阀件" library folder. Each .png must have a matching .rfa with the
+''' same base name there.
+''' </summary>
+Public Class DuctAccessoryFrm
+    Dim path As String = CommFun.GetFamilyFilePath("风管阀件")
+    Public eventHandler As Autodesk.Revit.UI.ExternalEvent = Nothing
+    Private Sub DuctAccessoryFrm_Load(sender As Object, e As EventArgs) Handles Me.Load
+        ' An empty filter lists every thumbnail, because String.Contains("") is always True.
+        FindFGLissView("")
+    End Sub
+
+
+    Private Sub btnFind_Click(sender As Object, e As EventArgs) Handles btnFind.Click
+        FindFGLissView(txtName.Text.Trim)
+    End Sub
+
+    Private Sub FindFGLissView(ByVal fgName As String)
+        If Not System.IO.Directory.Exists(path) Then
+            MessageBox.Show("找不到文件夹路径：" & vbCr & path, "提示")
+            Exit Sub
+        End If
+        Dim FirstImgList() As String = System.IO.Directory.GetFiles(path, "*.png")
+        listView1.Items.Clear()
+        listView1.View = View.LargeIcon '设置图标
+        Dim imgList = New ImageList()
+        imgList.ImageSize = New Size(70, 70) ' 设置图片尺寸大小
+        Dim listName As IList(Of String) = New List(Of String)
+        Dim curName As String = ""
+        For Each item As String In FirstImgList
+            curName = PeltaTia.FileHelpClass.GetFileName(item, False)
+            ' Contains is case-sensitive, so a name is listed only if the text appears exactly as
+            ' typed.
+            If curName.Contains(fgName) Then
+                listName.Add(curName)
+                imgList.Images.Add(Image.FromFile(item))
+            End If
+        Next
+        listView1.LargeImageList = imgList
+        listView1.BeginUpdate()
+        ' ImageIndex i works only because listName and imgList are filled in the same loop,
+        ' keeping their positions in step.
+        For i = 0 To listName.Count - 1
+            ' 创建ListView用于放置数据
+            Dim item As New ListViewItem()
+            item.ImageIndex = i
+            item.Text = listName(i)
+            listView1.Items.Add(item)
+        Next i
+        listView1.EndUpdate()
+    End Sub
+
+    Private Sub listView1_MouseDoubleClick(sender As Object, e As MouseEventArgs) Handles listView1.MouseDoubleClick
+        Dim info As ListViewHitTestInfo = listView1.HitTest(e.X, e.Y)
+        If Not info.Item Is Nothing Then
+            Dim curName As String = info.Item.Text.Trim
+            Dim curPath As String = Convert.ToString(path & "\") & curName & ".rfa"
+            LayoutCommInfo.fileName = curName
+            LayoutCommInfo.filePath = curPath
+            LayoutCommInfo.CurrentFrm = Me
+            ' Raise only queues the request. The model changes later, when Revit calls the
+            ' handler.
+            eventHandler.Raise()
+        End If
+    End Sub
+End Class

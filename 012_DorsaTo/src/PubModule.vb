@@ -1,0 +1,15 @@
+Imports Autodesk.Revit.ApplicationServices
+Imports Autodesk.Revit.UI
+Imports Autodesk.Revit.DB
+Public Module PubModule
+    ''' <summary>
+    ''' Module-wide shared state; each value stays empty or Nothing until some code assigns it.
+    ''' </summary>
+    Public m_SysPath As String = ""
+
+    '定义全局变量
+    Public m_doc As Document = Nothing
+    Public m_commandData As ExternalCommandData = Nothing
+    Public m_app As Autodesk.Revit.ApplicationServices.Application = Nothing
+
+End Module

@@ -1,0 +1,57 @@
+Partial Class CreateAxesForm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
+    Friend WithEvents TabPage1 As System.Windows.Forms.TabPage
+    Friend WithEvents TabPage2 As System.Windows.Forms.TabPage
+    Friend WithEvents BtnClear As System.Windows.Forms.Button
+    Friend WithEvents BtnInsert As System.Windows.Forms.Button
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents CheckBoxRight As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckboxLeft As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxUp As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxDown As System.Windows.Forms.CheckBox
+    Friend WithEvents txtEddy As System.Windows.Forms.TextBox
+    Friend WithEvents txtAngle As System.Windows.Forms.TextBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents pnlShow As System.Windows.Forms.Panel
+    Friend WithEvents BtnCancel As System.Windows.Forms.Button
+    Friend WithEvents BtnOk As System.Windows.Forms.Button
+    Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
+    Friend WithEvents RadioFX As System.Windows.Forms.RadioButton
+    Friend WithEvents TabCtr As System.Windows.Forms.TabControl
+    Friend WithEvents TabPageDown As System.Windows.Forms.TabPage
+    Friend WithEvents TabPageLeft As System.Windows.Forms.TabPage
+    Friend WithEvents TabPageUp As System.Windows.Forms.TabPage
+    Friend WithEvents TabPageRight As System.Windows.Forms.TabPage
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents RadioAcr As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioLine As System.Windows.Forms.RadioButton
+    Friend WithEvents GroupBox4 As System.Windows.Forms.GroupBox
+    Friend WithEvents BtnClearArc As System.Windows.Forms.Button
+    Friend WithEvents BtnInsertArc As System.Windows.Forms.Button
+    Friend WithEvents txtRadius As System.Windows.Forms.TextBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents TabCtrArc As System.Windows.Forms.TabControl
+    Friend WithEvents TabPageAngle As System.Windows.Forms.TabPage
+    Friend WithEvents grdAngle As System.Windows.Forms.DataGridView
+    Friend WithEvents TabPageLength As System.Windows.Forms.TabPage
+    Friend WithEvents grdLength As System.Windows.Forms.DataGridView
+    Friend WithEvents pnlShowArc As System.Windows.Forms.Panel
+    Friend WithEvents ArcAutoOrder As System.Windows.Forms.CheckBox
+    Friend WithEvents ArcBtnCancel As System.Windows.Forms.Button
+    Friend WithEvents BtnOk2 As System.Windows.Forms.Button
+    Friend WithEvents BtnSaveArc As System.Windows.Forms.Button
+    Friend WithEvents Button5 As System.Windows.Forms.Button
+    Friend WithEvents GroupBox6 As System.Windows.Forms.GroupBox
+    Friend WithEvents ArcRadioFx As System.Windows.Forms.RadioButton
+    Friend WithEvents ArcRadioZx As System.Windows.Forms.RadioButton
+    Friend WithEvents GroupBox5 As System.Windows.Forms.GroupBox
+    Friend WithEvents txtAngleArc As System.Windows.Forms.TextBox
+    Friend WithEvents RadioY As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioX As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioAngle As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioEnd As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioStar As System.Windows.Forms.RadioButton
+End Class

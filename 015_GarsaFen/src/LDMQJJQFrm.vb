@@ -1,0 +1,10 @@
+Imports System.Windows.Forms
+
+
+Public Class LDMQJJQFrm
+
+    Private Sub BaseDCJQFrm_Load(sender As Object, e As EventArgs) Handles Me.Load
+        ' Shows the embedded help image when the dialog opens.
+        PictureBox1.Image = Image.FromHbitmap(My.Resources.Resources.楼地面起卷设置.GetHbitmap)
+    End Sub
+End Class

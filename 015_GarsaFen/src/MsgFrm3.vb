@@ -1,0 +1,9 @@
+''' <summary>
+''' Help window showing two zone pictures. Close only shuts it.
+''' </summary>
+Public Class MsgFrm3
+
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+        Me.Close()
+    End Sub
+End Class

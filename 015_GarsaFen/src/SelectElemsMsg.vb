@@ -1,0 +1,9 @@
+Public Class SelectElemsMsg
+
+    ''' <summary>
+    ''' Closing is the dialog's only action, and it returns no result.
+    ''' </summary>
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+        Me.Close()
+    End Sub
+End Class

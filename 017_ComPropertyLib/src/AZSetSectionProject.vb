@@ -1,0 +1,22 @@
+Imports Autodesk.Revit.UI
+Imports Autodesk.Revit.DB
+Imports Autodesk.Revit.Attributes
+<Autodesk.Revit.Attributes.Transaction(TransactionMode.Manual)> _
+<Regeneration(RegenerationOption.Manual)> _
+<Journaling(JournalingMode.NoCommandData)> _
+Public Class AZSetSectionProject
+    Implements IExternalCommand
+
+    Public Function Execute(commandData As ExternalCommandData, ByRef message As String, elements As ElementSet) As Result Implements IExternalCommand.Execute
+        Dim frm As New SectionProJectFrm
+        ' When IsFromOpen returns True, this new form is never shown.
+        If GeometryClass.IsFromOpen(frm) = True Then Return Result.Succeeded
+        frm.init(commandData.Application.ActiveUIDocument.Document)
+        ' Only the installation stage type is offered.
+        frm.types.Add("安装")
+        Dim FormHanle As IntPtr = Process.GetCurrentProcess.MainWindowHandle
+        ' Modeless show: Execute returns before the form closes.
+        frm.Show(Control.FromHandle(FormHanle))
+        Return Result.Succeeded
+    End Function
+End Class

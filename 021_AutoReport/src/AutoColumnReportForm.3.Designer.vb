@@ -1,0 +1,54 @@
+Partial Class AutoColumnReportForm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents ToolStripStatusLabel2 As System.Windows.Forms.ToolStripStatusLabel
+    Private WithEvents TreeList3 As DevExpress.XtraTreeList.TreeList
+    Private WithEvents TreeListColumn165 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn166 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn167 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn168 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn169 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn170 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn171 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn172 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Friend WithEvents TreeListColumn173 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Friend WithEvents TreeListColumn174 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Friend WithEvents tabCSQD_auto As TabPage
+    Friend WithEvents ssCSQD_auto As StatusStrip
+    Friend WithEvents tlstatusCSQD_auto As ToolStripStatusLabel
+    Friend WithEvents TabPage4 As TabPage
+    Friend WithEvents StatusStrip4 As StatusStrip
+    Friend WithEvents ToolStripStatusLabel4 As ToolStripStatusLabel
+    Private WithEvents TreeList5 As DevExpress.XtraTreeList.TreeList
+    Private WithEvents TreeListColumn183 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn184 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn185 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn186 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn187 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn188 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn189 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn190 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn191 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Friend WithEvents TreeListColumn192 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Friend WithEvents TabPage5 As TabPage
+    Friend WithEvents StatusStrip5 As StatusStrip
+    Friend WithEvents ToolStripStatusLabel5 As ToolStripStatusLabel
+    Private WithEvents TreeList6 As DevExpress.XtraTreeList.TreeList
+    Private WithEvents TreeListColumn193 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn194 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn195 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn196 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn197 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn198 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn199 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Friend WithEvents TabPage6 As TabPage
+    Friend WithEvents StatusStrip6 As StatusStrip
+    Friend WithEvents ToolStripStatusLabel6 As ToolStripStatusLabel
+    Private WithEvents TreeList7 As DevExpress.XtraTreeList.TreeList
+    Private WithEvents TreeListColumn200 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn201 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn202 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn203 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn204 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn205 As DevExpress.XtraTreeList.Columns.TreeListColumn
+End Class

@@ -1,0 +1,54 @@
+Partial Class ChaKanReportForm
+    Inherits System.Windows.Forms.Form
+
+    Private WithEvents TreeListColumn165 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn166 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn167 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn168 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn169 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn170 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn171 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn172 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Friend WithEvents TreeListColumn173 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Friend WithEvents TreeListColumn174 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Friend WithEvents tabCSQD_auto As System.Windows.Forms.TabPage
+    Friend WithEvents ssCSQD_auto As System.Windows.Forms.StatusStrip
+    Friend WithEvents tlstatusCSQD_auto As System.Windows.Forms.ToolStripStatusLabel
+    Private WithEvents tlCSQD_auto As DevExpress.XtraTreeList.TreeList
+    Private WithEvents TreeListColumn175 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn176 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn177 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn178 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn179 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn181 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn182 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Friend WithEvents TabPage4 As System.Windows.Forms.TabPage
+    Friend WithEvents StatusStrip4 As System.Windows.Forms.StatusStrip
+    Friend WithEvents ToolStripStatusLabel4 As System.Windows.Forms.ToolStripStatusLabel
+    Private WithEvents TreeList5 As DevExpress.XtraTreeList.TreeList
+    Private WithEvents TreeListColumn183 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn184 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn185 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn186 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn187 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn188 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn189 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn190 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn191 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Friend WithEvents TreeListColumn192 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Friend WithEvents TabPage5 As System.Windows.Forms.TabPage
+    Friend WithEvents StatusStrip5 As System.Windows.Forms.StatusStrip
+    Friend WithEvents ToolStripStatusLabel5 As System.Windows.Forms.ToolStripStatusLabel
+    Private WithEvents TreeList6 As DevExpress.XtraTreeList.TreeList
+    Private WithEvents TreeListColumn193 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn194 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn195 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn196 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn197 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn198 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn199 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Friend WithEvents TabPage6 As System.Windows.Forms.TabPage
+    Friend WithEvents StatusStrip6 As System.Windows.Forms.StatusStrip
+    Friend WithEvents ToolStripStatusLabel6 As System.Windows.Forms.ToolStripStatusLabel
+    Private WithEvents TreeList7 As DevExpress.XtraTreeList.TreeList
+End Class

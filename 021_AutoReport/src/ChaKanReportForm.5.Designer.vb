@@ -1,0 +1,54 @@
+Partial Class ChaKanReportForm
+    Inherits System.Windows.Forms.Form
+
+    Private WithEvents TreeListColumn162 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents ItemTree As DevExpress.XtraTreeList.TreeList
+    Private WithEvents TreeListColumn157 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn158 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn159 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn160 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn161 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn163 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn180 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Friend WithEvents TreeListColumn208 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Friend WithEvents TreeListColumn210 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Friend WithEvents TreeListBand12 As DevExpress.XtraTreeList.Columns.TreeListBand
+    Friend WithEvents TreeListBand13 As DevExpress.XtraTreeList.Columns.TreeListBand
+    Friend WithEvents TreeListBand14 As DevExpress.XtraTreeList.Columns.TreeListBand
+    Friend WithEvents TreeListBand15 As DevExpress.XtraTreeList.Columns.TreeListBand
+    Friend WithEvents TreeListBand16 As DevExpress.XtraTreeList.Columns.TreeListBand
+    Friend WithEvents TreeListBand17 As DevExpress.XtraTreeList.Columns.TreeListBand
+    Friend WithEvents TreeListBand18 As DevExpress.XtraTreeList.Columns.TreeListBand
+    Friend WithEvents treeListBand8 As DevExpress.XtraTreeList.Columns.TreeListBand
+    Friend WithEvents treeListBand9 As DevExpress.XtraTreeList.Columns.TreeListBand
+    Friend WithEvents treeListBand10 As DevExpress.XtraTreeList.Columns.TreeListBand
+    Friend WithEvents treeListBand11 As DevExpress.XtraTreeList.Columns.TreeListBand
+    Friend WithEvents Panel2 As System.Windows.Forms.Panel
+    Friend WithEvents chkSort As System.Windows.Forms.CheckBox
+    Friend WithEvents TreeListBand23 As DevExpress.XtraTreeList.Columns.TreeListBand
+    Friend WithEvents TreeListBand24 As DevExpress.XtraTreeList.Columns.TreeListBand
+    Friend WithEvents TreeListBand25 As DevExpress.XtraTreeList.Columns.TreeListBand
+    Friend WithEvents TreeListBand26 As DevExpress.XtraTreeList.Columns.TreeListBand
+    Friend WithEvents TreeListBand27 As DevExpress.XtraTreeList.Columns.TreeListBand
+    Friend WithEvents TreeListBand28 As DevExpress.XtraTreeList.Columns.TreeListBand
+    Friend WithEvents TreeListBand29 As DevExpress.XtraTreeList.Columns.TreeListBand
+    Friend WithEvents treeListBand20 As DevExpress.XtraTreeList.Columns.TreeListBand
+    Friend WithEvents treeListBand19 As DevExpress.XtraTreeList.Columns.TreeListBand
+    Friend WithEvents treeListBand22 As DevExpress.XtraTreeList.Columns.TreeListBand
+    Friend WithEvents treeListBand21 As DevExpress.XtraTreeList.Columns.TreeListBand
+    Friend WithEvents treeListBand1 As DevExpress.XtraTreeList.Columns.TreeListBand
+    Friend WithEvents treeListBand2 As DevExpress.XtraTreeList.Columns.TreeListBand
+    Friend WithEvents treeListBand3 As DevExpress.XtraTreeList.Columns.TreeListBand
+    Friend WithEvents treeListBand4 As DevExpress.XtraTreeList.Columns.TreeListBand
+    Friend WithEvents treeListBand5 As DevExpress.XtraTreeList.Columns.TreeListBand
+    Friend WithEvents treeListBand6 As DevExpress.XtraTreeList.Columns.TreeListBand
+    Friend WithEvents treeListBand7 As DevExpress.XtraTreeList.Columns.TreeListBand
+    Friend WithEvents treeListBand30 As DevExpress.XtraTreeList.Columns.TreeListBand
+    Friend WithEvents treeListBand31 As DevExpress.XtraTreeList.Columns.TreeListBand
+    Friend WithEvents treeListBand32 As DevExpress.XtraTreeList.Columns.TreeListBand
+    Friend WithEvents treeListBand33 As DevExpress.XtraTreeList.Columns.TreeListBand
+    Friend WithEvents SplitContainer_fbfxgjmx As System.Windows.Forms.SplitContainer
+    Private WithEvents tlCharacter_fb As DevExpress.XtraTreeList.TreeList
+    Friend WithEvents TreeListColumn1 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Friend WithEvents TreeListColumn2 As DevExpress.XtraTreeList.Columns.TreeListColumn
+End Class

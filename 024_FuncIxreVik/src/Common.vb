@@ -1,0 +1,118 @@
+Option Explicit On
+Imports Autodesk.Revit.UI
+Imports System.Drawing.Drawing2D
+Imports CadLib
+Imports System.IO
+Imports System.Drawing.Imaging
+Imports System.Windows.Forms
+Imports VB = Microsoft.VisualBasic
+''' <summary>
+''' Members are numbered implicitly from 0 in order, so inserting one renumbers every member
+''' after it.
+''' </summary>
+Public Enum EnumButtonType
+    TiQuZF '提取柱符号
+    TiQuZL '提取柱轮廓
+    TiQuGJ '提取标识
+    TiQuBlock '提取块
+    TiQuBZF '提取边缘线
+    DelPoint '删除坐标
+    DelOne
+    DelAll
+    DelUIAll
+    DelAllPoint
+    ZH '转换
+    FormClose
+    PickBox
+    OnePickBox
+    PickPoint
+    Other
+End Enum
+
+''' <summary>
+''' Values are set explicitly, so new kinds should take numbers after 11 and leave existing ones
+''' unchanged.
+''' </summary>
+Public Enum FormType
+    PoleForm = 0
+    GirderForm = 1
+    AxisFrom = 2
+    DLJForm = 3
+    JCLForm = 4
+    ZJForm = 5
+    WallSetForm = 6
+    GirderNameForm = 7
+    TableForm = 8
+    MCDForm = 9
+    RoomForm = 10
+
+    ParkingForm = 11
+End Enum
+
+Public Structure AxesArcType
+    Public Ori As PointDouble
+    Public Radius As Double
+    Public StartAng As Double
+    Public EndAng As Double
+    Public AxesNum As String
+End Structure
+
+Public Structure AxesLineType
+    Public pt1 As PointDouble
+    Public pt2 As PointDouble
+    Public AxesNum As String
+End Structure
+
+Public Structure AxesArea
+    '轴网类型 圆弧轴网或者其他轴网
+    Public AxesType As Integer
+    Public path As GraphicsPath
+    Public UD As AxesLineType()
+    Public LR As AxesLineType()
+    Public Angle As AxesLineType()
+    ''' <summary>
+    ''' Length holds arc axes, while UD, LR and Angle hold straight lines.
+    ''' </summary>
+    Public Length As AxesArcType()
+End Structure
+
+''' <summary>
+''' Copying this structure copies only references, so both copies share the same list boxes and
+''' collections.
+''' </summary>
+Public Structure DelButton
+    Public ListBox As ListBox
+    Public objCol As VB.Collection
+    Public ListBox2 As ListBox
+    Public objCol2 As VB.Collection
+    Public objDic As Dictionary(Of Autodesk.Revit.DB.ElementId, PointDouble)
+End Structure
+
+''' <summary>
+''' A new LayerData has every collection set to Nothing until assigned.
+''' </summary>
+Public Structure LayerData
+    Public ZFCol As VB.Collection
+    Public ZLCol As VB.Collection
+    Public GJCol As VB.Collection
+    Public AllLayerCol As VB.Collection
+    Public CADGroupCol As VB.Collection
+End Structure
+
+''' <summary>
+''' RT_RealValue is 0, so an unset field of this type means the real value.
+''' </summary>
+Public Enum RoundTypeEnum
+    RT_RealValue
+    RT_Upward '向上取整
+    RT_Upward_1 '向上取整0.5
+    RT_Floor '向下取整
+    RT_Floor_1 '向下取整0.5
+    RT_4S5R '四舍五入
+End Enum
+
+Public Structure ZDYPapram
+    Public Id As Integer
+    Public IsX As Integer
+    Public Value As Single
+End Structure

@@ -1,0 +1,5 @@
+''' <summary>
+''' Controls and Dispose live in this class's designer partial.
+''' </summary>
+Public Class ProgressForm
+End Class

@@ -1,0 +1,8 @@
+Option Strict On
+Option Explicit On
+
+
+Namespace My.Resources
+
+
+End Namespace

@@ -1,0 +1,72 @@
+Imports DevExpress.XtraTreeList
+
+Partial Class ChaKanForm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents TabControCuos As System.Windows.Forms.TabControl
+    Friend WithEvents TabPage8 As System.Windows.Forms.TabPage
+    Friend WithEvents ssCsqd1 As System.Windows.Forms.StatusStrip
+    Friend WithEvents tlStatusCsqd1 As System.Windows.Forms.ToolStripStatusLabel
+    Private WithEvents tlCsqd1 As DevExpress.XtraTreeList.TreeList
+    Private WithEvents TreeListColumn8 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn9 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn10 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn11 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn12 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn13 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn14 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Friend WithEvents TabPage9 As System.Windows.Forms.TabPage
+    Private WithEvents TreeCSqdde1 As DevExpress.XtraTreeList.TreeList
+    Private WithEvents TreeListColumn15 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn16 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn17 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn18 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn19 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn20 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn21 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Friend WithEvents TabPage10 As System.Windows.Forms.TabPage
+    Private WithEvents TreeCSJJ1 As DevExpress.XtraTreeList.TreeList
+    Private WithEvents TreeListColumn22 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn23 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn24 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn25 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn26 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn27 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn28 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Friend WithEvents qddefbfx As System.Windows.Forms.TabPage
+    Friend WithEvents GRBFbqd As System.Windows.Forms.GroupBox
+    Friend WithEvents Panel3 As System.Windows.Forms.Panel
+    Friend WithEvents PanelFb As System.Windows.Forms.Panel
+    Friend WithEvents btnCsdejj As System.Windows.Forms.Button
+    Friend WithEvents btnCsqdde As System.Windows.Forms.Button
+    Friend WithEvents btnCsqd As System.Windows.Forms.Button
+    Friend WithEvents BtnDeJJ As System.Windows.Forms.Button
+    Friend WithEvents BtnFbQdDe As System.Windows.Forms.Button
+    Friend WithEvents BtnFBQd As System.Windows.Forms.Button
+    Friend WithEvents TabFbFormula As System.Windows.Forms.TabControl
+    Friend WithEvents FBqd As System.Windows.Forms.TabPage
+    Friend WithEvents ssFbfxqd As System.Windows.Forms.StatusStrip
+    Friend WithEvents tlStatusFbfxqd As System.Windows.Forms.ToolStripStatusLabel
+    Private WithEvents tlFbfxqd As DevExpress.XtraTreeList.TreeList
+    Friend WithEvents TreeListColumn76 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Friend WithEvents TreeListColumn77 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Friend WithEvents TreeListColumn78 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Friend WithEvents TreeListColumn79 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Friend WithEvents TreeListColumn80 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Friend WithEvents TreeListColumn81 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Friend WithEvents TreeListColumn82 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Friend WithEvents FbQdDe As System.Windows.Forms.TabPage
+    Friend WithEvents ssFbfxqdde As System.Windows.Forms.StatusStrip
+    Friend WithEvents tlStatusFbfxqdde As System.Windows.Forms.ToolStripStatusLabel
+    Private WithEvents TreeFbDeFormual As DevExpress.XtraTreeList.TreeList
+    Private WithEvents TreeListColumn83 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn84 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn85 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn86 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn87 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn88 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Private WithEvents TreeListColumn89 As DevExpress.XtraTreeList.Columns.TreeListColumn
+    Friend WithEvents FBdejj As System.Windows.Forms.TabPage
+    Friend WithEvents ssFbfxdejj As System.Windows.Forms.StatusStrip
+    Friend WithEvents tlStatusFbfxdejj As System.Windows.Forms.ToolStripStatusLabel
+End Class

@@ -1,0 +1,38 @@
+Imports Autodesk.Revit.UI
+Imports RevitDevHelper
+
+Public Class TestForm
+
+    Dim frm As WaitingForm
+    Dim value As Double = 10
+    Dim isExit As Boolean = False
+    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+        Dim ma1 = Threading.Thread.CurrentThread.ManagedThreadId
+        frm = New WaitingForm
+        frm.Show(Nothing)
+        Threading.Thread.Sleep(100)
+        ' The lambda captures frm and reads it when it runs. A second click that replaces frm
+        ' before then redirects these progress calls to the new form.
+        ExterEventHandler.Raise(Function(uiapp As UIApplication)
+                                    frm.SetProgress(30)
+                                    ' The three waits total 7000 ms, and progress moves 30, 40,
+                                    ' then 50.
+                                    Threading.Thread.Sleep(3000)
+                                    frm.SetProgress(40)
+                                    Threading.Thread.Sleep(2000)
+                                    frm.SetProgress(50)
+                                    Threading.Thread.Sleep(2000)
+                                    isExit = True
+                                End Function)
+
+    End Sub
+    Function aaa()
+        Dim ma1 = Threading.Thread.CurrentThread.ManagedThreadId
+        frm = New WaitingForm
+        frm.Show(Nothing)
+    End Function
+
+    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
+
+    End Sub
+End Class

@@ -1,0 +1,3 @@
+Partial Class Calc
+
+End Class

@@ -1,0 +1,3 @@
+Partial Public Class FormSetPara
+
+End Class

@@ -1,0 +1,49 @@
+Public Class LoadingProgress
+
+End Class
+
+Public Class LoadingProgressClass
+    Property TipInfo As String
+
+    Dim run As Boolean = False
+    Dim IsHide As Boolean = False
+    ''' <summary>
+    ''' The window is made on this thread and only this loop touches it; callers steer it through
+    ''' run, IsHide and TipInfo.
+    ''' </summary>
+    Private Sub ProgressThread()
+        Dim progress As New LoadingProgress
+        progress.Show()
+        While run
+
+            If IsHide Then
+                progress.Hide()
+            Else
+                progress.Show()
+            End If
+            progress.labelTip.Text = TipInfo
+
+
+            ' Changes to those fields appear within about 100 ms.
+            Threading.Thread.Sleep(100)
+            Application.DoEvents()
+        End While
+    End Sub
+
+    Public Sub StartProgress(ByVal tipInfo As String)
+        Me.TipInfo = tipInfo
+        run = True
+        Dim progress As New Threading.Thread(AddressOf ProgressThread)
+        progress.Start()
+    End Sub
+    Public Sub EndProgress()
+        run = False
+
+    End Sub
+    Public Sub StopProgress()
+        IsHide = True
+    End Sub
+    Public Sub ContinProgress()
+        IsHide = False
+    End Sub
+End Class

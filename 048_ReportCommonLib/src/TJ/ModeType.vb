@@ -1,0 +1,23 @@
+Namespace TJ
+Public Enum AutoMode
+    None = 0
+    Auto = 1
+    Water = 2
+
+End Enum
+''' <summary>
+''' No member is 0, so an unset value matches neither name.
+''' </summary>
+Public Enum ResultMode
+    TJ = 1
+    Rebar = 2
+End Enum
+End Namespace
+
+''' <summary>
+''' Implicit values: TJ is 0, AZ is 1.
+''' </summary>
+Public Enum CalculationMode As Integer
+    TJ
+    AZ
+End Enum

@@ -1,0 +1,25 @@
+Imports Autodesk
+Imports Autodesk.Revit
+Imports Autodesk.Revit.DB
+Imports Autodesk.Revit.UI
+Imports Autodesk.Revit.UI.Selection
+Public Class ImportCadSelectFilter
+    Implements ISelectionFilter
+
+    ''' <summary>
+    ''' Only imported or linked CAD instances (ImportInstance) pass.
+    ''' </summary>
+    Public Function AllowElement(elem As Element) As Boolean Implements ISelectionFilter.AllowElement
+        If TypeOf elem Is ImportInstance Then
+            Return True
+        End If
+        Return False
+    End Function
+
+    ''' <summary>
+    ''' Every reference passes, so picking is restricted by element only.
+    ''' </summary>
+    Public Function AllowReference(reference As Reference, position As XYZ) As Boolean Implements ISelectionFilter.AllowReference
+        Return True
+    End Function
+End Class

@@ -1,0 +1,12 @@
+Imports BIMBaseCS.Data
+Imports BimBaseLib
+
+''' <summary>
+''' Adds nothing; all data comes from the LineBaoWenDecorateCptInfo constructor.
+''' </summary>
+Public Class DTJBCptInfo
+    Inherits LineBaoWenDecorateCptInfo
+    Public Sub New(ByVal elem As BPObject, type As String)
+        MyBase.New(elem, type)
+    End Sub
+End Class

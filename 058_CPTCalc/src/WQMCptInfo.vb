@@ -1,0 +1,11 @@
+Imports BIMBaseCS.Data
+
+''' <summary>
+''' Adds nothing; all data comes from the LineBaoWenDecorateCptInfo constructor.
+''' </summary>
+Public Class WQMCptInfo
+    Inherits LineBaoWenDecorateCptInfo
+    Public Sub New(elem As BPObject, type As String)
+        MyBase.New(elem, type)
+    End Sub
+End Class

@@ -1,0 +1,50 @@
+Partial Class BillQuotaEditorFrm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents PopMenuDel As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents PopMenuItemDel As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 全部删除ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents GroupBox7 As System.Windows.Forms.GroupBox
+    Friend WithEvents ContextFBFX As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents BtnFBFXAdd As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents BtnFBFXDel As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents BtnFBFXUp As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents BtnFBFXDown As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents BtnFBFXfbExcel As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents BtnFBFXCSExecl As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 导出excelToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ContextMenuStripqd As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents ToolStripMenuItem3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 导入样板ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ContextMenuStripde As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents deDelete As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem4 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents deInsert As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents deOrder As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents deup As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents deDown As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ContextMenuXMTZ As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents proInsert As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents proDelete As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents proUp As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents proDown As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 移动到分部分项ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 移动到措施项目ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents GroupBox8 As System.Windows.Forms.GroupBox
+    Friend WithEvents gcRule As DevExpress.XtraGrid.GridControl
+    Friend WithEvents gvRule As DevExpress.XtraGrid.Views.Grid.GridView
+    Friend WithEvents BtnAdd As System.Windows.Forms.Button
+    Friend WithEvents GridColumn1 As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents GridColumn2 As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents GridColumn3 As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents BtnCopy As System.Windows.Forms.Button
+    Friend WithEvents BtnDel As System.Windows.Forms.Button
+    Friend WithEvents SplitContainer1 As System.Windows.Forms.SplitContainer
+    Friend WithEvents SplitContainer2 As System.Windows.Forms.SplitContainer
+    Friend WithEvents SplitContainer3 As System.Windows.Forms.SplitContainer
+    Friend WithEvents gcAccount As DevExpress.XtraGrid.GridControl
+End Class

@@ -1,0 +1,4 @@
+Partial Public Class BillQuotaEditorFrm
+    Inherits System.Windows.Forms.Form
+
+End Class

@@ -1,0 +1,34 @@
+Imports System.Windows
+Imports Autodesk.Revit.Attributes
+Imports Autodesk.Revit.DB
+Imports Autodesk.Revit.UI
+Imports FuncIxreVik
+
+<Transaction(TransactionMode.Manual)>
+<Regeneration(RegenerationOption.Manual)>
+<Journaling(JournalingMode.NoCommandData)>
+Public Class AccessoryChangeCmd
+    Implements IExternalCommand
+
+    Public Function Execute(commandData As ExternalCommandData, ByRef message As String, elements As ElementSet) As Result Implements IExternalCommand.Execute
+        ' Uses the 暖通 licence check. It also refuses while another add-in form is registered.
+        If Init.AZRevitInit(commandData) = False Then Return Result.Failed
+        Dim m_app = commandData.Application
+        If RevitCPUClass.CheckViewPlan(m_app, m_doc) = False Then
+            Return Result.Failed
+        End If
+        LogTextClass.WriteLogText("附件转化")
+        RevitDwgClass.InitData(commandData)
+        ' BlockChangeMainForm also serves the air outlet command. The first Init argument is what
+        ' tells the two uses apart.
+        Dim m_Form = New BlockChangeMainForm()
+        Cache.SetCacheData("附件")
+        m_Form.Init("附件转化", RevitDwgClass.ZFCol, RevitDwgClass.ZLCol, RevitDwgClass.AllLayerCol)
+        Dim P = Process.GetCurrentProcess().MainWindowHandle
+        m_Form.Show(Forms.Control.FromHandle(P))
+        ' While this reference is set, every later command's Init call returns False.
+        FuncIxreVik.PubModule.m_Handler.m_Form = m_Form
+        Return Result.Succeeded
+    End Function
+
+End Class

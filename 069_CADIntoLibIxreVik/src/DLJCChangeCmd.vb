@@ -1,0 +1,73 @@
+Imports Autodesk.Revit.ApplicationServices
+Imports Autodesk.Revit.Attributes
+Imports Autodesk.Revit.DB
+Imports Autodesk.Revit.UI
+Imports Autodesk.Revit.UI.Selection
+Imports System.Data.SqlClient
+Imports DevExpress.XtraEditors
+Imports FuncIxreVik
+Imports AxisChangeLib
+Imports Autodesk.Revit.DB.Architecture
+Imports LibGraphGJ
+Imports System.Windows
+Imports System.Windows.Media.Media3D
+Imports Autodesk.Revit.Exceptions
+Imports System.Windows.Markup
+Imports ComFunLib
+Imports RevitLibIxreVik
+Imports System.Windows.Forms
+<Transaction(TransactionMode.Manual)> <Regeneration(RegenerationOption.Manual)> <Journaling(JournalingMode.NoCommandData)>
+Public Class DLJCChangeCmd
+    Implements IExternalCommand
+
+    ''' <summary>
+    ''' Shared across runs of this command; it starts at -1.
+    ''' </summary>
+    Public Shared EventType As Integer = -1
+
+    Public Function Execute(ByVal commandData As ExternalCommandData, ByRef message As String, ByVal elements As ElementSet) As Result Implements IExternalCommand.Execute
+        If Init.RevitInit(commandData, True) = False Then Return Autodesk.Revit.UI.Result.Failed
+        Dim uiapp As UIApplication = commandData.Application
+        If RevitCPUClass.CheckViewPlan(uiapp, m_doc) = False Then Return Autodesk.Revit.UI.Result.Failed
+
+        LogTextClass.WriteLogText("独立基础转化")
+        FuncIxreVik.RevitDwgClass.InitData(commandData)
+        Dim DLJForm As New CADIntoLibIxreVik.DLJForm
+
+        ' Set before Init, so the form initialises with this key in place.
+        Cache.SetCacheData("独立基础")
+        DLJForm.Init(FuncIxreVik.RevitDwgClass.ZFCol, FuncIxreVik.RevitDwgClass.ZLCol, FuncIxreVik.RevitDwgClass.AllLayerCol)
+        ' Runs before Show so the form opens with its DataSaveClass set. If the constructor
+        ' throws, the form is still shown without one.
+        CreatDataSaveClass(DLJForm)
+
+        Dim process As System.Diagnostics.Process = System.Diagnostics.Process.GetCurrentProcess()
+        Dim MainWindowHandle As IntPtr = process.MainWindowHandle
+        ' Modeless, so Execute returns while the form stays open, owned only if FromHandle finds a
+        ' control.
+        DLJForm.Show(Control.FromHandle(MainWindowHandle))
+
+        m_Handler.m_FormType = FormType.DLJCForm
+        m_Handler.m_Form = DLJForm
+        Return Autodesk.Revit.UI.Result.Succeeded
+    End Function
+
+    ''' <summary>
+    ''' 生成数据集
+    ''' </summary>
+    Sub CreatDataSaveClass(Form As DLJForm)
+        ' Built inside a transaction because the constructor receives the document and may change
+        ' it. Manual mode means Revit opens none.
+        Dim t As New Transaction(m_doc, "生成数据集")
+        Try
+            t.Start()
+            Form.DataSaveClass = New DataSaveInDataStorage(m_doc)
+            t.Commit()
+        Catch ex As Exception
+            ' Undoes anything the constructor did. DataSaveClass is then left unassigned.
+            t.RollBack()
+            MsgBox(ex.StackTrace + ex.Message)
+        End Try
+
+    End Sub
+End Class

@@ -1,0 +1,10 @@
+Imports System.IO
+Public Class WrightClass
+    Public Shared Sub Wright(ByVal str As String, ByVal path As String)
+        ' File.Create truncates any existing file here to empty.
+        Dim fs As FileStream = File.Create(PubModule.SysPath)
+        ' Closing frees the handle so the file can reopen.
+        fs.Close()
+    End Sub
+
+End Class

@@ -1,0 +1,67 @@
+Partial Class MainForm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents MainMenu As System.Windows.Forms.MenuStrip
+    Friend WithEvents pmnProject As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mniProjInfo As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mniNewProj As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mniOpenProj As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mniQuit As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mniSave As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mniSaveAs As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 视图VToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnBace As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnWall As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnGirder As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnDoor As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem5 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnBoard As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 构件绘制PToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuItemShowByPaper As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 计算CToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 报表RToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents pmnHelp As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MainStatus As System.Windows.Forms.StatusStrip
+    Friend WithEvents stsProgress As System.Windows.Forms.ToolStripProgressBar
+    Friend WithEvents pnlAttribute As System.Windows.Forms.SplitContainer
+    Friend WithEvents SplBar As System.Windows.Forms.Splitter
+
+    Friend WithEvents stsFocus As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents stsCross As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents pmnView As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mniViewAttribute As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnAbout As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents imageList1 As System.Windows.Forms.ImageList
+    Friend WithEvents imageList2 As System.Windows.Forms.ImageList
+    Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripMenuItem12 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mniViewLayer As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents pmnAxes As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnAxesAdd As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnAxesMove As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnAxesDel As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem13 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnAxesLineAdd As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnAsexLineDel As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnAxesLineMove As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnAxesLineRotate As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnAxesLineRename As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem15 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnDecorate As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem14 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnSporadic As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnOther As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnDrawTJ As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 绘制墙ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 生成墙ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnOffWall As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnCopyWall As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnSetMCD As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnMidSetMCD As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnDrawGirder As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnCreateGirder As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnOffGirder As System.Windows.Forms.ToolStripMenuItem
+End Class

@@ -1,0 +1,54 @@
+Partial Class MainForm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents mnAutoBoard As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnAreaRoomDeco As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnOutWallDeco As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnLayWallDeco As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnLayPoleDeco As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnTY As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnPoint As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnLine As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnArea As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnVolume As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mniShowProper As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 工程量计算ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents stsAxis As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents stsLine As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents ToolStripMenuItem7 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mniStatus As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CtlProper As ComponentLib.UserCtlProper
+    Friend WithEvents mniViewFunc As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 编辑EToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ContextMenuDrawWall As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents LineWall As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ArcWall As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 报表ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents pnlLayer As System.Windows.Forms.Panel
+    Friend WithEvents 工具ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 自动保存备份设置ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TimerSave As System.Windows.Forms.Timer
+    Friend WithEvents TimerBF As System.Windows.Forms.Timer
+    Friend WithEvents stsMidPt As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents stsNorPt As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents BtnJSSPreView As System.Windows.Forms.ToolStripButton
+    Friend WithEvents BtnClose As System.Windows.Forms.Button
+    Friend WithEvents 三维显示ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 三维退出ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 轴网线延长ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 绘制弧形墙弦加半径ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 绘制弧形墙三点ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 电梯进壁ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 弧形梁三点ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 弧形梁弦加半径ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 圈反过梁ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 布置圈梁ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 布置反梁ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 布置过梁ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 自动布置过梁ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 过梁搁置ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 布置窗台ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 窗台搁置ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem8 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 布置板ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+End Class

@@ -1,0 +1,51 @@
+Partial Class MainForm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents 绘制板ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 设置斜板ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 布置楼梯ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 绘制弧形板ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 板边线偏移ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 梁侧装饰ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 绘制装饰ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 楼地面ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 天棚ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 屋面装饰ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 屋面变斜ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 屋面起卷ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 生成建筑面积ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 建筑面积系数调整ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 布置平整场地ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 分割建筑面积ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 绘制外脚手架ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 绘制建筑面积ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 独基承台ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 独基承台偏心ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 独基承台转角ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 布满堂基ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 绘制基础梁ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents stsPos As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents 按图纸显示ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 轴线显示ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 清除计算结果ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SplBigContainer As System.Windows.Forms.SplitContainer
+    Friend WithEvents pnlDraw As System.Windows.Forms.Panel
+    Friend WithEvents Tablayer As System.Windows.Forms.TabControl
+    Friend WithEvents PagePM As System.Windows.Forms.TabPage
+    Friend WithEvents TreeLayer As System.Windows.Forms.TreeView
+    Friend WithEvents PageSW As System.Windows.Forms.TabPage
+    Friend WithEvents TreeLayer3D As System.Windows.Forms.TreeView
+    Friend WithEvents SplMidContainer As System.Windows.Forms.SplitContainer
+    Friend WithEvents mnifloorcopy As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mniFD As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents minSX As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mniFocusCap As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mniAxisCap As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mniLineCap As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mniCrossCap As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mniMidPtCap As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mniNorPtCap As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mniUndo As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mniReDo As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mniSelectTool As System.Windows.Forms.ToolStripMenuItem
+End Class

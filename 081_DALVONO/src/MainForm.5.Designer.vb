@@ -1,0 +1,57 @@
+Partial Class MainForm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents CAD导入转换ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 导入CAD文件ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 转化轴网ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PageCAD As System.Windows.Forms.TabPage
+    Friend WithEvents ContextMenuCADLayer As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents ItemDelete As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 踢脚线ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents GjControl1 As DALVONO.GjControl
+    Friend WithEvents 外墙脚手架系数ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 转换柱ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 转化梁ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 转化基础梁ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 转化表ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuItemDLJC As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 转化墙ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuItemqzqcz As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents nbiTools3 As System.Windows.Forms.ToolStrip
+    Friend WithEvents ToolBtnNew As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolBtnOpen As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolBtnSave As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolBtnUndo As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolBtndo As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolBtnSet As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolBtnProper As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolBtnJsjPreview As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButton1 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolBtnFormula As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolBtnLayer As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButton2 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButton3 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator8 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator9 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripBtn3DView As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripBtnAreaCPT3D As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripBtnCadOut As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripBtnSingleCPTcal As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripBtnCPTcal As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripbtnSomeCalc As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripbtnfindOverGraphy As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripBtnReView As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripbtnDeleWallcloseLine As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripbtnAreaCollation As System.Windows.Forms.ToolStripButton
+    Friend WithEvents SplitContainer1 As System.Windows.Forms.SplitContainer
+    Friend WithEvents nbiTools2 As System.Windows.Forms.ToolStrip
+    Friend WithEvents ComboPaperType As System.Windows.Forms.ToolStripComboBox
+    Friend WithEvents combofloor As System.Windows.Forms.ToolStripComboBox
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripLabel1 As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents txtX As System.Windows.Forms.ToolStripTextBox
+    Friend WithEvents ToolStripLabel2 As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents txtY As System.Windows.Forms.ToolStripTextBox
+    Friend WithEvents nbiTools As System.Windows.Forms.ToolStrip
+    Friend WithEvents toolbtnJX As System.Windows.Forms.ToolStripButton
+End Class

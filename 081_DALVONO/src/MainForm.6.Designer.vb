@@ -1,0 +1,56 @@
+Partial Class MainForm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents ToolStripSeparator6 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripBtnDel As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripBtnReName As System.Windows.Forms.ToolStripButton
+    Friend WithEvents BtnCPTSC As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripBtnMoveCPT As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripBtnComHeight As System.Windows.Forms.ToolStripButton
+    Friend WithEvents BtnReBoardH As System.Windows.Forms.ToolStripButton
+    Friend WithEvents BtnZLQdq As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnzqsjd As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents BtnrePair As System.Windows.Forms.ToolStripButton
+    Friend WithEvents BtnCheck As System.Windows.Forms.ToolStripButton
+    Friend WithEvents toolbtnColorChang As System.Windows.Forms.ToolStripButton
+    Friend WithEvents 转化门窗洞ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents BtnReMTJH As System.Windows.Forms.ToolStripButton
+    Friend WithEvents 区域三维ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnPole As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnDrawPole As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 自动布置构造柱ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnCreatePole As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnConnerSetPole As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnOffSetPole As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnManyOffSetPole As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator5 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripBtnFZX As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripbtnSizeLen As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripBtnAreaCopy As System.Windows.Forms.ToolStripButton
+    Friend WithEvents BtnAreaCopy As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Btncopyfloor As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripbtnCPTfind As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator7 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents BtnPrjUnion As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator12 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator10 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator11 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripStatusLblFloorInfo As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents ToolStripBtnBreak As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnXmlOut As System.Windows.Forms.ToolStripButton
+    Friend WithEvents 导出ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 导出晨曦计价规则ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator13 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripBtnLineUnion As System.Windows.Forms.ToolStripButton
+    Friend WithEvents MenuItemHelpchm As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripBtnZQszqd As System.Windows.Forms.ToolStripButton
+    Friend WithEvents TreeCADLayer As System.Windows.Forms.TreeView
+    Friend WithEvents 重命名ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents stsNumtip As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents pmnuplive As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnupLive As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents OutShouGaoXML As System.Windows.Forms.ToolStripButton
+    Friend WithEvents BtnGjControl As System.Windows.Forms.Button
+End Class
