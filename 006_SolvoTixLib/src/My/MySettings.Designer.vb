@@ -44,4 +44,17 @@ Namespace My
             End Get
         End Property
     End Class
+
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute(),  _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+     Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute()>  _
+    Friend Module MySettingsProperty
+
+        <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")>  _
+        Friend ReadOnly Property Settings() As Global.SolvoTixLib.My.MySettings
+            Get
+                Return Global.SolvoTixLib.My.MySettings.Default
+            End Get
+        End Property
+    End Module
 End Namespace

@@ -51,9 +51,9 @@ namespace CopyApp
             // The icon is registered once, after every version is handled, and does not depend on
             // which versions were given.
             Module1.RegICO(directoryName);
-            // This path is fixed rather than read from the registry; GetDirectories throws if the
-            // folder is absent, so the add-in step then never runs.
-            string[] directories = Directory.GetDirectories("C:\\ProgramData\\Autodesk\\Revit\\Addins\\");
+            // Revit's add-in folders sit under Common AppData (C:\ProgramData on Windows); GetDirectories
+            // throws if the folder is absent, so the add-in step then never runs.
+            string[] directories = Directory.GetDirectories(Module1.GetAppData() + "\\Autodesk\\Revit\\Addins\\");
             for (int i = 0; i < directories.Length; i++)
             {
                 string dirpath = directories[i];
