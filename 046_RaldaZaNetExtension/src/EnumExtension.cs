@@ -34,7 +34,7 @@ namespace RaldaZa.NetExtension
         /// <typeparam name="TEnum"></typeparam>
         /// <param name="name"></param>
         /// <returns></returns>
-        public static TEnum Parse<TEnum>(string name) where TEnum : struct
+        public static TEnum Parse<TEnum>(this string name) where TEnum : struct
         {
             // Throws for null or unknown names and for a TEnum that is not an enum.
             return (TEnum)Enum.Parse(typeof(TEnum), name);

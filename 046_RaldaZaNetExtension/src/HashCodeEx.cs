@@ -115,7 +115,12 @@ namespace RaldaZa.NetExtension
         /// <summary>
         /// 不包含
         /// </summary>
-        NoContain
+        NoContain,
+
+        /// <summary>
+        /// 非数字范围
+        /// </summary>
+        NonNumericRange
     }
 
     public enum TipDialogResult : byte

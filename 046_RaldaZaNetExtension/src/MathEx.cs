@@ -105,31 +105,31 @@ namespace RaldaZa.NetExtension
                 { ">", LogicOperatorType.Greater },
                 { "＞", LogicOperatorType.Greater },
 
-                { ">=", LogicOperatorType.GreaterEqual },
-                { "≥", LogicOperatorType.GreaterEqual },
+                { ">=", LogicOperatorType.GreaterOrEqual },
+                { "≥", LogicOperatorType.GreaterOrEqual },
 
                 { "=", LogicOperatorType.Equal },
                 { "＝", LogicOperatorType.Equal },
 
-                { "!=", LogicOperatorType.NotEqual },
-                { "<>", LogicOperatorType.NotEqual },
-                { "≠", LogicOperatorType.NotEqual },
+                { "!=", LogicOperatorType.NoEqual },
+                { "<>", LogicOperatorType.NoEqual },
+                { "≠", LogicOperatorType.NoEqual },
 
                 { "<", LogicOperatorType.Less },
                 { "＜", LogicOperatorType.Less },
 
-                { "<=", LogicOperatorType.LessEqual },
-                { "≤", LogicOperatorType.LessEqual },
+                { "<=", LogicOperatorType.LessOrEqual },
+                { "≤", LogicOperatorType.LessOrEqual },
 
                 { "contain", LogicOperatorType.Contain },
                 { "CONTAIN", LogicOperatorType.Contain },
                 { "Contain", LogicOperatorType.Contain },
                 { "包含", LogicOperatorType.Contain },
 
-                { "!contain", LogicOperatorType.NotContain },
-                { "!CONTAIN", LogicOperatorType.NotContain },
-                { "!Contain", LogicOperatorType.NotContain },
-                { "不包含", LogicOperatorType.NotContain },
+                { "!contain", LogicOperatorType.NoContain },
+                { "!CONTAIN", LogicOperatorType.NoContain },
+                { "!Contain", LogicOperatorType.NoContain },
+                { "不包含", LogicOperatorType.NoContain },
 
                 { "", LogicOperatorType.None },
             };
@@ -142,13 +142,13 @@ namespace RaldaZa.NetExtension
             new Dictionary<LogicOperatorType, string>()
             {
                 {LogicOperatorType.Greater,"＞" },
-                {LogicOperatorType.GreaterEqual,"≥" },
+                {LogicOperatorType.GreaterOrEqual,"≥" },
                 {LogicOperatorType.Equal,"＝" },
-                {LogicOperatorType.NotEqual,"≠" },
+                {LogicOperatorType.NoEqual,"≠" },
                 {LogicOperatorType.Less,"＜" },
-                {LogicOperatorType.LessEqual,"≤" },
+                {LogicOperatorType.LessOrEqual,"≤" },
                 {LogicOperatorType.Contain,"包含" },
-                {LogicOperatorType.NotContain,"不包含" },
+                {LogicOperatorType.NoContain,"不包含" },
             };
 
         /// <summary>
@@ -158,13 +158,13 @@ namespace RaldaZa.NetExtension
             new HashSet<LogicOperatorType>()
             {
                 LogicOperatorType.Greater,
-                LogicOperatorType.GreaterEqual,
+                LogicOperatorType.GreaterOrEqual,
 
                 LogicOperatorType.Equal,
-                LogicOperatorType.NotEqual,
+                LogicOperatorType.NoEqual,
 
                 LogicOperatorType.Less,
-                LogicOperatorType.LessEqual,
+                LogicOperatorType.LessOrEqual,
             };
 
         /// <summary>

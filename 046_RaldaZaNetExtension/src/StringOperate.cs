@@ -7,7 +7,7 @@ using RaldaZa.NetExtension.CalcEngine;
 
 namespace RaldaZa.NetExtension
 {
-    public class StringOperate
+    public static class StringOperate
     {
         /// <summary>
         /// 为计算公式添加括号
@@ -121,7 +121,7 @@ namespace RaldaZa.NetExtension
         /// </summary>
         /// <param name="calcFormula">字符串数学表达式</param>
         /// <returns>计算值，若表达式格式有误则返回0</returns>
-        public static double CalcSimpleStrValue1(string calcFormula)
+        public static double CalcSimpleStrValue1(this string calcFormula)
         {
             // A leading-dot number such as .5 is refused up front and returns 0 instead of being
             // passed to DataTable.Compute.
@@ -143,7 +143,7 @@ namespace RaldaZa.NetExtension
         /// <param name="calcFormula">字符串数学表达式</param>
         /// <param name="calcValue">计算值，若表达式格式有误则返回0</param>
         /// <returns>计算是否成功</returns>
-        public static bool CalcSimpleStrValue1(string calcFormula, ref double calcValue)
+        public static bool CalcSimpleStrValue1(this string calcFormula, ref double calcValue)
         {
             // calcValue is left unchanged whenever the method returns false.
             if (ExistErrorNumric(calcFormula))
@@ -164,7 +164,7 @@ namespace RaldaZa.NetExtension
         /// </summary>
         /// <param name="calcFormula">字符串数学表达式</param>
         /// <returns>计算值，若表达式格式有误则返回0</returns>
-        public static double CalcSimpleStrValue3(string calcFormula)
+        public static double CalcSimpleStrValue3(this string calcFormula)
         {
             return CalcSimpleStrValue1(Regex.Replace(calcFormula, @"【[^【】]*】", ""));
         }
@@ -174,7 +174,7 @@ namespace RaldaZa.NetExtension
         /// <param name="calcFormula">字符串数学表达式</param>
         /// <param name="calcValue">计算值，若表达式格式有误则返回0</param>
         /// <returns>计算是否成功</returns>
-        public static bool CalcSimpleStrValue3(string calcFormula, ref double calcValue)
+        public static bool CalcSimpleStrValue3(this string calcFormula, ref double calcValue)
         {
             if (ExistErrorNumric(calcFormula))
                 return false;
@@ -790,7 +790,7 @@ namespace RaldaZa.NetExtension
         /// </summary>
         /// <param name="value">源字符串</param>
         /// <returns>数字有效性</returns>
-        public static bool IsNumeric(string value)
+        public static bool IsNumeric(this string value)
         {
             // An optional leading minus sign, digits, and an optional fraction. Signs like +,
             // exponents, leading dots and spaces are rejected.
@@ -822,7 +822,7 @@ namespace RaldaZa.NetExtension
         /// <param name="oldString">原字符</param>
         /// <param name="newString">替换字符</param>
         /// <returns></returns>
-        public static string ReplaceFirstMatch(string sourceString, string oldString, string newString)
+        public static string ReplaceFirstMatch(this string sourceString, string oldString, string newString)
         {
             if (string.IsNullOrEmpty(oldString))
             {

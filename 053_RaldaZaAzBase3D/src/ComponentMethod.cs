@@ -7,6 +7,7 @@ using System.Reflection;
 using System.ComponentModel;
 using RaldaZa.AzBase3D.Component;
 using RaldaZa.AzBase3D.BaseData;
+using RaldaZa.AzBase3D.Component.Renderer.Geometry;
 using RaldaZa.AzBase3D.CalcParameter;
 
 namespace RaldaZa.AzBase3D
@@ -45,9 +46,8 @@ namespace RaldaZa.AzBase3D
                 }
             }
 
-            // This is added on its own, outside the range checks. It must not also fall in 1..13
-            // of ElectricalSystem, or the duplicate Add throws.
-            dicSystemMapping.Add(AzSystemType.防雷接地, new KeyValuePair<AzSpecialityCategory, AzSpecialityType>(AzSpecialityCategory.电气工程, AzSpecialityType.强电));
+            // Set on its own, outside the range checks; ElectricalSystem's range 1..5 already holds it.
+            dicSystemMapping[AzSystemType.防雷接地] = new KeyValuePair<AzSpecialityCategory, AzSpecialityType>(AzSpecialityCategory.电气工程, AzSpecialityType.强电);
 
             foreach (var item in Enum.GetNames(typeof(PlumbingSystem)))
             {
@@ -85,11 +85,11 @@ namespace RaldaZa.AzBase3D
                 // entry.
                 if (systemTypeValue >= 31 && systemTypeValue <= 48)
                 {
-                    dicSystemMapping.Add(systemType, new KeyValuePair<AzSpecialityCategory, AzSpecialityType>(AzSpecialityCategory.通风空调, AzSpecialityType.通风));
+                    dicSystemMapping.Add(systemType, new KeyValuePair<AzSpecialityCategory, AzSpecialityType>(AzSpecialityCategory.通风空调, AzSpecialityType.空调风));
                 }
                 else if (systemTypeValue >= 49 && systemTypeValue <= 56)
                 {
-                    dicSystemMapping.Add(systemType, new KeyValuePair<AzSpecialityCategory, AzSpecialityType>(AzSpecialityCategory.通风空调, AzSpecialityType.空调));
+                    dicSystemMapping.Add(systemType, new KeyValuePair<AzSpecialityCategory, AzSpecialityType>(AzSpecialityCategory.通风空调, AzSpecialityType.空调水));
                 }
             }
 
@@ -179,7 +179,7 @@ namespace RaldaZa.AzBase3D
         /// </summary>
         private readonly static HashSet<AzComponentType> hashConvertComponentType = new HashSet<AzComponentType>
         {
-            AzComponentType.支吊架, AzComponentType.涂漆, AzComponentType.保温, AzComponentType.表面积
+            AzComponentType.支吊架, AzComponentType.刷漆, AzComponentType.保温, AzComponentType.表面积
         };
 
         /// <summary>
@@ -211,13 +211,13 @@ namespace RaldaZa.AzBase3D
             AzComponentType.冷媒管         ,
             AzComponentType.风机盘管       ,
             AzComponentType.管道           ,
-            AzComponentType.终端盒         ,
-            AzComponentType.终端盒setting  ,
-            AzComponentType.等电位连接线   ,
+            AzComponentType.电缆头         ,
+            AzComponentType.接线端子  ,
+            AzComponentType.等电位连接   ,
             AzComponentType.接地跨接线     ,
-            AzComponentType.卡箍连接       ,
-            AzComponentType.管件连接       ,
-            AzComponentType.风管配件       ,
+            AzComponentType.沟槽连接件       ,
+            AzComponentType.管道连接件       ,
+            AzComponentType.风管法兰       ,
             AzComponentType.线             ,
             AzComponentType.面             ,
             AzComponentType.体             ,
@@ -242,19 +242,19 @@ namespace RaldaZa.AzBase3D
             AzComponentType.管道      ,
             AzComponentType.配电箱    ,
             AzComponentType.接线盒    ,
-            AzComponentType.终端盒    ,
-            AzComponentType.等电位连接线 ,
+            AzComponentType.电缆头    ,
+            AzComponentType.等电位连接 ,
             AzComponentType.接地跨接线 ,
-            AzComponentType.卡箍连接   ,
-            AzComponentType.管件连接   ,
+            AzComponentType.沟槽连接件   ,
+            AzComponentType.管道连接件   ,
             AzComponentType.线       ,
             AzComponentType.面       ,
             AzComponentType.体       ,
             AzComponentType.刨沟      ,
-            AzComponentType.终端盒setting ,
+            AzComponentType.接线端子 ,
             AzComponentType.母线      ,
-            AzComponentType.等电位连接 ,
-            AzComponentType.盘管      ,
+            AzComponentType.保护接地 ,
+            AzComponentType.地热盘管      ,
             AzComponentType.保护层    
 
         };
@@ -264,19 +264,19 @@ namespace RaldaZa.AzBase3D
         /// </summary>
         private readonly static HashSet<AzComponentType> hashPipeAttachType = new HashSet<AzComponentType>
         {
-            AzComponentType.阀门       ,
+            AzComponentType.管道阀门       ,
             AzComponentType.水表       ,
-            AzComponentType.龙头       ,
+            AzComponentType.水龙头       ,
             AzComponentType.地漏       ,
-            AzComponentType.地漏setting ,
-            AzComponentType.清掏口     ,
+            AzComponentType.雨水斗 ,
+            AzComponentType.清扫口     ,
             AzComponentType.污水井     ,
             AzComponentType.消火栓     ,
-            AzComponentType.管井       ,
+            AzComponentType.管道分支器       ,
             AzComponentType.管道配件    ,
-            AzComponentType.套管_      ,
-            AzComponentType.管件连接    ,
-            AzComponentType.设备       ,
+            AzComponentType.管道套管      ,
+            AzComponentType.管道连接件    ,
+            AzComponentType.仪表装置       ,
         };
 
         /// <summary>
@@ -358,79 +358,79 @@ namespace RaldaZa.AzBase3D
             {AzComponentType.插座,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.电气设备,()=>{return typeof(Socket);},()=>{return new Socket();})},
             {AzComponentType.灯具,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.电气设备,()=>{return typeof(Lamp);},()=>{return new Lamp();})},
             {AzComponentType.配电箱,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.电气设备,()=>{return typeof(DistributionBox);},()=>{return new DistributionBox();})},
-            {AzComponentType.防雷设备,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.电气设备,()=>{return typeof(ElectricDevice);},()=>{return new ElectricDevice();})},
+            {AzComponentType.设备仪表,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.电气设备,()=>{return typeof(ElectricDevice);},()=>{return new ElectricDevice();})},
             {AzComponentType.套管,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.电气附件,()=>{return typeof(ElectricCasingPipe);},()=>{return new ElectricCasingPipe();})},
             {AzComponentType.接线盒,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.电气附件,()=>{return typeof(JunctionBox);},()=>{return new JunctionBox();})},
-            {AzComponentType.终端盒,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.电气附件,()=>{return typeof(CableHead);},()=>{return new CableHead();})},
-            {AzComponentType.消防报警设备,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.消防报警设备,()=>{return typeof(AlarmDevice);},()=>{return new AlarmDevice();})},
+            {AzComponentType.电缆头,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.电气附件,()=>{return typeof(CableHead);},()=>{return new CableHead();})},
+            {AzComponentType.报警设备,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.消防报警设备,()=>{return typeof(AlarmDevice);},()=>{return new AlarmDevice();})},
             {AzComponentType.控制模块,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.消防报警设备,()=>{return typeof(ControlModule);},()=>{return new ControlModule();})},
             {AzComponentType.避雷针,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.防雷接地设备,()=>{return typeof(LightingRod);},()=>{return new LightingRod();})},
             {AzComponentType.接地极,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.防雷接地设备,()=>{return typeof(EarthElectrode);},()=>{return new EarthElectrode();})},
             {AzComponentType.焊接点,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.防雷接地设备,()=>{return typeof(WeldPoint);},()=>{return new WeldPoint();})},
-            {AzComponentType.等电位盒,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.防雷接地设备,()=>{return typeof(EquipotentialBox);},()=>{return new EquipotentialBox();})},
-            {AzComponentType.等电位连接线,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.防雷接地设备,()=>{return typeof(EquipotentialConnection);},()=>{return new EquipotentialConnection();})},
+            {AzComponentType.等电位箱,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.防雷接地设备,()=>{return typeof(EquipotentialBox);},()=>{return new EquipotentialBox();})},
+            {AzComponentType.等电位连接,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.防雷接地设备,()=>{return typeof(EquipotentialConnection);},()=>{return new EquipotentialConnection();})},
             {AzComponentType.接地跨接线,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.防雷接地设备,()=>{return typeof(EarthingJumper);},()=>{return new EarthingJumper();})},
-            {AzComponentType.接地测试点,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.防雷接地设备,()=>{return typeof(EarthingTestPoint);},()=>{return new EarthingTestPoint();})},
-            {AzComponentType.厨卫设备,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.厨卫设备,()=>{return typeof(KitchenWare);},()=>{return new KitchenWare();})},
-            {AzComponentType.卫生器具,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.厨卫设备,()=>{return typeof(Urinal);},()=>{return new Urinal();})},
-            {AzComponentType.坐便,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.厨卫设备,()=>{return typeof(LavatoryPan);},()=>{return new LavatoryPan();})},
-            {AzComponentType.洗脸盆,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.厨卫设备,()=>{return typeof(WashBasin);},()=>{return new WashBasin();})},
-            {AzComponentType.喷头,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.厨卫设备,()=>{return typeof(ShowerHead);},()=>{return new ShowerHead();})},
+            {AzComponentType.避雷网接地测试点,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.防雷接地设备,()=>{return typeof(EarthingTestPoint);},()=>{return new EarthingTestPoint();})},
+            {AzComponentType.厨具,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.厨卫设备,()=>{return typeof(KitchenWare);},()=>{return new KitchenWare();})},
+            {AzComponentType.小便器,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.厨卫设备,()=>{return typeof(Urinal);},()=>{return new Urinal();})},
+            {AzComponentType.大便器,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.厨卫设备,()=>{return typeof(LavatoryPan);},()=>{return new LavatoryPan();})},
+            {AzComponentType.盥洗盆,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.厨卫设备,()=>{return typeof(WashBasin);},()=>{return new WashBasin();})},
+            {AzComponentType.淋浴器,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.厨卫设备,()=>{return typeof(ShowerHead);},()=>{return new ShowerHead();})},
             {AzComponentType.散热器,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.采暖设备,()=>{return typeof(Radiator);},()=>{return new Radiator();})},
             {AzComponentType.水泵,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.消防水卫,()=>{return typeof(WaterPump);},()=>{return new WaterPump();})},
             {AzComponentType.水箱,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.消防水卫,()=>{return typeof(WaterTank);},()=>{return new WaterTank();})},
             {AzComponentType.灭火器,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.消防水卫,()=>{return typeof(FireExtinguisher);},()=>{return new FireExtinguisher();})},
-            {AzComponentType.喷淋,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.消防水卫,()=>{return typeof(Sprinkler);},()=>{return new Sprinkler();})},
+            {AzComponentType.喷淋头,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.消防水卫,()=>{return typeof(Sprinkler);},()=>{return new Sprinkler();})},
             {AzComponentType.消火栓,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.消防水卫,()=>{return typeof(FireHydrant);},()=>{return new FireHydrant();})},
             {AzComponentType.水表,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.给排水点,()=>{return typeof(WaterMeter);},()=>{return new WaterMeter();})},
             {AzComponentType.地漏,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.给排水点,()=>{return typeof(FloorDrain);},()=>{return new FloorDrain();})},
-            {AzComponentType.龙头,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.给排水点,()=>{return typeof(WaterTap);},()=>{return new WaterTap();})},
-            {AzComponentType.清掏口,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.给排水点,()=>{return typeof(Cleanout);},()=>{return new Cleanout();})},
+            {AzComponentType.水龙头,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.给排水点,()=>{return typeof(WaterTap);},()=>{return new WaterTap();})},
+            {AzComponentType.清扫口,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.给排水点,()=>{return typeof(Cleanout);},()=>{return new Cleanout();})},
             {AzComponentType.污水井,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.给排水点,()=>{return typeof(SewageWell);},()=>{return new SewageWell();})},
-            {AzComponentType.阀门,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.管道附件,()=>{return typeof(PipeValve);},()=>{return new PipeValve();})},
+            {AzComponentType.管道阀门,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.管道附件,()=>{return typeof(PipeValve);},()=>{return new PipeValve();})},
             {AzComponentType.管道配件,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.管道附件,()=>{return typeof(PipeFitting);},()=>{return new PipeFitting();})},
-            {AzComponentType.套管_,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.管道附件,()=>{return typeof(PlumbingCasingPipe);},()=>{return new PlumbingCasingPipe();})},
-            {AzComponentType.设备,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.管道附件,()=>{return typeof(PlumbingDevice);},()=>{return new PlumbingDevice();})},
-            {AzComponentType.卡箍连接,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.管道附件,()=>{return typeof(ClampConnector);},()=>{return new ClampConnector();})},
-            {AzComponentType.管件连接,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.管道附件,()=>{return typeof(PipeConnector);},()=>{return new PipeConnector();})},
+            {AzComponentType.管道套管,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.管道附件,()=>{return typeof(PlumbingCasingPipe);},()=>{return new PlumbingCasingPipe();})},
+            {AzComponentType.仪表装置,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.管道附件,()=>{return typeof(PlumbingDevice);},()=>{return new PlumbingDevice();})},
+            {AzComponentType.沟槽连接件,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.管道附件,()=>{return typeof(ClampConnector);},()=>{return new ClampConnector();})},
+            {AzComponentType.管道连接件,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.管道附件,()=>{return typeof(PipeConnector);},()=>{return new PipeConnector();})},
             {AzComponentType.风机,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.通风设备,()=>{return typeof(VentilationFan);},()=>{return new VentilationFan();})},
             {AzComponentType.风口,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.通风设备,()=>{return typeof(AirVent);},()=>{return new AirVent();})},
             {AzComponentType.风帽,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.通风设备,()=>{return typeof(VentilationCap);},()=>{return new VentilationCap();})},
-            {AzComponentType.排吸风罩,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.通风设备,()=>{return typeof(VentilationHood);},()=>{return new VentilationHood();})},
+            {AzComponentType.风罩,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.通风设备,()=>{return typeof(VentilationHood);},()=>{return new VentilationHood();})},
             {AzComponentType.静压箱,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.通风设备,()=>{return typeof(PlenumChamber);},()=>{return new PlenumChamber();})},
             {AzComponentType.消声器,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.通风设备,()=>{return typeof(VentilationSilencer);},()=>{return new VentilationSilencer();})},
             {AzComponentType.空调机组,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.通风设备,()=>{return typeof(AirCondtionUnit);},()=>{return new AirCondtionUnit();})},
             {AzComponentType.空调设备,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.通风设备,()=>{return typeof(AirCondtionDevice);},()=>{return new AirCondtionDevice();})},
-            {AzComponentType.阀门_,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.风管附件,()=>{return typeof(AirDuctValve);},()=>{return new AirDuctValve();})},
-            {AzComponentType.风管配件,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.风管附件,()=>{return typeof(AirDuctFlange);},()=>{return new AirDuctFlange();})},
-            {AzComponentType.风管软接,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.风管附件,()=>{return typeof(AirDuctFlexibleConnector);},()=>{return new AirDuctFlexibleConnector();})},
-            {AzComponentType.风管接头,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.风管附件,()=>{return typeof(AirDuctConnector);},()=>{return new AirDuctConnector();})},
+            {AzComponentType.风管阀门,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.风管附件,()=>{return typeof(AirDuctValve);},()=>{return new AirDuctValve();})},
+            {AzComponentType.风管法兰,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.风管附件,()=>{return typeof(AirDuctFlange);},()=>{return new AirDuctFlange();})},
+            {AzComponentType.风管软接头,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.风管附件,()=>{return typeof(AirDuctFlexibleConnector);},()=>{return new AirDuctFlexibleConnector();})},
+            {AzComponentType.风管连接件,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.风管附件,()=>{return typeof(AirDuctConnector);},()=>{return new AirDuctConnector();})},
             {AzComponentType.点,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.通用构件,()=>{return typeof(AzPointComponent);},()=>{return new AzPointComponent();})},
             {AzComponentType.线,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.通用构件,()=>{return typeof(AzLineComponent);},()=>{return new AzLineComponent();})},
             {AzComponentType.面,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.通用构件,()=>{return typeof(AzAreaComponent);},()=>{return new AzAreaComponent();})},
             {AzComponentType.体,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.通用构件,()=>{return typeof(AzVolumeComponent);},()=>{return new AzVolumeComponent();})},
             {AzComponentType.刨沟,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.管线,()=>{return typeof(Groove);},()=>{return new Groove();})},
-            {AzComponentType.终端盒setting,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.电气附件,()=>{return typeof(Terminal);},()=>{return new Terminal();})},
-            {AzComponentType.管井,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.管道附件,()=>{return typeof(PipeBranch);},()=>{return new PipeBranch();})},
-            {AzComponentType.地漏setting,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.给排水点,()=>{return typeof(RoofDrain);},()=>{return new RoofDrain();})},
-            {AzComponentType.连接箱,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.消防报警设备,()=>{return typeof(ConnectBox);},()=>{return new ConnectBox();})},
-            {AzComponentType.封板,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.风管附件,()=>{return typeof(AirDuctSealBoard);},()=>{return new AirDuctSealBoard();})},
+            {AzComponentType.接线端子,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.电气附件,()=>{return typeof(Terminal);},()=>{return new Terminal();})},
+            {AzComponentType.管道分支器,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.管道附件,()=>{return typeof(PipeBranch);},()=>{return new PipeBranch();})},
+            {AzComponentType.雨水斗,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.给排水点,()=>{return typeof(RoofDrain);},()=>{return new RoofDrain();})},
+            {AzComponentType.接线箱,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.消防报警设备,()=>{return typeof(ConnectBox);},()=>{return new ConnectBox();})},
+            {AzComponentType.风管堵板,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.风管附件,()=>{return typeof(AirDuctSealBoard);},()=>{return new AirDuctSealBoard();})},
             {AzComponentType.母线,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.管线,()=>{return typeof(Busbar);},()=>{return new Busbar();})},
             {AzComponentType.配电柜,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.电气设备,()=>{return typeof(DistributionCabinet);},()=>{return new DistributionCabinet();})},
-            {AzComponentType.等电位连接,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.防雷接地设备,()=>{return typeof(ProtectiveEarthing);},()=>{return new ProtectiveEarthing();})},
-            {AzComponentType.防雷设备_,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.防雷接地设备,()=>{return typeof(Arrester);},()=>{return new Arrester();})},
+            {AzComponentType.保护接地,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.防雷接地设备,()=>{return typeof(ProtectiveEarthing);},()=>{return new ProtectiveEarthing();})},
+            {AzComponentType.避雷器,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.防雷接地设备,()=>{return typeof(Arrester);},()=>{return new Arrester();})},
             {AzComponentType.浴缸,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.厨卫设备,()=>{return typeof(Bathtub);},()=>{return new Bathtub();})},
             {AzComponentType.电气配件,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.电气附件,()=>{return typeof(ElectricFitting);},()=>{return new ElectricFitting();})},
-            {AzComponentType.风管配件_,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.风管附件,()=>{return typeof(AirDuctFitting);},()=>{return new AirDuctFitting();})},
-            {AzComponentType.盘管,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.管线,()=>{return typeof(HeatOfTheCoil);},()=>{return new HeatOfTheCoil();})},
-            {AzComponentType.保护层,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.附属构件,()=>{return typeof(ProtectiveLayerComponent);},()=>{return new ProtectiveLayerComponent();})},
-            {AzComponentType.表面积,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.附属构件,()=>{return typeof(SuperficialAreaComponent);},()=>{return new SuperficialAreaComponent();})},
-            {AzComponentType.支吊架,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.附属构件,()=>{return typeof(SupportComponent);},()=>{return new SupportComponent();})},
-            {AzComponentType.保温,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.附属构件,()=>{return typeof(InsulationComponent);},()=>{return new InsulationComponent();})},
-            {AzComponentType.涂漆,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.附属构件,()=>{return typeof(PaintComponent);},()=>{return new PaintComponent();})},
-            {AzComponentType.贯通,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.管线,()=>{return typeof(Through);},()=>{return new Through();})},
-            {AzComponentType.检修孔,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.消防水卫,()=>{return typeof(AccessHole);},()=>{return new AccessHole();})},
-            {AzComponentType.开孔,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.消防水卫,()=>{return typeof(OpenHole);},()=>{return new OpenHole();})},
+            {AzComponentType.风管配件,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.风管附件,()=>{return typeof(AirDuctFitting);},()=>{return new AirDuctFitting();})},
+            {AzComponentType.地热盘管,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.管线,()=>{return typeof(HeatOfTheCoil);},()=>{return new HeatOfTheCoil();})},
+            {AzComponentType.保护层,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.换算构件,()=>{return typeof(ProtectiveLayerComponent);},()=>{return new ProtectiveLayerComponent();})},
+            {AzComponentType.表面积,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.换算构件,()=>{return typeof(SuperficialAreaComponent);},()=>{return new SuperficialAreaComponent();})},
+            {AzComponentType.支吊架,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.换算构件,()=>{return typeof(SupportComponent);},()=>{return new SupportComponent();})},
+            {AzComponentType.保温,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.换算构件,()=>{return typeof(InsulationComponent);},()=>{return new InsulationComponent();})},
+            {AzComponentType.刷漆,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.换算构件,()=>{return typeof(PaintComponent);},()=>{return new PaintComponent();})},
+            {AzComponentType.沟槽,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.管线,()=>{return typeof(Through);},()=>{return new Through();})},
+            {AzComponentType.检修口,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.消防水卫,()=>{return typeof(AccessHole);},()=>{return new AccessHole();})},
+            {AzComponentType.洞口,new Tuple<AzComponentGroup,Func<Type>,Func<AzComponent>>(AzComponentGroup.消防水卫,()=>{return typeof(OpenHole);},()=>{return new OpenHole();})},
         };
         #endregion
         #endregion

@@ -122,6 +122,12 @@ namespace RaldaZa.NetExtension.ControlEx
                 return CxSplitterDirection.cxsdLeftToRight;
         }
 
+        // The splitter paints through this method; each style overrides it.
+        public virtual Rectangle DrawHotZone(Graphics canvas, Rectangle rect, bool clicked)
+        {
+            return CalculateHotZoneRect(rect);
+        }
+
         // Class cxHotZoneStyle
     }
 
@@ -198,7 +204,7 @@ namespace RaldaZa.NetExtension.ControlEx
             return HotZoneRect;
         }
 
-        public virtual Rectangle DrawHotZone(Graphics canvas, Rectangle rect, bool clicked)
+        public override Rectangle DrawHotZone(Graphics canvas, Rectangle rect, bool clicked)
         {
             Rectangle R = CalculateHotZoneRect(rect);
             // clicked is inverted before it reaches AClicked. An unclicked zone therefore paints
@@ -397,7 +403,7 @@ namespace RaldaZa.NetExtension.ControlEx
             return rect;
         }
 
-        public virtual Rectangle DrawHotZone(Graphics canvas, Rectangle rect, bool clicked)
+        public override Rectangle DrawHotZone(Graphics canvas, Rectangle rect, bool clicked)
         {
             Rectangle R = CalculateHotZoneRect(rect);
             // highlighted is always passed as false, so these calls always use ArrowColor.

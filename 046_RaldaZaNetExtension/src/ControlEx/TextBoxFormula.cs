@@ -38,7 +38,7 @@ namespace RaldaZa.NetExtension.ControlEx
 
             // Remarks in 【…】 are stripped before evaluation, so they never affect the value.
             // Failure or an empty formula returns NaN rather than throwing.
-            if (formulaEvaluate.CountStr(Regex.Replace(Text, @"【[^【】]*】", ""), out res, out errMsg))
+            if (formulaEvaluate.CountStr(Regex.Replace(Text, @"【[^【】]*】", ""), ref res, ref errMsg))
             {
                 // A negative result becomes NaN when negatives are disallowed; callers must check
                 // with double.IsNaN.
@@ -251,6 +251,7 @@ namespace RaldaZa.NetExtension.ControlEx
         bool IsFormulaValid(string formula, out string errMsg)
         {
             double value = 0;
+            errMsg = null;
 
             //验证
             if (String.IsNullOrWhiteSpace(formula))
@@ -258,7 +259,7 @@ namespace RaldaZa.NetExtension.ControlEx
                 errMsg = "计算式为空！";
                 return false;
             }
-            else if (formulaEvaluate.CountStr(Regex.Replace(formula, @"【[^【】]*】", ""), out value, out errMsg) == true)
+            else if (formulaEvaluate.CountStr(Regex.Replace(formula, @"【[^【】]*】", ""), ref value, ref errMsg) == true)
             {
                 //不允许负数
                 if ((AllowNegative == false) && !(value >= 0))

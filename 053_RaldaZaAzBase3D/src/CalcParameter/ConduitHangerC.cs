@@ -11,7 +11,6 @@ using RaldaZa.NetExtension;
 using RaldaZa.NetExtension.AttributeEx;
 using RaldaZa.NetExtension.DataEx;
 
-using PropertyGridEx;
 
 using ComponentProperty = System.Collections.Generic.Dictionary<string, string>;
 
@@ -383,15 +382,15 @@ namespace RaldaZa.AzBase3D.CalcParameter
                 return null;
 
             ConduitHangerSystemC systemCalcParam = null;
-            // A system-specific table takes priority over the "通用" system table. If neither
+            // A system-specific table takes priority over the generic (未定义) system table. If neither
             // exists, no value is produced.
             if (Contains(componentObj.SystemType))
             {
                 systemCalcParam = GetData(componentObj.SystemType);
             }
-            else if (Contains(AzSystemType.通用))
+            else if (Contains(AzSystemType.未定义))
             {
-                systemCalcParam = GetData(AzSystemType.通用);
+                systemCalcParam = GetData(AzSystemType.未定义);
             }
             else
             {

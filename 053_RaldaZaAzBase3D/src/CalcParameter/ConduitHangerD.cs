@@ -10,7 +10,6 @@ using RaldaZa.NetExtension;
 using RaldaZa.NetExtension.AttributeEx;
 using RaldaZa.NetExtension.DataEx;
 
-using PropertyGridEx;
 
 using ComponentProperty = System.Collections.Generic.Dictionary<string, string>;
 

@@ -9,7 +9,6 @@ using RaldaZa.NetExtension;
 using RaldaZa.NetExtension.AttributeEx;
 using RaldaZa.NetExtension.DataEx;
 
-using PropertyGridEx;
 
 namespace RaldaZa.AzBase3D.CalcParameter
 {

@@ -8,7 +8,6 @@ using RaldaZa.NetExtension;
 using RaldaZa.NetExtension.AttributeEx;
 using RaldaZa.NetExtension.DataEx;
 
-using PropertyGridEx;
 namespace RaldaZa.AzBase3D.CalcParameter
 {
     /// <summary>

@@ -7,6 +7,7 @@ using RaldaZa.NetExtension.AttributeEx;
 using RaldaZa.NetExtension.TypeConvert;
 using RaldaZa.AzBase3D.AzTypeConvert;
 using RaldaZa.AzBase3D.BaseData;
+using RaldaZa.AzBase3D.Component.Renderer.Geometry;
 namespace RaldaZa.AzBase3D.Component
 {
 	/// <summary>

@@ -16,7 +16,7 @@ namespace RaldaZa.AzBase3D.Component
         {
             // The name repeats the 500 by 500 size set below, so change them together.
             Name = "风口 500*500";
-            SystemType = AzSystemType.送风口;
+            SystemType = AzSystemType.送风;
             SetWidth(500);
             SetHeight(500);
             SetDiameter(0);

@@ -802,7 +802,7 @@ namespace RaldaZa.AzBase3D.Component
             : base(AzComponentType.风管连接件)
         {
             this.Name = "正三通 500*500-500*250-250*250";
-            this.SystemType = AzSystemType.风管;
+            this.SystemType = AzSystemType.送风;
             // The size is set explicitly after the name. Diameter 0 goes with a rectangular
             // section, as in the flexible connector's name parser.
             this.SetWidth(500);
@@ -871,7 +871,7 @@ namespace RaldaZa.AzBase3D.Component
             : base(AzComponentType.风管阀门)
         {
             this.Name = "蝶阀 500×500";
-            this.SystemType = AzSystemType.风管;
+            this.SystemType = AzSystemType.送风;
             this.SetWidth(500);
             this.SetHeight(500);
             this.SetDiameter(0);
@@ -925,7 +925,7 @@ namespace RaldaZa.AzBase3D.Component
             : base(AzComponentType.风管法兰)
         {
             this.Name = "法兰 500×500";
-            this.SystemType = AzSystemType.风管;
+            this.SystemType = AzSystemType.送风;
             this.SetWidth(500);
             this.SetHeight(500);
             this.SetDiameter(0);
@@ -943,7 +943,7 @@ namespace RaldaZa.AzBase3D.Component
             // Set on the base so the parser in the Name override is skipped. The sizes below and
             // the default length of 300 agree with this text.
             base.Name = "软接头 500×500(L=300mm)";
-            base.SystemType = AzSystemType.风管;
+            base.SystemType = AzSystemType.送风;
             this.SetWidth(500);
             this.SetHeight(500);
             this.SetDiameter(0);

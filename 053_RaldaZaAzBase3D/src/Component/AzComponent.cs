@@ -7,6 +7,7 @@ using System.Windows;
 using RaldaZa.AzBase3D.AzEnum;
 using RaldaZa.AzBase3D.EventArg;
 using RaldaZa.AzBase3D.BaseData;
+using RaldaZa.AzBase3D.Component.Renderer.Geometry;
 using RaldaZa.AzBase3D.AzTypeConvert;
 using RaldaZa.AzBase3D;
 using RaldaZa.NetExtension;

@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.ComponentModel;
 using System.Text.RegularExpressions;
-using RaldaZa.AzBase3D.AzConfig;
 using RaldaZa.NetExtension;
 
 namespace RaldaZa.AzBase3D.Component

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.ComponentModel;
 using System.Diagnostics.Contracts;
 using System.Text.RegularExpressions;
-using RaldaZa.AzBase3D.AzConfig;
 using RaldaZa.AzBase3D.BaseData;
 using RaldaZa.NetExtension.AttributeEx;
 using RaldaZa.NetExtension.TypeConvert;
@@ -204,7 +203,7 @@ namespace RaldaZa.AzBase3D.Component
             string sTmp = "";
             // The parts are joined with leading commas and the first comma is then dropped. For
             // example, a concealed, over-height pipe displays as PVC16(暗配,超高).
-            if (LayCategory != LayCategory.None) sTmp += "," + LayCategory;
+            if (LayCategory != LayCategory.未定义) sTmp += "," + LayCategory;
             if (SuperElevation) sTmp += ",超高";
             if (sTmp.Length == 0) return Name;
             return Name + "(" + sTmp.Substring(1) + ")";
@@ -286,7 +285,7 @@ namespace RaldaZa.AzBase3D.Component
                                                                     });
             // The lay category is changed only when the ceiling, floor and wall settings agree on
             // one non-None value. Otherwise the current category is kept.
-            hashTmp.Remove(LayCategory.None);
+            hashTmp.Remove(LayCategory.未定义);
             if (hashTmp.Count == 1)
             {
                 var retTmp = new LayCategory[1];

@@ -20,7 +20,7 @@ namespace RaldaZa.AzBase3D.Component
             SetComponentName("管铜分支器 Φ" + Diameter.ToString());
             // Any system-type filtering is left to the base class; this class does not override
             // SystemType.
-            SystemType = AzSystemType.冷媒;
+            SystemType = AzSystemType.空调冷媒水;
         }
     }
 }

@@ -19,7 +19,7 @@ namespace RaldaZa.AzBase3D.Component
         public PipeFitting() : base(AzComponentType.管道配件, 15)
         {
             SetComponentName("连接件 DN15");
-            SystemType = AzSystemType.给排水;
+            SystemType = AzSystemType.给水;
         }
     }
 }

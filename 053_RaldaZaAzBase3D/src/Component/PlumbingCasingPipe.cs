@@ -84,7 +84,7 @@ namespace RaldaZa.AzBase3D.Component
             // Location has nothing in the name to replace.
             SetComponentName("刚性套管 DN16");
             Type = CasingPipeType.刚性;
-            SystemType = AzSystemType.给排水;
+            SystemType = AzSystemType.给水;
         }
 
         /// <summary>

@@ -19,7 +19,7 @@ namespace RaldaZa.AzBase3D.Component
         public PlumbingDevice() : base(AzComponentType.仪表装置, 15)
         {
             // No name is set here, so the name comes from whatever the base constructor gives.
-            SystemType = AzSystemType.给排水;
+            SystemType = AzSystemType.给水;
         }
     }
 }

@@ -5,7 +5,6 @@ using System.ComponentModel;
 using RaldaZa.AzBase3D.BaseData;
 using RaldaZa.AzBase3D.AzTypeConvert;
 using RaldaZa.NetExtension.AttributeEx;
-using RaldaZa.NetExtension.TypeEx;
 
 namespace RaldaZa.AzBase3D.Component
 {

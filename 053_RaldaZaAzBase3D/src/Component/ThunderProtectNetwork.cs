@@ -3,9 +3,7 @@ using System.Collections.Generic;
 using System.ComponentModel;
 using RaldaZa.AzBase3D.AzTypeConvert;
 using RaldaZa.AzBase3D.BaseData;
-using RaldaZa.AzBase3D.Component.LineMenu;
 using RaldaZa.AzBase3D.Component.Renderer.Geometry;
-using RaldaZa.AzBase3D.Component.Renderer.Geometry.Line;
 using RaldaZa.NetExtension;
 
 namespace RaldaZa.AzBase3D.Component

@@ -236,7 +236,7 @@ namespace RaldaZa.AzBase3D.Component
         /// </summary>
         public Sprinkler() : base(AzComponentType.喷淋头, 15)
         {
-            base.SystemType = AzSystemType.自动喷淋;
+            base.SystemType = AzSystemType.喷淋;
             // The name is fixed to the caliber passed above. If the base caliber changes, this
             // text has to change with it.
             this.SetComponentName("喷淋头 Φ15");
@@ -289,7 +289,7 @@ namespace RaldaZa.AzBase3D.Component
         /// </summary>
         public FireHydrant() : base(AzComponentType.消火栓, 20)
         {
-            base.SystemType = AzSystemType.消火栓;
+            base.SystemType = AzSystemType.消防;
         }
         #endregion
         #region 公开方法

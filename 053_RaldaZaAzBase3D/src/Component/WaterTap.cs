@@ -18,7 +18,7 @@ namespace RaldaZa.AzBase3D.Component
         public WaterTap() : base(AzComponentType.水龙头, 25)
         {
             // The system type is left to the base setter to accept or reject.
-            SystemType = AzSystemType.给排水;
+            SystemType = AzSystemType.给水;
         }
     }
 }

@@ -1,4 +1,3 @@
-using RaldaZa.EasyStructure;
 using RaldaZa.NetExtension;
 using RaldaZa.NetExtension.DataEx;
 using System;

@@ -553,7 +553,7 @@ namespace RaldaZa.AzBase3D.Document
                     return false;
                 }
 
-                if (existsCondition.IsConflict(conditionData, ref errMsg))
+                if (existsCondition.IsConflict(conditionData, out errMsg))
                 {
                     return false;
                 }
@@ -590,10 +590,10 @@ namespace RaldaZa.AzBase3D.Document
                         // operators leave errMsg set.
                         switch (operatorType)
                         {
-                            case NetExtension.LogicOperatorType.小于等于:
-                            case NetExtension.LogicOperatorType.小于:
-                            case NetExtension.LogicOperatorType.大于:
-                            case NetExtension.LogicOperatorType.大于等于:
+                            case NetExtension.LogicOperatorType.LessOrEqual:
+                            case NetExtension.LogicOperatorType.Less:
+                            case NetExtension.LogicOperatorType.Greater:
+                            case NetExtension.LogicOperatorType.GreaterOrEqual:
                                 errMsg = string.Format("属性“{0}”为字符型属性，不支持“{1}”类型的运算符！"
                                     , property_name, NetExtension.MathEx.GetLogicOperatorDisplayText(operatorType));
                                 break;
@@ -618,8 +618,8 @@ namespace RaldaZa.AzBase3D.Document
                         {
                             errMsg = string.Format("属性“{0}”为布尔型属性，所以右操作数必须为“{1}”或“{2}”！", property_name, true.ToString(), false.ToString());
                         }
-                        else if (operatorType != NetExtension.LogicOperatorType.等于
-                            && operatorType != NetExtension.LogicOperatorType.不等于)
+                        else if (operatorType != NetExtension.LogicOperatorType.Equal
+                            && operatorType != NetExtension.LogicOperatorType.NoEqual)
                         {
                             errMsg = string.Format("属性“{0}”为布尔型属性，所以运算符必须为“＝”或“≠”！", property_name);
                         }
@@ -655,7 +655,7 @@ namespace RaldaZa.AzBase3D.Document
                     return false;
                 }
 
-                if (condition.IsConflict(leftOperand, operatorType, rightOperand, ref errMsg))
+                if (condition.IsConflict(leftOperand, operatorType, rightOperand, out errMsg))
                 {
                     return false;
                 }

@@ -161,14 +161,14 @@ namespace RaldaZa.AzBase3D.Document
                     //新的左操作数满足当前运算符和右操作数
                     _logicExpression.LeftOperand = value;
                 }
-                else if (_billQuotaMatch.ValidateCondition(_logicExpression, value, LogicOperatorType.等于, _logicExpression.RightOperand, out errMsg))
+                else if (_billQuotaMatch.ValidateCondition(_logicExpression, value, LogicOperatorType.Equal, _logicExpression.RightOperand, out errMsg))
                 {
                     //将运算符调整为“等于”
                     _billQuotaMatch.RemoveCondition(_logicExpression);
                     // _logicExpression is read inside the call before the assignment, so the old
                     // right operand is still available here, even though the old condition was
                     // already removed.
-                    _logicExpression = _billQuotaMatch.AddCondition(value, LogicOperatorType.等于, _logicExpression.RightOperand);
+                    _logicExpression = _billQuotaMatch.AddCondition(value, LogicOperatorType.Equal, _logicExpression.RightOperand);
                 }
                 else if (_billQuotaMatch.ValidateCondition(_logicExpression, value, _logicExpression.OperatorType, rightOperand, out errMsg))
                 {

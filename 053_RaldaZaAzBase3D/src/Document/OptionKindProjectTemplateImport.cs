@@ -1,4 +1,3 @@
-using RaldaZa.AzBase3D.Configration;
 using System.Collections.Generic;
 using System.Windows.Forms;
 

@@ -1,5 +1,3 @@
-using AzBaseWin;
-using RaldaZa.AzBase3D.Configration;
 using RaldaZa.NetExtension.DataEx;
 using System.Collections.Generic;
 using System.Windows.Forms;

@@ -166,8 +166,8 @@ namespace RaldaZa.AzBase3D.Document
 				if (!dicCondition.TryGetValue(propertyName, out condition)) return ItemName;
 				if (condition.OperatorType == LogicOperatorType.Equal)
 					formatItemName = formatItemName.Replace(item.Value, condition.RightOperand);
-				else if (condition.OperatorType == LogicOperatorType.NotEqualAlt1 ||
-					condition.OperatorType == LogicOperatorType.NotEqualAlt2) continue;
+				else if (condition.OperatorType == LogicOperatorType.NoEqual ||
+					condition.OperatorType == LogicOperatorType.NonNumericRange) continue;
 				else //不等于号去除
 					formatItemName = formatItemName.Replace(item.Value, 
 						MathEx.GetLogicOperatorDisplayText(condition.OperatorType) + condition.RightOperand);

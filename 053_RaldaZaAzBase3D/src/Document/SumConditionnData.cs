@@ -164,7 +164,7 @@ namespace RaldaZa.AzBase3D.Document
             bool blnResult = false;
             // Test run only: the expression must evaluate, but whether it is true or false does
             // not matter.
-            if (!StringOperate.CalcLogicExpression(strLogicFormula, ref blnResult))
+            if (!StringOperate.CalcLogicExpression(strLogicFormula, out blnResult))
             {
                 throw new Exception(string.Format("无法添加给定的条件，因为经运算测试的表达式“{0}”无法运算！", strLogicFormula));
             }
@@ -299,7 +299,7 @@ namespace RaldaZa.AzBase3D.Document
                 foreach (LogicExpression express in keyValue.Value)
                 {
                     string formula = express.GetLogicFormula(strOriFormula);
-                    if (StringOperate.CalcLogicExpression(formula, ref blnResult) && blnResult)
+                    if (StringOperate.CalcLogicExpression(formula, out blnResult) && blnResult)
                     {
                         result.AddCondition(new LogicExpression(strLogicFormula, express.OperatorType, express.RightOperand));
                         break;
@@ -330,7 +330,7 @@ namespace RaldaZa.AzBase3D.Document
             {
                 if (_excludeProperties.Contains(item.Key)) continue;
                 if (setSupportName.Contains(item.Key)) continue;
-                result.AddCondition(new LogicExpression("[" + item.Key + "]", LogicOperatorType.等于, item.Value));
+                result.AddCondition(new LogicExpression("[" + item.Key + "]", LogicOperatorType.Equal, item.Value));
             }
             return result;
         }
@@ -409,24 +409,24 @@ namespace RaldaZa.AzBase3D.Document
                 string strMsg = string.Format("已添加的条件“{0}”与新条件“{1}”", oldCondition.ToString(), newCondition.ToString());
                 switch (oldCondition.OperatorType)
                 {
-                    case LogicOperatorType.等于:
-                    case LogicOperatorType.不等于:
-                    case LogicOperatorType.非数字范围:
+                    case LogicOperatorType.Equal:
+                    case LogicOperatorType.NoEqual:
+                    case LogicOperatorType.NonNumericRange:
                         errMsg = strMsg + "逻辑计算结果不存在交集！";
                         return true;
-                    case LogicOperatorType.小于:
-                    case LogicOperatorType.大于:
+                    case LogicOperatorType.Less:
+                    case LogicOperatorType.Greater:
                         switch (newCondition.OperatorType)
                         {
-                            case LogicOperatorType.等于:
-                            case LogicOperatorType.小于:
-                            case LogicOperatorType.大于:
-                            case LogicOperatorType.不等于:
-                            case LogicOperatorType.非数字范围:
+                            case LogicOperatorType.Equal:
+                            case LogicOperatorType.Less:
+                            case LogicOperatorType.Greater:
+                            case LogicOperatorType.NoEqual:
+                            case LogicOperatorType.NonNumericRange:
                                 errMsg = strMsg + "相互包含或者计算结果不存在交集！";
                                 return true;
-                            case LogicOperatorType.大于或等于:
-                            case LogicOperatorType.小于或等于:
+                            case LogicOperatorType.GreaterOrEqual:
+                            case LogicOperatorType.LessOrEqual:
                                 // Strict against non-strict bounds clash only when the old bound
                                 // is above the new one, for example an old 10 against a new 5.
                                 // Non-numeric operands make Convert throw.
@@ -440,19 +440,19 @@ namespace RaldaZa.AzBase3D.Document
                                 break;
                         }
                         break;
-                    case LogicOperatorType.大于或等于:
-                    case LogicOperatorType.小于或等于:
+                    case LogicOperatorType.GreaterOrEqual:
+                    case LogicOperatorType.LessOrEqual:
                         switch (newCondition.OperatorType)
                         {
-                            case LogicOperatorType.大于或等于:
-                            case LogicOperatorType.小于或等于:
-                            case LogicOperatorType.等于:
-                            case LogicOperatorType.不等于:
-                            case LogicOperatorType.非数字范围:
+                            case LogicOperatorType.GreaterOrEqual:
+                            case LogicOperatorType.LessOrEqual:
+                            case LogicOperatorType.Equal:
+                            case LogicOperatorType.NoEqual:
+                            case LogicOperatorType.NonNumericRange:
                                 errMsg = strMsg + "相互包含或者计算结果不存在交集！";
                                 return true;
-                            case LogicOperatorType.大于:
-                            case LogicOperatorType.小于:
+                            case LogicOperatorType.Greater:
+                            case LogicOperatorType.Less:
                                 if (Convert.ToDouble(oldCondition.RightOperand) > Convert.ToDouble(newCondition.RightOperand))
                                 {
                                     errMsg = strMsg + "计算结果不存在交集！";

@@ -1,0 +1,87 @@
+using System;
+using System.Xml;
+using NUnit.Framework;
+using RaldaZa.AzBase3D;
+using RaldaZa.AzBase3D.CalcParameter;
+using RaldaZa.AzBase3D.Component;
+
+namespace CsTests
+{
+    /// <summary>
+    /// Installation quantities (G12): components are rebuilt from their stored type through
+    /// ComponentMethod's type table, and a system type decides the speciality.
+    /// </summary>
+    [TestFixture]
+    public class ComponentMethodTests
+    {
+        [Test]
+        public void EveryComponentTypeIsBuiltAsThatType()
+        {
+            int built = 0;
+            foreach (AzComponentType type in Enum.GetValues(typeof(AzComponentType)))
+            {
+                if (type == AzComponentType.未定义) continue;
+                AzComponent component;
+                try { component = ComponentMethod.CreateComponent(type); }
+                catch (Exception ex) when (!(ex is TypeInitializationException)) { continue; }
+                if (component == null) continue;
+                Assert.AreEqual(type, component.ComponentType, "CreateComponent(" + type + ") built a " + component.GetType().Name);
+                built++;
+            }
+            Assert.Greater(built, 80);
+            Assert.IsInstanceOf<WaterTap>(ComponentMethod.CreateComponent(AzComponentType.水龙头));
+            Assert.IsInstanceOf<PaintComponent>(ComponentMethod.CreateComponent(AzComponentType.刷漆));
+        }
+
+        [Test]
+        public void SystemTypeDecidesTheSpeciality()
+        {
+            Assert.AreEqual(AzSpecialityCategory.电气工程, ComponentMethod.GetSpecialityCategoryBySystem(AzSystemType.防雷接地));
+            Assert.AreEqual(AzSpecialityType.弱电, ComponentMethod.GetSpecialityTypeBySystem(AzSystemType.网络));
+            Assert.AreEqual(AzSpecialityType.消防, ComponentMethod.GetSpecialityTypeBySystem(AzSystemType.喷淋));
+            Assert.AreEqual(AzSpecialityType.给排水, ComponentMethod.GetSpecialityTypeBySystem(AzSystemType.污水));
+            Assert.AreEqual(AzSpecialityType.空调风, ComponentMethod.GetSpecialityTypeBySystem(AzSystemType.排烟));
+            Assert.AreEqual(AzSpecialityType.空调水, ComponentMethod.GetSpecialityTypeBySystem(AzSystemType.空调冷冻水));
+        }
+    }
+
+    /// <summary>
+    /// Pipe hangers, scheme D: the first formula whose conditions hold is evaluated with the
+    /// pipe's length and the hanger parameters substituted in.
+    /// </summary>
+    [TestFixture]
+    public class ConduitHangerTests
+    {
+        private static ConduitHangerManagerD LoadManager()
+        {
+            var doc = new XmlDocument();
+            doc.LoadXml(
+                "<Parameter DataName='管道支架' FormatType='D' CodeName=''>" +
+                "<PredefineSymbol/>" +
+                "<Formulas>" +
+                "<Hanger Formula='l/b*m*2'><Condition PropertyName='公称直径(mm)' Value='&gt;=MAX(80,100)'/></Hanger>" +
+                "<Hanger Formula='l/b*m'><Condition PropertyName='公称直径(mm)' Value='&lt;100'/></Hanger>" +
+                "</Formulas></Parameter>");
+            var manager = new ConduitHangerManagerD();
+            manager.ReadXmlNode(doc.DocumentElement);
+            return manager;
+        }
+
+        [Test]
+        public void FirstMatchingFormulaGivesTheHangerWeight()
+        {
+            var manager = LoadManager();
+            var pipe = new Pipe();
+
+            pipe.NormalDiameter = 50;
+            var small = manager.Calculate(pipe, 9);
+            Assert.IsNotNull(small);
+            Assert.AreEqual(9 / 1.5 * 2.422, small.Value, 1e-9);
+
+            pipe.NormalDiameter = 150;
+            var large = manager.Calculate(pipe, 9);
+            Assert.IsNotNull(large);
+            Assert.AreEqual(9 / 1.5 * 2.422 * 2, large.Value, 1e-9);
+        }
+    }
+}
