@@ -436,135 +436,135 @@ namespace AxEWDRAWLib
         
         internal void RaiseOnClickEvent(object sender, System.EventArgs e)
         {
-            if (this.m != null)
+            if (this.onClickEvent != null)
             {
-                this.m(sender, e);
+                this.onClickEvent(sender, e);
             }
         }
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
         
         internal void RaiseOnDblClick(object sender, System.EventArgs e)
         {
-            if (this.n != null)
+            if (this.onDblClick != null)
             {
-                this.n(sender, e);
+                this.onDblClick(sender, e);
             }
         }
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
         
         internal void RaiseOnMouseMoveEvent(object sender, AxEWDRAWLib._DAdrawEvents_MouseMoveEvent e)
         {
-            if (this.p != null)
+            if (this.onMouseMoveEvent != null)
             {
-                this.p(sender, e);
+                this.onMouseMoveEvent(sender, e);
             }
         }
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
         
         internal void RaiseOnMouseDownEvent(object sender, AxEWDRAWLib._DAdrawEvents_MouseDownEvent e)
         {
-            if (this.q != null)
+            if (this.onMouseDownEvent != null)
             {
-                this.q(sender, e);
+                this.onMouseDownEvent(sender, e);
             }
         }
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
         
         internal void RaiseOnMouseUpEvent(object sender, AxEWDRAWLib._DAdrawEvents_MouseUpEvent e)
         {
-            if (this.s != null)
+            if (this.onMouseUpEvent != null)
             {
-                this.s(sender, e);
+                this.onMouseUpEvent(sender, e);
             }
         }
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
         
         internal void RaiseOnKeyDownEvent(object sender, AxEWDRAWLib._DAdrawEvents_KeyDownEvent e)
         {
-            if (this.t != null)
+            if (this.onKeyDownEvent != null)
             {
-                this.t(sender, e);
+                this.onKeyDownEvent(sender, e);
             }
         }
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
         
         internal void RaiseOnKeyUpEvent(object sender, AxEWDRAWLib._DAdrawEvents_KeyUpEvent e)
         {
-            if (this.w != null)
+            if (this.onKeyUpEvent != null)
             {
-                this.w(sender, e);
+                this.onKeyUpEvent(sender, e);
             }
         }
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
         
         internal void RaiseOnGetProcInfo(object sender, AxEWDRAWLib._DAdrawEvents_GetProcInfoEvent e)
         {
-            if (this.aa != null)
+            if (this.onGetProcInfo != null)
             {
-                this.aa(sender, e);
+                this.onGetProcInfo(sender, e);
             }
         }
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
         
         internal void RaiseOnViewMouseMove(object sender, AxEWDRAWLib._DAdrawEvents_ViewMouseMoveEvent e)
         {
-            if (this.ab != null)
+            if (this.onViewMouseMove != null)
             {
-                this.ab(sender, e);
+                this.onViewMouseMove(sender, e);
             }
         }
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
         
         internal void RaiseOnViewMouseDown(object sender, AxEWDRAWLib._DAdrawEvents_ViewMouseDownEvent e)
         {
-            if (this.ac != null)
+            if (this.onViewMouseDown != null)
             {
-                this.ac(sender, e);
+                this.onViewMouseDown(sender, e);
             }
         }
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
         
         internal void RaiseOnViewMouseUp(object sender, AxEWDRAWLib._DAdrawEvents_ViewMouseUpEvent e)
         {
-            if (this.ad != null)
+            if (this.onViewMouseUp != null)
             {
-                this.ad(sender, e);
+                this.onViewMouseUp(sender, e);
             }
         }
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
         
         internal void RaiseOnAfterInit(object sender, System.EventArgs e)
         {
-            if (this.ae != null)
+            if (this.onAfterInit != null)
             {
-                this.ae(sender, e);
+                this.onAfterInit(sender, e);
             }
         }
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
         
         internal void RaiseOnViewKeyUp(object sender, AxEWDRAWLib._DAdrawEvents_ViewKeyUpEvent e)
         {
-            if (this.af != null)
+            if (this.onViewKeyUp != null)
             {
-                this.af(sender, e);
+                this.onViewKeyUp(sender, e);
             }
         }
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
         
         internal void RaiseOnViewKeyDown(object sender, AxEWDRAWLib._DAdrawEvents_ViewKeyDownEvent e)
         {
-            if (this.ag != null)
+            if (this.onViewKeyDown != null)
             {
-                this.ag(sender, e);
+                this.onViewKeyDown(sender, e);
             }
         }
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
         
         internal void RaiseOnMouseDownOver(object sender, AxEWDRAWLib._DAdrawEvents_MouseDownOverEvent e)
         {
-            if (this.ah != null)
+            if (this.onMouseDownOver != null)
             {
-                this.ah(sender, e);
+                this.onMouseDownOver(sender, e);
             }
         }
     }

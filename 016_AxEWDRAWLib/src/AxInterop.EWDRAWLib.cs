@@ -22,6 +22,13 @@ namespace AxEWDRAWLib {
         /// later disconnected.
         /// </summary>
         private System.Windows.Forms.AxHost.ConnectionPointCookie cookie;
+
+        /// <summary>
+        /// AxHost creates the hosted control from the class id in the attribute above.
+        /// </summary>
+        public AxEWdraw() : base("05870c58-4f79-46f1-ae70-bcebe4a53fe9")
+        {
+        }
         
         /// <summary>
         /// Backing fields for the public events. Each holds a delegate list that the accessors

@@ -4,21 +4,9 @@ namespace AxEWDRAWLib
 	using System.ComponentModel;
 	using System.Runtime.CompilerServices;
 	using System.Windows.Forms;
-	/// <summary>
-	/// AxHost creates the hosted COM control from this Clsid, so changing the GUID makes the
-	/// wrapper create a different control or none at all. DesignTimeVisible lets the Windows Forms
-	/// designer list and place the control.
-	/// </summary>
-	[DesignTimeVisible(true), Clsid("{05870c58-4f79-46f1-ae70-bcebe4a53fe9}")]
-	public class AxEWdraw : AxHost
+	// One more part of AxEWdraw: its attributes and the ocx field stand in AxInterop.EWDRAWLib.cs.
+	public partial class AxEWdraw : AxHost
 	{
-		/// <summary>
-		/// Every member below treats a null reference here as "control not created" and throws
-		/// InvalidActiveXStateException instead of calling through it, so no call ever reaches a
-		/// null interface.
-		/// </summary>
-		EWDRAWLib._DAdraw ocx;
-
 		/// <summary>
 		/// NoInlining keeps each wrapper as its own frame, so an exception raised here shows the
 		/// wrapper method in the stack trace. Every member is virtual, so a subclass can override

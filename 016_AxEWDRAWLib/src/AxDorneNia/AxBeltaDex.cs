@@ -1,8 +1,10 @@
-namespace AxDorneNia
+// AxBeltaDex (namespace AxDorneNia) was another name for the same wrapper: its members are the rest of
+// AxEWDRAWLib.AxEWdraw, so it is joined to it here as one more part.
+namespace AxEWDRAWLib
 {
     using System.Windows.Forms;
 
-    public partial class AxBeltaDex : AxHost
+    public partial class AxEWdraw : AxHost
     {
         /// <summary>
         /// NoInlining keeps every forwarder a separate frame, so the wrapper stays a real virtual

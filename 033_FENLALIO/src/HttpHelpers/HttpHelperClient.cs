@@ -15,7 +15,7 @@ namespace HttpHelpers
     /// <summary>
     /// HTTP接口调用帮助类
     /// </summary>
-    public class HttpHelperClient : ICommon.ILogRecord
+    public partial class HttpHelperClient : ICommon.ILogRecord
     {
         #region 非托管函数调用检测网络状态
         [DllImport("winInet.dll", EntryPoint = "InternetGetConnectedState")]

@@ -103,5 +103,17 @@ namespace FENLALIO.Model
         /// 是否删除
         /// </summary>
         public bool IsDeleted { get; set; }
+
+        /// <summary>
+        /// 会话：登录令牌、签名密码、通讯ID、用户与数据库编号、账户类型、文件服务器地址
+        /// </summary>
+        public string TokenID { get; set; }
+        public string Token { get; set; }
+        public string SignPwd { get; set; }
+        public string CommunicationKeyID { get; set; }
+        public int Number { get; set; }
+        public int DataBaseNumber { get; set; }
+        public int AccountType { get; set; }
+        public string UploadServerPath { get; set; }
     }
 }

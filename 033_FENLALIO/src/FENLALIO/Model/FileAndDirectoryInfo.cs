@@ -49,8 +49,8 @@ namespace FENLALIO.Model
         public FileDirectory ToFileDirectory()
         {
             var dir = new FileDirectory();
-            dir.DirectoryID = FileID;
-            dir.DirectoryName = FileName;
+            dir.FileDirectoryClassID = FileID;
+            dir.FileDirectoryClassName = FileName;
             dir.FileDirectoryParentID = FileDirectoryParentID;
             return dir;
         }

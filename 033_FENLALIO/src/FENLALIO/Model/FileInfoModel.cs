@@ -83,5 +83,11 @@ namespace FENLALIO.Model
         /// before use.
         /// </summary>
         public object Type { get; set; }
+
+        /// <summary>
+        /// 文件服务器已有此文件时为真，FileId为其文件ID
+        /// </summary>
+        public bool IsSuccess { get; set; }
+        public string FileId { get; set; }
     }
 }

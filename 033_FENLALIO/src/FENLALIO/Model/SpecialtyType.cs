@@ -60,5 +60,23 @@ namespace FENLALIO.Model
         BIMGangJin_DS = 203001,
         [Description("GBIM钢筋-线路")]
         BIMGangJin_XL = 203002,
+
+        /// <summary>
+        /// The names that the account checks (LockClass) give the same codes. 安装 and 图形安装 are
+        /// taken as the two installation codes.
+        /// </summary>
+        土建 = TJ,
+        钢筋 = GJ,
+        传统翻模 = FM,
+        安装 = SWAZ,
+        图形安装 = EWAZ,
+        BIM工匠土建 = BIMIxrevik_TJ,
+        BIM工匠安装 = BIMIxrevik_AZ,
+        BIM工匠桥梁 = BIMIxrevik_QL,
+        BIM工匠机场 = BIMIxrevik_JC,
+        BIM工匠图纸管理 = BIMIxrevik_TZGL,
+        BIM速算 = BIMSuSuan,
+        BIM钢筋大师 = BIMGangJin_DS,
+        BIM钢筋下料 = BIMGangJin_XL,
     }
 }

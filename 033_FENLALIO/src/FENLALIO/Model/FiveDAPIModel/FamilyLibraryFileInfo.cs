@@ -1,4 +1,3 @@
-using FENLALIO.Common;
 using System;
 
 namespace FENLALIO.Model.FiveDAPIModel

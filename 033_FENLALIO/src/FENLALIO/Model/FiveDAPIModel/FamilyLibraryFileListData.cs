@@ -1,4 +1,3 @@
-using FENLALIO.Common;
 using System.Collections.Generic;
 
 namespace FENLALIO.Model.FiveDAPIModel
