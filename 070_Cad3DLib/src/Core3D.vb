@@ -550,6 +550,44 @@ Public Class Core3D
     End Sub
 
 
+    ''' <summary>
+    ''' A body over a closed area from bottom up to top. The area's parts are put in chain order and walked so
+    ''' that each one follows on from the one before (arcs every 10 degrees); the outline goes to the 3D view as
+    ''' x,y pairs, scaled like every other shape.
+    ''' </summary>
+    Public Sub AddCustomOnY(ByVal AreaObj As UnionBlock, ByVal top As Double, ByVal bottom As Double)
+        If AreaObj Is Nothing OrElse AreaObj.data.Count = 0 Then Exit Sub
+        AreaObj.SortSegment()
+        Dim sets As New Collection
+        Dim P As PointDouble
+        For i As Integer = 1 To AreaObj.data.Count
+            Dim ch As GraphicsBlock = CType(AreaObj.data(i), GraphicsBlock)
+            Dim c1, c2 As PointDouble
+            ch.GetBegEndPoint(c1, c2)
+            Dim direct As Boolean
+            If i = 1 Then
+                ' the first part runs toward the part after it
+                Dim n1, n2 As PointDouble
+                CType(AreaObj.data(Math.Min(2, AreaObj.data.Count)), GraphicsBlock).GetBegEndPoint(n1, n2)
+                direct = AreaObj.data.Count = 1 OrElse Not (IsSamePoint(c1, n1) Or IsSamePoint(c1, n2))
+            Else
+                direct = IsSamePoint(c1, P)
+            End If
+            If TypeOf ch Is ArcBlock Then
+                AddPs(sets, CType(ch, ArcBlock), direct)
+            ElseIf TypeOf ch Is PolyLineBlock Then
+                AddPs(sets, CType(ch, PolyLineBlock).ps, direct)
+            End If
+            P = If(direct, c2, c1)
+        Next
+        Dim pot(sets.Count - 1) As Single
+        For i As Integer = 1 To sets.Count
+            pot(i - 1) = CDbl(sets(i)) / div
+        Next
+        Dim vx As Object = pot
+        obj3D.AddCustomOnY(vx, top / div, bottom / div)
+    End Sub
+
     Public Sub AddIFCPole(ByVal T As String, CT As String, ps() As PointDouble, Height As Single, Z As Single)
         Dim v As String = ""
         If ps Is Nothing Then Exit Sub
@@ -715,7 +753,7 @@ Public Class Core3D
         GetPickRestrict = obj3D.GetPickRestrict
     End Function
 
-    Public Function Pick(ByVal X As Integer, ByVal Y As Integer, ByRef bPlural As Boolean) As Integer
+    Public Function Pick(ByVal X As Integer, ByVal Y As Integer, Optional ByRef bPlural As Boolean = False) As Integer
         Pick = obj3D.Pick(X, Y, bPlural)
         ' The pick result is passed to CadObj together with the current restrict fno.
         CadObj.SelectedObjIn3D(GetPickRestrict, Pick)

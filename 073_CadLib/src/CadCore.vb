@@ -285,6 +285,46 @@ Public Class CadCore
     End Sub
 
     ''' <summary>
+    ''' Binds the engine to the drawing form and its panel: size, graphics, the hint's input box, the closing
+    ''' prompt and the periodic key check, then the panel's mouse and key handlers. ValidFno is handed to the
+    ''' engine's valid layers (-1 empties them). Returns False, after a message, when the binding fails.
+    ''' </summary>
+    Public Function SetGraphyObj(ByRef drawForm As Form, ByRef drawPanel As Panel, Optional ByVal ValidFno As Integer = -1) As Boolean
+        Try
+            PanelForm = drawForm
+            PanelDraw = drawPanel
+            GraphyWidth = PanelDraw.ClientSize.Width
+            GraphyHeight = PanelDraw.ClientSize.Height
+            g.g = Graphics.FromHwnd(PanelDraw.Handle)
+            CoreObj.FormHandle = PanelDraw.Handle
+            CoreObj.Resize(GraphyWidth, GraphyHeight)
+            CoreObj.AddValidLayer(ValidFno)
+            If TipTool.TextValue Is Nothing Then
+                TipTool.Init(Me, CoreObj)
+                TipTool.TextValue = New TextBox
+                TipTool.TextValue.Visible = False
+                AddHandler TipTool.TextValue.KeyPress, AddressOf TipTool.Text_KeyPress
+                AddHandler TipTool.TextValue.PreviewKeyDown, AddressOf Text_PreviewKeyDown
+                AddHandler TipTool.TextValue.LostFocus, AddressOf Text_LostFocus
+                AddHandler PanelForm.FormClosing, AddressOf Map_Closing
+            End If
+            PanelDraw.Controls.Add(TipTool.TextValue)
+            '定时监测加密锁
+            If dog Is Nothing Then
+                dog = New Timers.Timer()
+                dog.Interval = 180000
+                AddHandler dog.Elapsed, AddressOf DogTime
+                dog.Enabled = True
+            End If
+            BindPanel()
+            Return True
+        Catch ex As Exception
+            MsgBox(ex.Message)
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>
     ''' PanelDraw must be set first. ClosePanel removes the same handlers and sets panel status 0.
     ''' </summary>
     Public Sub BindPanel()

@@ -1815,7 +1815,7 @@ Public Class MathClass
                 Dim gp As New Drawing2D.GraphicsPath
                 ' AddArc's third argument is a sweep, so EndAng is used as a sweep length.
                 ' IsVisible fills the open arc as if it were closed by its chord.
-                gp.AddArc(arcObj.DblMbr.GetBound, arcObj.StartAng, arcObj.EndAng)
+                gp.AddArc(arcObj.DblMbr.GetBound, CSng(arcObj.StartAng), CSng(arcObj.EndAng))
                 If gp.IsVisible(lineObj.ps(0).GetPointF) Then
                     retPT.Add(lineObj.ps(0).X)
                     retPT.Add(lineObj.ps(0).Y)
@@ -1847,7 +1847,7 @@ Public Class MathClass
         If crossSize = 1 Then
             If needTwo Then
                 Dim gp As New Drawing2D.GraphicsPath
-                gp.AddArc(arcArea.DblMbr.GetBound, arcArea.StartAng, arcArea.EndAng)
+                gp.AddArc(arcArea.DblMbr.GetBound, CSng(arcArea.StartAng), CSng(arcArea.EndAng))
                 Dim begPt, endPt As Point
                 arcObj.GetBegEndPoint(begPt, endPt)
                 If gp.IsVisible(begPt) Then

@@ -370,7 +370,7 @@ Public NotInheritable Class UnionBlock
                 If TypeOf (tmGrp) Is ArcBlock Then
                     tmArc = DirectCast(tmGrp, ArcBlock)
                     tmGrapPath.Reset()
-                    tmGrapPath.AddArc(tmArc.DblMbr.GetBound, -tmArc.EndAng, tmArc.EndAng - tmArc.StartAng)
+                    tmGrapPath.AddArc(tmArc.DblMbr.GetBound, CSng(-tmArc.EndAng), CSng(tmArc.EndAng - tmArc.StartAng))
                     If tmGrapPath.IsVisible(CSng(x), CSng(y)) Then    '如果所有弧线里面有一个切中到，即可判定是在面内
                         isVisbl = True
                         Return isVisbl
@@ -394,7 +394,7 @@ Public NotInheritable Class UnionBlock
                     ' has decided.
                     If tmPath.IsVisible(tmArc.GetMediaPoint) Then  '都点在里面，可以判定炸弧后是相交
                         tmGrapPath.Reset()
-                        tmGrapPath.AddArc(tmArc.DblMbr.GetBound, -tmArc.EndAng, tmArc.EndAng - tmArc.StartAng)
+                        tmGrapPath.AddArc(tmArc.DblMbr.GetBound, CSng(-tmArc.EndAng), CSng(tmArc.EndAng - tmArc.StartAng))
                         If tmGrapPath.IsVisible(CSng(x), CSng(y)) Then
                             isVisbl = False
                             Return isVisbl
@@ -403,7 +403,7 @@ Public NotInheritable Class UnionBlock
                         End If
                     Else
                         tmGrapPath.Reset()
-                        tmGrapPath.AddArc(tmArc.DblMbr.GetBound, -tmArc.EndAng, tmArc.EndAng - tmArc.StartAng)
+                        tmGrapPath.AddArc(tmArc.DblMbr.GetBound, CSng(-tmArc.EndAng), CSng(tmArc.EndAng - tmArc.StartAng))
                         If tmGrapPath.IsVisible(CSng(x), CSng(y)) Then    '如果所有弧线里面有一个切中到，即可判定是在面内
                             isVisbl = True
                             Return isVisbl
