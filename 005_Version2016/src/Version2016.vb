@@ -635,4 +635,11 @@ Public Class Version2016
     Public Shared Function SavedInVersion(ByRef f As BasicFileInfo) As String
         Return f.SavedInVersion()
     End Function
+
+    ''' <summary>
+    ''' Erases the schema and the data every element holds for it.
+    ''' </summary>
+    Public Shared Sub EraseSchemaAndAllEntities(doc As Document, s As Schema)
+        Schema.EraseSchemaAndAllEntities(s, False)
+    End Sub
 End Class

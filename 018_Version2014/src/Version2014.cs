@@ -296,6 +296,13 @@ namespace Version2014
                 ProjectData.ClearProjectError();
             }
 		}
+		/// <summary>
+		/// Erases the schema and the data every element holds for it.
+		/// </summary>
+		public static void EraseSchemaAndAllEntities(Document doc, Autodesk.Revit.DB.ExtensibleStorage.Schema s)
+		{
+			Autodesk.Revit.DB.ExtensibleStorage.Schema.EraseSchemaAndAllEntities(s, false);
+		}
 		public static IndependentTag IndependentTagCreate(Document doc, View view, Element reabr, XYZ poi)
 		{
 			// The tag is created with a leader, by category, and with horizontal orientation at

@@ -1,0 +1,73 @@
+// Stand-in for the Revit API (RevitAPI.dll), written from the calls this program makes; not the maker's code.
+// Categories and built-in parameters. Where the program compares ids with number literals, the member carries that
+// number (noted beside it with the callers that show it); every other member has a number of the stand-in's own,
+// in the -29xxxxx / -19xxxxx ranges, so that it meets no literal of the program by chance.
+namespace Autodesk.Revit.DB
+{
+    public enum BuiltInCategory
+    {
+        INVALID = -1,
+        OST_StructuralFraming = -2001320,  // 005 compares -2001320 where 018 names OST_StructuralFraming
+        OST_StructuralColumns = -2001330,  // 015, 040, 056: -2001330 and -2000100 are the two column categories
+        OST_Columns = -2000100,
+        OST_Walls = -2900001,
+        OST_Floors = -2900002,
+        OST_Roofs = -2900003,
+        OST_Ceilings = -2900004,
+        OST_Doors = -2900005,
+        OST_Windows = -2900006,
+        OST_Furniture = -2900007,
+        OST_GenericModel = -2900008,
+        OST_Stairs = -2900009,
+        OST_Ramps = -2900010,
+        OST_StairsRailing = -2900011,
+        OST_Levels = -2900012,
+        OST_Grids = -2900013,
+        OST_Rooms = -2900014,
+        OST_Views = -2900015,
+        OST_TextNotes = -2900016,
+        OST_StructuralFoundation = -2900017,
+        OST_PipeCurves = -2900018,
+        OST_DuctCurves = -2900019,
+        OST_Conduit = -2900020,
+        OST_CableTray = -2900021,
+        OST_PipeFitting = -2900022,
+        OST_DuctFitting = -2900023,
+        OST_ConduitFitting = -2900024,
+        OST_CableTrayFitting = -2900025,
+        OST_ReferencePlanes = -2900028,
+        OST_Rebar = -2900029,
+        OST_IOSModelGroups = -2900030,
+        OST_ProjectInformation = -2900031,
+        OST_FilledRegion = -2900032,
+        OST_GenericAnnotation = -2900033,
+    }
+
+    public enum BuiltInParameter
+    {
+        INVALID = -1,
+        INSTANCE_REFERENCE_LEVEL_PARAM = -1001383,  // 056 reads a beam's level both by this name and as -1001383
+        FAMILY_BASE_LEVEL_PARAM = -1900001,
+        FAMILY_TOP_LEVEL_PARAM = -1900002,
+        FAMILY_BASE_LEVEL_OFFSET_PARAM = -1900003,
+        FAMILY_TOP_LEVEL_OFFSET_PARAM = -1900004,
+        WALL_BASE_CONSTRAINT = -1900005,
+        WALL_BASE_OFFSET = -1900006,
+        WALL_HEIGHT_TYPE = -1900007,
+        WALL_TOP_OFFSET = -1900008,
+        WALL_USER_HEIGHT_PARAM = -1900009,
+        LEVEL_PARAM = -1900010,
+        FLOOR_HEIGHTABOVELEVEL_PARAM = -1900011,
+        ROOF_BASE_LEVEL_PARAM = -1900012,
+        STAIRS_RAILING_BASE_LEVEL_PARAM = -1900013,
+        GROUP_LEVEL = -1900014,
+        STRUCTURAL_ELEVATION_AT_BOTTOM = -1900015,
+        STRUCTURAL_FOUNDATION_THICKNESS = -1900016,
+        LEVEL_ELEV = -1900017,
+        WALL_ATTR_WIDTH_PARAM = -1900021,
+        FLOOR_ATTR_DEFAULT_THICKNESS_PARAM = -1900022,
+        ROOM_NUMBER = -1900023,
+        ROOM_AREA = -1900025,
+        ROOM_LEVEL_ID = -1900026,
+    }
+}

@@ -1,0 +1,39 @@
+Imports Autodesk.Revit.ApplicationServices
+Imports Autodesk.Revit.DB
+Imports Autodesk.Revit.UI
+
+''' <summary>
+''' Starts a host session on the Revit stand-in with a model file that a test writes (lengths in millimetres).
+''' </summary>
+Public NotInheritable Class RevitModels
+    Public Const Mm As Double = 1 / 304.8
+
+    ''' <summary>Writes the model to a file of its own and opens it in a new session of the given Revit version.</summary>
+    Public Shared Function Open(model As XElement, Optional version As String = "2019") As Document
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "revit-model-" & Guid.NewGuid().ToString("N") & ".xml")
+        model.Save(path)
+        Dim app As New Application(version)
+        Dim ui As New UIApplication(app)
+        RevitLibIxreVik.RevitVersion.Init(app)
+        Return app.OpenDocumentFile(path)
+    End Function
+
+    ''' <summary>Runs the change in a transaction of its own, as the program's commands do.</summary>
+    Public Shared Sub Change(doc As Document, work As Action)
+        Using t As New Transaction(doc, "test")
+            t.Start()
+            work()
+            t.Commit()
+        End Using
+    End Sub
+
+    ''' <summary>A property file for RevitDBOClass.NewInitProPerties: one class with the given properties.</summary>
+    Public Shared Function PropertyFile(className As String, guid As String, newGuid As String, ParamArray names() As String) As String
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "revit-props-" & System.Guid.NewGuid().ToString("N") & ".xml")
+        Dim params = <Params GUID=<%= guid %> NewGuid=<%= newGuid %> Name=<%= className %>>
+                         <%= From n In names Select <Param Name=<%= n %> Value=""/> %>
+                     </Params>
+        Call <Properties><%= params %></Properties>.Save(path)
+        Return path
+    End Function
+End Class
