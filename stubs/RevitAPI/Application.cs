@@ -10,7 +10,7 @@ namespace Autodesk.Revit.ApplicationServices
 {
     /// <summary>The host session. The host (or a test) makes one with the Revit version it plays and opens model
     /// files with <see cref="OpenDocumentFile"/>.</summary>
-    public class Application
+    public partial class Application
     {
         private static readonly List<Document> Open = new List<Document>();
         internal readonly List<Document> Documents = new List<Document>();
@@ -47,7 +47,7 @@ namespace Autodesk.Revit.ApplicationServices
 
 namespace Autodesk.Revit.Creation
 {
-    public class Application
+    public partial class Application
     {
         internal Application() { }
 
@@ -56,7 +56,7 @@ namespace Autodesk.Revit.Creation
     }
 
     /// <summary>doc.Create: adds elements to its document (inside a transaction).</summary>
-    public class Document
+    public partial class Document
     {
         private readonly DB.Document _doc;
         internal Document(DB.Document doc) { _doc = doc; }

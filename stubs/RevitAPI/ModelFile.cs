@@ -42,7 +42,7 @@ using Autodesk.Revit.DB.Structure;
 
 namespace Autodesk.Revit.DB
 {
-    internal static class ModelFile
+    internal static partial class ModelFile
     {
         private const double Mm = 304.8;
         private static readonly CultureInfo Inv = CultureInfo.InvariantCulture;

@@ -12,7 +12,7 @@ namespace Autodesk.Revit.UI
 {
     /// <summary>The host session's user interface. The host (or a test) makes one for its Application; the last one
     /// made is the session that external events run in.</summary>
-    public class UIApplication
+    public partial class UIApplication
     {
         internal static UIApplication Session;
         private readonly Dictionary<Document, UIDocument> _uiDocs = new Dictionary<Document, UIDocument>();
@@ -43,7 +43,7 @@ namespace Autodesk.Revit.UI
         }
     }
 
-    public class UIDocument
+    public partial class UIDocument
     {
         public UIDocument(Document document) : this(document, UIApplication.Session) { }
         internal UIDocument(Document document, UIApplication app) { Document = document; Application = app; Selection = new Selection.Selection(document); }
@@ -52,13 +52,13 @@ namespace Autodesk.Revit.UI
         public Selection.Selection Selection { get; }
     }
 
-    public class ExternalCommandData
+    public partial class ExternalCommandData
     {
         public ExternalCommandData(UIApplication application) { Application = application; }
         public UIApplication Application { get; }
     }
 
-    public class Rectangle
+    public partial class Rectangle
     {
         public Rectangle(int left, int top, int right, int bottom) { Left = left; Top = top; Right = right; Bottom = bottom; }
         public int Left { get; }
@@ -67,7 +67,7 @@ namespace Autodesk.Revit.UI
         public int Bottom { get; }
     }
 
-    public interface IExternalEventHandler
+    public partial interface IExternalEventHandler
     {
         void Execute(UIApplication app);
         string GetName();
@@ -78,7 +78,7 @@ namespace Autodesk.Revit.UI
     /// <summary>An event a modeless window raises to change the model. Here the host is idle whenever the program
     /// runs, so <see cref="Raise"/> runs the handler at once, in the current session; as in the host, a handler's
     /// failure does not reach the window that raised it: the host shows it in a message box.</summary>
-    public class ExternalEvent
+    public partial class ExternalEvent
     {
         private readonly IExternalEventHandler _handler;
         private ExternalEvent(IExternalEventHandler handler) { _handler = handler; }
@@ -96,7 +96,7 @@ namespace Autodesk.Revit.UI
 
     public enum TaskDialogResult { None = 0, Close = 8 }
 
-    public class TaskDialog
+    public partial class TaskDialog
     {
         /// <summary>Shows the message in a message box.</summary>
         public static TaskDialogResult Show(string title, string mainInstruction)
@@ -107,26 +107,26 @@ namespace Autodesk.Revit.UI
     }
 
     /// <summary>What a dockable pane starts as.</summary>
-    public class DockablePaneState
+    public partial class DockablePaneState
     {
         internal System.Drawing.Rectangle FloatingRectangle;
         public void SetFloatingRectangle(Rectangle rect) =>
             FloatingRectangle = System.Drawing.Rectangle.FromLTRB(rect.Left, rect.Top, rect.Right, rect.Bottom);
     }
 
-    public class DockablePaneProviderData
+    public partial class DockablePaneProviderData
     {
         public DockablePaneProviderData() { }
         public DockablePaneState InitialState { get; set; } = new DockablePaneState();
     }
 
-    public class UIControlledApplication { }
+    public partial class UIControlledApplication { }
 }
 
 namespace Autodesk.Revit.UI.Selection
 {
     /// <summary>The document's selection; the host or a test sets it with <see cref="SetElementIds"/>.</summary>
-    public class Selection
+    public partial class Selection
     {
         private readonly Document _doc;
         internal readonly List<ElementId> Ids = new List<ElementId>();
@@ -140,7 +140,7 @@ namespace Autodesk.Revit.UI.Selection
         public SelElementSet Elements => new SelElementSet(this, _doc);
     }
 
-    public class SelElementSet : IEnumerable
+    public partial class SelElementSet : IEnumerable
     {
         private readonly Selection _sel; private readonly Document _doc;
         internal SelElementSet(Selection sel, Document doc) { _sel = sel; _doc = doc; }

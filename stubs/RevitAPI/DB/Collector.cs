@@ -7,7 +7,7 @@ using System.Linq;
 
 namespace Autodesk.Revit.DB
 {
-    public class FilteredElementCollector : IEnumerable<Element>
+    public partial class FilteredElementCollector : IEnumerable<Element>
     {
         private readonly Document _doc;
         private readonly HashSet<int> _only;
@@ -43,7 +43,7 @@ namespace Autodesk.Revit.DB
         IEnumerator IEnumerable.GetEnumerator() => GetEnumerator();
     }
 
-    public class FilteredElementIterator : IEnumerator<Element>
+    public partial class FilteredElementIterator : IEnumerator<Element>
     {
         private readonly List<Element> _items;
         private int _at = -1;
@@ -55,19 +55,19 @@ namespace Autodesk.Revit.DB
         public void Dispose() { }
     }
 
-    public abstract class ElementFilter
+    public abstract partial class ElementFilter
     {
         internal abstract bool Passes(Element e);
     }
 
     /// <summary>A filter that looks only at what an element records, not at its geometry.</summary>
-    public abstract class ElementQuickFilter : ElementFilter { }
+    public abstract partial class ElementQuickFilter : ElementFilter { }
 
     /// <summary>A filter that has to work the element's geometry out.</summary>
-    public abstract class ElementSlowFilter : ElementFilter { }
+    public abstract partial class ElementSlowFilter : ElementFilter { }
 
     /// <summary>Elements that hold data of the given extensible-storage schema.</summary>
-    public class ExtensibleStorageFilter : ElementQuickFilter
+    public partial class ExtensibleStorageFilter : ElementQuickFilter
     {
         private readonly Guid _schemaGuid;
         public ExtensibleStorageFilter(Guid schemaGuid) { _schemaGuid = schemaGuid; }
@@ -75,7 +75,7 @@ namespace Autodesk.Revit.DB
     }
 
     /// <summary>Elements whose body shares volume with the solid (touching does not count).</summary>
-    public class ElementIntersectsSolidFilter : ElementSlowFilter
+    public partial class ElementIntersectsSolidFilter : ElementSlowFilter
     {
         private readonly Solid _solid;
         public ElementIntersectsSolidFilter(Solid solid) { _solid = solid; }

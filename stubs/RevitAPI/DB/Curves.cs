@@ -9,7 +9,7 @@ namespace Autodesk.Revit.DB
 {
     /// <summary>A bound curve. Normalized parameters run 0..1 from start to end; raw parameters are
     /// lengths along a line and angles along an arc.</summary>
-    public abstract class Curve : GeometryObject
+    public abstract partial class Curve : GeometryObject
     {
         internal const double ShortCurveTolerance = 0.00256; // feet; shorter curves are refused
 
@@ -25,7 +25,7 @@ namespace Autodesk.Revit.DB
         internal Curve Clone() => CreateTransformed(Transform.Identity);
     }
 
-    public class Line : Curve
+    public partial class Line : Curve
     {
         private readonly XYZ _p0, _p1;
         private Line(XYZ p0, XYZ p1) { _p0 = p0; _p1 = p1; }
@@ -50,7 +50,7 @@ namespace Autodesk.Revit.DB
         internal override XYZ TangentAt(double t) => Direction;
     }
 
-    public class Arc : Curve
+    public partial class Arc : Curve
     {
         private Arc(XYZ center, double radius, double a0, double a1, XYZ xAxis, XYZ yAxis)
         {
@@ -107,7 +107,7 @@ namespace Autodesk.Revit.DB
     }
 
     /// <summary>An ordered list of curves.</summary>
-    public class CurveArray : IEnumerable
+    public partial class CurveArray : IEnumerable
     {
         internal readonly List<Curve> Items = new List<Curve>();
         public void Append(Curve curve) => Items.Add(curve);
@@ -117,7 +117,7 @@ namespace Autodesk.Revit.DB
     }
 
     /// <summary>Curves that follow one another end to start.</summary>
-    public class CurveLoop : IEnumerable<Curve>
+    public partial class CurveLoop : IEnumerable<Curve>
     {
         internal readonly List<Curve> Items = new List<Curve>();
         public static CurveLoop Create(IList<Curve> curves)

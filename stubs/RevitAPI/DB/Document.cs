@@ -8,7 +8,7 @@ using Autodesk.Revit.ApplicationServices;
 
 namespace Autodesk.Revit.DB
 {
-    public class ElementId
+    public partial class ElementId
     {
         public ElementId(int id) { IntegerValue = id; }
         public ElementId(BuiltInCategory id) { IntegerValue = (int)id; }
@@ -23,7 +23,7 @@ namespace Autodesk.Revit.DB
     }
 
     /// <summary>A category; one object per built-in category, its id the category's number.</summary>
-    public class Category
+    public partial class Category
     {
         private static readonly Dictionary<BuiltInCategory, Category> All = new Dictionary<BuiltInCategory, Category>();
         private Category(BuiltInCategory bic) { Id = new ElementId(bic); Name = bic.ToString().Replace("OST_", ""); }
@@ -45,7 +45,7 @@ namespace Autodesk.Revit.DB
 
     /// <summary>A change to one document. Changes made between <see cref="Start()"/> and <see cref="Commit"/> stay;
     /// <see cref="RollBack"/> undoes them. Only one transaction is open per document at a time.</summary>
-    public class Transaction : IDisposable
+    public partial class Transaction : IDisposable
     {
         private readonly Document _doc;
         private string _name;
@@ -88,7 +88,7 @@ namespace Autodesk.Revit.DB
         public void Dispose() { if (_status == TransactionStatus.Started) RollBack(); }
     }
 
-    public class Document
+    public partial class Document
     {
         internal readonly SortedDictionary<int, Element> Elements = new SortedDictionary<int, Element>();
         internal readonly HashSet<long> Joins = new HashSet<long>();

@@ -85,7 +85,7 @@ namespace Autodesk.Revit.DB
         internal virtual bool DependsOn(ElementId id) => _typeId == id || LevelId == id;
     }
 
-    public class ElementType : Element
+    public partial class ElementType : Element
     {
         internal ElementType(BuiltInCategory category) : base(category) { }
 
@@ -128,12 +128,12 @@ namespace Autodesk.Revit.DB
         internal virtual void BindParameters() { }
     }
 
-    public abstract class Location
+    public abstract partial class Location
     {
         internal Element Owner;
     }
 
-    public class LocationPoint : Location
+    public partial class LocationPoint : Location
     {
         private XYZ _point;
         private double _rotation;
@@ -148,7 +148,7 @@ namespace Autodesk.Revit.DB
         internal void Turn(double angle) { var old = _rotation; Owner?.Document?.Journal(() => _rotation = old); _rotation += angle; }
     }
 
-    public class LocationCurve : Location
+    public partial class LocationCurve : Location
     {
         private Curve _curve;
         internal LocationCurve(Curve curve) { _curve = curve; }
@@ -159,7 +159,7 @@ namespace Autodesk.Revit.DB
         }
     }
 
-    public class Level : Element
+    public partial class Level : Element
     {
         private double _elevation;
         internal Level() : base(BuiltInCategory.OST_Levels) { BindParameters(); }
@@ -191,7 +191,7 @@ namespace Autodesk.Revit.DB
     }
 
     /// <summary>A grid line, straight or arced, with a bottom and top elevation.</summary>
-    public class Grid : Element
+    public partial class Grid : Element
     {
         private double _bottom, _top;
         internal Grid(Curve curve) : base(BuiltInCategory.OST_Grids) { Curve = curve; }
@@ -249,24 +249,24 @@ namespace Autodesk.Revit.DB
         }
     }
 
-    public class ProjectInfo : Element
+    public partial class ProjectInfo : Element
     {
         internal ProjectInfo() : base(BuiltInCategory.OST_ProjectInformation) { }
     }
 
     /// <summary>An element that holds only extensible-storage data.</summary>
-    public class DataStorage : Element
+    public partial class DataStorage : Element
     {
         internal DataStorage() : base(BuiltInCategory.INVALID) { }
         public static DataStorage Create(Document document) => document.Add(new DataStorage());
     }
 
-    public class GroupType : ElementType
+    public partial class GroupType : ElementType
     {
         internal GroupType() : base(BuiltInCategory.OST_IOSModelGroups) { }
     }
 
-    public class Group : Element
+    public partial class Group : Element
     {
         internal readonly List<ElementId> Members = new List<ElementId>();
         internal Group() : base(BuiltInCategory.OST_IOSModelGroups) { }
@@ -275,7 +275,7 @@ namespace Autodesk.Revit.DB
 
     public enum ViewFamily { Invalid = 0, FloorPlan = 1, CeilingPlan = 2, Elevation = 3, Section = 4, ThreeDimensional = 5 }
 
-    public class View : Element
+    public partial class View : Element
     {
         internal readonly HashSet<int> HiddenCategories = new HashSet<int>();
         internal View() : base(BuiltInCategory.OST_Views) { }
@@ -291,14 +291,14 @@ namespace Autodesk.Revit.DB
         }
     }
 
-    public class ViewPlan : View
+    public partial class ViewPlan : View
     {
         internal ViewPlan(Level level) { GenLevel = level; }
         public Level GenLevel { get; }
         internal override bool DependsOn(ElementId id) => base.DependsOn(id) || GenLevel?.Id == id;
     }
 
-    public class ViewFamilyType : ElementType
+    public partial class ViewFamilyType : ElementType
     {
         internal ViewFamilyType(ViewFamily family) : base(BuiltInCategory.INVALID) { ViewFamily = family; }
         public ViewFamily ViewFamily { get; }
@@ -307,12 +307,12 @@ namespace Autodesk.Revit.DB
     public enum TextAlignFlags { TEF_ALIGN_LEFT = 64, TEF_ALIGN_RIGHT = 128, TEF_ALIGN_CENTER = 256, TEF_ALIGN_TOP = 512, TEF_ALIGN_BOTTOM = 1024, TEF_ALIGN_MIDDLE = 2048 }
     public enum HorizontalTextAlignment { Left = 0, Center = 1, Right = 2 }
 
-    public class TextNoteType : ElementType
+    public partial class TextNoteType : ElementType
     {
         internal TextNoteType() : base(BuiltInCategory.OST_TextNotes) { }
     }
 
-    public class TextNoteOptions
+    public partial class TextNoteOptions
     {
         public TextNoteOptions() { }
         public TextNoteOptions(ElementId typeId) { TypeId = typeId; }
@@ -321,7 +321,7 @@ namespace Autodesk.Revit.DB
         public HorizontalTextAlignment HorizontalAlignment { get; set; } = HorizontalTextAlignment.Left;
     }
 
-    public class TextElement : Element
+    public partial class TextElement : Element
     {
         internal TextElement() : base(BuiltInCategory.OST_TextNotes) { }
         private string _text = "";
@@ -334,7 +334,7 @@ namespace Autodesk.Revit.DB
         public XYZ Coord => ((LocationPoint)Location).Point;
     }
 
-    public class TextNote : TextElement
+    public partial class TextNote : TextElement
     {
         internal HorizontalTextAlignment Alignment;
 
@@ -362,7 +362,7 @@ namespace Autodesk.Revit.DB
         internal override bool DependsOn(ElementId id) => base.DependsOn(id) || OwnerViewId == id;
     }
 
-    public class ReferencePlane : Element
+    public partial class ReferencePlane : Element
     {
         private readonly XYZ _bubbleEnd, _freeEnd, _cutVec;
         internal ReferencePlane(XYZ bubbleEnd, XYZ freeEnd, XYZ cutVec) : base(BuiltInCategory.OST_ReferencePlanes)
@@ -376,7 +376,7 @@ namespace Autodesk.Revit.DB
     public enum TagOrientation { Horizontal = 0, Vertical = 1 }
 
     /// <summary>A tag of one element in one view.</summary>
-    public class IndependentTag : Element
+    public partial class IndependentTag : Element
     {
         internal IndependentTag(ElementId tagged, XYZ head, bool leader, TagOrientation orientation) : base(BuiltInCategory.OST_GenericAnnotation)
         { TaggedLocalElementId = tagged; TagHeadPosition = head; HasLeader = leader; TagOrientation = orientation; }
@@ -387,7 +387,7 @@ namespace Autodesk.Revit.DB
         internal override bool DependsOn(ElementId id) => base.DependsOn(id) || OwnerViewId == id || TaggedLocalElementId == id;
     }
 
-    public class Color
+    public partial class Color
     {
         public Color(byte red, byte green, byte blue) { Red = red; Green = green; Blue = blue; }
         public byte Red { get; }
@@ -396,7 +396,7 @@ namespace Autodesk.Revit.DB
     }
 
     /// <summary>Overrides of how elements show in a view; a plain value holder.</summary>
-    public class OverrideGraphicSettings
+    public partial class OverrideGraphicSettings
     {
         public Color CutFillColor { get; private set; }
         public Color ProjectionFillColor { get; private set; }
@@ -410,7 +410,7 @@ namespace Autodesk.Revit.DB
 
     public enum FilledRegionBackground { Transparent = 0, Opaque = 1 }
 
-    public class FilledRegionType : ElementType
+    public partial class FilledRegionType : ElementType
     {
         internal FilledRegionType() : base(BuiltInCategory.OST_FilledRegion) { }
         private FilledRegionBackground _background;
@@ -422,7 +422,7 @@ namespace Autodesk.Revit.DB
     }
 
     /// <summary>What a model file says about itself, read without opening it.</summary>
-    public class BasicFileInfo
+    public partial class BasicFileInfo
     {
         private BasicFileInfo(string version) { SavedInVersion = version; }
         public string SavedInVersion { get; }
@@ -430,7 +430,7 @@ namespace Autodesk.Revit.DB
     }
 
     /// <summary>One side of a room's boundary: a curve and the element that makes it.</summary>
-    public class BoundarySegment
+    public partial class BoundarySegment
     {
         private readonly Document _doc;
         private readonly Curve _curve;

@@ -46,7 +46,7 @@ namespace Autodesk.Revit.DB.ExtensibleStorage
     public enum AccessLevel { Public = 1, Vendor = 2, Application = 3 }
     public enum ContainerType { Simple = 0, Array = 1, Map = 2 }
 
-    public class Field
+    public partial class Field
     {
         internal Field(Schema schema, string name, ContainerType container, Type keyType, Type valueType, string doc)
         { Schema = schema; FieldName = name; ContainerType = container; KeyType = keyType; ValueType = valueType; Documentation = doc; }
@@ -59,7 +59,7 @@ namespace Autodesk.Revit.DB.ExtensibleStorage
         internal string Signature => FieldName + ":" + ContainerType + ":" + KeyType + ":" + ValueType;
     }
 
-    public class Schema
+    public partial class Schema
     {
         private static readonly Dictionary<Guid, Schema> Registry = new Dictionary<Guid, Schema>();
         internal readonly List<Field> Fields = new List<Field>();
@@ -101,7 +101,7 @@ namespace Autodesk.Revit.DB.ExtensibleStorage
         }
     }
 
-    public class FieldBuilder
+    public partial class FieldBuilder
     {
         internal readonly string Name; internal readonly ContainerType Container; internal readonly Type Key, Value;
         internal string Doc = "";
@@ -109,7 +109,7 @@ namespace Autodesk.Revit.DB.ExtensibleStorage
         public FieldBuilder SetDocumentation(string documentation) { Doc = documentation; return this; }
     }
 
-    public class SchemaBuilder
+    public partial class SchemaBuilder
     {
         private readonly Guid _guid;
         private readonly List<FieldBuilder> _fields = new List<FieldBuilder>();
@@ -142,7 +142,7 @@ namespace Autodesk.Revit.DB.ExtensibleStorage
     }
 
     /// <summary>Values for the fields of one schema. Maps and arrays are copied in and out.</summary>
-    public class Entity
+    public partial class Entity
     {
         internal readonly Dictionary<string, object> Values = new Dictionary<string, object>();
         public Entity() { }

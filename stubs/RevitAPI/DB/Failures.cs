@@ -9,18 +9,18 @@ namespace Autodesk.Revit.DB
     public enum FailureSeverity { None = 0, Warning = 1, Error = 2, DocumentCorruption = 3 }
     public enum FailureProcessingResult { Continue = 0, ProceedWithRollBack = 1, ProceedWithCommit = 2, WaitForUserInput = 3 }
 
-    public class FailureDefinitionId
+    public partial class FailureDefinitionId
     {
         public FailureDefinitionId(Guid guid) { Guid = guid; }
         public Guid Guid { get; }
     }
 
-    public interface IFailuresPreprocessor
+    public partial interface IFailuresPreprocessor
     {
         FailureProcessingResult PreprocessFailures(FailuresAccessor failuresAccessor);
     }
 
-    public class FailureMessageAccessor
+    public partial class FailureMessageAccessor
     {
         private readonly FailureDefinitionId _id; private readonly string _text; private readonly FailureSeverity _severity;
         private readonly List<ElementId> _failing;
@@ -33,7 +33,7 @@ namespace Autodesk.Revit.DB
     }
 
     /// <summary>The failures of one transaction; dismissing a warning or deleting elements acts on its document.</summary>
-    public class FailuresAccessor
+    public partial class FailuresAccessor
     {
         private readonly Document _doc;
         internal readonly List<FailureMessageAccessor> Messages;

@@ -11,7 +11,7 @@ using Autodesk.Revit.DB.Structure;
 
 namespace Autodesk.Revit.DB
 {
-    public class Family : Element
+    public partial class Family : Element
     {
         internal Family(BuiltInCategory category) : base(BuiltInCategory.INVALID) { FamilyCategory = Category.Of(category); }
         public Category FamilyCategory { get; }
@@ -29,14 +29,14 @@ namespace Autodesk.Revit.DB
         }
     }
 
-    public class FamilySymbolSet : IEnumerable
+    public partial class FamilySymbolSet : IEnumerable
     {
         internal readonly List<FamilySymbol> Items = new List<FamilySymbol>();
         public int Size => Items.Count;
         public IEnumerator GetEnumerator() => Items.GetEnumerator();
     }
 
-    public class FamilySymbol : ElementType
+    public partial class FamilySymbol : ElementType
     {
         private bool _active;
         internal FamilySymbol(Family family) : base(family == null ? BuiltInCategory.INVALID : family.FamilyCategory.BuiltIn) { FamilyId = family?.Id ?? ElementId.InvalidElementId; }
@@ -49,7 +49,7 @@ namespace Autodesk.Revit.DB
         internal double Size(string name) => LookupParameter(name)?.AsDouble() ?? 0;
     }
 
-    public class Instance : Element
+    public partial class Instance : Element
     {
         internal Instance(BuiltInCategory category) : base(category) { }
     }

@@ -6,7 +6,7 @@ using System.Globalization;
 namespace Autodesk.Revit.DB
 {
     /// <summary>A point or vector in model space.</summary>
-    public class XYZ
+    public partial class XYZ
     {
         internal const double Tolerance = 1e-9;
         public XYZ() { }
@@ -60,7 +60,7 @@ namespace Autodesk.Revit.DB
     }
 
     /// <summary>A 2D parameter pair on a face.</summary>
-    public class UV
+    public partial class UV
     {
         public UV() { }
         public UV(double u, double v) { U = u; V = v; }
@@ -69,7 +69,7 @@ namespace Autodesk.Revit.DB
     }
 
     /// <summary>A rigid transform: three basis vectors and an origin.</summary>
-    public class Transform
+    public partial class Transform
     {
         public Transform(Transform source)
         {
@@ -101,7 +101,7 @@ namespace Autodesk.Revit.DB
     }
 
     /// <summary>An infinite plane given by an origin and two in-plane directions.</summary>
-    public class Plane
+    public partial class Plane
     {
         public Plane(XYZ normal, XYZ origin)
         {
@@ -150,7 +150,7 @@ namespace Autodesk.Revit.DB
     }
 
     /// <summary>An axis-aligned box in the coordinates of <see cref="Transform"/>.</summary>
-    public class BoundingBoxXYZ
+    public partial class BoundingBoxXYZ
     {
         public BoundingBoxXYZ() { Min = XYZ.Zero; Max = XYZ.Zero; Transform = Transform.Identity; }
         public XYZ Min { get; set; }

@@ -8,7 +8,7 @@ using System.Linq;
 
 namespace Autodesk.Revit.DB
 {
-    public class HostObject : Element
+    public partial class HostObject : Element
     {
         internal HostObject(BuiltInCategory category) : base(category) { }
         internal Level LevelElement(BuiltInParameter bip) => Document?.GetElement(IdOf(bip)) as Level;
@@ -16,12 +16,12 @@ namespace Autodesk.Revit.DB
             (LevelElement(levelParam)?.Elevation ?? 0) + DoubleOf(offsetParam);
     }
 
-    public class HostObjAttributes : ElementType
+    public partial class HostObjAttributes : ElementType
     {
         internal HostObjAttributes(BuiltInCategory category) : base(category) { }
     }
 
-    public class WallType : HostObjAttributes
+    public partial class WallType : HostObjAttributes
     {
         internal WallType() : base(BuiltInCategory.OST_Walls) { BindParameters(); }
         internal override void BindParameters() =>
@@ -31,7 +31,7 @@ namespace Autodesk.Revit.DB
 
     /// <summary>A wall on a location line. Base: level + offset; top: the top level + offset, or the base plus the
     /// unconnected height when no top level is set.</summary>
-    public class Wall : HostObject
+    public partial class Wall : HostObject
     {
         internal Wall(Curve line) : base(BuiltInCategory.OST_Walls)
         {
@@ -79,7 +79,7 @@ namespace Autodesk.Revit.DB
         }
     }
 
-    public class FloorType : HostObjAttributes
+    public partial class FloorType : HostObjAttributes
     {
         internal FloorType() : base(BuiltInCategory.OST_Floors) { BindParameters(); }
         internal override void BindParameters() =>
@@ -87,13 +87,13 @@ namespace Autodesk.Revit.DB
         internal bool IsFoundationSlab;
     }
 
-    public class CeilingAndFloor : HostObject
+    public partial class CeilingAndFloor : HostObject
     {
         internal CeilingAndFloor(BuiltInCategory category) : base(category) { }
     }
 
     /// <summary>A slab: its outline at the level (plus offset) is its top face, its type's thickness goes down.</summary>
-    public class Floor : CeilingAndFloor
+    public partial class Floor : CeilingAndFloor
     {
         internal readonly List<Curve> Profile = new List<Curve>();
         internal Floor(IEnumerable<Curve> profile) : base(BuiltInCategory.OST_Floors) { Profile.AddRange(profile); BindParameters(); }
@@ -115,20 +115,20 @@ namespace Autodesk.Revit.DB
         }
     }
 
-    public class Ceiling : CeilingAndFloor
+    public partial class Ceiling : CeilingAndFloor
     {
         internal Ceiling() : base(BuiltInCategory.OST_Ceilings) { }
     }
 
-    public class RoofBase : HostObject
+    public partial class RoofBase : HostObject
     {
         internal RoofBase() : base(BuiltInCategory.OST_Roofs) { }
     }
 
-    public class FootPrintRoof : RoofBase { }
+    public partial class FootPrintRoof : RoofBase { }
 
     /// <summary>The names of releases before 2014's rename (continuous footing); the newer names derive from them.</summary>
-    public class ContFootingType : HostObjAttributes
+    public partial class ContFootingType : HostObjAttributes
     {
         internal ContFootingType() : base(BuiltInCategory.OST_StructuralFoundation) { BindParameters(); }
         internal override void BindParameters()
@@ -138,9 +138,9 @@ namespace Autodesk.Revit.DB
         }
     }
 
-    public class WallFoundationType : ContFootingType { }
+    public partial class WallFoundationType : ContFootingType { }
 
-    public class ContFooting : HostObject
+    public partial class ContFooting : HostObject
     {
         internal ContFooting() : base(BuiltInCategory.OST_StructuralFoundation) { BindParameters(); }
         public ElementId WallId { get; internal set; } = ElementId.InvalidElementId;
@@ -165,18 +165,18 @@ namespace Autodesk.Revit.DB
         }
     }
 
-    public class WallFoundation : ContFooting { }
+    public partial class WallFoundation : ContFooting { }
 }
 
 namespace Autodesk.Revit.DB.Architecture
 {
-    public class Railing : Element
+    public partial class Railing : Element
     {
         internal Railing() : base(BuiltInCategory.OST_StairsRailing) { }
     }
 
     /// <summary>A room: a closed outline on a level, up to the next level above (or its own height).</summary>
-    public class Room : Element
+    public partial class Room : Element
     {
         internal readonly List<Curve> Outline = new List<Curve>();
         internal Room(IEnumerable<Curve> outline) : base(BuiltInCategory.OST_Rooms) { Outline.AddRange(outline); BindParameters(); }
@@ -222,5 +222,5 @@ namespace Autodesk.Revit.DB.Architecture
 
 namespace Autodesk.Revit.DB
 {
-    public class SpatialElementBoundaryOptions { }
+    public partial class SpatialElementBoundaryOptions { }
 }

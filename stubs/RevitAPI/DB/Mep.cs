@@ -12,7 +12,7 @@ namespace Autodesk.Revit.DB
     public enum ConnectorProfileType { Invalid = -1, Round = 0, Rectangular = 1, Oval = 2 }
 
     /// <summary>One end of a run or one port of a fitting; knows the connectors it is joined to.</summary>
-    public class Connector
+    public partial class Connector
     {
         internal readonly List<Connector> Links = new List<Connector>();
         private readonly Func<XYZ> _origin;
@@ -40,7 +40,7 @@ namespace Autodesk.Revit.DB
         }
     }
 
-    public class ConnectorSet : IEnumerable
+    public partial class ConnectorSet : IEnumerable
     {
         internal readonly List<Connector> Items = new List<Connector>();
         public void Insert(Connector item) { if (!Items.Contains(item)) Items.Add(item); }
@@ -48,7 +48,7 @@ namespace Autodesk.Revit.DB
         public IEnumerator GetEnumerator() => Items.GetEnumerator();
     }
 
-    public class ConnectorManager
+    public partial class ConnectorManager
     {
         internal readonly List<Connector> List = new List<Connector>();
         internal ConnectorManager(Element owner) { Owner = owner; }
@@ -57,7 +57,7 @@ namespace Autodesk.Revit.DB
     }
 
     /// <summary>A run along a line. Round runs have a diameter, rectangular ones a width and height.</summary>
-    public class MEPCurve : HostObject
+    public partial class MEPCurve : HostObject
     {
         internal MEPCurve(BuiltInCategory category, Line line, ConnectorProfileType shape) : base(category)
         {
@@ -111,7 +111,7 @@ namespace Autodesk.Revit.DB
     }
 
     /// <summary>Fittings placed between runs.</summary>
-    internal static class MEPFitting
+    internal static partial class MEPFitting
     {
         internal static FamilyInstance Elbow(Document doc, Connector a, Connector b)
         {
@@ -137,7 +137,7 @@ namespace Autodesk.Revit.DB
         }
     }
 
-    public class MEPModel
+    public partial class MEPModel
     {
         internal MEPModel(ConnectorManager manager) { ConnectorManager = manager; }
         public ConnectorManager ConnectorManager { get; }
@@ -146,7 +146,7 @@ namespace Autodesk.Revit.DB
 
 namespace Autodesk.Revit.DB.Plumbing
 {
-    public class Pipe : MEPCurve
+    public partial class Pipe : MEPCurve
     {
         internal Pipe(Line line) : base(BuiltInCategory.OST_PipeCurves, line, ConnectorProfileType.Round) { }
     }
@@ -154,7 +154,7 @@ namespace Autodesk.Revit.DB.Plumbing
 
 namespace Autodesk.Revit.DB.Mechanical
 {
-    public class Duct : MEPCurve
+    public partial class Duct : MEPCurve
     {
         internal Duct(Line line, ConnectorProfileType shape) : base(BuiltInCategory.OST_DuctCurves, line, shape) { }
     }
@@ -162,12 +162,12 @@ namespace Autodesk.Revit.DB.Mechanical
 
 namespace Autodesk.Revit.DB.Electrical
 {
-    public class Conduit : MEPCurve
+    public partial class Conduit : MEPCurve
     {
         internal Conduit(Line line) : base(BuiltInCategory.OST_Conduit, line, ConnectorProfileType.Round) { }
     }
 
-    public class CableTray : MEPCurve
+    public partial class CableTray : MEPCurve
     {
         internal CableTray(Line line) : base(BuiltInCategory.OST_CableTray, line, ConnectorProfileType.Rectangular) { }
     }

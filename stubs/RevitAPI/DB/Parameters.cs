@@ -13,20 +13,20 @@ namespace Autodesk.Revit.DB
     /// <summary>What kind of value a parameter holds (the pre-2021 unit system).</summary>
     public enum ParameterType { Invalid = 0, Text = 1, Integer = 2, Number = 3, Length = 4, Area = 5, Volume = 6, Angle = 7, YesNo = 10 }
 
-    public abstract class Definition
+    public abstract partial class Definition
     {
         public string Name { get; internal set; }
         public ParameterType ParameterType { get; internal set; }
     }
 
-    public class InternalDefinition : Definition
+    public partial class InternalDefinition : Definition
     {
         public BuiltInParameter BuiltInParameter { get; internal set; } = BuiltInParameter.INVALID;
     }
 
     /// <summary>One value of an element. A built-in parameter is keyed by <see cref="BuiltInParameter"/>, any other by
     /// its name. Setting one changes the document, so it needs an open transaction.</summary>
-    public class Parameter
+    public partial class Parameter
     {
         private object _value;
         private readonly Func<object> _get;   // a parameter that shows part of the element's own state
@@ -77,7 +77,7 @@ namespace Autodesk.Revit.DB
         internal void Load(object value) { if (_set != null) _set(value); else _value = value; }
     }
 
-    public class ParameterSet : IEnumerable
+    public partial class ParameterSet : IEnumerable
     {
         internal readonly List<Parameter> Items = new List<Parameter>();
         public int Size => Items.Count;
@@ -85,7 +85,7 @@ namespace Autodesk.Revit.DB
     }
 
     /// <summary>The parameters of one element, in the order they were added.</summary>
-    internal class ParameterStore
+    internal partial class ParameterStore
     {
         internal readonly List<Parameter> Items = new List<Parameter>();
         internal Parameter Find(BuiltInParameter bip) => bip == BuiltInParameter.INVALID ? null : Items.FirstOrDefault(p => p.BuiltIn == bip);

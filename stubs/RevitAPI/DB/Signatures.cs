@@ -2,19 +2,19 @@
 // Types the program names (in signatures, casts and type tests) without calling members of them yet.
 namespace Autodesk.Revit.DB
 {
-    public class FormatOptions { }
-    public class ExternalDefinitionCreationOptions { }
-    public class FilterRule { }
-    public class FamilyParameter { }
-    public class RevitLinkType : ElementType { internal RevitLinkType() : base(BuiltInCategory.INVALID) { } }
-    public class DimensionType : ElementType { internal DimensionType() : base(BuiltInCategory.INVALID) { } }
-    public class SpotDimensionType : DimensionType { }
-    public class ParameterFilterElement : Element { internal ParameterFilterElement() : base(BuiltInCategory.INVALID) { } }
-    public class DirectShape : Element { internal DirectShape() : base(BuiltInCategory.OST_GenericModel) { } }
+    public partial class FormatOptions { }
+    public partial class ExternalDefinitionCreationOptions { }
+    public partial class FilterRule { }
+    public partial class FamilyParameter { }
+    public partial class RevitLinkType : ElementType { internal RevitLinkType() : base(BuiltInCategory.INVALID) { } }
+    public partial class DimensionType : ElementType { internal DimensionType() : base(BuiltInCategory.INVALID) { } }
+    public partial class SpotDimensionType : DimensionType { }
+    public partial class ParameterFilterElement : Element { internal ParameterFilterElement() : base(BuiltInCategory.INVALID) { } }
+    public partial class DirectShape : Element { internal DirectShape() : base(BuiltInCategory.OST_GenericModel) { } }
     public enum ACADVersion { Default = 0 }
 }
 
 namespace Autodesk.Revit.DB.Architecture
 {
-    public class RailingType : ElementType { internal RailingType() : base(BuiltInCategory.OST_StairsRailing) { } }
+    public partial class RailingType : ElementType { internal RailingType() : base(BuiltInCategory.OST_StairsRailing) { } }
 }

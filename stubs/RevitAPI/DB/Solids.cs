@@ -8,16 +8,16 @@ using System.Linq;
 
 namespace Autodesk.Revit.DB
 {
-    public abstract class GeometryObject { }
+    public abstract partial class GeometryObject { }
 
     /// <summary>What an element's geometry is asked for with.</summary>
-    public class Options
+    public partial class Options
     {
         public bool ComputeReferences { get; set; }
     }
 
     /// <summary>The geometry of one element, in model coordinates.</summary>
-    public class GeometryElement : GeometryObject, IEnumerable<GeometryObject>
+    public partial class GeometryElement : GeometryObject, IEnumerable<GeometryObject>
     {
         internal readonly List<GeometryObject> Items = new List<GeometryObject>();
         internal GeometryElement(IEnumerable<GeometryObject> items) { Items.AddRange(items); }
@@ -26,7 +26,7 @@ namespace Autodesk.Revit.DB
     }
 
     /// <summary>A closed polyhedron. Faces are flat polygons whose vertices run counterclockwise seen from outside.</summary>
-    public class Solid : GeometryObject
+    public partial class Solid : GeometryObject
     {
         internal readonly List<PlanarFace> FaceList = new List<PlanarFace>();
         internal readonly List<Edge> EdgeList = new List<Edge>();
@@ -154,7 +154,7 @@ namespace Autodesk.Revit.DB
         }
     }
 
-    public abstract class Face : GeometryObject
+    public abstract partial class Face : GeometryObject
     {
         public abstract double Area { get; }
         public abstract XYZ Evaluate(UV params_);
@@ -166,7 +166,7 @@ namespace Autodesk.Revit.DB
 
     /// <summary>A flat face. UV coordinates are lengths along <see cref="XVector"/> and <see cref="YVector"/> from
     /// <see cref="Origin"/>.</summary>
-    public class PlanarFace : Face
+    public partial class PlanarFace : Face
     {
         internal readonly List<XYZ> Vertices;
         internal readonly Plane Plane;
@@ -212,7 +212,7 @@ namespace Autodesk.Revit.DB
         }
     }
 
-    public class Edge : GeometryObject
+    public partial class Edge : GeometryObject
     {
         internal readonly XYZ P0, P1;
         internal readonly Face[] Faces = new Face[2];
@@ -221,7 +221,7 @@ namespace Autodesk.Revit.DB
         public double ApproximateLength => P0.DistanceTo(P1);
     }
 
-    public class FaceArray : IEnumerable
+    public partial class FaceArray : IEnumerable
     {
         internal readonly List<Face> Items = new List<Face>();
         public void Append(Face f) => Items.Add(f);
@@ -230,7 +230,7 @@ namespace Autodesk.Revit.DB
         public IEnumerator GetEnumerator() => Items.GetEnumerator();
     }
 
-    public class EdgeArray : IEnumerable
+    public partial class EdgeArray : IEnumerable
     {
         internal readonly List<Edge> Items = new List<Edge>();
         public void Append(Edge e) => Items.Add(e);
@@ -239,7 +239,7 @@ namespace Autodesk.Revit.DB
         public IEnumerator GetEnumerator() => Items.GetEnumerator();
     }
 
-    public class EdgeArrayArray : IEnumerable
+    public partial class EdgeArrayArray : IEnumerable
     {
         internal readonly List<EdgeArray> Items = new List<EdgeArray>();
         public void Append(EdgeArray a) => Items.Add(a);
@@ -249,7 +249,7 @@ namespace Autodesk.Revit.DB
     }
 
     /// <summary>A pointer to an element or to part of its geometry.</summary>
-    public class Reference
+    public partial class Reference
     {
         public Reference(Element element) { ElementId = element.Id; }
         public ElementId ElementId { get; }

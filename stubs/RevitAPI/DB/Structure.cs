@@ -10,7 +10,7 @@ namespace Autodesk.Revit.DB.Structure
     public enum MultiplanarOption { IncludeOnlyPlanarCurves = 0, IncludeAllMultiplanarCurves = 1 }
     internal enum RebarLayoutRule { Single = 0, FixedNumber = 1, MaximumSpacing = 2, NumberWithSpacing = 3, MinimumClearSpacing = 4 }
 
-    public class Rebar : Element
+    public partial class Rebar : Element
     {
         internal List<Curve> Curves = new List<Curve>();
         private XYZ _normal = XYZ.BasisZ;
@@ -68,8 +68,8 @@ namespace Autodesk.Revit.DB.Structure
         }
     }
 
-    public class RebarBarType : ElementType { internal RebarBarType() : base(BuiltInCategory.OST_Rebar) { } }
-    public class RebarCoupler : Element { internal RebarCoupler() : base(BuiltInCategory.OST_Rebar) { } }
-    public class ReinforcementData { internal ReinforcementData() { } }
+    public partial class RebarBarType : ElementType { internal RebarBarType() : base(BuiltInCategory.OST_Rebar) { } }
+    public partial class RebarCoupler : Element { internal RebarCoupler() : base(BuiltInCategory.OST_Rebar) { } }
+    public partial class ReinforcementData { internal ReinforcementData() { } }
     public enum RebarCouplerError { None = 0 }
 }

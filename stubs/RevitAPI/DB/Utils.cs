@@ -7,7 +7,7 @@ using System.Linq;
 
 namespace Autodesk.Revit.DB
 {
-    public static class ElementTransformUtils
+    public static partial class ElementTransformUtils
     {
         /// <summary>A copy of the element, moved by <paramref name="translation"/>; returns the new id.</summary>
         public static ICollection<ElementId> CopyElement(Document document, ElementId elementToCopy, XYZ translation)
@@ -41,7 +41,7 @@ namespace Autodesk.Revit.DB
         }
     }
 
-    public static class JoinGeometryUtils
+    public static partial class JoinGeometryUtils
     {
         public static bool AreElementsJoined(Document document, Element firstElement, Element secondElement) =>
             document.Joins.Contains(Document.JoinKey(firstElement.Id.IntegerValue, secondElement.Id.IntegerValue));
@@ -82,7 +82,7 @@ namespace Autodesk.Revit.DB
 
 namespace Autodesk.Revit.DB.Structure
 {
-    public static class StructuralFramingUtils
+    public static partial class StructuralFramingUtils
     {
         public static void AllowJoinAtEnd(FamilyInstance familyInstance, int end) => SetEnd(familyInstance, end, true);
         public static void DisallowJoinAtEnd(FamilyInstance familyInstance, int end) => SetEnd(familyInstance, end, false);
