@@ -84,6 +84,9 @@ Public Class BaseLockClass
     Public Declare Function CheckOpenIds _
         Lib "SLock64.Dll" Alias "CheckOpenIds" (ByVal kind As Integer) _
         As Integer
+    Public Declare Function CheckLicError _
+        Lib "SLock64.Dll" Alias "CheckLicError" (ByVal uid As String) _
+        As Integer
     Declare Ansi Function DeCode _
         Lib "SLock64.Dll" Alias "DeCode" (ByVal aText As String, ByRef bText As String) As Integer
     <DllImport("SLock64.Dll", EntryPoint:="XXXX", CharSet:=CharSet.Ansi, CallingConvention:=CallingConvention.StdCall)>

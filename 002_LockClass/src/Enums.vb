@@ -25,6 +25,31 @@ Public Enum SpecialtyProductEnum
     BIM速算 = 31
     BIM钢筋大师 = 41
     BIM钢筋下料 = 42
+    ' The products that the commands of the other parts check as well. As with every product, an
+    ' entry of UrlConfig.xml's Authorize (by this name) gives its module code, and the lock decides.
+    RevitGJ = 101
+    建筑 = 102
+    建筑模块 = 103
+    结施 = 104
+    幕墙 = 105
+    暖通 = 106
+    机场 = 107
+    拆分与识别 = 108
+    Family = 109
+    ACPT = 110
+    IxreVik = 111
+    PT_IxreVik = 112
+    BBZS = 113
+    EHV = 114
+    ZHuYeByBuilding = 115
+    ZDBH = 116
+    StructureColumn = 117
+    StructuralColumns = 118
+    PipeTrench = 119
+    Support = 120
+    LiangJian = 121
+    Bridge = 122
+    AssemblyNumber = 123
 End Enum
 
 

@@ -109,6 +109,12 @@ Public Class LockDAL
                             If obj IsNot Nothing AndAlso obj.Item1 IsNot Nothing Then
                                 Exit For
                             End If
+                        ElseIf TypeOf resultObj Is Tuple(Of Integer, String) Then
+                            ' IsCheckMajorCalculate's code: 1 is a licence
+                            rev = resultObj
+                            If CType(resultObj, Tuple(Of Integer, String)).Item1 = 1 Then
+                                Exit For
+                            End If
                         End If
                     End If
                 End If

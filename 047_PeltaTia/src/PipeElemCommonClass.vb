@@ -2495,7 +2495,7 @@ Public Class PipeElemCommonClass
 
         Dim myLine As Line = GetLineModel(elem)
         Dim findXYZ As XYZ = Nothing
-        PointLineClass.LineNearbyPt(zxLine, myLine, False, nearXYZ1, nearXYZ3)
+        LineNearbyPt(zxLine, myLine, False, nearXYZ1, nearXYZ3)
         PointLineClass.LineNearbyPt(zxLine, nearXYZ1, findXYZ, nearXYZ2)
 
         If Not nearXYZ1 Is Nothing Then

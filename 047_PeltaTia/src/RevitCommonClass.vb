@@ -165,7 +165,7 @@ Public Class RevitCommonClass
             Dim fm As New FloorForm(uiDoc.Application)
             Dim rst = fm.ShowDialog()
 
-            isplan = fm.IsOpenBtn()
+            isplan = fm.IsOpenBtn
         End If
 
         Return isplan

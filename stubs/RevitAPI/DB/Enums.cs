@@ -41,6 +41,11 @@ namespace Autodesk.Revit.DB
         OST_ProjectInformation = -2900031,
         OST_FilledRegion = -2900032,
         OST_GenericAnnotation = -2900033,
+        OST_PipeAccessory = -2904701,  // 047
+        OST_DuctAccessory = -2904702,  // 047
+        OST_PlumbingFixtures = -2904703,  // 047
+        OST_ElectricalFixtures = -2904704,  // 047
+        OST_StructConnections = -2905401,  // 054
     }
 
     public enum BuiltInParameter
@@ -69,5 +74,13 @@ namespace Autodesk.Revit.DB
         ROOM_NUMBER = -1900023,
         ROOM_AREA = -1900025,
         ROOM_LEVEL_ID = -1900026,
+        RBS_REFERENCE_FREE_SYSTEM_ENUM = -1904701,  // 047
+        RBS_PIPE_OUTER_DIAMETER = -1904702,  // 047
+        RBS_PIPE_INNER_DIAM_PARAM = -1904703,  // 047
+        RBS_CURVE_WIDTH_PARAM = -1904704,  // 047
+        RBS_CURVE_HEIGHT_PARAM = -1904705,  // 047
+        RBS_CURVE_DIAMETER_PARAM = -1904706,  // 047
+        CURVE_ELEM_LENGTH = -1904707,  // 047
+        ALL_MODEL_TYPE_NAME = -1904708,  // 047
     }
 }

@@ -1,0 +1,36 @@
+// Stand-in for AdWindows.dll (namespace Autodesk.Windows), the host program's ribbon and main-window services,
+// written from the calls this program makes; not the maker's code. A plain host: its ribbon is a list of tabs that
+// the program reads and reorders, and its main window is this process's main window (none when it has no form).
+using System;
+using System.Collections.ObjectModel;
+using System.Diagnostics;
+
+namespace Autodesk.Windows
+{
+    public static class ComponentManager
+    {
+        /// <summary>The host's ribbon.</summary>
+        public static RibbonControl Ribbon { get; } = new RibbonControl();
+
+        /// <summary>The handle of the host's main window (IntPtr.Zero when the process shows none).</summary>
+        public static IntPtr ApplicationWindow => Process.GetCurrentProcess().MainWindowHandle;
+
+        /// <summary>Raised by the host before it runs a ribbon command (no ribbon command runs here).</summary>
+#pragma warning disable CS0067
+        public static event EventHandler PreviewExecute;
+#pragma warning restore CS0067
+    }
+
+    public class RibbonControl
+    {
+        /// <summary>The tabs in the order the ribbon shows them.</summary>
+        public ObservableCollection<RibbonTab> Tabs { get; } = new ObservableCollection<RibbonTab>();
+    }
+
+    public class RibbonTab
+    {
+        public string Name { get; set; }
+        public bool IsVisible { get; set; } = true;
+        public bool IsActive { get; set; }
+    }
+}
