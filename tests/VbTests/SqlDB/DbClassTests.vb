@@ -34,31 +34,36 @@ Public Class DbClassTests
         Return db
     End Function
 
+    ' An empty error text keeps DbClass from showing a message box, so a failure fails the test at once.
     Private Shared Function Rows(db As SqlDB.DbClass, sql As String, ParamArray values() As Object) As DataRowCollection
         Dim ds As DataSet = Nothing
         For Each v In values
             db.SqlParameters.Add(v)
         Next
-        Assert.That(db.QueryInterfacePara(sql, ds, "-1"), [Is].True, sql)
+        Assert.That(db.QueryInterfacePara(sql, ds, ""), [Is].True, sql)
         Return ds.Tables(0).Rows
     End Function
+
+    Private Shared Sub Exec(db As SqlDB.DbClass, sql As String, commit As Boolean, ParamArray values() As Object)
+        For Each v In values
+            db.SqlParameters.Add(v)
+        Next
+        Assert.That(db.ExecSQLPara(sql, commit, ""), [Is].True, sql)
+    End Sub
 
     <Test>
     Public Sub ProjectListKeepsWhatOpenProjStored()
         Dim db = Login()
         Assert.That(db.bLogin, [Is].True)
-        Assert.That(db.ExecSQLPara("create table sys_project (id int, name nvarchar(100), path nvarchar(500))", True, "-1"), [Is].True)
+        Exec(db, "create table sys_project (id int, name nvarchar(100), path nvarchar(500))", True)
 
         ' 081 ProjClass.OpenProj: delete the path's row, take max(id)+1 (NULL on an empty table), insert the row
         Dim mainFile = "D:\工程\办公楼.sdf"
-        db.SqlParameters.Add(mainFile)
-        Assert.That(db.ExecSQLPara("delete from sys_project where path=?", True, "处理项目信息不成功"), [Is].True)
+        Exec(db, "delete from sys_project where path=?", True, mainFile)
         Dim nextId = Rows(db, "select max(id)+1 from sys_project")(0)(0)
         Assert.That(IsDBNull(nextId), [Is].True)
-        db.SqlParameters.Add(1)
-        db.SqlParameters.Add(mainFile.Substring(mainFile.LastIndexOf("\") + 1).Replace(".sdf", ""))
-        db.SqlParameters.Add(mainFile)
-        Assert.That(db.ExecSQLPara("insert into sys_project(id, name, path) values(?, ?, ?)", True, "写入项目信息"), [Is].True)
+        Dim name = mainFile.Substring(mainFile.LastIndexOf("\") + 1).Replace(".sdf", "")
+        Exec(db, "insert into sys_project(id, name, path) values(?, ?, ?)", True, 1, name, mainFile)
         db.Dispose()
 
         ' a later login on the same file reads the committed row back
@@ -74,22 +79,18 @@ Public Class DbClassTests
     <Test>
     Public Sub FailedStatementRollsBackTheUncommittedChanges()
         Dim db = Login()
-        db.ExecSQLPara("create table prj_project_param (id int not null, name nvarchar(100), value nvarchar(100))", True, "-1")
-        db.SqlParameters.Add(1)
-        db.SqlParameters.Add("a")
-        Assert.That(db.ExecSQLPara("insert into prj_project_param (id, name) values (?, ?)", False, "-1"), [Is].True)
+        Exec(db, "create table prj_project_param (id int not null, name nvarchar(100), value nvarchar(100))", True)
+        Exec(db, "insert into prj_project_param (id, name) values (?, ?)", False, 1, "a")
         Assert.That(Rows(db, "select * from prj_project_param").Count, [Is].EqualTo(1))
 
         Using boxes As New MessageBoxWatcher()
             Assert.That(db.ExecSQLPara("insert into prj_project_param (id, name) values (2, 'b', 'c')", True, "出错："), [Is].False)
-            Application.DoEvents()
             Assert.That(boxes.Texts.Count, [Is].EqualTo(1))
             Assert.That(boxes.Texts(0), [Does].StartWith("出错："))
         End Using
         ' the failure rolled back the pending insert as well; the next transaction works
         Assert.That(Rows(db, "select * from prj_project_param").Count, [Is].EqualTo(0))
-        db.SqlParameters.Add(3)
-        Assert.That(db.ExecSQLPara("insert into prj_project_param (id) values (?)", True, "-1"), [Is].True)
+        Exec(db, "insert into prj_project_param (id) values (?)", True, 3)
         db.Dispose()
         Dim again = Login()
         Assert.That(CInt(Rows(again, "select id from prj_project_param")(0)(0)), [Is].EqualTo(3))
@@ -101,7 +102,6 @@ Public Class DbClassTests
         Dim missing = _folder & "\nosuch.sdf"
         Using boxes As New MessageBoxWatcher()
             Dim db = Login(missing)
-            Application.DoEvents()
             Assert.That(db.bLogin, [Is].False)
             Assert.That(boxes.Texts.Count, [Is].EqualTo(1))
             Assert.That(boxes.Texts(0), [Does].StartWith("打开文件" & missing & "不成功："))
@@ -125,19 +125,18 @@ Public Class DbClassTests
         ' 081 PrjParamClass: the table is looked up in information_schema before it is made
         Const lookUp = "select table_name from information_schema.tables where table_name='prj_project_param'"
         Assert.That(Rows(db, lookUp).Count, [Is].EqualTo(0))
-        db.ExecSQLPara("create table Prj_Project_Param (id int not null ,name nvarchar(100) ,value nvarchar(100))", True, "-1")
+        Exec(db, "create table Prj_Project_Param (id int not null ,name nvarchar(100) ,value nvarchar(100))", True)
         Assert.That(Rows(db, lookUp).Count, [Is].EqualTo(1))
 
         ' 068: N'' literals; 058/081: delete without FROM; 024/068: select top(1) in a subquery
-        db.ExecSQLPara("create table pub_cpt_zdygjname (id int, name nvarchar(50), bz nvarchar(50))", True, "-1")
-        db.ExecSQLPara("insert into pub_cpt_zdygjname values (1, N'柱', 'a')", True, "-1")
-        db.ExecSQLPara("insert into pub_cpt_zdygjname values (2, N'柱', 'b')", True, "-1")
-        db.ExecSQLPara("insert into Prj_Project_Param values (1, 'x', '1')", True, "-1")
-        db.ExecSQLPara("insert into Prj_Project_Param values (2, 'x', '2')", True, "-1")
+        Exec(db, "create table pub_cpt_zdygjname (id int, name nvarchar(50), bz nvarchar(50))", True)
+        Exec(db, "insert into pub_cpt_zdygjname values (1, N'柱', 'a')", True)
+        Exec(db, "insert into pub_cpt_zdygjname values (2, N'柱', 'b')", True)
+        Exec(db, "insert into Prj_Project_Param values (1, 'x', '1')", True)
+        Exec(db, "insert into Prj_Project_Param values (2, 'x', '2')", True)
         Dim picked = Rows(db, "select value from Prj_Project_Param where id in (select top(1) id from pub_cpt_zdygjname where name=? or bz=?) order by id", "柱", "柱")
         Assert.That(picked.Count, [Is].EqualTo(1))
-        db.SqlParameters.Add(2)
-        Assert.That(db.ExecSQLPara("delete Prj_Project_Param where id=?", True, "-1"), [Is].True)
+        Exec(db, "delete Prj_Project_Param where id=?", True, 2)
         Assert.That(Rows(db, "select * from Prj_Project_Param").Count, [Is].EqualTo(1))
         db.Dispose()
     End Sub
