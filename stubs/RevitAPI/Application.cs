@@ -31,7 +31,9 @@ namespace Autodesk.Revit.ApplicationServices
             var doc = new Document(this, fileName);
             ModelFile.Read(doc, fileName);
             if (doc.ProjectInformation == null) doc.Place(new ProjectInfo(), doc.NextId);
-            return Opened(doc);
+            Opened(doc);
+            RaiseDocumentOpened(doc);
+            return doc;
         }
 
         private Document Opened(Document doc)

@@ -68,10 +68,13 @@ namespace Autodesk.Revit.DB
         public TransactionStatus Commit()
         {
             if (_status != TransactionStatus.Started) throw new Exceptions.InvalidOperationException("The transaction has not been started.");
-            if (Undo.Count > 0) _doc.IsModified = true;
+            var changed = Undo.Count > 0;
+            if (changed) _doc.IsModified = true;
             Undo.Clear();
             _doc.OpenTransaction = null;
-            return _status = TransactionStatus.Committed;
+            _status = TransactionStatus.Committed;
+            if (changed) _doc.Application?.RaiseDocumentChanged(_doc);
+            return _status;
         }
 
         public TransactionStatus RollBack()
@@ -180,16 +183,20 @@ namespace Autodesk.Revit.DB
         {
             if (string.IsNullOrEmpty(PathName)) throw new Exceptions.InvalidOperationException("The document has never been saved.");
             if (OpenTransaction != null) throw new Exceptions.InvalidOperationException("A transaction is open.");
+            Application?.RaiseDocumentSaving(this);
             ModelFile.Write(this, PathName);
             IsModified = false;
+            Application?.RaiseDocumentSaved(this);
         }
 
         public void SaveAs(string filepath)
         {
             if (OpenTransaction != null) throw new Exceptions.InvalidOperationException("A transaction is open.");
+            Application?.RaiseDocumentSavingAs(this);
             ModelFile.Write(this, filepath);
             PathName = filepath;
             IsModified = false;
+            Application?.RaiseDocumentSavedAs(this);
         }
     }
 }
