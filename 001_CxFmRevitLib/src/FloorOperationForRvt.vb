@@ -186,7 +186,7 @@ Public Class FloorOperationForRvt
     ''' <returns></returns>
     Private Shared Function GetFloorLevelFromRvtLevel(i As Integer, floorDefi As FloorDefinition) As FloorLevel
         Dim rvtLevel = DirectCast(m_doc.GetElement(floorDefi.mElementId), Level)
-        Dim nextFl = RevitFloorClass.GetNextFloorLevel(m_doc, rvtLevel, Nothing)
+        Dim nextFl = RevitFloorClass.GetNextFloorLevel(m_doc, rvtLevel)
         Dim interfloorHight As Double = 0.0
         If nextFl IsNot Nothing Then
             ' The gap to the next level is converted from feet to millimetres: a 10 ft gap gives

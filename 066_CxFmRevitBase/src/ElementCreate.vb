@@ -1539,7 +1539,7 @@ Public Class ElementCreate
         Dim ge As GeometryElement = ele.Geometry(opt)
         If ge Is Nothing Then Return Nothing
         '如果是普通的族,Solid立体
-        If ge IsNot Nothing And ge.Count(Of GeometryObject) > 0 Then
+        If ge IsNot Nothing And ge.Count() > 0 Then
             Dim find As Boolean = False
             For Each g As GeometryObject In ge
                 If TypeOf g Is Solid Then

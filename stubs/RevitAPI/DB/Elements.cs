@@ -170,9 +170,12 @@ namespace Autodesk.Revit.DB
             set { var old = _elevation; Document?.Journal(() => _elevation = old); _elevation = value; }
         }
         internal void LoadElevation(double e) => _elevation = e;
-        internal override void BindParameters() =>
+        internal override void BindParameters()
+        {
             AddBuiltIn(BuiltInParameter.LEVEL_ELEV, StorageType.Double, ParameterType.Length, null, false,
                        () => Elevation, v => Elevation = (double)v);
+            AddBuiltIn(BuiltInParameter.LEVEL_IS_BUILDING_STORY, StorageType.Integer, ParameterType.YesNo, 1);
+        }
 
         public static Level Create(Document document, double elevation)
         {

@@ -46,6 +46,7 @@ namespace Autodesk.Revit.DB
         OST_PlumbingFixtures = -2904703,  // 047
         OST_ElectricalFixtures = -2904704,  // 047
         OST_StructConnections = -2905401,  // 054
+        OST_GridChains = -2906601,  // 066
     }
 
     public enum BuiltInParameter
@@ -82,5 +83,15 @@ namespace Autodesk.Revit.DB
         RBS_CURVE_DIAMETER_PARAM = -1904706,  // 047
         CURVE_ELEM_LENGTH = -1904707,  // 047
         ALL_MODEL_TYPE_NAME = -1904708,  // 047
+        FAMILY_LEVEL_OFFSET_PARAM = -1906601,  // 066 / 030 CreateDetailElement
+        YZ_JUSTIFICATION = -1906602,  // 030 CreateDetailElement
+        Z_JUSTIFICATION = -1906603,  // 030 CreateDetailElement
+        YZ_OFFSET_VALUE = -1906604,  // 030 CreateDetailElement
+        Z_OFFSET_VALUE = -1906605,  // 030 CreateDetailElement
+        LEVEL_IS_BUILDING_STORY = -1906606,  // 001
+        STRUCTURAL_ANALYTICAL_MODEL = -1906607,  // 066
+        VIEWER_WORK_PLANE = -1906608,  // 066
+        VIEWER_ANNOTATION_CROP_ACTIVE = -1906609,  // 066
+        VIEWER_DETAIL_LEVEL = -1906610,  // 066
     }
 }
