@@ -384,7 +384,7 @@ Partial Class FamilyForm
         'GridColumn1
         '
         Me.GridColumn1.Caption = "项目"
-        Me.GridColumn1.FieldName = "Elem"
+        Me.GridColumn1.FieldName = "AttributeGroup"
         Me.GridColumn1.Name = "GridColumn1"
         Me.GridColumn1.Visible = True
         Me.GridColumn1.VisibleIndex = 0
@@ -392,7 +392,7 @@ Partial Class FamilyForm
         'GridColumn2
         '
         Me.GridColumn2.Caption = "WRE"
-        Me.GridColumn2.FieldName = "WRE"
+        Me.GridColumn2.FieldName = "AttributeName"
         Me.GridColumn2.Name = "GridColumn2"
         Me.GridColumn2.Visible = True
         Me.GridColumn2.VisibleIndex = 0
@@ -400,7 +400,7 @@ Partial Class FamilyForm
         'GridColumn3
         '
         Me.GridColumn3.Caption = "值"
-        Me.GridColumn3.FieldName = "ParameterValue"
+        Me.GridColumn3.FieldName = "AttributeValue"
         Me.GridColumn3.Name = "GridColumn3"
         Me.GridColumn3.Visible = True
         Me.GridColumn3.VisibleIndex = 1

@@ -470,13 +470,13 @@ Public Class FamilyForm
 
         DownFile(ParentId, filename)
         ' These strings are the command names the handler acts on and must match it.
-        m_Handler.funName = "载入族"
+        m_Handler.funName = "LoadFamily"
         m_Handler.familyName = filename.Replace(".JPG", "")
         m_ExEvent.Raise()
     End Sub
     Private Sub CreateElemEvent(ByVal filename As String)
 
-        m_Handler.funName = "导入族"
+        m_Handler.funName = "Set"
         m_Handler.familyName = filename.Replace(".JPG", "")
         m_ExEvent.Raise()
     End Sub

@@ -101,7 +101,7 @@ Public Class OutFamilyDataJsonFrm
     ''' If listParameterGroup is Nothing or empty, every parameter group is kept. Any parameter that
     ''' raises an error is silently skipped.
     ''' </summary>
-    Public Function GetParameterGroup(elem As Element, listParameterGroup As List(Of BuiltInParameterGroup)) As List(Of PropertyData)
+    Public Shared Function GetParameterGroup(elem As Element, listParameterGroup As List(Of BuiltInParameterGroup)) As List(Of PropertyData)
         Dim dataList As New List(Of PropertyData)
         Dim paramIter As ParameterMapIterator = elem.ParametersMap.ForwardIterator()
         While (paramIter.MoveNext())

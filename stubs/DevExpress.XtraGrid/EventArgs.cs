@@ -262,7 +262,7 @@ namespace DevExpress.XtraGrid.Drawing
         public AppearanceObject Appearance { get; } = new AppearanceObject();
         public HeaderPositionKind HeaderPosition { get; set; } = HeaderPositionKind.Center;
     }
-    public class HeaderObjectInfoArgs : ObjectInfoArgs
+    public class HeaderObjectInfoArgs : DevExpress.Utils.Drawing.HeaderObjectInfoArgs
     {
         public string Caption { get; set; } = "";
         public AppearanceObject Appearance { get; } = new AppearanceObject();

@@ -35,6 +35,8 @@ namespace DevExpress.XtraGrid.Views.Base
     {
         bool multiSelect;
         public bool MultiSelect { get => multiSelect; set { multiSelect = value; OnChanged(); } }
+        DevExpress.XtraGrid.Views.Grid.GridMultiSelectMode mode;
+        public DevExpress.XtraGrid.Views.Grid.GridMultiSelectMode MultiSelectMode { get => mode; set { mode = value; OnChanged(); } }
         public bool EnableAppearanceFocusedCell { get; set; } = true;
         public bool EnableAppearanceFocusedRow { get; set; } = true;
         public bool EnableAppearanceHideSelection { get; set; } = true;
@@ -154,8 +156,6 @@ namespace DevExpress.XtraGrid.Views.Grid
     }
     public class GridOptionsSelection : ColumnViewOptionsSelection
     {
-        GridMultiSelectMode mode;
-        public GridMultiSelectMode MultiSelectMode { get => mode; set { mode = value; OnChanged(); } }
         public int CheckBoxSelectorColumnWidth { get; set; }
         public DefaultBoolean ShowCheckBoxSelectorInColumnHeader { get; set; } = DefaultBoolean.Default;
         public bool UseIndicatorForSelection { get; set; } = true;
