@@ -24,7 +24,7 @@ namespace SqlDbOperating
         public static  void UpdateRoom_Ins(int id, int tp_id, int ldm_id, List<int> tj_ids, List<int> qm_ids)
         {
             //更新
-            string sql = "Update Pub_ProgItem Set BasePoint_IDInt=@p0,FloorType_IDInt=@p1,R_tjIDStr=@p2,R_qmIDStr=@p3 where ID =" + id;
+            string sql = "Update Pub_ProgItem Set BasePoint_IDInt=?,FloorType_IDInt=?,R_tjIDStr=?,R_qmIDStr=? where ID =" + id;
             // The parameter list is a shared static, so it must be cleared before each statement.
             // Otherwise values left from the previous call would shift the positions.
             SqlPublicModule.g_db.SqlParameters.Clear();
@@ -62,7 +62,7 @@ namespace SqlDbOperating
             string sql;
             // The insert is positional, so the order of the parameters added below must match the
             // column order of Pub_cpt_item. The three trailing zeros fill the last three columns.
-            sql = "Insert into Pub_cpt_item Values(@P0,@P1,@P2,@P3,@P4,@P5,@P6)";
+            sql = "Insert into Pub_cpt_item Values(?,?,?,?,?,?,?)";
             SqlPublicModule.g_db.SqlParameters.Clear();
             {
                 SqlPublicModule.g_db.SqlParameters.Add(Classid, default, default, default);
@@ -80,7 +80,7 @@ namespace SqlDbOperating
         [MethodImpl(MethodImplOptions.NoInlining)]
         public static  void UpadatePub_cpt_item(int id, string name, string descript = "无描述")
         {
-            string sql = "Update Pub_cpt_item Set itemName=@p0,Description=@p1 where ID =@p2";
+            string sql = "Update Pub_cpt_item Set itemName=?,Description=? where ID =?";
             SqlPublicModule.g_db.SqlParameters.Clear();
             SqlPublicModule.g_db.SqlParameters.Add(name, default, default, default);
             SqlPublicModule.g_db.SqlParameters.Add(descript, default, default, default);
@@ -93,7 +93,7 @@ namespace SqlDbOperating
         public static  Collection GetPub_cpt_itemColl(int pid)
         {
             // id sql
-            string sql = "Select * From Pub_cpt_item where ParentItemID =@p0";
+            string sql = "Select * From Pub_cpt_item where ParentItemID =?";
             // id name description
             Collection coll = new Collection();
             string[] properties = new string[3];
@@ -149,7 +149,7 @@ namespace SqlDbOperating
         [MethodImpl(MethodImplOptions.NoInlining)]
         public static  void DeletePub_cpt_item(int id)
         {
-            string sql = "Delete from Pub_cpt_item where ID =@p0";
+            string sql = "Delete from Pub_cpt_item where ID =?";
             SqlPublicModule.g_db.SqlParameters.Clear();
             SqlPublicModule.g_db.SqlParameters.Add(id, default, default, default);
             SqlPublicModule.g_db.ExecSQLPara(sql, true, "", CommandType.Text);
@@ -165,7 +165,7 @@ namespace SqlDbOperating
         [MethodImpl(MethodImplOptions.NoInlining)]
         public static  string[] Getpub_cpt_item(int id)
         {
-            string sql = "Select * From Pub_cpt_item where ID =@p0";
+            string sql = "Select * From Pub_cpt_item where ID =?";
             Collection coll = new Collection();
             string[] properties = new string[3];
             DataSet ds = default;
@@ -199,7 +199,7 @@ namespace SqlDbOperating
         [MethodImpl(MethodImplOptions.NoInlining)]
         public static  string[] Getpub_cpt_item(string name)
         {
-            string sql = "Select * From Pub_cpt_item where ItemName =@p0";
+            string sql = "Select * From Pub_cpt_item where ItemName =?";
             Collection coll = new Collection();
             string[] properties = new string[3];
             DataSet ds = default;
@@ -235,7 +235,7 @@ namespace SqlDbOperating
         {
             // id sql
             int id = DBOperationClass.GetTableNextID("Pub_cpt_item_property");
-            string sql = "Insert into Pub_cpt_item_property Values(@P0,@P1,@P2,@P3,@P4)";
+            string sql = "Insert into Pub_cpt_item_property Values(?,?,?,?,?)";
             SqlPublicModule.g_db.SqlParameters.Clear();
             {
                 SqlPublicModule.g_db.SqlParameters.Add(pid, default, default, default);
@@ -251,7 +251,7 @@ namespace SqlDbOperating
         [MethodImpl(MethodImplOptions.NoInlining)]
         public static  void UpdatePub_cpt_item_property(string value, int pid, string name)
         {
-            string sql = "Update Pub_cpt_item_property Set value =@p0 where ParentItemID=@p1 and Name=@p2";
+            string sql = "Update Pub_cpt_item_property Set value =? where ParentItemID=? and Name=?";
             SqlPublicModule.g_db.SqlParameters.Clear();
             // CompareString treats null as equal to an empty string. This line turns a null value
             // into "", so the column is never set to NULL.
@@ -269,7 +269,7 @@ namespace SqlDbOperating
         [MethodImpl(MethodImplOptions.NoInlining)]
         public static  void UpdateIns_cpt_item_property(string value, int pid, string name)
         {
-            string sql = "Update Pub_cpt_item_property Set value =@p0 where ParentItemID=@p1 and Name=@p2";
+            string sql = "Update Pub_cpt_item_property Set value =? where ParentItemID=? and Name=?";
             SqlPublicModule.g_db.SqlParameters.Clear();
             // This uses the same null-to-empty rule and the same SQL as
             // UpdatePub_cpt_item_property.
@@ -293,11 +293,11 @@ namespace SqlDbOperating
             // only matching rows.
             if (name is object)
             {
-                sql = "Delete from Pub_cpt_item_property where ParentItemID =@p0 and Name =@p1";
+                sql = "Delete from Pub_cpt_item_property where ParentItemID =? and Name =?";
             }
             else
             {
-                sql = "Delete from Pub_cpt_item_property where ParentItemID =@p0";
+                sql = "Delete from Pub_cpt_item_property where ParentItemID =?";
             }
             SqlPublicModule.g_db.SqlParameters.Clear();
             SqlPublicModule.g_db.SqlParameters.Add(pid, default, default, default);
@@ -312,7 +312,7 @@ namespace SqlDbOperating
         private static  int GetNextPub_cpt_itemStuf(string pre)
         {
             DataSet ds = default;
-            string sql = "select ItemName from Pub_cpt_item where ItemName like @p0";
+            string sql = "select ItemName from Pub_cpt_item where ItemName like ?";
             SqlPublicModule.g_db.SqlParameters.Clear();
             // The prefix is passed as a LIKE pattern, so any % or _ inside it acts as a wildcard
             // and can match unrelated names.
@@ -512,7 +512,7 @@ namespace SqlDbOperating
         [MethodImpl(MethodImplOptions.NoInlining)]
         public static  string Getpub_cpt_ClassName(int eleId)
         {
-            string sql = "Select Pub_cpt_class.ClassName From Pub_cpt_class,Pub_cpt_item where Pub_cpt_class.id = Pub_cpt_item.ClassId and pub_cpt_item.RevitId=@p0";
+            string sql = "Select Pub_cpt_class.ClassName From Pub_cpt_class,Pub_cpt_item where Pub_cpt_class.id = Pub_cpt_item.ClassId and pub_cpt_item.RevitId=?";
             DataSet ds = default;
             SqlPublicModule.g_db.SqlParameters.Clear();
             SqlPublicModule.g_db.SqlParameters.Add(eleId, default, default, default);
@@ -527,7 +527,7 @@ namespace SqlDbOperating
         {
             // The lookup is by element name, matched exactly against floor_type.type.
             string name = elem.Name.ToString();
-            string sql = "select show_order from [floor_type] where type=@p0";
+            string sql = "select show_order from [floor_type] where type=?";
             SqlPublicModule.g_db.SqlParameters.Clear();
             SqlPublicModule.g_db.SqlParameters.Add(name, default, default, default);
             DataSet ds = default;
@@ -547,7 +547,7 @@ namespace SqlDbOperating
         [MethodImpl(MethodImplOptions.NoInlining)]
         public static  string GetTypeNameBy(int pid)
         {
-            string sql = "select Type from floor_type where Type_ID=@p0";
+            string sql = "select Type from floor_type where Type_ID=?";
             DataSet ds = default;
             SqlPublicModule.g_db.SqlParameters.Clear();
             SqlPublicModule.g_db.SqlParameters.Add(pid, default, default, default);
@@ -572,7 +572,7 @@ namespace SqlDbOperating
         {
             // This only checks whether the name exists. The result equals the input, or null when
             // absent.
-            string sql = "select Type from floor_type where Type=@p0";
+            string sql = "select Type from floor_type where Type=?";
             DataSet ds = default;
             SqlPublicModule.g_db.SqlParameters.Clear();
             SqlPublicModule.g_db.SqlParameters.Add(typename, default, default, default);
@@ -595,7 +595,7 @@ namespace SqlDbOperating
         [MethodImpl(MethodImplOptions.NoInlining)]
         public static  ElementId GetLevelId(Document doc, int floorNum)
         {
-            string sql = "select RevitId from floor where floor_num=@p0";
+            string sql = "select RevitId from floor where floor_num=?";
             DataSet ds = default;
             SqlPublicModule.g_db.SqlParameters.Clear();
             SqlPublicModule.g_db.SqlParameters.Add(floorNum, default, default, default);
@@ -622,7 +622,7 @@ namespace SqlDbOperating
         [MethodImpl(MethodImplOptions.NoInlining)]
         public static  int ClassNameInsert_cpt_item(string name, string ClassName, int RevitId)
         {
-            string sql = "select ID,ClassName from pub_cpt_class  where ClassName=@p0";
+            string sql = "select ID,ClassName from pub_cpt_class  where ClassName=?";
             DataSet ds = new DataSet();
             SqlPublicModule.g_db.SqlParameters.Clear();
             SqlPublicModule.g_db.SqlParameters.Add(ClassName, default, default, default);
@@ -639,7 +639,7 @@ namespace SqlDbOperating
             // This is the same seven-column positional insert as in Insertpub_cpt_item. Here the
             // name fills both the name and description slots, Classid is written twice, and
             // RevitId goes into the last column.
-            string sql2 = "Insert into Pub_cpt_item Values(@P0,@P1,@P2,@P3,@P4,@P5,@P6)";
+            string sql2 = "Insert into Pub_cpt_item Values(?,?,?,?,?,?,?)";
             // 1科目 2项目 3工程 子工程是 数据库类别 1 以上都是自定义类别
             SqlPublicModule.g_db.SqlParameters.Clear();
             {
@@ -689,7 +689,7 @@ namespace SqlDbOperating
         {
             DataSet ds = null;
             string sql = "";
-            sql = "select ID from pub_cpt_item where RevitId =@p0";
+            sql = "select ID from pub_cpt_item where RevitId =?";
             ds = new DataSet();
             SqlPublicModule.g_db.SqlParameters.Clear();
             SqlPublicModule.g_db.SqlParameters.Add(RevitId, default, default, default);

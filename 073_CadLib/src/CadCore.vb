@@ -277,7 +277,7 @@ Public Class CadCore
         PanelDraw.Focus()
     End Sub
 
-    Public Sub SetTipInfo(ByVal UserTip As TipType, ByVal TipLabel As String, ByVal TipValue As String)
+    Public Sub SetTipInfo(ByVal UserTip As TipType, Optional ByVal TipLabel As String = "", Optional ByVal TipValue As String = "")
         TipTool.SetTipInfo(UserTip, TipLabel, TipValue)
         If Not PanelForm Is Nothing Then
             PanelForm.Focus()

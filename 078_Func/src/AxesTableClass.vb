@@ -372,7 +372,7 @@ Public Class AxesTableClass
             End If
             tempObj.GetBegEndPoint(pt1, pt2)
 
-            If IsSameAngle(angle, GetLineAngle(pt1, pt2)) Then
+            If ComponentMath.IsSameAngle(angle, GetLineAngle(pt1, pt2)) Then
                 ComponentInfo.AxesNum = nGraphyRec.caption
                 ComponentInfo.pt1 = pt1
                 ComponentInfo.pt2 = pt2
@@ -412,7 +412,7 @@ Public Class AxesTableClass
             End If
             tempObj.GetBegEndPoint(pt1, pt2)
 
-            If IsSameAngle(angle, GetLineAngle(pt1, pt2)) Then
+            If ComponentMath.IsSameAngle(angle, GetLineAngle(pt1, pt2)) Then
                 ComponentInfo.AxesNum = nGraphyRec.caption
                 ComponentInfo.pt1 = pt1
                 ComponentInfo.pt2 = pt2

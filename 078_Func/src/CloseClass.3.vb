@@ -389,7 +389,7 @@ Partial Public Class CloseClass
                 DataPs.Add(tData)
 
                 tAngle.Index = tData.Index
-                tAngle.d = GetTangentSlope(tData.LinePs1.Pt, oPt, r, sAng, eAng, (sAng + eAng) / 2)
+                tAngle.d = LayerObjectClass.GetTangentSlope(tData.LinePs1.Pt, oPt, r, sAng, eAng, (sAng + eAng) / 2)
                 ' The tangent at the end matching tAry(0) is raised by 1 and the other is lowered
                 ' by 1. CheckLines compares a raw tangent with this value through IsSameAngle1, so
                 ' that tolerance decides whether the offset still matches.
@@ -407,7 +407,7 @@ Partial Public Class CloseClass
                 tAngle.LinePs2.fno = fno
                 tAngle.LinePs2.Index = tAngle.Index
                 LinkPsAngle(sIndex).Add(tAngle)
-                tAngle.d = GetTangentSlope(tData.LinePs2.Pt, oPt, r, sAng, eAng, (sAng + eAng) / 2)
+                tAngle.d = LayerObjectClass.GetTangentSlope(tData.LinePs2.Pt, oPt, r, sAng, eAng, (sAng + eAng) / 2)
                 If IsSamePoint(tData.LinePs2.Pt, tAry(0)) Then
                     tAngle.d = tAngle.d + 1
                 Else
@@ -484,18 +484,18 @@ Partial Public Class CloseClass
                     r = GetRadiusByMbr(gObj.DblMbr)
                     sAng = 360 - CType(gObj, CadLib.ArcBlock).EndAng
                     eAng = 360 - CType(gObj, CadLib.ArcBlock).StartAng
-                    tSlope = GetTangentSlope(bPt, oPt, r, sAng, eAng, (sAng + eAng) / 2)
+                    tSlope = LayerObjectClass.GetTangentSlope(bPt, oPt, r, sAng, eAng, (sAng + eAng) / 2)
                     ' If the tangent at bPt matches d, the lone entry belongs to bPt. Either way,
                     ' sPt ends as the free end at AllPs(i) and ePt as the other end of its
                     ' segment.
-                    If IsSameAngle1(tSlope, tAngle.d) Then
+                    If ComponentMath.IsSameAngle1(tSlope, tAngle.d) Then
                         sPt = bPt
                         ePt = aPt
                     Else
                         sPt = aPt
                         ePt = bPt
                     End If
-                ElseIf IsSameAngle1(GetLineAngle(aPt, bPt), tAngle.d) Then
+                ElseIf ComponentMath.IsSameAngle1(GetLineAngle(aPt, bPt), tAngle.d) Then
                     sPt = bPt
                     ePt = aPt
                 Else

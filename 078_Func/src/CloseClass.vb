@@ -267,7 +267,7 @@ Conti:
         ' Type 0, the two listed class names, a failed query or no rows all give thickness 0.
         If Type = 0 Then Return 0
 
-        Dim ClassName As String = GetClassName(Type)
+        Dim ClassName As String = DBOperationClass.GetClassName(Type)
         If ClassName = "栏杆" Or "幕墙" = ClassName Then Return 0
         Dim ds As DataSet = Nothing
         Dim sqlstr As String = "Select a.value from pub_cpt_item_param a, ins_cpt_item b where b.id=? and b.pub_id=a.pid"

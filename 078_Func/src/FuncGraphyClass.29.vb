@@ -1,7 +1,7 @@
 Imports VB = Microsoft.VisualBasic
 
 Partial Public Class FuncGraphyClass
-    Dim a!, b!, c!
+    ' a, b, c: the fields declared in FuncGraphyClass.vb (Single, as this half declared them)
     ''' <summary>
     ''' ''造型103单跑平直楼梯
     ''' </summary>
@@ -238,11 +238,11 @@ Partial Public Class FuncGraphyClass
         End If
     End Sub
     ''' <summary>
-    ''' This is the same as the overload above, with a fixed length of 20 pixels.
+    ''' This is the same as the overload above, with a fixed length of 20 pixels (vertical unless vercal).
     ''' </summary>
-    Private Sub DrawBZLine(ByVal pt As PointF, ByVal issp As Boolean)
+    Private Sub DrawBZLine(ByVal pt As PointF, Optional ByVal vercal As Boolean = False)
         Dim Len As Single = 20
-        If issp Then
+        If vercal Then
             g.DrawLine(Pens.White, pt.X - Len / 2, pt.Y, pt.X + Len / 2, pt.Y)
         Else
             g.DrawLine(Pens.White, pt.X, pt.Y - Len / 2, pt.X, pt.Y + Len / 2)

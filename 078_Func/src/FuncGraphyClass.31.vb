@@ -310,13 +310,13 @@ Partial Public Class FuncGraphyClass
         Dim pt1111 As CadLib.PointDouble
         ' The 10 and 20 passed to GetExtendPt are constants, not grid multiples. The corner tick
         ' and the leader that anchors the index 9 box therefore do not grow with the plan.
-        pt1111 = CadLib.ComponentMath.GetExtendPt(tmppt, 315, 10)
+        pt1111 = ComponentMath.GetExtendPt(tmppt, 315, 10)
         tmppt = New CadLib.PointDouble(pt7.X, pt7.Y)
-        pt2222 = CadLib.ComponentMath.GetExtendPt(tmppt, 315, -10)
+        pt2222 = ComponentMath.GetExtendPt(tmppt, 315, -10)
         g.DrawLine(Pens.White, CSng(pt1111.X), CSng(pt1111.Y), CSng(pt2222.X), CSng(pt2222.Y))
 
         tmppt = New CadLib.PointDouble(pt7.X, pt7.Y)
-        pt1111 = CadLib.ComponentMath.GetExtendPt(tmppt, 45, 20)
+        pt1111 = ComponentMath.GetExtendPt(tmppt, 45, 20)
 
         g.DrawLine(Pens.White, pt7.X, pt7.Y, CSng(pt1111.X), CSng(pt1111.Y))
         '标注尺寸(转角矩形长边)
@@ -332,13 +332,13 @@ Partial Public Class FuncGraphyClass
         ' Same corner mark as above, taken on the third profile, with its box for index 13.
         pt7 = pts2(2)
         tmppt = New CadLib.PointDouble(pt7.X, pt7.Y)
-        pt1111 = CadLib.ComponentMath.GetExtendPt(tmppt, 315, 10)
+        pt1111 = ComponentMath.GetExtendPt(tmppt, 315, 10)
         tmppt = New CadLib.PointDouble(pt7.X, pt7.Y)
-        pt2222 = CadLib.ComponentMath.GetExtendPt(tmppt, 315, -10)
+        pt2222 = ComponentMath.GetExtendPt(tmppt, 315, -10)
         g.DrawLine(Pens.White, CSng(pt1111.X), CSng(pt1111.Y), CSng(pt2222.X), CSng(pt2222.Y))
 
         tmppt = New CadLib.PointDouble(pt7.X, pt7.Y)
-        pt1111 = CadLib.ComponentMath.GetExtendPt(tmppt, 45, 20)
+        pt1111 = ComponentMath.GetExtendPt(tmppt, 45, 20)
 
         g.DrawLine(Pens.White, pt7.X, pt7.Y, CSng(pt1111.X), CSng(pt1111.Y))
         '标注尺寸(转角矩形长边)

@@ -80,7 +80,7 @@ Partial Public Class FuncGraphyClass
         For i = 0 To sizes.Length - 1
             values.Add(sizes(i))
         Next
-        Dim ds As Data.DataSet = Nothing
+        Dim ds As DataSet = Nothing
         Dim sql As String = ""
         sql = "select isLine,x1,y1,x2,y2,x3,y3 from pub_cpt_ZDYgraphy_param where pid=?"
         g_db.SqlParameters.Clear()
@@ -232,7 +232,7 @@ Partial Public Class FuncGraphyClass
     ''' </summary>
     Private Sub GetValue(ByVal sizes() As Integer, ByVal graphyid As Integer, ByRef Values As Collection)
         If IsMap Then
-            Dim ds As Data.DataSet = Nothing
+            Dim ds As DataSet = Nothing
             Dim sql As String = ""
             sql = "select value from pub_cpt_graphy_param where pid=? order by id"
             g_db.SqlParameters.Clear()

@@ -6,9 +6,9 @@ Partial Public Class FuncGraphyClass
     ''' the dimension line gap b and the tick half length c from it, so compare must run before any
     ''' of them.
     ''' </summary>
-    Dim a As Double = 0
-    Dim b As Double = 0
-    Dim c As Double = 0
+    Dim a As Single = 0
+    Dim b As Single = 0
+    Dim c As Single = 0
     Dim CenterPt As New PointDouble
     Dim length As Double = 0
     Dim width As Double = 0

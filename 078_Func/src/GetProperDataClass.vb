@@ -96,7 +96,7 @@ Public Class ProperDataClass
             ' (pid 5, id 2), (pid 7, id 3) give "5" holding {1, 2} and "7" holding {3}. Collection
             ' keys are strings, so integer keys are stored as their text.
             If ProperData.Contains(Class1.pid) Then
-                Dim col As Collection = ProperData.Item(Class1.pid)
+                Dim col As Collection = ProperData.Item(CStr(Class1.pid))
                 ' A repeated id under the same pid is skipped, so the first row read is kept.
                 If col.Contains(Class1.id) Then
                 Else
@@ -137,7 +137,7 @@ Public Class ProperDataClass
             Class1.name = DataRow("name")
             Class1.value = DataRow("value")
             If ProperData.Contains(Class1.pid) Then
-                Dim col As Collection = ProperData.Item(Class1.pid)
+                Dim col As Collection = ProperData.Item(CStr(Class1.pid))
                 ' Properties are keyed by name within a pid. Because rows come in id order, the
                 ' lowest id wins when a name repeats, and later rows with that name are ignored.
                 If col.Contains(Class1.name) Then
@@ -170,7 +170,7 @@ Public Class ProperDataClass
             ' There is no duplicate check here, so a name that repeats under one pid makes Add
             ' throw and stops the load.
             If ProperData.Contains(Class1.pid) Then
-                Dim col As Collection = ProperData.Item(Class1.pid)
+                Dim col As Collection = ProperData.Item(CStr(Class1.pid))
                 col.Add(Class1, Class1.name)
 
             Else
@@ -197,7 +197,7 @@ Public Class ProperDataClass
             ' As in GetLay_Param, a repeated name under the same pid throws instead of being
             ' skipped.
             If ProperData.Contains(Class1.pid) Then
-                Dim col As Collection = ProperData.Item(Class1.pid)
+                Dim col As Collection = ProperData.Item(CStr(Class1.pid))
                 col.Add(Class1, Class1.name)
 
             Else

@@ -594,7 +594,7 @@ Public Class GirderBreakClass
         If IsSamePoint(line1pt1, line2pt1) = True Then
             Dim angle1 As Double = GetLineAngle(line1pt2, line1pt1)
             Dim angle2 As Double = GetLineAngle(line2pt2, line2pt1)
-            If IsSameAngle1(angle1, angle2) Then
+            If ComponentMath.IsSameAngle1(angle1, angle2) Then
                 If CalcDistance(line1pt1, line1pt2) >= CalcDistance(line2pt1, line2pt2) Then
                     DeleteObj(fid)
                 Else
@@ -604,7 +604,7 @@ Public Class GirderBreakClass
         ElseIf IsSamePoint(line1pt1, line2pt2) = True Then
             Dim angle1 As Double = GetLineAngle(line1pt2, line1pt1)
             Dim Angle2 As Double = GetLineAngle(line2pt1, line2pt2)
-            If IsSameAngle1(angle1, Angle2) Then
+            If ComponentMath.IsSameAngle1(angle1, Angle2) Then
                 If CalcDistance(line1pt1, line1pt2) >= CalcDistance(line2pt1, line2pt2) Then
                     DeleteObj(fid)
                 Else
@@ -614,7 +614,7 @@ Public Class GirderBreakClass
         ElseIf IsSamePoint(line1pt2, line2pt1) = True Then
             Dim angle1 As Double = GetLineAngle(line1pt1, line1pt2)
             Dim angle2 As Double = GetLineAngle(line2pt2, line2pt1)
-            If IsSameAngle1(angle1, angle2) Then
+            If ComponentMath.IsSameAngle1(angle1, angle2) Then
                 If CalcDistance(line1pt1, line1pt2) >= CalcDistance(line2pt1, line2pt2) Then
                     DeleteObj(fid)
                 Else
@@ -624,7 +624,7 @@ Public Class GirderBreakClass
         ElseIf IsSamePoint(line1pt2, line2pt2) = True Then
             Dim angle1 As Double = GetLineAngle(line1pt1, line1pt2)
             Dim angle2 As Double = GetLineAngle(line2pt1, line2pt2)
-            If IsSameAngle1(angle1, angle2) Then
+            If ComponentMath.IsSameAngle1(angle1, angle2) Then
                 If CalcDistance(line1pt1, line1pt2) >= CalcDistance(line2pt1, line2pt2) Then
                     DeleteObj(fid)
                 Else

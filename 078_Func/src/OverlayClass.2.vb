@@ -143,7 +143,7 @@ Partial Public Class OverlayClass
         '切线工具一定是相交时最大的那个面，所以Obj1应在Obj2里面
         Dim fno As Integer = CadObj.GetRealFno(1, 99)
         Call CadObj.DelLayer(fno)
-        Dim datapub As New SqlDB.GirderBreakClass
+        Dim datapub As New GirderBreakClass
         datapub.fno = fno
         Call datapub.UpdataPrj_Layer_set()
         Dim aa As String = g_db.m_cn.ConnectionString
@@ -212,7 +212,7 @@ Partial Public Class OverlayClass
         Call GetOverNotObj1Line(CadObj, Obj1, Obj2, UnOverObjs)
         Dim fno As Integer = CadObj.GetRealFno(1, 99)
         Call CadObj.DelLayer(fno, False)
-        Dim datapub As New SqlDB.GirderBreakClass
+        Dim datapub As New GirderBreakClass
         Dim aa As String = g_db.m_cn.ConnectionString
         ' Same folder extraction as in GetOverGraphy1. It needs an "=" that comes before a
         ' backslash in the connection string.

@@ -86,7 +86,7 @@ Public Class DbClass
     ' 	ErrInfo - 出错信息
     '返回操作是否成功
     '******************************************************************
-    Public Function QueryInterfacePara(sSql As String, ByRef pRowSet As DataSet, sErrInfo As String) As Boolean
+    Public Function QueryInterfacePara(sSql As String, ByRef pRowSet As DataSet, Optional sErrInfo As String = "") As Boolean
         Dim bSuc As Boolean
         Dim nIndex As Integer
         Dim item As [Object]
@@ -149,7 +149,7 @@ Public Class DbClass
     '   True/False
     '返回操作是否成功
     '******************************************************************
-    Public Function ExecSQLPara(sSql As String, bCommit As Boolean, sErrInfo As String, Optional CmdType As CommandType = CommandType.Text) As Boolean
+    Public Function ExecSQLPara(sSql As String, Optional bCommit As Boolean = True, Optional sErrInfo As String = "", Optional CmdType As CommandType = CommandType.Text) As Boolean
         Dim bSuc As Boolean
         Dim nIndex As Integer
         Dim item As [Object]

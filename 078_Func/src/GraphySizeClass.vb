@@ -9,7 +9,7 @@ Public Class GraphySizeClass
     Public Shared Sub GetGirderUDHeight(ByVal CadObj As CadLib.CadCore, ByVal fno As Integer, ByVal fid As Integer, ByVal floorHeight As Integer, ByRef upHeight As Integer, ByRef dowHeight As Integer) '得到梁居二间的高度
         Dim giRec As New CadLib.GraphyRec
         Dim CptHeight As Integer = 0                      '构件高度
-        upHeight = LayParamClass.GetCPTUpHeight(CadObj, fno, fid, floorHeight)
+        upHeight = DBOperationClass.GetCptUpHeight(CadObj, fno, fid, floorHeight)
         CadObj.GetRecByfid(fno, fid, giRec)
         CptHeight = GetGirderHeightBytype(giRec.type)
         dowHeight = upHeight - CptHeight
@@ -29,19 +29,19 @@ Public Class GraphySizeClass
         Call CadObj.GetRecByfid(fno, fid, GraphyRec)
         ' The paper id comes from the wall's layer wfno, not the decoration's. It is only used
         ' when type is zero or negative.
-        pubPaperId = GraphicsMathLib.LayerObjectClass.GetPaperIdByFno(wfno)
+        pubPaperId = LayerObjectClass.GetPaperIdByFno(wfno)
         If GraphyRec.type > 0 Then      '按设定的标高墙面或是层高
             ' When cpt_1 is 1, library elevations are used. Any value that is not numeric
             ' falls back to the elevation of the linked wall wfno/wfid. Top and bottom fall
             ' back independently.
             If cpt_1 = 1 Then
-                cpt_h = SqlDbOperating.DBOperationClass.GetInsProperPapram(GraphyRec.type, "楼层 顶标高(mm)")
+                cpt_h = DBOperationClass.GetInsProperPapram(GraphyRec.type, "楼层 顶标高(mm)")
                 If IsNumeric(cpt_h) = False Then
                     upHeight = UpDownHeightClass.GetWallUpHeight(CadObj, wfno, wfid, floorHeight)
                 Else
-                    upHeight = CInt(SqlDbOperating.DBOperationClass.GetInsProperPapram(GraphyRec.type, "楼层 顶标高(mm)"))
+                    upHeight = CInt(DBOperationClass.GetInsProperPapram(GraphyRec.type, "楼层 顶标高(mm)"))
                 End If
-                cpt_h = SqlDbOperating.DBOperationClass.GetInsProperPapram(GraphyRec.type, "楼层 底标高(mm)")
+                cpt_h = DBOperationClass.GetInsProperPapram(GraphyRec.type, "楼层 底标高(mm)")
                 If IsNumeric(cpt_h) = False Then
                     dowHeight = UpDownHeightClass.GetWallDowHeight(CadObj, wfno, wfid)
                 Else
@@ -66,17 +66,17 @@ Public Class GraphySizeClass
             If cpt_1 = 1 Then       '按墙面生取高度
                 ' A negative type is looked up by its absolute value on this paper. A result
                 ' of 0 means there is no library entry, so both heights come from the wall.
-                Dim CptId As Integer = SqlDbOperating.DBOperationClass.GetId(pubPaperId, Math.Abs(GraphyRec.type))
+                Dim CptId As Integer = DBOperationClass.GetId(pubPaperId, Math.Abs(GraphyRec.type))
                 If CptId = 0 Then
                     UpDownHeightClass.GetWallUDHeight(CadObj, wfno, wfid, floorHeight, upHeight, dowHeight)
                 Else
-                    cpt_h = SqlDbOperating.DBOperationClass.GetInsProperPapram(CptId, "楼层 顶标高(mm)")
+                    cpt_h = DBOperationClass.GetInsProperPapram(CptId, "楼层 顶标高(mm)")
                     If IsNumeric(cpt_h) = False Then
                         upHeight = UpDownHeightClass.GetWallUpHeight(CadObj, wfno, wfid, floorHeight)
                     Else
-                        upHeight = CInt(SqlDbOperating.DBOperationClass.GetInsProperPapram(CptId, "楼层 顶标高(mm)"))
+                        upHeight = CInt(DBOperationClass.GetInsProperPapram(CptId, "楼层 顶标高(mm)"))
                     End If
-                    cpt_h = SqlDbOperating.DBOperationClass.GetInsProperPapram(CptId, "楼层 底标高(mm)")
+                    cpt_h = DBOperationClass.GetInsProperPapram(CptId, "楼层 底标高(mm)")
                     If IsNumeric(cpt_h) = False Then
                         dowHeight = UpDownHeightClass.GetWallDowHeight(CadObj, wfno, wfid)
                     Else
@@ -108,13 +108,13 @@ Public Class GraphySizeClass
         Dim layCptItemIds As Integer = 0
         ' If the layer component ids cannot be read, the sub exits with both heights
         ' unchanged.
-        If SqlDbOperating.DBOperationClass.Getlay_cpt_itemIds(bdRec.status, layCptItem, layCptId, layCptItemIds, ItemIds) = False Then
+        If LayParamClass.Getlay_cpt_itemIds(bdRec.status, layCptItem, layCptId, layCptItemIds, ItemIds) = False Then
             Exit Sub
         End If
         ' A nonzero layCptItemIds takes the top at the board's origin point, found from its
         ' bounding rectangle. Otherwise the component top height is used.
         If layCptItemIds <> 0 Then
-            Dim bdPt As CadLib.PointDouble = GraphicsMathLib.ComponentMath.GetOriginPtByMbr(bdObj.DblMbr)
+            Dim bdPt As CadLib.PointDouble = ComponentMath.GetOriginPtByMbr(bdObj.DblMbr)
             upheight = CInt(UpDownHeightClass.GetCPTBoardUpHeight(CadObj, fno, fid, bdPt, floorheight))
         Else
             upheight = UpDownHeightClass.GetCptUpHeight(CadObj, fno, fid, floorheight)
@@ -153,13 +153,13 @@ Public Class GraphySizeClass
     Public Shared Function GetYXWidth(ByVal type As Integer) As Integer                 '主要用于窗子
         ' The type is first resolved to its pub id. The graph type used to choose the
         ' custom-area path is then read from that pub id.
-        Dim graphyType As Integer = SqlDbOperating.DBOperationClass.GetGraphytype(SqlDbOperating.DBOperationClass.GetPubId(type))
-        Dim pubId As Integer = SqlDbOperating.DBOperationClass.GetPubId(type)
+        Dim graphyType As Integer = DBOperationClass.GetGraphytype(DBOperationClass.GetPubId(type))
+        Dim pubId As Integer = DBOperationClass.GetPubId(type)
         Return GetYXWidth(pubId, graphyType)
     End Function
     Public Shared Function GetYXHeight(ByVal type As Integer) As Integer                 '主要用于窗子
-        Dim graphyType As Integer = SqlDbOperating.DBOperationClass.GetGraphytype(SqlDbOperating.DBOperationClass.GetPubId(type))
-        Dim pubId As Integer = SqlDbOperating.DBOperationClass.GetPubId(type)
+        Dim graphyType As Integer = DBOperationClass.GetGraphytype(DBOperationClass.GetPubId(type))
+        Dim pubId As Integer = DBOperationClass.GetPubId(type)
         Return GetYXHeight(pubId, graphyType)
     End Function
     ''' <summary>
@@ -167,14 +167,14 @@ Public Class GraphySizeClass
     ''' zero fallback here when the size row is missing.
     ''' </summary>
     Public Shared Function GetYXWidth(ByVal pubid As Integer, ByVal graphytype As Integer) As Integer
-        If FuncIxreVik.ZDYAreaClass.IsZDYArea(graphytype) Then                                 '自定义区域，
+        If ZDYAreaClass.IsZDYArea(graphytype) Then                                 '自定义区域，
             Dim FWidth As Double = 0
             Dim DWidth As Double = 0
             ZDYAreaClass.GetZDYAreaWidth(pubid, FWidth, DWidth)
             Return CInt(FWidth + DWidth)
         Else
             Dim sizeArray() As Integer = Nothing
-            SqlDbOperating.DBOperationClass.GetMapInfoById(pubid, sizeArray)
+            DBOperationClass.GetMapInfoById(pubid, sizeArray)
             Return sizeArray(0)
         End If
     End Function
@@ -183,17 +183,17 @@ Public Class GraphySizeClass
     ''' least two entries.
     ''' </summary>
     Public Shared Function GetYXHeight(ByVal pubid As Integer, ByVal graphytype As Integer) As Integer
-        If FuncIxreVik.ZDYAreaClass.IsZDYArea(graphytype) Then                                 '自定义区域，
+        If ZDYAreaClass.IsZDYArea(graphytype) Then                                 '自定义区域，
             Return CInt(ZDYAreaClass.GetZDYAreaHeight(pubid))
         Else
             Dim sizeArray() As Integer = Nothing
-            SqlDbOperating.DBOperationClass.GetMapInfoById(pubid, sizeArray)
+            DBOperationClass.GetMapInfoById(pubid, sizeArray)
             Return sizeArray(1)
         End If
     End Function
     Public Shared Function GetGirderWidth(ByVal pubid As Integer, ByVal graphytype As Integer) As Integer      '取梁子宽度
         Dim sizeArray() As Integer = Nothing
-        SqlDbOperating.DBOperationClass.GetMapInfoById(pubid, sizeArray)
+        DBOperationClass.GetMapInfoById(pubid, sizeArray)
         ' This check comes before the type test. A custom type above 1000 with no size row
         ' therefore returns 0 without reaching the custom-area width.
         If sizeArray Is Nothing Then
@@ -212,13 +212,13 @@ Public Class GraphySizeClass
     End Function
 
     Public Shared Function GetGirderWidth(ByVal pubid As Integer) As Integer
-        Dim graphyType As Integer = SqlDbOperating.DBOperationClass.GetGraphytype(pubid)
+        Dim graphyType As Integer = DBOperationClass.GetGraphytype(pubid)
         Return GetGirderWidth(pubid, graphyType)
     End Function
 
     Public Shared Function GetQFGWidth(ByVal pubid As Integer, ByVal graphytype As Integer) As Integer      '取油烟道宽度
         Dim sizeArray() As Integer = Nothing
-        SqlDbOperating.DBOperationClass.GetMapInfoById(pubid, sizeArray)
+        DBOperationClass.GetMapInfoById(pubid, sizeArray)
         If sizeArray Is Nothing Then
             Return 0
         End If
@@ -227,11 +227,11 @@ Public Class GraphySizeClass
 
     Public Shared Function GetGirderHeightBytype(ByVal type As Integer) As Integer    '取代码为type的高度
         Dim sizeArray() As Integer = Nothing
-        SqlDbOperating.DBOperationClass.GetMapInfoSize(type, sizeArray)
+        DBOperationClass.GetMapInfoSize(type, sizeArray)
         If sizeArray Is Nothing Then
             Return 0
         End If
-        Dim graphyType As Integer = SqlDbOperating.DBOperationClass.GetGraphytype(SqlDbOperating.DBOperationClass.GetPubId(type))
+        Dim graphyType As Integer = DBOperationClass.GetGraphytype(DBOperationClass.GetPubId(type))
         ' Types 16, 17, 55, 91, 121 and 122 store height second. Types 18, 19 and 20 store it
         ' first. Any other type returns 0.
         Select Case graphyType
@@ -246,13 +246,13 @@ Public Class GraphySizeClass
 
     Public Shared Function GetGirderWidthBytype(ByVal type As Integer) As Integer
         Dim sizeArray() As Integer = Nothing
-        SqlDbOperating.DBOperationClass.GetMapInfoSize(type, sizeArray)
-        Dim pubId As Integer = SqlDbOperating.DBOperationClass.GetPubId(type)
+        DBOperationClass.GetMapInfoSize(type, sizeArray)
+        Dim pubId As Integer = DBOperationClass.GetPubId(type)
         If sizeArray Is Nothing Then
             Return 0
         End If
 
-        Dim graphyType As Integer = SqlDbOperating.DBOperationClass.GetGraphytype(pubId)
+        Dim graphyType As Integer = DBOperationClass.GetGraphytype(pubId)
         Select Case graphyType
             Case 16, 17, 18, 19, 20, 53, 55, 91
                 Return sizeArray(0)
@@ -268,19 +268,19 @@ Public Class GraphySizeClass
 
     Public Shared Function GetMTJPly(ByVal type As Integer) As Integer                          '门头线专用GetBoardPly函数
         Dim sizeArray() As Integer = Nothing
-        SqlDbOperating.DBOperationClass.GetMapInfoById(SqlDbOperating.DBOperationClass.GetPubId(type), sizeArray)
+        DBOperationClass.GetMapInfoById(DBOperationClass.GetPubId(type), sizeArray)
         ' Reads the first size with no check for a missing row.
         Return sizeArray(0)
     End Function
 
     Public Shared Function GetJCLHeightBytype(ByVal type As Integer) As Integer    '取代码为type的阶层线高
         Dim sizeArray() As Integer = Nothing
-        SqlDbOperating.DBOperationClass.GetMapInfoSize(type, sizeArray)
+        DBOperationClass.GetMapInfoSize(type, sizeArray)
         If sizeArray Is Nothing Then
             Return 0
         End If
 
-        Dim graphyType As Integer = SqlDbOperating.DBOperationClass.GetGraphytype(SqlDbOperating.DBOperationClass.GetPubId(type))
+        Dim graphyType As Integer = DBOperationClass.GetGraphytype(DBOperationClass.GetPubId(type))
         ' Only graph type 42 has a step-line height. Every other type returns 0.
         Select Case graphyType
             Case 42                                           '用高度
@@ -297,7 +297,7 @@ Public Class GraphySizeClass
     ''' </summary>
     Public Shared Sub GetPolePs(ByVal CenterPt As CadLib.PointDouble, ByVal Angle As Double, ByRef PolePs() As CadLib.PointDouble, ByVal pubid As Integer, ByVal graphyType As Integer, ByVal jxAng As Double)
         Dim sizeArray() As Integer = Nothing
-        SqlDbOperating.DBOperationClass.GetMapInfoById(pubid, sizeArray)
+        DBOperationClass.GetMapInfoById(pubid, sizeArray)
         If sizeArray Is Nothing Then
             Exit Sub
         End If
@@ -418,7 +418,7 @@ Public Class GraphySizeClass
     ''' </summary>
     Public Shared Function GetPly(ByVal boardtype As Integer) As Integer
         Dim siozeArray() As Integer = Nothing
-        SqlDbOperating.DBOperationClass.GetMapInfoSize(boardtype, siozeArray)
+        DBOperationClass.GetMapInfoSize(boardtype, siozeArray)
         If siozeArray Is Nothing Then
             Return 0
         End If
@@ -426,7 +426,7 @@ Public Class GraphySizeClass
     End Function
     Public Shared Function GetBoardPly(ByVal type As Integer) As Integer
         Dim siozeArray() As Integer = Nothing
-        SqlDbOperating.DBOperationClass.GetMapInfoSize(type, siozeArray)
+        DBOperationClass.GetMapInfoSize(type, siozeArray)
         If siozeArray Is Nothing Then
             Return 0
         End If
@@ -434,7 +434,7 @@ Public Class GraphySizeClass
     End Function
     Public Shared Function GetDoorWidth(ByVal type As Integer) As Integer
         Dim sizeArray() As Integer = Nothing
-        SqlDbOperating.DBOperationClass.GetMapInfoById(SqlDbOperating.DBOperationClass.GetPubId(type), sizeArray)
+        DBOperationClass.GetMapInfoById(DBOperationClass.GetPubId(type), sizeArray)
         If sizeArray Is Nothing Then
             Return 0
         End If
@@ -451,7 +451,7 @@ Public Class GraphySizeClass
     End Function
     Public Shared Function GetQFGHeight(ByVal type As Integer) As Integer
         Dim sizeArray() As Integer = Nothing
-        SqlDbOperating.DBOperationClass.GetMapInfoSize(type, sizeArray)
+        DBOperationClass.GetMapInfoSize(type, sizeArray)
         If sizeArray Is Nothing Then
             Return 0
         End If
@@ -466,13 +466,13 @@ Public Class GraphySizeClass
     Public Shared Function GetWallWidth(ByVal CadObj As CadLib.CadCore, ByVal fno As Integer, ByVal fid As Integer) As Integer
         Dim wallRec As New GraphyRec
         CadObj.GetRecByfid(fno, fid, wallRec)
-        Dim walltype As Integer = SqlDbOperating.DBOperationClass.GetGraphytypeByType(wallRec.type)
+        Dim walltype As Integer = DBOperationClass.GetGraphytypeByType(wallRec.type)
         ' The custom-area width is rounded to the nearest Integer by CInt.
-        If FuncIxreVik.ZDYAreaClass.IsZDYArea(walltype) Then                                    '自定义区域，
-            Return CInt(ZDYAreaClass.GetZDYAreaWidth(SqlDbOperating.DBOperationClass.GetPubId(wallRec.type)))
+        If ZDYAreaClass.IsZDYArea(walltype) Then                                    '自定义区域，
+            Return CInt(ZDYAreaClass.GetZDYAreaWidth(DBOperationClass.GetPubId(wallRec.type)))
         Else
             Dim wallsize() As Integer = Nothing
-            SqlDbOperating.DBOperationClass.GetMapInfoSize(wallRec.type, wallsize)
+            DBOperationClass.GetMapInfoSize(wallRec.type, wallsize)
             ' Both a missing row and a zero first size give 0.
             If wallsize Is Nothing OrElse wallsize(0) = 0 Then
                 Return 0
@@ -481,12 +481,12 @@ Public Class GraphySizeClass
         End If
     End Function
     Public Shared Function GetWallWidth(ByVal type As Integer) As Integer
-        Dim walltype As Integer = SqlDbOperating.DBOperationClass.GetGraphytypeByType(type)
-        If FuncIxreVik.ZDYAreaClass.IsZDYArea(walltype) Then                                    '自定义区域，
-            Return CInt(ZDYAreaClass.GetZDYAreaWidth(SqlDbOperating.DBOperationClass.GetPubId(type)))
+        Dim walltype As Integer = DBOperationClass.GetGraphytypeByType(type)
+        If ZDYAreaClass.IsZDYArea(walltype) Then                                    '自定义区域，
+            Return CInt(ZDYAreaClass.GetZDYAreaWidth(DBOperationClass.GetPubId(type)))
         Else
             Dim wallsize() As Integer = Nothing
-            SqlDbOperating.DBOperationClass.GetMapInfoSize(type, wallsize)
+            DBOperationClass.GetMapInfoSize(type, wallsize)
             If wallsize Is Nothing OrElse wallsize(0) = 0 Then
                 Return 0
             End If
@@ -495,7 +495,7 @@ Public Class GraphySizeClass
     End Function
     Public Shared Function GetHJDWidth(ByVal pubid As Integer) As Integer
         Dim hjdwidthAry() As Integer = Nothing
-        SqlDbOperating.DBOperationClass.GetMapInfoById(pubid, hjdwidthAry)
+        DBOperationClass.GetMapInfoById(pubid, hjdwidthAry)
         If hjdwidthAry Is Nothing Then
             Return 0
         End If
@@ -504,7 +504,7 @@ Public Class GraphySizeClass
     Public Shared Function GetFLWidth(ByVal cadobj As CadLib.CadCore, ByVal fno As Integer, ByVal fid As Integer, ByVal wfno As Integer, ByVal wfid As Integer) As Integer        '防裂宽度
         Dim Rec As New CadLib.GraphyRec
         cadobj.GetRecByfid(fno, fid, Rec)
-        Select Case SqlDbOperating.DBOperationClass.GetGraphytypeByType(Rec.type)
+        Select Case DBOperationClass.GetGraphytypeByType(Rec.type)
             Case 19                                 '窗台防裂
                 ' Widths of this kind follow the linked wall. A zero wfno or wfid means no
                 ' wall is linked, and 0 is returned.
@@ -516,7 +516,7 @@ Public Class GraphySizeClass
             Case 53                                 '韩国的檐口防裂
                 Dim upheight As Integer = 0
                 Dim dhwidth() As Integer = Nothing
-                SqlDbOperating.DBOperationClass.GetMapInfoSize(Rec.type, dhwidth)
+                DBOperationClass.GetMapInfoSize(Rec.type, dhwidth)
                 ' Reads the first size with no check for a missing row.
                 Return dhwidth(0)
         End Select
@@ -525,7 +525,7 @@ Public Class GraphySizeClass
     Public Shared Function GetQLWidth(ByVal cadobj As CadLib.CadCore, ByVal fno As Integer, ByVal fid As Integer, ByVal wfno As Integer, ByVal wfid As Integer) As Integer        '青砖宽度
         Dim Rec As New CadLib.GraphyRec
         cadobj.GetRecByfid(fno, fid, Rec)
-        Select Case SqlDbOperating.DBOperationClass.GetGraphytypeByType(Rec.type)
+        Select Case DBOperationClass.GetGraphytypeByType(Rec.type)
             Case 18                                 '青砖条
                 If wfno = 0 OrElse wfid = 0 Then                    '没有定位窗子情况
                     Return 0
@@ -542,7 +542,7 @@ Public Class GraphySizeClass
         height = 0					'高度
         height1 = 0					'高度
         Dim sizeArray() As Integer = Nothing
-        SqlDbOperating.DBOperationClass.GetMapInfoSize(type, sizeArray)
+        DBOperationClass.GetMapInfoSize(type, sizeArray)
         If sizeArray Is Nothing Then
             Exit Sub
         End If
@@ -557,7 +557,7 @@ Public Class GraphySizeClass
             height = sizeArray(1)
             height1 = sizeArray(2)
         Else                '长，高，宽，【长，高，高，宽】 '对于特殊的标注模式  
-            Select Case SqlDbOperating.DBOperationClass.GetGraphytype(SqlDbOperating.DBOperationClass.GetPubId(type))
+            Select Case DBOperationClass.GetGraphytype(DBOperationClass.GetPubId(type))
                 Case 46     '凸形
                     width = sizeArray(0)
                     height = sizeArray(6)
@@ -599,7 +599,7 @@ Public Class GraphySizeClass
     Public Shared Function GetGLWidth(ByVal cadobj As CadLib.CadCore, ByVal fno As Integer, ByVal fid As Integer, ByVal wfno As Integer, ByVal wfid As Integer) As Integer        '格栅宽度
         Dim Rec As New CadLib.GraphyRec
         cadobj.GetRecByfid(fno, fid, Rec)
-        Select Case SqlDbOperating.DBOperationClass.GetGraphytypeByType(Rec.type)
+        Select Case DBOperationClass.GetGraphytypeByType(Rec.type)
             Case 20
                 If wfno = 0 OrElse wfid = 0 Then                    '没有定位窗子情况
                     Return 0
@@ -612,7 +612,7 @@ Public Class GraphySizeClass
     Public Shared Function GetCTWidth(ByVal cadobj As CadLib.CadCore, ByVal fno As Integer, ByVal fid As Integer, ByVal wfno As Integer, ByVal wfid As Integer) As Integer        '楼层层踢长度
         Dim Rec As New CadLib.GraphyRec
         cadobj.GetRecByfid(fno, fid, Rec)
-        Select Case SqlDbOperating.DBOperationClass.GetGraphytypeByType(Rec.type)
+        Select Case DBOperationClass.GetGraphytypeByType(Rec.type)
             Case 100                                 '按链接墙确认
                 If wfno = 0 OrElse wfid = 0 Then                    '没有定位窗子情况
                     Return 0
@@ -622,7 +622,7 @@ Public Class GraphySizeClass
             Case 49                                 '得到厕所操作台宽度
                 Dim Height As Integer = 0
                 Dim DHWidth() As Integer = Nothing
-                SqlDbOperating.DBOperationClass.GetMapInfoSize(Rec.type, DHWidth)
+                DBOperationClass.GetMapInfoSize(Rec.type, DHWidth)
                 ' Reads the first size with no check for a missing row.
                 Return DHWidth(0)
         End Select
@@ -630,11 +630,11 @@ Public Class GraphySizeClass
     End Function
     Public Shared Function GetDLJCHeight(ByVal pubid As Integer) As Integer
         Dim hjdwidthAry() As Integer = Nothing
-        SqlDbOperating.DBOperationClass.GetMapInfoById(pubid, hjdwidthAry)
+        DBOperationClass.GetMapInfoById(pubid, hjdwidthAry)
         If hjdwidthAry Is Nothing Then
             Return 0
         Else
-            Dim Graphytype As Integer = SqlDbOperating.DBOperationClass.GetGraphytype(pubid)            '扭转角的总高度
+            Dim Graphytype As Integer = DBOperationClass.GetGraphytype(pubid)            '扭转角的总高度
             ' Type 45 needs at least seven sizes and sums entries 4, 5 and 6. Every other type
             ' takes the last entry as the height.
             If Graphytype = 45 Then
@@ -646,7 +646,7 @@ Public Class GraphySizeClass
     End Function
     Public Shared Function GetJSJHeight(ByVal type As Integer) As Integer
         Dim hjdwidthAry() As Integer = Nothing
-        SqlDbOperating.DBOperationClass.GetMapInfoSize(type, hjdwidthAry)
+        DBOperationClass.GetMapInfoSize(type, hjdwidthAry)
         If hjdwidthAry Is Nothing Then
             Return 0
         End If

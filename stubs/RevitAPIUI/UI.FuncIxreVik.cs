@@ -1,0 +1,39 @@
+// Stand-in for the Revit API UI (RevitAPIUI.dll), written from the calls this program makes; not the maker's code.
+// What 024 FuncIxreVik calls: picking one object, a point or a box in the view. Only elements can be picked here
+// (the first selected one the filter allows); a point or a box can't be dragged here, so those picks are cancelled
+// as an empty pick is.
+using System.Linq;
+using Autodesk.Revit.DB;
+
+namespace Autodesk.Revit.UI.Selection
+{
+    public enum PickBoxStyle { Enclosing = 0, Crossing = 1, Directional = 2 }
+
+    /// <summary>The two corners of a picked box.</summary>
+    public partial class PickedBox
+    {
+        public XYZ Min { get; set; }
+        public XYZ Max { get; set; }
+    }
+
+    public partial class Selection
+    {
+        /// <summary>The user picks one object: the first selected element the filter allows; none: cancelled.</summary>
+        public Reference PickObject(ObjectType objectType, ISelectionFilter selectionFilter, string statusPrompt)
+        {
+            var e = GetElementIds().Select(_doc.GetElement).FirstOrDefault(x => selectionFilter == null || selectionFilter.AllowElement(x));
+            if (e == null) throw new Autodesk.Revit.Exceptions.OperationCanceledException("The user cancelled the pick.");
+            return new Reference(e);
+        }
+        public Reference PickObject(ObjectType objectType, string statusPrompt) => PickObject(objectType, null, statusPrompt);
+        public Reference PickObject(ObjectType objectType) => PickObject(objectType, null, "");
+
+        public XYZ PickPoint() => PickPoint("");
+        public XYZ PickPoint(string statusPrompt) =>
+            throw new Autodesk.Revit.Exceptions.OperationCanceledException("No point was picked.");
+
+        public PickedBox PickBox(PickBoxStyle style) => PickBox(style, "");
+        public PickedBox PickBox(PickBoxStyle style, string statusPrompt) =>
+            throw new Autodesk.Revit.Exceptions.OperationCanceledException("No box was picked.");
+    }
+}

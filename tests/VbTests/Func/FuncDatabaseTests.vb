@@ -1,0 +1,101 @@
+Imports System.Data.SqlServerCe
+Imports System.IO
+Imports NUnit.Framework
+
+''' <summary>
+''' 078 Func over a project database that the test makes (SQL Server Compact through its stand-in): the library is
+''' handed the database by Func.Init (081 MainForm, 076 CPT3D), and the component sizes it reads are the ones the
+''' quantity and drawing jobs take their heights and widths from.
+''' </summary>
+<TestFixture>
+Public Class FuncDatabaseTests
+    Private _folder As String
+    Private _db As SqlDB.DbClass
+
+    ' the component tables that MemoryProperDataClass keeps in memory (ProperDataClass reads all 14)
+    Private Shared ReadOnly Tables As String() = {
+        "create table pub_cpt_type (id int, cpttype nvarchar(50), offerstuff int)",
+        "create table pub_cpt_class (pid int, id int, typename nvarchar(50), prename nvarchar(50), descript nvarchar(50))",
+        "create table pub_cpt_item (pid int, id int, name nvarchar(50), descript nvarchar(50), graphytype int, orderid int)",
+        "create table pub_cpt_graphy (pid int, id int, name nvarchar(50))",
+        "create table pub_cpt_item_param (pid int, id int, value int)",
+        "create table ins_cpt_item (pid int, id int, pub_id int)",
+        "create table ins_cpt_item_property (pid int, id int, name nvarchar(50), value nvarchar(50))",
+        "create table lay_param (pid int, isproper int, name nvarchar(50), value nvarchar(50))",
+        "create table pub_cpt_item_property (pid int, id int, name nvarchar(50), value nvarchar(50), reid int)",
+        "create table Lay_cpt_item (pid int, id1 int, id2 int, id3 int, id4 int)",
+        "create table lay_pole_Param (pid int, ptx float, pty float, rotate float, jxAng float)",
+        "create table lay_cpt_property (pid int, pt1x float, pt1y float, upheight1 nvarchar(20), upheight2 nvarchar(20), pt2x float, pt2y float, downheight nvarchar(20), isproper int, zcdHeight nvarchar(20))",
+        "create table lay_tipBoard_param (pid int, x1 float, y1 float, x2 float, y2 float, angle float, height float)",
+        "create table prj_layer_sub (id int, name nvarchar(50), pencode int, layername nvarchar(50))"}
+
+    <SetUp>
+    Public Sub CreateProjectDatabase()
+        _folder = Path.Combine(Path.GetTempPath(), "func-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(_folder)
+        Dim file As String = Path.Combine(_folder, "MainDB.sdf")
+        Using engine As New SqlCeEngine("Data Source=" & file)
+            engine.CreateDatabase()
+        End Using
+        _db = New SqlDB.DbClass()
+        _db.DbLogin(file, "")
+        For Each statement As String In Tables
+            Exec(statement)
+        Next
+        ' a rectangular beam type (graphytype 16) 250 wide and 600 high, and one instance of it (type 7)
+        Exec("insert into pub_cpt_item values (1, 30, 'KL1', '框架梁', 16, 1)")
+        Exec("insert into pub_cpt_item_param values (30, 1, 250)")
+        Exec("insert into pub_cpt_item_param values (30, 2, 600)")
+        Exec("insert into ins_cpt_item values (5, 7, 30)")
+        ' an L-shaped column type (graphytype 18) keeps its height first
+        Exec("insert into pub_cpt_item values (2, 31, 'Z1', '柱', 18, 2)")
+        Exec("insert into pub_cpt_item_param values (31, 3, 450)")
+        Exec("insert into pub_cpt_item_param values (31, 4, 300)")
+        Exec("insert into ins_cpt_item values (5, 8, 31)")
+        Call New Func.Init().Init(_db, _folder)
+    End Sub
+
+    <TearDown>
+    Public Sub RemoveProjectDatabase()
+        Call New Func.Init().ClearProperData()
+        Func.MemoryProperDataClass.IsSingleCalc = False
+        _db.Dispose()
+        Directory.Delete(_folder, True)
+    End Sub
+
+    Private Sub Exec(sql As String)
+        Assert.That(_db.ExecSQLPara(sql, True, ""), [Is].True, sql)
+    End Sub
+
+    <Test>
+    Public Sub BeamSizesReadTheSameFromTheDatabaseAndFromMemory()
+        Dim init As New Func.Init()
+
+        ' one component at a time: every lookup asks the database (GraphySizeClass)
+        init.InitProperData(True)
+        Assert.That(Func.MemoryProperDataClass.GetGirderHeightBytype(7), [Is].EqualTo(600))
+        Assert.That(Func.MemoryProperDataClass.GetGirderWidthBytype(7), [Is].EqualTo(250))
+
+        ' a whole calculation: the tables are read once into memory, the database is no longer asked
+        init.InitProperData(False)
+        Assert.That(Func.MemoryProperDataClass.ProperData, [Is].Not.Null)
+        Exec("update pub_cpt_item_param set value = 999 where pid = 30")
+        Assert.That(Func.MemoryProperDataClass.GetGirderHeightBytype(7), [Is].EqualTo(600))
+        Assert.That(Func.MemoryProperDataClass.GetGirderWidthBytype(7), [Is].EqualTo(250))
+
+        init.ClearProperData()
+        Assert.That(Func.MemoryProperDataClass.ProperData, [Is].Null)
+    End Sub
+
+    <Test>
+    Public Sub GirderHeightFollowsTheShapeKind()
+        ' beams keep the height second, columns (18, 19, 20) first, other shapes have none
+        Assert.That(Func.GraphySizeClass.GetGirderHeightBytype(7), [Is].EqualTo(600))
+        Assert.That(Func.GraphySizeClass.GetGirderHeightBytype(8), [Is].EqualTo(450))
+        Exec("update pub_cpt_item set graphytype = 1 where id = 30")
+        Assert.That(Func.GraphySizeClass.GetGirderHeightBytype(7), [Is].EqualTo(0))
+        ' a type without sizes has no height
+        Exec("insert into ins_cpt_item values (5, 9, 40)")
+        Assert.That(Func.GraphySizeClass.GetGirderHeightBytype(9), [Is].EqualTo(0))
+    End Sub
+End Class

@@ -1,0 +1,96 @@
+Imports CadLib
+Imports NUnit.Framework
+
+''' <summary>
+''' The geometry rules of 078 Func that the drawing and quantity jobs rest on: where a line meets an arc, what
+''' kind of outline a component has, and the dimensioned sketch a component dialog draws.
+''' </summary>
+<TestFixture>
+Public Class FuncGeometryTests
+    Private Shared Function Pt(x As Double, y As Double) As PointDouble
+        Return New PointDouble(x, y)
+    End Function
+
+    Private Shared Function Outline(ParamArray xy() As Double) As GraphicsBlock
+        Dim ps As New List(Of PointDouble)
+        For i As Integer = 0 To xy.Length - 1 Step 2
+            ps.Add(Pt(xy(i), xy(i + 1)))
+        Next
+        ps.Add(ps(0))
+        Return Func.LayerObjectClass.ConstructGraphy(ps.ToArray())
+    End Function
+
+    <Test>
+    Public Sub LineMeetsArcAtTwoPointsOneWhenTouchingNoneWhenMissing()
+        Dim ps() As PointDouble = Nothing
+        ' the line y = 300 through the circle of radius 500 about (1000, 0): x = 1000 -+ 400, in the order met from pt1
+        Func.ComponentMath.GetArcLineIntersectPt(Pt(0, 300), Pt(100, 300), Pt(1000, 0), 500, 0, 360, ps)
+        Assert.That(ps.Length, [Is].EqualTo(2))
+        Assert.That(ps(0).X, [Is].EqualTo(600).Within(0.001))
+        Assert.That(ps(1).X, [Is].EqualTo(1400).Within(0.001))
+        Assert.That(ps(0).Y, [Is].EqualTo(300).Within(0.001))
+        ' the points lie beyond the segment's ends: the callers keep what lies on their arc and segment
+        Func.ComponentMath.GetArcLineIntersectPt(Pt(100, 300), Pt(0, 300), Pt(1000, 0), 500, 0, 360, ps)
+        Assert.That(ps(0).X, [Is].EqualTo(1400).Within(0.001))
+
+        Func.ComponentMath.GetArcLineIntersectPt(Pt(0, 500), Pt(10, 500), Pt(1000, 0), 500, 0, 360, ps)
+        Assert.That(ps.Length, [Is].EqualTo(1))
+        Assert.That(ps(0).X, [Is].EqualTo(1000).Within(0.001))
+
+        Func.ComponentMath.GetArcLineIntersectPt(Pt(0, 501), Pt(10, 501), Pt(1000, 0), 500, 0, 360, ps)
+        Assert.That(ps, [Is].Null)
+        Func.ComponentMath.GetArcLineIntersectPt(Pt(5, 5), Pt(5, 5), Pt(0, 0), 500, 0, 360, ps)
+        Assert.That(ps, [Is].Null)
+    End Sub
+
+    <Test>
+    Public Sub LineThroughArcCountsOnlyWhereItCrossesTheArc()
+        ' LayerObjectClass.LineArcArea: from the centre of the upper half circle (0 to 180 degrees) only the segment
+        ' going up reaches the arc
+        Dim arc = CType(Func.LayerObjectClass.ConstructGraphy(Pt(5000, 5000), 1000, 0, 180), ArcBlock)
+        Dim up = CType(Func.LayerObjectClass.ConstructGraphy(Pt(5000, 5000), Pt(5000, 7000)), PolyLineBlock)
+        Dim down = CType(Func.LayerObjectClass.ConstructGraphy(Pt(5000, 5000), Pt(5000, 3000)), PolyLineBlock)
+        Assert.That(Func.LayerObjectClass.LineArcArea(up, arc), [Is].True)
+        Assert.That(Func.LayerObjectClass.LineArcArea(down, arc), [Is].False)
+    End Sub
+
+    <Test>
+    Public Sub SectionShapesAreNamedByTheirCorners()
+        Dim kind = Function(g As GraphicsBlock) Func.SameGraphyClass.GetJMType(g)
+        Assert.That(kind(Outline(0, 0, 600, 0, 600, 400, 0, 400)), [Is].EqualTo("矩形"))
+        Assert.That(kind(Outline(0, 0, 500, 0, 500, 200, 200, 200, 200, 700, 0, 700)), [Is].EqualTo("L形"))
+        Assert.That(kind(Outline(0, 0, 200, 0, 200, 500, 700, 500, 700, 700, -500, 700, -500, 500, 0, 500)), [Is].EqualTo("T形"))
+        Assert.That(kind(Outline(200, 0, 400, 0, 400, 200, 600, 200, 600, 400, 400, 400, 400, 600, 200, 600, 200, 400, 0, 400, 0, 200, 200, 200)), [Is].EqualTo("十字形"))
+        Assert.That(kind(Func.LayerObjectClass.ConstructGraphy(Pt(1000, 1000), 300, 0, 360)), [Is].EqualTo("圆形"))
+        Assert.That(kind(Outline(0, 0, 600, 0, 300, 500)), [Is].EqualTo("异形"))
+    End Sub
+
+    <Test>
+    Public Sub SlabSketchDrawsItsDimensionBoxes()
+        Using panel As New Panel With {.Width = 400, .Height = 300}
+            Dim sketch As New Func.FuncGraphyClass()
+            Dim bmp As Bitmap = Nothing
+            Dim texts As New Collection
+            Dim index As New Collection
+            Dim sizes = {100, 200, 300, 400, 500, 600, 700, 800}
+            ' 97: an air-conditioner slab (KongTiaoBan), eight sizes each in a box beside its dimension line
+            sketch.Drawgraphy(97, panel, bmp, sizes, 0, texts, index)
+            Assert.That(bmp, [Is].Not.Null)
+            Assert.That(panel.Controls.Count, [Is].EqualTo(8))
+            Dim shown = panel.Controls.OfType(Of TextBox)().Select(Function(t) CInt(t.Text)).OrderBy(Function(v) v).ToArray()
+            Assert.That(shown, [Is].EqualTo(sizes))
+            For Each box As Control In panel.Controls
+                Assert.That(box.Left, [Is].InRange(-60, panel.Width), box.Text)
+                Assert.That(box.Top, [Is].InRange(-60, panel.Height), box.Text)
+            Next
+            ' the sketch itself: lines drawn on the black bitmap
+            Dim drawn As Integer = 0
+            For x As Integer = 0 To bmp.Width - 1 Step 2
+                For y As Integer = 0 To bmp.Height - 1 Step 2
+                    If bmp.GetPixel(x, y).ToArgb() <> Color.Black.ToArgb() AndAlso bmp.GetPixel(x, y).A <> 0 Then drawn += 1
+                Next
+            Next
+            Assert.That(drawn, [Is].GreaterThan(50))
+        End Using
+    End Sub
+End Class
