@@ -73,9 +73,9 @@ Public Class AirDuctHangerPaintEditor
             Dim sizeType As CrossSectionSizType
             ' The parent text "矩形" gets RectRiseHeight. Every other cross-section gets Diameter.
             If tvwSystemList.SelectedNode.Parent.Text = "矩形" Then
-                sizeType = CrossSectionSizType.RectRiseHeight
+                sizeType = CrossSectionSizType.长边
             Else
-                sizeType = CrossSectionSizType.Diameter
+                sizeType = CrossSectionSizType.直径
             End If
             For Each crossSection As AirDuctHangerPaintCrossSectionB In hangerPaintManager.Item
                 If crossSection.CrossSection.ToString <> tvwSystemList.SelectedNode.Parent.Text Then

@@ -100,7 +100,7 @@ Public Class AirDuctValveDeductEditor
             '获取名称集合
             If selectedNode.Text = "圆形" Then
                 For Each element In subDuctDeductManager.Item
-                    If element.CrossSectionType = AirDuctCrossSectionType.Circular Then
+                    If element.CrossSectionType = AirDuctCrossSectionType.圆形 Then
                         tableNames.Add(element.ValveType)
                     End If
                 Next
@@ -112,12 +112,12 @@ Public Class AirDuctValveDeductEditor
                     iNumber += 1
                 End While
 
-                Dim nDa As New AirDuctValveDeductDataB(AirDuctCrossSectionType.Circular, title)
+                Dim nDa As New AirDuctValveDeductDataB(AirDuctCrossSectionType.圆形, title)
                 nDa.Formula = "0.23"
                 subDuctDeductManager.Add(nDa)
             Else
                 For Each element In subDuctDeductManager.Item
-                    If element.CrossSectionType = AirDuctCrossSectionType.Abnormal Then
+                    If element.CrossSectionType = AirDuctCrossSectionType.矩形 Then
                         tableNames.Add(element.ValveType)
                     End If
                 Next
@@ -128,7 +128,7 @@ Public Class AirDuctValveDeductEditor
                     iNumber += 1
                 End While
 
-                Dim nDa As New AirDuctValveDeductDataB(AirDuctCrossSectionType.Abnormal, title)
+                Dim nDa As New AirDuctValveDeductDataB(AirDuctCrossSectionType.矩形, title)
                 nDa.Formula = "0.23"
                 subDuctDeductManager.Add(nDa)
             End If

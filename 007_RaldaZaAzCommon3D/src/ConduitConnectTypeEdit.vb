@@ -206,16 +206,16 @@ Public Class ConduitConnectTypeEdit
         Dim nodeSys As New Dictionary(Of String, TreeNode)
         ' NoneSystem is always the first node, so the selection at 414 lands on a system node and
         ' the material buttons start disabled.
-        nodeSys.Add(AzBase3D.AzSystemType.NoneSystem.ToString, tvwConduitConnect.Nodes.Add(AzBase3D.AzSystemType.NoneSystem.ToString))
+        nodeSys.Add(AzBase3D.AzSystemType.未定义.ToString, tvwConduitConnect.Nodes.Add(AzBase3D.AzSystemType.未定义.ToString))
         '初始化专业类型的管道系统
-        If SpecialType = AzBase3D.AzSpecialityCategory.Plumbing Then
+        If SpecialType = AzBase3D.AzSpecialityCategory.水暖工程 Then
             Dim systemTypes As String() = [Enum].GetNames(GetType(AzBase3D.PlumbingSystem))
             For Each s As String In systemTypes
                 nodeSys.Add(s, tvwConduitConnect.Nodes.Add(s))
             Next
 
-        ElseIf SpecialType = AzBase3D.AzSpecialityCategory.Electric Then
-            For Each sysType In AzBase3D.ComponentMethod.GetSystemTypes(AzBase3D.AzSpecialityType.Conduit)
+        ElseIf SpecialType = AzBase3D.AzSpecialityCategory.通风空调 Then
+            For Each sysType In AzBase3D.ComponentMethod.GetSystemTypes(AzBase3D.AzSpecialityType.空调水)
                 nodeSys.Add(sysType.ToString, tvwConduitConnect.Nodes.Add(sysType.ToString))
             Next
         End If

@@ -136,7 +136,7 @@ Partial Public Class MatchConditionEditForm
         Me.tvwComponentList.BeginUpdate()
         For Each componentGroup In components
             ' The Generic group gets no node in the tree.
-            If componentGroup = AzComponentGroup.Generic Then
+            If componentGroup = AzComponentGroup.未定义 Then
             Else
                 Dim subNode = Me.tvwComponentList.Nodes.Add(componentGroup.ToString)
                 Dim componentTypes = ComponentMethod.GetComponentTypes(componentGroup)

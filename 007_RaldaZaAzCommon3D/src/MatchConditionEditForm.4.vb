@@ -30,7 +30,7 @@ Partial Public Class MatchConditionEditForm
 
 
         ' On insert the focused row may be Nothing.
-        If billNavigation.CallType = BillQuotaCallType.InsertCondition Then
+        If billNavigation.CallType = BillQuotaCallType.Add Then
 
             'billQuotaMatchView可能为空
             Dim newBillMatchView As BillQuotaMatchView = Me.billQuotaManagerView.InsertConditionData(billQuotaMatchView,
@@ -42,7 +42,7 @@ Partial Public Class MatchConditionEditForm
             bvwBillCondition.FocusedColumn = gdcBillRightOperand
             bvwBillCondition.ShowEditor()
 
-        ElseIf billNavigation.CallType = BillQuotaCallType.ReplaceDefaultCondition Then
+        ElseIf billNavigation.CallType = BillQuotaCallType.Replace Then
 
             'billQuotaMatchView必定不为空
             If billQuotaMatchView IsNot Nothing Then
@@ -142,11 +142,11 @@ Partial Public Class MatchConditionEditForm
                                                                                                                propertyName,
                                                                                                                propertyType)
                 ' For an unknown property the cell keeps its default editor.
-                If propertyValueType = ComponentPropertyValueType.UnKnown Then Return
+                If propertyValueType = ComponentPropertyValueType.Unknow Then Return
 
-                If propertyValueType = ComponentPropertyValueType.EnumValueType Then
+                If propertyValueType = ComponentPropertyValueType.Enum Then
                     crntCboEdit.Items.AddRange(System.Enum.GetNames(propertyType))
-                ElseIf propertyValueType = ComponentPropertyValueType.BooleanValueType Then
+                ElseIf propertyValueType = ComponentPropertyValueType.Boolean Then
                     crntCboEdit.Items.AddRange(New Object() {True, False})
                 End If
             End If
@@ -338,7 +338,7 @@ Partial Public Class MatchConditionEditForm
 
         Dim quotaMatchView As BillQuotaMatchView = TryCast(bvwQuotaCondition.GetFocusedRow, BillQuotaMatchView)
 
-        If quotaNavigation.CallType = BillQuotaCallType.InsertCondition Then
+        If quotaNavigation.CallType = BillQuotaCallType.Add Then
 
             'quotaMatchView可能为空，并且插入时不能将该条件和现有的条件合并
             Dim insertedMatchView As BillQuotaMatchView = Me.billQuotaManagerView.InsertConditionData(quotaMatchView, quotaNavigation.FocusedItem, False)
@@ -347,7 +347,7 @@ Partial Public Class MatchConditionEditForm
             bvwQuotaCondition.FocusedColumn = gdcQuotaRightOperand
             bvwQuotaCondition.ShowEditor()
 
-        ElseIf quotaNavigation.CallType = BillQuotaCallType.ReplaceDefaultCondition Then
+        ElseIf quotaNavigation.CallType = BillQuotaCallType.Replace Then
             'quotaMatchView不为空，并被设置为默认概算
             If quotaMatchView IsNot Nothing Then
                 Try
@@ -384,7 +384,7 @@ Partial Public Class MatchConditionEditForm
                     MessageBox.Show(Me, ex.Message, "提示", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 End Try
             End If
-        ElseIf quotaNavigation.CallType = BillQuotaCallType.ReplaceCommonCondition Then
+        ElseIf quotaNavigation.CallType = BillQuotaCallType.Insert Then
             Try
                 ' When the focused row has no ItemName, the norm fills it directly.
                 If quotaMatchView.ItemName = Nothing Then

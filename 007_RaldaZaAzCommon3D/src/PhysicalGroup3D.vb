@@ -88,7 +88,7 @@ Public Class PhysicalGroup3D
       If (arr.Length > 0) Then childGroups.Add(New ReadOnlyCollection(Of PhysicalGroupParameter)(arr))
     Next
     ' The root carries the __无 parameter with an empty name and splits on level 0.
-    Dim result = New PhysicalGroup3D(New PhysicalGroupParameter(QuantityGroupType.__无, ""), childGroups.ToArray())
+    Dim result = New PhysicalGroup3D(New PhysicalGroupParameter(QuantityGroupType.None, ""), childGroups.ToArray())
     ' Records must be loaded before grouping, since grouping only moves records already in the
     ' list.
     result.lisQuantityItem.AddRange(quantityDatas)
@@ -288,14 +288,14 @@ Public Class PhysicalGroup3D
     Dim currentGroups = Me._childGroups.Item(0)
     For Each groupParameter In currentGroups
       Select Case groupParameter.GroupType
-        Case QuantityGroupType.__无
+        Case QuantityGroupType.None
           ' Return skips the empty group, the isGrouped flag and the recursion, so records under
           ' this group stay unsplit.
           Return
-        Case QuantityGroupType.楼层 : Me.GroupByFloor(groupParameter)
-        Case QuantityGroupType.功能分区 : Me.GroupByRegion(groupParameter)
-        Case QuantityGroupType.专业 : Me.GroupBySystem(groupParameter)
-        Case QuantityGroupType.附加属性 : Me.GroupByProperty(groupParameter, dicProperties)
+        Case QuantityGroupType.Floor : Me.GroupByFloor(groupParameter)
+        Case QuantityGroupType.RegionId : Me.GroupByRegion(groupParameter)
+        Case QuantityGroupType.System : Me.GroupBySystem(groupParameter)
+        Case QuantityGroupType.Property : Me.GroupByProperty(groupParameter, dicProperties)
         Case Else
           Throw New Exception("无法支持类型""" & groupParameter.GroupType.ToString() & """进行排序！")
       End Select
@@ -306,10 +306,10 @@ Public Class PhysicalGroup3D
     ' Only property grouping leaves records behind, so the level holds at least one 附加属性
     ' parameter and groupName is set before Substring.
     If Me.lisQuantityItem.Count > 0 Then
-      Dim emptyGroup = New PhysicalGroup3D(New PhysicalGroupParameter(QuantityGroupType.__无, ""), Me.GetChildGroupParameter)
+      Dim emptyGroup = New PhysicalGroup3D(New PhysicalGroupParameter(QuantityGroupType.None, ""), Me.GetChildGroupParameter)
       Dim groupName As String = Nothing
       For Each item As PhysicalGroupParameter In currentGroups
-        If item.GroupType <> QuantityGroupType.附加属性 Then Continue For
+        If item.GroupType <> QuantityGroupType.Property Then Continue For
         ' With properties A and B the name builds as "、A：空、B：空", and Substring(1) drops the
         ' leading separator.
         groupName = groupName & "、" & item.PropertyName & "：空"

@@ -41,7 +41,7 @@ Public Class SumConditionDisplayNameForm
             componentTypes.Add(sumData.ComponentType)
         Next
         '不包括阀门
-        componentTypes.Remove(AzComponentType.ComponentUnknown)
+        componentTypes.Remove(AzComponentType.未定义)
         For Each componentType As AzComponentType In componentTypes
             Dim sumConditionData As SumConditionnData = kindProject.SumConditionManager.GetConditionData(componentType)
             ' The node name is passed back to GetComponentType later, so it must be the type's

@@ -34,7 +34,7 @@ Public Class SumConditionEditor
 
             ' The null component type is never offered as a node. If no other type remains, adding
             ' and resetting stay disabled.
-            sumComponentTypes.Remove(AzComponentType.AzComponentNull)
+            sumComponentTypes.Remove(AzComponentType.未定义)
             If sumComponentTypes.Count = 0 Then
                 btnAddCondition.Enabled = False
                 btnDefault.Enabled = False
@@ -678,7 +678,7 @@ Public Class SumConditionEditor
                     Throw New Exception("logicExpressionData不能为空")
                 End If
 
-                logicExpressionData = New LogicExpression(ExcludePropertie, LogicOperatorType.等于, "不参与汇总")
+                logicExpressionData = New LogicExpression(ExcludePropertie, LogicOperatorType.Equal, "不参与汇总")
 
                 _componentProperty = logicExpressionData.LeftOperand
                 _conditionType = logicExpressionData.OperatorType
@@ -702,25 +702,25 @@ Public Class SumConditionEditor
     ''' this map and dicLogicOperatorTypeToString must stay inverse to each other.
     ''' </summary>
     Private Shared ReadOnly dicStringToLogicOperatorType As New Dictionary(Of String, LogicOperatorType) From {
-            {"大于", LogicOperatorType.大于},
-            {"小于", LogicOperatorType.小于},
-            {"等于", LogicOperatorType.等于},
-            {"包含", LogicOperatorType.包含},
-            {"大于等于", LogicOperatorType.大于等于},
-            {"小于等于", LogicOperatorType.小于等于},
-            {"不包含", LogicOperatorType.不包含},
-            {"不等于", LogicOperatorType.不等于}
+            {"大于", LogicOperatorType.Greater},
+            {"小于", LogicOperatorType.Less},
+            {"等于", LogicOperatorType.Equal},
+            {"包含", LogicOperatorType.Contain},
+            {"大于等于", LogicOperatorType.GreaterOrEqual},
+            {"小于等于", LogicOperatorType.LessOrEqual},
+            {"不包含", LogicOperatorType.NoContain},
+            {"不等于", LogicOperatorType.NoEqual}
             }
 
     Private Shared ReadOnly dicLogicOperatorTypeToString As New Dictionary(Of LogicOperatorType, String) From {
-            {LogicOperatorType.大于, "大于"},
-            {LogicOperatorType.小于, "小于"},
-            {LogicOperatorType.等于, "等于"},
-            {LogicOperatorType.包含, "包含"},
-            {LogicOperatorType.大于等于, "大于等于"},
-            {LogicOperatorType.小于等于, "小于等于"},
-            {LogicOperatorType.不包含, "不包含"},
-            {LogicOperatorType.不等于, "不等于"}
+            {LogicOperatorType.Greater, "大于"},
+            {LogicOperatorType.Less, "小于"},
+            {LogicOperatorType.Equal, "等于"},
+            {LogicOperatorType.Contain, "包含"},
+            {LogicOperatorType.GreaterOrEqual, "大于等于"},
+            {LogicOperatorType.LessOrEqual, "小于等于"},
+            {LogicOperatorType.NoContain, "不包含"},
+            {LogicOperatorType.NoEqual, "不等于"}
             }
 
     ''' <summary>

@@ -99,7 +99,7 @@ Public Class AZNodeHandComputationDBOperation
     End Function
     Public Function AddAz_New_Node_HandComputation_Single(ByVal list As List(Of HandComputation_Single)) As Boolean
         Dim sqlList As List(Of SqlParamModel) = New List(Of SqlParamModel)()
-        For Each model In list
+        For Each model As HandComputation_Single In list
             Dim model2 As New SqlParamModel()
             ' ID is not inserted and is left to the column default.
             model2.SqlStr = "insert into Az_New_Node_HandComputation_Single(ParentId,Speciality,TypeName,CptName,HashID,FloorNumber,Formula,Result,IsCanle,PhysicalName,OrderID)values(@ParentId,@Speciality,@TypeName,@CptName,@HashID,@FloorNumber,@Formula,@Result,@IsCanle,@PhysicalName,@OrderID)"
@@ -153,7 +153,7 @@ Public Class AZNodeHandComputationDBOperation
 
     Public Function AddAz_Node_HandComputation_Single(ByVal list As List(Of HandComputation_Single)) As Boolean
         Dim sqlList As List(Of SqlParamModel) = New List(Of SqlParamModel)()
-        For Each model In list
+        For Each model As HandComputation_Single In list
             Dim model2 As New SqlParamModel()
             model2.SqlStr = "insert into Az_Node_HandComputation_Single(ParentId,FloorNumber,Formula,Result,IsCanle,PhysicalName,OrderID)values(@ParentId,@FloorNumber,@Formula,@Result,@IsCanle,@PhysicalName,@OrderID)"
             model2.SqlParamList.Add(New SqlKeyValueModel("@ParentId", model.ParentId))
@@ -217,7 +217,7 @@ Public Class AZNodeHandComputationDBOperation
     ''' </summary>
     Public Function AddAz_Node_HandComputation_Property(pid As Integer, ByVal list As List(Of HandComputation_Property)) As Boolean
         Dim sqlList As List(Of SqlParamModel) = New List(Of SqlParamModel)()
-        For Each model In list
+        For Each model As HandComputation_Property In list
             Dim model2 As New SqlParamModel()
             model2.SqlStr = "insert into Az_Node_HandComputation_Property(Pid,Name,Value)values(@Pid,@Name,@Value)"
             model2.SqlParamList.Add(New SqlKeyValueModel("@Pid", pid))
@@ -233,7 +233,7 @@ Public Class AZNodeHandComputationDBOperation
     ''' </summary>
     Public Function AddAz_Node_HandComputation_Property(ByVal list As List(Of HandComputation_Property)) As Boolean
         Dim sqlList As List(Of SqlParamModel) = New List(Of SqlParamModel)()
-        For Each model In list
+        For Each model As HandComputation_Property In list
             Dim model2 As New SqlParamModel()
             model2.SqlStr = "insert into Az_Node_HandComputation_Property(Pid,Name,Value)values(@Pid,@Name,@Value)"
             model2.SqlParamList.Add(New SqlKeyValueModel("@Pid", model.Pid))
@@ -279,7 +279,7 @@ Public Class AZNodeHandComputationDBOperation
 
     Public Function AddCptNameAz_Node_HandComputation_Speciality(ByVal list As List(Of HandComputation_Speciality)) As Boolean
         Dim sqlList As List(Of SqlParamModel) = New List(Of SqlParamModel)()
-        For Each model In list
+        For Each model As HandComputation_Speciality In list
             Dim model2 As New SqlParamModel()
             ' ID is supplied explicitly because this table's ID column only defaults to 1 and is
             ' not generated.

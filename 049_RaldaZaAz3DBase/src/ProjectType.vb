@@ -9,4 +9,10 @@ Public Enum ProjectType
     dalletix = 2
 
     galvitor = 3
+
+    ' The two custom project kinds that 052's property reading compares ValueMode texts with (by name); the first
+    ' commit's enum lacks them.
+    自定义户型 = 4
+
+    自定义厂房 = 5
 End Enum

@@ -5,7 +5,7 @@ Imports RaldaZa.NetExtension.Interface
 ''' Wraps one SQLite connection and one command that every call reuses. Parameters and the
 ''' transaction live on that command, so calls must not overlap.
 ''' </summary>
-Public Class SQLiteDB : Implements ISqlDB
+Partial Public Class SQLiteDB : Implements ISqlDB, IDisposable
     Public ReadOnly Property Connection As SQLiteConnection
         Get
             Return _connection
@@ -32,7 +32,9 @@ Public Class SQLiteDB : Implements ISqlDB
             Dispose()
             _readOnly = [readOnly]
             _connection = New SQLiteConnection
-            _connection.ConnectionString = $"password={password};Data Source={dbPath}" +
+            ' The SQLite build used here has no encryption (a password in the connection string makes it look for the
+            ' encryption extension and fail), so the password is not passed on, as with the SQL Server Compact stand-in.
+            _connection.ConnectionString = $"Data Source={dbPath}" +
                                            If(_readOnly, ";Read Only=True", "")
             _connection.Open()
             dbCommand = New SQLiteCommand
@@ -57,21 +59,21 @@ Public Class SQLiteDB : Implements ISqlDB
         End If
     End Sub
 
-    Public Sub BeginTransaction()
+    Public Sub BeginTransaction() Implements ISqlDB.BeginTransaction
         ' Open must have succeeded first. The read-only check runs before a transaction is
         ' started.
         If _readOnly Then Throw New Exception("当前数据库以只读方式连接，无法开启事务！")
         dbCommand.Transaction = _connection.BeginTransaction()
     End Sub
 
-    Public Sub CommitTransaction()
+    Public Sub CommitTransaction() Implements ISqlDB.CommitTransaction
         ' Does nothing when no transaction has been started.
         If dbCommand.Transaction Is Nothing Then Return
         If _readOnly Then Throw New Exception("当前数据库以只读方式连接，无法执行事务提交！")
         dbCommand.Transaction.Commit()
     End Sub
 
-    Public Sub RollbackTransaction()
+    Public Sub RollbackTransaction() Implements ISqlDB.RollbackTransaction
         If dbCommand.Transaction Is Nothing Then Return
         If _readOnly Then Throw New Exception("当前数据库以只读方式连接，无法执行事务回滚！")
         dbCommand.Transaction.Rollback()

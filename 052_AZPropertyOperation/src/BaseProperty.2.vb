@@ -43,9 +43,9 @@ Partial Public Class BaseProperty
         If ct Is Nothing Then
             Return ProperyDic
         End If
-        ' ProjectType.Default is used here, unlike the overload with parType, which uses the
+        ' ProjectType.产品 is used here, unlike the overload with parType, which uses the
         ' configured project type and then runs ProjectProcessor.
-        ProperyDic = AddPropertyValueDictionaryNewFun(elem, ct, RaldaZa.Az3D.Base.ProjectType.Default, False)
+        ProperyDic = AddPropertyValueDictionaryNewFun(elem, ct, RaldaZa.Az3D.Base.ProjectType.产品, False)
         ProperyDic = FormatValDic(s1, ProperyDic)
         Return ProperyDic
     End Function
@@ -147,13 +147,13 @@ Partial Public Class BaseProperty
                                 ' Comparisons are case-sensitive and ordinal, and Contains with an
                                 ' empty condition value is always true.
                                 Select Case ncd.Logic
-                                    Case RaldaZa.Az3D.Base.RelationalOperator.Equals
+                                    Case PeltaTia.LogicEnunm.Equal
                                         boolList.Add(proerDic(ncd.Name).Equals(ncd.Value))
-                                    Case RaldaZa.Az3D.Base.RelationalOperator.NotEquals
+                                    Case PeltaTia.LogicEnunm.NotEqual
                                         boolList.Add(Not proerDic(ncd.Name).Equals(ncd.Value))
-                                    Case RaldaZa.Az3D.Base.RelationalOperator.Contains
+                                    Case PeltaTia.LogicEnunm.Contains
                                         boolList.Add(proerDic(ncd.Name).Contains(ncd.Value))
-                                    Case RaldaZa.Az3D.Base.RelationalOperator.NotContains
+                                    Case PeltaTia.LogicEnunm.NotContains
                                         boolList.Add(Not proerDic(ncd.Name).Contains(ncd.Value))
                                     ' An unknown operator counts as a failed condition.
                                     Case Else
@@ -304,7 +304,7 @@ Partial Public Class BaseProperty
             Return ProperyDic
         End If
 
-        ProperyDic = AddPropertyValueDictionaryNewFun(elem, ct, RaldaZa.Az3D.Base.ProjectType.Default, False)
+        ProperyDic = AddPropertyValueDictionaryNewFun(elem, ct, RaldaZa.Az3D.Base.ProjectType.产品, False)
         '格式化程序内置名称的属性值格式
         ProperyDic = FormatValDic(s1, ProperyDic)
         Dim properyTemDic As New Dictionary(Of String, String)

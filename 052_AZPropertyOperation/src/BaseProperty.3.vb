@@ -177,7 +177,7 @@ Partial Public Class BaseProperty
                         ' The thickness table is keyed on the text of the larger side, which is
                         ' 大小Height when 管径大 exceeds 管径小. The computed value is only the default
                         ' below, and a value set on the type wins.
-                        If String.IsNullOrEmpty(金属风管壁厚) Then 金属风管壁厚 = CType(mProjectDocment3D, RaldaZa.AzCommon3D.AzData.ProjectDocument).CalculateParameter.AirDuctThickness.GetThickness(MaterialType, 管道压力, AirDuctCrossSectionType.Rectangular, CDbl(IIf(管径大 > 管径小, 大小Height, 大小Width)))
+                        If String.IsNullOrEmpty(金属风管壁厚) Then 金属风管壁厚 = CType(mProjectDocment3D, RaldaZa.AzCommon3D.AzData.ProjectDocument).CalculateParameter.AirDuctThickness.GetThickness(MaterialType, 管道压力, AirDuctCrossSectionType.矩形, CDbl(IIf(管径大 > 管径小, 大小Height, 大小Width)))
                         mPropertyValueDictionary.Add(AppConst.PropertyEnum.管壁厚.ToString(), GetParTypeValue(elem, parType, AppConst.PropertyEnum.管壁厚.ToString(), 金属风管壁厚, False))
                     End If
                 Else

@@ -9,12 +9,6 @@ Imports RaldaZa.AzRevitBase.Common
 Imports RevitLib
 
 Partial Public Class BaseProperty
-    ''' <summary>
-    ''' _millimeterFactor scales every length read from the model, and m_ToFixed is the number of
-    ''' decimals Math.Round keeps.
-    ''' </summary>
-    Private _millimeterFactor As Double,
-            m_ToFixed As Integer
     Private Function GetMaterial(ByVal elem As Element, ByVal parType As RaldaZa.Az3D.Base.ParamType) As String
         Dim result As String = "" '材质
         Dim paramName As String = parType.Name '查表名

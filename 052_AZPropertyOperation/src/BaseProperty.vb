@@ -32,7 +32,7 @@ Partial Public Class BaseProperty
     Private mProjectDocment3D As AzData.ProjectDocument3D
 
     ''' <summary>
-    ''' Display names of the two parameter groups. The jalrovio branches compare the Name value
+    ''' Display names of the two parameter groups. The dalletix branches compare the Name value
     ''' in the result against them.
     ''' </summary>
     Private arrGetPGDataTypeName() As String = New String() _
@@ -207,7 +207,7 @@ Partial Public Class BaseProperty
         Dim dicProjectprocess = ProjectProcessor(elem, dicFormat)
 
         ' Here capture runs for every project type, after ProjectProcessor. The New entry
-        ' point captures only for project types other than jalrovio and lanvilor.
+        ' point captures only for project types other than dalletix and galvitor.
         If IsCaptureRevit = True Then
             dicProjectprocess = CaptureRevitElem(elem, dicProjectprocess)
 
@@ -287,13 +287,13 @@ Partial Public Class BaseProperty
     End Function
     ''' <summary>
     ''' Builds the pair returned by the New entry point. Only the Case Else branch honours
-    ''' IsCaptureRevit, so jalrovio and lanvilor projects never capture identity-data parameters
-    ''' here. A jalrovio project always returns an empty second dictionary.
+    ''' IsCaptureRevit, so dalletix and galvitor projects never capture identity-data parameters
+    ''' here. A dalletix project always returns an empty second dictionary.
     ''' </summary>
     Private Function ProjectProcessorNew(elem As Autodesk.Revit.DB.Element, dic As Dictionary(Of String, String)) As Tuple(Of Dictionary(Of String, String), Dictionary(Of String, String))
         Dim dicRevit As New Dictionary(Of String, String)
         Select Case mAzConfigOperat.ProjectType
-            Case ProjectType.jalrovio
+            Case ProjectType.dalletix
                 Dim tp As String = ""
                 ' TryGetValue sets tp to Nothing when Name is missing, so the empty initial
                 ' value is not what gets compared.
@@ -304,7 +304,7 @@ Partial Public Class BaseProperty
                     dic = RevitFamilyGetValue_YJ(elem, dic)
                 End If
 
-            Case ProjectType.lanvilor
+            Case ProjectType.galvitor
                 '族类型的属性值
                 For Each p In mPropertyOperate.GetParameterGroup(elem.Document.GetElement(elem.GetTypeId), BuiltInParameterGroup.PG_ADSK_MODEL_PROPERTIES)
                     If dic.ContainsKey(p.Key) Then
@@ -349,8 +349,8 @@ Partial Public Class BaseProperty
     Private Function ProjectProcessor(elem As Autodesk.Revit.DB.Element, dic As Dictionary(Of String, String)) As Dictionary(Of String, String)
 
         Select Case mAzConfigOperat.ProjectType
-            'jalrovio
-            Case ProjectType.jalrovio
+            'dalletix
+            Case ProjectType.dalletix
                 Dim tp As String = ""
                 dic.TryGetValue("Name", tp)
                 '族类型信息、电路 ，参数组设置为 标识数据、 设置为电路分类，需要捕获族类型及族实例同时存在值的
@@ -359,7 +359,7 @@ Partial Public Class BaseProperty
                     dic = RevitFamilyGetValue_YJ(elem, dic)
                 End If
 
-            Case ProjectType.lanvilor
+            Case ProjectType.galvitor
                 dic = RevitFamilyGetValue_SXJT(elem.Document.GetElement(elem.GetTypeId), dic)
                 dic = RevitFamilyGetValue_SXJT(elem, dic)
 

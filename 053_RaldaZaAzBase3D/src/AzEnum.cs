@@ -54,7 +54,9 @@ namespace RaldaZa.AzBase3D
     public enum WiringLayType : byte
     {
         普通,
-        桥架
+        桥架,
+        Threading,
+        UnderGround
     }
 
     /// <summary>清单、定额规范所属的地区。</summary>
@@ -107,7 +109,10 @@ namespace RaldaZa.AzBase3D
     {
         None,
         AzBIM,
-        Create
+        Create,
+        Basic,
+        AzFm,
+        PunctualFee
     }
 
     /// <summary>工程量分组方式。</summary>
@@ -131,7 +136,10 @@ namespace RaldaZa.AzBase3D
     /// <summary>支吊架换算构件的类型。</summary>
     public enum SupportType : byte
     {
-        桥架支吊架
+        桥架支吊架,
+        配管支吊架,
+        管道支吊架,
+        风管支吊架
     }
 
     /// <summary>表面积换算构件的类型。</summary>
@@ -143,19 +151,25 @@ namespace RaldaZa.AzBase3D
     /// <summary>保护层换算构件的类型。</summary>
     public enum ProtectiveLayerType : byte
     {
-        通用
+        通用,
+        管道保护层,
+        风管保护层
     }
 
     /// <summary>刷漆换算构件的类型。</summary>
     public enum PaintType : byte
     {
-        管道刷漆
+        管道刷漆,
+        配管刷漆,
+        支吊架刷漆,
+        风管刷漆
     }
 
     /// <summary>保温换算构件的类型。</summary>
     public enum InsulationType : byte
     {
-        风管保温
+        风管保温,
+        管道保温
     }
 
     /// <summary>工程文档扩展事件的类型。</summary>

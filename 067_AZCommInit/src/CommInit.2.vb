@@ -144,8 +144,8 @@ Public Class CommShared
     ''' <returns></returns>
     ''' <remarks></remarks>
     Private Function CurreSysPath() As String
-        Dim sysPath As String = System.Reflection.Assembly.GetExecutingAssembly().Location + "\"
-        sysPath = System.Reflection.Assembly.GetExecutingAssembly().Location + "\"
+        ' The folder of the assembly (its file name left out), e.g. "D:\Az\AZCommInit.dll" gives "D:\Az\".
+        Dim sysPath As String = IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location) + "\"
         Return sysPath
     End Function
 

@@ -255,6 +255,8 @@ namespace DevExpress.Utils
         public SuperToolTip SuperTip { get; set; }
         public object SelectedObject { get; set; }
         public Control SelectedControl { get; set; }
+        /// <summary>Kept without effect: the tip is shown as plain text.</summary>
+        public DefaultBoolean AllowHtmlText { get; set; }
     }
 
     public class ToolTipControllerGetActiveObjectInfoEventArgs : EventArgs
@@ -300,6 +302,7 @@ namespace DevExpress.Utils
         public event EventHandler<ToolTipControllerShowEventArgs> BeforeShow;
 
         public void SetToolTip(Control control, string text) => tip.SetToolTip(control, text);
+        public ToolTipControllerShowEventArgs CreateShowArgs() => new ToolTipControllerShowEventArgs();
         public string GetToolTip(Control control) => tip.GetToolTip(control);
         public void ShowHint(string text, Control control, Point screenPoint)
         {

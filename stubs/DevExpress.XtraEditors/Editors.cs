@@ -202,6 +202,8 @@ namespace DevExpress.XtraEditors
         }
         internal virtual TextBox CreateBox() => new TextBox();
         internal override RepositoryItem CreateRepositoryItem() => new RepositoryItemTextEdit();
+        // Content: lets Visual Basic callers write "Handles txtX.Properties.KeyPress"
+        [DesignerSerializationVisibility(DesignerSerializationVisibility.Content)]
         public new RepositoryItemTextEdit Properties => (RepositoryItemTextEdit)base.Properties;
         protected override Size DefaultSize => new Size(100, 20);
 

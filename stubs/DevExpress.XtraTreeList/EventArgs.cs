@@ -128,6 +128,8 @@ namespace DevExpress.XtraTreeList
         public int ImageIndex { get; set; } = -1;
         public bool Handled { get; set; }
         public bool IsNodeIndicator => Node != null;
+        /// <summary>Draws the default indicator: the stand-in has painted it before raising the event, so nothing more is drawn.</summary>
+        public void DefaultDraw() { }
         public ObjectPainter Painter { get; } = new ObjectPainter();
         public ObjectInfoArgs ObjectArgs { get; internal set; }
     }
@@ -139,6 +141,8 @@ namespace DevExpress.XtraTreeList
         public GraphicsCache Cache { get; }
         public Graphics Graphics => Cache.Graphics;
         public TreeListColumn Column { get; }
+        /// <summary>The kind of header: a column's, else the indicator's (the stand-in raises the event for column headers only).</summary>
+        public HitInfoType ColumnType => Column != null ? HitInfoType.Column : HitInfoType.Indicator;
         public Rectangle Bounds { get; }
         public string Caption { get; set; }
         public bool Handled { get; set; }

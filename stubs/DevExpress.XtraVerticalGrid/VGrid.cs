@@ -279,11 +279,17 @@ namespace DevExpress.XtraVerticalGrid
         public override Cursor Cursor { get => base.Cursor; set { base.Cursor = value; surface.Cursor = value; } }
     }
 
+    public class PropertyGridOptionsCollectionEditor { public bool AllowMultiSelect { get; set; } = true; }
+
     /// <summary>A vertical grid of the properties of SelectedObject: its rows read and write them.</summary>
     public class PropertyGridControl : VGridControl
     {
         object selected;
-        public object SelectedObject { get => selected; set { selected = value; RetrieveFields(); } }
+        public object SelectedObject { get => selected; set { selected = value; RetrieveFields(); DataSourceChanged?.Invoke(this, EventArgs.Empty); } }
+        /// <summary>Raised when SelectedObject is set.</summary>
+        public event EventHandler DataSourceChanged;
+        /// <summary>Options of the collection editor: kept without effect.</summary>
+        public PropertyGridOptionsCollectionEditor OptionsCollectionEditor { get; } = new PropertyGridOptionsCollectionEditor();
         public object[] SelectedObjects { get => selected == null ? new object[0] : new[] { selected }; set => SelectedObject = value?.FirstOrDefault(); }
         /// <summary>Fills the rows from the selected object: its browsable properties when AutoGenerateRows or when no
         /// rows were given, else the given rows by field name.</summary>

@@ -6,6 +6,8 @@
 //   INFORMATION_SCHEMA.TABLES / .COLUMNS       ->  the same rows read from sqlite_master (names compared without case)
 //   ALTER TABLE t ALTER COLUMN c type          ->  the column's declared type changed in the schema
 //   ALTER TABLE t ADD CONSTRAINT k DEFAULT v FOR c  ->  the column's default set in the schema
+//   c type ... IDENTITY [(seed, step)] (a column) ->  c INTEGER ... PRIMARY KEY AUTOINCREMENT (SQLite numbers only
+//                                                   such a column; the column's own PRIMARY KEY words fall away)
 // The two ALTER forms edit the table's CREATE text the way SQLite documents for changes that leave the stored rows as
 // they are (PRAGMA writable_schema, then schema_version + 1). SQLite keeps values as given, whatever a column's
 // declared type; rows older than a column read its default. [brackets], "@name" parameters, ADD [COLUMN] and the
@@ -63,6 +65,8 @@ namespace System.Data.SqlServerCe
                         edits.Add((end, 0, " LIMIT " + count));
                     }
                 }
+                // c type ... IDENTITY [(seed, step)]
+                if (k.IsWord("IDENTITY")) Identity(t, i, edits);
                 // INFORMATION_SCHEMA.TABLES / COLUMNS
                 if (k.IsWord("INFORMATION_SCHEMA") && i + 2 < t.Count && t[i + 1].IsPunct("."))
                 {
@@ -183,6 +187,41 @@ namespace System.Data.SqlServerCe
                 }
                 throw new SQLiteException(SQLiteErrorCode.Error, "no such column: " + _table + "." + _column);
             }
+        }
+
+        /// <summary>The column definition holding IDENTITY at t[at]: its type becomes INTEGER, its own PRIMARY KEY words
+        /// fall away, and IDENTITY [(seed, step)] becomes PRIMARY KEY AUTOINCREMENT.</summary>
+        private static void Identity(List<Token> t, int at, List<(int At, int Remove, string Insert)> edits)
+        {
+            // the definition runs from after the "(" or "," before it to the "," or ")" after it, at the same depth
+            int from = at, depth = 0;
+            while (from > 0)
+            {
+                Token p = t[from - 1];
+                if (p.IsPunct(")")) depth++;
+                else if (p.IsPunct("(") && depth-- == 0) break;
+                else if (p.IsPunct(",") && depth == 0) break;
+                from--;
+            }
+            int to = at + 1;
+            depth = 0;
+            for (; to < t.Count; to++)
+            {
+                if (t[to].IsPunct("(")) depth++;
+                else if (t[to].IsPunct(")") && depth-- == 0) break;
+                else if (t[to].IsPunct(",") && depth == 0) break;
+            }
+            if (from >= at || !t[from].IsName) return;
+            // the type: from after the name to the first constraint word (or IDENTITY)
+            int typeEnd = from + 1;
+            while (typeEnd < at && !(t[typeEnd].Kind == Kind.Word && ConstraintWords.Contains(t[typeEnd].Text)))
+                typeEnd = t[typeEnd].IsPunct("(") ? Closing(t, typeEnd) + 1 : typeEnd + 1;
+            if (typeEnd > from + 1) edits.Add((t[from + 1].Start, t[typeEnd - 1].End - t[from + 1].Start, "INTEGER"));
+            else edits.Add((t[from].End, 0, " INTEGER"));
+            for (int i = from + 1; i + 1 < to; i++)
+                if (t[i].IsWord("PRIMARY") && t[i + 1].IsWord("KEY")) edits.Add((t[i].Start, t[i + 1].End - t[i].Start, ""));
+            int last = at + 1 < to && t[at + 1].IsPunct("(") ? Closing(t, at + 1) : at;
+            edits.Add((t[at].Start, t[last].End - t[at].Start, "PRIMARY KEY AUTOINCREMENT"));
         }
 
         private static int EndOfSelect(List<Token> t, int from, int length)

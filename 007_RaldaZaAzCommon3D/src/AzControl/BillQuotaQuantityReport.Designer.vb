@@ -383,7 +383,7 @@ Partial Class BillQuotaQuantityReport
         Me.SplitterEx1.Cursor = System.Windows.Forms.Cursors.Default
         Me.SplitterEx1.DefaultMinSize = New System.Drawing.Size(0, 0)
         Me.SplitterEx1.Dock = System.Windows.Forms.DockStyle.Bottom
-        Me.SplitterEx1.HotZoneStyle = RaldaZa.NetExtension.ControlEx.CxSplitterHotZoneStyle.Point
+        Me.SplitterEx1.HotZoneStyle = RaldaZa.NetExtension.ControlEx.CxSplitterHotZoneStyle.XPTaskBar
         Me.SplitterEx1.Location = New System.Drawing.Point(0, 290)
         Me.SplitterEx1.MinSize = 0
         Me.SplitterEx1.Name = "SplitterEx1"

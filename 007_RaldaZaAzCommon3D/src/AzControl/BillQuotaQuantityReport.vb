@@ -239,7 +239,7 @@ Public Class BillQuotaQuantityReport
             ' In Select mode the quota is always appended. In Insert mode it is appended when the
             ' focused row is a bill and inserted at the focused quota row otherwise. Any other
             ' mode needs a quota row to replace.
-            If quotaNavigateControl.CallType = BillQuotaCallType.Select OrElse _
+            If quotaNavigateControl.CallType = BillQuotaCallType.Add OrElse _
                (quotaNavigateControl.CallType = BillQuotaCallType.Insert AndAlso bqqData.IsBillItem = True) Then
                 '新增代码
                 newQuota = tmpData.AddQuotaItem(managerItem)

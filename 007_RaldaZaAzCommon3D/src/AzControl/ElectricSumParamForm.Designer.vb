@@ -41,7 +41,7 @@ Partial Class ElectricSumParamForm
         Me.GroupBox1 = New System.Windows.Forms.GroupBox()
         Me.lblTip = New System.Windows.Forms.Label()
         Me.tapSumCondition = New System.Windows.Forms.TabPage()
-        Me.cheSumCondition = New RaldaZa.AzCommon3D.AzControl.SumConditionEditor()
+        Me.cheSumCondition = New RaldaZa.AzCommon3D.SumConditionEditor()
         Me.btnOK = New System.Windows.Forms.Button()
         Me.btnCancel = New System.Windows.Forms.Button()
         Me.btnAdd = New System.Windows.Forms.Button()

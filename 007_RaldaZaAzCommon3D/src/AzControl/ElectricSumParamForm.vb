@@ -63,7 +63,7 @@ Friend Class ElectricSumParamForm
                     ' Format C has one row per CableTray in the summary item list. Trays with no
                     ' stored data get a fresh entry, so every tray is listed.
                     For Each propertyData In kindProject.SumQuantityItem.Item
-                        If propertyData.ComponentType = AzComponentType.CableTray Then
+                        If propertyData.ComponentType = AzComponentType.桥架 Then
                             Dim dataManager As CableTrayHangerDataC = cableTrayHangerManagerC.GetData(propertyData.ID)
                             If dataManager Is Nothing Then
                                 dataManager = New CableTrayHangerDataC(propertyData.Name, propertyData.ID)
@@ -89,12 +89,12 @@ Friend Class ElectricSumParamForm
                     Dim lstData As New List(Of PipeHangerDataC)
                     Dim pipeHangerManagerC As PipeHangerManagerC = CType(pipeHangerManager, PipeHangerManagerC).DeepClone()
                     For Each propertyData In kindProject.SumQuantityItem.Item
-                        If propertyData.ComponentType = AzComponentType.ElecPipe Then
+                        If propertyData.ComponentType = AzComponentType.配管 Then
                             Dim pipe As ElectricPipe = kindProject.GetComponentById(propertyData.ID)
 
-                            ' Only pipes with LayCategory.Arrangement get a hanger row. Other
+                            ' Only pipes with LayCategory.明配 get a hanger row. Other
                             ' pipes are skipped and never listed.
-                            If pipe.LayCategory <> LayCategory.Arrangement Then
+                            If pipe.LayCategory <> LayCategory.明配 Then
                                 Continue For
                             End If
                             Dim dataManager As PipeHangerDataC = pipeHangerManagerC.GetData(propertyData.ID)
@@ -227,7 +227,7 @@ Friend Class ElectricSumParamForm
                 Dim phManager As PipeHangerManagerC = CType(kindProject.PipeHanger, PipeHangerManagerC)
                 Dim lstData As List(Of PipeHangerDataC) = gcPipeHanger.DataSource
                 phManager.Clear()
-                For Each data In lstData
+                For Each data As PipeHangerDataC In lstData
                     If data.IsDefault Then
                         Continue For
                     Else

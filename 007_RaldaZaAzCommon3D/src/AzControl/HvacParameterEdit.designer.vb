@@ -409,7 +409,7 @@ Partial Class HvacParameterEdit
         Me.hvacConduitConnect.Location = New System.Drawing.Point(0, 0)
         Me.hvacConduitConnect.Name = "hvacConduitConnect"
         Me.hvacConduitConnect.Size = New System.Drawing.Size(700, 389)
-        Me.hvacConduitConnect.SpecialType = RaldaZa.AzBase3D.AzSpecialityCategory.PublicSpeciality
+        Me.hvacConduitConnect.SpecialType = RaldaZa.AzBase3D.AzSpecialityCategory.通风空调
         Me.hvacConduitConnect.TabIndex = 0
         '
         'tapPipeInsulateThickness
@@ -429,7 +429,7 @@ Partial Class HvacParameterEdit
         Me.havcConduitInsulateThickness.Name = "havcConduitInsulateThickness"
         Me.havcConduitInsulateThickness.PipeInsulateThickness = Nothing
         Me.havcConduitInsulateThickness.Size = New System.Drawing.Size(700, 389)
-        Me.havcConduitInsulateThickness.SpecialType = RaldaZa.AzBase3D.AzSpecialityCategory.PublicSpeciality
+        Me.havcConduitInsulateThickness.SpecialType = RaldaZa.AzBase3D.AzSpecialityCategory.通风空调
         Me.havcConduitInsulateThickness.TabIndex = 0
         '
         'TabPage1

@@ -39,9 +39,9 @@ Public Class HvacParameterEdit
 
                 ' Child editors get their models before LoadCalcParam decides which tabs to show.
                 DiameterCondition.PipeCaliber = DataSource.ConduitDiameter
-                hvacConduitConnect.SpecialType = AzSpecialityCategory.HvacSpeciality
+                hvacConduitConnect.SpecialType = AzSpecialityCategory.通风空调
                 hvacConduitConnect.ConduitConnect = _dataSource.ConduitConnect
-                havcConduitInsulateThickness.SpecialType = AzSpecialityCategory.HvacSpeciality
+                havcConduitInsulateThickness.SpecialType = AzSpecialityCategory.通风空调
                 havcConduitInsulateThickness.PipeInsulateThickness = _dataSource.ConduitInsulateThickness
 
                 ' OnPropertyChanged writes each keystroke back to the model. The designer mask
@@ -76,9 +76,9 @@ Public Class HvacParameterEdit
                 _kindProject = Value
 
                 DiameterCondition.PipeCaliber = KindProject.ConduitDiameter
-                hvacConduitConnect.SpecialType = AzSpecialityCategory.HvacSpeciality
+                hvacConduitConnect.SpecialType = AzSpecialityCategory.通风空调
                 hvacConduitConnect.ConduitConnect = _kindProject.ConduitConnect
-                havcConduitInsulateThickness.SpecialType = AzSpecialityCategory.HvacSpeciality
+                havcConduitInsulateThickness.SpecialType = AzSpecialityCategory.通风空调
                 havcConduitInsulateThickness.PipeInsulateThickness = KindProject.ConduitInsulateThickness
 
                 .DataBindings.Add("Text", _kindProject, "AirDuctInsulateThickness", False, DataSourceUpdateMode.OnPropertyChanged)

@@ -55,13 +55,13 @@ Public Class PhysicalCustomSumForm
         Public Function GetGroupParameter() As PhysicalGroupParameter
             Select Case Name
                 Case "楼层"
-                    Return New PhysicalGroupParameter(QuantityGroupType.B01Floor, "")
+                    Return New PhysicalGroupParameter(QuantityGroupType.Floor, "")
                 Case "系统/回路"
-                    Return New PhysicalGroupParameter(QuantityGroupType.B02System, "")
+                    Return New PhysicalGroupParameter(QuantityGroupType.System, "")
                 Case "区域"
-                    Return New PhysicalGroupParameter(QuantityGroupType.B03Area, "")
+                    Return New PhysicalGroupParameter(QuantityGroupType.RegionId, "")
                 Case Else
-                    Return New PhysicalGroupParameter(QuantityGroupType.Other, Name)
+                    Return New PhysicalGroupParameter(QuantityGroupType.Property, Name)
             End Select
         End Function
 
@@ -236,11 +236,11 @@ Public Class PhysicalCustomSumForm
     ''' value.
     ''' </summary>
     Private ReadOnly dicRemarkType As New Dictionary(Of String, VertGxFormulaRemarkType) From {
-        {"默认", VertGxFormulaRemarkType.Default},
+        {"默认", VertGxFormulaRemarkType.None},
         {"构件类型", VertGxFormulaRemarkType.ComponentType},
-        {"构件名称", VertGxFormulaRemarkType.ComponentName},
-        {"垂直符号", VertGxFormulaRemarkType.Lead},
-        {"不显示", VertGxFormulaRemarkType.NotShow}
+        {"构件名称", VertGxFormulaRemarkType.SystemName},
+        {"垂直符号", VertGxFormulaRemarkType.EntityPackingSymbol},
+        {"不显示", VertGxFormulaRemarkType.ClearRemark}
     }
 
     ''' <summary>
@@ -262,11 +262,11 @@ Public Class PhysicalCustomSumForm
         Dim propertyNames As Dictionary(Of String, String) = Nothing
         '根据专业添加属性
         Select Case _quantityItem.KindProject.SpecialityCategory
-            Case AzSpecialityCategory.Electric
+            Case AzSpecialityCategory.电气工程
                 propertyNames = ElecPropertyNames
-            Case AzSpecialityCategory.Plumbing
+            Case AzSpecialityCategory.水暖工程
                 propertyNames = PlumPropertyNames
-            Case AzSpecialityCategory.HVAC
+            Case AzSpecialityCategory.通风空调
                 propertyNames = HvacPropertyNames
             Case Else
                 ' An unknown speciality offers no properties.
@@ -292,11 +292,11 @@ Public Class PhysicalCustomSumForm
                 For Each groupParameter In QuantityItem.GroupLevel(i)
                     Dim paraName As String
                     Select Case groupParameter.GroupType
-                        Case QuantityGroupType.B01Floor
+                        Case QuantityGroupType.Floor
                             paraName = "楼层"
-                        Case QuantityGroupType.B02System
+                        Case QuantityGroupType.System
                             paraName = "系统/回路"
-                        Case QuantityGroupType.B03Area
+                        Case QuantityGroupType.RegionId
                             paraName = "区域"
                         Case Else
                             paraName = groupParameter.PropertyName

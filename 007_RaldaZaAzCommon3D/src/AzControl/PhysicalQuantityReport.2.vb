@@ -79,7 +79,7 @@ Partial Public Class PhysicalQuantityReport
                 invokeMenu = _physicalQuantityItem.KindProject.SpecialityCategory <> value.KindProject.SpecialityCategory
             ElseIf _physicalQuantityItem Is Nothing AndAlso value IsNot Nothing Then
                 ' On first assignment, re-layout is needed unless the category is Unknown.
-                invokeMenu = value.KindProject.SpecialityCategory <> AzBase3D.AzSpecialityCategory.Unknown
+                invokeMenu = value.KindProject.SpecialityCategory <> AzBase3D.AzSpecialityCategory.未定义
             End If
             ' Unhook the old item before replacing it so its change events stop reaching this
             ' control; the handler is re-added below only for a non-null item.
@@ -111,7 +111,7 @@ Partial Public Class PhysicalQuantityReport
                     tlReportList.DataSource = _physicalQuantityItem.GetListByComponentName
                 End If
 
-                Me.SetElecColumnVisible(_physicalQuantityItem.KindProject.SpecialityCategory = AzBase3D.AzSpecialityCategory.electric)
+                Me.SetElecColumnVisible(_physicalQuantityItem.KindProject.SpecialityCategory = AzBase3D.AzSpecialityCategory.电气工程)
 
                 If value.KindProject.SingleProject.ProjectDocument Is _physicalQuantityItem.KindProject.SingleProject.ProjectDocument Then
                 Else

@@ -147,7 +147,7 @@ Partial Public Class PhysicalQuantityReport
 
         Dim interwiring As New GeneralWiring()
         ' New general wiring defaults to concealed-pipe laying.
-        interwiring.LayType = AzBase3D.WiringLayType.andao  '暗管敷设
+        interwiring.LayType = AzBase3D.WiringLayType.UnderGround  '暗管敷设
 
         Dim item As AzData.PhysicalQuantity = _physicalQuantityItem.InsertPhysicalQuantity(eleItem, True, interwiring)
         If item Is Nothing Then

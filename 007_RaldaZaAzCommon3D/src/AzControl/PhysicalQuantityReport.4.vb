@@ -9,7 +9,6 @@ Namespace AzControl
 Partial Public Class PhysicalQuantityReport
     Inherits UserControl
 
-    Public Property PhysicalQuantityItem As RaldaZa.AzCommon3D.AzData.PhysicalQuantityItem
 
 #Region "数据设置"
     ''' <summary>
@@ -183,13 +182,13 @@ Partial Public Class PhysicalQuantityReport
         If barBtnReserveFill.Visibility = DevExpress.XtraBars.BarItemVisibility.Never OrElse Not barBtnReserveFill.Enabled Then Return
         ' Reserve values apply only to the electric speciality, and the rows below are read as
         ' electric quantities.
-        If PhysicalQuantityItem Is Nothing OrElse PhysicalQuantityItem.KindProject.SpecialityCategory <> AzSpecialityCategory.Electric Then Return
+        If PhysicalQuantityItem Is Nothing OrElse PhysicalQuantityItem.KindProject.SpecialityCategory <> AzSpecialityCategory.电气工程 Then Return
         Dim resultNodeSet As New List(Of DevExpress.XtraTreeList.Nodes.TreeListNode)
         For Each node In tlPhysicalQuantity.Selection
             Dim rowData As AzData.ElectricPhysicalQuantity = tlPhysicalQuantity.GetDataRecordByNode(node)
             If Not rowData.IsComponentData Then Continue For
             ' Only auxiliary-connect, wire-and-cable and wire rows take a reserve or factor value.
-            If rowData.ComponentType = AzComponentType.AuxiliaryConnect OrElse rowData.ComponentType = AzComponentType.Wire_And_Cable OrElse rowData.ComponentType = AzComponentType.Wire Then
+            If rowData.ComponentType = AzComponentType.配线配管 OrElse rowData.ComponentType = AzComponentType.普通配线 OrElse rowData.ComponentType = AzComponentType.配线 Then
                 resultNodeSet.Add(node)
             End If
         Next
@@ -215,7 +214,7 @@ Partial Public Class PhysicalQuantityReport
         For Each node In tlPhysicalQuantity.Selection
             Dim rowData As AzData.ElectricPhysicalQuantity = tlPhysicalQuantity.GetDataRecordByNode(node)
             If Not rowData.IsComponentData Then Continue For
-            If rowData.ComponentType = AzComponentType.AuxiliaryConnect OrElse rowData.ComponentType = AzComponentType.Wire_And_Cable OrElse rowData.ComponentType = AzComponentType.Wire Then
+            If rowData.ComponentType = AzComponentType.配线配管 OrElse rowData.ComponentType = AzComponentType.普通配线 OrElse rowData.ComponentType = AzComponentType.配线 Then
                 resultNodeSet.Add(node)
             End If
         Next
@@ -437,9 +436,9 @@ Partial Public Class PhysicalQuantityReport
             Else
                 ' A wire row under an AuxiliaryConnect or CircuitBreaker row shows the parent's
                 ' component; other child component rows add nothing to the grid.
-                If rowData.ComponentType = AzComponentType.Wire AndAlso rowData.Parent IsNot Nothing Then
+                If rowData.ComponentType = AzComponentType.配线 AndAlso rowData.Parent IsNot Nothing Then
                     Dim tmpParentData As AzData.PhysicalQuantity = rowData.Parent
-                    If tmpParentData.ComponentType = AzComponentType.AuxiliaryConnect OrElse tmpParentData.ComponentType = AzComponentType.CircuitBreaker Then
+                    If tmpParentData.ComponentType = AzComponentType.配线配管 OrElse tmpParentData.ComponentType = AzComponentType.金属软管配线 Then
                         resultComponent.Add(rowData.QuantityItem.KindProject.GetComponent(tmpParentData.PropertyId))
                         If Not resultComponentType.Contains(tmpParentData.ComponentType) Then resultComponentType.Add(tmpParentData.ComponentType)
                     End If

@@ -476,7 +476,7 @@ Partial Public Class PhysicalQuantityReport
                 e.DisplayText = record.GetDisplayName()
             End If
 
-        ElseIf e.Column.Equals(tlcWiringModel) AndAlso _physicalQuantityItem.KindProject.SpecialityCategory = AzSpecialityCategory.Electric Then
+        ElseIf e.Column.Equals(tlcWiringModel) AndAlso _physicalQuantityItem.KindProject.SpecialityCategory = AzSpecialityCategory.电气工程 Then
             Dim record = TryCast(tlPhysicalQuantity.GetDataRecordByNode(e.Node), PhysicalQuantity)
             If record Is Nothing Then
                 Return
@@ -512,7 +512,7 @@ Partial Public Class PhysicalQuantityReport
                 If record.Total <= 0 Then
                     e.Appearance.BackColor = Color.Red
                 End If
-            ElseIf (record.ComponentType = AzComponentType.ElectricCable OrElse record.ComponentType = AzComponentType.CommunicationCable) AndAlso e.Column.Equals(tlcWiringQuantity) Then
+            ElseIf (record.ComponentType = AzComponentType.配线 OrElse record.ComponentType = AzComponentType.普通配线) AndAlso e.Column.Equals(tlcWiringQuantity) Then
                 Dim phQuantity = DirectCast(record, ElectricPhysicalQuantity)
                 If phQuantity.WiringQuantity <= 0 Then
                     e.Appearance.BackColor = Color.Red

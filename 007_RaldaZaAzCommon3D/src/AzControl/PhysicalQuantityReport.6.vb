@@ -116,7 +116,7 @@ Namespace AzControl
             ' that need a factor. Other columns are open on component rows and closed on all other
             ' rows.
             If tlPhysicalQuantity.FocusedColumn.Equals(tlcComponentName) Then
-                e.Cancel = fq.ComponentType = AzComponentType.Auxi OrElse fq.ComponentType = AzComponentType.ReserveTo
+                e.Cancel = fq.ComponentType = AzComponentType.普通配线 OrElse fq.ComponentType = AzComponentType.配线
             Else
                 If fq.IsComponentData Then
                     If tlPhysicalQuantity.FocusedColumn.Equals(tlcWiringModel) OrElse tlPhysicalQuantity.FocusedColumn.Equals(tlcWiringCount) OrElse tlPhysicalQuantity.FocusedColumn.Equals(tlcReserveUser) OrElse tlPhysicalQuantity.FocusedColumn.Equals(tlcFactor) Then
@@ -396,7 +396,7 @@ Namespace AzControl
                 ' Reserve components are always kept. Other components are kept only when the
                 ' source speciality matches the current project's; the rest are dropped without a
                 ' message.
-                If ac.ComponentGroup = AzComponentGroup.Reserve OrElse iSpeciality = PhysicalQuantityItem.KindProject.SpecialityCategory Then  '目前暂时只考虑配线
+                If ac.ComponentGroup = AzComponentGroup.通用构件 OrElse iSpeciality = PhysicalQuantityItem.KindProject.SpecialityCategory Then  '目前暂时只考虑配线
                     lstNodeComponent.Add(New KeyValuePair(Of Component.AzComponent, XElement)(ac, el))
                 End If
             Next

@@ -13,7 +13,7 @@ Partial Public Class PhysicalQuantityReport
     ''' <summary>
     ''' Carries the ids of the drawing elements the host should locate.
     ''' </summary>
-    Public Delegate Sub NeedLocateGraphicsEventHandler(ByVal sender As Object, ByVal e As GraphicIdsEventArgs)
+    Public Delegate Sub NeedLocateGraphicsEventHandler(ByVal sender As Object, ByVal e As EventArg.GraphicIdsEventArgs)
 
     Public Delegate Sub SummedSelectedNodeDataEventHandler(ByVal sender As Object, ByVal e As EventArgs)
 
@@ -167,7 +167,7 @@ Partial Public Class PhysicalQuantityReport
             Me.barBtnPasteOtherProjectDataTo.Visibility = BarItemVisibility.Always
             ' Electric projects get reserve and factor fill plus the wiring inserts, and all air
             ' inserts are hidden.
-            If Me._physicalQuantityItem.KindProject.SpecialityCategory = AzSpecialityCategory.ElectricEngineer Then
+            If Me._physicalQuantityItem.KindProject.SpecialityCategory = AzSpecialityCategory.电气工程 Then
                 Me.barBtnReserveFill.Visibility = BarItemVisibility.Always
                 Me.barBtnFactorFill.Visibility = BarItemVisibility.Always
                 Me.barBtnInsertTerminal.Visibility = BarItemVisibility.Always
@@ -190,7 +190,7 @@ Partial Public Class PhysicalQuantityReport
                 Me.barBtnInsertGeneralWiring.Visibility = BarItemVisibility.Never
                 ' The air inserts appear only for the ElectricMep specialty, while the general
                 ' pipe and valve inserts show for every non-electric specialty.
-                If Me._physicalQuantityItem.KindProject.SpecialityCategory = AzSpecialityCategory.ElectricMepEngineer Then
+                If Me._physicalQuantityItem.KindProject.SpecialityCategory = AzSpecialityCategory.电气工程 Then
                     Me.barBtnInsertAirDuct.Visibility = BarItemVisibility.Always
                     Me.barBtnInsertAirPipe.Visibility = BarItemVisibility.Always
                     Me.barBtnInsertAirValve.Visibility = BarItemVisibility.Always
@@ -233,7 +233,7 @@ Partial Public Class PhysicalQuantityReport
         ' event with an empty array.
         Dim graphicIds As String() = quantity.SingleQuantityItem.Select(Function(x) x.GraphicId.ToString()).ToArray()
         ' If no handler is attached, RaiseEvent does nothing.
-        RaiseEvent NeedLocateGraphics(Me, New GraphicIdsEventArgs(graphicIds))
+        RaiseEvent NeedLocateGraphics(Me, New EventArg.GraphicIdsEventArgs(graphicIds))
     End Sub
 #End Region
 

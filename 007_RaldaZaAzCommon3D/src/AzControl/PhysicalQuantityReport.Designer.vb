@@ -992,7 +992,7 @@ Partial Class PhysicalQuantityReport
         Me.sptCheckList.Cursor = System.Windows.Forms.Cursors.Default
         Me.sptCheckList.DefaultMinSize = New System.Drawing.Size(0, 0)
         Me.sptCheckList.Dock = System.Windows.Forms.DockStyle.Bottom
-        Me.sptCheckList.HotZoneStyle = RaldaZa.NetExtension.ControlEx.CxSplitterHotZoneStyle.Arrow_UpDown
+        Me.sptCheckList.HotZoneStyle = RaldaZa.NetExtension.ControlEx.CxSplitterHotZoneStyle.MediaPlayer8
         Me.sptCheckList.Location = New System.Drawing.Point(0, 185)
         Me.sptCheckList.MinSize = 0
         Me.sptCheckList.Name = "sptCheckList"
@@ -1007,7 +1007,7 @@ Partial Class PhysicalQuantityReport
         Me.sptProperty.Cursor = System.Windows.Forms.Cursors.Default
         Me.sptProperty.DefaultMinSize = New System.Drawing.Size(0, 0)
         Me.sptProperty.Dock = System.Windows.Forms.DockStyle.Bottom
-        Me.sptProperty.HotZoneStyle = RaldaZa.NetExtension.ControlEx.CxSplitterHotZoneStyle.Arrow_UpDown
+        Me.sptProperty.HotZoneStyle = RaldaZa.NetExtension.ControlEx.CxSplitterHotZoneStyle.MediaPlayer8
         Me.sptProperty.Location = New System.Drawing.Point(0, 379)
         Me.sptProperty.MinSize = 0
         Me.sptProperty.Name = "sptProperty"
@@ -1021,7 +1021,7 @@ Partial Class PhysicalQuantityReport
         Me.SplitterEx1.AssociatedControl = Nothing
         Me.SplitterEx1.Cursor = System.Windows.Forms.Cursors.Default
         Me.SplitterEx1.DefaultMinSize = New System.Drawing.Size(0, 0)
-        Me.SplitterEx1.HotZoneStyle = RaldaZa.NetExtension.ControlEx.CxSplitterHotZoneStyle.Arrow_UpDown
+        Me.SplitterEx1.HotZoneStyle = RaldaZa.NetExtension.ControlEx.CxSplitterHotZoneStyle.MediaPlayer8
         Me.SplitterEx1.Location = New System.Drawing.Point(233, 0)
         Me.SplitterEx1.MinSize = 0
         Me.SplitterEx1.Name = "SplitterEx1"

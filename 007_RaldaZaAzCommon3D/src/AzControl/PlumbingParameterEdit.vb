@@ -31,9 +31,9 @@ Public Class PlumbingParameterEdit
                 _dataSource = value
                 DiameterCondition.PipeCaliber = DataSource.ConduitDiameter
                 plumConduitConnect.ConduitConnect = DataSource.ConduitConnect
-                plumConduitConnect.SpecialType = AzBase3D.AzSpecialityCategory.Plumbing
+                plumConduitConnect.SpecialType = AzBase3D.AzSpecialityCategory.水暖工程
                 PipeConduitInsulateThickness.PipeInsulateThickness = DataSource.ConduitInsulateThickness
-                PipeConduitInsulateThickness.SpecialType = AzBase3D.AzSpecialityCategory.Plumbing
+                PipeConduitInsulateThickness.SpecialType = AzBase3D.AzSpecialityCategory.水暖工程
                 ' Called directly so the tabs match the new data at once; the same handler also
                 ' runs whenever the held object raises Initialized.
                 dataSource_Initialized(_dataSource, New EventArgs)
@@ -64,9 +64,9 @@ Public Class PlumbingParameterEdit
                 _kindProject = value
                 DiameterCondition.PipeCaliber = KindProject.ConduitDiameter
                 plumConduitConnect.ConduitConnect = KindProject.ConduitConnect
-                plumConduitConnect.SpecialType = AzSpecialityCategory.Plumbing
+                plumConduitConnect.SpecialType = AzSpecialityCategory.水暖工程
                 PipeConduitInsulateThickness.PipeInsulateThickness = KindProject.ConduitInsulateThickness
-                PipeConduitInsulateThickness.SpecialType = AzSpecialityCategory.Plumbing
+                PipeConduitInsulateThickness.SpecialType = AzSpecialityCategory.水暖工程
                 ' PlumbingKindProject is not hooked to an Initialized event, so the tab layout is
                 ' refreshed here.
                 LoadCalcParam(_kindProject.ConduitDiameter, _kindProject.ConduitConnect, _kindProject.ConduitInsulateThickness)

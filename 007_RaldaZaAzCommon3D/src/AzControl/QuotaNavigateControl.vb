@@ -195,7 +195,7 @@ Public Class QuotaNavigateControl
     ''' 定额项调用方式。
     ''' </summary>
     ''' <remarks></remarks>
-    Private _callType As BillQuotaCallType = BillQuotaCallType.AddItem
+    Private _callType As BillQuotaCallType = BillQuotaCallType.Add
 
     ''' <summary>
     ''' 监听定额项调用方式改变事件，并更新相应变量。
@@ -207,11 +207,11 @@ Public Class QuotaNavigateControl
         ' CheckedChanged fires for both the button turning off and the one turning on, so every
         ' button is checked each time. Anything else means replace.
         If radAddQuota.Checked Then
-            _callType = BillQuotaCallType.AddItem
+            _callType = BillQuotaCallType.Add
         ElseIf radInsertQuota.Checked Then
-            _callType = BillQuotaCallType.InsertItem
+            _callType = BillQuotaCallType.Insert
         Else
-            _callType = BillQuotaCallType.ReplaceItem
+            _callType = BillQuotaCallType.Replace
         End If
     End Sub
 

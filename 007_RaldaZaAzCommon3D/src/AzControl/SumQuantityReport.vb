@@ -64,22 +64,22 @@ Public Class SumQuantityReport
     End Property
 
     <Description("设置汇总量报表字体样式")>
-    Public Overrides Property Font As Drawing.Font
+    Public Overrides Property Font As System.Drawing.Font
         Get
             ' Font maps to the grid row appearance, not to the control's own font.
             Return gvwSumQuantity.Appearance.Row.Font
         End Get
-        Set(ByVal value As Drawing.Font)
+        Set(ByVal value As System.Drawing.Font)
             gvwSumQuantity.Appearance.Row.Font = value
         End Set
     End Property
 
     <Description("设置汇总量报表控件背景色")>
-    Public Overrides Property BackColor As Drawing.Color
+    Public Overrides Property BackColor As System.Drawing.Color
         Get
             Return gvwSumQuantity.Appearance.Row.BackColor
         End Get
-        Set(ByVal value As Drawing.Color)
+        Set(ByVal value As System.Drawing.Color)
             gvwSumQuantity.Appearance.Row.BackColor = value
             ' The empty area below the rows gets the same color as the rows.
             gvwSumQuantity.Appearance.Empty.BackColor = value
@@ -87,12 +87,12 @@ Public Class SumQuantityReport
     End Property
 
     <Description("设置汇总量报表网格线颜色")>
-    Public Property GridLineColor As Drawing.Color
+    Public Property GridLineColor As System.Drawing.Color
         Get
             ' The setter sets both line colors, and the getter reads only the vertical one.
             Return gvwSumQuantity.Appearance.VertLine.BackColor
         End Get
-        Set(ByVal value As Drawing.Color)
+        Set(ByVal value As System.Drawing.Color)
             gvwSumQuantity.Appearance.HorzLine.BackColor = value
             gvwSumQuantity.Appearance.VertLine.BackColor = value
         End Set
@@ -129,13 +129,13 @@ Public Class SumQuantityReport
         If SumQuantityItem Is Nothing Then Return
         Dim sumParamForm As Form = Nothing
         Select Case SumQuantityItem.KindProjData.SpecialityCategory
-            Case AzBase3D.AzSpecialityCategory.Electric
+            Case AzBase3D.AzSpecialityCategory.电气工程
                 sumParamForm = New ElectricSumParamForm(
                 DirectCast(SumQuantityItem.KindProjData, ElectricKindProject))
-            Case AzBase3D.AzSpecialityCategory.Plumbing
+            Case AzBase3D.AzSpecialityCategory.水暖工程
                 sumParamForm = New PlumSumParamForm(
                     DirectCast(SumQuantityItem.KindProjData, PlumbingKindProject))
-            Case AzBase3D.AzSpecialityCategory.Hvac
+            Case AzBase3D.AzSpecialityCategory.通风空调
                 sumParamForm = New HvacSumParamForm(
                 DirectCast(SumQuantityItem.KindProjData, HvacKindProject))
             Case Else
@@ -176,9 +176,9 @@ Public Class SumQuantityReport
             ' sorts last, and other types sort in enum order.
             Dim systemType1 As AzBase3D.AzSystemType = CType(CByte(e.Value1), AzBase3D.AzSystemType)
             Dim systemType2 As AzBase3D.AzSystemType = CType(CByte(e.Value2), AzBase3D.AzSystemType)
-            If systemType1 = AzBase3D.AzSystemType.None AndAlso systemType2 <> AzBase3D.AzSystemType.None Then
+            If systemType1 = AzBase3D.AzSystemType.未定义 AndAlso systemType2 <> AzBase3D.AzSystemType.未定义 Then
                 e.Result = 1
-            ElseIf systemType1 <> AzBase3D.AzSystemType.None AndAlso systemType2 = AzBase3D.AzSystemType.None Then
+            ElseIf systemType1 <> AzBase3D.AzSystemType.未定义 AndAlso systemType2 = AzBase3D.AzSystemType.未定义 Then
                 e.Result = -1
             Else
                 e.Result = systemType1.CompareTo(systemType2)

@@ -50,9 +50,9 @@ Public Class TemplateImportForm
             For Each xmlElementUnderCalcParam As Xml.XmlElement In xmlNodeUnderKindProjctTemplate
                 listOfCalcParam.Add(xmlElementUnderCalcParam.GetAttribute("DataName"))
             Next
-            If specialityCategory = AzSpecialityCategory.Civil Then
+            If specialityCategory = AzSpecialityCategory.电气工程 Then
                 listOfCivilCalcParam = listOfCalcParam
-            ElseIf specialityCategory = AzSpecialityCategory.Fitting Then
+            ElseIf specialityCategory = AzSpecialityCategory.水暖工程 Then
                 listOfFittingCalcParam = listOfCalcParam
             Else
                 ' Any parsed category other than Civil or Fitting is stored as the exact-install
@@ -63,17 +63,17 @@ Public Class TemplateImportForm
         For Each singleProject In projectDocument.SingleProjectItem
             For Each kindProject In singleProject.KindProjectItem
                 Select Case kindProject.SpecialityCategory
-                    Case AzSpecialityCategory.Civil
+                    Case AzSpecialityCategory.电气工程
                         ' Continue For skips to the next kind project, so a discipline whose
                         ' category has no section in the template gets no node.
                         If listOfCivilCalcParam Is Nothing Then
                             Continue For
                         End If
-                    Case AzSpecialityCategory.Fitting
+                    Case AzSpecialityCategory.水暖工程
                         If listOfFittingCalcParam Is Nothing Then
                             Continue For
                         End If
-                    Case AzSpecialityCategory.ExactInstall
+                    Case AzSpecialityCategory.通风空调
                         If listOfExactInstaCalcParam Is Nothing Then
                             Continue For
                         End If
@@ -91,9 +91,9 @@ Public Class TemplateImportForm
                 treeNodeUnderSystemItem.ToolTipText = "系统设置自定义数据"
                 Dim listOfConcerningProject As List(Of String) = Nothing
                 Dim treeNodeUnderCalcParamItem = treeNodeUnderKindProjectItem.Nodes.Add("计算参数")
-                If kindProject.SpecialityCategory = AzSpecialityCategory.Civil Then
+                If kindProject.SpecialityCategory = AzSpecialityCategory.电气工程 Then
                     listOfConcerningProject = listOfCivilCalcParam
-                ElseIf kindProject.SpecialityCategory = AzSpecialityCategory.Fitting Then
+                ElseIf kindProject.SpecialityCategory = AzSpecialityCategory.水暖工程 Then
                     listOfConcerningProject = listOfFittingCalcParam
                 Else
                     listOfConcerningProject = listOfExactInstaCalcParam

@@ -22,9 +22,9 @@ Namespace AzData
         Private _unitPrice As Double
         Private _isBillQuotaData As Boolean
 
-        Private _specialityType As AzSpecialityType = AzSpecialityType.General
-        Private _systemType As AzSystemType = AzSystemType.General
-        Private ReadOnly _componentType As AzComponentType = AzComponentType.General
+        Private _specialityType As AzSpecialityType = AzSpecialityType.未定义
+        Private _systemType As AzSystemType = AzSystemType.未定义
+        Private ReadOnly _componentType As AzComponentType = AzComponentType.未定义
         Private ReadOnly _itemWorkCharacter As String = ""
         Private ReadOnly _billQuotaQuantityItem As BillQuotaQuantityItem
 

@@ -757,7 +757,7 @@ Namespace AzData
             End If
             ' No caller in this class passes speciality, so it stays at its default of 0. The
             ' first branch runs whenever that value equals Unknown.
-            If speciality = AzBase3D.AzSpecialityCategory.Unknown Then
+            If speciality = AzBase3D.AzSpecialityCategory.未定义 Then
                 If quotaCode.Length > 0 Then
                     ' The quota-specific child is tried only when a code exists, because an empty
                     ' code would build a path that ends in "/".

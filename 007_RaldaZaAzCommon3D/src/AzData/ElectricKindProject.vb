@@ -102,30 +102,30 @@ Public Class ElectricKindProject
     ''' </summary>
     Friend Overrides Sub ReadCalcParamFromXml(nodeData As Xml.XmlElement, Optional paramItem As HashSet(Of AzBase3D.CalculateParameterType) = Nothing)
         '读取桥架支架参数
-        If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.CableTrayHanger) = True Then
+        If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.桥架支架) = True Then
             Dim nodeCableTrayHanger As Xml.XmlNode = nodeData.SelectSingleNode("./Parameter[@DataName='桥架支架']")
             Me._cableTrayHanger = CalculateParameter.ReadCableTrayHanger(nodeCableTrayHanger)
         End If
 
         '读取金属软管长度类别
-        If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.MFTLengthRange) = True Then
+        If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.金属软管长度类别) = True Then
             Dim nodeMTFLengthRange As Xml.XmlNode = nodeData.SelectSingleNode("./Parameter[@DataName='金属软管长度类别']")
             Me._mftLengthRange = CalculateParameter.ReadMFTLengthRange(nodeMTFLengthRange)
         End If
 
         '读取配管管径参数
-        If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.PipeDiameter) = True Then
+        If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.配管管径) = True Then
             Dim nodePipeDiameter As Xml.XmlNode = nodeData.SelectSingleNode("./Parameter[@DataName='配管管径']")
             Me._pipeDiameter = CalculateParameter.ReadPipeDiameter(nodePipeDiameter)
         End If
 
         'Piping hanger config parameters
-        If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.PipeHanger) = True Then
+        If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.配管支架) = True Then
             Dim nodePipeHanger As Xml.XmlNode = nodeData.SelectSingleNode("./Parameter[@DataName='配管支架']")
             Me._pipeHanger = CalculateParameter.ReadPipeHanger(nodePipeHanger)
         End If
 
-        If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.PipePaint) = True Then
+        If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.配管刷漆) = True Then
             Dim nodePipePaint As Xml.XmlNode = nodeData.SelectSingleNode("./Parameter[@DataName='配管刷漆']")
             Me._pipePaint = CalculateParameter.ReadPipetPaint(nodePipePaint)
         End If
@@ -166,11 +166,11 @@ Public Class ElectricKindProject
     Protected Friend Sub New(singleProjData As SingleProject, kindProjId As Byte)
         ' The category is fixed to Electric, which the specialty check in CopyCalculateParameter
         ' compares against.
-        MyBase.New(singleProjData, kindProjId, AzSpecialityCategory.Electric)
+        MyBase.New(singleProjData, kindProjId, AzSpecialityCategory.电气工程)
     End Sub
 
     Protected Sub New(singleProjData As SingleProject, kindProjId As Byte, systemManager As AzSystemManager)
-        MyBase.New(singleProjData, kindProjId, AzSpecialityCategory.Electric, systemManager)
+        MyBase.New(singleProjData, kindProjId, AzSpecialityCategory.电气工程, systemManager)
     End Sub
 
     '拷贝分项工程的计算参数

@@ -21,9 +21,9 @@ Namespace AzData
             Get
                 ' The name of a generalWiring row is derived from how it is laid. The stored name
                 ' is ignored here, although the setter still keeps it.
-                If Me.ComponentType = AzComponentType.generalWiring Then
+                If Me.ComponentType = AzComponentType.普通配线 Then
                     Dim component = Me.QuantityItem.KindProject.GetComponentById(Me.PropertyId)
-                    If CType(component, GeneralWiring).LayType = WiringLayType.Cableway Then
+                    If CType(component, GeneralWiring).LayType = WiringLayType.桥架 Then
                         Return "桥架配线"
                     Else
                         Return "普通配线"
@@ -61,11 +61,11 @@ Namespace AzData
                     componentData = Me.QuantityItem.KindProject.SingleProject.ProjectDocument.GetComponent(Me.PropertyId)
                 End If
                 Select Case componentData.ComponentType
-                    Case AzComponentType.wiringPipe, AzComponentType.generalWiring, AzComponentType.metalPipeWiring
+                    Case AzComponentType.配线配管, AzComponentType.普通配线, AzComponentType.金属软管配线
                         Dim wiring As GeneralWiring = CType(componentData, GeneralWiring)
                         ' A row of type wiring edits the second conductor slot of the component,
                         ' and any other row edits the first slot.
-                        If Me.ComponentType = AzComponentType.wiring Then
+                        If Me.ComponentType = AzComponentType.配线 Then
                             wiring.WiringModel2 = Value
                             ' The component may reject or change the value. Reading it back and
                             ' stopping here keeps this row unchanged when the component did not
@@ -81,7 +81,7 @@ Namespace AzData
                             End If
                         End If
 
-                    Case AzComponentType.wiring
+                    Case AzComponentType.配线
                         componentData.Name = Value
                         If componentData.Name <> Value Then
                             Return
@@ -117,14 +117,14 @@ Namespace AzData
                 ' Only wiringPipe and generalWiring accept a count change. The check happens after
                 ' the component is looked up, so an unsupported type still needs a component to be
                 ' found.
-                If componentData.ComponentType = AzComponentType.wiringPipe OrElse componentData.ComponentType = AzComponentType.generalWiring Then
+                If componentData.ComponentType = AzComponentType.配线配管 OrElse componentData.ComponentType = AzComponentType.普通配线 Then
                     Dim g = CType(componentData, GeneralWiring)
                     ' The type is Byte, so this rejects only 0, and values above 255 cannot reach
                     ' the setter.
                     If Value < 1 Then
                         Throw New Exception("配线根数必须为大于0的整数值！")
                     End If
-                    If Me.ComponentType = AzComponentType.wiring Then
+                    If Me.ComponentType = AzComponentType.配线 Then
                         g.WiringCount2 = Value
                         If g.WiringCount2 <> Value Then
                             Return
@@ -174,7 +174,7 @@ Namespace AzData
                 Else
                     Value = Value.Trim()
                     Select Case Me.ComponentType
-                        Case AzComponentType.wiring, AzComponentType.generalWiring, AzComponentType.wiringPipe
+                        Case AzComponentType.配线, AzComponentType.普通配线, AzComponentType.配线配管
                             ' The expression is validated before it is stored, so an invalid entry
                             ' throws and leaves the previous text in place.
                             If StringOperate.CalcSimpleStrValue3(Value, reserveValue1) Then
@@ -263,16 +263,16 @@ Namespace AzData
 
         Public Overrides Function GetDisplayName() As String
             Select Case Me.ComponentType
-                Case AzComponentType.wiring
+                Case AzComponentType.配线
                     Return Me.Name
-                Case AzComponentType.wiringPipe
+                Case AzComponentType.配线配管
                     Dim wiringPipe As WiringPipe = CType(Me.QuantityItem.KindProject.GetComponentById(Me.PropertyId), WiringPipe)
                     Return wiringPipe.Pipe.GetDisplayName()
-                Case AzComponentType.metalPipeWiring
+                Case AzComponentType.金属软管配线
                     Dim wiringPipe As MetalPipeWiring = CType(Me.QuantityItem.KindProject.GetComponentById(Me.PropertyId), MetalPipeWiring)
                     Return wiringPipe.Pipe.GetDisplayName()
 
-                Case AzComponentType.generalWiring
+                Case AzComponentType.普通配线
                     Dim aa As GeneralWiring = CType(Me.QuantityItem.KindProject.GetComponentById(Me.PropertyId), GeneralWiring)
                     ' Superelevated general wiring is marked in the displayed name.
                     If aa.SuperElevation Then
@@ -288,15 +288,15 @@ Namespace AzData
             If Me._wiringModel.Length = 0 Then Return ""
             Dim componentData As AzComponent = Me.QuantityItem.KindProject.GetComponentById(Me.PropertyId)
             Select Case componentData.ComponentType
-                Case AzComponentType.generalWiring
+                Case AzComponentType.普通配线
                     Dim wiring As GeneralWiring = CType(componentData, GeneralWiring)
                     ' Comprehensive wiring laid in a cableway gets the "(CT)" suffix.
-                    If wiring.LayType = WiringLayType.Cableway AndAlso wiring.WiringType = WiringType.Comprehensive Then
+                    If wiring.LayType = WiringLayType.桥架 AndAlso wiring.WiringType = WiringType.电线 Then
                         Return $"{Me._wiringModel}(CT)"
                     End If
-                Case AzComponentType.wiring
+                Case AzComponentType.配线
                     Dim wiring As Wiring = CType(componentData, Wiring)
-                    If wiring.LayType = WiringLayType.Cableway AndAlso wiring.Type = WiringType.Comprehensive Then
+                    If wiring.LayType = WiringLayType.桥架 AndAlso wiring.Type = WiringType.电线 Then
                         Return $"{Me._wiringModel}(CT)"
                     End If
             End Select
@@ -310,7 +310,7 @@ Namespace AzData
             ' This branch runs for wiring, generalWiring and wiringPipe rows. The graphic reserve
             ' from the file is folded into the manual reserve text, and the total reserve is
             ' evaluated from that merged text.
-            If Not (Me.ComponentType <> AzComponentType.wiring AndAlso Me.ComponentType <> AzComponentType.generalWiring) OrElse Me.ComponentType = AzComponentType.wiringPipe Then
+            If Not (Me.ComponentType <> AzComponentType.配线 AndAlso Me.ComponentType <> AzComponentType.普通配线) OrElse Me.ComponentType = AzComponentType.配线配管 Then
                 Dim reserveGraphic As String = xmlNode.Attribute("ReserveGraphic").Value.Trim
                 Me._reserveUser = xmlNode.Attribute("Reserve").Value.Trim
                 If String.IsNullOrEmpty(Me._reserveUser) Then
@@ -360,7 +360,7 @@ Namespace AzData
         ''' 设置图形预留表达式
         ''' </summary>
         Public Function SetWiringGraphicReserve(reserveFormula As String) As Boolean
-            If Me.ComponentType <> AzComponentType.wiringPipe AndAlso Me.ComponentType <> AzComponentType.generalWiring Then
+            If Me.ComponentType <> AzComponentType.配线配管 AndAlso Me.ComponentType <> AzComponentType.普通配线 Then
                 Return False
             End If
             reserveFormula = reserveFormula.Trim
@@ -379,7 +379,7 @@ Namespace AzData
                     ' Child wiring rows are given the same graphic reserve, each combined with
                     ' that child's own manual reserve.
                     For Each item As ElectricPhysicalQuantity In Me.ChildDatas
-                        If item.ComponentType = AzComponentType.wiring Then
+                        If item.ComponentType = AzComponentType.配线 Then
                             Dim userValue As String = $"{reserveFormula}+{item._reserveUser}".TrimEnd("+"c)
                             reserveValue1 = 0
                             If String.IsNullOrEmpty(userValue) OrElse StringOperate.CalcSimpleStrValue5($"{reserveFormula}+{item._reserveUser}".TrimEnd("+"c), reserveValue1) Then
@@ -407,7 +407,7 @@ Namespace AzData
             End If
 
             Select Case Me.ComponentType
-                Case AzComponentType.wiringPipe
+                Case AzComponentType.配线配管
                     Dim wiringPipe As WiringPipe = CType(Me.QuantityItem.KindProject.GetComponentById(Me.PropertyId), WiringPipe)
                     Me._wiringModel = wiringPipe.WiringModel1
                     Me._wiringCount = wiringPipe.WiringCount1
@@ -415,25 +415,25 @@ Namespace AzData
                     ' a second conductor set.
                     If wiringPipe.Wiring2 IsNot Nothing AndAlso Me.ChildDatas.Count = 1 Then
                         Dim wiring As ElectricPhysicalQuantity = CType(Me.ChildDatas(0), ElectricPhysicalQuantity)
-                        If wiring.ComponentType = AzComponentType.wiring Then
+                        If wiring.ComponentType = AzComponentType.配线 Then
                             wiring._wiringModel = wiringPipe.WiringModel2
                             wiring._wiringCount = wiringPipe.WiringCount2
                             wiring.RefreshData()
                         End If
                     End If
-                Case AzComponentType.generalWiring
+                Case AzComponentType.普通配线
                     Dim generalWiring As GeneralWiring = CType(Me.QuantityItem.KindProject.GetComponentById(Me.PropertyId), GeneralWiring)
                     Me._wiringModel = generalWiring.WiringModel1
                     Me._wiringCount = generalWiring.WiringCount1
                     If (generalWiring.Wiring2) IsNot Nothing AndAlso Me.ChildDatas.Count = 1 Then
                         Dim wiring As ElectricPhysicalQuantity = CType(Me.ChildDatas(0), ElectricPhysicalQuantity)
-                        If wiring.ComponentType = AzComponentType.wiring Then
+                        If wiring.ComponentType = AzComponentType.配线 Then
                             wiring._wiringModel = generalWiring.WiringModel2
                             wiring._wiringCount = generalWiring.WiringCount2
                             wiring.RefreshData()
                         End If
                     End If
-                Case AzComponentType.wiring
+                Case AzComponentType.配线
                     ' For a plain wiring component, its name is the wiring model.
                     Me._wiringModel = Me.QuantityItem.KindProject.GetComponentById(Me.PropertyId).Name
             End Select
@@ -484,7 +484,7 @@ Namespace AzData
         Friend Sub New(ByVal physicalQuantityItem As PhysicalQuantityItem, ByVal systemData As AzSystemBase, ByVal propertyId As Integer, ByVal isUserAdd As Boolean, Optional ByVal isCreateChildComponent As Boolean = True)
             MyBase.New(physicalQuantityItem, systemData, propertyId, isUserAdd)
             Select Case Me.ComponentType
-                Case AzComponentType.wiringPipe
+                Case AzComponentType.配线配管
                     Dim wiringPipe As WiringPipe = CType(Me.QuantityItem.KindProject.GetComponentById(propertyId), WiringPipe)
                     Me.SetComponentName(wiringPipe.PipeModel)
                     Me._wiringModel = wiringPipe.WiringModel1
@@ -499,7 +499,7 @@ Namespace AzData
                         workBookData100102._wiringCount = wiringPipe.WiringCount2
                         Me.AddChildData(workBookData100102, False)
                     End If
-                Case AzComponentType.metalPipeWiring
+                Case AzComponentType.金属软管配线
                     Dim metalPipeWiring As MetalPipeWiring = CType(Me.QuantityItem.KindProject.GetComponentById(propertyId), MetalPipeWiring)
                     Me.SetComponentName(metalPipeWiring.PipeModel)
                     Me._wiringModel = metalPipeWiring.WiringModel1
@@ -511,9 +511,9 @@ Namespace AzData
                         workBookData100102._wiringCount = metalPipeWiring.WiringCount2
                         Me.AddChildData(workBookData100102, False)
                     End If
-                Case AzComponentType.generalWiring
+                Case AzComponentType.普通配线
                     Dim generalWiring As GeneralWiring = CType(Me.QuantityItem.KindProject.GetComponentById(propertyId), GeneralWiring)
-                    If generalWiring.LayType = WiringLayType.Cableway Then
+                    If generalWiring.LayType = WiringLayType.桥架 Then
                         Me.SetComponentName("桥架配线")
                     Else
                         Me.SetComponentName(Me.ComponentType.ToString)
@@ -527,7 +527,7 @@ Namespace AzData
                         workBookData100102._wiringCount = generalWiring.WiringCount2
                         Me.AddChildData(workBookData100102, False)
                     End If
-                Case AzComponentType.wiring
+                Case AzComponentType.配线
                     Me.SetComponentName(Me.ComponentType.ToString)
                     ' A plain wiring row always starts with one conductor.
                     Me._wiringCount = 1
@@ -542,7 +542,7 @@ Namespace AzData
         Friend Sub New(ByVal physicalQuantityItem As PhysicalQuantityItem, ByVal systemData As AzSystemBase, ByVal propertyId As Integer, ByVal computeItemName As ComputationalItemType, ByVal isComputeRulesGroup As Boolean, ByVal isUserAdd As Boolean, Optional ByVal isCreateChildComponent As Boolean = True)
             MyBase.New(physicalQuantityItem, systemData, propertyId, CUInt(computeItemName) <> 0, isComputeRulesGroup, isUserAdd)
             Select Case Me.ComponentType
-                Case AzComponentType.wiringPipe
+                Case AzComponentType.配线配管
                     Dim wiringPipe As WiringPipe = CType(Me.QuantityItem.KindProject.GetComponentById(propertyId), WiringPipe)
                     Me.SetComponentName(wiringPipe.PipeModel)
                     Me._wiringModel = wiringPipe.WiringModel1
@@ -554,7 +554,7 @@ Namespace AzData
                         workBookData100102._wiringCount = wiringPipe.WiringCount2
                         Me.AddChildData(workBookData100102, False)
                     End If
-                Case AzComponentType.metalPipeWiring
+                Case AzComponentType.金属软管配线
                     Dim metalPipeWiring As MetalPipeWiring = CType(Me.QuantityItem.KindProject.GetComponentById(propertyId), MetalPipeWiring)
                     Me.SetComponentName(metalPipeWiring.PipeModel)
                     Me._wiringModel = metalPipeWiring.WiringModel1
@@ -566,9 +566,9 @@ Namespace AzData
                         workBookData100102._wiringCount = metalPipeWiring.WiringCount2
                         Me.AddChildData(workBookData100102, False)
                     End If
-                Case AzComponentType.generalWiring
+                Case AzComponentType.普通配线
                     Dim generalWiring As GeneralWiring = CType(Me.QuantityItem.KindProject.GetComponentById(propertyId), GeneralWiring)
-                    If generalWiring.LayType = WiringLayType.Cableway Then
+                    If generalWiring.LayType = WiringLayType.桥架 Then
                         Me.SetComponentName("桥架配线")
                     Else
                         Me.SetComponentName(Me.ComponentType.ToString)
@@ -582,7 +582,7 @@ Namespace AzData
                         workBookData100102._wiringCount = generalWiring.WiringCount2
                         Me.AddChildData(workBookData100102, False)
                     End If
-                Case AzComponentType.wiring
+                Case AzComponentType.配线
                     Me.SetComponentName(Me.ComponentType.ToString)
                     Me._wiringCount = 1
                     Me._wiringModel = Me.QuantityItem.KindProject.GetComponentById(propertyId).Name
@@ -594,7 +594,7 @@ Namespace AzData
         Friend Sub New(ByVal physicalQuantityItem As PhysicalQuantityItem, ByVal systemData As AzSystemBase, ByVal propertyId As Integer, ByVal isComputeRulesGroup As Boolean, ByVal isSingleComputeRules As Boolean, ByVal isUserAdd As Boolean, Optional ByVal isCreateChildComponent As Boolean = True)
             MyBase.New(physicalQuantityItem, systemData, propertyId, isComputeRulesGroup, isSingleComputeRules, isUserAdd)
             Select Case Me.ComponentType
-                Case AzComponentType.wiringPipe
+                Case AzComponentType.配线配管
                     Dim wiringPipe As WiringPipe = CType(Me.QuantityItem.KindProject.GetComponentById(propertyId), WiringPipe)
                     Me.SetComponentName(wiringPipe.PipeModel)
                     Me._wiringModel = wiringPipe.WiringModel1
@@ -606,7 +606,7 @@ Namespace AzData
                         workBookData100102._wiringCount = wiringPipe.WiringCount2
                         Me.AddChildData(workBookData100102, False)
                     End If
-                Case AzComponentType.metalPipeWiring
+                Case AzComponentType.金属软管配线
                     Dim metalPipeWiring As MetalPipeWiring = CType(Me.QuantityItem.KindProject.GetComponentById(propertyId), MetalPipeWiring)
                     Me.SetComponentName(metalPipeWiring.PipeModel)
                     Me._wiringModel = metalPipeWiring.WiringModel1
@@ -618,9 +618,9 @@ Namespace AzData
                         workBookData100102._wiringCount = metalPipeWiring.WiringCount2
                         Me.AddChildData(workBookData100102, False)
                     End If
-                Case AzComponentType.generalWiring
+                Case AzComponentType.普通配线
                     Dim generalWiring As GeneralWiring = CType(Me.QuantityItem.KindProject.GetComponentById(propertyId), GeneralWiring)
-                    If generalWiring.LayType = WiringLayType.Cableway Then
+                    If generalWiring.LayType = WiringLayType.桥架 Then
                         Me.SetComponentName("桥架配线")
                     Else
                         Me.SetComponentName(Me.ComponentType.ToString)
@@ -634,7 +634,7 @@ Namespace AzData
                         workBookData100102._wiringCount = generalWiring.WiringCount2
                         Me.AddChildData(workBookData100102, False)
                     End If
-                Case AzComponentType.wiring
+                Case AzComponentType.配线
                     Me.SetComponentName(Me.ComponentType.ToString)
                     Me._wiringCount = 1
                     Me._wiringModel = Me.QuantityItem.KindProject.GetComponentById(propertyId).Name
@@ -752,7 +752,7 @@ Namespace AzData
         End Function
 
         Friend Sub CheckWiringCount()
-            If Me.ComponentType = AzComponentType.wiring AndAlso Me.Parent IsNot Nothing Then
+            If Me.ComponentType = AzComponentType.配线 AndAlso Me.Parent IsNot Nothing Then
                 Dim part As PhysicalQuantity = CType(Me.Parent, PhysicalQuantity)
                 If Not part.IsComponentData Then
                     Return

@@ -282,37 +282,37 @@ Public Class HvacKindProject
         End If
         ' A Nothing filter reads every setting; otherwise only the listed types are replaced and
         ' the rest keep their current values.
-        If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.AirConditionPipe) Then
+        If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.冷媒管径) Then
             ' The DataName text is the lookup key for saved files, so changing it stops existing
             ' data from being found.
             Dim node13 = nodeData.SelectSingleNode("./Parameter[@DataName='冷媒管径']")
             _airConditionPipe = CalculateParameter.ReadAirPipeCaliber(node13)
         End If
-        If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.AirDuctHanger) Then
+        If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.风管支架) Then
             Dim node14 = nodeData.SelectSingleNode("./Parameter[@DataName='风管支架']")
             _airDuctHanger = CalculateParameter.ReadAirDuctHanger(node14)
         End If
-        If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.AirDuctHangerPaint) Then
+        If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.风管支架刷漆) Then
             Dim node15 = nodeData.SelectSingleNode("./Parameter[@DataName='风管支架刷漆']")
             _airDuctHangerPaint = CalculateParameter.ReadAirDuctHangerPaint(node15)
         End If
-        If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.AirDuctInsulate) Then
+        If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.风管保温) Then
             Dim node16 = nodeData.SelectSingleNode("./Parameter[@DataName='风管保温']")
             _airDuctInsulate = CalculateParameter.ReadAirDuctInsualte(node16)
         End If
-        If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.AirDuctPaint) Then
+        If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.风管刷漆) Then
             Dim node17 = nodeData.SelectSingleNode("./Parameter[@DataName='风管刷漆']")
             _airDuctPaint = CalculateParameter.ReadAirDuctPaint(node17)
         End If
-        If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.AirductProtectiveLayer) Then
+        If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.风管保护层) Then
             Dim node18 = nodeData.SelectSingleNode("./Parameter[@DataName='风管保护层']")
             _airDuctProtectiveLayer = CalculateParameter.ReadAirDuctProtectiveLayer(node18)
         End If
-        If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.AirDuctValveDeduct) Then
+        If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.风管阀门扣减) Then
             Dim node19 = nodeData.SelectSingleNode("./Parameter[@DataName='风管阀门扣减']")
             _airDuctValveDeduct = CalculateParameter.ReadAirDuctValvDeduct(node19)
         End If
-        If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.AirDuctThickness) Then
+        If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.风管厚度) Then
             Dim node20 = nodeData.SelectSingleNode("./Parameter[@DataName='风管厚度']")
             _airDuctThickness = CalculateParameter.ReadAirDuctThickness(node20)
         End If
@@ -368,7 +368,7 @@ Public Class HvacKindProject
     ''' <param name="kindProjId">分项工程ID</param>
     <CLSCompliant(False)> Protected Friend Sub New(singleProjData As SingleProject, kindProjId As Byte)
         ' The specialty is fixed to Hvac; callers only choose the project and the sub-project id.
-        MyBase.New(singleProjData, kindProjId, AzSpecialityCategory.Hvac)
+        MyBase.New(singleProjData, kindProjId, AzSpecialityCategory.通风空调)
     End Sub
     ''' <summary>
     ''' 暖通项目数据构造函数
@@ -376,7 +376,7 @@ Public Class HvacKindProject
     ''' <param name="singleProjData">单位工程数据</param>
     ''' <param name="kindProjId">分项工程ID</param>
     <CLSCompliant(False)> Protected Sub New(singleProjData As SingleProject, kindProjId As Byte, systemManager As AzSystemManager)
-        MyBase.New(singleProjData, kindProjId, AzSpecialityCategory.Hvac, systemManager)
+        MyBase.New(singleProjData, kindProjId, AzSpecialityCategory.通风空调, systemManager)
     End Sub
 #End Region
 

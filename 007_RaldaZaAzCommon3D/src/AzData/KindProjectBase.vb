@@ -78,7 +78,7 @@ Namespace AzData
 
             ' In any other mode _systemManager stays Nothing. The SystemManager property then
             ' falls back to the document-wide manager for this trade.
-            If _singleProject.ProjectDocument.Pattern = ProjectDocumentPattern.绘图模式 Then
+            If _singleProject.ProjectDocument.Pattern = ProjectDocumentPattern.Create Then
                 _systemManager = New AzSystemManager(_singleProject.ProjectDocument, _specialityCategory)
             End If
 
@@ -175,11 +175,11 @@ Namespace AzData
                 ' an unmatched category gives Nothing.
                 If _systemManager IsNot Nothing Then Return _systemManager
                 Select Case _specialityCategory
-                    Case AzSpecialityCategory.强电
+                    Case AzSpecialityCategory.电气工程
                         Return _singleProject.ProjectDocument.ElectricSystemManger
-                    Case AzSpecialityCategory.给排水
+                    Case AzSpecialityCategory.水暖工程
                         Return _singleProject.ProjectDocument.PlumSystemManager
-                    Case AzSpecialityCategory.暖通
+                    Case AzSpecialityCategory.通风空调
                         Return _singleProject.ProjectDocument.HvacSystemManager
                     Case Else
                         Return Nothing
@@ -288,7 +288,7 @@ Namespace AzData
         End Function
 
         Public Sub RefreshData(ByVal refreshType As ReportDataType, Optional ByVal clearUnUseData As Boolean = True, Optional ByVal limitRowCount As Integer = -1)
-            If refreshType = ReportDataType.所有数据 OrElse refreshType = ReportDataType.实物量 Then
+            If refreshType = ReportDataType.All OrElse refreshType = ReportDataType.Physical Then
                 ' On the first refresh, grouping is switched on with the single project's default
                 ' group parameter. After that, later refreshes keep whatever GroupLevel is already
                 ' set.
@@ -298,8 +298,8 @@ Namespace AzData
                 End If
                 Me.PhysicalQuantityItem.RefreshData(clearUnUseData, limitRowCount)
             End If
-            If refreshType = ReportDataType.所有数据 OrElse refreshType = ReportDataType.汇总量 Then Me.SumQuantityItem.RefreshQuantity()
-            If refreshType = ReportDataType.所有数据 OrElse refreshType = ReportDataType.清单定额 Then Me.BillQuotaQuantityItem.RefreshQuantity()
+            If refreshType = ReportDataType.All OrElse refreshType = ReportDataType.Sum Then Me.SumQuantityItem.RefreshQuantity()
+            If refreshType = ReportDataType.All OrElse refreshType = ReportDataType.Bill Then Me.BillQuotaQuantityItem.RefreshQuantity()
             ' The event is raised for every call, including when refreshType matches none of the
             ' branches above.
             _singleProject.ProjectDocument.OnReportDataChanged(New ReportDataChangedEventArgs(refreshType))
@@ -487,7 +487,7 @@ Namespace AzData
                 ' An empty section gets no sheet unless InputEmptyReport is set.
                 If exportArgs.InputEmptyReport OrElse _physicalItem.Item.Count > 0 Then
                     Dim workSheet As DevExpress.Spreadsheet.Worksheet = workBook.Worksheets.Add(sheetName & "-实物量")
-                    If Me.SpecialityCategory = AzSpecialityCategory.强电 Then
+                    If Me.SpecialityCategory = AzSpecialityCategory.电气工程 Then
                         ' The new sheet copies the layout of a template sheet, which must already
                         ' be in the workbook. Electrical uses its own physical-quantity template,
                         ' and every other trade shares "OtherPhysical".

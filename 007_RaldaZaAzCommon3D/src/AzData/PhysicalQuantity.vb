@@ -107,13 +107,13 @@ Namespace AzData
                     ' values outside -128 to 127.
                     orderId = CSByte(groupData.Name)
                     MyBase.Name = "楼层：" & _quantityItem.KindProject.SingleProject.GetFloorName(orderId)
-                Case QuantityGroupType.RfxPmCategory
+                Case QuantityGroupType.Property
                     If String.IsNullOrEmpty(groupData.Name) Then
                         MyBase.Name = groupData.Group.PropertyName & "：空"
                     Else
                         MyBase.Name = groupData.Group.PropertyName & "：" & groupData.Name
                     End If
-                Case QuantityGroupType.Region
+                Case QuantityGroupType.RegionId
                     Dim arg As New NeedRegionNameEventArgs(CLng(groupData.Name))
                     physicalQuantityItem.KindProject.SingleProject.ProjectDocument.NotifyGetRegionName(arg)
                     MyBase.Name = "区域：" & arg.RegionName
@@ -122,7 +122,7 @@ Namespace AzData
                     If arg.RegionName = "未定义" Then
                         orderId = 100
                     End If
-                Case QuantityGroupType.CalculationProjectGroup
+                Case QuantityGroupType.TotalValue
                     ' Calculation project groups have an empty stored name.
                     MyBase.Name = ""
                 Case Else
@@ -335,7 +335,7 @@ Namespace AzData
             ' speciality must also match.
             If Not Me._quantityItem.KindProject.SingleProject.ProjectDocument.Equals(otherPhysical._quantityItem.KindProject.SingleProject.ProjectDocument) Then Return False
             Dim ppg As AzComponentGroup = ComponentMethod.GetComponentGroupByType(otherPhysical.ComponentType)
-            If ppg <> AzComponentGroup.PipeAccessory Then
+            If ppg <> AzComponentGroup.管道附件 Then
                 If Me._quantityItem.KindProject.SpecialityCategory <> otherPhysical._quantityItem.KindProject.SpecialityCategory Then Return False
             End If
             _remark = otherPhysical._remark
@@ -489,13 +489,13 @@ Namespace AzData
                 If value = MyBase.Name Then Return
                 If _isComponentData Then
                     Dim componentData As AzComponent = _quantityItem.KindProject.SingleProject.ProjectDocument.GetComponent(_propertyId)
-                    If _componentType = AzComponentType.ConduitWiring Then
+                    If _componentType = AzComponentType.配线配管 Then
                         Dim wiringPipeData As WiringPipe = DirectCast(componentData, WiringPipe)
                         wiringPipeData.PipeModel = value
                         ' The new name is applied to the component first. If the component's
                         ' setter did not keep the value, the rename stops silently.
                         If wiringPipeData.PipeModel <> value Then Return
-                    ElseIf _componentType = AzComponentType.MetalPipeWiring Then
+                    ElseIf _componentType = AzComponentType.金属软管配线 Then
                         Dim metalPipeData As MetalPipeWiring = DirectCast(componentData, MetalPipeWiring)
                         metalPipeData.PipeModel = value
                         If metalPipeData.PipeModel <> value Then Return
@@ -506,11 +506,11 @@ Namespace AzData
                     ' For non-electric pipes, a missing outside or nominal diameter is filled from
                     ' the project's diameter mapping. The connection type is recomputed only in
                     ' plumbing projects with a positive nominal diameter; otherwise it is cleared.
-                    If TypeOf componentData Is Pipe AndAlso Not _quantityItem.KindProject.SpecialityCategory = AzSpecialityCategory.Electric Then
+                    If TypeOf componentData Is Pipe AndAlso Not _quantityItem.KindProject.SpecialityCategory = AzSpecialityCategory.电气工程 Then
                         Dim pipeData As Pipe = DirectCast(componentData, Pipe)
                         Dim diameterParam As ICalcParam = Nothing
                         Dim connectParam As CalcParameter.ConduitConnectModelA = Nothing
-                        If _quantityItem.KindProject.SpecialityCategory = AzSpecialityCategory.Plumbing Then
+                        If _quantityItem.KindProject.SpecialityCategory = AzSpecialityCategory.水暖工程 Then
                             Dim plumbingProject As PlumbingKindProject = DirectCast(_quantityItem.KindProject, PlumbingKindProject)
                             diameterParam = plumbingProject.ConduitDiameter
                             connectParam = plumbingProject.ConduitConnect
@@ -755,8 +755,8 @@ Namespace AzData
                 ' Without its own unit, a custom component or pipe accessory reads the component's
                 ' "计量单位" property. Other types use the unit configured for their type.
                 If String.IsNullOrEmpty(_unit) Then
-                    If _componentType = AzComponentType.CustomComponent OrElse
-                        ComponentMethod.GetComponentGroupByType(_componentType) = AzComponentGroup.PipeAccessory Then
+                    If _componentType = AzComponentType.点 OrElse
+                        ComponentMethod.GetComponentGroupByType(_componentType) = AzComponentGroup.管道附件 Then
                         Return _quantityItem.KindProject.GetComponentById(_propertyId).GetComponentProperty()("计量单位")
                     Else
                         Return BaseConfig.GetComponentConfig(_componentType).Unit
@@ -771,7 +771,7 @@ Namespace AzData
                 If String.IsNullOrEmpty(value) OrElse value = _unit Then Return
                 ' For user-added pipe accessories, the unit is held in the component properties.
                 ' _unit changes only if the component update succeeds.
-                If _isUserAdd AndAlso ComponentMethod.GetComponentGroupByType(_componentType) = AzComponentGroup.PipeAccessory Then
+                If _isUserAdd AndAlso ComponentMethod.GetComponentGroupByType(_componentType) = AzComponentGroup.管道附件 Then
                     Dim properties As Dictionary(Of String, String) = _quantityItem.KindProject.GetComponentById(_propertyId).GetComponentProperty()
                     properties("计量单位") = value
                     Dim newComponent As AzComponent = ComponentMethod.CreateComponent(properties)
@@ -1138,11 +1138,11 @@ Namespace AzData
         Public Overridable Function UpdataComponentProperty(componentData As AzComponent, Optional isCommonSet As Boolean = False) As Boolean
             ' Returns False when the component type differs from this line's type, except on
             ' base-component lines.
-            If _componentType <> AzComponentType.BaseComponent AndAlso
+            If _componentType <> AzComponentType.配线 AndAlso
                 componentData.ComponentType <> _componentType Then Return False
             Dim parentTempData As PhysicalQuantity = Nothing
             Dim newHashCode As Integer = componentData.GetPropertyHash
-            If _componentType = AzComponentType.BaseComponent AndAlso
+            If _componentType = AzComponentType.配线 AndAlso
                 Me.Parent IsNot Nothing AndAlso
                 TypeOf Me.Parent Is PhysicalQuantity Then
                 parentTempData = CType(Me.Parent, PhysicalQuantity)
@@ -1183,21 +1183,21 @@ Namespace AzData
                 If TypeOf componentData Is GeneralWiring AndAlso
                     Me.ChildDatas.Count = 1 Then
                     Dim subD As ElectricPhysicalQuantity = DirectCast(Me.ChildDatas(0), ElectricPhysicalQuantity)
-                    If subD.ComponentType = AzComponentType.BaseComponent Then
+                    If subD.ComponentType = AzComponentType.配线 Then
                         Dim subIDs As Integer() = _quantityItem.KindProject.SingleProject.ProjectDocument.GetComponentSubPropertyId(eventArg1.NewPropertyId)
-                        If ComponentType = AzComponentType.ConduitWiring OrElse
-                            ComponentType = AzComponentType.MetalPipeWiring Then
+                        If ComponentType = AzComponentType.配线配管 OrElse
+                            ComponentType = AzComponentType.金属软管配线 Then
                             subD._propertyId = subIDs(2)
-                        ElseIf ComponentType = AzComponentType.CableWiring Then
+                        ElseIf ComponentType = AzComponentType.普通配线 Then
                             subD._propertyId = subIDs(1)
                         End If
                     End If
                 End If
             ElseIf parentTempData.IsComponentData Then
-                If parentTempData.ComponentType = AzComponentType.ConduitWiring Then
+                If parentTempData.ComponentType = AzComponentType.配线配管 Then
                     _quantityItem.KindProject.SingleProject.ProjectDocument.AddComponentProperty(componentData.GetComponentProperty, eventArg1.NewPropertyId)
                     _propertyId = _quantityItem.KindProject.SingleProject.ProjectDocument.GetComponentSubPropertyId(eventArg1.NewPropertyId)(2)
-                ElseIf parentTempData.ComponentType = AzComponentType.CableWiring Then
+                ElseIf parentTempData.ComponentType = AzComponentType.普通配线 Then
                     _quantityItem.KindProject.SingleProject.ProjectDocument.AddComponentProperty(componentData.GetComponentProperty, eventArg1.NewPropertyId)
                     _propertyId = _quantityItem.KindProject.SingleProject.ProjectDocument.GetComponentSubPropertyId(eventArg1.NewPropertyId)(1)
                 Else
@@ -1212,11 +1212,11 @@ Namespace AzData
             End If
             '更新Name
             Select Case ComponentType
-                Case AzComponentType.ConduitWiring
+                Case AzComponentType.配线配管
                     MyBase.Name = DirectCast(componentData, WiringPipe).PipeModel
-                Case AzComponentType.MetalPipeWiring
+                Case AzComponentType.金属软管配线
                     MyBase.Name = DirectCast(componentData, MetalPipeWiring).PipeModel
-                Case AzComponentType.BaseComponent, AzComponentType.CableWiring
+                Case AzComponentType.配线, AzComponentType.普通配线
 
                 Case Else
                     MyBase.Name = componentData.Name

@@ -145,7 +145,7 @@ Namespace AzData
                 If value AndAlso _groupLevel Is Nothing Then Return
                 _sumByCustomGroup = value
                 RefreshData(_isClearUnUseData, limitRowCount)
-                _kindProject.SingleProject.ProjectDocument.OnReportDataChanged(New ReportDataChangedEventArgs(ReportDataType.PhysicalQuantity))
+                _kindProject.SingleProject.ProjectDocument.OnReportDataChanged(New ReportDataChangedEventArgs(ReportDataType.Physical))
             End Set
         End Property
         ''' <summary>
@@ -210,7 +210,7 @@ Namespace AzData
                         sysPhysical = _kindProject.SystemManager.AddSystem(singleQuantity.SystemId, String.Format("缺失({0})", singleQuantity.SystemId))
                         sysPhysical.Remove(False)
                     End If
-                    If KindProject.SpecialityCategory = AzSpecialityCategory.ElectricCapital Then
+                    If KindProject.SpecialityCategory = AzSpecialityCategory.电气工程 Then
                         singlePhysicalData = New ElectricPhysicalQuantity(Me, sysPhysical, singleQuantity.PropertyId, False, True)
                     Else
                         singlePhysicalData = New PhysicalQuantity(Me, sysPhysical, singleQuantity.PropertyId, True, False)
@@ -251,7 +251,7 @@ Namespace AzData
             If clipboardData Is Nothing Then Return False
             If Not clipboardData.Value(0).QuantityItem._kindProject.SingleProject.ProjectDocument.Equals(_kindProject.SingleProject.ProjectDocument) Then Return False
             For Each physicalData As PhysicalQuantity In clipboardData.Value
-                If ComponentMethod.GetComponentGroupByType(physicalData.ComponentType) = AzComponentGroup.Group Then Return True
+                If ComponentMethod.GetComponentGroupByType(physicalData.ComponentType) = AzComponentGroup.通用构件 Then Return True
             Next
             Return clipboardData.Value(0).QuantityItem._kindProject.SpecialityCategory = _kindProject.SpecialityCategory
         End Function
@@ -354,9 +354,9 @@ Namespace AzData
                         typeName = DirectCast(physicalData, ElectricPhysicalQuantity).WiringModel
                     Else
                         Select Case physicalData.ComponentType
-                            Case AzComponentType.Pipeline
+                            Case AzComponentType.配线配管
                                 nextLevel = True
-                            Case AzComponentType.Brackets, AzComponentType.Inventory
+                            Case AzComponentType.配线, AzComponentType.普通配线
                                 typeName = DirectCast(physicalData, ElectricPhysicalQuantity).WiringModel
                         End Select
                     End If
@@ -626,7 +626,7 @@ Namespace AzData
                 Dim componentData As AzBase3D.Component.AzComponent = _kindProject.SingleProject.ProjectDocument.GetComponentById(clipboardItem.PropertyId)
                 Dim physicalInfo As PhysicalQuantity = Nothing
                 If Not physicalInfo.IsUserAdd OrElse Not checkedClipboardDataHashSet Then
-                    Dim physicalDatas As List(Of TreeData) = physicalInfo.GetAllDatas()
+                    Dim physicalDatas As List(Of TreeData) = physicalInfo.GetAllDatas(True)
                     For Each physicalData As PhysicalQuantity In physicalDatas
                         lisPasteSuccess.Add(physicalData)
                     Next
@@ -636,7 +636,7 @@ Namespace AzData
                 End If
                 ' A Group component landing in a system of another system type is given a clone
                 ' carrying the target system type.
-                If ComponentMethod.GetComponentGroupByType(componentData.ComponentType) = AzComponentGroup.Group AndAlso componentData.SystemType <> azSystem.SystemType Then
+                If ComponentMethod.GetComponentGroupByType(componentData.ComponentType) = AzComponentGroup.通用构件 AndAlso componentData.SystemType <> azSystem.SystemType Then
                     Dim newData As AzBase3D.Component.AzComponent = componentData.DeepClone
                     newData.SystemType = azSystem.SystemType
                     physicalInfo.UpdataComponentProperty(newData, False)
@@ -658,7 +658,7 @@ Namespace AzData
             ' Child rows cannot be removed on their own; the parent row has to be removed instead.
             If physicalQuantity.IsChildPhysical Then Throw New Exception("给定的实物量数据不允许执行删除操作！")
             ' The row and all its descendants are removed.
-            Dim datas As List(Of TreeData) = physicalQuantity.GetAllDatas
+            Dim datas As List(Of TreeData) = physicalQuantity.GetAllDatas(True)
             Dim removePhysical As PhysicalQuantity = Nothing
             Dim referDic As Dictionary(Of Integer, PhysicalQuantity) = Nothing
 
@@ -694,7 +694,7 @@ Namespace AzData
                 _item.Remove(physicalItem)
             Next
             ' isRealTime rebuilds the whole project report without a row limit.
-            If isRealTime Then _kindProject.RefreshData(ReportDataType.PhysicalQuantity, True, -1)
+            If isRealTime Then _kindProject.RefreshData(ReportDataType.Physical, True, -1)
         End Sub
         ''' <summary>
         ''' 设置剪切板值
@@ -932,7 +932,7 @@ Namespace AzData
                 Return False
             End If
             ' Group components may be copied across speciality categories.
-            If ComponentMethod.GetComponentGroupByType(sourcePhysical.ComponentType) <> AzComponentGroup.Group Then
+            If ComponentMethod.GetComponentGroupByType(sourcePhysical.ComponentType) <> AzComponentGroup.通用构件 Then
                 If sourcePhysical.QuantityItem._kindProject.SpecialityCategory <> _kindProject.SpecialityCategory Then Return False
             End If
             ' Copying graphics is refused only onto the system the row already belongs to. Copying
@@ -1015,7 +1015,7 @@ Namespace AzData
         Private Function InsertPhysicalQuantity(ByVal azSystem As AzBase3D.BaseData.AzSystemBase, ByVal componentData As AzBase3D.Component.AzComponent, ByVal isUserAdd As Boolean, Optional ByRef isExist As Boolean = False) As PhysicalQuantity
             isExist = False
             Dim dicSubPhysicals As Dictionary(Of Integer, PhysicalQuantity) = Nothing
-            Dim convertComponentProperty As AzBase3D.Component.AzComponentProperty = componentData.GetComponentProperty()
+            Dim convertComponentProperty As Dictionary(Of String, String) = componentData.GetComponentProperty()
             Dim propertyId As Integer = _kindProject.SingleProject.ProjectDocument.AddComponentProperty(convertComponentProperty, 0)
             If isUserAdd Then
                 If dicUserPhysical.TryGetValue(azSystem.ID, dicSubPhysicals) Then
@@ -1035,7 +1035,7 @@ Namespace AzData
                 End If
             End If
             Dim pysicalData As PhysicalQuantity = Nothing
-            If _kindProject.SpecialityCategory = AzSpecialityCategory.ElectricCapital Then
+            If _kindProject.SpecialityCategory = AzSpecialityCategory.电气工程 Then
                 pysicalData = New ElectricPhysicalQuantity(Me, azSystem, propertyId, isUserAdd, True)
             Else
                 pysicalData = New PhysicalQuantity(Me, azSystem, propertyId, isUserAdd)
@@ -1335,7 +1335,7 @@ Namespace AzData
                 ID = physicalDataNode.GetAttribute("ID")
                 PID = physicalDataNode.GetAttribute("Pid")
                 Dim physicalData As PhysicalQuantity
-                If _kindProject.SpecialityCategory = AzSpecialityCategory.ElectricCapital Then
+                If _kindProject.SpecialityCategory = AzSpecialityCategory.电气工程 Then
                     physicalData = New ElectricPhysicalQuantity(Me, physicalDataNode)
                 Else
                     physicalData = New PhysicalQuantity(Me, physicalDataNode)
@@ -1479,7 +1479,7 @@ Namespace AzData
         Private Sub RefreshBySystem()
             _kindProject.SingleProject.ProjectDocument.OnRefreshingPhysicalQuantity(New RefreshPhysicalQuantityEventArgs(_kindProject))
             Dim createMethod As CreatePhysicalBySystem = Nothing
-            If KindProject.SpecialityCategory = AzSpecialityCategory.ElectricCapital Then
+            If KindProject.SpecialityCategory = AzSpecialityCategory.电气工程 Then
                 createMethod = AddressOf CreateElecPhysicalBySystem
             Else
                 createMethod = AddressOf CreateUnElecPhysicalBySystem
@@ -1633,7 +1633,7 @@ Namespace AzData
                 ' SumByCustomGroup is turned on.
                 If _sumByCustomGroup Then
                     RefreshByCustomLevel()
-                    _kindProject.SingleProject.ProjectDocument.OnReportDataChanged(New ReportDataChangedEventArgs(ReportDataType.PhysicalQuantity))
+                    _kindProject.SingleProject.ProjectDocument.OnReportDataChanged(New ReportDataChangedEventArgs(ReportDataType.Physical))
                 End If
             End Set
         End Property
@@ -1728,7 +1728,7 @@ Namespace AzData
         ''' </summary>
         Private Function GetWithCustomerDataPhysicals() As PhysicalQuantity()
             Dim createMethod As CreatePhysicalBySystem = Nothing
-            If _kindProject.SpecialityCategory = AzSpecialityCategory.ElectricCapital Then
+            If _kindProject.SpecialityCategory = AzSpecialityCategory.电气工程 Then
                 createMethod = AddressOf CreateElecPhysicalBySystem
             Else
                 createMethod = AddressOf CreateUnElecPhysicalBySystem
@@ -1771,7 +1771,7 @@ Namespace AzData
         Private Sub AddCustomerDataPhysical(ByVal rootData As TreeData, ByVal customerDataPhysicals As IEnumerable(Of PhysicalQuantity))
             If customerDataPhysicals Is Nothing OrElse customerDataPhysicals.Count = 0 Then Exit Sub
             Dim defaultGroupData As PhysicalQuantity = Nothing
-            If _kindProject.SpecialityCategory = AzSpecialityCategory.ElectricCapital Then
+            If _kindProject.SpecialityCategory = AzSpecialityCategory.电气工程 Then
                 defaultGroupData = New ElectricPhysicalQuantity(Me, "未分组")
             Else
                 defaultGroupData = New PhysicalQuantity(Me, "未分组")
@@ -1839,7 +1839,7 @@ Namespace AzData
             Dim dicGroupToPysical As Dictionary(Of Integer, PhysicalQuantity) = New Dictionary(Of Integer, PhysicalQuantity)
             '创建子节点，子节点就是最后一层节点，它可能存在众多构件数据
             Dim createMethod As CreatePhysicalByGroup = Nothing
-            If _kindProject.SpecialityCategory = AzSpecialityCategory.ElectricCapital Then
+            If _kindProject.SpecialityCategory = AzSpecialityCategory.电气工程 Then
                 createMethod = AddressOf CreateElecPhysicalyByGroup
             Else
                 createMethod = AddressOf CreateUnElecPhysicalyByGroup

@@ -270,48 +270,48 @@ Namespace AzData
         Friend Overrides Sub ReadCalcParamFromXml(nodeData As Xml.XmlElement, Optional paramItem As HashSet(Of CalculateParameterType) = Nothing)
             Dim node As Xml.XmlNode
 
-            If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.ConduitConnect) Then
+            If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.管道连接) Then
                 ' SelectSingleNode returns Nothing when no node has this DataName, and the
                 ' reader's result is assigned even then.
                 node = nodeData.SelectSingleNode("./Parameter[@DataName='管道连接']")
                 Me._conduitConnect = CalculateParameter.ReadConduitConnect(node)
             End If
 
-            If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.ConduitDiameter) Then
+            If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.管道管径) Then
                 node = nodeData.SelectSingleNode("./Parameter[@DataName='管道管径']")
                 Me._conduitDiameter = CalculateParameter.ReadConduitDiameter(node)
             End If
 
-            If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.ConduitHanger) Then
+            If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.管道支架) Then
                 node = nodeData.SelectSingleNode("./Parameter[@DataName='管道支架']")
                 Me._conduitHanger = CalculateParameter.ReadConduitHanger(node)
             End If
 
-            If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.ConduitInsulate) Then
+            If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.管道保温) Then
                 node = nodeData.SelectSingleNode("./Parameter[@DataName='管道保温']")
                 Me._conduitInsulate = CalculateParameter.ReadConduitInsulate(node)
             End If
 
-            If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.ConduitPaint) Then
+            If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.管道刷漆) Then
                 node = nodeData.SelectSingleNode("./Parameter[@DataName='管道刷漆']")
                 Me._conduitPaint = CalculateParameter.ReadConduitPaint(node)
             End If
 
-            If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.ConduitProtectiveLayer) Then
+            If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.管道保护层) Then
                 Dim nodeElement As Xml.XmlElement = nodeData.SelectSingleNode("./Parameter[@DataName='管道保护层']")
                 ' The protective layer is assigned only when its node exists, so a missing node
                 ' keeps the previous value instead of replacing it.
                 If nodeElement IsNot Nothing Then Me._conduitProtectiveLayer = CalculateParameter.ReadConduitProtectiveLayer(nodeElement)
             End If
 
-            If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.ConduitInsulateThickness) Then
+            If paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.管道保温厚度) Then
                 node = nodeData.SelectSingleNode("./Parameter[@DataName='管道保温厚度']")
                 Me._conduitInsulateThickness = CalculateParameter.ReadConduitInsualteThickness(node)
             End If
 
             ' The sprinkler diameter is read only for the 水暖 category; for other categories the
             ' field is left as it is.
-            If Me.SpecialityCategory = AzBase3D.AzSpecialityCategory.水暖 AndAlso (paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.SprayDiameterl)) Then
+            If Me.SpecialityCategory = AzBase3D.AzSpecialityCategory.水暖工程 AndAlso (paramItem Is Nothing OrElse paramItem.Contains(CalculateParameterType.喷淋管径)) Then
                 node = nodeData.SelectSingleNode("./Parameter[@DataName='喷淋管径']")
                 _sprayConduitDiameter = CalculateParameter.ReadSprayDiameterl(node)
             End If
@@ -335,7 +335,7 @@ Namespace AzData
             If Me._conduitInsulateThickness IsNot Nothing Then Me._conduitInsulateThickness.WriteXmlNode(xmlNode)
             ' This matches the read condition: the sprinkler diameter is written only for the 水暖
             ' category.
-            If Me.SpecialityCategory = AzBase3D.AzSpecialityCategory.水暖 AndAlso Me._sprayConduitDiameter IsNot Nothing Then
+            If Me.SpecialityCategory = AzBase3D.AzSpecialityCategory.水暖工程 AndAlso Me._sprayConduitDiameter IsNot Nothing Then
                 Me._sprayConduitDiameter.WriteXmlNode(xmlNode)
             End If
 
@@ -358,7 +358,7 @@ Namespace AzData
         Protected Friend Sub New(singleProjData As SingleProject, kindProjId As Byte)
             ' Subclass constructors fix the category to 水暖, the only category that reads and
             ' writes the sprinkler diameter.
-            MyBase.New(singleProjData, kindProjId, AzBase3D.AzSpecialityCategory.水暖)
+            MyBase.New(singleProjData, kindProjId, AzBase3D.AzSpecialityCategory.水暖工程)
         End Sub
 
         ''' <summary>
@@ -367,7 +367,7 @@ Namespace AzData
         ''' <param name="singleProjData">The SingleProj object.</param>
         ''' <param name="kindProjId">分项工程ID。</param>
         Protected Sub New(singleProjData As SingleProject, kindProjId As Byte, systemManager As AzSystemManager)
-            MyBase.New(singleProjData, kindProjId, AzBase3D.AzSpecialityCategory.水暖, systemManager)
+            MyBase.New(singleProjData, kindProjId, AzBase3D.AzSpecialityCategory.水暖工程, systemManager)
         End Sub
 
 #End Region

@@ -41,7 +41,7 @@ Namespace AzData
         ''' 通风验收技术规范
         ''' </summary>
         ''' <remarks></remarks>
-        Private ReadOnly ventilationCode As VentilationAccept = VentilationAccept.Default
+        Private ReadOnly ventilationCode As VentilationAccept = VentilationAccept.不需要
         ''' <summary>
         ''' 组件数据集合，主Key为组件属性的HahsId，Value为组件
         ''' </summary>
@@ -61,12 +61,12 @@ Namespace AzData
         ''' </summary>
         ''' <remarks></remarks>
         Private ReadOnly _billQuotaManager As BillQuotaManager
-        Private ReadOnly _province As Province = Province.Other
+        Private ReadOnly _province As Province = Province.全国
         Private ReadOnly _projectProperty As New ProjectProperty
         '计算参数数据对象(根据清单与单位工程、分部工程层级关系进行设计)
         Private ReadOnly _calcParamManager As New CalculateParameter(Me)
         Private ReadOnly _optionsShowSumFormula As New OptionsShowSumFormula
-        Private ReadOnly _pattern As ProjectDocumentPattern = ProjectDocumentPattern.Default
+        Private ReadOnly _pattern As ProjectDocumentPattern = ProjectDocumentPattern.None
         ''' <summary>
         ''' Key is the component property hash. Value pairs the chosen bill ID (0 means no bill)
         ''' with the chosen quota IDs (Nothing means no quotas). UpdateUserBillMatch and
@@ -125,7 +125,7 @@ Namespace AzData
         ''' <value></value>
         ''' <returns></returns>
         ''' <remarks>计算突出物管、水平长度的参数通过CalcParamType枚举设置</remarks>
-        Public ReadOnly Property CalculateParameter As CalculateParameter Implements IProjectDocument.CalculateParameter
+        Public ReadOnly Property CalculateParameter As CalculateParameter
             Get
                 Return _calcParamManager
             End Get
@@ -261,9 +261,9 @@ Namespace AzData
             ' System managers exist only for non-Basic patterns. ExportToXml and ReadFromXml rely
             ' on this to decide whether system data is written and read.
             If _pattern <> ProjectDocumentPattern.Basic Then
-                _electricSystemManager = New BaseData.AzSystemManager(Me, AzSpecialityCategory.Electric)
-                _plumSystemManager = New BaseData.AzSystemManager(Me, AzSpecialityCategory.Plumbing)
-                _hvacSystemManager = New BaseData.AzSystemManager(Me, AzSpecialityCategory.HVAC)
+                _electricSystemManager = New BaseData.AzSystemManager(Me, AzSpecialityCategory.电气工程)
+                _plumSystemManager = New BaseData.AzSystemManager(Me, AzSpecialityCategory.水暖工程)
+                _hvacSystemManager = New BaseData.AzSystemManager(Me, AzSpecialityCategory.通风空调)
             End If
         End Sub
 
@@ -283,17 +283,17 @@ Namespace AzData
             ' GetAttribute calls below throw.
             Dim nodeProjectData As XmlElement = xmlProject.SelectSingleNode("/ProjectData")
             ' When parsing fails, Enum.TryParse writes the enum's zero value, which replaces the
-            ' Province.Other initializer.
+            ' Province.全国 initializer.
             [Enum].TryParse(nodeProjectData.GetAttribute("Province"), _province)
             ' A missing Pattern, an unparsable one or Default all load as Basic, so such a file
             ' gets no system managers.
-            If ProjectDocumentPattern.TryParse(nodeProjectData.GetAttribute("Pattern"), _pattern) = False OrElse _pattern = ProjectDocumentPattern.Default Then
+            If ProjectDocumentPattern.TryParse(nodeProjectData.GetAttribute("Pattern"), _pattern) = False OrElse _pattern = ProjectDocumentPattern.None Then
                 _pattern = ProjectDocumentPattern.Basic
             End If
             ' Reset explicitly, because a failed TryParse has already written the enum's zero
             ' value into ventilationCode.
             If [Enum].TryParse(nodeProjectData.GetAttribute("VentilationAccept"), ventilationCode) = False Then
-                ventilationCode = VentilationAccept.Default
+                ventilationCode = VentilationAccept.不需要
             End If
 
             ' The handlers are attached before ReadFromXml, so the BillTag and QuotaTag
@@ -306,9 +306,9 @@ Namespace AzData
             ' The managers must exist before ReadFromXml reads the SystemManagers node, which
             ' calls them without a Nothing check.
             If _pattern <> ProjectDocumentPattern.Basic Then
-                _electricSystemManager = New BaseData.AzSystemManager(Me, AzSpecialityCategory.Electric)
-                _plumSystemManager = New BaseData.AzSystemManager(Me, AzSpecialityCategory.Plumbing)
-                _hvacSystemManager = New BaseData.AzSystemManager(Me, AzSpecialityCategory.HVAC)
+                _electricSystemManager = New BaseData.AzSystemManager(Me, AzSpecialityCategory.电气工程)
+                _plumSystemManager = New BaseData.AzSystemManager(Me, AzSpecialityCategory.水暖工程)
+                _hvacSystemManager = New BaseData.AzSystemManager(Me, AzSpecialityCategory.通风空调)
             End If
 
             Me.ReadFromXml(xmlProject)
@@ -438,7 +438,7 @@ Namespace AzData
 
                 '新添加ID与子组件属性对的关系
                 Select Case componentData.ComponentType
-                    Case AzComponentType.WiringPipe
+                    Case AzComponentType.配线配管
                         Dim wiringPipe = DirectCast(componentData, WiringPipe)
 
                         Dim pipeId = wiringPipe.Pipe.GetPropertyHash()
@@ -456,7 +456,7 @@ Namespace AzData
                             If dicComponent.ContainsKey(conductorWire2Id) = False Then dicComponent.Add(conductorWire2Id, wiringPipe.Wiring2)
                             dicSubComponentIdMapping.Add(parentId, {pipeId, conductorWire1Id, conductorWire2Id})
                         End If
-                    Case AzComponentType.GeneralWiring
+                    Case AzComponentType.普通配线
                         Dim wiringIdList As New List(Of Integer)(2)
 
                         Dim generalWiring = DirectCast(componentData, GeneralWiring)
@@ -466,7 +466,7 @@ Namespace AzData
 
                             Dim deepClonedData = conductorWire
                             '与生活给排水一致，暂时将竖着穿与不走线隐藏
-                            If generalWiring.WiringType = WiringType.Wall AndAlso generalWiring.LayType = WiringLayType.Threading Then
+                            If generalWiring.WiringType = WiringType.电线 AndAlso generalWiring.LayType = WiringLayType.Threading Then
                                 deepClonedData = conductorWire.DeepClone
                                 deepClonedData.LayType = WiringLayType.UnderGround
                             End If
@@ -475,14 +475,14 @@ Namespace AzData
                             If dicComponent.ContainsKey(conductorWireId) = False Then dicComponent.Add(conductorWireId, deepClonedData)
                         Next
                         dicSubComponentIdMapping.Add(parentId, wiringIdList.ToArray)
-                    Case AzComponentType.AirConditionPipe
+                    Case AzComponentType.冷媒管
                         Dim cmpData = DirectCast(componentData, AirConditionPipe)
                         Dim gasPipeId = cmpData.GasPipe.GetPropertyHash()
                         If dicComponent.ContainsKey(gasPipeId) = False Then dicComponent.Add(gasPipeId, cmpData.GasPipe)
                         Dim fluidPipeId = cmpData.FluidPipe.GetPropertyHash()
                         If dicComponent.ContainsKey(fluidPipeId) = False Then dicComponent.Add(fluidPipeId, cmpData.FluidPipe)
                         dicSubComponentIdMapping.Add(parentId, {gasPipeId, fluidPipeId})
-                    Case AzComponentType.AirDuctLengthDiaphragm
+                    Case AzComponentType.风管堵板
                         Dim cmpData = DirectCast(componentData, AirDuctSealBoard)
                         Dim airDuctSise = cmpData.ConvertToAirDuct()
                         Dim cmpId = airDuctSise.GetPropertyHash
@@ -824,8 +824,8 @@ Namespace AzData
             If dicComponent.TryGetValue(propertyId, componentData) Then
                 Return componentData.ComponentType
             Else
-                ' AzComponentType.Null signals an unknown id.
-                Return AzComponentType.Null
+                ' AzComponentType.未定义 signals an unknown id.
+                Return AzComponentType.未定义
             End If
         End Function
 
@@ -968,11 +968,11 @@ Namespace AzData
             For Each importOptionsKindProject In importOptions.KindProjectItem
                 Dim nodeKindProject As XmlNode = Nothing
                 Select Case importOptionsKindProject.Key.SpecialityCategory
-                    Case AzSpecialityCategory.Electric
+                    Case AzSpecialityCategory.电气工程
                         nodeKindProject = nodeElec
-                    Case AzSpecialityCategory.Plumbing
+                    Case AzSpecialityCategory.水暖工程
                         nodeKindProject = nodePlumb
-                    Case AzSpecialityCategory.HVAC
+                    Case AzSpecialityCategory.通风空调
                         nodeKindProject = nodeHvac
                 End Select
                 ' Kind projects whose category has no element in the template are skipped.
@@ -1039,7 +1039,7 @@ Namespace AzData
         ''' </summary>
         ''' <param name="e"></param>
         ''' <remarks></remarks>
-        Public Sub NotifyDeleteGraphic(e As GraphicIdsEventArgs) Implements IProjectDocument.NotifyDeleteGraphic
+        Public Sub NotifyDeleteGraphic(e As GraphicIdsEventArgs)
             RaiseEvent NeedDeleteGraphics(Me, e)
         End Sub
 
@@ -1060,7 +1060,7 @@ Namespace AzData
         ''' <param name="kindProject"></param>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Function RemoveKindProject(kindProject As KindProjectBase) As Boolean Implements IProjectDocument.RemoveKindProject
+        Public Function RemoveKindProject(kindProject As KindProjectBase) As Boolean
             ' A kind project from another document is refused with False rather than an exception.
             If kindProject.SingleProject.ProjectDocument.Equals(Me) = False Then Return False
 
@@ -1073,7 +1073,7 @@ Namespace AzData
         ''' <param name="singleProject"></param>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Overridable Function RemoveSingleProject(singleProject As SingleProject) As Boolean Implements IProjectDocument.RemoveSingleProject
+        Public Overridable Function RemoveSingleProject(singleProject As SingleProject) As Boolean
             If singleProject.ProjectDocument.Equals(Me) = False Then Return False
 
             ' The project's data is cleared before it leaves the list.
@@ -1088,7 +1088,7 @@ Namespace AzData
         ''' <param name="singleProjec2"></param>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Function SwopSingleProject(singleProject1 As SingleProject, singleProjec2 As SingleProject) As Boolean Implements IProjectDocument.SwopSingleProject
+        Public Function SwopSingleProject(singleProject1 As SingleProject, singleProjec2 As SingleProject) As Boolean
             ' A project from another document throws, but passing the same project twice only
             ' returns False.
             If singleProject1.ProjectDocument.Equals(Me) = False Then Throw New Exception("""singleProject1""不属于当前工程文档！")
@@ -1269,11 +1269,11 @@ Namespace AzData
                 ' Elements whose category matches none of the three names are ignored.
                 For Each elemSysManager As XmlElement In nodeSysManagers.ChildNodes
                     Dim sysManagerType = elemSysManager.GetAttribute("SpecialityCategory")
-                    If sysManagerType = AzSpecialityCategory.Electric.ToString Then
+                    If sysManagerType = AzSpecialityCategory.电气工程.ToString Then
                         _electricSystemManager.ReadFromXml(elemSysManager)
-                    ElseIf sysManagerType = AzSpecialityCategory.Plumbing.ToString Then
+                    ElseIf sysManagerType = AzSpecialityCategory.水暖工程.ToString Then
                         _plumSystemManager.ReadFromXml(elemSysManager)
-                    ElseIf sysManagerType = AzSpecialityCategory.HVAC.ToString Then
+                    ElseIf sysManagerType = AzSpecialityCategory.通风空调.ToString Then
                         _hvacSystemManager.ReadFromXml(elemSysManager)
                     End If
 
@@ -1353,9 +1353,9 @@ Namespace AzData
                 Dim realityModel As RealityModel = Nothing
                 Dim dicCptProp As Dictionary(Of String, String) = Nothing
                 Dim funcGetComponentsPartsModel = Function(node As XmlElement)
-                                                      Dim tempComputeItemName As ComputationalItemType = ComputationalItemType.Null
+                                                      Dim tempComputeItemName As ComputationalItemType = ComputationalItemType.未知
                                                       ' An unparsable ComputeItemName falls back to
-                                                      ' ComputationalItemType.Null.
+                                                      ' ComputationalItemType.未知.
                                                       [Enum].TryParse(node.GetAttribute("ComputeItemName"), tempComputeItemName)
                                                       ' FloorNum must fit an SByte (-128 to 127); other
                                                       ' values make CSByte throw.
@@ -1447,7 +1447,7 @@ Namespace AzData
             ' Registers each child part under its own hash and maps the parent to those hashes,
             ' ordered pipe first, then wires.
             Select Case componentData.ComponentType
-                Case AzComponentType.WiringPipe
+                Case AzComponentType.配线配管
                     Dim wiringPipe = DirectCast(componentData, WiringPipe)
 
                     Dim pipeId = wiringPipe.Pipe.GetPropertyHash()
@@ -1465,7 +1465,7 @@ Namespace AzData
                         dicComponent(conductorWire2Id) = wiringPipe.Wiring2
                         dicSubComponentIdMapping(propertyId) = {pipeId, conductorWire1Id, conductorWire2Id}
                     End If
-                Case AzComponentType.MetalPipeWiring
+                Case AzComponentType.金属软管配线
                     Dim wiringPipe = DirectCast(componentData, MetalPipeWiring)
 
                     Dim pipeId = wiringPipe.Pipe.GetPropertyHash()
@@ -1481,7 +1481,7 @@ Namespace AzData
                         dicComponent(conductorWire2Id) = wiringPipe.Wiring2
                         dicSubComponentIdMapping(propertyId) = {pipeId, conductorWire1Id, conductorWire2Id}
                     End If
-                Case AzComponentType.GeneralWiring
+                Case AzComponentType.普通配线
                     Dim wiringIdList As New List(Of Integer)(2)
 
                     Dim generalWiring = DirectCast(componentData, GeneralWiring)
@@ -1491,7 +1491,7 @@ Namespace AzData
 
                         Dim deepClonedData = conductorWire
                         '与生活给排水一致，暂时将竖着穿与不走线隐藏
-                        If generalWiring.WiringType = WiringType.Wall AndAlso generalWiring.LayType = WiringLayType.Threading Then
+                        If generalWiring.WiringType = WiringType.电线 AndAlso generalWiring.LayType = WiringLayType.Threading Then
                             deepClonedData = deepClonedData.DeepClone
                             deepClonedData.LayType = WiringLayType.UnderGround
                         End If
@@ -1500,14 +1500,14 @@ Namespace AzData
                         dicComponent(conductorWireId) = deepClonedData
                     Next
                     dicSubComponentIdMapping(propertyId) = wiringIdList.ToArray
-                Case AzComponentType.AirConditionPipe
+                Case AzComponentType.冷媒管
                     Dim cmpData = DirectCast(componentData, AirConditionPipe)
                     Dim cmpId = cmpData.GasPipe.GetPropertyHash
                     dicComponent(cmpId) = cmpData.GasPipe
                     Dim cmpId2 = cmpData.FluidPipe.GetPropertyHash
                     dicComponent(cmpId2) = cmpData.FluidPipe
                     dicSubComponentIdMapping(propertyId) = {cmpId, cmpId2}
-                Case AzComponentType.AirDuctLengthDiaphragm
+                Case AzComponentType.风管堵板
                     Dim cmpData = DirectCast(componentData, AirDuctSealBoard)
                     Dim airDuctSise = cmpData.ConvertToAirDuct()
                     Dim cmpId = airDuctSise.GetPropertyHash

@@ -6,7 +6,7 @@ Namespace AzData
     ''' <summary>
     ''' 单项工程数据类。
     ''' </summary>
-    Public Class SingleProject
+    Partial Public Class SingleProject
 
         ''' <summary>
         ''' 获取当前单项工程下的所有分项工程数据集合。
@@ -442,13 +442,13 @@ Namespace AzData
             End If
 
             Select Case specialityCategory
-                Case AzSpecialityCategory.强电
+                Case AzSpecialityCategory.电气工程
                     Return New ElectricKindProject(Me, kindProjId)
 
-                Case AzSpecialityCategory.给排水
+                Case AzSpecialityCategory.水暖工程
                     Return New PlumbingKindProject(Me, kindProjId)
 
-                Case AzSpecialityCategory.暖通
+                Case AzSpecialityCategory.通风空调
                     Return New HvacKindProject(Me, kindProjId)
 
                 Case Else

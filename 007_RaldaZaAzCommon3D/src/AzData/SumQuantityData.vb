@@ -125,8 +125,8 @@ Namespace AzData
                 Select Case _componentType
                     ' Ducts and flexible connectors report surface area, so their unit is fixed
                     ' whatever the component configuration says.
-                    Case IComponent_12_风管, IComponent_65_柔性短管 : Return "㎡"
-                    Case CType(8, AzComponentType), IComponent_configPanel, IComponent_configMarker, IComponent_configGrid, IComponent_configDimension
+                    Case AzComponentType.风管, AzComponentType.风管软接头 : Return "㎡"
+                    Case CType(8, AzComponentType), AzComponentType.面, AzComponentType.点, AzComponentType.线, AzComponentType.体
                         Dim cmp As Component.AzComponent
                         ' For these types the unit comes from the component's own "计量单位" property.
                         cmp = _sumQuantityItem.KindProjData.GetComponentById(_id)
@@ -187,14 +187,14 @@ Namespace AzData
 
         Friend Function Add(physicalQuantityData As PhysicalQuantity) As Boolean
             ' Convertible components never take physical items.
-            If ComponentType.IsConvertComponent Then Return False
+            If ComponentMethod.IsConvertComponent(ComponentType) Then Return False
             ' Outside condition-based summing, only items with this entry's property id are
             ' accepted, unless the item is a combined component.
-            If (physicalQuantityData.PropertyId <> _id AndAlso _sumQuantityItem.KindProjData.SumConditionManager.IsSumByCondition = False) AndAlso physicalQuantityData.ComponentType.IsCombineComponent = False Then
+            If (physicalQuantityData.PropertyId <> _id AndAlso _sumQuantityItem.KindProjData.SumConditionManager.IsSumByCondition = False) AndAlso ComponentMethod.IsCombineComponent(physicalQuantityData.ComponentType) = False Then
                 ' A 75_喷淋连接件 item may join a 12_风管 entry even when its property id differs.
                 ' RefreshAirDuctSumQuantity then multiplies its total by the duct's section area,
                 ' not its perimeter.
-                If physicalQuantityData.ComponentType = IComponent_75_喷淋连接件 AndAlso _componentType = IComponent_12_风管 Then
+                If physicalQuantityData.ComponentType = AzComponentType.风管堵板 AndAlso _componentType = AzComponentType.风管 Then
                     lisPhysical.Add(physicalQuantityData)
                     Return True
                 End If
@@ -238,22 +238,22 @@ Namespace AzData
             ' Nothing means no transfer ids exist, or the component type has none.
             If transIds Is Nothing Then Return Nothing
             Select Case _componentType
-                Case AzComponentType.IComponent_5_桥架, AzComponentType.IComponent_77_蝶阀
+                Case AzComponentType.配线配管, AzComponentType.金属软管配线
                     ' These types expect at least two transfer ids; fewer throws
                     ' IndexOutOfRangeException.
                     Return {transIds(0), transIds(1)}
-                Case AzComponentType.IComponent_4_风管管件
+                Case AzComponentType.普通配线
                     Return {transIds(0)}
-                Case AzComponentType.IComponent_13_管道
+                Case AzComponentType.冷媒管
                     Return transIds
-                Case AzComponentType.IComponent_75_喷淋连接件 : Return {transIds(0)}
+                Case AzComponentType.风管堵板 : Return {transIds(0)}
                 Case Else : Return Nothing
             End Select
         End Function
 
         ''' <summary>刷新当前数据的工程量，请在调用完所有的Add方法后调用</summary>
         Friend Sub RefreshQuantity()
-            If ComponentType.IsConvertComponent Then Return
+            If ComponentMethod.IsConvertComponent(ComponentType) Then Return
             ' Quantity and formula are reset before the empty check, so an entry with no items
             ' ends at 0 and shows "/".
             _quantity = 0
@@ -264,9 +264,9 @@ Namespace AzData
             Dim showSumFormula As OptionsShowSumFormula = _sumQuantityItem.KindProjData.SingleProject.ProjectDocument.OptionsShowSumFormula
             ' Electrical is the default; plumbing and HVAC use their own formula switches.
             Dim showPhysicalFlag = showSumFormula.ShowElecPhysicalSumFormula
-            If _sumQuantityItem.KindProjData.SpecialityCategory = AzSpecialityCategory.IPlum Then
+            If _sumQuantityItem.KindProjData.SpecialityCategory = AzSpecialityCategory.水暖工程 Then
                 showPhysicalFlag = showSumFormula.ShowPlumPhysicalSumFormula
-            ElseIf _sumQuantityItem.KindProjData.SpecialityCategory = AzSpecialityCategory.IHvac Then
+            ElseIf _sumQuantityItem.KindProjData.SpecialityCategory = AzSpecialityCategory.通风空调 Then
                 showPhysicalFlag = showSumFormula.ShowHvacPhysicalSumFormula
             End If
             RefreshSumQuantity(Me, showSumFormula, showPhysicalFlag)
@@ -332,13 +332,13 @@ Namespace AzData
         End Function
 
         Private Shared ReadOnly dicRefreshSumQuantity As New Dictionary(Of AzComponentType, RefreshSumQuantityHandler)
-        Private Shared ReadOnly hashSumByUnusual As New HashSet(Of AzComponentType) From {AzComponentType.IComponent_1_电缆或电线, AzComponentType.IComponent_12_风管, IComponent_65_柔性短管}
+        Private Shared ReadOnly hashSumByUnusual As New HashSet(Of AzComponentType) From {AzComponentType.配线, AzComponentType.风管, AzComponentType.风管软接头}
         Private Delegate Sub RefreshSumQuantityHandler(sumQuantity As SumQuantityData, optionSum As OptionsShowSumFormula)
 
         Shared Sub New()
-            dicRefreshSumQuantity.Add(AzComponentType.IComponent_12_风管, AddressOf RefreshAirDuctSumQuantity)
-            dicRefreshSumQuantity.Add(AzComponentType.IComponent_65_柔性短管, AddressOf RefreshAirDuctFlexibleConnector)
-            dicRefreshSumQuantity.Add(AzComponentType.IComponent_1_电缆或电线, AddressOf RefreshWiringSumQuantity)
+            dicRefreshSumQuantity.Add(AzComponentType.风管, AddressOf RefreshAirDuctSumQuantity)
+            dicRefreshSumQuantity.Add(AzComponentType.风管软接头, AddressOf RefreshAirDuctFlexibleConnector)
+            dicRefreshSumQuantity.Add(AzComponentType.配线, AddressOf RefreshWiringSumQuantity)
 
         End Sub
         Private Shared Sub RefreshSumQuantity(sumQuantity As SumQuantityData, optionSum As OptionsShowSumFormula, showPhysicalFormula As Boolean)
@@ -358,7 +358,7 @@ Namespace AzData
         Private Shared Sub RefreshAirDuctSumQuantity(sumQuantity As SumQuantityData, optionSum As OptionsShowSumFormula)
             Dim bccount As Double, flcount As Double
             For Each phy In sumQuantity._physicalItem
-                If phy.ComponentType = IComponent_12_风管 Then
+                If phy.ComponentType = AzComponentType.风管 Then
                     bccount += phy.Total
                 Else
                     flcount += phy.Total

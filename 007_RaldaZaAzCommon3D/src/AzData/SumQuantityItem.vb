@@ -543,8 +543,8 @@ Namespace AzData
             End If
 
             Dim hangerComponent As New Component.SupportComponent
-            hangerComponent.Type = SupportType.CableTrayHanger
-            hangerComponent.SystemType = AzSystemType.Unclassified
+            hangerComponent.Type = SupportType.桥架支吊架
+            hangerComponent.SystemType = AzSystemType.未定义
             ' The returned property ID becomes the item ID. The match at 1459 and the Add at 1073
             ' depend on it being stable per support type and distinct between types.
             Dim proptyId As Integer = KindProjData.SingleProject.ProjectDocument.AddComponentProperty(hangerComponent.GetComponentProperty, 0)
@@ -592,8 +592,8 @@ Namespace AzData
             End If
 
             Dim hangerComponent As New Component.SupportComponent
-            hangerComponent.Type = SupportType.ElecridPipeHanger
-            hangerComponent.SystemType = AzSystemType.Unclassified
+            hangerComponent.Type = SupportType.配管支吊架
+            hangerComponent.SystemType = AzSystemType.未定义
             Dim proptyId As Integer = KindProjData.SingleProject.ProjectDocument.AddComponentProperty(hangerComponent.GetComponentProperty, 0)
 
             Return New SumQuantityData(Me, proptyId, Mid(hangerDesp, 2), hangerQuantity)
@@ -639,8 +639,8 @@ Namespace AzData
             End If
 
             Dim paintComponent As New Component.PaintComponent
-            paintComponent.Type = PaintType.ElecPipePaint
-            paintComponent.SystemType = AzSystemType.Unclassified
+            paintComponent.Type = PaintType.配管刷漆
+            paintComponent.SystemType = AzSystemType.未定义
             Dim proptyId As Integer = KindProjData.SingleProject.ProjectDocument.AddComponentProperty(paintComponent.GetComponentProperty, 0)
 
             Return New SumQuantityData(Me, proptyId, Mid(paintDesp, 2), paintQuantity)
@@ -659,7 +659,7 @@ Namespace AzData
 
             ' The same calculation serves HVAC water pipes; only the display option switches to
             ' the HVAC one.
-            If _KindProjData.SpecialityCategory = AzSpecialityCategory.Hvac Then
+            If _KindProjData.SpecialityCategory = AzSpecialityCategory.通风空调 Then
                 optionFlag = optionData.ShowHvacPipeHangerFormula
             End If
 
@@ -693,8 +693,8 @@ Namespace AzData
             End If
 
             Dim hangerComponent As New Component.SupportComponent
-            hangerComponent.Type = SupportType.ConduitHanger
-            hangerComponent.SystemType = AzSystemType.Unclassified
+            hangerComponent.Type = SupportType.管道支吊架
+            hangerComponent.SystemType = AzSystemType.未定义
             Dim proptyId As Integer = KindProjData.SingleProject.ProjectDocument.AddComponentProperty(hangerComponent.GetComponentProperty, 0)
 
             Return New SumQuantityData(Me, proptyId, Mid(hangerDesp, 2), hangerQuantity)
@@ -711,7 +711,7 @@ Namespace AzData
                 Return Nothing
             End If
 
-            If _KindProjData.SpecialityCategory = AzSpecialityCategory.Hvac Then
+            If _KindProjData.SpecialityCategory = AzSpecialityCategory.通风空调 Then
                 optionFlag = optionData.ShowHvacPipeInsulateFormula
             End If
 
@@ -745,8 +745,8 @@ Namespace AzData
             End If
 
             Dim insulateComponent As New Component.InsulationComponent
-            insulateComponent.Type = InsulationType.ConduitInsulation
-            insulateComponent.SystemType = AzSystemType.Unclassified
+            insulateComponent.Type = InsulationType.管道保温
+            insulateComponent.SystemType = AzSystemType.未定义
             Dim proptyId As Integer = KindProjData.SingleProject.ProjectDocument.AddComponentProperty(insulateComponent.GetComponentProperty, 0)
 
             Return New SumQuantityData(Me, proptyId, Mid(insualteDesp, 2), insualteQuantity)
@@ -763,7 +763,7 @@ Namespace AzData
                 Return Nothing
             End If
 
-            If _KindProjData.SpecialityCategory = AzSpecialityCategory.Hvac Then
+            If _KindProjData.SpecialityCategory = AzSpecialityCategory.通风空调 Then
                 optionFlag = optionData.ShowHvacPipePaintFormula
             End If
 
@@ -797,8 +797,8 @@ Namespace AzData
             End If
 
             Dim paintComponent As New Component.PaintComponent
-            paintComponent.Type = PaintType.ConduitPaint
-            paintComponent.SystemType = AzSystemType.Unclassified
+            paintComponent.Type = PaintType.管道刷漆
+            paintComponent.SystemType = AzSystemType.未定义
             Dim proptyId As Integer = KindProjData.SingleProject.ProjectDocument.AddComponentProperty(paintComponent.GetComponentProperty, 0)
 
             Return New SumQuantityData(Me, proptyId, Mid(paintDesp, 2), paintQuantity)
@@ -816,7 +816,7 @@ Namespace AzData
             End If
 
             '暖通专业时，启用暖通水管保护层显示设置
-            If _KindProjData.SpecialityCategory = AzSpecialityCategory.Hvac Then
+            If _KindProjData.SpecialityCategory = AzSpecialityCategory.通风空调 Then
                 optionFlag = optionData.ShowHvacPipeProtectiveLayerFormula
             End If
 
@@ -850,8 +850,8 @@ Namespace AzData
             End If
 
             Dim protectiveLayerComponent As New Component.ProtectiveLayerComponent
-            protectiveLayerComponent.Type = ProtectiveLayerType.ConduitProtectiveLayer
-            protectiveLayerComponent.SystemType = AzSystemType.Unclassified
+            protectiveLayerComponent.Type = ProtectiveLayerType.管道保护层
+            protectiveLayerComponent.SystemType = AzSystemType.未定义
             Dim proptyId As Integer = KindProjData.SingleProject.ProjectDocument.AddComponentProperty(protectiveLayerComponent.GetComponentProperty, 0)
 
             Return New SumQuantityData(Me, proptyId, Mid(protectiveLayerDesp, 2), protectiveLayerQuantity)
@@ -898,7 +898,7 @@ Namespace AzData
             End If
 
             Dim insulateComponent As New Component.InsulationComponent
-            insulateComponent.Type = InsulationType.AirDuctInsulation
+            insulateComponent.Type = InsulationType.风管保温
 
             Dim proptyId As Integer = KindProjData.SingleProject.ProjectDocument.AddComponentProperty(insulateComponent.GetComponentProperty, 0)
 
@@ -953,7 +953,7 @@ Namespace AzData
             End If
 
             Dim protectiveComponent As New Component.ProtectiveLayerComponent
-            protectiveComponent.Type = ProtectiveLayerType.AirDuctProtectiveLayer
+            protectiveComponent.Type = ProtectiveLayerType.风管保护层
 
             Dim proptyId As Integer = KindProjData.SingleProject.ProjectDocument.AddComponentProperty(protectiveComponent.GetComponentProperty, 0)
 
@@ -979,7 +979,7 @@ Namespace AzData
                 ' transfer do not add to the hanger base. The base is rounded to CalcDigit, while
                 ' the result is rounded to ConvertCalcDigit.
                 For Each physicalData In ductItem.PhysicalItem
-                    If physicalData.ComponentType = AzComponentType.Duct Then
+                    If physicalData.ComponentType = AzComponentType.风管 Then
                         circleQuantity += physicalData.Total
                     End If
                 Next physicalData
@@ -1015,8 +1015,8 @@ Namespace AzData
             End If
 
             Dim hangerComponent As New Component.SupportComponent
-            hangerComponent.Type = SupportType.AirDuctHanger
-            hangerComponent.SystemType = AzSystemType.Unclassified
+            hangerComponent.Type = SupportType.风管支吊架
+            hangerComponent.SystemType = AzSystemType.未定义
             Dim proptyId As Integer = KindProjData.SingleProject.ProjectDocument.AddComponentProperty(hangerComponent.GetComponentProperty, 0)
 
             Return New SumQuantityData(Me, proptyId, Mid(hangerDesp, 2), hangerQuantity)
@@ -1062,8 +1062,8 @@ Namespace AzData
             End If
 
             Dim paintComponent As New Component.PaintComponent
-            paintComponent.Type = PaintType.SupportPaint
-            paintComponent.SystemType = AzSystemType.Unclassified
+            paintComponent.Type = PaintType.支吊架刷漆
+            paintComponent.SystemType = AzSystemType.未定义
             Dim proptyId As Integer = KindProjData.SingleProject.ProjectDocument.AddComponentProperty(paintComponent.GetComponentProperty, 0)
 
             Return New SumQuantityData(Me, proptyId, Mid(hangerDesp, 2), hangerQuantity)
@@ -1109,8 +1109,8 @@ Namespace AzData
             End If
 
             Dim paintComponent As New Component.PaintComponent
-            paintComponent.Type = PaintType.AirDuctPaint
-            paintComponent.SystemType = AzSystemType.Unclassified
+            paintComponent.Type = PaintType.风管刷漆
+            paintComponent.SystemType = AzSystemType.未定义
             Dim proptyId As Integer = KindProjData.SingleProject.ProjectDocument.AddComponentProperty(paintComponent.GetComponentProperty, 0)
 
             Return New SumQuantityData(Me, proptyId, Mid(paintDesp, 2), paintQuantity)
@@ -1128,11 +1128,11 @@ Namespace AzData
                 Dim pipeData As Component.ElectricPipe
 
                 Select Case quantityData.ComponentType
-                    Case AzComponentType.ElectricCableTray
+                    Case AzComponentType.桥架
                         '线槽
                         lisCableTray.Add(quantityData)
 
-                    Case AzComponentType.ElectricPipe
+                    Case AzComponentType.配管
                         '线管
                         pipeData = DirectCast(_KindProjData.GetComponentById(quantityData.ID), Component.ElectricPipe)
 
@@ -1200,7 +1200,7 @@ Namespace AzData
             For Each sumQD In lisSumQuantity
                 Dim pipeComp As Component.Pipe
 
-                If sumQD.ComponentType <> AzComponentType.Pipe Then
+                If sumQD.ComponentType <> AzComponentType.管道 Then
                     Continue For
                 End If
 
@@ -1292,7 +1292,7 @@ Namespace AzData
 
             For Each sumQd In lisSumQuantity
                 Select Case sumQd.ComponentType
-                    Case AzComponentType.Duct
+                    Case AzComponentType.风管
                         Dim ductComp As Component.AirDuct = DirectCast(Me._KindProjData.GetComponentById(sumQd.ID), Component.AirDuct)
                         ' Every duct goes into the support-paint list without any flag check,
                         ' unlike the other lists.
@@ -1313,7 +1313,7 @@ Namespace AzData
                             lisIsNeedProtectiveLayer.Add(sumQd)
                         End If
 
-                    Case AzComponentType.Pipe
+                    Case AzComponentType.管道
                         Dim pipeComp As Component.Pipe = DirectCast(Me._KindProjData.GetComponentById(sumQd.ID), Component.Pipe)
 
                         If pipeComp.IsHanger Then
@@ -1537,12 +1537,12 @@ Namespace AzData
             dicConvertComponentId = Nothing
 
             '创建三个基础类型的工程量项
-            If _KindProjData.SpecialityCategory = AzSpecialityCategory.Electric Then
+            If _KindProjData.SpecialityCategory = AzSpecialityCategory.电气工程 Then
                 ' At this point lisSumQuantity holds only property-level items that are not
                 ' transfer sources. Condition groups do not exist yet, so supports, paint and
                 ' layers are computed per original component.
                 dicConvertComponentId = Me.CalcElectricConvertQuantity
-            ElseIf _KindProjData.SpecialityCategory = AzSpecialityCategory.Plumbing Then
+            ElseIf _KindProjData.SpecialityCategory = AzSpecialityCategory.水暖工程 Then
                 dicConvertComponentId = Me.CalcPlumbingConvertQuantity
             Else
                 ' Every category other than Electric and Plumbing goes down the HVAC path.

@@ -475,7 +475,7 @@ Namespace AzData
                 Dim updatelistQd As IDictionary(Of Integer, IDictionary(Of String, String)) = New Dictionary(Of Integer, IDictionary(Of String, String))()
                 For Each m As KeyValuePair(Of Integer, IDictionary(Of String, String)) In CptPropertyDic.Where(
                     Function(x As KeyValuePair(Of Integer, IDictionary(Of String, String)))
-                        Return sqlcreteDic.ContainsKey(x.Key) = False
+                        Return sqlcreteDic.Contains(x.Key) = False
                     End Function)
                     updatelistQd.Add(m.Key, m.Value)
                 Next

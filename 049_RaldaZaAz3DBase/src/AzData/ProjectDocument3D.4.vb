@@ -71,7 +71,7 @@ Partial Public Class ProjectDocument3D
 	Private Function ReadXmlNodeDataToCalculationParameters(xmlNode As XmlNode)
 		Dim calculationParametersList As New List(Of CalculationParametersModel)
 		Dim calculationParametersModel As CalculationParametersModel
-		Dim azSpecialtyTypeValue As AzSpecialityType = AzSpecialityType.建筑
+		Dim azSpecialtyTypeValue As AzSpecialityType = AzSpecialityType.未定义
 		For Each SpeciaItmeElem As XmlElement In xmlNode.ChildNodes
 			' Enum.TryParse writes the enum's zero value when SpecialtyName is missing or not a
 			' member name. The starting value 建筑 and the previous element's value are not kept on
@@ -101,7 +101,7 @@ Partial Public Class ProjectDocument3D
 	Private Function ReadXmlNdoeDataToCalculationRules(xmlNode As XmlNode) As List(Of CalcuRulesModel)
 		Dim rulesDataList As New List(Of CalcuRulesModel)
 		Dim calcuRuleModel As CalcuRulesModel
-		Dim azSpecialtyTypeValue As AzSpecialityType = AzSpecialityType.建筑
+		Dim azSpecialtyTypeValue As AzSpecialityType = AzSpecialityType.未定义
 		For Each itemElem As XmlElement In xmlNode.ChildNodes
 			System.Enum.TryParse(itemElem.GetAttribute("SpecialtyName"), azSpecialtyTypeValue)
 			calcuRuleModel = New CalcuRulesModel(azSpecialtyTypeValue, itemElem.GetAttribute("ClassificationName"),
@@ -114,7 +114,7 @@ Partial Public Class ProjectDocument3D
 	Private Function ReadXmlNdoeDataToCalculationProjectOutput(xmlNode As XmlNode) As List(Of CalculationProjectOutputModel)
 		Dim calcuProjectOutList As New List(Of CalculationProjectOutputModel)
 		Dim calcuProjectOutModel As CalculationProjectOutputModel
-		Dim azSpecialtyTypeValue As AzSpecialityType = AzSpecialityType.建筑
+		Dim azSpecialtyTypeValue As AzSpecialityType = AzSpecialityType.未定义
 		For Each itemElem As XmlElement In xmlNode.ChildNodes
 			System.Enum.TryParse(itemElem.GetAttribute("SpecialtyName"), azSpecialtyTypeValue)
 			calcuProjectOutModel = New CalculationProjectOutputModel(azSpecialtyTypeValue, itemElem.GetAttribute("ClassificationName"),
@@ -261,7 +261,7 @@ Partial Public Class ProjectDocument3D
 		Dim nodeHandCalculaModel As NodeHandCalculaModel
 		Dim handComputation_Single As HandComputation_Single
 		For Each handCalcuSingle As HandComputation_Single In list
-			nodeHandCalculaModel = _nodeHandCalcuList.FirstOrDefault(Function(x) x.CptName = handCalcuSingle.CptName AndAlso x.FloorNumber = handCalcuSingle.FloorNumber AndAlso x.HandCalcSpecName = handCalcuSingle.Speciality AndAlso x.HandCalcTypeName = handCalcuSingle.TypeName)
+			nodeHandCalculaModel = _nodeHandCalcuList.FirstOrDefault(Function(x) x.CptName = handCalcuSingle.CptName AndAlso x.FloorNumber = handCalcuSingle.FloorNumber AndAlso x.Speciality = handCalcuSingle.Speciality AndAlso x.TypeName = handCalcuSingle.TypeName)
 			' The group is created before the IsDele check, so a delete for an Id the list does
 			' not hold still leaves an empty group behind.
 			If nodeHandCalculaModel Is Nothing Then
@@ -401,7 +401,7 @@ Partial Public Class ProjectDocument3D
 	''' discipline and a document.
 	''' </summary>
 	Public Sub RemoveBillQuotaRulesSingle(cptType As String, floorNumberList As List(Of Integer))
-		Dim list As List(Of KeyValuePair(Of String, BillQuotaRules)) = BillQuotaRulseDic.Where(Function(x) x.Value.TypeName = cptType AndAlso floorNumberList.Exists(Function(y) y = x.Value.FloorNumber)).ToList()
+		Dim list As List(Of KeyValuePair(Of String, BillQuotaRules)) = BillQuotaRulseDic.Where(Function(x) x.Value.CtpType = cptType AndAlso floorNumberList.Exists(Function(y) y = x.Value.FloorNumber)).ToList()
 		For Each elementItem In list
 			If _billQuotaRulseDic.ContainsKey(elementItem.Value.PKKey) Then
 				_billQuotaRulseDic.Remove(elementItem.Value.PKKey)
@@ -416,14 +416,14 @@ Partial Public Class ProjectDocument3D
 	''' are removed.
 	''' </summary>
 	Public Sub RemoveBillQuotaRulesSingle(spec As String, cptType As String, floorNumberList As List(Of Integer), docName As String, isRevitLinkType As Boolean, Optional isHand As Boolean = False, Optional proType As ProjectType = ProjectType.产品)
-		Dim list As List(Of KeyValuePair(Of String, BillQuotaRules)) = BillQuotaRulseDic.Where(Function(x) x.Value.Speciality = spec AndAlso x.Value.TypeName = cptType AndAlso floorNumberList.Exists(Function(y) y = x.Value.FloorNumber)).ToList()
+		Dim list As List(Of KeyValuePair(Of String, BillQuotaRules)) = BillQuotaRulseDic.Where(Function(x) x.Value.ProfessionalTypes = spec AndAlso x.Value.CtpType = cptType AndAlso floorNumberList.Exists(Function(y) y = x.Value.FloorNumber)).ToList()
 
 		If isRevitLinkType Then
 			list = list.Where(Function(x) x.Value.IsRevitLineDoc).ToList()
 		Else
 			' isRevitLinkType is False in this branch, so only entries that are not from a linked
 			' document are kept.
-			list = list.Where(Function(x) x.Value.IsRevitLineDoc = isRevitLinkType AndAlso x.Value.ProjectDocumentName = docName).ToList()
+			list = list.Where(Function(x) x.Value.IsRevitLineDoc = isRevitLinkType AndAlso x.Value.RevitDocName = docName).ToList()
 
 		End If
 		For Each elementItem In list

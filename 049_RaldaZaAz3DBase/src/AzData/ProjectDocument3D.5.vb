@@ -203,9 +203,9 @@ Partial Public Class ProjectDocument3D
         Dim xml As XmlDocument = ExportToXml()
 
         Dim storageEntity As New ProjFileStorage
-        storageEntity.FileName = "报表数据.xml"
+        storageEntity.FileName = "ProjectDocumentXml"
         storageEntity.FileType = ".xml"
-        storageEntity.FileByte = FileHelpClass.FileReadToByte(xml.OuterXml)
+        storageEntity.FileByte = PeltaTia.FileHelpClass.FileReadToByte(xml.OuterXml)
         Dim res As Boolean = _projecOperation.AddOrEditProj_FileStorage(storageEntity)
         Return res
     End Function
@@ -385,13 +385,13 @@ Partial Public Class ProjectDocument3D
                         hvacSystem.Material = CStr(row("Material"))
                         [Enum].TryParse(Of AirDuctPressureLevel)(CStr(row("Category")), hvacSystem.PressureLevel)
                         hvacSystem.IsHanger =
-                            IIf(CBool(row("IsHanger")), YesNo.Yes, YesNo.No)
+                            IIf(CBool(row("IsHanger")), YesNo.是, YesNo.否)
                         ' CUShort throws for values outside 0 to 65535 and for DBNull.
                         hvacSystem.HangerDiameter = CUShort(row("HangerDiameter"))
                         hvacSystem.IsPaint =
-                            IIf(CBool(row("IsPaint")), YesNo.Yes, YesNo.No)
+                            IIf(CBool(row("IsPaint")), YesNo.是, YesNo.否)
                         hvacSystem.IsInsulate =
-                            IIf(CBool(row("IsPaint")), YesNo.Yes, YesNo.No)
+                            IIf(CBool(row("IsPaint")), YesNo.是, YesNo.否)
 
                         pdtSystem.AddChildData(hvacSystem, True)
                     Next
@@ -422,7 +422,7 @@ Partial Public Class ProjectDocument3D
         dbOperate.GetAllAz_Node_HandPropertyDic($"Pid in ({String.Join(Of Integer)(",", speHandIdArr)})")
 
 
-        ' All rows are read once and then matched in memory by FloorNumber and HashID.
+        ' All rows are read once and then matched in memory by parent (speciality row) ID and HashID.
         Dim handCalcuList As List(Of HandComputation_Single) = dbOperate.GetAllAz_Node_HandComputation_Single("")
 
 
@@ -438,7 +438,7 @@ Partial Public Class ProjectDocument3D
 
             nodeHandCalModel = New NodeHandCalculaModel()
 
-            For Each handCalcu In handCalcuList.Where(Function(x) x.FloorNumber = hand.FloorNumber AndAlso x.HashID = hand.HashID)
+            For Each handCalcu In handCalcuList.Where(Function(x) x.ParentId = hand.ID AndAlso x.HashID = hand.HashID)
 
                 cptCalcSingle = New Cpt_CalcSingle
                 cptCalcSingle.CalcResult = handCalcu.CalcResult

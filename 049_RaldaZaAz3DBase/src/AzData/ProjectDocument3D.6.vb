@@ -24,7 +24,7 @@ Partial Public Class ProjectDocument3D
         End If
     End Function
     Private Function ExcelOutPreviewReportData(ByVal savePath As String) As Boolean
-        Dim list As List(Of ExcelOuptElteNexResultModel) = Me.GetExcelOuptElteNexResultModelList2()
+        Dim list As List(Of ExcelOuptElteNexResultModel) = Me.GetExcelOuptElteNexResultModelList()
         Return CommonExeclOut(savePath, list)
     End Function
     Private Function ExcelOutPreviewReportData_GALROLIN(ByVal savePath As String) As Boolean
@@ -60,7 +60,7 @@ Partial Public Class ProjectDocument3D
             Next
             ' Sheet index n takes rows n*60,000 to n*60,000+59,999, e.g. index 1 holds rows 60,000
             ' to 119,999.
-            For Each data In list.Skip(overCount * index).Take(overCount)
+            For Each data As ExcelOuptElteNexResultModel_GALROLIN In list.Skip(overCount * index).Take(overCount)
                 Dim row As DataRow = tb.NewRow
                 Me.FillRowData(dic, row, data)
                 tb.Rows.Add(row)
@@ -83,7 +83,7 @@ Partial Public Class ProjectDocument3D
             For Each item In dic
                 tb.Columns.Add(item.Value)
             Next
-            For Each data In list.Skip(overCount * index).Take(overCount)
+            For Each data As ExcelOuptElteNexResultModel In list.Skip(overCount * index).Take(overCount)
                 Dim row As DataRow = tb.NewRow
                 Me.FillRowData(dic, row, data)
                 tb.Rows.Add(row)
@@ -124,9 +124,9 @@ Partial Public Class ProjectDocument3D
                 r.IsQd = True
                 ' Items without a project name show the calculation item instead.
                 If String.IsNullOrEmpty(r.ProjectName) Then r.ProjectName = r.CalcuItem
-                ' Bill rows are looked up in the bill output data by ChildCode; with no match,
+                ' Bill rows are looked up in the bill output data by QdCode; with no match,
                 ' QdCode and Dw keep what the conversion set.
-                cpom = CalcuRulesParametersData.BillCalculationProjectOutputData.FirstOrDefault(Function(x) x.ProjectCode = r.ChildCode)
+                cpom = CalcuRulesParametersData.BillCalculationProjectOutputData.FirstOrDefault(Function(x) x.ProjectCode = r.QdCode)
                 If cpom IsNot Nothing Then
                     r.QdCode = cpom.ProjectCode
                     r.Dw = cpom.Dw
@@ -138,7 +138,7 @@ Partial Public Class ProjectDocument3D
                 Dim r As ExcelOuptElteNexResultModel = item2.ToExcelOuptElteNexResultModel
                 If String.IsNullOrEmpty(r.ProjectName) Then r.ProjectName = r.CalcuItem
                 ' Quota rows are looked up in the quota output data, not the bill data.
-                cpom = CalcuRulesParametersData.QuotaCalculationProjectOutputData.FirstOrDefault(Function(x) x.ProjectCode = r.ChildCode)
+                cpom = CalcuRulesParametersData.QuotaCalculationProjectOutputData.FirstOrDefault(Function(x) x.ProjectCode = r.QdCode)
                 If cpom IsNot Nothing Then
                     r.QdCode = cpom.ProjectCode
                     r.Dw = cpom.Dw
@@ -234,7 +234,7 @@ Partial Public Class ProjectDocument3D
             If DBNull.Value IsNot row("calcrule") Then
                 eo.CalcuItem = row("calcrule")
             End If
-            projallcalcratitm = projallcalcresult.FirstOrDefault(Function(x) x.PrimeId = eo.PrimeId)
+            projallcalcratitm = projallcalcresult.FirstOrDefault(Function(x) x.Fid = eo.Fid)
             If projallcalcratitm IsNot Nothing Then
                 eo.IsHandAdd = projallcalcratitm.IsHandAdd
             End If

@@ -24,6 +24,12 @@ Public Class Cpt_CalcSingle
     <ColumnHelp("TypeName", "构件类型", "", False, True, "", "")>
     Public Property TypeName As String = ""
     Public Property HashID As Integer = 0
+    ''' <summary>
+    ''' The model element (graphic) id the entry belongs to: ProjectDocument3D.RemoveCptCalcSingle removes the
+    ''' entries of deleted elements by it. The first commit lacks the property; nothing in the tree sets it, so
+    ''' entries keep 0.
+    ''' </summary>
+    Public Property ElemId As Integer = 0
     Public Property OrderID As Integer = 0
     Dim _isHandAdd As Boolean = False
     Public Property IsHandAdd As Boolean

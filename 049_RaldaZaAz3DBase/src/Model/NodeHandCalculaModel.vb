@@ -22,6 +22,28 @@ Public Class NodeHandCalculaModel
             Return _typeName
         End Get
     End Property
+    ' ID, CptName and FloorNumber are read by the callers (grouping of manual entries) and the first commit lacks
+    ' them; written in the manner of Speciality and TypeName: the first item's value.
+    Public ReadOnly Property ID As Integer
+        Get
+            If SingleCPT.Count = 0 Then Return 0
+            Return SingleCPT(0).Id
+        End Get
+    End Property
+    Public ReadOnly Property CptName As String
+        Get
+            If String.IsNullOrEmpty(_cptName) AndAlso SingleCPT.Count > 0 Then
+                _cptName = SingleCPT(0).CptName
+            End If
+            Return _cptName
+        End Get
+    End Property
+    Public ReadOnly Property FloorNumber As Integer
+        Get
+            If SingleCPT.Count = 0 Then Return 0
+            Return SingleCPT(0).FloorNumber
+        End Get
+    End Property
     Friend Sub AddSingleCPT(m As HandComputation_Single)
         ' Items with an existing HashID are ignored, so the first one added wins.
         If Not SingleCPT.Any(Function(x) x.HashID = m.HashID) Then

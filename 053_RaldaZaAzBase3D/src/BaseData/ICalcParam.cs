@@ -10,7 +10,7 @@ namespace RaldaZa.AzBase3D.BaseData
     /// <summary>
     /// 计算参数
     /// </summary>
-    public interface ICalcParam
+    public interface ICalcParam : ICalcXml
     {
         /// <summary>定额代码名</summary>
         string CodeName { get; set; }

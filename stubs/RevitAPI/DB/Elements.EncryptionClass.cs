@@ -239,7 +239,7 @@ namespace Autodesk.Revit.DB
     }
 
     // ---------------------------------------------------------------- family parameters
-    public enum BuiltInParameterGroup { INVALID = -1 }
+    public enum BuiltInParameterGroup { INVALID = -1, PG_IDENTITY_DATA, PG_ADSK_MODEL_PROPERTIES, PG_ELECTRICAL_CIRCUITING }  // the others: 052
 
     public partial class FamilyParameter
     {

@@ -310,7 +310,7 @@ Namespace AzData.CalcParameter
             ' maxSize ≤ EndSize, so with rows 0–320 and 320–630, size 320 takes the first. A NULL
             ' cross-section fits any shape.
             For Each dataObj In pressureData.ThicknessItem
-                If dataObj.CrossSection <> AirDuctCrossSectionType.NULL AndAlso dataObj.CrossSection <> crossSection Then
+                If dataObj.CrossSection <> AirDuctCrossSectionType.通用 AndAlso dataObj.CrossSection <> crossSection Then
                     Continue For
                 End If
                 If dataObj.StartSize >= maxSize OrElse dataObj.EndSize < maxSize Then

@@ -244,7 +244,7 @@ Namespace AzData.CalcParameter
                         If String.IsNullOrEmpty(dataMaterial.Keyword) Then
                             If dataMaterial.Material <> material Then Continue For
                         Else
-                            If Not material.IsMatch(dataMaterial.Keyword) Then Continue For
+                            If Not StringOperate.IsMatch(material, dataMaterial.Keyword) Then Continue For
                         End If
 
                         For Each connectTypeData As ConduitConnectTypeDataA In dataMaterial.ConnectTypeItem

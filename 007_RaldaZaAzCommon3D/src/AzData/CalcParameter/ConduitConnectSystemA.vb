@@ -42,7 +42,7 @@ Namespace AzData.CalcParameter
         <Xml.Serialization.XmlAttribute("Name")>
         <DisplayName("系统类型")>
         <Description("适用当前管道连接方式的管道所属系统类型")>
-        Public Property SystemType As AzSystemType = AzSystemType.R3
+        Public Property SystemType As AzSystemType = AzSystemType.未定义
 
         Private Function _
             IComparable_CompareTo(

@@ -123,7 +123,7 @@ Namespace AzData.CalcParameter
         <XmlAttribute("Name")>
         <DisplayName("系统")>
         <Description("适用当前保温厚度取值的管道所属系统")>
-        Public Property SystemType As AzSystemType = AzSystemType.CWP
+        Public Property SystemType As AzSystemType = AzSystemType.未定义
 
         <XmlElement("Thickness")>
         <Browsable(False)>

@@ -1,0 +1,95 @@
+Imports System.IO
+Imports NUnit.Framework
+Imports AZCommInit
+Imports RaldaZa.Az3D.Base
+Imports RaldaZa.AzBase3D
+
+''' <summary>
+''' The installation project of a model (067 CommInit, 049 ProjectDocument3D and its database): opening a model gives
+''' it a project database beside it, made from the add-in's template and upgraded to the current version, and the
+''' project document that the installation commands work on; the document is kept in that database.
+''' </summary>
+<TestFixture>
+Public Class AzProjectTests
+    Private Shared Function SmallModel() As XElement
+        Return <Model version="2019"><Level id="2" name="F1" elevation="0"/></Model>
+    End Function
+
+    Private Shared Function ProjectDatabase(doc As Autodesk.Revit.DB.Document) As String
+        Return doc.PathName.Replace("\", "/").Replace(".rvt", ".sdf")
+    End Function
+
+    <Test>
+    Public Sub OpeningAModelMakesItsProjectDatabaseFromTheTemplateAndUpgradesIt()
+        AzProjects.WriteTemplate("1.0.0.1")
+        Dim doc = AzProjects.OpenModel(SmallModel())
+        Using box As New MessageBoxWatcher()
+            CommInit.InitProperty(doc)
+            Assert.That(CommInit.ProjectDocment3DManager, [Is].Not.Null)
+            Assert.That(box.Texts, [Is].Empty)
+        End Using
+
+        ' "Tower.rvt" gets "Tower.sdf" beside it, upgraded step by step to the last version; the template stays as it was
+        Dim file = ProjectDatabase(doc)
+        Assert.That(IO.File.Exists(file), [Is].True)
+        Assert.That(AzProjects.Scalar(file, "select Version from Proj_DataBase"), [Is].EqualTo("2.1.6.3"))
+        Assert.That(AzProjects.TableNames(file), Has.Member("QD_XM").And.Member("Proj_Property").And.Member("ins_report_characterState"))
+        Assert.That(AzProjects.Scalar(Path.Combine(AzProjects.AddInFolder, "Data", "Default", "MainDB.sdf"), "select Version from Proj_DataBase"),
+                    [Is].EqualTo("1.0.0.1"))
+        ' the last step (2.1.6.3) gave the report-character table its IsRevit column
+        Assert.That(CLng(AzProjects.Scalar(file, "select count(*) from INFORMATION_SCHEMA.COLUMNS where TABLE_NAME='ins_userdefine_report_character' and COLUMN_NAME='IsRevit'")),
+                    [Is].EqualTo(1))
+        CommInit.ProjecDBDispose(doc)
+    End Sub
+
+    <Test>
+    Public Sub TheProjectDocumentIsSavedInTheProjectDatabaseAndReadBackOnTheNextOpen()
+        AzProjects.WriteTemplate("1.0.0.1")
+        Dim doc = AzProjects.OpenModel(SmallModel(), "Plant")
+        CommInit.InitProperty(doc)
+        Dim first = CommInit.ProjectDocment3DManager
+        Dim building = first.AddSingleProject("1#楼")
+        building.AddKindProject("给排水", AzSpecialityCategory.水暖工程)
+        building.AddKindProject("电气", AzSpecialityCategory.电气工程)
+        building.CalcDigit = 3
+
+        ' closing the model saves the document into the database and closes it; opening again reads it back
+        CommInit.ProjecDBDispose(doc)
+        CommInit.InitProperty(doc)
+        Dim again = CommInit.ProjectDocment3DManager
+        Assert.That(again, [Is].Not.SameAs(first))
+        Dim building2 = again.SingleProjectItem.Single(Function(s) s.Name = "1#楼")
+        Assert.That(building2.CalcDigit, [Is].EqualTo(3))
+        Assert.That(building2.KindProjectItem.Select(Function(k) k.Name & ":" & k.SpecialityCategory.ToString()),
+                    [Is].EqualTo({"给排水:水暖工程", "电气:电气工程"}))
+        Assert.That(building2.KindProjectItem(0), [Is].InstanceOf(Of RaldaZa.AzCommon3D.AzData.PlumbingKindProject))
+        CommInit.ProjecDBDispose(doc)
+    End Sub
+
+    <Test>
+    Public Sub AFailedUpgradeStepStopsTheChainAtTheLastVersionReached()
+        ' a 1.0.0.0 database lacks the single-calculation table that step 1.0.0.1 alters
+        Dim file As String = Path.Combine(Path.GetTempPath(), "az-db-" & Guid.NewGuid().ToString("N") & ".sdf")
+        AzProjects.WriteDatabase(file, "1.0.0.0")
+        Dim db As New SdfDB()
+        Assert.That(db.Open(file, "<PROJECT_DB_PASSWORD>"), [Is].True)
+        Using box As New MessageBoxWatcher()
+            Dim updater As New ProjDBVersionUpdate(db, db)
+            updater.CheckUpdate()
+            Assert.That(updater.GetVersion(), [Is].EqualTo(New Version("1.0.0.0")))
+            Assert.That(box.Texts, [Is].EqualTo({"升级单构件计算表失败"}))
+        End Using
+        Assert.That(db.IsTableName("Proj_Calc_Template"), [Is].False, "the steps after the failed one did not run")
+
+        ' with the table in place the same call goes through every step
+        db.ExecuteNonQuerySQL("create table Az_Calc_SingleCpt (ID int, CptName nvarchar(100), Formula nvarchar(1000))", True)
+        Using box As New MessageBoxWatcher()
+            Dim updater As New ProjDBVersionUpdate(db, db)
+            updater.CheckUpdate()
+            Assert.That(updater.GetVersion(), [Is].EqualTo(New Version("2.1.6.3")))
+            Assert.That(box.Texts, [Is].Empty)
+        End Using
+        Assert.That(db.IsTableName("Proj_Calc_Template"), [Is].True)
+        db.Dispose()
+    End Sub
+End Class
