@@ -96,6 +96,7 @@ Partial Public Class ChaKanForm
                     isFirst = False
                 End If
 
+                fbdejjview.init(TreeCSJJ, csDeList, CsdeResultCol, sgCsdeResultCol)
                 ' isCSDeFirst is shared with measure-quantity tab 5, so DataInsert runs only once
                 ' for both FbDeJJView tabs.
                 If isCSDeFirst Then
@@ -269,6 +270,7 @@ Partial Public Class ChaKanForm
                     getdata.GetDataResluts(mode, qdkResultCol, DekResultCol, CsqdResultcol, CsdeResultCol, sgqdkResultCol, sgDekResultCol, sgCsqdResultcol, sgCsdeResultCol, addfloorcol)
                     isFirst = False
                 End If
+                fbdejjview.init(TreeCSDe, csDeList, CsdeResultCol, sgCsdeResultCol)
 
                 If isCSDeFirst Then
                     fbdejjview.DataInsert(CheckFs.Checked, CheckZero.Checked, CheckFloor.Checked, CheckGridCom.Checked)
@@ -334,7 +336,7 @@ Partial Public Class ChaKanForm
     ''' <summary>
     ''' Shows the formula rows for the clicked room, or for every room under the clicked parent.
     ''' </summary>
-    Private Sub TreeViewZS_NodeMouseClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs)
+    Private Sub TreeViewZS_NodeMouseClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles TreeViewZS.NodeMouseClick
         Dim cin As Integer
         ' Every top-level node is reset to white before the clicked node is marked. SetColor is
         ' called only for nodes that have children.
@@ -407,7 +409,7 @@ Partial Public Class ChaKanForm
 
     End Sub
 
-    Private Sub TreeMCD_NodeMouseClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs)
+    Private Sub TreeMCD_NodeMouseClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles TreeMCD.NodeMouseClick
         Dim cin As Integer
         For cin = 0 To TreeMCD.Nodes.Count - 1
             Dim temp As TreeNode = TreeMCD.Nodes.Item(cin)
@@ -456,7 +458,7 @@ Partial Public Class ChaKanForm
     ''' Collapses every level of the visible tree. Under TabDORLETOR, the final Else covers index 3 and
     ''' any higher index.
     ''' </summary>
-    Private Sub BtnColse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BtnColse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnColse.Click
         If TabZong.SelectedIndex = 0 Then
             TreeGJFormula.CollapseAll()
         End If
@@ -500,7 +502,7 @@ Partial Public Class ChaKanForm
     ''' <summary>
     ''' Expands every level of the visible tree, with the same tab mapping as the collapse button.
     ''' </summary>
-    Private Sub BtnExpand_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BtnExpand_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnExpand.Click
         If TabZong.SelectedIndex = 0 Then
             TreeGJFormula.ExpandAll()
         End If
@@ -545,7 +547,7 @@ Partial Public Class ChaKanForm
     ''' Opens one more level per click. BeginUpdate and EndUpdate keep the control from repainting
     ''' while items expand.
     ''' </summary>
-    Private Sub BtnItemExpand_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BtnItemExpand_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnItemExpand.Click
         If TabZong.SelectedIndex = 0 Then
             TreeGJFormula.BeginUpdate()
             TreeListExpand(TreeGJFormula)
@@ -651,7 +653,7 @@ Partial Public Class ChaKanForm
     ''' <summary>
     ''' Closes only the deepest open level per click. The quantity tabs instead collapse everything.
     ''' </summary>
-    Private Sub BtnItemClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BtnItemClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnItemClose.Click
         If TabZong.SelectedIndex = 0 Then
             TreeisCollApse(TreeGJFormula, 4)
         End If

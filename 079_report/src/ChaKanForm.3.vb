@@ -12,7 +12,7 @@ Partial Public Class ChaKanForm
 	Friend WithEvents TreeZsFormula As System.Windows.Forms.TreeListView
 	Friend WithEvents TreeListViewMCD As System.Windows.Forms.TreeListView
 
-	Private Sub Button1_Click(sender As Object, e As System.EventArgs)
+	Private Sub Button1_Click(sender As Object, e As System.EventArgs) Handles BtnOpen.Click
 		' Printing needs the licence dongle. Without it, no report object or print document is
 		' created and no preview opens.
 		If Not WELSAVIOLockClass.MyCheck() Then
@@ -215,15 +215,15 @@ Partial Public Class ChaKanForm
 
 #Region "分布分项"
 
-	Private Sub BtnFbQd_Click(sender As System.Object, e As System.EventArgs)
+	Private Sub BtnFbQd_Click(sender As System.Object, e As System.EventArgs) Handles BtnFBQd.Click
 		TabFbFormula.SelectedIndex = 0
 	End Sub
 
-	Private Sub BtnFbQdDe_Click(sender As System.Object, e As System.EventArgs)
+	Private Sub BtnFbQdDe_Click(sender As System.Object, e As System.EventArgs) Handles BtnFbQdDe.Click
 		TabFbFormula.SelectedIndex = 1
 	End Sub
 
-	Private Sub BtnDeJJ_Click(sender As System.Object, e As System.EventArgs)
+	Private Sub BtnDeJJ_Click(sender As System.Object, e As System.EventArgs) Handles BtnDeJJ.Click
 		TabFbFormula.SelectedIndex = 2
 	End Sub
 
@@ -231,50 +231,50 @@ Partial Public Class ChaKanForm
 
 #Region "措施项目"
 
-	Private Sub BtnCsQd_Click(sender As System.Object, e As System.EventArgs)
+	Private Sub BtnCsQd_Click(sender As System.Object, e As System.EventArgs) Handles BtnCsQd.Click
 		TabControCuos.SelectedIndex = 0
 	End Sub
 
-	Private Sub BtnCsQdDe_Click(sender As System.Object, e As System.EventArgs)
+	Private Sub BtnCsQdDe_Click(sender As System.Object, e As System.EventArgs) Handles BtnCsQdDe.Click
 		TabControCuos.SelectedIndex = 1
 	End Sub
 
-	Private Sub BTnCsDeJJ_Click(sender As System.Object, e As System.EventArgs)
+	Private Sub BTnCsDeJJ_Click(sender As System.Object, e As System.EventArgs) Handles BTnCsDeJJ.Click
 		TabControCuos.SelectedIndex = 2
 	End Sub
 #End Region
 
 #Region "工程量"
 
-	Private Sub BtnFbQdDORLETOR_Click(sender As System.Object, e As System.EventArgs)
+	Private Sub BtnFbQdDORLETOR_Click(sender As System.Object, e As System.EventArgs) Handles BtnFbQdDORLETOR.Click
 		TabDORLETOR.SelectedIndex = 0
 	End Sub
 
-	Private Sub BtnFbQdDeDORLETOR_Click(sender As System.Object, e As System.EventArgs)
+	Private Sub BtnFbQdDeDORLETOR_Click(sender As System.Object, e As System.EventArgs) Handles BtnFbQdDeDORLETOR.Click
 		TabDORLETOR.SelectedIndex = 1
 	End Sub
 
-	Private Sub BtnCsQdDORLETOR_Click(sender As System.Object, e As System.EventArgs)
+	Private Sub BtnCsQdDORLETOR_Click(sender As System.Object, e As System.EventArgs) Handles BtnCsQdDORLETOR.Click
 		TabDORLETOR.SelectedIndex = 2
 
 	End Sub
 
-	Private Sub BtnCsQdDeDORLETOR_Click(sender As System.Object, e As System.EventArgs)
+	Private Sub BtnCsQdDeDORLETOR_Click(sender As System.Object, e As System.EventArgs) Handles BtnCsQdDeDORLETOR.Click
 		TabDORLETOR.SelectedIndex = 3
 	End Sub
 
-	Private Sub Btnfbde_Click(sender As System.Object, e As System.EventArgs)
+	Private Sub Btnfbde_Click(sender As System.Object, e As System.EventArgs) Handles Btnfbde.Click
 		TabDORLETOR.SelectedIndex = 4
 	End Sub
 
-	Private Sub Button2_Click(sender As System.Object, e As System.EventArgs)
+	Private Sub Button2_Click(sender As System.Object, e As System.EventArgs) Handles Btncsde.Click
 		TabDORLETOR.SelectedIndex = 5
 	End Sub
 
 #End Region
 
 
-	Private Sub BtnClose_Click(sender As System.Object, e As System.EventArgs)
+	Private Sub BtnClose_Click(sender As System.Object, e As System.EventArgs) Handles BtnClose.Click
 		Me.Close()
 	End Sub
 
@@ -332,7 +332,7 @@ Partial Public Class ChaKanForm
 	End Sub
 
 
-	Private Sub TreeFbDeFormual_ItemMouseHover(sender As Object, e As System.Windows.Forms.ListViewItemMouseHoverEventArgs)
+	Private Sub TreeFbDeFormual_ItemMouseHover(sender As Object, e As System.Windows.Forms.ListViewItemMouseHoverEventArgs) Handles TreeFbDeFormual.ItemMouseHover
 		Dim currItem As TreeListViewItem = DirectCast(e.Item, TreeListViewItem)
 		If currItem.Level = 1 Then
 			Dim w As Integer = e.Item.Position.X
@@ -344,11 +344,11 @@ Partial Public Class ChaKanForm
 		End If
 	End Sub
 
-	Private Sub TreeFbDeFormual_MouseLeave(sender As Object, e As System.EventArgs)
+	Private Sub TreeFbDeFormual_MouseLeave(sender As Object, e As System.EventArgs) Handles TreeFbDeFormual.MouseLeave
 		ToolTip1.Active = False
 	End Sub
 
-	Private Sub TreeFbDeFormual_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs)
+	Private Sub TreeFbDeFormual_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles TreeFbDeFormual.MouseMove
 		Dim location As New Point
 		location = e.Location
 		If Me.TreeFbDeFormual.GetItemAt(location) Is Nothing Then
@@ -454,11 +454,11 @@ Partial Public Class ChaKanForm
 	End Sub
 
 
-	Private Sub TreeZsFormula_MouseLeave(sender As Object, e As System.EventArgs)
+	Private Sub TreeZsFormula_MouseLeave(sender As Object, e As System.EventArgs) Handles TreeZsFormula.MouseLeave
 		ToolTip1.Active = False
 	End Sub
 
-	Private Sub TreeZsFormula_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs)
+	Private Sub TreeZsFormula_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles TreeZsFormula.MouseMove
 		Dim location As New Point
 		location = e.Location
 		If Me.TreeCSJJ.GetItemAt(location) Is Nothing Then
@@ -466,7 +466,7 @@ Partial Public Class ChaKanForm
 		End If
 	End Sub
 
-	Private Sub TreeZsFormula_ItemMouseHover(sender As Object, e As System.Windows.Forms.ListViewItemMouseHoverEventArgs)
+	Private Sub TreeZsFormula_ItemMouseHover(sender As Object, e As System.Windows.Forms.ListViewItemMouseHoverEventArgs) Handles TreeZsFormula.ItemMouseHover
 		Dim currItem As TreeListViewItem = DirectCast(e.Item, TreeListViewItem)
 		If currItem.Level = 1 Then
 			Dim w As Integer = e.Item.Position.X
@@ -543,7 +543,7 @@ Partial Public Class ChaKanForm
 	End Sub
 
 
-	Private Sub TreeFbDeFormual_DoubleClick(sender As Object, e As System.EventArgs)
+	Private Sub TreeFbDeFormual_DoubleClick(sender As Object, e As System.EventArgs) Handles TreeFbDeFormual.DoubleClick
 		If TreeFbDeFormual.SelectedItems.Count = 0 Then
 			Exit Sub
 		End If
@@ -603,7 +603,7 @@ Partial Public Class ChaKanForm
 	''' Unlike the two handlers below, this one clears the loaded flags but leaves the isXxFirst
 	''' flags as they are.
 	''' </summary>
-	Private Sub CheckTz_CheckedChanged_1(ByVal sender As System.Object, ByVal e As System.EventArgs)
+	Private Sub CheckTz_CheckedChanged_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckTz.CheckedChanged
 		' Loaded flags are cleared for every sub-tab, not only the one RepaintData redraws now.
 		FbQdIsLoad = False
 		FbQdDeIsload = False
@@ -623,7 +623,7 @@ Partial Public Class ChaKanForm
 		RepaintData()
 	End Sub
 
-	Private Sub CheckFs_CheckedChanged(sender As System.Object, e As System.EventArgs)
+	Private Sub CheckFs_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles CheckFs.CheckedChanged
 		FbQdIsLoad = False
 		FbQdDeIsload = False
 		fbDeJJIsload = False
@@ -651,7 +651,7 @@ Partial Public Class ChaKanForm
 		RepaintData()
 	End Sub
 
-	Private Sub CheckZero_CheckedChanged(sender As System.Object, e As System.EventArgs)
+	Private Sub CheckZero_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles CheckZero.CheckedChanged
 		FbQdIsLoad = False
 		FbQdDeIsload = False
 		fbDeJJIsload = False
@@ -697,7 +697,7 @@ Partial Public Class ChaKanForm
 	End Sub
 
 
-	Private Sub BtnFirst_Click(sender As System.Object, e As System.EventArgs)
+	Private Sub BtnFirst_Click(sender As System.Object, e As System.EventArgs) Handles BtnFirst.Click
 		Dim pd As New Printing.PrintDocument()
 		' Builds the report object and print document for the cover-page preview from scratch on
 		' each click.
@@ -708,7 +708,7 @@ Partial Public Class ChaKanForm
 	End Sub
 
 	Private Property Setzbtypeform As zbform
-	Private Sub BtnSetType_Click(sender As System.Object, e As System.EventArgs)
+	Private Sub BtnSetType_Click(sender As System.Object, e As System.EventArgs) Handles BtnSetType.Click
 		' Each click creates a new ZBForm and keeps only the latest one in Setzbtypeform. It is
 		' shown modeless; because this form is its owner, it is minimized and closed along with
 		' this form.

@@ -70,14 +70,14 @@ Partial Public Class ChaKanForm
     ''' Every numeric change is written to prj_project at once. Non-numeric text reverts to the area
     ''' loaded on open; that assignment raises TextChanged again and saves that value back.
     ''' </summary>
-    Private Sub TextBoxJZMJ_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub TextBoxJZMJ_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextBoxJZMJ.TextChanged
         If IsNumeric(Me.TextBoxJZMJ.Text) = False Then
             Me.TextBoxJZMJ.Text = jzmj
             Return
         End If
         Update_jzmj(CDbl(Me.TextBoxJZMJ.Text))
     End Sub
-    Private Sub BtnYesLook_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BtnYesLook_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnYesLook.Click
         If Me.ComboBoxType.SelectedItem Is Nothing Then Return
         Dim progress As New Func.MarqueeProgressClass
         progress.StartProgress("正在取数据")
@@ -193,7 +193,7 @@ Partial Public Class ChaKanForm
 
 
 
-    Private Sub Btn_out_Results_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Btn_out_Results_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn_out_Results.Click
 
 
         Dim file_dlg As New SaveFileDialog
@@ -248,7 +248,7 @@ Partial Public Class ChaKanForm
     ''' <summary>
     ''' Caches are reset only when the dialog returns Yes and floor filtering is on.
     ''' </summary>
-    Private Sub BtnSetFloor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BtnSetFloor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnSetFloor.Click
         Dim TempForm As New SetGuiZeForm
 
         TempForm.ShowDialog()
@@ -288,7 +288,7 @@ Partial Public Class ChaKanForm
     ''' so every view reloads. BtnSetFloor_Click and CheckGridCom_CheckedChanged repeat this reset,
     ''' and the three must stay in step.
     ''' </summary>
-    Private Sub CheckFloor_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CheckFloor_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckFloor.CheckedChanged
         FbQdIsLoad = False
         FbQdDeIsload = False
         fbDeJJIsload = False
@@ -344,7 +344,7 @@ Partial Public Class ChaKanForm
 
         End If
     End Sub
-    Private Sub CheckGridCom_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub CheckGridCom_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckGridCom.CheckedChanged
         FbQdIsLoad = False
         FbQdDeIsload = False
         fbDeJJIsload = False
@@ -379,7 +379,7 @@ Partial Public Class ChaKanForm
     ''' <summary>
     ''' SubItems(1) requires every selected row to have at least two columns.
     ''' </summary>
-    Private Sub 标记ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub 标记ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 标记ToolStripMenuItem.Click
         If Me.TreeGJFormula.SelectedItems Is Nothing Then Return
 
 
@@ -394,7 +394,7 @@ Partial Public Class ChaKanForm
     ''' Changes only the ForeColor of whole rows; the BackColor of column 1 set by marking is not
     ''' touched.
     ''' </summary>
-    Private Sub 取消标记ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub 取消标记ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 取消标记ToolStripMenuItem.Click
         If Me.TreeGJFormula.SelectedItems Is Nothing Then Return
 
 

@@ -693,7 +693,6 @@ Public Class CsDeJJReport
         End Try
         book.Dispose()
         book = Nothing
-        sht.Dispose()
         sht = Nothing
 
         MsgBox("导出报表成功")

@@ -704,7 +704,6 @@ Public Class CsQdDeReport
 
         Workbook.Dispose()
         Workbook = Nothing
-        sheet.Dispose()
         sheet = Nothing
         MsgBox("导出报表成功")
     End Sub
@@ -722,11 +721,11 @@ Public Class CsQdDeReport
             c.SetCellValue(curItem.SubItems(l).Text)
             Select Case (l)
                 Case 1, 4
-                    c.CellStyle = CType(style2, CellStyle)
+                    c.CellStyle = CType(style2, ICellStyle)
                 Case 0, 2
-                    c.CellStyle = CType(style1, CellStyle)
+                    c.CellStyle = CType(style1, ICellStyle)
                 Case 3
-                    c.CellStyle = CType(style3, CellStyle)
+                    c.CellStyle = CType(style3, ICellStyle)
             End Select
         Next
         ' Missing cells are filled up to five columns with empty styled cells, so that every row
@@ -735,7 +734,7 @@ Public Class CsQdDeReport
             For l = curItem.SubItems.Count To 4
                 c = row.CreateCell(l)
                 c.SetCellValue("")
-                c.CellStyle = CType(style1, CellStyle)
+                c.CellStyle = CType(style1, ICellStyle)
             Next
         End If
 
@@ -753,18 +752,18 @@ Public Class CsQdDeReport
             c.SetCellValue(curItem.SubItems(l).Text)
             Select Case (l)
                 Case 1, 4
-                    c.CellStyle = CType(style2, CellStyle)
+                    c.CellStyle = CType(style2, ICellStyle)
                 Case 0, 2
-                    c.CellStyle = CType(style1, CellStyle)
+                    c.CellStyle = CType(style1, ICellStyle)
                 Case 3
-                    c.CellStyle = CType(style3, CellStyle)
+                    c.CellStyle = CType(style3, ICellStyle)
             End Select
         Next
         If curItem.SubItems.Count < 5 Then
             For l = curItem.SubItems.Count To 4
                 c = row.CreateCell(l)
                 c.SetCellValue("")
-                c.CellStyle = CType(style1, CellStyle)
+                c.CellStyle = CType(style1, ICellStyle)
             Next
         End If
 
@@ -782,18 +781,18 @@ Public Class CsQdDeReport
             c.SetCellValue(curItem.SubItems(l).Text)
             Select Case (l)
                 Case 1, 4
-                    c.CellStyle = CType(style2, CellStyle)
+                    c.CellStyle = CType(style2, ICellStyle)
                 Case 0, 2
-                    c.CellStyle = CType(style1, CellStyle)
+                    c.CellStyle = CType(style1, ICellStyle)
                 Case 3
-                    c.CellStyle = CType(style3, CellStyle)
+                    c.CellStyle = CType(style3, ICellStyle)
             End Select
         Next
         If curItem.SubItems.Count < 5 Then
             For l = curItem.SubItems.Count To 4
                 c = row.CreateCell(l)
                 c.SetCellValue("")
-                c.CellStyle = CType(style1, CellStyle)
+                c.CellStyle = CType(style1, ICellStyle)
             Next
         End If
 
@@ -811,20 +810,20 @@ Public Class CsQdDeReport
             c.SetCellValue(curItem.SubItems(l).Text)
             Select Case (l)
                 Case 4
-                    c.CellStyle = CType(style2, CellStyle)
+                    c.CellStyle = CType(style2, ICellStyle)
                 ' For level-3 rows, column 1 holds the component name and is centered like the
                 ' index and unit columns.
                 Case 0, 1, 2
-                    c.CellStyle = CType(style1, CellStyle)
+                    c.CellStyle = CType(style1, ICellStyle)
                 Case 3
-                    c.CellStyle = CType(style3, CellStyle)
+                    c.CellStyle = CType(style3, ICellStyle)
             End Select
         Next
         If curItem.SubItems.Count < 5 Then
             For l = curItem.SubItems.Count To 4
                 c = row.CreateCell(l)
                 c.SetCellValue("")
-                c.CellStyle = CType(style1, CellStyle)
+                c.CellStyle = CType(style1, ICellStyle)
             Next
         End If
 
@@ -845,11 +844,11 @@ Public Class CsQdDeReport
                 c.SetCellValue(curItem.SubItems(l).Text)
                 Select Case (l)
                     Case 4
-                        c.CellStyle = CType(style2, CellStyle)
+                        c.CellStyle = CType(style2, ICellStyle)
                     Case 0, 2
-                        c.CellStyle = CType(style1, CellStyle)
+                        c.CellStyle = CType(style1, ICellStyle)
                     Case 1, 3
-                        c.CellStyle = CType(style3, CellStyle)
+                        c.CellStyle = CType(style3, ICellStyle)
                 End Select
             End If
         Next
@@ -857,7 +856,7 @@ Public Class CsQdDeReport
             For l = curItem.SubItems.Count To 4
                 c = row.CreateCell(l)
                 c.SetCellValue("")
-                c.CellStyle = CType(style1, CellStyle)
+                c.CellStyle = CType(style1, ICellStyle)
             Next
         End If
 

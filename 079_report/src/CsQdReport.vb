@@ -721,7 +721,6 @@ Public Class CsQdReport
     End Try
     hssfbook.Dispose()
     hssfbook = Nothing
-    hssfsheet.Dispose()
     hssfsheet = Nothing
     MsgBox("导出报表成功", MsgBoxStyle.OkOnly)
   End Sub

@@ -542,7 +542,6 @@ Public Class DORLETORCsDeReport
 
         workbook.Dispose()
         workbook = Nothing
-        sheet.Dispose()
         sheet = Nothing
 
         MsgBox("导出报表成功")

@@ -491,7 +491,6 @@ Public Class DORLETORFbDeReport
         End Try
         hssfworkbook.Dispose()
         hssfworkbook = Nothing
-        hssfsheet.Dispose()
         hssfsheet = Nothing
         MsgBox("导出报表成功", MsgBoxStyle.OkOnly)
     End Sub

@@ -553,7 +553,6 @@ Public Class DorletorCsQdDeReport
 
         book.Dispose()
         book = Nothing
-        sheet.Dispose()
         sheet = Nothing
         MsgBox("导出报表成功")
     End Sub

@@ -546,7 +546,6 @@ Public Class DorletorCsQdReport
         End Try
         wb.Dispose()
         wb = Nothing
-        sheet.Dispose()
         sheet = Nothing
 
         MsgBox("导出报表成功")

@@ -726,7 +726,6 @@ Public Class FbDeJJReport
         End Try
         book.Dispose()
         book = Nothing
-        sheet.Dispose()
         sheet = Nothing
 
         MsgBox("导出报表成功")

@@ -850,7 +850,7 @@ Begin:
         Dim istwo As Boolean = False
         ' NPOI Region takes first row, first column, last row, last column, so this merges columns
         ' 1–2 of row 2.
-        curSheet.AddMergedRegion(New NPOI.SS.Util.Region(2, 1, 2, 2))
+        curSheet.AddMergedRegion(New NPOI.SS.Util.CellRangeAddress(2, 2, 1, 2))
 
         Do
             If curItem.Level <= level Then
@@ -865,18 +865,18 @@ Begin:
                     Case 0
                         Call ExpLevel0(r5)
                         '合并单元格
-                        curSheet.AddMergedRegion(New NPOI.SS.Util.Region(xxcellrow, 1, xxcellrow, 2))
+                        curSheet.AddMergedRegion(New NPOI.SS.Util.CellRangeAddress(xxcellrow, xxcellrow, 1, 2))
                         '单位工程
                     Case 1
                         '合并单元格
-                        curSheet.AddMergedRegion(New NPOI.SS.Util.Region(xxcellrow, 1, xxcellrow, 2))
+                        curSheet.AddMergedRegion(New NPOI.SS.Util.CellRangeAddress(xxcellrow, xxcellrow, 1, 2))
                         Call ExpLevel1(r5)
                         ' Row height is the largest line count times the row height, found by
                         ' maxrow. maxrownum is reset so the next row starts over.
                         r5.HeightInPoints = maxrownum
                         maxrownum = 0
                     Case 2
-                        curSheet.AddMergedRegion(New NPOI.SS.Util.Region(xxcellrow, 1, xxcellrow, 2))
+                        curSheet.AddMergedRegion(New NPOI.SS.Util.CellRangeAddress(xxcellrow, xxcellrow, 1, 2))
                         Call ExpLevel2(r5)
                         '项目名称/构件位置
                     Case 3
@@ -903,10 +903,10 @@ Begin:
                         ' CellNum 2 and a merge of rows 10–12. The text goes into the top cell,
                         ' the one Excel shows for a merged region.
                         If itemcellnum >= CellNum Then
-                            Dim r As New NPOI.SS.Util.Region(level3cellrow1, 1, level3cellrow1 + CellNum, 1)
-                            Dim sells As Cell = curSheet.GetRow(level3cellrow1).GetCell(1)
+                            Dim r As New NPOI.SS.Util.CellRangeAddress(level3cellrow1, level3cellrow1 + CellNum, 1, 1)
+                            Dim sells As ICell = curSheet.GetRow(level3cellrow1).GetCell(1)
                             sells.SetCellValue(levetwostr)
-                            curSheet.AddMergedRegion(r)
+                            If CellNum > 0 Then curSheet.AddMergedRegion(r)  ' NPOI 2 takes no merge of a single cell
                         End If
                         itemcellnum += 1
                     Case Else
@@ -986,7 +986,6 @@ Begin:
         End Try
         hssfworkBook.Dispose()
         hssfworkBook = Nothing
-        curSheet.Dispose()
         curSheet = Nothing
         MsgBox("导出报表成功")
 

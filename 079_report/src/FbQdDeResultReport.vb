@@ -583,7 +583,6 @@ Public Class FbQdDeResultReport
 
         workbook.Dispose()
         workbook = Nothing
-        sheet.Dispose()
         sheet = Nothing
 
         MsgBox("导出报表成功")

@@ -817,7 +817,7 @@ Public Class FbQdReport
 
         ' The header cell in row 2 spans columns 1-2, the same as the merged name cells of level
         ' 0-2 rows. Data begins at row 3.
-        curSheet.AddMergedRegion(New NPOI.SS.Util.Region(2, 1, 2, 2))
+        curSheet.AddMergedRegion(New NPOI.SS.Util.CellRangeAddress(2, 2, 1, 2))
         While True
             If curItem.Level <= level Then
                 ' Level 3 items get no row of their own. Their label goes into the merged column 1
@@ -829,9 +829,9 @@ Public Class FbQdReport
                 Select Case curItem.Level
                     Case 0
                         Call ExpLevel0(row2)
-                        curSheet.AddMergedRegion(New NPOI.SS.Util.Region(curRow, 1, curRow, 2))
+                        curSheet.AddMergedRegion(New NPOI.SS.Util.CellRangeAddress(curRow, curRow, 1, 2))
                     Case 1
-                        curSheet.AddMergedRegion(New NPOI.SS.Util.Region(curRow, 1, curRow, 2))
+                        curSheet.AddMergedRegion(New NPOI.SS.Util.CellRangeAddress(curRow, curRow, 1, 2))
                         Call ExpLevel1(row2)
                         ' maxrownum holds the tallest cell's height for this row. It is cleared so
                         ' the next level 1 row starts from 0.
@@ -839,7 +839,7 @@ Public Class FbQdReport
                         maxrownum = 0
 
                     Case 2
-                        curSheet.AddMergedRegion(New NPOI.SS.Util.Region(curRow, 1, curRow, 2))
+                        curSheet.AddMergedRegion(New NPOI.SS.Util.CellRangeAddress(curRow, curRow, 1, 2))
                         Call ExpLevel2(row2)
 
 
@@ -867,10 +867,10 @@ Public Class FbQdReport
                         If childrencount >= childrennum Then
 
 
-                            Dim reg As New NPOI.SS.Util.Region(startrow, 1, startrow + childrennum, 1)
-                            Dim Cell1 As NPOI.SS.UserModel.Cell = curSheet.GetRow(startrow).GetCell(1)
+                            Dim reg As New NPOI.SS.Util.CellRangeAddress(startrow, startrow + childrennum, 1, 1)
+                            Dim Cell1 As NPOI.SS.UserModel.ICell = curSheet.GetRow(startrow).GetCell(1)
                             Cell1.SetCellValue(levetwostr)
-                            curSheet.AddMergedRegion(reg)
+                            If childrennum > 0 Then curSheet.AddMergedRegion(reg)  ' NPOI 2 takes no merge of a single cell
                         End If
                         childrencount = childrencount + 1
                     Case Else
@@ -938,7 +938,6 @@ Public Class FbQdReport
         '释放Excel资源
         hssfworkbook.Dispose()
         hssfworkbook = Nothing
-        curSheet.Dispose()
         curSheet = Nothing
         MsgBox("导出报表成功")
     End Sub

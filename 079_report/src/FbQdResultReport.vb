@@ -449,7 +449,7 @@ Loopdata:
             End Try
             '====================================
             workbook.Dispose() : workbook = Nothing
-            sheet.Dispose() : sheet = Nothing
+            sheet = Nothing
             MsgBox("导出报表成功")
         End If
     End Sub

@@ -93,7 +93,7 @@ Public Class GjReportView
             print.docPrint.DefaultPageSettings.Margins.Bottom = 100
             ' PaperSize is in hundredths of an inch, so 827 x 1169 is 8.27 x 11.69 in, and the
             ' margins of 75 and 100 are 0.75 in and 1 in.
-            print.docPrint.DefaultPageSettings.PaperSize = New PaperSize("A4", 827, 1169)
+            print.docPrint.DefaultPageSettings.PaperSize = New Printing.PaperSize("A4", 827, 1169)
             isFirst = True
         End If
         ' Layout and the page count are recalculated on the first page of every print run.
@@ -702,7 +702,7 @@ Public Class GjReportView
 
         ' In the sheet, column 1 holds the component name and column 2 the name/location. Header,
         ' level-0 and level-1 rows merge the two horizontally.
-        curSheet.AddMergedRegion(New NPOI.SS.Util.Region(2, 1, 2, 2))
+        curSheet.AddMergedRegion(New NPOI.SS.Util.CellRangeAddress(2, 2, 1, 2))
 
         Do While (True)
             If curItem.Level <= level Then
@@ -716,14 +716,14 @@ Public Class GjReportView
                     Case 0
                         Dim acellwidth As Integer = curSheet.GetColumnWidth(0)
 
-                        curSheet.AddMergedRegion(New NPOI.SS.Util.Region(rownum, 1, rownum, 2))
+                        curSheet.AddMergedRegion(New NPOI.SS.Util.CellRangeAddress(rownum, rownum, 1, 2))
                         Call ExpLevel0(hssfrow)
                         ' maxrownum is the row height times the line count of the tallest cell, so
                         ' a 3-line cell triples the height. It is reset for the next row.
                         hssfrow.HeightInPoints = maxrownum
                         maxrownum = 0
                     Case 1
-                        curSheet.AddMergedRegion(New NPOI.SS.Util.Region(rownum, 1, rownum, 2))
+                        curSheet.AddMergedRegion(New NPOI.SS.Util.CellRangeAddress(rownum, rownum, 1, 2))
                         Call ExpLevel1(hssfrow)
                     Case 2
                         levetwostr = "【" & curItem.SubItems(1).Text & "】" & curItem.SubItems(3).Text
@@ -748,10 +748,10 @@ Public Class GjReportView
                         ' Only at the last child is the component text written into the top cell
                         ' and column 1 merged over all its rows.
                         If gjbjindex >= sum Then
-                            Dim region As New NPOI.SS.Util.Region(startrow3, 1, startrow3 + sum, 1)
-                            Dim xcell As Cell = curSheet.GetRow(startrow3).GetCell(1)
+                            Dim region As New NPOI.SS.Util.CellRangeAddress(startrow3, startrow3 + sum, 1, 1)
+                            Dim xcell As ICell = curSheet.GetRow(startrow3).GetCell(1)
                             xcell.SetCellValue(levetwostr)
-                            curSheet.AddMergedRegion(region)
+                            If sum > 0 Then curSheet.AddMergedRegion(region)  ' NPOI 2 takes no merge of a single cell
                         End If
                         gjbjindex += 1
                     Case Else
@@ -817,7 +817,6 @@ Public Class GjReportView
         End Try
         curBook.Dispose()
         curBook = Nothing
-        curSheet.Dispose()
         curSheet = Nothing
         MsgBox("导出报表成功")
     End Sub

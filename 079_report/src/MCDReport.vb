@@ -721,7 +721,6 @@ Public Class MCDReport
         End Try
         workbook.Dispose()
         workbook = Nothing
-        worksheet.Dispose()
 
         worksheet = Nothing
         MsgBox("导出报表成功")

@@ -453,30 +453,30 @@ Public Class ReportBaseClass
         style1.SetFont(font)
         style1.Alignment = HorizontalAlignment.CENTER
         style1.VerticalAlignment = VerticalAlignment.CENTER
-        style1.BorderLeft = CellBorderType.THIN
-        style1.BorderRight = CellBorderType.THIN
-        style1.BorderTop = CellBorderType.THIN
-        style1.BorderBottom = CellBorderType.THIN
+        style1.BorderLeft = NPOI.SS.UserModel.BorderStyle.Thin
+        style1.BorderRight = NPOI.SS.UserModel.BorderStyle.Thin
+        style1.BorderTop = NPOI.SS.UserModel.BorderStyle.Thin
+        style1.BorderBottom = NPOI.SS.UserModel.BorderStyle.Thin
         style1.WrapText = True
 
         style2 = workbook.CreateCellStyle
         style2.SetFont(font)
         style2.Alignment = HorizontalAlignment.LEFT
         style2.VerticalAlignment = VerticalAlignment.CENTER
-        style2.BorderLeft = CellBorderType.THIN
-        style2.BorderRight = CellBorderType.THIN
-        style2.BorderTop = CellBorderType.THIN
-        style2.BorderBottom = CellBorderType.THIN
+        style2.BorderLeft = NPOI.SS.UserModel.BorderStyle.Thin
+        style2.BorderRight = NPOI.SS.UserModel.BorderStyle.Thin
+        style2.BorderTop = NPOI.SS.UserModel.BorderStyle.Thin
+        style2.BorderBottom = NPOI.SS.UserModel.BorderStyle.Thin
         style2.WrapText = True
 
         style3 = workbook.CreateCellStyle
         style3.SetFont(font)
         style3.Alignment = HorizontalAlignment.RIGHT
         style3.VerticalAlignment = VerticalAlignment.CENTER
-        style3.BorderLeft = CellBorderType.THIN
-        style3.BorderRight = CellBorderType.THIN
-        style3.BorderTop = CellBorderType.THIN
-        style3.BorderBottom = CellBorderType.THIN
+        style3.BorderLeft = NPOI.SS.UserModel.BorderStyle.Thin
+        style3.BorderRight = NPOI.SS.UserModel.BorderStyle.Thin
+        style3.BorderTop = NPOI.SS.UserModel.BorderStyle.Thin
+        style3.BorderBottom = NPOI.SS.UserModel.BorderStyle.Thin
         style3.WrapText = True
 
         '表头数据
@@ -484,36 +484,36 @@ Public Class ReportBaseClass
         style4.SetFont(font)
         style4.Alignment = HorizontalAlignment.LEFT
         style4.VerticalAlignment = VerticalAlignment.CENTER
-        style4.BorderLeft = CellBorderType.THIN
-        style4.BorderRight = CellBorderType.THIN
-        style4.BorderTop = CellBorderType.THIN
-        style4.BorderBottom = CellBorderType.THIN
-        style4.FillPattern = FillPatternType.SOLID_FOREGROUND
-        style4.FillForegroundColor = HSSFColor.GREY_25_PERCENT.index
+        style4.BorderLeft = NPOI.SS.UserModel.BorderStyle.Thin
+        style4.BorderRight = NPOI.SS.UserModel.BorderStyle.Thin
+        style4.BorderTop = NPOI.SS.UserModel.BorderStyle.Thin
+        style4.BorderBottom = NPOI.SS.UserModel.BorderStyle.Thin
+        style4.FillPattern = FillPattern.SolidForeground
+        style4.FillForegroundColor = HSSFColor.Grey25Percent.Index
         style4.WrapText = True
 
         style5 = workbook.CreateCellStyle
         style5.SetFont(font)
         style5.Alignment = HorizontalAlignment.CENTER
         style5.VerticalAlignment = VerticalAlignment.CENTER
-        style5.BorderLeft = CellBorderType.THIN
-        style5.BorderRight = CellBorderType.THIN
-        style5.BorderTop = CellBorderType.THIN
-        style5.BorderBottom = CellBorderType.THIN
-        style5.FillPattern = FillPatternType.SOLID_FOREGROUND
-        style5.FillForegroundColor = HSSFColor.GREY_25_PERCENT.index
+        style5.BorderLeft = NPOI.SS.UserModel.BorderStyle.Thin
+        style5.BorderRight = NPOI.SS.UserModel.BorderStyle.Thin
+        style5.BorderTop = NPOI.SS.UserModel.BorderStyle.Thin
+        style5.BorderBottom = NPOI.SS.UserModel.BorderStyle.Thin
+        style5.FillPattern = FillPattern.SolidForeground
+        style5.FillForegroundColor = HSSFColor.Grey25Percent.Index
         style5.WrapText = True
 
         style6 = workbook.CreateCellStyle
         style6.SetFont(font)
         style6.Alignment = HorizontalAlignment.RIGHT
         style6.VerticalAlignment = VerticalAlignment.CENTER
-        style6.BorderLeft = CellBorderType.THIN
-        style6.BorderRight = CellBorderType.THIN
-        style6.BorderTop = CellBorderType.THIN
-        style6.BorderBottom = CellBorderType.THIN
-        style6.FillPattern = FillPatternType.SOLID_FOREGROUND
-        style6.FillForegroundColor = HSSFColor.GREY_25_PERCENT.index
+        style6.BorderLeft = NPOI.SS.UserModel.BorderStyle.Thin
+        style6.BorderRight = NPOI.SS.UserModel.BorderStyle.Thin
+        style6.BorderTop = NPOI.SS.UserModel.BorderStyle.Thin
+        style6.BorderBottom = NPOI.SS.UserModel.BorderStyle.Thin
+        style6.FillPattern = FillPattern.SolidForeground
+        style6.FillForegroundColor = HSSFColor.Grey25Percent.Index
         style6.WrapText = True
         Return True
 
@@ -532,7 +532,7 @@ Public Class ReportBaseClass
         font.Boldweight = FontBoldWeight.BOLD
         style = workbook.CreateCellStyle
         style.SetFont(font)
-        style.Alignment = HorizontalAlignment.CENTER_SELECTION
+        style.Alignment = HorizontalAlignment.CenterSelection
         style.VerticalAlignment = VerticalAlignment.CENTER
         style.WrapText = True
         Dim _row As HSSFRow
@@ -542,7 +542,7 @@ Public Class ReportBaseClass
         cell.SetCellValue(headStr)
         cell.CellStyle = style
         ' The title spans columns 0 to 4, matching the five header columns written below.
-        curSheet.AddMergedRegion(New Region(0, 0, 0, 4))
+        curSheet.AddMergedRegion(New CellRangeAddress(0, 0, 0, 4))
 
         font = workbook.CreateFont()
         font.FontHeightInPoints = 8
@@ -560,7 +560,7 @@ Public Class ReportBaseClass
         PubJssClass.GetPrjName(prjName)
         cell.SetCellValue("工程名称：" & prjName)
         cell.CellStyle = style
-        curSheet.AddMergedRegion(New Region(1, 0, 1, 4))
+        curSheet.AddMergedRegion(New CellRangeAddress(1, 1, 0, 4))
 
         ' Widths are in 1/256 of a character, so 256 * 6 is six characters wide.
         curSheet.SetColumnWidth(0, 256 * 6)
@@ -577,10 +577,10 @@ Public Class ReportBaseClass
         style = workbook.CreateCellStyle
         style.SetFont(font)
         style.Alignment = HorizontalAlignment.CENTER
-        style.BorderLeft = CellBorderType.THIN
-        style.BorderRight = CellBorderType.THIN
-        style.BorderTop = CellBorderType.THIN
-        style.BorderBottom = CellBorderType.THIN
+        style.BorderLeft = NPOI.SS.UserModel.BorderStyle.Thin
+        style.BorderRight = NPOI.SS.UserModel.BorderStyle.Thin
+        style.BorderTop = NPOI.SS.UserModel.BorderStyle.Thin
+        style.BorderBottom = NPOI.SS.UserModel.BorderStyle.Thin
         style.WrapText = True
         _row = curSheet.CreateRow(2)
         cell = _row.CreateCell(0)
@@ -600,12 +600,12 @@ Public Class ReportBaseClass
         cell.CellStyle = style
 
         curSheet.PrintSetup.Landscape = False
-        curSheet.PrintSetup.PaperSize = HSSFPrintSetup.A4_PAPERSIZE
+        curSheet.PrintSetup.PaperSize = NPOI.SS.UserModel.PaperSize.A4
         ' &P and &N are the footer codes for the current page number and the total page count.
         curSheet.Footer.Right = "第&P页，共&N页"
         ' Repeats columns 0 to 4 and rows 0 to 2 on every printed page. The sheet index is 0, so
         ' it applies to the workbook's first sheet.
-        workbook.SetRepeatingRowsAndColumns(0, 0, 4, 0, 2)
+        curSheet.RepeatingRows = New CellRangeAddress(0, 2, 0, 4) : curSheet.RepeatingColumns = New CellRangeAddress(0, 2, 0, 4)
     End Sub
 
     ''' <summary>
@@ -621,7 +621,7 @@ Public Class ReportBaseClass
         font.Boldweight = FontBoldWeight.BOLD
         style = workbook.CreateCellStyle
         style.SetFont(font)
-        style.Alignment = HorizontalAlignment.CENTER_SELECTION
+        style.Alignment = HorizontalAlignment.CenterSelection
         style.VerticalAlignment = VerticalAlignment.CENTER
         style.WrapText = True
         Dim _row As HSSFRow
@@ -630,7 +630,7 @@ Public Class ReportBaseClass
         cell = _row.CreateCell(0)
         cell.SetCellValue(headStr)
         cell.CellStyle = style
-        curSheet.AddMergedRegion(New Region(0, 0, 0, 4))
+        curSheet.AddMergedRegion(New CellRangeAddress(0, 0, 0, 4))
 
         font = workbook.CreateFont()
         font.FontHeightInPoints = 8
@@ -648,7 +648,7 @@ Public Class ReportBaseClass
         PubJssClass.GetPrjName(prjName)
         cell.SetCellValue("工程名称：" & prjName)
         cell.CellStyle = style
-        curSheet.AddMergedRegion(New Region(1, 0, 1, 4))
+        curSheet.AddMergedRegion(New CellRangeAddress(1, 1, 0, 4))
 
         curSheet.SetColumnWidth(0, 256 * 6)
         curSheet.SetColumnWidth(1, 256 * 20)
@@ -665,10 +665,10 @@ Public Class ReportBaseClass
         style = workbook.CreateCellStyle
         style.SetFont(font)
         style.Alignment = HorizontalAlignment.CENTER
-        style.BorderLeft = CellBorderType.THIN
-        style.BorderRight = CellBorderType.THIN
-        style.BorderTop = CellBorderType.THIN
-        style.BorderBottom = CellBorderType.THIN
+        style.BorderLeft = NPOI.SS.UserModel.BorderStyle.Thin
+        style.BorderRight = NPOI.SS.UserModel.BorderStyle.Thin
+        style.BorderTop = NPOI.SS.UserModel.BorderStyle.Thin
+        style.BorderBottom = NPOI.SS.UserModel.BorderStyle.Thin
         style.WrapText = True
         _row = curSheet.CreateRow(2)
         cell = _row.CreateCell(0)
@@ -691,9 +691,9 @@ Public Class ReportBaseClass
         cell.CellStyle = style
 
         curSheet.PrintSetup.Landscape = False
-        curSheet.PrintSetup.PaperSize = HSSFPrintSetup.A4_PAPERSIZE
+        curSheet.PrintSetup.PaperSize = NPOI.SS.UserModel.PaperSize.A4
         curSheet.Footer.Right = "第&P页，共&N页"
-        workbook.SetRepeatingRowsAndColumns(0, 0, 4, 0, 2)
+        curSheet.RepeatingRows = New CellRangeAddress(0, 2, 0, 4) : curSheet.RepeatingColumns = New CellRangeAddress(0, 2, 0, 4)
     End Sub
     ''' <summary>
     ''' Six columns, 0 to 5. The merges and the repeated range cover all six.
@@ -707,7 +707,7 @@ Public Class ReportBaseClass
         font.Boldweight = FontBoldWeight.BOLD
         style = workbook.CreateCellStyle
         style.SetFont(font)
-        style.Alignment = HorizontalAlignment.CENTER_SELECTION
+        style.Alignment = HorizontalAlignment.CenterSelection
         style.VerticalAlignment = VerticalAlignment.CENTER
         style.WrapText = True
         Dim _row As HSSFRow
@@ -717,7 +717,7 @@ Public Class ReportBaseClass
         cell = _row.CreateCell(0)
         cell.SetCellValue(headstr)
         cell.CellStyle = style
-        curSheet.AddMergedRegion(New Region(0, 0, 0, 5))
+        curSheet.AddMergedRegion(New CellRangeAddress(0, 0, 0, 5))
 
         font = workbook.CreateFont()
         font.FontHeightInPoints = 8
@@ -735,7 +735,7 @@ Public Class ReportBaseClass
         PubJssClass.GetPrjName(prjName)
         cell.SetCellValue("工程名称：" & prjName)
         cell.CellStyle = style
-        curSheet.AddMergedRegion(New Region(1, 0, 1, 5))
+        curSheet.AddMergedRegion(New CellRangeAddress(1, 1, 0, 5))
 
         curSheet.SetColumnWidth(0, 256 * 6)
         curSheet.SetColumnWidth(1, 256 * 15)
@@ -752,10 +752,10 @@ Public Class ReportBaseClass
         style = workbook.CreateCellStyle
         style.SetFont(font)
         style.Alignment = HorizontalAlignment.CENTER
-        style.BorderLeft = CellBorderType.THIN
-        style.BorderRight = CellBorderType.THIN
-        style.BorderTop = CellBorderType.THIN
-        style.BorderBottom = CellBorderType.THIN
+        style.BorderLeft = NPOI.SS.UserModel.BorderStyle.Thin
+        style.BorderRight = NPOI.SS.UserModel.BorderStyle.Thin
+        style.BorderTop = NPOI.SS.UserModel.BorderStyle.Thin
+        style.BorderBottom = NPOI.SS.UserModel.BorderStyle.Thin
         style.WrapText = True
         _row = curSheet.CreateRow(2)
         cell = _row.CreateCell(0)
@@ -778,9 +778,9 @@ Public Class ReportBaseClass
         cell.CellStyle = style
 
         curSheet.PrintSetup.Landscape = False
-        curSheet.PrintSetup.PaperSize = HSSFPrintSetup.A4_PAPERSIZE
+        curSheet.PrintSetup.PaperSize = NPOI.SS.UserModel.PaperSize.A4
         curSheet.Footer.Right = "第&P页，共&N页"
-        workbook.SetRepeatingRowsAndColumns(0, 0, 5, 0, 2)
+        curSheet.RepeatingRows = New CellRangeAddress(0, 2, 0, 5) : curSheet.RepeatingColumns = New CellRangeAddress(0, 2, 0, 5)
     End Sub
 
     ''' <summary>
@@ -795,7 +795,7 @@ Public Class ReportBaseClass
         font.Boldweight = FontBoldWeight.BOLD
         style = workbook.CreateCellStyle
         style.SetFont(font)
-        style.Alignment = HorizontalAlignment.CENTER_SELECTION
+        style.Alignment = HorizontalAlignment.CenterSelection
         style.VerticalAlignment = VerticalAlignment.CENTER
         style.WrapText = True
         Dim _row As HSSFRow
@@ -805,7 +805,7 @@ Public Class ReportBaseClass
         cell = _row.CreateCell(0)
         cell.SetCellValue(headstr)
         cell.CellStyle = style
-        curSheet.AddMergedRegion(New Region(0, 0, 0, 4))
+        curSheet.AddMergedRegion(New CellRangeAddress(0, 0, 0, 4))
 
         font = workbook.CreateFont()
         font.FontHeightInPoints = 8
@@ -823,7 +823,7 @@ Public Class ReportBaseClass
         PubJssClass.GetPrjName(prjName)
         cell.SetCellValue("工程名称：" & prjName)
         cell.CellStyle = style
-        curSheet.AddMergedRegion(New Region(1, 0, 1, 4))
+        curSheet.AddMergedRegion(New CellRangeAddress(1, 1, 0, 4))
 
         curSheet.SetColumnWidth(0, 256 * 6)
         curSheet.SetColumnWidth(1, 256 * 15)
@@ -839,10 +839,10 @@ Public Class ReportBaseClass
         style = workbook.CreateCellStyle
         style.SetFont(font)
         style.Alignment = HorizontalAlignment.CENTER
-        style.BorderLeft = CellBorderType.THIN
-        style.BorderRight = CellBorderType.THIN
-        style.BorderTop = CellBorderType.THIN
-        style.BorderBottom = CellBorderType.THIN
+        style.BorderLeft = NPOI.SS.UserModel.BorderStyle.Thin
+        style.BorderRight = NPOI.SS.UserModel.BorderStyle.Thin
+        style.BorderTop = NPOI.SS.UserModel.BorderStyle.Thin
+        style.BorderBottom = NPOI.SS.UserModel.BorderStyle.Thin
         style.WrapText = True
         _row = curSheet.CreateRow(2)
         cell = _row.CreateCell(0)
@@ -862,9 +862,9 @@ Public Class ReportBaseClass
         cell.CellStyle = style
 
         curSheet.PrintSetup.Landscape = False
-        curSheet.PrintSetup.PaperSize = HSSFPrintSetup.A4_PAPERSIZE
+        curSheet.PrintSetup.PaperSize = NPOI.SS.UserModel.PaperSize.A4
         curSheet.Footer.Right = "第&P页，共&N页"
-        workbook.SetRepeatingRowsAndColumns(0, 0, 4, 0, 2)
+        curSheet.RepeatingRows = New CellRangeAddress(0, 2, 0, 4) : curSheet.RepeatingColumns = New CellRangeAddress(0, 2, 0, 4)
     End Sub
     ''' <summary>
     ''' Five columns, 0 to 4. Column 1 holds either the room name or the item code.
@@ -878,7 +878,7 @@ Public Class ReportBaseClass
         font.Boldweight = FontBoldWeight.BOLD
         style = workbook.CreateCellStyle
         style.SetFont(font)
-        style.Alignment = HorizontalAlignment.CENTER_SELECTION
+        style.Alignment = HorizontalAlignment.CenterSelection
         style.VerticalAlignment = VerticalAlignment.CENTER
         style.WrapText = True
         Dim _row As HSSFRow
@@ -888,7 +888,7 @@ Public Class ReportBaseClass
         cell = _row.CreateCell(0)
         cell.SetCellValue(headstr)
         cell.CellStyle = style
-        curSheet.AddMergedRegion(New Region(0, 0, 0, 4))
+        curSheet.AddMergedRegion(New CellRangeAddress(0, 0, 0, 4))
 
         font = workbook.CreateFont()
         font.FontHeightInPoints = 8
@@ -906,7 +906,7 @@ Public Class ReportBaseClass
         PubJssClass.GetPrjName(prjName)
         cell.SetCellValue("工程名称：" & prjName)
         cell.CellStyle = style
-        curSheet.AddMergedRegion(New Region(1, 0, 1, 4))
+        curSheet.AddMergedRegion(New CellRangeAddress(1, 1, 0, 4))
 
         curSheet.SetColumnWidth(0, 256 * 6)
         curSheet.SetColumnWidth(1, 256 * 20)
@@ -922,10 +922,10 @@ Public Class ReportBaseClass
         style = workbook.CreateCellStyle
         style.SetFont(font)
         style.Alignment = HorizontalAlignment.CENTER
-        style.BorderLeft = CellBorderType.THIN
-        style.BorderRight = CellBorderType.THIN
-        style.BorderTop = CellBorderType.THIN
-        style.BorderBottom = CellBorderType.THIN
+        style.BorderLeft = NPOI.SS.UserModel.BorderStyle.Thin
+        style.BorderRight = NPOI.SS.UserModel.BorderStyle.Thin
+        style.BorderTop = NPOI.SS.UserModel.BorderStyle.Thin
+        style.BorderBottom = NPOI.SS.UserModel.BorderStyle.Thin
         style.WrapText = True
         _row = curSheet.CreateRow(2)
         cell = _row.CreateCell(0)
@@ -945,9 +945,9 @@ Public Class ReportBaseClass
         cell.CellStyle = style
 
         curSheet.PrintSetup.Landscape = False
-        curSheet.PrintSetup.PaperSize = HSSFPrintSetup.A4_PAPERSIZE
+        curSheet.PrintSetup.PaperSize = NPOI.SS.UserModel.PaperSize.A4
         curSheet.Footer.Right = "第&P页，共&N页"
-        workbook.SetRepeatingRowsAndColumns(0, 0, 4, 0, 2)
+        curSheet.RepeatingRows = New CellRangeAddress(0, 2, 0, 4) : curSheet.RepeatingColumns = New CellRangeAddress(0, 2, 0, 4)
     End Sub
 
     ''' <summary>
@@ -962,7 +962,7 @@ Public Class ReportBaseClass
         font.Boldweight = FontBoldWeight.BOLD
         style = workbook.CreateCellStyle
         style.SetFont(font)
-        style.Alignment = HorizontalAlignment.CENTER_SELECTION
+        style.Alignment = HorizontalAlignment.CenterSelection
         style.VerticalAlignment = VerticalAlignment.CENTER
         style.WrapText = True
         Dim _row As HSSFRow
@@ -972,7 +972,7 @@ Public Class ReportBaseClass
         cell = _row.CreateCell(0)
         cell.SetCellValue(headstr)
         cell.CellStyle = style
-        curSheet.AddMergedRegion(New Region(0, 0, 0, 4))
+        curSheet.AddMergedRegion(New CellRangeAddress(0, 0, 0, 4))
 
         font = workbook.CreateFont()
         font.FontHeightInPoints = 8
@@ -990,7 +990,7 @@ Public Class ReportBaseClass
         PubJssClass.GetPrjName(prjName)
         cell.SetCellValue("工程名称：" & prjName)
         cell.CellStyle = style
-        curSheet.AddMergedRegion(New Region(1, 0, 1, 4))
+        curSheet.AddMergedRegion(New CellRangeAddress(1, 1, 0, 4))
 
         curSheet.SetColumnWidth(0, 256 * 6)
         curSheet.SetColumnWidth(1, 256 * 20)
@@ -1006,10 +1006,10 @@ Public Class ReportBaseClass
         style = workbook.CreateCellStyle
         style.SetFont(font)
         style.Alignment = HorizontalAlignment.CENTER
-        style.BorderLeft = CellBorderType.THIN
-        style.BorderRight = CellBorderType.THIN
-        style.BorderTop = CellBorderType.THIN
-        style.BorderBottom = CellBorderType.THIN
+        style.BorderLeft = NPOI.SS.UserModel.BorderStyle.Thin
+        style.BorderRight = NPOI.SS.UserModel.BorderStyle.Thin
+        style.BorderTop = NPOI.SS.UserModel.BorderStyle.Thin
+        style.BorderBottom = NPOI.SS.UserModel.BorderStyle.Thin
         style.WrapText = True
         _row = curSheet.CreateRow(2)
         cell = _row.CreateCell(0)
@@ -1029,9 +1029,9 @@ Public Class ReportBaseClass
         cell.CellStyle = style
 
         curSheet.PrintSetup.Landscape = False
-        curSheet.PrintSetup.PaperSize = HSSFPrintSetup.A4_PAPERSIZE
+        curSheet.PrintSetup.PaperSize = NPOI.SS.UserModel.PaperSize.A4
         curSheet.Footer.Right = "第&P页，共&N页"
-        workbook.SetRepeatingRowsAndColumns(0, 0, 4, 0, 2)
+        curSheet.RepeatingRows = New CellRangeAddress(0, 2, 0, 4) : curSheet.RepeatingColumns = New CellRangeAddress(0, 2, 0, 4)
     End Sub
 
     ''' <summary>
@@ -1046,7 +1046,7 @@ Public Class ReportBaseClass
         font.Boldweight = FontBoldWeight.BOLD
         style = workbook.CreateCellStyle
         style.SetFont(font)
-        style.Alignment = HorizontalAlignment.CENTER_SELECTION
+        style.Alignment = HorizontalAlignment.CenterSelection
         style.VerticalAlignment = VerticalAlignment.CENTER
         style.WrapText = True
         Dim _row As HSSFRow
@@ -1056,7 +1056,7 @@ Public Class ReportBaseClass
         cell = _row.CreateCell(0)
         cell.SetCellValue(headstr)
         cell.CellStyle = style
-        curSheet.AddMergedRegion(New Region(0, 0, 0, 6))
+        curSheet.AddMergedRegion(New CellRangeAddress(0, 0, 0, 6))
 
         font = workbook.CreateFont()
         font.FontHeightInPoints = 8
@@ -1074,7 +1074,7 @@ Public Class ReportBaseClass
         PubJssClass.GetPrjName(prjName)
         cell.SetCellValue("工程名称：" & prjName)
         cell.CellStyle = style
-        curSheet.AddMergedRegion(New Region(1, 0, 1, 6))
+        curSheet.AddMergedRegion(New CellRangeAddress(1, 1, 0, 6))
 
         curSheet.SetColumnWidth(0, 256 * 6)
         curSheet.SetColumnWidth(1, 256 * 20)
@@ -1092,10 +1092,10 @@ Public Class ReportBaseClass
         style = workbook.CreateCellStyle
         style.SetFont(font)
         style.Alignment = HorizontalAlignment.CENTER
-        style.BorderLeft = CellBorderType.THIN
-        style.BorderRight = CellBorderType.THIN
-        style.BorderTop = CellBorderType.THIN
-        style.BorderBottom = CellBorderType.THIN
+        style.BorderLeft = NPOI.SS.UserModel.BorderStyle.Thin
+        style.BorderRight = NPOI.SS.UserModel.BorderStyle.Thin
+        style.BorderTop = NPOI.SS.UserModel.BorderStyle.Thin
+        style.BorderBottom = NPOI.SS.UserModel.BorderStyle.Thin
         style.WrapText = True
         _row = curSheet.CreateRow(2)
         cell = _row.CreateCell(0)
@@ -1121,9 +1121,9 @@ Public Class ReportBaseClass
         cell.CellStyle = style
 
         curSheet.PrintSetup.Landscape = False
-        curSheet.PrintSetup.PaperSize = HSSFPrintSetup.A4_PAPERSIZE
+        curSheet.PrintSetup.PaperSize = NPOI.SS.UserModel.PaperSize.A4
         curSheet.Footer.Right = "第&P页，共&N页"
-        workbook.SetRepeatingRowsAndColumns(0, 0, 6, 0, 2)
+        curSheet.RepeatingRows = New CellRangeAddress(0, 2, 0, 6) : curSheet.RepeatingColumns = New CellRangeAddress(0, 2, 0, 6)
     End Sub
 
     ''' <summary>

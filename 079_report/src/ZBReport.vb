@@ -486,7 +486,6 @@ Public Class ZBReport
 
         workBook.Dispose()
         workBook = Nothing
-        sheet.Dispose()
         sheet = Nothing
         MsgBox("导出报表成功")
     End Sub

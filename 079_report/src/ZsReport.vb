@@ -631,7 +631,6 @@ Public Class ZsReport
         wb.Dispose()
         wb = Nothing
 
-        sheet.Dispose()
         sheet = Nothing
 
         MsgBox("导出报表成功")
