@@ -28,14 +28,14 @@ Public Class BaseTransform3DTo2D
         If loopList Is Nothing OrElse loopList.Count = 0 Then Return Nothing
         ' Only a planar face supplies its own normal. Every other face keeps +Z as the plane
         ' normal.
-        Dim faceNormal As SolidPoint3 = New SolidPoint3(0, 0, 1)
+        Dim faceNormal As CxXYZ = New CxXYZ(0, 0, 1)
         If TypeOf face Is CxPlanarFace Then
             faceNormal = DirectCast(face, CxPlanarFace).Plane.Normal
         ElseIf TypeOf face Is CxCylindricalFace Then
 
         End If
-        Dim lineOrigin As SolidPoint3 = Nothing
-        Dim lineEndXyz As SolidPoint3 = Nothing
+        Dim lineOrigin As CxXYZ = Nothing
+        Dim lineEndXyz As CxXYZ = Nothing
         Dim axisCurve As CxCurve = Nothing
         For Each item In loopList
             ' The axis curve is the first one that is at least Precision2 long and whose ends
@@ -66,9 +66,9 @@ Public Class BaseTransform3DTo2D
 
         Return a2dto3d
     End Function
-    Public Shared Function CreateTransform3D(faceNormal As SolidPoint3, axisCurve As CxCurve) As BaseTransform3DTo2D
-        Dim lineOrigin As SolidPoint3 = axisCurve.Starxyz
-        Dim lineEndXyz As SolidPoint3 = axisCurve.Endxyz
+    Public Shared Function CreateTransform3D(faceNormal As CxXYZ, axisCurve As CxCurve) As BaseTransform3DTo2D
+        Dim lineOrigin As CxXYZ = axisCurve.Starxyz
+        Dim lineEndXyz As CxXYZ = axisCurve.Endxyz
 
         Dim VecZ As BaseVector3 = New BaseVector3(faceNormal).Normalize()
         Dim VecX As BaseVector3 = New BaseVector3(lineEndXyz - lineOrigin).Normalize()
@@ -83,9 +83,9 @@ Public Class BaseTransform3DTo2D
         Dim loopList = DirectCast(face, CxFace).LoopList
         If loopList Is Nothing OrElse loopList.Count = 0 Then Return Nothing
 
-        Dim faceNormal As SolidPoint3 = face.Plane.Normal
-        Dim lineOrigin As SolidPoint3 = Nothing
-        Dim lineEndXyz As SolidPoint3 = Nothing
+        Dim faceNormal As CxXYZ = face.Plane.Normal
+        Dim lineOrigin As CxXYZ = Nothing
+        Dim lineEndXyz As CxXYZ = Nothing
         Dim axisCurve As CxCurve = Nothing
         For Each item In loopList
             If item.CalcDistance() < Precision2 Then Continue For
@@ -114,26 +114,26 @@ Public Class BaseTransform3DTo2D
         Dim firstCurve = curveArr(0)
         Dim startPt = firstCurve.Starxyz
         Dim endPt = firstCurve.Endxyz
-        Dim planeNormal As SolidPoint3 = Nothing
+        Dim planeNormal As CxXYZ = Nothing
         ' The normal is chosen in this order. If the first curve is an arc, its plane normal is
         ' used. Otherwise the first line is crossed with world Z, or with world X when the line is
         ' nearly along Z. That value is then replaced by the plane normal of the first later arc,
         ' or by the cross product with the first later line that is not parallel to the first
         ' line.
-        If TypeOf firstCurve Is SolidArc Then
-            planeNormal = CType(firstCurve, SolidArc).Plane.Normal
+        If TypeOf firstCurve Is CxArc Then
+            planeNormal = CType(firstCurve, CxArc).Plane.Normal
         Else
             Dim firstLine = New CxLine(startPt, endPt)
             ' This normal is only known to be perpendicular to the line. When there is a single
             ' line, or all lines are parallel, world Z decides how the plane is tilted about that
             ' line.
-            planeNormal = firstLine.Direction.CrossProduct(SolidPoint3.BasisZ)
-            If planeNormal.GetLength() < 0.01 Then planeNormal = firstLine.Direction.CrossProduct(SolidPoint3.BasisX)
+            planeNormal = firstLine.Direction.CrossProduct(CxXYZ.BasisZ)
+            If planeNormal.GetLength() < 0.01 Then planeNormal = firstLine.Direction.CrossProduct(CxXYZ.BasisX)
             If curveArr.Count >= 2 Then
                 For i = 1 To curveArr.Count - 1
                     Dim item = curveArr(i)
-                    If TypeOf item Is SolidArc Then
-                        planeNormal = CType(item, SolidArc).Plane.Normal
+                    If TypeOf item Is CxArc Then
+                        planeNormal = CType(item, CxArc).Plane.Normal
                         Exit For
                     End If
                     Dim pStart = item.Starxyz
@@ -166,8 +166,8 @@ Public Class BaseTransform3DTo2D
 
         ' Origin and X axis come from the first usable curve, which can differ from the curve that
         ' fixed the normal.
-        Dim lineOrigin As SolidPoint3 = nullCurve.Starxyz
-        Dim lineEndXyz As SolidPoint3 = nullCurve.Endxyz
+        Dim lineOrigin As CxXYZ = nullCurve.Starxyz
+        Dim lineEndXyz As CxXYZ = nullCurve.Endxyz
 
         Dim VecZ As BaseVector3 = New BaseVector3(planeNormal).Normalize()
         Dim VecX As BaseVector3 = New BaseVector3(lineEndXyz - lineOrigin).Normalize()
@@ -181,7 +181,7 @@ Public Class BaseTransform3DTo2D
     ''' The axes are normalized but not made perpendicular to each other. Callers must pass mutually
     ''' perpendicular axes for the mapping to keep lengths and angles.
     ''' </summary>
-    Public Shared Function CreateTransform3D(XVec As SolidPoint3, yVec As SolidPoint3, zVec As SolidPoint3, Origin As SolidPoint3) As BaseTransform3DTo2D
+    Public Shared Function CreateTransform3D(XVec As CxXYZ, yVec As CxXYZ, zVec As CxXYZ, Origin As CxXYZ) As BaseTransform3DTo2D
         Dim VecZ As BaseVector3 = New BaseVector3(zVec).Normalize()
         Dim VecX As BaseVector3 = New BaseVector3(XVec).Normalize()
         Dim VecY As BaseVector3 = New BaseVector3(yVec).Normalize()
@@ -193,14 +193,14 @@ Public Class BaseTransform3DTo2D
     Public Shared Function CreateTransform3D(curve As CxCurve) As BaseTransform3DTo2D
         If TypeOf curve Is CxLine Then
             Dim line As CxLine = DirectCast(curve, CxLine)
-            Dim direction As SolidPoint3 = line.Direction.Normalize()
+            Dim direction As CxXYZ = line.Direction.Normalize()
             ' The line direction becomes X and its start becomes the origin. Y = world Z × X is
             ' horizontal, and Z = X × Y completes a right-handed frame.
-            Dim VecY As SolidPoint3 = SolidPoint3.BasisZ.CrossProduct(direction).Normalize()
-            Dim VecZ As SolidPoint3 = direction.CrossProduct(VecY).Normalize()
+            Dim VecY As CxXYZ = CxXYZ.BasisZ.CrossProduct(direction).Normalize()
+            Dim VecZ As CxXYZ = direction.CrossProduct(VecY).Normalize()
             Return CreateTransform3D(direction, VecY, VecZ, line.Starxyz)
-        ElseIf TypeOf curve Is SolidArc Then
-            Dim arc As SolidArc = DirectCast(curve, SolidArc)
+        ElseIf TypeOf curve Is CxArc Then
+            Dim arc As CxArc = DirectCast(curve, CxArc)
             ' An arc reuses its own plane's axes and origin. Curve types other than line and arc
             ' give Nothing.
             Return CreateTransform3D(arc.Plane.XAxis, arc.Plane.YAxis, arc.Plane.Normal, arc.Plane.Origin)
@@ -208,7 +208,7 @@ Public Class BaseTransform3DTo2D
             Return Nothing
         End If
     End Function
-    Public Function ConstructPointByXYZ(sourcePt As SolidPoint3) As PointDouble
+    Public Function ConstructPointByXYZ(sourcePt As CxXYZ) As PointDouble
         Dim vecCxXYZ As BaseVector3 = New BaseVector3(sourcePt)
         ' Translation comes before rotation. Translation holds the negated origin, so the origin
         ' lands on (0,0) before the axes turn. With origin (5,0,0) and no rotation, point (7,0,0)
@@ -236,15 +236,15 @@ Public Class BaseTransform3DTo2D
         For Each item In face.LoopList
             plItem = item
             If plItem Is Nothing Then Continue For
-            If TypeOf plItem Is SolidArc Then  '检查是否是圆弧
-                Dim arc As SolidArc = DirectCast(plItem, SolidArc)
-                Dim orig As SolidPoint3 = arc.Orig
+            If TypeOf plItem Is CxArc Then  '检查是否是圆弧
+                Dim arc As CxArc = DirectCast(plItem, CxArc)
+                Dim orig As CxXYZ = arc.Orig
                 Dim radius As Double = arc.Radius
                 Dim origPt As PointDouble = ConstructPointByXYZ(orig)
                 Dim axisVec As BaseVector3 = New BaseVector3(arc.Plane.Normal)
                 Dim cosAngle As Double = AxisZ.Dot(axisVec)
-                Dim stXyz As SolidPoint3
-                Dim edXyz As SolidPoint3
+                Dim stXyz As CxXYZ
+                Dim edXyz As CxXYZ
                 ' When the arc's normal points against AxisZ, start and end swap. This also
                 ' applies when cos is 0, i.e. the two are perpendicular. The swap keeps the arc
                 ' turning the same way in the plane as arcs whose normal agrees with AxisZ.
@@ -268,7 +268,7 @@ Public Class BaseTransform3DTo2D
                 Else
                     ReDim Preserve retArcObj(retArcObj.Length)
                 End If
-                retArcObj(retArcObj.Length - 1) = ConstructGraphy1(origPt, radius, stAng, endAng)
+                retArcObj(retArcObj.Length - 1) = ConstructGraphy(origPt, radius, stAng, endAng)
             ElseIf TypeOf plItem Is CxLine Then
                 Dim stXyz = plItem.Starxyz
                 Dim edXyz = plItem.Endxyz
@@ -318,15 +318,15 @@ Public Class BaseTransform3DTo2D
         For Each item In DirectCast(face, CxFace).LoopList
             plItem = item
             If plItem Is Nothing Then Continue For
-            If TypeOf plItem Is SolidArc Then  '检查是否是圆弧
-                Dim arc As SolidArc = DirectCast(plItem, SolidArc)
-                Dim orig As SolidPoint3 = arc.Orig
+            If TypeOf plItem Is CxArc Then  '检查是否是圆弧
+                Dim arc As CxArc = DirectCast(plItem, CxArc)
+                Dim orig As CxXYZ = arc.Orig
                 Dim radius As Double = arc.Radius
                 Dim origPt As PointDouble = ConstructPointByXYZ(orig)
                 Dim axisVec As BaseVector3 = New BaseVector3(arc.Plane.Normal)
                 Dim cosAngle As Double = AxisZ.Dot(axisVec)
-                Dim stXyz As SolidPoint3
-                Dim edXyz As SolidPoint3
+                Dim stXyz As CxXYZ
+                Dim edXyz As CxXYZ
                 ' When the arc's normal opposes AxisZ, start and end swap, which keeps the arc's
                 ' turning sense in the plane.
                 If cosAngle > 0 Then '平行 根据坐标构建平面
@@ -348,7 +348,7 @@ Public Class BaseTransform3DTo2D
                 Else
                     ReDim Preserve retArcObj(retArcObj.Length)
                 End If
-                retArcObj(retArcObj.Length - 1) = ConstructGraphy1(origPt, radius, stAng, endAng)
+                retArcObj(retArcObj.Length - 1) = ConstructGraphy(origPt, radius, stAng, endAng)
                 Continue For
             ElseIf TypeOf plItem Is CxLine Then
 
@@ -399,15 +399,15 @@ Public Class BaseTransform3DTo2D
             For j = 0 To curveArr.Count - 1
                 plItem = curveArr(j)
                 If plItem Is Nothing Then Continue For
-                If TypeOf plItem Is SolidArc Then  '检查是否是圆弧
-                    Dim arc As SolidArc = DirectCast(plItem, SolidArc)
-                    Dim orig As SolidPoint3 = arc.Orig
+                If TypeOf plItem Is CxArc Then  '检查是否是圆弧
+                    Dim arc As CxArc = DirectCast(plItem, CxArc)
+                    Dim orig As CxXYZ = arc.Orig
                     Dim radius As Double = arc.Radius
                     Dim origPt As PointDouble = ConstructPointByXYZ(orig)
                     Dim axisVec As BaseVector3 = New BaseVector3(arc.Plane.Normal)
                     Dim cosAngle As Double = AxisZ.Dot(axisVec)
-                    Dim stXyz As SolidPoint3
-                    Dim edXyz As SolidPoint3
+                    Dim stXyz As CxXYZ
+                    Dim edXyz As CxXYZ
                     ' When the arc's normal opposes AxisZ, start and end swap, which keeps the
                     ' arc's turning sense in the plane.
                     If cosAngle > 0 Then '平行 根据坐标构建平面
@@ -429,7 +429,7 @@ Public Class BaseTransform3DTo2D
                     Else
                         ReDim Preserve retArcObj(retArcObj.Length)
                     End If
-                    retArcObj(retArcObj.Length - 1) = ConstructGraphy1(origPt, radius, stAng, endAng)
+                    retArcObj(retArcObj.Length - 1) = ConstructGraphy(origPt, radius, stAng, endAng)
                     Continue For
                 Else
 
@@ -486,15 +486,15 @@ Public Class BaseTransform3DTo2D
         For i = 0 To curveArr.Count - 1
             plItem = curveArr(i)
             If plItem Is Nothing Then Continue For
-            If TypeOf plItem Is SolidArc Then  '检查是否是圆弧
-                Dim arc As SolidArc = DirectCast(plItem, SolidArc)
-                Dim orig As SolidPoint3 = arc.Orig
+            If TypeOf plItem Is CxArc Then  '检查是否是圆弧
+                Dim arc As CxArc = DirectCast(plItem, CxArc)
+                Dim orig As CxXYZ = arc.Orig
                 Dim radius As Double = arc.Radius
                 Dim origPt As PointDouble = ConstructPointByXYZ(orig)
                 Dim axisVec As BaseVector3 = New BaseVector3(arc.Plane.Normal)
                 Dim cosAngle As Double = AxisZ.Dot(axisVec)
-                Dim stXyz As SolidPoint3
-                Dim edXyz As SolidPoint3
+                Dim stXyz As CxXYZ
+                Dim edXyz As CxXYZ
                 ' When the arc's normal opposes AxisZ, start and end swap, which keeps the arc's
                 ' turning sense in the plane.
                 If cosAngle > 0 Then '平行 根据坐标构建平面
@@ -516,7 +516,7 @@ Public Class BaseTransform3DTo2D
                 Else
                     ReDim Preserve retArcObj(retArcObj.Length)
                 End If
-                retArcObj(retArcObj.Length - 1) = ConstructGraphy1(origPt, radius, stAng, endAng)
+                retArcObj(retArcObj.Length - 1) = ConstructGraphy(origPt, radius, stAng, endAng)
             Else
                 Dim stXyz = plItem.Starxyz
                 Dim edXyz = plItem.Endxyz
@@ -562,15 +562,15 @@ Public Class BaseTransform3DTo2D
         If newCxCurve Is Nothing Then Return Nothing
         Dim stPt As PointDouble
         Dim edPt As PointDouble
-        If TypeOf newCxCurve Is SolidArc Then  '检查是否是圆弧
-            Dim arc As SolidArc = DirectCast(newCxCurve, SolidArc)
-            Dim orig As SolidPoint3 = arc.Orig
+        If TypeOf newCxCurve Is CxArc Then  '检查是否是圆弧
+            Dim arc As CxArc = DirectCast(newCxCurve, CxArc)
+            Dim orig As CxXYZ = arc.Orig
             Dim radius As Double = arc.Radius
             Dim origPt = ConstructPointByXYZ(orig)
             Dim axisVec As BaseVector3 = New BaseVector3(arc.Plane.Normal)
             Dim cosAngle As Double = AxisZ.Dot(axisVec)
-            Dim stXyz As SolidPoint3
-            Dim edXyz As SolidPoint3
+            Dim stXyz As CxXYZ
+            Dim edXyz As CxXYZ
             ' When the arc's normal opposes AxisZ, start and end swap, which keeps the arc's
             ' turning sense in the plane.
             If cosAngle > 0 Then '平行 根据坐标构建平面
@@ -585,7 +585,7 @@ Public Class BaseTransform3DTo2D
 
             Dim stAng = GetLineAngle(stPt, origPt)
             Dim endAng = GetLineAngle(edPt, origPt)
-            Return ConstructGraphy1(origPt, radius, stAng, endAng)
+            Return ConstructGraphy(origPt, radius, stAng, endAng)
         Else
             Dim stXyz = newCxCurve.Starxyz
             Dim edXyz = newCxCurve.Endxyz
@@ -608,15 +608,15 @@ Public Class BaseTransform3DTo2D
             If plItem Is Nothing Then Continue For
             Dim stPt As PointDouble
             Dim edPt As PointDouble
-            If TypeOf plItem Is SolidArc Then  '检查是否是圆弧
-                Dim arc As SolidArc = DirectCast(plItem, SolidArc)
-                Dim orig As SolidPoint3 = arc.Orig
+            If TypeOf plItem Is CxArc Then  '检查是否是圆弧
+                Dim arc As CxArc = DirectCast(plItem, CxArc)
+                Dim orig As CxXYZ = arc.Orig
                 Dim radius As Double = arc.Radius
                 Dim origPt = ConstructPointByXYZ(orig)
                 Dim axisVec As BaseVector3 = New BaseVector3(arc.Plane.Normal)
                 Dim cosAngle As Double = AxisZ.Dot(axisVec)
-                Dim stXyz As SolidPoint3
-                Dim edXyz As SolidPoint3
+                Dim stXyz As CxXYZ
+                Dim edXyz As CxXYZ
                 ' When the arc's normal opposes AxisZ, start and end swap, which keeps the arc's
                 ' turning sense in the plane.
                 If cosAngle > 0 Then '平行 根据坐标构建平面
@@ -637,7 +637,7 @@ Public Class BaseTransform3DTo2D
                 Else
                     ReDim Preserve retObjList(retObjList.Length)
                 End If
-                retObjList(retObjList.Length - 1) = ConstructGraphy1(origPt, radius, stAng, endAng)
+                retObjList(retObjList.Length - 1) = ConstructGraphy(origPt, radius, stAng, endAng)
             Else
                 Dim stXyz = plItem.Starxyz
                 Dim edXyz = plItem.Endxyz
@@ -662,11 +662,11 @@ Public Class BaseTransform3DTo2D
         Dim ReturnObj As GraphicsBlock = Nothing
         Dim stPt As PointDouble = Nothing
         Dim edPt As PointDouble = Nothing
-        Dim stXyz As SolidPoint3 = Nothing
-        Dim edXyz As SolidPoint3 = Nothing
-        If TypeOf curve Is SolidArc Then
-            Dim arc As SolidArc = DirectCast(curve, SolidArc)
-            Dim orig As SolidPoint3 = arc.Orig
+        Dim stXyz As CxXYZ = Nothing
+        Dim edXyz As CxXYZ = Nothing
+        If TypeOf curve Is CxArc Then
+            Dim arc As CxArc = DirectCast(curve, CxArc)
+            Dim orig As CxXYZ = arc.Orig
             Dim radius As Double = arc.Radius
             Dim origPt As PointDouble = ConstructPointByXYZ(orig)
             Dim axisVec As BaseVector3 = New BaseVector3(arc.Plane.Normal)
@@ -685,7 +685,7 @@ Public Class BaseTransform3DTo2D
 
             Dim stAng = GetLineAngle(stPt, origPt)
             Dim endAng = GetLineAngle(edPt, origPt)
-            ReturnObj = ConstructGraphy1(origPt, radius, stAng, endAng)
+            ReturnObj = ConstructGraphy(origPt, radius, stAng, endAng)
         Else
             stXyz = curve.Starxyz
             edXyz = curve.Endxyz
@@ -774,12 +774,12 @@ Public Class BaseTransform3DTo2D
     ''' <summary>
     ''' Points are mapped in the order GraphyTransOrderPs returns them.
     ''' </summary>
-    Public Function Transform2DTo3DXyz(obj As GraphicsBlock) As List(Of SolidPoint3)
+    Public Function Transform2DTo3DXyz(obj As GraphicsBlock) As List(Of CxXYZ)
         If obj Is Nothing Then Return Nothing
         Dim retPts() As PointDouble = Nothing
         Cx2DGeometry.GraphyTransOrderPs(obj, retPts)
         If retPts Is Nothing Then Return Nothing
-        Dim retList As New List(Of SolidPoint3)
+        Dim retList As New List(Of CxXYZ)
         For Each itemPt In retPts
             Dim curXyz = Transform2DTo3DXyz(itemPt)
             retList.Add(curXyz)
@@ -787,8 +787,8 @@ Public Class BaseTransform3DTo2D
 
         Return retList
     End Function
-    Public Function Transform2DTo3DXyz(objPs() As PointDouble) As List(Of SolidPoint3)
-        Dim retList As New List(Of SolidPoint3)
+    Public Function Transform2DTo3DXyz(objPs() As PointDouble) As List(Of CxXYZ)
+        Dim retList As New List(Of CxXYZ)
         For Each itemPt In objPs
             Dim curXyz = Transform2DTo3DXyz(itemPt)
             retList.Add(curXyz)
@@ -801,12 +801,12 @@ Public Class BaseTransform3DTo2D
         ' Only the first two vertices are read, so the polyline is taken as one straight segment.
         Dim stPt As PointDouble = plObj.ps(0)
         Dim edPt As PointDouble = plObj.ps(1)
-        Dim stXyz As SolidPoint3 = Transform2DTo3DXyz(stPt)
-        Dim edXyz As SolidPoint3 = Transform2DTo3DXyz(edPt)
+        Dim stXyz As CxXYZ = Transform2DTo3DXyz(stPt)
+        Dim edXyz As CxXYZ = Transform2DTo3DXyz(edPt)
         Dim resCurve As New CxLine(stXyz, edXyz)
         Return resCurve
     End Function
-    Public Function TransformArcBlockToCxArc(arcObj As GraphicsBlock) As SolidArc
+    Public Function TransformArcBlockToCxArc(arcObj As GraphicsBlock) As CxArc
         ' Radius and centre come from the block's bounding rectangle, not from its angles.
         Dim radius = GetRadiusByMbr(arcObj.DblMbr)
         Dim origPt = GetOriginPtByMbr(arcObj.DblMbr)
@@ -818,20 +818,20 @@ Public Class BaseTransform3DTo2D
 
         Dim stPt = GetExtendPt(origPt, stAng, radius)
         Dim edPt = GetExtendPt(origPt, edAng, radius)
-        ' The middle point uses the average of the two angles, so the three-point SolidArc runs
+        ' The middle point uses the average of the two angles, so the three-point CxArc runs
         ' through that side of the circle. With 270 and 330 the middle point sits at 300.
         Dim midPt = GetExtendPt(origPt, (stAng + edAng) / 2, radius)
         If edAng > 0 Then edAng = edAng - 360
 
-        Dim st As SolidPoint3 = Transform2DTo3DXyz(stPt)
-        Dim ed As SolidPoint3 = Transform2DTo3DXyz(edPt)
-        Dim md As SolidPoint3 = Transform2DTo3DXyz(midPt)
+        Dim st As CxXYZ = Transform2DTo3DXyz(stPt)
+        Dim ed As CxXYZ = Transform2DTo3DXyz(edPt)
+        Dim md As CxXYZ = Transform2DTo3DXyz(midPt)
 
-        Dim arc = New SolidArc(st, ed, md)
+        Dim arc = New CxArc(st, ed, md)
         Return arc
     End Function
 
-    Public Function Transform2DTo3DXyz(oPt As PointDouble) As SolidPoint3
+    Public Function Transform2DTo3DXyz(oPt As PointDouble) As CxXYZ
         Dim vec As New BaseVector3(oPt.X, oPt.Y, 0)
         ' This undoes ConstructPointByXYZ in reverse order: first the rotation, then the
         ' translation. Translation holds the negated origin, so subtracting it adds the origin
@@ -839,6 +839,6 @@ Public Class BaseTransform3DTo2D
         ' always 0, so every point comes back on the plane.
         vec *= -Rotation
         vec -= Translation
-        Return New SolidPoint3(vec.X, vec.Y, vec.Z)
+        Return New CxXYZ(vec.X, vec.Y, vec.Z)
     End Function
 End Class

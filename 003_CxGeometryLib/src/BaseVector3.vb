@@ -41,7 +41,7 @@ Public Class BaseVector3
     End Sub
 
 
-    Sub New(pt As CXSolidClass.SolidPoint3)
+    Sub New(pt As CXSolidClass.CxXYZ)
         ' Components whose magnitude is below 1e-7 are stored as exactly 0. Every operator builds
         ' its result through these constructors, so all results are snapped the same way.
         X = IIf(Math.Abs(pt.X) < epsilon, 0, pt.X)

@@ -43,7 +43,7 @@ Public Class Cx2DGeometry
             LayerObjectClass.GetExtenGraphy(obj, 0, obj, False)
             '生成三维体
             Dim lst As List(Of CxCurve) = TransformCx2DAnd3D.TransformUnionBlockToCxCruves(obj, 0)
-            Dim solid As CxSolid = CxSolid.CreateByFaceAndDirect(lst, SolidPoint3.BasisZ * 100)
+            Dim solid As CxSolid = CxSolid.CreateByFaceAndDirect(lst, CxXYZ.BasisZ * 100)
             If solid Is Nothing Then Return False
         Catch ex As Exception
             Return False
@@ -102,7 +102,7 @@ Public Class Cx2DGeometry
         ' Gives Nothing when the sweep is reversed or the end runs past two full turns.
         If newStartAng > newEndAng Then Return Nothing
         If newEndAng > 720 Then Return Nothing
-        Dim extendArc = LayerObjectClass.ConstructGraphy1(viewOrig, viewHeight, newStartAng, newEndAng)
+        Dim extendArc = LayerObjectClass.ConstructGraphy(viewOrig, viewHeight, newStartAng, newEndAng)
         Return extendArc
     End Function
 
@@ -179,7 +179,7 @@ Public Class Cx2DGeometry
         Next
 
         Dim mbrVar As MBRVar = Nothing
-        LayerObjectClass.GetRoundMbrValue(tempPs, mbrVar)
+        LayerObjectClass.GetMbrValue(tempPs, mbrVar)
         Return mbrVar
     End Function
     ''' <summary>图形所有的点，排序规则如点的内部规则</summary>
@@ -436,15 +436,15 @@ Public Class Cx2DGeometry
             Dim graphy(1) As GraphicsBlock
             ' A circle becomes two half arcs, 0 to 180 and 180 to 360, joined into one graphic.
             ' Other shapes come back unchanged.
-            graphy(0) = LayerObjectClass.ConstructGraphy1(orgPt, radius, 0, 180)
-            graphy(1) = LayerObjectClass.ConstructGraphy1(orgPt, radius, 180, 360)
+            graphy(0) = LayerObjectClass.ConstructGraphy(orgPt, radius, 0, 180)
+            graphy(1) = LayerObjectClass.ConstructGraphy(orgPt, radius, 180, 360)
             obj = LayerObjectClass.ConstructGraphy(graphy)
         End If
         Return obj
     End Function
 
     ''' <summary>判断一个图形栏杆是否与另一图形相交</summary>
-    Public Shared Function JudgeIsInterBySide(objGraphy As GraphicsBlock, outSideDir As SolidPoint3, basePt As PointDouble, width As Double) As Boolean
+    Public Shared Function JudgeIsInterBySide(objGraphy As GraphicsBlock, outSideDir As CxXYZ, basePt As PointDouble, width As Double) As Boolean
         Dim cenPt As New PointDouble
         ' Only X and Y of outSideDir are used. The two angles point opposite ways, so the test
         ' segment is centred on basePt and spans width along that direction. Example: width 200
@@ -468,7 +468,7 @@ Public Class Cx2DGeometry
     ''' <summary>从传入的对象集合中获得当前图形</summary>
     Public Shared Function GetGraphyByObjCol(ByVal ObjCol As Collection, ByRef obj As GraphicsBlock) As Boolean
         If ObjCol Is Nothing OrElse ObjCol.Count = 0 Then Return False
-        ' Collection indices start at 1. A single item that is neither CxLine nor SolidArc leaves
+        ' Collection indices start at 1. A single item that is neither CxLine nor CxArc leaves
         ' obj unchanged, and the call still returns True.
         If ObjCol.Count = 1 Then
             If TypeOf ObjCol(1) Is CxLine Then
@@ -482,8 +482,8 @@ Public Class Cx2DGeometry
                 Dim lineObj = LayerObjectClass.ConstructGraphy(tempPs(0), tempPs(1))
                 obj = lineObj
                 Return True
-            ElseIf TypeOf ObjCol(1) Is SolidArc Then
-                Dim CxCurve As SolidArc = ObjCol(1)
+            ElseIf TypeOf ObjCol(1) Is CxArc Then
+                Dim CxCurve As CxArc = ObjCol(1)
                 Dim arcObj As New ArcBlock
                 Dim orgpt As PointDouble
                 orgpt.X = CxCurve.Orig.X
@@ -494,7 +494,7 @@ Public Class Cx2DGeometry
                 If ComponentMath.IsPtDblNothing(orgpt) Then
                     ComponentMath.ConstructPointdouble(orgpt)
                 End If
-                arcObj = LayerObjectClass.ConstructGraphy1(orgpt, radius, sAng, eAng)
+                arcObj = LayerObjectClass.ConstructGraphy(orgpt, radius, sAng, eAng)
                 obj = arcObj
                 Return True
             End If
@@ -519,8 +519,8 @@ Public Class Cx2DGeometry
                         ReDim Preserve tempLines(tempLines.Length - 1 + 1)
                     End If
                     tempLines(tempLines.Length - 1) = LayerObjectClass.ConstructGraphy(tempPs(0), tempPs(1))
-                ElseIf TypeOf ObjCol(i) Is SolidArc Then
-                    Dim CxCurve As SolidArc = ObjCol(i)
+                ElseIf TypeOf ObjCol(i) Is CxArc Then
+                    Dim CxCurve As CxArc = ObjCol(i)
                     Dim arcObj As New ArcBlock
                     Dim orgpt As PointDouble
                     orgpt.X = CxCurve.Orig.X
@@ -536,7 +536,7 @@ Public Class Cx2DGeometry
                     If ComponentMath.IsPtDblNothing(orgpt) Then
                         ComponentMath.ConstructPointdouble(orgpt)
                     End If
-                    tempArcs(tempArcs.Length - 1) = LayerObjectClass.ConstructGraphy1(orgpt, radius, sAng, eAng)
+                    tempArcs(tempArcs.Length - 1) = LayerObjectClass.ConstructGraphy(orgpt, radius, sAng, eAng)
                 End If
             Next
             obj = LayerObjectClass.ConstructMaxAreaGraphy(tempLines, tempArcs)
@@ -610,7 +610,7 @@ Public Class Cx2DGeometry
             newPts(2) = afterPts(1)
             newPts(3) = beforePts(1)
             newPts(4) = newPts(0)
-            Return LayerObjectClass.ConstructGraphy1(newPts)
+            Return LayerObjectClass.ConstructGraphy(newPts)
         Else
             Return Nothing
         End If

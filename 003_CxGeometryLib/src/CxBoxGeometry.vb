@@ -30,8 +30,8 @@ Public Class CxBoxGeometry
         End If
         ' exLen pads every side on all three axes. With exLen 1 at Z 0, the box runs from Z -1 to
         ' Z 1.
-        Dim XYZ1 As New SolidPoint3(MaxX + exLen, MaxY + exLen, Z + exLen)
-        Dim XYZ2 As New SolidPoint3(MinX - exLen, MinY - exLen, Z - exLen)
+        Dim XYZ1 As New CxXYZ(MaxX + exLen, MaxY + exLen, Z + exLen)
+        Dim XYZ2 As New CxXYZ(MinX - exLen, MinY - exLen, Z - exLen)
         '获得对象的包围盒
         Dim cxBox As New CxBoundingBox(XYZ2, XYZ1)
         Return cxBox
@@ -61,8 +61,8 @@ Public Class CxBoxGeometry
         End If
         ' upExLen pads the max side and downExLen pads the min side, Z included. With Z 3, up 2
         ' and down 1, the box runs from Z 2 to Z 5.
-        Dim XYZ1 As New SolidPoint3(MaxX + upExLen, MaxY + upExLen, Z + upExLen)
-        Dim XYZ2 As New SolidPoint3(MinX - downExLen, MinY - downExLen, Z - downExLen)
+        Dim XYZ1 As New CxXYZ(MaxX + upExLen, MaxY + upExLen, Z + upExLen)
+        Dim XYZ2 As New CxXYZ(MinX - downExLen, MinY - downExLen, Z - downExLen)
         '获得对象的包围盒
         Dim cxBox As New CxBoundingBox(XYZ2, XYZ1)
         Return cxBox

@@ -9,7 +9,7 @@ Public Class CxCurveGeometry
         ' Merges runs of consecutive CxLine items that have the same direction. Any other curve
         ' type ends the run and is copied through unchanged, and the input order is kept.
         Dim arr = listCurve.ToArray
-        Dim orndircxxyz As SolidPoint3 = Nothing
+        Dim orndircxxyz As CxXYZ = Nothing
         Dim orndircurve As CxCurve = Nothing
         Dim ls As New List(Of CxCurve)
         For i = 0 To arr.Count - 1
@@ -74,8 +74,8 @@ Public Class CxCurveGeometry
             '将两个曲线 能拼接的 合并
             Dim newCurv As CxCurve = Nothing
             If UnionTowObj(tempCurve, curve, newCurv) Then '有合并
-                If TypeOf newCurv Is SolidArc Then
-                    tempCurve = New SolidArc(DirectCast(newCurv, SolidArc).Radius, DirectCast(newCurv, SolidArc).StarAngle, DirectCast(newCurv, SolidArc).EndAngle, DirectCast(newCurv, SolidArc).Plane)
+                If TypeOf newCurv Is CxArc Then
+                    tempCurve = New CxArc(DirectCast(newCurv, CxArc).Radius, DirectCast(newCurv, CxArc).StarAngle, DirectCast(newCurv, CxArc).EndAngle, DirectCast(newCurv, CxArc).Plane)
                 Else
                     tempCurve = New CxLine(newCurv.Starxyz, newCurv.Endxyz)
                 End If
@@ -87,10 +87,10 @@ Public Class CxCurveGeometry
                 Else
                     newCurveArray.Add(tempCurve)
                 End If
-                If TypeOf (curve) Is SolidArc Then
-                    tempCurve = New SolidArc(DirectCast(curve, SolidArc).Radius, DirectCast(curve, SolidArc).StarAngle, DirectCast(curve, SolidArc).EndAngle, DirectCast(curve, SolidArc).Plane)
+                If TypeOf (curve) Is CxArc Then
+                    tempCurve = New CxArc(DirectCast(curve, CxArc).Radius, DirectCast(curve, CxArc).StarAngle, DirectCast(curve, CxArc).EndAngle, DirectCast(curve, CxArc).Plane)
                 Else
-                    ' Any curve that is not a SolidArc is rebuilt here as a CxLine from its end
+                    ' Any curve that is not a CxArc is rebuilt here as a CxLine from its end
                     ' points.
                     tempCurve = New CxLine(curve.Starxyz, curve.Endxyz)
                 End If
@@ -116,9 +116,9 @@ Public Class CxCurveGeometry
     ''' share an end point. A line paired with an arc always gives False.
     ''' </summary>
     Private Shared Function UnionTowObj(ByVal curve1 As CxCurve, ByVal curve2 As CxCurve, ByRef curve As CxCurve) As Boolean
-        If TypeOf curve1 Is SolidArc AndAlso TypeOf curve2 Is SolidArc Then
+        If TypeOf curve1 Is CxArc AndAlso TypeOf curve2 Is CxArc Then
             '是否通一个圆
-            Dim carc1 As SolidArc = DirectCast(curve1, SolidArc), carc2 As SolidArc = DirectCast(curve2, SolidArc)
+            Dim carc1 As CxArc = DirectCast(curve1, CxArc), carc2 As CxArc = DirectCast(curve2, CxArc)
             Dim c1center = carc1.Orig, r1 = carc1.Radius, c1start = carc1.StarAngle, c1end = carc1.EndAngle
             Dim c2center = carc2.Orig, r2 = carc2.Radius, c2start = carc2.StarAngle, c2end = carc2.EndAngle
             If carc1.IsSameCurve(carc2, False) Then '拼接弧段
@@ -132,7 +132,7 @@ Public Class CxCurveGeometry
                     If t_oriP.IsSameXyz(e_oriP, 0.38) Then
                         ' Here carc2 comes before carc1, so the merged arc runs from c2start to
                         ' c1end on carc1's circle and plane.
-                        curve = New SolidArc(c1center, r1, c2start, c1end, carc1.Plane)
+                        curve = New CxArc(c1center, r1, c2start, c1end, carc1.Plane)
                         Return True
                     Else
 
@@ -142,7 +142,7 @@ Public Class CxCurveGeometry
                     Dim t_oriP = carc1.Plane.GetExtendXyz(c1center, c1end, r1)
                     Dim e_oriP = carc2.Plane.GetExtendXyz(c2center, c2start, r2)
                     If t_oriP.IsSameXyz(e_oriP, 0.38) Then
-                        curve = New SolidArc(c1center, r1, c1start, c2end, carc1.Plane)
+                        curve = New CxArc(c1center, r1, c1start, c2end, carc1.Plane)
                         Return True
                     Else
                         Return False
@@ -159,8 +159,8 @@ Public Class CxCurveGeometry
 
             Dim c1start = DirectCast(curve1, CxLine).Starxyz, c1end = DirectCast(curve1, CxLine).Endxyz
             Dim c2start = DirectCast(curve2, CxLine).Starxyz, c2end = DirectCast(curve2, CxLine).Endxyz
-            Dim vec1 As SolidPoint3 = c1end - c1start
-            Dim vec2 As SolidPoint3 = c2end - c2start
+            Dim vec1 As CxXYZ = c1end - c1start
+            Dim vec2 As CxXYZ = c2end - c2start
             ' Lines must be parallel within 0.025 and share an end within 0.38. The merged line
             ' then joins the two far ends.
             If vec1.IsParallelVector(vec2, 0.025) Then
@@ -224,7 +224,7 @@ Public Class CxCurveGeometry
     ''' <param name="mVector">移动方向</param>
     ''' <param name="len">移动的长度</param>
     ''' <returns></returns>
-    Public Shared Function GetMoveListCxCurve(ByVal listCurve As List(Of CxCurve), ByVal mVector As SolidPoint3, ByVal len As Double) As List(Of CxCurve)
+    Public Shared Function GetMoveListCxCurve(ByVal listCurve As List(Of CxCurve), ByVal mVector As CxXYZ, ByVal len As Double) As List(Of CxCurve)
         ' Entries are replaced inside the caller's list, and that same list is returned. A null
         ' list returns Nothing.
         If listCurve Is Nothing Then Return Nothing
@@ -243,7 +243,7 @@ Public Class CxCurveGeometry
     ''' <param name="mVector">移动方向</param>
     ''' <param name="len">移动的长度</param>
     ''' <returns></returns>
-    Public Shared Function GetMoveCxCurve(ByVal cxCurve As CxCurve, ByVal mVector As SolidPoint3, ByVal len As Double) As CxCurve
+    Public Shared Function GetMoveCxCurve(ByVal cxCurve As CxCurve, ByVal mVector As CxXYZ, ByVal len As Double) As CxCurve
         If cxCurve Is Nothing Then Return Nothing
         cxCurve = cxCurve.Move(cxCurve.Starxyz, cxCurve.Starxyz + mVector * len)
         Return cxCurve
@@ -254,7 +254,7 @@ Public Class CxCurveGeometry
         For Each Curve In listCurve
             If TypeOf Curve Is CxLine Then
                 blline = True
-            ElseIf TypeOf Curve Is SolidArc Then
+            ElseIf TypeOf Curve Is CxArc Then
                 blarc = True
             Else
                 blother = True

@@ -26,7 +26,7 @@ Public Class CxFaceGeometry
         For Each face In faceList
             If TypeOf face Is CxPlanarFace Then
                 Dim zeroVector = face.ComputeNormal(Nothing)
-                Dim zeroang = zeroVector.GetTowVectorAngle(SolidPoint3.BasisZ)
+                Dim zeroang = zeroVector.GetTowVectorAngle(CxXYZ.BasisZ)
                 ' The angle is folded so that downward normals count too. For example, 170 becomes
                 ' 10 and passes the 45 test.
                 If zeroang > 90 Then zeroang = 180 - zeroang
@@ -41,7 +41,7 @@ Public Class CxFaceGeometry
         If listFace.Count = 1 Then '这时直接取它
             Dim item = listFace(0)
             Dim zeroVector = item.ComputeNormal(Nothing)
-            Dim zeroang = zeroVector.GetTowVectorAngle(SolidPoint3.BasisZ)
+            Dim zeroang = zeroVector.GetTowVectorAngle(CxXYZ.BasisZ)
             If zeroang < 45 Then
                 maxFace.Add(item)
                 Return maxFace
@@ -79,7 +79,7 @@ Public Class CxFaceGeometry
         ' included. Z values 0, 10, 10 give midpoints 5 and 10, so the result is 10. Fewer than
         ' two points returns Double.MinValue.
         For i = 0 To CurTupleEndPoint.Count - 2
-            Dim pxyzz As SolidPoint3 = (CurTupleEndPoint(i) + CurTupleEndPoint(i + 1)) / 2
+            Dim pxyzz As CxXYZ = (CurTupleEndPoint(i) + CurTupleEndPoint(i + 1)) / 2
             If pxyzz.Z > maxz Then
                 maxz = pxyzz.Z
             End If
@@ -93,7 +93,7 @@ Public Class CxFaceGeometry
         For Each face In faceList
             If TypeOf face Is CxPlanarFace Then
                 Dim zeroVector = face.ComputeNormal(Nothing)
-                Dim zeroang = zeroVector.GetTowVectorAngle(SolidPoint3.BasisZ)
+                Dim zeroang = zeroVector.GetTowVectorAngle(CxXYZ.BasisZ)
                 If zeroang > 90 Then zeroang = 180 - zeroang
                 If zeroang < 45 Then
                     listFace.Add(face)
@@ -106,7 +106,7 @@ Public Class CxFaceGeometry
             Dim item = listFace(0)
             Dim zeroVector = item.ComputeNormal(Nothing)
             ' A lone candidate must face -Z within 45 degrees, so a single upward face is dropped.
-            Dim zeroang = zeroVector.GetTowVectorAngle(-SolidPoint3.BasisZ)
+            Dim zeroang = zeroVector.GetTowVectorAngle(-CxXYZ.BasisZ)
             If zeroang < 45 Then
                 maxFace.Add(item)
                 Return maxFace
@@ -139,7 +139,7 @@ Public Class CxFaceGeometry
         Dim CurTupleEndPoint = Outline.Xyzs
         Dim minz As Double = Double.MaxValue
         For i = 0 To CurTupleEndPoint.Count - 2
-            Dim pxyzz As SolidPoint3 = (CurTupleEndPoint(i) + CurTupleEndPoint(i + 1)) / 2
+            Dim pxyzz As CxXYZ = (CurTupleEndPoint(i) + CurTupleEndPoint(i + 1)) / 2
             If pxyzz.Z < minz Then
                 minz = pxyzz.Z
             End If
@@ -155,10 +155,10 @@ Public Class CxFaceGeometry
         '垂直到Z轴的面
         For Each face In faceArr
             '获取面的法向量
-            Dim Normal As SolidPoint3 = face.ComputeNormal(Nothing)
+            Dim Normal As CxXYZ = face.ComputeNormal(Nothing)
             ' Only normals parallel to Z count here. Height is never compared; the largest area
             ' wins.
-            Dim ang = Normal.GetTowVectorAngle(SolidPoint3.BasisZ)
+            Dim ang = Normal.GetTowVectorAngle(CxXYZ.BasisZ)
             If BaseCalculation.BoolEqualDouble(ang, 0) OrElse BaseCalculation.BoolEqualDouble(ang, 180) Then
                 newFaceArr.Add(face)
             End If

@@ -6,7 +6,7 @@ Public Class CxSolidGeometry
     ''' 构建实体
     ''' </summary>
     ''' <returns></returns>
-    Public Shared Function ConstructCxSolid(ByVal obj As GraphicsBlock, ByVal begHeight As Double, ByVal vector As SolidPoint3, ByVal sweepHeight As Double) As CXSolidClass.CxSolid
+    Public Shared Function ConstructCxSolid(ByVal obj As GraphicsBlock, ByVal begHeight As Double, ByVal vector As CxXYZ, ByVal sweepHeight As Double) As CXSolidClass.CxSolid
         If obj Is Nothing Then
             Return Nothing
         End If
@@ -96,9 +96,9 @@ Public Class CxSolidGeometry
         Return face
     End Function
 
-    Public Shared Function GetCutSolidFaceByPlane(solid As CxSolid, ByVal point As PointDouble, ByVal height As Double, Optional ByVal normal As SolidPoint3 = Nothing) As CxFace
+    Public Shared Function GetCutSolidFaceByPlane(solid As CxSolid, ByVal point As PointDouble, ByVal height As Double, Optional ByVal normal As CxXYZ = Nothing) As CxFace
         ' The default is a horizontal plane through point at the given height.
-        If normal Is Nothing Then normal = SolidPoint3.BasisZ
+        If normal Is Nothing Then normal = CxXYZ.BasisZ
         Dim cenxyz = TransformCx2DAnd3D.PointDoubleToCxXYZ(point, height)
         Dim plane = New CxPlane(cenxyz, normal)
         Return GetCutSolidFaceByPlane(solid, plane)
@@ -118,7 +118,7 @@ Public Class CxSolidGeometry
         Dim minDistance As Double = Double.MinValue
         For Each face In solid.Faces
             If TypeOf face Is CxPlanarFace Then
-                Dim Normal As SolidPoint3 = face.ComputeNormal(Nothing)
+                Dim Normal As CxXYZ = face.ComputeNormal(Nothing)
                 Dim ang = Normal.GetTowVectorAngle(plane.Normal)
                 If BaseCalculation.BoolEqualDouble(ang, 0) OrElse BaseCalculation.BoolEqualDouble(ang, 180) Then
                     Dim _xyzs = DirectCast(face, CxPlanarFace).Xyzs
@@ -145,7 +145,7 @@ Public Class CxSolidGeometry
         For Each solid In listSolid
             For Each face In solid.Faces
                 If TypeOf face Is CxPlanarFace Then
-                    Dim Normal As SolidPoint3 = face.ComputeNormal(Nothing)
+                    Dim Normal As CxXYZ = face.ComputeNormal(Nothing)
                     Dim ang = Normal.GetTowVectorAngle(plane.Normal)
                     If BaseCalculation.BoolEqualDouble(ang, 0) OrElse BaseCalculation.BoolEqualDouble(ang, 180) Then
                         Dim _xyzs = DirectCast(face, CxPlanarFace).Xyzs
@@ -168,7 +168,7 @@ Public Class CxSolidGeometry
     Public Shared Function GetCutGraphicsByHorizontallyCutting(ByVal solid As CxSolid, ByVal point As PointDouble, ByVal height As Double) As GraphicsBlock
         ' Gives the horizontal section at height as a GraphicsBlock, or Nothing when no face is
         ' found or the conversion returns Nothing.
-        Dim face As CxFace = GetCutSolidFaceByPlane(solid, point, height, SolidPoint3.BasisZ)
+        Dim face As CxFace = GetCutSolidFaceByPlane(solid, point, height, CxXYZ.BasisZ)
         If face Is Nothing Then Return Nothing
         Dim cutgraphics As GraphicsBlock = TransformCx2DAnd3D.OutLineToGraphicsBlock(face)
         If cutgraphics Is Nothing Then Return Nothing

@@ -6,11 +6,11 @@ Public Class CxXyzGeometry
     ''' </summary>
     ''' <param name="arr"></param>
     ''' <returns></returns>
-    Public Shared Function ReverseXyzArr(ByVal arr As SolidPoint3()) As SolidPoint3()
+    Public Shared Function ReverseXyzArr(ByVal arr As CxXYZ()) As CxXYZ()
         ' Null or empty input returns Nothing, not an empty array. The input array is left
         ' unchanged.
         If arr Is Nothing OrElse arr.Length = 0 Then Return Nothing
-        Dim arrnew(arr.Length - 1) As SolidPoint3
+        Dim arrnew(arr.Length - 1) As CxXYZ
         For i = 0 To arr.Length - 1
             arrnew(arr.Length - 1 - i) = arr(i)
         Next
@@ -24,14 +24,14 @@ Public Class CxXyzGeometry
     ''' <param name="V1"></param>
     ''' <param name="V2"></param>
     ''' <returns></returns>
-    Public Shared Function GetAngleCounterClockWise(ByVal V1 As SolidPoint3, ByVal V2 As SolidPoint3) As Double
-        Dim V1ang As Double = SolidPoint3.BasisX.GetTowVectorAngle(V1)
+    Public Shared Function GetAngleCounterClockWise(ByVal V1 As CxXYZ, ByVal V2 As CxXYZ) As Double
+        Dim V1ang As Double = CxXYZ.BasisX.GetTowVectorAngle(V1)
         ' Vectors with Y below zero are mapped to 180..360, which turns the angle into a full-turn
         ' angle from +X.
         If V1.Y < 0 Then
             V1ang = 360 - V1ang
         End If
-        Dim V2ang As Double = SolidPoint3.BasisX.GetTowVectorAngle(V2)
+        Dim V2ang As Double = CxXYZ.BasisX.GetTowVectorAngle(V2)
         If V2.Y < 0 Then
             V2ang = 360 - V2ang
         End If
@@ -49,7 +49,7 @@ Public Class CxXyzGeometry
 
 
     '求出二个不同曲率向量余弦值
-    Public Shared Function GetTowVectorCosValue(ByVal vector1 As SolidPoint3, ByVal vector2 As SolidPoint3) As Double
+    Public Shared Function GetTowVectorCosValue(ByVal vector1 As CxXYZ, ByVal vector2 As CxXYZ) As Double
         ' Nothing input returns 1.
         If vector1 Is Nothing OrElse vector2 Is Nothing Then Return 1
         Dim ang = vector1.GetTowVectorAngle(vector2)

@@ -77,7 +77,7 @@ Public Class GraphyShowClass
             ElseIf TypeOf t Is CxFace Then
                 b = TransformCx2DAnd3D.OutLineToGraphicsBlock(t)
                 listobjs.Add(b)
-            ElseIf TypeOf t Is SolidPoint3 Then
+            ElseIf TypeOf t Is CxXYZ Then
                 Dim tp = TransformCx2DAnd3D.CxXYZToPointDouble(t)
                 Dim gb = LayerObjectClass.ConstructGraphy(tp, 10)
                 listobjs.Add(gb)

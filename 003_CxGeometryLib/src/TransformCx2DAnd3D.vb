@@ -86,8 +86,8 @@ Public Class TransformCx2DAnd3D
         ' of the whole loop.
         If TypeOf pCurve Is CxLine Then
             Return CxLineToPolyLineBlock(DirectCast(pCurve, CxLine))
-        ElseIf TypeOf pCurve Is SolidArc Then
-            Return CxArcToArcBlock(DirectCast(pCurve, SolidArc))
+        ElseIf TypeOf pCurve Is CxArc Then
+            Return CxArcToArcBlock(DirectCast(pCurve, CxArc))
         Else
             Throw New Exception("未实现此接口类型转化" + pCurve.GetType.ToString())
         End If
@@ -95,7 +95,7 @@ Public Class TransformCx2DAnd3D
 
 
     '7  1.1
-    Public Shared Function CxArcToArcBlock(pArc As SolidArc) As ArcBlock
+    Public Shared Function CxArcToArcBlock(pArc As CxArc) As ArcBlock
         Dim tempPt As PointDouble = CxXYZToPointDouble(pArc.Orig)
         Dim sAng = 0.0, eAng As Double = 0.0
         TransAngle(pArc, sAng, eAng)
@@ -111,11 +111,11 @@ Public Class TransformCx2DAnd3D
     ''' <param name="rvtArc"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Private Shared Sub TransAngle(rvtArc As SolidArc, ByRef sAng As Double, ByRef eAng As Double)
+    Private Shared Sub TransAngle(rvtArc As CxArc, ByRef sAng As Double, ByRef eAng As Double)
         '判断在xy平面正负
         Dim dNormZ = rvtArc.Plane.Normal.Z
         Dim tempPt As New PointDouble
-        Dim tempCxPt As SolidPoint3 = Nothing
+        Dim tempCxPt As CxXYZ = Nothing
         ' A downward normal means the arc runs clockwise in XY. Starting from its end point makes
         ' the angle range run counterclockwise.
         If dNormZ < 0 Then '顺时针
@@ -157,7 +157,7 @@ Public Class TransformCx2DAnd3D
     ''' <param name="pt"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Shared Function CxXYZToPointDouble(pt As SolidPoint3) As PointDouble
+    Public Shared Function CxXYZToPointDouble(pt As CxXYZ) As PointDouble
         ' Z is dropped; the point is projected onto the XY plane.
         Dim dblPt = New PointDouble()
         dblPt.X = pt.X
@@ -171,7 +171,7 @@ Public Class TransformCx2DAnd3D
     ''' <param name="pt"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Shared Function XYToPointDouble(pt As SolidPoint3) As PointDouble
+    Public Shared Function XYToPointDouble(pt As CxXYZ) As PointDouble
         Dim dblPt = New PointDouble()
         dblPt.X = pt.X
         dblPt.Y = pt.Y
@@ -180,7 +180,7 @@ Public Class TransformCx2DAnd3D
     ''' <summary>
     ''' Projects onto the YZ plane: Y becomes the 2D X and Z becomes the 2D Y.
     ''' </summary>
-    Public Shared Function YZToPointDouble(pt As SolidPoint3) As PointDouble
+    Public Shared Function YZToPointDouble(pt As CxXYZ) As PointDouble
         Return New PointDouble With {.X = pt.Y, .Y = pt.Z}
 
     End Function
@@ -191,7 +191,7 @@ Public Class TransformCx2DAnd3D
     ''' <param name="pt"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Shared Function XZToPointDouble(pt As SolidPoint3) As PointDouble
+    Public Shared Function XZToPointDouble(pt As CxXYZ) As PointDouble
         ' Projects onto the XZ plane: Z becomes the 2D Y.
         Return New PointDouble With {.X = pt.X, .Y = pt.Z}
 
@@ -355,7 +355,7 @@ Public Class TransformCx2DAnd3D
                     Dim stCxPt = PointDoubleToCxXYZ(stPt, tempZ)
                     Dim endCxPt = PointDoubleToCxXYZ(endPt, tempZ)
                     Dim CenCxPt = PointDoubleToCxXYZ(CenPt, tempZ)
-                    Dim tempArcCurve = New SolidArc(stCxPt, endCxPt, CenCxPt)
+                    Dim tempArcCurve = New CxArc(stCxPt, endCxPt, CenCxPt)
                     listCxCurves.Add(tempArcCurve)
                 End If
             End If
@@ -415,11 +415,11 @@ Public Class TransformCx2DAnd3D
         ' degrees.
         Dim extendPt = GraphicsMathLib.ComponentMath.GetExtendPt(tempOrigPt, tempCenAng - tempDiffAng, tempR)
         Dim oneOneMidPt = GraphicsMathLib.ComponentMath.GetExtendPt(tempOrigPt, tempOneCenAng, tempR) '拟合出的弧中点
-        Dim firstCurve = New SolidArc(PointDoubleToCxXYZ(extendPt, tempZ), PointDoubleToCxXYZ(endPt, tempZ), PointDoubleToCxXYZ(oneOneMidPt, tempZ))
+        Dim firstCurve = New CxArc(PointDoubleToCxXYZ(extendPt, tempZ), PointDoubleToCxXYZ(endPt, tempZ), PointDoubleToCxXYZ(oneOneMidPt, tempZ))
         '第二个弧
         Dim stPt2 = GraphicsMathLib.ComponentMath.GetExtendPt(tempOrigPt, tempCenAng + tempDiffAng, tempR)
         Dim twoTwoMidPt = GraphicsMathLib.ComponentMath.GetExtendPt(tempOrigPt, tempTwoCenAng, tempR) '拟合出的弧中点
-        Dim secondCurve = New SolidArc(PointDoubleToCxXYZ(stPt, tempZ), PointDoubleToCxXYZ(midPt, tempZ), PointDoubleToCxXYZ(twoTwoMidPt, tempZ))
+        Dim secondCurve = New CxArc(PointDoubleToCxXYZ(stPt, tempZ), PointDoubleToCxXYZ(midPt, tempZ), PointDoubleToCxXYZ(twoTwoMidPt, tempZ))
 
         Dim tempCol = New Collection()
         ' The caller reads these by position, 1 then 2, so the insertion order matters.
@@ -461,13 +461,13 @@ Public Class TransformCx2DAnd3D
         Return tempDiffAng
     End Function
 
-    Public Shared Function PointDoubleToCxXYZ(pt As PointDouble, Optional z As Double = 0) As SolidPoint3
-        Dim cxPt = New SolidPoint3(pt.X, pt.Y, z)
+    Public Shared Function PointDoubleToCxXYZ(pt As PointDouble, Optional z As Double = 0) As CxXYZ
+        Dim cxPt = New CxXYZ(pt.X, pt.Y, z)
         Return cxPt
     End Function
 
-    Public Shared Function PointDoubleToCxXYZ(ptArr As PointDouble(), Optional z As Double = 0) As SolidPoint3()
-        Dim tempListCxXYz = New List(Of SolidPoint3)
+    Public Shared Function PointDoubleToCxXYZ(ptArr As PointDouble(), Optional z As Double = 0) As CxXYZ()
+        Dim tempListCxXYz = New List(Of CxXYZ)
         For Each pt In ptArr
             Dim tempCxPt = PointDoubleToCxXYZ(pt, z)
             tempListCxXYz.Add(tempCxPt)
@@ -476,12 +476,12 @@ Public Class TransformCx2DAnd3D
     End Function
 
     Public Shared Function PolyLineBlockToCxLine(line As PolyLineBlock, Optional z As Double = 0) As CxLine
-        Dim tempStPt = New SolidPoint3(line.ps(0).X, line.ps(0).Y, z)
-        Dim tempEndPt = New SolidPoint3(line.ps(1).X, line.ps(1).Y, z)
+        Dim tempStPt = New CxXYZ(line.ps(0).X, line.ps(0).Y, z)
+        Dim tempEndPt = New CxXYZ(line.ps(1).X, line.ps(1).Y, z)
         Return New CxLine(tempStPt, tempEndPt)
     End Function
 
-    Public Shared Function ArcBlockToCxArc(pArc As ArcBlock, Optional z As Double = 0) As SolidArc
+    Public Shared Function ArcBlockToCxArc(pArc As ArcBlock, Optional z As Double = 0) As CxArc
         Dim tempR As Double = GraphicsMathLib.ComponentMath.GetRadiusByMbr(pArc.DblMbr)
         Dim tempOrigPt = GraphicsMathLib.ComponentMath.GetOriginPtByMbr(pArc.DblMbr)
         ' Mirroring swaps the roles of start and end. For example, StartAng 30 and EndAng 90
@@ -499,7 +499,7 @@ Public Class TransformCx2DAnd3D
         Dim stCxPt = PointDoubleToCxXYZ(StPt, z)
         Dim endCxPt = PointDoubleToCxXYZ(endPt, z)
         Dim midCxPt = PointDoubleToCxXYZ(midPt, z)
-        Dim curve = New SolidArc(stCxPt, endCxPt, midCxPt)
+        Dim curve = New CxArc(stCxPt, endCxPt, midCxPt)
         Return curve
     End Function
 
@@ -507,9 +507,9 @@ Public Class TransformCx2DAnd3D
     ''' Drops interior points where the path keeps its direction. For example,
     ''' (0,0),(1,0),(2,0),(2,1) becomes (0,0),(2,0),(2,1).
     ''' </summary>
-    Public Shared Function CombineThreeDCxCurve(listXyz As List(Of SolidPoint3)) As List(Of SolidPoint3)
-        Dim newListXyz = New List(Of SolidPoint3)
-        Dim perXyz As SolidPoint3 = Nothing, nextXyz As SolidPoint3 = Nothing
+    Public Shared Function CombineThreeDCxCurve(listXyz As List(Of CxXYZ)) As List(Of CxXYZ)
+        Dim newListXyz = New List(Of CxXYZ)
+        Dim perXyz As CxXYZ = Nothing, nextXyz As CxXYZ = Nothing
         For i = 0 To listXyz.Count - 2
             Dim curXyz = listXyz(i), nexXyz = listXyz(i + 1)
             Dim newVec = nexXyz - curXyz

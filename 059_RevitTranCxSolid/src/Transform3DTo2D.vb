@@ -17,16 +17,16 @@ Public Class Transform3DTo2D
     ''' <summary>
     ''' Applied after Translation. ConstructXYZByPoint undoes the two in reverse order.
     ''' </summary>
-    Private Rotation As Quaternion
+    Private Rotation As BaseQuaternion
     ''' <summary>
     ''' Holds the negated origin point in feet, so adding it moves the origin to zero.
     ''' </summary>
-    Private Translation As Vector3
+    Private Translation As BaseVector3
     ''' <summary>
     ''' The unit plane normal, compared with each arc normal to choose the end the arc is drawn
     ''' from.
     ''' </summary>
-    Private AxisZ As Vector3
+    Private AxisZ As BaseVector3
 
     ''' <summary>
     ''' Tolerance in feet, about 0.03 mm, for treating two ends as one point or two directions as
@@ -129,13 +129,13 @@ Public Class Transform3DTo2D
 
         ' X comes from the chord of the chosen curve, not its tangent, so for an arc it points
         ' from the start to the end point. Y = Z × X completes a right-handed frame.
-        Dim vzn As Vector3 = New Vector3(zAxis).Normalize  '向量Z'单位化'
-        Dim vxn As Vector3 = New Vector3(ePt - sPt).Normalize    '向量X'单位化'
-        Dim vyn As Vector3 = vzn.Cross(vxn).Normalize         '求向量Y'单位化'
+        Dim vzn As BaseVector3 = New Vector3(zAxis).Normalize  '向量Z'单位化'
+        Dim vxn As BaseVector3 = New Vector3(ePt - sPt).Normalize    '向量X'单位化'
+        Dim vyn As BaseVector3 = vzn.Cross(vxn).Normalize         '求向量Y'单位化'
 
         ' ConstructPointByXYZ applies this rotation after the translation, so the chosen start
         ' point maps to (0, 0).
-        Dim r = New Quaternion(vxn, vyn, vzn)
+        Dim r = New BaseQuaternion(vxn, vyn, vzn)
         ' The origin is the start point of the chosen curve, not necessarily a lower-left corner
         ' of the outline.
         Dim t = New Vector3(-sPt)
@@ -223,11 +223,11 @@ Public Class Transform3DTo2D
         Dim sPt = xAxisCurve.GetEndPoint(0)
         Dim ePt = xAxisCurve.GetEndPoint(1)
 
-        Dim vzn As Vector3 = New Vector3(zAxis).Normalize  '向量Z'单位化'
-        Dim vxn As Vector3 = New Vector3(ePt - sPt).Normalize    '向量X'单位化'
-        Dim vyn As Vector3 = vzn.Cross(vxn).Normalize         '求向量Y'单位化'
+        Dim vzn As BaseVector3 = New Vector3(zAxis).Normalize  '向量Z'单位化'
+        Dim vxn As BaseVector3 = New Vector3(ePt - sPt).Normalize    '向量X'单位化'
+        Dim vyn As BaseVector3 = vzn.Cross(vxn).Normalize         '求向量Y'单位化'
 
-        Dim r = New Quaternion(vxn, vyn, vzn)
+        Dim r = New BaseQuaternion(vxn, vyn, vzn)
         Dim t = New Vector3(-sPt)
 
         '得到从3D面到左下角为原点，所在面为XY平面
@@ -300,11 +300,11 @@ Public Class Transform3DTo2D
         Dim sPt = xAxisCurve.GetEndPoint(0)
         Dim ePt = xAxisCurve.GetEndPoint(1)
 
-        Dim vzn As Vector3 = New Vector3(zAxis).Normalize  '向量Z'单位化'
-        Dim vxn As Vector3 = New Vector3(ePt - sPt).Normalize    '向量X'单位化'
-        Dim vyn As Vector3 = vzn.Cross(vxn).Normalize         '求向量Y'单位化'
+        Dim vzn As BaseVector3 = New Vector3(zAxis).Normalize  '向量Z'单位化'
+        Dim vxn As BaseVector3 = New Vector3(ePt - sPt).Normalize    '向量X'单位化'
+        Dim vyn As BaseVector3 = vzn.Cross(vxn).Normalize         '求向量Y'单位化'
 
-        Dim r = New Quaternion(vxn, vyn, vzn)
+        Dim r = New BaseQuaternion(vxn, vyn, vzn)
         Dim t = New Vector3(-sPt)
 
         '得到从3D面到左下角为原点，所在面为XY平面
@@ -317,7 +317,7 @@ Public Class Transform3DTo2D
     ''' (3048, 0).
     ''' </summary>
     Public Function ConstructPointByXYZ(ByVal sourcePt As XYZ) As Cad.PointDouble
-        Dim pt = New Vector3(sourcePt)
+        Dim pt As BaseVector3 = New Vector3(sourcePt)
 
         ' Translate before rotating. The rotation turns about the frame origin, so swapping these
         ' two lines would move every point.
@@ -388,7 +388,7 @@ Public Class Transform3DTo2D
                     ' goes in the last index.
                     ReDim Preserve arcArr(arcArr.Length)
                 End If
-                Dim cadObj = LayerObjectClass.ConstructGraphy1(arcCenter, arcRadius, beginAngle, endAngle)
+                Dim cadObj = LayerObjectClass.ConstructGraphy(arcCenter, arcRadius, beginAngle, endAngle)
                 arcArr(arcArr.Length - 1) = cadObj
 
 
@@ -491,7 +491,7 @@ Public Class Transform3DTo2D
                     Else
                         ReDim Preserve arcArr(arcArr.Length)
                     End If
-                    Dim cadObj = LayerObjectClass.ConstructGraphy1(arcCenter, arcRadius, beginAngle, endAngle)
+                    Dim cadObj = LayerObjectClass.ConstructGraphy(arcCenter, arcRadius, beginAngle, endAngle)
                     arcArr(arcArr.Length - 1) = cadObj
 
 
@@ -606,7 +606,7 @@ Public Class Transform3DTo2D
                     Else
                         ReDim Preserve arcArr(arcArr.Length)
                     End If
-                    Dim cadObj = LayerObjectClass.ConstructGraphy1(arcCenter, arcRadius, beginAngle, endAngle)
+                    Dim cadObj = LayerObjectClass.ConstructGraphy(arcCenter, arcRadius, beginAngle, endAngle)
                     arcArr(arcArr.Length - 1) = cadObj
 
 
@@ -707,7 +707,7 @@ Public Class Transform3DTo2D
                 Else
                     ReDim Preserve arcArr(arcArr.Length)
                 End If
-                Dim cadObj = LayerObjectClass.ConstructGraphy1(arcCenter, arcRadius, beginAngle, endAngle)
+                Dim cadObj = LayerObjectClass.ConstructGraphy(arcCenter, arcRadius, beginAngle, endAngle)
                 arcArr(arcArr.Length - 1) = cadObj
 
 
@@ -802,7 +802,7 @@ Public Class Transform3DTo2D
                 Else
                     ReDim Preserve arcArr(arcArr.Length)
                 End If
-                Dim cadObj = LayerObjectClass.ConstructGraphy1(arcCenter, arcRadius, beginAngle, endAngle)
+                Dim cadObj = LayerObjectClass.ConstructGraphy(arcCenter, arcRadius, beginAngle, endAngle)
                 arcArr(arcArr.Length - 1) = cadObj
 
             Else
@@ -898,7 +898,7 @@ Public Class Transform3DTo2D
                 Else
                     ReDim Preserve arcArr(arcArr.Length)
                 End If
-                Dim cadObj = LayerObjectClass.ConstructGraphy1(arcCenter, arcRadius, beginAngle, endAngle)
+                Dim cadObj = LayerObjectClass.ConstructGraphy(arcCenter, arcRadius, beginAngle, endAngle)
                 arcArr(arcArr.Length - 1) = cadObj
 
 
@@ -1009,7 +1009,7 @@ Public Class Transform3DTo2D
                     Else
                         ReDim Preserve arcArr(arcArr.Length)
                     End If
-                    Dim cadObj = LayerObjectClass.ConstructGraphy1(arcCenter, arcRadius, beginAngle, endAngle)
+                    Dim cadObj = LayerObjectClass.ConstructGraphy(arcCenter, arcRadius, beginAngle, endAngle)
                     arcArr(arcArr.Length - 1) = cadObj
 
 
@@ -1119,7 +1119,7 @@ Public Class Transform3DTo2D
                     Else
                         ReDim Preserve arcArr(arcArr.Length)
                     End If
-                    Dim cadObj = LayerObjectClass.ConstructGraphy1(arcCenter, arcRadius, beginAngle, endAngle)
+                    Dim cadObj = LayerObjectClass.ConstructGraphy(arcCenter, arcRadius, beginAngle, endAngle)
                     arcArr(arcArr.Length - 1) = cadObj
 
 
@@ -1393,7 +1393,7 @@ Public Class Transform3DTo2D
     ''' the origin point. Example: (3048, 0) comes back as the point 10 ft from the origin along X.
     ''' </summary>
     Public Function ConstructXYZByPoint(ByVal sourcePt As Cad.PointDouble) As XYZ
-        Dim pt = New Vector3(sourcePt.X / 304.8, sourcePt.Y / 304.8, 0)
+        Dim pt As BaseVector3 = New Vector3(sourcePt.X / 304.8, sourcePt.Y / 304.8, 0)
         pt *= -Rotation
         pt -= Translation
         Return New XYZ(pt.X, pt.Y, pt.Z)

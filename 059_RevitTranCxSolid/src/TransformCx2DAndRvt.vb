@@ -44,7 +44,7 @@ Public Class TransformCx2DAndRvt
         If ComponentMath.IsPtDblNothing(pt) Then
             ComponentMath.ConstructPointdouble(pt)
         End If
-        parc = CType(LayerObjectClass.ConstructGraphy1(pt, radius, angStart, angEnd), ArcBlock)
+        parc = CType(LayerObjectClass.ConstructGraphy(pt, radius, angStart, angEnd), ArcBlock)
         Return parc
     End Function
     Public Shared Function RvtLineToPolyLineBlock(ByVal rvtLine As Autodesk.Revit.DB.Line) As PolyLineBlock
