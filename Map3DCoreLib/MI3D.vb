@@ -17,6 +17,8 @@ Public Class MI3D
 
     Private Class Shape
         Public Fno, Pen, Fid As Integer
+        ''' <summary>The object SetFid named, which the cache knows it by; Fid is what a pick reports (a building element's ID).</summary>
+        Public Key As Integer
         Public Cached As Boolean
         ''' <summary>Flat lines, arcs and texts of the axis grid (ClearAxisGraphicsData drops them).</summary>
         Public Axis As Boolean
@@ -86,7 +88,7 @@ Public Class MI3D
     End Function
 
     Private Function NewShape() As Shape
-        Dim s As New Shape With {.Fno = curFno, .Pen = curPen, .Fid = curFid, .Cached = curCache, .Color = curColor}
+        Dim s As New Shape With {.Fno = curFno, .Pen = curPen, .Fid = curFid, .Key = curFid, .Cached = curCache, .Color = curColor}
         shapes.Add(s)
         Return s
     End Function
@@ -96,11 +98,11 @@ Public Class MI3D
         curFno = fno : curPen = pen : curFid = fid
         curCache = (needCache = 1)
         ' drawn again without the cache: the cached shapes of the object are out of date
-        If Not curCache Then shapes.RemoveAll(Function(s) s.Cached AndAlso s.Fno = fno AndAlso s.Fid = fid)
+        If Not curCache Then shapes.RemoveAll(Function(s) s.Cached AndAlso s.Fno = fno AndAlso s.Key = fid)
     End Sub
 
     Public Sub IsCache(ByVal fno As Integer, ByVal fid As Integer, ByRef ret As Integer)
-        ret = If(shapes.Exists(Function(s) s.Cached AndAlso s.Fno = fno AndAlso s.Fid = fid), 1, 0)
+        ret = If(shapes.Exists(Function(s) s.Cached AndAlso s.Fno = fno AndAlso s.Key = fid), 1, 0)
     End Sub
 
     ''' <summary>argb as 0xAARRGGBB.</summary>
@@ -315,7 +317,7 @@ Public Class MI3D
                        Return s.Split(","c).Select(Function(t) Double.Parse(t, Globalization.CultureInfo.InvariantCulture)).ToArray()
                    End Function
         Dim el As New Shape With {.Fno = CInt(num("FNO", curFno)), .Pen = CInt(num("PenCode", curPen)), .Fid = CInt(num("ID", curFid)),
-                                  .Cached = curCache, .Color = curColor, .Element = True}
+                                  .Key = curFid, .Cached = curCache, .Color = curColor, .Element = True}
         shapes.Add(el)
         elementCount += 1
 

@@ -172,9 +172,13 @@ Public Class MIGraphy
         Next
     End Sub
 
-    ''' <summary>Opens a layer file as layer fno, drawn after layer afterFno (-1: on top of all).</summary>
+    ''' <summary>
+    ''' Opens a layer file as layer fno, drawn after layer afterFno (-1: on top of all). A layer already open under
+    ''' fno is closed first and the file given takes its number (the CAD import opens its layer 1 twice).
+    ''' </summary>
     Public Sub AddLayer(ByVal fileName As String, ByVal aliasName As String, ByVal fno As Integer, ByVal afterFno As Integer)
-        If FindLayer(fno) IsNot Nothing Then Throw New InvalidOperationException("图层已存在: " & fno)
+        Dim open As MapLayer = FindLayer(fno)
+        If open IsNot Nothing Then RemoveLayer(open)
         Dim l As New MapLayer With {.Fno = fno, .AliasName = aliasName, .FileName = fileName}
         l.Load()
         Dim after As MapLayer = If(afterFno = -1, Nothing, FindLayer(afterFno))

@@ -59,12 +59,14 @@ Public Class DxfInto
     ''' </summary>
     Private Function ReadCodes(ByVal sr As System.IO.StreamReader, ByRef Codes() As String) As Boolean
         ReDim Codes(1)
-        Codes(0) = Trim(ReadLine())
-        Codes(1) = Trim(ReadLine())
+        Codes(0) = ReadLine()
+        Codes(1) = ReadLine()
         If Codes(0) Is Nothing OrElse Codes(1) Is Nothing Then
             MsgBox("加载数据出错")
             Return False
         End If
+        Codes(0) = Trim(Codes(0))
+        Codes(1) = Trim(Codes(1))
 
         Codes(1) = DxfTextConvert.ConvertIt(Codes(1), False, False)
 
@@ -880,12 +882,6 @@ Public Class DxfInto
             End If
 
         Loop
-        ' On success codes holds the pair after ENDSEC.
-        If Not ReadCodes(sr, codes) Then
-            sr.Close()
-            Return False
-
-        End If
         Return True
     End Function
     Private Function GetEntitys1() As Boolean

@@ -76,7 +76,7 @@ Public Class LoadCADClass
             draw(isBlock)
         Finally
             prg.EndProgress()
-            SrcCad.SetTipInfo(TipType.tip_info, "", "")
+            SrcCad.SetTipInfo(TipType.LabelTip, "", "")
         End Try
     End Sub
     ''' <summary>
@@ -127,8 +127,8 @@ Public Class LoadCADClass
             draw(True)
         Finally
             prg.EndProgress()
-            SrcCad.SetTool(ToolInfo.tool_select, Nothing, True)
-            SrcCad.SetTipInfo(TipType.tip_ready, "", "")
+            SrcCad.SetTool(ToolInfo.SelectedTool, Nothing, True)
+            SrcCad.SetTipInfo(TipType.NoneTip, "", "")
         End Try
     End Sub
     ''' <summary>

@@ -27,7 +27,7 @@ Partial Public Class BaseGraphy
 
         ' Swapping 0<->3 and 1<->2 walks the loop in the opposite direction, so every face below
         ' inherits the corrected order.
-        If GetPtsDirect(facade2DPts) = False Then
+        If MathClass.GetPtsDirect(facade2DPts) = False Then
             Dim swapPt As PointDouble = facade2DPts(0)
             facade2DPts(0) = facade2DPts(3)
             facade2DPts(3) = swapPt
@@ -370,7 +370,7 @@ Partial Public Class BaseGraphy
         facade2DPts(2) = pt(1)
         facade2DPts(3) = pt(0)
 
-        If GetPtsDirect(facade2DPts) = False Then
+        If MathClass.GetPtsDirect(facade2DPts) = False Then
             Dim swapPt As PointDouble = facade2DPts(0)
             facade2DPts(0) = facade2DPts(3)
             facade2DPts(3) = swapPt
@@ -519,9 +519,7 @@ Partial Public Class BaseGraphy
         Dim pzday As Integer
         Dim mbr As New MBRVar
         Dim lobjs() As Integer
-        With Func.PaperClass
-            pzday = .GetPaperId(.GetPaperType("框架柱"), floorNum)
-        End With
+        pzday = Func.PaperClass.GetPaperId(Func.PaperClass.GetPaperType("框架柱"), floorNum)
         With CadObj
             ' zfno is set even when no column is found, so callers must check the return value
             ' before using it.

@@ -164,7 +164,7 @@ Partial Public Class BaseGraphy
         gfid = 0
         Dim decodata As GraphicsBlock = CadObj.GetObjValue(fno, fid)
         If decodata Is Nothing Then Return False
-        Dim pid As Integer = PaperClass.GetPaperId(PaperClass.LayerType.FCX, floorNum)
+        Dim pid As Integer = PaperClass.GetPaperId("结构平面图", floorNum)
         ' Girders are read from the FCX paper of floorNum, not from the paper the strip lies on.
         gfno = CadObj.GetRealFno(pid, GriderClass.MWFno)
         Dim cusDfnos() As Integer = Nothing, mbr As New MBRVar

@@ -516,14 +516,14 @@ Public Class BoardWDClass
             ptstart = New CadLib.PointDouble
             xianker = 0
             wh = 0
-            Call MemoryProperDataClass.GetLay_cpt_tipboard_param(cptItem.id3, ptdefault, ptstart, xianker, wh)
+            Call GetLay_cpt_tipboard_param(cptItem.id3, ptdefault, ptstart, xianker, wh)
             If TypeOf (graphy) Is UnionBlock Then
-                ADDXieMian(graphy, ptdefault, wh, ptstart, xianker, wply, floorHeight)
+                ADDXieMian2(fno, fid, graphy.PenCode, graphy, GetunionData(graphy), ptdefault, wh, ptstart, xianker, wply, floorHeight)
             ElseIf TypeOf (graphy) Is PolyLineBlock Then
                 ' A polyline is first turned into a union in bgraphy, and the sloped plate is
                 ' built from that.
                 PolyToUnion(graphy, bgraphy)
-                ADDXieMian(bgraphy, ptdefault, wh, ptstart, xianker, wply, floorHeight)
+                ADDXieMian2(fno, fid, graphy.PenCode, bgraphy, GetunionData(bgraphy), ptdefault, wh, ptstart, xianker, wply, floorHeight)
 
             End If
 
@@ -531,7 +531,7 @@ Public Class BoardWDClass
             Call MemoryProperDataClass.GetBoardUDheight(PubModule.CadObj, bfno, bfid, curfloorHeight, dheight, uHeight)
             If TypeOf (graphy) Is UnionBlock Then
                 ' An empty union produces nothing.
-                If graphy.data.Count = 0 Then Exit Sub
+                If CType(graphy, UnionBlock).data.Count = 0 Then Exit Sub
                 AddCustomOnY(graphy, floorHeight + dheight, floorHeight + uHeight)
 
 
@@ -626,7 +626,7 @@ Public Class BoardClass
             ptstart = New CadLib.PointDouble
             xianker = 0
             wh = 0
-            Call MemoryProperDataClass.GetLay_cpt_tipboard_param(cptItem.id3, ptdefault, ptstart, xianker, wh)
+            Call GetLay_cpt_tipboard_param(cptItem.id3, ptdefault, ptstart, xianker, wh)
 
             ADDXieMian2(fno, fid, graphy.PenCode, un, segmentstr, ptdefault, wh, ptstart, xianker, wply, floorHeight)
         Else

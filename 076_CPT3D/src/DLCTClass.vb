@@ -108,7 +108,7 @@ Partial Public Class DLCTClass
         p(9) = lineobj.ps(2).X
         p(10) = (Me.height - (size(4)) - (size(5)) - (size(6)))
         p(11) = lineobj.ps(2).Y
-        Cad3D.AddPolygon(p, , True)
+        Cad3D.AddPolygon(p, 0, True)
     End Sub
     Private Sub AddXiaHouMianZhuiXing(ByVal lineobj As PolyLineBlock, ByVal size As Integer(), ByVal ps As PointDouble())
         If lineobj.ps.Length < 5 Then Return
@@ -131,7 +131,7 @@ Partial Public Class DLCTClass
         p(9) = lineobj.ps(3).X
         p(10) = (Me.height - (size(4)) - (size(5)) - (size(6)))
         p(11) = lineobj.ps(3).Y
-        Cad3D.AddPolygon(p, , True)
+        Cad3D.AddPolygon(p, 0, True)
     End Sub
     Private Sub AddXiaLeftMianZhuiXing(ByVal lineobj As PolyLineBlock, ByVal size As Integer(), ByVal ps As PointDouble())
         If lineobj.ps.Length < 5 Then Return
@@ -154,7 +154,7 @@ Partial Public Class DLCTClass
         p(9) = lineobj.ps(0).X
         p(10) = (Me.height - (size(4)) - (size(5)) - (size(6)))
         p(11) = lineobj.ps(0).Y
-        Cad3D.AddPolygon(p, , True)
+        Cad3D.AddPolygon(p, 0, True)
     End Sub
     Private Sub AddXiaQianMianZhuiXing(ByVal lineobj As PolyLineBlock, ByVal size As Integer(), ByVal ps As PointDouble())
         If lineobj.ps.Length < 5 Then Return
@@ -177,7 +177,7 @@ Partial Public Class DLCTClass
         p(9) = lineobj.ps(1).X
         p(10) = (Me.height - (size(4)) - (size(5)) - (size(6)))
         p(11) = lineobj.ps(1).Y
-        Cad3D.AddPolygon(p, , True)
+        Cad3D.AddPolygon(p, 0, True)
     End Sub
     ''' <summary>
     ''' Upper wall faces stand on the ps corners, from height minus size(6) up to the top. In the
@@ -205,7 +205,7 @@ Partial Public Class DLCTClass
         p(9) = ps(2).X
         p(10) = (Me.height - (size(6)))
         p(11) = ps(2).Y
-        Cad3D.AddPolygon(p, , True)
+        Cad3D.AddPolygon(p, 0, True)
 
     End Sub
     Private Sub AddShangHouMianZhuiXing(ByVal lineobj As PolyLineBlock, ByVal size As Integer(), ByVal ps As PointDouble())
@@ -230,7 +230,7 @@ Partial Public Class DLCTClass
         p(9) = ps(3).X
         p(10) = (Me.height - (size(6)))
         p(11) = ps(3).Y
-        Cad3D.AddPolygon(p, , True)
+        Cad3D.AddPolygon(p, 0, True)
 
     End Sub
     Private Sub AddShangLeftMianZhuiXing(ByVal lineobj As PolyLineBlock, ByVal size As Integer(), ByVal ps As PointDouble())
@@ -255,7 +255,7 @@ Partial Public Class DLCTClass
         p(9) = ps(0).X
         p(10) = (Me.height - (size(6)))
         p(11) = ps(0).Y
-        Cad3D.AddPolygon(p, , True)
+        Cad3D.AddPolygon(p, 0, True)
 
     End Sub
     Private Sub AddShangQianMianZhuiXing(ByVal lineobj As PolyLineBlock, ByVal size As Integer(), ByVal ps As PointDouble())
@@ -280,7 +280,7 @@ Partial Public Class DLCTClass
         p(9) = ps(1).X
         p(10) = (Me.height - (size(6)))
         p(11) = ps(1).Y
-        Cad3D.AddPolygon(p, , True)
+        Cad3D.AddPolygon(p, 0, True)
 
     End Sub
     ''' <summary>
@@ -310,7 +310,7 @@ Partial Public Class DLCTClass
         p(9) = lineobj.ps(2).X
         p(10) = (Me.height - (size(5)) - (size(6)))
         p(11) = lineobj.ps(2).Y
-        Cad3D.AddPolygon(p, , True)
+        Cad3D.AddPolygon(p, 0, True)
 
 
     End Sub
@@ -359,7 +359,7 @@ Partial Public Class DLCTClass
         p(9) = lineobj.ps(0).X
         p(10) = (Me.height - (size(5)) - (size(6)))
         p(11) = lineobj.ps(0).Y
-        Cad3D.AddPolygon(p, , True)
+        Cad3D.AddPolygon(p, 0, True)
 
     End Sub
     Private Sub AddZhongQianMianZhuiXing(ByVal lineobj As PolyLineBlock, ByVal size As Integer(), ByVal ps As PointDouble())

@@ -30,7 +30,7 @@ Public Class MTJClass
         If l5cj.id3 <> 0 Then
             Dim cptpt1 As New PointDouble
             Dim cptpt2 As New PointDouble, curjzb1 As Double = 0, curjzb2 As Double = 0
-            MemoryProperDataClass.GetLay_cpt_tipboard_param(l5cj.id3, cptpt1, cptpt2, curjzb2, curjzb1)
+            GetLay_cpt_tipboard_param(l5cj.id3, cptpt1, cptpt2, curjzb2, curjzb1)
             If TypeOf obj Is UnionBlock Then
                 ADDXieMian2(fno, fid, obj.PenCode, union, structx, cptpt1, curjzb1, cptpt2, curjzb2, mtjPly, floorHeight)
             ElseIf TypeOf obj Is PolyLineBlock Then

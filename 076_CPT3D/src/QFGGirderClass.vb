@@ -68,7 +68,7 @@ Public Class QFGGirderClass
             Dim BST_fno As Integer = 0
             Dim BST_fid As Integer = 0
             Dim array_BST() As Integer = Nothing
-            Dim WallfiledBST_fno As Integer = Swalefno(fno, WallClass.MFno)
+            Dim WallfiledBST_fno As Integer = LayerObjectClass.Swalefno(fno, WallClass.MFno)
             CadObj.GetLayerObj(WallfiledBST_fno, Lowrec.XMin, Lowrec.YMin, Lowrec.XMax, Lowrec.YMax, array_BST, True)
             If array_BST Is Nothing = False Then
                 Dim obj As CadLib.GraphicsBlock
@@ -93,7 +93,7 @@ Public Class QFGGirderClass
             Dim BSC_fno As Integer = 0
             Dim BSC_fid As Integer = 0
             Dim array_BSC() As Integer = Nothing
-            Dim CRfiledBSC_fno As Integer = Swalefno(fno, DoorWindowClass.MFno)
+            Dim CRfiledBSC_fno As Integer = LayerObjectClass.Swalefno(fno, DoorWindowClass.MFno)
             CadObj.GetLayerObj(CRfiledBSC_fno, Lowrec.XMin, Lowrec.YMin, Lowrec.XMax, Lowrec.YMax, array_BSC, True)
             If array_BSC Is Nothing = False Then
                 Dim obj As CadLib.GraphicsBlock
@@ -155,7 +155,7 @@ Public Class QFGGirderClass
             GetMapInfoSize(GetPubId(Lrec.type), mapsize)
             Return mapsize(0)
         End If
-        Dim wfno As Integer = Swalefno(fno, WallClass.MFno)
+        Dim wfno As Integer = LayerObjectClass.Swalefno(fno, WallClass.MFno)
         Dim wall_fno As Integer
         ' GetWallfid fills wall_fno, which is then passed on as the wall fid.
         GetWallfid(CadObj, fno, fid, wfno, wall_fno)

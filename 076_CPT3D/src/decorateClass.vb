@@ -229,7 +229,7 @@ Partial Public Class decorateClass
             Dim tpDownP As New PointDouble, tpUpp As New PointDouble, tpUpH As Double, tpDownH As Double
             '获取模式信息, 包括上下标高的图元，偏移量等
             '获取天棚的底标高
-            Call MemoryProperDataClass.GetLay_cpt_tipboard_param(dis, tpDownP, tpUpp, tpUpH, tpDownH)
+            Call GetLay_cpt_tipboard_param(dis, tpDownP, tpUpp, tpUpH, tpDownH)
 
             Dim tpUphfno As Integer, tpUphfid As Integer
             ' The ceiling needs a board above it. If no board is found on the structural plan for
@@ -340,7 +340,7 @@ Partial Public Class decorateClass
 
             Dim tpDownP As New PointDouble, tpUpp As New PointDouble, tpUpH As Double, tpDownH As Double
             '获取模式信息, 包括上下标高的图元，偏移量等
-            Call MemoryProperDataClass.GetLay_cpt_tipboard_param(dis, tpDownP, tpUpp, tpUpH, tpDownH)
+            Call GetLay_cpt_tipboard_param(dis, tpDownP, tpUpp, tpUpH, tpDownH)
 
             PtStr = Nothing
             If TypeOf gobj Is PolyLineBlock Then
