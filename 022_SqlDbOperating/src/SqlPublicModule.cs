@@ -2,6 +2,7 @@ using SqlDB;
 
 namespace SqlDbOperating
 {
+    [Microsoft.VisualBasic.CompilerServices.StandardModule]
     public static class SqlPublicModule
     {
         /// <summary>

@@ -212,7 +212,7 @@ Public Class GjReportView : Inherits ReportBaseClass
             print.docPrint.DefaultPageSettings.Margins.Left = 75
             print.docPrint.DefaultPageSettings.Margins.Top = 100
             print.docPrint.DefaultPageSettings.Margins.Bottom = 100
-            print.docPrint.DefaultPageSettings.PaperSize = New PaperSize("A4", 827, 1169)
+            print.docPrint.DefaultPageSettings.PaperSize = New System.Drawing.Printing.PaperSize("A4", 827, 1169)
             isFirst = True
         End If
         ' Makes the next PrintPage call count the pages again from page 1.

@@ -72,7 +72,7 @@ Public Class ReportBaseClass
     Public floorEleInfo As New Dictionary(Of String, Dictionary(Of String, Dictionary(Of String, Dictionary(Of String, Double))))
     Public DWvalue As String = ""
     Protected ReportViewHelper As ReportViewHelper = Nothing
-    Public Overridable Function Init(ByRef data As DataTable, ByRef docPrint As Drawing.Printing.PrintDocument, ByVal levelnum As Integer) As Boolean
+    Public Overridable Function Init(ByRef data As DataTable, ByRef docPrint As System.Drawing.Printing.PrintDocument, ByVal levelnum As Integer) As Boolean
         ' A new preview form is created on every call, so state kept on the previous form is
         ' dropped.
         print = New PreviewForm
