@@ -7,7 +7,7 @@ using System.Diagnostics;
 
 namespace Autodesk.Windows
 {
-    public static class ComponentManager
+    public static partial class ComponentManager
     {
         /// <summary>The host's ribbon.</summary>
         public static RibbonControl Ribbon { get; } = new RibbonControl();
@@ -21,13 +21,13 @@ namespace Autodesk.Windows
 #pragma warning restore CS0067
     }
 
-    public class RibbonControl
+    public partial class RibbonControl
     {
         /// <summary>The tabs in the order the ribbon shows them.</summary>
         public ObservableCollection<RibbonTab> Tabs { get; } = new ObservableCollection<RibbonTab>();
     }
 
-    public class RibbonTab
+    public partial class RibbonTab
     {
         public string Name { get; set; }
         public bool IsVisible { get; set; } = true;

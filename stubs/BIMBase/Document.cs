@@ -21,7 +21,7 @@ namespace BIMBaseCS
     }
 
     /// <summary>An object's key in its document: the id of its class and its own id.</summary>
-    public class BPDataKey
+    public partial class BPDataKey
     {
         public long classId;
         public long objectId;
@@ -58,7 +58,7 @@ namespace BIMBaseCS
     /// Stand-in only (the platform's own modelling builds the document): what a test or a starting program uses to
     /// make the document that 058 reads — a document made active, storeys, objects with values, and solids.
     /// </summary>
-    public static class BPHost
+    public static partial class BPHost
     {
         /// <summary>A new empty document, made the application's active document.</summary>
         public static BPDocument NewActiveDocument(string projectFullPathName)
@@ -179,7 +179,7 @@ namespace BIMBaseCS
 namespace BIMBaseCS.Data
 {
     /// <summary>A value of an object's property: text or a number.</summary>
-    public class BPValue
+    public partial class BPValue
     {
         private readonly object value;
 
@@ -199,7 +199,7 @@ namespace BIMBaseCS.Data
     }
 
     /// <summary>An object of the document: its key, class, schema and named values.</summary>
-    public class BPObject
+    public partial class BPObject
     {
         internal BPDataKey Key = new BPDataKey(0, 0);
         internal string ClassName;
@@ -231,7 +231,7 @@ namespace BIMBaseCS.Data
     }
 
     /// <summary>An object with graphics.</summary>
-    public class BPGraphicElement : BPObject
+    public partial class BPGraphicElement : BPObject
     {
         internal readonly List<BPGraphics> Graphics = new List<BPGraphics>();
 
@@ -243,7 +243,7 @@ namespace BIMBaseCS.Data
         }
     }
 
-    public static class BPGraphicElementUtil
+    public static partial class BPGraphicElementUtil
     {
         /// <summary>The keys of the document's graphic elements.</summary>
         public static List<BPDataKey> getAllGraphicElements(BPDocument doc)
@@ -254,7 +254,7 @@ namespace BIMBaseCS.Data
         }
     }
 
-    public static class BPObjectUtil
+    public static partial class BPObjectUtil
     {
         /// <summary>The document's object with that key; Nothing when there is none.</summary>
         public static BPObject getObjFromData(BPDocument doc, BPDataKey key)
@@ -267,7 +267,7 @@ namespace BIMBaseCS.Data
 namespace BIMBaseCS.Core
 {
     /// <summary>A project: its objects and its storeys (storey managers per domain).</summary>
-    public class BPDocument
+    public partial class BPDocument
     {
         internal string ProjectPath = "";
         internal long LastObjectId;
@@ -279,7 +279,7 @@ namespace BIMBaseCS.Core
         public BPSelection selection { get; } = new BPSelection();
     }
 
-    public class BPSelection
+    public partial class BPSelection
     {
         internal readonly List<BPObject> Objects = new List<BPObject>();
 
@@ -287,7 +287,7 @@ namespace BIMBaseCS.Core
     }
 
     /// <summary>A set of geometries: solids and polyfaces.</summary>
-    public class BPGraphics
+    public partial class BPGraphics
     {
         public enum Type
         {
@@ -329,7 +329,7 @@ namespace BIMBaseCS.Core
         }
     }
 
-    public static class BPGraphicUtil
+    public static partial class BPGraphicUtil
     {
         /// <summary>The volume of all the geometries together (each closed mesh's own volume, added).</summary>
         public static double getGraphicsVolume(BPGraphics graphics)
@@ -343,7 +343,7 @@ namespace BIMBaseCS.Core
 
 namespace BIMBaseCS.SolidCore
 {
-    public static class BPMeshMeans
+    public static partial class BPMeshMeans
     {
         /// <summary>Each geometry as a polyface mesh (the tolerance is not used: the stand-in's faces are flat).</summary>
         public static List<PolyfaceHandle> convertToMesh(BPGraphics graphics, double tolerance) { return graphics.Meshes(); }
@@ -352,10 +352,10 @@ namespace BIMBaseCS.SolidCore
 
 namespace BIMBaseCS.BIMCore
 {
-    public class BPStorey : BPObject { }
+    public partial class BPStorey : BPObject { }
 
     /// <summary>Storeys under one name (a standard).</summary>
-    public class BPStoreyList
+    public partial class BPStoreyList
     {
         internal readonly List<BPStorey> Storeys = new List<BPStorey>();
 
@@ -365,7 +365,7 @@ namespace BIMBaseCS.BIMCore
     }
 
     /// <summary>The storey lists of one domain of the active document.</summary>
-    public class BPStoreyManager
+    public partial class BPStoreyManager
     {
         internal readonly List<BPStoreyList> Lists = new List<BPStoreyList>();
 
@@ -384,7 +384,7 @@ namespace BIMBaseCS.BIMCore
 namespace BIMBaseCS.Archi
 {
     /// <summary>An element placed at a point in a wall (doors, windows, openings), of a width and a height.</summary>
-    public class BPArchOpening : BPGraphicElement
+    public partial class BPArchOpening : BPGraphicElement
     {
         internal GePoint3d Origin = new GePoint3d();
         internal BPArchWall Wall;
@@ -410,11 +410,11 @@ namespace BIMBaseCS.Archi
         }
     }
 
-    public class BPArchDoor : BPArchOpening { }
+    public partial class BPArchDoor : BPArchOpening { }
 
-    public class BPArchWindow : BPArchOpening { }
+    public partial class BPArchWindow : BPArchOpening { }
 
-    public class BPArchWall : BPGraphicElement
+    public partial class BPArchWall : BPGraphicElement
     {
         internal IGeCurveBase CenterCurve;
     }
@@ -422,28 +422,28 @@ namespace BIMBaseCS.Archi
 
 namespace BIMBaseCS.Struct
 {
-    public class BPStructBeam : BPGraphicElement
+    public partial class BPStructBeam : BPGraphicElement
     {
         /// <summary>The beam's location line.</summary>
         public IGeCurveBase BaseLine { get; internal set; }
     }
 
     /// <summary>A pile cap; its foundation's graphics are kept apart from its own.</summary>
-    public class BPStructPileCap : BPGraphicElement
+    public partial class BPStructPileCap : BPGraphicElement
     {
         internal BPGraphics Foundation;
 
         public BPGraphics getFoundation() { return Foundation; }
     }
 
-    public class BPStructIsolatedFoundation : BPGraphicElement
+    public partial class BPStructIsolatedFoundation : BPGraphicElement
     {
         internal BPGraphics Foundation;
 
         public BPGraphics getFoundation() { return Foundation; }
     }
 
-    public static class SturctPublicFunc
+    public static partial class SturctPublicFunc
     {
         /// <summary>The keys of the active document's objects that stand on the storey.</summary>
         public static List<BPDataKey> getKeysOfStorey(BPStorey storey)
@@ -459,7 +459,7 @@ namespace BIMBaseCS.Struct
 namespace BIMBaseCS.Common
 {
     /// <summary>The names under which objects keep their name and storey number.</summary>
-    public static class Tags
+    public static partial class Tags
     {
         public const string TAG_BP_NAME = "BP_NAME";
         public const string TAG_BP_STOREY_NUM = "BP_STOREY_NUM";
@@ -470,7 +470,7 @@ namespace BIMBaseCS.Common
 namespace BIMBaseCS.ApplicationService
 {
     /// <summary>The host application: one per process, with the open project as its active document.</summary>
-    public class BPApplication
+    public partial class BPApplication
     {
         private static readonly BPApplication instance = new BPApplication();
 

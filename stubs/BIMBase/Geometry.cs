@@ -8,7 +8,7 @@ using System.Collections.Generic;
 
 namespace BIMBaseCS.Geometry
 {
-    public class GePoint3d
+    public partial class GePoint3d
     {
         public double x, y, z;
 
@@ -20,7 +20,7 @@ namespace BIMBaseCS.Geometry
         internal GePoint3d Copy() { return new GePoint3d(x, y, z); }
     }
 
-    public class GeVec3d
+    public partial class GeVec3d
     {
         public double x, y, z;
 
@@ -29,7 +29,7 @@ namespace BIMBaseCS.Geometry
     }
 
     /// <summary>An axis-parallel box: its lowest and highest corner.</summary>
-    public class GeRange3d
+    public partial class GeRange3d
     {
         public GePoint3d low = new GePoint3d(), high = new GePoint3d();
 
@@ -56,7 +56,7 @@ namespace BIMBaseCS.Geometry
     }
 
     /// <summary>A straight segment between two points.</summary>
-    public class GeSegment3d
+    public partial class GeSegment3d
     {
         internal GePoint3d startPoint = new GePoint3d(), endPoint = new GePoint3d();
 
@@ -65,13 +65,13 @@ namespace BIMBaseCS.Geometry
     }
 
     /// <summary>A curve; the stand-in's curves are segments, given by their points.</summary>
-    public abstract class IGeCurveBase
+    public abstract partial class IGeCurveBase
     {
         internal abstract List<GePoint3d> Points();
 
         public static IGeCurveBase createSegment(GeSegment3d segment) { return new SegmentCurve(segment.startPoint.Copy(), segment.endPoint.Copy()); }
 
-        internal sealed class SegmentCurve : IGeCurveBase
+        internal sealed partial class SegmentCurve : IGeCurveBase
         {
             internal readonly GePoint3d Start, End;
             internal SegmentCurve(GePoint3d start, GePoint3d end) { Start = start; End = end; }
@@ -80,7 +80,7 @@ namespace BIMBaseCS.Geometry
     }
 
     /// <summary>Curves that follow each other (a profile or a path).</summary>
-    public class GeCurveArray
+    public partial class GeCurveArray
     {
         internal readonly List<IGeCurveBase> Curves = new List<IGeCurveBase>();
 
@@ -104,20 +104,20 @@ namespace BIMBaseCS.Geometry
     }
 
     /// <summary>An extrusion: the base curves (a closed profile) and the vector they are moved along.</summary>
-    public class GeExtrusionInfo
+    public partial class GeExtrusionInfo
     {
         public GeCurveArray m_baseCurve = new GeCurveArray();
         public GeVec3d m_extrusionVector = new GeVec3d();
     }
 
     /// <summary>A swept body's path.</summary>
-    public class GeSweptBodyInfo
+    public partial class GeSweptBodyInfo
     {
         public GeCurveArray m_path = new GeCurveArray();
     }
 
     /// <summary>A solid. The stand-in's solids are extrusions.</summary>
-    public abstract class IGeSolidBase
+    public abstract partial class IGeSolidBase
     {
         public enum GeSolidBaseType
         {
@@ -137,7 +137,7 @@ namespace BIMBaseCS.Geometry
         internal abstract PolyfaceHandle Mesh();
     }
 
-    internal sealed class ExtrusionSolid : IGeSolidBase
+    internal sealed partial class ExtrusionSolid : IGeSolidBase
     {
         internal readonly GeExtrusionInfo Info;
 
@@ -182,7 +182,7 @@ namespace BIMBaseCS.Geometry
     }
 
     /// <summary>A polyface mesh: points, and faces as 1-based point indices, each face closed by a 0.</summary>
-    public class PolyfaceHandle
+    public partial class PolyfaceHandle
     {
         internal readonly List<GePoint3d> Pts = new List<GePoint3d>();
         internal readonly List<int> Idx = new List<int>();

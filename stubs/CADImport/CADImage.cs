@@ -11,7 +11,7 @@ using System.IO;
 
 namespace CADImport
 {
-    public class CADLayer
+    public partial class CADLayer
     {
         internal int Color = 7;          // DXF 62; negative = layer off
         internal int Flags;              // DXF 70
@@ -22,7 +22,7 @@ namespace CADImport
 
     /// <summary>A text style (DXF STYLE).</summary>
     [Serializable]
-    public class CADStyle
+    public partial class CADStyle
     {
         internal ulong Handle;
         internal int Flags;
@@ -37,7 +37,7 @@ namespace CADImport
     }
 
     /// <summary>A line type (DXF LTYPE): its dash pattern in Lines.</summary>
-    internal class CADLineType
+    internal partial class CADLineType
     {
         internal string Description = string.Empty;
 
@@ -51,7 +51,7 @@ namespace CADImport
     }
 
     /// <summary>A layout: the model space or the paper space, and the entities drawn in it.</summary>
-    public class CADLayout
+    public partial class CADLayout
     {
         private readonly CADCollection<CADEntity> entities = new CADCollection<CADEntity>();
 
@@ -80,7 +80,7 @@ namespace CADImport
     }
 
     /// <summary>Holds the tables and blocks of a drawing, and loads entities (works out their extents).</summary>
-    public class CADConverter
+    public partial class CADConverter
     {
         private readonly Dictionary<string, CADLayer> layerNames = new Dictionary<string, CADLayer>(StringComparer.OrdinalIgnoreCase);
         private readonly Dictionary<string, CADBlock> blockNames = new Dictionary<string, CADBlock>(StringComparer.OrdinalIgnoreCase);
@@ -151,7 +151,7 @@ namespace CADImport
     }
 
     /// <summary>A drawing read from a file.</summary>
-    public class CADImage
+    public partial class CADImage
     {
         private readonly CADConverter converter = new CADConverter();
         private readonly CADCollection<CADLayout> layouts = new CADCollection<CADLayout>();
@@ -201,7 +201,7 @@ namespace CADImport
     }
 
     /// <summary>A .dwg drawing: DWG is not read here, so loading one always fails.</summary>
-    internal class DWGImage : CADImage
+    internal partial class DWGImage : CADImage
     {
         public override void LoadFromFile(string fileName)
         {

@@ -14,7 +14,7 @@ using System.Text.RegularExpressions;
 
 namespace CADImport
 {
-    internal class DxfReader
+    internal partial class DxfReader
     {
         private sealed class Record
         {

@@ -35,7 +35,7 @@ namespace CADImport
         Proxy = ctProxy
     }
 
-    public abstract class CADEntity
+    public abstract partial class CADEntity
     {
         private CADCollection<CADEntity> entities;
         internal DRect box = DRect.BadRect;
@@ -109,12 +109,12 @@ namespace CADImport
     }
 
     /// <summary>An entity drawn with a pen: it may have a thickness along Z (DXF 39).</summary>
-    public abstract class CADPenLine : CADEntity
+    public abstract partial class CADPenLine : CADEntity
     {
         public double ZThick { get; set; }
     }
 
-    public class CADLine : CADPenLine
+    public partial class CADLine : CADPenLine
     {
         internal DPoint Point { get; set; }
         internal DPoint Point1 { get; set; }
@@ -127,7 +127,7 @@ namespace CADImport
         }
     }
 
-    public class CADCircle : CADPenLine
+    public partial class CADCircle : CADPenLine
     {
         internal DPoint Point { get; set; }
         internal double Radius { get; set; }
@@ -141,7 +141,7 @@ namespace CADImport
     }
 
     /// <summary>An arc, counter-clockwise from StartAngle to EndAngle (degrees).</summary>
-    public class CADArc : CADCircle
+    public partial class CADArc : CADCircle
     {
         internal double StartAngle { get; set; }
         internal double EndAngle { get; set; }
@@ -153,7 +153,7 @@ namespace CADImport
         }
     }
 
-    public class CADVertex : CADEntity
+    public partial class CADVertex : CADEntity
     {
         internal DPoint Point { get; set; }
         /// <summary>Tangent of a quarter of the included angle of the arc to the next vertex (0 = straight).</summary>
@@ -167,7 +167,7 @@ namespace CADImport
     }
 
     /// <summary>A polyline (DXF POLYLINE); its vertices are its Entities (CADVertex).</summary>
-    public class CADPolyLine : CADPenLine
+    public partial class CADPolyLine : CADPenLine
     {
         internal int Flags;      // DXF 70: 1 closed, 8 3D polyline
         internal double Elevation;
@@ -210,13 +210,13 @@ namespace CADImport
     }
 
     /// <summary>A light-weight polyline (DXF LWPOLYLINE).</summary>
-    public class CADLWPolyLine : CADPolyLine
+    public partial class CADLWPolyLine : CADPolyLine
     {
         public override EntityType EntType { get { return EntityType.ctLWPolyline; } }
     }
 
     /// <summary>A single-line text (DXF TEXT). Rotation is in degrees; Point is the first alignment point (DXF 10).</summary>
-    public class CADText : CADEntity
+    public partial class CADText : CADEntity
     {
         private string text = string.Empty;
         internal DPoint Point1;      // DXF 11, the second alignment point
@@ -336,14 +336,14 @@ namespace CADImport
     }
 
     /// <summary>A shape (DXF SHAPE): a glyph of a shape font, by number.</summary>
-    public class CADShape : CADText
+    public partial class CADShape : CADText
     {
         public ushort ShapeNumber { get; set; }
         public override EntityType EntType { get { return EntityType.ctShape; } }
     }
 
     /// <summary>An attribute definition of a block (DXF ATTDEF): Text is its default value.</summary>
-    public class CADAttdef : CADText
+    public partial class CADAttdef : CADText
     {
         internal string Tag = string.Empty;     // DXF 2
         internal string Prompt = string.Empty;  // DXF 3
@@ -352,13 +352,13 @@ namespace CADImport
     }
 
     /// <summary>An attribute of a block insert (DXF ATTRIB): Text is its value.</summary>
-    public class CADAttrib : CADAttdef
+    public partial class CADAttrib : CADAttdef
     {
         public override EntityType EntType { get { return EntityType.ctAttrib; } }
     }
 
     /// <summary>A multiline text (DXF MTEXT). Text keeps its formatting codes; Angle is in degrees.</summary>
-    public class CADMText : CADEntity
+    public partial class CADMText : CADEntity
     {
         private string text = string.Empty;
         internal double RefWidth;     // DXF 41
@@ -410,12 +410,12 @@ namespace CADImport
     }
 
     /// <summary>A group of entities (its Entities).</summary>
-    public abstract class CADGroup : CADEntity
+    public abstract partial class CADGroup : CADEntity
     {
     }
 
     /// <summary>A block definition (DXF BLOCK): its entities, drawn relative to the base Point.</summary>
-    public class CADBlock : CADGroup
+    public partial class CADBlock : CADGroup
     {
         private int state;   // 0 not loaded, 1 loading, 2 loaded: a block that holds itself is not walked twice
         internal int Flags;
@@ -434,7 +434,7 @@ namespace CADImport
     }
 
     /// <summary>A block insert (DXF INSERT); its Entities are its attributes (CADAttrib), placed in the drawing.</summary>
-    public class CADInsert : CADEntity
+    public partial class CADInsert : CADEntity
     {
         internal string BlockName;
 
@@ -474,13 +474,13 @@ namespace CADImport
     /// A proxy entity (DXF ACAD_PROXY_ENTITY). Its graphics are binary data, which are not decoded here, so it holds no
     /// entities of its own.
     /// </summary>
-    public class CADProxy : CADEntity
+    public partial class CADProxy : CADEntity
     {
         public override EntityType EntType { get { return EntityType.ctProxy; } }
     }
 
     /// <summary>Text codes of DXF strings, and the width estimate used for text boxes.</summary>
-    internal static class TextCodes
+    internal static partial class TextCodes
     {
         private static readonly Regex Escape = new Regex(@"\\([UuMm])\+([0-9A-Fa-f]{4,5})");
 

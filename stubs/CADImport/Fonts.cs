@@ -10,7 +10,7 @@ using System.Drawing.Text;
 
 namespace CADImport.ap
 {
-    public class ShxFont
+    public partial class ShxFont
     {
         private readonly FontFamily family;
         private readonly FontStyle style;
@@ -64,7 +64,7 @@ namespace CADImport.ap
         }
     }
 
-    public class FontCatalog
+    public partial class FontCatalog
     {
         public static readonly FontCatalog eab = new FontCatalog();
 

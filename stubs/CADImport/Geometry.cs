@@ -8,7 +8,7 @@ namespace CADImport
 {
     /// <summary>A point or vector of the drawing (drawing units).</summary>
     [Serializable]
-    public struct DPoint
+    public partial struct DPoint
     {
         public double X;
         public double Y;
@@ -32,7 +32,7 @@ namespace CADImport
 
     /// <summary>A 2D point (export page sizes).</summary>
     [Serializable]
-    public struct CAD2DPoint
+    public partial struct CAD2DPoint
     {
         public double X;
         public double Y;
@@ -49,7 +49,7 @@ namespace CADImport
     /// are the lowest and highest Z. BadRect is the empty box that Expand grows from.
     /// </summary>
     [Serializable]
-    public struct DRect
+    public partial struct DRect
     {
         public double left;
         public double top;
@@ -125,7 +125,7 @@ namespace CADImport
     /// A 2D affine transform with a Z shift: x' = A11·x + A12·y + DX, y' = A21·x + A22·y + DY, z' = z + DZ.
     /// </summary>
     [Serializable]
-    public class CADMatrix
+    public partial class CADMatrix
     {
         internal double A11 = 1.0, A12, A21, A22 = 1.0, DX, DY, DZ;
 
@@ -143,7 +143,7 @@ namespace CADImport
         }
     }
 
-    public static class CADMath
+    public static partial class CADMath
     {
         public static double Sqr(double value)
         {
@@ -151,7 +151,7 @@ namespace CADImport
         }
     }
 
-    public static class CADConst
+    public static partial class CADConst
     {
         /// <summary>
         /// Disposes an object; for a list, disposes its disposable items and empties it first.
@@ -177,7 +177,7 @@ namespace CADImport
 
     /// <summary>The library's list type: a List that can clone itself (a shallow copy).</summary>
     [Serializable]
-    public class CADCollection<T> : List<T>, ICloneable
+    public partial class CADCollection<T> : List<T>, ICloneable
     {
         public CADCollection()
         {

@@ -6,13 +6,13 @@ using System.IO;
 
 namespace CADImport
 {
-    public interface IAssign<T>
+    public partial interface IAssign<T>
     {
         void Assign(T entity);
     }
 
     /// <summary>Settings of a drawing's presentation. It holds none of its own here; the export settings copy theirs.</summary>
-    public class CADPresenterSettings
+    public partial class CADPresenterSettings
     {
         public virtual void Assign(CADPresenterSettings entity)
         {
@@ -30,7 +30,7 @@ namespace CADImport
     }
 
     /// <summary>An exporter that a drawing is handed to, layout by layout.</summary>
-    public interface IExportHost<U>
+    public partial interface IExportHost<U>
     {
         U Settings { get; }
         bool IsModel { get; }
@@ -45,7 +45,7 @@ namespace CADImport
     }
 
     /// <summary>A drawing device for a drawing: the image drawn (cwd), its settings (cvz), and whether it was made for an image (cwa).</summary>
-    public abstract class CADGraphics2D<T> : IDisposable
+    public abstract partial class CADGraphics2D<T> : IDisposable
     {
         protected bool cwa;
         protected CADPresenterSettings cvz;

@@ -13,7 +13,7 @@ namespace DevExpress.Data
 
     /// <summary>Selection of rows changed: Action tells what happened, ControllerRow the row handle (or an invalid
     /// handle when the whole selection changed).</summary>
-    public class SelectionChangedEventArgs : EventArgs
+    public partial class SelectionChangedEventArgs : EventArgs
     {
         public SelectionChangedEventArgs() : this(CollectionChangeAction.Refresh, int.MinValue) { }
         public SelectionChangedEventArgs(CollectionChangeAction action, int controllerRow)

@@ -19,7 +19,7 @@ namespace DevExpress.Spreadsheet
     public enum DocumentFormat { Undefined, Xlsx, Xls }
 
     /// <summary>A workbook: load a template, work on its sheets, save it.</summary>
-    public class Workbook : IDisposable
+    public partial class Workbook : IDisposable
     {
         internal IWorkbook Book;
         readonly Dictionary<string, short> styleCache = new Dictionary<string, short>();
@@ -112,7 +112,7 @@ namespace DevExpress.Spreadsheet
         internal static XSSFColor Xssf(Color c) => new XSSFColor(new byte[] { c.R, c.G, c.B });
     }
 
-    public class WorksheetCollection
+    public partial class WorksheetCollection
     {
         readonly Workbook wb;
         internal WorksheetCollection(Workbook wb) { this.wb = wb; }
@@ -133,7 +133,7 @@ namespace DevExpress.Spreadsheet
         public bool Contains(string name) => wb.Book.GetSheet(name) != null;
     }
 
-    public class SheetCollection
+    public partial class SheetCollection
     {
         readonly Workbook wb;
         internal SheetCollection(Workbook wb) { this.wb = wb; }
@@ -151,7 +151,7 @@ namespace DevExpress.Spreadsheet
         }
     }
 
-    public class Worksheet
+    public partial class Worksheet
     {
         internal readonly Workbook Wb;
         internal readonly ISheet Sheet;
@@ -212,7 +212,7 @@ namespace DevExpress.Spreadsheet
         }
     }
 
-    public class CellCollection
+    public partial class CellCollection
     {
         readonly Worksheet ws;
         internal CellCollection(Worksheet ws) { this.ws = ws; }
@@ -221,7 +221,7 @@ namespace DevExpress.Spreadsheet
     }
 
     /// <summary>A cell value: text, number, boolean or date; empty when nothing is set.</summary>
-    public class CellValue
+    public partial class CellValue
     {
         public static readonly CellValue Empty = new CellValue(null);
         readonly object v;
@@ -260,7 +260,7 @@ namespace DevExpress.Spreadsheet
     }
 
     /// <summary>Formatting and value of a range of cells (one cell for Cell).</summary>
-    public class CellRange
+    public partial class CellRange
     {
         internal readonly Worksheet Ws;
         internal readonly int Row1, Col1, Row2, Col2;
@@ -346,7 +346,7 @@ namespace DevExpress.Spreadsheet
         }
     }
 
-    public class Cell : CellRange
+    public partial class Cell : CellRange
     {
         internal Cell(Worksheet ws, int row, int column) : base(ws, row, column, row, column) { }
         public int RowIndex => Row1;
@@ -354,7 +354,7 @@ namespace DevExpress.Spreadsheet
         public string DisplayText => Value.ToString();
     }
 
-    public class Alignment
+    public partial class Alignment
     {
         readonly CellRange r;
         internal Alignment(CellRange r) { this.r = r; }
@@ -407,7 +407,7 @@ namespace DevExpress.Spreadsheet
     }
 
     /// <summary>The cell's formatting (here: the cell's own style, not a named style shared by other cells).</summary>
-    public class Style
+    public partial class Style
     {
         readonly CellRange r;
         internal Style(CellRange r) { this.r = r; }
@@ -416,7 +416,7 @@ namespace DevExpress.Spreadsheet
 
     public enum BorderLineStyle { None, Thin, Medium, Dashed, Dotted, Thick, Double, Hair }
 
-    public class Borders
+    public partial class Borders
     {
         readonly CellRange r;
         internal Borders(CellRange r) { this.r = r; }
@@ -426,7 +426,7 @@ namespace DevExpress.Spreadsheet
         public Border RightBorder => new Border(r, 3);
     }
 
-    public class Border
+    public partial class Border
     {
         readonly CellRange r; readonly int side;
         internal Border(CellRange r, int side) { this.r = r; this.side = side; }
@@ -491,7 +491,7 @@ namespace DevExpress.Spreadsheet
         }
     }
 
-    public class SpreadsheetFont
+    public partial class SpreadsheetFont
     {
         readonly CellRange r;
         internal SpreadsheetFont(CellRange r) { this.r = r; }
@@ -519,7 +519,7 @@ namespace DevExpress.Spreadsheet
         }
     }
 
-    public class RowCollection
+    public partial class RowCollection
     {
         readonly Worksheet ws;
         internal RowCollection(Worksheet ws) { this.ws = ws; }
@@ -533,7 +533,7 @@ namespace DevExpress.Spreadsheet
         }
     }
 
-    public class Row
+    public partial class Row
     {
         readonly Worksheet ws; readonly int index;
         internal Row(Worksheet ws, int index) { this.ws = ws; this.index = index; }

@@ -21,7 +21,7 @@ namespace DevExpress.Utils
     public enum Locations { Default, Top, Bottom, Left, Right }
     public enum ToolTipType { Default, Standard, SuperTip, Flyout }
 
-    public class AppearanceOptions
+    public partial class AppearanceOptions
     {
         internal AppearanceObject Owner;
         bool useBackColor, useForeColor, useFont, useTextOptions, useBorderColor, useImage;
@@ -34,7 +34,7 @@ namespace DevExpress.Utils
         public bool UseImage { get => useImage; set => Set(ref useImage, value); }
     }
 
-    public class TextOptions
+    public partial class TextOptions
     {
         internal AppearanceObject Owner;
         HorzAlignment h; VertAlignment v; WordWrap w; Trimming t; HKeyPrefix p;
@@ -63,7 +63,7 @@ namespace DevExpress.Utils
     }
 
     /// <summary>Colours, font and text layout of one visual element.</summary>
-    public class AppearanceObject : IDisposable, ICloneable
+    public partial class AppearanceObject : IDisposable, ICloneable
     {
         Color backColor = Color.Empty, backColor2 = Color.Empty, foreColor = Color.Empty, borderColor = Color.Empty;
         Font font; Image image;
@@ -147,15 +147,15 @@ namespace DevExpress.Utils
         public SizeF CalcTextSize(Graphics g, string text, int width) => g.MeasureString(text ?? "", GetFont(), width);
     }
 
-    public class SerializableAppearanceObject : AppearanceObject
+    public partial class SerializableAppearanceObject : AppearanceObject
     {
         public SerializableAppearanceObject() { }
     }
 
     /// <summary>Appearance with a default; settings the callers make override it.</summary>
-    public class AppearanceObjectEx : AppearanceObject { }
+    public partial class AppearanceObjectEx : AppearanceObject { }
 
-    public class AppearanceDefault
+    public partial class AppearanceDefault
     {
         public AppearanceDefault() { }
         public AppearanceDefault(Color foreColor, Color backColor) { ForeColor = foreColor; BackColor = backColor; }
@@ -163,7 +163,7 @@ namespace DevExpress.Utils
         public Color BackColor { get; set; }
     }
 
-    public class FormatInfo
+    public partial class FormatInfo
     {
         public FormatType FormatType { get; set; }
         public string FormatString { get; set; } = "";
@@ -181,7 +181,7 @@ namespace DevExpress.Utils
         }
     }
 
-    public class KeyShortcut
+    public partial class KeyShortcut
     {
         public static readonly KeyShortcut Empty = new KeyShortcut(Keys.None);
         public KeyShortcut() : this(Keys.None) { }
@@ -191,7 +191,7 @@ namespace DevExpress.Utils
         public override string ToString() => Key == Keys.None ? "" : Key.ToString();
     }
 
-    public class ImageOptions
+    public partial class ImageOptions
     {
         public event EventHandler Changed;
         Image image, largeImage;
@@ -203,14 +203,14 @@ namespace DevExpress.Utils
         public Size SvgImageSize { get; set; }
     }
 
-    public class ToolTipItemImageOptions : ImageOptions { }
+    public partial class ToolTipItemImageOptions : ImageOptions { }
 
-    public abstract class BaseToolTipItem
+    public abstract partial class BaseToolTipItem
     {
         public int LeftIndent { get; set; }
         public abstract string GetText();
     }
-    public class ToolTipItem : BaseToolTipItem
+    public partial class ToolTipItem : BaseToolTipItem
     {
         public string Text { get; set; } = "";
         public bool AllowHtmlText { get; set; }
@@ -219,10 +219,10 @@ namespace DevExpress.Utils
         public AppearanceObject Appearance { get; } = new AppearanceObject();
         public override string GetText() => Text;
     }
-    public class ToolTipTitleItem : ToolTipItem { }
-    public class ToolTipSeparatorItem : BaseToolTipItem { public override string GetText() => ""; }
+    public partial class ToolTipTitleItem : ToolTipItem { }
+    public partial class ToolTipSeparatorItem : BaseToolTipItem { public override string GetText() => ""; }
 
-    public class ToolTipItemCollection : System.Collections.ObjectModel.Collection<BaseToolTipItem>
+    public partial class ToolTipItemCollection : System.Collections.ObjectModel.Collection<BaseToolTipItem>
     {
         public ToolTipItem Add(string text) { var i = new ToolTipItem { Text = text }; Add(i); return i; }
         public ToolTipTitleItem AddTitle(string text) { var i = new ToolTipTitleItem { Text = text }; Add(i); return i; }
@@ -230,7 +230,7 @@ namespace DevExpress.Utils
     }
 
     /// <summary>A tool tip of several items; shown as the plain text of its items, one a line.</summary>
-    public class SuperToolTip
+    public partial class SuperToolTip
     {
         public ToolTipItemCollection Items { get; } = new ToolTipItemCollection();
         public bool AllowHtmlText { get; set; }
@@ -248,7 +248,7 @@ namespace DevExpress.Utils
         public bool IsEmpty => Items.Count == 0;
     }
 
-    public class ToolTipControllerShowEventArgs : EventArgs
+    public partial class ToolTipControllerShowEventArgs : EventArgs
     {
         public string ToolTip { get; set; }
         public string Title { get; set; }
@@ -259,7 +259,7 @@ namespace DevExpress.Utils
         public DefaultBoolean AllowHtmlText { get; set; }
     }
 
-    public class ToolTipControllerGetActiveObjectInfoEventArgs : EventArgs
+    public partial class ToolTipControllerGetActiveObjectInfoEventArgs : EventArgs
     {
         public ToolTipControllerGetActiveObjectInfoEventArgs(Control control, object selectedObject, Point controlMousePosition)
         { SelectedControl = control; SelectedObject = selectedObject; ControlMousePosition = controlMousePosition; }
@@ -270,7 +270,7 @@ namespace DevExpress.Utils
     }
     public delegate void ToolTipControllerGetActiveObjectInfoEventHandler(object sender, ToolTipControllerGetActiveObjectInfoEventArgs e);
 
-    public class ToolTipControlInfo
+    public partial class ToolTipControlInfo
     {
         public ToolTipControlInfo() { }
         public ToolTipControlInfo(object obj, string text) { Object = obj; Text = text; }
@@ -282,7 +282,7 @@ namespace DevExpress.Utils
     }
 
     /// <summary>Shows tool tips for the controls that use it, on a WinForms ToolTip.</summary>
-    public class ToolTipController : Component
+    public partial class ToolTipController : Component
     {
         readonly ToolTip tip = new ToolTip();
         public ToolTipController() { }
@@ -335,7 +335,7 @@ namespace DevExpress.Utils
         protected override void Dispose(bool disposing) { if (disposing) tip.Dispose(); base.Dispose(disposing); }
     }
 
-    public class DXMouseEventArgs : MouseEventArgs
+    public partial class DXMouseEventArgs : MouseEventArgs
     {
         public DXMouseEventArgs(MouseButtons buttons, int clicks, int x, int y, int delta) : base(buttons, clicks, x, y, delta) { }
         public bool Handled { get; set; }
@@ -350,7 +350,7 @@ namespace DevExpress.Utils
     }
 
     /// <summary>An image list that the designer fills; the images are kept in a WinForms ImageList.</summary>
-    public class ImageCollection : Component
+    public partial class ImageCollection : Component
     {
         public ImageCollection() { }
         public ImageCollection(IContainer container) : this() { container?.Add(this); }
@@ -372,7 +372,7 @@ namespace DevExpress.Utils.Drawing
     public enum ObjectState { Normal = 0, Hot = 1, Pressed = 2, Disabled = 4, Selected = 8 }
 
     /// <summary>A Graphics with brushes and pens on hand, given to custom-draw handlers.</summary>
-    public class GraphicsCache : IDisposable
+    public partial class GraphicsCache : IDisposable
     {
         public GraphicsCache(Graphics g) { Graphics = g; }
         public GraphicsCache(PaintEventArgs e) { Graphics = e.Graphics; }
@@ -390,7 +390,7 @@ namespace DevExpress.Utils.Drawing
         public void Dispose() { }
     }
 
-    public class ObjectInfoArgs
+    public partial class ObjectInfoArgs
     {
         public ObjectInfoArgs() { }
         public ObjectInfoArgs(GraphicsCache cache) { Cache = cache; }
@@ -401,7 +401,7 @@ namespace DevExpress.Utils.Drawing
     }
 
     /// <summary>Draws an element of a control for a custom-draw handler that asks for the default look.</summary>
-    public class ObjectPainter
+    public partial class ObjectPainter
     {
         public virtual void DrawObject(ObjectInfoArgs e)
         {

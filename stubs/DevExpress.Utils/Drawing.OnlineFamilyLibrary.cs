@@ -5,11 +5,11 @@ using System.Collections;
 
 namespace DevExpress.Utils.Drawing
 {
-    public class HeaderObjectInfoArgs : ObjectInfoArgs
+    public partial class HeaderObjectInfoArgs : ObjectInfoArgs
     {
         public DrawElementInfoCollection InnerElements { get; } = new DrawElementInfoCollection();
     }
 
     /// <summary>The elements drawn inside a header besides its caption.</summary>
-    public class DrawElementInfoCollection : CollectionBase { }
+    public partial class DrawElementInfoCollection : CollectionBase { }
 }

@@ -7,7 +7,7 @@ using System.Windows.Forms;
 
 namespace DevExpress.Utils.Menu
 {
-    public class DXMenuItem
+    public partial class DXMenuItem
     {
         public DXMenuItem() { }
         public DXMenuItem(string caption) { Caption = caption; }
@@ -31,7 +31,7 @@ namespace DevExpress.Utils.Menu
         }
     }
 
-    public class DXMenuCheckItem : DXMenuItem
+    public partial class DXMenuCheckItem : DXMenuItem
     {
         public DXMenuCheckItem() { }
         public DXMenuCheckItem(string caption) : base(caption) { }
@@ -47,12 +47,12 @@ namespace DevExpress.Utils.Menu
         }
     }
 
-    public class DXMenuItemCollection : System.Collections.ObjectModel.Collection<DXMenuItem>
+    public partial class DXMenuItemCollection : System.Collections.ObjectModel.Collection<DXMenuItem>
     {
         public void AddRange(DXMenuItem[] items) { foreach (var i in items) Add(i); }
     }
 
-    public class DXSubMenuItem : DXMenuItem
+    public partial class DXSubMenuItem : DXMenuItem
     {
         public DXSubMenuItem() { }
         public DXSubMenuItem(string caption) : base(caption) { }
@@ -70,7 +70,7 @@ namespace DevExpress.Utils.Menu
     public enum MenuViewType { Menu, Toolbar, RibbonMiniToolbar }
 
     /// <summary>A pop-up menu; ShowPopup builds a ContextMenuStrip of its items.</summary>
-    public class DXPopupMenu : DXSubMenuItem
+    public partial class DXPopupMenu : DXSubMenuItem
     {
         public DXPopupMenu() { }
         public DXPopupMenu(EventHandler beforePopup) { if (beforePopup != null) BeforePopup += beforePopup; }
@@ -93,19 +93,19 @@ namespace DevExpress.Utils.Menu
     }
 
     /// <summary>A menu that a drop-down button shows.</summary>
-    public interface IDXDropDownControl
+    public partial interface IDXDropDownControl
     {
         void Show(IDXMenuManager manager, Control control, Point pos);
         void Hide();
         bool Visible { get; }
     }
 
-    public interface IDXMenuManager
+    public partial interface IDXMenuManager
     {
         void ShowPopupMenu(DXPopupMenu menu, Control control, Point pos);
     }
 
-    public static class MenuManagerHelper
+    public static partial class MenuManagerHelper
     {
         public static void ShowMenu(DXPopupMenu menu, object lookAndFeel, IDXMenuManager manager, Control control, Point pos)
         {
@@ -117,7 +117,7 @@ namespace DevExpress.Utils.Menu
 namespace DevExpress.Utils.Behaviors
 {
     /// <summary>Holds behaviours that the designer attaches to controls; none is attached by this program's forms.</summary>
-    public class BehaviorManager : Component, ISupportInitialize
+    public partial class BehaviorManager : Component, ISupportInitialize
     {
         public BehaviorManager() { }
         public BehaviorManager(IContainer container) : this() { container?.Add(this); }
@@ -131,7 +131,7 @@ namespace DevExpress.LookAndFeel
     public enum LookAndFeelStyle { Flat, UltraFlat, Style3D, Office2003, Skin }
 
     /// <summary>Skin settings of a control; the WinForms look stays as it is.</summary>
-    public class UserLookAndFeel
+    public partial class UserLookAndFeel
     {
         public static UserLookAndFeel Default { get; } = new UserLookAndFeel();
         public bool UseDefaultLookAndFeel { get; set; } = true;

@@ -22,7 +22,7 @@ namespace DevExpress.XtraBars
     public enum CheckBoxVisibility { None, BeforeText, AfterText }
     public enum BarButtonStyle { Default, DropDown, Check, CheckDropDown }
 
-    public class ItemClickEventArgs : EventArgs
+    public partial class ItemClickEventArgs : EventArgs
     {
         public ItemClickEventArgs(BarItem item, BarItemLink link) { Item = item; Link = link; }
         public BarItem Item { get; }
@@ -30,7 +30,7 @@ namespace DevExpress.XtraBars
     }
     public delegate void ItemClickEventHandler(object sender, ItemClickEventArgs e);
 
-    public class BarShortcut
+    public partial class BarShortcut
     {
         public static readonly BarShortcut Empty = new BarShortcut(Keys.None);
         public BarShortcut(Keys key) { Key = key; }
@@ -40,10 +40,10 @@ namespace DevExpress.XtraBars
         public override string ToString() => Key == Keys.None ? "" : new KeysConverter().ConvertToString(Key);
     }
 
-    public class BarItemImageOptions : ImageOptions { }
+    public partial class BarItemImageOptions : ImageOptions { }
 
     /// <summary>A command of a bar or menu.</summary>
-    public class BarItem : Component
+    public partial class BarItem : Component
     {
         string caption = "";
         bool enabled = true;
@@ -109,7 +109,7 @@ namespace DevExpress.XtraBars
         }
     }
 
-    public class BarButtonItem : BarItem
+    public partial class BarButtonItem : BarItem
     {
         public BarButtonItem() { }
         public BarButtonItem(BarManager manager, string caption) { Caption = caption; Manager = manager; }
@@ -123,9 +123,9 @@ namespace DevExpress.XtraBars
         internal override void OnClick(BarItemLink link) { if (ButtonStyle == BarButtonStyle.Check) Down = !Down; }
     }
 
-    public class PopupControl { }
+    public partial class PopupControl { }
 
-    public class BarCheckItem : BarItem
+    public partial class BarCheckItem : BarItem
     {
         bool isChecked;
         public BarCheckItem() { }
@@ -148,9 +148,9 @@ namespace DevExpress.XtraBars
         }
     }
 
-    public class BarToggleSwitchItem : BarCheckItem { }
+    public partial class BarToggleSwitchItem : BarCheckItem { }
 
-    public class BarStaticItem : BarItem
+    public partial class BarStaticItem : BarItem
     {
         public StringAlignment TextAlignment { get; set; }
         public bool AutoSize { get; set; } = true;
@@ -161,7 +161,7 @@ namespace DevExpress.XtraBars
     }
 
     /// <summary>A bar item holding an editor (Edit) whose value is EditValue.</summary>
-    public class BarEditItem : BarItem
+    public partial class BarEditItem : BarItem
     {
         object editValue;
         public RepositoryItem Edit { get; set; }
@@ -186,7 +186,7 @@ namespace DevExpress.XtraBars
         }
     }
 
-    public class BarSubItem : BarItem
+    public partial class BarSubItem : BarItem
     {
         public LinksInfo LinksPersistInfo { get; } = new LinksInfo();
         public BarItemLinkCollection ItemLinks { get; } = new BarItemLinkCollection();
@@ -201,7 +201,7 @@ namespace DevExpress.XtraBars
     }
 
     /// <summary>An item shown in a bar or menu.</summary>
-    public class BarItemLink
+    public partial class BarItemLink
     {
         public BarItemLink(BarItem item) { Item = item; item?.Links.Add(this); }
         public BarItem Item { get; }
@@ -213,7 +213,7 @@ namespace DevExpress.XtraBars
         public string KeyTip { get; set; } = "";
     }
 
-    public class BarItemLinkCollection : List<BarItemLink>
+    public partial class BarItemLinkCollection : List<BarItemLink>
     {
         public BarItemLink this[BarItem item] => this.FirstOrDefault(l => l.Item == item);
         internal static IEnumerable<BarItemLink> Resolve(LinksInfo info, BarItemLinkCollection links)
@@ -224,7 +224,7 @@ namespace DevExpress.XtraBars
     }
 
     /// <summary>How the designer stores an item of a bar or menu.</summary>
-    public class LinkPersistInfo
+    public partial class LinkPersistInfo
     {
         public LinkPersistInfo() { }
         public LinkPersistInfo(BarItem item) { Item = item; }
@@ -240,12 +240,12 @@ namespace DevExpress.XtraBars
         public BarItemPaintStyle PaintStyle { get; set; }
         internal BarItemLink Link;
     }
-    public class LinksInfo : List<LinkPersistInfo>
+    public partial class LinksInfo : List<LinkPersistInfo>
     {
         public void AddRange(LinkPersistInfo[] infos) => base.AddRange(infos);
     }
 
-    public class OptionsBar
+    public partial class OptionsBar
     {
         public bool AllowDelete { get; set; } = true;
         public bool AllowQuickCustomization { get; set; } = true;
@@ -259,7 +259,7 @@ namespace DevExpress.XtraBars
     }
 
     /// <summary>A tool bar: its items are shown as a ToolStrip in the dock control of its side.</summary>
-    public class Bar
+    public partial class Bar
     {
         internal BarManager manager;
         internal ToolStrip strip;
@@ -285,7 +285,7 @@ namespace DevExpress.XtraBars
         internal IEnumerable<BarItemLink> AllLinks => BarItemLinkCollection.Resolve(LinksPersistInfo, ItemLinks);
     }
 
-    public class Bars : List<Bar>
+    public partial class Bars : List<Bar>
     {
         readonly BarManager manager;
         internal Bars(BarManager manager) { this.manager = manager; }
@@ -294,7 +294,7 @@ namespace DevExpress.XtraBars
         public Bar this[string name] => this.FirstOrDefault(b => b.BarName == name);
     }
 
-    public class BarManagerItems : List<BarItem>
+    public partial class BarManagerItems : List<BarItem>
     {
         readonly BarManager manager;
         internal BarManagerItems(BarManager manager) { this.manager = manager; }
@@ -304,7 +304,7 @@ namespace DevExpress.XtraBars
         public BarItem FindById(int id) => this.FirstOrDefault(i => i.Id == id);
     }
 
-    public class BarDockControls : List<BarDockControl>
+    public partial class BarDockControls : List<BarDockControl>
     {
         readonly BarManager manager;
         internal BarDockControls(BarManager manager) { this.manager = manager; }
@@ -313,7 +313,7 @@ namespace DevExpress.XtraBars
     }
 
     /// <summary>The strip along a side of the form that holds the bars docked there.</summary>
-    public class BarDockControl : Panel
+    public partial class BarDockControl : Panel
     {
         internal BarManager manager;
         public BarDockControl() { AutoSize = true; AutoSizeMode = AutoSizeMode.GrowAndShrink; }
@@ -321,7 +321,7 @@ namespace DevExpress.XtraBars
         public BarDockStyle DockStyle => Dock == System.Windows.Forms.DockStyle.Top ? BarDockStyle.Top : Dock == System.Windows.Forms.DockStyle.Bottom ? BarDockStyle.Bottom : Dock == System.Windows.Forms.DockStyle.Left ? BarDockStyle.Left : Dock == System.Windows.Forms.DockStyle.Right ? BarDockStyle.Right : BarDockStyle.None;
     }
 
-    public class StandaloneBarDockControl : BarDockControl
+    public partial class StandaloneBarDockControl : BarDockControl
     {
         public StandaloneBarDockControl() { AutoSize = false; }
         public bool AutoSizeInLayoutControl { get; set; }
@@ -329,7 +329,7 @@ namespace DevExpress.XtraBars
     }
 
     /// <summary>Holds the bars and items of a form and shows the bars in their dock controls.</summary>
-    public class BarManager : Component, ISupportInitialize, IDXMenuManager
+    public partial class BarManager : Component, ISupportInitialize, IDXMenuManager
     {
         int initLock;
         Control form;
@@ -394,7 +394,7 @@ namespace DevExpress.XtraBars
     }
 
     /// <summary>A pop-up menu of bar items, shown as a ContextMenuStrip.</summary>
-    public class PopupMenuBase : Component, IDXDropDownControl
+    public partial class PopupMenuBase : Component, IDXDropDownControl
     {
         ContextMenuStrip shown;
         public PopupMenuBase() { }
@@ -433,7 +433,7 @@ namespace DevExpress.XtraBars
         void IDXDropDownControl.Show(IDXMenuManager manager, Control control, Point pos) => ShowPopup(control.PointToScreen(pos));
         void IDXDropDownControl.Hide() => HidePopup();
     }
-    public class PopupMenu : PopupMenuBase
+    public partial class PopupMenu : PopupMenuBase
     {
         public PopupMenu() { }
         public PopupMenu(IContainer container) : base(container) { }

@@ -13,13 +13,13 @@ using DevExpress.XtraEditors.Repository;
 namespace DevExpress.XtraEditors.Container
 {
     /// <summary>Base of controls that edit their cells with repository items.</summary>
-    public class EditorContainer : BaseControl
+    public partial class EditorContainer : BaseControl
     {
         public RepositoryItemCollection RepositoryItems { get; } = new RepositoryItemCollection();
         public PersistentRepository ExternalRepository { get; set; }
     }
 
-    internal class GridSurface : DataGridView
+    internal partial class GridSurface : DataGridView
     {
         public GridSurface()
         {

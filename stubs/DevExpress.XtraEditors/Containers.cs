@@ -15,7 +15,7 @@ namespace DevExpress.XtraEditors
     public enum SplitPanelVisibility { Both, Panel1, Panel2 }
     public enum BaseButtonStyle { Default }
 
-    public class SimpleButtonImageOptions : ImageOptions
+    public partial class SimpleButtonImageOptions : ImageOptions
     {
         public ImageAlignToText ImageToTextAlignment { get; set; }
         public int ImageToTextIndent { get; set; } = -1;
@@ -24,7 +24,7 @@ namespace DevExpress.XtraEditors
     public enum ImageLocation { Default, TopCenter, TopLeft, TopRight, MiddleCenter, MiddleLeft, MiddleRight, BottomCenter, BottomLeft, BottomRight }
 
     /// <summary>A push button (a WinForms Button).</summary>
-    public class SimpleButton : Button, ISupportInitialize
+    public partial class SimpleButton : Button, ISupportInitialize
     {
         readonly ToolTip tip = new ToolTip();
         string toolTip = "";
@@ -63,7 +63,7 @@ namespace DevExpress.XtraEditors
     }
 
     /// <summary>A button with a menu (DropDownControl) that it shows when pressed.</summary>
-    public class DropDownButton : SimpleButton
+    public partial class DropDownButton : SimpleButton
     {
         public DevExpress.Utils.Menu.IDXDropDownControl DropDownControl { get; set; }
         public bool ActAsDropDown { get; set; }
@@ -82,7 +82,7 @@ namespace DevExpress.XtraEditors
     }
 
     /// <summary>A text label (a WinForms Label).</summary>
-    public class LabelControl : Label
+    public partial class LabelControl : Label
     {
         public LabelControl()
         {
@@ -120,7 +120,7 @@ namespace DevExpress.XtraEditors
     public enum LabelLineStyle { Default, Solid, Dashed, Dotted }
 
     /// <summary>A panel (a WinForms Panel); BorderStyle takes the editors' border styles.</summary>
-    public class PanelControl : Panel, ISupportInitialize
+    public partial class PanelControl : Panel, ISupportInitialize
     {
         BorderStyles border;
         public PanelControl()
@@ -142,7 +142,7 @@ namespace DevExpress.XtraEditors
     }
 
     /// <summary>A group box with a caption (a WinForms GroupBox).</summary>
-    public class GroupControl : GroupBox, ISupportInitialize
+    public partial class GroupControl : GroupBox, ISupportInitialize
     {
         public GroupControl()
         {
@@ -163,26 +163,26 @@ namespace DevExpress.XtraEditors
         public void EndInit() { }
     }
 
-    public class XtraUserControl : UserControl
+    public partial class XtraUserControl : UserControl
     {
         public DevExpress.LookAndFeel.UserLookAndFeel LookAndFeel { get; } = new DevExpress.LookAndFeel.UserLookAndFeel();
         public AppearanceObject Appearance { get; } = new AppearanceObject();
     }
 
-    public class XtraForm : Form
+    public partial class XtraForm : Form
     {
         public DevExpress.LookAndFeel.UserLookAndFeel LookAndFeel { get; } = new DevExpress.LookAndFeel.UserLookAndFeel();
         public AppearanceObject Appearance { get; } = new AppearanceObject();
     }
 
-    public class XtraScrollableControl : ScrollableControl
+    public partial class XtraScrollableControl : ScrollableControl
     {
         public XtraScrollableControl() { AutoScroll = true; }
         public AppearanceObject Appearance { get; } = new AppearanceObject();
     }
 
     /// <summary>Message boxes (WinForms MessageBox).</summary>
-    public static class XtraMessageBox
+    public static partial class XtraMessageBox
     {
         public static DialogResult Show(string text) => MessageBox.Show(text);
         public static DialogResult Show(string text, string caption) => MessageBox.Show(text, caption);
@@ -196,7 +196,7 @@ namespace DevExpress.XtraEditors
     }
 
     /// <summary>A list box (a WinForms ListBox).</summary>
-    public class ListBoxControl : ListBox
+    public partial class ListBoxControl : ListBox
     {
         public ListBoxControl() { IntegralHeight = false; }
         public AppearanceObject Appearance { get; } = new AppearanceObject();
@@ -209,7 +209,7 @@ namespace DevExpress.XtraEditors
     }
 
     /// <summary>A list of check boxes (a WinForms CheckedListBox).</summary>
-    public class CheckedListBoxControl : CheckedListBox
+    public partial class CheckedListBoxControl : CheckedListBox
     {
         public CheckedListBoxControl() { CheckOnClick = true; IntegralHeight = false; }
         public AppearanceObject Appearance { get; } = new AppearanceObject();
@@ -218,7 +218,7 @@ namespace DevExpress.XtraEditors
     }
 
     /// <summary>Two panels with a splitter between (a WinForms SplitContainer). Horizontal = panels side by side.</summary>
-    public class SplitContainerControl : SplitContainer, ISupportInitialize
+    public partial class SplitContainerControl : SplitContainer, ISupportInitialize
     {
         SplitFixedPanel fixedPanel;
         public SplitContainerControl() { Orientation = Orientation.Vertical; }
@@ -257,7 +257,7 @@ namespace DevExpress.XtraEditors
         public void EndInit() { }
     }
 
-    public class SplitterControl : Splitter
+    public partial class SplitterControl : Splitter
     {
         public DevExpress.LookAndFeel.UserLookAndFeel LookAndFeel { get; } = new DevExpress.LookAndFeel.UserLookAndFeel();
     }
@@ -267,14 +267,14 @@ namespace DevExpress.XtraTab
 {
     public enum TabHeaderLocation { Top, Bottom, Left, Right }
 
-    public class TabPageChangedEventArgs : EventArgs
+    public partial class TabPageChangedEventArgs : EventArgs
     {
         public TabPageChangedEventArgs(XtraTabPage prevPage, XtraTabPage page) { PrevPage = prevPage; Page = page; }
         public XtraTabPage PrevPage { get; }
         public XtraTabPage Page { get; }
     }
     public delegate void TabPageChangedEventHandler(object sender, TabPageChangedEventArgs e);
-    public class TabPageChangingEventArgs : TabPageChangedEventArgs
+    public partial class TabPageChangingEventArgs : TabPageChangedEventArgs
     {
         public TabPageChangingEventArgs(XtraTabPage prevPage, XtraTabPage page) : base(prevPage, page) { }
         public bool Cancel { get; set; }
@@ -282,7 +282,7 @@ namespace DevExpress.XtraTab
     public delegate void TabPageChangingEventHandler(object sender, TabPageChangingEventArgs e);
 
     /// <summary>A page of an XtraTabControl (a WinForms TabPage).</summary>
-    public class XtraTabPage : TabPage
+    public partial class XtraTabPage : TabPage
     {
         public XtraTabPage() { UseVisualStyleBackColor = true; }
         public XtraTabPage(string text) : this() { Text = text; }
@@ -294,7 +294,7 @@ namespace DevExpress.XtraTab
     }
 
     /// <summary>A tab control (a WinForms TabControl) whose pages are XtraTabPages.</summary>
-    public class XtraTabControl : TabControl, ISupportInitialize
+    public partial class XtraTabControl : TabControl, ISupportInitialize
     {
         TabPage previous;
         public XtraTabControl()

@@ -31,7 +31,7 @@ namespace DevExpress.XtraEditors.Controls
     public enum NullValuePromptShowMode { Default, NoText, EditorFocused, Always }
 
     /// <summary>A button of a button editor (the drop arrow of a combo box, an ellipsis button, a glyph button...).</summary>
-    public class EditorButton
+    public partial class EditorButton
     {
         public EditorButton() : this(ButtonPredefines.Ellipsis) { }
         public EditorButton(ButtonPredefines kind) { Kind = kind; }
@@ -93,7 +93,7 @@ namespace DevExpress.XtraEditors.Controls
         }
     }
 
-    public class EditorButtonImageOptions : ImageOptions
+    public partial class EditorButtonImageOptions : ImageOptions
     {
         public ImageAlignToText ImageToTextAlignment { get; set; }
         public int ImageToTextIndent { get; set; } = -1;
@@ -101,7 +101,7 @@ namespace DevExpress.XtraEditors.Controls
     }
     public enum ImageAlignToText { None, LeftCenter, RightCenter, TopCenter, BottomCenter }
 
-    public class EditorButtonCollection : CollectionBase
+    public partial class EditorButtonCollection : CollectionBase
     {
         public event EventHandler CollectionChanged;
         internal void OnChanged() => CollectionChanged?.Invoke(this, EventArgs.Empty);
@@ -118,14 +118,14 @@ namespace DevExpress.XtraEditors.Controls
         protected override void OnClearComplete() => OnChanged();
     }
 
-    public class ButtonPressedEventArgs : EventArgs
+    public partial class ButtonPressedEventArgs : EventArgs
     {
         public ButtonPressedEventArgs(EditorButton button) { Button = button; }
         public EditorButton Button { get; }
     }
     public delegate void ButtonPressedEventHandler(object sender, ButtonPressedEventArgs e);
 
-    public class ChangingEventArgs : CancelEventArgs
+    public partial class ChangingEventArgs : CancelEventArgs
     {
         public ChangingEventArgs(object oldValue, object newValue) { OldValue = oldValue; NewValue = newValue; }
         public ChangingEventArgs(object oldValue, object newValue, bool cancel) : base(cancel) { OldValue = oldValue; NewValue = newValue; }
@@ -134,7 +134,7 @@ namespace DevExpress.XtraEditors.Controls
     }
     public delegate void ChangingEventHandler(object sender, ChangingEventArgs e);
 
-    public class ConvertEditValueEventArgs : EventArgs
+    public partial class ConvertEditValueEventArgs : EventArgs
     {
         public ConvertEditValueEventArgs(object value) { Value = value; }
         public object Value { get; set; }
@@ -142,7 +142,7 @@ namespace DevExpress.XtraEditors.Controls
     }
     public delegate void ConvertEditValueEventHandler(object sender, ConvertEditValueEventArgs e);
 
-    public class CustomDisplayTextEventArgs : EventArgs
+    public partial class CustomDisplayTextEventArgs : EventArgs
     {
         public CustomDisplayTextEventArgs(object value, string displayText) { Value = value; DisplayText = displayText; }
         public object Value { get; }
@@ -150,7 +150,7 @@ namespace DevExpress.XtraEditors.Controls
     }
     public delegate void CustomDisplayTextEventHandler(object sender, CustomDisplayTextEventArgs e);
 
-    public class CustomItemDisplayTextEventArgs : EventArgs
+    public partial class CustomItemDisplayTextEventArgs : EventArgs
     {
         public CustomItemDisplayTextEventArgs(object item, string displayText) { Item = item; Value = item; DisplayText = displayText; }
         public object Item { get; }
@@ -159,14 +159,14 @@ namespace DevExpress.XtraEditors.Controls
     }
     public delegate void CustomItemDisplayTextEventHandler(object sender, CustomItemDisplayTextEventArgs e);
 
-    public class ClosedEventArgs : EventArgs
+    public partial class ClosedEventArgs : EventArgs
     {
         public ClosedEventArgs(PopupCloseMode mode) { CloseMode = mode; }
         public PopupCloseMode CloseMode { get; }
     }
     public delegate void ClosedEventHandler(object sender, ClosedEventArgs e);
 
-    public class CloseUpEventArgs : EventArgs
+    public partial class CloseUpEventArgs : EventArgs
     {
         public CloseUpEventArgs(object value, bool accept) { Value = value; AcceptValue = accept; }
         public object Value { get; set; }
@@ -174,13 +174,13 @@ namespace DevExpress.XtraEditors.Controls
     }
     public delegate void CloseUpEventHandler(object sender, CloseUpEventArgs e);
 
-    public class QueryResultValueEventArgs : EventArgs
+    public partial class QueryResultValueEventArgs : EventArgs
     {
         public object Value { get; set; }
     }
     public delegate void QueryResultValueEventHandler(object sender, QueryResultValueEventArgs e);
 
-    public class QueryDisplayTextEventArgs : EventArgs
+    public partial class QueryDisplayTextEventArgs : EventArgs
     {
         public QueryDisplayTextEventArgs(object editValue, string displayText) { EditValue = editValue; DisplayText = displayText; }
         public object EditValue { get; }
@@ -188,7 +188,7 @@ namespace DevExpress.XtraEditors.Controls
     }
     public delegate void QueryDisplayTextEventHandler(object sender, QueryDisplayTextEventArgs e);
 
-    public class BeforeShowMenuEventArgs : EventArgs
+    public partial class BeforeShowMenuEventArgs : EventArgs
     {
         public BeforeShowMenuEventArgs(DevExpress.Utils.Menu.DXPopupMenu menu, Point location) { Menu = menu; Location = location; }
         public DevExpress.Utils.Menu.DXPopupMenu Menu { get; }
@@ -199,7 +199,7 @@ namespace DevExpress.XtraEditors.Controls
 
     /// <summary>The value an in-place editor is about to post; a handler sets Valid = False (and ErrorText) to keep it
     /// from being posted.</summary>
-    public class BaseContainerValidateEditorEventArgs : EventArgs
+    public partial class BaseContainerValidateEditorEventArgs : EventArgs
     {
         public BaseContainerValidateEditorEventArgs(object value) { Value = value; }
         public object Value { get; set; }
@@ -208,7 +208,7 @@ namespace DevExpress.XtraEditors.Controls
     }
     public delegate void BaseContainerValidateEditorEventHandler(object sender, BaseContainerValidateEditorEventArgs e);
 
-    public class ExceptionEventArgs : EventArgs
+    public partial class ExceptionEventArgs : EventArgs
     {
         public ExceptionEventArgs(string errorText, Exception exception) { ErrorText = errorText; Exception = exception; }
         public string ErrorText { get; set; }
@@ -217,17 +217,17 @@ namespace DevExpress.XtraEditors.Controls
         public string WindowCaption { get; set; } = "Error";
         public string WindowText { get; set; }
     }
-    public class InvalidValueExceptionEventArgs : ExceptionEventArgs
+    public partial class InvalidValueExceptionEventArgs : ExceptionEventArgs
     {
         public InvalidValueExceptionEventArgs(string errorText, object value) : base(errorText, null) { Value = value; }
         public object Value { get; }
     }
     public delegate void InvalidValueExceptionEventHandler(object sender, InvalidValueExceptionEventArgs e);
 
-    public class ListChangedItemsEventArgs : EventArgs { }
+    public partial class ListChangedItemsEventArgs : EventArgs { }
 
     /// <summary>The items of a combo box editor.</summary>
-    public class ComboBoxItemCollection : CollectionBase
+    public partial class ComboBoxItemCollection : CollectionBase
     {
         int lockCount;
         public event CollectionChangeEventHandler CollectionChanged;
@@ -255,7 +255,7 @@ namespace DevExpress.XtraEditors.Controls
         protected override void OnClearComplete() => OnChanged();
     }
 
-    public class ListBoxItem
+    public partial class ListBoxItem
     {
         public ListBoxItem() { }
         public ListBoxItem(object value) { Value = value; }
@@ -264,7 +264,7 @@ namespace DevExpress.XtraEditors.Controls
         public override string ToString() => Convert.ToString(Value);
     }
 
-    public class CheckedListBoxItem : ListBoxItem
+    public partial class CheckedListBoxItem : ListBoxItem
     {
         public CheckedListBoxItem() { }
         public CheckedListBoxItem(object value) : base(value) { }
@@ -282,7 +282,7 @@ namespace DevExpress.XtraEditors.Controls
         public override string ToString() => !string.IsNullOrEmpty(Description) ? Description : Convert.ToString(Value);
     }
 
-    public class CheckedListBoxItemCollection : CollectionBase
+    public partial class CheckedListBoxItemCollection : CollectionBase
     {
         int lockCount;
         public event EventHandler CollectionChanged;
@@ -308,7 +308,7 @@ namespace DevExpress.XtraEditors.Controls
         protected override void OnValidate(object value) { if (!(value is CheckedListBoxItem)) throw new ArgumentException("CheckedListBoxItem expected"); }
     }
 
-    public class RadioGroupItem
+    public partial class RadioGroupItem
     {
         public RadioGroupItem() { }
         public RadioGroupItem(object value, string description) { Value = value; Description = description; }
@@ -320,7 +320,7 @@ namespace DevExpress.XtraEditors.Controls
         public object Tag { get; set; }
     }
 
-    public class RadioGroupItemCollection : CollectionBase
+    public partial class RadioGroupItemCollection : CollectionBase
     {
         public event EventHandler CollectionChanged;
         public RadioGroupItem this[int index] => (RadioGroupItem)List[index];
@@ -332,7 +332,7 @@ namespace DevExpress.XtraEditors.Controls
         protected override void OnClearComplete() => CollectionChanged?.Invoke(this, EventArgs.Empty);
     }
 
-    public class ImageComboBoxItem
+    public partial class ImageComboBoxItem
     {
         public ImageComboBoxItem() { }
         public ImageComboBoxItem(string description, object value, int imageIndex) { Description = description; Value = value; ImageIndex = imageIndex; }
@@ -352,7 +352,7 @@ namespace DevExpress.XtraEditors.Mask
 
     /// <summary>Input mask of a text editor: Numeric masks take only a number; RegEx/Regular masks take only text that
     /// the expression matches in full (checked when the editor is left).</summary>
-    public class MaskProperties
+    public partial class MaskProperties
     {
         public event EventHandler Changed;
         MaskType type; string mask = "";

@@ -10,7 +10,7 @@ using DevExpress.XtraEditors.Repository;
 namespace DevExpress.XtraEditors.ViewInfo
 {
     /// <summary>What an editor shows and where: its value, bounds and appearance.</summary>
-    public class BaseEditViewInfo
+    public partial class BaseEditViewInfo
     {
         public BaseEditViewInfo(RepositoryItem item) { Item = item; }
         public RepositoryItem Item { get; }
@@ -20,7 +20,7 @@ namespace DevExpress.XtraEditors.ViewInfo
         public void CalcViewInfo(Graphics g) { }
         public void CalcViewInfo(Graphics g, MouseButtons buttons, Point mousePosition, Rectangle bounds) { Bounds = bounds; }
     }
-    public class CheckEditViewInfo : BaseEditViewInfo
+    public partial class CheckEditViewInfo : BaseEditViewInfo
     {
         public CheckEditViewInfo(RepositoryItemCheckEdit item) : base(item) { }
         public CheckState CheckState => ((RepositoryItemCheckEdit)Item).GetCheckState(EditValue);
@@ -31,7 +31,7 @@ namespace DevExpress.XtraEditors.Drawing
 {
     using DevExpress.XtraEditors.ViewInfo;
 
-    public class ControlGraphicsInfoArgs
+    public partial class ControlGraphicsInfoArgs
     {
         public ControlGraphicsInfoArgs(BaseEditViewInfo viewInfo, GraphicsCache cache, Rectangle bounds) { ViewInfo = viewInfo; Cache = cache; Bounds = bounds; }
         public BaseEditViewInfo ViewInfo { get; }
@@ -39,12 +39,12 @@ namespace DevExpress.XtraEditors.Drawing
         public Graphics Graphics => Cache.Graphics;
         public Rectangle Bounds { get; }
     }
-    public class BaseEditPainter
+    public partial class BaseEditPainter
     {
         public virtual void Draw(ControlGraphicsInfoArgs info) { }
     }
     /// <summary>Draws a check box (and its caption) for the value of a check editor's view info.</summary>
-    public class CheckEditPainter : BaseEditPainter
+    public partial class CheckEditPainter : BaseEditPainter
     {
         public override void Draw(ControlGraphicsInfoArgs info)
         {

@@ -14,7 +14,7 @@ using DevExpress.XtraEditors.Repository;
 
 namespace DevExpress.XtraEditors
 {
-    public class BaseControl : Control, ISupportInitialize
+    public partial class BaseControl : Control, ISupportInitialize
     {
         public BaseControl() { }
         public virtual string ToolTip { get; set; } = "";
@@ -30,7 +30,7 @@ namespace DevExpress.XtraEditors
 
     /// <summary>Base of the data editors: an EditValue shown by a WinForms control inside, and the settings and
     /// events of a repository item (its own, or a grid's when it edits a cell).</summary>
-    public class BaseEdit : BaseControl
+    public partial class BaseEdit : BaseControl
     {
         RepositoryItem props;
         object editValue;
@@ -183,7 +183,7 @@ namespace DevExpress.XtraEditors
     }
 
     /// <summary>A one-line text editor on a TextBox.</summary>
-    public class TextEdit : BaseEdit
+    public partial class TextEdit : BaseEdit
     {
         internal TextBox Box;
         object lastValid;
@@ -292,7 +292,7 @@ namespace DevExpress.XtraEditors
         public override RightToLeft RightToLeft { get => base.RightToLeft; set { base.RightToLeft = value; Box.RightToLeft = value; } }
     }
 
-    public class MemoEdit : TextEdit
+    public partial class MemoEdit : TextEdit
     {
         internal override TextBox CreateBox() => new TextBox { Multiline = true, ScrollBars = ScrollBars.Vertical, AcceptsReturn = true, WordWrap = true };
         internal override RepositoryItem CreateRepositoryItem() => new RepositoryItemMemoEdit();
@@ -302,7 +302,7 @@ namespace DevExpress.XtraEditors
     }
 
     /// <summary>A rich text editor: its first child control is the RichEditControl that edits the text.</summary>
-    public class RichTextEdit : BaseEdit
+    public partial class RichTextEdit : BaseEdit
     {
         internal DevExpress.XtraRichEdit.RichEditControl Rich;
         public RichTextEdit()
@@ -332,7 +332,7 @@ namespace DevExpress.XtraEditors
     }
 
     /// <summary>A text editor with buttons on its right; a click on one raises ButtonClick and ButtonPressed.</summary>
-    public class ButtonEdit : TextEdit
+    public partial class ButtonEdit : TextEdit
     {
         internal readonly FlowLayoutPanel ButtonPanel = new FlowLayoutPanel { Dock = DockStyle.Right, AutoSize = true, AutoSizeMode = AutoSizeMode.GrowAndShrink, WrapContents = false, Margin = Padding.Empty, Padding = Padding.Empty };
         public ButtonEdit()
@@ -387,7 +387,7 @@ namespace DevExpress.XtraEditors
         internal virtual void OnButtonClick(EditorButton button) { }
     }
 
-    public class SpinEdit : ButtonEdit
+    public partial class SpinEdit : ButtonEdit
     {
         internal override RepositoryItem CreateRepositoryItem() => new RepositoryItemSpinEdit();
         public decimal Value { get { decimal.TryParse(Convert.ToString(EditValue), out var d); return d; } set => EditValue = value; }
@@ -401,7 +401,7 @@ namespace DevExpress.XtraEditors
     }
 
     /// <summary>A button editor whose drop button opens a pop-up (ShowPopup/ClosePopup).</summary>
-    public class PopupBaseEdit : ButtonEdit
+    public partial class PopupBaseEdit : ButtonEdit
     {
         internal ToolStripDropDown Dropdown;
         internal override RepositoryItem CreateRepositoryItem() => new RepositoryItemPopupBase();
@@ -456,7 +456,7 @@ namespace DevExpress.XtraEditors
     }
 
     /// <summary>A combo box editor on a WinForms ComboBox; its list is Properties.Items.</summary>
-    public class ComboBoxEdit : PopupBaseEdit
+    public partial class ComboBoxEdit : PopupBaseEdit
     {
         sealed class Entry
         {
@@ -580,10 +580,10 @@ namespace DevExpress.XtraEditors
         public new bool IsPopupOpen => Combo.DroppedDown;
     }
 
-    public class ImageComboBoxEdit : ComboBoxEdit { }
+    public partial class ImageComboBoxEdit : ComboBoxEdit { }
 
     /// <summary>A combo box of check boxes: its value is the checked items' values joined by the separator.</summary>
-    public class CheckedComboBoxEdit : PopupBaseEdit
+    public partial class CheckedComboBoxEdit : PopupBaseEdit
     {
         CheckedListBox list;
         public CheckedComboBoxEdit()
@@ -641,7 +641,7 @@ namespace DevExpress.XtraEditors
     }
 
     /// <summary>A check box editor on a WinForms CheckBox; EditValue follows Properties.ValueChecked/ValueUnchecked.</summary>
-    public class CheckEdit : BaseEdit
+    public partial class CheckEdit : BaseEdit
     {
         internal CheckBox Check;
         public CheckEdit()
@@ -719,7 +719,7 @@ namespace DevExpress.XtraEditors
     }
 
     /// <summary>An image editor on a PictureBox: EditValue is an Image (or the bytes of one).</summary>
-    public class PictureEdit : BaseEdit
+    public partial class PictureEdit : BaseEdit
     {
         internal PictureBox Picture;
         public PictureEdit()
@@ -760,14 +760,14 @@ namespace DevExpress.XtraEditors
         public void CutImage() { CopyImage(); SetEditValue(null, true); }
     }
 
-    public class ImageEdit : PopupBaseEdit
+    public partial class ImageEdit : PopupBaseEdit
     {
         internal override RepositoryItem CreateRepositoryItem() => new RepositoryItemImageEdit();
         public Image Image { get => PictureEdit.ToImage(EditValue); set => EditValue = value; }
     }
 
     /// <summary>A colour editor: the button opens a colour dialog; EditValue is the Color (Color property).</summary>
-    public class ColorEdit : PopupBaseEdit
+    public partial class ColorEdit : PopupBaseEdit
     {
         readonly Panel swatch = new Panel { Dock = DockStyle.Left, Width = 18, BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle };
         public ColorEdit()
@@ -809,14 +809,14 @@ namespace DevExpress.XtraEditors
         }
     }
 
-    public class ColorPickEdit : ColorEdit
+    public partial class ColorPickEdit : ColorEdit
     {
         internal override RepositoryItem CreateRepositoryItem() => new RepositoryItemColorPickEdit();
         public new RepositoryItemColorPickEdit Properties => (RepositoryItemColorPickEdit)base.Properties;
     }
 
     /// <summary>An editor whose drop button shows Properties.PopupControl under it.</summary>
-    public class PopupContainerEdit : PopupBaseEdit
+    public partial class PopupContainerEdit : PopupBaseEdit
     {
         public PopupContainerEdit() { OnPropertiesChanged(); }
         internal override RepositoryItem CreateRepositoryItem() => new RepositoryItemPopupContainerEdit();
@@ -846,14 +846,14 @@ namespace DevExpress.XtraEditors
     }
 
     /// <summary>The panel that a PopupContainerEdit shows when it drops down.</summary>
-    public class PopupContainerControl : PanelControl
+    public partial class PopupContainerControl : PanelControl
     {
         public PopupContainerControl() { Visible = false; }
         public PopupContainerEdit OwnerEdit { get; set; }
     }
 
     /// <summary>A group of radio buttons, one for each item; EditValue is the checked item's value.</summary>
-    public class RadioGroup : BaseEdit
+    public partial class RadioGroup : BaseEdit
     {
         readonly TableLayoutPanel panel = new TableLayoutPanel { Dock = DockStyle.Fill };
         int lastIndex = -1;
@@ -907,7 +907,7 @@ namespace DevExpress.XtraEditors
     }
 
     /// <summary>A progress bar: Position (EditValue) between Properties.Minimum and Maximum.</summary>
-    public class ProgressBarControl : BaseEdit
+    public partial class ProgressBarControl : BaseEdit
     {
         readonly ProgressBar bar = new ProgressBar { Dock = DockStyle.Fill };
         public ProgressBarControl()
@@ -937,16 +937,16 @@ namespace DevExpress.XtraEditors
         internal override void UpdateDisplay() { if (bar != null) bar.Value = Math.Max(bar.Minimum, Math.Min(bar.Maximum, Position)); }
     }
 
-    public class MarqueeProgressBarControl : ProgressBarControl { }
+    public partial class MarqueeProgressBarControl : ProgressBarControl { }
 
     /// <summary>What a search control filters: a grid or a tree list.</summary>
-    public interface ISearchControlClient
+    public partial interface ISearchControlClient
     {
         void ApplyFindFilter(string filterText);
     }
 
     /// <summary>A search box: its text filters the rows of its Client (a grid or tree list) as the user types.</summary>
-    public class SearchControl : TextEdit
+    public partial class SearchControl : TextEdit
     {
         object client;
         public SearchControl() { OnPropertiesChanged(); }
@@ -964,10 +964,10 @@ namespace DevExpress.XtraEditors
         public void ClearFilter() => EditValue = null;
     }
 
-    public class HyperLinkEdit : ButtonEdit
+    public partial class HyperLinkEdit : ButtonEdit
     {
         internal override RepositoryItem CreateRepositoryItem() => new RepositoryItemHyperLinkEdit();
     }
 
-    public class LookUpEditBase : PopupBaseEdit { }
+    public partial class LookUpEditBase : PopupBaseEdit { }
 }

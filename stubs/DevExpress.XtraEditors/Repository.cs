@@ -15,7 +15,7 @@ namespace DevExpress.XtraEditors.Repository
     /// <summary>How a grid cell shows the value of a repository item.</summary>
     internal enum CellPaintKind { Text, Check, Image, Color, Progress, Memo }
 
-    public class RepositoryItem : Component, ISupportInitialize
+    public partial class RepositoryItem : Component, ISupportInitialize
     {
         int lockCount;
         bool readOnly;
@@ -146,7 +146,7 @@ namespace DevExpress.XtraEditors.Repository
         }
     }
 
-    public class RepositoryItemCollection : CollectionBase
+    public partial class RepositoryItemCollection : CollectionBase
     {
         public RepositoryItem this[int index] => (RepositoryItem)List[index];
         public RepositoryItem this[string name] { get { foreach (RepositoryItem r in List) if (r.Name == name) return r; return null; } }
@@ -158,14 +158,14 @@ namespace DevExpress.XtraEditors.Repository
         public int IndexOf(RepositoryItem item) => List.IndexOf(item);
     }
 
-    public class PersistentRepository : Component
+    public partial class PersistentRepository : Component
     {
         public PersistentRepository() { }
         public PersistentRepository(IContainer container) { container?.Add(this); }
         public RepositoryItemCollection Items { get; } = new RepositoryItemCollection();
     }
 
-    public class RepositoryItemTextEdit : RepositoryItem
+    public partial class RepositoryItemTextEdit : RepositoryItem
     {
         int maxLength; CharacterCasing casing; char passwordChar;
         public RepositoryItemTextEdit() { Mask.Changed += (s, e) => OnPropertiesChanged(); }
@@ -198,7 +198,7 @@ namespace DevExpress.XtraEditors.Repository
         }
     }
 
-    public class RepositoryItemMemoEdit : RepositoryItemTextEdit
+    public partial class RepositoryItemMemoEdit : RepositoryItemTextEdit
     {
         public override string EditorTypeName => "MemoEdit";
         internal override BaseEdit CreateEditorCore() => new MemoEdit();
@@ -210,7 +210,7 @@ namespace DevExpress.XtraEditors.Repository
         public int LinesCount { get; set; }
     }
 
-    public class RepositoryItemButtonEdit : RepositoryItemTextEdit
+    public partial class RepositoryItemButtonEdit : RepositoryItemTextEdit
     {
         TextEditStyles style;
         public RepositoryItemButtonEdit()
@@ -237,7 +237,7 @@ namespace DevExpress.XtraEditors.Repository
         }
     }
 
-    public class RepositoryItemPopupBase : RepositoryItemButtonEdit
+    public partial class RepositoryItemPopupBase : RepositoryItemButtonEdit
     {
         internal override void AddDefaultButtons() => Buttons.Add(new EditorButton(ButtonPredefines.Combo));
         public int DropDownRows { get; set; } = 7;
@@ -265,7 +265,7 @@ namespace DevExpress.XtraEditors.Repository
         }
     }
 
-    public class RepositoryItemComboBox : RepositoryItemPopupBase
+    public partial class RepositoryItemComboBox : RepositoryItemPopupBase
     {
         public RepositoryItemComboBox() { Items.CollectionChanged += (s, e) => OnPropertiesChanged(); }
         public override string EditorTypeName => "ComboBoxEdit";
@@ -304,7 +304,7 @@ namespace DevExpress.XtraEditors.Repository
         }
     }
 
-    public class RepositoryItemImageComboBox : RepositoryItemComboBox
+    public partial class RepositoryItemImageComboBox : RepositoryItemComboBox
     {
         public object SmallImages { get; set; }
         public object LargeImages { get; set; }
@@ -315,14 +315,14 @@ namespace DevExpress.XtraEditors.Repository
             return base.GetDisplayText(format, editValue);
         }
     }
-    public class ImageComboBoxItemCollection : CollectionBase
+    public partial class ImageComboBoxItemCollection : CollectionBase
     {
         public ImageComboBoxItem this[int index] => (ImageComboBoxItem)List[index];
         public int Add(ImageComboBoxItem item) => List.Add(item);
         public void AddRange(ImageComboBoxItem[] items) { foreach (var i in items) List.Add(i); }
     }
 
-    public class RepositoryItemCheckedComboBoxEdit : RepositoryItemPopupBase
+    public partial class RepositoryItemCheckedComboBoxEdit : RepositoryItemPopupBase
     {
         public RepositoryItemCheckedComboBoxEdit() { Items.CollectionChanged += (s, e) => OnPropertiesChanged(); }
         public override string EditorTypeName => "CheckedComboBoxEdit";
@@ -364,7 +364,7 @@ namespace DevExpress.XtraEditors.Repository
         }
     }
 
-    public class RepositoryItemCheckEdit : RepositoryItem
+    public partial class RepositoryItemCheckEdit : RepositoryItem
     {
         string caption = "";
         public override string EditorTypeName => "CheckEdit";
@@ -425,7 +425,7 @@ namespace DevExpress.XtraEditors.Repository
         public DevExpress.XtraEditors.ViewInfo.BaseEditViewInfo CreateViewInfo() => new DevExpress.XtraEditors.ViewInfo.CheckEditViewInfo(this);
     }
 
-    public class RepositoryItemRadioGroup : RepositoryItem
+    public partial class RepositoryItemRadioGroup : RepositoryItem
     {
         public RepositoryItemRadioGroup() { Items.CollectionChanged += (s, e) => OnPropertiesChanged(); }
         public override string EditorTypeName => "RadioGroup";
@@ -440,7 +440,7 @@ namespace DevExpress.XtraEditors.Repository
         }
     }
 
-    public class RepositoryItemPictureEdit : RepositoryItem
+    public partial class RepositoryItemPictureEdit : RepositoryItem
     {
         public override string EditorTypeName => "PictureEdit";
         internal override BaseEdit CreateEditorCore() => new PictureEdit();
@@ -458,7 +458,7 @@ namespace DevExpress.XtraEditors.Repository
         public int ZoomPercent { get; set; } = 100;
     }
 
-    public class RepositoryItemImageEdit : RepositoryItemPopupBase
+    public partial class RepositoryItemImageEdit : RepositoryItemPopupBase
     {
         public override string EditorTypeName => "ImageEdit";
         internal override CellPaintKind PaintKind => CellPaintKind.Image;
@@ -466,7 +466,7 @@ namespace DevExpress.XtraEditors.Repository
         public bool ShowMenu { get; set; } = true;
     }
 
-    public class RepositoryItemColorEdit : RepositoryItemPopupBase
+    public partial class RepositoryItemColorEdit : RepositoryItemPopupBase
     {
         public override string EditorTypeName => "ColorEdit";
         internal override BaseEdit CreateEditorCore() => new ColorEdit();
@@ -482,7 +482,7 @@ namespace DevExpress.XtraEditors.Repository
         }
     }
 
-    public class RepositoryItemColorPickEdit : RepositoryItemColorEdit
+    public partial class RepositoryItemColorPickEdit : RepositoryItemColorEdit
     {
         public override string EditorTypeName => "ColorPickEdit";
         internal override BaseEdit CreateEditorCore() => new ColorPickEdit();
@@ -491,7 +491,7 @@ namespace DevExpress.XtraEditors.Repository
         public bool ShowColorDialog { get; set; } = true;
     }
 
-    public class RepositoryItemPopupContainerEdit : RepositoryItemPopupBase
+    public partial class RepositoryItemPopupContainerEdit : RepositoryItemPopupBase
     {
         public override string EditorTypeName => "PopupContainerEdit";
         internal override BaseEdit CreateEditorCore() => new PopupContainerEdit();
@@ -514,7 +514,7 @@ namespace DevExpress.XtraEditors.Repository
         }
     }
 
-    public class RepositoryItemSpinEdit : RepositoryItemButtonEdit
+    public partial class RepositoryItemSpinEdit : RepositoryItemButtonEdit
     {
         internal override void AddDefaultButtons() => Buttons.Add(new EditorButton(ButtonPredefines.SpinUp));
         public decimal MinValue { get; set; }
@@ -523,7 +523,7 @@ namespace DevExpress.XtraEditors.Repository
         public bool IsFloatValue { get; set; } = true;
     }
 
-    public class RepositoryItemProgressBar : RepositoryItem
+    public partial class RepositoryItemProgressBar : RepositoryItem
     {
         int min, max = 100;
         public override string EditorTypeName => "ProgressBarControl";
@@ -536,18 +536,18 @@ namespace DevExpress.XtraEditors.Repository
         public bool PercentView { get; set; } = true;
     }
 
-    public class RepositoryItemHyperLinkEdit : RepositoryItemButtonEdit
+    public partial class RepositoryItemHyperLinkEdit : RepositoryItemButtonEdit
     {
         internal override void AddDefaultButtons() { }
         public string Caption { get; set; } = "";
         public bool SingleClick { get; set; }
     }
 
-    public class RepositoryItemHypertextLabel : RepositoryItem { }
+    public partial class RepositoryItemHypertextLabel : RepositoryItem { }
 
-    public class RepositoryItemBreadCrumbEdit : RepositoryItemPopupBase { }
+    public partial class RepositoryItemBreadCrumbEdit : RepositoryItemPopupBase { }
 
-    public class RepositoryItemRichTextEdit : RepositoryItemMemoEdit
+    public partial class RepositoryItemRichTextEdit : RepositoryItemMemoEdit
     {
         public override string EditorTypeName => "RichTextEdit";
         internal override BaseEdit CreateEditorCore() => new RichTextEdit();
@@ -557,14 +557,14 @@ namespace DevExpress.XtraEditors.Repository
         public bool ShowCaretInReadOnly { get; set; } = true;
     }
 
-    public class RepositoryItemLookUpEditBase : RepositoryItemPopupBase
+    public partial class RepositoryItemLookUpEditBase : RepositoryItemPopupBase
     {
         public object DataSource { get; set; }
         public string DisplayMember { get; set; } = "";
         public string ValueMember { get; set; } = "";
     }
 
-    public class RepositoryItemSearchControl : RepositoryItemButtonEdit
+    public partial class RepositoryItemSearchControl : RepositoryItemButtonEdit
     {
         internal override void AddDefaultButtons() { }
         public ComboBoxItemCollection Items { get; } = new ComboBoxItemCollection();
@@ -580,8 +580,8 @@ namespace DevExpress.XtraEditors.Repository
     }
 
     /// <summary>The search button of a search control.</summary>
-    public class SearchButton : EditorButton { public SearchButton() : base(ButtonPredefines.Search) { } }
+    public partial class SearchButton : EditorButton { public SearchButton() : base(ButtonPredefines.Search) { } }
     /// <summary>The clear button of a search control.</summary>
-    public class ClearButton : EditorButton { public ClearButton() : base(ButtonPredefines.Clear) { } }
-    public class MRUButton : EditorButton { public MRUButton() : base(ButtonPredefines.DropDown) { } }
+    public partial class ClearButton : EditorButton { public ClearButton() : base(ButtonPredefines.Clear) { } }
+    public partial class MRUButton : EditorButton { public MRUButton() : base(ButtonPredefines.DropDown) { } }
 }

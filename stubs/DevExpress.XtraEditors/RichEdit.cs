@@ -8,7 +8,7 @@ namespace DevExpress.XtraRichEdit
 {
     public enum DocumentCapability { Default, Disabled, Enabled, Hidden }
 
-    public class RichEditBehaviorOptions
+    public partial class RichEditBehaviorOptions
     {
         public DocumentCapability ShowPopupMenu { get; set; }
         public DocumentCapability Copy { get; set; }
@@ -17,7 +17,7 @@ namespace DevExpress.XtraRichEdit
         public DocumentCapability Printing { get; set; }
     }
 
-    public class RichEditControl : RichTextBox
+    public partial class RichEditControl : RichTextBox
     {
         public RichEditControl() { Document = new API.Native.Document(this); }
         public API.Native.Document Document { get; }
@@ -27,14 +27,14 @@ namespace DevExpress.XtraRichEdit
 
 namespace DevExpress.XtraRichEdit.API.Native
 {
-    public class DocumentPosition
+    public partial class DocumentPosition
     {
         internal DocumentPosition(int pos) { Position = pos; }
         internal int Position { get; }
         public int ToInt() => Position;
         public override string ToString() => Position.ToString();
     }
-    public class DocumentRange
+    public partial class DocumentRange
     {
         internal DocumentRange(int start, int length) { Start = new DocumentPosition(start); End = new DocumentPosition(start + length); Length = length; }
         public DocumentPosition Start { get; }
@@ -42,7 +42,7 @@ namespace DevExpress.XtraRichEdit.API.Native
         public int Length { get; }
     }
     /// <summary>The text of a RichEditControl, addressed by character positions.</summary>
-    public class Document
+    public partial class Document
     {
         readonly RichTextBox box;
         internal Document(RichTextBox box) { this.box = box; }

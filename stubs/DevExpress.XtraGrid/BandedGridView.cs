@@ -13,7 +13,7 @@ using DevExpress.XtraGrid.Views.Grid;
 
 namespace DevExpress.XtraGrid.Views.BandedGrid
 {
-    public class BandedGridColumn : GridColumn
+    public partial class BandedGridColumn : GridColumn
     {
         internal GridBand ownerBand;
         public GridBand OwnerBand { get => ownerBand; set { ownerBand?.Columns.Remove(this); value?.Columns.Add(this); } }
@@ -23,7 +23,7 @@ namespace DevExpress.XtraGrid.Views.BandedGrid
         public int RowCount { get; set; } = 1;
     }
 
-    public class BandedGridColumnCollection : CollectionBase, IEnumerable<BandedGridColumn>
+    public partial class BandedGridColumnCollection : CollectionBase, IEnumerable<BandedGridColumn>
     {
         readonly GridBand band;
         internal BandedGridColumnCollection(GridBand band) { this.band = band; }
@@ -38,7 +38,7 @@ namespace DevExpress.XtraGrid.Views.BandedGrid
         protected override void OnRemoveComplete(int index, object value) { ((BandedGridColumn)value).ownerBand = null; band.View?.LayoutChanged(); }
     }
 
-    public class GridBand
+    public partial class GridBand
     {
         internal BandedGridView view;
         internal GridBand parentBand;
@@ -66,7 +66,7 @@ namespace DevExpress.XtraGrid.Views.BandedGrid
         public override string ToString() => Caption;
     }
 
-    public class GridBandCollection : CollectionBase, IEnumerable<GridBand>
+    public partial class GridBandCollection : CollectionBase, IEnumerable<GridBand>
     {
         readonly BandedGridView view; readonly GridBand owner;
         internal GridBandCollection(BandedGridView view, GridBand owner) { this.view = view; this.owner = owner; }
@@ -82,7 +82,7 @@ namespace DevExpress.XtraGrid.Views.BandedGrid
         protected override void OnClearComplete() => (view ?? owner?.View)?.LayoutChanged();
     }
 
-    public class BandedGridView : GridView
+    public partial class BandedGridView : GridView
     {
         public BandedGridView() { Bands = new GridBandCollection(this, null); }
         public BandedGridView(GridControl grid) : this() { GridControl = grid; }
@@ -134,5 +134,5 @@ namespace DevExpress.XtraGrid.Views.BandedGrid
         }
     }
 
-    public class AdvBandedGridView : BandedGridView { }
+    public partial class AdvBandedGridView : BandedGridView { }
 }

@@ -22,7 +22,7 @@ using DevExpress.XtraGrid.Columns;
 namespace DevExpress.XtraGrid.Views.Base
 {
     /// <summary>Base of the views of a grid control.</summary>
-    public abstract class BaseView : Component, ISupportInitialize
+    public abstract partial class BaseView : Component, ISupportInitialize
     {
         GridControl grid;
         internal int UpdateLock;
@@ -90,7 +90,7 @@ namespace DevExpress.XtraGrid.Views.Base
 
     /// <summary>A view of rows and columns: keeps the rows of the data source in display order (sorted, filtered) and
     /// reads and writes their cells. A row handle is the row's place in that order.</summary>
-    public abstract class ColumnView : BaseView
+    public abstract partial class ColumnView : BaseView
     {
         IList list;
         PropertyDescriptorCollection props;
@@ -189,7 +189,8 @@ namespace DevExpress.XtraGrid.Views.Base
         public override void RefreshData()
         {
             CloseEditor();
-            object focusedItem = IsValidRowHandle(focusedRow) ? GetRow(focusedRow) : null;
+            // the list may have shrunk under the rows read before (a bound list cleared)
+            object focusedItem = IsValidRowHandle(focusedRow) && order[focusedRow] < (list?.Count ?? 0) ? GetRow(focusedRow) : null;
             order.Clear();
             if (list != null)
             {
@@ -595,22 +596,9 @@ namespace DevExpress.XtraGrid.Views.Base
             if (header) yield return cols.Select(c => c.GetCaption()).ToArray();
             for (int h = 0; h < RowCount; h++) yield return cols.Select(c => GetRowCellDisplayText(h, c)).ToArray();
         }
-        /// <summary>Writes the visible rows and columns as an Excel 2003 XML workbook.</summary>
+        /// <summary>Writes the visible rows and columns as an Excel 97-2003 (.xls) workbook.</summary>
         public void ExportToXls(string filePath) => ExportToXls(filePath, new DevExpress.XtraPrinting.XlsExportOptions());
-        public void ExportToXls(string filePath, DevExpress.XtraPrinting.XlsExportOptions options)
-        {
-            var sb = new StringBuilder();
-            sb.AppendLine("<?xml version=\"1.0\"?><?mso-application progid=\"Excel.Sheet\"?>");
-            sb.Append("<Workbook xmlns=\"urn:schemas-microsoft-com:office:spreadsheet\" xmlns:ss=\"urn:schemas-microsoft-com:office:spreadsheet\"><Worksheet ss:Name=\"").Append(System.Security.SecurityElement.Escape(options?.SheetName ?? "Sheet")).Append("\"><Table>").AppendLine();
-            foreach (var r in ExportRows(true))
-            {
-                sb.Append("<Row>");
-                foreach (var v in r) sb.Append("<Cell><Data ss:Type=\"String\">").Append(System.Security.SecurityElement.Escape(v ?? "")).Append("</Data></Cell>");
-                sb.AppendLine("</Row>");
-            }
-            sb.AppendLine("</Table></Worksheet></Workbook>");
-            File.WriteAllText(filePath, sb.ToString(), Encoding.UTF8);
-        }
+        public void ExportToXls(string filePath, DevExpress.XtraPrinting.XlsExportOptions options) => XlsWriter.Write(filePath, options?.SheetName, ExportRows(true));
         /// <summary>Writes the visible rows and columns as an Office Open XML workbook.</summary>
         public void ExportToXlsx(string filePath)
         {

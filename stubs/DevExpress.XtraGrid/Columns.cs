@@ -14,7 +14,7 @@ namespace DevExpress.XtraGrid
 {
     public enum ColumnGroupInterval { Default, Value, Date, DateMonth, DateYear, DateRange, DisplayText, Alphabetical }
 
-    public class GridSummaryItem
+    public partial class GridSummaryItem
     {
         public GridSummaryItem() { }
         public GridSummaryItem(SummaryItemType summaryType, string fieldName, string displayFormat) { SummaryType = summaryType; FieldName = fieldName; DisplayFormat = displayFormat; }
@@ -24,42 +24,42 @@ namespace DevExpress.XtraGrid
         public object Tag { get; set; }
         public object SummaryValue { get; internal set; }
     }
-    public class GridGroupSummaryItem : GridSummaryItem
+    public partial class GridGroupSummaryItem : GridSummaryItem
     {
         public GridGroupSummaryItem() { }
         public GridGroupSummaryItem(SummaryItemType summaryType, string fieldName, Columns.GridColumn showInGroupColumnFooter, string displayFormat)
             : base(summaryType, fieldName, displayFormat) { ShowInGroupColumnFooter = showInGroupColumnFooter; }
         public Columns.GridColumn ShowInGroupColumnFooter { get; set; }
     }
-    public class GridColumnSummaryItem : GridSummaryItem
+    public partial class GridColumnSummaryItem : GridSummaryItem
     {
         public GridColumnSummaryItem() { }
         public GridColumnSummaryItem(SummaryItemType summaryType) { SummaryType = summaryType; }
         public GridColumnSummaryItem(SummaryItemType summaryType, string fieldName, string displayFormat) : base(summaryType, fieldName, displayFormat) { }
     }
-    public class GridSummaryItemCollection : List<GridSummaryItem>
+    public partial class GridSummaryItemCollection : List<GridSummaryItem>
     {
         public void AddRange(GridSummaryItem[] items) => base.AddRange(items);
     }
-    public class GridColumnSummaryItemCollection : List<GridColumnSummaryItem>
+    public partial class GridColumnSummaryItemCollection : List<GridColumnSummaryItem>
     {
         public void AddRange(GridColumnSummaryItem[] items) => base.AddRange(items);
         public void AddRange(GridSummaryItem[] items) { foreach (var i in items) if (i is GridColumnSummaryItem c) Add(c); }
     }
 
     /// <summary>A level of a grid's detail tree (master-detail relations).</summary>
-    public class GridLevelNode
+    public partial class GridLevelNode
     {
         public string RelationName { get; set; } = "";
         public BaseView LevelTemplate { get; set; }
         public GridLevelNodeCollection Nodes { get; } = new GridLevelNodeCollection();
     }
-    public class GridLevelNodeCollection : List<GridLevelNode>
+    public partial class GridLevelNodeCollection : List<GridLevelNode>
     {
         public void AddRange(GridLevelNode[] nodes) => base.AddRange(nodes);
         public GridLevelNode Add(string relationName, BaseView template) { var n = new GridLevelNode { RelationName = relationName, LevelTemplate = template }; Add(n); return n; }
     }
-    public class GridLevelTree : GridLevelNode { }
+    public partial class GridLevelTree : GridLevelNode { }
 }
 
 namespace DevExpress.XtraGrid.Columns
@@ -68,7 +68,7 @@ namespace DevExpress.XtraGrid.Columns
     public enum FilterPopupMode { Default, List, CheckedList, Date, DateSmart, DateAlt, Excel }
     public enum ExcelFilterTextFilters { Default, TextFilters, AllFilters }
 
-    public class OptionsColumn
+    public partial class OptionsColumn
     {
         public bool AllowEdit { get; set; } = true;
         public bool ReadOnly { get; set; }
@@ -90,7 +90,7 @@ namespace DevExpress.XtraGrid.Columns
         public bool AllowIncrementalSearch { get; set; } = true;
         public bool ImmediateUpdateRowPosition { get; set; }
     }
-    public class OptionsColumnFilter
+    public partial class OptionsColumnFilter
     {
         public bool AllowFilter { get; set; } = true;
         public bool AllowAutoFilter { get; set; } = true;
@@ -99,9 +99,9 @@ namespace DevExpress.XtraGrid.Columns
         public ExcelFilterTextFilters PopupExcelFilterTextFilters { get; set; }
         public bool ImmediateUpdateAutoFilter { get; set; } = true;
     }
-    public class OptionsColumnEditForm { public bool Visible { get; set; } = true; }
+    public partial class OptionsColumnEditForm { public bool Visible { get; set; } = true; }
 
-    public class ColumnFilterInfo
+    public partial class ColumnFilterInfo
     {
         public ColumnFilterInfo() { }
         public ColumnFilterInfo(string filterString) { FilterString = filterString; }
@@ -110,7 +110,7 @@ namespace DevExpress.XtraGrid.Columns
     }
 
     /// <summary>A column of a grid view: shows FieldName of the rows, edited with ColumnEdit.</summary>
-    public class GridColumn : Component
+    public partial class GridColumn : Component
     {
         string fieldName = "", caption = "", name = "";
         bool visible; int visibleIndex = -1; int width = 75;
@@ -188,7 +188,7 @@ namespace DevExpress.XtraGrid.Columns
         public override string ToString() => GetCaption();
     }
 
-    public class GridColumnCollection : CollectionBase, IEnumerable<GridColumn>
+    public partial class GridColumnCollection : CollectionBase, IEnumerable<GridColumn>
     {
         internal readonly ColumnView View;
         public GridColumnCollection(ColumnView view) { View = view; }
@@ -214,7 +214,7 @@ namespace DevExpress.XtraGrid.Columns
         protected override void OnClear() { foreach (GridColumn c in List) c.ownerView = null; }
     }
 
-    public class GridColumnSortInfo
+    public partial class GridColumnSortInfo
     {
         public GridColumnSortInfo() { }
         public GridColumnSortInfo(GridColumn column, ColumnSortOrder sortOrder) { Column = column; SortOrder = sortOrder; }
@@ -222,7 +222,7 @@ namespace DevExpress.XtraGrid.Columns
         public ColumnSortOrder SortOrder { get; set; }
     }
 
-    public class GridColumnSortInfoCollection : CollectionBase
+    public partial class GridColumnSortInfoCollection : CollectionBase
     {
         readonly ColumnView view;
         int groupCount;

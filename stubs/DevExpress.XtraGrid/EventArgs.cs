@@ -16,7 +16,7 @@ namespace DevExpress.XtraGrid.Views.Base
     public enum ShowFilterPanelMode { Default, ShowAlways, Never }
     public enum ShowButtonModeEnum { Default, ShowAlways, ShowForFocusedRow, ShowForFocusedCell, ShowOnlyInEditor }
 
-    public class CellValueChangedEventArgs : EventArgs
+    public partial class CellValueChangedEventArgs : EventArgs
     {
         public CellValueChangedEventArgs(int rowHandle, GridColumn column, object value) { RowHandle = rowHandle; Column = column; Value = value; }
         public int RowHandle { get; }
@@ -25,7 +25,7 @@ namespace DevExpress.XtraGrid.Views.Base
     }
     public delegate void CellValueChangedEventHandler(object sender, CellValueChangedEventArgs e);
 
-    public class FocusedRowChangedEventArgs : EventArgs
+    public partial class FocusedRowChangedEventArgs : EventArgs
     {
         public FocusedRowChangedEventArgs(int prevFocusedRowHandle, int focusedRowHandle) { PrevFocusedRowHandle = prevFocusedRowHandle; FocusedRowHandle = focusedRowHandle; }
         public int PrevFocusedRowHandle { get; }
@@ -33,7 +33,7 @@ namespace DevExpress.XtraGrid.Views.Base
     }
     public delegate void FocusedRowChangedEventHandler(object sender, FocusedRowChangedEventArgs e);
 
-    public class FocusedColumnChangedEventArgs : EventArgs
+    public partial class FocusedColumnChangedEventArgs : EventArgs
     {
         public FocusedColumnChangedEventArgs(GridColumn prevFocusedColumn, GridColumn focusedColumn) { PrevFocusedColumn = prevFocusedColumn; FocusedColumn = focusedColumn; }
         public GridColumn PrevFocusedColumn { get; }
@@ -41,7 +41,7 @@ namespace DevExpress.XtraGrid.Views.Base
     }
     public delegate void FocusedColumnChangedEventHandler(object sender, FocusedColumnChangedEventArgs e);
 
-    public class CustomColumnSortEventArgs : EventArgs
+    public partial class CustomColumnSortEventArgs : EventArgs
     {
         public CustomColumnSortEventArgs(GridColumn column, object value1, object value2, int listSourceRowIndex1, int listSourceRowIndex2, ColumnSortOrder sortOrder)
         { Column = column; Value1 = value1; Value2 = value2; ListSourceRowIndex1 = listSourceRowIndex1; ListSourceRowIndex2 = listSourceRowIndex2; SortOrder = sortOrder; }
@@ -58,7 +58,7 @@ namespace DevExpress.XtraGrid.Views.Base
     }
     public delegate void CustomColumnSortEventHandler(object sender, CustomColumnSortEventArgs e);
 
-    public class CustomColumnDataEventArgs : EventArgs
+    public partial class CustomColumnDataEventArgs : EventArgs
     {
         public CustomColumnDataEventArgs(GridColumn column, int listSourceRowIndex, object row, object value, bool isGetAction)
         { Column = column; ListSourceRowIndex = listSourceRowIndex; Row = row; Value = value; IsGetData = isGetAction; }
@@ -71,7 +71,7 @@ namespace DevExpress.XtraGrid.Views.Base
     }
     public delegate void CustomColumnDataEventHandler(object sender, CustomColumnDataEventArgs e);
 
-    public class CustomColumnDisplayTextEventArgs : EventArgs
+    public partial class CustomColumnDisplayTextEventArgs : EventArgs
     {
         public CustomColumnDisplayTextEventArgs(int groupRowHandle, GridColumn column, object value, string displayText, int listSourceRowIndex)
         { GroupRowHandle = groupRowHandle; Column = column; Value = value; DisplayText = displayText; ListSourceRowIndex = listSourceRowIndex; }
@@ -85,7 +85,7 @@ namespace DevExpress.XtraGrid.Views.Base
     public delegate void CustomColumnDisplayTextEventHandler(object sender, CustomColumnDisplayTextEventArgs e);
 
     /// <summary>A cell about to be drawn: set DisplayText or Appearance, or draw it yourself and set Handled.</summary>
-    public class RowCellCustomDrawEventArgs : EventArgs
+    public partial class RowCellCustomDrawEventArgs : EventArgs
     {
         internal Action defaultDraw;
         public RowCellCustomDrawEventArgs(GraphicsCache cache, Rectangle bounds, AppearanceObject appearance, int rowHandle, GridColumn column, object cellValue, string displayText)
@@ -104,7 +104,7 @@ namespace DevExpress.XtraGrid.Views.Base
     }
     public delegate void RowCellCustomDrawEventHandler(object sender, RowCellCustomDrawEventArgs e);
 
-    public class RowObjectEventArgs : EventArgs
+    public partial class RowObjectEventArgs : EventArgs
     {
         public RowObjectEventArgs(int rowHandle, object row) { RowHandle = rowHandle; Row = row; }
         public int RowHandle { get; }
@@ -112,14 +112,14 @@ namespace DevExpress.XtraGrid.Views.Base
     }
     public delegate void RowObjectEventHandler(object sender, RowObjectEventArgs e);
 
-    public class InitNewRowEventArgs : EventArgs
+    public partial class InitNewRowEventArgs : EventArgs
     {
         public InitNewRowEventArgs(int rowHandle) { RowHandle = rowHandle; }
         public int RowHandle { get; }
     }
     public delegate void InitNewRowEventHandler(object sender, InitNewRowEventArgs e);
 
-    public class ValidateRowEventArgs : EventArgs
+    public partial class ValidateRowEventArgs : EventArgs
     {
         public ValidateRowEventArgs(int rowHandle, object row) { RowHandle = rowHandle; Row = row; }
         public int RowHandle { get; }
@@ -138,7 +138,7 @@ namespace DevExpress.XtraGrid.Views.Grid
     public enum NewItemRowPosition { None, Top, Bottom }
     public enum GridGroupPanelMode { Default }
 
-    public class CustomRowCellEditEventArgs : EventArgs
+    public partial class CustomRowCellEditEventArgs : EventArgs
     {
         public CustomRowCellEditEventArgs(int rowHandle, GridColumn column, RepositoryItem repositoryItem) { RowHandle = rowHandle; Column = column; RepositoryItem = repositoryItem; }
         public int RowHandle { get; }
@@ -148,7 +148,7 @@ namespace DevExpress.XtraGrid.Views.Grid
     }
     public delegate void CustomRowCellEditEventHandler(object sender, CustomRowCellEditEventArgs e);
 
-    public class RowCellClickEventArgs : DXMouseEventArgs
+    public partial class RowCellClickEventArgs : DXMouseEventArgs
     {
         public RowCellClickEventArgs(DXMouseEventArgs me, int rowHandle, GridColumn column) : base(me.Button, me.Clicks, me.X, me.Y, me.Delta)
         { RowHandle = rowHandle; Column = column; }
@@ -159,7 +159,7 @@ namespace DevExpress.XtraGrid.Views.Grid
     }
     public delegate void RowCellClickEventHandler(object sender, RowCellClickEventArgs e);
 
-    public class RowClickEventArgs : DXMouseEventArgs
+    public partial class RowClickEventArgs : DXMouseEventArgs
     {
         public RowClickEventArgs(DXMouseEventArgs me, int rowHandle) : base(me.Button, me.Clicks, me.X, me.Y, me.Delta) { RowHandle = rowHandle; }
         public int RowHandle { get; }
@@ -168,7 +168,7 @@ namespace DevExpress.XtraGrid.Views.Grid
     public delegate void RowClickEventHandler(object sender, RowClickEventArgs e);
 
     /// <summary>The row indicator (row header) about to be drawn; a handler usually sets Info.DisplayText.</summary>
-    public class RowIndicatorCustomDrawEventArgs : EventArgs
+    public partial class RowIndicatorCustomDrawEventArgs : EventArgs
     {
         internal Action defaultDraw;
         public RowIndicatorCustomDrawEventArgs(GraphicsCache cache, int rowHandle, DevExpress.XtraGrid.Drawing.IndicatorObjectInfoArgs info) { Cache = cache; RowHandle = rowHandle; Info = info; }
@@ -184,7 +184,7 @@ namespace DevExpress.XtraGrid.Views.Grid
     }
     public delegate void RowIndicatorCustomDrawEventHandler(object sender, RowIndicatorCustomDrawEventArgs e);
 
-    public class RowCellStyleEventArgs : EventArgs
+    public partial class RowCellStyleEventArgs : EventArgs
     {
         public RowCellStyleEventArgs(int rowHandle, GridColumn column, AppearanceObject appearance) { RowHandle = rowHandle; Column = column; Appearance = appearance; }
         public int RowHandle { get; }
@@ -195,7 +195,7 @@ namespace DevExpress.XtraGrid.Views.Grid
     }
     public delegate void RowCellStyleEventHandler(object sender, RowCellStyleEventArgs e);
 
-    public class RowStyleEventArgs : EventArgs
+    public partial class RowStyleEventArgs : EventArgs
     {
         public RowStyleEventArgs(int rowHandle, AppearanceObject appearance) { RowHandle = rowHandle; Appearance = appearance; }
         public int RowHandle { get; }
@@ -205,7 +205,7 @@ namespace DevExpress.XtraGrid.Views.Grid
     }
     public delegate void RowStyleEventHandler(object sender, RowStyleEventArgs e);
 
-    public class CellMergeEventArgs : EventArgs
+    public partial class CellMergeEventArgs : EventArgs
     {
         public CellMergeEventArgs(int rowHandle1, int rowHandle2, GridColumn column, object cellValue1, object cellValue2)
         { RowHandle1 = rowHandle1; RowHandle2 = rowHandle2; Column = column; CellValue1 = cellValue1; CellValue2 = cellValue2; }
@@ -219,7 +219,7 @@ namespace DevExpress.XtraGrid.Views.Grid
     }
     public delegate void CellMergeEventHandler(object sender, CellMergeEventArgs e);
 
-    public class PopupMenuShowingEventArgs : EventArgs
+    public partial class PopupMenuShowingEventArgs : EventArgs
     {
         public PopupMenuShowingEventArgs(GridMenuType menuType, DevExpress.XtraGrid.Menu.GridViewMenu menu, GridHitInfo hitInfo, Point point)
         { MenuType = menuType; Menu = menu; HitInfo = hitInfo; Point = point; }
@@ -231,7 +231,7 @@ namespace DevExpress.XtraGrid.Views.Grid
     }
     public delegate void PopupMenuShowingEventHandler(object sender, PopupMenuShowingEventArgs e);
 
-    public class ColumnHeaderCustomDrawEventArgs : EventArgs
+    public partial class ColumnHeaderCustomDrawEventArgs : EventArgs
     {
         public ColumnHeaderCustomDrawEventArgs(GraphicsCache cache, GridColumn column, DevExpress.XtraGrid.Drawing.HeaderObjectInfoArgs info) { Cache = cache; Column = column; Info = info; }
         public GraphicsCache Cache { get; }
@@ -253,7 +253,7 @@ namespace DevExpress.XtraGrid.Views.Base
 
 namespace DevExpress.XtraGrid.Drawing
 {
-    public class IndicatorObjectInfoArgs : ObjectInfoArgs
+    public partial class IndicatorObjectInfoArgs : ObjectInfoArgs
     {
         public string DisplayText { get; set; } = "";
         public int ImageIndex { get; set; } = -1;
@@ -262,7 +262,7 @@ namespace DevExpress.XtraGrid.Drawing
         public AppearanceObject Appearance { get; } = new AppearanceObject();
         public HeaderPositionKind HeaderPosition { get; set; } = HeaderPositionKind.Center;
     }
-    public class HeaderObjectInfoArgs : DevExpress.Utils.Drawing.HeaderObjectInfoArgs
+    public partial class HeaderObjectInfoArgs : DevExpress.Utils.Drawing.HeaderObjectInfoArgs
     {
         public string Caption { get; set; } = "";
         public AppearanceObject Appearance { get; } = new AppearanceObject();
@@ -276,7 +276,7 @@ namespace DevExpress.XtraGrid.Views.Grid.ViewInfo
     public enum GridHitTest { None, Row, RowCell, Column, ColumnEdge, ColumnPanel, RowIndicator, GroupPanel, EmptyRow, Footer, RowDetail }
 
     /// <summary>What lies under a point of a grid view.</summary>
-    public class GridHitInfo
+    public partial class GridHitInfo
     {
         public GridHitTest HitTest { get; internal set; }
         public int RowHandle { get; internal set; } = GridControl.InvalidRowHandle;
@@ -298,7 +298,7 @@ namespace DevExpress.XtraGrid.Views.Grid.ViewInfo
 
 namespace DevExpress.XtraGrid.Views.BandedGrid.ViewInfo
 {
-    public class BandedGridHitInfo : DevExpress.XtraGrid.Views.Grid.ViewInfo.GridHitInfo
+    public partial class BandedGridHitInfo : DevExpress.XtraGrid.Views.Grid.ViewInfo.GridHitInfo
     {
         public bool InBandPanel => false;
     }
@@ -307,7 +307,7 @@ namespace DevExpress.XtraGrid.Views.BandedGrid.ViewInfo
 namespace DevExpress.XtraGrid.Menu
 {
     /// <summary>The context menu of a grid view (a DXPopupMenu).</summary>
-    public class GridViewMenu : DevExpress.Utils.Menu.DXPopupMenu
+    public partial class GridViewMenu : DevExpress.Utils.Menu.DXPopupMenu
     {
         public GridViewMenu(DevExpress.XtraGrid.Views.Grid.GridView view) { View = view; }
         public DevExpress.XtraGrid.Views.Grid.GridView View { get; }

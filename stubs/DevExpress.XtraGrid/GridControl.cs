@@ -11,12 +11,12 @@ using DevExpress.XtraGrid.Views.Base;
 
 namespace DevExpress.XtraGrid
 {
-    public class ControlNavigator : Control
+    public partial class ControlNavigator : Control
     {
         public ControlNavigator() { Visible = false; }
     }
 
-    public class ViewRepositoryCollection : List<BaseView>
+    public partial class ViewRepositoryCollection : List<BaseView>
     {
         readonly GridControl grid;
         internal ViewRepositoryCollection(GridControl grid) { this.grid = grid; }
@@ -25,7 +25,7 @@ namespace DevExpress.XtraGrid
     }
 
     /// <summary>Shows the rows of DataSource in its MainView (a GridView).</summary>
-    public class GridControl : EditorContainer, ISearchControlClient
+    public partial class GridControl : EditorContainer, ISearchControlClient
     {
         public const int InvalidRowHandle = int.MinValue;
         public const int NewItemRowHandle = int.MinValue + 1;

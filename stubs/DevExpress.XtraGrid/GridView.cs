@@ -20,7 +20,7 @@ using DevExpress.XtraGrid.Views.Grid.ViewInfo;
 
 namespace DevExpress.XtraGrid.Views.Grid
 {
-    public class GridView : ColumnView
+    public partial class GridView : ColumnView
     {
         readonly GridSurface surface;
         int syncing;
@@ -561,7 +561,7 @@ namespace DevExpress.XtraGrid.Views.Grid
         internal virtual void PaintBandCaption(DataGridViewCellPaintingEventArgs e) { }
     }
 
-    public struct GridCell
+    public partial struct GridCell
     {
         public GridCell(int rowHandle, GridColumn column) { RowHandle = rowHandle; Column = column; }
         public int RowHandle { get; }

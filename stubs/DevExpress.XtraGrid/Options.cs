@@ -9,12 +9,12 @@ using DevExpress.XtraGrid.Views.Base;
 
 namespace DevExpress.XtraGrid.Views.Base
 {
-    public abstract class ViewOptionsBase
+    public abstract partial class ViewOptionsBase
     {
         internal Action Changed;
         protected void OnChanged() => Changed?.Invoke();
     }
-    public class ColumnViewOptionsBehavior : ViewOptionsBase
+    public partial class ColumnViewOptionsBehavior : ViewOptionsBase
     {
         bool editable = true, readOnly;
         public bool Editable { get => editable; set { editable = value; OnChanged(); } }
@@ -31,7 +31,7 @@ namespace DevExpress.XtraGrid.Views.Base
         public bool KeepFocusedRowOnUpdate { get; set; } = true;
         public bool SmartVertScrollBar { get; set; } = true;
     }
-    public class ColumnViewOptionsSelection : ViewOptionsBase
+    public partial class ColumnViewOptionsSelection : ViewOptionsBase
     {
         bool multiSelect;
         public bool MultiSelect { get => multiSelect; set { multiSelect = value; OnChanged(); } }
@@ -42,13 +42,13 @@ namespace DevExpress.XtraGrid.Views.Base
         public bool EnableAppearanceHideSelection { get; set; } = true;
         public bool InvertSelection { get; set; }
     }
-    public class ColumnViewOptionsView : ViewOptionsBase
+    public partial class ColumnViewOptionsView : ViewOptionsBase
     {
         public bool ShowViewCaption { get; set; }
         public ShowFilterPanelMode ShowFilterPanelMode { get; set; }
         public bool ShowButtonMode { get; set; }
     }
-    public class ColumnViewOptionsFilter : ViewOptionsBase
+    public partial class ColumnViewOptionsFilter : ViewOptionsBase
     {
         public bool AllowFilterEditor { get; set; } = true;
         public bool AllowColumnMRUFilterList { get; set; } = true;
@@ -59,7 +59,7 @@ namespace DevExpress.XtraGrid.Views.Base
         public bool ShowAllTableValuesInFilterPopup { get; set; }
         public DefaultBoolean ShowCustomFunctions { get; set; }
     }
-    public class ColumnViewOptionsFind : ViewOptionsBase
+    public partial class ColumnViewOptionsFind : ViewOptionsBase
     {
         public bool AllowFindPanel { get; set; } = true;
         public bool AlwaysVisible { get; set; }
@@ -69,7 +69,7 @@ namespace DevExpress.XtraGrid.Views.Base
         public int FindDelay { get; set; } = 1000;
         public string FindNullPrompt { get; set; } = "";
     }
-    public class ViewPrintOptionsBase
+    public partial class ViewPrintOptionsBase
     {
         public bool AutoWidth { get; set; } = true;
         public bool PrintGroupFooter { get; set; } = true;
@@ -82,13 +82,13 @@ namespace DevExpress.XtraGrid.Views.Base
         public bool UsePrintStyles { get; set; } = true;
         public bool EnableAppearanceEvenRow { get; set; }
     }
-    public class ViewOptionsClipboard
+    public partial class ViewOptionsClipboard
     {
         public DefaultBoolean CopyColumnHeaders { get; set; } = DefaultBoolean.Default;
         public DefaultBoolean AllowCopy { get; set; } = DefaultBoolean.Default;
         public DefaultBoolean PasteMode { get; set; }
     }
-    public class ColumnViewOptionsMenu
+    public partial class ColumnViewOptionsMenu
     {
         public bool EnableColumnMenu { get; set; } = true;
         public bool EnableFooterMenu { get; set; } = true;
@@ -101,14 +101,14 @@ namespace DevExpress.XtraGrid.Views.Base
         public bool ShowConditionalFormattingItem { get; set; }
         public bool ShowGroupSummaryEditorItem { get; set; }
     }
-    public class ColumnViewOptionsHint
+    public partial class ColumnViewOptionsHint
     {
         public bool ShowColumnHeaderHints { get; set; } = true;
         public bool ShowCellHints { get; set; } = true;
         public bool ShowBandHeaderHints { get; set; } = true;
         public bool ShowFooterHints { get; set; } = true;
     }
-    public class ColumnViewOptionsNavigation
+    public partial class ColumnViewOptionsNavigation
     {
         public bool EnterMoveNextColumn { get; set; }
         public bool AutoFocusNewRow { get; set; }
@@ -121,7 +121,7 @@ namespace DevExpress.XtraGrid.Views.Grid
 {
     using DevExpress.XtraGrid.Views.Base;
 
-    public class GridOptionsView : ColumnViewOptionsView
+    public partial class GridOptionsView : ColumnViewOptionsView
     {
         bool showIndicator = true, showColumnHeaders = true, rowAutoHeight, columnAutoWidth = true;
         public bool ShowIndicator { get => showIndicator; set { showIndicator = value; OnChanged(); } }
@@ -154,14 +154,14 @@ namespace DevExpress.XtraGrid.Views.Grid
         public int GroupFooterShowMode { get; set; }
         public bool BestFitMaxRowCount { get; set; }
     }
-    public class GridOptionsSelection : ColumnViewOptionsSelection
+    public partial class GridOptionsSelection : ColumnViewOptionsSelection
     {
         public int CheckBoxSelectorColumnWidth { get; set; }
         public DefaultBoolean ShowCheckBoxSelectorInColumnHeader { get; set; } = DefaultBoolean.Default;
         public bool UseIndicatorForSelection { get; set; } = true;
         public bool ResetSelectionClickOutsideCheckboxSelector { get; set; }
     }
-    public class GridOptionsBehavior : ColumnViewOptionsBehavior
+    public partial class GridOptionsBehavior : ColumnViewOptionsBehavior
     {
         public bool AutoExpandAllGroups { get; set; }
         public bool AllowFixedGroups { get; set; }
@@ -169,7 +169,7 @@ namespace DevExpress.XtraGrid.Views.Grid
         public bool CopyToClipboardWithColumnHeaders { get; set; } = true;
         public bool AllowPartialGroups { get; set; }
     }
-    public class GridOptionsCustomization
+    public partial class GridOptionsCustomization
     {
         public bool AllowColumnMoving { get; set; } = true;
         public bool AllowColumnResizing { get; set; } = true;
@@ -186,20 +186,20 @@ namespace DevExpress.XtraGrid.Views.Grid
         public DefaultBoolean AllowMergedGrouping { get; set; } = DefaultBoolean.Default;
         public DefaultBoolean AllowSortAnimation { get; set; } = DefaultBoolean.Default;
     }
-    public class GridOptionsFilter : ColumnViewOptionsFilter
+    public partial class GridOptionsFilter : ColumnViewOptionsFilter
     {
         public bool AllowMultiSelectInCheckedFilterPopup { get; set; } = true;
         public DefaultBoolean ColumnFilterPopupMode { get; set; }
     }
-    public class GridOptionsPrint : ViewPrintOptionsBase
+    public partial class GridOptionsPrint : ViewPrintOptionsBase
     {
         public bool PrintSelectedRowsOnly { get; set; }
         public bool PrintFilterInfo { get; set; }
         public bool PrintPreview { get; set; }
         public bool PrintBandHeader { get; set; } = true;
     }
-    public class GridOptionsMenu : ColumnViewOptionsMenu { }
-    public class GridOptionsDetail
+    public partial class GridOptionsMenu : ColumnViewOptionsMenu { }
+    public partial class GridOptionsDetail
     {
         public bool EnableMasterViewMode { get; set; } = true;
         public bool ShowDetailTabs { get; set; } = true;
@@ -209,7 +209,7 @@ namespace DevExpress.XtraGrid.Views.Grid
     }
 
     /// <summary>Appearance of the parts of a grid view.</summary>
-    public class GridViewAppearances
+    public partial class GridViewAppearances
     {
         AppearanceObject a(string n) => new AppearanceObject(n);
         public AppearanceObject Row { get; } = new AppearanceObject("Row");
@@ -244,7 +244,7 @@ namespace DevExpress.XtraGrid.Views.Grid
         public AppearanceObject FocusedCellSelected { get; } = new AppearanceObject("FocusedCellSelected");
         public AppearanceObject BandPanelBackground { get; } = new AppearanceObject("BandPanelBackground");
     }
-    public class GridViewPrintAppearances : GridViewAppearances
+    public partial class GridViewPrintAppearances : GridViewAppearances
     {
         public AppearanceObject Lines { get; } = new AppearanceObject("Lines");
     }

@@ -5,7 +5,7 @@ namespace DevExpress.XtraPrinting
     public enum XlsExportMode { SingleFile, SingleFilePageByPage, DifferentFiles }
     public enum TextExportMode { Value, Text }
 
-    public class XlsExportOptions
+    public partial class XlsExportOptions
     {
         public XlsExportOptions() { }
         public XlsExportOptions(TextExportMode textExportMode) { TextExportMode = textExportMode; }
@@ -16,5 +16,5 @@ namespace DevExpress.XtraPrinting
         public bool ShowGridLines { get; set; }
         public bool ExportHyperlinks { get; set; } = true;
     }
-    public class XlsxExportOptions : XlsExportOptions { }
+    public partial class XlsxExportOptions : XlsExportOptions { }
 }

@@ -21,41 +21,41 @@ namespace DevExpress.XtraTreeList
     public enum TreeListMenuType { Column, Footer, Node, User }
     public enum NodeCheckBoxStyle { Default, Check, Radio }
 
-    public class NodeEventArgs : EventArgs
+    public partial class NodeEventArgs : EventArgs
     {
         public NodeEventArgs(TreeListNode node) { Node = node; }
         public TreeListNode Node { get; }
     }
     public delegate void NodeEventHandler(object sender, NodeEventArgs e);
 
-    public class FocusedNodeChangedEventArgs : NodeEventArgs
+    public partial class FocusedNodeChangedEventArgs : NodeEventArgs
     {
         public FocusedNodeChangedEventArgs(TreeListNode oldNode, TreeListNode node) : base(node) { OldNode = oldNode; }
         public TreeListNode OldNode { get; }
     }
     public delegate void FocusedNodeChangedEventHandler(object sender, FocusedNodeChangedEventArgs e);
 
-    public class BeforeFocusNodeEventArgs : FocusedNodeChangedEventArgs
+    public partial class BeforeFocusNodeEventArgs : FocusedNodeChangedEventArgs
     {
         public BeforeFocusNodeEventArgs(TreeListNode oldNode, TreeListNode node) : base(oldNode, node) { }
         public bool CanFocus { get; set; } = true;
     }
     public delegate void BeforeFocusNodeEventHandler(object sender, BeforeFocusNodeEventArgs e);
 
-    public class BeforeExpandEventArgs : NodeEventArgs
+    public partial class BeforeExpandEventArgs : NodeEventArgs
     {
         public BeforeExpandEventArgs(TreeListNode node) : base(node) { }
         public bool CanExpand { get; set; } = true;
     }
     public delegate void BeforeExpandEventHandler(object sender, BeforeExpandEventArgs e);
-    public class BeforeCollapseEventArgs : NodeEventArgs
+    public partial class BeforeCollapseEventArgs : NodeEventArgs
     {
         public BeforeCollapseEventArgs(TreeListNode node) : base(node) { }
         public bool CanCollapse { get; set; } = true;
     }
     public delegate void BeforeCollapseEventHandler(object sender, BeforeCollapseEventArgs e);
 
-    public class CheckNodeEventArgs : NodeEventArgs
+    public partial class CheckNodeEventArgs : NodeEventArgs
     {
         public CheckNodeEventArgs(TreeListNode node, CheckState prevState, CheckState state) : base(node) { PrevState = prevState; State = state; }
         public CheckState PrevState { get; }
@@ -64,7 +64,7 @@ namespace DevExpress.XtraTreeList
     }
     public delegate void CheckNodeEventHandler(object sender, CheckNodeEventArgs e);
 
-    public class CellValueChangedEventArgs : NodeEventArgs
+    public partial class CellValueChangedEventArgs : NodeEventArgs
     {
         public CellValueChangedEventArgs(TreeListColumn column, TreeListNode node, object value) : base(node) { Column = column; Value = value; }
         public TreeListColumn Column { get; }
@@ -73,14 +73,14 @@ namespace DevExpress.XtraTreeList
     }
     public delegate void CellValueChangedEventHandler(object sender, CellValueChangedEventArgs e);
 
-    public class ColumnChangedEventArgs : EventArgs
+    public partial class ColumnChangedEventArgs : EventArgs
     {
         public ColumnChangedEventArgs(TreeListColumn column) { Column = column; }
         public TreeListColumn Column { get; }
     }
     public delegate void ColumnChangedEventHandler(object sender, ColumnChangedEventArgs e);
 
-    public class GetCustomNodeCellEditEventArgs : NodeEventArgs
+    public partial class GetCustomNodeCellEditEventArgs : NodeEventArgs
     {
         public GetCustomNodeCellEditEventArgs(TreeListColumn column, TreeListNode node, RepositoryItem item) : base(node) { Column = column; RepositoryItem = item; }
         public TreeListColumn Column { get; }
@@ -88,7 +88,7 @@ namespace DevExpress.XtraTreeList
     }
     public delegate void GetCustomNodeCellEditEventHandler(object sender, GetCustomNodeCellEditEventArgs e);
 
-    public class GetCustomNodeCellStyleEventArgs : NodeEventArgs
+    public partial class GetCustomNodeCellStyleEventArgs : NodeEventArgs
     {
         public GetCustomNodeCellStyleEventArgs(TreeListColumn column, TreeListNode node, AppearanceObject appearance) : base(node) { Column = column; Appearance = appearance; }
         public TreeListColumn Column { get; }
@@ -97,7 +97,7 @@ namespace DevExpress.XtraTreeList
     public delegate void GetCustomNodeCellStyleEventHandler(object sender, GetCustomNodeCellStyleEventArgs e);
 
     /// <summary>A node cell about to be drawn: set CellText or Appearance, or draw it yourself and set Handled.</summary>
-    public class CustomDrawNodeCellEventArgs : EventArgs
+    public partial class CustomDrawNodeCellEventArgs : EventArgs
     {
         internal Action defaultDraw;
         public CustomDrawNodeCellEventArgs(GraphicsCache cache, Rectangle bounds, AppearanceObject appearance, TreeListNode node, TreeListColumn column, object cellValue, string cellText)
@@ -117,7 +117,7 @@ namespace DevExpress.XtraTreeList
     }
     public delegate void CustomDrawNodeCellEventHandler(object sender, CustomDrawNodeCellEventArgs e);
 
-    public class CustomDrawNodeIndicatorEventArgs : EventArgs
+    public partial class CustomDrawNodeIndicatorEventArgs : EventArgs
     {
         public CustomDrawNodeIndicatorEventArgs(GraphicsCache cache, TreeListNode node, Rectangle bounds) { Cache = cache; Node = node; Bounds = bounds; }
         public GraphicsCache Cache { get; }
@@ -135,7 +135,7 @@ namespace DevExpress.XtraTreeList
     }
     public delegate void CustomDrawNodeIndicatorEventHandler(object sender, CustomDrawNodeIndicatorEventArgs e);
 
-    public class CustomDrawColumnHeaderEventArgs : EventArgs
+    public partial class CustomDrawColumnHeaderEventArgs : EventArgs
     {
         public CustomDrawColumnHeaderEventArgs(GraphicsCache cache, TreeListColumn column, Rectangle bounds, string caption) { Cache = cache; Column = column; Bounds = bounds; Caption = caption; }
         public GraphicsCache Cache { get; }
@@ -152,14 +152,14 @@ namespace DevExpress.XtraTreeList
     }
     public delegate void CustomDrawColumnHeaderEventHandler(object sender, CustomDrawColumnHeaderEventArgs e);
 
-    public class CalcNodeHeightEventArgs : NodeEventArgs
+    public partial class CalcNodeHeightEventArgs : NodeEventArgs
     {
         public CalcNodeHeightEventArgs(TreeListNode node, int height) : base(node) { NodeHeight = height; }
         public int NodeHeight { get; set; }
     }
     public delegate void CalcNodeHeightEventHandler(object sender, CalcNodeHeightEventArgs e);
 
-    public class CustomColumnDisplayTextEventArgs : EventArgs
+    public partial class CustomColumnDisplayTextEventArgs : EventArgs
     {
         public CustomColumnDisplayTextEventArgs(TreeListNode node, TreeListColumn column, object value, string displayText) { Node = node; Column = column; Value = value; DisplayText = displayText; }
         public TreeListNode Node { get; }
@@ -169,7 +169,7 @@ namespace DevExpress.XtraTreeList
     }
     public delegate void CustomColumnDisplayTextEventHandler(object sender, CustomColumnDisplayTextEventArgs e);
 
-    public class RowCellClickEventArgs : DXMouseEventArgs
+    public partial class RowCellClickEventArgs : DXMouseEventArgs
     {
         public RowCellClickEventArgs(MouseEventArgs me, TreeListNode node, TreeListColumn column) : base(me.Button, me.Clicks, me.X, me.Y, me.Delta) { Node = node; Column = column; }
         public TreeListNode Node { get; }
@@ -178,7 +178,7 @@ namespace DevExpress.XtraTreeList
     }
     public delegate void RowCellClickEventHandler(object sender, RowCellClickEventArgs e);
 
-    public class RowClickEventArgs : DXMouseEventArgs
+    public partial class RowClickEventArgs : DXMouseEventArgs
     {
         public RowClickEventArgs(MouseEventArgs me, TreeListNode node) : base(me.Button, me.Clicks, me.X, me.Y, me.Delta) { Node = node; }
         public TreeListNode Node { get; }
@@ -186,7 +186,7 @@ namespace DevExpress.XtraTreeList
     }
     public delegate void RowClickEventHandler(object sender, RowClickEventArgs e);
 
-    public class PopupMenuShowingEventArgs : EventArgs
+    public partial class PopupMenuShowingEventArgs : EventArgs
     {
         public PopupMenuShowingEventArgs(DevExpress.Utils.Menu.DXPopupMenu menu, TreeListHitInfo hitInfo, Point point) { Menu = menu; HitInfo = hitInfo; Point = point; }
         public DevExpress.Utils.Menu.DXPopupMenu Menu { get; }
@@ -197,7 +197,7 @@ namespace DevExpress.XtraTreeList
     }
     public delegate void PopupMenuShowingEventHandler(object sender, PopupMenuShowingEventArgs e);
 
-    public class FilterPopupExcelQueryFilterCriteriaEventArgs : EventArgs
+    public partial class FilterPopupExcelQueryFilterCriteriaEventArgs : EventArgs
     {
         public FilterPopupExcelQueryFilterCriteriaEventArgs(TreeListColumn column) { Column = column; }
         public TreeListColumn Column { get; }
@@ -205,7 +205,7 @@ namespace DevExpress.XtraTreeList
     }
     public delegate void FilterPopupExcelQueryFilterCriteriaEventHandler(object sender, FilterPopupExcelQueryFilterCriteriaEventArgs e);
 
-    public class CompareNodeValuesEventArgs : EventArgs
+    public partial class CompareNodeValuesEventArgs : EventArgs
     {
         public CompareNodeValuesEventArgs(TreeListNode node1, TreeListNode node2, object value1, object value2, TreeListColumn column, SortOrder order)
         { Node1 = node1; Node2 = node2; NodeValue1 = value1; NodeValue2 = value2; Column = column; SortOrder = order; }
@@ -220,7 +220,7 @@ namespace DevExpress.XtraTreeList
     public delegate void CompareNodeValuesEventHandler(object sender, CompareNodeValuesEventArgs e);
 
     /// <summary>What lies under a point of a tree list.</summary>
-    public class TreeListHitInfo
+    public partial class TreeListHitInfo
     {
         public HitInfoType HitInfoType { get; internal set; }
         public TreeListNode Node { get; internal set; }
@@ -236,7 +236,7 @@ namespace DevExpress.XtraTreeList
         public bool IsValid => HitInfoType != HitInfoType.None;
     }
 
-    public class TreeListOptionsView
+    public partial class TreeListOptionsView
     {
         internal Action Changed;
         bool showIndicator = true, showColumns = true, showCheckBoxes, showHorz = true, showVert = true, showRoot = true, showButtons = true;
@@ -270,7 +270,7 @@ namespace DevExpress.XtraTreeList
         public bool ShowCaption { get; set; }
         public bool RootCheckBoxStyle { get; set; }
     }
-    public class TreeListOptionsBehavior
+    public partial class TreeListOptionsBehavior
     {
         public bool Editable { get; set; } = true;
         public bool ReadOnly { get; set; }
@@ -297,7 +297,7 @@ namespace DevExpress.XtraTreeList
         public bool AllowIncrementalSearch { get; set; }
     }
     public enum DragNodesMode { None, Single, Multiple, Standard, Advanced }
-    public class TreeListOptionsSelection
+    public partial class TreeListOptionsSelection
     {
         internal Action Changed;
         bool multiSelect;
@@ -311,7 +311,7 @@ namespace DevExpress.XtraTreeList
         public DevExpress.XtraTreeList.TreeListMultiSelectMode MultiSelectMode { get; set; }
     }
     public enum TreeListMultiSelectMode { RowSelect, CellSelect }
-    public class TreeListOptionsCustomization
+    public partial class TreeListOptionsCustomization
     {
         public bool AllowColumnMoving { get; set; } = true;
         public bool AllowColumnResizing { get; set; } = true;
@@ -323,7 +323,7 @@ namespace DevExpress.XtraTreeList
         public bool ShowBandsInCustomizationForm { get; set; } = true;
         public bool AllowChangeColumnParent { get; set; }
     }
-    public class TreeListOptionsFilter
+    public partial class TreeListOptionsFilter
     {
         public bool AllowFilterEditor { get; set; } = true;
         public bool AllowColumnMRUFilterList { get; set; } = true;
@@ -332,8 +332,8 @@ namespace DevExpress.XtraTreeList
         public bool ShowAllValuesInFilterPopup { get; set; }
     }
     public enum FilterMode { Default, Standard, Smart, Extended, ParentBranch, EntireBranch, Matches }
-    public class TreeListOptionsMenu { public bool EnableColumnMenu { get; set; } = true; public bool EnableFooterMenu { get; set; } = true; public bool EnableNodeMenu { get; set; } = true; public bool ShowAutoFilterRowItem { get; set; } = true; }
-    public class TreeListOptionsFind
+    public partial class TreeListOptionsMenu { public bool EnableColumnMenu { get; set; } = true; public bool EnableFooterMenu { get; set; } = true; public bool EnableNodeMenu { get; set; } = true; public bool ShowAutoFilterRowItem { get; set; } = true; }
+    public partial class TreeListOptionsFind
     {
         public bool AllowFindPanel { get; set; }
         public bool AlwaysVisible { get; set; }
@@ -341,11 +341,11 @@ namespace DevExpress.XtraTreeList
         public bool ShowCloseButton { get; set; } = true;
         public DevExpress.XtraTreeList.FilterMode FindMode { get; set; }
     }
-    public class TreeListOptionsPrint { public bool PrintTree { get; set; } = true; public bool PrintPageHeader { get; set; } = true; public bool AutoWidth { get; set; } = true; public bool PrintTreeButtons { get; set; } = true; }
-    public class TreeListOptionsClipboard { public DefaultBoolean AllowCopy { get; set; } = DefaultBoolean.Default; public DefaultBoolean CopyColumnHeaders { get; set; } = DefaultBoolean.Default; }
-    public class TreeListOptionsNavigation { public bool EnterMovesNextColumn { get; set; } public bool AutoMoveRowFocus { get; set; } = true; public bool AutoFocusNewNode { get; set; } public bool UseTabKey { get; set; } = true; }
+    public partial class TreeListOptionsPrint { public bool PrintTree { get; set; } = true; public bool PrintPageHeader { get; set; } = true; public bool AutoWidth { get; set; } = true; public bool PrintTreeButtons { get; set; } = true; }
+    public partial class TreeListOptionsClipboard { public DefaultBoolean AllowCopy { get; set; } = DefaultBoolean.Default; public DefaultBoolean CopyColumnHeaders { get; set; } = DefaultBoolean.Default; }
+    public partial class TreeListOptionsNavigation { public bool EnterMovesNextColumn { get; set; } public bool AutoMoveRowFocus { get; set; } = true; public bool AutoFocusNewNode { get; set; } public bool UseTabKey { get; set; } = true; }
 
-    public class TreeListAppearanceCollection
+    public partial class TreeListAppearanceCollection
     {
         public AppearanceObject Row { get; } = new AppearanceObject("Row");
         public AppearanceObject EvenRow { get; } = new AppearanceObject("EvenRow");

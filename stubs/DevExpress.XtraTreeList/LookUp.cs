@@ -9,7 +9,7 @@ using DevExpress.XtraTreeList.Nodes;
 
 namespace DevExpress.XtraEditors.Repository
 {
-    public class RepositoryItemTreeListLookUpEdit : RepositoryItemPopupBase
+    public partial class RepositoryItemTreeListLookUpEdit : RepositoryItemPopupBase
     {
         TreeList treeList;
         public override string EditorTypeName => "TreeListLookUpEdit";
@@ -41,7 +41,7 @@ namespace DevExpress.XtraEditors.Repository
 namespace DevExpress.XtraEditors
 {
     /// <summary>A drop-down editor whose list is a tree: picking a node (click, Enter) sets EditValue to its ValueMember.</summary>
-    public class TreeListLookUpEdit : PopupBaseEdit
+    public partial class TreeListLookUpEdit : PopupBaseEdit
     {
         public TreeListLookUpEdit() { OnPropertiesChanged(); }
         internal override RepositoryItem CreateRepositoryItem() => new RepositoryItemTreeListLookUpEdit();

@@ -13,7 +13,7 @@ using DevExpress.XtraEditors.Repository;
 namespace DevExpress.XtraTreeList.Nodes
 {
     /// <summary>A node of a tree list: a row with a value for each column, child nodes, a check state.</summary>
-    public class TreeListNode
+    public partial class TreeListNode
     {
         internal TreeList treeList;
         internal TreeListNode parent;
@@ -110,7 +110,7 @@ namespace DevExpress.XtraTreeList.Nodes
     }
 
     /// <summary>The child nodes of a node (or the root nodes of a tree list).</summary>
-    public class TreeListNodes : IEnumerable<TreeListNode>, IList
+    public partial class TreeListNodes : IEnumerable<TreeListNode>, IList
     {
         readonly List<TreeListNode> list = new List<TreeListNode>();
         internal TreeList treeList;
@@ -175,7 +175,7 @@ namespace DevExpress.XtraTreeList.Nodes
 namespace DevExpress.XtraTreeList.Nodes.Operations
 {
     /// <summary>An operation run on nodes by TreeList.NodesIterator.</summary>
-    public abstract class TreeListOperation
+    public abstract partial class TreeListOperation
     {
         public abstract void Execute(TreeListNode node);
         public virtual bool NeedsVisitChildren(TreeListNode node) => true;
@@ -184,7 +184,7 @@ namespace DevExpress.XtraTreeList.Nodes.Operations
         public virtual void FinalizeOperation() { }
     }
 
-    public class TreeListNodesIterator
+    public partial class TreeListNodesIterator
     {
         readonly TreeList treeList;
         internal TreeListNodesIterator(TreeList treeList) { this.treeList = treeList; }
@@ -217,7 +217,7 @@ namespace DevExpress.XtraTreeList.Columns
 {
     public enum FixedStyle { None, Left, Right }
 
-    public class TreeListOptionsColumn
+    public partial class TreeListOptionsColumn
     {
         public bool AllowEdit { get; set; } = true;
         public bool ReadOnly { get; set; }
@@ -234,14 +234,14 @@ namespace DevExpress.XtraTreeList.Columns
         public bool AllowIncrementalSearch { get; set; } = true;
         public bool ShowInExpressionEditor { get; set; } = true;
     }
-    public class TreeListOptionsColumnFilter
+    public partial class TreeListOptionsColumnFilter
     {
         public bool AllowFilter { get; set; } = true;
         public bool AllowAutoFilter { get; set; } = true;
     }
 
     /// <summary>A column of a tree list: shows FieldName of each node, edited with ColumnEdit.</summary>
-    public class TreeListColumn : Component
+    public partial class TreeListColumn : Component
     {
         internal TreeList treeList;
         string caption = "", fieldName = "";
@@ -294,14 +294,14 @@ namespace DevExpress.XtraTreeList.Columns
         public override string ToString() => GetCaption();
     }
 
-    public class TreeListColumnFilterInfo
+    public partial class TreeListColumnFilterInfo
     {
         public TreeListColumnFilterInfo() { }
         public TreeListColumnFilterInfo(string filterString) { FilterString = filterString; }
         public string FilterString { get; set; } = "";
     }
 
-    public class TreeListColumnCollection : CollectionBase, IEnumerable<TreeListColumn>
+    public partial class TreeListColumnCollection : CollectionBase, IEnumerable<TreeListColumn>
     {
         readonly TreeList treeList;
         public TreeListColumnCollection(TreeList treeList) { this.treeList = treeList; }
@@ -325,7 +325,7 @@ namespace DevExpress.XtraTreeList.Columns
         protected override void OnClearComplete() => treeList.OnColumnsChanged();
     }
 
-    public class TreeListBand
+    public partial class TreeListBand
     {
         internal TreeList treeList;
         public TreeListBand() { Columns = new TreeListBandColumnCollection(this); Bands = new TreeListBandCollection(null, this); }
@@ -344,9 +344,9 @@ namespace DevExpress.XtraTreeList.Columns
         public TreeListOptionsBand OptionsBand { get; } = new TreeListOptionsBand();
         public override string ToString() => Caption;
     }
-    public class TreeListOptionsBand { public bool AllowMove { get; set; } = true; public bool AllowSize { get; set; } = true; public bool FixedWidth { get; set; } public bool ShowCaption { get; set; } = true; }
+    public partial class TreeListOptionsBand { public bool AllowMove { get; set; } = true; public bool AllowSize { get; set; } = true; public bool FixedWidth { get; set; } public bool ShowCaption { get; set; } = true; }
 
-    public class TreeListBandColumnCollection : List<TreeListColumn>
+    public partial class TreeListBandColumnCollection : List<TreeListColumn>
     {
         readonly TreeListBand band;
         internal TreeListBandColumnCollection(TreeListBand band) { this.band = band; }
@@ -354,7 +354,7 @@ namespace DevExpress.XtraTreeList.Columns
         public void AddRange(TreeListColumn[] columns) { foreach (var c in columns) Add(c); }
     }
 
-    public class TreeListBandCollection : List<TreeListBand>
+    public partial class TreeListBandCollection : List<TreeListBand>
     {
         readonly TreeList treeList; readonly TreeListBand owner;
         internal TreeListBandCollection(TreeList treeList, TreeListBand owner) { this.treeList = treeList; this.owner = owner; }
@@ -375,7 +375,7 @@ namespace DevExpress.XtraTreeList
     using DevExpress.XtraTreeList.Nodes;
 
     /// <summary>The selected nodes of a tree list.</summary>
-    public class TreeListMultiSelection : IEnumerable<TreeListNode>, ICollection
+    public partial class TreeListMultiSelection : IEnumerable<TreeListNode>, ICollection
     {
         readonly TreeList treeList;
         internal readonly List<TreeListNode> list = new List<TreeListNode>();

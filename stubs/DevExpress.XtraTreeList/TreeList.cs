@@ -24,7 +24,7 @@ using DevExpress.XtraTreeList.Nodes.Operations;
 
 namespace DevExpress.XtraTreeList
 {
-    public class TreeList : EditorContainer, ISearchControlClient
+    public partial class TreeList : EditorContainer, ISearchControlClient
     {
         const int Indent = 18, CheckSize = 13;
         readonly GridSurface surface = new GridSurface();

@@ -23,11 +23,11 @@ namespace DevExpress.XtraVerticalGrid
     public enum LayoutViewStyle { BandsView, SingleRecordView, MultiRecordView }
     public enum PropertySort { NoSort, Alphabetical, Categorized, CategorizedAlphabetical }
 
-    public class VGridOptionsView { public bool AutoScaleBands { get; set; } public int LevelIndent { get; set; } = -1; public bool ShowButtons { get; set; } = true; public bool ShowRootLevelIndent { get; set; } = true; public bool ShowHorzLines { get; set; } = true; public bool ShowVertLines { get; set; } = true; public bool ShowRows { get; set; } = true; public int MinRowAutoHeight { get; set; } public bool ShowFocusedFrame { get; set; } = true; public bool ShowEmptyRowImage { get; set; } }
-    public class VGridOptionsBehavior { public bool Editable { get; set; } = true; public PropertySort PropertySort { get; set; } = PropertySort.Categorized; public bool ResizeRowHeaders { get; set; } = true; public bool ResizeRowValues { get; set; } = true; public bool UseEnterAsTab { get; set; } public bool AllowSortOnClick { get; set; } }
-    public class VGridOptionsFilter { public bool AllowFilter { get; set; } = true; }
-    public class VGridOptionsMenu { public bool EnableContextMenu { get; set; } }
-    public class VGridAppearanceCollection
+    public partial class VGridOptionsView { public bool AutoScaleBands { get; set; } public int LevelIndent { get; set; } = -1; public bool ShowButtons { get; set; } = true; public bool ShowRootLevelIndent { get; set; } = true; public bool ShowHorzLines { get; set; } = true; public bool ShowVertLines { get; set; } = true; public bool ShowRows { get; set; } = true; public int MinRowAutoHeight { get; set; } public bool ShowFocusedFrame { get; set; } = true; public bool ShowEmptyRowImage { get; set; } }
+    public partial class VGridOptionsBehavior { public bool Editable { get; set; } = true; public PropertySort PropertySort { get; set; } = PropertySort.Categorized; public bool ResizeRowHeaders { get; set; } = true; public bool ResizeRowValues { get; set; } = true; public bool UseEnterAsTab { get; set; } public bool AllowSortOnClick { get; set; } }
+    public partial class VGridOptionsFilter { public bool AllowFilter { get; set; } = true; }
+    public partial class VGridOptionsMenu { public bool EnableContextMenu { get; set; } }
+    public partial class VGridAppearanceCollection
     {
         public AppearanceObject RowHeaderPanel { get; } = new AppearanceObject();
         public AppearanceObject RecordValue { get; } = new AppearanceObject();
@@ -41,7 +41,7 @@ namespace DevExpress.XtraVerticalGrid
     }
 
     /// <summary>The rows of a vertical grid (or a row's child rows).</summary>
-    public class VGridRows : CollectionBase, IEnumerable<BaseRow>
+    public partial class VGridRows : CollectionBase, IEnumerable<BaseRow>
     {
         readonly VGridControl grid; readonly BaseRow parent;
         internal VGridRows(VGridControl grid, BaseRow parent) { this.grid = grid; this.parent = parent; }
@@ -61,7 +61,7 @@ namespace DevExpress.XtraVerticalGrid
     }
 
     /// <summary>A vertical grid: one row per property (caption and value).</summary>
-    public class VGridControl : EditorContainer
+    public partial class VGridControl : EditorContainer
     {
         readonly GridSurface surface = new GridSurface();
         readonly List<BaseRow> shown = new List<BaseRow>();
@@ -279,10 +279,10 @@ namespace DevExpress.XtraVerticalGrid
         public override Cursor Cursor { get => base.Cursor; set { base.Cursor = value; surface.Cursor = value; } }
     }
 
-    public class PropertyGridOptionsCollectionEditor { public bool AllowMultiSelect { get; set; } = true; }
+    public partial class PropertyGridOptionsCollectionEditor { public bool AllowMultiSelect { get; set; } = true; }
 
     /// <summary>A vertical grid of the properties of SelectedObject: its rows read and write them.</summary>
-    public class PropertyGridControl : VGridControl
+    public partial class PropertyGridControl : VGridControl
     {
         object selected;
         public object SelectedObject { get => selected; set { selected = value; RetrieveFields(); DataSourceChanged?.Invoke(this, EventArgs.Empty); } }
@@ -344,7 +344,7 @@ namespace DevExpress.XtraVerticalGrid
 
 namespace DevExpress.XtraVerticalGrid.Rows
 {
-    public class RowProperties
+    public partial class RowProperties
     {
         internal BaseRow row;
         object value;
@@ -362,9 +362,9 @@ namespace DevExpress.XtraVerticalGrid.Rows
         public Type RowType { get; set; }
         public string UnboundExpression { get; set; } = "";
     }
-    public class VGridOptionsRow { public bool AllowMove { get; set; } = true; public bool AllowSize { get; set; } = true; public bool AllowFocus { get; set; } = true; public bool AllowMoveToCustomizationForm { get; set; } = true; public bool ShowInCustomizationForm { get; set; } = true; public bool DblClickExpanding { get; set; } = true; }
+    public partial class VGridOptionsRow { public bool AllowMove { get; set; } = true; public bool AllowSize { get; set; } = true; public bool AllowFocus { get; set; } = true; public bool AllowMoveToCustomizationForm { get; set; } = true; public bool ShowInCustomizationForm { get; set; } = true; public bool DblClickExpanding { get; set; } = true; }
 
-    public abstract class BaseRow : Component
+    public abstract partial class BaseRow : Component
     {
         internal DevExpress.XtraVerticalGrid.VGridControl grid;
         internal BaseRow parentRow;
@@ -390,29 +390,29 @@ namespace DevExpress.XtraVerticalGrid.Rows
         public AppearanceObject AppearanceCell { get; } = new AppearanceObject();
         public bool Fixed { get; set; }
     }
-    public class EditorRow : BaseRow
+    public partial class EditorRow : BaseRow
     {
         public EditorRow() { }
         public EditorRow(string fieldName) : base(fieldName) { }
     }
-    public class CategoryRow : BaseRow
+    public partial class CategoryRow : BaseRow
     {
         public CategoryRow() { }
         public CategoryRow(string caption) { Properties.Caption = caption ?? ""; }
     }
-    public class MultiEditorRow : BaseRow { }
+    public partial class MultiEditorRow : BaseRow { }
 }
 
 namespace DevExpress.XtraVerticalGrid.Events
 {
     using DevExpress.XtraVerticalGrid.Rows;
 
-    public class RowEventArgs : EventArgs
+    public partial class RowEventArgs : EventArgs
     {
         public RowEventArgs(BaseRow row) { Row = row; }
         public BaseRow Row { get; }
     }
-    public class CellValueChangedEventArgs : RowEventArgs
+    public partial class CellValueChangedEventArgs : RowEventArgs
     {
         public CellValueChangedEventArgs(BaseRow row, int recordIndex, int cellIndex, object value) : base(row) { RecordIndex = recordIndex; CellIndex = cellIndex; Value = value; }
         public int RecordIndex { get; }
@@ -420,13 +420,13 @@ namespace DevExpress.XtraVerticalGrid.Events
         public object Value { get; }
     }
     public delegate void CellValueChangedEventHandler(object sender, CellValueChangedEventArgs e);
-    public class FocusedRowChangedEventArgs : RowEventArgs
+    public partial class FocusedRowChangedEventArgs : RowEventArgs
     {
         public FocusedRowChangedEventArgs(BaseRow row, BaseRow oldRow) : base(row) { OldRow = oldRow; }
         public BaseRow OldRow { get; }
     }
     public delegate void FocusedRowChangedEventHandler(object sender, FocusedRowChangedEventArgs e);
-    public class GetCustomRowCellEditEventArgs : RowEventArgs
+    public partial class GetCustomRowCellEditEventArgs : RowEventArgs
     {
         public GetCustomRowCellEditEventArgs(BaseRow row, int recordIndex, RepositoryItem item) : base(row) { RecordIndex = recordIndex; RepositoryItem = item; }
         public int RecordIndex { get; }
@@ -434,7 +434,7 @@ namespace DevExpress.XtraVerticalGrid.Events
         public RepositoryItem RepositoryItem { get; set; }
     }
     public delegate void GetCustomRowCellEditEventHandler(object sender, GetCustomRowCellEditEventArgs e);
-    public class CustomDrawRowHeaderCellEventArgs : RowEventArgs
+    public partial class CustomDrawRowHeaderCellEventArgs : RowEventArgs
     {
         public CustomDrawRowHeaderCellEventArgs(GraphicsCache cache, Rectangle bounds, BaseRow row, string caption) : base(row) { Cache = cache; Bounds = bounds; Caption = caption; }
         public GraphicsCache Cache { get; }
@@ -445,7 +445,7 @@ namespace DevExpress.XtraVerticalGrid.Events
         public AppearanceObject Appearance { get; } = new AppearanceObject();
     }
     public delegate void CustomDrawRowHeaderCellEventHandler(object sender, CustomDrawRowHeaderCellEventArgs e);
-    public class CustomDrawRowValueCellEventArgs : RowEventArgs
+    public partial class CustomDrawRowValueCellEventArgs : RowEventArgs
     {
         public CustomDrawRowValueCellEventArgs(GraphicsCache cache, Rectangle bounds, AppearanceObject appearance, BaseRow row, int recordIndex, object cellValue, string cellText) : base(row)
         { Cache = cache; Bounds = bounds; Appearance = appearance; RecordIndex = recordIndex; CellValue = cellValue; CellText = cellText; }

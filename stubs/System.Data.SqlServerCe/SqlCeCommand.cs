@@ -6,7 +6,7 @@ using System.Data.SQLite;
 
 namespace System.Data.SqlServerCe
 {
-    public sealed class SqlCeCommand : DbCommand
+    public sealed partial class SqlCeCommand : DbCommand
     {
         private readonly SqlCeParameterCollection _parameters = new SqlCeParameterCollection();
         private SQLiteCommand _sqlite;

@@ -15,7 +15,7 @@ using System.Linq;
 
 namespace System.Data.SqlServerCe
 {
-    public sealed class SqlCeConnection : DbConnection
+    public sealed partial class SqlCeConnection : DbConnection
     {
         private string _connectionString = "";
         private SQLiteConnection _sqlite;
@@ -124,7 +124,7 @@ namespace System.Data.SqlServerCe
         }
     }
 
-    internal sealed class SharedTransaction
+    internal sealed partial class SharedTransaction
     {
         internal SQLiteTransaction Sqlite;
         internal bool Ended;

@@ -4,7 +4,7 @@ using System.Data.Common;
 
 namespace System.Data.SqlServerCe
 {
-    public sealed class SqlCeDataAdapter : DbDataAdapter
+    public sealed partial class SqlCeDataAdapter : DbDataAdapter
     {
         public SqlCeDataAdapter(SqlCeCommand selectCommand)
         {

@@ -19,7 +19,7 @@ using System.Text;
 
 namespace System.Data.SqlServerCe
 {
-    internal static class SqlCeDialect
+    internal static partial class SqlCeDialect
     {
         private const string TablesView =
             "(SELECT name COLLATE NOCASE AS TABLE_NAME, 'TABLE' AS TABLE_TYPE FROM sqlite_master " +
@@ -110,7 +110,7 @@ namespace System.Data.SqlServerCe
             return change != null;
         }
 
-        internal sealed class ColumnChange
+        internal sealed partial class ColumnChange
         {
             private readonly string _table, _column, _type, _default;
 

@@ -6,7 +6,7 @@ using System.IO;
 
 namespace System.Data.SqlServerCe
 {
-    public sealed class SqlCeEngine : IDisposable
+    public sealed partial class SqlCeEngine : IDisposable
     {
         private readonly string _connectionString;
 

@@ -6,7 +6,7 @@ using System.Data.Common;
 
 namespace System.Data.SqlServerCe
 {
-    public sealed class SqlCeParameter : DbParameter
+    public sealed partial class SqlCeParameter : DbParameter
     {
         public SqlCeParameter(string parameterName, object value)
         {
@@ -25,7 +25,7 @@ namespace System.Data.SqlServerCe
         public override void ResetDbType() => DbType = DbType.Object;
     }
 
-    public sealed class SqlCeParameterCollection : DbParameterCollection
+    public sealed partial class SqlCeParameterCollection : DbParameterCollection
     {
         private readonly List<SqlCeParameter> _items = new List<SqlCeParameter>();
 

@@ -5,7 +5,7 @@ using System.Data.Common;
 
 namespace System.Data.SqlServerCe
 {
-    public sealed class SqlCeTransaction : DbTransaction
+    public sealed partial class SqlCeTransaction : DbTransaction
     {
         private readonly SqlCeConnection _connection;
         private readonly SharedTransaction _shared;

@@ -18,7 +18,7 @@ namespace System.Windows.Forms
         EntireItemDbleClick
     }
 
-    public class TreeListView : ListView
+    public partial class TreeListView : ListView
     {
         private const int IndentWidth = 16;
         private readonly TreeListViewItemCollection items;
@@ -224,7 +224,7 @@ namespace System.Windows.Forms
         }
     }
 
-    public class TreeListViewItem : ListViewItem
+    public partial class TreeListViewItem : ListViewItem
     {
         private readonly TreeListViewItemCollection items;
         private bool expanded;
@@ -240,7 +240,7 @@ namespace System.Windows.Forms
         }
 
         /// <summary>A sub-item (cell) of a TreeListViewItem.</summary>
-        public class TreeListViewSubItem : ListViewSubItem
+        public partial class TreeListViewSubItem : ListViewSubItem
         {
         }
 
@@ -326,7 +326,7 @@ namespace System.Windows.Forms
     }
 
     /// <summary>The items at one level of a tree: the top-level items of a TreeListView, or the children of an item.</summary>
-    public class TreeListViewItemCollection : CollectionBase
+    public partial class TreeListViewItemCollection : CollectionBase
     {
         private readonly TreeListView tree;
         private readonly TreeListViewItem parent;
@@ -345,7 +345,7 @@ namespace System.Windows.Forms
         }
 
         /// <summary>Compares two items by the text of a column; SortOrder Descending turns the order round.</summary>
-        public class TreeListViewItemCollectionComparer : IComparer
+        public partial class TreeListViewItemCollectionComparer : IComparer
         {
             public TreeListViewItemCollectionComparer()
             {

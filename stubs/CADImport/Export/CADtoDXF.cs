@@ -12,7 +12,7 @@ using System.Text;
 namespace CADImport.Export
 {
     /// <summary>Saves a drawing to a file.</summary>
-    public abstract class CADExport
+    public abstract partial class CADExport
     {
         protected CADExport(CADImage image)
         {
@@ -35,7 +35,7 @@ namespace CADImport.Export
 
 namespace CADImport.Export.DirectCADtoDXF
 {
-    public class CADtoDXF : CADExport
+    public partial class CADtoDXF : CADExport
     {
         private TextWriter w;
         private ulong next;

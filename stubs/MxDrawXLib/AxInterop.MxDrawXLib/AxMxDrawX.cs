@@ -16,7 +16,7 @@ using MxDrawXLib;
 namespace AxMxDrawXLib
 {
     /// <summary>The arguments of the dynamic-drawing event: the cursor in drawing coordinates and where to draw the preview.</summary>
-    public class _DMxDrawXEvents_DynWorldDrawEvent
+    public partial class _DMxDrawXEvents_DynWorldDrawEvent
     {
         public double dX;
         public double dY;
@@ -32,7 +32,7 @@ namespace AxMxDrawXLib
 
     public delegate void _DMxDrawXEvents_DynWorldDrawEventHandler(object sender, _DMxDrawXEvents_DynWorldDrawEvent e);
 
-    public class AxMxDrawX : Control, IMxDrawView
+    public partial class AxMxDrawX : Control, IMxDrawView
     {
         private readonly MxDrawDatabase db = new MxDrawDatabase();
         private readonly MxDrawPainter view = new MxDrawPainter();

@@ -10,13 +10,13 @@ using System.Collections.Generic;
 namespace MxDrawXLib
 {
     /// <summary>What a control does for the calls that act on the current drawing.</summary>
-    internal interface IMxDrawView
+    internal partial interface IMxDrawView
     {
         MxDrawDatabase ViewDatabase { get; }
         void ZoomAll();
     }
 
-    public class MxDrawApplication
+    public partial class MxDrawApplication
     {
         internal static MxDrawDatabase CurrentDatabase;
         internal static IMxDrawView CurrentView;
@@ -41,7 +41,7 @@ namespace MxDrawXLib
     }
 
     /// <summary>A drawing opened without a control.</summary>
-    public class MxDrawService
+    public partial class MxDrawService
     {
         private readonly MxDrawDatabase db = new MxDrawDatabase();
 
@@ -59,7 +59,7 @@ namespace MxDrawXLib
     /// those in or crossing a polygon; a filter (MxDrawResbuf) keeps only the type names (group code 5020) and the
     /// layers (8) it lists.
     /// </summary>
-    public class MxDrawSelectionSet
+    public partial class MxDrawSelectionSet
     {
         private readonly List<MxDrawEntity> items = new List<MxDrawEntity>();
 
@@ -104,7 +104,7 @@ namespace MxDrawXLib
     }
 
     /// <summary>Where a handler of the control's dynamic-drawing event draws its preview (shown until the next one).</summary>
-    public class MxDrawWorldDraw
+    public partial class MxDrawWorldDraw
     {
         internal readonly List<MxDrawEntity> Drawn = new List<MxDrawEntity>();
 
@@ -126,7 +126,7 @@ namespace MxDrawXLib
     /// order. An interactive request with nothing queued, or with a queued cancel, ends as cancelled
     /// (MCAD_McUiPrStatus.mcCancel), as if the user had pressed Esc.
     /// </summary>
-    public static class MxDrawUserInput
+    public static partial class MxDrawUserInput
     {
         private static readonly Queue<object> answers = new Queue<object>();
 
@@ -157,7 +157,7 @@ namespace MxDrawXLib
     }
 
     /// <summary>Tests of outlines against a polygon (a selection rectangle or polygon).</summary>
-    internal static class Hit
+    internal static partial class Hit
     {
         /// <summary>
         /// Window: every outline point lies inside the polygon. Crossing: some outline point lies inside, or some

@@ -9,7 +9,7 @@ using System.Collections.Generic;
 namespace MxDrawXLib
 {
     /// <summary>Anything the database holds: it has an id (0 until it is added to a database) and a handle.</summary>
-    public class MxDrawMcDbObject
+    public partial class MxDrawMcDbObject
     {
         private static readonly Dictionary<long, WeakReference> registry = new Dictionary<long, WeakReference>();
         private static long lastId = 0x1F0;
@@ -53,7 +53,7 @@ namespace MxDrawXLib
     }
 
     /// <summary>A drawing: layers, blocks, model space and text styles.</summary>
-    public class MxDrawDatabase
+    public partial class MxDrawDatabase
     {
         internal readonly MxDrawLayerTable Layers;
         internal readonly MxDrawBlockTable Blocks;
@@ -116,7 +116,7 @@ namespace MxDrawXLib
     }
 
     /// <summary>A layer: its name and colour.</summary>
-    public class MxDrawLayerTableRecord : MxDrawMcDbObject
+    public partial class MxDrawLayerTableRecord : MxDrawMcDbObject
     {
         private MxDrawMcCmColor color = new MxDrawMcCmColorClass { Index = 7 };
 
@@ -134,7 +134,7 @@ namespace MxDrawXLib
         public bool HasExtensionDictionary { get { return false; } }
     }
 
-    public class MxDrawLayerTable : MxDrawMcDbObject
+    public partial class MxDrawLayerTable : MxDrawMcDbObject
     {
         internal readonly List<MxDrawLayerTableRecord> Records = new List<MxDrawLayerTableRecord>();
 
@@ -165,7 +165,7 @@ namespace MxDrawXLib
         internal MxDrawLayerTableRecord Find(string name) { return GetAt(name, false); }
     }
 
-    public class MxDrawBlockTable : MxDrawMcDbObject
+    public partial class MxDrawBlockTable : MxDrawMcDbObject
     {
         internal readonly List<MxDrawBlockTableRecord> Records = new List<MxDrawBlockTableRecord>();
 
@@ -200,7 +200,7 @@ namespace MxDrawXLib
     }
 
     /// <summary>A block: model space or a block definition, with the entities it holds.</summary>
-    public class MxDrawBlockTableRecord : MxDrawMcDbObject
+    public partial class MxDrawBlockTableRecord : MxDrawMcDbObject
     {
         internal readonly List<MxDrawEntity> Entities = new List<MxDrawEntity>();
         internal MxDrawPoint Base = MxDrawPoint.Of(0, 0);
@@ -269,7 +269,7 @@ namespace MxDrawXLib
     /// Walks the entities a block holds when the iterator is made or started (those added meanwhile are not
     /// visited); erased ones are passed over. A new iterator stands on the first entity.
     /// </summary>
-    public class MxDrawBlockTableRecordIterator
+    public partial class MxDrawBlockTableRecordIterator
     {
         private readonly List<MxDrawEntity> source;
         private List<MxDrawEntity> list;
@@ -285,7 +285,7 @@ namespace MxDrawXLib
         private void Skip() { while (pos < list.Count && list[pos].Erased) pos++; }
     }
 
-    public class MxDrawLayerTableIterator
+    public partial class MxDrawLayerTableIterator
     {
         private readonly List<MxDrawLayerTableRecord> list;
         private int pos;
@@ -300,7 +300,7 @@ namespace MxDrawXLib
         private void Skip() { while (pos < list.Count && list[pos].Erased) pos++; }
     }
 
-    public class MxDrawBlockTableIterator
+    public partial class MxDrawBlockTableIterator
     {
         private readonly List<MxDrawBlockTableRecord> list;
         private int pos;

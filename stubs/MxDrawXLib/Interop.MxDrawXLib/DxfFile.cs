@@ -11,7 +11,7 @@ using System.Text;
 
 namespace MxDrawXLib
 {
-    internal static class DxfFile
+    internal static partial class DxfFile
     {
         private static readonly CultureInfo Inv = CultureInfo.InvariantCulture;
         private const double Deg = 180 / Math.PI;
@@ -126,7 +126,7 @@ namespace MxDrawXLib
                     foreach (var v in loop) { g(10, v.Pt.x); g(20, v.Pt.y); g(42, v.Bulge); }
                     g(97, 0);
                 }
-                g(75, 0); g(76, 1); g(98, 0);
+                g(75, hatch.HatchStyle); g(76, 1); g(98, 0);
             }
             else if (dim != null)
             {
@@ -332,7 +332,7 @@ namespace MxDrawXLib
         /// <summary>A hatch's boundary loops: polyline loops, and loops of line and arc edges.</summary>
         private static MxDrawHatch ReadHatch(Rec r)
         {
-            var h = new MxDrawHatch { PatternName = r.S(2, "SOLID") };
+            var h = new MxDrawHatch { PatternName = r.S(2, "SOLID"), HatchStyle = r.I(75) };
             var g = r.G;
             int i = g.FindIndex(p => p.Key == 91);
             if (i < 0) return h;

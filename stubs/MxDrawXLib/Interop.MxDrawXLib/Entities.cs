@@ -12,7 +12,7 @@ using System.Text.RegularExpressions;
 namespace MxDrawXLib
 {
     /// <summary>A 2D affine map: x' = A x + B y + E, y' = C x + D y + F.</summary>
-    internal struct Affine
+    internal partial struct Affine
     {
         public double A, B, C, D, E, F;
 
@@ -36,14 +36,14 @@ namespace MxDrawXLib
     }
 
     /// <summary>The entity members that the program reaches through the interface.</summary>
-    public interface IMxDrawEntity
+    public partial interface IMxDrawEntity
     {
         string Layer { get; set; }
         MxDrawMcCmColor TrueColor { get; set; }
         string LineType { get; set; }
     }
 
-    public class MxDrawEntity : MxDrawMcDbObject, IMxDrawEntity
+    public partial class MxDrawEntity : MxDrawMcDbObject, IMxDrawEntity
     {
         internal MxDrawBlockTableRecord Owner;
         internal string layer = "0";
@@ -219,13 +219,13 @@ namespace MxDrawXLib
         }
     }
 
-    public class MxDrawCurve : MxDrawEntity
+    public partial class MxDrawCurve : MxDrawEntity
     {
         public virtual MxDrawPoint GetStartPoint() { return MxDrawPoint.Of(0, 0); }
         public virtual MxDrawPoint GetEndPoint() { return MxDrawPoint.Of(0, 0); }
     }
 
-    public class MxDrawLine : MxDrawCurve
+    public partial class MxDrawLine : MxDrawCurve
     {
         internal MxDrawPoint Start = MxDrawPoint.Of(0, 0), End = MxDrawPoint.Of(0, 0);
 
@@ -240,7 +240,7 @@ namespace MxDrawXLib
         internal override List<double[]> Outline() { return new List<double[]> { new[] { Start.x, Start.y, End.x, End.y } }; }
     }
 
-    public class MxDrawCircle : MxDrawCurve
+    public partial class MxDrawCircle : MxDrawCurve
     {
         internal MxDrawPoint C = MxDrawPoint.Of(0, 0);
 
@@ -256,7 +256,7 @@ namespace MxDrawXLib
     }
 
     /// <summary>An arc counter-clockwise from StartAngle to EndAngle (radians).</summary>
-    public class MxDrawArc : MxDrawCurve
+    public partial class MxDrawArc : MxDrawCurve
     {
         internal MxDrawPoint C = MxDrawPoint.Of(0, 0);
 
@@ -278,7 +278,7 @@ namespace MxDrawXLib
     }
 
     /// <summary>An ellipse (or elliptical arc from StartAngle to EndAngle, parameters in radians).</summary>
-    public class MxDrawEllipse : MxDrawCurve
+    public partial class MxDrawEllipse : MxDrawCurve
     {
         internal MxDrawPoint C = MxDrawPoint.Of(0, 0), Major = MxDrawPoint.Of(1, 0);
         internal double StartAngle, EndAngle = 2 * Math.PI;
@@ -313,9 +313,9 @@ namespace MxDrawXLib
     }
 
     /// <summary>A polyline of vertices with bulges (the tangent of a quarter of each arc's angle; 0 for a straight segment).</summary>
-    public class MxDrawPolyline : MxDrawCurve
+    public partial class MxDrawPolyline : MxDrawCurve
     {
-        internal sealed class Vertex
+        internal sealed partial class Vertex
         {
             public MxDrawPoint Pt; public double Bulge, StartWidth, EndWidth;
         }
@@ -390,10 +390,10 @@ namespace MxDrawXLib
         }
     }
 
-    public class MxDrawPolylineClass : MxDrawPolyline { }
+    public partial class MxDrawPolylineClass : MxDrawPolyline { }
 
     /// <summary>A single-line text. With a horizontal or vertical mode other than left/baseline it stands at its alignment point.</summary>
-    public class MxDrawText : MxDrawEntity
+    public partial class MxDrawText : MxDrawEntity
     {
         internal MxDrawPoint Pos = MxDrawPoint.Of(0, 0), Align;
 
@@ -440,14 +440,14 @@ namespace MxDrawXLib
         }
     }
 
-    public class MxDrawAttributeDefinition : MxDrawText
+    public partial class MxDrawAttributeDefinition : MxDrawText
     {
         public string Tag { get; set; } = "";
         public override string Dxf0 { get { return "ATTDEF"; } }
     }
 
     /// <summary>A multiline text: lines split at \P, hanging from its location by its attachment (1 top left … 9 bottom right).</summary>
-    public class MxDrawMText : MxDrawEntity
+    public partial class MxDrawMText : MxDrawEntity
     {
         internal MxDrawPoint Loc = MxDrawPoint.Of(0, 0);
         internal int Attachment = 1;
@@ -512,7 +512,7 @@ namespace MxDrawXLib
     }
 
     /// <summary>An insert of a block: its entities placed at the position, scaled and turned.</summary>
-    public class MxDrawBlockReference : MxDrawEntity
+    public partial class MxDrawBlockReference : MxDrawEntity
     {
         internal MxDrawPoint Pos = MxDrawPoint.Of(0, 0);
         internal string BlockName = "";
@@ -564,11 +564,11 @@ namespace MxDrawXLib
     }
 
     /// <summary>A hatch: closed loops (vertices with bulges) filled with a pattern, drawn here as a solid fill.</summary>
-    public class MxDrawHatch : MxDrawEntity
+    public partial class MxDrawHatch : MxDrawEntity
     {
         internal List<List<MxDrawPolyline.Vertex>> Loops = new List<List<MxDrawPolyline.Vertex>>();
 
-        internal string PatternName = "SOLID";
+        public string PatternName { get; set; } = "SOLID";
         public override string Dxf0 { get { return "HATCH"; } }
 
         internal override void CopyGeometry()
@@ -597,7 +597,7 @@ namespace MxDrawXLib
     /// A dimension between two points, its text at the text position. A dimension read from a file draws with the
     /// block the file gives it; one without a block is a line between its points and its text.
     /// </summary>
-    public class MxDrawDimension : MxDrawEntity
+    public partial class MxDrawDimension : MxDrawEntity
     {
         internal MxDrawPoint P1 = MxDrawPoint.Of(0, 0), P2 = MxDrawPoint.Of(0, 0), TextPos = MxDrawPoint.Of(0, 0);
         internal string BlockName = "";
@@ -652,7 +652,7 @@ namespace MxDrawXLib
     /// An entity of a type the program defines (named by its GUID), holding the named values the program gives it.
     /// The program draws such entities itself; the stand-in draws nothing for them.
     /// </summary>
-    public class MxDrawCustomEntity : MxDrawEntity
+    public partial class MxDrawCustomEntity : MxDrawEntity
     {
         internal string TypeGuid = "";
         internal Dictionary<string, string> Strings = new Dictionary<string, string>();

@@ -8,7 +8,7 @@ using System.Drawing.Drawing2D;
 
 namespace MxDrawXLib
 {
-    internal sealed class MxDrawPainter
+    internal sealed partial class MxDrawPainter
     {
         /// <summary>Pixels per drawing unit, and the drawing point at the view's lower left corner.</summary>
         public double Scale = 1, OriginX, OriginY;

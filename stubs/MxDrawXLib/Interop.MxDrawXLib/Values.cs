@@ -54,7 +54,7 @@ namespace MxDrawXLib
     }
 
     /// <summary>A point of the drawing (x, y, z in drawing units).</summary>
-    public class MxDrawPoint
+    public partial class MxDrawPoint
     {
         public MxDrawPoint() { }
         internal MxDrawPoint(double x, double y, double z = 0) { this.x = x; this.y = y; this.z = z; }
@@ -79,10 +79,10 @@ namespace MxDrawXLib
         public override string ToString() { return x + "," + y + "," + z; }
     }
 
-    public class MxDrawPointClass : MxDrawPoint { }
+    public partial class MxDrawPointClass : MxDrawPoint { }
 
     /// <summary>A list of points.</summary>
-    public class MxDrawPoints
+    public partial class MxDrawPoints
     {
         internal readonly List<MxDrawPoint> List = new List<MxDrawPoint>();
 
@@ -93,10 +93,10 @@ namespace MxDrawXLib
         public void Add2(MxDrawPoint pt) { List.Add(pt.Copy()); }
     }
 
-    public class MxDrawPointsClass : MxDrawPoints { }
+    public partial class MxDrawPointsClass : MxDrawPoints { }
 
     /// <summary>A colour: by layer, by block, a colour index, or red/green/blue.</summary>
-    public class MxDrawMcCmColor
+    public partial class MxDrawMcCmColor
     {
         // colour index 0..256 (0 by block, 256 by layer), or -1 when the colour is given by red/green/blue
         internal int Index = (int)MCAD_COLOR.mcByLayer;
@@ -134,16 +134,16 @@ namespace MxDrawXLib
         }
     }
 
-    public class MxDrawMcCmColorClass : MxDrawMcCmColor { }
+    public partial class MxDrawMcCmColorClass : MxDrawMcCmColor { }
 
     /// <summary>
     /// A result buffer: a list of typed values (strings with their group codes, numbers, points, object ids). It
     /// carries arguments and results of the control's calls, extended data and selection filters (group code 5020:
     /// entity type names, comma-separated; 8: layer names).
     /// </summary>
-    public class MxDrawResbuf
+    public partial class MxDrawResbuf
     {
-        internal sealed class Entry
+        internal sealed partial class Entry
         {
             public int Code;
             public object Value;       // a string, or an object id (long) with the object in Obj when it is at hand
@@ -197,5 +197,5 @@ namespace MxDrawXLib
         }
     }
 
-    public class MxDrawResbufClass : MxDrawResbuf { }
+    public partial class MxDrawResbufClass : MxDrawResbuf { }
 }
