@@ -81,7 +81,7 @@ Partial Public Class ApplyBillRuleFrm
         End If
 
         '后台计算时阻止普通的计算窗体打开
-        RuleCheckFrm.IsOpen = False
+        CheckBillRulefrm.IsOpen = False
 
         qd_noDic = New Dictionary(Of String, Xml.XmlElement)
 
@@ -166,7 +166,7 @@ Partial Public Class ApplyBillRuleFrm
 
     End Sub
 
-    Private Sub gvwBillRule_RowCellClick(sender As Object, e As RowCellClickEventArgs) Handles gvwBillRule.RowCellClick
+    Private Sub gvwBillRule_RowCellClick(sender As Object, e As DevExpress.XtraGrid.Views.Grid.RowCellClickEventArgs) Handles gvwBillRule.RowCellClick
         If e.Column.FieldName.Equals("Addparam") = True Then
             ' The add-parameter dialog opens only for rows that already have a non-empty addstr.
             ' The row is refreshed after the dialog closes.
@@ -192,7 +192,7 @@ Partial Public Class ApplyBillRuleFrm
     ''' A change of specialty refreshes the element list, and a change of element refreshes the
     ''' count item list.
     ''' </summary>
-    Private Sub gvwBillRule_CellValueChanged(sender As Object, e As CellValueChangedEventArgs) Handles gvwBillRule.CellValueChanged
+    Private Sub gvwBillRule_CellValueChanged(sender As Object, e As DevExpress.XtraGrid.Views.Base.CellValueChangedEventArgs) Handles gvwBillRule.CellValueChanged
         Dim bRuleData As BillRuleSetData = gvwBillRule.GetFocusedRow
         If bRuleData IsNot Nothing Then
             Select Case e.Column.FieldName

@@ -70,7 +70,7 @@ Partial Public Class ApplyBillRuleFrm
 
 
 #Region "选择清单项"
-    Private Sub btnSelectBill_Click(sender As Object, e As EventArgs)
+    Private Sub btnSelectBill_Click(sender As Object, e As EventArgs) Handles btnSelectBill.Click
         Dim f As New BillQuotaDataFrm
         f.g_db = g_db
         f.SX = "清单"
@@ -123,7 +123,7 @@ Partial Public Class ApplyBillRuleFrm
 
 #End Region
 
-    Private Sub btnImportExl_Click(sender As Object, e As EventArgs)
+    Private Sub btnImportExl_Click(sender As Object, e As EventArgs) Handles btnImportExl.Click
         Dim OFD As New OpenFileDialog
         With OFD
             .Multiselect = False
@@ -238,7 +238,7 @@ Partial Public Class ApplyBillRuleFrm
     End Sub
 
 #Region "导出表格"
-    Private Sub btnExportExl_Click(sender As Object, e As EventArgs)
+    Private Sub btnExportExl_Click(sender As Object, e As EventArgs) Handles btnExportExl.Click
         Dim filepath As String
         Dim sfd As New SaveFileDialog()
         With sfd
@@ -258,7 +258,7 @@ Partial Public Class ApplyBillRuleFrm
     End Sub
 #End Region
 
-    Private Sub btnCollapse_Click(sender As Object, e As EventArgs)
+    Private Sub btnCollapse_Click(sender As Object, e As EventArgs) Handles btnCollapse.Click
         ' The button's glyph is the only record of the panel state: ▽ means expanded.
         If btnCollapse.Text = "▽" Then
             CharacterPanel.Visible = False
@@ -270,7 +270,7 @@ Partial Public Class ApplyBillRuleFrm
 
     End Sub
 #Region "特征"
-    Private Sub gvXmtz_CellValueChanged(sender As Object, e As CellValueChangedEventArgs)
+    Private Sub gvXmtz_CellValueChanged(sender As Object, e As CellValueChangedEventArgs) Handles gvXmtz.CellValueChanged
         '更新项目名称
         Dim rowIndex = gvXmtz.FocusedRowHandle
         Dim row As XmtzClass = gvXmtz.GetRow(rowIndex)
@@ -283,7 +283,7 @@ Partial Public Class ApplyBillRuleFrm
         gcBillRule.RefreshDataSource()
     End Sub
 
-    Private Sub gvXmtz_RowCellClick(sender As Object, e As DevExpress.XtraGrid.Views.Grid.RowCellClickEventArgs)
+    Private Sub gvXmtz_RowCellClick(sender As Object, e As DevExpress.XtraGrid.Views.Grid.RowCellClickEventArgs) Handles gvXmtz.RowCellClick
         ' The tick is toggled here on click and written to the database at once, rather than going
         ' through CellValueChanged.
         If e.Column.Equals(gccXmtzIsCheck) Then '是否选择
@@ -295,7 +295,7 @@ Partial Public Class ApplyBillRuleFrm
         End If
     End Sub
 
-    Private Sub gvXmtz_CustomDrawRowIndicator(sender As Object, e As RowIndicatorCustomDrawEventArgs)
+    Private Sub gvXmtz_CustomDrawRowIndicator(sender As Object, e As RowIndicatorCustomDrawEventArgs) Handles gvXmtz.CustomDrawRowIndicator
         If e.Info.IsRowIndicator Then
             ' Negative handles, such as group rows, keep their default text. Data rows are
             ' numbered from 1.
@@ -305,7 +305,7 @@ Partial Public Class ApplyBillRuleFrm
         End If
     End Sub
 
-    Private Sub btnAddXmtz_Click(sender As Object, e As EventArgs)
+    Private Sub btnAddXmtz_Click(sender As Object, e As EventArgs) Handles btnAddXmtz.Click
         Dim billObj As BillRuleSetData = gvwBillRule.GetFocusedRow
         If billObj Is Nothing Then Exit Sub
         Table_Xmtz.AddXmtzData(billObj.qd_no, tableKey, "自定义特征")
@@ -318,7 +318,7 @@ Partial Public Class ApplyBillRuleFrm
         gcBillRule.RefreshDataSource()
     End Sub
 
-    Private Sub btnDeleteXmtz_Click(sender As Object, e As EventArgs)
+    Private Sub btnDeleteXmtz_Click(sender As Object, e As EventArgs) Handles btnDeleteXmtz.Click
         Dim dataObj As XmtzClass = gvXmtz.GetFocusedRow()
         Dim i As Integer = 0
         If gvXmtz.GetSelectedRows.Length > 0 Then
@@ -337,7 +337,7 @@ Partial Public Class ApplyBillRuleFrm
         End If
     End Sub
 
-    Private Sub btnXmtzUp_Click(sender As Object, e As EventArgs)
+    Private Sub btnXmtzUp_Click(sender As Object, e As EventArgs) Handles btnXmtzUp.Click
         XmtzMove(True)
         Dim billData As BillRuleSetData = gvwBillRule.GetFocusedRow()
         If (billData Is Nothing) Then Exit Sub
@@ -345,7 +345,7 @@ Partial Public Class ApplyBillRuleFrm
         gcBillRule.RefreshDataSource()
     End Sub
 
-    Private Sub btnXmtzDown_Click(sender As Object, e As EventArgs)
+    Private Sub btnXmtzDown_Click(sender As Object, e As EventArgs) Handles btnXmtzDown.Click
         XmtzMove(False)
         Dim billData As BillRuleSetData = gvwBillRule.GetFocusedRow()
         If (billData Is Nothing) Then Exit Sub
@@ -356,7 +356,7 @@ Partial Public Class ApplyBillRuleFrm
 
 #End Region
 
-    Private Sub btnXmtzCall_Click(sender As Object, e As EventArgs)
+    Private Sub btnXmtzCall_Click(sender As Object, e As EventArgs) Handles btnXmtzCall.Click
         Dim billRow As BillRuleSetData = gvwBillRule.GetFocusedRow()
         If billRow Is Nothing Then Exit Sub
         Dim lisproperty As New List(Of ProperNameClass)
@@ -518,7 +518,7 @@ Partial Public Class ApplyBillRuleFrm
         ' Skips only rows whose name and content are both empty and which are unticked. An
         ' unticked row with text, or a ticked blank row, is still listed.
         Dim q = From row As XmtzClass In Table_Xmtz
-                Where (row.PubQdNo = qd_no AndAlso
+                Where (row.Fx_no = qd_no AndAlso
                     Not (String.IsNullOrEmpty(row.Tz_na) AndAlso
                      String.IsNullOrEmpty(row.Tz_nr) AndAlso
                      row.isCheck = False))
@@ -545,7 +545,7 @@ Partial Public Class ApplyBillRuleFrm
             Table_Xmtz = New TableXmtzClass(tableKey, g_db)
         End If
         Dim q = From row As XmtzClass In Table_Xmtz
-                Where (row.PubQdNo = qd_no AndAlso
+                Where (row.Fx_no = qd_no AndAlso
                     Not (String.IsNullOrEmpty(row.Tz_na) AndAlso
                      String.IsNullOrEmpty(row.Tz_nr) AndAlso
                      row.isCheck = False))
@@ -571,7 +571,7 @@ Partial Public Class ApplyBillRuleFrm
         If billobj Is Nothing Then Return
 
         Dim q = From row As XmtzClass In Table_Xmtz
-                Where (row.PubQdNo = pubqdno)
+                Where (row.Fx_no = pubqdno)
         Dim lisTz As List(Of XmtzClass) = q.ToList()
         If lisTz Is Nothing Then Return
         Me.gcXmtz.DataSource = lisTz

@@ -34,7 +34,7 @@ Partial Public Class ApplyBillRuleFrm
             For Each item In m_dicXmlKeyRule
                 Dim objEle As XmlElement = domBillKey.CreateElement("param")
                 objEle.SetAttribute("name", item.Key)
-                For Each val In item.Value
+                For Each val As KeyValuePair(Of String, String) In item.Value
                     Dim objEleVal As XmlElement = domBillKey.CreateElement("param")
                     objEleVal.SetAttribute("name", val.Key)
                     objEleVal.SetAttribute("tag", val.Value)
@@ -56,7 +56,7 @@ Partial Public Class ApplyBillRuleFrm
             Dim beginNewTask As Integer = 0
             Dim newTaskList As New Collection
             For Each item In m_dicXmlKeyRule
-                For Each val In item.Value
+                For Each val As KeyValuePair(Of String, String) In item.Value
                     Dim newRuleData As New RuleData
                     newRuleData = New RuleData()
                     newRuleData.ClassName = val.Key

@@ -78,7 +78,7 @@ Partial Public Class ZdytemplateFrm
 
         ' Loading this window resets the open flags of these two forms.
         BillNavigateFrm.IsOpen = False
-        RuleCheckFrm.IsOpen = False
+        CheckBillRulefrm.IsOpen = False
 
         ControlHelper.AppearanceSetting.SetTreeListAppearance(Me.treeCxTypes)
         ControlHelper.AppearanceSetting.SetTreeListAppearance(Me.TreeList1)

@@ -29,7 +29,7 @@ Partial Public Class ZdytemplateFrm
         ' The grid stays empty when no account row is focused.
         If gvAccount.GetFocusedDataRow Is Nothing Then Exit Sub
         Dim xmtzlist As List(Of XmtzClass)
-        xmtzlist = Table_Xmtz.Where(Function(x) x.Pid = pubqdno).ToList
+        xmtzlist = Table_Xmtz.Where(Function(x) x.Fx_no = pubqdno).ToList
         If xmtzlist IsNot Nothing Then
             gcXmtz.DataSource = Table_Xmtz.Where(Function(x) x.Fx_no = pubqdno).ToList
         Else
