@@ -210,7 +210,7 @@ Public Class BAMForm
 
         Dim format As XSSFCellStyle = workbook.CreateCellStyle()
         format.SetFont(font)
-        format.Alignment = HorizontalAlignment.CENTER_SELECTION    '标题采用合并居中方式 
+        format.Alignment = HorizontalAlignment.CenterSelection    '标题采用合并居中方式 
         format.VerticalAlignment = VerticalAlignment.CENTER
         format.WrapText = True
 

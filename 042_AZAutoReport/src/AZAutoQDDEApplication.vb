@@ -271,7 +271,7 @@ Public Class AZAutoQDDEApplication
                                                                     ' example, "1/3~5" matches 1, 3, 4 and 5 but not 2.
                                                                     ' A range whose start is above its end contains
                                                                     ' nothing.
-                                                                    For Each val In compareValue.Split("/")
+                                                                    For Each val As String In compareValue.Split("/")
                                                                         If Not IsDBNull(val) AndAlso IsNumeric(val) Then
                                                                             If CInt(compareValueResult) = CInt(val) Then
                                                                                 isMatch = False

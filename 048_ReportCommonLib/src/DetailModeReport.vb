@@ -38,7 +38,7 @@ Public Class DetailModeReport
 
     '分部分项工程数量清单表明细
     '初始化函数
-    Public Overloads Function Init(ByRef data As TreeList, ByRef docPrint As Drawing.Printing.PrintDocument, levelnum As Integer, titleName As String,
+    Public Overloads Function Init(ByRef data As TreeList, ByRef docPrint As System.Drawing.Printing.PrintDocument, levelnum As Integer, titleName As String,
                          tlColumnCol As TreeListColumnCollection, adaptiveColumnPosition As Boolean, landScape As Boolean, fillWidthColumnIndex As Integer,
                          reportMode As ReportMode) As Boolean
         ' An empty tree is rejected before any handler is attached, so there is nothing to Clear
@@ -79,7 +79,7 @@ Public Class DetailModeReport
         RemoveHandler print.btnExpExcel.Click, AddressOf ExpExcel
     End Sub
     '开始打印每页时
-    Protected Shadows Sub PrintPage(ByVal sender As Object, ByVal e As Drawing.Printing.PrintPageEventArgs)
+    Protected Shadows Sub PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Dim gdi As Graphics = e.Graphics
         '得到TreeView在当前页左上角的坐标
         curX = e.MarginBounds.Left

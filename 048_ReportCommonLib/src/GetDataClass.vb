@@ -609,7 +609,7 @@ Public Class GetDataClass
         If Not g_db.QueryInterfacePara(sql, rdset, "查询计算项目表不成功！") Then Exit Sub
         For Each drpro As DataRow In rdset.Tables(0).Rows
             If qdkItemcol.Contains(drpro.Item("parent_id")) Then
-                Dim QDitem As DataResluts = qdkItemcol.Item(drpro.Item("parent_id"))
+                Dim QDitem As DataResluts = qdkItemcol.Item(CStr(drpro.Item("parent_id")))
                 Dim result As DataResluts
 
                 '当原有的项目被删除或者改了定额,该项目将在任务中隐藏,结果中不去显示
@@ -707,7 +707,7 @@ Public Class GetDataClass
             ' A quota's parent is looked up among measure bill items, so GetCSQdItem must run
             ' first.
             If CsqdkItemcol.Contains(drpro.Item("parent_id")) Then
-                Dim QDitem As DataResluts = CsqdkItemcol.Item(drpro.Item("parent_id"))
+                Dim QDitem As DataResluts = CsqdkItemcol.Item(CStr(drpro.Item("parent_id")))
                 Dim result As DataResluts
 
                 If dekcol.Contains(QDitem.qd_no & "," & drpro.Item("qd_no")) Then
@@ -820,7 +820,7 @@ Public Class GetDataClass
             End If
             Dim result As DataResluts
             If qdkItemcol.Contains(drresult.Item("pid")) Then
-                result = qdkItemcol.Item(drresult.Item("pid"))
+                result = qdkItemcol.Item(CStr(drresult.Item("pid")))
                 result.floorfrom = drresult.Item("floorfrom")
                 result.floorto = drresult.Item("floorto")
                 result.papername = drresult.Item("papername")
@@ -881,7 +881,7 @@ Public Class GetDataClass
                     qdkResultcol.Add(result, result.parent_id & "&" & result.floorfrom & "&" & result.fno & "&" & result.fid)
                 End If
             ElseIf dekItemcol.Contains(drresult.Item("pid")) Then
-                result = dekItemcol.Item(drresult.Item("pid"))
+                result = dekItemcol.Item(CStr(drresult.Item("pid")))
                 result.floorfrom = drresult.Item("floorfrom")
                 result.floorto = drresult.Item("floorto")
                 result.papername = drresult.Item("papername")
@@ -950,7 +950,7 @@ Public Class GetDataClass
                 End If
 
             ElseIf CsqdkItemcol.Contains(drresult.Item("pid")) Then
-                result = CsqdkItemcol.Item(drresult.Item("pid"))
+                result = CsqdkItemcol.Item(CStr(drresult.Item("pid")))
                 result.floorfrom = drresult.Item("floorfrom")
                 result.floorto = drresult.Item("floorto")
                 result.papername = drresult.Item("papername")
@@ -1014,7 +1014,7 @@ Public Class GetDataClass
                 End If
 
             ElseIf CSdekItemcol.Contains(drresult.Item("pid")) Then
-                result = CSdekItemcol.Item(drresult.Item("pid"))
+                result = CSdekItemcol.Item(CStr(drresult.Item("pid")))
                 result.floorfrom = drresult.Item("floorfrom")
                 result.floorto = drresult.Item("floorto")
                 result.papername = drresult.Item("papername")
@@ -1873,7 +1873,7 @@ Public Class GetDataClass
         For Each drresult As DataRow In rdset.Tables(0).Rows
             Dim result As DataResluts
             If dekItemcol.Contains(drresult.Item("pid")) Then
-                result = dekItemcol.Item(drresult.Item("pid"))
+                result = dekItemcol.Item(CStr(drresult.Item("pid")))
                 result.floorfrom = drresult.Item("floorfrom")
                 result.floorto = drresult.Item("floorto")
                 result.papername = drresult.Item("papername")
@@ -1915,7 +1915,7 @@ Public Class GetDataClass
                 End If
 
             ElseIf CsItemcol.Contains(drresult.Item("pid")) Then
-                result = CsItemcol.Item(drresult.Item("pid"))
+                result = CsItemcol.Item(CStr(drresult.Item("pid")))
                 result.floorfrom = drresult.Item("floorfrom")
                 result.floorto = drresult.Item("floorto")
                 result.papername = drresult.Item("papername")
@@ -2152,7 +2152,7 @@ Public Class GetDataClass
 
             Dim result As DataResluts
             If zdyqddeCol.Contains(drresult.Item("pid")) Then
-                result = zdyqddeCol.Item(drresult.Item("pid"))
+                result = zdyqddeCol.Item(CStr(drresult.Item("pid")))
                 result.floorfrom = drresult.Item("floorfrom")
                 result.floorto = drresult.Item("floorto")
                 result.papername = drresult.Item("papername")
@@ -2736,7 +2736,7 @@ Public Class GetDataClass
             End If
 
             If qdkItemcol.Contains(drpro.Item("parent_id")) Then
-                Dim QDitem As DataResluts = qdkItemcol.Item(drpro.Item("parent_id"))
+                Dim QDitem As DataResluts = qdkItemcol.Item(CStr(drpro.Item("parent_id")))
                 Dim result As DataResluts
                 If dekcol.Contains(QDitem.qd_no & "," & drpro.Item("qd_no")) Then
                     maxItemId = maxItemId + 1
@@ -2811,7 +2811,7 @@ Public Class GetDataClass
             End If
             
             If CsqdkItemcol.Contains(drpro.Item("parent_id")) Then
-                Dim QDitem As DataResluts = CsqdkItemcol.Item(drpro.Item("parent_id"))
+                Dim QDitem As DataResluts = CsqdkItemcol.Item(CStr(drpro.Item("parent_id")))
                 Dim result As DataResluts
                 If dekcol.Contains(QDitem.qd_no & "," & drpro.Item("qd_no")) Then
                     maxItemId = maxItemId + 1

@@ -273,12 +273,12 @@ Public Class ReportBaseClass
     ''' are valid only between the two events. Each run also starts a fresh page count.
     ''' </summary>
     Protected Overridable Sub BeginPrint(sender As Object, e As PrintEventArgs)
-        fontCaption = New Drawing.Font("宋体", 18, FontStyle.Bold)
-        fontTitle = New Drawing.Font("宋体", 11, FontStyle.Bold)
-        fontHead = New Drawing.Font("宋体", 9)
-        fontTail = New Drawing.Font("宋体", 9)
-        fontData = New Drawing.Font("宋体", 9)
-        fbFont = New Drawing.Font("宋体", 9, FontStyle.Bold)
+        fontCaption = New System.Drawing.Font("宋体", 18, FontStyle.Bold)
+        fontTitle = New System.Drawing.Font("宋体", 11, FontStyle.Bold)
+        fontHead = New System.Drawing.Font("宋体", 9)
+        fontTail = New System.Drawing.Font("宋体", 9)
+        fontData = New System.Drawing.Font("宋体", 9)
+        fbFont = New System.Drawing.Font("宋体", 9, FontStyle.Bold)
         boldPen = New Pen(Color.Black, 1)  '加粗线型 
         ' Assumes data has at least one item. The first item's index at its level starts at 0 so
         ' GetNextItem walks from there.
@@ -293,7 +293,7 @@ Public Class ReportBaseClass
             print.docPrint.DefaultPageSettings.Margins.Top = 50
             print.docPrint.DefaultPageSettings.Margins.Bottom = 50
             ' 827 x 1169 hundredths of an inch is 8.27 x 11.69 inches, 210 x 297 mm.
-            print.docPrint.DefaultPageSettings.PaperSize = New PaperSize("A4", 827, 1169) 'A4纸210*297mm
+            print.docPrint.DefaultPageSettings.PaperSize = New System.Drawing.Printing.PaperSize("A4", 827, 1169) 'A4纸210*297mm
             If Me.m_landScape Then
                 print.docPrint.DefaultPageSettings.Landscape = True
             End If

@@ -465,7 +465,7 @@ Public Class ZdyhzReport
         Dim sheetNumber As Integer = 1
         SetAdaptiveExcelHead(book, sheet, m_titleName, m_tlColumnCol, m_adaptiveColumnPosition, m_isColumnWidthConfiguration, m_dicColumnData)
 
-        If (Not SetStyle(book)) Then Return
+        If (Not SetStyle(CType(book, XSSFWorkbook))) Then Return
 
         ' Export reuses the same curItem and itemIdx cursor that printing uses, and moves it as it
         ' goes.
@@ -716,7 +716,7 @@ Public Class ZdyhzReport
         Dim sheetNumber As Integer = 2
         SetAdaptiveExcelHead(book, sheet, m_titleName, m_tlColumnCol, m_adaptiveColumnPosition, m_isColumnWidthConfiguration, m_dicColumnData)
 
-        If (Not SetStyle(book)) Then Return
+        If (Not SetStyle(CType(book, XSSFWorkbook))) Then Return
 
         curItem = data.Items(0)
         itemIdx(curItem.Level) = 0

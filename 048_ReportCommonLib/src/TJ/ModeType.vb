@@ -11,6 +11,11 @@ End Enum
 Public Enum ResultMode
     TJ = 1
     Rebar = 2
+    ''' <summary>
+    ''' Results of the split (拆分/water) project calculation, which writes civil results: the TJ
+    ''' loader reads them.
+    ''' </summary>
+    WaterCalc = TJ
 End Enum
 End Namespace
 
