@@ -253,7 +253,11 @@ Public Class MIGraphy
         ret = If(l Is Nothing OrElse l.Objects.Count = 0, 1, 0)
     End Sub
 
-    ''' <summary>mode 1 reads the layer's settings into the arguments, mode 2 writes them.</summary>
+    ''' <summary>
+    ''' mode 1 reads the layer's settings into the arguments, mode 2 writes them. A layer not open is passed over (the
+    ''' arguments are left as they are): the CAD import window (074 InForm.Tree_init_lode) checks its layer tree, which
+    ''' sets each layer's visibility, before it opens the layers.
+    ''' </summary>
     Public Sub OperateLayerParam(ByVal fno As Integer, ByRef selected As Integer, ByRef visible As Integer, ByRef writeable As Integer,
             ByRef captured As Integer, ByRef maxScale As Integer, ByRef minScale As Integer, ByRef needData As Integer,
             ByRef useLayStyle As Integer, ByRef penColor As Integer, ByRef penWidth As Integer, ByRef brushPattern As Integer,
@@ -261,7 +265,9 @@ Public Class MIGraphy
             ByRef graphySize As Integer, ByRef graphyFontColor As Integer, ByRef showLabels As Integer, ByRef labelOverlap As Integer,
             ByRef labelColor As Integer, ByRef labelField As Integer, ByRef labelFont As String, ByRef labelSize As Integer,
             ByRef labelMinView As Integer, ByVal mode As Integer)
-        Dim l As MapLayer = NeedLayer(fno)
+        If mode <> 1 AndAlso mode <> 2 Then Throw New ArgumentException("未知的操作方式: " & mode)
+        Dim l As MapLayer = FindLayer(fno)
+        If l Is Nothing Then Return
         If mode = 1 Then
             selected = l.Selected : visible = l.Visible : writeable = l.Writeable : captured = l.Captured
             maxScale = l.MaxScale : minScale = l.MinScale : needData = l.NeedData : useLayStyle = l.UseLayStyle

@@ -642,4 +642,13 @@ Public Class Version2016
     Public Shared Sub EraseSchemaAndAllEntities(doc As Document, s As Schema)
         Schema.EraseSchemaAndAllEntities(s, False)
     End Sub
+
+    ''' <summary>
+    ''' Whether the parameter is of the type the callers name: the parameter type by name or number, or the storage type
+    ''' by name ("Double", "1" for text, and so on).
+    ''' </summary>
+    Public Shared Function IsParameterType(p As Parameter, type As String) As Boolean
+        Dim t As ParameterType = p.Definition.ParameterType
+        Return t.ToString() = type OrElse CInt(t).ToString() = type OrElse p.StorageType.ToString() = type
+    End Function
 End Class

@@ -17,6 +17,14 @@ Public Class BillRuleSetClass
         Else
             Return Result.Failed
         End If
+        Return ShowBillRuleForm(commandData)
+    End Function
+
+    ''' <summary>
+    ''' What the command does once its licence check has passed: 表格清单规则配置 on the names of the shared text
+    ''' parameters of the model's elements.
+    ''' </summary>
+    Friend Function ShowBillRuleForm(commandData As ExternalCommandData) As Result
         LogTextClass.WriteLogText("===============================>施工图模板")
         Dim allTextProperty As String = ""
         Dim doc = commandData.Application.ActiveUIDocument.Document

@@ -17,6 +17,14 @@ Public Class TemplateClass
         Else
             Return Result.Failed
         End If
+        Return ShowTemplateForm(commandData)
+    End Function
+
+    ''' <summary>
+    ''' What the command does once its licence check has passed: 自定义特征规则套用 on the names of the shared number
+    ''' parameters of the model's elements.
+    ''' </summary>
+    Friend Function ShowTemplateForm(commandData As ExternalCommandData) As Result
         LogTextClass.WriteLogText("===============================>施工图模板")
         Dim allTextProperty As String = ""
         Dim doc = commandData.Application.ActiveUIDocument.Document

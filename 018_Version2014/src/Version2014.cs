@@ -297,6 +297,15 @@ namespace Version2014
             }
 		}
 		/// <summary>
+		/// Whether the parameter is of the type the callers name: the parameter type by name or number, or the storage
+		/// type by name ("Double", "1" for text, and so on).
+		/// </summary>
+		public static bool IsParameterType(Parameter p, string type)
+		{
+			ParameterType t = p.Definition.ParameterType;
+			return t.ToString() == type || ((int)t).ToString() == type || p.StorageType.ToString() == type;
+		}
+		/// <summary>
 		/// Erases the schema and the data every element holds for it.
 		/// </summary>
 		public static void EraseSchemaAndAllEntities(Document doc, Autodesk.Revit.DB.ExtensibleStorage.Schema s)

@@ -2141,8 +2141,8 @@ Partial Public Class AxesTableClass
             ' covered. The sagitta is r - sqrt(r^2 - (c/2)^2). For example, r = 5000 and a chord
             ' of 6000 give 5000 - sqrt(25e6 - 9e6) = 5000 - 4000 = 1000.
             Dim length As Double = ComponentMath.CalcDistance(ps(0), ps(1)) / 2
-            length = Math.Sqrt(ComponentMath.GetRadiusByMbr(obj.DblMbr()) * ComponentMath.GetRadiusByMbr(obj.DblMbr()) - length * length)
-            length = ComponentMath.GetRadiusByMbr(obj.DblMbr()) - length
+            length = Math.Sqrt(ComponentMath.GetRadiusByMbr(obj.DblMbr) * ComponentMath.GetRadiusByMbr(obj.DblMbr) - length * length)
+            length = ComponentMath.GetRadiusByMbr(obj.DblMbr) - length
             ' The two extra points are offset perpendicular to the chord, at the chord angle plus
             ' 90, and together with the chord ends they form four box corners.
             Dim ang As Double = ComponentMath.GetLineAngle(ps(0), ps(1)) + 90
@@ -2151,10 +2151,10 @@ Partial Public Class AxesTableClass
         ElseIf TypeOf obj Is CadLib.EllipseBlock Then
 
             ReDim ps(3)
-            Dim cenpt As CadLib.PointDouble = ComponentMath.GetOriginPtByMbr(obj.DblMbr())
+            Dim cenpt As CadLib.PointDouble = ComponentMath.GetOriginPtByMbr(obj.DblMbr)
             ' The square has a side of twice the radius and is centred on the ellipse's
             ' bounding-box centre. The radius is converted to Integer before use.
-            Dim radius As Integer = (ComponentMath.GetRadiusByMbr(obj.DblMbr()))
+            Dim radius As Integer = (ComponentMath.GetRadiusByMbr(obj.DblMbr))
             ps(0).X = cenpt.X - radius
             ps(0).Y = cenpt.Y + radius
 
@@ -2195,8 +2195,8 @@ Partial Public Class AxesTableClass
                         ps(0) = tempps(0)
                         ps(1) = tempps(1)
                         Dim length As Double = ComponentMath.CalcDistance(ps(0), ps(1)) / 2
-                        length = Math.Sqrt(ComponentMath.GetRadiusByMbr(CType(CType(obj, CadLib.UnionBlock).data.Item(i), CadLib.GraphicsBlock).DblMbr()) * ComponentMath.GetRadiusByMbr(CType(CType(obj, CadLib.UnionBlock).data.Item(i), CadLib.GraphicsBlock).DblMbr()) - length * length)
-                        length = ComponentMath.GetRadiusByMbr(CType(CType(obj, CadLib.UnionBlock).data.Item(i), CadLib.GraphicsBlock).DblMbr()) - length
+                        length = Math.Sqrt(ComponentMath.GetRadiusByMbr(CType(CType(obj, CadLib.UnionBlock).data.Item(i), CadLib.GraphicsBlock).DblMbr) * ComponentMath.GetRadiusByMbr(CType(CType(obj, CadLib.UnionBlock).data.Item(i), CadLib.GraphicsBlock).DblMbr) - length * length)
+                        length = ComponentMath.GetRadiusByMbr(CType(CType(obj, CadLib.UnionBlock).data.Item(i), CadLib.GraphicsBlock).DblMbr) - length
                         Dim ang As Double = ComponentMath.GetLineAngle(ps(0), ps(1)) + 90
                         ps(2) = ComponentMath.GetExtendPt(ps(0), ang, length)
                         ps(3) = ComponentMath.GetExtendPt(ps(1), ang, length)
@@ -2205,8 +2205,8 @@ Partial Public Class AxesTableClass
                         ps(ps.Length - 4) = tempps(0)
                         ps(ps.Length - 3) = tempps(1)
                         Dim length As Double = ComponentMath.CalcDistance(ps(ps.Length - 4), ps(ps.Length - 3)) / 2
-                        length = Math.Sqrt(ComponentMath.GetRadiusByMbr(CType(CType(obj, CadLib.UnionBlock).data.Item(i), CadLib.GraphicsBlock).DblMbr()) * ComponentMath.GetRadiusByMbr(CType(CType(obj, CadLib.UnionBlock).data.Item(i), CadLib.GraphicsBlock).DblMbr()) - length * length)
-                        length = ComponentMath.GetRadiusByMbr(CType(CType(obj, CadLib.UnionBlock).data.Item(i), CadLib.GraphicsBlock).DblMbr()) - length
+                        length = Math.Sqrt(ComponentMath.GetRadiusByMbr(CType(CType(obj, CadLib.UnionBlock).data.Item(i), CadLib.GraphicsBlock).DblMbr) * ComponentMath.GetRadiusByMbr(CType(CType(obj, CadLib.UnionBlock).data.Item(i), CadLib.GraphicsBlock).DblMbr) - length * length)
+                        length = ComponentMath.GetRadiusByMbr(CType(CType(obj, CadLib.UnionBlock).data.Item(i), CadLib.GraphicsBlock).DblMbr) - length
                         Dim ang As Double = ComponentMath.GetLineAngle(ps(ps.Length - 4), ps(ps.Length - 3)) + 90
                         ps(ps.Length - 2) = ComponentMath.GetExtendPt(ps(ps.Length - 4), ang, length)
                         ps(ps.Length - 1) = ComponentMath.GetExtendPt(ps(ps.Length - 3), ang, length)

@@ -385,7 +385,7 @@ Public Class DrawGraphydlg
         Dim TempAng As Double = (StartAngle + EndAngle) / 2 '中心角
         Dim StrPt As PointDouble = GetExtendPt(OriginPt, TempAng, Radius)
 
-        Dim CangQieSlope As Double = GetTangentSlope(StrPt, OriginPt, Radius, StartAngle, EndAngle)
+        Dim CangQieSlope As Double = GraphicsMathLib.ComponentMath.GetTangentSlope(StrPt, OriginPt, Radius, StartAngle, EndAngle)
         ' These are two points 1000 units along the tangent on either side of the label point.
         ' Their midpoint is the label point again.
         Dim TestEndPt1 As PointDouble = GetExtendPt(StrPt, CangQieSlope + 180, 1000)
@@ -628,7 +628,7 @@ Public Class DrawGraphydlg
 
         Next
         Dim m As CadLib.MBRVar = Nothing
-        GetRoundMbrValue(realPts, m)
+        GraphicsMathLib.LayerObjectClass.GetMbrValue(realPts, m)
         Return m
 
 

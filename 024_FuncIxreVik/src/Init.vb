@@ -7,7 +7,7 @@ Public Class Init
     ''' <summary>
     ''' Sets the doc that GetFloorLevels reads, so call this before matching floors.
     ''' </summary>
-    Public Sub m(ByVal Path As String, ByVal docu As Document)
+    Public Sub Init(ByVal Path As String, ByVal docu As Document)
         SysPath = Path
         doc = docu
     End Sub

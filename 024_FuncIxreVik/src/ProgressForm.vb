@@ -1,6 +1,6 @@
 Imports System.Threading
 
-Public Class MarqueeProgress
+Friend Class MarqueeProgress
 End Class
 
 Public Class MarqueeProgressClass

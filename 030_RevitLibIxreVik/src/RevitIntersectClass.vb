@@ -3,7 +3,7 @@ Imports Autodesk.Revit.DB
 ''' <summary>
 ''' Element list and intersection helpers.
 ''' </summary>
-Public Class RevitIntersectClass
+Partial Public Class RevitIntersectClass
     ''' <summary>
     ''' Whether the list holds an element with the same Id (another object for the same element counts).
     ''' </summary>

@@ -91,8 +91,10 @@ Public Class CreateSolidClass
         RoadCommonClass.LoadFamily(fDoc, "体量")
         Return fDoc
     End Function
-    Private Function CreateLoftForm(document As Document) As Autodesk.Revit.DB.Form
-        Dim loftForm As Autodesk.Revit.DB.Form = Nothing
+    ' Named by its base class GenericForm: in this build the Revit API stand-in has no class Form in Autodesk.Revit.DB,
+    ' which would take the name Form from Windows Forms in every file that imports that namespace.
+    Private Function CreateLoftForm(document As Document) As Autodesk.Revit.DB.GenericForm
+        Dim loftForm As Autodesk.Revit.DB.GenericForm = Nothing
 
         Dim referencesPtsArr As New ReferencePointArray
         Dim refArrArr As New ReferenceArrayArray

@@ -768,8 +768,8 @@ Public Class MarkerLineModelFrm
             End If
         End If
         ' The form hands itself to the handler so that ChangeModel runs in the Revit API context.
-        PubModule.m_RevitHandler.mIObj = Me
-        PubModule.m_RevitHandler.EventRaise(1)
+        FuncIxreVik.PubModule.m_RevitHandler.mIObj = Me
+        FuncIxreVik.PubModule.m_RevitHandler.EventRaise(1)
     End Sub
     Private Function GetFamilySymbol(doc As Document, category As BuiltInCategory) As List(Of Element)
         Dim lst = (New FilteredElementCollector(doc) _

@@ -146,7 +146,7 @@ Public Class RevitGeometryClass
                 Dim e As Double = 0
                 RevitCXConversionLib.TransformGraphy.TransAngle(arcObj, s, e)
                 If ComponentMath.IsPtDblNothing(pt) Then ComponentMath.ConstructPointdouble(pt)
-                arcb = LayerObjectClass.ConstructGraphy1(pt, r, s, e)
+                arcb = LayerObjectClass.ConstructGraphy(pt, r, s, e)
                 lb.Add(arcb)
                 Return lb
             ElseIf TypeOf (ObjCol(1)) Is HermiteSpline Then
@@ -180,7 +180,7 @@ Public Class RevitGeometryClass
                     Dim e As Double = 0
                     RevitCXConversionLib.TransformGraphy.TransAngle(arcObj, s, e)
                     If ComponentMath.IsPtDblNothing(pt) Then ComponentMath.ConstructPointdouble(pt)
-                    lb.Add(LayerObjectClass.ConstructGraphy1(pt, r, s, e))
+                    lb.Add(LayerObjectClass.ConstructGraphy(pt, r, s, e))
                 ElseIf TypeOf (ObjCol(i)) Is HermiteSpline Then
                     Dim doArc = New ArcBlock
                     Dim doline As HermiteSpline = CType(ObjCol(i), HermiteSpline)
@@ -210,7 +210,7 @@ Public Class RevitGeometryClass
                 Dim s As Double = arcCurve.GetEndParameter(0)
                 Dim e As Double = arcCurve.GetEndParameter(1)
                 RevitCXConversionLib.TransformGraphy.TransAngle(arcCurve, s, e)
-                obj = LayerObjectClass.ConstructGraphy1(xypt, r, s, e)
+                obj = LayerObjectClass.ConstructGraphy(xypt, r, s, e)
             Else
                 obj = LayerObjectClass.ConstructGraphy(xypt, r)
             End If
@@ -242,7 +242,7 @@ Public Class RevitGeometryClass
                 Dim s As Double = arcCurve.GetEndParameter(0)
                 Dim e As Double = arcCurve.GetEndParameter(1)
                 RevitCXConversionLib.TransformGraphy.TransAngle(arcCurve, s, e)
-                obj = LayerObjectClass.ConstructGraphy1(xypt, r, s, e)
+                obj = LayerObjectClass.ConstructGraphy(xypt, r, s, e)
             Else
                 obj = LayerObjectClass.ConstructGraphy(xypt, r)
             End If

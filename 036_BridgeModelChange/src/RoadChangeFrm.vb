@@ -83,7 +83,7 @@ Public Class RoadChangeFrm
     ''' </summary>
     Sub SelectLineSupplement()
         Dim uidoc As UIDocument = commandData.Application.ActiveUIDocument
-        Dim sel As Selection.Selection = uidoc.Selection
+        Dim sel As Autodesk.Revit.UI.Selection.Selection = uidoc.Selection
         Dim reff As Reference = Nothing
         Try
             ' Pressing Esc makes PickObject throw. That is swallowed, reff stays Nothing, and the

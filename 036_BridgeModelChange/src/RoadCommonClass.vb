@@ -719,7 +719,7 @@ Public Class RoadCommonClass
                 loops.Add(curveSecond)
             End If
         Next
-        Dim curveLoop = CurveLoop.Create(loops)
+        Dim curveLoop = Autodesk.Revit.DB.CurveLoop.Create(loops)
 
         If Not curveLoop Is Nothing Then
             ' The finished loop is turned 180° about the plane normal through the plane origin.

@@ -393,8 +393,8 @@ Public Class Vector2
     End Function
 
     Public Function Lerp(v As Vector2, alpha As Double)
-        Dim x = X + (v.X - X) * alpha
-        Dim y = Y + (v.Y - Y) * alpha
+        Dim x = Me.X + (v.X - Me.X) * alpha
+        Dim y = Me.Y + (v.Y - Me.Y) * alpha
         Return New Vector2(x, y)
     End Function
 

@@ -1660,8 +1660,8 @@ Public Class SubstructureForm
     End Sub
 
     Private Sub SimpleButton4_Click(sender As Object, e As EventArgs) Handles SimpleButton4.Click
-        PubModule.m_RevitHandler.mIObj = Me
-        PubModule.m_RevitHandler.EventRaise(2)
+        FuncIxreVik.PubModule.m_RevitHandler.mIObj = Me
+        FuncIxreVik.PubModule.m_RevitHandler.EventRaise(2)
     End Sub
 
     '-------------------------------------------------------添加数据按钮-----------------------------------

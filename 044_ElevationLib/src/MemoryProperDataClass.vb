@@ -76,7 +76,7 @@ Public Class MemoryProperDataClass
         ' The cache is shared with the other getters. Whichever getter first stores an element
         ' decides the values every later getter returns for that element.
         If colComponentProper.Contains(elem.Id.IntegerValue) Then
-            Dim comp As ComponentAttribute = colComponentProper.Item(elem.Id.IntegerValue)
+            Dim comp As ComponentAttribute = colComponentProper.Item(CStr(elem.Id.IntegerValue))
             upheight = comp.upHeight
             downHeight = comp.downHeight
             Exit Sub
@@ -109,7 +109,7 @@ Public Class MemoryProperDataClass
             colComponentProper = New Collection
         End If
         If colComponentProper.Contains(elem.Id.IntegerValue) Then
-            Dim comp As ComponentAttribute = colComponentProper.Item(elem.Id.IntegerValue)
+            Dim comp As ComponentAttribute = colComponentProper.Item(CStr(elem.Id.IntegerValue))
             upHeight = comp.upHeight
             downHeight = comp.downHeight
             Exit Sub
@@ -126,7 +126,7 @@ Public Class MemoryProperDataClass
             colComponentProper = New Collection
         End If
         If colComponentProper.Contains(elem.Id.IntegerValue) Then
-            Dim comp As ComponentAttribute = colComponentProper.Item(elem.Id.IntegerValue)
+            Dim comp As ComponentAttribute = colComponentProper.Item(CStr(elem.Id.IntegerValue))
             upHeight = comp.upHeight
             downHeight = comp.downHeight
             Exit Sub
@@ -169,7 +169,7 @@ Public Class MemoryProperDataClass
             colComponentProper = New Collection
         End If
         If colComponentProper.Contains(elem.Id.IntegerValue) Then
-            Dim comp As ComponentAttribute = colComponentProper.Item(elem.Id.IntegerValue)
+            Dim comp As ComponentAttribute = colComponentProper.Item(CStr(elem.Id.IntegerValue))
             UHeight = comp.upHeight
             DHeight = comp.downHeight
             Exit Sub
@@ -227,7 +227,7 @@ Public Class MemoryProperDataClass
             colComponentProper = New Collection
         End If
         If colComponentProper.Contains(dljcElem.Id.IntegerValue) Then
-            Dim comp As ComponentAttribute = colComponentProper.Item(dljcElem.Id.IntegerValue)
+            Dim comp As ComponentAttribute = colComponentProper.Item(CStr(dljcElem.Id.IntegerValue))
             upHeight = comp.upHeight
             downHeight = comp.downHeight
             Exit Sub
@@ -247,7 +247,7 @@ Public Class MemoryProperDataClass
             colComponentProper = New Collection
         End If
         If colComponentProper.Contains(elem.Id.IntegerValue) Then
-            Dim comp As ComponentAttribute = colComponentProper.Item(elem.Id.IntegerValue)
+            Dim comp As ComponentAttribute = colComponentProper.Item(CStr(elem.Id.IntegerValue))
             upheight = comp.upHeight
             downHeight = comp.downHeight
             Exit Sub
@@ -1046,7 +1046,7 @@ Public Class MemoryProperDataClass
             colComponentProper = New Collection
         End If
         If colComponentProper.Contains(elem.Id.IntegerValue) Then
-            Dim comp As ComponentAttribute = colComponentProper.Item(elem.Id.IntegerValue)
+            Dim comp As ComponentAttribute = colComponentProper.Item(CStr(elem.Id.IntegerValue))
             upHeight = comp.upHeight
             downHeight = comp.downHeight
             Exit Sub
@@ -1068,7 +1068,7 @@ Public Class MemoryProperDataClass
             colComponentProper = New Collection
         End If
         If colComponentProper.Contains(elem.Id.IntegerValue) Then
-            Dim comp As ComponentAttribute = colComponentProper.Item(elem.Id.IntegerValue)
+            Dim comp As ComponentAttribute = colComponentProper.Item(CStr(elem.Id.IntegerValue))
             upHeight = comp.upHeight
             downHeight = comp.downHeight
             Exit Sub
@@ -1089,7 +1089,7 @@ Public Class MemoryProperDataClass
             colComponnetType = New Collection
         End If
         If colComponnetType.Contains(elem.Id.IntegerValue) Then
-            Dim comp As ComponentClass = colComponnetType.Item(elem.Id.IntegerValue)
+            Dim comp As ComponentClass = colComponnetType.Item(CStr(elem.Id.IntegerValue))
             Return comp.className
         Else
             Dim comp As New ComponentClass
@@ -1105,7 +1105,7 @@ Public Class MemoryProperDataClass
     ''' </summary>
     Public Shared Function GetComponentAreaGraphy(doc As Document, app As Application, elm As Element, ByRef Obj As GraphicsBlock) As Boolean
         If colComponentAreaGraphy IsNot Nothing AndAlso colComponentAreaGraphy.Contains(elm.Id.IntegerValue) Then
-            Dim comp As ComponentAreaGraphy = colComponentAreaGraphy.Item(elm.Id.IntegerValue)
+            Dim comp As ComponentAreaGraphy = colComponentAreaGraphy.Item(CStr(elm.Id.IntegerValue))
             Obj = comp.areaGraphy
             Return comp.IsExist
 
@@ -1125,7 +1125,7 @@ Public Class MemoryProperDataClass
     ''' </summary>
     Public Shared Function GetComponentLineGraphy(doc As Document, app As Application, elm As Element) As GraphicsBlock
         If colComponentLineGraphy.Contains(elm.Id.IntegerValue) Then
-            Dim comp As ComponentLineGraphy = colComponentLineGraphy.Item(elm.Id.IntegerValue)
+            Dim comp As ComponentLineGraphy = colComponentLineGraphy.Item(CStr(elm.Id.IntegerValue))
             Return comp.lineGraphy
         Else
             Dim comp As New ComponentLineGraphy
@@ -1141,7 +1141,7 @@ Public Class MemoryProperDataClass
     Public Shared Sub GetGirderWidthHeight(doc As Document, elem As Element, ByRef gHeight As Double, Optional ByRef gWidth As Double = 0)
         If colGirderWidthHeight.Contains(elem.Id.IntegerValue) Then
 
-            Dim comp As GirderWidthHeight = colGirderWidthHeight.Item(elem.Id.IntegerValue)
+            Dim comp As GirderWidthHeight = colGirderWidthHeight.Item(CStr(elem.Id.IntegerValue))
             gHeight = comp.height
             gWidth = comp.width
         Else

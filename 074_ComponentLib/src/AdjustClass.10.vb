@@ -31,7 +31,7 @@ Partial Public Class AdjustClass
             Dim pt3 As PointDouble = New PointDouble
             ' The reference end is pt1 when the segment runs in the same direction as OutPt to
             ' cpt, otherwise pt2.
-            If IsSameAngle(GetLineAngle(pt1, pt2), angle) Then
+            If ComponentMath.IsSameAngle(GetLineAngle(pt1, pt2), angle) Then
                 pt3 = pt1
             Else
                 pt3 = pt2
@@ -43,7 +43,7 @@ Partial Public Class AdjustClass
             ' than 1 degree. The second test catches the wrap at 0/360, for example 359.6 and
             ' 0.2. In that case the hit nearer pt3 is returned, and a tie goes to pts(1).
             If (Math.Abs(a1 - a2) < 1) Or Math.Abs(Math.Abs(a1 - a2) - 360.0) < 1 Then
-                If IsSameAngle(a1, angle) Then
+                If ComponentMath.IsSameAngle(a1, angle) Then
                     Dim ldist As Double = CalcDistance(pt3, pts(0))
                     Dim rdist As Double = CalcDistance(pt3, pts(1))
 
@@ -65,7 +65,7 @@ Partial Public Class AdjustClass
                 ' Here the hits lie in different directions from pt3. pts(0) is taken when its
                 ' bearing passes IsSameAngle1 against the OutPt-to-cpt direction; otherwise
                 ' pts(1) is taken.
-                If IsSameAngle1(a1, angle) Then
+                If ComponentMath.IsSameAngle1(a1, angle) Then
                     Return pts(0)
                 Else
                     Return pts(1)
@@ -98,8 +98,8 @@ Partial Public Class AdjustClass
             Dim angle As Double = GetLineAngle(OutPt, cpt)
             Dim a1 As Double = GetLineAngle(OutPt, pts(0))
             Dim a2 As Double = GetLineAngle(OutPt, pts(1))
-            If IsSameAngle(a1, a2) Then
-                If IsSameAngle(a1, angle) Then
+            If ComponentMath.IsSameAngle(a1, a2) Then
+                If ComponentMath.IsSameAngle(a1, angle) Then
                     Dim ldist As Double = CalcDistance(OutPt, pts(0))
                     Dim rdist As Double = CalcDistance(OutPt, pts(1))
                     If ldist < rdist Then
@@ -117,7 +117,7 @@ Partial Public Class AdjustClass
                     End If
                 End If
             Else
-                If IsSameAngle1(a1, angle) Then
+                If ComponentMath.IsSameAngle1(a1, angle) Then
                     Return pts(0)
                 Else
                     Return pts(1)

@@ -11,7 +11,7 @@ Partial Public Class AdjustClass
     ''' </summary>
     Public Sub Parallel(ByVal line1pt1 As PointDouble, ByVal line1pt2 As PointDouble, ByVal line2pt1 As PointDouble, ByVal line2pt2 As PointDouble, ByVal fid As Integer)
         Dim angle As Double, angle1 As Double
-        If IsParallel(line1pt1, line1pt2, line2pt1, line2pt2) = False Then Exit Sub
+        If ComponentMath.IsParallel(line1pt1, line1pt2, line2pt1, line2pt2) = False Then Exit Sub
 
         '两条线共点，并且平行,竖墙需要删除
         If IsSamePoint(line1pt1, line2pt1) Then
@@ -19,7 +19,7 @@ Partial Public Class AdjustClass
             angle1 = GetLineAngle(line2pt2, line2pt1)
             ' Both angles run from the far end toward the shared point, so equal angles mean the
             ' walls overlap. Walls running in opposite directions only touch, and nothing changes.
-            If IsSameAngle1(angle, angle1) Then
+            If ComponentMath.IsSameAngle1(angle, angle1) Then
                 ' If the new wall is at least as long, it covers the old one. Otherwise the old
                 ' wall is cut back to the span from line1's far end to line2's far end.
                 If CalcDistance(line1pt1, line1pt2) >= CalcDistance(line2pt1, line2pt2) Then
@@ -34,7 +34,7 @@ Partial Public Class AdjustClass
         ElseIf IsSamePoint(line1pt1, line2pt2) Then
             angle = GetLineAngle(line1pt2, line1pt1)
             angle1 = GetLineAngle(line2pt1, line2pt2)
-            If IsSameAngle1(angle, angle1) Then
+            If ComponentMath.IsSameAngle1(angle, angle1) Then
                 If CalcDistance(line1pt1, line1pt2) >= CalcDistance(line2pt1, line2pt2) Then
 
                     DeleteObj(fid)
@@ -47,7 +47,7 @@ Partial Public Class AdjustClass
         ElseIf IsSamePoint(line1pt2, line2pt1) Then
             angle = GetLineAngle(line1pt1, line1pt2)
             angle1 = GetLineAngle(line2pt2, line2pt1)
-            If IsSameAngle1(angle, angle1) Then
+            If ComponentMath.IsSameAngle1(angle, angle1) Then
                 If CalcDistance(line1pt1, line1pt2) >= CalcDistance(line2pt1, line2pt2) Then
                     DeleteObj(fid)
                 Else
@@ -58,7 +58,7 @@ Partial Public Class AdjustClass
         ElseIf IsSamePoint(line1pt2, line2pt2) Then
             angle = GetLineAngle(line1pt1, line1pt2)
             angle1 = GetLineAngle(line2pt1, line2pt2)
-            If IsSameAngle1(angle, angle1) Then
+            If ComponentMath.IsSameAngle1(angle, angle1) Then
                 If CalcDistance(line1pt1, line1pt2) >= CalcDistance(line2pt1, line2pt2) Then
                     DeleteObj(fid)
                 Else

@@ -401,8 +401,8 @@ Partial Public Class AdjustClass
         Dim pi As PointDouble
 
         '范围确定
-        Slope = GetTangentSlope(cpt, Arcs.OriginPt, Arcs.Radius, Arcs.StartAngle, Arcs.EndAngle, (Arcs.StartAngle + Arcs.EndAngle) / 2)
-        dblmbr = GetMbrByArc(Arcs.OriginPt, Arcs.Radius, Arcs.StartAngle, Arcs.EndAngle)
+        Slope = LayerObjectClass.GetTangentSlope(cpt, Arcs.OriginPt, Arcs.Radius, Arcs.StartAngle, Arcs.EndAngle, (Arcs.StartAngle + Arcs.EndAngle) / 2)
+        dblmbr = OverlayClass.GetMbrByArc(Arcs.OriginPt, Arcs.Radius, Arcs.StartAngle, Arcs.EndAngle)
         Call SetMbrByDblmbr(dblmbr, tMbr)
 
 
@@ -421,7 +421,7 @@ Partial Public Class AdjustClass
         Call GetArcTowPs(Arcs.OriginPt, Arcs.Radius, Arcs.StartAngle, Arcs.EndAngle, Ps)
 
 
-        Slope = GetTangentSlope(cpt, Arcs.OriginPt, Arcs.Radius, Arcs.StartAngle, Arcs.EndAngle, (Arcs.StartAngle + Arcs.EndAngle) / 2)          '对应的实墙
+        Slope = LayerObjectClass.GetTangentSlope(cpt, Arcs.OriginPt, Arcs.Radius, Arcs.StartAngle, Arcs.EndAngle, (Arcs.StartAngle + Arcs.EndAngle) / 2)          '对应的实墙
 
         ' The tangent is taken at the crossing point, and Ps(1) becomes a point 1000 units along
         ' that tangent. The inner and outer reference points come from whichever end of the arc
@@ -548,7 +548,7 @@ Partial Public Class AdjustClass
             tArc = graphy
             ' For an arc, the tangent at the point is taken with mirrored angles, as in the
             ' callers.
-            Return GetTangentSlope(tPt, GetOriginPtByMbr(graphy.DblMbr), GetRadiusByMbr(graphy.DblMbr), 360 - tArc.EndAng, 360 - tArc.StartAng, (tArc.StartAng + tArc.EndAng) / 2)
+            Return LayerObjectClass.GetTangentSlope(tPt, GetOriginPtByMbr(graphy.DblMbr), GetRadiusByMbr(graphy.DblMbr), 360 - tArc.EndAng, 360 - tArc.StartAng, (tArc.StartAng + tArc.EndAng) / 2)
         End If
     End Function
 

@@ -108,7 +108,7 @@ Partial Public Class AdjustClass
                                 ang1 = GetLineAngle(MidPt, CrossPt) '上一条中线与中心线的交点
                                 ' When the foot already lies in the current wall's direction, the
                                 ' ends meet and no closing line is needed.
-                                If IsSameAngle1(ang1, CInt(TPs.Angle / 100)) Then '相同
+                                If ComponentMath.IsSameAngle1(ang1, CInt(TPs.Angle / 100)) Then '相同
                                 Else
                                     '不相同,垂线与第二条线的交点处做线
                                     ang2 = CInt(tpa.Angle / 100)
@@ -165,7 +165,7 @@ Partial Public Class AdjustClass
                                 MidPt = NormalLineInterSect(CrossPt1, MediPs(tkkss * 2), MediPs(tkkss * 2 + 1))
                                 '垂线的交点
                                 ang1 = GetLineAngle(MidPt, CrossPt) '下一条中线与中心线的交点
-                                If IsSameAngle1(ang1, CInt(TPs.Angle / 100)) Then '相同
+                                If ComponentMath.IsSameAngle1(ang1, CInt(TPs.Angle / 100)) Then '相同
                                 Else
                                     '不相同,垂线与第二条线的交点处做线
                                     ang2 = CInt(tpa1.Angle / 100)

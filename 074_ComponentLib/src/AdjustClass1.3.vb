@@ -6,7 +6,6 @@ Imports Func.ComponentMath
 
 Partial Public Class AdjustClass1
     Inherits BaseComponet
-    Public fno1 As Integer
     ''' <summary>
     ''' Builds the arc's split points: its start, each crossing that is not an endpoint, then
     ''' its end, with the inner points ordered by angle. The parameter CrossPs hides the CrossPS

@@ -120,10 +120,10 @@ Partial Public Class AdjustClass1
         CadObj.GetRecByfid(fno, fid, r)
         cpt_itemid = 0
         pcpid = 0
-        If Not LayParamClass.Getlay_cpt_itemIds(r.status, cpt_itemid, cparamId:=0, pcpitemid:=pcpid, cpositionId:=0) Then
+        If Not LayParamClass.Getlay_cpt_itemIds(r.status, cpt_itemid, id2:=0, id3:=pcpid, id4:=0) Then
             Return False
         End If
-        If Not LayParamClass.Getlay_cpt_property(cpt_itemid, pt1:=Nothing, upheight:=upheight, pt2:=Nothing, upheight2:=Nothing, downheight:=downheight, zcdheight:=Nothing, isproper:=0) Then
+        If Not LayParamClass.Getlay_cpt_property(cpt_itemid, pt1:=Nothing, upHeight1:=upheight, pt2:=Nothing, upheight2:=Nothing, downheight:=downheight, zcdheight:=Nothing, isproper:=0) Then
             Return False
         End If
         Return True
@@ -133,10 +133,10 @@ Partial Public Class AdjustClass1
 
         cpt_itemid = 0
         pcpid = 0
-        If Not LayParamClass.Getlay_cpt_itemIds(id, cpt_itemid, cparamId:=0, pcpitemid:=pcpid, cpositionId:=0) Then
+        If Not LayParamClass.Getlay_cpt_itemIds(id, cpt_itemid, id2:=0, id3:=pcpid, id4:=0) Then
             Return False
         End If
-        If Not LayParamClass.Getlay_cpt_property(cpt_itemid, pt1:=Nothing, upheight:=upheight, pt2:=Nothing, upheight2:=Nothing, downheight:=downheight, zcdheight:=Nothing, isproper:=0) Then
+        If Not LayParamClass.Getlay_cpt_property(cpt_itemid, pt1:=Nothing, upHeight1:=upheight, pt2:=Nothing, upheight2:=Nothing, downheight:=downheight, zcdheight:=Nothing, isproper:=0) Then
             Return False
         End If
         Return True
@@ -148,7 +148,7 @@ Partial Public Class AdjustClass1
 
         LayParamClass.Insertlay_cpt_item(cpt_itemid, pcpitemId, 0, 0, cparamId)
         ' The start top height is stored for both ends, so the copy has a uniform top height.
-        LayParamClass.Insertlay_cpt_property(pcpitemId, 0, upheight:=upheight, upheight2:=upheight, downheight:=downdheight, zcdheight:=vbNullString)
+        LayParamClass.Insertlay_cpt_property1(pcpitemId, 0, upheight1:=upheight, upheight2:=upheight, downheight:=downdheight, zcdheight:=vbNullString)
         Return cpt_itemid
     End Function
     Private Function GetParam(ByVal fno As Integer, ByVal fid As Integer, ByVal pt1 As PointDouble, ByRef upheight1 As String, ByVal pt2 As PointDouble, ByRef upheight2 As String, ByRef downheight As String) As Boolean
@@ -158,7 +158,7 @@ Partial Public Class AdjustClass1
         obj = CadObj.GetObjValue(fno, fid, r)
         cpt_itemid = 0
         pcpid = 0
-        If Not LayParamClass.Getlay_cpt_itemIds(r.status, cpt_itemid, cparamId:=0, pcpitemid:=pcpid, cpositionId:=0) Then
+        If Not LayParamClass.Getlay_cpt_itemIds(r.status, cpt_itemid, id2:=0, id3:=pcpid, id4:=0) Then
             Return False
         End If
         Dim StartPoint As New PointDouble, EndPoint As New PointDouble
@@ -207,7 +207,7 @@ Partial Public Class AdjustClass1
         Dim upheight As String = "", upheight_ As String = ""
         cpt_itemid = 0
         pcpid = 0
-        If Not LayParamClass.Getlay_cpt_itemIds(id, cpt_itemid, cparamId:=0, pcpitemid:=pcpid, cpositionId:=0) Then
+        If Not LayParamClass.Getlay_cpt_itemIds(id, cpt_itemid, id2:=0, id3:=pcpid, id4:=0) Then
             Return False
         End If
         If Not LayParamClass.Getlay_cpt_property(cpt_itemid, StartPoint, upheight, EndPoint, upheight_, downheight, vbNullString, 0) Then
@@ -255,12 +255,12 @@ Partial Public Class AdjustClass1
         cpt_itemid = 0
         pcpid = 0
         CadObj.GetRecByfid(fno, fid, r)
-        If Not LayParamClass.Getlay_cpt_itemIds(r.status, cpt_itemid, cparamId:=0, pcpitemid:=pcpid, cpositionId:=0) Then
+        If Not LayParamClass.Getlay_cpt_itemIds(r.status, cpt_itemid, id2:=0, id3:=pcpid, id4:=0) Then
             Return 3
         End If
         Dim iscalheight As Integer = 0
         Dim StartPoint As PointDouble = New PointDouble
-        If Not LayParamClass.Getlay_cpt_property(cpt_itemid, StartPoint, upheight:=vbNullString, pt2:=Nothing, upheight2:=vbNullString, downheight:=vbNullString, zcdheight:=vbNullString, isproper:=iscalheight) Then
+        If Not LayParamClass.Getlay_cpt_property(cpt_itemid, StartPoint, upHeight1:=vbNullString, pt2:=Nothing, upheight2:=vbNullString, downheight:=vbNullString, zcdheight:=vbNullString, isproper:=iscalheight) Then
             Return 3
         End If
         ' Flag 1 takes precedence over stored points. For any other flag, an empty start point

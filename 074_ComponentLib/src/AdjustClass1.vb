@@ -33,7 +33,6 @@ Partial Public Class AdjustClass1
        ''' </summary>
        Public CrossPS As ArrayList = New ArrayList
        Public CrossFid() As Collection
-       Public fno As Integer = 0, fno1 As Integer = 0, fno2 As Integer = 0, fno3 As Integer = 0
        Public type As Integer = 0
        Public Sub CalNewLineInfo(ByVal pt1 As PointDouble, ByVal pt2 As PointDouble, ByVal WallPly As Integer)
            If MediPs Is Nothing Then

@@ -150,14 +150,14 @@ Public Class AssistanCPTClass
             For j = 0 To lineObjs.Length - 1
                 ' The same record is reused for every object, with only a new fid from ProjFid
                 ' each time.
-                rec.fid = Me.ProjFid.NextVal()
+                rec.fid = ProjFid.NextVal()
                 Call Me.AddLines(RealACNO, rec, CadObj, lineObjs(j).ps)
             Next
         End If
 
         If Not ArcObjs Is Nothing Then
             For i = 0 To ArcObjs.Length - 1
-                rec.fid = Me.ProjFid.NextVal()
+                rec.fid = ProjFid.NextVal()
                 origpt = GetOriginPtByMbr(ArcObjs(i).DblMbr)
                 radiu = GetRadiusByMbr(ArcObjs(i).DblMbr)
                 ' Mirrored and swapped in the same way the wall check reads arcs: a stored 30..90

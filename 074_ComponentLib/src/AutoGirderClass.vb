@@ -172,7 +172,7 @@ Public Class AutoGirderClass
                     Continue For
                 End If
 
-                Dim flag As Integer = IsRight(Me.GetRealCNO(DoorClass.MCNO), temMcdFids(i).dfid, PraINstype, FloorHeight)
+                Dim flag As Integer = Me.IsRight(Me.GetRealCNO(DoorClass.MCNO), temMcdFids(i).dfid, PraINstype, FloorHeight)
 
                 ' Flag 2 always skips. Only flag 1 asks, and IsNeedLay keeps the answer for later
                 ' openings: 0 not yet asked, 1 place anyway, 2 skip.
@@ -513,7 +513,7 @@ Public Class AutoGirderClass
 
 
         ''插入红线部分
-        balore.fid = Me.ProjFid.NextVal
+        balore.fid = ProjFid.NextVal
         balore.type = type
         ' status carries the lay_cpt_item id that is inserted at the end, tying the drawn parts to
         ' that row.
@@ -567,7 +567,7 @@ Public Class AutoGirderClass
         Dim proId, paraId As Integer
 
         Dim balore As New CadLib.GraphyRec
-        balore.fid = Me.ProjFid.NextVal
+        balore.fid = ProjFid.NextVal
         balore.type = type
         balore.status = cptId
 

@@ -36,7 +36,7 @@ Public Class AutoPoleClass
         Dim wCptItemFid() As Integer = Nothing
         Call GetLay_cpt_item(wCptItemFid)
         '（3）得到柱的数据，不包括安装点
-        Dim wPointDouble() As CadLib.POLEMSG = Nothing
+        Dim wPointDouble() As POLEMSG = Nothing
         Call GetPoleData(wCptItemFid, wPointDouble)
         '（4) 得到信息后，创建柱数据
         Dim wPoleData() As POLECRET = Nothing
@@ -703,7 +703,7 @@ Public Class AutoPoleClass
     ' 输出当前的图形数据结构
     ' 被调用：CreatPoleData
     ' 最后修改：2011年12月15日：
-    Private Sub GetCurPolePointDouble(ByVal curpoleP As CadLib.POLEMSG, ByVal wcurfid As Integer, ByVal wvalue As Integer, ByVal agl As Single, ByRef polePs() As CadLib.PointDouble)
+    Private Sub GetCurPolePointDouble(ByVal curpoleP As POLEMSG, ByVal wcurfid As Integer, ByVal wvalue As Integer, ByVal agl As Single, ByRef polePs() As CadLib.PointDouble)
         '如果是圆弧的话，就退出
         If curpoleP.arcFlag = True Then Exit Sub
         Dim s As CadLib.GraphicsBlock

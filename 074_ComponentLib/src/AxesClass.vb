@@ -633,7 +633,7 @@ Public Class AxesClass
             End If
             ' A line running in the eddy direction is offset at eddy + angle; any other line is
             ' offset at eddy itself.
-            If IsSameAngle(TmpAngle, tmpRealeddy) = True Then
+            If ComponentMath.IsSameAngle(TmpAngle, tmpRealeddy) = True Then
                 Return (axeinfo.eddy + axeinfo.angle)
             Else
                 Return axeinfo.eddy

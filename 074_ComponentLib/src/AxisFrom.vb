@@ -910,7 +910,7 @@ Public Class AxisFrom
         ' line0 it is kept as is. If neither touches the other it returns False. Otherwise the end
         ' of line0 that falls inside line1 is moved to line1's outer end. Example: line0
         ' (0,0)-(10,0) with line1 (5,0)-(15,0) becomes (0,0)-(15,0).
-        If IsParallel(line0.linept0, line0.linept1, line1.linept0, line1.linept1) Then
+        If ComponentMath.IsParallel(line0.linept0, line0.linept1, line1.linept0, line1.linept1) Then
             If IsOnLine(line0.linept0, line1.linept0, line1.linept1) AndAlso IsOnLine(line0.linept1, line1.linept0, line1.linept1) Then '//And two lines.
                 If IsOnSect(line0.linept0, line1.linept0, line1.linept1) AndAlso IsOnSect(line0.linept1, line1.linept0, line1.linept1) Then '//the first trigger.
                     line0 = line1
@@ -1017,7 +1017,7 @@ Public Class AxisFrom
         ElseIf pos.Length >= 2 Then
             For i = 0 To pos.Length - 1
                 line2 = lines.Item(pos(i))
-                If IsParallel(sign.lines(sign.lines.Length - 1), sign.lines(sign.lines.Length - 2), _
+                If ComponentMath.IsParallel(sign.lines(sign.lines.Length - 1), sign.lines(sign.lines.Length - 2), _
                               line2.Pt1, line2.pt2) Then
                     If IsSamePoint(sign.lines(sign.lines.Length - 1), line2.Pt1) Then
                         ReDim Preserve sign.lines(sign.lines.Length + 1)

@@ -333,12 +333,12 @@ Public Class BaseClass
             Case 0
                 IsProper = 1
             Case 1
-                If LayParamClass.GetLayParam(rec.status, rec.type, upheight1, downheight) = False Then
+                If LayParamClass.GetLayParam(rec.status, rec.type, upheight1, downheight, Nothing) = False Then
                     Exit Sub
                 End If
                 upheight2 = upheight1
             Case 2
-                If LayParamClass.GetLayParam(Me.CadObj, fno, rec.fid, UpPt1, upheight1, UpPt2, upheight2, downheight) = False Then
+                If LayParamClass.GetLayParam(Me.CadObj, fno, rec.fid, UpPt1, upheight1, UpPt2, upheight2, downheight, Nothing) = False Then
                     Exit Sub
                 End If
             Case Else
@@ -369,7 +369,7 @@ Public Class BaseClass
                         theRec.status = param
                         ' theRec is reused across iterations, so status, fid, type and caption
                         ' must all be assigned again for every piece.
-                        theRec.fid = Me.ProjFid.NextVal()
+                        theRec.fid = ProjFid.NextVal()
                         theRec.type = Me.Ad.SelectTypes(i)
 
                         theRec.caption = DBOperationClass.GetNameByType(theRec.type)
@@ -413,7 +413,7 @@ Public Class BaseClass
                             Continue For
                         End If
                         theRec.status = param
-                        theRec.fid = Me.ProjFid.NextVal()
+                        theRec.fid = ProjFid.NextVal()
                         theRec.type = Me.Ad.SelectTypes(i)
 
                         theRec.caption = DBOperationClass.GetNameByType(theRec.type)
@@ -450,7 +450,7 @@ Public Class BaseClass
                 If Me.Ad.ArcSelectFids(i) <> 0 Then
                     If Me.Ad.ArcSelectFids(i) = -1 Then
                         Dim param As Integer = LayParamClass.ApendLayParam(upheight1, pt1, upheight2, pt2, downheight, Nothing, IsProper)
-                        theRec.fid = Me.ProjFid.NextVal()
+                        theRec.fid = ProjFid.NextVal()
                         theRec.status = param
                         theRec.type = Me.Ad.ArcSelectTypes(i)
 
@@ -487,7 +487,7 @@ Public Class BaseClass
                         Else
                             Continue For
                         End If
-                        theRec.fid = Me.ProjFid.NextVal()
+                        theRec.fid = ProjFid.NextVal()
                         theRec.status = param
                         theRec.type = Me.Ad.ArcSelectTypes(i)
 
@@ -542,12 +542,12 @@ Public Class BaseClass
             Case 0
                 IsProper = 1
             Case 1
-                If LayParamClass.GetLayParam(rec.status, rec.type, upheight1, downheight) = False Then
+                If LayParamClass.GetLayParam(rec.status, rec.type, upheight1, downheight, Nothing) = False Then
                     Exit Sub
                 End If
                 upheight2 = upheight1
             Case 2
-                If LayParamClass.GetLayParam(Me.CadObj, fno, rec.fid, UpPt1, upheight1, UpPt2, upheight2, downheight) = False Then
+                If LayParamClass.GetLayParam(Me.CadObj, fno, rec.fid, UpPt1, upheight1, UpPt2, upheight2, downheight, Nothing) = False Then
                     Exit Sub
                 End If
             Case Else
@@ -683,7 +683,7 @@ Public Class BaseClass
             For p As Integer = 0 To fids.Length - 1
                 Dim newStatus As Integer = 0
                 Dim fid As Integer = fids(p)
-                Dim newFid As Integer = Me.ProjFid.NextVal()
+                Dim newFid As Integer = ProjFid.NextVal()
                 ' Each copy gets its own parameter record from EditLayParam and a new fid. The
                 ' same record is written on all four layers, so one fid still names the segment on
                 ' each layer.
@@ -716,7 +716,7 @@ Public Class BaseClass
         For p As Integer = 0 To fids.Length - 1
             Dim newStatus As Integer = LayParamClass.GetLay_cpt_itemNextId()
             Dim fid As Integer = fids(p)
-            Dim newFid As Integer = Me.ProjFid.NextVal()
+            Dim newFid As Integer = ProjFid.NextVal()
             theRec.fid = newFid
             Dim theLineObj As GraphicsBlock = CadObj.GetObjValue(Realfno + 1, fid)
             CadObj.AppendObject(RealNewFno + 1, theLineObj, theRec)
@@ -767,11 +767,11 @@ Public Class BaseClass
             Dim rec As New GraphyRec
             rec.type = -1
             If begcount = 1 Then
-                rec.fid = Me.ProjFid.NextVal()
+                rec.fid = ProjFid.NextVal()
                 Me.AddLine(Me.RealTJCNO1, rec, movepts(0), movepte(0), 0)
             End If
             If endcount = 1 Then
-                rec.fid = Me.ProjFid.NextVal()
+                rec.fid = ProjFid.NextVal()
                 Me.AddLine(Me.RealTJCNO1, rec, movepts(1), movepte(1), 0)
             End If
         End If
@@ -853,7 +853,7 @@ Public Class BaseClass
                 ' Close lines carry type -1. CopyObj uses this to find them and copy them apart
                 ' from the segments.
                 rec2.type = -1
-                rec2.fid = Me.ProjFid.NextVal()
+                rec2.fid = ProjFid.NextVal()
                 Me.AddLine(Me.RealTJCNO1, rec2, ps(0), ps1(0), 1)
             End If
             Dim rec3 As GraphyRec
@@ -861,7 +861,7 @@ Public Class BaseClass
             If endcount = 1 Then
                 rec3 = New GraphyRec
                 rec3.type = -1
-                rec3.fid = Me.ProjFid.NextVal()
+                rec3.fid = ProjFid.NextVal()
                 Me.AddLine(Me.RealTJCNO1, rec3, ps(1), ps1(1), 1)
             End If
 
@@ -885,7 +885,7 @@ Public Class BaseClass
                     ' piece, positive is an existing piece, and other negatives are ignored.
                     If Me.Ad.SelectFids(i) = -1 Then
                         Dim param As Integer = LayParamClass.ApendLayParam()
-                        theRec.fid = Me.ProjFid.NextVal()
+                        theRec.fid = ProjFid.NextVal()
                         theRec.type = Me.Ad.SelectTypes(i)
                         theRec.status = param
 
@@ -922,7 +922,7 @@ Public Class BaseClass
                             Continue For
                         End If
                         theRec.status = param
-                        theRec.fid = Me.ProjFid.NextVal()
+                        theRec.fid = ProjFid.NextVal()
                         theRec.type = Me.Ad.SelectTypes(i)
 
                         theRec.caption = DBOperationClass.GetNameByType(theRec.type)
@@ -954,7 +954,7 @@ Public Class BaseClass
                     If Me.Ad.ArcSelectFids(i) = -1 Then
                         Dim param As Integer = LayParamClass.ApendLayParam()
                         theRec.status = param
-                        theRec.fid = Me.ProjFid.NextVal()
+                        theRec.fid = ProjFid.NextVal()
                         theRec.type = Me.Ad.ArcSelectTypes(i)
 
                         theRec.caption = DBOperationClass.GetNameByType(theRec.type)
@@ -995,7 +995,7 @@ Public Class BaseClass
                             Continue For
                         End If
                         theRec.status = param
-                        theRec.fid = Me.ProjFid.NextVal()
+                        theRec.fid = ProjFid.NextVal()
                         theRec.type = Me.Ad.ArcSelectTypes(i)
 
                         theRec.caption = DBOperationClass.GetNameByType(theRec.type)

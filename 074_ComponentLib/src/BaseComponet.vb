@@ -924,7 +924,7 @@ Public MustInherit Class BaseComponet
         ' sits outward from the centre along this direction.
         AvgAngle = (StartAngle + EndAngle) / 2
         midPt = GetExtendPt(OriginPt, AvgAngle, Radius)
-        TangentSlope = GetTangentSlope(midPt, OriginPt, Radius, StartAngle, EndAngle)
+        TangentSlope = ComponentMath.GetTangentSlope(midPt, OriginPt, Radius, StartAngle, EndAngle)
         ' Points 1000 units either side of the arc midpoint, along the tangent, give the
         ' line-based routine the tangent direction. AvgAngle is rounded with CInt before it is
         ' passed on as the offset direction.
@@ -939,7 +939,7 @@ Public MustInherit Class BaseComponet
         Dim pt1, pt2 As PointDouble
         AvgAngle = (StartAngle + EndAngle) / 2
         midPt = GetExtendPt(OriginPt, AvgAngle, Radius)
-        TangentSlope = GetTangentSlope(midPt, OriginPt, Radius, StartAngle, EndAngle)
+        TangentSlope = ComponentMath.GetTangentSlope(midPt, OriginPt, Radius, StartAngle, EndAngle)
         pt1 = GetExtendPt(midPt, TangentSlope + 180, 1000)
         pt2 = GetExtendPt(midPt, TangentSlope, 1000)
         CalcLabDownPos1(obj, pt1, pt2, CInt(AvgAngle), Hight)

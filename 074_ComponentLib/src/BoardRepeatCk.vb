@@ -54,7 +54,7 @@ Public Class BoardRepeatCk
                 ' The type is read from the BFFno layer record, while geometry and the reported
                 ' fno come from BFno.
                 CadObj.GetRecByfid(BFFno, fids(fid), record)
-                checktext.str = Axisobj.GetDoorAxesNum(unionBlockobj) & "名称：" & GetNameByType(record.type) & "板重叠"
+                checktext.str = Axisobj.GetDoorAxesNum(unionBlockobj, 0) & "名称：" & GetNameByType(record.type) & "板重叠"
                 checktext.fid = fids(fid)
                 checktext.fno = BFno
                 CheckTexts.Add(checktext)

@@ -544,7 +544,7 @@ Public Class CPTMoveByAxes
         Dim cNO As Integer
         Dim obj As GraphicsBlock
         Dim PaperId As Integer = PaperClass.GetPaperId(3, paperType)
-        cNO = GetRealCNO(PaperId, CPTCalc.DoorWindowClass.MFno)
+        cNO = GetRealCNO(PaperId, DoorClass.MCNO)
         fids = Nothing
         GetObjfidsBymbr(CadObj, mbr, cNO, fids)
         If fids Is Nothing Then Return

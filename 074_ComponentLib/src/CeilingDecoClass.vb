@@ -145,7 +145,7 @@ Public Class CeilingDecoClass
         ' (1400,1410).
         ptFont.Y = ptFont.Y - 340
         GetCeilingLablePs(ptFont)
-        Dim ret As Boolean = AddLines(RealZSLabCNO, rec, CadObj, CeilingLablePs, pencode, 0)
+        AddLines(RealZSLabCNO, rec, CadObj, CeilingLablePs, pencode, 0)
         ptFont.X = ptFont.X + 400
         ptFont.Y = ptFont.Y - 250
         AddFont(RealZSFCNO, rec, CadObj, ptFont, ptFont, pencode)
@@ -241,7 +241,7 @@ Public Class CeilingDecoClass
         pt.Y = pt.Y - 550
 
         GetCeilingLablePs(pt)
-        Dim ret As Boolean = AddLines(RealZSLabCNO, rec, CadObj, CeilingLablePs, pencode, 0)
+        AddLines(RealZSLabCNO, rec, CadObj, CeilingLablePs, pencode, 0)
         pt.X = pt.X + 400
         pt.Y = pt.Y - 250
         AddFont(RealZSFCNO, rec, CadObj, pt, pt, pencode)

@@ -82,7 +82,7 @@ Public Class CheckHaveDoor
                     CadObj.GetRecByfid(ZsFno, ZSfIDs(i), record)
                     checktext.fid = ZSfIDs(i)
                     checktext.fno = ZsFno
-                    checktext.str = Axisobj.GetAxesNum(ZSobject) & "名称:" & GetNameByType(record.type) & "房间无门"
+                    checktext.str = Axisobj.GetAxesNum(ZSobject, 0) & "名称:" & GetNameByType(record.type) & "房间无门"
                     CheckTexts.Add(checktext)
 
                 End If

@@ -94,7 +94,7 @@ Public Class ComChangeNameClass
         If SetToolClass.SelectFnos IsNot Nothing AndAlso CadObj.SelectFno Is Nothing Then
             SetInitState()
         End If
-        Dim select_type As Integer = CadObj.GetSelectedObj()
+        CadObj.GetSelectedObj()
         If CadObj.SelectFno Is Nothing Then
             Exit Sub
         End If

@@ -299,7 +299,7 @@ Public Class ComGirderClass
                 Dim line0 As GirderLineShape = shapecol(1)
                 Dim templine As GirderLineShape
                 Dim angle As Double = line0.Angle
-                If IsSameAngle(lbz.comtext.angle, angle) Then
+                If ComponentMath.IsSameAngle(lbz.comtext.angle, angle) Then
                     Dim j As Integer
                     For j = 1 To shapecol.Count()
                         templine = shapecol(j)
@@ -707,7 +707,7 @@ Public Class ComGirderClass
                 shapecol = lineShapes(minect)
                 If shapecol.Count = 0 Then lineShapes.Remove(minect) : Continue While
                 Dim angle As Double = lbz.comtext.angle, templine As GirderLineShape = shapecol(1)
-                If IsSameAngle(angle, templine.Angle) Then
+                If ComponentMath.IsSameAngle(angle, templine.Angle) Then
                     mincect = 1
                     While mincect <= shapecol.Count()
                         line = shapecol(mincect)
@@ -792,7 +792,7 @@ Public Class ComGirderClass
             While minect <= lineShapes.Count()
                 shapecol = lineShapes(minect)
                 If shapecol.Count = 0 Then lineShapes.Remove(minect) : Continue While
-                If IsSameAngle(lbz.comtext.angle, CType(shapecol(1), GirderLineShape).Angle) Then
+                If ComponentMath.IsSameAngle(lbz.comtext.angle, CType(shapecol(1), GirderLineShape).Angle) Then
                     mincect = 1
                     While mincect <= shapecol.Count()
                         line = shapecol(mincect) : pt = NormalLineInterSect(basepoint, line.Pt1, line.pt2)
@@ -861,7 +861,7 @@ Public Class ComGirderClass
                 girder = linelastcol(i)
                 If girder.llist0.Count = 0 OrElse girder.llist1.Count = 0 Then Continue For
                 firstLine = girder.llist0(0)
-                If IsSameAngle(bzlcoltext.comtext.angle, firstLine.Angle) Then
+                If ComponentMath.IsSameAngle(bzlcoltext.comtext.angle, firstLine.Angle) Then
                     For i1 = 0 To girder.llist0.Count() - 1
                         temp = girder.llist0(i1)
                         liney = NormalLineInterSect(bzlcoltext.comtext.pt, temp.Pt1, temp.pt2)
@@ -944,7 +944,7 @@ Public Class ComGirderClass
                 girder = linelastcol(i)
                 If girder.llist0.Count = 0 OrElse girder.llist1.Count = 0 Then Continue For
                 firstLine = girder.llist0(0)
-                If IsSameAngle(bzlcoltext.comtext.angle, firstLine.Angle) Then
+                If ComponentMath.IsSameAngle(bzlcoltext.comtext.angle, firstLine.Angle) Then
                     For i1 = 0 To girder.llist0.Count() - 1
                         temp = girder.llist0(i1)
                         liney = NormalLineInterSect(bzlcoltext.comtext.pt, temp.Pt1, temp.pt2)
@@ -1181,7 +1181,7 @@ Public Class ComGirderClass
         For i = 1 To linelastcol.Count()
             tempgirder = linelastcol(i) : girder2 = tempgirder.llist0(0) : girder3 = tempgirder.llist1(0)
             '判断是否平行
-            If IsParallel(girder2.Pt1, girder2.pt2, girder0.Pt1, girder0.pt2) = False Then
+            If ComponentMath.IsParallel(girder2.Pt1, girder2.pt2, girder0.Pt1, girder0.pt2) = False Then
                 Continue For
             End If
             ' Sums the offsets of both edges under whichever pairing of edges is smaller. Example:
@@ -1228,7 +1228,7 @@ Public Class ComGirderClass
             ' coincide are joined. Example: with size 50, facing ends at x=1000 and x=1020 both
             ' move to x=1010.
             If CalcDistance(pts(1), pts(2)) <= size Then
-                Dim tpt As PointDouble = New PointDouble((pts(1).X() + pts(2).X()) * 0.5, (pts(1).Y() + pts(2).Y()) * 0.5)
+                Dim tpt As PointDouble = New PointDouble((pts(1).X + pts(2).X) * 0.5, (pts(1).Y + pts(2).Y) * 0.5)
                 line0.Pt1 = pts(0) : line0.pt2 = tpt : line1.Pt1 = tpt : line1.pt2 = pts(3)
                 ' Writing the edited lines back keeps the change even if GirderLineShape is a
                 ' value type. The next iteration then reads the already shortened segment i + 1.
@@ -1246,7 +1246,7 @@ Public Class ComGirderClass
         While k <= lineShapes.Count()
             Dim tempcol As Collection = lineShapes(k)
             If tempcol.Count = 0 Then lineShapes.Remove(k) : Continue While
-            If IsSameAngle(le0.Angle, CType(tempcol(1), GirderLineShape).Angle) Then
+            If ComponentMath.IsSameAngle(le0.Angle, CType(tempcol(1), GirderLineShape).Angle) Then
                 i = 1
                 While i <= tempcol.Count()
                     templine = tempcol(i)
@@ -1377,7 +1377,7 @@ Public Class ComGirderClass
             pts(0) = line0.Pt1 : pts(1) = line0.pt2 : pts(2) = line1.Pt1 : pts(3) = line1.pt2
             PtOrder(pts)
             If CalcDistance(pts(1), pts(2)) <= size Then
-                Dim tpt As PointDouble = New PointDouble((pts(1).X() + pts(2).X()) * 0.5, (pts(1).Y() + pts(2).Y()) * 0.5)
+                Dim tpt As PointDouble = New PointDouble((pts(1).X + pts(2).X) * 0.5, (pts(1).Y + pts(2).Y) * 0.5)
                 line0.Pt1 = pts(0) : line0.pt2 = tpt : line1.Pt1 = tpt : line1.pt2 = pts(3)
                 girders(i).llist0(girders(i).llist0.Count() - 1) = line0 : girders(i + 1).llist0(0) = line1
             End If
@@ -1387,7 +1387,7 @@ Public Class ComGirderClass
             pts(0) = line0.Pt1 : pts(1) = line0.pt2 : pts(2) = line1.Pt1 : pts(3) = line1.pt2
             PtOrder(pts)
             If CalcDistance(pts(1), pts(2)) <= size Then
-                Dim tpt As PointDouble = New PointDouble((pts(1).X() + pts(2).X()) * 0.5, (pts(1).Y() + pts(2).Y()) * 0.5)
+                Dim tpt As PointDouble = New PointDouble((pts(1).X + pts(2).X) * 0.5, (pts(1).Y + pts(2).Y) * 0.5)
                 line0.Pt1 = pts(0) : line0.pt2 = tpt : line1.Pt1 = tpt : line1.pt2 = pts(3)
                 girders(i).llist1(girders(i).llist1.Count() - 1) = line0 : girders(i + 1).llist1(0) = line1
             End If
@@ -1492,7 +1492,7 @@ Public Class ComGirderClass
                         CadObjValue = Cadobj.GetObjValue(zqFnos(j), cadid)
                     End If
                     If CadObjValue Is Nothing Then Continue For
-                    If (IsOnObjPath(CadObjValue, pds(0)) OrElse IsOnObjPath(CadObjValue, pds(1))) Then
+                    If (OverlayClass.IsOnObjPath(CadObjValue, pds(0)) OrElse OverlayClass.IsOnObjPath(CadObjValue, pds(1))) Then
                         cuCol.Add(cadid, Trim(cadid))
                     End If
                 Next
@@ -1524,7 +1524,7 @@ Public Class ComGirderClass
             linecol = lineShapes(i)
             If linecol.Count() = 0 Then lineShapes.Remove(i) : Continue While
             j = 1
-            If IsSameAngle(templine0.Angle, CType(linecol(1), GirderLineShape).Angle) Then
+            If ComponentMath.IsSameAngle(templine0.Angle, CType(linecol(1), GirderLineShape).Angle) Then
                 j = 1
                 While j <= linecol.Count()
                     lineshape = linecol(j)

@@ -43,7 +43,7 @@ Public Class ComHeightClass
         If SetToolClass.SelectFnos IsNot Nothing AndAlso CadObj.SelectFno Is Nothing Then
             SetInitState()
         End If
-        Dim SelectType As Integer = CadObj.GetSelectedObj()  '' 点击方式
+        CadObj.GetSelectedObj()  '' 点击方式
         If CadObj.SelectFno Is Nothing Then Exit Sub
         If CadObj.SelectFid Is Nothing Then Exit Sub
         SetFirstFno(CadObj.SelectFno, SetToolClass.SelectFnos) '' 设置点选时的Fnos数组

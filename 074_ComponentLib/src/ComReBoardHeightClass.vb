@@ -706,12 +706,12 @@ Public Class ComReBoardHeightClass
         Dim tempRec As New GraphyRec
         CadObj.GetRecByfid(fno, fid, tempRec)
         Dim cptproid As Integer = 0
-        If Not Func.LayParamClass.Getlay_cpt_itemIds(tempRec.status, cptproid) Then
+        If Not Func.LayParamClass.Getlay_cpt_itemIds(tempRec.status, cptproid, Nothing, Nothing, Nothing) Then
             Return 3
         End If
         Dim proid As Integer = 0
         Dim itmpt1 As New CadLib.PointDouble
-        If Not Func.LayParamClass.Getlay_cpt_property(cptproid, itmpt1, , , , , , proid) Then
+        If Not Func.LayParamClass.Getlay_cpt_property(cptproid, itmpt1, Nothing, Nothing, Nothing, Nothing, Nothing, proid) Then
             Return 3
         End If
         If proid = 1 Then
@@ -740,7 +740,7 @@ Public Class ComReBoardHeightClass
         Dim boardCptProid As Integer = 0
         Dim boardItmProid As Integer = 0
         Dim BoardProid As Integer = 0
-        If Not Func.LayParamClass.Getlay_cpt_itemIds(tempRec.status, boardCptProid, , boardItmProid, BoardProid) Then
+        If Not Func.LayParamClass.Getlay_cpt_itemIds(tempRec.status, boardCptProid, Nothing, boardItmProid, BoardProid) Then
             Return False
         End If
         ' An item id of 0 means no tipboard parameters. The slab is then treated as flat, with
@@ -751,7 +751,7 @@ Public Class ComReBoardHeightClass
             BhZheHight = ""
             BTopHeight = ""
             KListH = 0
-            Func.LayParamClass.Getlay_cpt_property(boardCptProid, , bhZhe, , bhZhe, BhZheHight, BTopHeight, KListH)
+            Func.LayParamClass.Getlay_cpt_property(boardCptProid, Nothing, bhZhe, Nothing, bhZhe, BhZheHight, BTopHeight, KListH)
             ' When KListH is 1, the two values come from the slab type's defaults instead of the
             ' slab's own property row.
             If KListH = 1 Then
@@ -841,7 +841,7 @@ Public Class ComReBoardHeightClass
             Dim btheight As String = ""
             Dim etheight As String = ""
             Dim temproid As Integer = 0
-            LayParamClass.GetLayParam(CadObj, gfno, gfid, , btheight, etheight)
+            LayParamClass.GetLayParam(CadObj, gfno, gfid, Nothing, btheight, etheight)
             ' Empty stored bottom values fall back to the girder type's default properties before
             ' they are written.
             If btheight = "" Then
@@ -947,7 +947,7 @@ Public Class ComReBoardHeightClass
             Dim btheight As String = ""
             Dim etheight As String = ""
             Dim temproid As Integer = 0
-            LayParamClass.GetLayParam(CadObj, gfno, gfid, , btheight, etheight)
+            LayParamClass.GetLayParam(CadObj, gfno, gfid, Nothing, btheight, etheight)
             If btheight = "" Then
                 btheight = Func.DBOperationClass.GetInsProperPapram(GirderObjRec.type, "楼层 底标高(mm)")
             End If
@@ -1495,7 +1495,7 @@ Public Class ComReBoardHeightClass
                 Dim btheight As String = ""
                 Dim etheight As String = ""
                 Dim temproid As Integer = 0
-                LayParamClass.GetLayParam(CadObj, wfno, wfid, , btheight, etheight)
+                LayParamClass.GetLayParam(CadObj, wfno, wfid, Nothing, btheight, etheight)
 
                 temproid = Func.LayParamClass.EditLayParam(CadObj, wfno, wfid, b, cPs(i - 1), e, cPs(i), btheight, etheight, 0)
                 wallobjRec.status = temproid
@@ -1754,7 +1754,7 @@ Public Class ComReBoardHeightClass
             Dim btheight As String = ""
             Dim etheight As String = ""
             Dim temproid As Integer = 0
-            LayParamClass.GetLayParam(CadObj, wfno, wfid, , btheight, etheight)
+            LayParamClass.GetLayParam(CadObj, wfno, wfid, Nothing, btheight, etheight)
             ' The slab heights b and e are written for this piece's two ends. The existing bottom
             ' values are kept as GetLayParam returns them, with no type default applied.
             temproid = Func.LayParamClass.EditLayParam(CadObj, wfno, wfid, b, cPs(i - 1), e, cPs(i), btheight, etheight, 0)
@@ -1911,7 +1911,7 @@ Public Class ComReBoardHeightClass
         Dim CPtopstr As String = ""
         Dim CPbottomstr As String = ""
         Dim CPtype As Integer = 0
-        Func.LayParamClass.Getlay_cpt_property(cptidrepid, , , , , CPtopstr, CPbottomstr, CPtype)
+        Func.LayParamClass.Getlay_cpt_property(cptidrepid, Nothing, Nothing, Nothing, Nothing, CPtopstr, CPbottomstr, CPtype)
         Dim angle As Double = 0
         If Not Func.LayParamClass.GetLay_pole_param(itmidrepid1, itmpt.X, itmpt.Y, length, angle) Then
             Return False
@@ -1972,7 +1972,7 @@ Public Class ComReBoardHeightClass
         Dim CPtopstr As String = ""
         Dim CPbottomstr As String = ""
         Dim CPtype As Integer = 0
-        Func.LayParamClass.Getlay_cpt_property(cptidrepid, , , , , CPtopstr, CPbottomstr, CPtype)
+        Func.LayParamClass.Getlay_cpt_property(cptidrepid, Nothing, Nothing, Nothing, Nothing, CPtopstr, CPbottomstr, CPtype)
         Dim angle As Double = 0
         If Not Func.LayParamClass.GetLay_pole_param(itmidrepid1, itmpt.X, itmpt.Y, length, angle) Then
             Return False

@@ -238,8 +238,8 @@ Public Class UnionJKKWClass
     Private Sub SetInitState()
         ' Only the two pit codes can be selected, and their layers are made visible first.
         ReDim CNOArry(1)
-        CNOArry(0) = JKKWClass.RealJKKWCNO
-        CNOArry(1) = JKKWClass.RealJKKWFCNO
+        CNOArry(0) = GetRealCNO(JKKWClass.JKKWCNO)
+        CNOArry(1) = GetRealCNO(JKKWClass.JKKWFCNO)
         Func.LayerVisibleClass.SetLayerVisible(CadObj, CNOArry, True)
         CadObj.SetTipInfo(TipType.SelectTip, "请选择基坑", "")
         CadObj.SetTool(ToolInfo.TempSelect, CNOArry, True)
@@ -273,14 +273,14 @@ Public Class UnionJKKWClass
 
         ' The first filtered pit is the reference. Any pit that differs in type or heights stops
         ' the merge before anything is drawn.
-        CadObj.GetRecByfid(JKKWClass.RealJKKWCNO, ARR2(0), G)
+        CadObj.GetRecByfid(GetRealCNO(JKKWClass.JKKWCNO), ARR2(0), G)
         Jkkwtype = G.type
         Dim floorheight As Integer = PaperClass.GetFloorHeight(PaperClass.Getlayerfrom(CadObj.CurPaper))
         Dim upheight As Integer = 0
         Dim downheight As Integer = 0
-        Call GetJKKWUDheight(JKKWClass.RealJKKWCNO, ARR2(0), floorheight, upheight, downheight)
+        Call GetJKKWUDheight(GetRealCNO(JKKWClass.JKKWCNO), ARR2(0), floorheight, upheight, downheight)
         For i = 1 To ARR2.Length - 1
-            CadObj.GetRecByfid(JKKWClass.RealJKKWCNO, ARR2(i), G)
+            CadObj.GetRecByfid(GetRealCNO(JKKWClass.JKKWCNO), ARR2(i), G)
             If G.type <> Jkkwtype Then
                 MsgBox("基坑类型不同不能合并！")
                 SetInitState()
@@ -288,7 +288,7 @@ Public Class UnionJKKWClass
             End If
             Dim upheight1 As Integer = 0
             Dim downheight1 As Integer = 0
-            Call GetJKKWUDheight(JKKWClass.RealJKKWCNO, ARR2(i), floorheight, upheight1, downheight1)
+            Call GetJKKWUDheight(GetRealCNO(JKKWClass.JKKWCNO), ARR2(i), floorheight, upheight1, downheight1)
             If upheight1 <> upheight OrElse downheight1 <> downheight Then
                 MsgBox("基坑标高不同不能合并！")
                 SetInitState()
@@ -306,7 +306,7 @@ Public Class UnionJKKWClass
         GB.fno = GetRealCNO(TCNO)
         For Each codesel In ARR2
             code = codesel
-            Dim GT As GraphicsBlock = CadObj.GetObjValue(JKKWClass.RealJKKWCNO, code)
+            Dim GT As GraphicsBlock = CadObj.GetObjValue(GetRealCNO(JKKWClass.JKKWCNO), code)
             If GT Is Nothing Then
                 Continue For
             End If
@@ -334,11 +334,11 @@ Public Class UnionJKKWClass
         CadObj.NewStep()
         ' The new pit takes the first pit's type and gets ARR2(0) as its source, so it is created
         ' before the originals are deleted.
-        CreateDrawJKKW(Jkkwtype, JKKWClass.RealJKKWCNO, ARR2(0))
+        CreateDrawJKKW(Jkkwtype, GetRealCNO(JKKWClass.JKKWCNO), ARR2(0))
 
         ' Every original pit is deleted, ARR2(0) included.
         For Each codesel In ARR2
-            Call Delete(JKKWClass.RealJKKWCNO, codesel)
+            Call Delete(GetRealCNO(JKKWClass.JKKWCNO), codesel)
         Next
         SetInitState()
         CadObj.Repaint(1)

@@ -21,8 +21,8 @@ Public Class ComponetRepeatCheck
 
         '获取各图层的实体图层编号
         Axisobj.Init(CadObj, lpno)
-        MFno = GetRealCNO(cpno, CPTCalc.DoorClass.MCNO)  '获取“门”编号
-        MFFno = GetRealCNO(cpno, CPTCalc.DoorClass.MFCNO)  '获取“门”附属信息编号
+        MFno = GetRealCNO(cpno, DoorClass.MCNO)  '获取“门”编号
+        MFFno = GetRealCNO(cpno, DoorClass.MFCNO)  '获取“门”附属信息编号
         GetRepeatComFids(checkTexts)
     End Sub
 
@@ -51,7 +51,7 @@ Public Class ComponetRepeatCheck
                 ' The type name is read from the attribute layer under the same fid, so the door
                 ' and attribute layers are expected to share fids.
                 CadObj.GetRecByfid(MFFno, fids(n), rec)
-                cht.str = Axisobj.GetDoorAxesNum(objvalue) & "名称：" & GetNameByType(rec.type) & "门重叠"
+                cht.str = Axisobj.GetDoorAxesNum(objvalue, 0) & "名称：" & GetNameByType(rec.type) & "门重叠"
                 cht.fid = fids(n)
                 ' fno is the door geometry layer, so the entry points at the door shape itself.
                 cht.fno = MFno

@@ -1,7 +1,7 @@
 Partial Public Class CreateAxesForm
     Inherits System.Windows.Forms.Form
 
-    Public WithEvents grdDown, grdLeft, grdRight, grdUp As DataGridView
+    Public WithEvents grdDown As DataGridView
 
     ''' <summary>
     ''' Deleting renumbers column 0 from 1, rechecks the start value in row 0 and then renumbers the

@@ -115,7 +115,7 @@ Public Class CrossGirderCheckClass
             If bIs = True Then
                 Dim obj As CadLib.GraphicsBlock = CadObj.GetObjValue(QFGLFNO, fids(n))
                 Dim cht As New CheckText
-                cht.str = Axisobj.GetQFGAxesNum(obj) & "名称:" & IRec.caption & "过梁布置不合法"
+                cht.str = Axisobj.GetQFGAxesNum(obj, 0) & "名称:" & IRec.caption & "过梁布置不合法"
                 cht.fid = fids(n)
                 cht.fno = QFGLFNO
                 checkTexts.Add(cht)
@@ -228,7 +228,7 @@ Public Class CrossGirderCheckClass
         Dim DoorArr() As Integer = Nothing  '获取的门集合
 
         '获取“门”编号
-        Dim FloorNo As Integer = Func.LayerObjectClass.Swalefno(fno, CPTCalc.DoorWindowClass.MFno)
+        Dim FloorNo As Integer = Func.LayerObjectClass.Swalefno(fno, DoorClass.MCNO)
         CadObj.GetLayerObj(FloorNo, mbr.XMin, mbr.YMin, mbr.XMax, mbr.YMax, DoorArr, True)
         If DoorArr Is Nothing Then Return False
 

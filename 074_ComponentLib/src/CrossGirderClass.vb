@@ -46,7 +46,7 @@ Public Class CrossGirderClass
             Dim pubid As Integer = Func.DBOperationClass.GetPubId(GetCurType)
             For i As Integer = 0 To selectFid.Length - 1
                 'SelectFno(0)表示选中的图层值
-                Dim lockret As Integer = IsRight(Func.LayerObjectClass.Swalefno((CadObj.SelectFno(0)), CPTCalc.DoorWindowClass.MFno), selectFid(i), pubid, Func.PaperClass.GetFloorHeight(Func.PaperClass.Getlayerfrom(CadObj.CurPaper)))
+                Dim lockret As Integer = IsRight(Func.LayerObjectClass.Swalefno((CadObj.SelectFno(0)), DoorClass.MCNO), selectFid(i), pubid, Func.PaperClass.GetFloorHeight(Func.PaperClass.Getlayerfrom(CadObj.CurPaper)))
                 ' IsRight result 2 skips this opening silently. Result 1 asks whether to place a
                 ' lintel whose top is above the beam bottom.
                 If lockret = 2 Then
@@ -56,7 +56,7 @@ Public Class CrossGirderClass
                     Continue For
                 End If
 
-                Dim doorgraphy As CadLib.GraphicsBlock = Me.CadObj.GetObjValue(Me.GetRealCNO(CPTCalc.DoorClass.MCNO), selectFid(i))
+                Dim doorgraphy As CadLib.GraphicsBlock = Me.CadObj.GetObjValue(Me.GetRealCNO(DoorClass.MCNO), selectFid(i))
                 If doorgraphy Is Nothing Then
                     Continue For
                 End If

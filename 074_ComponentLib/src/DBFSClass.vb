@@ -457,7 +457,7 @@ Public Class DBFSClass
         grec.status = status
         grec.caption = DBOperationClass.GetNameByType(grec.type)
         Dim paperlaycode As Integer = DBOperationClass.GetLayPenCode(grec.type)
-        Dim blockObj As UnionBlock = AddUnion(RealDBFSCNO, grec, CadObj, lineObjs, ArcObjs, paperlaycode, 0)
+        AddUnion(RealDBFSCNO, grec, CadObj, lineObjs, ArcObjs, paperlaycode, 0)
         AddFont(RealDBFSFCNO, grec, CadObj, temppt, temppt, paperlaycode)
     End Sub
 End Class

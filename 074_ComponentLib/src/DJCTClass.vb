@@ -119,7 +119,7 @@ Public Class DJCTClass
             Dim ceFno As Integer = g_ProperParam.gridComponent.CurrentRow.Cells(4).Value
             If ZDYAreaClass.IsZDYArea(ceFno) = True Then
                 Dim tempGraph As UnionBlock = Nothing
-                ZDYAreaClass.GetZDYgraphy(origPt, DBOperationClass.GetPubId(GetCurType), ceFno, angle, tempGraph)
+                ZDYAreaClass.GetZDYgraphy(origPt, DBOperationClass.GetPubId(GetCurType), ceFno, angle, tempGraph, -1)
                 ' The count cycles through 0 to Count. A count of 0 keeps the cursor point, and 1
                 ' to Count pick the begin point of that part. With 4 parts, a count of 6 gives 6
                 ' Mod 5 = 1.
@@ -135,7 +135,7 @@ Public Class DJCTClass
                 Return tempPt
             Else
                 Dim Ctps() As PointDouble = Nothing
-                If GetDJCTPs(GetCurType(), CadObj.TraceReal(0), angle, Ctps) = False Then
+                If GetDJCTPs(GetCurType(), CadObj.TraceReal(0), angle, Ctps, -1) = False Then
                     CadObj.ResetTracePS()
                     Return origPt
                 End If
@@ -169,10 +169,10 @@ Public Class DJCTClass
         Dim ceFno As Integer = g_ProperParam.gridComponent.CurrentRow.Cells(4).Value
         If ZDYAreaClass.IsZDYArea(ceFno) = True Then
             Dim tempObj As UnionBlock = Nothing
-            ZDYAreaClass.GetZDYgraphy(Pt, DBOperationClass.GetPubId(GetCurType), ceFno, angle, tempObj)
+            ZDYAreaClass.GetZDYgraphy(Pt, DBOperationClass.GetPubId(GetCurType), ceFno, angle, tempObj, -1)
             reObj = tempObj
         Else
-            If GetDJCTPs(GetCurType(), Pt, angle, Ctps) = False Then
+            If GetDJCTPs(GetCurType(), Pt, angle, Ctps, -1) = False Then
                 CadObj.ResetTracePS()
                 Return False
             End If
@@ -237,7 +237,7 @@ Public Class DJCTClass
                     ' position, angle and jxAng.
                     If GetPoleParam(CadObj, PoleFno, SelFids(i), tempPt.X, tempPt.Y, tempAng, tempJXAng) = False Then Continue For
                     Dim Ctps() As PointDouble = Nothing
-                    If GetDJCTPs(GetCurType(), tempPt, tempAng, Ctps) = False Then CadObj.ClearSelected(True) : Exit Sub
+                    If GetDJCTPs(GetCurType(), tempPt, tempAng, Ctps, -1) = False Then CadObj.ClearSelected(True) : Exit Sub
                     ApendDJCT(tempPt, tempAng, Ctps, GetCurType, tempJXAng)
                 Next
                 CadObj.ClearSelected(True)
@@ -269,7 +269,7 @@ Public Class DJCTClass
         Select Case DJCTStyle
             Case 1
                 ' Columns are only selected here; the caps are created on right click.
-                Dim SelFids() As Integer = CadObj.GetSelectedObj()
+                CadObj.GetSelectedObj()
                 Exit Select
             Case 3
                 ' angle is an Integer here, so a fractional entry is rounded before placing.
@@ -283,12 +283,12 @@ Public Class DJCTClass
                 Dim ceFno As Integer = g_ProperParam.gridComponent.CurrentRow.Cells(4).Value
                 If ZDYAreaClass.IsZDYArea(ceFno) = True Then
                     Dim tempObj As UnionBlock = Nothing
-                    ZDYAreaClass.GetZDYgraphy(Pt, DBOperationClass.GetPubId(GetCurType), ceFno, angle, tempObj)
+                    ZDYAreaClass.GetZDYgraphy(Pt, DBOperationClass.GetPubId(GetCurType), ceFno, angle, tempObj, -1)
                     CadObj.NewStep()
                     ApendDJCT(Pt, angle, tempObj, GetCurType, -1)
                 Else
                     Dim Ctps() As PointDouble = Nothing
-                    If GetDJCTPs(GetCurType, Pt, angle, Ctps) = False Then CadObj.ResetTracePS() : Exit Sub
+                    If GetDJCTPs(GetCurType, Pt, angle, Ctps, -1) = False Then CadObj.ResetTracePS() : Exit Sub
                     Dim temp As GraphicsBlock = LayerObjectClass.ConstructGraphy(Ctps)
                     ' An overlapping cap is refused with a message, and nothing is placed on this
                     ' click.
@@ -304,7 +304,7 @@ Public Class DJCTClass
                 CadObj.Repaint(1)
 
             Case 4
-                Dim SelFids() As Integer = CadObj.GetSelectedObj()
+                CadObj.GetSelectedObj()
                 Dim paperid As Integer = PaperClass.GetAxesPaperId(CadObj.CurPaper)
                 Dim axesrealFno As Integer = GetRealCNO(paperid, AxesClass.FNO)
                 If CadObj.SelectFid Is Nothing Then Exit Sub
@@ -319,12 +319,12 @@ Public Class DJCTClass
                         Dim ceFno As Integer = g_ProperParam.gridComponent.CurrentRow.Cells(4).Value
                         If ZDYAreaClass.IsZDYArea(ceFno) = True Then
                             Dim tempObj As UnionBlock = Nothing
-                            ZDYAreaClass.GetZDYgraphy(interPt, DBOperationClass.GetPubId(GetCurType), ceFno, 0, tempObj)
+                            ZDYAreaClass.GetZDYgraphy(interPt, DBOperationClass.GetPubId(GetCurType), ceFno, 0, tempObj, -1)
                             CadObj.NewStep()
                             ApendDJCT(interPt, 0, tempObj, GetCurType, -1)
                         Else
                             Dim Ctps() As PointDouble = Nothing
-                            If GetDJCTPs(GetCurType, interPt, 0, Ctps) = False Then CadObj.ResetTracePS() : Exit Sub
+                            If GetDJCTPs(GetCurType, interPt, 0, Ctps, -1) = False Then CadObj.ResetTracePS() : Exit Sub
                             Dim temp As GraphicsBlock = LayerObjectClass.ConstructGraphy(Ctps)
                             ' An overlap stops the remaining pairs. Caps already added stay, each
                             ' as its own undo step.
@@ -341,7 +341,7 @@ Public Class DJCTClass
                 CadObj.ResetTracePS()
                 CadObj.Repaint(1)
             Case 5
-                Dim fids() As Integer = CadObj.GetSelectedObj()
+                CadObj.GetSelectedObj()
                 Dim ptarrary As New ArrayList
 
                 ' One cap with rotation 0 is placed at each point where two selected lines share
@@ -349,7 +349,7 @@ Public Class DJCTClass
                 GetTTJPointDouble(GetRealCNO(TJCNO), CadObj.SelectFid, ptarrary)
                 For i As Integer = 0 To ptarrary.Count - 1
                     Dim Ctps() As PointDouble = Nothing
-                    If GetDJCTPs(GetCurType, ptarrary(i), 0, Ctps) = False Then CadObj.ResetTracePS() : Exit Sub
+                    If GetDJCTPs(GetCurType, ptarrary(i), 0, Ctps, -1) = False Then CadObj.ResetTracePS() : Exit Sub
                     ApendDJCT(ptarrary(i), 0, Ctps, GetCurType, -1)
                 Next
                 CadObj.ClearSelected(True)

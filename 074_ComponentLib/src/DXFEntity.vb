@@ -202,7 +202,7 @@ Public Class DXFEntity
         Dim path As New Drawing2D.GraphicsPath
         ' A height of 0 is treated as 1.
         If height = 0 Then height = 1
-        path.AddString(str, New FontFamily("arial"), Drawing.FontStyle.Regular, height, New Point(0, 0), StringFormat.GenericDefault)
+        path.AddString(str, New FontFamily("arial"), Drawing.FontStyle.Regular, CSng(height), New Point(0, 0), StringFormat.GenericDefault)
         Dim rect As RectangleF = path.GetBounds
 
         Dim pt As New PointDouble

@@ -71,7 +71,7 @@ Partial Public Class DecorateClass
                 If TypeOf Obj Is PolyLineBlock Then
                     ' Only vertices 0 and 1 are read, so a polyline counts as its first segment
                     ' alone.
-                    RefPt = GetTowLineIntersecPt(CType(Obj, PolyLineBlock).ps(0), CType(Obj, PolyLineBlock).ps(1), PPt1, ppt2)
+                    RefPt = ComponentMath.GetTowLineIntersecPt(CType(Obj, PolyLineBlock).ps(0), CType(Obj, PolyLineBlock).ps(1), PPt1, ppt2)
                     If IsBreakLine(CType(Obj, PolyLineBlock).ps(0), CType(Obj, PolyLineBlock).ps(1), RefPt) Then
                         If pt.X - RefPt.X >= val Then
                             If pt.X - RefPt.X < oldvalue Then
@@ -119,7 +119,7 @@ Partial Public Class DecorateClass
                 If Obj Is Nothing Then Continue For
                 RefPt = Nothing
                 If TypeOf Obj Is PolyLineBlock Then
-                    RefPt = GetTowLineIntersecPt(CType(Obj, PolyLineBlock).ps(0), CType(Obj, PolyLineBlock).ps(1), PPt1, ppt2)
+                    RefPt = ComponentMath.GetTowLineIntersecPt(CType(Obj, PolyLineBlock).ps(0), CType(Obj, PolyLineBlock).ps(1), PPt1, ppt2)
                     If IsBreakLine(CType(Obj, PolyLineBlock).ps(0), CType(Obj, PolyLineBlock).ps(1), RefPt) Then
 
                         ' The distance is negated, so only hits with RefPt.X >= pt.X pass.
@@ -166,7 +166,7 @@ Partial Public Class DecorateClass
                 If Obj Is Nothing Then Continue For
                 RefPt = Nothing
                 If TypeOf Obj Is PolyLineBlock Then
-                    RefPt = GetTowLineIntersecPt(CType(Obj, PolyLineBlock).ps(0), CType(Obj, PolyLineBlock).ps(1), PPt1, ppt2)
+                    RefPt = ComponentMath.GetTowLineIntersecPt(CType(Obj, PolyLineBlock).ps(0), CType(Obj, PolyLineBlock).ps(1), PPt1, ppt2)
                     If IsBreakLine(CType(Obj, PolyLineBlock).ps(0), CType(Obj, PolyLineBlock).ps(1), RefPt) Then
                         ' The sign test keeps hits with RefPt.Y >= pt.Y, whatever way ppt2 points.
                         ' This matches the strip above Pt that GetMidDeco scans for type 3.
@@ -212,7 +212,7 @@ Partial Public Class DecorateClass
                 If Obj Is Nothing Then Continue For
                 RefPt = Nothing
                 If TypeOf Obj Is PolyLineBlock Then
-                    RefPt = GetTowLineIntersecPt(CType(Obj, PolyLineBlock).ps(0), CType(Obj, PolyLineBlock).ps(1), PPt1, ppt2)
+                    RefPt = ComponentMath.GetTowLineIntersecPt(CType(Obj, PolyLineBlock).ps(0), CType(Obj, PolyLineBlock).ps(1), PPt1, ppt2)
                     If IsBreakLine(CType(Obj, PolyLineBlock).ps(0), CType(Obj, PolyLineBlock).ps(1), RefPt) Then
                         ' Keeps hits with RefPt.Y <= pt.Y, matching the strip below Pt used for
                         ' type 4.

@@ -663,13 +663,13 @@ Public Class DefindAreaDlg
                     Dim pt1 As PointDouble = CType(CType(firstObj, UnionBlock).data(i), PolyLineBlock).ps(0)
                     Dim pt2 As PointDouble = CType(CType(firstObj, UnionBlock).data(i), PolyLineBlock).ps(1)
                     Dim dbA As Double = GetLineAngle(pt1, pt2)
-                    If IsSameAngle(dbA, 0.0#) Then
+                    If ComponentMath.IsSameAngle(dbA, 0.0#) Then
                         Dim curObj1 As CadLib.GraphicsBlock = CType(firstObj, UnionBlock).data(i + 1)
                         If TypeOf curObj1 Is PolyLineBlock Then
                             Dim pt3 As PointDouble = CType(curObj1, PolyLineBlock).ps(0)
                             Dim pt4 As PointDouble = CType(curObj1, PolyLineBlock).ps(1)
                             Dim dBB As Double = GetLineAngle(pt3, pt4)
-                            If IsSameAngle(dBB, dbA + 90) Then
+                            If ComponentMath.IsSameAngle(dBB, dbA + 90) Then
                                 Exit Sub
                             End If
                         End If
@@ -693,7 +693,7 @@ Public Class DefindAreaDlg
                             tempA(0) = dbA
                         Else
                             For j As Integer = 0 To tempA.Length - 1
-                                If IsSameAngle(tempA(j), dbA + 90) Then
+                                If ComponentMath.IsSameAngle(tempA(j), dbA + 90) Then
                                     firstObj = GetRotateObj(firstObj, -dbA, pt1)
                                     RotatePoint(InsertPt, -dbA, pt1)
                                     LineShapes = Nothing

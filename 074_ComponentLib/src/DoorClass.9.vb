@@ -4,12 +4,6 @@ Imports Func
 
 Partial Public Class DoorClass
     Inherits BaseComponet
-    ''' <summary>
-    ''' These layer numbers are shared by all instances. GetRealCNO and GetRealFno turn them into
-    ''' the real layer numbers of a given sheet.
-    ''' </summary>
-    Public Shared MCNO1 As Integer
-    Public Shared MFCNO As Integer
 
     ''' <summary>
     ''' Builds an arc-shaped bay window around OriginPt from ps, which must hold at least 14 points.
@@ -260,7 +254,7 @@ Partial Public Class DoorClass
         orect = New GraphyRec()
         orect.fid = fid
         orect.type = type
-        orect.caption = Func.GetNameByType(type)
+        orect.caption = Func.DBOperationClass.GetNameByType(type)
         orect.status = status
         layPenCode = GetLayPenCode(type)
         AddUnion(RealMCNO1, orect, CadObj, lines, arcs, layPenCode, 0)

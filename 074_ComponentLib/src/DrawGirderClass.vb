@@ -192,7 +192,7 @@ Public Class DrawGirderClass
             Dim pps() As Point = Nothing
             PsDblToPs(TPs, pps)
             Ppath.AddLines(pps)
-            If IsParallel(pt1, pt2, p1, p2) Then Continue For '平行就跳过
+            If ComponentMath.IsParallel(pt1, pt2, p1, p2) Then Continue For '平行就跳过
             ' IsVisible takes integer points, so endpoints are rounded before the test.
             If Ppath.IsVisible(PointDblToPoint(pt1)) AndAlso Ppath.IsVisible(PointDblToPoint(pt2)) Then
                 Exit Sub
@@ -718,7 +718,7 @@ Public Class DrawGirderClass
                 Dim p2 As PointDouble
                 p1 = CType(tmpGraphy, PolyLineBlock).ps(0)
                 p2 = CType(tmpGraphy, PolyLineBlock).ps(1)
-                If IsParallel(pt1, pt2, p1, p2) And IsCrossHeight(RealLCNO, RecNo(i), type) Then '前提 是平行
+                If ComponentMath.IsParallel(pt1, pt2, p1, p2) And IsCrossHeight(RealLCNO, RecNo(i), type) Then '前提 是平行
                     ' This overload returns False whenever the existing beam's start and end
                     ' heights differ, so sloped beams are never merged.
                     If Not IsCrossHeight(p1, p2, RecNo(i), type) Then Continue For

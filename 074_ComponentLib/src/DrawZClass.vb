@@ -89,7 +89,7 @@ Public Class DrawZClass
             Dim gtype As Integer = CInt(g_ProperParam.gridComponent.CurrentRow.Cells(4).Value)
             If ZDYAreaClass.IsZDYArea(gtype) Then
                 Dim refObj As UnionBlock = Nothing
-                ZDYAreaClass.GetZDYgraphy(curPt, DBOperationClass.GetPubId(GetCurType), gtype, angle, refObj)
+                ZDYAreaClass.GetZDYgraphy(curPt, DBOperationClass.GetPubId(GetCurType), gtype, angle, refObj, -1)
                 ' Counts cycle through 0..Count: with three blocks, counts 4 and 8 give 0 (the
                 ' trace point) and count 5 gives block 1.
                 c = c Mod (refObj.data.Count + 1)
@@ -114,7 +114,7 @@ Public Class DrawZClass
                     Case 80
                         Return curPt
                     Case Else
-                        GraphySizeClass.GetPolePs(curPt, angle, refPt, DBOperationClass.GetPubId(GetCurType), gtype)
+                        GraphySizeClass.GetPolePs(curPt, angle, refPt, DBOperationClass.GetPubId(GetCurType), gtype, -1)
                         ' With four corners the count runs 1, 2, 3, 0: corner 0 is never offered,
                         ' the trace point takes its turn.
                         c = c Mod refPt.Length
@@ -162,7 +162,7 @@ Public Class DrawZClass
         Dim gtype As Integer = CInt(g_ProperParam.gridComponent.CurrentRow.Cells(4).Value)
         If ZDYAreaClass.IsZDYArea(gtype) Then
             Dim refObj1 As UnionBlock = Nothing
-            ZDYAreaClass.GetZDYgraphy(Pt, DBOperationClass.GetPubId(GetCurType), gtype, angle, refObj1)
+            ZDYAreaClass.GetZDYgraphy(Pt, DBOperationClass.GetPubId(GetCurType), gtype, angle, refObj1, -1)
             reObj = refObj1
             Return True
         Else
@@ -174,7 +174,7 @@ Public Class DrawZClass
                 Case 80
                     GoTo Cir
                 Case Else
-                    GraphySizeClass.GetPolePs(Pt, angle, refObj, DBOperationClass.GetPubId(GetCurType), gtype)
+                    GraphySizeClass.GetPolePs(Pt, angle, refObj, DBOperationClass.GetPubId(GetCurType), gtype, -1)
                     reObj = LayerObjectClass.ConstructGraphy(refObj)
                     Return True
             End Select
@@ -204,14 +204,14 @@ Cir:
         Dim gtype As Integer = CInt(g_ProperParam.gridComponent.CurrentRow.Cells(4).Value)
         If ZDYAreaClass.IsZDYArea(gtype) Then
             Dim refObj1 As UnionBlock = Nothing
-            ZDYAreaClass.GetZDYgraphy(pt, DBOperationClass.GetPubId(GetCurType), gtype, angle, refObj1)
+            ZDYAreaClass.GetZDYgraphy(pt, DBOperationClass.GetPubId(GetCurType), gtype, angle, refObj1, -1)
             ' Overlap is tested before NewStep, so a rejected column leaves no step behind.
             If IsPoleOver(refObj1) Then
                 MsgBox("柱重合！")
                 Exit Sub
             End If
             CadObj.NewStep()
-            ApendPole(pt, angle, refObj1, GetCurType)
+            ApendPole(pt, angle, refObj1, GetCurType, -1)
             Exit Sub
         Else
             Select Case gtype
@@ -222,14 +222,14 @@ Cir:
                 Case 80
                     GoTo Cir
                 Case Else
-                    GraphySizeClass.GetPolePs(pt, angle, refObj, DBOperationClass.GetPubId(GetCurType), gtype)
+                    GraphySizeClass.GetPolePs(pt, angle, refObj, DBOperationClass.GetPubId(GetCurType), gtype, -1)
                     Dim refObj1 As GraphicsBlock = LayerObjectClass.ConstructGraphy(refObj)
                     If IsPoleOver(refObj1) Then
                         MsgBox("柱重合！")
                         Exit Sub
                     End If
                     CadObj.NewStep()
-                    ApendPole(pt, angle, refObj, GetCurType)
+                    ApendPole(pt, angle, refObj, GetCurType, -1)
                     Exit Sub
             End Select
         End If
@@ -245,7 +245,7 @@ Cir:
             Exit Sub
         End If
         CadObj.NewStep()
-        ApendArcPole(pt, CDbl(map(0)) / 2, GetCurType)
+        ApendArcPole(pt, CDbl(map(0)) / 2, GetCurType, -1)
     End Sub
 
     ''' <summary>

@@ -159,7 +159,7 @@ Public Class FGJZMJClass
     Private Sub GetLineLabAngle(ByVal fno As Integer, ByVal Fid As Integer, ByRef pt1 As PointDouble, ByRef pt2 As PointDouble, ByRef angle As Double)
         Dim linep As New PointDouble
         Dim objLine As New PolyLineBlock
-        CadObj.GetObjValue(objLine, SporadicClass.GetRealCNO(WallClass.QCNO), Fid)
+        CadObj.GetObjValue(objLine, Me.GetRealCNO(WallClass.QCNO), Fid)
         If Not objLine Is Nothing Then
             If objLine.ps Is Nothing Then Exit Sub
             linep.X = (objLine.ps(0).X + objLine.ps(1).X) / 2

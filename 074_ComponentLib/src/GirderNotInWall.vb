@@ -84,7 +84,7 @@ Public Class GirderNotInWall
                     CadObj.GetRecByfid(RealQFCNO, DoorWinBFid(j), GirderRec)
                     Dim CT As New CheckText
                     '梁偏出墙
-                    CT.str = Axisobj.GetWallAxesNum(WallGraphy) + "名称:" + GetNameByType(GirderRec.type) + "梁偏出墙"
+                    CT.str = Axisobj.GetWallAxesNum(WallGraphy, 0) + "名称:" + GetNameByType(GirderRec.type) + "梁偏出墙"
                     CT.fid = DoorWinBFid(j)
                     CT.fno = RealQCNO
                     checkTexts.Add(CT)

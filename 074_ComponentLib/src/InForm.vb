@@ -151,8 +151,10 @@ Public Class InForm
         Dim fno As Integer
         Dim fnos() As Integer = Nothing
         For Each fno In srcfnos
-            If IO.File.Exists(path & fno & ".dam") Then
-                If Not srcCad.AddLayer(path & fno & ".dam", fno, fno, -1) Then
+            ' The layer files are <fno>.DAM as CadCore.CreateLayerFile names them (the name was written ".dam",
+            ' the same file on Windows but not on a case-sensitive file system)
+            If IO.File.Exists(path & fno & ".DAM") Then
+                If Not srcCad.AddLayer(path & fno & ".DAM", fno, fno, -1) Then
                     MsgBox("载入图层数据" & fno & "不成功")
                     Exit Sub
                 End If

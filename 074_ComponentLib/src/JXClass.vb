@@ -427,7 +427,7 @@ Public Class JXClass
     Private Sub SetInitState()
         Dim fnos() As Integer = Nothing
         Dim tlayerfrom As String
-        With Func.PaperClass
+        With New Func.PaperClass
             tlayerfrom = .Getlayerfrom(CadObj.CurPaper)
             .GetFnosBylayerfrom(tlayerfrom, fnos)
         End With

@@ -1354,7 +1354,7 @@ Public Class LayConnerPCClass
         ObjDefs(0) = ps(1)
         ObjDefs(1) = ps(0)
         ObjDefs(2) = ps(2)
-        Dim PenCode As Integer() = GetLayPenCode(myRec.Type)
+        Dim PenCode As Integer = GetLayPenCode(myRec.Type)
 
         ' These are the three layers made visible in Init, so the new window shows at once.
         AddLines(RealMCNO, myRec, CadObj, ObjDefs, PenCode, 0)

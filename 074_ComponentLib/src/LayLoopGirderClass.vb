@@ -56,7 +56,7 @@ Public Class LayLoopGirderClass
 
         Dim Uph As Integer = 0
         Dim Downh As Integer = 0
-        GetGirderUDHeight(CadObj, fno, fid, GetFloorHeight(Getlayerfrom(CadObj.CurPaper)), Uph, Downh)
+        UpDownHeightClass.GetGirderUDHeight(CadObj, fno, fid, GetFloorHeight(Getlayerfrom(CadObj.CurPaper)), Uph, Downh)
 
         Dim CCUpHeight As Integer = Uph
         Dim CCDownHeight As Integer = Downh

@@ -215,7 +215,7 @@ Public Class MCDChangleClass
                 ' Text angle is compared in the opposite sense to the wall angle, so text at 30
                 ' degrees must lie along a wall at 330 degrees; walls at any other angle are not
                 ' candidates.
-                If IsSameAngle(ag, 360 - text.Angle) = False Then Continue For
+                If ComponentMath.IsSameAngle(ag, 360 - text.Angle) = False Then Continue For
                 rlen = GetMinPtToLine(tpt, CType(obj, PolyLineBlock).ps(0), CType(obj, PolyLineBlock).ps(1))
             Else
                 Dim origin As PointDouble = GetOriginPtByMbr(obj.DblMbr)
@@ -412,7 +412,7 @@ Public Class MCDChangleClass
                     Dim p1 As New PointDouble, p2 As New PointDouble
                     lpObj.GetBegEndPoint(p1, p2)
                     If Not TypeOf (wobj) Is PolyLineBlock Then Continue For
-                    If Not IsParallel(spt, ept, p1, p2) Then Continue For
+                    If Not ComponentMath.IsParallel(spt, ept, p1, p2) Then Continue For
                     Dim fpt As PointDouble = NormalLineInterSect(textpt, p1, p2)
 
                     If Not IsBreakLine(p1, p2, fpt) Then Continue For

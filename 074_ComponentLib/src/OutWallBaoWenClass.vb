@@ -201,7 +201,7 @@ Public Class OutWallBaoWenClass
         Dim NewRoomIndex As Integer = LayParamClass.ApendLayParam
 
         Dim GraphyRec As New CadLib.GraphyRec
-        GraphyRec.fid = Me.ProjFid.NextVal
+        GraphyRec.fid = ProjFid.NextVal
         GraphyRec.type = type
         GraphyRec.status = NewRoomIndex
         GraphyRec.caption = Func.DBOperationClass.GetNameByType(GraphyRec.type)

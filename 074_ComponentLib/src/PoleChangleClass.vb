@@ -187,7 +187,7 @@ Public Class PoleChangleClass
                         ' of opposite sides are parallel and IsLineChLine passes on its first
                         ' corner. A five-point outline that fails these tests is not placed.
                         Case 5
-                            If IsParallel(ps(0), ps(1), ps(2), ps(3)) And IsParallel(ps(0), ps(3), ps(1), ps(2)) _
+                            If ComponentMath.IsParallel(ps(0), ps(1), ps(2), ps(3)) And ComponentMath.IsParallel(ps(0), ps(3), ps(1), ps(2)) _
                                 And IsLineChLine(ps(0), ps(1), ps(1), ps(2)) Then
                                 Me.drawJuXPole(polescol(i), ps)
                             End If
@@ -212,7 +212,7 @@ Public Class PoleChangleClass
                     Me.DrawOtherPole(polescol(i))
                 Else
                     Call GetUnionOrderPS(CType(polelineobj, UnionBlock), ps)
-                    If ps.Length = 5 And IsParallel(ps(0), ps(1), ps(2), ps(3)) And IsParallel(ps(0), ps(3), ps(1), ps(2)) _
+                    If ps.Length = 5 And ComponentMath.IsParallel(ps(0), ps(1), ps(2), ps(3)) And ComponentMath.IsParallel(ps(0), ps(3), ps(1), ps(2)) _
                                    And IsLineChLine(ps(0), ps(1), ps(1), ps(2)) Then
                         Me.drawJuXPole(polescol(i), ps)
                     Else
@@ -608,7 +608,7 @@ Public Class PoleChangleClass
                         angleArray(0) = angle
                     Else
                         For j As Integer = 0 To angleArray.Length - 1
-                            If IsSameAngle(angleArray(j), angle + 90) Then
+                            If ComponentMath.IsSameAngle(angleArray(j), angle + 90) Then
                                 Obj = LayerObjectClass.GetRotateObj(LineObjAry, -angle, Line1Pt1)
                                 Exit Sub
                             End If
@@ -1382,16 +1382,16 @@ Public Class PoleChangleClass
             DestlineInfo(DestlineInfo.Length - 1).pt1 = Destps(Destps.Length - 2) : DestlineInfo(DestlineInfo.Length - 1).pt2 = Destps(Destps.Length - 1)
         End If
         For i As Integer = 0 To SourceLineInfo.Length - 1
-            If Math.Abs(SourceLineInfo(i).Len - DestlineInfo(0).Len) <= wc AndAlso IsSameAngle1(SourceLineInfo(i).Ang, DestlineInfo(i).Ang) Then
+            If Math.Abs(SourceLineInfo(i).Len - DestlineInfo(0).Len) <= wc AndAlso ComponentMath.IsSameAngle1(SourceLineInfo(i).Ang, DestlineInfo(i).Ang) Then
                 Dim j As Integer = 0
                 For j = i To SourceLineInfo.Length - 1
-                    If Not Math.Abs(SourceLineInfo(j).Len - DestlineInfo(j - i).Len) < wc OrElse Not IsSameAngle1(SourceLineInfo(j).Ang, DestlineInfo(j - i).Ang) Then
+                    If Not Math.Abs(SourceLineInfo(j).Len - DestlineInfo(j - i).Len) < wc OrElse Not ComponentMath.IsSameAngle1(SourceLineInfo(j).Ang, DestlineInfo(j - i).Ang) Then
                         Exit For
                     End If
                 Next
                 If j = SourceLineInfo.Length Then
                     For j = 0 To i - 1
-                        If Not Math.Abs(SourceLineInfo(j).Len - DestlineInfo(DestlineInfo.Length - i + j).Len) < wc OrElse Not IsSameAngle1(SourceLineInfo(j).Ang, DestlineInfo(DestlineInfo.Length - i + j).Ang) Then
+                        If Not Math.Abs(SourceLineInfo(j).Len - DestlineInfo(DestlineInfo.Length - i + j).Len) < wc OrElse Not ComponentMath.IsSameAngle1(SourceLineInfo(j).Ang, DestlineInfo(DestlineInfo.Length - i + j).Ang) Then
                             Exit For
                         End If
                     Next
@@ -1488,16 +1488,16 @@ Public Class PoleChangleClass
         For i As Integer = 0 To SourceLineInfo.Length - 1
             ' The first edge is accepted within 1 unit inclusive. The following edges must differ
             ' by less than 1.
-            If Math.Abs(SourceLineInfo(i).Len - DestlineInfo(0).Len) <= 1 AndAlso IsSameAngle1(SourceLineInfo(i).Ang, DestlineInfo(0).Ang) Then
+            If Math.Abs(SourceLineInfo(i).Len - DestlineInfo(0).Len) <= 1 AndAlso ComponentMath.IsSameAngle1(SourceLineInfo(i).Ang, DestlineInfo(0).Ang) Then
                 Dim j As Integer = 0
                 For j = i To SourceLineInfo.Length - 1
-                    If Not Math.Abs(SourceLineInfo(j).Len - DestlineInfo(j - i).Len) < 1 OrElse Not IsSameAngle1(SourceLineInfo(j).Ang, DestlineInfo(j - i).Ang) Then
+                    If Not Math.Abs(SourceLineInfo(j).Len - DestlineInfo(j - i).Len) < 1 OrElse Not ComponentMath.IsSameAngle1(SourceLineInfo(j).Ang, DestlineInfo(j - i).Ang) Then
                         Exit For
                     End If
                 Next
                 If j = SourceLineInfo.Length Then
                     For j = 0 To i - 1
-                        If Not Math.Abs(SourceLineInfo(j).Len - DestlineInfo(DestlineInfo.Length - i + j).Len) < 1 OrElse Not IsSameAngle1(SourceLineInfo(j).Ang, DestlineInfo(DestlineInfo.Length - i + j).Ang) Then
+                        If Not Math.Abs(SourceLineInfo(j).Len - DestlineInfo(DestlineInfo.Length - i + j).Len) < 1 OrElse Not ComponentMath.IsSameAngle1(SourceLineInfo(j).Ang, DestlineInfo(DestlineInfo.Length - i + j).Ang) Then
                             Exit For
                         End If
                     Next
@@ -1522,16 +1522,16 @@ Public Class PoleChangleClass
         Next
         ' Second search: the same cyclic match, against the reversed template.
         For i As Integer = 0 To SourceLineInfo.Length - 1
-            If Math.Abs(SourceLineInfo(i).Len - DestlineInfoRR(0).Len) <= 1 AndAlso IsSameAngle1(SourceLineInfo(i).Ang, DestlineInfoRR(0).Ang) Then
+            If Math.Abs(SourceLineInfo(i).Len - DestlineInfoRR(0).Len) <= 1 AndAlso ComponentMath.IsSameAngle1(SourceLineInfo(i).Ang, DestlineInfoRR(0).Ang) Then
                 Dim j As Integer = 0
                 For j = i To SourceLineInfo.Length - 1
-                    If Not Math.Abs(SourceLineInfo(j).Len - DestlineInfoRR(j - i).Len) < 1 OrElse Not IsSameAngle1(SourceLineInfo(j).Ang, DestlineInfoRR(j - i).Ang) Then
+                    If Not Math.Abs(SourceLineInfo(j).Len - DestlineInfoRR(j - i).Len) < 1 OrElse Not ComponentMath.IsSameAngle1(SourceLineInfo(j).Ang, DestlineInfoRR(j - i).Ang) Then
                         Exit For
                     End If
                 Next
                 If j = SourceLineInfo.Length Then
                     For j = 0 To i - 1
-                        If Not Math.Abs(SourceLineInfo(j).Len - DestlineInfoRR(DestlineInfoRR.Length - i + j).Len) < 1 OrElse Not IsSameAngle1(SourceLineInfo(j).Ang, DestlineInfoRR(DestlineInfoRR.Length - i + j).Ang) Then
+                        If Not Math.Abs(SourceLineInfo(j).Len - DestlineInfoRR(DestlineInfoRR.Length - i + j).Len) < 1 OrElse Not ComponentMath.IsSameAngle1(SourceLineInfo(j).Ang, DestlineInfoRR(DestlineInfoRR.Length - i + j).Ang) Then
                             Exit For
                         End If
                     Next
@@ -1851,7 +1851,7 @@ Public Class PoleChangleClass
 
                     End If
 
-                    If IsSameAngle(AreaAngle1, oldAngle) And IsSameAngle(chlAngle, frAngle) OrElse IsSameAngle(AreaAngle1, frAngle) And IsSameAngle(chlAngle, oldAngle) Then
+                    If ComponentMath.IsSameAngle(AreaAngle1, oldAngle) And ComponentMath.IsSameAngle(chlAngle, frAngle) OrElse ComponentMath.IsSameAngle(AreaAngle1, frAngle) And ComponentMath.IsSameAngle(chlAngle, oldAngle) Then
                         index = i
                         Exit For
                     End If
@@ -1919,7 +1919,7 @@ Public Class PoleChangleClass
                 If ps.Length >= 4 AndAlso IsSamePoint(ps(0), ps(ps.Length - 1)) Then
                     Select Case ps.Length
                         Case 5
-                            If IsParallel(ps(0), ps(1), ps(2), ps(3)) And IsParallel(ps(0), ps(3), ps(1), ps(2)) _
+                            If ComponentMath.IsParallel(ps(0), ps(1), ps(2), ps(3)) And ComponentMath.IsParallel(ps(0), ps(3), ps(1), ps(2)) _
                                 And IsLineChLine(ps(0), ps(1), ps(1), ps(2)) Then
                                 Me.drawNoNameJuXPole(polelineobj, ps)
                             End If
@@ -1941,7 +1941,7 @@ Public Class PoleChangleClass
                     Me.DrawNonameOtherPole(polelineobj)
                 Else
                     Call GetUnionOrderPS(CType(polelineobj, UnionBlock), ps)
-                    If ps.Length = 5 And IsParallel(ps(0), ps(1), ps(2), ps(3)) And IsParallel(ps(0), ps(3), ps(1), ps(2)) _
+                    If ps.Length = 5 And ComponentMath.IsParallel(ps(0), ps(1), ps(2), ps(3)) And ComponentMath.IsParallel(ps(0), ps(3), ps(1), ps(2)) _
                                    And IsLineChLine(ps(0), ps(1), ps(1), ps(2)) Then
                         Me.drawNoNameJuXPole(polelineobj, ps)
                     Else

@@ -110,7 +110,7 @@ Public Class PoleCreateClass
                     ' is half of paras(0), e.g. 600 gives 300. Any other id gives a polygon
                     ' rotated by Angle.
                     If PubModule.g_ProperParam.gridComponent.CurrentRow.Cells(4).Value <> 2 Then
-                        Func.GraphySizeClass.GetPolePs(CurPt, Angle, pols, Func.DBOperationClass.GetPubId(GetCurType), PubModule.g_ProperParam.gridComponent.CurrentRow.Cells(4).Value) ''获取矩形构件两点
+                        Func.GraphySizeClass.GetPolePs(CurPt, Angle, pols, Func.DBOperationClass.GetPubId(GetCurType), PubModule.g_ProperParam.gridComponent.CurrentRow.Cells(4).Value, -1) ''获取矩形构件两点
                         Func.LayerObjectClass.GetMbrValue(pols, mbr) ''然后获取它的外接矩形
 
                     Else
@@ -137,9 +137,9 @@ Public Class PoleCreateClass
                     End If
 
                     If Not pols Is Nothing Then
-                        ApendPole(CurPt, Angle, pols, GetCurType)
+                        ApendPole(CurPt, Angle, pols, GetCurType, -1)
                     ElseIf Not paras Is Nothing Then
-                        ApendArcPole(CurPt, paras(0) / 2, GetCurType)
+                        ApendArcPole(CurPt, paras(0) / 2, GetCurType, -1)
                     End If
                 Else
                     Dim CurPt As CadLib.PointDouble
@@ -164,12 +164,12 @@ Public Class PoleCreateClass
                     ' bypass the existing-column check below.
                     If Func.ZDYAreaClass.IsZDYArea(areaId) Then
                         Dim blk1 As CadLib.UnionBlock = Nothing
-                        Func.ZDYAreaClass.GetZDYgraphy(CurPt, Func.DBOperationClass.GetPubId(GetCurType), areaId, 0, blk1)
+                        Func.ZDYAreaClass.GetZDYgraphy(CurPt, Func.DBOperationClass.GetPubId(GetCurType), areaId, 0, blk1, -1)
                         CadObj.NewStep()
-                        ApendPole(CurPt, 0, blk1, GetCurType)
+                        ApendPole(CurPt, 0, blk1, GetCurType, -1)
                     Else
                         If areaId <> 2 Then
-                            Func.GraphySizeClass.GetPolePs(CurPt, Angle, pols, Func.DBOperationClass.GetPubId(GetCurType), areaId) ''获取矩形构件两点
+                            Func.GraphySizeClass.GetPolePs(CurPt, Angle, pols, Func.DBOperationClass.GetPubId(GetCurType), areaId, -1) ''获取矩形构件两点
                             Func.LayerObjectClass.GetMbrValue(pols, mbr) ''然后获取它的外接矩形
 
                         Else
@@ -192,9 +192,9 @@ Public Class PoleCreateClass
                         End If
 
                         If Not pols Is Nothing Then
-                            ApendPole(CurPt, Angle, pols, GetCurType)
+                            ApendPole(CurPt, Angle, pols, GetCurType, -1)
                         ElseIf Not paras Is Nothing Then
-                            ApendArcPole(CurPt, paras(0) / 2, GetCurType)
+                            ApendArcPole(CurPt, paras(0) / 2, GetCurType, -1)
                         End If
                     End If
 

@@ -161,7 +161,7 @@ Partial Public Class SetMCDClass
         Dim Arcps() As PointDouble
         Dim alen As Integer
         Dim arcinfo() As Integer = Nothing
-        GetMapInfoById(Func.GetPubId(GetCurType()), arcinfo)
+        GetMapInfoById(Func.DBOperationClass.GetPubId(GetCurType()), arcinfo)
         If arcinfo Is Nothing Then
             Exit Sub
         End If

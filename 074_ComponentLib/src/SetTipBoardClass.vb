@@ -321,7 +321,7 @@ Public Class SetTipBoardClass
                     '第一个点
                     ReDim SupportPs(0)
                     SupportPs(0) = CadObj.TraceReal(0)
-                    TempDrawing(SupportPs(0))
+                    MyBase.TempDrawing(SupportPs(0))
                     CadObj.Repaint(1)
                     CadObj.ResetTracePS()
                     CadObj.SetTipInfo(TipType.Right, "请输入标高", "")
@@ -331,7 +331,7 @@ Public Class SetTipBoardClass
                         ReDim Preserve SupportPs(1)
                         SupportPs(1) = CadObj.TraceReal(0)
                         LeftFlag = False
-                        TempDrawing(SupportPs(1))
+                        MyBase.TempDrawing(SupportPs(1))
                         CadObj.Repaint(1)
                         CadObj.ResetTracePS()
                         CadObj.SetTipInfo(TipType.Right, "请输入标高", "")
@@ -340,7 +340,7 @@ Public Class SetTipBoardClass
                         ReDim Preserve SupportPs(2)
                         SupportPs(2) = CadObj.TraceReal(0)
                         LeftFlag = False
-                        TempDrawing(SupportPs(2))
+                        MyBase.TempDrawing(SupportPs(2))
                         CadObj.SetTipInfo(TipType.Right, "请输入标高", "")
                         CadObj.Repaint(1)
                         CadObj.ResetTracePS()

@@ -19,7 +19,7 @@ Public Class SingleCPTResultForm
     Public Result As Collection
     Private Sub SingleCPTResultForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim cptCountTemp As SingleGJCount
-        Dim cptCount As CountRecClass
+        Dim cptCount As CptLib.CountRecClass
         Dim SourceCountTemp As DataSet
 
         Dim CountArrarLst As New ArrayList

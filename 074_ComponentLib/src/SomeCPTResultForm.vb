@@ -132,7 +132,7 @@ Public Class SomeCPTResultForm
         For Each resultThisG In resultColl
             Dim renewCollection As Collection = Nothing '扣减完加上namecoll
             For Each renewCollection In resultThisG
-                Dim tmpRec As CPTCalc.CountRecClass
+                Dim tmpRec As CptLib.CountRecClass
                 For Each tmpRec In renewCollection
                     Dim ds As DataSet = Nothing
                     Dim sql As String = "select parent_id, property,qd_no,qd_name,qd_dw,countitem from pub_cpt_item_detail where id=?"
@@ -222,7 +222,7 @@ Public Class SomeCPTResultForm
         For Each resultThisG In resultColl
             Dim renewCollection As Collection = Nothing '扣减完加上namecoll
             For Each renewCollection In resultThisG
-                Dim tmpRec As CPTCalc.CountRecClass
+                Dim tmpRec As CptLib.CountRecClass
                 For Each tmpRec In renewCollection
                     Dim ds As DataSet = Nothing
                     Dim sql As String = "select id,parent_id,property,qd_no,qd_name,qd_dw,countitem from pub_cpt_item_detail where id=?"
@@ -747,8 +747,8 @@ Public Class SomeCPTResultForm
         '建立xls文件         
         Dim myworkbook As NPOI.HSSF.UserModel.HSSFWorkbook
         Dim mysheet As NPOI.HSSF.UserModel.HSSFSheet
-        Dim myrow As NPOI.SS.UserModel.Row
-        Dim mycell As NPOI.SS.UserModel.Cell
+        Dim myrow As NPOI.SS.UserModel.IRow
+        Dim mycell As NPOI.SS.UserModel.ICell
 
         myworkbook = New NPOI.HSSF.UserModel.HSSFWorkbook
         mysheet = myworkbook.CreateSheet("列表1")
@@ -834,7 +834,6 @@ Public Class SomeCPTResultForm
         ' per sheet, and all rows go to this one sheet.
         file = New IO.FileStream(Path, IO.FileMode.Create)
         myworkbook.Write(file)
-        mysheet.Dispose()
         mysheet = Nothing
         myworkbook.Dispose()
         myworkbook = Nothing

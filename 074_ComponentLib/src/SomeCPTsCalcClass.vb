@@ -27,7 +27,7 @@ Partial Public Class SomeCPTsCalcClass
     ''' SetToolClass parameters, so each round starts with nothing picked.
     ''' </summary>
     Private Sub SetInitState()
-        Dim layerstr As String() = Nothing
+        Dim layerstr As Integer() = Nothing
         Call PaperClass.GetFnosBylayerfrom(PaperClass.Getlayerfrom(CadObj.CurPaper), layerstr)
         CadObj.SetTool(ToolInfo.ObjectTool, layerstr)
         CadObj.SetCursor(CursorType.SelectCursor)
@@ -83,7 +83,7 @@ Partial Public Class SomeCPTsCalcClass
                 Else
                     tempcptclass = DBOperationClass.GetClassName(pcptrect.type)
                 End If
-                Dim pubidorder As Integer = BaseGraphy.GetCPTClass(g_db, tempcptclass, Nothing)
+                Dim pubidorder As Integer = BaseComponet.GetCPTClass(g_db, tempcptclass, Nothing)
                 ' The array grows by one slot per pass, so index i is always its last slot.
                 ' selectfnoss stays aligned with SelectFids index for index.
                 If selectfnoss Is Nothing Then
@@ -144,7 +144,7 @@ Partial Public Class SomeCPTsCalcClass
             If pds Is Nothing OrElse pds.Tables(0).Rows.Count = 0 Then
             Else
                 For i As Integer = 0 To pds.Tables(0).Rows.Count - 1
-                    Dim inscomprec As New CPTCalc.CountRecClass
+                    Dim inscomprec As New CptLib.CountRecClass
                     inscomprec.pid = pds.Tables(0).Rows(i).Item("pid")
                     inscomprec.floorfrom = pds.Tables(0).Rows(i).Item("floorfrom")
                     inscomprec.floorto = pds.Tables(0).Rows(i).Item("floorto")

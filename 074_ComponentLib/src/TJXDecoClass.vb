@@ -132,7 +132,7 @@ Public Class TJXDecoClass
         If Not Graphys Is Nothing Then
             For Each gra As GraphicsBlock In Graphys
                 If gra.PenCode = TJXPeniCode Or gra.PenCode = (TJXPeniCode + 1) Then
-                    If IsOverLineGraphy(gra, Graphy) = True Then
+                    If OverlayClass.IsOverLineGraphy(gra, Graphy) = True Then
                         Return True
                     End If
                 End If

@@ -180,7 +180,7 @@ Public Class UnionMTJClass
         lay = LayParamClass.ApendLayParam()
         Dim rec As New GraphyRec
         ' The raft and its label share this record and therefore the same fid.
-        rec.fid = Me.ProjFid.NextVal()
+        rec.fid = ProjFid.NextVal()
         rec.status = lay
         rec.type = type
         rec.caption = Func.DBOperationClass.GetNameByType(rec.type)

@@ -393,7 +393,7 @@ Public Class WQJSJClass
             radiusPs.Y = origPs.Y
             origPs = Me.CadObj.RealToSrc(origPs)
             radiusPs = Me.CadObj.RealToSrc(radiusPs)
-            radius = Func.CalcDistance(radiusPs, origPs)
+            radius = Func.ComponentMath.CalcDistance(radiusPs, origPs)
             DrawArc(origPs, radius, startangle, endAngle, CadObj, False)
         Else
             If CadObj.TraceReal.Length < 1 Then Return
@@ -815,7 +815,7 @@ Public Class WQJSJClass
             If plblk.ps Is Nothing Then Return
             oldpos.X = CInt((plblk.ps(0).X + plblk.ps(1).X) / 2)
             oldpos.Y = CInt((plblk.ps(0).Y + plblk.ps(1).Y) / 2)
-            wallAngle = Func.GetLineAngle(plblk.ps(0), plblk.ps(1))
+            wallAngle = Func.ComponentMath.GetLineAngle(plblk.ps(0), plblk.ps(1))
             Me.CadObj.GetObjValue(plblk, fno, Fid)
             If Not plblk Is Nothing Then
                 If plblk.ps Is Nothing Then Return
@@ -828,9 +828,9 @@ Public Class WQJSJClass
                 ' The 1000-unit extension gives a second point on the wall's normal through its
                 ' midpoint. The label angle runs from where this normal meets the scaffold line
                 ' back to the wall midpoint.
-                npos = Func.GetExtendPt(oldpos, wallAngle + 90, 1000)
-                npos = Func.GetTowLineIntersecPt(npos, oldpos, pt1, pt2)
-                angle = Func.GetLineAngle(npos, oldpos)
+                npos = Func.ComponentMath.GetExtendPt(oldpos, wallAngle + 90, 1000)
+                npos = Func.ComponentMath.GetTowLineIntersecPt(npos, oldpos, pt1, pt2)
+                angle = Func.ComponentMath.GetLineAngle(npos, oldpos)
             End If
         End If
     End Sub
@@ -842,11 +842,11 @@ Public Class WQJSJClass
         ' then averaged. For StartAng 30 and EndAng 120 this gives (330 + 240) / 2 = 285.
         Dim startdu As Double = (360 - arcobj.StartAng + (360 - arcobj.EndAng)) / 2
 
-        Dim tmppt1 As PointDouble = Func.ComponentMath.GetExtendPt(Func.GetOriginPtByMbr(arcobj.DblMbr), startdu, Func.GetRadiusByMbr(arcobj.DblMbr))
+        Dim tmppt1 As PointDouble = Func.ComponentMath.GetExtendPt(Func.ComponentMath.GetOriginPtByMbr(arcobj.DblMbr), startdu, Func.ComponentMath.GetRadiusByMbr(arcobj.DblMbr))
         Dim direct As Integer = 0
-        Dim radius1 As Double = Func.GetRadiusByMbr(arcobj.DblMbr)
+        Dim radius1 As Double = Func.ComponentMath.GetRadiusByMbr(arcobj.DblMbr)
         GetArcObj(arcobj, Func.LayerObjectClass.Swalefno(fno, WallClass.QCNO), fid)
-        Dim radius2 As Double = Func.GetRadiusByMbr(arcobj.DblMbr)
+        Dim radius2 As Double = Func.ComponentMath.GetRadiusByMbr(arcobj.DblMbr)
         ' A scaffold radius larger than the wall radius means the scaffold lies outside the wall
         ' arc, so the label is pushed to the other side.
         If radius1 > radius2 Then
@@ -863,9 +863,9 @@ Public Class WQJSJClass
         pt2.Y = CInt(tmppt1.Y + 200 * Math.Cos(Math.PI / 6) * direct)
         ' arcobj now holds the wall arc, so this angle uses the wall arc's centre. It matches the
         ' scaffold arc only while both arcs are concentric.
-        angle = Func.GetLineAngle(tmppt1, Func.GetOriginPtByMbr(arcobj.DblMbr)) - 270
-        Func.RotatePoint(pt1, angle, tmppt1)
-        Func.RotatePoint(pt2, angle, tmppt1)
+        angle = Func.ComponentMath.GetLineAngle(tmppt1, Func.ComponentMath.GetOriginPtByMbr(arcobj.DblMbr)) - 270
+        Func.ComponentMath.RotatePoint(pt1, angle, tmppt1)
+        Func.ComponentMath.RotatePoint(pt2, angle, tmppt1)
     End Sub
     Public Sub ApendJSJ(ByVal cloObjs As Collection, ByVal type As Integer)
         Dim tBlock As GraphicsBlock = Nothing

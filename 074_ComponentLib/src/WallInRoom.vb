@@ -87,7 +87,7 @@ Public Class WallInRoom
                 Me.CadObj.GetRecByfid(Me.RealZSFCNO, fidArr(i), rec)
                 checkText.fid = fidArr(i)
                 checkText.fno = Me.RealZSCNO
-                checkText.str = Axisobj.GetAxesNum([cobj]) & "名称:" & Me.GetNameByType(rec.type) & "房间装饰中有墙"
+                checkText.str = Axisobj.GetAxesNum([cobj], 0) & "名称:" & Me.GetNameByType(rec.type) & "房间装饰中有墙"
                 ' One entry per area, however many walls touch it.
                 checkTexts.Add(checkText)
             End If

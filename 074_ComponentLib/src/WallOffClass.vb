@@ -322,7 +322,7 @@ Public Class WallOffClass
 
 
         curCptObj = CadObj.GetObjValue(dfno, dfid, doorRec)
-        Dim curDoorwidth As Integer = Func.GetDoorWidth(doorRec.type)
+        Dim curDoorwidth As Integer = Func.GraphySizeClass.GetDoorWidth(doorRec.type)
         If TypeOf curCptObj Is PolyLineBlock Then
             '垂直于墙体的那一段
             Dim linePs() As Int32 = New Integer(3) {}
@@ -531,7 +531,7 @@ Public Class WallOffClass
         Dim dWrec As New CadLib.GraphyRec()
         Dim wincptObj As CadLib.GraphicsBlock
         wincptObj = CadObj.GetObjValue(winFno, winFid, dWrec)
-        Dim winWidth As Integer = Func.GetDoorWidth(dWrec.type)
+        Dim winWidth As Integer = Func.GraphySizeClass.GetDoorWidth(dWrec.type)
         Dim cenpt As New PointDouble
         If TypeOf wincptObj Is PolyLineBlock Then
             '垂直于墙体的那一段
@@ -709,7 +709,7 @@ Public Class WallOffClass
         Dim dWrec As New CadLib.GraphyRec()
         Dim HoleObj As CadLib.GraphicsBlock
         HoleObj = CadObj.GetObjValue(hfno, hfid, dWrec)
-        Dim HoleWidth As Integer = Func.GetDoorWidth(dWrec.type)
+        Dim HoleWidth As Integer = Func.GraphySizeClass.GetDoorWidth(dWrec.type)
         If TypeOf HoleObj Is PolyLineBlock Then
             '垂直于墙体的那一段
             Dim cenpt As New PointDouble
@@ -1177,7 +1177,7 @@ Public Class WallOffClass
 
             ' Here a missing inner layer falls back to the pen of the layer type, not to the
             ' wall's own pen.
-            Dim outpenCode1 As Int32 = Func.GetLayPenCode(curRec.type)
+            Dim outpenCode1 As Int32 = Func.DBOperationClass.GetLayPenCode(curRec.type)
             Dim outpenCode As Integer
             Dim inPenCode1 As Integer = 0
             Dim inpenCode2 As Integer = 0

@@ -33,7 +33,7 @@ Public Class WalllCopyClass
         Dim obj As CadLib.GraphicsBlock
         For cirdex = 0 To fids.Length - 1
             obj = CadObj.GetObjValue(qfno, fids(cirdex))
-            girderLib.DrawObj(obj)
+            girderLib.DrawObj(obj, 0)
         Next
 
         fno = GetRealCNO(2, PoleClass.ZCNO)
@@ -41,7 +41,7 @@ Public Class WalllCopyClass
         CadObj.GetAllObjs(fno, fids)
         For cirdex = 0 To fids.Length - 1
             obj = CadObj.GetObjValue(fno, fids(cirdex))
-            girderLib.DrawPL(obj, , plPs)
+            girderLib.DrawPL(obj, 0, plPs)
         Next
         CadObj.SetTool(CadLib.ToolInfo.SelectObj)
     End Sub
@@ -57,7 +57,7 @@ Public Class WalllCopyClass
         CNOArry(1) = RealQCNO1
         CNOArry(2) = RealQCNO2
         CNOArry(3) = RealQFCNO
-        Func.LayerVisibleClass.SetLayerVisible(CadObj, CNOArry)
+        Func.LayerVisibleClass.SetLayerVisible(CadObj, CNOArry, True)
         CadObj.Repaint(1)
         SetInitState()
     End Sub

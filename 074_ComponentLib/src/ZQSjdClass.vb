@@ -47,12 +47,12 @@ Public Class ZQsjdClass
         If No = 201 Then
             Dim lineobj As GraphicsBlock = Cadobj.GetObjValue(fno, fid)
             Dim mylayerid As Integer = Getlayerfrom(Cadobj.CurPaper)
-            Dim wfpid As Integer = GetPaperId(3, mylayerid)
+            Dim wfpid As Integer = PaperClass.GetPaperId(3, mylayerid)
             Return (GetjcfnofidbyLineObj(lineobj, wfpid, refno, refid))
         ElseIf No = 101 Then
             Dim areaobj As GraphicsBlock = Cadobj.GetObjValue(fno, fid)
             Dim mylayerid As Integer = Getlayerfrom(Cadobj.CurPaper)
-            Dim wfpid As Integer = GetPaperId(3, mylayerid)
+            Dim wfpid As Integer = PaperClass.GetPaperId(3, mylayerid)
             Return GetjcfnofidByAreaObj(areaobj, wfpid, refno, refid)
         End If
     End Function
@@ -738,12 +738,12 @@ Public Class ZQsjdClass
 
         ReDim CNOArry(5)
         Dim layid As Integer = Getlayerfrom(Cadobj.CurPaper)
-        Dim paperId As Integer = GetPaperId(1, layid)
+        Dim paperId As Integer = PaperClass.GetPaperId(1, layid)
 
         CNOArry(0) = GetRealCNO(paperId, PoleClass.ZCNO)
         CNOArry(1) = GetRealCNO(paperId, PoleClass.ZFCNO)
 
-        paperId = GetPaperId(3, layid)
+        paperId = PaperClass.GetPaperId(3, layid)
         CNOArry(2) = GetRealCNO(paperId, WallClass.QCNO)
         CNOArry(3) = GetRealCNO(paperId, WallClass.QCNO1)
         CNOArry(4) = GetRealCNO(paperId, WallClass.QCNO2)

@@ -253,7 +253,7 @@ Public Class dbhjdClass
                 line1pt1 = CType(obj, CadLib.PolyLineBlock).ps(0)
                 line1pt2 = CType(obj, CadLib.PolyLineBlock).ps(1)
 
-                If IsParallel(pt1, pt2, line1pt1, line1pt2) Then
+                If ComponentMath.IsParallel(pt1, pt2, line1pt1, line1pt2) Then
                     Paralllel(pt1, pt2, line1pt1, line1pt2, ObjIds(i))
                 End If
             End If
@@ -688,7 +688,7 @@ Public Class dbhjdClass
             ' coordinates.
             PsDblToPs(ptArray, iptArray)
             regionPath.AddLines(iptArray)
-            If IsParallel(pt1, pt2, line1pt1, line1pt2) Then
+            If ComponentMath.IsParallel(pt1, pt2, line1pt1, line1pt2) Then
                 Continue For
             Else
                 ' If both ends fall in the band, the new segment is left as it is and no

@@ -500,7 +500,7 @@ Public Class wallChangleClass
             j = i
             While (j <= lines.Count)
                 le1 = lines(j)
-                If (LineProjectionline(le0.Pt1(), le0.pt2, le1.Pt1(), le1.pt2)) Then
+                If (LineProjectionline(le0.Pt1, le0.pt2, le1.Pt1, le1.pt2)) Then
                     GetMaxLenLine(le0, le1)
                     walllinecolls.Add(le1)
                     lines.Remove(j)
@@ -551,11 +551,11 @@ Public Class wallChangleClass
                 Dim le1 As LineShape = lecol.Item(j)
 
                 '投影在线里
-                If (LineProjectionline(le0.Pt1(), le0.pt2, le1.Pt1(), le1.pt2)) And CalcTwoLine(le0.Pt1(), le0.pt2, le1.Pt1(), le1.pt2) Then
+                If (LineProjectionline(le0.Pt1, le0.pt2, le1.Pt1, le1.pt2)) And CalcTwoLine(le0.Pt1, le0.pt2, le1.Pt1, le1.pt2) Then
                     Dim width As Integer
                     Dim len As Double
-                    width = GetPtToLine(le0.Pt1(), le0.pt2, le1.Pt1())
-                    len = Math.Abs(CalcDistance(le0.Pt1(), le0.pt2) - CalcDistance(le1.Pt1(), le1.pt2))
+                    width = GetPtToLine(le0.Pt1, le0.pt2, le1.Pt1)
+                    len = Math.Abs(CalcDistance(le0.Pt1, le0.pt2) - CalcDistance(le1.Pt1, le1.pt2))
                     '得出墙厚后，对比长度
                     For m = 1 To widthcol.Count()
                         Dim w1 As Integer = width - CInt(widthcol.Item(m))
@@ -600,11 +600,11 @@ Public Class wallChangleClass
                 Dim wls As wallLine = docol.Item(m)
                 For n = 1 To wls.linecol.Count
                     Dim le1 As LineShape = wls.linecol.Item(n)
-                    If (LineProjectionline(le0.Pt1(), le0.pt2, le1.Pt1(), le1.pt2)) And CalcTwoLine(le0.Pt1(), le0.pt2, le1.Pt1(), le1.pt2) Then
+                    If (LineProjectionline(le0.Pt1, le0.pt2, le1.Pt1, le1.pt2)) And CalcTwoLine(le0.Pt1, le0.pt2, le1.Pt1, le1.pt2) Then
                         Dim width As Integer
                         Dim len As Double
-                        width = GetPtToLine(le0.Pt1(), le0.pt2, le1.Pt1())
-                        len = Math.Abs(CalcDistance(le0.Pt1(), le0.pt2) - CalcDistance(le1.Pt1(), le1.pt2))
+                        width = GetPtToLine(le0.Pt1, le0.pt2, le1.Pt1)
+                        len = Math.Abs(CalcDistance(le0.Pt1, le0.pt2) - CalcDistance(le1.Pt1, le1.pt2))
                         If wls.len - len > 5 Then
                             For iold As Integer = 1 To widthcol.Count()
                                 Dim w1 As Integer = width - CInt(widthcol.Item(iold))
@@ -768,11 +768,11 @@ Public Class wallChangleClass
                 Dim le1 As LineShape = lecol.Item(j)
 
                 '投影在线里
-                If (LineProjectionline(le0.Pt1(), le0.pt2, le1.Pt1(), le1.pt2)) Then
+                If (LineProjectionline(le0.Pt1, le0.pt2, le1.Pt1, le1.pt2)) Then
                     Dim width As Integer
                     Dim len As Double
-                    width = GetPtToLine(le0.Pt1(), le0.pt2, le1.Pt1())
-                    len = Math.Abs(CalcDistance(le0.Pt1(), le0.pt2) - CalcDistance(le1.Pt1(), le1.pt2))
+                    width = GetPtToLine(le0.Pt1, le0.pt2, le1.Pt1)
+                    len = Math.Abs(CalcDistance(le0.Pt1, le0.pt2) - CalcDistance(le1.Pt1, le1.pt2))
                     '得出墙厚后，对比长度
                     For m = 1 To widthcol.Count()
                         Dim w1 As Integer = width - CInt(widthcol.Item(m))
@@ -927,7 +927,7 @@ Public Class wallChangleClass
                 arc1 = arcs.Item(j)
                 If (ArcProjectionArc(arc0, arc1, arc2)) Then
                     ' Assigning the Double to an Integer rounds to the nearest whole number.
-                    width = Math.Abs(arc0.Radius() - arc1.Radius())
+                    width = Math.Abs(arc0.Radius - arc1.Radius)
                     Dim m As Integer
                     For m = 1 To widthcol.Count()
                         Dim w As Integer = width - CInt(widthcol.Item(m))
@@ -1134,11 +1134,11 @@ Public Class wallChangleClass
     ''' <returns></returns>
     ''' <remarks></remarks>
     Private Function ArcProjectionArc(ByVal arc0 As ArcShape, ByVal arc1 As ArcShape, ByRef arc2 As ArcShape) As Boolean
-        If (IsSamePoint(arc0.OriginPt(), arc1.OriginPt())) = False Then '圆心不同
+        If (IsSamePoint(arc0.OriginPt, arc1.OriginPt)) = False Then '圆心不同
             Return False
         End If
         ' Both arcs are tested on arc0's circle, so only their angle ranges are compared.
-        If Not IsArcAtArc(arc0.OriginPt, arc0.Radius, arc0.StartAngle, arc0.EndAngle(), arc0.OriginPt, arc0.Radius, arc1.StartAngle, arc1.EndAngle()) Then
+        If Not IsArcAtArc(arc0.OriginPt, arc0.Radius, arc0.StartAngle, arc0.EndAngle, arc0.OriginPt, arc0.Radius, arc1.StartAngle, arc1.EndAngle) Then
             Return False
         End If
         arc2 = New ArcShape

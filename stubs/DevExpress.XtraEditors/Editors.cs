@@ -86,6 +86,7 @@ namespace DevExpress.XtraEditors
                 OnEditValueChanging(ce);
                 if (ce.Cancel) { UpdateDisplay(); return false; }
                 value = ce.NewValue;
+                if (!IsModified) oldEditValue = editValue;   // OldEditValue (Editors.BridgeModelChange.cs)
                 IsModified = true;
             }
             editValue = value;
@@ -513,7 +514,8 @@ namespace DevExpress.XtraEditors
             try
             {
                 int i = IndexOfValue(EditValue);
-                if (i >= 0) { if (Combo.SelectedIndex != i) Combo.SelectedIndex = i; }
+                // the list may be refilled after this (OnPropertiesChanged): select only what the inner list holds yet
+                if (i >= 0 && i < Combo.Items.Count) { if (Combo.SelectedIndex != i) Combo.SelectedIndex = i; }
                 else
                 {
                     if (Combo.SelectedIndex != -1) Combo.SelectedIndex = -1;

@@ -27,7 +27,7 @@
 //   </Model>
 // CURVE is <Line from="..." to="..."/> or <Arc from="..." to="..." through="..."/>. Any element may hold
 //   <Param name="..." type="Text|Integer|Number|Length|Area|Volume|Angle|YesNo|ElementId" value="..."/>  (the program's
-//   own parameters; or builtIn="WALL_USER_HEIGHT_PARAM" instead of name= for a built-in one) and
+//   own parameters, shared="true" for a shared one; or builtIn="WALL_USER_HEIGHT_PARAM" instead of name= for a built-in one) and
 //   <Entity schema="guid"> <Value field="f">text</Value> <Item field="m" key="k">text</Item> <Element field="a">text</Element> </Entity>.
 using System;
 using System.Collections.Generic;
@@ -173,7 +173,7 @@ namespace Autodesk.Revit.DB
                 if (existing != null) existing.Load(Value(existing.StorageType, existing.Definition.ParameterType, (string)p.Attribute("value")));
                 else e.AddBuiltIn(bip, storage, type, value);
             }
-            else e.AddParameter((string)p.Attribute("name"), storage, type, value);
+            else e.AddParameter((string)p.Attribute("name"), storage, type, value).IsShared = (bool?)p.Attribute("shared") ?? false;
         }
 
         private static StorageType StorageOf(ParameterType type, string name) =>
@@ -332,7 +332,7 @@ namespace Autodesk.Revit.DB
             foreach (var p in e.Params.Items.Where(p => p.BuiltIn == BuiltInParameter.INVALID))
                 x.Add(new XElement("Param", new XAttribute("name", p.Definition.Name),
                     new XAttribute("type", p.StorageType == StorageType.ElementId ? "ElementId" : p.Definition.ParameterType.ToString()),
-                    new XAttribute("value", ParamText(p))));
+                    new XAttribute("value", ParamText(p)), p.IsShared ? new XAttribute("shared", true) : null));
             foreach (var kv in e.Entities)
             {
                 var ex = new XElement("Entity", new XAttribute("schema", kv.Key));

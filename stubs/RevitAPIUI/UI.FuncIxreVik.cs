@@ -1,7 +1,7 @@
 // Stand-in for the Revit API UI (RevitAPIUI.dll), written from the calls this program makes; not the maker's code.
 // What 024 FuncIxreVik calls: picking one object, a point or a box in the view. Only elements can be picked here
-// (the first selected one the filter allows); a point or a box can't be dragged here, so those picks are cancelled
-// as an empty pick is.
+// (the first selected one the filter allows; a point on it is the start of its first drawn piece, 036); a point or a
+// box can't be dragged here, so those picks are cancelled as an empty pick is.
 using System.Linq;
 using Autodesk.Revit.DB;
 
@@ -18,12 +18,14 @@ namespace Autodesk.Revit.UI.Selection
 
     public partial class Selection
     {
-        /// <summary>The user picks one object: the first selected element the filter allows; none: cancelled.</summary>
+        /// <summary>The user picks one object: the next queued pick, else the first selected element the filter allows;
+        /// none: cancelled.</summary>
         public Reference PickObject(ObjectType objectType, ISelectionFilter selectionFilter, string statusPrompt)
         {
-            var e = GetElementIds().Select(_doc.GetElement).FirstOrDefault(x => selectionFilter == null || selectionFilter.AllowElement(x));
+            var e = NextPick(selectionFilter);   // queued picks, else the selection (UI.BridgeModelChange.cs)
             if (e == null) throw new Autodesk.Revit.Exceptions.OperationCanceledException("The user cancelled the pick.");
-            return new Reference(e);
+            // a point on the element: where a pick without a pointer lands (Elements.BridgeModelChange.cs)
+            return objectType == ObjectType.PointOnElement ? Reference.PointOn(e) : new Reference(e);
         }
         public Reference PickObject(ObjectType objectType, string statusPrompt) => PickObject(objectType, null, statusPrompt);
         public Reference PickObject(ObjectType objectType) => PickObject(objectType, null, "");

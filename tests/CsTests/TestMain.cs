@@ -42,7 +42,13 @@ namespace CsTests
         public static int Main(string[] args)
         {
             var runner = new NUnitTestAssemblyRunner(new DefaultTestAssemblyBuilder());
-            runner.Load(Assembly.GetExecutingAssembly(), new Dictionary<string, object>());
+            var loaded = runner.Load(Assembly.GetExecutingAssembly(), new Dictionary<string, object>());
+            // --fixtures: list the test classes, one a line, so that a script can run each in a process of its own
+            if (args.Length > 0 && args[0] == "--fixtures")
+            {
+                ListFixtures(loaded);
+                return 0;
+            }
             ITestFilter filter = args.Length > 0 ? new NameFilter(args[0]) : TestFilter.Empty;
             var result = runner.Run(new Listener(), filter);
             var failed = result.FailCount;
@@ -54,6 +60,12 @@ namespace CsTests
             }
             Console.WriteLine(result.PassCount + " passed, " + failed + " failed, " + (result.SkipCount + result.InconclusiveCount) + " skipped");
             return failed == 0 ? 0 : 1;
+        }
+
+        private static void ListFixtures(ITest test)
+        {
+            if (test.IsSuite && test.TypeInfo != null && test.Tests.Any(t => !t.IsSuite)) Out.WriteLine(test.FullName + ".");
+            foreach (var child in test.Tests) ListFixtures(child);
         }
     }
 }

@@ -44,7 +44,12 @@ Public Module TestMain
 
     Public Function Main(args As String()) As Integer
         Dim runner As New NUnitTestAssemblyRunner(New DefaultTestAssemblyBuilder())
-        runner.Load(Assembly.GetExecutingAssembly(), New Dictionary(Of String, Object)())
+        Dim loaded = runner.Load(Assembly.GetExecutingAssembly(), New Dictionary(Of String, Object)())
+        ' --fixtures: list the test classes, one a line, so that a script can run each in a process of its own
+        If args.Length > 0 AndAlso args(0) = "--fixtures" Then
+            ListFixtures(loaded)
+            Return 0
+        End If
         Dim filter As ITestFilter = If(args.Length > 0, New NameFilter(args(0)), TestFilter.Empty)
         Dim result = runner.Run(New Listener(), filter)
         Dim failed = result.FailCount
@@ -56,4 +61,13 @@ Public Module TestMain
         Console.WriteLine(result.PassCount & " passed, " & failed & " failed, " & (result.SkipCount + result.InconclusiveCount) & " skipped")
         Return If(failed = 0, 0, 1)
     End Function
+
+    Private Sub ListFixtures(test As ITest)
+        If test.IsSuite AndAlso test.TypeInfo IsNot Nothing AndAlso test.Tests.Any(Function(t) Not t.IsSuite) Then
+            Out.WriteLine(test.FullName & ".")
+        End If
+        For Each child In test.Tests
+            ListFixtures(child)
+        Next
+    End Sub
 End Module

@@ -22,12 +22,12 @@ namespace Autodesk.Revit.DB
         public abstract IList<XYZ> Tessellate();
         /// <summary>Unit tangent at a normalized parameter.</summary>
         internal abstract XYZ TangentAt(double t);
-        internal Curve Clone() => CreateTransformed(Transform.Identity);
+        public Curve Clone() => CreateTransformed(Transform.Identity);
     }
 
     public partial class Line : Curve
     {
-        private readonly XYZ _p0, _p1;
+        private XYZ _p0, _p1;   // MakeBound trims them
         private Line(XYZ p0, XYZ p1) { _p0 = p0; _p1 = p1; }
 
         public static Line CreateBound(XYZ endpoint1, XYZ endpoint2)
@@ -57,7 +57,7 @@ namespace Autodesk.Revit.DB
             Center = center; Radius = radius; _a0 = a0; _a1 = a1;
             XDirection = xAxis.Normalize(); YDirection = yAxis.Normalize(); Normal = XDirection.CrossProduct(YDirection).Normalize();
         }
-        private readonly double _a0, _a1;
+        private double _a0, _a1;   // MakeBound trims them
         public XYZ Center { get; }
         public double Radius { get; }
         public XYZ Normal { get; }

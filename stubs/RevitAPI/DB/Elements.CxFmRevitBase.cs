@@ -270,7 +270,8 @@ namespace Autodesk.Revit.DB
         {
             if (this is Line) return Line.CreateBound(GetEndPoint(1), GetEndPoint(0));
             if (this is Arc) return Arc.Create(GetEndPoint(1), GetEndPoint(0), Evaluate(0.5, true));
-            throw new Exceptions.InvalidOperationException("Only lines and arcs are reversed here.");
+            if (this is HermiteSpline h) return HermiteSpline.Create(h.ControlPoints.Reverse().ToList(), false);
+            throw new Exceptions.InvalidOperationException("Only lines, arcs and splines are reversed here.");
         }
     }
 

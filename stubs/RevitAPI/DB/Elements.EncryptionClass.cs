@@ -103,7 +103,7 @@ namespace Autodesk.Revit.DB
             if (loadedFamily == null || loadedFamily.Document != this) throw new Exceptions.ArgumentException("The family is not a family of this document.");
             if (OpenTransaction != null) throw new Exceptions.InvalidOperationException("A family cannot be edited while a transaction is open.");
             var famDoc = new Document(Application, loadedFamily.Name + ".rfa") { FamilyName = loadedFamily.Name };
-            if (loadedFamily.Definition != null) famDoc.CopyElementsFrom(loadedFamily.Definition);
+            if (loadedFamily.Definition != null) { famDoc.CopyElementsFrom(loadedFamily.Definition); famDoc.TakeTypesFrom(loadedFamily); }
             else
             {
                 var dimensionType = new DimensionType();
@@ -136,8 +136,10 @@ namespace Autodesk.Revit.DB
                 family = new Family(category) { Definition = definition };
                 family.LoadName(FamilyName);
                 targetDocument.Place(family, targetDocument.NextId);
+                targetDocument.AddLoadedTypes(family, this);
             }
             targetDocument.IsModified = true;
+            targetDocument.FamilyLoaded(family);
             return family;
         }
 
@@ -239,7 +241,8 @@ namespace Autodesk.Revit.DB
     }
 
     // ---------------------------------------------------------------- family parameters
-    public enum BuiltInParameterGroup { INVALID = -1, PG_IDENTITY_DATA, PG_ADSK_MODEL_PROPERTIES, PG_ELECTRICAL_CIRCUITING }  // the others: 052
+    public enum BuiltInParameterGroup { INVALID = -1, PG_IDENTITY_DATA, PG_ADSK_MODEL_PROPERTIES, PG_ELECTRICAL_CIRCUITING,  // the others: 052
+        PG_GEOMETRY = -5000101 }  // 036: SubstructureForm reads its families' size parameters by -5000101 where RoadCommonClass names PG_GEOMETRY
 
     public partial class FamilyParameter
     {

@@ -3,7 +3,7 @@
 // path in the model's transmission data), graphics styles (the drawing's layers) and the visibility of geometry,
 // faces projected on and cut by lines, view-temporary isolation, dimensions with their references, rebar shapes with
 // their default hooks, rebar in an area/path system, and analytical-model selectors. An imported drawing is kept as
-// the file it names: its lines are not turned into model geometry here.
+// the file it names; its lines are read as the import's geometry in Elements.BridgeModelChange.cs (ASCII DXF only).
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -282,7 +282,7 @@ namespace Autodesk.Revit.DB
             if (!(this is PlanarFace pf)) return null;
             var foot = point - pf.FaceNormal * (point - pf.Origin).DotProduct(pf.FaceNormal);
             if (!pf.ContainsInPlane(foot, -1e-6)) return null;
-            return new IntersectionResult(foot, 0, point.DistanceTo(foot));
+            return new IntersectionResult(foot, 0, point.DistanceTo(foot)) { UVPoint = new UV((foot - pf.Origin).DotProduct(pf.XVector), (foot - pf.Origin).DotProduct(pf.YVector)) };
         }
 
         /// <summary>Where the curve (a line) meets the face: Overlap with the point, Disjoint when it misses.</summary>
@@ -306,7 +306,22 @@ namespace Autodesk.Revit.DB
         {
             var loops = new List<CurveLoop>();
             foreach (EdgeArray loop in Loops)
-                loops.Add(CurveLoop.Create(loop.Items.Select(e => e.AsCurve()).ToList()));
+            {
+                // an edge runs one way for one of its faces: each one is turned to start where the one before ends
+                var chain = new List<Curve>();
+                foreach (var e in loop.Items)
+                {
+                    var c = e.AsCurve();
+                    if (chain.Count > 0 && !chain[chain.Count - 1].GetEndPoint(1).IsAlmostEqualTo(c.GetEndPoint(0), 1e-6))
+                    {
+                        if (chain.Count == 1 && (chain[0].GetEndPoint(0).IsAlmostEqualTo(c.GetEndPoint(0), 1e-6) || chain[0].GetEndPoint(0).IsAlmostEqualTo(c.GetEndPoint(1), 1e-6)))
+                            chain[0] = chain[0].CreateReversed();
+                        if (!chain[chain.Count - 1].GetEndPoint(1).IsAlmostEqualTo(c.GetEndPoint(0), 1e-6)) c = c.CreateReversed();
+                    }
+                    chain.Add(c);
+                }
+                loops.Add(CurveLoop.Create(chain));
+            }
             if (loops.Count == 0 && this is PlanarFace pf && pf.Vertices.Count > 2)
                 loops.Add(CurveLoop.Create(pf.Vertices.Select((v, i) => (Curve)Line.CreateBound(v, pf.Vertices[(i + 1) % pf.Vertices.Count])).ToList()));
             return loops;
@@ -383,12 +398,18 @@ namespace Autodesk.Revit.DB
     public partial class Document
     {
         /// <summary>Imports the DWG/DXF file into the view: an ImportInstance on the view's level, holding the file
-        /// (its lines are not turned into model geometry here). False when the file isn't there.</summary>
+        /// (its geometry: the lines of an ASCII DXF, Elements.BridgeModelChange.cs), of a type named after the file.
+        /// False when the file isn't there.</summary>
         public bool Import(string file, DWGImportOptions options, View pDBView, out ElementId elementId)
         {
             elementId = ElementId.InvalidElementId;
             if (string.IsNullOrEmpty(file) || !System.IO.File.Exists(file)) return false;
-            var imp = new ImportInstance { FilePath = System.IO.Path.GetFullPath(file), IsLinked = false };
+            // a full path is kept as the user gave it (with its \ separators), as the host keeps it
+            var imp = new ImportInstance { FilePath = System.IO.Path.IsPathRooted(file) ? file : System.IO.Path.GetFullPath(file), IsLinked = false };
+            var type = new ElementType(BuiltInCategory.INVALID);
+            type.LoadName(file.Substring(Math.Max(file.LastIndexOf('/'), file.LastIndexOf('\\')) + 1));   // as on Windows: after the last \ or /
+            Add(type);
+            imp.LoadTypeId(type.Id);
             Add(imp);
             var level = (pDBView as ViewPlan)?.GenLevel;
             imp.AddBuiltIn(BuiltInParameter.IMPORT_BASE_LEVEL, StorageType.ElementId, ParameterType.Invalid, level?.Id ?? ElementId.InvalidElementId, true);

@@ -10,8 +10,8 @@ namespace Autodesk.Revit.DB
 {
     public abstract partial class Definition
     {
-        /// <summary>The group the parameter is shown under; the stand-in's parameters carry none (INVALID, shown as
-        /// "Other" by the host).</summary>
+        /// <summary>The group the parameter is shown under: a family parameter's the group it was added to; other
+        /// parameters of the stand-in carry none (INVALID, shown as "Other" by the host).</summary>
         public BuiltInParameterGroup ParameterGroup { get; internal set; } = BuiltInParameterGroup.INVALID;
     }
 

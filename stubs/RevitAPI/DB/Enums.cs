@@ -47,6 +47,15 @@ namespace Autodesk.Revit.DB
         OST_ElectricalFixtures = -2904704,  // 047
         OST_StructConnections = -2905401,  // 054
         OST_GridChains = -2906601,  // 066
+        OST_Viewers = -2901401,  // 014
+        OST_ProfileFamilies = -2003000,  // 036 RoadChangeFrm lists its profile (轮廓) families by -2003000
+        OST_Parking = -2903601,  // 036
+        OST_CurtainWallPanels = -2903602,  // 036
+        OST_ProjectBasePoint = -2903603,  // 036
+        OST_Lines = -2903604,  // 036
+        OST_RevisionClouds = -2903605,  // 036
+        OST_Revisions = -2903606,  // 036
+        OST_ReferencePoints = -2903607,  // 036
     }
 
     public enum BuiltInParameter
@@ -111,5 +120,9 @@ namespace Autodesk.Revit.DB
         INSTANCE_SILL_HEIGHT_PARAM = -1902410,  // 024
         GROUP_OFFSET_FROM_LEVEL = -1902411,  // 024
         FAMILY_LEVEL_PARAM = -1902412,  // 024
+        BASEPOINT_EASTWEST_PARAM = -1903601,  // 036
+        BASEPOINT_NORTHSOUTH_PARAM = -1903602,  // 036
+        BASEPOINT_ELEVATION_PARAM = -1903603,  // 036
+        BASEPOINT_ANGLETON_PARAM = -1903604,  // 036
     }
 }

@@ -104,7 +104,7 @@ namespace Autodesk.Revit.DB
         {
             if (string.IsNullOrEmpty(parameterName)) throw new Exceptions.ArgumentException("The parameter name is empty.");
             if (get_Parameter(parameterName) != null) throw new Exceptions.InvalidOperationException("The family already has the parameter " + parameterName + ".");
-            var p = new FamilyParameter { Definition = new InternalDefinition { Name = parameterName, ParameterType = parameterType }, IsInstance = isInstance };
+            var p = new FamilyParameter { Definition = new InternalDefinition { Name = parameterName, ParameterType = parameterType, ParameterGroup = parameterGroup }, IsInstance = isInstance };
             _doc.Journal(() => List.Remove(p));
             List.Add(p);
             foreach (var t in TypeList) t.Symbol.AddParameter(parameterName, StorageType.Double, parameterType, 0.0);

@@ -2,7 +2,8 @@
 // Families, their types (symbols) and placed instances. An instance's body comes from its type's length parameters
 // "b" and "h" (the section, as the program's structural families name them): a column is the b x h section from
 // its base level (+ offset) to its top level (+ offset); a beam is the b x h section hanging under its location
-// line; any other instance is a b x h x "H" box on its point. A type without these sizes gives no body.
+// line; any other instance is a b x h x "H" box on its point. A type without these sizes gives no body. An instance of
+// a family loaded from a family document also holds what that document draws (Elements.BridgeModelChange.cs).
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -107,6 +108,7 @@ namespace Autodesk.Revit.DB
 
         internal override IEnumerable<GeometryObject> BuildGeometry()
         {
+            foreach (var g in DefinitionInstance()) yield return g;   // a family with a definition (Elements.BridgeModelChange.cs)
             var sym = Symbol;
             if (sym == null) yield break;
             double b = sym.Size("b"), h = sym.Size("h");

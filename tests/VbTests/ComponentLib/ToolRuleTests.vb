@@ -1,0 +1,57 @@
+Imports CadLib
+Imports ComponentLib
+Imports NUnit.Framework
+
+Namespace ComponentLibTests
+
+    ''' <summary>The branches and refusals that the drawing jobs (柱, 梁, 转化轴网) rest on.</summary>
+    <TestFixture>
+    Public Class ToolRuleTests
+
+        <Test>
+        Public Sub AColumnNeedsAComponentOfTheClassFirst()
+            Using p As New ComponentProject("柱网平面图"), watcher As New MessageBoxWatcher()
+                p.Exec("delete from pub_cpt_item where pid = 2")
+                p.Reckon.SetComponentMode(ComponentType.DrawZ)
+                Assert.That(watcher.Texts, [Is].EqualTo({"请先增构件"}))
+                ' the tool has given up: a click places nothing and enters nothing
+                Click(p.Reckon, New PointDouble(5000, 5000))
+                Assert.That(p.Objects(200101), [Is].Empty)
+                Assert.That(p.Rows("select id from ins_cpt_item").Count, [Is].EqualTo(0))
+            End Using
+        End Sub
+
+        <Test>
+        Public Sub ARightClickBeforeTheBeamsSecondPointLaysNothingAndLeavesTheTool()
+            Using p As New ComponentProject("结构平面图")
+                p.Reckon.SetComponentMode(ComponentType.DrawGirder)
+                Click(p.Reckon, New PointDouble(1000, 2000))
+                p.Cad.TraceReal = {New PointDouble(1000, 2000)}
+                RightClick(p.Cad)
+                Assert.That(p.Objects(300301), [Is].Empty)
+                Assert.That(p.Rows("select pid from lay_cpt_property").Count, [Is].EqualTo(0))
+                ' the tool is left (its placing window closes): further clicks lay nothing
+                Assert.That(Application.OpenForms.OfType(Of GirderAttribute)().Any(Function(f) f.Visible), [Is].False)
+                Click(p.Reckon, New PointDouble(0, 0))
+                Click(p.Reckon, New PointDouble(0, 0), New PointDouble(0, 4000))
+                p.Cad.TraceReal = {New PointDouble(0, 0), New PointDouble(0, 4000)}
+                RightClick(p.Cad)
+                Assert.That(p.Objects(300301), [Is].Empty)
+            End Using
+        End Sub
+
+        <Test>
+        Public Sub AnAxisConversionNeedsTheLayerOfTheAxisLines()
+            Using p As New ComponentProject("轴网"), watcher As New MessageBoxWatcher()
+                p.Reckon.SetComponentMode(ComponentType.AxisChangle)
+                Dim convert As AxisFrom = Application.OpenForms.OfType(Of AxisFrom)().Single()
+                convert.BtnChange.PerformClick()
+                Assert.That(watcher.Texts, [Is].EqualTo({"轴线图层没提取"}))
+                Assert.That(p.Rows("select id from prj_axes").Count, [Is].EqualTo(0))
+                ' a window conversion (框选转化) asks the same
+                convert.BtnSelect.PerformClick()
+                Assert.That(watcher.Texts, [Is].EqualTo({"轴线图层没提取", "轴线图层没提取"}))
+            End Using
+        End Sub
+    End Class
+End Namespace
