@@ -6,7 +6,7 @@ Imports CadLib
 ''' counter-clockwise from +X, as Func.ComponentMath and LayerObjectClass.ConstructGraphy take them).
 ''' A module, so callers that import the namespace call its members without the module name.
 ''' </summary>
-Public Module TransformGraphy
+Partial Public Module TransformGraphy
     ''' <summary>Millimetres per foot, Revit's internal length unit.</summary>
     Private Const MILLIMETERS As Double = 304.8
 

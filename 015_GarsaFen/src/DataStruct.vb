@@ -68,14 +68,6 @@ Public Enum EnumResultEvent_ESH
     Colsed
     Refresh
 End Enum
-'设置视图范围的事件 抽数隐藏元件的时候
-Public Enum EnumViewRangeEvent
-    AddP = 0
-    Opening
-    BeamFloor
-    Room
-    ReSetting
-End Enum
 Public Enum EnumChangeType
     Add = 0
     Delete

@@ -42,7 +42,7 @@ Public Class BeamSupportSettingForm
         '获取自动适配的格式设置表
         Dim ds As DataSet = Nothing
         Dim Sql As String = "select * from pub_cpt_GridSetting"
-        SqlDbOperating.g_db.QueryInterfacePara(Sql, ds)
+        SqlDbOperating.SqlPublicModule.g_db.QueryInterfacePara(Sql, ds)
 
         dt = New DataTable
         dt.Columns.Add("className", GetType(String))
@@ -196,7 +196,7 @@ Public Class BeamSupportSettingForm
         row("defaultName") = strformula
         Dim ClassName As String = row(0).ToString()
         Dim updatesql As String = "update pub_cpt_GridSetting set defaultName='" & strformula.Replace("；", ",").Replace("'", "''") & "' where className='" & ClassName.Replace("'", "''") & "'"
-        SqlDbOperating.g_db.ExecSQLPara(updatesql, True, "", CommandType.Text)
+        SqlDbOperating.SqlPublicModule.g_db.ExecSQLPara(updatesql, True, "", CommandType.Text)
     End Sub
 
     Private Sub btnDel_Click(sender As Object, e As EventArgs) Handles btnDel.Click
@@ -264,7 +264,7 @@ Public Class BeamSupportSettingForm
         row("defaultName") = newstrformula
         Dim ClassName As String = row(0).ToString()
         Dim updatesql As String = "update pub_cpt_GridSetting set defaultName='" & newstrformula.Replace("；", ",").Replace("'", "''") & "' where className='" & ClassName.Replace("'", "''") & "'"
-        SqlDbOperating.g_db.ExecSQLPara(updatesql, True, "", CommandType.Text)
+        SqlDbOperating.SqlPublicModule.g_db.ExecSQLPara(updatesql, True, "", CommandType.Text)
     End Sub
 
     ''' <summary>
@@ -316,7 +316,7 @@ Public Class BeamSupportSettingForm
         row("defaultName") = strformula
         Dim ClassName As String = row(0).ToString()
         Dim updatesql As String = "update pub_cpt_GridSetting set defaultName='" & strformula.Replace("；", ",").Replace("'", "''") & "' where className='" & ClassName.Replace("'", "''") & "'"
-        SqlDbOperating.g_db.ExecSQLPara(updatesql, True, "", CommandType.Text)
+        SqlDbOperating.SqlPublicModule.g_db.ExecSQLPara(updatesql, True, "", CommandType.Text)
     End Sub
 
     ''' <summary>
@@ -385,7 +385,7 @@ Public Class BeamSupportSettingForm
         row("defaultName") = newstrformula
         Dim ClassName As String = row(0).ToString()
         Dim updatesql As String = "update pub_cpt_GridSetting set defaultName='" & newstrformula.Replace("'", "''") & "' where className='" & ClassName.Replace("'", "''") & "'"
-        SqlDbOperating.g_db.ExecSQLPara(updatesql, True, "", CommandType.Text)
+        SqlDbOperating.SqlPublicModule.g_db.ExecSQLPara(updatesql, True, "", CommandType.Text)
     End Sub
 
     ''' <summary>
@@ -400,7 +400,7 @@ Public Class BeamSupportSettingForm
         ' All working rows are deleted first. Then every shipped row from MainDb is inserted, with
         ' single quotes doubled. The reload and focus refresh that follow rebuild the grid and
         ' both lists from the restored table.
-        SqlDbOperating.g_db.ExecSQLPara(sql, True, "", CommandType.Text)
+        SqlDbOperating.SqlPublicModule.g_db.ExecSQLPara(sql, True, "", CommandType.Text)
 
         sql = "select * from pub_cpt_GridSetting"
         Dim ds As New DataSet
@@ -409,7 +409,7 @@ Public Class BeamSupportSettingForm
         If ds IsNot Nothing AndAlso ds.Tables.Count > 0 Then
             For Each row As DataRow In ds.Tables(0).Rows
                 sql = "insert into pub_cpt_GridSetting values('" & row(0).ToString().Replace("'", "''") & "','" & row(1).ToString().Replace("'", "''") & "','" & row(2).ToString().Replace("'", "''") & "')"
-                SqlDbOperating.g_db.ExecSQLPara(sql, True, "", CommandType.Text)
+                SqlDbOperating.SqlPublicModule.g_db.ExecSQLPara(sql, True, "", CommandType.Text)
             Next
         End If
         '重新加载

@@ -31,7 +31,7 @@ Public Class Accredit
             Return Result.Succeeded
         End If
         ' A failed login is the only path that reports Failed to Revit.
-        If LoginClass.Login() Then
+        If AllLoginClass.IsLogin() Then
             Return Result.Succeeded
         End If
         Return Result.Failed

@@ -10,7 +10,7 @@ Public Class BeamSelectFilter
     ''' 梁
     ''' </summary>
 
-    Public Function AllowElement(elem As Element) As Boolean Implements Selection.ISelectionFilter.AllowElement
+    Public Function AllowElement(elem As Element) As Boolean Implements ISelectionFilter.AllowElement
         ' Elements without a category are rejected first.
         If elem.Category Is Nothing Then Return False
         ' Everything in the structural framing category passes, not only beams; braces are
@@ -21,7 +21,7 @@ Public Class BeamSelectFilter
         Return False
     End Function
 
-    Public Function AllowReference(reference As Reference, position As XYZ) As Boolean Implements Selection.ISelectionFilter.AllowReference
+    Public Function AllowReference(reference As Reference, position As XYZ) As Boolean Implements ISelectionFilter.AllowReference
         Return True
     End Function
 End Class

@@ -214,7 +214,7 @@ Partial Public Class GeometryClass
         Next
         ' Material.Create and the colour writes change the document, so a transaction must be
         ' open.
-        For Each str In list
+        For Each str As String In list
             Select Case str
                 Case "CX踢脚线"
                     Dim eid As ElementId = Material.Create(doc, "CX踢脚线")

@@ -108,7 +108,7 @@ Partial Public Class GeometryClass
             familyinstancebeam.Parameter(BuiltInParameter.Z_JUSTIFICATION).Set(2)
             familyinstancebeam.Parameter(BuiltInParameter.YZ_OFFSET_VALUE).Set(0)
             familyinstancebeam.Parameter(BuiltInParameter.Z_OFFSET_VALUE).Set(0)
-            familyinstancebeam.Parameter(-1152365).Set(0)
+            familyinstancebeam.Parameter(CType(-1152365, BuiltInParameter)).Set(0)
             Return familyinstancebeam.Id
         Else
             Return Nothing
@@ -140,7 +140,7 @@ Partial Public Class GeometryClass
             familyinstancebeam.Parameter(BuiltInParameter.Z_JUSTIFICATION).Set(2)
             familyinstancebeam.Parameter(BuiltInParameter.YZ_OFFSET_VALUE).Set(0)
             familyinstancebeam.Parameter(BuiltInParameter.Z_OFFSET_VALUE).Set(0)
-            familyinstancebeam.Parameter(-1152365).Set(0)
+            familyinstancebeam.Parameter(CType(-1152365, BuiltInParameter)).Set(0)
             Return familyinstancebeam.Id
         Else
             Return Nothing
@@ -171,7 +171,7 @@ Partial Public Class GeometryClass
             familyinstancebeam.Parameter(BuiltInParameter.Z_JUSTIFICATION).Set(2)
             familyinstancebeam.Parameter(BuiltInParameter.YZ_OFFSET_VALUE).Set(0)
             familyinstancebeam.Parameter(BuiltInParameter.Z_OFFSET_VALUE).Set(0)
-            familyinstancebeam.Parameter(-1152365).Set(0)
+            familyinstancebeam.Parameter(CType(-1152365, BuiltInParameter)).Set(0)
             Return familyinstancebeam.Id
         Else
             Return Nothing

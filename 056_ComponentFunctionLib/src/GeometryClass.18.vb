@@ -37,7 +37,7 @@ Partial Public Class GeometryClass
                 Return False
             End If
 
-            Dim NextLevel As Level = RevitLibIxreVik.RevitFloorClass.GetNextFloorLevel(doc, OnLevel, Nothing)
+            Dim NextLevel As Level = RevitLibIxreVik.RevitFloorClass.GetNextFloorLevel(doc, OnLevel)
             If NextLevel Is Nothing Then
                 ' With no level above, a height of 9.842519685 ft is assumed, which is 3000 mm
                 ' above this level.

@@ -215,7 +215,7 @@ Partial Public Class GeometryClass
         Next
         ' This cancels the shared PubModule.CadObj, since this method creates no CadCore of its
         ' own.
-        PubModule.CadObj.Cancel()
+        GraphicsMathLib.PubModule.CadObj.Cancel()
 
     End Sub
     ''' <summary>

@@ -421,7 +421,7 @@ Partial Public Class GeometryClass
 
 
             Dim ps() As PointDouble = Nothing
-            Dim arcShao As New GraphicsMathLib.ArcShape
+            Dim arcShao As New ArcShape
             '如果第一个偏移的空间板
             If Not bReverse Then
                 GetBoradPartGraphy(interPoint, AroundGB1, Offset1, AroundGB2, Offset2, ps, arcShao, True)

@@ -135,7 +135,7 @@ Partial Public Class GeometryClass
         End If
         '确定平面，height为梁上表面高程
         Dim z As Double = 0
-        Dim nextLevel As Level = RevitLibIxreVik.RevitFloorClass.GetNextFloorLevel(doc, level, Nothing)
+        Dim nextLevel As Level = RevitLibIxreVik.RevitFloorClass.GetNextFloorLevel(doc, level)
         If nextLevel Is Nothing Then
             ' The outline is placed at the next level's elevation. With no next level, it sits
             ' 9.842519685 feet above the level, which is 3000 mm.

@@ -88,7 +88,7 @@ Partial Public Class GeometryClass
             End If
         End If
         Dim bh As Double = 0
-        Dim levelUpper As Level = RevitLibIxreVik.RevitFloorClass.GetNextFloorLevel(doc, level, Nothing)
+        Dim levelUpper As Level = RevitLibIxreVik.RevitFloorClass.GetNextFloorLevel(doc, level)
         If levelUpper Is Nothing Then
             ' With no level above, the outline is drawn 9.842519685 ft higher, which is 3000 mm at
             ' 304.8 mm per foot.

@@ -12,7 +12,7 @@ Partial Public Class GeometryClass
         Public Shared Function CreateOutMidBoard1(app As UIApplication, doc As Document, CadObj As CadLib.CadCore, Clo As GraphicsMathLib.CloseClassNew, BoardPS As Collection, Indexs() As Integer, type As ElementType, level As Level, FloorTypeIndex As Integer, inside As Boolean, offset As Double, Optional bCover As Boolean = False, Optional bPick As Boolean = False, Optional ByRef cr As CheckResult = Nothing) As Element
             Dim trans As New Transaction(doc, "Everything")
             Dim nextfloorheight As Double = 0
-            Dim nextLevel = RevitLibIxreVik.RevitFloorClass.GetNextFloorLevel(doc, level, Nothing)
+            Dim nextLevel = RevitLibIxreVik.RevitFloorClass.GetNextFloorLevel(doc, level)
             If nextLevel Is Nothing Then
                 ' With no level above, the slab height is taken as 3000 mm (9.842519685 ft) above
                 ' this level.

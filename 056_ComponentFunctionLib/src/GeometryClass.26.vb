@@ -42,7 +42,7 @@ Partial Public Class GeometryClass
         Dim tran As New Transaction(doc, "Everything")
         Dim Z As Double = 0
 
-        Dim nLevel As Level = GetNextFloorLevel(doc, level, Nothing)
+        Dim nLevel As Level = GetNextFloorLevel(doc, level)
 
         If nLevel Is Nothing Then
             ' With no level above, slab curves go 9.842519685 ft (3000 mm) above the current

@@ -58,7 +58,7 @@ Partial Public Class GeometryClass
                 ' give 270° to 330°, in radians.
                 Dim cstartAng As Double = (360.0 - arc.EndAng) * (Math.PI) / 180
                 Dim cendAng As Double = (360.0 - arc.StartAng) * (Math.PI) / 180
-                Dim ass As Arc = Arc.Create(cendPt, cradius, cstartAng, cendAng, XYZ.BasisX, XYZ.BasisY)
+                Dim ass As Arc = Autodesk.Revit.DB.Arc.Create(cendPt, cradius, cstartAng, cendAng, XYZ.BasisX, XYZ.BasisY)
                 cas.Append(ass)
             End If
         Next

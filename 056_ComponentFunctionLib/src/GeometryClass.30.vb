@@ -203,7 +203,7 @@ Partial Public Class GeometryClass
             ' The exact type is compared, so subclasses of Room would not match.
             If obj.GetType() = GetType(Architecture.Room) Then
                 Dim room As Room = TryCast(obj, Room)
-                If double_equals(room.Area, 0.0) Then
+                If GeometryMath.double_equals(room.Area, 0.0) Then
                     Continue While
                 End If
                 rooms.Add(room)
@@ -312,7 +312,7 @@ Partial Public Class GeometryClass
             Dim isInsert = False
             For Each ip2 In ips
                 Dim temlen = p1.DistanceTo(ip2)
-                If double_equals(temlen, tlen) Then
+                If GeometryMath.double_equals(temlen, tlen) Then
                     isExit = True
                     Exit For
                 End If

@@ -67,7 +67,7 @@ Public Class PublicMethod
         Dim floorlev1 As Autodesk.Revit.DB.Level = RevitLibIxreVik.RevitFloorClass.GetFloorLevel(doc, doc.ActiveView.GenLevel)
         ' Returns Nothing, creating nothing, when the active view's level has no floor level.
         If IsNothing(floorlev1) Then Return Nothing
-        Dim nLevel As Autodesk.Revit.DB.Level = RevitLibIxreVik.RevitFloorClass.GetNextFloorLevel(doc, floorlev1, Nothing)
+        Dim nLevel As Autodesk.Revit.DB.Level = RevitLibIxreVik.RevitFloorClass.GetNextFloorLevel(doc, floorlev1)
         ' The cloud's Z is the height between this floor level and the next one, not an absolute
         ' elevation.
         Dim cloudheigh1 As Double = nLevel.Elevation - floorlev1.Elevation

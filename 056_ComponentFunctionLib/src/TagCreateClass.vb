@@ -134,7 +134,7 @@ Public Class TagCreateClass
                     Dim floorLevels As List(Of Level) = RevitFloorClass.GetFloorLevels(doc)
                     typeLevel = floorLevels(0)
                 ElseIf typeName = "结构框架" Then
-                    typeLevel = RevitFloorClass.GetNextFloorLevel(doc, doc.ActiveView.GenLevel, Nothing)
+                    typeLevel = RevitFloorClass.GetNextFloorLevel(doc, doc.ActiveView.GenLevel)
                 Else
                     typeLevel = RevitFloorClass.GetFloorLevel(doc, doc.ActiveView.GenLevel)
                 End If
@@ -198,7 +198,7 @@ Public Class TagCreateClass
                     Dim floorLevels As List(Of Level) = RevitFloorClass.GetFloorLevels(doc)
                     elemLevel = floorLevels(0)
                 ElseIf typeName = "结构框架" Then
-                    elemLevel = RevitFloorClass.GetNextFloorLevel(doc, doc.ActiveView.GenLevel, Nothing)
+                    elemLevel = RevitFloorClass.GetNextFloorLevel(doc, doc.ActiveView.GenLevel)
                 Else
                     elemLevel = doc.ActiveView.GenLevel
                 End If

@@ -301,7 +301,7 @@ Public Class ViewClass
             Return False
         End If
         Dim BottomLevel As Level = ViewPlan.GenLevel
-        Dim TopLevel As Level = RevitFloorClass.GetNextFloorLevel(doc, BottomLevel, Nothing)
+        Dim TopLevel As Level = RevitFloorClass.GetNextFloorLevel(doc, BottomLevel)
         Dim txtFloorHeight As Double
         If TopLevel Is Nothing Then
             ' With no level above, the floor height falls back to 3000 mm, which is 3000 / 304.8 ≈

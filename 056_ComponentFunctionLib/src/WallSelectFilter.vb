@@ -9,7 +9,7 @@ Public Class WallSelectFilter
     ''' <summary>
     ''' 墙
     ''' </summary>
-    Public Function AllowElement(elem As Element) As Boolean Implements Selection.ISelectionFilter.AllowElement
+    Public Function AllowElement(elem As Element) As Boolean Implements ISelectionFilter.AllowElement
         ' Elements without a category are rejected first.
         If elem.Category Is Nothing Then Return False
         ' This is a category check only, so every element in the Walls category passes.
@@ -19,7 +19,7 @@ Public Class WallSelectFilter
         Return False
     End Function
 
-    Public Function AllowReference(reference As Reference, position As XYZ) As Boolean Implements Selection.ISelectionFilter.AllowReference
+    Public Function AllowReference(reference As Reference, position As XYZ) As Boolean Implements ISelectionFilter.AllowReference
         Return True
     End Function
 End Class

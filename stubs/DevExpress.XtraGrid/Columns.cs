@@ -66,7 +66,7 @@ namespace DevExpress.XtraGrid.Columns
 {
     public enum FixedStyle { None, Left, Right }
     public enum FilterPopupMode { Default, List, CheckedList, Date, DateSmart, DateAlt, Excel }
-    public enum ExcelFilterTextFilters { Default, TextFilters, AllFilters }
+    public enum ExcelFilterTextFilters { Default, TextFilters, AllFilters, True, False }
 
     public partial class OptionsColumn
     {

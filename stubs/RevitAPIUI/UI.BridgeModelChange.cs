@@ -10,7 +10,14 @@ using Autodesk.Revit.DB;
 namespace Autodesk.Revit.UI
 {
     /// <summary>A command of the host that can be posted, by its number.</summary>
-    public enum PostableCommand { }
+    public enum PostableCommand
+    {
+        // 068
+        AlignedDimension = 1, LinearDimension = 2, AngularDimension = 3, RadialDimension = 4, DiameterDimension = 5,
+        ArcLengthDimension = 6, SpotElevation = 7, SpotSlope = 8, SpotCoordinate = 9, CreateSectionType = 10,
+        // 015
+        DetailLine = 11, ModelLine = 12
+    }
 
     /// <summary>The id of a command of the host.</summary>
     public partial class RevitCommandId

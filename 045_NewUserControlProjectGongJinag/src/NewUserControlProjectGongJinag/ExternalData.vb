@@ -71,7 +71,7 @@ Public Class SelectHandler
         Dim txttype2 As List(Of Element) = RevitLibIxreVik.GetRevitElementClass.GetElementType(m_activeDoc, "墙体材质类型")
         If txttype2 Is Nothing OrElse txttype2.Count = 0 Then
             '给出一个默认的标注参数
-            ChangeElemTypeFrm.WallMaterial = RevitLibIxreVik.CreateDetailElement.NewTextNoteType(m_activeDoc, "WallMaterial", -1, 0, False, 0.004938)
+            ChangeElemTypeFrm.WallMaterial = DataGeting.NewTextNoteType(m_activeDoc, "WallMaterial", -1, 0, False, 0.004938)
             '添加为非我们自己定义的参数类型
             RevitLibIxreVik.RevitDBOClass.AddProperty(ChangeElemTypeFrm.WallMaterial, RevitLibIxreVik.RevitDBOClass.GetEntity("墙体材质类型", m_activeDoc, Nothing, ""))
             ' These defaults match the ones written in ChangeTypeForm.Init; keep the two in step.

@@ -1,4 +1,4 @@
-Namespace NewUserControlProjectGongJinag
+Namespace NewUserControlProjectLorleRel
 Friend Class RuleData
     Public ClassName As String
     Public RuleText As String

@@ -15,7 +15,7 @@ using System.Linq;
 namespace Autodesk.Revit.Attributes
 {
     public enum TransactionMode { Automatic = 0, Manual = 1, ReadOnly = 2 }
-    public enum RegenerationOption { Manual = 1 }
+    public enum RegenerationOption { Automatic = 0, Manual = 1 }
     public enum JournalingMode { UsingCommandData = 0, NoCommandData = 1 }
 
     [AttributeUsage(AttributeTargets.Class)]

@@ -276,7 +276,7 @@ namespace Autodesk.Revit.DB
         public IList<ElementId> GetMemberIds() => Members.ToList();
     }
 
-    public enum ViewFamily { Invalid = 0, FloorPlan = 1, CeilingPlan = 2, Elevation = 3, Section = 4, ThreeDimensional = 5 }
+    public enum ViewFamily { Invalid = 0, FloorPlan = 1, CeilingPlan = 2, Elevation = 3, Section = 4, ThreeDimensional = 5, StructuralPlan = 6 }
 
     public partial class View : Element
     {
@@ -384,8 +384,8 @@ namespace Autodesk.Revit.DB
         internal IndependentTag(ElementId tagged, XYZ head, bool leader, TagOrientation orientation) : base(BuiltInCategory.OST_GenericAnnotation)
         { TaggedLocalElementId = tagged; TagHeadPosition = head; HasLeader = leader; TagOrientation = orientation; }
         internal readonly ElementId TaggedLocalElementId;
-        internal readonly XYZ TagHeadPosition;
-        internal readonly bool HasLeader;
+        public XYZ TagHeadPosition { get; set; }
+        public bool HasLeader { get; set; }
         internal readonly TagOrientation TagOrientation;
         internal override bool DependsOn(ElementId id) => base.DependsOn(id) || OwnerViewId == id || TaggedLocalElementId == id;
     }

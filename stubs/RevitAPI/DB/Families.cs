@@ -72,7 +72,7 @@ namespace Autodesk.Revit.DB
         }
 
         public StructuralType StructuralType { get; }
-        public FamilySymbol Symbol => Document?.GetElement(GetTypeId()) as FamilySymbol;
+        public FamilySymbol Symbol { get => Document?.GetElement(GetTypeId()) as FamilySymbol; set => ChangeTypeId(value.Id); }
         public Element Host => Document?.GetElement(HostId);
         internal ElementId HostId = ElementId.InvalidElementId;
         internal bool[] JoinAllowedAtEnd = { true, true };

@@ -193,7 +193,7 @@ namespace Autodesk.Revit.DB.Architecture
             get => Params.Find(BuiltInParameter.ROOM_NUMBER).AsString();
             set => Params.Find(BuiltInParameter.ROOM_NUMBER).Set(value);
         }
-        internal double Area => Plane.FromPointsNewellLength(Solid.Outline(Outline)) / 2;
+        public double Area => Plane.FromPointsNewellLength(Solid.Outline(Outline)) / 2;
 
         /// <summary>The outline's sides, each with the wall whose location line runs along it (within half its width).</summary>
         public IList<IList<BoundarySegment>> GetBoundarySegments(SpatialElementBoundaryOptions options)

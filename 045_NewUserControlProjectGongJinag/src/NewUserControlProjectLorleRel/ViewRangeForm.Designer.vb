@@ -1,3 +1,4 @@
+Namespace NewUserControlProjectLorleRel
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class ViewRangeForm
     Inherits System.Windows.Forms.Form
@@ -360,3 +361,4 @@ Partial Class ViewRangeForm
     Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
     Friend WithEvents Label4 As System.Windows.Forms.Label
 End Class
+End Namespace

@@ -3,6 +3,7 @@ Imports Autodesk.Revit.UI
 Imports Autodesk.Revit.DB
 Imports RevitLibIxreVik
 
+Namespace NewUserControlProjectLorleRel
 Public Class ViewRangeForm
     Dim m_commandData As ExternalCommandData = Nothing
     Dim doc As Document = Nothing
@@ -62,7 +63,7 @@ Public Class ViewRangeForm
 
         m_Handler.m_ViewPlan = viewPlan
         Dim uplevel As Level = viewPlan.GenLevel
-        Dim NextFloor As Level = RevitFloorClass.GetNextFloorLevel(doc, uplevel, Nothing)
+        Dim NextFloor As Level = RevitFloorClass.GetNextFloorLevel(doc, uplevel)
         Dim cutPlaneOffset As Double
         ' Heights here are in feet. If there is no next level, or the next level is the view's own
         ' level, this falls back to 9.84251968503937 ft, which is 3000 mm.
@@ -506,3 +507,4 @@ Public Class ViewRangeForm
         End If
     End Sub
 End Class
+End Namespace

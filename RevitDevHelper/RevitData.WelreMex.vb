@@ -1,0 +1,9 @@
+' What 040 WelreMex calls on RevitData: ending a pick that the host is still waiting on.
+Partial Public Class RevitData
+    ''' <summary>
+    ''' Cancels a pick that the host still waits on, as the Esc key does. The host here answers every pick at once
+    ''' from the selection, so no pick is ever left waiting and there is nothing to cancel.
+    ''' </summary>
+    Public Shared Sub SendEscToRevit()
+    End Sub
+End Class
