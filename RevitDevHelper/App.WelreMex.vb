@@ -1,5 +1,5 @@
 ' The add-in's own place and session, as 040 WelreMex (and 012) name them: App.RvtData (the session a command runs
-' in), App.RootPath (the add-in's folder, which holds PropertyConfig\, RFA\, Resources\) and the host's main window.
+' in), App.RootPath (the add-in's folder, which holds PropertyConfig\, RFA\, Resources\).
 Public Class App
     ''' <summary>The session a command runs in (RevitData.Revit).</summary>
     Public Shared ReadOnly Property RvtData As RevitData
@@ -12,13 +12,6 @@ Public Class App
     Public Shared ReadOnly Property RootPath As String
         Get
             Return IO.Path.GetDirectoryName(GetType(App).Assembly.Location)
-        End Get
-    End Property
-
-    ''' <summary>The host's main window (none when the host shows no window of its own).</summary>
-    Public Shared ReadOnly Property RevitWindowPtr As IntPtr
-        Get
-            Return Process.GetCurrentProcess().MainWindowHandle
         End Get
     End Property
 End Class

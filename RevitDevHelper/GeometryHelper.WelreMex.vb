@@ -26,11 +26,9 @@ Public Class GeometryHelper
         Next
     End Sub
 
-    ''' <summary>The box that holds all the points.</summary>
-    Public Shared Function GetBoxFromPoints(points As IEnumerable(Of XYZ)) As BoundingBoxXYZ
-        Dim box As New BoundingBoxXYZ()
-        box.Min = New XYZ(points.Min(Function(p) p.X), points.Min(Function(p) p.Y), points.Min(Function(p) p.Z))
-        box.Max = New XYZ(points.Max(Function(p) p.X), points.Max(Function(p) p.Y), points.Max(Function(p) p.Z))
-        Return box
+    ''' <summary>The lowest and highest corners of the box that holds all the points.</summary>
+    Public Shared Function GetBoxFromPoints(points As IEnumerable(Of XYZ)) As (XYZ, XYZ)
+        Return (New XYZ(points.Min(Function(p) p.X), points.Min(Function(p) p.Y), points.Min(Function(p) p.Z)),
+                New XYZ(points.Max(Function(p) p.X), points.Max(Function(p) p.Y), points.Max(Function(p) p.Z)))
     End Function
 End Class

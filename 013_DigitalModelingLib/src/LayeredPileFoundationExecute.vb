@@ -29,7 +29,7 @@ Public Class LayeredPileFoundationExecute
 
         ' Another tool window is still registered as open, so this command refuses to start rather
         ' than open a second one.
-        If PubModule.m_Handler.m_Form IsNot Nothing Then
+        If FuncIxreVik.PubModule.m_Handler.m_Form IsNot Nothing Then
 
 
             Return Result.Failed

@@ -36,7 +36,7 @@ Public Class MoveRailingToBoardExecute
         End If
 
         ' Another tool window is still registered as open, so this command refuses to start.
-        If PubModule.m_Handler.m_Form IsNot Nothing Then
+        If FuncIxreVik.PubModule.m_Handler.m_Form IsNot Nothing Then
 
 
             Return Result.Failed
@@ -57,7 +57,7 @@ Public Class MoveRailingToBoardExecute
             ' Succeeded with nothing moved.
             Try
                 ' Only elements the railing filter accepts can be picked.
-                lst5 = m_revit.Application.ActiveUIDocument.Selection.PickObjects(Selection.ObjectType.Element, New StairsRailingSelectFilter(), "่ฏท้ๆฉๆ ๆ ๆ")
+                lst5 = m_revit.Application.ActiveUIDocument.Selection.PickObjects(Autodesk.Revit.UI.Selection.ObjectType.Element, New StairsRailingSelectFilter(), "่ฏท้ๆฉๆ ๆ ๆ")
             Catch ex As Exception
 
                 Return Autodesk.Revit.UI.Result.Succeeded

@@ -60,7 +60,7 @@ Public Class StreerLampChangeMainForm
         End Get
     End Property
     '窗体初始化
-    Public Sub Init(FormName As String, uiApp As Autodesk.Revit.UI.UIApplication, ZFCol As Collection, ZLCol As Collection, AllLayerCol As Collection) Implements BaseFormInterFace.Init
+    Public Sub Init(FormName As String, uiApp As Autodesk.Revit.UI.UIApplication, ZFCol As Collection, ZLCol As Collection, AllLayerCol As Collection)
         Me.FormName = FormName
         Me.ZFCol = ZFCol
         Me.ZLCol = ZLCol
@@ -70,7 +70,7 @@ Public Class StreerLampChangeMainForm
         GetOptionalFamilySymbol()
     End Sub
     '模型修改内容
-    Public Sub ChangeModel(obj As Object) Implements IModelChangeUpdata.ChangModel
+    Public Sub ChangeModel(obj As Object) Implements IModelChangeUpdata.ChangeModel
         Dim tran As New Transaction(doc, "拆分:CADConvert,CreateGroup,SetOverrice")
 
         ' Integer codes come from EventRaise: 1 converts blocks, 2 works from a history row, 3
@@ -157,7 +157,7 @@ Public Class StreerLampChangeMainForm
     '选择路灯
     Public Function GetStreerLamp() As List(Of FamilyInstance)
         Dim uidoc As UIDocument = uiApp.ActiveUIDocument
-        Dim sel As Selection.Selection = uidoc.Selection
+        Dim sel As Autodesk.Revit.UI.Selection.Selection = uidoc.Selection
         Dim lstSelFamily As List(Of FamilyInstance) = New List(Of FamilyInstance)
         Dim refer As IList(Of Reference) = Nothing
 
@@ -1038,6 +1038,13 @@ Public Class StreerLampChangeMainForm
     End Sub
     Public Sub FormReLoad() Implements BaseFormInterFace.FormReLoad
     End Sub
+    Public Function ChangZD() As Boolean Implements BaseFormInterFace.ChangZD
+        Return False
+    End Function
+    Public Sub PickPointChange(pickPoint As XYZ) Implements BaseFormInterFace.PickPointChange
+    End Sub
+    Public Sub PickBoxChange(pickBox As PickedBox) Implements BaseFormInterFace.PickBoxChange
+    End Sub
 #End Region
 
 
@@ -1464,7 +1471,7 @@ Public Class StreerLampChangeMainForm
     '拾取cad曲线
     Public Function PickDwgCurve() As Curve
         Dim uidoc As UIDocument = uiApp.ActiveUIDocument
-        Dim sel As Selection.Selection = uidoc.Selection
+        Dim sel As Autodesk.Revit.UI.Selection.Selection = uidoc.Selection
         Dim reference As Reference = Nothing
 
 

@@ -15,7 +15,7 @@ Public Class StreetLampChangeCmd
         End If
         Dim uiApp As UIApplication = commandData.Application
 
-        If PubModule.m_Handler.m_Form IsNot Nothing Then
+        If FuncIxreVik.PubModule.m_Handler.m_Form IsNot Nothing Then
 
 
             Return Result.Failed
@@ -24,7 +24,7 @@ Public Class StreetLampChangeCmd
 
         ' Fails without opening the window when the plan-view check on the shared document does
         ' not pass.
-        If Not ComponentFunctionLib.RevitCPUClass.CheckViewPlan(uiApp, PubModule.doc) Then Return Result.Failed
+        If Not ComponentFunctionLib.RevitCPUClass.CheckViewPlan(uiApp, FuncIxreVik.PubModule.doc) Then Return Result.Failed
 
         LogTextClass.WriteLogText(CommandName.STREETLAMPCHANGE)
         RevitDwgClass.InitData(commandData)
@@ -42,7 +42,7 @@ Public Class StreetLampChangeCmd
 
         ' Registering the form makes the open-window check in these commands refuse new tool
         ' windows while it is open.
-        PubModule.m_Handler.m_Form = Reform
+        FuncIxreVik.PubModule.m_Handler.m_Form = Reform
 
         Return Result.Succeeded
     End Function

@@ -192,7 +192,7 @@ Public Class AutoFloorClass
 
     Public Function Execute(ByVal commandData As ExternalCommandData, ByRef message As String, ByVal elements As ElementSet) As Result Implements IExternalCommand.Execute
         '控件加密锁
-        Dim fc As (Boolean, Date) = LockClass.WELSAVIOLockClass.IsCheckMajor(LockClass.SpecialtyProductEnum.ACPT)
+        Dim fc = LockClass.WELSAVIOLockClass.IsCheckMajor(LockClass.SpecialtyProductEnum.ACPT)
         If Not fc.Item1 Then
             TaskDialog.Show("提示", "没有检测到加密狗")
             Return Result.Failed
@@ -245,7 +245,7 @@ Public Class AutoBaseFloorClass
 
     Public Function Execute(ByVal commandData As ExternalCommandData, ByRef message As String, ByVal elements As ElementSet) As Result Implements IExternalCommand.Execute
         '控件加密锁
-        Dim fc As (Boolean, Date) = LockClass.WELSAVIOLockClass.IsCheckMajor(LockClass.SpecialtyProductEnum.ACPT)
+        Dim fc = LockClass.WELSAVIOLockClass.IsCheckMajor(LockClass.SpecialtyProductEnum.ACPT)
         If Not fc.Item1 Then
             TaskDialog.Show("提示", "没有检测到加密狗")
             Return Result.Failed
@@ -293,7 +293,7 @@ Public Class BeamToColumn
     Private m_activeDoc As Document
     Public Function Execute(ByVal commandData As ExternalCommandData, ByRef message As String, ByVal elements As ElementSet) As Result Implements IExternalCommand.Execute
         '控件加密锁
-        Dim fc As (Boolean, Date) = LockClass.WELSAVIOLockClass.IsCheckMajor(LockClass.SpecialtyProductEnum.ACPT)
+        Dim fc = LockClass.WELSAVIOLockClass.IsCheckMajor(LockClass.SpecialtyProductEnum.ACPT)
         If Not fc.Item1 Then
             TaskDialog.Show("提示", "没有检测到加密狗")
             Return Result.Failed
@@ -418,7 +418,7 @@ Public Class WallToColumn
     Private m_activeDoc As Document
     Public Function Execute(ByVal commandData As ExternalCommandData, ByRef message As String, ByVal elements As ElementSet) As Result Implements IExternalCommand.Execute
         '控件加密锁
-        Dim fc As (Boolean, Date) = LockClass.WELSAVIOLockClass.IsCheckMajor(LockClass.SpecialtyProductEnum.ACPT)
+        Dim fc = LockClass.WELSAVIOLockClass.IsCheckMajor(LockClass.SpecialtyProductEnum.ACPT)
         If Not fc.Item1 Then
             TaskDialog.Show("提示", "没有检测到加密狗")
             Return Result.Failed

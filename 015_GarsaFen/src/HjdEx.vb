@@ -1467,7 +1467,7 @@ Public Class HjdEx
         value = "-" & value
     End Sub
 
-    Public Function GetName() As String
+    Public Function GetName() As String Implements IExternalEventHandler.GetName
         Return "hjd"
     End Function
     Public HjdTs As HjdTsClass

@@ -120,7 +120,7 @@ Public Class LoadFamilyEx
         Return Fam
     End Function
 
-    Public Function GetName() As String
+    Public Function GetName() As String Implements IExternalEventHandler.GetName
         Return ""
     End Function
 End Class

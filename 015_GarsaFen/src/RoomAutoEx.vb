@@ -1370,7 +1370,7 @@ Public Class RoomAutoEx
         RoomForm.UpdateTypeGrid(RoomForm.m_selectZsClassName, select_Type.Name)
         RoomForm.ReadOtherProperty()
     End Sub
-    Private Function NewRoomsDecoration(view As View, rooms As List(Of Room), roomDataColl As Microsoft.VisualBasic.Collection,
+    Private Function NewRoomsDecoration(view As Autodesk.Revit.DB.View, rooms As List(Of Room), roomDataColl As Microsoft.VisualBasic.Collection,
         ByRef crs As List(Of CheckResult), Pro As FormProgress, ByRef curveDatas As List(Of CustomCurveData), Optional bLevel As Boolean = False) As List(Of Element)
         Dim newElems As New List(Of Element)
         Dim arcUpToDecorateHeight As Double = 2 - 2 * 0.707 + 0.6
@@ -1716,7 +1716,7 @@ Public Class RoomAutoEx
     ''' the failure handling discards therefore takes only its own commit with it. t is closed again
     ''' on return.
     ''' </summary>
-    Private Function NewRoomsDecoration1(t As Transaction, view As View, rooms As List(Of Room), roomDataColl As Microsoft.VisualBasic.Collection,
+    Private Function NewRoomsDecoration1(t As Transaction, view As Autodesk.Revit.DB.View, rooms As List(Of Room), roomDataColl As Microsoft.VisualBasic.Collection,
         ByRef crs As List(Of CheckResult), Pro As FormProgress, ByRef curveDatas As List(Of CustomCurveData), Optional bLevel As Boolean = False) As List(Of Element)
         Dim newElems As New List(Of Element)
         Dim arcUpToDecorateHeight As Double = 2 - 2 * 0.707 + 0.6
@@ -2157,7 +2157,7 @@ Public Class RoomAutoEx
         Return caf
     End Function
 
-    Public Function GetName() As String
+    Public Function GetName() As String Implements IExternalEventHandler.GetName
         Return "rm"
     End Function
 

@@ -593,7 +593,7 @@ Public Class SectionPro
         spf.PropertyGridControl1.SelectedObject = Ceilingde
         spf.PropertyGridControl1.RefreshAllProperties()
         For Each row As BaseRow In spf.PropertyGridControl1.Rows
-            row.Appearance.BackColor = Drawing.Color.FromArgb(220, 220, 220)
+            row.Appearance.BackColor = System.Drawing.Color.FromArgb(220, 220, 220)
             row.Height = 22
             For Each child As BaseRow In row.ChildRows
                 child.Height = 22

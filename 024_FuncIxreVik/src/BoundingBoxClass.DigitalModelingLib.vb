@@ -15,5 +15,7 @@ Namespace Global.RebarChange
         Public Union As GraphicsBlock
         ''' <summary>The CAD layer the block was taken from.</summary>
         Public LayerName As String
+        ''' <summary>The serial number (流水号) read from the label next to the block.</summary>
+        Public Number As String
     End Class
 End Namespace

@@ -205,6 +205,9 @@ Public Class CADConvertEventHandler
                     End Try
                 Loop
             Case EnumButtonType.Other
+            Case EnumButtonType.Changemodel, EnumButtonType.FreeForm
+                ' the form closes: its changes are committed already, so only its registration ends
+                RestoreData()
         End Select
     End Sub
 

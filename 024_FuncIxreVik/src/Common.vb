@@ -27,6 +27,9 @@ Public Enum EnumButtonType
     OnePickBox
     PickPoint
     Other
+    Changemodel '窗体关闭：提交未提交的模型修改 (013)
+    collectionBZ '提取标注 (013)
+    FreeForm '窗体关闭：放开窗体 (069)
 End Enum
 
 ''' <summary>

@@ -3,7 +3,7 @@ Imports ProjectXmlAndImge
 ' file's defaults with the project database's changed values; absent from the tree, written from its callers
 ' (028 PubModule, 026's settings pages, 019, 031), with only the members they call.
 
-Public Class RebarDbUtility
+Partial Public Class RebarDbUtility
     ''' <summary>梁支座设置: the supporting member types of each member type (SqlRebarData.GirderSupportCol).</summary>
     Public Shared SupportCol As New Collection
     ''' <summary>梁支座设置: the names each member type may go by (SqlRebarData.GirderSupportCol).</summary>

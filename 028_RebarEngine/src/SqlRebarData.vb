@@ -4,7 +4,7 @@ Imports SqlDbOperating.SqlPublicModule
 ' keeps one row per changed value (ID, name, caption, value, as the pages write them); a value that has no row
 ' takes the settings file's default.
 
-Public Class SqlRebarData
+Partial Public Class SqlRebarData
     ''' <summary>
     ''' The changed values of a settings table, keyed name & "_" & caption (the pages write caption ""), so a page
     ''' looks up its key & "_".

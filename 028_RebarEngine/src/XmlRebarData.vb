@@ -3,7 +3,7 @@ Imports RebarEngine.Data
 ' RebarEngine.XmlRebarData: the rebar settings files under the system folder (SysPath\GjConfig), read as records;
 ' absent from the tree, written from its callers (026's settings pages), with only the members they call.
 
-Public Class XmlRebarData
+Partial Public Class XmlRebarData
     ''' <summary>
     ''' 搭接LlE表格 (GjConfig\搭接LlE表格.xml, laid out as the Ll table's file beside it): root Describe; criterion
     ''' Name (the seismic grade) and level; Params Name (the bar kind), bfl, bflvalue, Classify; Param Name, Caption,

@@ -94,6 +94,8 @@ Imports System.Windows.Forms
         ' Family file path: <RootPath>\RFA\<Revit version number>\<family
         ' folder>\<symbolName>.rfa.
         Dim StPath As String = Path.Combine(App.RootPath, "RFA\" & RevitDevHelper.RevitData.Revit.App.VersionNumber & "\支吊架族\")
+        Using t As New Transaction(doc, "load family")
+            t.Start()
         If (representS Is Nothing) Then
             Dim strPath = Path.Combine(StPath, String.Format("{0}.rfa", symbolName))
             If File.Exists(strPath) Then
@@ -103,6 +105,8 @@ Imports System.Windows.Forms
         End If
         ' Revit requires a symbol to be active before instances of it can be placed.
         If (representS IsNot Nothing) Then DirectCast(representS, FamilySymbol).Activate()
+            t.Commit()
+        End Using
         Return representS
     End Function
     ''' <summary>

@@ -273,7 +273,7 @@ Public Class DetailViewSetting
     Public RangeMode As String
     Public CropBoxVisible As Boolean = False
     Public CropBoxActive As Boolean = True
-    Public Sub New(scale As Integer, level As ViewDetailLevel, displayStyle As DisplayStyle, rangeMode As String)
+    Public Sub New(scale As Integer, level As ViewDetailLevel, displayStyle As DisplayStyle, Optional rangeMode As String = Nothing)
         Me.Scale = scale
         Me.DetailLevel = level
         Me.DisplayStyle = displayStyle

@@ -22,7 +22,7 @@ Public Class LevelSelectForm
     Private Sub LevelSelectForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         '加载标高列表
         _listLevelItems.Add(New TreeNodeItem(-1, -10, "全部", WarningType.无))
-        Dim lstLevels = Layout.PublicBLL.GetLevelList(doc)
+        Dim lstLevels = PublicBLL.GetLevelList(doc)
         If lstLevels IsNot Nothing Then
             For Each level In lstLevels
                 _listLevelItems.Add(New TreeNodeItem(level.Id.IntegerValue, -1, level.Name, WarningType.无))

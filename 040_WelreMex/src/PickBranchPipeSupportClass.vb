@@ -81,6 +81,8 @@ Imports System.Windows.Forms
         ' included.
         Dim representS As Element = New FilteredElementCollector(doc).OfClass(GetType(FamilySymbol)).FirstOrDefault(Function(fs) fs.Name.Equals(symbolName))
         Dim StPath As String = Path.Combine(App.RootPath, "RFA\" & RevitData.Revit.App.VersionNumber & "\支吊架族\")
+        Using t As New Transaction(doc, "load family")
+            t.Start()
         If (representS Is Nothing) Then
             Dim strPath = Path.Combine(StPath, String.Format("{0}.rfa", symbolName))
             If File.Exists(strPath) Then
@@ -89,6 +91,8 @@ Imports System.Windows.Forms
             End If
         End If
         If (representS IsNot Nothing) Then DirectCast(representS, FamilySymbol).Activate()
+            t.Commit()
+        End Using
         Return representS
     End Function
     ''' <summary>

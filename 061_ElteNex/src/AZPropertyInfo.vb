@@ -23,7 +23,7 @@ Public Class AZPropertyInfo
     ''' </summary>
     Public Function Execute(commandData As ExternalCommandData, ByRef message As String, elements As ElementSet) As Result Implements IExternalCommand.Execute
         Dim uidoc As UIApplication = commandData.Application
-        Dim doc As Document = commandData.Application.ActiveUIDocument.Document
+        Dim doc As Autodesk.Revit.DB.Document = commandData.Application.ActiveUIDocument.Document
         '初始化环境 
         Dim showStr As String = ""
         If AZCommInit.CommInit.InitIncludeFuncAndProperty(commandData, showStr, m_SysPath, g_db, g_SysDb) = False Then

@@ -18,7 +18,7 @@ Public Class AZPropertyInfoDockable
     Public Function Execute(commandData As ExternalCommandData, ByRef message As String, elements As ElementSet) As Result Implements IExternalCommand.Execute
         Dim uidoc As UIApplication = commandData.Application
         Dim app As Autodesk.Revit.ApplicationServices.Application = commandData.Application.Application
-        Dim doc As Document = commandData.Application.ActiveUIDocument.Document
+        Dim doc As Autodesk.Revit.DB.Document = commandData.Application.ActiveUIDocument.Document
         Dim selElem As Element = Nothing
         Dim selElems As New List(Of Element)
         m_app = commandData.Application.Application

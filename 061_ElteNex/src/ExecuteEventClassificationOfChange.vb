@@ -22,7 +22,7 @@ Public Class ExecuteEventClassificationOfChange
 
         Dim Doc As Document = app.ActiveUIDocument.Document
 
-        Dim m_transaction As New Transaction(doc:=Doc, name:=My.Resources.StCst13638.ol99ukmDA)
+        Dim m_transaction As New Transaction(Doc, My.Resources.StCst13638.ol99ukmDA)
         m_transaction.Start()
 
         ' Writes to the model, so it must run inside this transaction.

@@ -41,7 +41,7 @@ Public Class ExecuteEventClassificationOfChange_GALROLIN
                     Else
                         successStr = String.Format("{0}{1}补偿值更改失败{2}", successStr, link.DocName, "、")
                     End If
-                    Dim revitList As List(Of RevitLinkDocument) = RevitLinkCommon.GetDocAndRevitLinkModel(doc, app)
+                    Dim revitList As List(Of RevitLinkDocument) = RevitLinkCommon.GetDocAndRevitLinkModel(doc, app.Application)
                     ClassFrm.ListRevitLinkDoc = revitList
 
                 Catch ex As Exception

@@ -14,7 +14,7 @@ Public Class BasePublicClass
     ''' </summary>
     Public Shared Function GetRebarTag(ByVal rEle As Rebar, ByVal listLen As List(Of Double)) As String
         '参考dim表
-        Dim reCurveList = BasePublicClass.GetRebarCurve(rEle, PubModule.doc, PubModule.doc.ActiveView)
+        Dim reCurveList = BasePublicClass.GetRebarCurve(rEle, FuncIxreVik.PubModule.doc, FuncIxreVik.PubModule.doc.ActiveView)
         Dim listString As String = ""
         Dim listNum As New List(Of Integer)
         ' Character code 65 is ASCII "A", so the nonzero segments are lettered A, B, C… in order
@@ -141,7 +141,7 @@ Public Class BasePublicClass
         If ListType.Count > 0 Then
             Dim zhuzuo = RevitLib.RevitDBOClass.GetPropertyValue(ListType(0), "可设置的支座", doc)
             Dim zuoList = zhuzuo.Split(",")
-            For Each str In zuoList
+            For Each str As String In zuoList
                 Select Case str
                     Case "结构基础"
                         categoryList.Add(BuiltInCategory.OST_StructuralFoundation)
@@ -582,10 +582,10 @@ Public Class BasePublicClass
                         Dim mypoint As New XYZ(startX + (rowsHeight * i + rowsHeight / 3), startY - ziduanLen * 2 - ziduanLen * rowIndex + 2.2965879265091864, 0)
 
                         Dim mbrvar = New CadLib.MBRVar()
-                        Dim t As GraphicsMathLib.LineShape() = Nothing
-                        Dim tx As GraphicsMathLib.LineShape() = Nothing
-                        Dim te3 As GraphicsMathLib.ArcShape() = Nothing
-                        Dim te32 As GraphicsMathLib.ArcShape() = Nothing
+                        Dim t As LineShape() = Nothing
+                        Dim tx As LineShape() = Nothing
+                        Dim te3 As ArcShape() = Nothing
+                        Dim te32 As ArcShape() = Nothing
                         Dim t33 As CadLib.PointDouble() = Nothing
                         Dim nameList As String() = Nothing
                         Dim shibi As Double = 1  '放大倍数
@@ -949,7 +949,7 @@ Public Class BasePublicClass
     ''' </summary>
     ''' <param name="rebar"></param>
     Private Shared Function GetRebarLineList(ByVal Rebar As Rebar, ByVal jtcc As String) As List(Of Double)
-        Dim reCurveList = BasePublicClass.GetRebarCurve(Rebar, PubModule.doc, PubModule.doc.ActiveView)
+        Dim reCurveList = BasePublicClass.GetRebarCurve(Rebar, FuncIxreVik.PubModule.doc, FuncIxreVik.PubModule.doc.ActiveView)
         Dim rebarDataList As New List(Of CadLib.GraphicsBlock)
 
         ' The curves are flattened onto the XY plane using X and Y as the view basis before being

@@ -36,8 +36,8 @@ Public Class BeamClass
         idList.Remove("")
         For Each id In idList
             ' Ids that have no entry in hostDic add no bars.
-            If hostDic.ContainsKey(New ElementId(id)) Then
-                HostRebarList.AddRange(hostDic.Item(New ElementId(id)))
+            If hostDic.ContainsKey(New ElementId(CInt(id))) Then
+                HostRebarList.AddRange(hostDic.Item(New ElementId(CInt(id))))
             End If
         Next
         Me.TagTypeId = TagTypeId
@@ -92,10 +92,10 @@ Public Class BeamClass
 
         Dim DrawElementList As New List(Of ElementId)
         For Each id As String In idList
-            If Not DrawElementList.Contains(New ElementId(id)) Then
-                DrawElementList.Add(New ElementId(id))
+            If Not DrawElementList.Contains(New ElementId(CInt(id))) Then
+                DrawElementList.Add(New ElementId(CInt(id)))
             End If
-            For Each ele As Element In RevitIntersectClass.GetElementByBox(doc, doc.GetElement(New ElementId(id)).BoundingBox(doc.ActiveView), ReBarHostIdList)
+            For Each ele As Element In RevitIntersectClass.GetElementByBox(doc, doc.GetElement(New ElementId(CInt(id))).BoundingBox(doc.ActiveView), ReBarHostIdList)
 
                 If Not DrawElementList.Contains(ele.Id) Then DrawElementList.Add(ele.Id)
             Next

@@ -39,12 +39,12 @@ Public Class LogoRebarInfomationPClass1
         Dim ptr = Process.GetCurrentProcess().MainWindowHandle
         Try
             ' The marquee progress is shown only while Show runs and is closed right after it.
-            MarqueeProgress.Start()
-            MarqueeProgress.SetTipInfo("正在进行操作，请稍等。")
+            BaseControlLib.Progress.MarqueeProgress.Start()
+            BaseControlLib.Progress.MarqueeProgress.SetTipInfo("正在进行操作，请稍等。")
             ' Show is modeless, so Execute returns while the window stays open. The form keeps
             ' doc, uidoc and commandData after the command ends.
             frmm.Show(Control.FromHandle(ptr))
-            MarqueeProgress.close()
+            BaseControlLib.Progress.MarqueeProgress.close()
         Catch ex As Exception
             MsgBox("打开下料表出错" & vbCrLf & ex.Source, , "提示")
         End Try

@@ -46,7 +46,7 @@ Public Class CreateRebarTagClass
     Public Function Execute(ByVal commandData As ExternalCommandData, ByRef message As String, ByVal elements As ElementSet) As Result Implements IExternalCommand.Execute
         ' This check runs once, before any pick. A 3D view whose name has a brace ends the command
         ' before its orientation would be locked.
-        If TypeOf Func.PubModule.doc.ActiveView Is View3D AndAlso (Func.PubModule.doc.ActiveView.Name.Contains("{") OrElse Func.PubModule.doc.ActiveView.Name.Contains("}")) Then
+        If TypeOf FuncIxreVik.PubModule.doc.ActiveView Is View3D AndAlso (FuncIxreVik.PubModule.doc.ActiveView.Name.Contains("{") OrElse FuncIxreVik.PubModule.doc.ActiveView.Name.Contains("}")) Then
             MsgBox("当前视图包含特殊符号不能锁定！请切换视图")
             Return Result.Succeeded
         End If
@@ -63,7 +63,7 @@ Public Class CreateRebarTagClass
 
 #End Region
             Dim sols() As Solid
-            sols = RevitGeometryLib.GeometryGraphy.GetSolids(Func.PubModule.doc.GetElement(sel.ElementId))
+            sols = RevitGeometryLib.GeometryGraphy.GetSolids(FuncIxreVik.PubModule.doc.GetElement(sel.ElementId))
             ' Nothing means pick again, while an empty array ends the command.
             If sols Is Nothing Then Continue Do
             If sols.Count = 0 Then Return Result.Succeeded
@@ -77,7 +77,7 @@ Public Class CreateRebarTagClass
                     Else
                         ' The face is matched by stable representation text. Exit For leaves only
                         ' the face loop, so a match in a later solid replaces an earlier one.
-                        If sel.ConvertToStableRepresentation(Func.PubModule.doc).Contains(newface.Reference.ConvertToStableRepresentation(Func.PubModule.doc)) = True Then
+                        If sel.ConvertToStableRepresentation(FuncIxreVik.PubModule.doc).Contains(newface.Reference.ConvertToStableRepresentation(FuncIxreVik.PubModule.doc)) = True Then
                             selectface = newface
                             Exit For
                         End If
@@ -98,15 +98,15 @@ Public Class CreateRebarTagClass
             End If
 
             ' Only bars visible in the active view are candidates.
-            Dim rebarids As List(Of ElementId) = (New FilteredElementCollector(Func.PubModule.doc, Func.PubModule.doc.ActiveView.Id)).OfClass(GetType(Autodesk.Revit.DB.Structure.Rebar)).ToElementIds().ToList()
+            Dim rebarids As List(Of ElementId) = (New FilteredElementCollector(FuncIxreVik.PubModule.doc, FuncIxreVik.PubModule.doc.ActiveView.Id)).OfClass(GetType(Autodesk.Revit.DB.Structure.Rebar)).ToElementIds().ToList()
             Dim selrebarids As New List(Of ElementId)
             ' This one Transaction object is started three times. Each Start must follow a Commit
             ' or RollBack of the previous use.
-            Dim t As New Transaction(Func.PubModule.doc, "eventhing")
-            If TypeOf Func.PubModule.doc.ActiveView Is View3D Then
+            Dim t As New Transaction(FuncIxreVik.PubModule.doc, "eventhing")
+            If TypeOf FuncIxreVik.PubModule.doc.ActiveView Is View3D Then
                 Try
                     t.Start()
-                    DirectCast(Func.PubModule.doc.ActiveView, View3D).SaveOrientationAndLock()
+                    DirectCast(FuncIxreVik.PubModule.doc.ActiveView, View3D).SaveOrientationAndLock()
                     t.Commit()
                 Catch ex As Exception
                     MsgBox(ex.Message & vbLf & ex.StackTrace, MsgBoxStyle.OkOnly, "提示")
@@ -114,10 +114,10 @@ Public Class CreateRebarTagClass
                 End Try
             End If
             For index As Integer = 0 To rebarids.Count - 1
-                Dim currebar As Autodesk.Revit.DB.Structure.Rebar = Func.PubModule.doc.GetElement(rebarids(index))
+                Dim currebar As Autodesk.Revit.DB.Structure.Rebar = FuncIxreVik.PubModule.doc.GetElement(rebarids(index))
                 ' Bars that are not shape driven are skipped, so their curves are never tested.
                 If RevitLib.RevitVersionClass.IsRebarShapeDriven(currebar) = False Then Continue For
-                Dim rebarcrvs As List(Of Curve) = RevitLib.RevitVersionClass.ComputeDrivingCurves(Func.PubModule.doc, currebar)
+                Dim rebarcrvs As List(Of Curve) = RevitLib.RevitVersionClass.ComputeDrivingCurves(FuncIxreVik.PubModule.doc, currebar)
                 For changindex As Integer = 0 To rebarcrvs.Count - 1
                     Dim startpoint = rebarcrvs(changindex).GetEndPoint(0)
                     Dim endpoint1 = rebarcrvs(changindex).GetEndPoint(1)
@@ -160,8 +160,8 @@ Public Class CreateRebarTagClass
             Dim dict As New Dictionary(Of Autodesk.Revit.DB.ElementId, List(Of Autodesk.Revit.DB.ElementId))
             dict.Add(sel.ElementId, selrebarids)
             ''创建标记
-            Dim alltag1 As List(Of Element) = PublicClass.CreateRebarTag(Func.PubModule.doc, dict)
-            sols = RevitGeometryLib.GeometryGraphy.GetSolids(Func.PubModule.doc.GetElement(sel.ElementId))
+            Dim alltag1 As List(Of Element) = PublicClass.CreateRebarTag(FuncIxreVik.PubModule.doc, dict)
+            sols = RevitGeometryLib.GeometryGraphy.GetSolids(FuncIxreVik.PubModule.doc.GetElement(sel.ElementId))
             ' This probe runs from 2 ft off the face back to the face origin. If it cuts the
             ' solid, the normal points inward and is flipped, so tags go outside the element.
             Dim suporigin As XYZ = neworigin + newnormal * 2
@@ -178,7 +178,7 @@ Public Class CreateRebarTagClass
                 t.Start()
                 For index As Integer = 0 To alltag1.Count - 1
                     Dim potrebartag As IndependentTag = alltag1(index)
-                    Dim tagstart As XYZ = RevitLib.RevitVersionClass.GetLeaderEnd(Func.PubModule.doc, potrebartag)
+                    Dim tagstart As XYZ = RevitLib.RevitVersionClass.GetLeaderEnd(FuncIxreVik.PubModule.doc, potrebartag)
                     Dim tagend As XYZ = tagstart + newnormal * (index + 10)
                     Dim potres = sols(0).IntersectWithCurve(Line.CreateBound(tagstart, tagend), New SolidCurveIntersectionOptions())
                     Dim maxlenght As Double = Double.MinValue
@@ -200,7 +200,7 @@ Public Class CreateRebarTagClass
                     ' Tags are staggered by 1 ft along the normal. For example, the third tag
                     ' (index 2) gets its head 3 ft out and its elbow 2.5 ft out.
                     potrebartag.TagHeadPosition = tagstart + newnormal * ((index + 1))
-                    RevitLib.RevitVersionClass.SetLeaderElbow(Func.PubModule.doc, potrebartag, tagstart + newnormal * (index + 0.5))
+                    RevitLib.RevitVersionClass.SetLeaderElbow(FuncIxreVik.PubModule.doc, potrebartag, tagstart + newnormal * (index + 0.5))
 
                 Next
                 t.Commit()

@@ -206,7 +206,7 @@ Public Class CreateViewBLL
     Private Sub SetViewRange(viewplan As ViewPlan, viewStr As String)
         Dim curLevel = viewplan.GenLevel
         ' 获取下一楼层标高
-        Dim nextFloorLevel = RevitFloorClass.GetNextFloorLevel(doc, curLevel, Nothing)
+        Dim nextFloorLevel = RevitFloorClass.GetNextFloorLevel(doc, curLevel)
         Dim floorHeight As Double
         ' With no next level, or when the lookup returns the current level, the storey height
         ' falls back to 3000 mm. 304.8 mm per foot converts this to about 9.84 internal feet.

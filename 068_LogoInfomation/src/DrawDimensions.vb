@@ -2,7 +2,6 @@ Imports Autodesk.Revit.DB
 Imports Autodesk.Revit.UI
 Imports Func.Extension
 Imports Func.Method
-Imports Func.PubModule
 Public Class DrawDimensions
 
     Public uidoc As UIDocument = Nothing

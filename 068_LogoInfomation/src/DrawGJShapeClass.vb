@@ -1226,9 +1226,9 @@ Public Class DrawGJShapeClass
             rebarStyle = lenType.AsValueString
         End If
 
-        ' The type and hook are read through Func.PubModule.doc, which has to be the document
+        ' The type and hook are read through FuncIxreVik.PubModule.doc, which has to be the document
         ' holding this rebar.
-        Dim efect As Element = Func.PubModule.doc.GetElement(rebar.GetTypeId)
+        Dim efect As Element = FuncIxreVik.PubModule.doc.GetElement(rebar.GetTypeId)
         Dim bendDiam As Double
 
         '得到钢筋的弯曲直径
@@ -1255,7 +1255,7 @@ Public Class DrawGJShapeClass
         ' With no start hook, Angle and bianjuxie stay 0 and the hook length is −(bend radius +
         ' bar). For a 20 mm bend radius and a 10 mm bar that is −30.
         If curF1 IsNot Nothing Then
-            Dim elem = Func.PubModule.doc.GetElement(curF1.AsElementId)
+            Dim elem = FuncIxreVik.PubModule.doc.GetElement(curF1.AsElementId)
             If elem IsNot Nothing Then
 
                 lenType = elem.LookupParameter("弯钩角度")

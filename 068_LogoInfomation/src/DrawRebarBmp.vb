@@ -13,7 +13,7 @@ Public Class DrawRebarBmp
         Dim mbr As MBRVar = Nothing
         ' GetRectArea fills mbr through its ByRef argument. If it leaves mbr as Nothing, there is
         ' nothing to scale, so the function returns.
-        Func.DrawBitmapClass.GetRectArea(objs, mbr)
+        DrawBitmapClass.GetRectArea(objs, mbr)
         If mbr Is Nothing Then Return Nothing
         ' rate is drawing units per pixel. Points are divided by it when they are mapped into the
         ' bitmap.
@@ -34,7 +34,7 @@ Public Class DrawRebarBmp
     Public Shared Function DrawCurvesShape1(ByVal rebarStyle As String, ByVal coordinate As Autodesk.Revit.DB.XYZ, ByVal objs As GraphicsBlock(), ByVal view As Autodesk.Revit.DB.View, ByVal textType As Autodesk.Revit.DB.TextNoteType, Optional ByVal shook As HookClass = Nothing, Optional ByVal ehook As HookClass = Nothing, Optional ByVal listLen As List(Of Double) = Nothing, Optional ByVal mLength As Integer = 250, Optional ByVal mWidth As Integer = 50) As Bitmap
         If objs Is Nothing OrElse objs.Count() = 0 Then Return Nothing
         Dim mbr As MBRVar = Nothing
-        Func.DrawBitmapClass.GetRectArea(objs, mbr)
+        DrawBitmapClass.GetRectArea(objs, mbr)
         If mbr Is Nothing Then Return Nothing
         Dim rate = CalcScaling(mbr, mLength, mWidth) '计算最小的比例
         Dim origPt As New PointDouble(coordinate.X * 304.8, coordinate.Y * 304.8)
@@ -67,8 +67,8 @@ Public Class DrawRebarBmp
                 Dim LineObj As PolyLineBlock = curobj
                 Dim spt = LineObj.ps(0)
                 Dim ept = LineObj.ps(1)
-                spt = Func.DrawBitmapClass.TransPoint(spt, origPt, rate, mLength, mWidth)
-                ept = Func.DrawBitmapClass.TransPoint(ept, origPt, rate, mLength, mWidth)
+                spt = DrawBitmapClass.TransPoint(spt, origPt, rate, mLength, mWidth)
+                ept = DrawBitmapClass.TransPoint(ept, origPt, rate, mLength, mWidth)
                 ' Hooks take their anchor from the first and last segment. With a single segment,
                 ' both hooks use the same start and end points.
                 If Not shook Is Nothing AndAlso i = 0 Then
@@ -107,9 +107,9 @@ Public Class DrawRebarBmp
                 Dim radius = ComponentMath.GetRadiusByMbr(ArcObj.DblMbr)
                 Dim spt As PointDouble = ComponentMath.GetExtendPt(Center, s_ang, radius)
                 Dim ept As PointDouble = ComponentMath.GetExtendPt(Center, e_ang, radius)
-                Center = Func.DrawBitmapClass.TransPoint(Center, origPt, rate, mLength, mWidth)
-                spt = Func.DrawBitmapClass.TransPoint(spt, origPt, rate, mLength, mWidth)
-                ept = Func.DrawBitmapClass.TransPoint(ept, origPt, rate, mLength, mWidth)
+                Center = DrawBitmapClass.TransPoint(Center, origPt, rate, mLength, mWidth)
+                spt = DrawBitmapClass.TransPoint(spt, origPt, rate, mLength, mWidth)
+                ept = DrawBitmapClass.TransPoint(ept, origPt, rate, mLength, mWidth)
                 Dim r As Double = ComponentMath.CalcDistance(Center, spt)
                 ' If an arc's scaled radius is under 0.001 px, the whole sub returns here. Later
                 ' segments and the hooks are then not drawn.
@@ -216,7 +216,7 @@ Public Class DrawRebarBmp
                     Dim ptsr As New Autodesk.Revit.DB.XYZ(basPt1.X / 304.8, basPt1.Y / 304.8, 0)
                     ' The rotation is 180/180*pi = pi radians. The note width grows by 0.007 per
                     ' character.
-                    RevitLib.CreateDetailElement.NewTextNote(Func.PubModule.doc, view, textType, ptsr, 180 / 180 * Math.PI, listLen.Item(index).ToString().Length * 0.007, Autodesk.Revit.DB.TextAlignFlags.TEF_ALIGN_CENTER, listLen.Item(index).ToString())
+                    RevitLib.CreateDetailElement.NewTextNote(FuncIxreVik.PubModule.doc, view, textType, ptsr, 180 / 180 * Math.PI, listLen.Item(index).ToString().Length * 0.007, Autodesk.Revit.DB.TextAlignFlags.TEF_ALIGN_CENTER, listLen.Item(index).ToString())
                 End If
                 ' index advances even when no note is made, and arcs advance it too. This keeps
                 ' listLen aligned with segment positions, so listLen needs at least one entry per
@@ -225,7 +225,7 @@ Public Class DrawRebarBmp
 
                 Dim pts1 As New Autodesk.Revit.DB.XYZ(spt.X / 304.8, spt.Y / 304.8, 0)
                 Dim pte1 As New Autodesk.Revit.DB.XYZ(ept.X / 304.8, ept.Y / 304.8, 0)
-                Func.PubModule.doc.Create.NewDetailCurve(view, Autodesk.Revit.DB.Line.CreateBound(pts1, pte1))
+                FuncIxreVik.PubModule.doc.Create.NewDetailCurve(view, Autodesk.Revit.DB.Line.CreateBound(pts1, pte1))
             Else
                 Dim ArcObj As ArcBlock = curobj
                 Dim basPt As New PointDouble(origPt.X - 670.5600000000001, origPt.Y - 304.8)
@@ -257,7 +257,7 @@ Public Class DrawRebarBmp
                 If Math.Abs(s_ang - e_ang) < 10 Then
                     s_ang = e_ang - 10
                 End If
-                Func.PubModule.doc.Create.NewDetailCurve(view, Autodesk.Revit.DB.Arc.Create(centerPoint, radius, s_ang / 180 * Math.PI, e_ang / 180 * Math.PI, New Autodesk.Revit.DB.XYZ(1, 0, 0), New Autodesk.Revit.DB.XYZ(0, 1, 0)))
+                FuncIxreVik.PubModule.doc.Create.NewDetailCurve(view, Autodesk.Revit.DB.Arc.Create(centerPoint, radius, s_ang / 180 * Math.PI, e_ang / 180 * Math.PI, New Autodesk.Revit.DB.XYZ(1, 0, 0), New Autodesk.Revit.DB.XYZ(0, 1, 0)))
             End If
         Next
         Dim sHookAng As Double = 0, eHookAng As Double = 0

@@ -49,9 +49,9 @@ Public Class DrawingViewBLL
                 trans.Start("create drawing view")
                 ' The new view is a copy, with detailing, of the first plan view whose generating
                 ' level is the target level.
-                Dim defaultTemplateId = New FilteredElementCollector(doc).OfClass(GetType(ViewPlan)).FirstOrDefault(Function(v As ViewPlan)
+                Dim defaultTemplateId = CType(New FilteredElementCollector(doc).OfClass(GetType(ViewPlan)).FirstOrDefault(Function(v As ViewPlan)
                                                                                                                         Return v.GenLevel?.Id = targetLevel.Id
-                                                                                                                    End Function).Duplicate(ViewDuplicateOption.WithDetailing)
+                                                                                                                    End Function), View).Duplicate(ViewDuplicateOption.WithDetailing)
                 If defaultTemplateId IsNot Nothing Then
                     newViewPlan = doc.GetElement(defaultTemplateId)
                     newViewPlan.DisplayStyle = DisplayStyle.Realistic

@@ -555,7 +555,7 @@ Public Class ExportDWGEventHandlerClass
         End Try
     End Sub
     ''' <summary>
-    ''' Reads rebar data from Func.PubModule.doc, not from a document passed in.
+    ''' Reads rebar data from FuncIxreVik.PubModule.doc, not from a document passed in.
     ''' </summary>
     Public Function GetHostRebarList(HostRebarDic As Dictionary(Of String, List(Of HostRebarDataClass)), floorName As String, className As String) As List(Of RebarDataClass)
         Dim listGj As New List(Of HostRebarDataClass)
@@ -567,7 +567,7 @@ Public Class ExportDWGEventHandlerClass
                 End If
             Next
         End If
-        reList = BasePublicClass.GetReabrInfo(Func.PubModule.doc, listGj, False)
+        reList = BasePublicClass.GetReabrInfo(FuncIxreVik.PubModule.doc, listGj, False)
         Return reList
     End Function
     '导出汇总表
@@ -1408,10 +1408,10 @@ Public Class ExportDWGEventHandlerClass
                     '处理简图修订
                     Dim newptemt1 As New XYZ(x + widthcol * j + 500 / 304.8, y - heightrow * 3 - heightrow * i + 700 / 304.8, 0)
                     Dim bmpValue As New CadLib.MBRVar
-                    Dim pL As GraphicsMathLib.LineShape() = Nothing
-                    Dim pDivideLine As GraphicsMathLib.LineShape() = Nothing
-                    Dim pArc As GraphicsMathLib.ArcShape() = Nothing
-                    Dim pdivideArc As GraphicsMathLib.ArcShape() = Nothing
+                    Dim pL As LineShape() = Nothing
+                    Dim pDivideLine As LineShape() = Nothing
+                    Dim pArc As ArcShape() = Nothing
+                    Dim pdivideArc As ArcShape() = Nothing
                     Dim pCenter As CadLib.PointDouble() = Nothing
                     Dim pTextVar() As String = Nothing
                     Dim xScale As Double = 1

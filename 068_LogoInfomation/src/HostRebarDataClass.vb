@@ -224,8 +224,8 @@ Public Class HostRebarDataClass
                 End If
                 returnline.Add(linelement)
                 doc.ActiveView.SetElementOverrides(linelement.Id, OverRideColor)
-                RevitDBOClass.AddProperty(linelement, RevitDBOClass.GetEntity("板标记", Func.doc, Nothing, ""))
-                Call RevitDBOClass.SetPropertyValue(linelement, "备注", remarks, Func.doc)
+                RevitDBOClass.AddProperty(linelement, RevitDBOClass.GetEntity("板标记", FuncIxreVik.PubModule.doc, Nothing, ""))
+                Call RevitDBOClass.SetPropertyValue(linelement, "备注", remarks, FuncIxreVik.PubModule.doc)
             Next
             trans.Commit()
         Catch ex As Exception
@@ -309,8 +309,8 @@ Public Class HostRebarDataClass
             createlines.Add(Rebar3NTY)
             doc.ActiveView.SetElementOverrides(Rebar3NTY.Id, OverRideColor)
 
-            RevitDBOClass.AddProperty(Rebar3NTY, RevitDBOClass.GetEntity("板标记", Func.doc, Nothing, ""))
-            Call RevitDBOClass.SetPropertyValue(Rebar3NTY, "备注", "箍筋", Func.doc)
+            RevitDBOClass.AddProperty(Rebar3NTY, RevitDBOClass.GetEntity("板标记", FuncIxreVik.PubModule.doc, Nothing, ""))
+            Call RevitDBOClass.SetPropertyValue(Rebar3NTY, "备注", "箍筋", FuncIxreVik.PubModule.doc)
             linecfsElementidList.Add(Rebar3NTY.Id)
         End If
 

@@ -10,11 +10,11 @@ Public Class ImgPublicClass
     Private Shared textValue As String = ""
     Public Shared Sub DrawBitMap1(ByVal id As String, ByVal isEdit As Boolean, ByRef bmp As Bitmap, ByRef ps As PointDouble())
 
-        Dim LineObj As GraphicsMathLib.LineShape() = Nothing
-        Dim ArcObj As GraphicsMathLib.ArcShape() = Nothing
+        Dim LineObj As LineShape() = Nothing
+        Dim ArcObj As ArcShape() = Nothing
 
-        Dim LineObj1 As GraphicsMathLib.LineShape() = Nothing
-        Dim ArcObj1 As GraphicsMathLib.ArcShape() = Nothing
+        Dim LineObj1 As LineShape() = Nothing
+        Dim ArcObj1 As ArcShape() = Nothing
 
         Dim mbr As CadLib.MBRVar = New MBRVar
         Dim names() As String = Nothing
@@ -256,7 +256,7 @@ Public Class ImgPublicClass
     ''' cross tick at both ends, 20 world units to each side, computed before the pixel transform so
     ''' the ticks scale with the picture.
     ''' </summary>
-    Private Shared Sub Drawgjccline(ByVal g As Graphics, ByVal lineObjs As GraphicsMathLib.LineShape(), ByVal arcObjs As GraphicsMathLib.ArcShape(), ByVal rate As Double, ByVal origPt As CadLib.PointDouble, ByRef bmp As Bitmap)
+    Private Shared Sub Drawgjccline(ByVal g As Graphics, ByVal lineObjs As LineShape(), ByVal arcObjs As ArcShape(), ByVal rate As Double, ByVal origPt As CadLib.PointDouble, ByRef bmp As Bitmap)
         If Not lineObjs Is Nothing Then
             For i = 0 To lineObjs.Length - 1
                 Dim pt1 As CadLib.PointDouble = lineObjs(i).Pt1
@@ -340,7 +340,7 @@ Public Class ImgPublicClass
                 Dim pt2 As New PointDouble(CInt(ds.Tables(0).Rows(i).Item("x2")), CInt(ds.Tables(0).Rows(i).Item("y2")))
                 Dim pt3 As New PointDouble(CInt(ds.Tables(0).Rows(i).Item("x3")), CInt(ds.Tables(0).Rows(i).Item("y3")))
 
-                Dim arcobj As GraphicsMathLib.ArcShape = Nothing
+                Dim arcobj As ArcShape = Nothing
                 GraphicsMathLib.ComponentMath.ThreeEnsureCircle(pt1, pt2, pt3, arcobj.OriginPt, arcobj.Radius, _
                                             arcobj.StartAngle, arcobj.EndAngle)
                 If arcObjs Is Nothing Then
@@ -351,7 +351,7 @@ Public Class ImgPublicClass
                 End If
                 arcObjs(arcObjs.Length - 1) = arcobj
             ElseIf isline = 1 Then
-                Dim lineobj As GraphicsMathLib.LineShape = Nothing
+                Dim lineobj As LineShape = Nothing
                 lineobj.Pt1 = New PointDouble(CInt(ds.Tables(0).Rows(i).Item("x1")), CInt(ds.Tables(0).Rows(i).Item("y1")))
                 lineobj.pt2 = New PointDouble(CInt(ds.Tables(0).Rows(i).Item("x2")), CInt(ds.Tables(0).Rows(i).Item("y2")))
 
@@ -480,7 +480,7 @@ Public Class ImgPublicClass
                 Dim pt2 As New PointDouble(CInt(ds.Tables(0).Rows(i).Item("x2")), CInt(ds.Tables(0).Rows(i).Item("y2")))
                 Dim pt3 As New PointDouble(CInt(ds.Tables(0).Rows(i).Item("x3")), CInt(ds.Tables(0).Rows(i).Item("y3")))
 
-                Dim arcobj As GraphicsMathLib.ArcShape = Nothing
+                Dim arcobj As ArcShape = Nothing
                 GraphicsMathLib.ComponentMath.ThreeEnsureCircle(pt1, pt2, pt3, arcobj.OriginPt, arcobj.Radius, _
                                             arcobj.StartAngle, arcobj.EndAngle)
                 If arcObjs Is Nothing Then
@@ -491,7 +491,7 @@ Public Class ImgPublicClass
                 End If
                 arcObjs(arcObjs.Length - 1) = arcobj
             ElseIf isline = 1 Then
-                Dim lineobj As GraphicsMathLib.LineShape = Nothing
+                Dim lineobj As LineShape = Nothing
                 lineobj.Pt1 = New PointDouble(CInt(ds.Tables(0).Rows(i).Item("x1")), CInt(ds.Tables(0).Rows(i).Item("y1")))
                 lineobj.pt2 = New PointDouble(CInt(ds.Tables(0).Rows(i).Item("x2")), CInt(ds.Tables(0).Rows(i).Item("y2")))
 
@@ -613,10 +613,10 @@ Public Class ImgPublicClass
     ''' transform used for the picture.
     ''' </summary>
     Public Shared Sub DrawBitMap(ByVal id As String, ByRef bmp As Bitmap, ByVal isEdit As Boolean, Optional ByRef ps1 As CadLib.PointDouble() = Nothing, Optional ByRef rate1 As Double = 0, Optional ByRef names1 As String() = Nothing, Optional ByRef values1 As String() = Nothing, Optional ByRef OrigPt1 As PointDouble = Nothing)
-        Dim LineObj As GraphicsMathLib.LineShape() = Nothing
-        Dim ArcObj As GraphicsMathLib.ArcShape() = Nothing
-        Dim LineObj1 As GraphicsMathLib.LineShape() = Nothing
-        Dim ArcObj1 As GraphicsMathLib.ArcShape() = Nothing
+        Dim LineObj As LineShape() = Nothing
+        Dim ArcObj As ArcShape() = Nothing
+        Dim LineObj1 As LineShape() = Nothing
+        Dim ArcObj1 As ArcShape() = Nothing
         Dim mbr As CadLib.MBRVar = New MBRVar
         Dim ps As CadLib.PointDouble() = Nothing
 

@@ -54,7 +54,7 @@ Partial Public Class PublicClass
     End Function
 
     Public Shared Sub CreateDimen(ByRef DimensionTypeEle As DimensionType, DimensionTypeList As List(Of Element), newEle As ElementType, dimenName As String, eletypeName As String, eletypeLen As Double)
-        Dim t As New Transaction(Func.PubModule.doc, "dimension")
+        Dim t As New Transaction(FuncIxreVik.PubModule.doc, "dimension")
         t.Start()
         Dim fo As FormatOptions
 
@@ -88,7 +88,7 @@ Partial Public Class PublicClass
             Try
                 For Each ole As Parameter In DimensionTypeEle.Parameters
                     If ole.Definition.Name = "记号" OrElse ole.Definition.Name = "中心线记号" Then
-                        Dim olecType As ElementType = Func.PubModule.doc.GetElement(ole.AsElementId)
+                        Dim olecType As ElementType = FuncIxreVik.PubModule.doc.GetElement(ole.AsElementId)
                         Dim newele1 As ElementType = Nothing
                         ' An existing tick-mark type with the target name is reused. Otherwise the
                         ' style's current tick-mark type is duplicated under that name.

@@ -288,9 +288,9 @@ Partial Public Class PublicClass
 
     Public Shared Sub CreateHostTag(selectId As ElementId)
         ' Uses the document held in Func.PubModule, which must be set before this call.
-        Dim ele = Func.PubModule.doc.GetElement(selectId)
+        Dim ele = FuncIxreVik.PubModule.doc.GetElement(selectId)
         Dim filledID As ElementId = New ElementId(-1)
-        Dim filledlist = New FilteredElementCollector(Func.PubModule.doc).OfClass(GetType(FillPatternElement)).ToElements().ToList()
+        Dim filledlist = New FilteredElementCollector(FuncIxreVik.PubModule.doc).OfClass(GetType(FillPatternElement)).ToElements().ToList()
         For i As Integer = 0 To filledlist.Count - 1
             If filledlist(i).Name.Contains("实体填充") Then
                 filledID = filledlist(i).Id
@@ -303,16 +303,16 @@ Partial Public Class PublicClass
         Select Case ele.Category.Id.IntegerValue
             Case BuiltInCategory.OST_StructuralColumns, BuiltInCategory.OST_Columns
                 type = "柱"
-                FamilySymbol = CreateDetailElement.GetFamily(Func.PubModule.doc, "标记_结构柱")
+                FamilySymbol = CreateDetailElement.GetFamily(FuncIxreVik.PubModule.doc, "标记_结构柱")
             Case BuiltInCategory.OST_Walls
                 type = "墙"
-                FamilySymbol = CreateDetailElement.GetFamily(Func.PubModule.doc, "标记_墙")
+                FamilySymbol = CreateDetailElement.GetFamily(FuncIxreVik.PubModule.doc, "标记_墙")
             Case BuiltInCategory.OST_StructuralFraming
                 type = "梁"
-                FamilySymbol = CreateDetailElement.GetFamily(Func.PubModule.doc, "标记_结构梁")
+                FamilySymbol = CreateDetailElement.GetFamily(FuncIxreVik.PubModule.doc, "标记_结构梁")
             Case BuiltInCategory.OST_Floors
                 type = "板"
-                FamilySymbol = CreateDetailElement.GetFamily(Func.PubModule.doc, "板标记")
+                FamilySymbol = CreateDetailElement.GetFamily(FuncIxreVik.PubModule.doc, "板标记")
             Case Else
 
         End Select
@@ -324,20 +324,20 @@ Partial Public Class PublicClass
                 typeid = tmpidlist(0).Id
             End If
         End If
-        Dim box = ele.BoundingBox(Func.PubModule.doc.ActiveView)
+        Dim box = ele.BoundingBox(FuncIxreVik.PubModule.doc.ActiveView)
         Dim xstar = (box.Max.X + box.Min.X) / 2
         Dim ystar = (box.Max.Y + box.Min.Y) / 2
         Dim zstar = (box.Max.Z + box.Min.Z) / 2
         Dim tag As IndependentTag = Nothing
         If typeid IsNot Nothing Then
             ' Placed at the host's bounding-box centre in the active view.
-            tag = RevitVersionClass.IndependentTagCreate(Func.PubModule.doc, Func.PubModule.doc.ActiveView.Id, New Reference(ele), True, Autodesk.Revit.DB.TagMode.TM_ADDBY_CATEGORY, Autodesk.Revit.DB.TagOrientation.Horizontal, New XYZ(xstar, ystar, zstar))
+            tag = RevitVersionClass.IndependentTagCreate(FuncIxreVik.PubModule.doc, FuncIxreVik.PubModule.doc.ActiveView.Id, New Reference(ele), True, Autodesk.Revit.DB.TagMode.TM_ADDBY_CATEGORY, Autodesk.Revit.DB.TagOrientation.Horizontal, New XYZ(xstar, ystar, zstar))
             tag.ChangeTypeId(typeid)
             Dim overideGraphSolid = New OverrideGraphicSettings()
             overideGraphSolid.SetProjectionLineColor(New Color(0, 255, 255))
             Call RevitVersionClass.SetProjectionFillColor(overideGraphSolid, New Color(0, 255, 255))
             Call RevitVersionClass.SetProjectionFillPatternId(overideGraphSolid, filledID)
-            Func.PubModule.doc.ActiveView.SetElementOverrides(tag.Id, overideGraphSolid)
+            FuncIxreVik.PubModule.doc.ActiveView.SetElementOverrides(tag.Id, overideGraphSolid)
         End If
 
     End Sub

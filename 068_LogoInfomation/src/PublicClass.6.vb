@@ -103,7 +103,7 @@ Partial Public Class PublicClass
         Dim newhostAndElem1 As New Dictionary(Of ElementId, Dictionary(Of String, List(Of ElementId)))
         Dim bhList As New List(Of Dictionary(Of String, List(Of ElementId)))
         Dim ZjvsBHClassDic As New Dictionary(Of String, Dictionary(Of String, List(Of ElementId)))
-        Dim ElementNeedSet As List(Of ElementId) = New FilteredElementCollector(Func.PubModule.doc).OfClass(GetType([Structure].Rebar)).ToElementIds '所有钢筋碰撞检测 所有钢筋
+        Dim ElementNeedSet As List(Of ElementId) = New FilteredElementCollector(FuncIxreVik.PubModule.doc).OfClass(GetType([Structure].Rebar)).ToElementIds '所有钢筋碰撞检测 所有钢筋
 
         Dim needgetHostHashSet As New HashSet(Of ElementId) '需要检测的宿主列表
         For Each element In EleList
@@ -112,9 +112,9 @@ Partial Public Class PublicClass
 
         '挨个判断钢筋宿主ID是否在图纸中
         For Each oneELid In ElementNeedSet
-            Dim oneREbar As Element = Func.PubModule.doc.GetElement(oneELid)
+            Dim oneREbar As Element = FuncIxreVik.PubModule.doc.GetElement(oneELid)
 
-            Dim ons As [Structure].Rebar = Func.PubModule.doc.GetElement(oneELid)
+            Dim ons As [Structure].Rebar = FuncIxreVik.PubModule.doc.GetElement(oneELid)
             Dim hostid As ElementId = ons.GetHostId
             ' Only rebar hosted by the chosen members is kept. newhostAndElem maps each host id to
             ' its rebar ids.
@@ -127,36 +127,36 @@ Partial Public Class PublicClass
         Next
 
         '柱 钢筋国标
-        Dim EleList2 As List(Of Element) = New FilteredElementCollector(Func.PubModule.doc).OfCategory(BuiltInCategory.OST_StructuralColumns).ToElements
+        Dim EleList2 As List(Of Element) = New FilteredElementCollector(FuncIxreVik.PubModule.doc).OfCategory(BuiltInCategory.OST_StructuralColumns).ToElements
         ' Structural and architectural columns both fall under the column label.
-        EleList2.AddRange(New FilteredElementCollector(Func.PubModule.doc).OfCategory(BuiltInCategory.OST_Columns).ToElements)
+        EleList2.AddRange(New FilteredElementCollector(FuncIxreVik.PubModule.doc).OfCategory(BuiltInCategory.OST_Columns).ToElements)
         ' The same dictionaries and list are passed to every category call, so the results for all
         ' categories accumulate in them.
-        GetclassDic(Func.PubModule.doc, "柱", EleList2, needgetHostHashSet, True, newhostAndElem, ZjvsBHClassDic, newhostAndElem1, bhList)
+        GetclassDic(FuncIxreVik.PubModule.doc, "柱", EleList2, needgetHostHashSet, True, newhostAndElem, ZjvsBHClassDic, newhostAndElem1, bhList)
         '梁 钢筋国标
         EleList2 = New List(Of Element)
-        EleList2.AddRange(New FilteredElementCollector(Func.PubModule.doc).OfCategory(BuiltInCategory.OST_StructuralFraming).ToElements)
-        GetclassDic(Func.PubModule.doc, "梁", EleList2, needgetHostHashSet, True, newhostAndElem, ZjvsBHClassDic, newhostAndElem1, bhList)
+        EleList2.AddRange(New FilteredElementCollector(FuncIxreVik.PubModule.doc).OfCategory(BuiltInCategory.OST_StructuralFraming).ToElements)
+        GetclassDic(FuncIxreVik.PubModule.doc, "梁", EleList2, needgetHostHashSet, True, newhostAndElem, ZjvsBHClassDic, newhostAndElem1, bhList)
 
         '墙 钢筋国标
         EleList2 = New List(Of Element)
-        EleList2.AddRange(New FilteredElementCollector(Func.PubModule.doc).OfCategory(BuiltInCategory.OST_Walls).ToElements)
-        GetclassDic(Func.PubModule.doc, "墙", EleList2, needgetHostHashSet, True, newhostAndElem, ZjvsBHClassDic, newhostAndElem1, bhList)
+        EleList2.AddRange(New FilteredElementCollector(FuncIxreVik.PubModule.doc).OfCategory(BuiltInCategory.OST_Walls).ToElements)
+        GetclassDic(FuncIxreVik.PubModule.doc, "墙", EleList2, needgetHostHashSet, True, newhostAndElem, ZjvsBHClassDic, newhostAndElem1, bhList)
 
         '板 钢筋国标
         EleList2 = New List(Of Element)
-        EleList2.AddRange(New FilteredElementCollector(Func.PubModule.doc).OfCategory(BuiltInCategory.OST_Floors).ToElements)
-        GetclassDic(Func.PubModule.doc, "板", EleList2, needgetHostHashSet, True, newhostAndElem, ZjvsBHClassDic, newhostAndElem1, bhList)
+        EleList2.AddRange(New FilteredElementCollector(FuncIxreVik.PubModule.doc).OfCategory(BuiltInCategory.OST_Floors).ToElements)
+        GetclassDic(FuncIxreVik.PubModule.doc, "板", EleList2, needgetHostHashSet, True, newhostAndElem, ZjvsBHClassDic, newhostAndElem1, bhList)
 
         '其它 钢筋国标
         EleList2 = New List(Of Element)
-        EleList2.AddRange(New FilteredElementCollector(Func.PubModule.doc).OfCategory(BuiltInCategory.OST_GenericModel).ToElements)
-        EleList2.AddRange(New FilteredElementCollector(Func.PubModule.doc).OfCategory(BuiltInCategory.OST_StructConnections).ToElements)
-        EleList2.AddRange(New FilteredElementCollector(Func.PubModule.doc).OfCategory(BuiltInCategory.OST_StructuralFoundation).ToElements)
-        GetclassDic(Func.PubModule.doc, "其它", EleList2, needgetHostHashSet, True, newhostAndElem, ZjvsBHClassDic, newhostAndElem1, bhList)
+        EleList2.AddRange(New FilteredElementCollector(FuncIxreVik.PubModule.doc).OfCategory(BuiltInCategory.OST_GenericModel).ToElements)
+        EleList2.AddRange(New FilteredElementCollector(FuncIxreVik.PubModule.doc).OfCategory(BuiltInCategory.OST_StructConnections).ToElements)
+        EleList2.AddRange(New FilteredElementCollector(FuncIxreVik.PubModule.doc).OfCategory(BuiltInCategory.OST_StructuralFoundation).ToElements)
+        GetclassDic(FuncIxreVik.PubModule.doc, "其它", EleList2, needgetHostHashSet, True, newhostAndElem, ZjvsBHClassDic, newhostAndElem1, bhList)
 
         Dim ViewList As List(Of Element) = Nothing
-        ViewList = New FilteredElementCollector(Func.PubModule.doc).OfClass(GetType(ViewPlan)).ToElements
+        ViewList = New FilteredElementCollector(FuncIxreVik.PubModule.doc).OfClass(GetType(ViewPlan)).ToElements
         '返回变量
         ThreeDViewData.newhostAndElem1 = newhostAndElem1
         ThreeDViewData.coll = ViewList

@@ -117,7 +117,7 @@ Partial Public Class PublicClass
                         Dim RebarTypeId = mzRebar.GetTypeId()
                         Dim RebarTypeName = doc.GetElement(RebarTypeId).Name
                         rebarinfodata.RebarType = RebarTypeName
-                        rebarinfodata.OriginalLengh = GetRebarLength(rebar)
+                        rebarinfodata.OriginalLengh = BasePublicClass.GetRebarLength(rebar)
                         ' For example, a length of 2500 times a quantity of 12 gives 30000.
                         rebarinfodata.TotalLen = rebarinfodata.OriginalLengh * gjs
                         For Each para As Parameter In mzRebar.Parameters
@@ -159,7 +159,7 @@ Partial Public Class PublicClass
                     ' GetRebarTag receives the same list passed here, so the drawing call must
                     ' come before it.
                     Dim namebitmap As Bitmap = drawgjshapeClass.GetDrawbmp(rebar, ImgQzStr, ImgLengDw, LengChange, streq, doc, ys, 200, 50, lengDatalist)
-                    Dim tagstr = GetRebarTag(rebar, lengDatalist)
+                    Dim tagstr = BasePublicClass.GetRebarTag(rebar, lengDatalist)
                     '查表重置之后的钢筋id
                     Dim rebarInfoRow As DataRow = Nothing
                     ' The stored row is found through any bar in the group, not only the first

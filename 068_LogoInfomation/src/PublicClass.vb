@@ -15,7 +15,7 @@ Partial Public Class PublicClass
             IsHoop = True
         Else
             ' Falls back to the custom "构件类型" property when the style is not the stirrup style.
-            If RevitDBOClass.GetPropertyValue(Host, "构件类型", PubModule.doc) = "箍筋" Then
+            If RevitDBOClass.GetPropertyValue(Host, "构件类型", FuncIxreVik.PubModule.doc) = "箍筋" Then
                 IsHoop = True
             End If
         End If

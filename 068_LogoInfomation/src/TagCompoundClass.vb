@@ -50,9 +50,9 @@ Public Class TagCompoundClass
 
         Dim eleList As List(Of Element) = New List(Of Element)
         For Each eleid As ElementId In BeamSclecteionlist
-            ' Elements are fetched through Func.PubModule.doc, not the active document above, so
+            ' Elements are fetched through FuncIxreVik.PubModule.doc, not the active document above, so
             ' that field must already hold this document.
-            eleList.Add(Func.PubModule.doc.GetElement(eleid))
+            eleList.Add(FuncIxreVik.PubModule.doc.GetElement(eleid))
         Next
         ' Rebar data is gathered into PublicClass.ThreeDViewData before any tag is created.
         PublicClass.GetRebarData(eleList, PublicClass.ThreeDViewData)

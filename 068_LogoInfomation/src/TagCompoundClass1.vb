@@ -20,9 +20,9 @@ Public Class TagCompoundClass1
     Public Function Execute(ByVal commandData As ExternalCommandData, ByRef message As String, ByVal elements As ElementSet) As Result Implements IExternalCommand.Execute
         Dim uiDoc As UIDocument = commandData.Application.ActiveUIDocument     ' 当前文档
         Dim doc As Document = commandData.Application.ActiveUIDocument.Document    ' 项目文程
-        ' Sets the shared document field so that helpers reading Func.PubModule.doc see this
+        ' Sets the shared document field so that helpers reading FuncIxreVik.PubModule.doc see this
         ' document.
-        Func.PubModule.doc = doc
+        FuncIxreVik.PubModule.doc = doc
         '转到三维
         If TryCast(uiDoc.ActiveView, View3D) Is Nothing Then
             MsgBox("请先转到三维视图", MsgBoxStyle.OkOnly, "提示")

@@ -54,20 +54,20 @@ Public Class TypeClass
 
     Public Overrides Sub DrawRebarLine()
 
-        Dim m_z As Element = PubModule.doc.GetElement(hostId)
+        Dim m_z As Element = FuncIxreVik.PubModule.doc.GetElement(hostId)
         Dim NUM As Integer = 0
         Dim ZJNUM As Integer = -1
-        Dim bbox As BoundingBoxXYZ = PubModule.doc.GetElement(hostId).BoundingBox(PubModule.doc.ActiveView)
+        Dim bbox As BoundingBoxXYZ = FuncIxreVik.PubModule.doc.GetElement(hostId).BoundingBox(FuncIxreVik.PubModule.doc.ActiveView)
         ' Through the box's max corner along the view's down direction. Only the direction matters
         ' once the line is made unbound; heightValue just keeps the two points apart.
-        UpLine = Line.CreateBound(bbox.Max, bbox.Max - PubModule.doc.ActiveView.UpDirection * heightValue)
-        RightLine = Line.CreateBound(bbox.Min, bbox.Min - PubModule.doc.ActiveView.RightDirection)
+        UpLine = Line.CreateBound(bbox.Max, bbox.Max - FuncIxreVik.PubModule.doc.ActiveView.UpDirection * heightValue)
+        RightLine = Line.CreateBound(bbox.Min, bbox.Min - FuncIxreVik.PubModule.doc.ActiveView.RightDirection)
         RightLine.MakeUnbound()
         UpLine.MakeUnbound()
         ' item.Value(0) is the representative bar of each group; its class, length and parameters
         ' stand for the whole group.
         For Each item In GetReabrNumberDic()
-            Dim Rebar_Fx_List As List(Of Curve) = RevitVersionClass.GetCenterlineCurves(PubModule.doc.GetElement(item.Value(0)), False, False, False, MultiplanarOption.IncludeAllMultiplanarCurves, 0)
+            Dim Rebar_Fx_List As List(Of Curve) = RevitVersionClass.GetCenterlineCurves(FuncIxreVik.PubModule.doc.GetElement(item.Value(0)), False, False, False, MultiplanarOption.IncludeAllMultiplanarCurves, 0)
             If RebarDataDic(item.Value(0)).ClassName <> "箍筋" And RebarDataDic(item.Value(0)).ClassName <> "拉筋" Then '不是箍筋方向的钢筋
                 VerticalRebar(Rebar_Fx_List, RebarDataDic(item.Value(0)).ClassName, NUM, item) '基础钢筋
                 NUM = NUM + 1
@@ -81,15 +81,15 @@ Public Class TypeClass
     End Sub
 
     Public Overrides Sub GetRabarType()
-        RebarDataDic = BeamRebarClass.GetRebarDataClassList(PubModule.doc, HostRebarList)
+        RebarDataDic = BeamRebarClass.GetRebarDataClassList(FuncIxreVik.PubModule.doc, HostRebarList)
     End Sub
 
     Private Sub VerticalRebar(ByVal CurveList As List(Of Curve), ByVal RebarType As String, ByVal Num As Integer, ByVal RebarData As KeyValuePair(Of String, List(Of ElementId)))
 
-        Dim RebarCurveList As List(Of Curve) = ConvertCurvesToTargetView(CurveList, PubModule.doc.ActiveView.RightDirection, PubModule.doc.ActiveView.UpDirection)
+        Dim RebarCurveList As List(Of Curve) = ConvertCurvesToTargetView(CurveList, FuncIxreVik.PubModule.doc.ActiveView.RightDirection, FuncIxreVik.PubModule.doc.ActiveView.UpDirection)
 
         Dim NewRecList As List(Of Element) = DrawRebarLineStyle(RebarCurveList, RebarType) '创建直线钢筋
-        Dim trans As New Transaction(PubModule.doc, "Eventhing")
+        Dim trans As New Transaction(FuncIxreVik.PubModule.doc, "Eventhing")
         Try
             trans.Start()
             Dim RotateIds As New List(Of ElementId)
@@ -101,7 +101,7 @@ Public Class TypeClass
             Dim MinZ As Double = Double.MaxValue
             For Each NewRec As Element In NewRecList
                 Dim RecCurve As Curve = DirectCast(NewRec.Location, LocationCurve).Curve
-                Dim RecBox As BoundingBoxXYZ = NewRec.BoundingBox(PubModule.doc.ActiveView)
+                Dim RecBox As BoundingBoxXYZ = NewRec.BoundingBox(FuncIxreVik.PubModule.doc.ActiveView)
                 If RecBox.Max.X > MaxX Then MaxX = RecBox.Max.X
                 If RecBox.Max.Y > MaxY Then MaxY = RecBox.Max.Y
                 If RecBox.Max.Z > MaxZ Then MaxZ = RecBox.Max.Z
@@ -113,7 +113,7 @@ Public Class TypeClass
             Dim CenterPoint As New XYZ((MaxX + MinX) / 2, (MaxY + MinY) / 2, (MaxZ + MinZ) / 2)
             ' Turns the drawn shape 90° about an axis through the centre of its combined box,
             ' normal to the view.
-            ElementTransformUtils.RotateElements(PubModule.doc, RotateIds, Line.CreateBound(CenterPoint, CenterPoint + PubModule.doc.ActiveView.ViewDirection * 2), PI / 2)
+            ElementTransformUtils.RotateElements(FuncIxreVik.PubModule.doc, RotateIds, Line.CreateBound(CenterPoint, CenterPoint + FuncIxreVik.PubModule.doc.ActiveView.ViewDirection * 2), PI / 2)
             trans.Commit()
         Catch ex As Exception
             MsgBox(ex.StackTrace, MsgBoxStyle.OkOnly, "提示")
@@ -125,7 +125,7 @@ Public Class TypeClass
         Dim maxLenght As Double = NewRecList.Max(Function(e) DirectCast(e.Location, LocationCurve).Curve.Length)
         ' TxtLenght(id) is later read by the index of NewRecList, so this list must have the same
         ' count and order as the drawn segments.
-        BasePublicClass.GetRebarLength(PubModule.doc.GetElement(RebarData.Value(0)), "四舍五入", "1毫米", "毫米单位", "0", TxtLenght)
+        BasePublicClass.GetRebarLength(FuncIxreVik.PubModule.doc.GetElement(RebarData.Value(0)), "四舍五入", "1毫米", "毫米单位", "0", TxtLenght)
         '放到视图里
         Dim ChooseElement As Element = Nothing
         For i = 0 To NewRecList.Count - 1
@@ -149,9 +149,9 @@ Public Class TypeClass
 
         ' Groups are spaced 800 mm apart, starting 500 mm out: Num=0 gives 500/304.8 ≈ 1.64 ft,
         ' and Num=1 gives 1300 mm ≈ 4.27 ft.
-        Dim RightVector As XYZ = PubModule.doc.ActiveView.RightDirection * (800 * Num + 500) / 304.8
+        Dim RightVector As XYZ = FuncIxreVik.PubModule.doc.ActiveView.RightDirection * (800 * Num + 500) / 304.8
         Dim RightNearVector As XYZ = Nothing
-        Dim testLine As Line = Line.CreateBound(RightLine.Origin - PubModule.doc.ActiveView.UpDirection * heightValue, RightLine.Origin - PubModule.doc.ActiveView.UpDirection * heightValue + (PubModule.doc.ActiveView.RightDirection * 1))
+        Dim testLine As Line = Line.CreateBound(RightLine.Origin - FuncIxreVik.PubModule.doc.ActiveView.UpDirection * heightValue, RightLine.Origin - FuncIxreVik.PubModule.doc.ActiveView.UpDirection * heightValue + (FuncIxreVik.PubModule.doc.ActiveView.RightDirection * 1))
         testLine.MakeUnbound()
 
 
@@ -165,11 +165,11 @@ Public Class TypeClass
             RightNearVector = (Leftnear.Subtract(pt1).Normalize() * pt1.DistanceTo(Leftnear))
         End If
 
-        trans = New Transaction(PubModule.doc, "Eventhing")
+        trans = New Transaction(FuncIxreVik.PubModule.doc, "Eventhing")
         trans.Start()
         ' One move: line the longest segment up with the element's max corner, shift by the group
         ' offset, then set the lower end at the element's bottom level.
-        ElementTransformUtils.MoveElements(PubModule.doc, RecId, UpVector + RightVector + RightNearVector)
+        ElementTransformUtils.MoveElements(FuncIxreVik.PubModule.doc, RecId, UpVector + RightVector + RightNearVector)
 
         trans.Commit()
 
@@ -180,8 +180,8 @@ Public Class TypeClass
         Dim Lenghtvalue As Double = 0
         Dim lenghtstr As String = ""
         Dim BarNumber As String = Nothing
-        BasePublicClass.SelectBH(BarNumber, PubModule.doc.GetElement(PubModule.doc.GetElement(RebarData.Value(0)).GetTypeId()).Name)
-        For Each para As Parameter In PubModule.doc.GetElement(RebarData.Value(0)).Parameters
+        BasePublicClass.SelectBH(BarNumber, FuncIxreVik.PubModule.doc.GetElement(FuncIxreVik.PubModule.doc.GetElement(RebarData.Value(0)).GetTypeId()).Name)
+        For Each para As Parameter In FuncIxreVik.PubModule.doc.GetElement(RebarData.Value(0)).Parameters
             If para.Definition.Name = "钢筋长度" Then
                 ' Feet to mm, kept to 3 decimals. The label later rounds to whole mm with banker's
                 ' rounding, so 2500.5 becomes 2500.
@@ -210,12 +210,12 @@ Public Class TypeClass
             If Math.Round(rec1.Length, 3) = Math.Round(maxLenght, 3) And RebarNameStr <> "" Then
 
                 Dim txt As TextNote = Nothing
-                txt = DragLogoClass.NewTextNote(PubModule.doc, PubModule.doc.ActiveView, RebarTagStyleClass.TextStyle, recPoint + PubModule.doc.ActiveView.RightDirection * -1, PI / 2, RebarNameStr.Length * 0.007, TextAlignFlags.TEF_ALIGN_CENTER, RebarNameStr)
-                DragLogoClass.NewTextNote(PubModule.doc, PubModule.doc.ActiveView, RebarTagStyleClass.LenghStyle, recPoint + PubModule.doc.ActiveView.RightDirection * -0.5, PI / 2, Math.Round(TxtLenght(id), 0) * 0.007, TextAlignFlags.TEF_ALIGN_CENTER, Math.Round(TxtLenght(id), 0))
+                txt = DragLogoClass.NewTextNote(FuncIxreVik.PubModule.doc, FuncIxreVik.PubModule.doc.ActiveView, RebarTagStyleClass.TextStyle, recPoint + FuncIxreVik.PubModule.doc.ActiveView.RightDirection * -1, PI / 2, RebarNameStr.Length * 0.007, TextAlignFlags.TEF_ALIGN_CENTER, RebarNameStr)
+                DragLogoClass.NewTextNote(FuncIxreVik.PubModule.doc, FuncIxreVik.PubModule.doc.ActiveView, RebarTagStyleClass.LenghStyle, recPoint + FuncIxreVik.PubModule.doc.ActiveView.RightDirection * -0.5, PI / 2, Math.Round(TxtLenght(id), 0) * 0.007, TextAlignFlags.TEF_ALIGN_CENTER, Math.Round(TxtLenght(id), 0))
                 Dim Upnear1 As XYZ = RightLine.Project(recPoint).XYZPoint
                 ' Moves the label to the element's bottom level, then 4.5 ft up.
-                Dim UpVector1 As XYZ = (Upnear1.Subtract(recPoint).Normalize() * recPoint.DistanceTo(Upnear1)) + PubModule.doc.ActiveView.UpDirection * 4.5
-                ElementTransformUtils.MoveElement(PubModule.doc, txt.Id, UpVector1)
+                Dim UpVector1 As XYZ = (Upnear1.Subtract(recPoint).Normalize() * recPoint.DistanceTo(Upnear1)) + FuncIxreVik.PubModule.doc.ActiveView.UpDirection * 4.5
+                ElementTransformUtils.MoveElement(FuncIxreVik.PubModule.doc, txt.Id, UpVector1)
                 RebarNameStr = ""
             Else
                 If BasePublicClass.IsParallelLine(rec1, testLine2) = False Then
@@ -224,17 +224,17 @@ Public Class TypeClass
                     ' AngleTo only returns 0..π. If the cross product points against the view
                     ' direction, the turn is clockwise. Example: a segment at -45° gives π/4,
                     ' which becomes 7π/4.
-                    If DrawDimensionsProlife.IsSameXyz(PubModule.doc.ActiveView.RightDirection.CrossProduct(rectLine.Direction).Normalize, PubModule.doc.ActiveView.ViewDirection, 0.001) Then
-                        ToHorizontalAngle = PubModule.doc.ActiveView.RightDirection.AngleTo(rectLine.Direction)
+                    If DrawDimensionsProlife.IsSameXyz(FuncIxreVik.PubModule.doc.ActiveView.RightDirection.CrossProduct(rectLine.Direction).Normalize, FuncIxreVik.PubModule.doc.ActiveView.ViewDirection, 0.001) Then
+                        ToHorizontalAngle = FuncIxreVik.PubModule.doc.ActiveView.RightDirection.AngleTo(rectLine.Direction)
                     Else
-                        ToHorizontalAngle = ((PI * 2) - PubModule.doc.ActiveView.RightDirection.AngleTo(rectLine.Direction))
+                        ToHorizontalAngle = ((PI * 2) - FuncIxreVik.PubModule.doc.ActiveView.RightDirection.AngleTo(rectLine.Direction))
                     End If
                     ' Unit vector along the longest segment toward this segment's start side. It
                     ' nudges the text 0.3 ft off the corner.
                     Dim IsRightVecotr As XYZ = recLine.Project(rec1.GetEndPoint(0)).XYZPoint.Subtract(OriginPoint).Normalize()
-                    Dim txt As TextNote = DragLogoClass.NewTextNote(PubModule.doc, PubModule.doc.ActiveView, RebarTagStyleClass.LenghStyle, recPoint - PubModule.doc.ActiveView.UpDirection * 0.17 + IsRightVecotr * 0.3, ToHorizontalAngle, Math.Round(TxtLenght(id), 0) * 0.007, TextAlignFlags.TEF_ALIGN_CENTER, Math.Round(TxtLenght(id), 0))
+                    Dim txt As TextNote = DragLogoClass.NewTextNote(FuncIxreVik.PubModule.doc, FuncIxreVik.PubModule.doc.ActiveView, RebarTagStyleClass.LenghStyle, recPoint - FuncIxreVik.PubModule.doc.ActiveView.UpDirection * 0.17 + IsRightVecotr * 0.3, ToHorizontalAngle, Math.Round(TxtLenght(id), 0) * 0.007, TextAlignFlags.TEF_ALIGN_CENTER, Math.Round(TxtLenght(id), 0))
                 Else
-                    DragLogoClass.NewTextNote(PubModule.doc, PubModule.doc.ActiveView, RebarTagStyleClass.LenghStyle, recPoint, PI / 2, Math.Round(TxtLenght(id), 0) * 0.007, TextAlignFlags.TEF_ALIGN_CENTER, Math.Round(TxtLenght(id), 0))
+                    DragLogoClass.NewTextNote(FuncIxreVik.PubModule.doc, FuncIxreVik.PubModule.doc.ActiveView, RebarTagStyleClass.LenghStyle, recPoint, PI / 2, Math.Round(TxtLenght(id), 0) * 0.007, TextAlignFlags.TEF_ALIGN_CENTER, Math.Round(TxtLenght(id), 0))
                 End If
             End If
         Next
@@ -245,7 +245,7 @@ Public Class TypeClass
 
     Private Sub LoopRebar(ByVal CurveList As List(Of ElementId), ByVal RebarType As String, ByRef Num As Integer, ByVal ZJNUM As Integer, ByVal RebarData As KeyValuePair(Of String, List(Of ElementId)))
         Dim Uplinetest As Line = Line.CreateBound(UpLine.Origin - UpLine.Direction * 5000, UpLine.Origin + UpLine.Direction * 5000)
-        Dim rec As List(Of Curve) = GetCHoopLine(CurveList, Uplinetest, PubModule.doc)
+        Dim rec As List(Of Curve) = GetCHoopLine(CurveList, Uplinetest, FuncIxreVik.PubModule.doc)
 
         Dim TestDictionary As Dictionary(Of Double, List(Of Curve)) = New Dictionary(Of Double, List(Of Curve))
         For Each re In rec

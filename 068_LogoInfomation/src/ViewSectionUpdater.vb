@@ -1,7 +1,6 @@
 Imports Autodesk.Revit.DB
 Imports Autodesk.Revit.DB.Events
 Imports Autodesk.Revit.UI.Events
-Imports Func.PubModule
 Public Class ViewSectionUpdater
     Implements IUpdater
     Public ppoint As XYZ

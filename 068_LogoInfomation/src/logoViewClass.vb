@@ -19,7 +19,7 @@ Public Class logoViewClass
     ''' <param name="key">构件种类</param>
     ''' <param name="scale">钢筋出图方向</param>
     ''' <param name="levelid">标高</param>
-    Public Sub CalcNewVt(doc As Document, uiDoc As UIDocument, referList As List(Of Reference), viewName As String, key As String, scale As Boolean, levelid As ElementId)
+    Public Sub CalcNewVt(doc As Document, uiDoc As UIDocument, referList As List(Of Reference), viewName As String, key As String, Optional scale As Boolean = False, Optional levelid As ElementId = Nothing)
         '新建视图
         '修改新视图名称
         '找到文字样式‘标注出图文字1'、‘标注出图文字2'和尺寸标注样式’500mm‘，中粗出图线
@@ -479,7 +479,7 @@ Public Class logoViewClass
                 Dim level As Level = doc.GetElement(levelid)
 
 
-                DrawingViewBLL.CreateDrawingView(doc, tep, DrawingViewType.PlanView, level, newview, scale, True)
+                DrawingViewBLL.CreateDrawingView(doc, tep, DrawingViewType.板图, level, newview, scale, True)
 
             End If
         Catch ex As Exception

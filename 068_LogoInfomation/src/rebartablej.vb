@@ -669,7 +669,7 @@ Public Class rebartablej
         Next
         ' Visibility is reapplied from RebarTableStteingDic, so changes take effect only through
         ' that dictionary. The list is then reloaded.
-        If model.ShowDialog = Windows.Forms.DialogResult.OK Then
+        If model.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             StteingTableColunmVibie()
             DataGridView1_CellClick(Nothing, Nothing)
         End If
@@ -778,9 +778,9 @@ Public Class rebartablej
         ' colouring.
         If e.Column.ToString = "构件名称" Then Return
         If AllSelect.Contains(e.RowHandle) Then
-            e.Appearance.BackColor = Color.FromArgb(0, 120, 215)
+            e.Appearance.BackColor = System.Drawing.Color.FromArgb(0, 120, 215)
         Else
-            e.Appearance.BackColor = Color.White
+            e.Appearance.BackColor = System.Drawing.Color.White
         End If
         Dim dir As Integer = 0
     End Sub

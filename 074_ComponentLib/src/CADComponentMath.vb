@@ -1,7 +1,7 @@
 Imports CadLib
 Imports Func
 ''' <summary> 构件几何计算类 </summary>
-Public Class CADComponentMath
+Partial Public Class CADComponentMath
     '文字与文字左下角之间的最小距离
    Public Shared Function GetTextToTextLen(ByVal text As ComText, ByVal text1 As ComText) As Double
         Dim len As Double

@@ -481,7 +481,6 @@ Partial Public Class ListEidt
 
         workbook.Dispose()
         workbook = Nothing
-        sheet.Dispose()
         sheet = Nothing
         MsgBox("导出报表成功")
     End Sub
@@ -499,7 +498,7 @@ Partial Public Class ListEidt
         headFont.Boldweight = FontBoldWeight.BOLD
         Dim headStyle As HSSFCellStyle = workbook.CreateCellStyle
         headStyle.SetFont(headFont)
-        headStyle.Alignment = HorizontalAlignment.CENTER_SELECTION
+        headStyle.Alignment = HorizontalAlignment.CenterSelection
         headStyle.VerticalAlignment = VerticalAlignment.CENTER
         headStyle.WrapText = True
         Dim headrow As HSSFRow = curSheet.CreateRow(0)
@@ -537,10 +536,10 @@ Partial Public Class ListEidt
         FieldStyle.SetFont(FieldFont)
         FieldStyle.Alignment = HorizontalAlignment.CENTER
         '所有边框
-        FieldStyle.BorderLeft = CellBorderType.THIN
-        FieldStyle.BorderRight = CellBorderType.THIN
-        FieldStyle.BorderTop = CellBorderType.THIN
-        FieldStyle.BorderBottom = CellBorderType.THIN
+        FieldStyle.BorderLeft = NPOI.SS.UserModel.BorderStyle.Thin
+        FieldStyle.BorderRight = NPOI.SS.UserModel.BorderStyle.Thin
+        FieldStyle.BorderTop = NPOI.SS.UserModel.BorderStyle.Thin
+        FieldStyle.BorderBottom = NPOI.SS.UserModel.BorderStyle.Thin
         FieldStyle.WrapText = True
 
         Dim FieldRow As HSSFRow = curSheet.CreateRow(2)
@@ -567,7 +566,8 @@ Partial Public Class ListEidt
         FieldCell.CellStyle = FieldStyle
 
         ' Columns 0–4 and rows 0–2 of sheet 0 are repeated on every printed page.
-        workbook.SetRepeatingRowsAndColumns(0, 0, 4, 0, 2)
+        workbook.GetSheetAt(0).RepeatingRows = New NPOI.SS.Util.CellRangeAddress(0, 2, -1, -1)
+        workbook.GetSheetAt(0).RepeatingColumns = New NPOI.SS.Util.CellRangeAddress(-1, -1, 0, 4)
 
     End Sub
 

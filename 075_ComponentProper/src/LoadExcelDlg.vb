@@ -114,7 +114,7 @@ Public Class LoadExcelDlg
     ''' <summary>
     ''' Only string and numeric cells give a value; formula, boolean, blank and error cells give "".
     ''' </summary>
-    Private Function GetCellValue(ByVal cell As NPOI.SS.UserModel.Cell) As String
+    Private Function GetCellValue(ByVal cell As NPOI.SS.UserModel.ICell) As String
         If cell Is Nothing Then Return ""
         Select Case cell.CellType
             Case CellType.STRING
@@ -616,7 +616,7 @@ Public Class LoadExcelDlg
     ''' <param name="iscs">是否措施</param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Private Function IsHaveKeyWords(row As Row, columnsCount As Integer, iscs As Integer, ByRef columnKey As Collection) As Boolean
+    Private Function IsHaveKeyWords(row As IRow, columnsCount As Integer, iscs As Integer, ByRef columnKey As Collection) As Boolean
         If row Is Nothing Then Return False
         columnKey = New Collection    '保存关键字所在的列号
         '如果为定额计价
@@ -673,7 +673,7 @@ Public Class LoadExcelDlg
     ''' <param name="iscs">是否措施</param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Private Function IsHaveKeyWords1(row As Row, columnsCount As Integer, iscs As Integer, ByRef columnKey As Collection) As Boolean
+    Private Function IsHaveKeyWords1(row As IRow, columnsCount As Integer, iscs As Integer, ByRef columnKey As Collection) As Boolean
         If row Is Nothing Then Return False
         columnKey = New Collection    '保存关键字所在的列号
         '如果为定额计价

@@ -198,7 +198,7 @@ Public Class MapForm
             pint(i) = ds.Tables(0).Rows(i)(0)
         Next
         Dim Meneycoll As New Collection
-        GC.Drawgraphy(MapId, pnlshow, bmp, pint, 0, Meneycoll)
+        GC.Drawgraphy(MapId, pnlshow, bmp, pint, 0, Meneycoll, Nothing)
         If Not Meneycoll Is Nothing Then
             ' Collection indexes start at 1. The text boxes returned for the preview are made
             ' read-only, so default dimensions cannot be edited here.

@@ -96,7 +96,15 @@ Public Class DbClass
 
         Try
             oSqlCmd.Parameters.Clear()
+            ' A statement without "?" that names its parameters ("flag=@flag and fb_id=@fb_id") takes the items in
+            ' the order of its names, a name used twice taking one item.
+            Dim names As String() = System.Text.RegularExpressions.Regex.Matches(sSql, "@\w+").Cast(Of System.Text.RegularExpressions.Match)().Select(Function(m) m.Value).Distinct().ToArray()
             For Each item In SqlParameters
+                If sSql.IndexOf("?") < 0 AndAlso nIndex <= names.Length Then
+                    oSqlCmd.Parameters.AddWithValue(names(nIndex - 1), item)
+                    nIndex = nIndex + 1
+                    Continue For
+                End If
                 ' Each item takes the first "?" left, so "name=? and age=?" with two items becomes
                 ' "name=@p1 and age=@p2". Extra items make Substring throw, so the call fails and
                 ' rolls back.
@@ -159,7 +167,13 @@ Public Class DbClass
 
         Try
             oSqlCmd.Parameters.Clear()
+            Dim names As String() = System.Text.RegularExpressions.Regex.Matches(sSql, "@\w+").Cast(Of System.Text.RegularExpressions.Match)().Select(Function(m) m.Value).Distinct().ToArray()
             For Each item In SqlParameters
+                If sSql.IndexOf("?") < 0 AndAlso nIndex <= names.Length Then
+                    oSqlCmd.Parameters.AddWithValue(names(nIndex - 1), item)
+                    nIndex = nIndex + 1
+                    Continue For
+                End If
                 sSql = sSql.Substring(0, sSql.IndexOf("?")) & "@p" & nIndex & sSql.Substring(sSql.IndexOf("?") + 1)
                 oSqlCmd.Parameters.AddWithValue("@p" & nIndex, item)
                 nIndex = nIndex + 1

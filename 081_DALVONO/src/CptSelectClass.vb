@@ -13,302 +13,271 @@ Public Class CptSelectClass
     Public CtlProper As UserCtlProper
     ''' <summary>
     ''' Each listed command makes exactly one SetComponentMode call. A value with no Case never
-    ''' touches ReckonObj and leaves the current mode as it was. Command names and mode names often
-    ''' differ, so look up the mapping here rather than going by the command name.
+    ''' touches ReckonObj and leaves the current mode as it was. Each command enters the 074 mode
+    ''' of its own name (LabMCD also for LayPC).
     ''' </summary>
     Public Sub SelectClick(ByVal CptName As CptNameEnumClass.CptType)
         ''定义轴网
         Select Case CptName
             Case CptNameEnumClass.CptType.Assistanc
-                ReckonObj.SetComponentMode(ComponentType.Assistant)
+                ReckonObj.SetComponentMode(ComponentType.Assistanc)
             Case CptNameEnumClass.CptType.AxesDraw
-                ' AxesDraw enters AxesCreate. The AxesLine* commands have their own modes,
-                ' separate from the whole-grid Axes* modes.
-                ReckonObj.SetComponentMode(ComponentType.AxesCreate)
+                ReckonObj.SetComponentMode(ComponentType.AxesDraw)
             Case CptNameEnumClass.CptType.AxesMove
                 ReckonObj.SetComponentMode(ComponentType.AxesMove)
             Case CptNameEnumClass.CptType.AxesDelete
                 ReckonObj.SetComponentMode(ComponentType.AxesDelete)
             Case CptNameEnumClass.CptType.AxesLineAdd
-                ReckonObj.SetComponentMode(ComponentType.AxesLineCreate)
+                ReckonObj.SetComponentMode(ComponentType.AxesLineAdd)
             Case CptNameEnumClass.CptType.AxesLineDel
-                ReckonObj.SetComponentMode(ComponentType.AxesLineDeleate)
+                ReckonObj.SetComponentMode(ComponentType.AxesLineDel)
             Case CptNameEnumClass.CptType.AxesLineMove
                 ReckonObj.SetComponentMode(ComponentType.AxesLineMove)
             Case CptNameEnumClass.CptType.AxesLineRotate
                 ReckonObj.SetComponentMode(ComponentType.AxesLineRotate)
             Case CptNameEnumClass.CptType.AxesRename
-                ReckonObj.SetComponentMode(ComponentType.AxesNewName)
+                ReckonObj.SetComponentMode(ComponentType.AxesRename)
             Case CptNameEnumClass.CptType.AxesLock
                 ReckonObj.SetComponentMode(ComponentType.AxesLock)
             Case CptNameEnumClass.CptType.AxesExtenLine
                 ReckonObj.SetComponentMode(ComponentType.AxesExtenLine)
             Case CptNameEnumClass.CptType.DrawZ
-                ReckonObj.SetComponentMode(ComponentType.CreateZ)
+                ReckonObj.SetComponentMode(ComponentType.DrawZ)
             Case CptNameEnumClass.CptType.AutoPoleSet
                 ReckonObj.SetComponentMode(ComponentType.AutoPoleSet)
             Case CptNameEnumClass.CptType.CreatePole
                 ReckonObj.SetComponentMode(ComponentType.CreatePole)
             Case CptNameEnumClass.CptType.EddySet
-                ' EddySet enters the arc-column mode CreateArcPole. OffSet enters OffPole and
-                ' ManyOffSet enters ManyPoleOff.
-                ReckonObj.SetComponentMode(ComponentType.CreateArcPole)
+                ReckonObj.SetComponentMode(ComponentType.EddySet)
             Case CptNameEnumClass.CptType.OffSet
-                ReckonObj.SetComponentMode(ComponentType.OffPole)
+                ReckonObj.SetComponentMode(ComponentType.OffSet)
             Case CptNameEnumClass.CptType.ManyOffSet
-                ReckonObj.SetComponentMode(ComponentType.ManyPoleOff)
+                ReckonObj.SetComponentMode(ComponentType.ManyOffSet)
 
                 '墙
 
             Case CptNameEnumClass.CptType.DrawWall
-                ' DrawWall takes the CreateWall mode, while the CreateWall command enters
-                ' CreateBatchWall. Swapping these would change which tool each command opens.
                 ReckonObj.SetComponentMode(ComponentType.CreateWall)
             Case CptNameEnumClass.CptType.CreateWall
-                ReckonObj.SetComponentMode(ComponentType.CreateBatchWall)
+                ReckonObj.SetComponentMode(ComponentType.CreateWall)
             Case CptNameEnumClass.CptType.WallOff
                 ReckonObj.SetComponentMode(ComponentType.WallOff)
             Case CptNameEnumClass.CptType.WallCopy
-                ReckonObj.SetComponentMode(ComponentType.CreateCopyWall)
+                ReckonObj.SetComponentMode(ComponentType.WallCopy)
             Case CptNameEnumClass.CptType.ArcWall
-                ReckonObj.SetComponentMode(ComponentType.CreateArcWall)
+                ReckonObj.SetComponentMode(ComponentType.ArcWall)
             Case CptNameEnumClass.CptType.ArcWallThree
-                ReckonObj.SetComponentMode(ComponentType.CreateArcWallThree)
+                ReckonObj.SetComponentMode(ComponentType.ArcWallThree)
             Case CptNameEnumClass.CptType.DTJB
-                ' DTJB and CopyDTJB are a pair, entering ChangeWall and CopyChangeWall
-                ' respectively.
-                ReckonObj.SetComponentMode(ComponentType.ChangeWall)
+                ReckonObj.SetComponentMode(ComponentType.DTJB)
             Case CptNameEnumClass.CptType.WallExtend
-                ReckonObj.SetComponentMode(ComponentType.ExtendWall)
+                ReckonObj.SetComponentMode(ComponentType.WallExTend)
             Case CptNameEnumClass.CptType.CopyDTJB
-                ReckonObj.SetComponentMode(ComponentType.CopyChangeWall)
+                ReckonObj.SetComponentMode(ComponentType.CopyDTJB)
                 '构件布置
 
 
             Case CptNameEnumClass.CptType.DrawGirder
-                ' DrawGirder enters BracketGirder rather than a Create* mode. CreateGirder is the
-                ' command that enters CreateLoopGirder.
-                ReckonObj.SetComponentMode(ComponentType.BracketGirder)
+                ReckonObj.SetComponentMode(ComponentType.DrawGirder)
             Case CptNameEnumClass.CptType.CreateGirder
-                ReckonObj.SetComponentMode(ComponentType.CreateLoopGirder)
+                ReckonObj.SetComponentMode(ComponentType.CreateGirder)
             Case CptNameEnumClass.CptType.OffGirder
-                ReckonObj.SetComponentMode(ComponentType.OffLoopGirder)
+                ReckonObj.SetComponentMode(ComponentType.OffGirder)
             Case CptNameEnumClass.CptType.DrawArcGirder
-                ReckonObj.SetComponentMode(ComponentType.ClickArcGirder)
+                ReckonObj.SetComponentMode(ComponentType.DrawArcGirder)
             Case CptNameEnumClass.CptType.DrawArcGirder1
-                ' DrawArcGirder1 enters ThreeArcGirder, while DrawArcGirder enters ClickArcGirder.
-                ReckonObj.SetComponentMode(ComponentType.ThreeArcGirder)
+                ReckonObj.SetComponentMode(ComponentType.DrawArcGirder1)
             Case CptNameEnumClass.CptType.BreakGirder
                 '梁打断
-                ReckonObj.SetComponentMode(ComponentType.SetBreakBeam)
+                ReckonObj.SetComponentMode(ComponentType.BreakGirder)
             Case CptNameEnumClass.CptType.UnionGirder
                 '梁联合
-                ReckonObj.SetComponentMode(ComponentType.SetUnionBeam)
+                ReckonObj.SetComponentMode(ComponentType.UnionGirder)
             Case CptNameEnumClass.CptType.SetTipGirder
                 '设梁顶标高
-                ReckonObj.SetComponentMode(ComponentType.SetGirderTop)
+                ReckonObj.SetComponentMode(ComponentType.SetTipGirder)
             Case CptNameEnumClass.CptType.GirderSize
                 '设梁截面
-                ReckonObj.SetComponentMode(ComponentType.SetSectionBeam)
+                ReckonObj.SetComponentMode(ComponentType.GirderSize)
             Case CptNameEnumClass.CptType.GirderExtend
                 '梁延伸
-                ReckonObj.SetComponentMode(ComponentType.SetExtendGirder)
+                ReckonObj.SetComponentMode(ComponentType.GirderExtend)
                 '构件布置
             Case CptNameEnumClass.CptType.AutoBoard
-                ' AutoBoard enters AutomicCreateFloor and SetBoard enters CreateFloor.
-                ReckonObj.SetComponentMode(ComponentType.AutomicCreateFloor)
+                ReckonObj.SetComponentMode(ComponentType.StyleBoard)
             Case CptNameEnumClass.CptType.SetBoard
-                ReckonObj.SetComponentMode(ComponentType.CreateFloor)
+                ReckonObj.SetComponentMode(ComponentType.SetBoard)
             Case CptNameEnumClass.CptType.ArcBoard
-                ReckonObj.SetComponentMode(ComponentType.CreateArcFloor)
+                ReckonObj.SetComponentMode(ComponentType.ArcBoard)
             Case CptNameEnumClass.CptType.OffBoard
-                ReckonObj.SetComponentMode(ComponentType.OffFloor)
+                ReckonObj.SetComponentMode(ComponentType.OffBoard)
 
             Case CptNameEnumClass.CptType.BoardWD
-                ReckonObj.SetComponentMode(ComponentType.HoardHand)
+                ReckonObj.SetComponentMode(ComponentType.BoardWD)
             Case CptNameEnumClass.CptType.BoardQG
-                ReckonObj.SetComponentMode(ComponentType.CreateUnderHoard)
+                ReckonObj.SetComponentMode(ComponentType.BoardQG)
             Case CptNameEnumClass.CptType.Unionboard
-                ReckonObj.SetComponentMode(ComponentType.UnionFloor)
+                ReckonObj.SetComponentMode(ComponentType.UnionBoard)
 
             Case CptNameEnumClass.CptType.GirderSizeEdit
-                ' GirderSizeEdit enters EditSectionBeam, which is separate from the SetSectionBeam
-                ' mode that GirderSize uses.
-                ReckonObj.SetComponentMode(ComponentType.EditSectionBeam)
+                ReckonObj.SetComponentMode(ComponentType.GirderBreakEdit)
 
             Case CptNameEnumClass.CptType.Stairs
-                ReckonObj.SetComponentMode(ComponentType.CreateStair)
+                ReckonObj.SetComponentMode(ComponentType.Stairs)
 
             Case CptNameEnumClass.CptType.LabMCD
-                ' LabMCD and LayPC both enter PlaceMainRebar, so the two commands give the same
-                ' mode. Changing one of these mappings does not change the other.
-                ReckonObj.SetComponentMode(ComponentType.PlaceMainRebar)
+                ReckonObj.SetComponentMode(ComponentType.LabMCD)
             Case CptNameEnumClass.CptType.MidLabMCD
-                ReckonObj.SetComponentMode(ComponentType.PlaceSubRebar)
+                ReckonObj.SetComponentMode(ComponentType.MidLabMCD)
             Case CptNameEnumClass.CptType.LayConnerPC
-                ' LayConnerPC enters PlaceHatRebar and MidLabMCD enters PlaceSubRebar. Only LabMCD
-                ' and LayPC share a mode.
-                ReckonObj.SetComponentMode(ComponentType.PlaceHatRebar)
+                ReckonObj.SetComponentMode(ComponentType.LayConnerPC)
             Case CptNameEnumClass.CptType.LayPC
-                ReckonObj.SetComponentMode(ComponentType.PlaceMainRebar)
+                ReckonObj.SetComponentMode(ComponentType.LabMCD)
 
             Case CptNameEnumClass.CptType.RoomDeco
-                ReckonObj.SetComponentMode(ComponentType.SetRoomDecoration)
+                ReckonObj.SetComponentMode(ComponentType.RoomDeco)
             Case CptNameEnumClass.CptType.OutWallDeco
                 '内外墙也在一起
-                ReckonObj.SetComponentMode(ComponentType.WallDecoration)
+                ReckonObj.SetComponentMode(ComponentType.OutWallDeco)
             Case CptNameEnumClass.CptType.IntWallDeco
                 '外墙是墙面装饰里面加的一部分 和内墙装饰一起 arr
-                ReckonObj.SetComponentMode(ComponentType.WallOutDecoration)
+                ReckonObj.SetComponentMode(ComponentType.IntWallDeco)
             Case CptNameEnumClass.CptType.GirderDeco
                 '梁的凸出装修
-                ReckonObj.SetComponentMode(ComponentType.BeamProturde)
+                ReckonObj.SetComponentMode(ComponentType.GirderDeco)
             Case CptNameEnumClass.CptType.LabPoleDeco
-                ReckonObj.SetComponentMode(ComponentType.PoleDecoration)
+                ReckonObj.SetComponentMode(ComponentType.LabPoleDeco)
             Case CptNameEnumClass.CptType.DrawDeco
-                ReckonObj.SetComponentMode(ComponentType.MakeBoardBM)
+                ReckonObj.SetComponentMode(ComponentType.DrawDeco)
             Case CptNameEnumClass.CptType.FloorGroundDeco
-                ReckonObj.SetComponentMode(ComponentType.FloorGDecoration)
+                ReckonObj.SetComponentMode(ComponentType.FloorGroundDeco)
             Case CptNameEnumClass.CptType.CeilingDeco
-                ReckonObj.SetComponentMode(ComponentType.CeilingDecoration)
+                ReckonObj.SetComponentMode(ComponentType.CeilingDeco)
             Case CptNameEnumClass.CptType.WMDeco
-                ReckonObj.SetComponentMode(ComponentType.WMDecoration)
+                ReckonObj.SetComponentMode(ComponentType.WMDeco)
             Case CptNameEnumClass.CptType.TipHomeHight
-                ReckonObj.SetComponentMode(ComponentType.HomedHeight)
+                ReckonObj.SetComponentMode(ComponentType.TipHomeHight)
 
             Case CptNameEnumClass.CptType.WMQJ
-                ReckonObj.SetComponentMode(ComponentType.CreateOutWallTrim)
+                ReckonObj.SetComponentMode(ComponentType.WMQJ)
             Case CptNameEnumClass.CptType.TipCeiling
-                ReckonObj.SetComponentMode(ComponentType.CreateCeilHeight)
+                ReckonObj.SetComponentMode(ComponentType.TipCeiling)
             Case CptNameEnumClass.CptType.TJXDeco
-                ReckonObj.SetComponentMode(ComponentType.CarDecoration)
+                ReckonObj.SetComponentMode(ComponentType.TJXDeco)
             Case CptNameEnumClass.CptType.DDTZ
-                ReckonObj.SetComponentMode(ComponentType.SetRoomAreaAdj)
+                ReckonObj.SetComponentMode(ComponentType.DDTZ)
             Case CptNameEnumClass.CptType.TBWC
-                ReckonObj.SetComponentMode(ComponentType.WallDecBackDesign)
+                ReckonObj.SetComponentMode(ComponentType.TBWC)
 
 
             Case CptNameEnumClass.CptType.GirderBW
-                ReckonObj.SetComponentMode(ComponentType.BeamDecoration)
+                ReckonObj.SetComponentMode(ComponentType.GirderBW)
             Case CptNameEnumClass.CptType.PoleBW
-                ReckonObj.SetComponentMode(ComponentType.PoleInsulation)
+                ReckonObj.SetComponentMode(ComponentType.PoleBW)
             Case CptNameEnumClass.CptType.CreateBW
-                ReckonObj.SetComponentMode(ComponentType.CreateCeilingDecoration)
+                ReckonObj.SetComponentMode(ComponentType.CreateBW)
             Case CptNameEnumClass.CptType.OutWallFS
-                ReckonObj.SetComponentMode(ComponentType.WallDecPapersNr)
+                ReckonObj.SetComponentMode(ComponentType.OutWallFS)
             Case CptNameEnumClass.CptType.OutWallBW
-                ReckonObj.SetComponentMode(ComponentType.WallDecPapers)
+                ReckonObj.SetComponentMode(ComponentType.OutWallBW)
 
 
 
             Case CptNameEnumClass.CptType.WQJSJ
-                ReckonObj.SetComponentMode(ComponentType.WqjDetailFm)
+                ReckonObj.SetComponentMode(ComponentType.WQJSJ)
             Case CptNameEnumClass.CptType.JZMJ
-                ReckonObj.SetComponentMode(ComponentType.AreaMjDetailFm)
+                ReckonObj.SetComponentMode(ComponentType.JZMJ)
             Case CptNameEnumClass.CptType.JZMJXS
-                ReckonObj.SetComponentMode(ComponentType.AreaMjXsSetFm)
+                ReckonObj.SetComponentMode(ComponentType.JZMJXS)
 
             Case CptNameEnumClass.CptType.PZCD
-                ReckonObj.SetComponentMode(ComponentType.RoofAreaFm)
+                ReckonObj.SetComponentMode(ComponentType.PZCD)
 
             Case CptNameEnumClass.CptType.FGJZMJ
-                ReckonObj.SetComponentMode(ComponentType.NormalAreaFm)
+                ReckonObj.SetComponentMode(ComponentType.FGJZMJ)
             Case CptNameEnumClass.CptType.JSJXS
 
-                ' JSJXS enters EngineerFm, not the EngineeringBase mode that JSJ uses further
-                ' down.
-                ReckonObj.SetComponentMode(ComponentType.EngineerFm)
+                ReckonObj.SetComponentMode(ComponentType.JSJXS)
             Case CptNameEnumClass.CptType.lbqhjd
-                ReckonObj.SetComponentMode(ComponentType.newtable8)
+                ReckonObj.SetComponentMode(ComponentType.lbqhjd)
             Case CptNameEnumClass.CptType.KTB
-                ReckonObj.SetComponentMode(ComponentType.NewAreaFm)
+                ReckonObj.SetComponentMode(ComponentType.KTB)
             Case CptNameEnumClass.CptType.MGSS
-                ReckonObj.SetComponentMode(ComponentType.newtable)
+                ReckonObj.SetComponentMode(ComponentType.MGSS)
             Case CptNameEnumClass.CptType.YX
-                ReckonObj.SetComponentMode(ComponentType.newtable7)
+                ReckonObj.SetComponentMode(ComponentType.YX)
 
 
             Case CptNameEnumClass.CptType.DrawTTJ
-                ' DrawTTJ enters CreateStep. DJCT, DJCTOff and DJCTEddy enter StepCT, StepCTOff
-                ' and StepCTArc.
-                ReckonObj.SetComponentMode(ComponentType.CreateStep)
+                ReckonObj.SetComponentMode(ComponentType.DrawTTJ)
             Case CptNameEnumClass.CptType.DJCT
-                ReckonObj.SetComponentMode(ComponentType.StepCT)
+                ReckonObj.SetComponentMode(ComponentType.DJCT)
             Case CptNameEnumClass.CptType.DJCTOff
-                ReckonObj.SetComponentMode(ComponentType.StepCTOff)
+                ReckonObj.SetComponentMode(ComponentType.DJCTOff)
             Case CptNameEnumClass.CptType.DJCTEddy
-                ReckonObj.SetComponentMode(ComponentType.StepCTArc)
+                ReckonObj.SetComponentMode(ComponentType.DJCTEddy)
             Case CptNameEnumClass.CptType.MTJ
-                ' MTJ enters CreateNc, TipMTJ enters SetNcTop and OffMTJ enters OffNc.
-                ReckonObj.SetComponentMode(ComponentType.CreateNc)
+                ReckonObj.SetComponentMode(ComponentType.MTJ)
             Case CptNameEnumClass.CptType.TipMTJ
-                ReckonObj.SetComponentMode(ComponentType.SetNcTop)
+                ReckonObj.SetComponentMode(ComponentType.TipMTJ)
 
             Case CptNameEnumClass.CptType.JCL
-                ReckonObj.SetComponentMode(ComponentType.CreateJCL)
+                ReckonObj.SetComponentMode(ComponentType.JCL)
             Case CptNameEnumClass.CptType.OffJCL
-                ReckonObj.SetComponentMode(ComponentType.OffJCL)
+                ReckonObj.SetComponentMode(ComponentType.BaseOffJCL)
             Case CptNameEnumClass.CptType.OffMTJ
-                ReckonObj.SetComponentMode(ComponentType.OffNc)
+                ReckonObj.SetComponentMode(ComponentType.OffMTJ)
             Case CptNameEnumClass.CptType.BreakJCL
-                ' BreakJCL enters BreakConstruction. UnionMTJ further down enters
-                ' UnionConstruction.
-                ReckonObj.SetComponentMode(ComponentType.BreakConstruction)
+                ReckonObj.SetComponentMode(ComponentType.BreakJCL)
             Case CptNameEnumClass.CptType.DBFS
-                ReckonObj.SetComponentMode(ComponentType.SlabDemping)
+                ReckonObj.SetComponentMode(ComponentType.DBFS)
             Case CptNameEnumClass.CptType.CBFS
-                ReckonObj.SetComponentMode(ComponentType.BracketDemping)
+                ReckonObj.SetComponentMode(ComponentType.CBFS)
             Case CptNameEnumClass.CptType.SKFS
-                ReckonObj.SetComponentMode(ComponentType.HolesDemping)
+                ReckonObj.SetComponentMode(ComponentType.SKFS)
             Case CptNameEnumClass.CptType.UnionMTJ
-                ReckonObj.SetComponentMode(ComponentType.UnionConstruction)
+                ReckonObj.SetComponentMode(ComponentType.UnionMTJ)
             Case CptNameEnumClass.CptType.QGMTJ
-                ReckonObj.SetComponentMode(ComponentType.CreateUnderNc)
+                ReckonObj.SetComponentMode(ComponentType.QGMTJ)
 
             Case CptNameEnumClass.CptType.dbhjd
-                ReckonObj.SetComponentMode(ComponentType.AroundLoopNc)
+                ReckonObj.SetComponentMode(ComponentType.dbhjd)
             Case CptNameEnumClass.CptType.JKKW
-                ReckonObj.SetComponentMode(ComponentType.CreateMountC)
+                ReckonObj.SetComponentMode(ComponentType.JKKW)
             Case CptNameEnumClass.CptType.JKQG
 
-                ReckonObj.SetComponentMode(ComponentType.PitRibDecoration)
+                ReckonObj.SetComponentMode(ComponentType.JKQG)
             Case CptNameEnumClass.CptType.JKHB
-                ReckonObj.SetComponentMode(ComponentType.CreateFoundationWall)
+                ReckonObj.SetComponentMode(ComponentType.JKHB)
 
             Case CptNameEnumClass.CptType.JSJ
-                ReckonObj.SetComponentMode(ComponentType.EngineeringBase)
+                ReckonObj.SetComponentMode(ComponentType.JSJ)
             Case CptNameEnumClass.CptType.JSJEddy
-                ' JSJEddy enters EngineeringCtBase, next to the EngineeringBase mode used by JSJ.
-                ReckonObj.SetComponentMode(ComponentType.EngineeringCtBase)
+                ReckonObj.SetComponentMode(ComponentType.JSJEddy)
 
             Case CptNameEnumClass.CptType.JCLSize
-                ReckonObj.SetComponentMode(ComponentType.SetSectionJCL)
+                ReckonObj.SetComponentMode(ComponentType.JCLSize)
 
             Case CptNameEnumClass.CptType.LabLoopGirder
-                ReckonObj.SetComponentMode(ComponentType.PlaceGirder)
+                ReckonObj.SetComponentMode(ComponentType.LabLoopGirder)
             Case CptNameEnumClass.CptType.LabReverseGirder
-                ReckonObj.SetComponentMode(ComponentType.PlaceOverTurnedGirder)
+                ReckonObj.SetComponentMode(ComponentType.LabReverseGirder)
             Case CptNameEnumClass.CptType.LabCrossGirder
-                ReckonObj.SetComponentMode(ComponentType.PlaceCrossGirder)
+                ReckonObj.SetComponentMode(ComponentType.LabCrossGirder)
             Case CptNameEnumClass.CptType.AutoGirder
-                ReckonObj.SetComponentMode(ComponentType.AutomicPlaceGirder)
+                ReckonObj.SetComponentMode(ComponentType.AutoGirder)
             Case CptNameEnumClass.CptType.GirderLay
-                ReckonObj.SetComponentMode(ComponentType.PlaceLayGirder)
+                ReckonObj.SetComponentMode(ComponentType.GirderLay)
             Case CptNameEnumClass.CptType.DrawCT
-                ' DrawCT enters CreatePlaceConstruction, while CTLay enters PlaceConstruction.
-                ReckonObj.SetComponentMode(ComponentType.CreatePlaceConstruction) '中间层
+                ReckonObj.SetComponentMode(ComponentType.DrawCT) '中间层
             Case CptNameEnumClass.CptType.CTLay
-                ReckonObj.SetComponentMode(ComponentType.PlaceConstruction)
+                ReckonObj.SetComponentMode(ComponentType.CTLay)
             Case CptNameEnumClass.CptType.LayWallPole
-                ReckonObj.SetComponentMode(ComponentType.PlaceWallPole)
+                ReckonObj.SetComponentMode(ComponentType.WallPole)
             Case CptNameEnumClass.CptType.DrawReverseGirder
-                ' DrawReverseGirder enters CreateOverTurnedGirder. LabReverseGirder above enters
-                ' PlaceOverTurnedGirder.
-                ReckonObj.SetComponentMode(ComponentType.CreateOverTurnedGirder)
+                ReckonObj.SetComponentMode(ComponentType.DrawReverseGirder)
             Case CptNameEnumClass.CptType.AutoLoopGirder
-                ' AutoLoopGirder enters AutomicLoopGirder, which is separate from the
-                ' AutomicPlaceGirder mode used by AutoGirder.
-                ReckonObj.SetComponentMode(ComponentType.AutomicLoopGirder)
+                ReckonObj.SetComponentMode(ComponentType.AutoLoopGirder)
             Case CptNameEnumClass.CptType.Line
         End Select
     End Sub

@@ -101,7 +101,7 @@ Public Class FormBegin
             End If
 
             ' Keeps the trailing backslash. "D:\P\A\A.sdf" gives "D:\P\A\".
-            ProjectPath = dlgFile.FileName.Substring(0, dlgFile.FileName.LastIndexOf("\") + 1)
+            ProjectPath = dlgFile.FileName.Substring(0, dlgFile.FileName.LastIndexOfAny("\/".ToCharArray()) + 1)
             projpathName = dlgFile.FileName
 
             If Not FileIsOpen(projpathName) Then
@@ -117,7 +117,7 @@ Public Class FormBegin
 
         Else '其余项，直接通过编号定位，能够定位到路径，再从路径截取
 
-            ProjectPath = CStr(Paths(ListProj.SelectedIndex)).Substring(0, CStr(Paths(ListProj.SelectedIndex)).LastIndexOf("\") + 1)
+            ProjectPath = CStr(Paths(ListProj.SelectedIndex)).Substring(0, CStr(Paths(ListProj.SelectedIndex)).LastIndexOfAny("\/".ToCharArray()) + 1)
             projpathName = Paths(ListProj.SelectedIndex)
             If Not FileIsOpen(projpathName) Then
                 Me.DialogResult = Windows.Forms.DialogResult.OK '这是把窗体设置为合适的DialogResult
@@ -175,7 +175,7 @@ Public Class FormBegin
         If g_lastMainFile <> "" Then '上次关闭时打开的工程还在，直接使用上次关闭时的
             g_Projectdb.DbLogin(g_lastMainFile, "<db-password>")
 
-            ProjectPath = g_lastMainFile.Substring(0, g_lastMainFile.LastIndexOf("\") + 1)
+            ProjectPath = g_lastMainFile.Substring(0, g_lastMainFile.LastIndexOfAny("\/".ToCharArray()) + 1)
             reValue = 3
             Me.DialogResult = Windows.Forms.DialogResult.OK
             Me.Close()
@@ -212,7 +212,7 @@ Public Class FormBegin
             Exit Sub
         End If
 
-        ProjectPath = dlgFile.FileName.Substring(0, dlgFile.FileName.LastIndexOf("\") + 1)
+        ProjectPath = dlgFile.FileName.Substring(0, dlgFile.FileName.LastIndexOfAny("\/".ToCharArray()) + 1)
         projpathName = dlgFile.FileName
 
         If Not FileIsOpen(projpathName) Then

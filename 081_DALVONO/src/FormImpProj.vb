@@ -480,7 +480,7 @@ NoData:
         srcFileName = dlgFile.FileName
         ' srcPath keeps its trailing backslash, because the layer files and CadEmpty.DAM are
         ' looked up directly in this folder.
-        srcPath = dlgFile.FileName.Substring(0, dlgFile.FileName.LastIndexOf("\") + 1)
+        srcPath = dlgFile.FileName.Substring(0, dlgFile.FileName.LastIndexOfAny("\/".ToCharArray()) + 1)
         ' A project cannot be imported into itself. srcFileName is cleared so the same file can be
         ' picked again after the message.
         If FormBegin.FileIsOpen(srcFileName) Then
@@ -599,8 +599,8 @@ NoData:
         Dim ds As DataSet
         Dim FID As Integer = id + fno
         ' No file for this paper and fno means the layer is simply absent and no message is shown.
-        If File.Exists(thePath & FID & ".dam") Then
-            If Not theCad.AddLayer(thePath & FID & ".dam", CStr(FID), FID, -1) Then
+        If File.Exists(thePath & FID & ".DAM") Then
+            If Not theCad.AddLayer(thePath & FID & ".DAM", CStr(FID), FID, -1) Then
                 MsgBox("载入图层数据" & fno & "不成功")
                 Return
             End If

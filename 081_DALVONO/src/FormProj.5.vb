@@ -22,7 +22,7 @@ Partial Public Class FormProj
         ' This stays Nothing unless ResoleveCalsFloor fills it. In that case the Else branch below
         ' deletes every row of ins_compute_result.
         Dim ModifyFloorNums() As String = Nothing
-        cal.ResoleveCalsFloor(ModifyFloorNums)
+        PaperClass.ResoleveCalsFloor(ModifyFloorNums)
 
         ' With no floor groups captured earlier there is nothing to compare against, so no
         ' computed results are removed.
@@ -42,8 +42,8 @@ Partial Public Class FormProj
                     ' ModifyFloorNums.Length, so this test means the old floor group no longer
                     ' exists.
                     If j >= ModifyFloorNums.Length Then
-                        calfrom = cal.Getlayerfrom(OrigFloorNums(i))
-                        calto = cal.Getlayerto(OrigFloorNums(i))
+                        calfrom = PaperClass.Getlayerfrom(OrigFloorNums(i))
+                        calto = PaperClass.Getlayerto(OrigFloorNums(i))
                         ' Results are stored per floor range. Deleting by the group's from and to
                         ' floors clears only the group that disappeared. The values are passed as
                         ' parameters, not spliced into the SQL.

@@ -30,7 +30,7 @@ Partial Public Class FormProj
         If Radiode.Checked = True Then
             projdb.DbLogin(PubProc.SysPath & "\data\default\\DEJJ.sdf", "DB_PASSWORD") '登陆用户
         Else
-            projdb.DbLogin(PubProc.SysPath & "\data\default\\Maindb.sdf", "DB_PASSWORD") '登陆用户
+            projdb.DbLogin(PubProc.SysPath & "\data\default\\MainDB.sdf", "DB_PASSWORD") '登陆用户
         End If
         sqlstr = "select * from pub_fb"
         projdb.SqlParameters.Clear()

@@ -64,6 +64,15 @@ Public Class LayerClass
         Next
     End Sub
 
+    ''' <summary>
+    ''' After a floor copy (Btncopyfloor): takes the project database and reloads the layer keywords
+    ''' (prj_layer_keyWord), which the copy may have extended, so the layer tree shows them.
+    ''' </summary>
+    Public Sub LoadLayerAll(ByVal db As DbClass)
+        dbData = db
+        LoadKeyWord()
+    End Sub
+
     Public Function GetIsLoad() As Boolean
         Return IsLoad
     End Function

@@ -44,14 +44,14 @@ Partial Public Class MainForm
         DeleteTempDrawing()
         CtlProper.ComboType.Enabled = True
         CtlProper.ComboClass.Enabled = True
-        ReckonObj.SetComponentMode(ComponentType.卫生间)
+        ReckonObj.SetComponentMode(ComponentType.CAD3D)
     End Sub
 
     Private Sub SetExit3DState()
         DeleteTempDrawing()
         CtlProper.ComboType.Enabled = True
         CtlProper.ComboClass.Enabled = True
-        ReckonObj.SetComponentMode(ComponentType.退出卫生间)
+        ReckonObj.SetComponentMode(ComponentType.CAD2D)
     End Sub
 
 
@@ -324,13 +324,13 @@ Partial Public Class MainForm
         CtlProper.ComboType.Enabled = False
         CtlProper.ComboClass.Enabled = False
         CtlProper.PubID = pubid
-        Me.ReckonObj.SetComponentMode(ComponentType.ComPonentArea)
+        Me.ReckonObj.SetComponentMode(ComponentType.ZDYArea)
     End Sub
 
     Private Sub ZDYArea()
         CtlProper.ComboType.Enabled = False
         CtlProper.ComboClass.Enabled = False
-        Me.ReckonObj.SetComponentMode(ComponentType.ComPonentArea)
+        Me.ReckonObj.SetComponentMode(ComponentType.ZDYArea)
     End Sub
 
     Private Sub mnViewAttribute_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mniViewAttribute.Click
@@ -545,7 +545,7 @@ Partial Public Class MainForm
         Dim Fnostr As String
         maindb = New DbClass()
         Dim path As String
-        path = Application.StartupPath & "\data\default\maindb.sdf"
+        path = Application.StartupPath & "\data\default\MainDB.sdf"
         maindb.DbLogin(path, "YOUR_DB_PASSWORD")
         maindb.SqlParameters.Clear()
         maindb.QueryInterfacePara(strSql, ds, "")
@@ -630,7 +630,7 @@ Partial Public Class MainForm
         ' ProjectPath is expected to end with a separator. Dropping it leaves the project folder
         ' as the last segment, e.g. "...\Proj1\" gives "Proj1".
         Dim str As String = PubProc.ProjectPath.Substring(0, PubProc.ProjectPath.Length - 1)
-        Me.Text = "远帆三维算量-[" & str.Substring(str.LastIndexOf("\") + 1) & "-" & str & "-" & GetPaperName() & "]"
+        Me.Text = "远帆三维算量-[" & str.Substring(str.LastIndexOfAny("\/".ToCharArray()) + 1) & "-" & str & "-" & GetPaperName() & "]"
     End Sub
 
     Private Function GetPaperName() As String
@@ -651,7 +651,7 @@ Partial Public Class MainForm
 
     Private Sub pmnProject_DropDownOpening(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pmnProject.DropDownOpening
         ' Save is enabled only while CadObj reports unsaved changes.
-        mniSave.Enabled = CadObj.DataChanged()
+        mniSave.Enabled = CadObj.DataChanged
     End Sub
 
 

@@ -195,7 +195,7 @@ Partial Public Class MainForm
 
 
     Private Sub mniSelectTool_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mniSelectTool.Click
-        ReckonObj.SetComponentMode(ComponentType.Nothing)
+        ReckonObj.SetComponentMode(ComponentType.None)
         mniSelectTool.Checked = True
     End Sub
 
@@ -351,12 +351,12 @@ Partial Public Class MainForm
 
 
     Private Sub ToolStripBtnDel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripBtnDel.Click
-        ReckonObj.SetComponentMode(ComponentType.删除)
+        ReckonObj.SetComponentMode(ComponentType.delete)
     End Sub
 
 
     Private Sub BtnZLQdq_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnZLQdq.Click
-        ReckonObj.SetComponentMode(ComponentType.柱梁墙大圈板打断)
+        ReckonObj.SetComponentMode(ComponentType.ComDQ)
     End Sub
 
     Private Sub mniZQLDQ_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -364,13 +364,13 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub ToolStripBtnReName_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripBtnReName.Click
-        ReckonObj.SetComponentMode(ComponentType.重命名)
+        ReckonObj.SetComponentMode(ComponentType.ChangeName)
     End Sub
     Private Sub mnirename_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ToolStripBtnReName_Click(Nothing, Nothing)
     End Sub
     Private Sub ToolStripBtnComHeight_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripBtnComHeight.Click
-        ReckonObj.SetComponentMode(ComponentType.修改构件标高)
+        ReckonObj.SetComponentMode(ComponentType.ComHeight)
     End Sub
 
     Private Sub mniComHeight_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -379,19 +379,19 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub BtnReBoardH_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnReBoardH.Click
-        ReckonObj.SetComponentMode(ComponentType.修改板板顶标高)
+        ReckonObj.SetComponentMode(ComponentType.ComReBoard)
     End Sub
 
     Private Sub BtnReMTJH_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnReMTJH.Click
-        ReckonObj.SetComponentMode(ComponentType.修改门头圈板高)
+        ReckonObj.SetComponentMode(ComponentType.ComReMTJH)
     End Sub
 
     Private Sub btnzqsjd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnzqsjd.Click
-        ReckonObj.SetComponentMode(ComponentType.砖墙上三角山尖)
+        ReckonObj.SetComponentMode(ComponentType.zqsjd)
     End Sub
 
     Private Sub ToolStripBtnZQszqd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripBtnZQszqd.Click
-        ReckonObj.SetComponentMode(ComponentType.砖墙上三角起点)
+        ReckonObj.SetComponentMode(ComponentType.ZQszqd)
     End Sub
 
     Private Sub mniReBoardH_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -404,7 +404,7 @@ Partial Public Class MainForm
         ' be picked while placing.
         CtlProper.ComboType.Enabled = True
         CtlProper.ComboClass.Enabled = True
-        ReckonObj.SetComponentMode(ComponentType.成品绘制)
+        ReckonObj.SetComponentMode(ComponentType.ComSizeChangeClass)
     End Sub
 
     '移动成品
@@ -413,7 +413,7 @@ Partial Public Class MainForm
         ' moving products.
         CtlProper.ComboType.Enabled = True
         CtlProper.ComboClass.Enabled = True
-        ReckonObj.SetComponentMode(ComponentType.成品编辑)
+        ReckonObj.SetComponentMode(ComponentType.MoveCPT)
 
     End Sub
     Private Sub btnMoveCPTByAxes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -422,48 +422,48 @@ Partial Public Class MainForm
 
 
     Private Sub ToolStripbtnSizeLen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripbtnSizeLen.Click
-        ReckonObj.SetComponentMode(ComponentType.量尺寸)
+        ReckonObj.SetComponentMode(ComponentType.SizeLen)
     End Sub
 
     ''' <summary>
-    ''' Unlike the other mode buttons, this one sets ComponentType.Nothing before 成品组量. Keep the two
+    ''' Unlike the other mode buttons, this one sets ComponentType.None before CPTFind. Keep the two
     ''' calls in this order.
     ''' </summary>
     Private Sub ToolStripbtnCPTfind_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripbtnCPTfind.Click
-        ReckonObj.SetComponentMode(ComponentType.Nothing)
-        ReckonObj.SetComponentMode(ComponentType.成品组量)
+        ReckonObj.SetComponentMode(ComponentType.None)
+        ReckonObj.SetComponentMode(ComponentType.CPTFind)
     End Sub
 
     Private Sub BtnCPTcal_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripBtnSingleCPTcal.Click
-        ReckonObj.SetComponentMode(ComponentType.成品计算)
+        ReckonObj.SetComponentMode(ComponentType.SCPTCal)
     End Sub
 
     Private Sub btnSomeCalc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripbtnSomeCalc.Click
-        ReckonObj.SetComponentMode(ComponentType.部分计算)
+        ReckonObj.SetComponentMode(ComponentType.SomeCPTsCal)
     End Sub
 
     Private Sub btnAreaCollation_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripbtnAreaCollation.Click
 
-        ReckonObj.SetComponentMode(ComponentType.区域整理)
+        ReckonObj.SetComponentMode(ComponentType.AreaCollation)
 
     End Sub
 
     Private Sub toolbtnColorChang_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles toolbtnColorChang.Click
 
-        ReckonObj.SetComponentMode(ComponentType.切换颜色)
+        ReckonObj.SetComponentMode(ComponentType.ChangGirderColor)
     End Sub
 
     Private Sub BtnAreaCopy_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnAreaCopy.Click
-        ReckonObj.SetComponentMode(ComponentType.同类端头复制)
+        ReckonObj.SetComponentMode(ComponentType.AreaCopy)
     End Sub
 
     Private Sub ToolStripBtnAreaCopy_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripBtnAreaCopy.Click
-        ReckonObj.SetComponentMode(ComponentType.同类构件替换)
+        ReckonObj.SetComponentMode(ComponentType.AreaCopy1)
     End Sub
 
     Private Sub pmnEdit_DropDownOpening(ByVal sender As Object, ByVal e As System.EventArgs)
 
-        If ComponentLib.ReckonFormClass.CurComponentType = ComponentType.Nothing Then
+        If ComponentLib.ReckonFormClass.CurComponentType = ComponentType.None Then
             mniSelectTool.Checked = True
         Else
             mniSelectTool.Checked = False
@@ -648,315 +648,315 @@ Partial Public Class MainForm
     ''' nothing else itself.
     ''' </summary>
     Private Sub mnAxesAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnAxesAdd.Click
-        ReckonObj.SetComponentMode(ComponentType.轴网添加)
+        ReckonObj.SetComponentMode(ComponentType.AxesDraw)
     End Sub
 
     Private Sub mnAxesMove_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnAxesMove.Click
-        ReckonObj.SetComponentMode(ComponentType.轴网移动)
+        ReckonObj.SetComponentMode(ComponentType.AxesMove)
     End Sub
 
     Private Sub mnAxesDel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnAxesDel.Click
-        ReckonObj.SetComponentMode(ComponentType.轴网删除)
+        ReckonObj.SetComponentMode(ComponentType.AxesDelete)
     End Sub
 
     Private Sub mnAxesLineAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnAxesLineAdd.Click
-        ReckonObj.SetComponentMode(ComponentType.轴网线添加)
+        ReckonObj.SetComponentMode(ComponentType.AxesLineAdd)
     End Sub
 
     Private Sub mnAsexLineDel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnAsexLineDel.Click
-        ReckonObj.SetComponentMode(ComponentType.轴网线删除)
+        ReckonObj.SetComponentMode(ComponentType.AxesLineDel)
     End Sub
 
     Private Sub mnAxesLineMove_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnAxesLineMove.Click
-        ReckonObj.SetComponentMode(ComponentType.轴网线移动)
+        ReckonObj.SetComponentMode(ComponentType.AxesLineMove)
     End Sub
 
     Private Sub mnAxesLineRotate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnAxesLineRotate.Click
-        ReckonObj.SetComponentMode(ComponentType.轴网线旋转)
+        ReckonObj.SetComponentMode(ComponentType.AxesLineRotate)
     End Sub
 
     Private Sub mnAxesLineRename_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnAxesLineRename.Click
-        ReckonObj.SetComponentMode(ComponentType.轴网重命名)
+        ReckonObj.SetComponentMode(ComponentType.AxesRename)
     End Sub
 
     Private Sub mnAxesLock_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        ReckonObj.SetComponentMode(ComponentType.轴网锁定)
+        ReckonObj.SetComponentMode(ComponentType.AxesLock)
     End Sub
 
 
     Private Sub 轴网线延长ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 轴网线延长ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.轴网线延长)
+        ReckonObj.SetComponentMode(ComponentType.AxesExtenLine)
     End Sub
 
     '柱绘制
     Private Sub mnDrawPole_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnDrawPole.Click
-        ReckonObj.SetComponentMode(ComponentType.柱绘制)
+        ReckonObj.SetComponentMode(ComponentType.DrawZ)
     End Sub
 
     '自动布置构造柱
     Private Sub 自动布置构造柱ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 自动布置构造柱ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.自动布置构造柱)
+        ReckonObj.SetComponentMode(ComponentType.AutoPoleSet)
     End Sub
 
     '生成柱
     Private Sub mnCreatePole_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnCreatePole.Click
-        ReckonObj.SetComponentMode(ComponentType.生成柱)
+        ReckonObj.SetComponentMode(ComponentType.CreatePole)
     End Sub
 
     '角度生成柱
     Private Sub mnConnerSetPole_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnConnerSetPole.Click
-        ReckonObj.SetComponentMode(ComponentType.角度生柱)
+        ReckonObj.SetComponentMode(ComponentType.EddySet)
     End Sub
 
     '偏移生成柱
     Private Sub mnOffSetPole_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnOffSetPole.Click
-        ReckonObj.SetComponentMode(ComponentType.偏移生柱)
+        ReckonObj.SetComponentMode(ComponentType.OffSet)
     End Sub
 
     '成组偏移生成柱
 
     Private Sub mnManyOffSetPole_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnManyOffSetPole.Click
-        ReckonObj.SetComponentMode(ComponentType.成组偏移生柱)
+        ReckonObj.SetComponentMode(ComponentType.ManyOffSet)
     End Sub
 
     '绘制墙
     Private Sub 绘制墙ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 绘制墙ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.墙绘制)
+        ReckonObj.SetComponentMode(ComponentType.DrawWall)
     End Sub
 
     '生成墙
     Private Sub 生成墙ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 生成墙ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.生成墙)
+        ReckonObj.SetComponentMode(ComponentType.CreateWall)
     End Sub
 
     '偏移生成墙
     Private Sub mnOffWall_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnOffWall.Click
-        ReckonObj.SetComponentMode(ComponentType.偏移生墙)
+        ReckonObj.SetComponentMode(ComponentType.WallOff)
     End Sub
 
 
     Private Sub mnCopyWall_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnCopyWall.Click
-        ReckonObj.SetComponentMode(ComponentType.镜像骨架)
+        ReckonObj.SetComponentMode(ComponentType.WallCopy)
     End Sub
 
     '绘制弧形墙弦加半径
     Private Sub 绘制弧形墙弦加半径ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 绘制弧形墙弦加半径ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.弧形墙弦加半径)
+        ReckonObj.SetComponentMode(ComponentType.ArcWall)
 
     End Sub
 
     '绘制弧形墙三点
     Private Sub 绘制弧形墙三点ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 绘制弧形墙三点ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.弧形墙三点)
+        ReckonObj.SetComponentMode(ComponentType.ArcWallThree)
     End Sub
 
     '电梯进壁
     Private Sub 电梯进壁ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 电梯进壁ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.电梯进壁)
+        ReckonObj.SetComponentMode(ComponentType.DTJB)
 
     End Sub
 
     '绘制梁
     Private Sub mnDrawGirder_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnDrawGirder.Click
-        ReckonObj.SetComponentMode(ComponentType.梁绘制)
+        ReckonObj.SetComponentMode(ComponentType.DrawGirder)
     End Sub
 
     '生成梁
     Private Sub mnCreateGirder_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnCreateGirder.Click
-        ReckonObj.SetComponentMode(ComponentType.生成梁)
+        ReckonObj.SetComponentMode(ComponentType.CreateGirder)
     End Sub
 
     '偏移生梁
 
 
     Private Sub mnOffGirder_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnOffGirder.Click
-        ReckonObj.SetComponentMode(ComponentType.偏移生梁)
+        ReckonObj.SetComponentMode(ComponentType.OffGirder)
     End Sub
 
     '弧形梁三点
     Private Sub 弧形梁三点ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 弧形梁三点ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.弧形梁三点)
+        ReckonObj.SetComponentMode(ComponentType.DrawArcGirder1)
     End Sub
 
     '弧形梁弦加半径
 
     Private Sub 弧形梁弦加半径ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 弧形梁弦加半径ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.弧形梁弦加半径)
+        ReckonObj.SetComponentMode(ComponentType.DrawArcGirder)
     End Sub
 
     '绘制自由板
     Private Sub mnAutoBoard_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnAutoBoard.Click
-        ReckonObj.SetComponentMode(ComponentType.板绘制)
+        ReckonObj.SetComponentMode(ComponentType.StyleBoard)
     End Sub
     '设置斜板
     Private Sub 设置斜板ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 设置斜板ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.设置斜板)
+        ReckonObj.SetComponentMode(ComponentType.SetBoard)
     End Sub
 
     '布置楼梯
     Private Sub 布置楼梯ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 布置楼梯ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.布置楼梯)
+        ReckonObj.SetComponentMode(ComponentType.Stairs)
     End Sub
     '绘制弧形板
     Private Sub 绘制弧形板ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 绘制弧形板ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.绘制弧形板)
+        ReckonObj.SetComponentMode(ComponentType.ArcBoard)
     End Sub
     '板边线偏移
     Private Sub 板边线偏移ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 板边线偏移ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.板边线偏移)
+        ReckonObj.SetComponentMode(ComponentType.OffBoard)
     End Sub
 
     '主墙齐板顶标高
 
     Private Sub mnSetMCD_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnSetMCD.Click
-        ReckonObj.SetComponentMode(ComponentType.主墙齐板顶)
+        ReckonObj.SetComponentMode(ComponentType.LabMCD)
     End Sub
 
     '中间墙齐板顶标高
     Private Sub mnMidSetMCD_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnMidSetMCD.Click
-        ReckonObj.SetComponentMode(ComponentType.设置中间墙齐板顶标高)
+        ReckonObj.SetComponentMode(ComponentType.MidLabMCD)
     End Sub
 
     '布置整体房间
     Private Sub mnAreaRoomDeco_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnAreaRoomDeco.Click
-        ReckonObj.SetComponentMode(ComponentType.布置整体房间)
+        ReckonObj.SetComponentMode(ComponentType.RoomDeco)
     End Sub
     '布置墙装饰
     Private Sub mnLayWallDeco_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnLayWallDeco.Click
-        ReckonObj.SetComponentMode(ComponentType.布置墙装饰)
+        ReckonObj.SetComponentMode(ComponentType.OutWallDeco)
     End Sub
     '柱装饰
     Private Sub mnLayPoleDeco_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnLayPoleDeco.Click
-        ReckonObj.SetComponentMode(ComponentType.布置柱装饰)
+        ReckonObj.SetComponentMode(ComponentType.LabPoleDeco)
     End Sub
 
 
     Private Sub 梁侧装饰ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 梁侧装饰ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.梁侧面装饰)
+        ReckonObj.SetComponentMode(ComponentType.GirderDeco)
     End Sub
 
     '绘制装饰
     Private Sub 绘制装饰ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 绘制装饰ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.绘制装饰)
+        ReckonObj.SetComponentMode(ComponentType.DrawDeco)
     End Sub
     '楼地面装饰
     Private Sub 楼地面ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 楼地面ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.楼地面装饰)
+        ReckonObj.SetComponentMode(ComponentType.FloorGroundDeco)
     End Sub
     '天棚
     Private Sub 天棚ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 天棚ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.设置天棚)
+        ReckonObj.SetComponentMode(ComponentType.CeilingDeco)
     End Sub
 
     Private Sub 屋面装饰ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 屋面装饰ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.布置屋面)
+        ReckonObj.SetComponentMode(ComponentType.WMDeco)
     End Sub
 
     '屋面变斜
     Private Sub 屋面变斜ToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 屋面变斜ToolStripMenuItem1.Click
-        ReckonObj.SetComponentMode(ComponentType.屋面变斜)
+        ReckonObj.SetComponentMode(ComponentType.TipHomeHight)
     End Sub
 
     '屋面起卷
     Private Sub 屋面起卷ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 屋面起卷ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.布置屋面起卷)
+        ReckonObj.SetComponentMode(ComponentType.WMQJ)
     End Sub
 
     '生成建筑面积
     Private Sub 生成建筑面积ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 生成建筑面积ToolStripMenuItem.Click
-        ' This uses the same mode as 绘制建筑面积 below. Both menu items enter ComponentType.建筑面积.
-        ReckonObj.SetComponentMode(ComponentType.建筑面积)
+        ' This uses the same mode as 绘制建筑面积 below. Both menu items enter ComponentType.JZMJ.
+        ReckonObj.SetComponentMode(ComponentType.JZMJ)
     End Sub
     '建筑面积系数调整
     Private Sub 建筑面积系数调整ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 建筑面积系数调整ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.建筑面积系数)
+        ReckonObj.SetComponentMode(ComponentType.JZMJXS)
     End Sub
 
     '布置平整场地
     Private Sub 布置平整场地ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 布置平整场地ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.平整场地)
+        ReckonObj.SetComponentMode(ComponentType.PZCD)
     End Sub
     '分割建筑面积 
     Private Sub 分割建筑面积ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 分割建筑面积ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.分割建筑面积)
+        ReckonObj.SetComponentMode(ComponentType.FGJZMJ)
     End Sub
     '绘制外脚手架
     Private Sub 绘制外脚手架ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 绘制外脚手架ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.外墙脚手架)
+        ReckonObj.SetComponentMode(ComponentType.WQJSJ)
     End Sub
     '踢脚线
     Private Sub 踢脚线ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 踢脚线ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.踢脚线)
+        ReckonObj.SetComponentMode(ComponentType.TJXDeco)
     End Sub
     '绘制建筑面积
     Private Sub 绘制建筑面积ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 绘制建筑面积ToolStripMenuItem.Click
         ' This uses the same mode as 生成建筑面积 above.
-        ReckonObj.SetComponentMode(ComponentType.建筑面积)
+        ReckonObj.SetComponentMode(ComponentType.JZMJ)
     End Sub
     '外墙脚手架系数
     Private Sub 外墙脚手架系数ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 外墙脚手架系数ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.外墙脚手架系数)
+        ReckonObj.SetComponentMode(ComponentType.JSJXS)
     End Sub
     '布置通槽
     Private Sub mnDrawTJ_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnDrawTJ.Click
-        ReckonObj.SetComponentMode(ComponentType.通槽绘制)
+        ReckonObj.SetComponentMode(ComponentType.DrawTTJ)
     End Sub
     '布置独基承台
     Private Sub 独基承台ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 独基承台ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.独基承台)
+        ReckonObj.SetComponentMode(ComponentType.DJCT)
     End Sub
     Private Sub 独基承台偏心ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 独基承台偏心ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.独基承台偏心)
+        ReckonObj.SetComponentMode(ComponentType.DJCTOff)
     End Sub
     '独基承台转角
     Private Sub 独基承台转角ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 独基承台转角ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.独基承台转角)
+        ReckonObj.SetComponentMode(ComponentType.DJCTEddy)
     End Sub
     '布满堂基
     Private Sub 布满堂基ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 布满堂基ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.布置筏板)
+        ReckonObj.SetComponentMode(ComponentType.MTJ)
     End Sub
     '绘制基础梁
     Private Sub 绘制基础梁ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 绘制基础梁ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.基础梁绘制)
+        ReckonObj.SetComponentMode(ComponentType.JCL)
     End Sub
 
 
     '布置圈梁
     Private Sub 布置圈梁ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 布置圈梁ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.布置圈梁)
+        ReckonObj.SetComponentMode(ComponentType.LabLoopGirder)
     End Sub
     '布置反梁
     Private Sub 布置反梁ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 布置反梁ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.布置反梁)
+        ReckonObj.SetComponentMode(ComponentType.LabReverseGirder)
     End Sub
 
 
     '布置过梁
     Private Sub 布置过梁ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 布置过梁ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.布置过梁)
+        ReckonObj.SetComponentMode(ComponentType.LabCrossGirder)
     End Sub
     '自动布置过梁
     Private Sub 自动布置过梁ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 自动布置过梁ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.自动布置过梁)
+        ReckonObj.SetComponentMode(ComponentType.AutoGirder)
 
 
     End Sub
     '过梁搁置
     Private Sub 过梁搁置ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 过梁搁置ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.设置过梁搭接)
+        ReckonObj.SetComponentMode(ComponentType.GirderLay)
 
     End Sub
     '布置窗台
     Private Sub 布置窗台ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 布置窗台ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.布置窗台)
+        ReckonObj.SetComponentMode(ComponentType.DrawCT)
     End Sub
     '窗台搁置
     Private Sub 窗台搁置ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 窗台搁置ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.布置窗台的搭接)
+        ReckonObj.SetComponentMode(ComponentType.CTLay)
     End Sub
 
     Private Sub ToolStripBtnFZX_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripBtnFZX.Click
-        ReckonObj.SetComponentMode(ComponentType.砖墙放坡线)
+        ReckonObj.SetComponentMode(ComponentType.Assistanc)
     End Sub
 End Class

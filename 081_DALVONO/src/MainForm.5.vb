@@ -15,7 +15,7 @@ Partial Public Class MainForm
 
 #Region "菜单工具栏相应函数"
     Private Sub Btnycxs_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btnycxs.Click
-        ReckonObj.SetComponentMode(ComponentType.compForceConfirm)
+        ReckonObj.SetComponentMode(ComponentType.YCXS)
     End Sub
 
     ''' <summary>
@@ -32,7 +32,7 @@ Partial Public Class MainForm
         CtlProper.ComboType.Enabled = True
         CtlProper.ComboClass.Enabled = True
 
-        ReckonObj.SetComponentMode(ComponentType.compNone)
+        ReckonObj.SetComponentMode(ComponentType.None)
         Dim FormulaClass As New FormulaClass
         FormulaClass.ShowProperDlg(SysPath, dbData, CadObj)
     End Sub
@@ -207,7 +207,7 @@ Partial Public Class MainForm
         layer = PaperClass.Getlayerfrom(combofloor.Text)
         CPT3D.floornum = layer
 
-        ReckonObj.SetComponentMode(ComponentType.compAreaCPT3D)
+        ReckonObj.SetComponentMode(ComponentType.Area3D)
         AreaCPT3DClass.CPT3D = CPT3D
     End Sub
     Private Sub TreeLayer3D_AfterCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles TreeLayer3D.AfterCheck
@@ -220,7 +220,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub btnDeleWallcloseLine_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripbtnDeleWallcloseLine.Click
-        ReckonObj.SetComponentMode(ComponentType.compDelBitParts)
+        ReckonObj.SetComponentMode(ComponentType.WallCloseLine)
     End Sub
 
     ''' <summary>
@@ -249,7 +249,7 @@ Partial Public Class MainForm
 
 
     Private Sub toolbtnJX_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles toolbtnJX.Click
-        ReckonObj.SetComponentMode(ComponentType.compJXPaint)
+        ReckonObj.SetComponentMode(ComponentType.JX)
     End Sub
 
     ''' <summary>
@@ -276,7 +276,7 @@ Partial Public Class MainForm
     ''' </summary>
     Private Sub 导入CAD文件ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 导入CAD文件ToolStripMenuItem.Click
         SetNoneState()
-        ReckonObj.SetComponentMode(ComponentType.compReadDwg)
+        ReckonObj.SetComponentMode(ComponentType.CAD)
         Dim CADForm As New InForm
         CADForm.init(ReckonObj, CadObj, dbData, TreeCADLayer)
         CADForm.Owner = Me
@@ -285,7 +285,7 @@ Partial Public Class MainForm
 
     Private Sub 转化轴网ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 转化轴网ToolStripMenuItem.Click
         SetNoneState()
-        ReckonObj.SetComponentMode(ComponentType.compReadAxis)
+        ReckonObj.SetComponentMode(ComponentType.AxisChangle)
     End Sub
 
     Private Sub BtnCadOut_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripBtnCadOut.Click
@@ -541,16 +541,16 @@ Partial Public Class MainForm
     End Sub
     Private Sub 转换柱ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 转换柱ToolStripMenuItem.Click
         SetNoneState()
-        ReckonObj.SetComponentMode(ComponentType.compColumns)
+        ReckonObj.SetComponentMode(ComponentType.PoleChangle)
     End Sub
 
     Private Sub 转化梁ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 转化梁ToolStripMenuItem.Click
         SetNoneState()
-        ReckonObj.SetComponentMode(ComponentType.compLiang)
+        ReckonObj.SetComponentMode(ComponentType.GirderChangle)
     End Sub
     Private Sub 转化基础梁ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 转化基础梁ToolStripMenuItem.Click
         SetNoneState()
-        ReckonObj.SetComponentMode(ComponentType.compBasisBeam)
+        ReckonObj.SetComponentMode(ComponentType.JCLChangle)
     End Sub
     ''' <summary>
     ''' A form shown with ShowDialog is not disposed on close, so it is disposed here once it
@@ -558,7 +558,7 @@ Partial Public Class MainForm
     ''' </summary>
     Private Sub 转化表ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 转化表ToolStripMenuItem.Click
         SetNoneState()
-        ReckonObj.SetComponentMode(ComponentType.compReadDwg)
+        ReckonObj.SetComponentMode(ComponentType.CAD)
         Dim frm As New TableForm
         frm.Init(CadObj, ReckonObj)
         frm.Owner = Me
@@ -569,7 +569,7 @@ Partial Public Class MainForm
     End Sub
     Private Sub MenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItemDLJC.Click
         SetNoneState()
-        ReckonObj.SetComponentMode(ComponentType.计算底脚轮廓)
+        ReckonObj.SetComponentMode(ComponentType.DLJChangle)
     End Sub
 
     ''' <summary>
@@ -577,7 +577,7 @@ Partial Public Class MainForm
     ''' </summary>
     Private Sub 转化墙ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 转化墙ToolStripMenuItem.Click
         SetNoneState()
-        ReckonObj.SetComponentMode(ComponentType.compReadDwg)
+        ReckonObj.SetComponentMode(ComponentType.CAD)
         Dim frm As New WallForm
         frm.Owner = Me
         frm.Init(ReckonObj.CadObj, ReckonObj, TreeCADLayer)
@@ -589,10 +589,10 @@ Partial Public Class MainForm
 
     Private Sub 转化门窗洞ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 转化门窗洞ToolStripMenuItem.Click
         SetNoneState()
-        ReckonObj.SetComponentMode(ComponentType.compReadDoor)
+        ReckonObj.SetComponentMode(ComponentType.MCDChangle)
     End Sub
     Private Sub btnfindOverGraphy_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripbtnfindOverGraphy.Click
-        ReckonObj.SetComponentMode(ComponentType.compFindNoClose)
+        ReckonObj.SetComponentMode(ComponentType.GraphyOver)
     End Sub
     Private Sub BtnrePair_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnrePair.Click
         RePairClass.RePairProject(g_Projectdb)
@@ -718,7 +718,7 @@ Partial Public Class MainForm
         CtlProper.ComboType.Enabled = True
         CtlProper.ComboClass.Enabled = True
 
-        ReckonObj.SetComponentMode(ComponentType.compSplitLine)
+        ReckonObj.SetComponentMode(ComponentType.LineCPTBreak)
 
     End Sub
 
@@ -737,7 +737,7 @@ Partial Public Class MainForm
     Private Sub ToolStripBtnLineUnion_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripBtnLineUnion.Click
         CtlProper.ComboType.Enabled = True
         CtlProper.ComboClass.Enabled = True
-        ReckonObj.SetComponentMode(ComponentType.compLineUnion)
+        ReckonObj.SetComponentMode(ComponentType.LineCPTUnion)
     End Sub
 
     ''' <summary>

@@ -80,7 +80,7 @@ Partial Public Class MainForm
 
     '旋转
     Private Sub btnCADRotate_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCADRotate.Click
-        ReckonObj.SetComponentMode(ComponentType.CPTRotate)
+        ReckonObj.SetComponentMode(ComponentType.Rotate)
 
     End Sub
 
@@ -90,13 +90,13 @@ Partial Public Class MainForm
         CtlProper.ComboClass.Enabled = True
 
 
-        ReckonObj.SetComponentMode(ComponentType.CPTSigleVisible)
+        ReckonObj.SetComponentMode(ComponentType.YCXS)
 
     End Sub
 
     Private Sub tztqd_ButtonClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tqdtz.Click
         '单构件砼强度
-        ReckonObj.SetComponentMode(ComponentType.CPTTZTQD)
+        ReckonObj.SetComponentMode(ComponentType.TQDTZ)
 
     End Sub
 
@@ -134,7 +134,7 @@ Partial Public Class MainForm
 
 
     Private Sub ToolStripButton4_Click(sender As Object, e As EventArgs) Handles ToolStripBtnLKD.Click
-        ReckonObj.SetComponentMode(ComponentType.cptlkd)
+        ReckonObj.SetComponentMode(ComponentType.GirderKD)
     End Sub
 
 
@@ -268,15 +268,15 @@ Partial Public Class MainForm
 
 
     Private Sub 查看属性ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 查看属性ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.CPTVIEWPROPER)
+        ReckonObj.SetComponentMode(ComponentType.CKGJSX)
     End Sub
 
     Private Sub 冻结图层ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 冻结图层ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.FreezeLayer)
+        ReckonObj.SetComponentMode(ComponentType.DJCADLay)
     End Sub
 
 
     Private Sub btn3DRotate_Click(sender As Object, e As EventArgs) Handles btn3DRotate.Click
-        ReckonObj.SetComponentMode(ComponentType.CPT3Drotate)
+        ReckonObj.SetComponentMode(ComponentType.CAD3DRotate)
     End Sub
 End Class

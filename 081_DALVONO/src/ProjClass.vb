@@ -47,7 +47,7 @@ Public Class ProjClass '工程类有新建打开另存为等操作
         Dim pathName As String = ProjSaveFileDialog.FileName
         ' The name is the text after the last backslash with ".sdf" removed, so "...\Tower.sdf"
         ' gives "Tower".
-        Dim projName As String = pathName.Substring(pathName.LastIndexOf("\") + 1).Replace(".sdf", "")
+        Dim projName As String = pathName.Substring(pathName.LastIndexOfAny("\/".ToCharArray()) + 1).Replace(".sdf", "")
         ' Here ProjectPath is the project folder with no trailing backslash. OpenProj later resets
         ' it to a folder path ending in "\".
         PubProc.ProjectPath = ProjSaveFileDialog.FileName.Replace(".sdf", "")
@@ -111,7 +111,7 @@ Public Class ProjClass '工程类有新建打开另存为等操作
             dbData.SqlParameters.Add(CInt(dsout.Tables(0).Rows(0).Item(0)))
         End If
 
-        dbData.SqlParameters.Add(MainFile.Substring(MainFile.LastIndexOf("\") + 1).Replace(".sdf", ""))
+        dbData.SqlParameters.Add(MainFile.Substring(MainFile.LastIndexOfAny("\/".ToCharArray()) + 1).Replace(".sdf", ""))
         dbData.SqlParameters.Add(MainFile)
         If Not dbData.ExecSQLPara("insert into sys_project(id, name, path) values(?, ?, ?)", True, "写入项目信息") Then
             Return False
@@ -135,9 +135,9 @@ Public Class ProjClass '工程类有新建打开另存为等操作
         ' early Return False leaves it empty.
         PubProc.g_lastMainFile = ""
         CadObj.DelLayer(-1)
-        ' The trailing backslash is kept so file names like "CadEmpty.DAM" or layerno & ".dam" can
+        ' The trailing backslash is kept so file names like "CadEmpty.DAM" or layerno & ".DAM" can
         ' be appended directly.
-        PubProc.ProjectPath = MainFile.Substring(0, MainFile.LastIndexOf("\") + 1)
+        PubProc.ProjectPath = MainFile.Substring(0, MainFile.LastIndexOfAny("\/".ToCharArray()) + 1)
         CadObj.proc3D.projPath = PubProc.ProjectPath
         If Not CadObj.AddLayer(PubProc.ProjectPath & "CadEmpty.DAM", "back", 1, -1) Then
             MsgBox("载入图层数据不成功")
@@ -175,7 +175,7 @@ Public Class ProjClass '工程类有新建打开另存为等操作
                 End If
                 For Each frow In fnoDataSet.Tables(0).Rows
                     ' A layer number packs paper id and fno: paper 3 with fno 12 gives 300012,
-                    ' read from "300012.dam". This only works while fno stays below 100000.
+                    ' read from "300012.DAM". This only works while fno stays below 100000.
                     paperid = CInt(paperrow("id")) * 100000 + CInt(frow("fno"))
                     OpenLayer(CInt(paperrow("id")) * 100000, CInt(frow("fno")))
                 Next
@@ -223,11 +223,11 @@ Public Class ProjClass '工程类有新建打开另存为等操作
         Dim frow As DataRow
         Dim layerno As Integer = id + fno
         ' A missing layer file is not an error and the layer is skipped quietly.
-        If Not File.Exists(PubProc.ProjectPath & layerno & ".dam") Then
+        If Not File.Exists(PubProc.ProjectPath & layerno & ".DAM") Then
             Exit Sub
         End If
 
-        If Not CadObj.AddLayer(PubProc.ProjectPath & layerno & ".dam", CStr(layerno), layerno, -1) Then
+        If Not CadObj.AddLayer(PubProc.ProjectPath & layerno & ".DAM", CStr(layerno), layerno, -1) Then
             MsgBox("载入图层数据" & fno & "不成功")
             Exit Sub
         End If
@@ -352,8 +352,8 @@ Public Class ProjClass '工程类有新建打开另存为等操作
         For Each cadrow In cadTable.Tables(0).Rows
             ' CAD layers use the same packing, with PubProc.CADpaperid as the paper part.
             layerno = PubProc.CADpaperid * 100000 + CInt(cadrow("fno"))
-            If File.Exists(PubProc.ProjectPath & layerno & ".dam") Then
-                If Not CadObj.AddLayer(PubProc.ProjectPath & layerno & ".dam", CStr(layerno), layerno, -1) Then
+            If File.Exists(PubProc.ProjectPath & layerno & ".DAM") Then
+                If Not CadObj.AddLayer(PubProc.ProjectPath & layerno & ".DAM", CStr(layerno), layerno, -1) Then
                     MsgBox("载入图层数据" & layerno & "不成功")
                     Exit Sub
                 End If
@@ -466,7 +466,7 @@ Public Class ProjClass '工程类有新建打开另存为等操作
         ProjSaveFileDialog.Title = "工程另存为"
         If ProjSaveFileDialog.ShowDialog = Windows.Forms.DialogResult.Cancel Then Return False
         Dim projName As String = ProjSaveFileDialog.FileName
-        projName = projName.Substring(projName.LastIndexOf("\") + 1).Replace(".sdf", "")
+        projName = projName.Substring(projName.LastIndexOfAny("\/".ToCharArray()) + 1).Replace(".sdf", "")
         ' The target folder is the chosen file name without ".sdf", and it must not exist yet.
         Dim projpathname As String = ProjSaveFileDialog.FileName.Replace(".sdf", "")
         If Directory.Exists(projpathname) Then

@@ -21,8 +21,8 @@
 //     <Room id="16" name="..." number="101" level="2"> CURVE ... </Room>
 //     <WallFoundationType id="17" name="..." width="600" thickness="300"/>   <WallFoundation id="18" type="17" wall="5"/>
 //     <Pipe id="19" level="2" from="..." to="..." diameter="100"/>   <Duct id="20" level="2" from to width="400" height="200"/>
-//     <TextNoteType id="21" name="..."/>   <ViewPlan id="22" name="..." level="2"/>   <TextNote id="23" type="21" view="22" at="..." text="..."/>
-//     <DataStorage id="24" name="..."/>
+//     <TextNoteType id="21" name="..."/>   <ViewPlan id="22" name="..." level="2" [type="25"]/>   <TextNote id="23" type="21" view="22" at="..." text="..."/>
+//     <DataStorage id="24" name="..."/>   <ViewFamilyType id="25" name="..." family="FloorPlan"/>
 //     <Join a="5" b="11"/>                                        a geometry join
 //   </Model>
 // CURVE is <Line from="..." to="..."/> or <Arc from="..." to="..." through="..."/>. Any element may hold
@@ -64,7 +64,7 @@ namespace Autodesk.Revit.DB
         }
 
         private static bool IsTypeTag(string tag) =>
-            tag == "Level" || tag == "ProjectInfo" || tag == "WallType" || tag == "FloorType" || tag == "Family" || tag == "WallFoundationType" || tag == "TextNoteType";
+            tag == "Level" || tag == "ProjectInfo" || tag == "WallType" || tag == "FloorType" || tag == "Family" || tag == "WallFoundationType" || tag == "TextNoteType" || tag == "ViewFamilyType";
 
         private static void ReadOne(Document doc, XElement x)
         {
@@ -133,7 +133,8 @@ namespace Autodesk.Revit.DB
                     run.LoadLevel(Id(x, "level"));
                     e = run; break;
                 case "TextNoteType": e = new TextNoteType(); break;
-                case "ViewPlan": e = new ViewPlan((Level)doc.GetElement(Id(x, "level"))); break;
+                case "ViewPlan": var vp = new ViewPlan((Level)doc.GetElement(Id(x, "level"))); if (x.Attribute("type") != null) vp.LoadTypeId(Id(x, "type")); e = vp; break;
+                case "ViewFamilyType": e = new ViewFamilyType((ViewFamily)Enum.Parse(typeof(ViewFamily), (string)x.Attribute("family"))); break;
                 case "TextNote":
                     var tn = new TextNote { OwnerViewId = Id(x, "view") };
                     tn.Location = new LocationPoint(Point(x, "at"), Deg(x, "rotation")) { Owner = tn };
@@ -316,7 +317,8 @@ namespace Autodesk.Revit.DB
                         m.Shape == ConnectorProfileType.Round ? A("diameter", m.Diameter) : null,
                         m.Shape != ConnectorProfileType.Round ? A("width", m.Width) : null, m.Shape != ConnectorProfileType.Round ? A("height", m.Height) : null), e);
                 case TextNoteType _: return Common(new XElement("TextNoteType"), e);
-                case ViewPlan v: return Common(new XElement("ViewPlan", I("level", v.GenLevel?.Id)), e);
+                case ViewPlan v: return Common(new XElement("ViewPlan", I("level", v.GenLevel?.Id), I("type", v.GetTypeId())), e);
+                case ViewFamilyType vft: return Common(new XElement("ViewFamilyType", new XAttribute("family", vft.ViewFamily)), e);
                 case TextNote t: return Common(new XElement("TextNote", I("type", t.GetTypeId()), I("view", t.OwnerViewId), P("at", t.Coord),
                     D("rotation", ((LocationPoint)t.Location).Rotation), new XAttribute("text", t.Text)), e);
                 case DataStorage _: return Common(new XElement("DataStorage"), e);

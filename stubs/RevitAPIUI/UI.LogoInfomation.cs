@@ -12,6 +12,14 @@ namespace Autodesk.Revit.UI
         /// <summary>Nothing to redraw: the stand-in shows no view.</summary>
         public void RefreshActiveView() { }
     }
+
+    public partial class UIApplication
+    {
+        /// <summary>A view became active: the stand-in has no user who switches views, so it is never raised.</summary>
+#pragma warning disable CS0067
+        public event EventHandler<Events.ViewActivatedEventArgs> ViewActivated;
+#pragma warning restore CS0067
+    }
 }
 
 namespace Autodesk.Revit.UI.Selection

@@ -19,5 +19,10 @@ Namespace My
         Protected Overrides Sub OnCreateMainForm()
             Me.MainForm = Global.DALVONO.MainForm
         End Sub
+
+        <Global.System.Diagnostics.DebuggerStepThroughAttribute()> _
+        Protected Overrides Sub OnCreateSplashScreen()
+            Me.SplashScreen = Global.DALVONO.SplashScreenYD
+        End Sub
     End Class
 End Namespace

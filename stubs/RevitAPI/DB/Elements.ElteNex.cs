@@ -110,7 +110,7 @@ namespace Autodesk.Revit.DB.Electrical
         internal WireType() : base(BuiltInCategory.OST_Wire) { }
     }
 
-    public partial class CableTrayType : ElementType
+    public partial class CableTrayType : MEPCurveType
     {
         internal CableTrayType() : base(BuiltInCategory.OST_CableTray) { }
     }

@@ -194,7 +194,7 @@ namespace Autodesk.Revit.DB
     /// <summary>Binds a parameter to instances of the categories.</summary>
     public partial class InstanceBinding
     {
-        internal InstanceBinding(CategorySet categories) { Categories = categories; }
+        public InstanceBinding(CategorySet categories) { Categories = categories; }
         public CategorySet Categories { get; }
     }
 

@@ -151,7 +151,7 @@ namespace Autodesk.Revit.DB
     public partial class Mesh : GeometryObject
     {
         internal readonly List<XYZ> Points = new List<XYZ>();
-        public IList<XYZ> Vertices => Points.ToList();
+        public IList<XYZ> Vertices => Points.Where((p, i) => !Points.Take(i).Any(q => q.IsAlmostEqualTo(p))).ToList();  // each corner once
         public int NumTriangles => Points.Count / 3;
     }
 

@@ -17,14 +17,15 @@ namespace Autodesk.Revit.DB
 
     public partial class Element
     {
-        /// <summary>The element's parameters keyed by name (the first of a name), in the order they were added.</summary>
+        /// <summary>The element's parameters keyed by name (the first of a name), in the order they were added. Built-in
+        /// parameters carry their API names here, not the names a user sees, so they are not keyed by name.</summary>
         public ParameterMap ParametersMap
         {
             get
             {
                 var map = new ParameterMap();
                 foreach (var p in Params.Items)
-                    if (!map.Contains(p.Definition.Name)) map.Items.Add(new KeyValuePair<string, Parameter>(p.Definition.Name, p));
+                    if (p.BuiltIn == BuiltInParameter.INVALID && !map.Contains(p.Definition.Name)) map.Items.Add(new KeyValuePair<string, Parameter>(p.Definition.Name, p));
                 return map;
             }
         }

@@ -264,7 +264,7 @@ namespace Autodesk.Revit.DB
 
     // ---------------------------------------------------------------- MEP
     /// <summary>What a connector is; 32 (the kind the program skips as no end point) is a logical connector.</summary>
-    public enum ConnectorType { Invalid = 0, End = 1, Curve = 2, Logical = 32 }
+    public enum ConnectorType { Invalid = 0, End = 1, Curve = 2, Physical = 19, Logical = 32 }
 
     public partial class Connector
     {
@@ -306,7 +306,7 @@ namespace Autodesk.Revit.DB.Mechanical
         public PartType PartType { get; }
     }
 
-    public partial class DuctType : ElementType
+    public partial class DuctType : MEPCurveType
     {
         internal DuctType() : base(BuiltInCategory.OST_DuctCurves) { }
     }
@@ -314,7 +314,7 @@ namespace Autodesk.Revit.DB.Mechanical
 
 namespace Autodesk.Revit.DB.Plumbing
 {
-    public partial class PipeType : ElementType
+    public partial class PipeType : MEPCurveType
     {
         internal PipeType() : base(BuiltInCategory.OST_PipeCurves) { }
     }

@@ -15,6 +15,10 @@ namespace Autodesk.Revit.DB
     /// <summary>A leader line of an annotation.</summary>
     public partial class Leader
     {
+        internal Leader(XYZ end, XYZ elbow) { End = end; Elbow = elbow; }
+        /// <summary>Where the leader points (its free end).</summary>
+        public XYZ End { get; set; }
+        public XYZ Elbow { get; set; }
     }
 
     /// <summary>An assembly: a group of member elements under an assembly type.</summary>
@@ -23,6 +27,78 @@ namespace Autodesk.Revit.DB
         /// <summary>The assemblies' category (OST_Assemblies; not among the stand-in's named categories).</summary>
         internal const BuiltInCategory Assemblies = (BuiltInCategory)(-2000267);
         internal AssemblyInstance() : base(Assemblies) { }
+        internal readonly List<ElementId> Members = new List<ElementId>();
+        public ElementId NamingCategoryId { get; internal set; } = ElementId.InvalidElementId;
+
+        /// <summary>Makes an assembly of the elements under a new assembly type named after the naming category
+        /// (inside a transaction).</summary>
+        public static AssemblyInstance Create(Document document, ICollection<ElementId> assemblyMemberIds, ElementId namingCategoryId)
+        {
+            if (assemblyMemberIds == null || assemblyMemberIds.Count == 0) throw new Exceptions.ArgumentException("An assembly needs members.");
+            var catName = document.Elements.Values.Select(e => e.Category).FirstOrDefault(c => c != null && c.Id == namingCategoryId)?.Name ?? "组合";
+            var type = new AssemblyType();
+            int n = 1;
+            while (document.Elements.Values.OfType<AssemblyType>().Any(t => t.Name == catName + " " + n.ToString("000"))) n++;
+            type.LoadName(catName + " " + n.ToString("000"));
+            document.Add(type);
+            var inst = new AssemblyInstance { NamingCategoryId = namingCategoryId };
+            inst.LoadTypeId(type.Id);
+            inst.Members.AddRange(assemblyMemberIds);
+            return document.Add(inst);
+        }
+
+        public ICollection<ElementId> GetMemberIds() => Members.ToList();
+
+        /// <summary>The name of the assembly's type; a name that another assembly type holds puts the assembly under
+        /// that type.</summary>
+        public string AssemblyTypeName
+        {
+            get => Document?.GetElement(GetTypeId())?.Name ?? "";
+            set
+            {
+                var same = Document.Elements.Values.OfType<AssemblyType>().FirstOrDefault(t => t.Name == value && t.Id != GetTypeId());
+                if (same != null) ChangeTypeId(same.Id);
+                else Document.GetElement(GetTypeId()).Name = value;
+            }
+        }
+        public override string Name { get => AssemblyTypeName; set => AssemblyTypeName = value; }
+    }
+
+    public enum AssemblyDetailViewOrientation
+    {
+        ElevationTop = 0, ElevationBottom = 1, ElevationLeft = 2, ElevationRight = 3, ElevationFront = 4, ElevationBack = 5,
+        DetailSectionA = 6, DetailSectionB = 7, HorizontalDetail = 8
+    }
+
+    public partial class View
+    {
+        internal ElementId AssemblyOwnerId = ElementId.InvalidElementId;
+        /// <summary>True for the views made for an assembly.</summary>
+        public bool IsAssemblyView => AssemblyOwnerId != ElementId.InvalidElementId;
+        public ElementId AssociatedAssemblyInstanceId => AssemblyOwnerId;
+    }
+
+    /// <summary>The views of an assembly (inside a transaction), named after the assembly's type.</summary>
+    public static partial class AssemblyViewUtils
+    {
+        public static View3D Create3DOrthographic(Document document, ElementId assemblyInstanceId)
+        {
+            var a = Assembly(document, assemblyInstanceId);
+            var v = new View3D { AssemblyOwnerId = a.Id };
+            v.LoadName(ViewPlan.UniqueViewName(document, "三维视图: " + a.AssemblyTypeName));
+            return document.Add(v);
+        }
+
+        public static ViewSection CreateDetailSection(Document document, ElementId assemblyInstanceId, AssemblyDetailViewOrientation direction)
+        {
+            var a = Assembly(document, assemblyInstanceId);
+            var v = new ViewSection { AssemblyOwnerId = a.Id };
+            v.LoadName(ViewPlan.UniqueViewName(document, direction + ": " + a.AssemblyTypeName));
+            return document.Add(v);
+        }
+
+        private static AssemblyInstance Assembly(Document document, ElementId id) =>
+            document.GetElement(id) as AssemblyInstance ?? throw new Exceptions.ArgumentException("The id is not an assembly instance.");
     }
 
     public partial class AssemblyType : ElementType
@@ -141,5 +217,98 @@ namespace Autodesk.Revit.DB
                 else if (g is GeometryInstance gi) foreach (var x in Solids(gi.GetInstanceGeometry())) yield return x;
             }
         }
+    }
+
+    public partial class MEPCurve
+    {
+        /// <summary>The system of the run: the runs connected to it, end to end.</summary>
+        public MEPSystem MEPSystem
+        {
+            get
+            {
+                MEPSystem sys = this is Plumbing.Pipe ? new Plumbing.PipingSystem() : (MEPSystem)new Mechanical.MechanicalSystem();
+                var seen = new HashSet<int>();
+                var todo = new Stack<Element>(); todo.Push(this);
+                while (todo.Count > 0)
+                {
+                    var e = todo.Pop();
+                    if (!seen.Add(e.Id.IntegerValue)) continue;
+                    sys.Network.Insert(e);
+                    var cm = (e as MEPCurve)?.ConnectorManager ?? (e as FamilyInstance)?.MEPModel?.ConnectorManager;
+                    if (cm == null) continue;
+                    foreach (Connector c in cm.Connectors)
+                        foreach (Connector o in c.AllRefs)
+                            if (o.Owner != null) todo.Push(o.Owner);
+                }
+                return sys;
+            }
+        }
+    }
+
+    public partial class MEPSystem
+    {
+        internal readonly ElementSet Network = new ElementSet();
+    }
+
+    public partial class IndependentTag
+    {
+        /// <summary>The tag's label: the name of the element it tags.</summary>
+        public string TagText => Document?.GetElement(TaggedLocalElementId)?.Name ?? "";
+    }
+
+    public partial class CurveElement
+    {
+        /// <summary>The line style the curve is drawn with (its category's style).</summary>
+        public Element LineStyle
+        {
+            get
+            {
+                var cat = Category;
+                return Document?.Elements.Values.OfType<GraphicsStyle>().FirstOrDefault(g => g.GraphicsStyleCategory == cat)
+                       ?? Document?.Elements.Values.OfType<GraphicsStyle>().FirstOrDefault();
+            }
+        }
+    }
+
+    public partial class Dimension
+    {
+        private string _prefix = "";
+        public string Prefix { get => _prefix; set { var o = _prefix; Document?.Journal(() => _prefix = o); _prefix = value; } }
+    }
+
+    public partial class Transform
+    {
+        /// <summary>The basis vectors by index: 0 X, 1 Y, 2 Z.</summary>
+        public XYZ Basis(int index) => index == 0 ? BasisX : index == 1 ? BasisY : index == 2 ? BasisZ : throw new Exceptions.ArgumentOutOfRangeException(nameof(index));
+    }
+
+    /// <summary>A sweep of a family: a profile family type swept along a path. The stand-in makes none itself; a
+    /// family definition may hold them.</summary>
+    public partial class Sweep : GenericForm
+    {
+        internal Sweep(Solid body, bool isSolid, FamilySymbolProfile profile) : base(body, isSolid) { ProfileSymbol = profile; }
+        public FamilySymbolProfile ProfileSymbol { get; }
+    }
+
+    /// <summary>The profile of a sweep: a profile family type.</summary>
+    public partial class FamilySymbolProfile
+    {
+        internal FamilySymbolProfile(FamilySymbol profile) { Profile = profile; }
+        public FamilySymbol Profile { get; }
+    }
+
+    public static partial class LabelUtils
+    {
+        /// <summary>The name the host shows for a parameter group.</summary>
+        public static string GetLabelFor(BuiltInParameterGroup parameterGroup) => parameterGroup.ToString();
+    }
+}
+
+namespace Autodesk.Revit.DB.Plumbing
+{
+    public partial class PipingSystem
+    {
+        /// <summary>The runs and fittings of the system.</summary>
+        public ElementSet PipingNetwork => Network;
     }
 }

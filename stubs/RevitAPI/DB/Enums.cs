@@ -17,7 +17,7 @@ namespace Autodesk.Revit.DB
         OST_Doors = -2900005,
         OST_Windows = -2900006,
         OST_Furniture = -2900007,
-        OST_GenericModel = -2900008,
+        OST_GenericModel = -2000151,  // 040 (DeleteHanger) compares -2000151 and -2001140: the generic-model and mechanical-equipment categories
         OST_Stairs = -2900009,
         OST_Ramps = -2900010,
         OST_StairsRailing = -2900011,
@@ -79,7 +79,7 @@ namespace Autodesk.Revit.DB
         OST_Curtain_Systems = -2904502,  // 045
         OST_SpecialityEquipment = -2904503,  // 045
         OST_ElectricalEquipment = -2904504,  // 045
-        OST_MechanicalEquipment = -2904505,  // 045
+        OST_MechanicalEquipment = -2001140,  // 045; 040 compares -2001140
         OST_PRSectionBox = -2906101,  // 061
         OST_Cameras = -2906102,  // 061
         OST_Sprinklers = -2906103,  // 061
@@ -234,5 +234,6 @@ namespace Autodesk.Revit.DB
         RBS_SYSTEM_CLASSIFICATION_PARAM = -1906106,  // 061
         RBS_PIPE_SEGMENT_PARAM = -1906107,  // 061
         VIEW_DISCIPLINE = -1906108,  // 061
+        MATERIAL_ID_PARAM = -1906901, VIEW_DETAIL_LEVEL = -1906902, ELEM_SOLID_USAGE_TYPE = -1906903,  // 069
     }
 }

@@ -25,6 +25,8 @@ Partial Public Class FormulaForm
 
         Dim pub_cpt_gjdataset As DataSet = Nothing, n As Integer
         pub_cpt_gjsql = "select * from pub_cpt_gj where flag =@flag order by orderid"
+        ' @flag, here and in the fee-table queries below, is the project's calculation mode, CalcModeFlag.
+        g_db.SqlParameters.Add(CalcModeFlag)
         If g_db.QueryInterfacePara(pub_cpt_gjsql, pub_cpt_gjdataset, "计算模式") Then
             ' An empty result leaves the grid empty because it was cleared at the start.
             If pub_cpt_gjdataset.Tables(0).Rows.Count = 0 Then Exit Sub
@@ -41,6 +43,7 @@ Partial Public Class FormulaForm
         Dim mydataset As DataSet = Nothing
         Dim mysql As String = "select fb from pub_MaterialCxs where flag =@flag group by fb"
         g_db.SqlParameters.Clear()
+        g_db.SqlParameters.Add(CalcModeFlag)
         If g_db.QueryInterfacePara(mysql, mydataset, "计算模式") Then
             If mydataset Is Nothing Then Exit Sub
             If mydataset.Tables(0).Rows.Count = 0 Then Exit Sub
@@ -63,6 +66,7 @@ Partial Public Class FormulaForm
         Dim myDataSet As DataSet = Nothing
         sql = "select * from pub_kj_fb where flag =@flag and fb_id=@fb_id"
         g_db.SqlParameters.Clear()
+        g_db.SqlParameters.Add(CalcModeFlag)
         ' The fb_id parameter is the combo position plus one. Combo order must therefore match
         ' fb_id numbering, e.g. index 0 maps to fb_id 1.
         g_db.SqlParameters.Add(ComboZDY.SelectedIndex + 1)
@@ -71,6 +75,7 @@ Partial Public Class FormulaForm
             sql = "select b.formula,b.formula_id,b.js_type,b.name from pub_kj_formula_composite a inner join pub_kj_formula b on a.formula_id=b.formula_id" &
                     " where b.flag =@flag and a.fb_ID=@fb_id and a.cpt_id=@cpt_ID"
             g_db.SqlParameters.Clear()
+            g_db.SqlParameters.Add(CalcModeFlag)
             ' The ID is read from the first result before myDataSet is overwritten by the second
             ' query.
             g_db.SqlParameters.Add(CInt(myDataSet.Tables(0).Rows(0)("ID")))
@@ -109,6 +114,7 @@ Partial Public Class FormulaForm
                     ",pub_kj_formula c where c.formula=@formula and a.flag=@flag and b.flag=@flag and a.formula_id=c.formula_id"
         g_db.SqlParameters.Clear()
         g_db.SqlParameters.Add(CStr(grdQD.CurrentRow.Cells(0).Value))
+        g_db.SqlParameters.Add(CalcModeFlag)
         If g_db.QueryInterfacePara(sql, myDataSet, "开始信息") = True Then
             If myDataSet Is Nothing Then Exit Sub
             If myDataSet.Tables(0).Rows.Count = 0 Then Exit Sub
@@ -132,6 +138,7 @@ Partial Public Class FormulaForm
         Dim myds As DataSet = Nothing
         mysql = "select * from pub_cpt_qt where flag =@flag and formula=@formula"
         g_db.SqlParameters.Clear()
+        g_db.SqlParameters.Add(CalcModeFlag)
         g_db.SqlParameters.Add(CStr(grdQD.CurrentRow.Cells(0).Value))
         If g_db.QueryInterfacePara(mysql, myds, "开始信息") = True Then
             If myds.Tables(0).Rows.Count = 0 Then Exit Sub
@@ -265,7 +272,7 @@ Partial Public Class FormulaForm
                         If collectionMain.Contains(CStr(mydr("ID"))) Then
                             collectioncpt_formula = collectionMain(CStr(mydr("ID")))
                             ' A VB Collection is 1-based, so the loop runs from 1 to Count.
-                            For index = 1 To collectioncpt_formula.Count
+                            For index As Integer = 1 To collectioncpt_formula.Count
                                 drMain = collectioncpt_formula(index)
                                 Js_typeText = ""
                                 If Not IsDBNull(drMain("js_type")) Then

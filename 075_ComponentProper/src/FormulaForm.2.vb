@@ -6,7 +6,7 @@ Partial Public Class FormulaForm
     ''' and the grid wrapping, then the shared unit lists, the fee-table names and the formula
     ''' details.
     ''' </summary>
-    Private Sub FormulaForm_Load(sender As Object, e As EventArgs)
+    Private Sub FormulaForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' Assigned before any other step so that every step after it in this handler sees the
         ' current project's mode rather than the Integer default of 0.
         CalcModeFlag = GetProInfoCaleMode()

@@ -175,7 +175,7 @@ Partial Public Class FormulaForm
         str = str.ToLower()
         Dim dblResault As Double
         Dim msg As String = ""
-        With New Func.FormalCount
+        With New RaldaZa.NetExtension.FormalCount
             If Not .CountStr(str, dblResault, msg) Then
                 grdQdDe.CurrentCell.Style.BackColor = Color.Red
             Else

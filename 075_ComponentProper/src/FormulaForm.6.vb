@@ -103,7 +103,7 @@ Partial Public Class FormulaForm
         End If
         Return ds_procode.Tables(0).Rows(0).Item(0)
     End Function
-    Private Sub FormulaForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
+    Private Sub FormulaForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Runs before EndEdit. Cancelling here keeps the form open with its grids still in edit.
         If IsClose() = False Then
             e.Cancel = True

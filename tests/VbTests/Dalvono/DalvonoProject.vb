@@ -1,0 +1,154 @@
+Imports System.IO
+Imports System.Reflection
+Imports CadLib
+Imports NUnit.Framework
+
+Namespace DalvonoTests
+
+    ''' <summary>
+    ''' The program (081 DALVONO) started behind its licence check, on a project the test makes. The program folder is
+    ''' a new folder holding the data\default files that the program ships (copied from the build output); the project
+    ''' is the blank project database (data\default\MainDB.sdf) and empty drawing (CadEmpty.*) copied as 新建工程 does,
+    ''' with floor 1 (3000 high) and its four papers. MainForm (the default instance that the program's classes name)
+    ''' is shown without its Shown handler: that handler asks the dongle (CadCore.IsRunning, the gate, which refuses
+    ''' here) and then runs InitProject, which the fixture runs itself; the drawing's periodic check is held
+    ''' (CadCore.Lock). FormBegin is answered as a user who picks the project.
+    ''' </summary>
+    Friend NotInheritable Class DalvonoProject
+        Implements IDisposable
+
+        Public ReadOnly SysPath As String
+        Public ReadOnly ProjectFile As String
+        Public ReadOnly Main As DALVONO.MainForm
+        Public ReadOnly Cad As CadCore
+        Public ReadOnly Db As SqlDB.DbClass
+
+        Public Sub New()
+            SysPath = Path.Combine(Path.GetTempPath(), "dalvono-" & Guid.NewGuid().ToString("N"))
+            ' the files as the program ships them (081's data\default): the test exe's own folder also serves the
+            ' installation add-in, whose Data\Default holds other databases of the same names
+            Dim shipped As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "081_DALVONO", "src", "data", "default"))
+            Dim sysDefault As String = Path.Combine(SysPath, "data", "default")
+            Directory.CreateDirectory(sysDefault)
+            For Each f As String In Directory.GetFiles(shipped)
+                File.Copy(f, Path.Combine(sysDefault, Path.GetFileName(f)))
+            Next
+            ' the project as 新建工程 lays it out (ProjClass.CopyProjInfo): <folder>\<name>\<name>.sdf beside the empty drawing
+            Dim projectFolder As String = Path.Combine(SysPath, "Project", "楼1")
+            Directory.CreateDirectory(projectFolder)
+            File.Copy(Path.Combine(sysDefault, "MainDB.sdf"), Path.Combine(projectFolder, "楼1.sdf"))
+            ' the program splits its paths at "\" (ProjClass.OpenProj), so it is given the path in that form; Mono's
+            ' MONO_IOMAP=all maps it back
+            ProjectFile = Path.Combine(projectFolder, "楼1.sdf").Replace("/"c, "\"c)
+            For Each ext As String In {".DAM", ".DAD", ".DAI", ".DAX"}
+                File.Copy(Path.Combine(sysDefault, "CadEmpty" & ext), Path.Combine(projectFolder, "CadEmpty" & ext))
+            Next
+            Dim made As New SqlDB.DbClass()
+            made.DbLogin(ProjectFile, "")
+                Exec(made, "insert into prj_floor (floorNum, floorheight, ldm_height) values ('1', 3000, 0)")
+                Dim papers As String() = {"轴网", "柱网平面图", "结构平面图", "建筑平面图"}
+                For i As Integer = 0 To 3
+                    Exec(made, "insert into prj_paper (id, pid, layerfrom, layerto, name, code, memo) values (" & (i + 1) & ", " & i & ", 1, 1, '" & papers(i) & "', '', '')")
+                Next
+            made.Dispose()
+
+            DALVONO.PubProc.SysPath = SysPath
+            ' the view a fresh start of the program has (Prjparam's shared defaults; an earlier test's project changed them)
+            DALVONO.Prjparam.papertype = 0
+            DALVONO.Prjparam.paperid = 1
+            DALVONO.Prjparam.curViewx = 5000000
+            DALVONO.Prjparam.curViewy = 5000000
+            DALVONO.Prjparam.scale = 1 / 32
+            Main = DALVONO.My.MyProject.Forms.MainForm
+            Cad = CType(Field("CadObj"), CadCore)
+            Db = CType(Field("dbData"), SqlDB.DbClass)
+            Cad.Lock()
+            Dim shown As EventHandler = CType([Delegate].CreateDelegate(GetType(EventHandler), Main, "MainForm_Shown"), EventHandler)
+            RemoveHandler Main.Shown, shown
+            Main.Show()
+            Cad.SetSysPath(SysPath)
+            SetField("IsFirst", True)
+            Using Answer(Of DALVONO.FormBegin)(Sub(f)
+                                                    f.projpathName = ProjectFile
+                                                    f.reValue = 1
+                                                    f.DialogResult = DialogResult.OK
+                                                End Sub)
+                Invoke("InitProject", False)
+            End Using
+        End Sub
+
+        Public Function Field(name As String) As Object
+            Return GetType(DALVONO.MainForm).GetField(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(Main)
+        End Function
+
+        Public Sub SetField(name As String, value As Object)
+            GetType(DALVONO.MainForm).GetField(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).SetValue(Main, value)
+        End Sub
+
+        Public Function Invoke(name As String, ParamArray args As Object()) As Object
+            Return GetType(DALVONO.MainForm).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).Invoke(Main, args)
+        End Function
+
+        Private Shared Sub Exec(db As SqlDB.DbClass, sql As String)
+            db.SqlParameters.Clear()
+            Assert.That(db.ExecSQLPara(sql, True, ""), [Is].True, sql)
+        End Sub
+
+        Public Sub Exec(sql As String)
+            Exec(Db, sql)
+        End Sub
+
+        Public Function Rows(sql As String) As DataRowCollection
+            Dim ds As DataSet = Nothing
+            Db.SqlParameters.Clear()
+            Assert.That(Db.QueryInterfacePara(sql, ds, ""), [Is].True, sql)
+            Return ds.Tables(0).Rows
+        End Function
+
+        ''' <summary>The objects of layer fno with their records, by fid.</summary>
+        Public Function Objects(fno As Integer) As Dictionary(Of Integer, KeyValuePair(Of GraphicsBlock, GraphyRec))
+            Dim result As New Dictionary(Of Integer, KeyValuePair(Of GraphicsBlock, GraphyRec))
+            Dim fids() As Integer = Nothing
+            Cad.GetAllObjs(fno, fids)
+            If fids Is Nothing Then Return result
+            For Each fid As Integer In fids
+                Dim rec As New GraphyRec
+                Dim obj As GraphicsBlock = Cad.GetObjValue(fno, fid, rec)
+                result(fid) = New KeyValuePair(Of GraphicsBlock, GraphyRec)(obj, rec)
+            Next
+            Return result
+        End Function
+
+        ''' <summary>Answers the next modal form of type T as the user does (reply), on the UI thread.</summary>
+        Public Shared Function Answer(Of T As Form)(reply As Action(Of T)) As Timer
+            Dim timer As New Timer With {.Interval = 50}
+            AddHandler timer.Tick,
+                Sub()
+                    Dim dlg As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible AndAlso f.IsHandleCreated)
+                    If dlg Is Nothing Then Return
+                    timer.Stop()
+                    ' posted, so the reply runs inside the dialog's own modal loop (its Load may pump messages first)
+                    dlg.BeginInvoke(reply, dlg)
+                End Sub
+            timer.Start()
+            Return timer
+        End Function
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Main.TimerBF.Enabled = False
+            Main.TimerSave.Enabled = False
+            Main.ReckonObj.SetComponentMode(ComponentLib.ComponentType.None)
+            ' closing asks whether to save the changes (MainForm's FormClosing): the test's project is dropped
+            Using New MessageBoxWatcher(DialogResult.No)
+                Main.Close()
+            End Using
+            Main.Dispose()
+            Db.Dispose()
+            DALVONO.PubProc.sysData.Dispose()
+            Try
+                Directory.Delete(SysPath, True)
+            Catch ex As IOException
+            End Try
+        End Sub
+    End Class
+End Namespace

@@ -1,0 +1,105 @@
+Imports CadLib
+Imports ComponentLib
+Imports NUnit.Framework
+Imports VbTests.ComponentLibTests.ToolInput
+
+Namespace DalvonoTests
+
+    ''' <summary>
+    ''' S1 (DALVONO) 轴网 and 柱 (axes and drawing components): the menus of MainForm hand their tool to the component library (ReckonFormClass);
+    ''' 保存 writes the drawing into the project folder and 打开工程 reads it back.
+    ''' </summary>
+    <TestFixture>
+    Public Class DrawingTests
+
+        <Test>
+        Public Sub DrawAxesFromTheAxisMenuSaveAndOpenTheProjectAgain()
+            Using p As New DalvonoProject()
+                ' 轴网 → 绘制轴网: the grid dialog (one span of 6000 down, one of 4500 left), then a click places it
+                Using t = DalvonoProject.Answer(Of CreateAxesForm)(
+                    Sub(f)
+                        f.grdDown.Rows(0).Cells(1).Value = 6000
+                        f.grdDown.Rows(0).Cells(2).Value = 1
+                        f.grdLeft.Rows(0).Cells(1).Value = 4500
+                        f.AxesOrder.UD_AxesOrder(f.grdDown, f.grdUp)
+                        f.AxesOrder.LR_AxesOrder(f.grdLeft, f.grdRight)
+                        f.CheckBoxUp.Checked = False
+                        f.CheckBoxRight.Checked = False
+                        f.BtnOk.PerformClick()
+                    End Sub)
+                    p.Main.mnAxesAdd.PerformClick()
+                End Using
+                Assert.That(ReckonFormClass.CurComponentType, [Is].EqualTo(ComponentType.AxesDraw))
+                Click(p.Cad, New PointDouble(1000, 2000))
+
+                Dim captions = p.Objects(100001).Values.Select(Function(a) a.Value.caption)
+                Assert.That(captions, [Is].EquivalentTo({"1", "2", "A", "B"}))
+                Assert.That(p.Rows("select id from prj_axes").Count, [Is].EqualTo(1))
+
+                ' 保存: the paper's axis layer is written beside the project database
+                p.Main.mniSave.PerformClick()
+                Dim layerFile As String = IO.Path.Combine(IO.Path.GetDirectoryName(p.ProjectFile.Replace("\"c, "/"c)), "100001.DAM")
+                Assert.That(IO.File.Exists(layerFile), [Is].True, layerFile)
+                Assert.That(p.Cad.DataChanged, [Is].False)
+
+                ' 打开工程 (the same project, picked in the welcome list): the saved grid is read back from its layer file
+                Using t = DalvonoProject.Answer(Of DALVONO.FormBegin)(Sub(f)
+                                                                          f.projpathName = p.ProjectFile
+                                                                          f.reValue = 1
+                                                                          f.DialogResult = DialogResult.OK
+                                                                      End Sub)
+                    p.Main.mniOpenProj.PerformClick()
+                End Using
+                Assert.That(p.Objects(100001).Values.Select(Function(a) a.Value.caption), [Is].EquivalentTo({"1", "2", "A", "B"}))
+            End Using
+        End Sub
+
+        <Test>
+        Public Sub TheComponentPanelEntersTheToolItsEntryNames()
+            Using p As New DalvonoProject()
+                ' the panel's entries (GjControl) hand their command to MainForm's CptSelect, which enters the tool of that name
+                Dim pick = Sub(list As ListView, index As Integer)
+                               list.Items(index).Selected = True
+                               GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(list, {EventArgs.Empty})
+                           End Sub
+                pick(p.Main.GjControl1.ListView1, 1)        ' 移动轴网
+                Assert.That(ReckonFormClass.CurComponentType, [Is].EqualTo(ComponentType.AxesMove))
+                pick(p.Main.GjControl1.ListView1, 3)        ' 增加轴线
+                Assert.That(ReckonFormClass.CurComponentType, [Is].EqualTo(ComponentType.AxesLineAdd))
+                ' on the paper 柱网平面图 the column panel: its last entry, 105, 柱批量偏心
+                p.Main.ComboPaperType.SelectedIndex = 1
+                pick(p.Main.GjControl1.ListView2, 4)
+                Assert.That(ReckonFormClass.CurComponentType, [Is].EqualTo(ComponentType.ManyOffSet))
+            End Using
+        End Sub
+
+        <Test>
+        Public Sub AColumnOfTheLibraryIsPlacedFromTheColumnMenu()
+            Using p As New DalvonoProject(), watcher As New MessageBoxWatcher()
+                ' the project's component library (构件定义): the class 框架柱 with KZ1, 600 x 600
+                p.Exec("insert into prj_layer_sub (id, name, pencode, layername) values (1, '框架柱', 1, '柱')")
+                p.Exec("insert into pub_cpt_type (id, cpttype, offerstuff) values (1, '柱', 0)")
+                p.Exec("insert into pub_cpt_class (pid, id, typename, prename, descript) values (1, 2, '框架柱', 'KZ', '')")
+                p.Exec("insert into pub_cpt_item (pid, id, name, descript, graphytype, orderid) values (2, 31, 'KZ1', '', 1, 1)")
+                p.Exec("insert into pub_cpt_item_param (pid, id, value) values (31, 1, 600)")
+                p.Exec("insert into pub_cpt_item_param (pid, id, value) values (31, 2, 600)")
+                p.Exec("insert into pub_cpt_property (pid, id, name, value, ispublic) values (2, 1, '砼强度', 'C30', 0)")
+                ' the paper 柱网平面图, then 柱 → 绘制柱 and a click
+                p.Main.ComboPaperType.SelectedIndex = 1
+                p.Main.mnDrawPole.PerformClick()
+                Assert.That(ReckonFormClass.CurComponentType, [Is].EqualTo(ComponentType.DrawZ))
+                Assert.That(p.Main.CtlProper.ComboClass.Text, [Is].EqualTo("框架柱"))
+                Click(p.Cad, New PointDouble(5000, 5000))
+
+                Dim entries = p.Rows("select pid, pub_id from ins_cpt_item")
+                Assert.That(entries.Count, [Is].EqualTo(1))
+                Assert.That(CInt(entries(0)("pub_id")), [Is].EqualTo(31))
+                Dim columns = p.Objects(200101).Values.ToList()
+                Assert.That(columns.Count, [Is].EqualTo(1))
+                Dim mbr As MBRDoubleVar = columns(0).Key.DblMbr
+                Assert.That({mbr.XMin, mbr.YMin, mbr.XMax, mbr.YMax}, [Is].EqualTo({4700.0, 4700.0, 5300.0, 5300.0}).Within(0.001))
+                Assert.That(watcher.Texts, [Is].Empty)
+            End Using
+        End Sub
+    End Class
+End Namespace

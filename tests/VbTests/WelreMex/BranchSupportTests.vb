@@ -1,0 +1,47 @@
+Imports System.IO
+Imports Autodesk.Revit.DB
+Imports Autodesk.Revit.UI
+Imports NUnit.Framework
+Imports WelreMex
+Imports P = VbTests.WelreMexProject
+
+''' <summary>
+''' 040 WelreMex, 支管支架 at picked points (PickBranchPipeSupportClass, G14): the command loads its two support
+''' families (侧抱支架, 防晃支架) from the add-in's RFA\&lt;version&gt;\支吊架族 folder before the user picks. (Placing
+''' them needs the point where a pipe was picked, which element picks in the Revit stand-in don't give.)
+''' </summary>
+<TestFixture>
+Public Class BranchSupportTests
+    Private Shared ReadOnly FamilyDir As String = Path.Combine(RevitDevHelper.App.RootPath, "RFA", "2019", "支吊架族")
+
+    <SetUp>
+    Public Sub WriteFamilies()
+        Directory.CreateDirectory(FamilyDir)
+        For Each name In {"侧抱支架", "防晃支架"}
+            Call <Model version="2019"><Family id="1" name=<%= name %> category="OST_PipeAccessory"><Symbol id="2" name=<%= name %>/></Family></Model>.Save(Path.Combine(FamilyDir, name & ".rfa"))
+        Next
+    End Sub
+
+    <TearDown>
+    Public Sub CloseAndRemove()
+        Directory.Delete(Path.Combine(RevitDevHelper.App.RootPath, "RFA"), True)
+        For Each f In Application.OpenForms.OfType(Of PickBranchPipeSupportForm)().ToList()
+            f.Close()
+        Next
+    End Sub
+
+    <Test>
+    Public Sub TheSupportFamiliesAreLoadedFromTheAddInsFolder()
+        Dim p As New P(P.Pipe(10, "0,0,3000", "6000,0,3000"))
+        ' the user presses Esc at the first pick
+        Dim message As String = ""
+        Assert.That(New PickBranchPipeSupportClass().Execute(p.CommandData, message, New ElementSet()), [Is].EqualTo(Result.Succeeded))
+        Dim symbols = New FilteredElementCollector(p.Doc).OfClass(GetType(FamilySymbol)).Cast(Of FamilySymbol)().ToList()
+        Assert.That(symbols.Select(Function(s) s.Family.Name).OrderBy(Function(n) n), [Is].EqualTo({"侧抱支架", "防晃支架"}))
+        Assert.That(symbols.All(Function(s) s.IsActive), "ready to be placed")
+        Assert.That(New FilteredElementCollector(p.Doc).OfClass(GetType(FamilyInstance)).Count(), [Is].EqualTo(0))
+        ' a second run finds them in the model and loads nothing again
+        Assert.That(New PickBranchPipeSupportClass().Execute(p.CommandData, message, New ElementSet()), [Is].EqualTo(Result.Succeeded))
+        Assert.That(New FilteredElementCollector(p.Doc).OfClass(GetType(Family)).Count(), [Is].EqualTo(2))
+    End Sub
+End Class
