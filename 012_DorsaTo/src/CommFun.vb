@@ -23,7 +23,7 @@ Public Class CommFun
     Public Shared Function GetFamilyFilePath(Optional filePath As String = "") As String
         ' The path is built from the executing assembly's location plus RFA, the version folder,
         ' then filePath.
-        Dim configPath As String = String.Format("{0}\\..\\RFA\\{1}\\{2}", System.Reflection.Assembly.GetExecutingAssembly.Location, GetRevitNumber(), filePath)
+        Dim configPath As String = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location), "RFA", GetRevitNumber(), filePath)
         Return configPath
     End Function
 

@@ -43,7 +43,7 @@ Public Class ConduitLinesForm
     Private Function GetLinesLayoutData(dsbll As DataStorageBLL)
         Using ts As New Transaction(_doc)
             ts.Start("get data")
-            _listViewItems = RvtDB.GetDataFromDataStorage(Of List(Of ConduitLineItem))(dsbll, DataStorageType.ConduitLineItem)
+            _listViewItems = RvtDB.GetDataFromDataStorage(Of List(Of ConduitLineItem))(dsbll, DataStorageType.ConduitLinesLayout)
             ts.Commit()
 
             ' When the document stores no rows, the table is seeded from the config file and
@@ -181,7 +181,7 @@ Public Class ConduitLinesForm
                         _layoutBll.DeleteLayoutInfo(items)
 
                         _listViewItems.RemoveAll(Function(v) items.Contains(v))
-                        RvtDB.SetDataToDataStorage(_dsBll, DataStorageType.ConduitLineItem, _listViewItems)
+                        RvtDB.SetDataToDataStorage(_dsBll, DataStorageType.ConduitLinesLayout, _listViewItems)
 
                         Dim status = ts.Commit()
                     End Using
@@ -208,7 +208,7 @@ Public Class ConduitLinesForm
                                     If _listViewItems IsNot Nothing Then
                                         Using ts As New Transaction(_doc)
                                             ts.Start("save data")
-                                            RvtDB.SetDataToDataStorage(_dsBll, DataStorageType.ConduitLineItem, _listViewItems)
+                                            RvtDB.SetDataToDataStorage(_dsBll, DataStorageType.ConduitLinesLayout, _listViewItems)
                                             ts.Commit()
                                         End Using
                                     End If
@@ -429,7 +429,7 @@ Public Class ConduitLinesForm
                                             _layoutBll.UpdateLayoutInfo(select1, _OriginName)
                                         End If
 
-                                        RvtDB.SetDataToDataStorage(_dsBll, DataStorageType.ConduitLineItem, _listViewItems)
+                                        RvtDB.SetDataToDataStorage(_dsBll, DataStorageType.ConduitLinesLayout, _listViewItems)
                                         Dim status = ts.Commit()
                                     End Using
                                 End Sub)

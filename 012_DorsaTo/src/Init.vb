@@ -1,8 +1,9 @@
 Imports RaldaZa.NetExtension.Interface
 
 Public Class Init
+  Implements AZCommInit.IBaseInit
 
-  Public Sub ExeInit(comData As Autodesk.Revit.UI.ExternalCommandData, projerDb As ISqlDB, systemDb As ISqlDB, sysPath As String)
+  Public Sub ExeInit(comData As Autodesk.Revit.UI.ExternalCommandData, projerDb As ISqlDB, systemDb As ISqlDB, sysPath As String) Implements AZCommInit.IBaseInit.ExeInit
     m_SysPath = sysPath
     m_commandData = comData
     m_app = comData.Application.Application
@@ -12,7 +13,7 @@ Public Class Init
   ''' <summary>
   ''' This overload leaves m_commandData unchanged. Neither overload keeps the database arguments.
   ''' </summary>
-  Public Sub ExeInit(uiApp As Autodesk.Revit.UI.UIApplication, projerDb As ISqlDB, systemDb As ISqlDB, sysPath As String)
+  Public Sub ExeInit(uiApp As Autodesk.Revit.UI.UIApplication, projerDb As ISqlDB, systemDb As ISqlDB, sysPath As String) Implements AZCommInit.IBaseInit.ExeInit
     m_SysPath = sysPath
     m_app = uiApp.Application
     m_doc = uiApp.ActiveUIDocument.Document

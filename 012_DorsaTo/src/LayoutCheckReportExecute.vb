@@ -17,7 +17,7 @@ Public Class LayoutCheckReportExecute
     Private doc As Document
     Public Function Execute(ByVal commandData As Autodesk.Revit.UI.ExternalCommandData, ByRef message As String, ByVal elements As Autodesk.Revit.DB.ElementSet) As Autodesk.Revit.UI.Result Implements Autodesk.Revit.UI.IExternalCommand.Execute
         CommInit.InitIncludeFuncAndProperty(commandData, New Init())
-        Dim exEventHandler = ExterEventHandler.Register()
+        ExterEventHandler.Register()
 
         App.RvtData.InitData(commandData)
         doc = commandData.Application.ActiveUIDocument.Document

@@ -36,7 +36,7 @@ Public Class LayoutCheckReportForm
         Me.gdcLayoutInfo.DataSource = Me._listViewItems
     End Sub
 
-    Private Sub gvLayoutInfo_CellValueChanged(sender As Object, e As CellValueChangedEventArgs) Handles gvLayoutInfo.CellValueChanged
+    Private Sub gvLayoutInfo_CellValueChanged(sender As Object, e As DevExpress.XtraGrid.Views.Base.CellValueChangedEventArgs) Handles gvLayoutInfo.CellValueChanged
         ' Only a change to LineCount resets the length. Changes to other columns are written back
         ' without touching it.
         If e.Column.FieldName.Equals("LineCount") Then
@@ -55,7 +55,7 @@ Public Class LayoutCheckReportForm
             ' The snapshot is a new list built from Clone results, so a later Clear or AddRange on
             ' _listViewItems (for example when the tree focus moves) does not change what the
             ' callback writes to this element.
-            Me._listViewItemsSnapShot = Me._listViewItems.Select(Function(i) i.Clone).ToList
+            Me._listViewItemsSnapShot = Me._listViewItems.Select(Function(i) CType(i.Clone, ConduitLineItem)).ToList
             ' As the form's note tells the user, this ends any running selection command in Revit
             ' before the change is raised.
             RevitData.SendEscToRevit()

@@ -21,7 +21,7 @@ Public Class LinesLayoutExecute
         '注册事件
         ExterEventHandler.Register()
 
-        WelreMex.App.RvtData.InitData(commandData)
+        RevitDevHelper.App.RvtData.InitData(commandData)
         doc = commandData.Application.ActiveUIDocument.Document
 
         ' This instance is built first only to get its Name as the OpenForms key. It is closed

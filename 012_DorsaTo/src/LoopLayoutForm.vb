@@ -28,8 +28,8 @@ Public Class LoopLayoutForm
     End Sub
 
     Private Sub treeLoop_AfterCheckNode(sender As Object, e As DevExpress.XtraTreeList.NodeEventArgs) Handles treeLoop.AfterCheckNode
-        NewUserControlProjectGongJinag.DevOperatingClass.SetCheckedChildNodes(e.Node, e.Node.CheckState)
-        NewUserControlProjectGongJinag.DevOperatingClass.SetCheckedParentNodes(e.Node, e.Node.CheckState)
+        NewUserControlProjectLorleRel.DevOperatingClass.SetCheckedChildNodes(e.Node, e.Node.CheckState)
+        NewUserControlProjectLorleRel.DevOperatingClass.SetCheckedParentNodes(e.Node, e.Node.CheckState)
     End Sub
 
     Private Sub btnOk_Click(sender As Object, e As EventArgs) Handles btnOk.Click

@@ -7,7 +7,7 @@ Imports Autodesk.Revit.ApplicationServices
 
 Public Class SelectFloorForm
 
-    Private doc As Document
+    Private doc As Autodesk.Revit.DB.Document
     Private uiDoc As UIDocument
     Private elemList As IList(Of Element) = New List(Of Element)()
     Public m_levels As IList(Of Level)

@@ -330,7 +330,7 @@ Public Class AutoALEx
                     Dim to_offset As Double = 0
                     RevitClass.GetWallHeightParameter(doc, curWall, form_level, to_level, form_offset, to_offset)
                     ' Beams are placed with the level above the wall's base level.
-                    Dim toTopLevel As Level = RevitFloorClass.GetNextFloorLevel(doc, form_level, Nothing)
+                    Dim toTopLevel As Level = RevitFloorClass.GetNextFloorLevel(doc, form_level)
                     Dim w As Double
                     Dim h As Double
                     ' A B of -5555 takes the width from the wall, and an H of -1 takes the depth
@@ -502,7 +502,7 @@ Public Class AutoALEx
             Dim form_offset As Double = 0
             Dim to_offset As Double = 0
             RevitClass.GetWallHeightParameter(doc, curWall, form_level, to_level, form_offset, to_offset)
-            Dim toTopLevel As Level = RevitFloorClass.GetNextFloorLevel(doc, form_level, Nothing)
+            Dim toTopLevel As Level = RevitFloorClass.GetNextFloorLevel(doc, form_level)
             Dim w As Double
             Dim h As Double
             If BeamForm.m_BeamRuleList(AutoFLForm.m_SelectRule).B = -5555 Then

@@ -576,7 +576,7 @@ Public Class AutoCTForm
         Dim pen As New Pen(System.Drawing.Color.FromArgb(206, 206, 206))
         ' Subtracting 1 keeps the right and bottom edges inside the grid. A width of 414 draws
         ' from x 0 to 413.
-        e.Graphics.DrawRectangle(pen, New Rectangle(0, 0, RulesGrid.Width - 1, RulesGrid.Height - 1))
+        e.Graphics.DrawRectangle(pen, New System.Drawing.Rectangle(0, 0, RulesGrid.Width - 1, RulesGrid.Height - 1))
     End Sub
 
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click

@@ -453,19 +453,19 @@ Public Class AutoQLForm
     End Sub
 
     Private Sub RadioButton1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButton1.CheckedChanged
-        Dim backImage As System.Drawing.Image = My.Resources.fashion1
+        Dim backImage As System.Drawing.Bitmap = My.Resources.fashion1
         Dim img As System.Drawing.Image = System.Drawing.Image.FromHbitmap(backImage.GetHbitmap())
         PictureBox1.Image = img
     End Sub
 
     Private Sub RadioButton2_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButton2.CheckedChanged
-        Dim backImage As System.Drawing.Image = My.Resources.fashion2
+        Dim backImage As System.Drawing.Bitmap = My.Resources.fashion2
         Dim img As System.Drawing.Image = System.Drawing.Image.FromHbitmap(backImage.GetHbitmap())
         PictureBox1.Image = img
     End Sub
 
     Private Sub RadioButton3_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButton3.CheckedChanged
-        Dim backImage As System.Drawing.Image = My.Resources.fashion3
+        Dim backImage As System.Drawing.Bitmap = My.Resources.fashion3
         Dim img As System.Drawing.Image = System.Drawing.Image.FromHbitmap(backImage.GetHbitmap())
         PictureBox1.Image = img
     End Sub

@@ -339,7 +339,7 @@ Partial Public Class Decorate
                     If topType = "同墙顶" OrElse topType = "随墙顶" Then
                         topoffset = tempLevel.Elevation + baseoffset1 + height
                     ElseIf topType = "同层高" Then
-                        Dim nextLevel As Level = RevitLibIxreVik.RevitFloorClass.GetNextFloorLevel(m_activeDoc, tempLevel, Nothing)
+                        Dim nextLevel As Level = RevitLibIxreVik.RevitFloorClass.GetNextFloorLevel(m_activeDoc, tempLevel)
                         ' When the next level found is the host's own level, the top falls back to
                         ' the host top.
                         If nextLevel.Id.IntegerValue = HostLevelId.IntegerValue Then '高层高

@@ -296,7 +296,7 @@ Partial Public Class Decorate
                 Dim tpheight = RevitFloorClass.GetFloorLevelHeight(m_activeDoc, level)
                 Dim oFloorsIsRoom As IList(Of Element) = Nothing
                 If Not HostRoom Is Nothing Then
-                    Dim nextLevel = RevitFloorClass.GetNextFloorLevel(m_activeDoc, level, Nothing)
+                    Dim nextLevel = RevitFloorClass.GetNextFloorLevel(m_activeDoc, level)
                     oFloorsIsRoom = GetRoomAndFloors(HostRoom, nextLevel)
                 Else
                     Dim solid = GeometryClass.CreateSolidFormCurveArr(m_activeDoc, caaFloor, tpheight + 32, floornormal1)

@@ -429,7 +429,7 @@ Partial Public Class Decorate
         ' example, levels at 0 and 11.81 ft give 11.81 ft. Without a next level, the default is
         ' kept.
         If WidthHeightLeng = "同层高" OrElse WidthHeightLeng = "随层高" Then
-            Dim nextlevel As Level = GetNextFloorLevel(m_activeDoc, level, Nothing)
+            Dim nextlevel As Level = GetNextFloorLevel(m_activeDoc, level)
             If level Is Nothing Then
                 MsgBox("无法布置，请确认楼层设置是否正确", , "提示：")
                 Return JSJlist

@@ -62,7 +62,7 @@ Partial Public Class Decorate
 
         ' Default offset is the storey height to the next level up, or 0 when there is none. For
         ' example, a level at 0 with the next at 3.6 gives 3.6.
-        Dim upLevel As Autodesk.Revit.DB.Level = GetNextFloorLevel(m_activeDoc, level, Nothing)
+        Dim upLevel As Autodesk.Revit.DB.Level = GetNextFloorLevel(m_activeDoc, level)
         Dim LevelOffSetHeight As Double = 0
         If upLevel IsNot Nothing Then
             LevelOffSetHeight = upLevel.Elevation - level.Elevation

@@ -147,7 +147,7 @@ Partial Public Class Decorate
             ' Ring beams "圈梁" are collected in addition to the m_BeamClassNames classes.
             m_AllBeamIds.AddRange(GetLevelBoxElementIdByClassName(m_activeDoc, "圈梁", curLevel))
 
-            Dim nextLevel As Level = GetNextFloorLevel(m_activeDoc, curLevel, Nothing)
+            Dim nextLevel As Level = GetNextFloorLevel(m_activeDoc, curLevel)
             Dim floors As IList(Of Element) = New FilteredElementCollector(m_activeDoc).OfClass(GetType(Floor)).ToElements()
             For Each floorElem In floors
                 ' Slabs on the current level go to m_AllLastlevelFloorIds and slabs on
@@ -168,7 +168,7 @@ Partial Public Class Decorate
         ' Rebuilds only the two slab lists, with the same split as Init, and needs an active
         ' view that has a level.
         Dim curLevel As Level = GetFloorLevel(m_activeDoc, m_activeDoc.ActiveView.GenLevel)
-        Dim nextLevel As Level = GetNextFloorLevel(m_activeDoc, curLevel, Nothing)
+        Dim nextLevel As Level = GetNextFloorLevel(m_activeDoc, curLevel)
         Dim floors As IList(Of Element) = New FilteredElementCollector(m_activeDoc).OfClass(GetType(Floor)).ToElements()
         For Each floorElem In floors
             If floorElem.LevelId.IntegerValue = curLevel.Id.IntegerValue Then
@@ -220,7 +220,7 @@ Partial Public Class Decorate
         m_AllColumnIds = GetElementIdListByLevel2(m_activeDoc, "柱", level.Id).ToList
         m_AllBeamIds = GetElementIdListByLevel2(m_activeDoc, "梁", level.Id).ToList
 
-        Dim nextLevel As Level = GetNextFloorLevel(m_activeDoc, level, Nothing)
+        Dim nextLevel As Level = GetNextFloorLevel(m_activeDoc, level)
         Dim floors As IList(Of Element) = New FilteredElementCollector(m_activeDoc).OfClass(GetType(Floor)).ToElements()
         For Each floorElem In floors
             If floorElem.LevelId.IntegerValue = level.Id.IntegerValue Then

@@ -1135,7 +1135,7 @@ Public Class GJSBTGClass
             Return False
         End If
         Dim lowerElevation As Double = refLevel.Elevation
-        Dim nextFloorLevel As Level = RevitLibIxreVik.RevitFloorClass.GetNextFloorLevel(doc, refLevel, Nothing)
+        Dim nextFloorLevel As Level = RevitLibIxreVik.RevitFloorClass.GetNextFloorLevel(doc, refLevel)
         Dim upperElevation As Double = 0
 
         If nextFloorLevel Is Nothing Then

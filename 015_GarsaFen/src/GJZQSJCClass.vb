@@ -630,7 +630,7 @@ Imports RevitGeometryLib
         Dim gtlx As String = RevitLibIxreVik.RevitDBOClass.GetProperValue(elem, doc, "构件类型")
         If gtlx Is Nothing OrElse gtlx <> "现浇板" Then Return False
         Dim baseElev As Double = refLevel.Elevation
-        Dim nextLevel As Level = RevitLibIxreVik.RevitFloorClass.GetNextFloorLevel(doc, refLevel, Nothing)
+        Dim nextLevel As Level = RevitLibIxreVik.RevitFloorClass.GetNextFloorLevel(doc, refLevel)
         Dim topElev As Double = 0
         If nextLevel Is Nothing Then
             topElev = baseElev + 50

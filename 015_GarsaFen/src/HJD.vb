@@ -158,7 +158,7 @@ Public Class Hjd
         Dim baseLevel As Level = Nothing
         Dim nextLevel As Level = Nothing
         baseLevel = RevitFloorClass.GetFloorLevel(m_activeDoc, m_activeDoc.ActiveView.GenLevel)
-        nextLevel = RevitFloorClass.GetNextFloorLevel(m_activeDoc, baseLevel, Nothing)
+        nextLevel = RevitFloorClass.GetNextFloorLevel(m_activeDoc, baseLevel)
         If baseLevel Is Nothing Then
             MsgBox("未设置楼层标高", , "提示：")
             Return Nothing

@@ -591,7 +591,7 @@ Public Class HjdEx
         Dim CurFloorLevel As Level = Nothing
         Dim NextFloorLevel As Level = Nothing
         CurFloorLevel = RevitFloorClass.GetFloorLevel(m_activeDoc, m_activeDoc.ActiveView.GenLevel)
-        NextFloorLevel = RevitFloorClass.GetNextFloorLevel(m_activeDoc, CurFloorLevel, Nothing)
+        NextFloorLevel = RevitFloorClass.GetNextFloorLevel(m_activeDoc, CurFloorLevel)
         If CurFloorLevel Is Nothing Then
             MsgBox("未设置楼层标高", MsgBoxStyle.OkOnly, "提示：")
             Return Nothing

@@ -287,7 +287,7 @@ Public Class InspectClass
             ' Levels without a level on either side are skipped.
             For Each lev As Level In levels
                 Dim curFloor As Level = GetLastFloorLevel(doc, lev)
-                Dim nextFloor As Level = GetNextFloorLevel(doc, lev, Nothing)
+                Dim nextFloor As Level = GetNextFloorLevel(doc, lev)
                 If curFloor Is Nothing OrElse nextFloor Is Nothing Then
                     Continue For
                 End If
@@ -918,7 +918,7 @@ Public Class InspectClass
             Dim Minz As Double = lev.Elevation
             Dim Maxz As Double = Minz + 50
 
-            Dim nextlev As Level = GetNextFloorLevel(doc, lev, Nothing)
+            Dim nextlev As Level = GetNextFloorLevel(doc, lev)
             If nextlev IsNot Nothing Then
                 Maxz = nextlev.Elevation
             End If

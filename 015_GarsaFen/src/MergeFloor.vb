@@ -276,7 +276,7 @@ Public Class MergeFloor
                         Next
                         If CurList.Count > 0 Then
                             For Each findcurve In CurList
-                                PubModule.doc.Create.NewOpening(newfloor, findcurve, True)
+                                FuncIxreVik.PubModule.doc.Create.NewOpening(newfloor, findcurve, True)
                             Next
                         End If
                     End If

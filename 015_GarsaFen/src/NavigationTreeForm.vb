@@ -265,7 +265,7 @@ Public Class NavigationTreeForm
                     Dim LastFloorLevel As Element = Nothing
                     Dim nextFloorlevel As Element = Nothing
                     LastFloorLevel = RevitFloorClass.GetLastFloorLevel(doc, level)
-                    nextFloorlevel = RevitFloorClass.GetNextFloorLevel(doc, level, Nothing)
+                    nextFloorlevel = RevitFloorClass.GetNextFloorLevel(doc, level)
                     ' Converts the lower level's elevation from feet to millimetres, lowers it by
                     ' 3000 mm and converts back, so the band starts 3000 mm under that level.
                     ' Example: an elevation of 10 ft is 3048 mm, minus 3000 gives 48 mm, about

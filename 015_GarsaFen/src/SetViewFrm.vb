@@ -181,7 +181,7 @@ Public Class SetViewFrm
                 Dim lastFloor As Element = Nothing
                 Dim nextFloor As Element = Nothing
                 lastFloor = GetLastFloorLevel(doc, tempLevel)
-                nextFloor = GetNextFloorLevel(doc, tempLevel, Nothing)
+                nextFloor = GetNextFloorLevel(doc, tempLevel)
                 ' The elevation is converted from feet to mm (×304.8), rounded to whole mm, given
                 ' 3000 mm of margin and converted back. For example, 3000 mm becomes 0 ft and 6000
                 ' mm becomes 9000 mm, which is about 29.53 ft.

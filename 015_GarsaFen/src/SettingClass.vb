@@ -298,7 +298,7 @@ Public Class SettingClass
                             ' The XML file separates list ids with ";", unlike the "," used inside
                             ' the model property, so the two formats are not interchangeable.
                             Dim sValues As String() = sValue.Split(";")
-                            For Each str In sValues
+                            For Each str As String In sValues
                                 Dim id = New ElementId(CInt(str))
                                 Dim el = doc.GetElement(id)
                                 If el Is Nothing OrElse Not sElemName.Equals(RevitDBOClass.GetPropertyValue(el, "构件类型", doc)) Then
@@ -310,7 +310,7 @@ Public Class SettingClass
                     Case "墙裙"
                         If sValue IsNot Nothing AndAlso sValue <> "" Then
                             Dim sValues As String() = sValue.Split(";")
-                            For Each str In sValues
+                            For Each str As String In sValues
                                 Dim id = New ElementId(CInt(str))
                                 Dim el = doc.GetElement(id)
                                 If el Is Nothing OrElse Not sElemName.Equals(RevitDBOClass.GetPropertyValue(el, "构件类型", doc)) Then

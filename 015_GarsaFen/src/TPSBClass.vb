@@ -32,7 +32,7 @@ Public Class TPSBClass
         End If
         ' Only one run at a time: if the shared handler already holds a form, the command fails
         ' before touching the document.
-        If PubModule.m_Handler.m_Form IsNot Nothing Then
+        If FuncIxreVik.PubModule.m_Handler.m_Form IsNot Nothing Then
             Return Result.Failed
         End If
         m_revit = commandData

@@ -24,7 +24,7 @@ Public Class UpDownFloorCommand
         End If
         ' One connection form at a time: while the handler still holds a form, a second run of the
         ' command opens nothing and fails.
-        If PubModule.m_Handler.m_Form IsNot Nothing Then
+        If FuncIxreVik.PubModule.m_Handler.m_Form IsNot Nothing Then
             Return Result.Failed
         End If
         LogTextClass.WriteLogText("升降板布置")
@@ -55,7 +55,7 @@ Public Class UpDownFloorCommand
             Return Result.Succeeded
         End If
         ' Stored before showing so later runs hit the check above.
-        PubModule.m_Handler.m_Form = form
+        FuncIxreVik.PubModule.m_Handler.m_Form = form
         Dim hParent = Process.GetCurrentProcess().MainWindowHandle
         ' Modeless, owned by the main window.
         form.Show(Control.FromHandle(hParent))

@@ -243,7 +243,7 @@ Public Class checkRepeatedForm
                 Dim lastFloorLevel As Element = Nothing
                 Dim nextFloorLevel As Element = Nothing
                 lastFloorLevel = RevitFloorClass.GetLastFloorLevel(doc, level1)
-                nextFloorLevel = RevitFloorClass.GetNextFloorLevel(doc, level1, Nothing)
+                nextFloorLevel = RevitFloorClass.GetNextFloorLevel(doc, level1)
                 ' Elevations are converted from feet to millimetres and stored as whole
                 ' millimetres. The search range is widened by 2000 mm on both sides.
                 Dim minHeight As Integer = RevitVersionClass.GetElemParameter(lastFloorLevel, "立面").AsDouble * 304.8

@@ -113,7 +113,7 @@ Public Class CheckClassNameDatas
                     ' duplicate.
                     trans.Commit()
                     If aTaes IsNot Nothing Then
-                        Dim aTypeList = RevitLibIxreVik.GetRevitElementClass.GetElementByTypeId(PubModule.doc, aTaes.TypeId)
+                        Dim aTypeList = RevitLibIxreVik.GetRevitElementClass.GetElementByTypeId(FuncIxreVik.PubModule.doc, aTaes.TypeId)
                         For Each ElemItem In aTypeList
                             aTaes.Elems.Add(ElemItem)
                         Next
@@ -126,7 +126,7 @@ Public Class CheckClassNameDatas
                 If m_doc.ActiveView.ViewType = ViewType.ThreeD Then
                     RevitVersionClass.SetSelectElemIds(app.ActiveUIDocument, selectElems)
                 Else
-                    Dim threeD As View3D = RevitClass.Create3DView(PubModule.doc, "构件分类三维视图")
+                    Dim threeD As View3D = RevitClass.Create3DView(FuncIxreVik.PubModule.doc, "构件分类三维视图")
                     app.ActiveUIDocument.ActiveView = threeD
                     RevitVersionClass.SetSelectElemIds(app.ActiveUIDocument, selectElems)
                 End If
@@ -135,7 +135,7 @@ Public Class CheckClassNameDatas
                 ' "土建" lists families, otherwise the install element types. The grid is then
                 ' rebuilt from that list.
                 If ccn.CheckType = "土建" Then
-                    ccn.m_DataListId = NewUserControlProjectGongJinag.GetRevitData.GetRevitFamilyId(PubModule.doc)
+                    ccn.m_DataListId = NewUserControlProjectGongJinag.GetRevitData.GetRevitFamilyId(FuncIxreVik.PubModule.doc)
                 Else
                     ccn.m_DataListId = ccn.GetAZElemTypes()
                 End If
@@ -249,7 +249,7 @@ Public Class CheckClassNameDatas
             MyForm.m_activeDoc = m_doc
             MyForm.Text = "批量改族名"
             Dim elist As List(Of Element) = New List(Of Element)
-            Dim elist2 As IList(Of Element) = New FilteredElementCollector(PubModule.doc).OfClass(GetType(Family)).ToElements
+            Dim elist2 As IList(Of Element) = New FilteredElementCollector(FuncIxreVik.PubModule.doc).OfClass(GetType(Family)).ToElements
             Dim FamilyNameList As New List(Of String)
             For Each m_Element As Element In elist2
                 FamilyNameList.Add(m_Element.Name)

@@ -108,7 +108,7 @@ Public Class ExcelPortClass
             Dim workbook As New XSSFWorkbook()
             Dim backgroundStyle As ICellStyle = workbook.CreateCellStyle()
             backgroundStyle.FillForegroundColor = 52
-            backgroundStyle.FillPattern = FillPattern.SolidForeground
+            backgroundStyle.FillPattern = NPOI.SS.UserModel.FillPattern.SolidForeground
             Dim font As NPOI.SS.UserModel.IFont = workbook.CreateFont()
             ' The font height is in twentieths of a point, so 12 * 20 = 240 gives 12 pt.
             font.FontHeight = 12 * 20

@@ -6,6 +6,8 @@ Partial Class FormProgress
     Public labelTipCPT As New System.Windows.Forms.Label With {.Location = New System.Drawing.Point(8, 70), .Size = New System.Drawing.Size(358, 15), .TextAlign = System.Drawing.ContentAlignment.MiddleCenter}
     Public Label2 As New System.Windows.Forms.Label With {.Location = New System.Drawing.Point(100, 120), .AutoSize = True, .Text = "用时："}
     Public LabelTime As New System.Windows.Forms.Label With {.Location = New System.Drawing.Point(178, 120), .AutoSize = True}
+    ''' <summary>The 015 progress object that drives this window (ProgressClass2).</summary>
+    Public ProClass As Object
     Private m_start As Date
 
     Public Sub New()

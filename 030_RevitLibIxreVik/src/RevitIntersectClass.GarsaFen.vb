@@ -1,6 +1,7 @@
 Imports Autodesk.Revit.DB
 
-' The member of RevitIntersectClass that 015 GarsaFen calls without a list of elements to search.
+' The members of RevitIntersectClass that 015 GarsaFen calls: GetElementByBox without a list of elements to search,
+' and the forms of GetElementByInteserct that it calls.
 Partial Public Class RevitIntersectClass
     ''' <summary>
     ''' 获取包围盒内的所有元素: the model's elements (not types) whose bounding box meets the box. Empty when there is
@@ -10,5 +11,52 @@ Partial Public Class RevitIntersectClass
         If Box Is Nothing Then Return New List(Of Element)
         Dim filter As New BoundingBoxIntersectsFilter(New Outline(Box.Min, Box.Max))
         Return New FilteredElementCollector(doc).WhereElementIsNotElementType().WherePasses(filter).ToElements()
+    End Function
+
+    ''' <summary>
+    ''' 获取与实体相交的构件: the elements of the class and category (of InElemIds, or of the whole model when it is
+    ''' Nothing) whose body shares volume with the solid, into Elems (empty when none); True when there is any.
+    ''' </summary>
+    Public Shared Function GetElementByInteserct(ByVal doc As Document, ByVal elemType As Type, ByVal category As BuiltInCategory, ByVal solid As Solid, ByRef Elems As IList(Of Element), Optional ByVal InElemIds As ICollection(Of ElementId) = Nothing) As Boolean
+        Elems = New List(Of Element)
+        If solid Is Nothing Then Return False
+        If InElemIds IsNot Nothing AndAlso InElemIds.Count = 0 Then Return False
+        Dim collector As FilteredElementCollector = If(InElemIds Is Nothing, New FilteredElementCollector(doc), New FilteredElementCollector(doc, InElemIds))
+        Elems = collector.OfClass(elemType).OfCategory(category).WhereElementIsNotElementType().WherePasses(New ElementIntersectsSolidFilter(solid)).ToElements().ToList()
+        Return Elems.Count > 0
+    End Function
+
+    ''' <summary>
+    ''' The same for the elements of the class of any category.
+    ''' </summary>
+    Public Shared Function GetElementByInteserct(ByVal doc As Document, ByVal elemType As Type, ByVal solid As Solid, ByRef Elems As IList(Of Element), ByVal InElemIds As ICollection(Of ElementId)) As Boolean
+        Elems = New List(Of Element)
+        If solid Is Nothing Then Return False
+        If InElemIds IsNot Nothing AndAlso InElemIds.Count = 0 Then Return False
+        Dim collector As FilteredElementCollector = If(InElemIds Is Nothing, New FilteredElementCollector(doc), New FilteredElementCollector(doc, InElemIds))
+        Elems = collector.OfClass(elemType).WhereElementIsNotElementType().WherePasses(New ElementIntersectsSolidFilter(solid)).ToElements().ToList()
+        Return Elems.Count > 0
+    End Function
+
+    ''' <summary>
+    ''' The same for any element of the model.
+    ''' </summary>
+    Public Shared Function GetElementByInteserct(ByVal doc As Document, ByVal solid As Solid, ByRef Elems As IList(Of Element)) As Boolean
+        Return GetElementByInteserct(doc, solid, Elems, Nothing)
+    End Function
+
+    ''' <summary>
+    ''' The element's bounding box in the model (Nothing when it has none).
+    ''' </summary>
+    Public Shared Function GetElementBoundingBoxXYZ(ByVal elem As Element) As BoundingBoxXYZ
+        If elem Is Nothing Then Return Nothing
+        Return elem.BoundingBox(Nothing)
+    End Function
+
+    ''' <summary>
+    ''' 按包围盒和类别获取元素Id: the ids of the elements of the category whose bounding box meets the box.
+    ''' </summary>
+    Public Shared Function GetElementIdByBoxAndCategory(ByVal doc As Document, ByVal category As BuiltInCategory, ByVal box As BoundingBoxXYZ) As IList(Of ElementId)
+        Return GetElementByBoxAndCategory(doc, category, box).Select(Function(e) e.Id).ToList()
     End Function
 End Class

@@ -194,7 +194,6 @@ Partial Public Class ChaKanForm
     Dim ruleData As New Collection        '[in,out]自定义计算规则
     Dim floorSWLData As New Collection    'key=构件名称+构件编号 value=钢筋数量
 
-    Public Property IsShowZdy As Boolean = True  '自定义汇总表是否显示
 
     Dim m_unionFloor As String = "自定义计算"
 

@@ -7,7 +7,6 @@ Partial Public Class ChaKanForm
 
 #Region "Windows 窗体设计器生成的代码"
 
-    Private WithEvents tlSwlmx As DevExpress.XtraTreeList.TreeList
 #End Region
 
 #Region "处理Tree"

@@ -13,21 +13,6 @@ Partial Class ChaKanForm
     ''' this container are disposed together with it.
     ''' </summary>
     Private components As System.ComponentModel.IContainer
-    Friend WithEvents Panel11 As System.Windows.Forms.Panel
-    Friend WithEvents rbtnDERule As System.Windows.Forms.RadioButton
-    Friend WithEvents rbtnQDRule As System.Windows.Forms.RadioButton
-    Friend WithEvents ssSwlmx As System.Windows.Forms.StatusStrip
-    Friend WithEvents tlStatusSwlmx As System.Windows.Forms.ToolStripStatusLabel
-    Friend WithEvents TreeListColumn69 As DevExpress.XtraTreeList.Columns.TreeListColumn
-    Friend WithEvents TreeListColumn70 As DevExpress.XtraTreeList.Columns.TreeListColumn
-    Friend WithEvents TreeListColumn71 As DevExpress.XtraTreeList.Columns.TreeListColumn
-    Friend WithEvents TreeListColumn72 As DevExpress.XtraTreeList.Columns.TreeListColumn
-    Friend WithEvents TreeListColumn73 As DevExpress.XtraTreeList.Columns.TreeListColumn
-    Friend WithEvents TreeListColumn74 As DevExpress.XtraTreeList.Columns.TreeListColumn
-    Friend WithEvents TreeListColumn75 As DevExpress.XtraTreeList.Columns.TreeListColumn
-    Friend WithEvents tvSwlmx As System.Windows.Forms.TreeView
-    Friend WithEvents TabZong As System.Windows.Forms.TabControl
-    Friend WithEvents btnReportExamine As System.Windows.Forms.Button
 
     ''' <summary>
     ''' Starts at 0, so 0 is the value any check sees before a mode is assigned.
@@ -38,12 +23,6 @@ Partial Class ChaKanForm
 
 
 
-    ''' <summary>
-    ''' This field is WithEvents, so assigning a new ZBForm moves any Handles-clause handlers off
-    ''' the previous instance and onto the new one. Assigning Nothing leaves them attached to
-    ''' nothing, and events from a form held elsewhere are then not received here.
-    ''' </summary>
-    Friend WithEvents Setzbtypeform As ZBForm
 
     ''' <summary>
     ''' These are two separate references of the same GjView type. Assigning or clearing one does
@@ -62,14 +41,7 @@ Partial Class ChaKanForm
     Dim m_isSelectedFilterCondition As Boolean
 
     '构件3D属性
-    Dim _azXmlConfig3DObj As RaldaZa.Az3D.Base.AzXmlConfig3D
     '构件管理
-    Dim mProjectDocumentManager As RaldaZa.Az3D.Base.AzData.ProjectDocument3D
-    ''' <summary>
-    ''' This public auto-property has no initialiser, so it is Nothing until a caller sets it.
-    ''' Readers have to handle that case.
-    ''' </summary>
-    Public Property BillQuotaRulseDic As Dictionary(Of String, RaldaZa.Az3D.Base.BillQuotaRules)
     '是否显示自定义汇总表
 
 

@@ -73,7 +73,7 @@ Partial Public Class DejjXmlOutClass
 
         If e.countitem.Contains("体积") Then
 
-            list.Sort(New ReportCommonLib.LocalCompareDe)
+            list.Sort(New LocalCompareDe)
 
         Else
 
@@ -90,7 +90,7 @@ Partial Public Class DejjXmlOutClass
         If grouplist.Count = 0 Then Exit Sub
 
         ' GetdeFZ groups only consecutive items, so this sort decides which items can share a run.
-        Dim reverser As New ReportCommonLib.GJQddeReverserClass
+        Dim reverser As New GJQddeReverserClass
         grouplist.Sort(reverser)
 
         Dim i = 0

@@ -10,7 +10,7 @@ Public Class Init
     ''' Interface entry point: it stores the system database in db, not g_db, so InitAreaNum and the
     ''' dialog still need an ExeInit call.
     ''' </summary>
-    Public Sub ac(sysdb As SqlDB.DbClass, syspath As String, doc As Autodesk.Revit.DB.Document) Implements AZCommInit.IBaseInit.Init
+    Public Sub ac(sysdb As SqlDB.DbClass, syspath As String, doc As Autodesk.Revit.DB.Document)
         db = sysdb
         PubModule.sysPath = syspath
         m_doc = doc
@@ -30,7 +30,7 @@ Public Class Init
         LockClass.WELSAVIOLockClass.InitArea(strArea)
     End Sub
 
-    Public Sub ExeInit(uiApp As Autodesk.Revit.UI.UIApplication, projerDb As ISqlDB, systemDb As ISqlDB, sysPath As String)
+    Public Sub ExeInit(uiApp As Autodesk.Revit.UI.UIApplication, projerDb As ISqlDB, systemDb As ISqlDB, sysPath As String) Implements AZCommInit.IBaseInit.ExeInit
         m_uidoc = uiApp.ActiveUIDocument
         m_doc = uiApp.ActiveUIDocument.Document
         g_db = ToDB(projerDb)
@@ -40,7 +40,7 @@ Public Class Init
         _init.AfreshInitDB(g_db)
     End Sub
 
-    Public Sub ExeInit(comData As Autodesk.Revit.UI.ExternalCommandData, projerDb As ISqlDB, systemDb As ISqlDB, sysPath As String)
+    Public Sub ExeInit(comData As Autodesk.Revit.UI.ExternalCommandData, projerDb As ISqlDB, systemDb As ISqlDB, sysPath As String) Implements AZCommInit.IBaseInit.ExeInit
         m_uidoc = comData.Application.ActiveUIDocument
         m_doc = m_uidoc.Document
         PubModule.sysPath = sysPath

@@ -606,7 +606,7 @@ left join sys_qd_xmtz2 as d on c.qd_no=d.fx_no
         '将字体应用到样式上面
         titleCellStyle.SetFont(titleFont)
         '文字居中
-        titleCellStyle.Alignment = HorizontalAlignment.CenterSelection
+        titleCellStyle.Alignment = NPOI.SS.UserModel.HorizontalAlignment.CenterSelection
         titleCellStyle.VerticalAlignment = VerticalAlignment.Center
         titleCellStyle.WrapText = True
 
@@ -642,11 +642,11 @@ left join sys_qd_xmtz2 as d on c.qd_no=d.fx_no
         lableFont.Boldweight = 700
         Dim heanCellStyle As HSSFCellStyle = workbook.CreateCellStyle
         heanCellStyle.SetFont(lableFont)
-        heanCellStyle.Alignment = HorizontalAlignment.Center
-        heanCellStyle.BorderBottom = BorderStyle.Thin
-        heanCellStyle.BorderRight = BorderStyle.Thin
-        heanCellStyle.BorderTop = BorderStyle.Thin
-        heanCellStyle.BorderBottom = BorderStyle.Thin
+        heanCellStyle.Alignment = NPOI.SS.UserModel.HorizontalAlignment.Center
+        heanCellStyle.BorderBottom = NPOI.SS.UserModel.BorderStyle.Thin
+        heanCellStyle.BorderRight = NPOI.SS.UserModel.BorderStyle.Thin
+        heanCellStyle.BorderTop = NPOI.SS.UserModel.BorderStyle.Thin
+        heanCellStyle.BorderBottom = NPOI.SS.UserModel.BorderStyle.Thin
         heanCellStyle.WrapText = True
         ' Row 0 is taken by the header, and the row writers start at row 1.
         curRow = curSheet.CreateRow(0)
@@ -740,7 +740,7 @@ left join sys_qd_xmtz2 as d on c.qd_no=d.fx_no
         '将字体应用到样式上面
         titleCellStyle.SetFont(titleFont)
         '文字居中
-        titleCellStyle.Alignment = HorizontalAlignment.CenterSelection
+        titleCellStyle.Alignment = NPOI.SS.UserModel.HorizontalAlignment.CenterSelection
         titleCellStyle.VerticalAlignment = VerticalAlignment.Center
         titleCellStyle.WrapText = True
 
@@ -774,11 +774,11 @@ left join sys_qd_xmtz2 as d on c.qd_no=d.fx_no
         lableFont.Boldweight = 700
         Dim heanCellStyle As HSSFCellStyle = workbook.CreateCellStyle
         heanCellStyle.SetFont(lableFont)
-        heanCellStyle.Alignment = HorizontalAlignment.Center
-        heanCellStyle.BorderBottom = BorderStyle.Thin
-        heanCellStyle.BorderRight = BorderStyle.Thin
-        heanCellStyle.BorderTop = BorderStyle.Thin
-        heanCellStyle.BorderBottom = BorderStyle.Thin
+        heanCellStyle.Alignment = NPOI.SS.UserModel.HorizontalAlignment.Center
+        heanCellStyle.BorderBottom = NPOI.SS.UserModel.BorderStyle.Thin
+        heanCellStyle.BorderRight = NPOI.SS.UserModel.BorderStyle.Thin
+        heanCellStyle.BorderTop = NPOI.SS.UserModel.BorderStyle.Thin
+        heanCellStyle.BorderBottom = NPOI.SS.UserModel.BorderStyle.Thin
         heanCellStyle.WrapText = True
         curRow = curSheet.CreateRow(0)
 

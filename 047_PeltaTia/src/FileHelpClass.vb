@@ -96,10 +96,10 @@ Public Class FileHelpClass
     End Function
 
     Public Shared Function GetFileName(path As String, Optional isType As Boolean = True) As String
-        ' A path ending in a backslash has no name and gives "". Without any backslash the whole
+        ' A path ending in a separator (\ or /) has no name and gives "". Without any separator the whole
         ' path is the name.
-        If path.Length = path.LastIndexOf("\") + 1 Then Return ""
-        Dim str As String = path.Substring(path.LastIndexOf("\") + 1)
+        If path.Length = path.LastIndexOfAny({"\"c, "/"c}) + 1 Then Return ""
+        Dim str As String = path.Substring(path.LastIndexOfAny({"\"c, "/"c}) + 1)
         ' Cuts at the first dot: "b.c.txt" gives "b". A name with no dot throws.
         If Not isType Then str = str.Substring(0, str.IndexOf("."))
         Return str

@@ -1,4 +1,4 @@
-Imports Func.PubModule
+Imports FuncIxreVik.PubModule
 Imports System.Windows.Forms
 Imports Func
 Imports Autodesk.Revit.DB

@@ -28,7 +28,7 @@ Partial Public Class BaoWenClass
     ''' <param name="wallList"></param>
     ''' <remarks></remarks>
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)> _
-    Private Sub GetZBWCParam(ByVal baowenGraphy As CADLib.GraphicsBlock, ByVal wallList As List(Of Wall), _
+    Private Sub GetZBWCParam(ByVal baowenGraphy As CADLib.GraphicsBlock, ByVal wallList As List(Of Autodesk.Revit.DB.Wall), _
     ByRef QM3DCheckIdClass As QM3DCheckIdClass, ByRef WallHeight() As Double, _
     ByRef len() As Double, ByRef boardPly() As Double, _
     ByRef windowsPapram As Collection, ByRef WindowArea() As Double, ByRef DoorWidth() As Double, _

@@ -31,7 +31,7 @@ Partial Public Class BaoWenClass
     ''' ´˛¸˛ Qε Ć˝ą§żé ˛ß»®/ĎĽλÁ ˛ß»®
     ''' </summary>
     Private Sub CalcQWallBaoWenVol1(ByVal decSolid As Solid, ByVal face As Autodesk.Revit.DB.Face, ByVal baowenGraphy As CADLib.GraphicsBlock, _
-                                    ByVal wallList As List(Of Wall), ByVal len As Double(), ByVal wallHeight As Double(), _
+                                    ByVal wallList As List(Of Autodesk.Revit.DB.Wall), ByVal len As Double(), ByVal wallHeight As Double(), _
                                     ByVal ply As Double, ByVal polygonZQBWArea As Double, _
                                     ByVal baowenLen As Double, ByVal baowenHeight As Double, _
                                     ByVal colWallParam As Microsoft.VisualBasic.Collection, ByVal isRect As Boolean, _
@@ -233,7 +233,7 @@ Partial Public Class BaoWenClass
     ''' <param name="colWallParam">Á┬层╗│║˝°Ř╝█</param>
     ''' <param name="countItem">ť┤Âµ┼┼°ÔôÁ</param>
     Private Sub CalcQWallBaoWenVol1(ByVal decSolid As Solid, ByVal face As Autodesk.Revit.DB.Face, ByVal baowenGraphy As CADLib.GraphicsBlock, _
-                                    ByVal wallList As List(Of Wall), ByVal len As Double(), ByVal wallHeight As Double(), _
+                                    ByVal wallList As List(Of Autodesk.Revit.DB.Wall), ByVal len As Double(), ByVal wallHeight As Double(), _
                                     ByVal polygonZQBWArea As Double, _
                                     ByVal baowenLen As Double, ByVal baowenHeight As Double, _
                                     ByVal colWallParam As Microsoft.VisualBasic.Collection, ByVal isRect As Boolean, _

@@ -32,7 +32,7 @@ Partial Public Class BaoWenDecorateBase
 	''' <summary>
 	''' 获取与装饰线相关墙，不分类型和上、下
 	''' </summary>
-	Public Function GetRelationWall(doc As Document, ByVal colCrossWallLB As Collection, ByVal lineDecorate As Element, ByVal decorateLineGraphy As GraphicsBlock, ByVal DedMcmPRECISION As Double) As List(Of Wall)
+	Public Function GetRelationWall(doc As Document, ByVal colCrossWallLB As Collection, ByVal lineDecorate As Element, ByVal decorateLineGraphy As GraphicsBlock, ByVal DedMcmPRECISION As Double) As List(Of Autodesk.Revit.DB.Wall)
 		' Returns the walls in colCrossWallLB that meet three rules. They run parallel to the
 		' finish line, share more than half of the finish height, and lie within half of both
 		' thicknesses plus DedMcmPRECISION of it. A non-wall finish or empty input gives an
@@ -112,7 +112,7 @@ Partial Public Class BaoWenDecorateBase
 	''' <summary>
 	''' 获取与装饰线相关墙，不分类型和上、下
 	''' </summary>
-	Public Function GetRelationWall1(doc As Document, ByVal colCrossWallLB As Collection, ByVal lineDecorate As Element, ByVal decorateLineGraphy As GraphicsBlock, ByVal DedMcmPRECISION As Double) As List(Of Wall)
+	Public Function GetRelationWall1(doc As Document, ByVal colCrossWallLB As Collection, ByVal lineDecorate As Element, ByVal decorateLineGraphy As GraphicsBlock, ByVal DedMcmPRECISION As Double) As List(Of Autodesk.Revit.DB.Wall)
 		' Same selection as GetRelationWall, but without the rule that the shared height must
 		' exceed half the finish height. Any elevation overlap is enough.
 		Dim listRst As New List(Of Wall)
@@ -335,7 +335,7 @@ Partial Public Class BaoWenDecorateBase
 	End Function
 
 	'获取墙梁所在位置的定位线
-	Public Function GetWallExtensionSideLine(ByVal wall As Wall, ByVal wallSideLineGraphy As GraphicsBlock, ByVal colWallLB As Collection) As GraphicsBlock
+	Public Function GetWallExtensionSideLine(ByVal wall As Autodesk.Revit.DB.Wall, ByVal wallSideLineGraphy As GraphicsBlock, ByVal colWallLB As Collection) As GraphicsBlock
 		Dim infoEle As ElementId = Elevation.GetElementElevationID(m_doc, wall)
 
 		' With at most one crossing wall there is nothing to join to, so the side line is
@@ -1808,7 +1808,7 @@ Partial Public Class BaoWenDecorateBase
 	''' 获取样列与前端相交的范围
 	''' </summary>
 	''' <param name="wList"></param>
-	Protected Function GetSideFace(ByVal wList As List(Of Wall), ByRef decSolid As Solid) As Face
+	Protected Function GetSideFace(ByVal wList As List(Of Autodesk.Revit.DB.Wall), ByRef decSolid As Solid) As Face
 		' Cuts the finish solid with a vertical plane and returns the vertical face of the cut
 		' that lies on that plane. decSolid receives the kept part. Without a solid or a
 		' location curve, decSolid gets the whole solid, which may be Nothing, and no face is
@@ -1979,7 +1979,7 @@ Partial Public Class BaoWenDecorateBase
 	''' <summary>
 	''' 获取装饰延伸线
 	''' </summary>
-	Public Function GetDecExtendObj(elem As Element, ByVal ply As Double, ByVal DedMcmPRECISION As Double, ByVal wlist As List(Of Wall), ByVal colCrossWall As Collection, ByVal colLineDecorateOrBW As Collection) As GraphicsBlock
+	Public Function GetDecExtendObj(elem As Element, ByVal ply As Double, ByVal DedMcmPRECISION As Double, ByVal wlist As List(Of Autodesk.Revit.DB.Wall), ByVal colCrossWall As Collection, ByVal colLineDecorateOrBW As Collection) As GraphicsBlock
 
 		'不管样列跟前端，从底界面往上放出
 		If colLineDecorateOrBW Is Nothing OrElse colLineDecorateOrBW.Count = 0 Then

@@ -1,6 +1,6 @@
 Imports Autodesk.Revit.DB
 Imports Autodesk.Revit.DB.Mechanical
-Imports funcs = Func.PubModule
+Imports funcs = FuncIxreVik.PubModule
 
 Partial Public Class BaseGraphy
 

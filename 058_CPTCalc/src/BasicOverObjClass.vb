@@ -1,4 +1,5 @@
 Imports CadLib
+Namespace Global.CptLib
 
 ''' <summary>
 ''' This class and BasicOverObjClass1 hold the same fields. They differ only in obj: a plain
@@ -14,3 +15,4 @@ Public Class BasicOverObjClass1
     Public priority As Integer
     Public id As Integer
 End Class
+End Namespace

@@ -8,7 +8,7 @@ Imports ElevationLib
 Imports CPTCalc.PubModule
 Imports CPTCalc.Common
 Partial Public Class BoardClass
-    Inherits CadLib.BaseGraphy
+    Inherits BaseGraphy
 
     ''' <summary>
     ''' Computes the formwork-support quantity for curEle into calcResult; when the height test

@@ -385,10 +385,4 @@ Partial Public Class BoardClass
 
     End Class
 
-    Private Class WallLineAndArea
-        Public lineObj As GraphicsBlock
-        Public AreaObj As GraphicsBlock
-        Public ply As Double
-    End Class
-
 End Class

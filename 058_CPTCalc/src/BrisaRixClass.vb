@@ -41,7 +41,7 @@ Partial Public Class BrisaRixClass
     ''' <param name="result"></param>
     ''' <param name="formula"></param>
     Private Sub CalcQWallGirderBrisaRixVol(
-       wallList As List(Of Wall), colWallParam As Collection,
+       wallList As List(Of Autodesk.Revit.DB.Wall), colWallParam As Collection,
         isRect As Boolean, arrRule As ArrayList,
         boardPly() As Double, qm3DCheckIdClass As QM3DCheckIdClass,
         ByRef calcResult As CalcResult,
@@ -296,7 +296,7 @@ Partial Public Class BrisaRixClass
     ''' <param name="colWallParam"></param>
     ''' <param name="arrRule"></param>
     ''' <param name="qm3DCheckIdClass"></param>
-    Private Sub CalcQWallPoleBrisaRixArea(brisarixObj As CadLib.GraphicsBlock, wallList As List(Of Wall), colWallParam As Collection,
+    Private Sub CalcQWallPoleBrisaRixArea(brisarixObj As CadLib.GraphicsBlock, wallList As List(Of Autodesk.Revit.DB.Wall), colWallParam As Collection,
             isRect As Boolean,
             arrRule As ArrayList,
             poleLen() As Double,
@@ -365,7 +365,7 @@ Partial Public Class BrisaRixClass
     ''' <param name="colWallParam"></param>
     ''' <param name="arrRule"></param>
     ''' <param name="qm3DCheckIdClass"></param>
-    Private Sub CalcQWallPoleBrisaRixVol(brisarixObj As CadLib.GraphicsBlock, wallList As List(Of Wall), colWallParam As Collection,
+    Private Sub CalcQWallPoleBrisaRixVol(brisarixObj As CadLib.GraphicsBlock, wallList As List(Of Autodesk.Revit.DB.Wall), colWallParam As Collection,
             isRect As Boolean, ply As Double,
             arrRule As ArrayList,
             poleLen() As Double,
@@ -427,7 +427,7 @@ Partial Public Class BrisaRixClass
     End Sub
 
 
-    Private Sub CalcQWallPoleBrisaRixVol(wallList As List(Of Wall), colWallParam As Collection,
+    Private Sub CalcQWallPoleBrisaRixVol(wallList As List(Of Autodesk.Revit.DB.Wall), colWallParam As Collection,
            isRect As Boolean,
            arrRule As ArrayList,
            poleLen() As Double, qm3DCheckIdClass As QM3DCheckIdClass,

@@ -8,8 +8,8 @@ Partial Public Class CalcGeometry3D
 #Region "获取相对坐标系"
 
     '''<summary>获取相对坐标系</summary>
-    Public Shared Function GetRelativeCoordinate(ByVal curveArr As CurveArray,
-                                                 ByRef axisX_3D As Line, ByRef axisY_3D As Line, ByRef originPt As XYZ,
+    Public Shared Overloads Function GetRelativeCoordinate(ByVal curveArr As CurveArray,
+                                                 ByRef axisX_3D As Autodesk.Revit.DB.Line, ByRef axisY_3D As Autodesk.Revit.DB.Line, ByRef originPt As XYZ,
                                                  ByRef vectorX As XYZ, ByRef vectorY As XYZ, ByRef xyzRef As String)
         ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
         ' 说明： 获取相对坐标系（模型坐标系下）
@@ -121,8 +121,8 @@ Partial Public Class CalcGeometry3D
 
 
     '''<summary>获取相对坐标系</summary>
-    Public Shared Function GetRelativeCoordinate(ByVal curveArr As Collection,
-                                      ByRef axisX_3D As Line, ByRef axisY_3D As Line, ByRef originPt As XYZ,
+    Public Shared Overloads Function GetRelativeCoordinate(ByVal curveArr As Collection,
+                                      ByRef axisX_3D As Autodesk.Revit.DB.Line, ByRef axisY_3D As Autodesk.Revit.DB.Line, ByRef originPt As XYZ,
                                       ByRef vectorX As XYZ, ByRef vectorY As XYZ, ByRef xyzRef As String)
         ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
         ' 说明： 获取相对坐标系（模型坐标系下）
@@ -226,7 +226,7 @@ Partial Public Class CalcGeometry3D
 #Region "3D->2D"
 
     '''<summary>3D转2D</summary>
-    Public Shared Function Transform3DTo2DGraphy(ByVal face As Face, ByVal axisX_3D As Line, ByVal axisY_3D As Line, ByVal originPt As XYZ,
+    Public Shared Overloads Function Transform3DTo2DGraphy(ByVal face As Face, ByVal axisX_3D As Autodesk.Revit.DB.Line, ByVal axisY_3D As Autodesk.Revit.DB.Line, ByVal originPt As XYZ,
                           ByVal vectorX As XYZ, ByVal vectorY As XYZ, ByVal xyzRef As String) As GraphicsBlock
         If face Is Nothing Then
             Return Nothing
@@ -365,7 +365,7 @@ Partial Public Class CalcGeometry3D
         End Try
         Return t_areablock
     End Function
-    Public Shared Function Transform3DTo2DGraphy(ByVal curveArrs As Collection, ByVal axisX_3D As Line, ByVal axisY_3D As Line, ByVal originPt As XYZ,
+    Public Shared Overloads Function Transform3DTo2DGraphy(ByVal curveArrs As Collection, ByVal axisX_3D As Autodesk.Revit.DB.Line, ByVal axisY_3D As Autodesk.Revit.DB.Line, ByVal originPt As XYZ,
                         ByVal vectorX As XYZ, ByVal vectorY As XYZ, ByVal xyzRef As String) As List(Of GraphicsBlock)
         If curveArrs Is Nothing Then
             Return Nothing
@@ -519,7 +519,7 @@ Partial Public Class CalcGeometry3D
         Return t_areablockList
     End Function
     '''<summary>3D转2D</summary>
-    Public Shared Function Transform3DTo2DGraphy(ByVal curveArr As CurveArray, ByVal axisX_3D As Line, ByVal axisY_3D As Line, ByVal originPt As XYZ,
+    Public Shared Overloads Function Transform3DTo2DGraphy(ByVal curveArr As CurveArray, ByVal axisX_3D As Autodesk.Revit.DB.Line, ByVal axisY_3D As Autodesk.Revit.DB.Line, ByVal originPt As XYZ,
                                                  ByVal vectorX As XYZ, ByVal vectorY As XYZ, ByVal xyzRef As String) As GraphicsBlock
         If curveArr Is Nothing Then
             Return Nothing

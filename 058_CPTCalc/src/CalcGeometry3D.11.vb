@@ -164,7 +164,7 @@ Partial Public Class CalcGeometry3D
     ''' Same as Transform3DTo2DGraphy2, but the edges come from a 0-based EdgeArray and are
     ''' converted with AsCurve.
     ''' </summary>
-    Public Shared Function Transform3DTo2DGraphy(ByVal edgeArr As EdgeArray, ByVal axisX_3D As Line, ByVal axisY_3D As Line, ByVal originPt As XYZ, ByVal vectorX As XYZ, ByVal vectorY As XYZ, ByVal xyzRef As String) As GraphicsBlock
+    Public Shared Overloads Function Transform3DTo2DGraphy(ByVal edgeArr As EdgeArray, ByVal axisX_3D As Line, ByVal axisY_3D As Line, ByVal originPt As XYZ, ByVal vectorX As XYZ, ByVal vectorY As XYZ, ByVal xyzRef As String) As GraphicsBlock
 
         If edgeArr Is Nothing Then Return Nothing
 
@@ -286,7 +286,7 @@ Partial Public Class CalcGeometry3D
     ''' Builds one profile per edge loop of every face, so a single face can contribute several
     ''' entries.
     ''' </summary>
-    Public Shared Function Transform3DTo2DGraphy1(ByVal faces As Collection, ByVal axisX_3D As Line, ByVal axisY_3D As Line, ByVal originPt As XYZ, ByVal vectorX As XYZ, ByVal vectorY As XYZ, ByVal xyzRef As String) As List(Of GraphicsBlock)
+    Public Shared Overloads Function Transform3DTo2DGraphy1(ByVal faces As Collection, ByVal axisX_3D As Line, ByVal axisY_3D As Line, ByVal originPt As XYZ, ByVal vectorX As XYZ, ByVal vectorY As XYZ, ByVal xyzRef As String) As List(Of GraphicsBlock)
         '将三维实体轮廓转化为二维的轮廓，并取最大封闭区域
         If faces Is Nothing Then Return Nothing
 

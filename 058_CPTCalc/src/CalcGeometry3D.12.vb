@@ -15,7 +15,7 @@ Partial Public Class CalcGeometry3D
     ''' <param name="vectorY">Y轴向量</param>
     ''' <param name="xyzRef">建立局部坐标系X轴、Y轴所在的直角坐标轴平面名称:XY平面，XZ平面，YZ平面</param>
     ''' <remarks>输入的curve都是闭合的，确保每个curvearr都是处于一个直角坐标轴平面上</remarks>
-    Public Shared Function Transform3DTo2DGraphy(ByVal curveArrArr As CurveArrArray, ByVal axisX_3D As Line, ByVal axisY_3D As Line, ByVal originPt As XYZ, ByVal vectorX As XYZ, ByVal vectorY As XYZ, ByVal xyzRef As String) As List(Of GraphicsBlock)
+    Public Shared Overloads Function Transform3DTo2DGraphy(ByVal curveArrArr As CurveArrArray, ByVal axisX_3D As Line, ByVal axisY_3D As Line, ByVal originPt As XYZ, ByVal vectorX As XYZ, ByVal vectorY As XYZ, ByVal xyzRef As String) As List(Of GraphicsBlock)
         ' Null or empty input returns Nothing rather than an empty list; callers must check for
         ' both.
         If curveArrArr Is Nothing OrElse curveArrArr.Size = 0 Then Return Nothing

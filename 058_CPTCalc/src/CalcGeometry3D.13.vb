@@ -325,7 +325,7 @@ Partial Public Class CalcGeometry3D
     ''' <param name="l">线</param>
     ''' <param name="face">面</param>
     ''' <returns></returns>
-    Public Shared Function GetLineIntersectionPlanarFace(ByVal l As Line, ByVal face As PlanarFace) As XYZ
+    Public Shared Function GetLineIntersectionPlanarFace(ByVal l As Autodesk.Revit.DB.Line, ByVal face As PlanarFace) As XYZ
         Dim result As XYZ
         Dim faceVec1 As XYZ = face.ComputeNormal(New UV(0.5, 0.5)).Normalize
         Dim pt1 As XYZ = l.Origin
@@ -346,7 +346,7 @@ Partial Public Class CalcGeometry3D
 #End Region
 
 #Region "获取线和扭曲面的交点"
-    Public Shared Function GetLineIntersectionRuledFace(ByVal l As Line, ByVal face As RuledFace)
+    Public Shared Function GetLineIntersectionRuledFace(ByVal l As Autodesk.Revit.DB.Line, ByVal face As RuledFace)
         'RUled面是通过两条曲线构成的面
         Dim c1 = face.Curve(0)
         Dim c2 = face.Curve(1) '默认是两条边

@@ -15,7 +15,7 @@ Partial Public Class CalcGeometry3D
     ''' </summary>
     ''' <param name="faces"></param>
     ''' <returns></returns>
-    Public Shared Function Transform3DTo2DGraphy(ByVal faces As Collection) As List(Of GraphicsBlock)
+    Public Shared Overloads Function Transform3DTo2DGraphy(ByVal faces As Collection) As List(Of GraphicsBlock)
         ' Returns Nothing, not an empty list, so callers must check for it.
         If faces Is Nothing Then Return Nothing
         Dim faceEdgesCurveArrList As New List(Of Autodesk.Revit.DB.CurveArray)
@@ -189,7 +189,7 @@ Partial Public Class CalcGeometry3D
     ''' </summary>
     ''' <param name="curveArrArr"></param>
     ''' <returns></returns>
-    Public Shared Function Transform3DTo2DGraphy(ByVal curveArrArr As Autodesk.Revit.DB.CurveArrArray) As List(Of GraphicsBlock)
+    Public Shared Overloads Function Transform3DTo2DGraphy(ByVal curveArrArr As Autodesk.Revit.DB.CurveArrArray) As List(Of GraphicsBlock)
         ' Returns Nothing for a missing or empty array, not an empty list.
         If curveArrArr Is Nothing OrElse curveArrArr.Size = 0 Then Return Nothing
         Dim faceEdgesCurveArrList As New List(Of Autodesk.Revit.DB.CurveArray)

@@ -12,7 +12,7 @@ Partial Public Class CalcGeometry3D
     ''' 将3d面转换为 EdgesCurve 或 CurveArray 然后将边缘CubeArray排序 或转换为面的外轮廓线 
     ''' 将三维的轮廓根据第一条边缘取得Xy(yz or xz)轴并只取得xy向量然后转换为2d的曲线
     ''' </summary>
-    Public Shared Function Transform3DTo2DGraphy1(ByVal curveArrArr As CurveArrArray) As List(Of GraphicsBlock)
+    Public Shared Overloads Function Transform3DTo2DGraphy1(ByVal curveArrArr As CurveArrArray) As List(Of GraphicsBlock)
         ' Returns Nothing only for empty input or when no reference curve is found; otherwise a
         ' list, which may be empty.
         If (curveArrArr Is Nothing OrElse curveArrArr.Size = 0) Then Return Nothing
@@ -248,7 +248,7 @@ Partial Public Class CalcGeometry3D
     ''' <summary>
     ''' 将3d面的轮廓线转换为2d的闭合图形
     ''' </summary>
-    Public Shared Function Transform3DTo2DGraphy(ByVal face As Autodesk.Revit.DB.Face) As CadLib.GraphicsBlock
+    Public Shared Overloads Function Transform3DTo2DGraphy(ByVal face As Autodesk.Revit.DB.Face) As CadLib.GraphicsBlock
         If (face Is Nothing) Then Return Nothing
 
         ' All edges of the face are gathered into one array and closed as one shape.

@@ -3,7 +3,6 @@ Imports System.Math
 
 Imports Autodesk.Revit
 Imports Autodesk.Revit.DB
-Imports CptLib = CPTCalc.CalcLib
 
 Imports CPTCalc.CalcLib
 Imports CPTCalc.LogManage
@@ -24,9 +23,9 @@ Partial Public Class CalcGeometry3D
     ''' <param name="axisX_3D"></param>
     ''' <param name="axisY_3D"></param>
     ''' <remarks></remarks>
-    Public Shared Sub GetRelativeCoordinate( _
+    Public Shared Overloads Sub GetRelativeCoordinate( _
                                      ByVal curveArr As CurveArray, _
-                                     ByRef axisX_3D As Line, ByRef axisY_3D As Line, _
+                                     ByRef axisX_3D As Autodesk.Revit.DB.Line, ByRef axisY_3D As Autodesk.Revit.DB.Line, _
                                      ByRef yRef As Double, ByRef xRef As Double, ByRef xyzRef As String)
         ' A null or empty loop leaves every ByRef output as the caller passed it.
         If curveArr Is Nothing OrElse curveArr.Size = 0 Then Exit Sub
@@ -121,10 +120,10 @@ Partial Public Class CalcGeometry3D
     ''' <param name="oriCurveArrArr"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Shared Function Transform3DTo2DGraphy( _
+    Public Shared Overloads Function Transform3DTo2DGraphy( _
                                 ByVal oriCurveArrArr As Autodesk.Revit.DB.CurveArrArray, _
-                                ByVal axisX_3D As Line, _
-                                ByVal axisY_3D As Line, _
+                                ByVal axisX_3D As Autodesk.Revit.DB.Line, _
+                                ByVal axisY_3D As Autodesk.Revit.DB.Line, _
                                 ByVal xyzRef As String, _
                                 ByVal xRef As Double, ByVal yRef As Double _
                                     ) As List(Of GraphicsBlock)
@@ -248,10 +247,10 @@ Partial Public Class CalcGeometry3D
     ''' <param name="oriCurveArrArr"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Shared Function Transform3DTo2DGraphy( _
+    Public Shared Overloads Function Transform3DTo2DGraphy( _
                                 ByVal oriCurveArrArr As EdgeArrayArray, _
-                                ByVal axisX_3D As Line, _
-                                ByVal axisY_3D As Line, _
+                                ByVal axisX_3D As Autodesk.Revit.DB.Line, _
+                                ByVal axisY_3D As Autodesk.Revit.DB.Line, _
                                 ByVal xyzRef As String, _
                                 ByVal xRef As Double, ByVal yRef As Double _
                                     ) As List(Of GraphicsBlock)
@@ -361,10 +360,10 @@ Partial Public Class CalcGeometry3D
     ''' <param name="oriCurveArr"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Shared Function Transform3DTo2DGraphy( _
+    Public Shared Overloads Function Transform3DTo2DGraphy( _
                                 ByVal oriCurveArr As Autodesk.Revit.DB.CurveArray, _
-                                ByVal axisX_3D As Line, _
-                                ByVal axisY_3D As Line, _
+                                ByVal axisX_3D As Autodesk.Revit.DB.Line, _
+                                ByVal axisY_3D As Autodesk.Revit.DB.Line, _
                                 ByVal xyzRef As String, _
                                 ByVal xRef As Double, ByVal yRef As Double _
                                     ) As GraphicsBlock
@@ -478,8 +477,8 @@ Partial Public Class CalcGeometry3D
     ''' <param name="axisY_3D"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Shared Function GetRelativeCoordinate(ByVal face As Face, _
-                                                 ByRef axisX_3D As Line, ByRef axisY_3D As Line, _
+    Public Shared Overloads Function GetRelativeCoordinate(ByVal face As Face, _
+                                                 ByRef axisX_3D As Autodesk.Revit.DB.Line, ByRef axisY_3D As Autodesk.Revit.DB.Line, _
                                                  ByRef originPt As XYZ, _
                                                  ByRef vectorX As XYZ, ByRef vectorY As XYZ, _
                                                  ByRef xyzRef As String) As Boolean

@@ -1,5 +1,6 @@
 Imports Func
 Imports System.Text.RegularExpressions
+Namespace Global.CptLib
 
 ''' <summary>
 ''' One formula line of a quantity estimate with its result and check lists. Calc tidies a copy of
@@ -16,7 +17,7 @@ Public Class CalcResult
     Public col3DCheckDedContent As List(Of CheckContent)
     Public col3DCheckAddContent As List(Of CheckContent)
 
-    Private Shared clc As New Func.FormalCount
+    Private Shared clc As New RaldaZa.NetExtension.FormalCount
     Private isCalc As Boolean = False
     Sub New()
         formula = ""
@@ -60,7 +61,7 @@ Public Class CalcResult
         tmpstr = Regex.Replace(tmpstr, "(\[.[^\[\]]*?])", "", RegexOptions.IgnoreCase)
         tmpstr = tmpstr.ToLower
         Dim checkValue As String = ""
-        Dim fc As New Func.FormalCount
+        Dim fc As New RaldaZa.NetExtension.FormalCount
         Dim rvalue As Double
         isCalc = True
         ' result is updated only when CountStr reports success; on failure the previous value
@@ -556,3 +557,4 @@ Public Class CalcResult
         Return r
     End Function
 End Class
+End Namespace

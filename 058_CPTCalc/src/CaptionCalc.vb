@@ -3,7 +3,7 @@ Imports System.Windows.Controls
 Imports Autodesk.Revit.Attributes
 Imports Autodesk.Revit.DB
 Imports Autodesk.Revit.UI
-Imports Func.LogTextClass
+Imports FuncIxreVik.LogTextClass
 Imports LockClass
 
 <Transaction(TransactionMode.Manual), Regeneration(RegenerationOption.Manual),

@@ -26,7 +26,7 @@ Partial Public Class DecorateClass
     ''' <param name="baywindowsFormula">飘窗公式</param>
     ''' <param name="colCrossQQ">交接可见门窗图元集合</param>
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)> _
-    Private Sub CalcWqmKLArea(ByVal decSolid As Solid, ByVal face As Face, ByVal polygonWQMArea As Double, ByVal wlist As List(Of Wall), _
+    Private Sub CalcWqmKLArea(ByVal decSolid As Solid, ByVal face As Face, ByVal polygonWQMArea As Double, ByVal wlist As List(Of Autodesk.Revit.DB.Wall), _
                         ByVal isRect As Boolean, ByVal arrRule As ArrayList, ByVal baywindowsArea As Double, _
                         ByVal baywindowsFormula As String, _
                         ByVal colCrossQQ As Collection, ByVal colCrossTJX As Collection _

@@ -29,7 +29,7 @@ Partial Public Class DecorateClass
     ''' the element IDs to record. Rectangular walls are computed from length × height in
     ''' millimetres, and other walls from polygonNQMArea minus the sub-areas from GetDECSubArea.
     ''' </summary>
-    Private Sub CalcNqmAddGirderBottomArea(decSolid As Solid, face As Face, IntOutParam As Collection, ByVal wlist As List(Of Wall), ByVal len As Double, ByVal WallHeight As Double,
+    Private Sub CalcNqmAddGirderBottomArea(decSolid As Solid, face As Face, IntOutParam As Collection, ByVal wlist As List(Of Autodesk.Revit.DB.Wall), ByVal len As Double, ByVal WallHeight As Double,
                                ByVal polygonNQMArea As Double, ByVal isRect As Boolean,
                                ByVal arrRule As ArrayList, ByVal colCrossQQ As Collection,
                                ByVal colCrossTJX As Collection,
@@ -292,7 +292,7 @@ Partial Public Class DecorateClass
     ''' <param name="QM3DCheckIdClass"></param>
     ''' <param name="calcResult"></param>
     ''' <param name="countItem"></param>
-    Private Sub CalcNqmJsjArea(decSolid As Solid, face As Face, wlist As List(Of Wall), ByVal polygonNQMArea As Double, ByVal len As Double, ByVal WallHeight As Double, ByVal isRect As Boolean,
+    Private Sub CalcNqmJsjArea(decSolid As Solid, face As Face, wlist As List(Of Autodesk.Revit.DB.Wall), ByVal polygonNQMArea As Double, ByVal len As Double, ByVal WallHeight As Double, ByVal isRect As Boolean,
                            ByVal arrRule As ArrayList, ByVal boardPly As Double,
                            QM3DCheckIdClass As QM3DCheckIdClass,
                            ByRef calcResult As CalcResult, countItem As String)

@@ -81,7 +81,7 @@ Partial Public Class DecorateClass
     ''' Finds the outer side face of curEle by halving its solid with a vertical plane. decSolid
     ''' receives the half that was kept.
     ''' </summary>
-    Protected Function GetSideFace1(ByVal wList As List(Of Wall), ByRef decSolid As Solid) As Face
+    Protected Function GetSideFace1(ByVal wList As List(Of Autodesk.Revit.DB.Wall), ByRef decSolid As Solid) As Face
         Dim decSideSolid As Solid = Intersect.GetUnionSolid(CalcGeometry3D.GetSolids(curEle, False, ViewDetailLevel.Fine))
         If decSideSolid Is Nothing OrElse TypeOf curEle.Location Is LocationCurve = False Then Return Nothing
         Dim wallCurve As Curve = DirectCast(curEle.Location, LocationCurve).Curve

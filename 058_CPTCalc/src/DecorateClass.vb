@@ -87,7 +87,7 @@ Partial Public Class DecorateClass
     'jbq集水井(2006)
     Dim colJBQ As Collection = Nothing
     '房楼（地）面(2006)
-    Dim colFL As Collection = Nothing, colGL As Collection = Nothing
+    Dim colFL As Collection = Nothing
     Dim colTrench As Collection = Nothing
     'TP台盘(2006.09.20)
     Dim colTp As Collection = Nothing

@@ -42,7 +42,7 @@ Partial Public Class DecorateClass
     ''' Computes the inner wall finish area up to the ceiling into calcResult, in m², from lengths
     ''' in mm. The arrRule entries switch on each kind of deduction.
     ''' </summary>
-    Private Sub CalcNqmToCeilingArea(ByVal ddHeightAddVaule As Double, ByVal ddHeight As Double, ByVal decSolid As Solid, ByVal face As Face, ByVal IntOutParam As Collection, ByVal wlist As List(Of Wall), ByVal len As Double, ByVal polygonNQMArea As Double, ByVal isRect As Boolean, ByVal isNum As Boolean, ByVal arrRule As ArrayList, ByVal girderCondition As Double, ByVal polePartLen As Double, ByVal DD_DoorWindowArea As Double, ByVal DD_DoorWindowFormula As String, ByVal baywindowsArea As Double, ByVal baywindowsFormula As String, ByVal stairArea As Double, ByVal QM3DCheckIdClass As QM3DCheckIdClass, ByRef calcResult As CalcResult, ByVal countItem As String)
+    Private Sub CalcNqmToCeilingArea(ByVal ddHeightAddVaule As Double, ByVal ddHeight As Double, ByVal decSolid As Solid, ByVal face As Face, ByVal IntOutParam As Collection, ByVal wlist As List(Of Autodesk.Revit.DB.Wall), ByVal len As Double, ByVal polygonNQMArea As Double, ByVal isRect As Boolean, ByVal isNum As Boolean, ByVal arrRule As ArrayList, ByVal girderCondition As Double, ByVal polePartLen As Double, ByVal DD_DoorWindowArea As Double, ByVal DD_DoorWindowFormula As String, ByVal baywindowsArea As Double, ByVal baywindowsFormula As String, ByVal stairArea As Double, ByVal QM3DCheckIdClass As QM3DCheckIdClass, ByRef calcResult As CalcResult, ByVal countItem As String)
         Dim poleLen As Double = 0
         Dim isPole As Boolean = False
         Dim isDoorWindow As Boolean = False

@@ -13,7 +13,7 @@ Public Class ErrorReportCmd
             Return Autodesk.Revit.UI.Result.Failed
         End If
 
-        Func.LogTextClass.WriteLogText("图纸构件错误率报告生成")
+        FuncIxreVik.LogTextClass.WriteLogText("图纸构件错误率报告生成")
 
 
         Dim app As Autodesk.Revit.ApplicationServices.Application = commandData.Application.Application

@@ -12,7 +12,7 @@ Public Class FaceSelectionCommand
         If Not LockClass.WELSAVIOLockClass.CheckDog() Then
             Return Result.Failed
         Else
-            Func.LogTextClass.WriteLogText("")
+            FuncIxreVik.LogTextClass.WriteLogText("")
             Dim app As Autodesk.Revit.ApplicationServices.Application = commandData.Application.Application
             Dim doc As Document = commandData.Application.ActiveUIDocument.Document
             Dim uiApp As UIApplication = commandData.Application

@@ -10,6 +10,7 @@ Imports BIMBaseCS.BH.Model
 ''' it at False.
 ''' </summary>
 Public Module FenbevoExtensions
+    <System.Runtime.CompilerServices.Extension()>
     Public Function ToCxXYZ(a As GePoint3d) As CxXYZ
         Return New CxXYZ(a.x, a.y, a.z)
     End Function

@@ -1,4 +1,5 @@
 Imports System.Windows.Controls
+Namespace Global.CptLib
 
 ''' <summary>
 ''' The integer IDs default to 0 and param stays Nothing until assigned, so readers must create the
@@ -39,3 +40,4 @@ Public Class FloorCountItemClass
     ''' </summary>
     Public qdOrDe As String
 End Class
+End Namespace

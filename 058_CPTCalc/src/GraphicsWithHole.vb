@@ -1,4 +1,5 @@
 Imports CadLib
+Namespace Global.CptLib
 
 Public Class GraphicsWithHole
     Public areaObj As GraphicsBlock
@@ -33,3 +34,4 @@ Public Class GraphicsWithHole
         Return a
     End Function
 End Class
+End Namespace

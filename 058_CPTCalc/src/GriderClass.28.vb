@@ -1,6 +1,5 @@
 Imports Autodesk.Revit.DB
 Imports CptLib
-Imports Operation = btFy13pd5uf4WC4h18
 
 Partial Public Class GriderClass
     Inherits BaseGraphy

@@ -14,15 +14,6 @@ Imports GraphicsMathLib.ConstructAreaLine
 
 Partial Public Class GriderClass
     Inherits BaseGraphy
-    ''' <summary>
-    ''' This holds one overlap between this beam and a crossing girder: the shared line, the
-    ''' matching overlap area, and the beam side edges lying inside it.
-    ''' </summary>
-    Private Structure GirderOverClass
-        Dim overLine As GraphicsBlock '交线
-        Dim overArea As GraphicsBlock '梁范围线
-        Dim overSideLine() As GraphicsBlock '与梁范围线重叠的平行线
-    End Structure
 
     ''' <summary>
     ''' This handles one beam against its crossing girders. It sorts end girders into two lists,

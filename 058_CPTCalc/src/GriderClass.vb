@@ -19,11 +19,6 @@ Partial Public Class GriderClass
     '长--转化为毫米
     Private length As Double
     Private GriderMidLine As GraphicsBlock
-    Dim zcDownHeight As Integer = 0
-    Dim zcUpHeight As Integer = 0
-    Dim zcHeight As Integer = 0
-    Dim zcUpHeightQD As Integer = 0
-    Dim zcHeightQD As Integer = 0
     Private UpHeight As Integer = 0
     Private downheight As Integer = 0
 
@@ -68,10 +63,6 @@ Partial Public Class GriderClass
     Private colYP As Collection = Nothing
     Private colLJY As Collection = Nothing
     Private isGirderAmountByHeight As Boolean = False
-    Private colDLJC As Collection
-    Private colJSJ As Collection
-    Private colTXJC As Collection
-    Private colSBJC As Collection
 
     ''' <summary>
     ''' Computes the beam's net length in meters and the matching formula text, deducting only the

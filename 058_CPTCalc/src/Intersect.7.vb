@@ -19,11 +19,6 @@ Partial Public Class Intersect
         Public Y1, Y2 As Double
         Public Z1, Z2 As Double
     End Class
-    Public Structure BoxXYZ
-        Public elem As Element
-        Public minX, minY, minZ As Double
-        Public maxX, maxY, maxZ As Double
-    End Structure
 
     '全局变量
     ''' <summary>

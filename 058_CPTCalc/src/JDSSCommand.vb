@@ -23,7 +23,7 @@ Public Class JDSSCommand
 			Return Result.Failed
 		End If
 
-		Call Func.LogTextClass.WriteLogText("锁定夹：:")
+		Call FuncIxreVik.LogTextClass.WriteLogText("锁定夹：:")
 		Dim m_app As Autodesk.Revit.ApplicationServices.Application = commandData.Application.Application
 		Dim m_doc As Document = commandData.Application.ActiveUIDocument.Document
 

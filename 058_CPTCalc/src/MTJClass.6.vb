@@ -9,7 +9,6 @@ Imports CadLib.CADOperation
 Imports BaseControlLib.Const_Prompt
 Imports Autodesk.Revit.DB.Mechanical
 Imports CptCalcMthd.UIHandler
-Imports Func = CptLib.MainFunctions
 Imports System.Windows.Forms
 Imports CompStructClass
 Imports CadLib.FileHelper

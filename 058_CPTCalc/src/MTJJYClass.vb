@@ -9,13 +9,13 @@ Partial Public Class MTJJYClass
     Private colPole As Collection = Nothing
     Private colFloor As Collection = Nothing
     Private Ply, boardPly As Double
-    Private UpHeight As Integer = 0, DownHeight As Integer = 0
+    Private UpHeight As Integer = 0
     Private zcHeight, zcDownHeight As Double
-    Private colCrossBoard1 As Collection = Nothing, colCrossBoard2 As Collection = Nothing, colTwall As Collection = Nothing
-    Private colLGirder As Collection = Nothing, colGirder As Collection = Nothing, colCGirder As Collection = Nothing, colKGirder As Collection = Nothing, colDGirder As Collection = Nothing
-    Private colKPole As Collection = Nothing, colQPole As Collection = Nothing
+    Private colCrossBoard1 As Collection = Nothing, colCrossBoard2 As Collection = Nothing
+    Private colLGirder As Collection = Nothing
+    Private colKPole As Collection = Nothing
     Private colJSJ As Collection = Nothing
-    Private colSlabEdge1 As Collection = Nothing, colSlabEdge2 As Collection = Nothing
+    Private colSlabEdge1 As Collection = Nothing
 
     Private colZD As Collection = Nothing
     Private colMTJ As Collection = Nothing

@@ -1,4 +1,5 @@
 Imports CadLib
+Namespace Global.CptLib
 
 ''' <summary>
 ''' The parameterless constructor leaves obj Nothing and both heights 0. The four-argument one never
@@ -21,3 +22,4 @@ Public Class OverObjClass
         Me.id = id
     End Sub
 End Class
+End Namespace

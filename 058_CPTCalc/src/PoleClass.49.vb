@@ -26,7 +26,6 @@ Partial Public Class PoleClass : Inherits BaseGraphy
     ''' These Integer fields are shadowed inside CalcQZPolyCGArea by its Double parameters zcHeight
     ''' and zcUpHeight.
     ''' </summary>
-    Dim zcHeight% '净高
 
 
 #End Region

@@ -63,9 +63,9 @@ Partial Public Class PoleClass
     Dim Slanted, TopFlat As Boolean
     Dim SlantedPoleWidth, SlantedPoleHeight, SlantedPoleRadius, SlantedPolePerimeter, SlantedPoleArea As Double
 
-    Dim colZM, colZM1, colZM2, colZD, colPole, colKPole, colKPole1, colKPole2, colQPole, colQPole1, colQPole2, colGPole, colKQPole, colKQPole1, colKQPole2 As Collection
-    Dim colYZZ, colYZL, colYZQ, colYZNEQ, colYZB, colYZYTB, colYZKTB, colYZLT, colQTPole, colPole1, colPole2, colFloor, colWall As Collection
-    Dim colTwall, colQwall, colGirder, colLB, colDLJC, colMtj, colTxjc, colJCL, colJsj, colSbjc, colQFGCT, colMCD, colLJY, colStairsLanding, colQl, colGl As Collection
+    Dim colZM1, colZM2, colPole, colKPole, colKPole1, colKPole2, colQPole, colQPole1, colQPole2, colGPole, colKQPole, colKQPole1, colKQPole2 As Collection
+    Dim colQTPole, colPole1, colPole2, colWall As Collection
+    Dim colQwall, colLB, colQFGCT, colLJY, colStairsLanding, colGl As Collection
     Dim colYD, colXG As Collection                              '20220223增加
     Dim colRFQPole As List(Of PoleInfo)                         '超高空区域中含【腰带】【方柱】【圆柱】【墙】
     Dim colRFQGirder As List(Of GirderInfo)                         '超高空区域中含【梁】（梁的拱不用计算）

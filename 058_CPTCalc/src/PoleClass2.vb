@@ -10,7 +10,6 @@ Imports NPOI.HSSF.UserModel
 Imports NPOI.SS.UserModel
 Imports NPOI.SS.Util
 Imports NPOI.XSSF.UserModel
-Imports Func=NPOI.SS.UserModel
 Imports CadLib
 Imports GraphicsMathLib
 

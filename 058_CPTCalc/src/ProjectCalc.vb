@@ -30,7 +30,7 @@ Public Class ProjectCalc
         If LockClass.WELSAVIOLockClass.CheckDog() = False Then
             Return Autodesk.Revit.UI.Result.Failed
         End If
-        Func.LogTextClass.WriteLogText("提量开始")
+        FuncIxreVik.LogTextClass.WriteLogText("提量开始")
 
         Dim app As Autodesk.Revit.ApplicationServices.Application = commandData.Application.Application
         Dim doc As Document = commandData.Application.ActiveUIDocument.Document

@@ -20,7 +20,7 @@ Public Class RoomDecorateCalc
         If bLockType = False Then
             Return Autodesk.Revit.UI.Result.Failed
         End If
-        Func.LogTextClass.WriteLogText("GCSL-房间造价对比开始")
+        FuncIxreVik.LogTextClass.WriteLogText("GCSL-房间造价对比开始")
         Dim uiApp As Autodesk.Revit.ApplicationServices.Application = commandData.Application.Application
         Dim doc As Document = commandData.Application.ActiveUIDocument.Document '获取doc 
         PubModule.m_doc = doc

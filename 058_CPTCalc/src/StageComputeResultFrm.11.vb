@@ -6,11 +6,6 @@ Imports RevitLib
 Partial Public Class StageComputeResultFrm
     Inherits System.Windows.Forms.Form
 
-    Private Structure DeleteData
-        Public rationId As Integer
-        Public parentId As Integer
-    End Structure
-
     ''' <summary>
     ''' A radio button raises CheckedChanged when it is checked and again when it is unchecked, so
     ''' each switch reloads twice.

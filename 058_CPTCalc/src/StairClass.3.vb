@@ -2,10 +2,7 @@ Imports System.Collections.ObjectModel
 Imports System.Data.SqlServerCe
 Imports System.Windows
 
-Imports Func5 = System.Func(Of String, String, String, String, String, String)
-Imports Action3 = System.Action(Of String, String, String)
 
-Imports Action4 = System.Action(Of String, String, String, String)
 Imports System.Runtime.CompilerServices
 
 Imports CadLib.CADClass

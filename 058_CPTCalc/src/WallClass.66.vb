@@ -18,7 +18,7 @@ Partial Public Class WallClass
 	''' and pole/wall areas), each tagged with its top and bottom elevation, id and priority. Board
 	''' holes go out through colFloorHoleLevelGraphy instead, so callers can subtract them.
 	''' </summary>
-	Private Function GetLevelAreaGraphy(ByVal wall As Element, ByVal isContainVerticalGirder As Boolean, ByVal xs As Double, ByVal areaGraphy As GraphicsBlock, ByVal poleWallGirderAreaParam As Collection, ByVal colCrossGirder As Collection, ByVal colCrossRFQGirder As List(Of GirderInfo), ByVal colCrossFloor As Collection, ByRef colFloorHoleLevelGraphy As Collection) As Collection
+	Private Overloads Function GetLevelAreaGraphy(ByVal wall As Element, ByVal isContainVerticalGirder As Boolean, ByVal xs As Double, ByVal areaGraphy As GraphicsBlock, ByVal poleWallGirderAreaParam As Collection, ByVal colCrossGirder As Collection, ByVal colCrossRFQGirder As List(Of GirderInfo), ByVal colCrossFloor As Collection, ByRef colFloorHoleLevelGraphy As Collection) As Collection
 		Dim col As Collection
 		Dim colAllAreaGraphy As Collection = New Collection
 		' With no boards, girders or RFQ girders there is nothing to collect. An empty collection

@@ -29,7 +29,7 @@ Partial Public Class WallClass
     ''' <param name="poleWallGirderAreaParam">墙中立柱面域，减梁板几何用</param>
     ''' <param name="colFloorHoleLevelGraphy">返回梁板楼板中的孔洞，仅平面使用,立面为空</param>
     ''' <returns>每一项代表一层上面的面域</returns>
-    Private Function GetLevelAreaGraphy(
+    Private Overloads Function GetLevelAreaGraphy(
     ByVal wall As Element, _
     ByVal isDedParallel1 As Boolean, _
     ByVal isDedParallel2 As Boolean, _

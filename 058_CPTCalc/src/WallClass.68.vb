@@ -304,7 +304,7 @@ Partial Public Class WallClass
     ''' <param name="isContainVerticalGirder"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Private Function GetLevelAreaGraphy(ByVal wall As Element, ByVal isContainVerticalGirder As Boolean, ByVal xs As Double, ByVal areaGraphy As GraphicsBlock, _
+    Private Overloads Function GetLevelAreaGraphy(ByVal wall As Element, ByVal isContainVerticalGirder As Boolean, ByVal xs As Double, ByVal areaGraphy As GraphicsBlock, _
                                       ByVal poleWallGirderAreaParam As Collection, ByVal colCrossGirder As Collection,
                                     ByVal colCrossFloor As Collection, ByRef colFloorHoleLevelGraphy As Collection, ByRef GirderBoardAreaParam As Collection) As Collection
         ' Each entry is a LevelAreaGraphy: a footprint with its absolute top and bottom and the

@@ -141,7 +141,7 @@ Partial Public Class WallClass
         Next
         Return WallEle
     End Function
-    Private Function GetLevelAreaGraphy(ByVal wall As Element, ByVal curPly As Double, ByVal areaGraphy As GraphicsBlock, ByVal poleWallGirderAreaParam As Collection, ByVal GirderBoardAreaParam As Collection, ByVal colCrossStairsLanding As Collection, ByVal colCrossMCD As Collection, ByVal colGZZMYCParam As Collection) As Collection
+    Private Overloads Function GetLevelAreaGraphy(ByVal wall As Element, ByVal curPly As Double, ByVal areaGraphy As GraphicsBlock, ByVal poleWallGirderAreaParam As Collection, ByVal GirderBoardAreaParam As Collection, ByVal colCrossStairsLanding As Collection, ByVal colCrossMCD As Collection, ByVal colGZZMYCParam As Collection) As Collection
         Dim ColTotalAreaGraphy As New Collection
         ' An empty result comes back only when there are neither landings nor small-masonry
         ' pieces. Doors, windows and the girder/board inputs alone are then ignored.

@@ -162,7 +162,7 @@ Partial Public Class WallClass
     ''' Returns an empty collection when all three inputs are empty, or when the wall's midline or
     ''' outline cannot be built.
     ''' </summary>
-    Private Function GetLevelAreaGraphy(ByVal wall As Element, ByVal isContainVerticalGirder As Boolean, ByVal xs As Double, ByVal areaGraphy As GraphicsBlock, ByVal colCrossGirder As Collection, ByVal colCrossFloor As Collection, ByVal colCrossMCD As Collection) As Collection
+    Private Overloads Function GetLevelAreaGraphy(ByVal wall As Element, ByVal isContainVerticalGirder As Boolean, ByVal xs As Double, ByVal areaGraphy As GraphicsBlock, ByVal colCrossGirder As Collection, ByVal colCrossFloor As Collection, ByVal colCrossMCD As Collection) As Collection
         Dim colreault As New Collection
         If (colCrossFloor Is Nothing OrElse colCrossFloor.Count = 0) AndAlso (colCrossGirder Is Nothing OrElse colCrossGirder.Count = 0) AndAlso (colCrossMCD Is Nothing OrElse colCrossMCD.Count = 0) Then Return colreault
         Dim uheight As Double = 0

@@ -30,7 +30,7 @@ Partial Class WallClass
     ''' <param name="wall">当前作用墙</param>
     ''' <param name="pt">交点</param>
     ''' <param name="isContainVerticalGirder">层内面积是否包含垂直于墙面的梁</param>
-    Private Function GetLevelAreaGraphy(ByVal wall As Element, ByVal poleOrwall As Element, _
+    Private Overloads Function GetLevelAreaGraphy(ByVal wall As Element, ByVal poleOrwall As Element, _
                                         ByVal pt As PointDouble, _
                                          ByVal isContainVerticalGirder As Boolean, _
                                       ByVal xs As Double, ByVal areaGraphy As CadLib.GraphicsBlock, _

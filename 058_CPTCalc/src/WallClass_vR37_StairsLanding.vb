@@ -153,7 +153,7 @@ Partial Public Class WallClass
   End Function
 
   ' 获取指定墙平面内指定的墙体构件扣减面集合
-  Private Function GetLevelAreaGraphy(ByVal wall As Element, ByVal areaGraphy As GraphicsBlock,
+  Private Overloads Function GetLevelAreaGraphy(ByVal wall As Element, ByVal areaGraphy As GraphicsBlock,
                                       ByVal poleWallGirderAreaParam As Collection,
                                       ByVal GirderBoardAreaParam As Collection,
                                       ByVal colCrossStairsLanding As Collection,

@@ -586,12 +586,12 @@ Class DocContent
 
     Public SketchStairsProfileIDs As Collection
     Public SketchRampsProfileIDs As Collection
-    Public listOutWallLineData As List(Of ComponentLib.CustomCurveData)
+    Public listOutWallLineData As List(Of ComponentFunctionLib.CustomCurveData)
     Public colLevelClassnameElem As Collection
     Public colStageKeyIsElemId As Collection
 
     Public Sub New(sketchStairsProfileIDs As Collection, sketchRampsProfileIDs As Collection,
-                   listOutWallLineData As List(Of ComponentLib.CustomCurveData), colLevelClassnameElem As Collection, colStageKeyIsElemId As Collection)
+                   listOutWallLineData As List(Of ComponentFunctionLib.CustomCurveData), colLevelClassnameElem As Collection, colStageKeyIsElemId As Collection)
 
         Me.SketchStairsProfileIDs = sketchStairsProfileIDs
         Me.SketchRampsProfileIDs = sketchRampsProfileIDs

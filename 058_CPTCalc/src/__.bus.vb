@@ -67,7 +67,7 @@ Partial Public Class BaoWenClass
     Private Sub CalcQWallBaoWenVol2(ByVal decSolid As Solid,
                                     ByVal face As Face,
                                     ByVal baowenGraphy As CadLib.GraphicsBlock,
-                                    ByVal wallList As List(Of Wall),
+                                    ByVal wallList As List(Of Autodesk.Revit.DB.Wall),
                                     ByVal len() As Double,
                                     ByVal wallHeight() As Double,
                                     ByVal polygonZQBWArea As Double,

@@ -132,7 +132,7 @@ Public Class AZFMCommMethod
                 If curve2 Is Nothing Then Continue For
                 Dim pt3 = New PointDouble(curve2.GetEndPoint(0).X * 304.8, curve2.GetEndPoint(0).Y * 304.8)
                 Dim pt4 = New PointDouble(curve2.GetEndPoint(1).X * 304.8, curve2.GetEndPoint(1).Y * 304.8)
-                If RebarChange.OrderClass.Compare(pt1, pt2, pt3, pt4) Then
+                If ComponentLib.OrderClass.Compare(pt1, pt2, pt3, pt4) Then
                     Dim temp = MEPCurveList(i)
                     MEPCurveList(i) = MEPCurveList(j)
                     MEPCurveList(j) = temp

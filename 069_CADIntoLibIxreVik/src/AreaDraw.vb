@@ -21,7 +21,7 @@ Public Class AreaDraw : Implements BaseFormInterFace, IModelChangeUpdata
                     "~"
                     }
     Public uidoc As UIDocument = Nothing
-    Public ReadOnly Property ClassName As String
+    Public ReadOnly Property ClassName As String Implements BaseFormInterFace.ClassName
         Get
             ClassName = "绘制区域"
         End Get
@@ -105,16 +105,16 @@ Public Class AreaDraw : Implements BaseFormInterFace, IModelChangeUpdata
         dataClass1 = Nothing
     End Sub
 
-    Public Sub FormReLoad() Implements _FormInterFace.FormReLoad
+    Public Sub FormReLoad() Implements BaseFormInterFace.FormReLoad
     End Sub
 
-    Public Function ChangZD() As Boolean Implements _FormInterFace.ChangZD
+    Public Function ChangZD() As Boolean Implements BaseFormInterFace.ChangZD
     End Function
 
-    Public Sub PickPointChange(pickPoint As XYZ) Implements _FormInterFace.PickPointChange
+    Public Sub PickPointChange(pickPoint As XYZ) Implements BaseFormInterFace.PickPointChange
     End Sub
 
-    Public Sub PickBoxChange(pickBox As PickedBox) Implements _FormInterFace.PickBoxChange
+    Public Sub PickBoxChange(pickBox As PickedBox) Implements BaseFormInterFace.PickBoxChange
     End Sub
 
     Private Sub AreaDraw_Closed(sender As Object, e As EventArgs) Handles Me.Closed

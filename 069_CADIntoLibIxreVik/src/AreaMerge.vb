@@ -16,7 +16,7 @@ Public Class AreaMerge
     Public uidoc As UIDocument = Nothing
     Public Declare Sub keybd_event Lib "user32.dll" (ByVal bVk As System.Windows.Forms.Keys, ByVal bScan As Byte, ByVal dwFlags As UInt32, ByVal dwExtraInfo As UInt32)
 
-    Public ReadOnly Property ClassName As String 
+    Public ReadOnly Property ClassName As String  Implements BaseFormInterFace.ClassName
 
         Get
             Return "区域"
@@ -246,7 +246,7 @@ Public Class AreaMerge
         FuncIxreVik.PubModule.m_Handler.m_Form = Me
     End Sub
 
-    Public Function ChangZD() As Boolean Implements IModelChangeUpdata.ChangZD
+    Public Function ChangZD() As Boolean Implements BaseFormInterFace.ChangZD
 
     End Function
 End Class

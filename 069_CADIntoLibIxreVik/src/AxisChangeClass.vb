@@ -104,7 +104,7 @@ Public Class AxisChangeClass
         End Try
     End Sub
 
-    Private Sub DrawLine(ByVal le As RebarChange.line)
+    Private Sub DrawLine(ByVal le As ComponentLib.line)
 
         Dim ty As GridType = Nothing
 
@@ -229,7 +229,7 @@ Public Class AxisChangeClass
         For i As Integer = 1 To count
             Dim lineGroupList As ArrayList = zlLineGroupCol.Item(i)
             For j As Integer = 0 To lineGroupList.Count - 1
-                Dim lineGroup As RebarChange.line = lineGroupList.Item(j)
+                Dim lineGroup As ComponentLib.line = lineGroupList.Item(j)
                 DrawLine(lineGroup)
             Next
         Next
@@ -237,7 +237,7 @@ Public Class AxisChangeClass
 
         '画独直线
         For i As Integer = 0 To noGroupLeList.Count - 1
-            Dim le As RebarChange.line = noGroupLeList.Item(i)
+            Dim le As ComponentLib.line = noGroupLeList.Item(i)
             DrawLine(le)
         Next
 

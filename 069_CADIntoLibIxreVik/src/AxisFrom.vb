@@ -477,7 +477,7 @@ Public Class AxisFrom : Implements BaseFormInterFace
             e.KeyChar = ","c
         End If
     End Sub
-    Public Function ChangZD() As Boolean
+    Public Function ChangZD() As Boolean Implements BaseFormInterFace.ChangZD
         Dim T As Date = Date.Now
         Dim iCount As Integer = 0
         ' Axis-line layers are required. Axis-symbol layers may be empty, and conversion still
@@ -558,7 +558,7 @@ Public Class AxisFrom : Implements BaseFormInterFace
     ''' </summary>
     ''' <param name="pickBox"></param>
     ''' <remarks></remarks>
-    Public Sub PickBoxChange(ByVal pickBox As Autodesk.Revit.UI.Selection.PickedBox)
+    Public Sub PickBoxChange(ByVal pickBox As Autodesk.Revit.UI.Selection.PickedBox) Implements BaseFormInterFace.PickBoxChange
         ' Boxes whose corners are less than 1 apart are ignored. This also keeps Line.CreateBound
         ' from being given two nearly coincident points, which Revit rejects.
         If BaseComponet.CalcDistance(pickBox.Max, pickBox.Min) < 1 Then
@@ -621,7 +621,7 @@ Public Class AxisFrom : Implements BaseFormInterFace
     ''' </summary>
     ''' <param name="pickPoint"></param>
     ''' <remarks></remarks>
-    Public Sub PickPointChange(ByVal pickPoint As Autodesk.Revit.DB.XYZ)
+    Public Sub PickPointChange(ByVal pickPoint As Autodesk.Revit.DB.XYZ) Implements BaseFormInterFace.PickPointChange
 
     End Sub
 

@@ -32,7 +32,7 @@ Public Class BlockChangeMainForm
     ''' <summary>
     ''' Keeps the three collections by reference. GetBZ looks up AllLayerCol by ZFCol names.
     ''' </summary>
-    Public Sub Init(ByVal FormName As String, ByVal ZFCol As Collection, ByVal ZLCol As Collection, ByVal AllLayerCol As Collection) Implements BaseFormInterFace.Init
+    Public Sub Init(ByVal FormName As String, ByVal ZFCol As Collection, ByVal ZLCol As Collection, ByVal AllLayerCol As Collection)
         Me.FormName = FormName
         Me.ZFCol = ZFCol
         Me.ZLCol = ZLCol
@@ -98,7 +98,7 @@ Public Class BlockChangeMainForm
     Private bzTextCol As Collection = New Collection
     Private bzLineCol As Collection = New Collection
     '块转化
-    Public ReadOnly Property ClassName() As String
+    Public ReadOnly Property ClassName() As String Implements BaseFormInterFace.ClassName
         Get
             ClassName = "块转化"
         End Get
@@ -974,13 +974,13 @@ Public Class BlockChangeMainForm
         End If
     End Sub
 
-    Public Sub PickPointChange(pickPoint As XYZ) Implements IModelChangeUpdata.PickPointChange
+    Public Sub PickPointChange(pickPoint As XYZ) Implements BaseFormInterFace.PickPointChange
     End Sub
 
-    Public Sub PickBoxChange(pickBox As PickedBox) Implements IModelChangeUpdata.PickBoxChange
+    Public Sub PickBoxChange(pickBox As PickedBox) Implements BaseFormInterFace.PickBoxChange
     End Sub
 
-    Public Function ChangZD() As Boolean Implements IModelChangeUpdata.ChangZD
+    Public Function ChangZD() As Boolean Implements BaseFormInterFace.ChangZD
         Return False
     End Function
 

@@ -276,7 +276,7 @@ Public MustInherit Class CADChangeBase
             pointT(i) = ptT
         Next
 
-        Call RebarChange.OrderClass.PtOrder(pointT)
+        Call ComponentLib.OrderClass.PtOrder(pointT)
         listT.Clear()
         Dim ang As Double = GraphicsMathLib.ComponentMath.GetLineAngle(pt1, pt2)
         ' Within 2 degrees of vertical, the sorted order is reversed, so texts along a

@@ -248,7 +248,7 @@ Public Class CableTrayChange
                     Continue While
                 End If
                 Dim line2 As PolyLineBlock = DirectCast(CableTrayGrapCol(k), CableTrayLineShape).lineObj
-                If Not RebarChange.CADComponentMath.IsOverLineGraphy(line1, line2, 2) Then
+                If Not ComponentLib.CADComponentMath.IsOverLineGraphy(line1, line2, 2) Then
                     k += 1
                     Continue While
                 End If
@@ -974,7 +974,7 @@ L5:         Continue While
 
                     ' Only pairs that are near perpendicular (within 8) or whose angle difference
                     ' is under 90 are tried.
-                    If RebarChange.CADComponentMath.IsVerticalAngle(ang1, ang2, 8) OrElse Math.Abs(ang1 - ang2) < 90 Then
+                    If ComponentLib.CADComponentMath.IsVerticalAngle(ang1, ang2, 8) OrElse Math.Abs(ang1 - ang2) < 90 Then
                         Dim ip = LayerObjectClass.GetTowGraphyPt(lineObj1, lineobj2)
                         Dim len1 = ComponentMath.GetMinPtToLine(ip, p1, p2)
                         Dim len2 = ComponentMath.GetMinPtToLine(ip, p3, p4)
@@ -1121,7 +1121,7 @@ L5:         Continue For
                     Dim CadLine2 As GraphicsBlock = CadList(i2).CableTrayLine
                     Dim sp2 As New PointDouble, ep2 As New PointDouble
                     CadLine2.GetBegEndPoint(sp2, ep2)
-                    If MaxLen >= ComponentMath.GetSectToSectMinLen(sp1, ep1, sp2, ep2) AndAlso RebarChange.CADComponentMath.IsOnTheSameLine(sp1, ep1, sp2, ep2, 1, 3) Then
+                    If MaxLen >= ComponentMath.GetSectToSectMinLen(sp1, ep1, sp2, ep2) AndAlso ComponentLib.CADComponentMath.IsOnTheSameLine(sp1, ep1, sp2, ep2, 1, 3) Then
                         If Not LayerObjectClass.IsIntersection(CadLine1, CadLine2) AndAlso Not OverlayClass.IsOverLineGraphy(CadLine1, CadLine2) Then
                             Dim di As New Dictionary(Of Double, PointDouble())
                             If Not di.ContainsKey(ComponentMath.CalcDistance(ep1, sp2)) Then

@@ -112,7 +112,7 @@ Public Class ChangleMCDForm
     Public strs As String = ""
     Dim IsOpenTable As Boolean = False
 
-    Public ReadOnly Property ClassName As String Implements IModelChangeUpdata.ClassName
+    Public ReadOnly Property ClassName As String Implements BaseFormInterFace.ClassName
         Get
             Return "门窗洞"
         End Get

@@ -72,7 +72,7 @@ Public Class ComGirderClass
         ' The label of every girder in m_GirderDataList is also logged as a name error, one
         ' InspectClass per girder.
         For Each obj In girderChangeObj.m_GirderDataList
-            Dim _lbzList As List(Of RebarChange.Lbz) = New List(Of RebarChange.Lbz)
+            Dim _lbzList As List(Of ComponentLib.Lbz) = New List(Of ComponentLib.Lbz)
             _lbzList.AddRange(obj.GirderList.Select(Function(x) x.lbz).ToList)
             AddNonUseData(_lbzList)
         Next
@@ -154,7 +154,7 @@ Public Class ComGirderClass
         Next
         Return result
     End Function
-    Private Sub AddNonUseData(LbzNameCol As List(Of RebarChange.Lbz))
+    Private Sub AddNonUseData(LbzNameCol As List(Of ComponentLib.Lbz))
         ' Without a fail list, failures are silently dropped.
         If mReFailList Is Nothing Then Exit Sub
         For Each tmpNameT In LbzNameCol

@@ -103,7 +103,7 @@ Partial Public Class ComPoleChangeClass
         IsSetting = IsSettingCmd
         intoDis = pintoDis
     End Sub
-    Public Overridable Sub ChanglePole(ByVal polescol As List(Of RebarChange.pole))
+    Public Overridable Sub ChanglePole(ByVal polescol As List(Of ComponentLib.pole))
         CPTProDic = GetColumnData(m_doc, m_app)
         ' Only "柱转化" keeps the levels given to InitData. Other modes use the first floor level and
         ' the one above it.
@@ -142,7 +142,7 @@ Partial Public Class ComPoleChangeClass
     Private Sub Drawpole(ByVal polescol As List(Of pole))
         If polescol.Count = 0 Then Exit Sub
         For i As Integer = 0 To polescol.Count - 1
-            Dim dl As RebarChange.pole = polescol(i)
+            Dim dl As ComponentLib.pole = polescol(i)
 
             ' An outline without label text is skipped unless unlabelled items are allowed.
             If dl.zBzStr Is Nothing Then
@@ -388,7 +388,7 @@ Partial Public Class ComPoleChangeClass
         End If
     End Function
 
-    Private Function drawJuXPole(ByVal dl As RebarChange.pole) As Boolean
+    Private Function drawJuXPole(ByVal dl As ComponentLib.pole) As Boolean
 
 
         Dim newColumnType As FamilySymbol
@@ -591,7 +591,7 @@ Partial Public Class ComPoleChangeClass
     ''' optional "/n" or "~n" part and an optional closing bracket. Every match is removed.
     ''' </summary>
     Dim regexSize1 As New Regex("(\(|\（)?\d+(×|X|x|\*)\d+(/\d+|~\d+)?(\)|\）)?")
-    Private Function DrawOtherPole(ByVal dl As RebarChange.pole) As Boolean
+    Private Function DrawOtherPole(ByVal dl As ComponentLib.pole) As Boolean
 
         Dim newColumnType As FamilySymbol = Nothing
         Dim polygonInfo1 As GraphicsBlock = dl.graphyObj
@@ -786,7 +786,7 @@ Partial Public Class ComPoleChangeClass
     ''' and SizeErr when the outline check fails. Circles pass no outline, so they never get
     ''' SizeErr.
     ''' </summary>
-    Private Sub AddFailData(ByVal dl As RebarChange.pole, ByVal insertpt As PointDouble, ByVal Angle As Double, ByVal defaultObj As GraphicsBlock, ByVal newType As FamilySymbol, ByVal elem As Element)
+    Private Sub AddFailData(ByVal dl As ComponentLib.pole, ByVal insertpt As PointDouble, ByVal Angle As Double, ByVal defaultObj As GraphicsBlock, ByVal newType As FamilySymbol, ByVal elem As Element)
 
         Dim failedEle As InspectClass = Nothing
         Dim IsSame As Boolean = True
@@ -840,7 +840,7 @@ Partial Public Class ComPoleChangeClass
 
     End Sub
 
-    Private Function DrawCirclePole(ByVal dl As RebarChange.pole) As Boolean
+    Private Function DrawCirclePole(ByVal dl As ComponentLib.pole) As Boolean
 
         ' Radius comes from the bounding box, rounded to whole millimetres.
         Dim radius As Double = Math.Round(GetRadiusByMbr(dl.graphyObj.DblMbr))

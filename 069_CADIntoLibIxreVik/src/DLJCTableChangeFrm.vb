@@ -475,7 +475,7 @@ Public Class DLJCTableChangeFrm
     ''' Saves every grid row as a footing type inside one transaction and reports how many
     ''' succeeded.
     ''' </summary>
-    Public Function ChangZD() As Boolean
+    Public Function ChangZD() As Boolean Implements BaseFormInterFace.ChangZD
         Progress.MarqueeProgress.Start()
         Progress.MarqueeProgress.SetTipInfo("正在进行独立基础类型转化")
         Dim ErrorRowIndex As Integer = 0

@@ -33,7 +33,7 @@ Public Class DLJForm
     ''' Keeps references to the caller's collections, so changes made through RevitDwgClass show up
     ''' here.
     ''' </summary>
-    Public Sub Init(ByVal ZFCol As Microsoft.VisualBasic.Collection, ByVal ZLCol As Microsoft.VisualBasic.Collection, ByVal AllLayerCol As Microsoft.VisualBasic.Collection) Implements BaseFormInterFace.Init
+    Public Sub Init(ByVal ZFCol As Microsoft.VisualBasic.Collection, ByVal ZLCol As Microsoft.VisualBasic.Collection, ByVal AllLayerCol As Microsoft.VisualBasic.Collection)
         Me.ZFCol = ZFCol
         Me.ZLCol = ZLCol
         Me.AllLayerCol = AllLayerCol
@@ -413,7 +413,7 @@ Public Class DLJForm
         ChangeDLJC(True)
     End Sub
     '一键转化
-    Public Sub ChangeDLJC(ByVal bn As Boolean) Implements BaseFormInterFace.ChangeModel
+    Public Sub ChangeDLJC(ByVal bn As Boolean)
         Dim starttime As Date = Date.Now
         Dim successNum As Integer = 0
         Progress.MarqueeProgress.Start()
@@ -764,7 +764,7 @@ Public Class DLJForm
     End Sub
 
     '设置缓存
-    Public Sub SetCache() Implements BaseFormInterFace.SetCache
+    Public Sub SetCache()
         LogTextClass.WriteLogText("独立基础转化")
         RevitDwgClass.InitData(commandData)
 

@@ -185,7 +185,7 @@ Public Class DuctChange
                 If lineObj3 Is Nothing Then
                     Continue For
                 End If
-                If RebarChange.CADComponentMath.IsLineOnLine(lineObj.ps(0), lineObj.ps(1), lineObj3.ps(0), lineObj3.ps(1), 2) Then
+                If ComponentLib.CADComponentMath.IsLineOnLine(lineObj.ps(0), lineObj.ps(1), lineObj3.ps(0), lineObj3.ps(1), 2) Then
                     beaCol.Remove(j)
                     Exit For
                 End If
@@ -349,7 +349,7 @@ REPEAT:
             For j As Integer = i + 1 To linelist.Count - 1
                 beg1 = DirectCast(linelist.Item(j), PolyLineBlock).ps(0)
                 fin1 = DirectCast(linelist.Item(j), PolyLineBlock).ps(1)
-                If RebarChange.OrderClass.Compare(beg, fin, beg1, fin1) = False Then
+                If ComponentLib.OrderClass.Compare(beg, fin, beg1, fin1) = False Then
                     Dim tempLine As Object = linelist.Item(i)
                     linelist.Item(i) = linelist.Item(j)
                     linelist.Item(j) = tempLine
@@ -552,13 +552,13 @@ REPEAT:
         Dim angle2 As Double = Angle + 270   '求角度+270，跟上面+90刚好相反的角度
         If angle2 >= 360 Then angle2 -= 360
         Dim Extendpt1 As PointDouble = ComponentMath.GetExtendPt(pt, angle2, width / 2)  '求新的延长点，与上面点对称
-        If RebarChange.CADComponentMath.IsLineOnLine(Extendpt, Extendpt1, pt, pt1, 2) = False Then
+        If ComponentLib.CADComponentMath.IsLineOnLine(Extendpt, Extendpt1, pt, pt1, 2) = False Then
             Dim DuctClass1 As DuctLineClass = Nothing
             AddLineClass(DuctLClass, pt, pt1, DuctClass1)
             DuctList.Add(DuctClass1)
         End If
 
-        If RebarChange.CADComponentMath.IsLineOnLine(Extendpt, Extendpt1, pt, pt2, 2) = False Then
+        If ComponentLib.CADComponentMath.IsLineOnLine(Extendpt, Extendpt1, pt, pt2, 2) = False Then
             Dim DuctClass1 As DuctLineClass = Nothing
             AddLineClass(DuctLClass, pt, pt2, DuctClass1)
             DuctList.Add(DuctClass1)
@@ -709,7 +709,7 @@ REPEAT:
                     End If
                     ' If either end of the first line projects onto the second within 5, the lines
                     ' overlap along their length and are not joined.
-                    If RebarChange.CADComponentMath.PintProjectionline(beg, beg1, fin1, 5) OrElse RebarChange.CADComponentMath.PintProjectionline(fin, beg1, fin1, 5) Then
+                    If ComponentLib.CADComponentMath.PintProjectionline(beg, beg1, fin1, 5) OrElse ComponentLib.CADComponentMath.PintProjectionline(fin, beg1, fin1, 5) Then
                         Continue For
                     End If
                     Dim lenss As Double = ComponentMath.GetSectToSectMinLen(beg, fin, beg1, fin1)
@@ -1158,7 +1158,7 @@ REPEAT:
                 line1.GetBegEndPoint(beg1, fin1)
                 ' Containment is tested both ways. The shorter line is removed; on equal length,
                 ' record i goes.
-                If RebarChange.CADComponentMath.IsLineCantionLine(beg, fin, beg1, fin1, False) = True OrElse RebarChange.CADComponentMath.IsLineCantionLine(beg1, fin1, beg, fin, False) = True Then
+                If ComponentLib.CADComponentMath.IsLineCantionLine(beg, fin, beg1, fin1, False) = True OrElse ComponentLib.CADComponentMath.IsLineCantionLine(beg1, fin1, beg, fin, False) = True Then
                     bool = True
                     If line.CalcLen > line1.CalcLen Then
                         DuctClassList.RemoveAt(j)

@@ -34,17 +34,17 @@ Public Class ExpansionJointChangeFrm
         LineColorDic = RevitDwgClass.LineColorDic
     End Sub
 
-    Public Sub FormReLoad() Implements IModelChangeUpdata.FormReLoad
+    Public Sub FormReLoad() Implements BaseFormInterFace.FormReLoad
         Load_listzf()
         PubModule.m_RevitHandler.mIObj = Me
         PubModule.m_RevitHandler.EventRaise(ExternalEventManager.enumEventType.CACHESETMODEL)
     End Sub
 
-    Public Sub PickPointChange(pickPoint As XYZ) Implements IModelChangeUpdata.PickPointChange
+    Public Sub PickPointChange(pickPoint As XYZ) Implements BaseFormInterFace.PickPointChange
 
     End Sub
 
-    Public Sub PickBoxChange(pickBox As Selection.PickedBox) Implements IModelChangeUpdata.PickBoxChange
+    Public Sub PickBoxChange(pickBox As Selection.PickedBox) Implements BaseFormInterFace.PickBoxChange
         ' A box whose diagonal is shorter than 1 is ignored, so a plain click does not trigger a
         ' conversion.
         If BaseComponet.CalcDistance(pickBox.Max, pickBox.Min) < 1 Then
@@ -190,7 +190,7 @@ Public Class ExpansionJointChangeFrm
         PubModule.m_Handler.EventRaise(FuncIxreVik.EnumButtonType.ZFPICKBOXCHANGE)
     End Sub
 
-    Public Overloads Function ChangZD() As Boolean
+    Public Overloads Function ChangZD() As Boolean Implements BaseFormInterFace.ChangZD
         If Me.ListZF.Items.Count = 0 Then
             MsgBox("请先提取需要识别的图层", 64, "提示")
             Return False

@@ -29,7 +29,7 @@ Public Class GirderChangleForm
         End Get
     End Property
 
-    Public Sub Init(ZFCol As Collection, ZLCol As Collection, AllLayerCol As Collection) Implements BaseFormInterFace.Init
+    Public Sub Init(ZFCol As Collection, ZLCol As Collection, AllLayerCol As Collection)
         Me.ZFCol = ZFCol
         Me.ZLCol = ZLCol
         Me.AllLayerCol = AllLayerCol
@@ -262,7 +262,7 @@ Public Class GirderChangleForm
     ''' <summary>
     ''' Edge layers are required. Annotation layers may be empty.
     ''' </summary>
-    Public Function ChangZD() As Boolean
+    Public Function ChangZD() As Boolean Implements BaseFormInterFace.ChangZD
         If ListZL.Items.Count = 0 Then
             MsgBox("请先提取边线图层。", MsgBoxStyle.Information, "提示")
             Return False
@@ -273,7 +273,7 @@ Public Class GirderChangleForm
     End Function
 
 
-    Public Sub FormReLoad()
+    Public Sub FormReLoad() Implements BaseFormInterFace.FormReLoad
         Load_listzf()
         Load_listzl()
         If IsOpenTable Then
@@ -485,7 +485,7 @@ Public Class GirderChangleForm
         Next
     End Sub
 
-    Public Sub PickBoxChange(pickBox As Autodesk.Revit.UI.Selection.PickedBox) Implements IModelChangeUpdata.PickBoxChange
+    Public Sub PickBoxChange(pickBox As Autodesk.Revit.UI.Selection.PickedBox) Implements BaseFormInterFace.PickBoxChange
         ' Boxes whose corners are less than 1 apart are ignored, so a plain click without a drag
         ' does nothing.
         If CalcDistance(pickBox.Max, pickBox.Min) < 1 Then
@@ -501,7 +501,7 @@ Public Class GirderChangleForm
             Change(True)
         End If
     End Sub
-    Public Sub PickPointChange(pickPoint As Autodesk.Revit.DB.XYZ) Implements IModelChangeUpdata.PickPointChange
+    Public Sub PickPointChange(pickPoint As Autodesk.Revit.DB.XYZ) Implements BaseFormInterFace.PickPointChange
 
     End Sub
 
@@ -509,7 +509,7 @@ Public Class GirderChangleForm
         m_Handler.SetingClick(Me, SplitZong)
     End Sub
 
-    Public Sub ChangeModel(ByVal obj As Object)
+    Public Sub ChangeModel(ByVal obj As Object) Implements IModelChangeUpdata.ChangeModel
         ' Code 3 saves the settings and code 4 opens the beam table. Any other code is passed on
         ' to LayerVisibleAndTagCreate.
         If CInt(obj) = 3 Then '更新I参数

@@ -67,7 +67,7 @@ Public Class GirderNameChangeForm
     ''' Collections are kept by reference. ZFCol and AllLayerCol must be set before recognition
     ''' reads them.
     ''' </summary>
-    Sub Init(ZFCol As Collection, ZLCol As Collection, AllLayerCol As Collection) Implements BaseFormInterFace.Init
+    Sub Init(ZFCol As Collection, ZLCol As Collection, AllLayerCol As Collection)
         Me.ZFCol = ZFCol
         Me.ZLCol = ZLCol
         Me.AllLayerCol = AllLayerCol
@@ -935,11 +935,11 @@ Public Class GirderNameChangeForm
 
     End Function
 
-    Public Sub PickPointChange(pickPoint As XYZ) Implements IModelChangeUpdata.PickPointChange
+    Public Sub PickPointChange(pickPoint As XYZ) Implements BaseFormInterFace.PickPointChange
 
     End Sub
 
-    Public Sub PickBoxChange(pickBox As PickedBox) Implements IModelChangeUpdata.PickBoxChange
+    Public Sub PickBoxChange(pickBox As PickedBox) Implements BaseFormInterFace.PickBoxChange
 
 
     End Sub

@@ -22,7 +22,7 @@ Public Class IndependentTagCreateFrm
 	''' Shared, so the choice outlives the form; written on closing, read on load.
 	''' </summary>
 	Public Shared isCheckStr As List(Of String) = Nothing
-	Public ReadOnly Property ClassName As String Implements IModelChangeUpdata.ClassName
+	Public ReadOnly Property ClassName As String Implements BaseFormInterFace.ClassName
 		Get
 			Return "标记"
 		End Get

@@ -6,7 +6,7 @@ Imports System.Windows.Forms
 Imports Autodesk.Revit.UI
 Imports Autodesk.Revit.DB
 Imports FuncIxreVik
-Imports RebarChange.CADComponentMath
+Imports ComponentLib.CADComponentMath
 Imports GraphicsMathLib
 Imports RebarChange
 Imports System.Windows
@@ -319,7 +319,7 @@ Partial Public Class InspectForm
                     ' When IsSameAngle treats start and end as equal (tolerance 1), the arc is
                     ' closed. It is then written as an Ellipse entry with centre, both end points
                     ' and radius.
-                    If RebarChange.CADComponentMath.IsSameAngle(EndAng, StartAng, 1) = False Then
+                    If ComponentLib.CADComponentMath.IsSameAngle(EndAng, StartAng, 1) = False Then
                         Elem &= "Arc:" & Point.X & "/" & Point.Y & "," & EndAng & "," & StartAng & "," & Radiu & ";"
                     Else
                         Elem &= "Ellipse:" & Point.X & "/" & Point.Y & "," & BegPoint.X & "/" & BegPoint.Y & "," & EndPoint.X & "/" & EndPoint.Y & "," & Radiu
@@ -354,7 +354,7 @@ Partial Public Class InspectForm
             Circle.GetBegEndPoint(BegPoint, EndPoint)
             Dim EndAng = 360 - Circle.EndAng
             Dim StartAng = 360 - Circle.StartAng
-            If RebarChange.CADComponentMath.IsSameAngle(EndAng, StartAng, 1) = False Then
+            If ComponentLib.CADComponentMath.IsSameAngle(EndAng, StartAng, 1) = False Then
                 Elem &= "Arc:" & Point.X & "/" & Point.Y & "," & EndAng & "," & StartAng & "," & Radiu & ";"
             Else
                 Elem &= "Ellipse:" & Point.X & "/" & Point.Y & "," & BegPoint.X & "/" & BegPoint.Y & "," & EndPoint.X & "/" & EndPoint.Y & "," & Radiu

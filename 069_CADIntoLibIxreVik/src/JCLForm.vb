@@ -41,7 +41,7 @@ Public Class JCLForm
         End Get
     End Property
 
-    Public Sub Init(ZFCol As Collection, ZLCol As Collection, AllLayerCol As Collection) Implements BaseFormInterFace.Init
+    Public Sub Init(ZFCol As Collection, ZLCol As Collection, AllLayerCol As Collection)
         Me.ZFCol = ZFCol
         Me.ZLCol = ZLCol
         Me.AllLayerCol = AllLayerCol
@@ -210,7 +210,7 @@ Public Class JCLForm
     ''' <summary>
     ''' Only edge-line layers are required; annotation layers may be empty.
     ''' </summary>
-    Public Function ChangZD() As Boolean Implements IModelChangeUpdata.ChangZD
+    Public Function ChangZD() As Boolean Implements BaseFormInterFace.ChangZD
         If Me.ListZL.Items.Count = 0 Then
             MsgBox("请先提取边线图层。", MsgBoxStyle.Information, "提示")
             Return False
@@ -220,7 +220,7 @@ Public Class JCLForm
         End If
     End Function
 
-    Public Sub FormReLoad()
+    Public Sub FormReLoad() Implements BaseFormInterFace.FormReLoad
         Load_listzf()
         Load_listzl()
         m_RevitHandler.mIObj = Me
@@ -230,7 +230,7 @@ Public Class JCLForm
     ''' <summary>
     ''' A box with a diagonal under 1 is ignored silently, and PickedBox keeps its previous value.
     ''' </summary>
-    Public Sub PickBoxChange(ByVal pickBox As Selection.PickedBox) Implements IModelChangeUpdata.PickBoxChange
+    Public Sub PickBoxChange(ByVal pickBox As Selection.PickedBox) Implements BaseFormInterFace.PickBoxChange
         If BaseComponet.CalcDistance(pickBox.Max, pickBox.Min) < 1 Then Exit Sub
         Me.PickedBox = pickBox
         If Me.ListZL.Items.Count = 0 Then
@@ -456,7 +456,7 @@ Public Class JCLForm
         Next
     End Sub
 
-    Public Sub PickPointChange(ByVal pickPoint As XYZ)
+    Public Sub PickPointChange(ByVal pickPoint As XYZ) Implements BaseFormInterFace.PickPointChange
     End Sub
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click, Label1.Click

@@ -28,7 +28,7 @@ Public Class LaneChange : Implements BaseFormInterFace, IModelChangeUpdata
     ''' <summary>
     ''' Only ZLCol and AllLayerCol are kept; the other collections are ignored.
     ''' </summary>
-    Public Sub Init(ZFCol As Collection, ZLCol As Collection, MCDCol As Collection, AllLayerCol As Collection) Implements BaseFormInterFace.Init
+    Public Sub Init(ZFCol As Collection, ZLCol As Collection, MCDCol As Collection, AllLayerCol As Collection)
         Me.ZLCol = ZLCol
         Me.AllLayerCol = AllLayerCol
     End Sub
@@ -60,7 +60,7 @@ Public Class LaneChange : Implements BaseFormInterFace, IModelChangeUpdata
     ''' Returns True only when no centerline layers have been picked. Otherwise the function ends
     ''' without a Return, so the result is False.
     ''' </summary>
-    Public Function ChangZD() As Boolean
+    Public Function ChangZD() As Boolean Implements BaseFormInterFace.ChangZD
         If ZLCol Is Nothing = True OrElse ZLCol.Count = 0 Then
             TaskDialog.Show("提示", "请先提取车道中心线图层。")
             Return True

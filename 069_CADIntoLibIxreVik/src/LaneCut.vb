@@ -162,7 +162,7 @@ Public Class LaneCut
         keybd_event(Keys.Escape, 0, 2, 0)
     End Sub
 
-    Public ReadOnly Property ClassName As String Implements IModelChangeUpdata.ClassName
+    Public ReadOnly Property ClassName As String Implements BaseFormInterFace.ClassName
         Get
             Return "区域"
         End Get

@@ -41,7 +41,7 @@ Public Class GirderChangleClass
     End Sub
 
     '转化梁函数
-    Public Function ChangleGirder(Linelastcol As List(Of RebarChange.Girder), noSizeLinecol As List(Of RebarChange.Girder), arclastcol As List(Of RebarChange.ArcGirder), NosizeArcCol As List(Of RebarChange.ArcGirder), isChangleNosize As Boolean,
+    Public Function ChangleGirder(Linelastcol As List(Of ComponentLib.Girder), noSizeLinecol As List(Of ComponentLib.Girder), arclastcol As List(Of ComponentLib.ArcGirder), NosizeArcCol As List(Of ComponentLib.ArcGirder), isChangleNosize As Boolean,
                                   data As Dictionary(Of String, String())) As List(Of Element)
         ' With no level or no floor above, a storey height of 3000 mm is assumed.
         Dim Level2 As Level = RevitCPUClass.GetNextFloorLevel(PubModule.m_doc, UsedLevel)
@@ -127,9 +127,9 @@ Public Class GirderChangleClass
             Return Nothing
         End Try
     End Function
-    Private Sub GetAreaGraphyInfo(girder As RebarChange.Girder, ByRef GirderPsCol As Collection, ByRef reName As String, ByRef Width As Integer, ByRef Height As Integer, ByRef type As FamilySymbol)
+    Private Sub GetAreaGraphyInfo(girder As ComponentLib.Girder, ByRef GirderPsCol As Collection, ByRef reName As String, ByRef Width As Integer, ByRef Height As Integer, ByRef type As FamilySymbol)
         '获取梁CAD标注信息
-        Dim Lbz As RebarChange.Lbz = girder.lbz
+        Dim Lbz As ComponentLib.Lbz = girder.lbz
         Dim name As String = Lbz.name
         Width = Lbz.width
         Height = Lbz.higth
@@ -181,11 +181,11 @@ Public Class GirderChangleClass
         End If
     End Sub
     '转化Line梁函数
-    Private Function DrawtoLineGirder(lastcol As List(Of RebarChange.Girder), ByVal existName As Boolean) As Boolean
+    Private Function DrawtoLineGirder(lastcol As List(Of ComponentLib.Girder), ByVal existName As Boolean) As Boolean
         Dim i As Integer = 0
         Dim existNameList As New List(Of String)
         While i <= lastcol.Count - 1
-            Dim girder As RebarChange.Girder = lastcol(i)
+            Dim girder As ComponentLib.Girder = lastcol(i)
             Dim GirderPsCol As Collection = Nothing '梁定位线集合
             Dim newNameStr As String = ""    '获得梁名称
             ' GetGirderPsCol indexes the first element of both edge lists, so girders missing
@@ -255,8 +255,8 @@ Public Class GirderChangleClass
     End Function
     Private Sub AddGirderInsData(beam As RebarChange.Beam, elementid As ElementId)
         Dim GirderData As New GirderDataClass
-        If TypeOf beam Is RebarChange.Girder Then
-            Dim girder As RebarChange.Girder = CType(beam, RebarChange.Girder)
+        If TypeOf beam Is ComponentLib.Girder Then
+            Dim girder As ComponentLib.Girder = CType(beam, ComponentLib.Girder)
             girder.id = elementid.IntegerValue
             Dim isSameId As Boolean = False
             For Each mygirder In GirderDataList
@@ -293,7 +293,7 @@ Public Class GirderChangleClass
             End If
 
         Else
-            Dim arcGirder As RebarChange.ArcGirder = CType(beam, RebarChange.ArcGirder)
+            Dim arcGirder As ComponentLib.ArcGirder = CType(beam, ComponentLib.ArcGirder)
             arcGirder.id = elementid.IntegerValue
             Dim isSameId As Boolean = False
             For Each mygirder In GirderDataList
@@ -329,8 +329,8 @@ Public Class GirderChangleClass
     End Sub
 
     Private Sub AddGirderData(ByRef girderDataClass As GirderDataClass, beam As RebarChange.Beam)
-        If TypeOf beam Is RebarChange.Girder Then
-            Dim mygirder As RebarChange.Girder = CType(beam, RebarChange.Girder)
+        If TypeOf beam Is ComponentLib.Girder Then
+            Dim mygirder As ComponentLib.Girder = CType(beam, ComponentLib.Girder)
             girderDataClass.Name = mygirder.lbz.name
             Dim supportIdList As New List(Of Integer)
             Dim GirderSupportIdList As New List(Of Integer)
@@ -351,8 +351,8 @@ Public Class GirderChangleClass
             ' fresh id, so this runs once per beam.
             girderDataClass.SupportIdDic.Add(mygirder.id, supportIdList)
             girderDataClass.GirderSupportIdDic.Add(mygirder.id, GirderSupportIdList)
-        ElseIf TypeOf beam Is RebarChange.ArcGirder Then
-            Dim myGirder As RebarChange.ArcGirder = CType(beam, RebarChange.ArcGirder)
+        ElseIf TypeOf beam Is ComponentLib.ArcGirder Then
+            Dim myGirder As ComponentLib.ArcGirder = CType(beam, ComponentLib.ArcGirder)
             girderDataClass.Name = myGirder.lbz.name
             Dim supportIdList As New List(Of Integer)
             Dim GirderSupportIdList As New List(Of Integer)
@@ -373,11 +373,11 @@ Public Class GirderChangleClass
     End Sub
 
     '转化ARCLine梁函数 lastcol:ARCLine梁集合
-    Private Function DrawtoArcGirder(lastcol As List(Of RebarChange.ArcGirder), ByVal existName As Boolean) As Boolean
+    Private Function DrawtoArcGirder(lastcol As List(Of ComponentLib.ArcGirder), ByVal existName As Boolean) As Boolean
         Dim i As Integer = 0
         Dim existNameList As New List(Of String)
         While i <= lastcol.Count - 1
-            Dim girder As RebarChange.ArcGirder = lastcol(i)
+            Dim girder As ComponentLib.ArcGirder = lastcol(i)
             Dim GirderPsCol As New Collection '梁定位线集合
             Dim newNameStr As String = girder.lbz.name    '获得梁名称
             ' Arc girders take their size straight from the drawing; no type lookup is done for
@@ -547,7 +547,7 @@ Public Class GirderChangleClass
         ' DrawGirderInRevit divides it by 304.8 to raise viewPlanValue.
         Return offsetLevel
     End Function
-    Private Sub GetGirderPsCol(girder As RebarChange.Girder, ByRef GirderPsCol As Collection)
+    Private Sub GetGirderPsCol(girder As ComponentLib.Girder, ByRef GirderPsCol As Collection)
         ' This always yields exactly one line, built from the centre line when the drawing has
         ' one.
         GirderPsCol = New Collection
@@ -555,8 +555,8 @@ Public Class GirderChangleClass
             Dim j As Integer = 0
             Dim k As Integer = 0
             Dim valueCol As New Collection '梁图元集合
-            RebarChange.OrderClass.GirderLineSort(girder.llist0) '找出梁定位线上的点并排序
-            RebarChange.OrderClass.GirderLineSort(girder.llist1)
+            ComponentLib.OrderClass.GirderLineSort(girder.llist0) '找出梁定位线上的点并排序
+            ComponentLib.OrderClass.GirderLineSort(girder.llist1)
             Dim outpts(3) As CadLib.PointDouble
             outpts(0) = CType(girder.llist0(0), RebarChange.PublicClass.GirderLineShape).Pt1
             outpts(1) = CType(girder.llist0(girder.llist0.Count - 1), RebarChange.PublicClass.GirderLineShape).pt2
@@ -568,7 +568,7 @@ Public Class GirderChangleClass
             ' that is drawn.
             GraphicsMathLib.ComponentMath.MoveByCross(outpts(0), outpts(1), CInt(width / 2), outpts(2))
             GraphicsMathLib.ComponentMath.MoveByCross(outpts(2), outpts(3), CInt(width / 2), outpts(0))
-            RebarChange.OrderClass.PtOrder(outpts, 2)
+            ComponentLib.OrderClass.PtOrder(outpts, 2)
             Dim lineObj As New GraphicsMathLib.LineShape
             lineObj.Pt1 = outpts(0)
             lineObj.pt2 = outpts(3)

@@ -691,7 +691,7 @@ Public Class MCDChangleClass
         While Not i > textCol.Count
             Dim textObject As CadLib.TextObjectBlock = CType(textCol(i), CadLib.TextObjectBlock)
             Dim mcdCenterLine = TextSelectLine(textObject,
-                                               Function(angle1, angle2) RebarChange.CADComponentMath.IsVerticalAngle(angle1, angle2, 2))
+                                               Function(angle1, angle2) ComponentLib.CADComponentMath.IsVerticalAngle(angle1, angle2, 2))
             If mcdCenterLine.Tag Is Nothing Then
                 mReFailList.Add(InspectClass.AddNonData(CType(textObject, CadLib.TextObjectBlock)))
                 i = i + 1

@@ -32,7 +32,7 @@ Public Class ParkingChange
     ''' </summary>
     Dim Alllist As New List(Of Element)
 
-    Public ReadOnly Property ClassName() As String Implements IModelChanges.ClassName
+    Public ReadOnly Property ClassName() As String Implements BaseFormInterFace.ClassName
         Get
             Return "车位"
         End Get
@@ -44,7 +44,7 @@ Public Class ParkingChange
         ' 在 InitializeComponent() 调用之后添加任何初始化。
     End Sub
 
-    Public Sub FormReLoad()
+    Public Sub FormReLoad() Implements BaseFormInterFace.FormReLoad
         Load_ListParkingName()
     End Sub
 
@@ -144,14 +144,14 @@ Public Class ParkingChange
         End If
     End Sub
 
-    Sub PickPointChange(pickPoint As XYZ) Implements IModelChangeUpdata.PickPointChange
+    Sub PickPointChange(pickPoint As XYZ) Implements BaseFormInterFace.PickPointChange
     End Sub
 
     ''' <summary>
     ''' Converts only the parking blocks overlapping the picked box, then deletes older 车位 regions
     ''' that the new ones duplicate.
     ''' </summary>
-    Sub PickBoxChange(pickBox As PickedBox) Implements IModelChangeUpdata.PickBoxChange
+    Sub PickBoxChange(pickBox As PickedBox) Implements BaseFormInterFace.PickBoxChange
         ' A box whose corners are less than 1 apart is ignored.
         If (BaseComponet.CalcDistance(pickBox.Max, pickBox.Min) < 1) Then
             Return
@@ -426,7 +426,7 @@ Public Class ParkingChange
     ''' layers, no picked families, no filled region type or no solid fill pattern) and False after
     ''' a full run.
     ''' </summary>
-    Public Function ChangZD() As Boolean
+    Public Function ChangZD() As Boolean Implements BaseFormInterFace.ChangZD
         Dim BoundaryLines As New List(Of CurveLoop)(),
             FamInstelist As New List(Of ElementId)()
         '初始化
@@ -673,7 +673,7 @@ Public Class ParkingChange
     ''' obj is the number raised through m_RevitHandler. 1 picks family instances, 2 unhides what 3
     ''' hid, 3 extracts block layers and sets up the view, and 4 switches layer visibility.
     ''' </summary>
-    Sub ChangeModel(Optional ByVal obj As Object = Nothing) Implements IModelChanges.ChangeModel
+    Sub ChangeModel(ByVal obj As Object) Implements IModelChangeUpdata.ChangeModel
         Dim BtnIndex As Integer = CInt(obj)
         If (BtnIndex = 1) Then
 ' Picking repeats until PickObject throws, which leaves pickedRef Nothing and ends the loop.
@@ -784,7 +784,7 @@ Repick:
     ''' True only for a plan view with a generating level; 3D and other views return False.
     ''' CheckViewPlan runs in every branch.
     ''' </summary>
-    Public Function IsViewChange(ByVal curView As View) As Boolean Implements IModelChanges.IsViewChange
+    Public Function IsViewChange(ByVal curView As View) As Boolean
         Dim revit As UIApplication = commandData.Application
         If TypeOf curView Is View3D Then
             RevitCPUClass.CheckViewPlan(revit, m_doc)
@@ -833,7 +833,7 @@ Repick:
     ''' <summary>
     ''' Only ZLCol and AllLayerCol are kept; ZFCol and MCDCol are not used by this form.
     ''' </summary>
-    Sub Init(ZFCol As Collection, ByVal ZLCol As Collection, MCDCol As Collection, AllLayerCol As Collection) Implements BaseFormInterFace.Init
+    Sub Init(ZFCol As Collection, ByVal ZLCol As Collection, MCDCol As Collection, AllLayerCol As Collection)
         Me.ZLCol = ZLCol
         Me.AllLayerCol = AllLayerCol
     End Sub

@@ -265,7 +265,7 @@ Public Class PavementChangeFrm
     ''' 全图转化
     ''' </summary>
     ''' <returns>未提取分块图层或未选择楼板时返回false，否则返回true</returns>
-    Public Function ChangZD() As Boolean
+    Public Function ChangZD() As Boolean Implements BaseFormInterFace.ChangZD
         ' If ListZL is empty, OrElse stops before ZLCol is read, so a Nothing ZLCol is not touched
         ' here.
         If ListZL.Items.Count = 0 OrElse ZLCol.Count = 0 Then
@@ -367,7 +367,7 @@ Public Class PavementChangeFrm
 #End Region
 
 
-    Public Sub FormReLoad()
+    Public Sub FormReLoad() Implements BaseFormInterFace.FormReLoad
         Load_listzf()
         Load_listzl()
         m_RevitHandler.mIObj = Me
@@ -375,7 +375,7 @@ Public Class PavementChangeFrm
     End Sub
 
 
-    Public Sub PickBoxChange(ByVal pickBox As Autodesk.Revit.UI.Selection.PickedBox)
+    Public Sub PickBoxChange(ByVal pickBox As Autodesk.Revit.UI.Selection.PickedBox) Implements BaseFormInterFace.PickBoxChange
         ' A box whose CalcDistance between Max and Min is under 1 is ignored, and the previous
         ' PickedBox stays stored.
         If BaseComponet.CalcDistance(pickBox.Max, pickBox.Min) < 1 Then
@@ -417,7 +417,7 @@ Public Class PavementChangeFrm
     ''' Unlike the box and whole-drawing paths, this path does not check for a focused grid row
     ''' before PointChange reads it.
     ''' </summary>
-    Public Sub PickPointChange(pickPoint As XYZ)
+    Public Sub PickPointChange(pickPoint As XYZ) Implements BaseFormInterFace.PickPointChange
         If ListZL.Items.Count = 0 OrElse ZLCol.Count = 0 Then
             MsgBox("请先提取分块图层。", MsgBoxStyle.Information, "提示")
             Return

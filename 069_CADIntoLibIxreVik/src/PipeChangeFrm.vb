@@ -74,11 +74,11 @@ Public Class PipeChangeFrm
     End Sub
 
 
-    Public Sub PickPointChange(pickPoint As XYZ) Implements IModelChangeUpdata.PickPointChange
+    Public Sub PickPointChange(pickPoint As XYZ) Implements BaseFormInterFace.PickPointChange
 
     End Sub
 
-    Public Sub PickBoxChange(pickBox As Autodesk.Revit.UI.Selection.PickedBox) Implements IModelChangeUpdata.PickBoxChange
+    Public Sub PickBoxChange(pickBox As Autodesk.Revit.UI.Selection.PickedBox) Implements BaseFormInterFace.PickBoxChange
         ' A box whose corners are less than 1 apart is ignored. Line.CreateBound below needs two
         ' distinct points.
         If CalcDistance(pickBox.Max, pickBox.Min) < 1 Then Exit Sub

@@ -29,6 +29,12 @@ Public Class PoleForm
     Private PickedBox As Autodesk.Revit.UI.Selection.PickedBox
     Private mReFailList As List(Of InspectClass) = New List(Of InspectClass)
     Public Const ClassName As String = "柱"
+    ' The interface's name of the form: the constant above.
+    Private ReadOnly Property FormClassName As String Implements BaseFormInterFace.ClassName
+        Get
+            Return ClassName
+        End Get
+    End Property
     Private TagList As New List(Of IndependentTag)
 
     Private KD As Double = 60
@@ -56,7 +62,7 @@ Public Class PoleForm
     ''' <summary>
     ''' Keeps references to the caller's collections, so later changes there are seen here.
     ''' </summary>
-    Public Sub Init(ZFCol As Collection, ZLCol As Collection, AllLayerCol As Collection) Implements BaseFormInterFace.Init
+    Public Sub Init(ZFCol As Collection, ZLCol As Collection, AllLayerCol As Collection)
         Me.ZFCol = ZFCol
         Me.ZLCol = ZLCol
         Me.AllLayerCol = AllLayerCol
@@ -646,7 +652,7 @@ Public Class PoleForm
     ''' While the schedule form is open, reloading re-raises event 4 instead of the visibility event
     ''' 2.
     ''' </summary>
-    Public Sub FormReLoad()
+    Public Sub FormReLoad() Implements BaseFormInterFace.FormReLoad
         Load_listzf()
         Load_listzl()
         If IsOpenTable Then

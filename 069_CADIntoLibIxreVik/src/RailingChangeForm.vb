@@ -30,7 +30,7 @@ Public Class RailingChangeForm
     ''' <summary>
     ''' This is also used as the cache key in SaveCacheData.
     ''' </summary>
-    Public ReadOnly Property ClassName As String
+    Public ReadOnly Property ClassName As String Implements BaseFormInterFace.ClassName
         Get
             Return "栏杆"
         End Get
@@ -40,7 +40,7 @@ Public Class RailingChangeForm
     ''' These are references to the caller's collections, so pruning them in the TextChanged
     ''' handlers changes the caller's data too.
     ''' </summary>
-    Public Sub Init(ZFCol As Collection, ZLCol As Collection, GJCol As Collection, AllLayerCol As Collection, CADGroupCol As Collection) Implements BaseFormInterFace.Init
+    Public Sub Init(ZFCol As Collection, ZLCol As Collection, GJCol As Collection, AllLayerCol As Collection, CADGroupCol As Collection)
         Me.ZFCol = ZFCol
         Me.ZLCol = ZLCol
         Me.GJCol = GJCol
@@ -52,6 +52,11 @@ Public Class RailingChangeForm
     ''' <summary>
     ''' Fills both layer boxes from the collections, then raises code 3 to refresh layer display.
     ''' </summary>
+    ' Railings are picked by box in ChangeModel; the handler's point and box picks have nothing to do here.
+    Public Sub PickPointChange(pickPoint As XYZ) Implements BaseFormInterFace.PickPointChange
+    End Sub
+    Public Sub PickBoxChange(pickBox As Autodesk.Revit.UI.Selection.PickedBox) Implements BaseFormInterFace.PickBoxChange
+    End Sub
     Public Sub FormReLoad() Implements BaseFormInterFace.FormReLoad
         Load_listzf()
         Load_listzl()
@@ -360,7 +365,7 @@ Public Class RailingChangeForm
         Return railingChange.GetRailingNumber()
     End Function
 
-    Public Function ChangZD() As Boolean
+    Public Function ChangZD() As Boolean Implements BaseFormInterFace.ChangZD
         Return False
     End Function
 

@@ -163,7 +163,7 @@ Public Class RevitCPUClass
         ' turned into a graphic are ignored, and loop 0 is used if none can be measured.
         For Each loop1 As EdgeArray In face.EdgeLoops
 
-            Dim objlist As Microsoft.VisualBasic.Collection = TransformGraphy.TransformEdgeArrayToLineArcCollection(CType(loop1, EdgeArray))
+            Dim objlist As Microsoft.VisualBasic.Collection = ComponentFunctionLib.PublicClass.TransformEdgeArrayToLineArcCollection(CType(loop1, EdgeArray))
 
             If objlist Is Nothing OrElse objlist.Count = 0 Then
                 Continue For
@@ -180,7 +180,7 @@ Public Class RevitCPUClass
                 square = obj.CalcArea()
             End If
         Next
-        Return TransformGraphy.TransformEdgeArrayToCurveArray(CType(comparLoop, EdgeArray))
+        Return ComponentFunctionLib.PublicClass.TransformEdgeArrayToCurveArray(CType(comparLoop, EdgeArray))
     End Function
 
     ''' <summary>
@@ -607,7 +607,7 @@ Public Class RevitCPUClass
         pts(1) = TransformGraphy.XYToPointDouble(ends)
         ' The endpoints are ordered first, so the result and its angle do not depend on the
         ' curve's direction.
-        OrderClass.PtOrder(pts, 2)
+        OrderClass.PtOrder(pts)
 
         Dim tmpL As New RebarChange.LineType
         tmpL.Pt1 = pts(0)
@@ -625,7 +625,7 @@ Public Class RevitCPUClass
         ' Each character of para is put into a regex character class and removed from retext.
         ' The backslash is doubled so it stays literal inside the class.
         para = para.Replace("\", "\\")
-        Dim r As New Text.RegularExpressions.Regex("[" & para & "]")
+        Dim r As New System.Text.RegularExpressions.Regex("[" & para & "]")
         retext = r.Replace(retext, "")
     End Sub
 #End Region
@@ -864,7 +864,7 @@ Public Class RevitCPUClass
                 Dim lp As XYZ = RevitGeometryLib.GeometryGraphy.GetLocationPoint(elem)
                 itemData.InsertObj = TransformGraphy.XYToPointDouble(lp)
                 ' The rotation angle is stored in degrees.
-                itemData.angle = GeometryCalculation.GetElementRotateAngle(elem) * (180 / Math.PI)
+                itemData.angle = ComponentFunctionLib.GeometryClass.GetElementRotateAngle(elem) * (180 / Math.PI)
                 ' Every type whose name contains "默认" is stored under the single key "默认".
                 If elemName.Contains("默认") Then
                     elemName = "默认"
@@ -913,7 +913,7 @@ Public Class RevitCPUClass
                 Dim ptdou As GraphicsBlock = FuncIxreVik.CADConvertClass.GetGraphyByElem(lc)
 
                 itemData.InsertObj = ptdou
-                itemData.angle = GeometryCalculation.GetElementRotateAngle(elem) * (180 / Math.PI)
+                itemData.angle = ComponentFunctionLib.GeometryClass.GetElementRotateAngle(elem) * (180 / Math.PI)
                 If elemName.Contains("默认") Then
                     elemName = "默认"
                 End If
@@ -1097,7 +1097,7 @@ Public Class RevitCPUClass
     ''' <param name="level"></param>
     ''' <returns></returns>
     Public Shared Function GetNextFloorLevel(ByVal m_doc As Document, level As Level) As Level
-        Return RevitFloorClass.GetNextFloorLevel(m_doc, level, Nothing)
+        Return RevitFloorClass.GetNextFloorLevel(m_doc, level)
     End Function
 #End Region
 
@@ -1266,7 +1266,7 @@ Public Class RevitCPUClass
     Public Shared Sub BeamOrWallToColumn(m_doc As Document, ListBeams As List(Of IList(Of Element)), column As Element, range As Double)
         ' Each element is paired only with those after it in the same list (k > j), so each
         ' pair is tried once.
-        Dim nLevel As Level = RevitFloorClass.GetNextFloorLevel(m_doc, CType(m_doc.GetElement(column.LevelId), Level), Nothing)
+        Dim nLevel As Level = RevitFloorClass.GetNextFloorLevel(m_doc, CType(m_doc.GetElement(column.LevelId), Level))
         Dim NlevelId As Integer = -1
         If nLevel IsNot Nothing Then
             NlevelId = nLevel.Id.IntegerValue
@@ -1405,11 +1405,11 @@ Public Class RevitCPUClass
                     '梁延伸失败，墙执行偏移,梁只允许延伸，不允许偏移
                     Dim bwextend As Boolean = False
                     Dim bwoffset As Boolean = False
-                    bwextend = RevitLibIxreVik.RevitClass.PtOnCurve_2D(pt, curcurve)
-                    bwoffset = RevitLibIxreVik.RevitClass.PtOnCurve_2D(pt, barcurcurve)
+                    bwextend = ComponentFunctionLib.GeometryMath.PtOnCurve_2D(pt, curcurve)
+                    bwoffset = ComponentFunctionLib.GeometryMath.PtOnCurve_2D(pt, barcurcurve)
 
-                    Dim basenewpt As XYZ = GeometryOperation.ChangePtOnCurve(pt, baseBeamline)
-                    Dim sencondnewpt As XYZ = GeometryOperation.ChangePtOnCurve(pt, comBeamline)
+                    Dim basenewpt As XYZ = ComponentFunctionLib.GeometryMath.ChangePtOnCurve(pt, baseBeamline)
+                    Dim sencondnewpt As XYZ = ComponentFunctionLib.GeometryMath.ChangePtOnCurve(pt, comBeamline)
 
                     Dim basecuoff As Curve = RevitGeometryClass.GetNewCurve(basenewpt, baseBeamline)
                     Dim barcuroff As Curve = RevitGeometryClass.GetNewCurve(sencondnewpt, comBeamline)

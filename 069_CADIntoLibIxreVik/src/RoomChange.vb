@@ -71,7 +71,7 @@ Public Class RoomChange
     ''' <param name="ZLCol"></param>
     ''' <param name="MCDCol"></param>
     ''' <remarks></remarks>
-    Public Sub Init(ByVal ZFCol As Collection, ZLCol As Collection, MCDCol As Collection, AllLayerCol As Collection) Implements BaseFormInterFace.Init
+    Public Sub Init(ByVal ZFCol As Collection, ZLCol As Collection, MCDCol As Collection, AllLayerCol As Collection)
         ' The collections are kept by reference, so later changes by the caller show up here.
         Me.ZFCol = ZFCol
         Me.AllLayerCol = AllLayerCol
@@ -95,7 +95,7 @@ Public Class RoomChange
         '调整窗体大小
         FuncIxreVik.PubModule.m_Handler.SetingClick(Me, Me.SplitContainer1)
     End Sub
-    Public Sub FormReLoad()
+    Public Sub FormReLoad() Implements BaseFormInterFace.FormReLoad
         Load_listzf()
         '加载房间标注
         FuncIxreVik.PubModule.m_RevitHandler.mIObj = Me
@@ -221,10 +221,10 @@ Public Class RoomChange
                 End Try
         End Select
     End Sub
-    Public Sub PickPointChange(ByVal pickPoint As Autodesk.Revit.DB.XYZ) Implements IModelChangeUpdata.PickPointChange
+    Public Sub PickPointChange(ByVal pickPoint As Autodesk.Revit.DB.XYZ) Implements BaseFormInterFace.PickPointChange
     End Sub
 
-    Public Sub PickBoxChange(ByVal pickBox As Autodesk.Revit.UI.Selection.PickedBox) Implements IModelChangeUpdata.PickBoxChange
+    Public Sub PickBoxChange(ByVal pickBox As Autodesk.Revit.UI.Selection.PickedBox) Implements BaseFormInterFace.PickBoxChange
         ' A box whose diagonal is under 1, in the units of the picked points, is taken as a click
         ' and ignored.
         If BaseComponet.CalcDistance(pickBox.Max, pickBox.Min) < 1 Then Return
@@ -509,7 +509,7 @@ Public Class RoomChange
     ''' <summary>
     ''' 转化之前设置视图
     ''' </summary>
-    Public Function ChangZD() As Boolean
+    Public Function ChangZD() As Boolean Implements BaseFormInterFace.ChangZD
         If ZFCol.Count = 0 Then
             MsgBox("请先提取房间名称图层。", MsgBoxStyle.Information, "提示")
             Return False

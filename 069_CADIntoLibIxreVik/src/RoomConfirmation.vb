@@ -43,7 +43,7 @@ Public Class RoomConfirmation
     Public RoomNameCol As New Collection
     Public cbChangeNoNameRoom As Boolean = False
     Public mReFailList As New List(Of InspectClass)
-    ReadOnly Property ClassName As String
+    ReadOnly Property ClassName As String Implements BaseFormInterFace.ClassName
         Get
             Return "房间"
         End Get

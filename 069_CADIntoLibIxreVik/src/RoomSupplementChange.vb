@@ -47,7 +47,7 @@ Public Class RoomSupplementChange
     End Sub
 
     '拾取状态将所在的组合进行转化,单选转化
-    Public Sub PickPointChange(pickPoint As Autodesk.Revit.DB.XYZ) Implements IModelChangeUpdata.PickPointChange
+    Public Sub PickPointChange(pickPoint As Autodesk.Revit.DB.XYZ) Implements BaseFormInterFace.PickPointChange
         Dim selRoom As Room = Nothing
         '获取cad单个图元信息
         Dim pickAutodeskPoint As CadLib.PointDouble = New PointDouble(pickPoint.X * 304.8, pickPoint.Y * 304.8)  '从内部到外部单位的转换
@@ -304,7 +304,7 @@ lab1:
     End Sub
 
     '窗选状态将所选的组合进行转化
-    Public Sub PickBoxChange(pickBox As Autodesk.Revit.UI.Selection.PickedBox) Implements IModelChangeUpdata.PickBoxChange
+    Public Sub PickBoxChange(pickBox As Autodesk.Revit.UI.Selection.PickedBox) Implements BaseFormInterFace.PickBoxChange
         ' A drag whose diagonal is shorter than 1 is treated as no box and ignored. The progress
         ' bar has not been started yet, so nothing needs closing.
         If BaseComponet.CalcDistance(pickBox.Max, pickBox.Min) < 1 Then
@@ -652,6 +652,6 @@ lab1:
     ''' <summary>
     ''' With no body, this function always returns False.
     ''' </summary>
-    Public Function ChangZD() As Boolean Implements IModelChangeUpdata.ChangZD
+    Public Function ChangZD() As Boolean Implements BaseFormInterFace.ChangZD
     End Function
 End Class

@@ -108,7 +108,7 @@ Public Class SprayChangeFrm
         m_Handler.SetingClick(Me, SplitZong)
         AddHandler m_app.DocumentChanged, AddressOf Me.DocumentChanged
     End Sub
-    Public Sub FormReLoad()
+    Public Sub FormReLoad() Implements BaseFormInterFace.FormReLoad
         Load_listzf()
         Load_listzl()
         Load_listGJ()
@@ -218,7 +218,7 @@ Public Class SprayChangeFrm
         If PickedBoxs.Count = 0 Then Exit Sub
         Change(True)
     End Sub
-    Public Sub PickPointChange(ByVal pickPoint As XYZ) Implements IModelChangeUpdata.PickPointChange
+    Public Sub PickPointChange(ByVal pickPoint As XYZ) Implements BaseFormInterFace.PickPointChange
         Tiqu(pickPoint)
         m_RevitHandler.mIObj = Me
         m_RevitHandler.EventRaise(2)
@@ -345,7 +345,7 @@ Public Class SprayChangeFrm
         grp.GroupType.Name = starName
         Return grp
     End Function
-    Public Sub PickBoxChange(pickBox As PickedBox) Implements IModelChangeUpdata.PickBoxChange
+    Public Sub PickBoxChange(pickBox As PickedBox) Implements BaseFormInterFace.PickBoxChange
         If BaseComponet.CalcDistance(pickBox.Max, pickBox.Min) < 1 Then
             Exit Sub
         End If
@@ -353,7 +353,7 @@ Public Class SprayChangeFrm
         PickedBoxs.Add(pickBox)
         Change(True)
     End Sub
-    Public Function ChangZD() As Boolean Implements IModelChangeUpdata.ChangZD
+    Public Function ChangZD() As Boolean Implements BaseFormInterFace.ChangZD
         Change(False)
     End Function
     Private Sub Change(ByVal bn As Boolean)

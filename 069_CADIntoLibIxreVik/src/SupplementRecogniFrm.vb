@@ -28,7 +28,7 @@ Public Class SupplementRecogniFrm
     ''' keyNames is stored shared because the shared ComChange uses it; Init must run before any
     ''' conversion.
     ''' </summary>
-    Public Sub Init(ByVal keyNames As List(Of String)) Implements IModelChangeUpdata.Init
+    Public Sub Init(ByVal keyNames As List(Of String))
         SupplementRecogniFrm.keyNames = keyNames
     End Sub
     ''' <summary>

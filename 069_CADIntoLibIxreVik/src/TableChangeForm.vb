@@ -63,7 +63,7 @@ Public Class TableChangeForm
     ''' Only stores the layer collection; FormName is not used.
     ''' </summary>
     Public Sub Init(AllLayerCol As Collection, _
-                    FormName As String) Implements BaseFormInterFace.Init
+                    FormName As String)
         Me.AllLayerCol = AllLayerCol
     End Sub
 
@@ -89,7 +89,7 @@ Public Class TableChangeForm
     ''' <summary>
     ''' Each box pick re-extracts CAD geometry and appends the parsed table to the source grid.
     ''' </summary>
-    Public Sub PickBoxChange(pickBox As Autodesk.Revit.UI.Selection.PickedBox) Implements IModelChangeUpdata.PickBoxChange
+    Public Sub PickBoxChange(pickBox As Autodesk.Revit.UI.Selection.PickedBox) Implements BaseFormInterFace.PickBoxChange
         ' A box whose corners are less than 1 apart is ignored.
         If BaseComponet.CalcDistance(pickBox.Max, pickBox.Min) < 1 Then Exit Sub
         Dim tcol As IList(Of Element) = New FilteredElementCollector(m_doc,
@@ -2009,7 +2009,7 @@ Public Class TableChangeForm
         SetColumnHeader()
     End Sub
 
-    Public Function ChangZD() As Boolean
+    Public Function ChangZD() As Boolean Implements BaseFormInterFace.ChangZD
         Select Case ComboBoxLX.Text
             Case "门窗洞表"
                 Dim chChange As New TableMCDChangeClass
@@ -2029,11 +2029,11 @@ Public Class TableChangeForm
 
         End Select
     End Function
-    Public Sub FormReLoad()
+    Public Sub FormReLoad() Implements BaseFormInterFace.FormReLoad
 
     End Sub
 
-    Public Sub PickPointChange(pickPoint As XYZ) Implements IModelChangeUpdata.PickPointChange
+    Public Sub PickPointChange(pickPoint As XYZ) Implements BaseFormInterFace.PickPointChange
 
     End Sub
 

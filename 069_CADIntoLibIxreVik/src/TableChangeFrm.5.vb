@@ -470,7 +470,7 @@ Partial Public Class TableChangeFrm
     ''' <summary>
     ''' Interface member with no action here.
     ''' </summary>
-    Public Sub PickPointChange(pickPoint As XYZ) Implements IModelChangeUpdata.PickPointChange
+    Public Sub PickPointChange(pickPoint As XYZ) Implements BaseFormInterFace.PickPointChange
 
     End Sub
 End Class

@@ -51,7 +51,7 @@ Partial Public Class TableChangeFrm
         End Get
     End Property
 
-    Public Shadows Sub Init(ByVal AllLayerCol As Collection, ByVal FormName As String) Implements BaseFormInterFace.Init
+    Public Shadows Sub Init(ByVal AllLayerCol As Collection, ByVal FormName As String)
         Me.AllLayerCol = AllLayerCol
         Me.FormName = FormName
     End Sub
@@ -329,7 +329,7 @@ Partial Public Class TableChangeFrm
         Next
     End Sub
 
-    Public Sub PickBoxChange(pickBox As PickedBox) Implements IModelChangeUpdata.PickBoxChange
+    Public Sub PickBoxChange(pickBox As PickedBox) Implements BaseFormInterFace.PickBoxChange
         ' A missing pick or one with a diagonal under 1 counts as no selection: the form is
         ' restored and the loaded data is left unchanged.
         If pickBox Is Nothing OrElse BaseComponet.CalcDistance(pickBox.Max, pickBox.Min) < 1 Then

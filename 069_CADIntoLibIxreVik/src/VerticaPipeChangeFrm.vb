@@ -55,7 +55,7 @@ Public Class VerticaPipeChangeFrm
     ''' Stores the collection references as given. Any of them may be Nothing, which the list
     ''' loaders treat as empty.
     ''' </summary>
-    Public Sub Init(zFCol As Collection, zLCol As Collection, allLayerCol As Collection, cADGroupCol As Collection) Implements BaseFormInterFace.Init
+    Public Sub Init(zFCol As Collection, zLCol As Collection, allLayerCol As Collection, cADGroupCol As Collection)
         mZFCol = zFCol
         mZLCol = zLCol
         mAllLayerCol = allLayerCol

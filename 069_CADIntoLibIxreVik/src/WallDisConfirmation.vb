@@ -52,7 +52,7 @@ Public Class WallDisConfirmation
     ''' Creates the walls inside one transaction, then deletes collided elements with a temporary 3D
     ''' view. It reports the count and time and opens the inspection form when failures exist.
     ''' </summary>
-    Public Function ChangZD() As Boolean
+    Public Function ChangZD() As Boolean Implements BaseFormInterFace.ChangZD
 
         Dim start As DateTime = Date.Now
         Dim num As Integer = 0

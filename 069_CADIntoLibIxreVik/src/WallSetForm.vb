@@ -481,7 +481,7 @@ Public Class WallSetForm
     ''' Whole-drawing conversion. At least one wall-line layer is needed. Errors during analysis are
     ''' shown, and ChangeWall still runs afterwards.
     ''' </summary>
-    Public Function ChangZD() As Boolean
+    Public Function ChangZD() As Boolean Implements BaseFormInterFace.ChangZD
         If Me.ZLCol.Count = 0 Then
             MsgBox("请先提取边线图层。", vbInformation + vbOKOnly, "提示")
             Return False
@@ -687,7 +687,7 @@ Public Class WallSetForm
         ' 在 InitializeComponent() 调用之后添加任何初始化。
 
     End Sub
-    Public Sub FormReLoad() Implements IModelChangeUpdata.FormReLoad
+    Public Sub FormReLoad() Implements BaseFormInterFace.FormReLoad
         Load_listzf()
         Load_listWallLine()
         Load_listmcd()

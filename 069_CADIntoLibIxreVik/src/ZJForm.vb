@@ -41,7 +41,7 @@ Public Class ZJForm
     ''' Stores the caller's collections by reference, not copies. Load_listzf and Load_listzl show
     ''' whatever they hold when called.
     ''' </summary>
-    Public Sub Init(ZFCol As Microsoft.VisualBasic.Collection, ZLCol As Microsoft.VisualBasic.Collection, AllLayerCol As Microsoft.VisualBasic.Collection) Implements FuncIxreVik.BaseFormInterFace.Init
+    Public Sub Init(ZFCol As Microsoft.VisualBasic.Collection, ZLCol As Microsoft.VisualBasic.Collection, AllLayerCol As Microsoft.VisualBasic.Collection)
         Me.ZFCol = ZFCol
         Me.ZLCol = ZLCol
         Me.AllLayerCol = AllLayerCol
@@ -242,7 +242,7 @@ Public Class ZJForm
         bzkeys = bzkeys.Replace("，", "、")
         keys = bzkeys.Split("、")
         Dim pole As New ComPoleClass
-        Dim planDLJ As New List(Of RebarChange.pole)
+        Dim planDLJ As New List(Of ComponentLib.pole)
         pole.Init(ZFCol, ZLCol, Nothing, AllLayerCol, Me)
         pole.SetCol(mReFailList, keys.ToList)
         Dim mjlx As String = ""
@@ -348,7 +348,7 @@ Public Class ZJForm
         End If
     End Sub
 
-    Public Sub FormReLoad()
+    Public Sub FormReLoad() Implements BaseFormInterFace.FormReLoad
         Load_listzf()
         Load_listzl()
         FuncIxreVik.PubModule.m_RevitHandler.mIObj = Me
@@ -360,7 +360,7 @@ Public Class ZJForm
     ''' </summary>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Function ChangZD() As Boolean
+    Public Function ChangZD() As Boolean Implements BaseFormInterFace.ChangZD
         ' Only outline layers are required. Label layers may be empty.
         If ListZL.Items.Count = 0 Then
             MsgBox("请先提取边线图层。", vbInformation + vbOKOnly, "提示")
@@ -374,7 +374,7 @@ Public Class ZJForm
     ''' <summary>
     ''' 桩基转化
     ''' </summary>
-    Public Sub PickBoxChange(pickBox As PickedBox)
+    Public Sub PickBoxChange(pickBox As PickedBox) Implements BaseFormInterFace.PickBoxChange
         ' Boxes whose diagonal is under 1.0 are ignored, so a bare click does not run a window
         ' conversion.
         If (BaseComponet.CalcDistance(pickBox.Max, pickBox.Min) < 1.0) Then
@@ -478,7 +478,7 @@ Public Class ZJForm
         End If
     End Sub
 
-    Public Sub PickPointChange(ByVal pickPoint As XYZ)
+    Public Sub PickPointChange(ByVal pickPoint As XYZ) Implements BaseFormInterFace.PickPointChange
         ' Checks both the list and the collection, because they are filled separately.
         If ListZL.Items.Count = 0 OrElse ZLCol.Count = 0 Then
             MsgBox("请先提取边线图层。", vbInformation + vbOKOnly, "提示")
@@ -535,7 +535,7 @@ Public Class ZJForm
         bzkeys = bzkeys.Replace("，", "、")
         keys = bzkeys.Split("、")
         Dim pole As New ComPoleClass
-        Dim planDLJ As New List(Of RebarChange.pole)
+        Dim planDLJ As New List(Of ComponentLib.pole)
         pole.Init(ZFCol, ZLCol, Nothing, AllLayerCol, Me)
         pole.SetCol(mReFailList, keys.ToList)
         Dim mjlx As String = ""

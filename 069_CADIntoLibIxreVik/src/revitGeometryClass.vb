@@ -452,7 +452,7 @@ Public Class RevitGeometryClass
         Dim pt2 As XYZ = curve.GetEndPoint(1)
         ' When pt lies off the curve (tested in 2D), the endpoint nearer to pt is replaced by pt.
         ' Example: line (0,0,0)-(10,0,0) with pt (12,0,0) gives (0,0,0)-(12,0,0).
-        If Not RevitClass.PtOnCurve_2D(pt, curve) Then
+        If Not ComponentFunctionLib.GeometryMath.PtOnCurve_2D(pt, curve) Then
             Dim _pt1 As XYZ = XYZ.Zero
             Dim _pt2 As XYZ = XYZ.Zero
             Dim _pt3 As XYZ = XYZ.Zero
@@ -581,7 +581,7 @@ Public Class RevitGeometryClass
         Dim setperXYZ As XYZ = Nothing
         Dim projectxyz As XYZ = Nothing
         Dim XYZListtmp As List(Of XYZ) = New List(Of XYZ)()
-        Dim stline As RebarChange.line = Nothing
+        Dim stline As ComponentLib.line = Nothing
         Dim vectY As XYZ = m_doc.ActiveView.UpDirection() 'Y轴临时向量
 
 

@@ -616,14 +616,14 @@ Public Class wallChangleClass
                 End If
 
 
-                If RebarChange.CADComponentMath.IsOnTheSameLine(WallI.pt0, WallI.pt1, Wallj.pt0, Wallj.pt1, 0.5, 3) = False Then
+                If ComponentLib.CADComponentMath.IsOnTheSameLine(WallI.pt0, WallI.pt1, Wallj.pt0, Wallj.pt1, 0.5, 3) = False Then
                     Partj += 1
                     Continue While
                 End If
 
                 Dim ptx As New PublicType.WallLineShape
                 Dim temp() As CadLib.PointDouble = {Wallj.pt0, Wallj.pt1}
-                RebarChange.OrderClass.PtOrder(temp, 2)
+                ComponentLib.OrderClass.PtOrder(temp, 2)
                 ptx.Pt1 = temp(0)
                 ptx.pt2 = temp(1)
                 WallListTem.Add(ptx)
@@ -632,12 +632,12 @@ Public Class wallChangleClass
             End While
             Dim pt1f As New PublicType.WallLineShape
             Dim temp1() As CadLib.PointDouble = {WallI.pt0, WallI.pt1}
-            RebarChange.OrderClass.PtOrder(temp1, 2)
+            ComponentLib.OrderClass.PtOrder(temp1, 2)
             pt1f.Pt1 = temp1(0)
             pt1f.pt2 = temp1(1)
             WallListTem.Add(pt1f)
 
-            RebarChange.OrderClass.WallLineSort(WallListTem)
+            ComponentLib.OrderClass.WallLineSort(WallListTem)
             If wallLineCol.Count() <> 0 Then
                 wallLineCol.Remove(PartI)
             End If
@@ -648,7 +648,7 @@ Public Class wallChangleClass
                 tempwall.pt0 = Line.Pt1
                 tempwall.pt1 = Line.pt2
                 tempwall.width = WallI.width
-                RebarChange.OrderClass.PtOrder(tempwall.pt0, tempwall.pt1)
+                ComponentLib.OrderClass.PtOrder(tempwall.pt0, tempwall.pt1)
                 RWall.Add(tempwall)
             Else
                 Dim WallFinalList As New Collection '最终加入缝合墙的集合
@@ -659,9 +659,9 @@ Public Class wallChangleClass
 
                         Dim IlinePt2 As PublicType.WallLineShape = CType(WallListTem.Item(ListJ), PublicType.WallLineShape)
 
-                        If RebarChange.CADComponentMath.LineProjectionline(IlinePt1.Pt1, IlinePt1.pt2, IlinePt2.Pt1, IlinePt2.pt2, 1.0#) = True Then
+                        If ComponentLib.CADComponentMath.LineProjectionline(IlinePt1.Pt1, IlinePt1.pt2, IlinePt2.Pt1, IlinePt2.pt2, 1.0#) = True Then
                             Dim ptsTempL() As CadLib.PointDouble = {IlinePt1.Pt1, IlinePt1.pt2, IlinePt2.Pt1, IlinePt2.pt2}
-                            RebarChange.OrderClass.PtOrder(ptsTempL, 2)
+                            ComponentLib.OrderClass.PtOrder(ptsTempL, 2)
                             IlinePt1.pt2 = ptsTempL(3)
                             ' Assigning ListI inside the loop skips the segments already absorbed
                             ' into IlinePt1. The outer loop resumes after the last one joined.
@@ -690,7 +690,7 @@ Public Class wallChangleClass
                     wklt.pt0 = objItem.Pt1
                     wklt.pt1 = objItem.pt2
                     wklt.width = WallI.width
-                    RebarChange.OrderClass.PtOrder(wklt.pt0, wklt.pt1)
+                    ComponentLib.OrderClass.PtOrder(wklt.pt0, wklt.pt1)
                     RWall.Add(wklt)
                 Next
             End If
@@ -1058,7 +1058,7 @@ Public Class wallChangleClass
             Dim N As Integer = 1
             While N < mcdCol.Count - 1
                 Dim line As RebarChange.LineType = mcdCol.Item(N)
-                If RebarChange.CADComponentMath.IsPtOnMbr(linecad.DblMbr, line.Pt1) AndAlso RebarChange.CADComponentMath.IsPtOnMbr(linecad.DblMbr, line.Pt2) Then
+                If ComponentLib.CADComponentMath.IsPtOnMbr(linecad.DblMbr, line.Pt1) AndAlso ComponentLib.CADComponentMath.IsPtOnMbr(linecad.DblMbr, line.Pt2) Then
                     mcdCol.Remove(N)
                 Else
                     N += 1
@@ -1119,13 +1119,13 @@ Public Class wallChangleClass
             Dim line As Wall = walllinecol.Item(I)
             walllinecol.Remove(I)
             Dim J As Integer = 1
-            RebarChange.OrderClass.PtOrder(line.pt0, line.pt1)
+            ComponentLib.OrderClass.PtOrder(line.pt0, line.pt1)
             '缝合墙体
             Dim newLine As New LineShape
             While J <= mcdCol.Count
                 '判断是否可以缝合成一个墙体
                 Dim lineMCD As RebarChange.LineType = mcdCol.Item(J)
-                RebarChange.OrderClass.PtOrder(lineMCD.Pt1, lineMCD.Pt2)
+                ComponentLib.OrderClass.PtOrder(lineMCD.Pt1, lineMCD.Pt2)
                 If GraphicsMathLib.ComponentMath.IsParallel(line.pt0, line.pt1, lineMCD.Pt1, lineMCD.Pt2) = False Then
                     J += 1
                     Continue While
@@ -1272,7 +1272,7 @@ Public Class wallChangleClass
                 ' The reordering applies only to this local copy, because Wall is a value type.
                 ' The stored wall keeps its point order, which is why the angle tests below also
                 ' accept a 180 degree difference.
-                RebarChange.OrderClass.PtOrder(tempWall.pt0, tempWall.pt1)
+                ComponentLib.OrderClass.PtOrder(tempWall.pt0, tempWall.pt1)
                 Dim wBol As CadLib.GraphicsBlock = RebarChange.CADCommGraphyClass.GetAreaObj(GraphicsMathLib.LayerObjectClass.ConstructGraphy(tempWall.pt0, tempWall.pt1), CInt(tempWall.width / 2))
                 If GraphicsMathLib.OverlayClass.IsMbrOver(wBol.DblMbr, jMbr) Then
                     If IsNearLine(winGroup, wBol, MaxDistanceBtnWallAndMcd) Then
@@ -1470,7 +1470,7 @@ Public Class wallChangleClass
             Dim windex As Integer = 1
             While windex <= walllinecol.Count
                 Dim tempWall As Wall = walllinecol.Item(windex)
-                RebarChange.OrderClass.PtOrder(tempWall.pt0, tempWall.pt1)
+                ComponentLib.OrderClass.PtOrder(tempWall.pt0, tempWall.pt1)
                 Dim wBol As CadLib.GraphicsBlock = RebarChange.CADCommGraphyClass.GetAreaObj(GraphicsMathLib.LayerObjectClass.ConstructGraphy(tempWall.pt0, tempWall.pt1), tempWall.width)
                 If GraphicsMathLib.OverlayClass.IsMbrOver(wBol.DblMbr, jMbr) Then
                     If IsNearLine(winGroup, wBol, MaxDistanceBtnWallAndMcd) Then
@@ -2143,7 +2143,7 @@ Public Class wallChangleClass
             j = 0
             While j < Count
                 Dim linej As LineShape = lines(j)
-                If RebarChange.CADComponentMath.LineProjectionline(line.Pt1, line.pt2, linej.Pt1, linej.pt2, 1) = True Then
+                If ComponentLib.CADComponentMath.LineProjectionline(line.Pt1, line.pt2, linej.Pt1, linej.pt2, 1) = True Then
                     Dim ljf As Double = ComponentMath.GetSectToSectMinLen(line.Pt1, line.pt2, linej.Pt1, linej.pt2)
                     Dim tempwall1 As Double = 0
                     ' The first listed width within the precision is taken. With widths 200 and
@@ -2189,7 +2189,7 @@ Public Class wallChangleClass
                     ' the two stays as that side, the shorter is parked in templinescol for the
                     ' second round, and the scan restarts at 0 because the longer side may now
                     ' cover lines already passed.
-                    If RebarChange.CADComponentMath.IsLineOnLineNonlength(nLine.Pt1, nLine.pt2, line.Pt1, line.pt2) = True Then
+                    If ComponentLib.CADComponentMath.IsLineOnLineNonlength(nLine.Pt1, nLine.pt2, line.Pt1, line.pt2) = True Then
 
                         Dim templinelen = ComponentMath.CalcDistance(nLine.Pt1, nLine.pt2)
                         Dim lenfirst = ComponentMath.CalcDistance(line.Pt1, line.pt2)
@@ -2205,7 +2205,7 @@ Public Class wallChangleClass
                         i1 = 0
                         Count = lines.Count
                     Else
-                        If RebarChange.CADComponentMath.IsLineOnLineNonlength(nLine.Pt1, nLine.pt2, tempwallline.Pt1, tempwallline.pt2) = True Then
+                        If ComponentLib.CADComponentMath.IsLineOnLineNonlength(nLine.Pt1, nLine.pt2, tempwallline.Pt1, tempwallline.pt2) = True Then
                             Dim templinelen = ComponentMath.CalcDistance(nLine.Pt1, nLine.pt2)
                             Dim lenfirst = ComponentMath.CalcDistance(tempwallline.Pt1, tempwallline.pt2)
                             If templinelen >= lenfirst Then
@@ -2274,7 +2274,7 @@ Public Class wallChangleClass
             j = 0
             While j < Count
                 Dim linej As LineShape = lines(j)
-                If RebarChange.CADComponentMath.LineProjectionline(line.Pt1, line.pt2, linej.Pt1, linej.pt2, 1) = True Then
+                If ComponentLib.CADComponentMath.LineProjectionline(line.Pt1, line.pt2, linej.Pt1, linej.pt2, 1) = True Then
                     Dim ljf As Double = ComponentMath.GetSectToSectMinLen(line.Pt1, line.pt2, linej.Pt1, linej.pt2)
                     If Not WidthColContains(ljf) Then
                         j += 1
@@ -2340,20 +2340,20 @@ Public Class wallChangleClass
                 Dim nIlinegpt0 As New CadLib.PointDouble
                 Dim nIlinegpt1 As New CadLib.PointDouble
                 nIline.GetBegEndPoint(nIlinegpt0, nIlinegpt1)
-                If RebarChange.CADComponentMath.IsLineOnLine(ngpt0, ngpt1, nIlinegpt0, nIlinegpt1, 2) Then
+                If ComponentLib.CADComponentMath.IsLineOnLine(ngpt0, ngpt1, nIlinegpt0, nIlinegpt1, 2) Then
                     NoUseLines.RemoveAt(Ni)
                     isfind = True
                     Exit For
                 End If
-                If RebarChange.CADComponentMath.IsLineOnLine(nIlinegpt0, nIlinegpt1, ngpt0, ngpt1, 2) Then
+                If ComponentLib.CADComponentMath.IsLineOnLine(nIlinegpt0, nIlinegpt1, ngpt0, ngpt1, 2) Then
                     NoUseLines.RemoveAt(i)
                     isfind = True
                     Exit For
                 End If
                 '共线且相交则合并为一根线
-                If RebarChange.CADComponentMath.IsOnTheSameLine(ngpt0, ngpt1, nIlinegpt0, nIlinegpt1, 1, 3) AndAlso GraphicsMathLib.LayerObjectClass.IsIntersection(nline, nIline) Then
+                If ComponentLib.CADComponentMath.IsOnTheSameLine(ngpt0, ngpt1, nIlinegpt0, nIlinegpt1, 1, 3) AndAlso GraphicsMathLib.LayerObjectClass.IsIntersection(nline, nIline) Then
                     Dim AryPt() As CadLib.PointDouble = {ngpt0, ngpt1, nIlinegpt0, nIlinegpt1}
-                    RebarChange.OrderClass.PtOrder(AryPt, 2)
+                    ComponentLib.OrderClass.PtOrder(AryPt, 2)
                     Dim ngb1 As CadLib.GraphicsBlock = GraphicsMathLib.LayerObjectClass.ConstructGraphy(AryPt(0), AryPt(3))
                     ' Ni is always greater than i, so removing Ni first keeps index i valid for
                     ' the second removal.
@@ -2468,7 +2468,7 @@ NexLine:
     ''' </summary>
     Private Function CompareLine(le1 As LineShape, le2 As LineShape) As Integer
         '检测le2线是否与le1线重叠
-        If RebarChange.CADComponentMath.IsLineOnLineNonlength(le2.Pt1, le2.pt2, le1.Pt1, le1.pt2) = True Then
+        If ComponentLib.CADComponentMath.IsLineOnLineNonlength(le2.Pt1, le2.pt2, le1.Pt1, le1.pt2) = True Then
             Dim Tlen = ComponentMath.CalcDistance(le2.Pt1, le2.pt2)
             Dim Tlen1 = ComponentMath.CalcDistance(le1.Pt1, le1.pt2)
             If Tlen >= Tlen1 Then
@@ -2486,9 +2486,9 @@ NexLine:
         Dim Np2 As CadLib.PointDouble = ComponentMath.NormalLineInterSect(le0.pt2, le1.Pt1, le1.pt2)
         ' Both parameters are ByRef, so reordering the points of le0 and le1 also reorders the
         ' caller's lines.
-        RebarChange.OrderClass.PtOrder(Np1, Np2)
-        RebarChange.OrderClass.PtOrder(le0.Pt1, le0.pt2)
-        RebarChange.OrderClass.PtOrder(le1.Pt1, le1.pt2)
+        ComponentLib.OrderClass.PtOrder(Np1, Np2)
+        ComponentLib.OrderClass.PtOrder(le0.Pt1, le0.pt2)
+        ComponentLib.OrderClass.PtOrder(le1.Pt1, le1.pt2)
         Dim G As LineShape = Nothing
         Dim Len1 = ComponentMath.CalcDistance(le1.Pt1, Np1)
         Dim Len2 = ComponentMath.CalcDistance(le1.pt2, Np2)
@@ -2560,7 +2560,7 @@ NexLine:
 
         While i < lines.Count
             Dim wl As LineShape = lines(i)
-            If RebarChange.CADComponentMath.IsParallel(pt1, pt2, wl.Pt1, wl.pt2, 1.0) = False Then
+            If ComponentLib.CADComponentMath.IsParallel(pt1, pt2, wl.Pt1, wl.pt2, 1.0) = False Then
                 i += 1
                 Continue While
             End If
@@ -2651,7 +2651,7 @@ NexLine:
             Dim nearindexj As Integer = i + 1
             While nearindexj <= lecol.Count
                 Dim linej As LineShape = lecol.Item(nearindexj)
-                If RebarChange.CADComponentMath.CalcProjectTwoLine(line.Pt1, line.pt2, linej.Pt1, linej.pt2, 0.4, 2) = True Then
+                If ComponentLib.CADComponentMath.CalcProjectTwoLine(line.Pt1, line.pt2, linej.Pt1, linej.pt2, 0.4, 2) = True Then
                     Dim CanLen As Integer = CInt(ComponentMath.GetPtToLine(line.Pt1, line.pt2, linej.Pt1))
                     Dim CCLen As Double = Abs(ComponentMath.CalcDistance(line.Pt1, line.pt2) - ComponentMath.CalcDistance(linej.Pt1, linej.pt2))
                     Dim Widthi As Integer = widthcol.Count
@@ -2689,7 +2689,7 @@ NexLine:
                 Dim jA = tempWl.linecol.Count
                 For oj As Integer = 1 To jA
                     Dim lineA As LineShape = tempWl.linecol.Item(oj)
-                    If RebarChange.CADComponentMath.CalcProjectTwoLine(line.Pt1, line.pt2, lineA.Pt1, lineA.pt2, 0.4, 2) = True Then
+                    If ComponentLib.CADComponentMath.CalcProjectTwoLine(line.Pt1, line.pt2, lineA.Pt1, lineA.pt2, 0.4, 2) = True Then
                         Dim CanLen2 As Integer = CInt(ComponentMath.GetPtToLine(line.Pt1, line.pt2, lineA.Pt1))
                         Dim CCLen2 As Double = Abs(ComponentMath.CalcDistance(line.Pt1, line.pt2) - ComponentMath.CalcDistance(lineA.Pt1, lineA.pt2))
 
@@ -2818,7 +2818,7 @@ NexLine:
             ' y=0 over 0..3000 and y=200 over 100..3000 give (0,100)-(3000,100).
             ComponentMath.MoveByCross(wpts(0), wpts(1), CInt(iLen / 2), wpts(2))
             ComponentMath.MoveByCross(wpts(2), wpts(3), CInt(iLen / 2), wpts(0))
-            RebarChange.OrderClass.PtOrder(wpts, 5)
+            ComponentLib.OrderClass.PtOrder(wpts, 5)
             ' The id is the pair's position in tempPoly, so ids restart at 1 for each call.
             addW.id = i
             addW.pt0 = wpts(0)
@@ -2851,7 +2851,7 @@ NexLine:
         Pts(3) = le1.pt2
         Dim Dlen = ComponentMath.GetPtToLine(Pts(0), Pts(1), Pts(2))
         ComponentMath.MoveByCross(Pts(2), Pts(3), CInt(Dlen), Pts(0))
-        RebarChange.OrderClass.PtOrder(Pts, 5)
+        ComponentLib.OrderClass.PtOrder(Pts, 5)
         Dim Nline As LineShape = Nothing
 
         le0.Pt1 = Pts(0)
@@ -2878,13 +2878,13 @@ NexLine:
             i = 0
             While i < lines.Count
                 tempLine = lines(i)
-                If RebarChange.CADComponentMath.LineProjectionline(l1.Pt1, l1.pt2, tempLine.Pt1, tempLine.pt2, 1.0) = True Then
-                    If RebarChange.CADComponentMath.IsOnTheSameLine(l2.Pt1, l2.pt2, tempLine.Pt1, tempLine.pt2, 1.0, 3) = True Then
+                If ComponentLib.CADComponentMath.LineProjectionline(l1.Pt1, l1.pt2, tempLine.Pt1, tempLine.pt2, 1.0) = True Then
+                    If ComponentLib.CADComponentMath.IsOnTheSameLine(l2.Pt1, l2.pt2, tempLine.Pt1, tempLine.pt2, 1.0, 3) = True Then
                         allpts(0) = l2.Pt1
                         allpts(1) = l2.pt2
                         allpts(2) = tempLine.Pt1
                         allpts(3) = tempLine.pt2
-                        RebarChange.OrderClass.PtOrder(allpts, 5)
+                        ComponentLib.OrderClass.PtOrder(allpts, 5)
                         l2.Pt1 = allpts(0)
                         l2.pt2 = allpts(3)
                         lines.RemoveAt(i)
@@ -2893,13 +2893,13 @@ NexLine:
 
                     End If
                 End If
-                If RebarChange.CADComponentMath.LineProjectionline(l2.Pt1, l2.pt2, tempLine.Pt1, tempLine.pt2, 1.0) = True Then
-                    If RebarChange.CADComponentMath.IsOnTheSameLine(l1.Pt1, l1.pt2, tempLine.Pt1, tempLine.pt2, 1.0, 3) = True Then
+                If ComponentLib.CADComponentMath.LineProjectionline(l2.Pt1, l2.pt2, tempLine.Pt1, tempLine.pt2, 1.0) = True Then
+                    If ComponentLib.CADComponentMath.IsOnTheSameLine(l1.Pt1, l1.pt2, tempLine.Pt1, tempLine.pt2, 1.0, 3) = True Then
                         allpts(0) = l1.Pt1
                         allpts(1) = l1.pt2
                         allpts(2) = tempLine.Pt1
                         allpts(3) = tempLine.pt2
-                        RebarChange.OrderClass.PtOrder(allpts, 5)
+                        ComponentLib.OrderClass.PtOrder(allpts, 5)
                         l1.Pt1 = allpts(0)
                         l1.pt2 = allpts(3)
                         lines.RemoveAt(i)

@@ -25,7 +25,7 @@ namespace Autodesk.Windows
             }
         }
 
-        /// <summary>Raised by the host before it runs a ribbon command (no ribbon command runs here).</summary>
+        /// <summary>Raised by the host before it runs a ribbon command (RaisePreviewExecute).</summary>
 #pragma warning disable CS0067
         public static event EventHandler PreviewExecute;
 #pragma warning restore CS0067

@@ -157,7 +157,6 @@ namespace DevExpress.XtraGrid.Views.Grid
     public partial class GridOptionsSelection : ColumnViewOptionsSelection
     {
         public int CheckBoxSelectorColumnWidth { get; set; }
-        public DefaultBoolean ShowCheckBoxSelectorInColumnHeader { get; set; } = DefaultBoolean.Default;
         public bool UseIndicatorForSelection { get; set; } = true;
         public bool ResetSelectionClickOutsideCheckboxSelector { get; set; }
     }

@@ -16,7 +16,9 @@ namespace Autodesk.Revit.UI
         AlignedDimension = 1, LinearDimension = 2, AngularDimension = 3, RadialDimension = 4, DiameterDimension = 5,
         ArcLengthDimension = 6, SpotElevation = 7, SpotSlope = 8, SpotCoordinate = 9, CreateSectionType = 10,
         // 015
-        DetailLine = 11, ModelLine = 12
+        DetailLine = 11, ModelLine = 12,
+        // 038
+        UnjoinElement = 13
     }
 
     /// <summary>The id of a command of the host.</summary>

@@ -79,3 +79,13 @@ namespace Autodesk.Revit.UI.Events
         public bool Cancel { get; set; }
     }
 }
+
+namespace Autodesk.Revit.UI
+{
+    // What 015 GarsaFen sets on a task dialog before showing it (its message box shows the title as given).
+    public partial class TaskDialog
+    {
+        public TaskDialogCommonButtons CommonButtons { get; set; }
+        public bool TitleAutoPrefix { get; set; } = true;
+    }
+}

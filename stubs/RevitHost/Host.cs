@@ -2,7 +2,8 @@
 // an add-in manifest, loads and starts the add-ins (IExternalApplication.OnStartup with a UIControlledApplication of
 // the API stand-in), raises ApplicationInitialized, opens a model file or makes a new project (the API stand-in raises
 // DocumentOpened / DocumentCreated), runs a ribbon button's command class on the open document, and at the end
-// closes the documents and shuts the add-ins down (OnShutdown).
+// closes the documents and shuts the add-ins down (OnShutdown). Where the runtime lacks WPF, it supplies the WPF
+// image types that add-ins give its ribbon.
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -35,6 +36,18 @@ namespace RevitHost
             "Architecture", "Structure", "Steel", "Systems", "Insert", "Annotate", "Analyze", "Massing & Site",
             "Collaborate", "View", "Manage", "Add-Ins", "Modify"
         };
+
+        /// <summary>The host runs on WPF, whose image types add-ins hand to its ribbon; where the runtime has no WPF
+        /// (Mono) it supplies them itself (wpf/PresentationCore.dll beside it).</summary>
+        static Host()
+        {
+            AppDomain.CurrentDomain.AssemblyResolve += (s, e) =>
+            {
+                if (new AssemblyName(e.Name).Name != "PresentationCore") return null;
+                var path = Path.Combine(Path.GetDirectoryName(typeof(Host).Assembly.Location), "wpf", "PresentationCore.dll");
+                return File.Exists(path) ? Assembly.LoadFrom(path) : null;
+            };
+        }
 
         private readonly List<KeyValuePair<IExternalApplication, UIControlledApplication>> _started =
             new List<KeyValuePair<IExternalApplication, UIControlledApplication>>();
@@ -123,8 +136,8 @@ namespace RevitHost
         public Document Open(string modelPath) =>
             string.IsNullOrEmpty(modelPath) ? Application.NewProjectDocument(UnitSystem.Metric) : Application.OpenDocumentFile(Path.GetFullPath(modelPath));
 
-        /// <summary>Runs the button's command class on the active document. A command that throws has failed, with
-        /// the exception as its message.</summary>
+        /// <summary>Runs the button's command class on the active document, after raising the ribbon's
+        /// PreviewExecute. A command that throws has failed, with the exception as its message.</summary>
         public Result RunCommand(PushButton button, out string message)
         {
             message = "";
@@ -138,7 +151,11 @@ namespace RevitHost
                 if (command == null) { message = button.ClassName + " is not an external command."; return Result.Failed; }
             }
             catch (Exception ex) { message = "The command's assembly " + button.AssemblyName + " can't be loaded: " + ex.Message; return Result.Failed; }
-            try { return command.Execute(new ExternalCommandData(UIApplication), ref message, new ElementSet()); }
+            try
+            {
+                Autodesk.Windows.ComponentManager.RaisePreviewExecute(button);
+                return command.Execute(new ExternalCommandData(UIApplication), ref message, new ElementSet());
+            }
             catch (Exception ex) { message = ex.ToString(); return Result.Failed; }
         }
 

@@ -1,7 +1,7 @@
 // The example host's window (a stand-in for the host program's main window): the add-ins' ribbon as plain WinForms
 // controls, a tab page per ribbon tab (in the order of the host's ribbon), a group box per panel, a tool-strip button
-// per push button, a drop-down button per pull-down button and a split button per split button; disabled items stay
-// disabled. A click runs the button's command on the active document and shows a failed command's message. File menu:
+// per push button, a drop-down button per pull-down button and a split button per split button; disabled items (and
+// disabled tabs) stay disabled. A click runs the button's command on the active document and shows a failed command's message. File menu:
 // Save, Save As, Close; closing the window shuts the add-ins down.
 using System;
 using System.Drawing;
@@ -62,7 +62,7 @@ namespace RevitHost
             {
                 var panels = _host.UIApplication.GetRibbonPanels(tab.Name);
                 if (panels.Count == 0) continue;
-                var page = new TabPage(tab.Name);
+                var page = new TabPage(tab.Name) { Enabled = tab.IsEnabled };
                 var flow = new FlowLayoutPanel { Dock = DockStyle.Fill, AutoScroll = true, WrapContents = false };
                 foreach (var panel in panels)
                 {

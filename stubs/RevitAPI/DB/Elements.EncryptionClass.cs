@@ -312,7 +312,7 @@ namespace Autodesk.Revit.DB
     public partial class ExternalDefinition : Definition
     {
         internal ExternalDefinition(ExternalDefinitionCreationOptions options)
-        { Name = options.Name; ParameterType = options.Type; Visible = options.Visible; UserModifiable = options.UserModifiable; }
+        { Name = options.Name; ParameterType = options.Type; Visible = options.Visible; UserModifiable = options.UserModifiable; if (options.GUID != Guid.Empty) GUID = options.GUID; }
         public Guid GUID { get; } = Guid.NewGuid();
         public bool Visible { get; }
         public bool UserModifiable { get; }

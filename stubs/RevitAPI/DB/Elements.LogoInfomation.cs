@@ -380,6 +380,7 @@ namespace Autodesk.Revit.DB
             CutFillColor = other.CutFillColor; ProjectionFillColor = other.ProjectionFillColor;
             ProjectionFillPatternId = other.ProjectionFillPatternId; CutFillPatternId = other.CutFillPatternId;
             ProjectionLineColor = other.ProjectionLineColor; Transparency = other.Transparency;
+            CutLineColor = other.CutLineColor; CutLineWeight = other.CutLineWeight;
         }
         public Color ProjectionLineColor { get; private set; }
         public int Transparency { get; private set; }

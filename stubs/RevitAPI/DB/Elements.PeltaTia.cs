@@ -184,8 +184,9 @@ namespace Autodesk.Revit.DB
         internal override bool Passes(Element e)
         {
             var b = e.get_BoundingBox(null);
-            return b != null && b.Min.X <= _point.X && _point.X <= b.Max.X && b.Min.Y <= _point.Y && _point.Y <= b.Max.Y &&
-                   b.Min.Z <= _point.Z && _point.Z <= b.Max.Z;
+            var t = _tolerance;
+            return b != null && b.Min.X - t <= _point.X && _point.X <= b.Max.X + t && b.Min.Y - t <= _point.Y && _point.Y <= b.Max.Y + t &&
+                   b.Min.Z - t <= _point.Z && _point.Z <= b.Max.Z + t;
         }
     }
 

@@ -176,7 +176,7 @@ namespace Autodesk.Revit.DB.Architecture
     }
 
     /// <summary>A room: a closed outline on a level, up to the next level above (or its own height).</summary>
-    public partial class Room : Element
+    public partial class Room : SpatialElement
     {
         internal readonly List<Curve> Outline = new List<Curve>();
         internal Room(IEnumerable<Curve> outline) : base(BuiltInCategory.OST_Rooms) { Outline.AddRange(outline); BindParameters(); }

@@ -11,7 +11,9 @@ namespace Autodesk.Revit.DB
     {
         FoundationSlabs = 0, FramingColumns = 1, Beams = 2, Walls = 3, RoofsSlabs = 4, FloorsRoofsStructuralWalls = 5,
         DoorsOpeningsWindows = 6, Views = 7, Rebar = 8, Annotations = 9, GridsLevelsReferencePlanes = 10, MEPAccessoriesFittingsSegmentsWires = 11,
-        MEPFixtures = 12, MEPSystems = 13, MEPCalculations = 14, Structure = 15, DoorsAndWindows = 16
+        MEPFixtures = 12, MEPSystems = 13, MEPCalculations = 14, Structure = 15, DoorsAndWindows = 16,
+        // 038, 015's UpdaterCommand
+        Analysis = 17, WallsFloorsRoofsStructure = 18, FreeStandingComponents = 19
     }
 
     /// <summary>An updater's id: the add-in's id and the updater's own GUID.</summary>

@@ -56,6 +56,7 @@ namespace Autodesk.Revit.DB
             var key = Document.JoinKey(firstElement.Id.IntegerValue, secondElement.Id.IntegerValue);
             document.Journal(() => document.Joins.Remove(key));
             document.Joins.Add(key);
+            SetCutter(document, key, firstElement.Id.IntegerValue);  // the first element cuts the second (Utils.GarsaFen.cs)
         }
 
         public static void UnjoinGeometry(Document document, Element firstElement, Element secondElement)
