@@ -56,7 +56,7 @@ Public Class LockedComponentForm
         If e_Rebar Is Nothing Then
             Return
         End If
-        RevitClass.CenterInView(PubModule.CommandData1.Application.ActiveUIDocument, e_Rebar, 5.0)
+        PeltaTia.RevitCommonClass.CenterInView(PubModule.CommandData1.Application.ActiveUIDocument, e_Rebar, 5.0)
         RevitVersionClass.SetSelectElemId(PubModule.CommandData1.Application.ActiveUIDocument, New ElementId(id))
     End Sub
 

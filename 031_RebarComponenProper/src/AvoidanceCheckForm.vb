@@ -129,13 +129,13 @@ Public Class AvoidanceCheckForm
     End Sub
 
     Private Sub TreeList1_AfterCheckNode(sender As Object, e As DevExpress.XtraTreeList.NodeEventArgs) Handles TreeList1.AfterCheckNode
-        NewUserControlProject.DevOperatingClass.SetCheckedChildNodes(e.Node, e.Node.CheckState)
-        NewUserControlProject.DevOperatingClass.SetCheckedParentNodes(e.Node, e.Node.CheckState)
+        NewUserControlProjectLorleRel.DevOperatingClass.SetCheckedChildNodes(e.Node, e.Node.CheckState)
+        NewUserControlProjectLorleRel.DevOperatingClass.SetCheckedParentNodes(e.Node, e.Node.CheckState)
     End Sub
 
     Private Sub TreeList2_AfterCheckNode(sender As Object, e As DevExpress.XtraTreeList.NodeEventArgs) Handles TreeList2.AfterCheckNode
-        NewUserControlProject.DevOperatingClass.SetCheckedChildNodes(e.Node, e.Node.CheckState)
-        NewUserControlProject.DevOperatingClass.SetCheckedParentNodes(e.Node, e.Node.CheckState)
+        NewUserControlProjectLorleRel.DevOperatingClass.SetCheckedChildNodes(e.Node, e.Node.CheckState)
+        NewUserControlProjectLorleRel.DevOperatingClass.SetCheckedParentNodes(e.Node, e.Node.CheckState)
     End Sub
     Private Sub ComboBoxEdit1_Click(sender As Object, e As EventArgs) Handles ComboBoxEdit1.Click
         OldValue = ComboBoxEdit1.Text

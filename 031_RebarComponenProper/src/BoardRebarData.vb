@@ -8,7 +8,7 @@ Imports Autodesk.Revit.DB.Structure
 Imports RevitLib.RevitDBOClass
 Imports RegexLib
 Imports RebarFunc.PubModule
-Imports Func.PubModule
+Imports FuncIxreVik.PubModule
 Imports NetExtension
 
 

@@ -93,7 +93,7 @@ Partial Public Class RibbonAddClass
         If Not arrfile Is Nothing Then
             For i As Integer = 0 To arrfile.Length - 1
                 If IO.File.Exists(arrfile(i)) Then
-                    Dim strname As String = arrfile(i).Substring(arrfile(i).LastIndexOf("\") + 1, arrfile(i).Length - arrfile(i).LastIndexOf("\") - 1)
+                    Dim strname As String = IO.Path.GetFileName(arrfile(i))
                     System.IO.File.Copy(arrfile(i), destpath & "\" & strname, True)
                 End If
             Next
@@ -157,7 +157,7 @@ Partial Public Class RibbonAddClass
 
         UpdaterCommand.RoomUpdaterStart(application.ActiveAddInId)
         CADIntoLibIxreVik.LaneUpdate.AnnotationSymbolStart(application.ActiveAddInId)
-        CADIntoLibIxreVik.RoomUpdate.AnnotationSymbolStart(application.ActiveAddInId)
+        RoomUpdate.AnnotationSymbolStart(application.ActiveAddInId)
         UpdaterCommand.AutoUnJoinStart(application.ActiveAddInId)
 
         '设置COPY的路径
@@ -631,7 +631,7 @@ Partial Public Class RibbonAddClass
             Dim mxc = New MXCadDrawClass.InitClass()
             mxc.Init(Assembly.GetExecutingAssembly().Location)
             ' The CAD data path is folderPath & "\" & name, where name has no extension.
-            cadInit.Init(Nothing, Assembly.GetExecutingAssembly().Location & "\..\", folderPath & "\" & name, doc, doc.Application)
+            cadInit.dk(Nothing, Assembly.GetExecutingAssembly().Location & "\..\", folderPath & "\" & name, doc, doc.Application)
         Catch ex As Exception
             TaskDialog.Show("提示", ex.Message)
         End Try

@@ -303,7 +303,7 @@ Public Class FloorTableCreateForm
         Dim arrRow(3) As String
 
         Dim levelCurrent As Level = _doc.GetElement(currentFloor.mElementId)
-        Dim levelNext As Level = RevitFloorClass.GetNextFloorLevel(_doc, levelCurrent, Nothing)
+        Dim levelNext As Level = RevitFloorClass.GetNextFloorLevel(_doc, levelCurrent)
 
         arrRow(0) = currentFloor.Number
         ' Feet to metres: for example, 9.8425 ft becomes "3.000".

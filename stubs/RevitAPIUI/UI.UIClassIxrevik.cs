@@ -17,7 +17,7 @@ namespace Autodesk.Revit.UI
     public partial class UIApplication
     {
         /// <summary>Opens the model file and makes it the active document. The options are kept without effect;
-        /// detachFromCentral has no meaning for the stand-in's files.</summary>
+        /// detachAndPrompt has no meaning for the stand-in's files.</summary>
         public UIDocument OpenAndActivateDocument(ModelPath modelPath, OpenOptions openOptions, bool detachAndPrompt)
         {
             Application.OpenDocumentFile(ModelPathUtils.ConvertModelPathToUserVisiblePath(modelPath));
