@@ -16,11 +16,20 @@ Partial Public Class RevitIntersectClass
     ''' volume with the solid, into Elems; True when there is any.
     ''' </summary>
     Public Shared Function GetElementByInteserct(ByVal doc As Document, ByVal solid As Solid, ByRef Elems As IList(Of Element), ByVal InElemIds As ICollection(Of ElementId)) As Boolean
-        Elems = New List(Of Element)
-        If solid Is Nothing Then Return False
-        If InElemIds IsNot Nothing AndAlso InElemIds.Count = 0 Then Return False
-        Dim collector As FilteredElementCollector = If(InElemIds Is Nothing, New FilteredElementCollector(doc), New FilteredElementCollector(doc, InElemIds))
-        Elems = collector.WhereElementIsNotElementType().WherePasses(New ElementIntersectsSolidFilter(solid)).ToElements().ToList()
+        Elems = IntersectingElements(doc, solid, InElemIds, Nothing, Nothing)
         Return Elems.Count > 0
+    End Function
+
+    ''' <summary>
+    ''' The elements (of InElemIds, or of the whole model when it is Nothing; of the class and category when given)
+    ''' whose body shares volume with the solid; empty when there is no solid or InElemIds is empty. Every
+    ''' GetElementByInteserct form answers through this.
+    ''' </summary>
+    Private Shared Function IntersectingElements(ByVal doc As Document, ByVal solid As Solid, ByVal InElemIds As ICollection(Of ElementId), ByVal elemType As Type, ByVal category As BuiltInCategory?) As List(Of Element)
+        If solid Is Nothing OrElse (InElemIds IsNot Nothing AndAlso InElemIds.Count = 0) Then Return New List(Of Element)
+        Dim collector As FilteredElementCollector = If(InElemIds Is Nothing, New FilteredElementCollector(doc), New FilteredElementCollector(doc, InElemIds))
+        If elemType IsNot Nothing Then collector = collector.OfClass(elemType)
+        If category.HasValue Then collector = collector.OfCategory(category.Value)
+        Return collector.WhereElementIsNotElementType().WherePasses(New ElementIntersectsSolidFilter(solid)).ToElements().ToList()
     End Function
 End Class

@@ -7,9 +7,7 @@ Partial Public Class RevitIntersectClass
     ''' Elems (empty when none); True when there is any.
     ''' </summary>
     Public Shared Function GetElementByInteserct(ByVal doc As Document, ByVal elemType As Type, ByVal solid As Solid, ByRef Elems As List(Of Element)) As Boolean
-        Elems = New List(Of Element)
-        If solid Is Nothing Then Return False
-        Elems = New FilteredElementCollector(doc).OfClass(elemType).WhereElementIsNotElementType().WherePasses(New ElementIntersectsSolidFilter(solid)).ToElements().ToList()
+        Elems = IntersectingElements(doc, solid, Nothing, elemType, Nothing)
         Return Elems.Count > 0
     End Function
 End Class

@@ -18,11 +18,7 @@ Partial Public Class RevitIntersectClass
     ''' Nothing) whose body shares volume with the solid, into Elems (empty when none); True when there is any.
     ''' </summary>
     Public Shared Function GetElementByInteserct(ByVal doc As Document, ByVal elemType As Type, ByVal category As BuiltInCategory, ByVal solid As Solid, ByRef Elems As IList(Of Element), Optional ByVal InElemIds As ICollection(Of ElementId) = Nothing) As Boolean
-        Elems = New List(Of Element)
-        If solid Is Nothing Then Return False
-        If InElemIds IsNot Nothing AndAlso InElemIds.Count = 0 Then Return False
-        Dim collector As FilteredElementCollector = If(InElemIds Is Nothing, New FilteredElementCollector(doc), New FilteredElementCollector(doc, InElemIds))
-        Elems = collector.OfClass(elemType).OfCategory(category).WhereElementIsNotElementType().WherePasses(New ElementIntersectsSolidFilter(solid)).ToElements().ToList()
+        Elems = IntersectingElements(doc, solid, InElemIds, elemType, category)
         Return Elems.Count > 0
     End Function
 
@@ -30,11 +26,7 @@ Partial Public Class RevitIntersectClass
     ''' The same for the elements of the class of any category.
     ''' </summary>
     Public Shared Function GetElementByInteserct(ByVal doc As Document, ByVal elemType As Type, ByVal solid As Solid, ByRef Elems As IList(Of Element), ByVal InElemIds As ICollection(Of ElementId)) As Boolean
-        Elems = New List(Of Element)
-        If solid Is Nothing Then Return False
-        If InElemIds IsNot Nothing AndAlso InElemIds.Count = 0 Then Return False
-        Dim collector As FilteredElementCollector = If(InElemIds Is Nothing, New FilteredElementCollector(doc), New FilteredElementCollector(doc, InElemIds))
-        Elems = collector.OfClass(elemType).WhereElementIsNotElementType().WherePasses(New ElementIntersectsSolidFilter(solid)).ToElements().ToList()
+        Elems = IntersectingElements(doc, solid, InElemIds, elemType, Nothing)
         Return Elems.Count > 0
     End Function
 
