@@ -12,6 +12,8 @@ export MONO_IOMAP=all
 # Mono keeps the Windows registry in files: the tests get an empty one of their own (a machine without Revit)
 export MONO_REGISTRY_PATH=$(mktemp -d)
 trap 'rm -rf "$MONO_REGISTRY_PATH"' EXIT
+# Mono's file dialogs (the reports' save dialogs) start in the user's Desktop folder and fail where it is absent
+mkdir -p "$HOME/Desktop"
 P=0; F=0; S=0
 run_class() {  # exe dir, exe, class: prints the output, leaves the exit code in $r and the output in $out
   local log; log=$(mktemp)

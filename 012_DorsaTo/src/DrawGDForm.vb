@@ -161,7 +161,7 @@ Public Class DrawGDForm
     Public Sub OperationElement()
 
         WidthCheck()
-        Dim sel As Selection.Selection = uiDoc.Selection '选择工具
+        Dim sel As Selection = uiDoc.Selection '选择工具
         Dim ptEnd As XYZ
         Dim elem As Element
         Dim pipe As Pipe = Nothing

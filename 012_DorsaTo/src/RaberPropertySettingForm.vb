@@ -40,7 +40,7 @@ Public Class RaberPropertySettingForm
 
         ' 点选钢筋
         Dim rebarSelectFilter As New RebarSelectFilter()
-        Dim uiSelection As Selection.Selection = uiDocument.Selection
+        Dim uiSelection As Selection = uiDocument.Selection
         Dim RebarRefList As IList(Of Reference) = Nothing
 
         Dim common As New PipeConnectionCommon(document)

@@ -548,7 +548,7 @@ Public Class AutoMyc
                 Dim newType As FamilyType = mgr.NewType(typeName1)
                 t.Commit()
 
-                Dim loadoptions As New RevitLibIxreVik.MeFamilyLoadOptions()
+                Dim loadoptions As New ComponentFunctionLib.MeFamilyLoadOptions()
                 family = editDoc.LoadFamily(doc, loadoptions)
             End If
             editDoc.Close(False)

@@ -93,10 +93,10 @@ Public Class BaoWenEx
         ' the last one, is selected.
         If Me.BaoWenForm.TypeGrid.Rows.Count > 0 Then
             If Me.BaoWenForm.TypeGrid.RowCount > currentrow Then
-                Me.BaoWenForm.m_SelectTypeId = New ElementId(Me.BaoWenForm.TypeGrid.Rows(currentrow).Cells(0).Value)
+                Me.BaoWenForm.m_SelectTypeId = New ElementId(CInt(Me.BaoWenForm.TypeGrid.Rows(currentrow).Cells(0).Value))
                 Me.BaoWenForm.TypeGrid.Rows(currentrow).Selected = True
             Else
-                Me.BaoWenForm.m_SelectTypeId = New ElementId(Me.BaoWenForm.TypeGrid.Rows(Me.BaoWenForm.TypeGrid.RowCount - 1).Cells(0).Value)
+                Me.BaoWenForm.m_SelectTypeId = New ElementId(CInt(Me.BaoWenForm.TypeGrid.Rows(Me.BaoWenForm.TypeGrid.RowCount - 1).Cells(0).Value))
                 Me.BaoWenForm.TypeGrid.Rows(Me.BaoWenForm.TypeGrid.RowCount - 1).Selected = True
             End If
 
@@ -105,7 +105,7 @@ Public Class BaoWenEx
     End Sub
 
     Public Sub TypeGridValueChange()
-        Dim e As New ElementId(Me.BaoWenForm.TypeGrid.Rows(changeCell.RowIndex).Cells(0).Value)
+        Dim e As New ElementId(CInt(Me.BaoWenForm.TypeGrid.Rows(changeCell.RowIndex).Cells(0).Value))
         Dim s As Element = doc.GetElement(e)
         Dim newName As String = ""
         ' Static, so it keeps its value between calls. After a duplicate name is rejected, the

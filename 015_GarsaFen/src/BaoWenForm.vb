@@ -672,13 +672,13 @@ Public Class BaoWenForm
     Private Sub TypeGrid_Paint(sender As Object, e As PaintEventArgs) Handles TypeGrid.Paint
         Dim pen As New Pen(Drawing.Color.FromArgb(206, 206, 206))
         e.Graphics.DrawRectangle(pen,
-                 New Rectangle(0, 0, TypeGrid.Width - 1, TypeGrid.Height - 1))
+                 New System.Drawing.Rectangle(0, 0, TypeGrid.Width - 1, TypeGrid.Height - 1))
     End Sub
 
     Private Sub PropertyGrid_Paint(sender As Object, e As PaintEventArgs) Handles PropertyGrid.Paint
         Dim pen As New Pen(Drawing.Color.FromArgb(206, 206, 206))
         e.Graphics.DrawRectangle(pen,
-                     New Rectangle(0, 0, PropertyGrid.Width - 1, PropertyGrid.Height - 1))
+                     New System.Drawing.Rectangle(0, 0, PropertyGrid.Width - 1, PropertyGrid.Height - 1))
     End Sub
 
     Private Sub TypeGrid_SelectionChanged(sender As Object, e As EventArgs) Handles TypeGrid.SelectionChanged

@@ -53,6 +53,9 @@ Public Enum DrawType
     CadAuto
     PickPoint_AutoFloor
     ForLevelAndType
+    ' the loop (闭合) and inner-roof (内屋面) drawing of the finishes, which Decorate tests for
+    [Loop]
+    内屋面
 End Enum
 Public Enum EnumResultEvent
     Find = 0

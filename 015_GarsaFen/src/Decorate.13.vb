@@ -109,7 +109,7 @@ Partial Public Class Decorate
         Dim z2 As Double = detCurve.GetEndPoint(1).Z
         Dim pl As Plane = RevitVersionClass.NewPlane(XYZ.BasisZ, detCurve.GetEndPoint(0))
         ' A line that is already level is used as it is; only sloped lines are projected.
-        If Not double_equals(z1, z2) Then
+        If Not GeometryMath.double_equals(z1, z2) Then
             detCurve = CurveToPlane(detCurve, pl)
         End If
         Dim matchingcu As Curve = Nothing
@@ -181,7 +181,7 @@ Partial Public Class Decorate
         Dim z1 As Double = detCurve.GetEndPoint(0).Z
         Dim z2 As Double = detCurve.GetEndPoint(1).Z
         Dim pl As Plane = RevitVersionClass.NewPlane(XYZ.BasisZ, detCurve.GetEndPoint(0))
-        If Not double_equals(z1, z2) Then
+        If Not GeometryMath.double_equals(z1, z2) Then
             detCurve = CurveToPlane(detCurve, pl)
         End If
         Dim matchingcu As Curve = Nothing
@@ -218,7 +218,7 @@ Partial Public Class Decorate
         Dim z1 As Double = detCurve.GetEndPoint(0).Z
         Dim z2 As Double = detCurve.GetEndPoint(1).Z
         Dim pl As Plane = RevitVersionClass.NewPlane(XYZ.BasisZ, detCurve.GetEndPoint(0))
-        If Not double_equals(z1, z2) Then
+        If Not GeometryMath.double_equals(z1, z2) Then
             detCurve = CurveToPlane(detCurve, pl)
         End If
         For Each elem As Element In elems

@@ -22,7 +22,7 @@ Partial Public Class Decorate
 
         ' The updater flag stays set while elements are created and is cleared in the Finally at
         ' the end.
-        RevitLibIxreVik.RoomUpdater.m_bNewDreateForRoom = True
+        RoomUpdater.m_bNewDreateForRoom = True
 
         NewDecorateElemForRoom = New List(Of Element)
         Dim roomDecoElemInfo As New Collection
@@ -299,7 +299,7 @@ Partial Public Class Decorate
 
         Finally
             tran.Commit()
-            RevitLibIxreVik.RoomUpdater.m_bNewDreateForRoom = False
+            RoomUpdater.m_bNewDreateForRoom = False
         End Try
     End Function
 

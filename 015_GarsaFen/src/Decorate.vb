@@ -141,7 +141,7 @@ Partial Public Class Decorate
             For Each className In m_ColumnClassNames
                 m_AllColumnIds.AddRange(GetLevelBoxElementIdByClassName(m_activeDoc, className, curLevel))
             Next
-            For Each className In m_BeamClassNames
+            For Each className In RevitLibIxreVik.RevitDBOClass.m_BeamClassNames
                 m_AllBeamIds.AddRange(GetLevelBoxElementIdByClassName(m_activeDoc, className, curLevel))
             Next
             ' Ring beams "圈梁" are collected in addition to the m_BeamClassNames classes.
@@ -245,7 +245,7 @@ Partial Public Class Decorate
             For Each className In m_ColumnClassNames
                 m_AllColumnIds.AddRange(GetLevelBoxElementIdByClassName(m_activeDoc, className, lvl))
             Next
-            For Each className In m_BeamClassNames
+            For Each className In RevitLibIxreVik.RevitDBOClass.m_BeamClassNames
                 m_AllBeamIds.AddRange(GetLevelBoxElementIdByClassName(m_activeDoc, className, lvl))
             Next
             m_AllBeamIds.AddRange(GetLevelBoxElementIdByClassName(m_activeDoc, "圈梁", lvl))
@@ -349,7 +349,7 @@ Partial Public Class Decorate
     End Function
     Public Shared Sub HideDecorate(doc As Document)
         m_AllelemIds.Clear()
-        For Each clsName As String In m_DecorateClassNames
+        For Each clsName As String In RevitLibIxreVik.RevitDBOClass.m_DecorateClassNames
             ' The class currently chosen in DecorateForm stays visible while drawing.
             If clsName = DecorateForm.m_className Then
                 Continue For
@@ -443,7 +443,7 @@ Partial Public Class Decorate
                 ' For a straight line arcHigh stays 0, so the label sits at the midpoint of
                 ' the line.
                 Dim point As XYZ = (crv.GetEndPoint(0) + crv.GetEndPoint(1)) / 2 - textUp * TextSpace * levelNum + arcHigh * textUp
-                Dim tn As TextNote = NewTextNote(m_activeDoc, curView, textType, point, textDir, textUp, str.Length * 0.005, TextAlignFlags.TEF_ALIGN_CENTER, str)
+                Dim tn As TextNote = ComponentFunctionLib.GeometryClass.NewTextNote(m_activeDoc, curView, textType, point, textDir, textUp, str.Length * 0.005, TextAlignFlags.TEF_ALIGN_CENTER, str)
 
                 Dim newIds1 As List(Of ElementId) = New List(Of ElementId)
                 newIds1.Add(id)

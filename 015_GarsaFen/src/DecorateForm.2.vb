@@ -1306,7 +1306,7 @@ here:
     Private Sub PropertyGrid_Paint(sender As Object, e As PaintEventArgs) Handles PropertyGrid.Paint
         Dim myPen As New Pen(System.Drawing.Color.FromArgb(206, 206, 206))
         ' Width - 1 and Height - 1 keep the 1 px border inside the control's bounds.
-        e.Graphics.DrawRectangle(myPen, New Rectangle(0, 0, PropertyGrid.Width - 1, PropertyGrid.Height - 1))
+        e.Graphics.DrawRectangle(myPen, New System.Drawing.Rectangle(0, 0, PropertyGrid.Width - 1, PropertyGrid.Height - 1))
     End Sub
 
     Private Sub Button10_Click(sender As Object, e As EventArgs) Handles Button10.Click
@@ -1322,7 +1322,7 @@ here:
 
     Private Sub DecorateForm_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         ' Clears the handler's reference so the closed form is no longer reached through it.
-        PubModule.m_Handler.m_Form = Nothing
+        FuncIxreVik.PubModule.m_Handler.m_Form = Nothing
     End Sub
 
     Private Sub Button11_Click(sender As Object, e As EventArgs) Handles Button11.Click

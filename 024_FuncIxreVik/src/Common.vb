@@ -30,6 +30,18 @@ Public Enum EnumButtonType
     Changemodel '窗体关闭：提交未提交的模型修改 (013)
     collectionBZ '提取标注 (013)
     FreeForm '窗体关闭：放开窗体 (069)
+    ' the handler's actions under the names that 069's lane, parking and area forms raise
+    CreateRevitParkFami = ZH '生成车位
+    车道转化 = ZH
+    CreateRevitParkFamibac = PickBox '框选生成车位
+    提取车道 = TiQuZL
+    ClearLayer = DelOne
+    删除车道 = DelOne
+    ClearLayerCol = DelAll
+    清空车道 = DelAll
+    Close = FormClose
+    车道关闭 = FormClose
+    ZDYCloss = FreeForm '绘制区域 (AreaDraw) closes; the last alias names the last member, so one added below follows it
 End Enum
 
 ''' <summary>
@@ -50,6 +62,9 @@ Public Enum FormType
     RoomForm = 10
 
     ParkingForm = 11
+    ParkingChange = ParkingForm '069 ParkingChange
+    车道 = 12 '069 LaneChange
+    ZDY = 13 '069 AreaDraw
 End Enum
 
 Public Structure AxesArcType

@@ -1,3 +1,5 @@
+<Assembly: System.Runtime.CompilerServices.InternalsVisibleTo("GarsaFen")>
+' (015's windows set the bars and labels of this window themselves: its Friend fields are open to 015.)
 ' What 015 GarsaFen calls of the progress window, which the tree holds here without its code: showing it
 ' (StartProgress), the overall bar (SetProgress), the bar of the component in hand (SetProgressCPT, with its label)
 ' and closing it (EndProgress); LabelTime shows the time taken so far (Label2 is its caption).

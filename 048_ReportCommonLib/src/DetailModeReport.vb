@@ -39,8 +39,8 @@ Public Class DetailModeReport
     '分部分项工程数量清单表明细
     '初始化函数
     Public Overloads Function Init(ByRef data As TreeList, ByRef docPrint As System.Drawing.Printing.PrintDocument, levelnum As Integer, titleName As String,
-                         tlColumnCol As TreeListColumnCollection, adaptiveColumnPosition As Boolean, landScape As Boolean, fillWidthColumnIndex As Integer,
-                         reportMode As ReportMode) As Boolean
+                         tlColumnCol As TreeListColumnCollection, Optional adaptiveColumnPosition As Boolean = False, Optional landScape As Boolean = False, Optional fillWidthColumnIndex As Integer = -1,
+                         Optional reportMode As ReportMode = ReportMode.FBFXCSQDDEDetail) As Boolean
         ' An empty tree is rejected before any handler is attached, so there is nothing to Clear
         ' afterwards.
         If data.Nodes.Count = 0 Then

@@ -132,6 +132,19 @@ Public Class ReportBaseClass
         GJDetail
         SUM
         ZDYHZ
+        ' the modes that the report windows (034 ChaKanForm, 021) name; they count pages like the overload without a mode
+        Qdgclhz
+        Qddegj
+        Qddemx
+        SumValueComponentsMode
+        DEFAULT_SELECTION
+        CUSTOM_SELECTION
+        SUM_SELECTION
+        SimpleMode
+        UserdefinedMode
+        AutoCalculate
+        DORLETOR
+        DORLETORCheck
     End Enum
 
     ''' <summary>
@@ -961,7 +974,7 @@ Public Class ReportBaseClass
     ''' measuring width and replaced by the measured height. A zero Height measures at the field's
     ''' own width and raises maxh. There is no Return, so the result is always False.
     ''' </summary>
-    Protected Function CalcHeight(ByRef gdi As Graphics, i As String, str As String, ByRef Height As Single) As Boolean
+    Protected Function CalcHeight(ByRef gdi As Graphics, i As String, str As String, Optional ByRef Height As Single = 0) As Boolean
         If CDbl(i) = 1 Then
             fmt.Alignment = StringAlignment.Center
             fmt.LineAlignment = StringAlignment.Center

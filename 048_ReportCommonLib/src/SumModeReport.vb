@@ -14,7 +14,7 @@ Public Class SumModeReport
 
     Private m_reportMode As ReportMode = ReportMode.SUM
 
-    Public Overloads Function Init(ByRef data As TreeList, ByRef docPrint As Printing.PrintDocument, ByVal levelnum As Integer, ByVal titleName As String, ByVal tlColumnCol As TreeListColumnCollection, adaptiveColumnPosition As Boolean, ByVal landScape As Boolean, ByVal fillWidthColumnIndex As Integer, ByVal reportMode As ReportMode) As Boolean
+    Public Overloads Function Init(ByRef data As TreeList, ByRef docPrint As Printing.PrintDocument, ByVal levelnum As Integer, ByVal titleName As String, ByVal tlColumnCol As TreeListColumnCollection, Optional adaptiveColumnPosition As Boolean = False, Optional ByVal landScape As Boolean = False, Optional ByVal fillWidthColumnIndex As Integer = -1, Optional ByVal reportMode As ReportMode = ReportMode.SUM) As Boolean
         ' An empty tree returns False before any handler is attached.
         If data.Nodes.Count = 0 Then Return False
 

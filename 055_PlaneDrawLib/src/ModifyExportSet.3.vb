@@ -9,8 +9,6 @@ Partial Public Class ModifyExportSet
 #Enable Warning IDE1006 ' 命名样式
     Inherits System.Windows.Forms.Form
 
-    Friend WithEvents Custom As DevExpress.XtraGrid.Views.Grid.GridView
-
     ''' <summary>
     ''' Flattens an XML element and its descendants into XmlDataCol, keyed by the chain of "Name"
     ''' attributes joined with "_"; for example, root "A" with child "B" gives keys "A" and "A_B",

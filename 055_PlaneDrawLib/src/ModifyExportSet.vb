@@ -18,7 +18,6 @@ Partial Public Class ModifyExportSet
     ''' </summary>
     Private components As System.ComponentModel.IContainer
 
-    Friend WithEvents Custom As DevExpress.XtraGrid.Views.Grid.GridView
     Friend WithEvents MajorCom As DevExpress.XtraEditors.Repository.RepositoryItemComboBox
     Friend WithEvents RepositoryItemCheckedComboBoxEdit1 As DevExpress.XtraEditors.Repository.RepositoryItemCheckedComboBoxEdit
     Friend WithEvents 结构 As DevExpress.XtraTab.XtraTabPage

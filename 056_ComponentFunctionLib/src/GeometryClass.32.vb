@@ -390,7 +390,7 @@ Partial Public Class GeometryClass
 End Class
 
 
-Class MeFamilyLoadOptions
+Public Class MeFamilyLoadOptions
     Implements IFamilyLoadOptions
     ''' <summary>
     ''' Reloading always goes ahead and overwrites the parameter values, even when the family is in

@@ -424,9 +424,9 @@ Public Class MxCadDraw
     End Sub
  
     Public Sub NewStep()
-        RefreshRedoUndo()
         ' Marks an undo boundary for the steps drawn since the previous mark.
         MxCustomMethod.UndoMark(MxDraw)
+        RefreshRedoUndo()
     End Sub
     Public Shared Sub UndoBack(cadObj As AxMxDrawX)
     End Sub

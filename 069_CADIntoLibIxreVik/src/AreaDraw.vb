@@ -35,7 +35,7 @@ Public Class AreaDraw : Implements BaseFormInterFace, IModelChangeUpdata
             ' Only the first forbidden character found is handled: all its copies are removed and
             ' the click stops there, so the user must click again, and any other forbidden
             ' characters stay until later clicks.
-            For Each Str In StrList
+            For Each Str As String In StrList
                 If ComboBoxEdit1.Text.Contains(Str) Then
                     ComboBoxEdit1.Text = ComboBoxEdit1.Text.Replace(Str, "")
                     TaskDialog.Show("提示", "名称不能为空值或包含:" & vbLf & "\ : { } [ ] | ; < > ? ` ~")
@@ -102,7 +102,7 @@ Public Class AreaDraw : Implements BaseFormInterFace, IModelChangeUpdata
     End Sub
 
     Private Sub AreaDraw_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
-        dataClass1 = Nothing
+        LaneUpdate.dataClass1 = Nothing
     End Sub
 
     Public Sub FormReLoad() Implements BaseFormInterFace.FormReLoad
@@ -147,7 +147,7 @@ Public Class AreaDraw : Implements BaseFormInterFace, IModelChangeUpdata
         Next
     End Sub
     Public Sub ChangeModel(obj As Object) Implements IModelChangeUpdata.ChangeModel
-        dataClass1 = Me
+        LaneUpdate.dataClass1 = Me
         Dim ListFillRegionType = (From x In New FilteredElementCollector(PubModule.m_doc).OfClass(GetType(FilledRegionType)) Select CType(x, FilledRegionType)).ToList
         Dim FilledType As FilledRegionType = (From x In ListFillRegionType).FirstOrDefault
         ' FirstOrDefault yields Nothing when the document has no filled region types.
@@ -158,7 +158,7 @@ Public Class AreaDraw : Implements BaseFormInterFace, IModelChangeUpdata
         If ComboBoxEdit1.Text = "" Then
             Exit Sub
         End If
-        For Each Str In StrList
+        For Each Str As String In StrList
             If ComboBoxEdit1.Text.Contains(Str) Then
                 Exit Sub
             End If

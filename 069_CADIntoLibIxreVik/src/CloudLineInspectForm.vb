@@ -65,7 +65,7 @@ Partial Public Class CloudLineInspectForm
         ' A double click on the header gives RowIndex -1.
         If e.RowIndex = -1 Then Exit Sub
         Dim id As Integer = CType(dvgInspect.Rows(e.RowIndex).Cells("id").Value, Integer)
-        Call RevitLibIxreVik.RevitClass.CenterInView(PubModule.commandData.Application.ActiveUIDocument, PubModule.m_doc.GetElement(New ElementId(id)))
+        Call ComponentFunctionLib.GeometryClass.CenterInView(PubModule.commandData.Application.ActiveUIDocument, PubModule.m_doc.GetElement(New ElementId(id)))
     End Sub
 
     Private Sub btnAll_Click(sender As Object, e As EventArgs) Handles btnAll.Click

@@ -124,7 +124,7 @@ Public Class LaneChange : Implements BaseFormInterFace, IModelChangeUpdata
                     Dim areaObj As GraphicsBlock = totalList(j)
                     '实心填充构件与房间合并面的交集,返回交集得到的顶点数组
                     Dim unlist() As UnionBlock = Nothing
-                    CadLib.PubModule.CadObj = CADComponentMath.CadObj
+                    GraphicsMathLib.PubModule.CadObj = CADComponentMath.CadObj
                     GetNotOverGraphy2(GraphicsMathLib.PubModule.CadObj, areaObj, GrapObj, unlist)
                     If unlist Is Nothing Then
                         j += 1
@@ -385,9 +385,9 @@ lp:     Loop
             '不平行是代表相交了
             If ComponentMath.IsParallel(pline.Pt1, pline.pt2, line1.Pt1, line1.pt2) Then Continue For
             '这个线段的起点或终点是在两个点的附近，认为是断点了。
-            If CADComponentMath.IsSamePoint(pline.Pt1, line1.Pt1, 1) OrElse CADComponentMath.IsSamePoint(pline.Pt1, line1.pt2, 1) Then
+            If ComponentMath.IsSamePoint(pline.Pt1, line1.Pt1, 1) OrElse ComponentMath.IsSamePoint(pline.Pt1, line1.pt2, 1) Then
                 pCutLineList.Add(line1)
-            ElseIf CADComponentMath.IsSamePoint(pline.pt2, line1.Pt1, 1) OrElse CADComponentMath.IsSamePoint(pline.pt2, line1.pt2, 1) Then
+            ElseIf ComponentMath.IsSamePoint(pline.pt2, line1.Pt1, 1) OrElse ComponentMath.IsSamePoint(pline.pt2, line1.pt2, 1) Then
                 lCutLineList.Add(line1)
             End If
         Next
@@ -398,9 +398,9 @@ lp:     Loop
             Dim calOrderPts As CadLib.PointDouble()
             UnionTransOrderPs(carCutGrap, calOrderPts)
             carCutGrap = ConstructGraphy1(calOrderPts)
-            If CADComponentMath.IsSamePoint(pline.Pt1, calLine.Pt1, 1) Then
+            If ComponentMath.IsSamePoint(pline.Pt1, calLine.Pt1, 1) Then
                 ReSetPts(laneGrap, carCutGrap, pline.Pt1, pline.pt2, calLine.pt2)
-            ElseIf CADComponentMath.IsSamePoint(pline.Pt1, calLine.pt2, 1) Then
+            ElseIf ComponentMath.IsSamePoint(pline.Pt1, calLine.pt2, 1) Then
                 '转置
                 ReSetPts(laneGrap, carCutGrap, pline.Pt1, pline.pt2, calLine.Pt1)
             End If
@@ -413,9 +413,9 @@ lp:     Loop
             Dim calOrderPts As CadLib.PointDouble()
             UnionTransOrderPs(carCutGrap, calOrderPts)
             carCutGrap = ConstructGraphy1(calOrderPts)
-            If CADComponentMath.IsSamePoint(pline.pt2, calLine.Pt1, 1) Then
+            If ComponentMath.IsSamePoint(pline.pt2, calLine.Pt1, 1) Then
                 ReSetPts(laneGrap, carCutGrap, pline.pt2, pline.Pt1, calLine.pt2)
-            ElseIf CADComponentMath.IsSamePoint(pline.pt2, calLine.pt2, 1) Then
+            ElseIf ComponentMath.IsSamePoint(pline.pt2, calLine.pt2, 1) Then
                 ReSetPts(laneGrap, carCutGrap, pline.pt2, pline.Pt1, calLine.Pt1)
             End If
         End If

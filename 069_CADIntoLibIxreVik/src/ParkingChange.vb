@@ -153,7 +153,7 @@ Public Class ParkingChange
     ''' </summary>
     Sub PickBoxChange(pickBox As PickedBox) Implements BaseFormInterFace.PickBoxChange
         ' A box whose corners are less than 1 apart is ignored.
-        If (BaseComponet.CalcDistance(pickBox.Max, pickBox.Min) < 1) Then
+        If (ThreeDCalcClass.CalcDistance(pickBox.Max, pickBox.Min) < 1) Then
             Return
         End If
         AnalogButton.AnalogButton.SetOk()

@@ -900,12 +900,12 @@ Public Class PublicMethod
         ' An element takes precedence over the graphic, and with both Nothing nothing happens.
         ' The graphic's centre is placed at the active view's level elevation.
         If elem IsNot Nothing Then
-            RevitClass.CenterInView(commandData.Application.ActiveUIDocument, elem, rane)
+            ComponentFunctionLib.GeometryClass.CenterInView(commandData.Application.ActiveUIDocument, elem, rane)
         ElseIf graphy IsNot Nothing Then
             Dim level1 As Level = RevitCPUClass.GetFloorLevel(m_doc, m_doc.ActiveView.GenLevel)
             Dim oVPoint As PointDouble = ComponentMath.GetOriginPtByMbr(graphy.DblMbr)
             Dim sp As XYZ = New XYZ(oVPoint.X / 304.8, oVPoint.Y / 304.8, level1.Elevation)
-            RevitClass.CenterInView(commandData.Application.ActiveUIDocument, sp, rane)
+            ComponentFunctionLib.GeometryClass.CenterInView(commandData.Application.ActiveUIDocument, sp, rane)
         End If
     End Sub
 

@@ -27,10 +27,10 @@ Public Class CMClass
 		lineLayer.fno = fno
 		lineLayer.UpdataPrj_Layer_set()
 		Dim spath As String = PubModule.g_db.m_cn.ConnectionString
-		' Keeps the text between the first "=" and the last backslash, plus a backslash, so "Data
-		' Source=C:\proj\a.mdb" gives "C:\proj\". With no backslash after the "=", the length is
+		' Keeps the text between the first "=" and the last \ or /, plus a backslash, so "Data
+		' Source=C:\proj\a.mdb" gives "C:\proj\". With no separator after the "=", the length is
 		' negative and Substring throws.
-		spath = spath.Substring(spath.IndexOf("="c) + 1, spath.LastIndexOf("\"c) - spath.IndexOf("="c) - 1) + "\"
+		spath = spath.Substring(spath.IndexOf("="c) + 1, spath.LastIndexOfAny("\/".ToCharArray()) - spath.IndexOf("="c) - 1) + "\"
 		lineLayer.InitLayer(CadObj, "临时图层", spath)
 		' Lines are drawn only for a UnionBlock. Any other Graphy leaves the temporary layer
 		' empty.

@@ -48,12 +48,12 @@ Public Class DefindAreaDlg
     End Sub
 
     Private Sub DrawAxes()
-        ' The project folder is the text between the first '=' and the last backslash of the
+        ' The project folder is the text between the first '=' and the last \ or / of the
         ' connection string, plus a trailing backslash. "Data Source=C:\prj\a.mdb" gives
         ' "C:\prj\".
         Dim dirpath As String = g_db.m_cn.ConnectionString
         dirpath = dirpath.Substring(dirpath.IndexOf("="c) + 1, _
-                                dirpath.LastIndexOf("\"c) - dirpath.IndexOf("="c) - 1) & "\"
+                                dirpath.LastIndexOfAny("\/".ToCharArray()) - dirpath.IndexOf("="c) - 1) & "\"
         fno = srcCad.GetRealFno(1, 98)
         InitLayer(Me.srcCad, "临时图层", dirpath)
         srcCad.SetCurView(5000000, 5000000, 0.25)

@@ -245,10 +245,10 @@ Public Class DrawAreaModleClass
         ' instead of stacking copies.
         CadObj.DelLayer(fno, False)
         Dim PrjPath As String = PubModule.g_db.m_cn.ConnectionString
-        ' This keeps the text between the first "=" and the last backslash, plus the backslash.
+        ' This keeps the text between the first "=" and the last \ or /, plus a backslash.
         ' For example, "Source=X\Y\db" gives "X\Y\". The string must contain an "=" before its
-        ' last backslash, or Substring throws.
-        PrjPath = PrjPath.Substring(PrjPath.IndexOf("="c) + 1, PrjPath.LastIndexOf("\"c) - PrjPath.IndexOf("="c) - 1) + "\"
+        ' last separator, or Substring throws.
+        PrjPath = PrjPath.Substring(PrjPath.IndexOf("="c) + 1, PrjPath.LastIndexOfAny("\/".ToCharArray()) - PrjPath.IndexOf("="c) - 1) + "\"
         gb.UpdataPrj_Layer_set()
         Call gb.InitLayer(CadObj, "临时图层", PrjPath)
 

@@ -332,9 +332,9 @@ Public Class TestClass
         CadObj.DelLayer(break.fno, True)
         break.UpdataPrj_Layer_set()
         Dim path As String = g_db.m_cn.ConnectionString
-        ' Keeps the text between the first "=" and the last "\", so "Data Source=C:\prj\db.mdb"
+        ' Keeps the text between the first "=" and the last "\" or "/", so "Data Source=C:\prj\db.mdb"
         ' gives "C:\prj", then "\" is added.
-        path = path.Substring(path.IndexOf("="c) + 1, path.LastIndexOf("\"c) - path.IndexOf("="c) - 1)
+        path = path.Substring(path.IndexOf("="c) + 1, path.LastIndexOfAny("\/".ToCharArray()) - path.IndexOf("="c) - 1)
         path += "\"
         Call break.InitLayer(CadObj, "临时图层", path)
         For i As Integer = 0 To samefids.Length - 1

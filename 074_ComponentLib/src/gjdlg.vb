@@ -316,10 +316,10 @@ Public Class gjdlg
         zwfno = srcCad.GetRealFno(1, 98)
 
         projectPath = g_db.m_cn.ConnectionString
-        ' The project folder is the text between the first '=' and the last backslash of the
-        ' connection string, with a backslash added. "X=D:\p\q.db" gives "D:\p\". If no backslash
+        ' The project folder is the text between the first '=' and the last \ or / of the
+        ' connection string, with a backslash added. "X=D:\p\q.db" gives "D:\p\". If no separator
         ' follows the '=', the length goes negative and Substring throws.
-        projectPath = projectPath.Substring(projectPath.IndexOf("="c) + 1, projectPath.LastIndexOf("\"c) - projectPath.IndexOf("="c) - 1) & "\"
+        projectPath = projectPath.Substring(projectPath.IndexOf("="c) + 1, projectPath.LastIndexOfAny("\/".ToCharArray()) - projectPath.IndexOf("="c) - 1) & "\"
 
         zwfno = srcCad.GetRealFno(1, 98)
         InitLayer(srcCad, "临时图层", projectPath)

@@ -12,9 +12,19 @@ Namespace Global.GraphicsMathLib
     End Class
 
     Partial Public Class LayerObjectClass
-        ''' <summary>The polyline through the points (a closed outline when the last repeats the first).</summary>
-        Public Shared Function ConstructGraphy1(ByVal ps() As PointDouble) As PolyLineBlock
-            Return TryCast(Global.Func.LayerObjectClass.ConstructGraphy(ps), PolyLineBlock)
+        ''' <summary>
+        ''' The outline through the points as a union of its straight segments, one per pair of neighbouring points
+        ''' (a closed outline when the last repeats the first); points that repeat their neighbour give no segment.
+        ''' </summary>
+        Public Shared Function ConstructGraphy1(ByVal ps() As PointDouble) As GraphicsBlock
+            If ps Is Nothing OrElse ps.Length < 2 Then Return Nothing
+            Dim segs As New List(Of GraphicsBlock)
+            For i As Integer = 0 To ps.Length - 2
+                If ps(i).X = ps(i + 1).X AndAlso ps(i).Y = ps(i + 1).Y Then Continue For
+                segs.Add(Global.Func.LayerObjectClass.ConstructGraphy(ps(i), ps(i + 1)))
+            Next
+            If segs.Count = 0 Then Return Nothing
+            Return Global.Func.LayerObjectClass.ConstructGraphy(segs.ToArray())
         End Function
     End Class
 

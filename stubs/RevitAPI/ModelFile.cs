@@ -23,6 +23,7 @@
 //     <Pipe id="19" level="2" from="..." to="..." diameter="100"/>   <Duct id="20" level="2" from to width="400" height="200"/>
 //     <TextNoteType id="21" name="..."/>   <ViewPlan id="22" name="..." level="2" [type="25"]/>   <TextNote id="23" type="21" view="22" at="..." text="..."/>
 //     <DataStorage id="24" name="..."/>   <ViewFamilyType id="25" name="..." family="FloorPlan"/>
+//     <FilledRegionType id="26" name="..."/>                      a filled region type (its parameters as <Param>)
 //     <Join a="5" b="11"/>                                        a geometry join
 //   </Model>
 // CURVE is <Line from="..." to="..."/> or <Arc from="..." to="..." through="..."/>. Any element may hold
@@ -64,7 +65,7 @@ namespace Autodesk.Revit.DB
         }
 
         private static bool IsTypeTag(string tag) =>
-            tag == "Level" || tag == "ProjectInfo" || tag == "WallType" || tag == "FloorType" || tag == "Family" || tag == "WallFoundationType" || tag == "TextNoteType" || tag == "ViewFamilyType";
+            tag == "Level" || tag == "ProjectInfo" || tag == "WallType" || tag == "FloorType" || tag == "Family" || tag == "WallFoundationType" || tag == "TextNoteType" || tag == "ViewFamilyType" || tag == "FilledRegionType";
 
         private static void ReadOne(Document doc, XElement x)
         {
@@ -133,6 +134,7 @@ namespace Autodesk.Revit.DB
                     run.LoadLevel(Id(x, "level"));
                     e = run; break;
                 case "TextNoteType": e = new TextNoteType(); break;
+                case "FilledRegionType": e = new FilledRegionType(); break;
                 case "ViewPlan": var vp = new ViewPlan((Level)doc.GetElement(Id(x, "level"))); if (x.Attribute("type") != null) vp.LoadTypeId(Id(x, "type")); e = vp; break;
                 case "ViewFamilyType": e = new ViewFamilyType((ViewFamily)Enum.Parse(typeof(ViewFamily), (string)x.Attribute("family"))); break;
                 case "TextNote":

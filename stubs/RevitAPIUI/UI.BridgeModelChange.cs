@@ -18,7 +18,9 @@ namespace Autodesk.Revit.UI
         // 015
         DetailLine = 11, ModelLine = 12,
         // 038
-        UnjoinElement = 13
+        UnjoinElement = 13,
+        // 069
+        ImportCAD = 14, LoadFamily = 15
     }
 
     /// <summary>The id of a command of the host.</summary>

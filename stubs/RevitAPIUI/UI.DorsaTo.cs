@@ -2,6 +2,9 @@
 // What 012 DorsaTo calls: asking the host to let the user place instances of a family type.
 using Autodesk.Revit.DB;
 
+// the host's quick access toolbar (stubs/UIFramework) works on the session's active document
+[assembly: System.Runtime.CompilerServices.InternalsVisibleTo("UIFramework")]
+
 namespace Autodesk.Revit.UI
 {
     public partial class UIDocument
@@ -14,5 +17,15 @@ namespace Autodesk.Revit.UI
             if (familySymbol.Document != Document) throw new Autodesk.Revit.Exceptions.ArgumentException("The type is not a type of this document.");
             PostedPlacementType = familySymbol;
         }
+    }
+}
+
+namespace Autodesk.Revit.UI.Selection
+{
+    public partial class Selection
+    {
+        /// <summary>The user picks elements of any kind (012's smart avoidance frames the runs to avoid).</summary>
+        public System.Collections.Generic.IList<Reference> PickObjects(ObjectType objectType, string statusPrompt) =>
+            PickObjects(objectType, null, statusPrompt);
     }
 }

@@ -1,7 +1,8 @@
 // Stand-in for the Revit API UI (RevitAPIUI.dll), written from the calls this program makes; not the maker's code.
 // What 024 FuncIxreVik calls: picking one object, a point or a box in the view. Only elements can be picked here
 // (the first selected one the filter allows; a point on it is the start of its first drawn piece, 036); a point or a
-// box can't be dragged here, so those picks are cancelled as an empty pick is.
+// box can't be dragged here, so those picks are cancelled as an empty pick is (a point queued with QueuePoints,
+// UI.PlaneDrawLib.cs, is taken first).
 using System.Linq;
 using Autodesk.Revit.DB;
 
@@ -32,7 +33,7 @@ namespace Autodesk.Revit.UI.Selection
 
         public XYZ PickPoint() => PickPoint("");
         public XYZ PickPoint(string statusPrompt) =>
-            throw new Autodesk.Revit.Exceptions.OperationCanceledException("No point was picked.");
+            NextPoint() ?? throw new Autodesk.Revit.Exceptions.OperationCanceledException("No point was picked.");
 
         public PickedBox PickBox(PickBoxStyle style) => PickBox(style, "");
         public PickedBox PickBox(PickBoxStyle style, string statusPrompt) =>

@@ -180,6 +180,9 @@ namespace RevitHost
                 catch (Exception ex) { failures.Add(started.Key.GetType().FullName + ".OnShutdown failed: " + ex.Message); }
             }
             _started.Clear();
+            // the session ends: so do the updaters and command bindings that its add-ins registered
+            UpdaterRegistry.EndSession();
+            UIApplication.EndSession();
             return failures;
         }
     }

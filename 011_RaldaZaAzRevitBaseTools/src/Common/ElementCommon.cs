@@ -5,7 +5,7 @@ namespace RaldaZa.AzRevitBase.Common {
 	/// <summary>
 	/// 元素公共类: the points and lines of elements.
 	/// </summary>
-	public class ElementCommon {
+	public partial class ElementCommon {
 		/// <summary>
 		/// 获取元素坐标 (as 047's PipeElemCommonClass.GetElementXYZ): a run's start and end; a fitting's connector
 		/// origins by connector id; empty for anything else.

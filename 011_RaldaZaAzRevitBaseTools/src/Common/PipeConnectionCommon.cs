@@ -6,7 +6,7 @@ namespace RaldaZa.AzRevitBase.Common {
 	/// <summary>
 	/// 管道连接处理公共类: joins runs of one document with fittings.
 	/// </summary>
-	public class PipeConnectionCommon {
+	public partial class PipeConnectionCommon {
 		Document _document;
 		public PipeConnectionCommon(Document doc) {
 			this._document = doc;

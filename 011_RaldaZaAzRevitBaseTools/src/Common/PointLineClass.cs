@@ -4,7 +4,7 @@ namespace RaldaZa.AzRevitBase.Common {
 	/// <summary>
 	/// 点线公共类: comparisons of points and crossings of lines.
 	/// </summary>
-	public class PointLineClass {
+	public partial class PointLineClass {
 		/// <summary>
 		/// 两点是否相同: closer than 0.0001 ft.
 		/// </summary>

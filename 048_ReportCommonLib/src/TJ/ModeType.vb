@@ -25,4 +25,13 @@ End Namespace
 Public Enum CalculationMode As Integer
     TJ
     AZ
+    ' the kinds of summary that the installation report windows (034) and their filter windows name
+    kd
+    UnReportCalculation
+    Detail
+    ByElement
+    chakan
+    RangeCalculation
+    FloorCalculation
+    AllTypes
 End Enum

@@ -1,7 +1,7 @@
 Imports MxDrawXLib
 
-' GraphicConstruct and GraphicEdit (absent from the tree): making and copying drawing points, texts and entities,
-' and the colour of a block's contents, as GraphicParameter, MxCadService and ReadDwg call them.
+' GraphicConstruct and GraphicEdit (absent from the tree): making and copying drawing points, texts, entities, blocks and
+' hatches, and the colour of a block's contents, as GraphicParameter, MxCadService, ReadDwg and MxCadDraw call them.
 Namespace MxGraphic
     Public Class GraphicConstruct
         Public Shared Function ConstructPoint(ByVal x As Double, ByVal y As Double, ByVal z As Double) As MxDrawPoint
@@ -50,6 +50,40 @@ Namespace MxGraphic
             result.Rotation = angle * Math.PI / 180
             result.Height = height
             Return result
+        End Function
+
+        ''' <summary>
+        ''' A new block (of that name; empty: an anonymous one) made of copies of the entities, its base point at basePt,
+        ''' and a reference of it at basePt: added to the control's drawing (addToSpace), the entities that are in the
+        ''' drawing erased (eraseSource).
+        ''' </summary>
+        Public Shared Function ConstructBlockReference(ByVal mxDraw As AxMxDrawXLib.AxMxDrawX, ByVal ents As MxDrawEntity(), ByVal basePt As MxDrawPoint,
+                                                       ByVal blockName As String, ByVal eraseSource As Boolean, ByVal addToSpace As Boolean) As MxDrawBlockReference
+            Dim db As MxDrawDatabase = mxDraw.GetDatabase()
+            Dim record As MxDrawBlockTableRecord = db.GetBlockTable().AddBlock(blockName)
+            record.Origin = basePt
+            For Each ent As MxDrawEntity In ents
+                record.AddEntity(ent)
+                If eraseSource AndAlso ent.Database Is db Then ent.Erase()
+            Next
+            If addToSpace Then
+                Dim blkRef As MxDrawBlockReference = db.CurrentSpace.InsertBlock(record.BlockName, basePt, 1, 0)
+                mxDraw.UpdateDisplay()
+                Return blkRef
+            End If
+            Dim result As New MxDrawBlockReference
+            result.Name = record.BlockName
+            result.Position = basePt
+            Return result
+        End Function
+
+        ''' <summary>A hatch (of no drawing) filling the polyline's outline, of the transparency (0 opaque to 255), pickable or not.</summary>
+        Public Shared Function ConstructHatch(ByVal profile As MxDrawPolyline, ByVal transparency As Integer, ByVal canSelect As Boolean) As MxDrawHatch
+            Dim hatch As New MxDrawHatch
+            hatch.AppendLoop(profile)
+            hatch.Transparency = transparency
+            hatch.Selectable = canSelect
+            Return hatch
         End Function
     End Class
 

@@ -2,8 +2,8 @@
 // ActiveX controls, so this is a plain WinForms control written from the callers in 009 and 065: it holds a drawing
 // (MxDrawXLib.MxDrawDatabase), adds the entities the program draws, answers its queries (objects by id or handle,
 // explode, multiline text contents) and draws the model space simply (see MxDrawPainter) on a black ground. It saves
-// pictures of the drawing as JPEG. It needs no licence (MxDrawApplication.InitMxDrawOcx changes nothing), runs no
-// commands of its own and keeps no undo history. No caller asks it for a point or a pick yet; such interactive
+// pictures of the drawing as JPEG. It needs no licence (MxDrawApplication.InitMxDrawOcx changes nothing); the commands
+// it runs and its undo history are in AxMxDrawX.RaldaZaMxBase.cs. No caller asks it for a point or a pick yet; such interactive
 // requests, when they are added, take their answers from MxDrawXLib.MxDrawUserInput (a queue a test or host fills)
 // and end as cancelled when it is empty.
 using System;
@@ -214,15 +214,15 @@ namespace AxMxDrawXLib
             Invalidate();
         }
 
-        /// <summary>The stand-in runs no commands of its own.</summary>
-        public bool IsRuningCommand(string commandName) { return false; }
+        /// <summary>Whether a command of that name (any command for an empty name) is running (RunCommand).</summary>
+        public bool IsRuningCommand(string commandName) { return IsRunning(commandName); }
 
-        public void StopAllCommand() { }
+        public void StopAllCommand() { StopRunning(); }
 
-        /// <summary>The stand-in keeps no undo history and no previous input point.</summary>
-        public void ClearUndoData() { }
+        /// <summary>Forgets the undo history (UndoMark).</summary>
+        public void ClearUndoData() { ClearUndoStates(); }
 
-        public void ClearPreviousInputPoint() { }
+        public void ClearPreviousInputPoint() { PreviousInputPoint = null; }
 
         // ------------------------------------------------------------ pictures
         /// <summary>Draws the rectangle of the drawing into a JPEG picture of width × height pixels on that ground colour (RGB).</summary>

@@ -70,6 +70,7 @@ namespace Autodesk.Revit.DB
             if (_status != TransactionStatus.Started) throw new Exceptions.InvalidOperationException("The transaction has not been started.");
             var changed = Undo.Count > 0;
             if (changed) _doc.IsModified = true;
+            _doc.Committed(_name, Undo);   // the host's undo list (Elements.DorsaTo.cs)
             Undo.Clear();
             _doc.OpenTransaction = null;
             _status = TransactionStatus.Committed;

@@ -48,8 +48,8 @@ namespace Autodesk.Revit.DB
     public partial class PrimarySizeCriterion
     {
         public PrimarySizeCriterion(double minimumSize, double maximumSize) { MinimumSize = minimumSize; MaximumSize = maximumSize; }
-        public double MinimumSize { get; }
-        public double MaximumSize { get; }
+        public double MinimumSize { get; set; }
+        public double MaximumSize { get; set; }
     }
 
     /// <summary>One fitting or segment rule: the part type it uses and the sizes it applies to.</summary>

@@ -228,7 +228,7 @@ namespace Autodesk.Revit.DB
         public SlabShapeVertex DrawPoint(XYZ location)
         {
             var v = new SlabShapeVertex(location);
-            _floor.Document?.Journal(() => Points.Remove(v));
+            Doc?.Journal(() => Points.Remove(v));
             Points.Add(v);
             return v;
         }

@@ -148,7 +148,7 @@ namespace Autodesk.Revit.DB
     }
 
     // ---------------------------------------------------------------- views
-    public enum ViewType { Undefined = 0, FloorPlan = 1, CeilingPlan = 2, Elevation = 3, ThreeD = 4, EngineeringPlan = 115, AreaPlan = 116, Section = 117 }
+    public enum ViewType { Undefined = 0, FloorPlan = 1, CeilingPlan = 2, Elevation = 3, ThreeD = 4, EngineeringPlan = 115, AreaPlan = 116, Section = 117, ProjectBrowser = 7, SystemBrowser = 12 }
 
     public partial class View
     {

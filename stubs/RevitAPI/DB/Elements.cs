@@ -199,7 +199,7 @@ namespace Autodesk.Revit.DB
     {
         private double _bottom, _top;
         internal Grid(Curve curve) : base(BuiltInCategory.OST_Grids) { Curve = curve; }
-        public Curve Curve { get; }
+        public Curve Curve { get; internal set; }
         internal double Bottom => _bottom;
         internal double Top => _top;
 

@@ -51,7 +51,7 @@ namespace Autodesk.Revit.DB
     public partial class SketchPlane : Element
     {
         internal SketchPlane(Plane plane) : base(BuiltInCategory.INVALID) { Plane = plane; }
-        internal Plane Plane { get; }
+        internal Plane Plane { get; private set; }
         public Plane GetPlane() => Plane;
 
         public static SketchPlane Create(Document document, Plane plane)

@@ -9,7 +9,7 @@ namespace Autodesk.Revit.DB
     public partial class RevitLinkType : ElementType { internal RevitLinkType() : base(BuiltInCategory.INVALID) { } }
     public partial class DimensionType : ElementType { internal DimensionType() : base(BuiltInCategory.INVALID) { } }
     public partial class SpotDimensionType : DimensionType { }
-    public partial class ParameterFilterElement : Element { internal ParameterFilterElement() : base(BuiltInCategory.INVALID) { } }
+    public partial class ParameterFilterElement : FilterElement { internal ParameterFilterElement() { } }
     public partial class DirectShape : Element { internal DirectShape() : base(BuiltInCategory.OST_GenericModel) { } }
     public enum ACADVersion { Default = 0, R2000 = 1, R2004 = 2, R2007 = 3, R2010 = 4, R2013 = 5, R2018 = 6 }
 }

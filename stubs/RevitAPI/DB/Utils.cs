@@ -37,6 +37,8 @@ namespace Autodesk.Revit.DB
                 if (turn != 0) lp.Turn(turn);
             }
             else if (e.Location is LocationCurve lc) lc.Curve = lc.Curve.CreateTransformed(t);
+            else if (e is SketchPlane sp) sp.MoveWith(t);
+            else if (e is Grid g) { var c = g.Curve; g.Document?.Journal(() => g.Curve = c); g.Curve = c.CreateTransformed(t); }
             else throw new Exceptions.ArgumentException("The element cannot be moved.");
         }
     }

@@ -3,7 +3,7 @@ Imports NUnit.Framework
 
 ''' <summary>
 ''' What the start checks of its configuration: without the ribbon's configuration (PropertyConfig\TabConfiguration.xml)
-''' the add-in still starts and builds no tab (a class of its own: a started add-in stays registered in the process).
+''' the add-in still starts and builds no tab (a class of its own, whose host session ends before the next starts).
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA)>
 Public Class AddInStartErrorTests
@@ -14,12 +14,14 @@ Public Class AddInStartErrorTests
         Dim aside = config & ".aside"
         File.Move(config, aside)
         Try
+            Dim host As New RevitHost.Host("2019")
             Using watcher As New MessageBoxWatcher()
-                Dim host As New RevitHost.Host("2019")
                 Assert.That(host.StartAddIn(RevitHost.Host.ReadManifest(AddInStartTests.WriteManifest(addInFolder)).Single()), [Is].Null)
                 Assert.That(watcher.Texts, [Is].Empty)
             End Using
             Assert.That(Autodesk.Windows.ComponentManager.Ribbon.Tabs.Select(Function(t) t.Name), [Is].EqualTo(RevitHost.Host.OwnTabs))
+            ' the session ends, and with it what the add-in registered, so the add-in can start again in this process
+            Assert.That(host.Shutdown(), [Is].Empty)
         Finally
             File.Move(aside, config)
         End Try

@@ -37,9 +37,8 @@ Namespace DalvonoTests
             Dim projectFolder As String = Path.Combine(SysPath, "Project", "楼1")
             Directory.CreateDirectory(projectFolder)
             File.Copy(Path.Combine(sysDefault, "MainDB.sdf"), Path.Combine(projectFolder, "楼1.sdf"))
-            ' the program splits its paths at "\" (ProjClass.OpenProj), so it is given the path in that form; Mono's
-            ' MONO_IOMAP=all maps it back
-            ProjectFile = Path.Combine(projectFolder, "楼1.sdf").Replace("/"c, "\"c)
+            ' as Mono's file dialogs give it (the program splits its paths at either separator)
+            ProjectFile = Path.Combine(projectFolder, "楼1.sdf")
             For Each ext As String In {".DAM", ".DAD", ".DAI", ".DAX"}
                 File.Copy(Path.Combine(sysDefault, "CadEmpty" & ext), Path.Combine(projectFolder, "CadEmpty" & ext))
             Next
@@ -76,6 +75,27 @@ Namespace DalvonoTests
                 Invoke("InitProject", False)
             End Using
         End Sub
+
+        ''' <summary>
+        ''' The project's component library (构件定义) gets the class 框架柱 with KZ1, 600 x 600 (pub id 31); on the paper
+        ''' 柱网平面图, 柱 → 点击布置柱 and a click place it centred on (x, y). Gives its fid on layer 200101.
+        ''' </summary>
+        Public Function PlaceColumn(x As Double, y As Double) As Integer
+            Exec("insert into prj_layer_sub (id, name, pencode, layername) values (1, '框架柱', 1, '柱')")
+            Exec("insert into pub_cpt_type (id, cpttype, offerstuff) values (1, '柱', 0)")
+            Exec("insert into pub_cpt_class (pid, id, typename, prename, descript) values (1, 2, '框架柱', 'KZ', '')")
+            Exec("insert into pub_cpt_item (pid, id, name, descript, graphytype, orderid) values (2, 31, 'KZ1', '', 1, 1)")
+            Exec("insert into pub_cpt_item_param (pid, id, value) values (31, 1, 600)")
+            Exec("insert into pub_cpt_item_param (pid, id, value) values (31, 2, 600)")
+            Exec("insert into pub_cpt_property (pid, id, name, value, ispublic) values (2, 1, '砼强度', 'C30', 0)")
+            Main.ComboPaperType.SelectedIndex = 1
+            Main.mnDrawPole.PerformClick()
+            ComponentLibTests.ToolInput.Click(Cad, New PointDouble(x, y))
+            Return Objects(ColumnLayer).Keys.Last()
+        End Function
+
+        ''' <summary>The column layer of the paper 柱网平面图 (paper 2, layer 101).</summary>
+        Public Const ColumnLayer As Integer = 200101
 
         Public Function Field(name As String) As Object
             Return GetType(DALVONO.MainForm).GetField(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(Main)

@@ -38,7 +38,7 @@ Namespace DalvonoTests
 
                 ' 保存: the paper's axis layer is written beside the project database
                 p.Main.mniSave.PerformClick()
-                Dim layerFile As String = IO.Path.Combine(IO.Path.GetDirectoryName(p.ProjectFile.Replace("\"c, "/"c)), "100001.DAM")
+                Dim layerFile As String = IO.Path.Combine(IO.Path.GetDirectoryName(p.ProjectFile), "100001.DAM")
                 Assert.That(IO.File.Exists(layerFile), [Is].True, layerFile)
                 Assert.That(p.Cad.DataChanged, [Is].False)
 

@@ -110,14 +110,6 @@ Public Class LogoInfomationCutListTests
         Assert.That(PublicClass.GetLengthValue(1221.5, "四舍五入", "1毫米", "毫米单位"), [Is].EqualTo(1222))
     End Sub
 
-    ''' <summary>The document of the open project, as the host part makes it (027 CalculateDocument).</summary>
-    Private Class ProjectDocument
-        Inherits RebarEngine.CalculateDocumentBase
-        Public Sub New(info As RebarEngine.ProjectFileInfo)
-            MyBase.New(info)
-        End Sub
-    End Class
-
     ''' <summary>
     ''' The cut list's weights (单根重量, 合计重量): a row of the list (as PublicClass.GetReabrInfo makes it) weighs a
     ''' metre of its bar by the rebar standard - the system folder's GjConfig\钢筋比重.xml, with the project's value
@@ -148,7 +140,7 @@ Public Class LogoInfomationCutListTests
             db.SqlParameters.Add(1)
             Assert.That(db.ExecSQLPara("insert into ins_cpt_item_rebar_proportion values(?,?,?,?)", True, ""), [Is].True)
             Call New SqlDbOperating.InitClass().Init(db)
-            RebarEngine.InitRebarEngine(New ProjectDocument(RebarEngine.ProjectFileInfo.Create(folder, Path.Combine(folder, "工程1.rvt"))))
+            RebarEngine.InitRebarEngine(New RebarSettingsTests.ProjectDocument(RebarEngine.ProjectFileInfo.Create(folder, Path.Combine(folder, "工程1.rvt"))))
             PublicClass.RebarTableStteingDic = New Dictionary(Of String, String)
             Dim grades As New Dictionary(Of String, String) From {{"HRB400", "C"}, {"CRB550", "L"}}
             Dim row = Function(type As String, length As Double) New RebarDataClass("", Nothing, "梁", "KL1", "1", type, Nothing, length, "10", CStr(length * 10), "", "", grades, 1, "KL1", New RebarData(), 1, "", "")

@@ -25,12 +25,33 @@ Public Class RebarSettingsTests
         "create table pub_cpt_GridSetting (className nvarchar(50), defaultName nvarchar(200), canName nvarchar(200))",
         "create table tbl_category_sort_rules (Id nvarchar(50), 名称 nvarchar(50), [Key] nvarchar(200))"}
 
-    ''' <summary>The document of the open project, as the host part makes it (027 CalculateDocument).</summary>
-    Private Class ProjectDocument
+    ''' <summary>The document of the open project, as the host part makes it (027 CalculateDocument); no model is open.</summary>
+    Friend Class ProjectDocument
         Inherits CalculateDocumentBase
         Public Sub New(info As ProjectFileInfo)
             MyBase.New(info)
         End Sub
+        Protected Overrides Function OnCreateCalBase(id As Integer, isFunction As Boolean) As Calculate.CalBase
+            Return Nothing
+        End Function
+        Public Overrides Function CreateCalBaseType(obj As Integer, Optional levelId As Integer = -1) As Calculate.CalBaseType
+            Return Nothing
+        End Function
+        Protected Overrides Function OnCreateCalBeam(griderObj As Integer, Optional isTs As Boolean = False) As Calculate.CalBeam
+            Return Nothing
+        End Function
+        Protected Overrides Function OnCreateCptCalBase(Cbase As Calculate.CalBase, className As String) As CptCalBase
+            Return Nothing
+        End Function
+        Protected Overrides Function GetCalLevelManager() As CalLevelManager
+            Return New CalLevelManager
+        End Function
+        Public Overrides Function GetLimbObjByEle(ele As Calculate.CalBase) As CadLib.GraphicsBlock
+            Return Nothing
+        End Function
+        Public Overrides Function GetIssPro(symbol As Calculate.CalBase, pubid As Integer, className As String) As Boolean
+            Return False
+        End Function
     End Class
 
     <SetUp>

@@ -12,7 +12,7 @@ Public Class ReportCommonDataTests
     ' the libraries (a concrete section with a bill item and its quota), the class 框架柱 with the bill item 11 and
     ' its quota 12, and the results of KZ1 at A/1 on floor 1 and B/1 on floors 2 to 3; A/1 has a supplementary
     ' quantity (ins_compute_result2) of -0.05 on the bill item
-    Private Shared ReadOnly Tables As String() = {
+    Friend Shared ReadOnly Tables As String() = {
         "create table Prj_TQD_CPTType (type nvarchar(50), class nvarchar(50), countitem nvarchar(50))",
         "create table prj_cpt_TQD (type nvarchar(50), layerfrom int, layerto int, value nvarchar(20))",
         "create table pub_fb (id int, name nvarchar(100), orderid int)",

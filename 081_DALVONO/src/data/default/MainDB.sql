@@ -55,7 +55,7 @@ create table pub_cpt_count_proper (id int, pid int, Unit nvarchar(255), isAddflo
 create table pub_cpt_countitem_results (cptclass nvarchar(255), countitem nvarchar(255), result float, id int);
 create table pub_cpt_countrule (pid int, calcrule nvarchar(255));
 create table pub_cpt_countrule_Proper (id int, name nvarchar(255), pid int);
-create table pub_cpt_formula (id int, qd_no nvarchar(255), parent_id int, property nvarchar(255), parent_qd_no nvarchar(255), gj_id int, parentid int, orderid int, qd_name nvarchar(255), qd_dw nvarchar(255), pid int, porder nvarchar(255), is_query int, qd_formula nvarchar(255), qd_value nvarchar(255), proname nvarchar(255), is_cs int, is_insert int);
+create table pub_cpt_formula (id int, qd_no nvarchar(255), parent_id int, property nvarchar(255), parent_qd_no nvarchar(255), gj_id int, parentid int, orderid int, qd_name nvarchar(255), qd_dw nvarchar(255), pid int, porder nvarchar(255), is_query int, qd_formula nvarchar(255), qd_value nvarchar(255), proname nvarchar(255), is_cs int, is_insert int, result nvarchar(255), formula nvarchar(255));
 create table pub_cpt_formula_results (id int, start_index int, end_index int);
 create table Pub_Cpt_FormulaDe (ID int, fb_id int, orderid int);
 create table pub_cpt_gj (flag int, orderid int, id int, name nvarchar(255));
@@ -70,14 +70,14 @@ create table pub_cpt_qdde_formula (id int, pid int, is_cs int, qd_no nvarchar(25
 create table pub_cpt_qt (flag int, formula nvarchar(255));
 create table pub_cpt_type (id int, cpttype nvarchar(50), offerstuff int);
 create table pub_cpt_ZDYgraphy_param (isLine int, x1 float, y1 float, x2 float, y2 float, x3 float, y3 float, pid int);
-create table pub_dek (fx_no nvarchar(255), orderid int, de_no nvarchar(255), de_na nvarchar(255), de_dw nvarchar(255), de_id int);
-create table pub_fb (orderid int, name nvarchar(255), id int);
+create table pub_dek (fx_no nvarchar(255), chapter_no int, chapter nvarchar(255), sector_no int, sector nvarchar(255), item_no int, item nvarchar(255), item_id int, de_id nvarchar(255), de_no nvarchar(255), de_na nvarchar(255), de_dw nvarchar(255), de_sx nvarchar(255), orderid int);
+create table pub_fb (id int, name nvarchar(255), orderid int);
 create table pub_kj_fb (flag int, fb_id int);
 create table pub_MaterialCxs (fb nvarchar(255), flag int);
 create table pub_PCcount (id int, name nvarchar(255));
 create table pub_PCJCClass (name nvarchar(255));
 create table pub_PCJCcount (name nvarchar(255), pid int);
-create table pub_qdk (qd_no nvarchar(255), id int, pid int, qd_id int, is_cs int, zy_no nvarchar(255), zy_na nvarchar(255), fb_no nvarchar(255), fb_na nvarchar(255), qd_na nvarchar(255), dw nvarchar(255), qd_sx nvarchar(255), orderid int);
+create table pub_qdk (pid int, qd_id int, is_cs int, zy_no nvarchar(255), zy_na nvarchar(255), fb_no nvarchar(255), fb_na nvarchar(255), qd_no nvarchar(255), qd_na nvarchar(255), dw nvarchar(255), qd_sx nvarchar(255), orderid int);
 create table pub_zb_countitem (zb_pid int, order_id int, id int, gjname nvarchar(255), countitem nvarchar(255), pid int);
 create table pub_zb_name (pid int, orderid int, id int, name nvarchar(255), min_value nvarchar(255), max_value nvarchar(255));
 create table pub_zb_pro_type (pid int);

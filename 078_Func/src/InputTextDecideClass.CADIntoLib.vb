@@ -1,0 +1,36 @@
+' RebarChange.InputTextDecideClass: the key filter of the size and offset boxes that 069 CADIntoLibIxreVik's batch
+' dialogs (BacthForm, CableTrayBacthForm, DuctBacthForm, SprayBacthForm, VerticaBacthForm, BatchModifideFrm) and its
+' conversion preview (ComPreviewFrm) call from KeyPress, written from those calls, with the kinds of input they name. A control key (Backspace, Ctrl+C ...) always passes.
+Namespace Global.RebarChange
+    Partial Public Class InputTextDecideClass
+        Public Enum InputType
+            ''' <summary>a whole number: digits</summary>
+            Number
+            ''' <summary>a whole number that may stay empty: digits</summary>
+            PositiveIntegerWithNull
+            ''' <summary>a number that must be given: digits</summary>
+            MustNumber
+            ''' <summary>a whole number in a grid cell: digits</summary>
+            TextInt
+            ''' <summary>a number with a fraction and a sign: digits, "." and "-"</summary>
+            [Double]
+            ''' <summary>a height or depth, above or below: digits and "-"</summary>
+            holeDepth
+            ''' <summary>a whole number with a sign: digits and "-"</summary>
+            NumberInput
+        End Enum
+
+        ''' <summary>Drops the typed key (e.Handled) unless it fits the kind of input.</summary>
+        Public Shared Sub InputTextlimited(ByVal e As System.Windows.Forms.KeyPressEventArgs, ByVal type As InputType)
+            If Char.IsControl(e.KeyChar) OrElse Char.IsDigit(e.KeyChar) Then Exit Sub
+            Select Case type
+                Case InputType.Double
+                    e.Handled = e.KeyChar <> "."c AndAlso e.KeyChar <> "-"c
+                Case InputType.holeDepth, InputType.NumberInput
+                    e.Handled = e.KeyChar <> "-"c
+                Case Else
+                    e.Handled = True
+            End Select
+        End Sub
+    End Class
+End Namespace
