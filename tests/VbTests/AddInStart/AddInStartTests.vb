@@ -36,6 +36,15 @@ Public Class AddInStartTests
     <OneTimeSetUp>
     Public Sub StartTheAddIn()
         addInFolder = Path.GetDirectoryName(GetType(UIClassIxrevik.RibbonAddClass).Assembly.Location)
+        ' 038 ships its data folder beside itself (data\dataDefault, and 081's blank drawing in data\default); the
+        ' test folder drops that folder, as 081's databases in it collide with 067's Data\Default under MONO_IOMAP,
+        ' so it is put back for this fixture
+        Dim shipped = Path.Combine(addInFolder, "..", "..", "..", "..", "..", "081_DALVONO", "src", "data", "default")
+        Directory.CreateDirectory(Path.Combine(addInFolder, "data", "dataDefault"))
+        Directory.CreateDirectory(Path.Combine(addInFolder, "data", "default"))
+        For Each blank In Directory.GetFiles(shipped, "CadEmpty.*")
+            File.Copy(blank, Path.Combine(addInFolder, "data", "default", Path.GetFileName(blank)), True)
+        Next
         Using watcher As New MessageBoxWatcher()
             host = New RevitHost.Host("2019")
             For Each addIn In RevitHost.Host.ReadManifest(WriteManifest(addInFolder))
@@ -56,6 +65,7 @@ Public Class AddInStartTests
     <OneTimeTearDown>
     Public Sub CloseTheHost()
         window?.Close()
+        Directory.Delete(Path.Combine(addInFolder, "data"), True)
     End Sub
 
     Private Function Page(name As String) As TabPage
