@@ -1,7 +1,8 @@
 ' ProjectXmlAndImge.DecryptClass: the pictures of the program's forms. Written from its callers.
-' The original kept these pictures encrypted and decrypted them here. No decoding is written: Decrypt_Img,
-' DecryptImg and Decrypt_emf decode nothing and give back Nothing, so a picture box stays empty (callers
-' that go on to use the picture fail there). BitmapToBitmapImage decrypts nothing either: it reads the
+' The original kept these pictures encrypted and decrypted them here. No decoding is written: Decrypt_Img
+' gives back a blank placeholder picture (missing art, as CONVENTIONS.md has it, so an image list that
+' takes it still fills); DecryptImg and Decrypt_emf decode nothing and give back Nothing, so a picture box
+' stays empty (callers that go on to use the picture fail there). BitmapToBitmapImage decrypts nothing either: it reads the
 ' ribbon's icon file as it is (a plain PNG) into the WPF image the ribbon takes, or gives back Nothing.
 Imports System.Drawing.Imaging
 Imports System.IO
@@ -9,7 +10,7 @@ Imports System.Windows.Media.Imaging
 
 Public Class DecryptClass
     Public Shared Function Decrypt_Img(ByVal path As String) As Image
-        Return Nothing
+        Return New Bitmap(16, 16)
     End Function
 
     Public Shared Function DecryptImg(ByVal path As String) As Image

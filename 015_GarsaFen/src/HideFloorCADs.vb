@@ -264,7 +264,7 @@ Public Class HideFloorCADs
         If grp Is Nothing Then Return
         ' The group id goes in DelEle after its lines, so the next redraw deletes them both.
         DelEle.Add(grp.Id)
-        RevitLibIxreVik.RevitClass.CenterInView(m_app.ActiveUIDocument, grp, 6)
+        PeltaTia.RevitCommonClass.CenterInView(m_app.ActiveUIDocument, grp, 6)
         Dim x As New List(Of ElementId)
         x.Add(grp.Id)
         m_app.ActiveUIDocument.Selection.SetElementIds(x)
@@ -307,7 +307,7 @@ Public Class HideFloorCADs
             t2.Commit()
         End Try
         If RevisionClouds.Count = 0 Then Return
-        RevitLibIxreVik.RevitClass.CenterInView(m_app.ActiveUIDocument, RevisionClouds.First, 6)
+        PeltaTia.RevitCommonClass.CenterInView(m_app.ActiveUIDocument, RevisionClouds.First, 6)
         Dim sel As Autodesk.Revit.UI.Selection.Selection = m_app.ActiveUIDocument.Selection
         sel.SetElementIds(RevisionClouds.Select(Function(x) x.Id).ToList)
     End Sub

@@ -571,7 +571,7 @@ Public Class InspectClass
             Next
 
             Dim comSolid As Solid = BooleanOperationsUtils.ExecuteBooleanOperation(mainSolid, mainInterSolid, BooleanOperationsType.Intersect)
-            If comSolid Is Nothing OrElse double_equals(comSolid.Volume, 0) Then
+            If comSolid Is Nothing OrElse GeometryMath.double_equals(comSolid.Volume, 0) Then
                 Continue For
             End If
 
@@ -580,13 +580,13 @@ Public Class InspectClass
             ' inside the neighbour. For example, wall volumes 2.0 and 5.0 with an intersection
             ' of 2.0 give result 1. If the neighbour's volume is also 2.0, the pair coincides
             ' and the id moves to m_CFelemIds.
-            If double_equals(comSolid.Volume, mainSolid.Volume) Then
+            If GeometryMath.double_equals(comSolid.Volume, mainSolid.Volume) Then
                 m_AllBHelemIds.Add(elem.Id)
                 result = 1
 
                 '【本次修改：2022年11月09日13点36分】
                 '修改原因：【添加条件：两个元素的体积相等的情况下，如果完全重合则重复】
-                If double_equals(comSolid.Volume, mainInterSolid.Volume) Then
+                If GeometryMath.double_equals(comSolid.Volume, mainInterSolid.Volume) Then
                     m_AllBHelemIds.Remove(elem.Id)
                     m_CFelemIds.Add(elem.Id)
 
@@ -609,14 +609,14 @@ Public Class InspectClass
 
                     ' Opposite directions count as parallel because the angle check accepts
                     ' both 0 and PI.
-                    If double_equals(angle_normal, 0) OrElse double_equals(angle_normal, PI) Then
+                    If GeometryMath.double_equals(angle_normal, 0) OrElse GeometryMath.double_equals(angle_normal, PI) Then
                         m_BHelemIds.Add(elem.Id)
                         result = 2
                     End If
                 ElseIf TypeOf lCurve Is Arc Then
                     Dim arc_s As Arc = lCurve
                     Dim arc_c As Arc = lCurve_i
-                    If IsSameXYZ(arc_s.Center, arc_c.Center) AndAlso double_equals(arc_s.Radius, arc_c.Radius) Then
+                    If IsSameXYZ(arc_s.Center, arc_c.Center) AndAlso GeometryMath.double_equals(arc_s.Radius, arc_c.Radius) Then
                         m_BHelemIds.Add(elem.Id)
                         result = 2
                     End If
@@ -706,13 +706,13 @@ Public Class InspectClass
 
             ' Equal volume is checked first, so the Boolean intersection only runs for pairs
             ' that could coincide.
-            If Not double_equals(mainSolid.Volume, mainInterSolid.Volume) Then
+            If Not GeometryMath.double_equals(mainSolid.Volume, mainInterSolid.Volume) Then
                 Continue For
             End If
 
             Dim comSolid As Solid = BooleanOperationsUtils.ExecuteBooleanOperation(mainSolid, mainInterSolid, BooleanOperationsType.Intersect)
-            If comSolid IsNot Nothing AndAlso Not double_equals(comSolid.Volume, 0) _
-            AndAlso double_equals(comSolid.Volume, mainSolid.Volume) Then
+            If comSolid IsNot Nothing AndAlso Not GeometryMath.double_equals(comSolid.Volume, 0) _
+            AndAlso GeometryMath.double_equals(comSolid.Volume, mainSolid.Volume) Then
                 m_CFelemIds.Add(elem.Id)
 
                 ' At most one entry is added per call, even if several neighbours coincide
@@ -792,7 +792,7 @@ Public Class InspectClass
                 Dim normal1 As XYZ = pt12 - pt11
                 Dim normal2 As XYZ = pt22 - pt21
 
-                If double_equals(normal1.AngleTo(normal2), 0) Then
+                If GeometryMath.double_equals(normal1.AngleTo(normal2), 0) Then
                     If PtOnCurve(pt11, Curve2) AndAlso PtOnCurve(pt12, Curve2) Then
                         Return True
                     End If
@@ -809,7 +809,7 @@ Public Class InspectClass
                     Dim face1 As Face = lfaces1(0)
                     Dim face2 As Face = lfaces2(0)
 
-                    If double_equals(face1.Area, face2.Area) Then
+                    If GeometryMath.double_equals(face1.Area, face2.Area) Then
                         If face1.Evaluate(New UV(0.5, 0.5)).DistanceTo(face2.Evaluate(New UV(0.5, 0.5))) < dis Then
                             Return True
                         End If
@@ -883,7 +883,7 @@ Public Class InspectClass
                 Dim normal1 As XYZ = pt12 - pt11
                 Dim normal2 As XYZ = pt22 - pt21
 
-                If double_equals(normal1.AngleTo(normal2), 0) Then
+                If GeometryMath.double_equals(normal1.AngleTo(normal2), 0) Then
                     If PtOnCurve(pt11, Curve2) AndAlso PtOnCurve(pt12, Curve2) Then
                         Return True
                     End If
@@ -898,7 +898,7 @@ Public Class InspectClass
                     Dim face1 As Face = lfaces1(0)
                     Dim face2 As Face = lfaces2(0)
 
-                    If double_equals(face1.Area, face2.Area) Then
+                    If GeometryMath.double_equals(face1.Area, face2.Area) Then
                         If face1.Evaluate(New UV(0.5, 0.5)).DistanceTo(face2.Evaluate(New UV(0.5, 0.5))) < dis Then
                             Return True
                         End If
@@ -933,9 +933,9 @@ Public Class InspectClass
                 End If
 
                 Dim lface As PlanarFace = lfaces(0)
-                If Not double_equals(lface.Origin.Z, Minz) AndAlso lface.Origin.Z < Minz Then
+                If Not GeometryMath.double_equals(lface.Origin.Z, Minz) AndAlso lface.Origin.Z < Minz Then
                     result.Add(elem.Id)
-                ElseIf double_equals(lface.Origin.Z, Maxz) OrElse lface.Origin.Z > Maxz Then
+                ElseIf GeometryMath.double_equals(lface.Origin.Z, Maxz) OrElse lface.Origin.Z > Maxz Then
                     result.Add(elem.Id)
                 End If
             Next
@@ -951,9 +951,9 @@ Public Class InspectClass
 
                 Dim Offset As Double = elem.Parameter(BuiltInParameter.WALL_BASE_OFFSET).AsDouble
 
-                If Not double_equals(stlev.Elevation + Offset, Minz) AndAlso stlev.Elevation + Offset < Minz Then
+                If Not GeometryMath.double_equals(stlev.Elevation + Offset, Minz) AndAlso stlev.Elevation + Offset < Minz Then
                     result.Add(elem.Id)
-                ElseIf double_equals(stlev.Elevation + Offset, Maxz) OrElse stlev.Elevation + Offset > Maxz Then
+                ElseIf GeometryMath.double_equals(stlev.Elevation + Offset, Maxz) OrElse stlev.Elevation + Offset > Maxz Then
                     result.Add(elem.Id)
                 End If
             Next
@@ -966,13 +966,13 @@ Public Class InspectClass
                 Dim pt1 As XYZ = lcurve.GetEndPoint(0)
                 Dim pt2 As XYZ = lcurve.GetEndPoint(1)
 
-                If Not double_equals(pt1.Z, Minz) AndAlso pt1.Z < Minz Then
+                If Not GeometryMath.double_equals(pt1.Z, Minz) AndAlso pt1.Z < Minz Then
                     result.Add(elem.Id)
-                ElseIf Not double_equals(pt1.Z, Maxz) AndAlso pt1.Z > Maxz Then
+                ElseIf Not GeometryMath.double_equals(pt1.Z, Maxz) AndAlso pt1.Z > Maxz Then
                     result.Add(elem.Id)
-                ElseIf Not double_equals(pt2.Z, Minz) AndAlso pt2.Z < Minz Then
+                ElseIf Not GeometryMath.double_equals(pt2.Z, Minz) AndAlso pt2.Z < Minz Then
                     result.Add(elem.Id)
-                ElseIf Not double_equals(pt2.Z, Maxz) AndAlso pt2.Z > Maxz Then
+                ElseIf Not GeometryMath.double_equals(pt2.Z, Maxz) AndAlso pt2.Z > Maxz Then
                     result.Add(elem.Id)
                 End If
             Next
@@ -1004,9 +1004,9 @@ Public Class InspectClass
                 minpz = Max(lface.Evaluate(New UV(1, 1)).Z, minpz)
                 minpz = Max(lface.Evaluate(New UV(1, 0)).Z, minpz)
 
-                If Not double_equals(maxpz, Minz) AndAlso maxpz < Minz Then
+                If Not GeometryMath.double_equals(maxpz, Minz) AndAlso maxpz < Minz Then
                     result.Add(elem.Id)
-                ElseIf Not double_equals(minpz, Maxz) AndAlso minpz > Maxz Then
+                ElseIf Not GeometryMath.double_equals(minpz, Maxz) AndAlso minpz > Maxz Then
                     result.Add(elem.Id)
                 End If
             Next
@@ -1016,9 +1016,9 @@ Public Class InspectClass
                 Dim elem As Element = doc.GetElement(elemId)
 
                 Dim pt As XYZ = GetLocationPoint(elem)
-                If Not double_equals(pt.Z, Minz) AndAlso pt.Z < Minz Then
+                If Not GeometryMath.double_equals(pt.Z, Minz) AndAlso pt.Z < Minz Then
                     result.Add(elem.Id)
-                ElseIf double_equals(pt.Z, Maxz) OrElse pt.Z > Maxz Then
+                ElseIf GeometryMath.double_equals(pt.Z, Maxz) OrElse pt.Z > Maxz Then
                     result.Add(elem.Id)
                 End If
             Next
@@ -1147,7 +1147,7 @@ Public Class InspectClass
                     ' The beam is joined to each wall it intersects, the join order is
                     ' switched, and the change is committed. Only then is the Z justification
                     ' read, and a value of 0 marks the beam for rework.
-                    If double_equals(beam.Parameter(BuiltInParameter.Z_JUSTIFICATION).AsDouble, 0) Then
+                    If GeometryMath.double_equals(beam.Parameter(BuiltInParameter.Z_JUSTIFICATION).AsDouble, 0) Then
                         result.Add(beam.Id)
                     End If
 

@@ -182,7 +182,7 @@ Partial Class SelectLevelForm
     Friend WithEvents BtnCancel As Button
     Friend WithEvents BtnClear As Button
     Friend WithEvents BtnAll As Button
-    Friend WithEvents FloorList As CheckedListBox
+    Public WithEvents FloorList As CheckedListBox
     Friend WithEvents Panel2 As Panel
     Friend WithEvents BtnOk As Button
 End Class

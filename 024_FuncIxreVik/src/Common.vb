@@ -42,6 +42,7 @@ Public Enum EnumButtonType
     Close = FormClose
     车道关闭 = FormClose
     ZDYCloss = FreeForm '绘制区域 (AreaDraw) closes; the last alias names the last member, so one added below follows it
+    InspectList '核查列表 (069 InspectForm): the check list asks for its list again after a model change
 End Enum
 
 ''' <summary>

@@ -134,7 +134,7 @@ Public Class CutLengthsForm
                     MsgBox("请输入[500,5000000]之间的整数！", MsgBoxStyle.Information, "提示")
                 End If
             ElseIf e.Column.ColumnName.Contains("直径范围") Then
-                Dim zjTYpe As String = e.Column.ColumnName
+                Dim zjTYpe As String = e.Column.ColumnName.Replace("直径范围", "")
 
                 ' zjIndex becomes the string key into bzzjCol. A missing key throws, and the Catch
                 ' then keeps the old value.

@@ -13,6 +13,12 @@ Partial Public Class GetRevitElementClass
         Next
         Return list
     End Function
+    ''' <summary>
+    ''' The ids of the elements (not types) of the element type elemType (015's AutoFloorEx: what deleting the type takes).
+    ''' </summary>
+    Public Shared Function GetElementIdByType(doc As Document, elemType As Element) As ICollection(Of ElementId)
+        Return GetElementByType(doc, TryCast(elemType, ElementType)).Select(Function(e) e.Id).ToList()
+    End Function
 End Class
 
 ''' <summary>

@@ -51,4 +51,14 @@ Partial Public Class RevitClass
             If e.Id <> elem.Id AndAlso BodiesMeet(elem, e) Then list.Add(e)
         Next
     End Sub
+    ''' <summary>
+    ''' The elements whose geometry is joined to elem (JColl: empty when none).
+    ''' </summary>
+    Public Shared Sub GetElementByJoin(ByVal doc As Document, ByVal elem As Element, ByRef JColl As IList(Of Element))
+        JColl = New List(Of Element)
+        For Each id As ElementId In JoinGeometryUtils.GetJoinedElements(doc, elem)
+            Dim e As Element = doc.GetElement(id)
+            If e IsNot Nothing Then JColl.Add(e)
+        Next
+    End Sub
 End Class

@@ -65,4 +65,19 @@ Partial Public Class RevitIntersectClass
     Public Shared Function GetElementIdByBox(ByVal doc As Document, ByVal Box As BoundingBoxXYZ) As List(Of ElementId)
         Return GetElementByBox(doc, Box).Select(Function(e) e.Id).ToList()
     End Function
+    ''' <summary>
+    ''' The ids of the elements of the level that the view shows (the whole model without a view), of the given ids
+    ''' when some are given, whose bounding box meets the box (015's model join, storey by storey).
+    ''' </summary>
+    Public Shared Function GetElementIdByBoxEx(ByVal doc As Document, ByVal levelId As ElementId, ByVal Box As BoundingBoxXYZ, ByVal InElemIds As ICollection(Of ElementId), ByVal view As View) As List(Of ElementId)
+        Dim coll As FilteredElementCollector = If(view Is Nothing, New FilteredElementCollector(doc), New FilteredElementCollector(doc, view.Id))
+        Dim filter As New BoundingBoxIntersectsFilter(New Outline(Box.Min, Box.Max))
+        Dim ids As New List(Of ElementId)
+        For Each elem As Element In coll.WhereElementIsNotElementType().WherePasses(filter).ToElements()
+            If InElemIds IsNot Nothing AndAlso Not InElemIds.Contains(elem.Id) Then Continue For
+            If levelId IsNot Nothing AndAlso elem.LevelId <> levelId Then Continue For
+            ids.Add(elem.Id)
+        Next
+        Return ids
+    End Function
 End Class

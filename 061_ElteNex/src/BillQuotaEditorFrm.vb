@@ -37,7 +37,7 @@ Partial Public Class BillQuotaEditorFrm
         End Set
     End Property
 
-    Private Sub Form1_Load(sender As Object, e As EventArgs)
+    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' _projDB must exist before the tree selection below fires AfterSelect and the grid
         ' refreshes use it.
         _projDB = New ProjDBOperation(mProjectDocumentManager.ProjectDB)

@@ -45,7 +45,7 @@ Partial Public Class InspectForm
 
         Dim imgList As New ImageList
 
-        For Each str In iconList
+        For Each str As String In iconList
 
             imgList.Images.Add(DecryptClass.Decrypt_Img(picRoot & str.ToString & ".png"))
 

@@ -163,7 +163,7 @@ Partial Public Class InspectForm
     Private Sub NoNameAndSizeErr(inspects As InspectClass, ByRef row As InspectRowClass, ByRef value As String)
         row.Kind = Kind
         If GetRowData(inspects, row) Then
-            For Each err In inspects.ErrList
+            For Each err As IssueEnum In inspects.ErrList
                 ' Each mapped text is put in front, so Issue lists ErrList in reverse: ErrList [A,
                 ' B] gives "textB,textA". Errors without an errDic entry add nothing.
                 If errDic.TryGetValue(err, value) Then
@@ -178,14 +178,14 @@ Partial Public Class InspectForm
             ' Height and host errors color only 道面 and 分隔缝 elements.
             If inspects.ErrList.Contains(IssueEnum.SizeErr) Then
                 Dim familyName As String = RevitDBOClass.GetPropertyValue(m_doc.GetElement(inspects.InsId), "构件类型", m_doc)
-                RevitCPUClass.SetElemColor(m_doc.GetElement(inspects.InsId), New Autodesk.Revit.DB.Color(Drawing.Color.Purple.R, Drawing.Color.Purple.G, Drawing.Color.Purple.B))
+                RevitCPUClass.SetElemColor(m_doc.GetElement(inspects.InsId), New Autodesk.Revit.DB.Color(System.Drawing.Color.Purple.R, System.Drawing.Color.Purple.G, System.Drawing.Color.Purple.B))
             ElseIf inspects.ErrList.Contains(IssueEnum.NonNameErr) Then
                 Dim famileName As String = RevitDBOClass.GetPropertyValue(m_doc.GetElement(inspects.InsId), "构件类型", m_doc)
-                RevitCPUClass.SetElemColor(m_doc.GetElement(inspects.InsId), New Autodesk.Revit.DB.Color(Drawing.Color.Blue.R, Drawing.Color.Blue.G, Drawing.Color.Blue.B))
+                RevitCPUClass.SetElemColor(m_doc.GetElement(inspects.InsId), New Autodesk.Revit.DB.Color(System.Drawing.Color.Blue.R, System.Drawing.Color.Blue.G, System.Drawing.Color.Blue.B))
             Else
                 If Kind = "道面" OrElse Kind = "分隔缝" Then
                     If inspects.ErrList.Contains(IssueEnum.HeightErr) OrElse inspects.ErrList.Contains(IssueEnum.NonOnHostErr) Then
-                        RevitCPUClass.SetElemColor(m_doc.GetElement(inspects.InsId), New Autodesk.Revit.DB.Color(Drawing.Color.Blue.R, Drawing.Color.Blue.G, Drawing.Color.Blue.B))
+                        RevitCPUClass.SetElemColor(m_doc.GetElement(inspects.InsId), New Autodesk.Revit.DB.Color(System.Drawing.Color.Blue.R, System.Drawing.Color.Blue.G, System.Drawing.Color.Blue.B))
                     End If
                 End If
             End If
@@ -212,7 +212,7 @@ Partial Public Class InspectForm
         If Kind = "建筑墙" OrElse Kind = "结构墙" Then
             row.Type = "无"
         End If
-        For Each err In inspects.ErrList
+        For Each err As IssueEnum In inspects.ErrList
             If errDic.TryGetValue(err, value) Then
 
                 If String.IsNullOrEmpty(row.Issue) Then
@@ -239,7 +239,7 @@ Partial Public Class InspectForm
         If Kind = "建筑墙" OrElse Kind = "结构墙" Then
             row.Type = "无"
         End If
-        For Each err In inspects.ErrList
+        For Each err As IssueEnum In inspects.ErrList
             If errDic.TryGetValue(err, value) Then
                 If String.IsNullOrEmpty(row.Issue) Then
                     row.Issue = value
@@ -277,7 +277,7 @@ Partial Public Class InspectForm
         If Kind = "建筑墙" OrElse Kind = "结构墙" Then
             row.Type = "无"
         End If
-        For Each err In inspects.ErrList
+        For Each err As IssueEnum In inspects.ErrList
             If errDic.TryGetValue(err, value) Then
                 If String.IsNullOrEmpty(row.Issue) Then
                     row.Issue = value

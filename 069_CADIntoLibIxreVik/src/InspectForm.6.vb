@@ -37,7 +37,7 @@ Partial Public Class InspectForm
                 ElseIf elem.ToString().Contains("id") Then
                     ' Every non-digit is stripped, so "id:1234" gives 1234. Any other digits in
                     ' the text would be joined into the id.
-                    Dim eleid1 As String = Text.RegularExpressions.Regex.Replace(elem.ToString(), "[^0-9]+", "")
+                    Dim eleid1 As String = System.Text.RegularExpressions.Regex.Replace(elem.ToString(), "[^0-9]+", "")
                     Dim ele As Element = m_doc.GetElement(New ElementId(CInt(eleid1)))
                     If ele.IsValidObject = False Then Exit Sub
                     CenterInView(commandData.Application.ActiveUIDocument, ele, 15)
@@ -119,7 +119,7 @@ Partial Public Class InspectForm
                 Dim inspectRow As InspectRowClass = GridView1.GetRow(CInt(selrows))
                 If inspectRow Is Nothing Then Continue For
                 If inspectRow.Elem.ToString().Contains("id") Then
-                    Dim eleids As String = Text.RegularExpressions.Regex.Replace(inspectRow.Elem.ToString(), "[^0-9]+", "")
+                    Dim eleids As String = System.Text.RegularExpressions.Regex.Replace(inspectRow.Elem.ToString(), "[^0-9]+", "")
                     Dim ele As Element = m_doc.GetElement(New ElementId(CInt(eleids)))
                     Dim OverrideGraphic As New OverrideGraphicSettings
                     If OverrideGraphicDic.TryGetValue(ele.Id.IntegerValue, OverrideGraphic) Then
@@ -168,7 +168,7 @@ Partial Public Class InspectForm
                 Dim inspectRow As InspectRowClass = GridView1.GetRow(i)
                 If inspectRow Is Nothing Then Continue For
                 If inspectRow.Elem.ToString().Contains("id") = False Then Continue For
-                Dim eleids As String = Text.RegularExpressions.Regex.Replace(inspectRow.Elem.ToString(), "[^0-9]+", "")
+                Dim eleids As String = System.Text.RegularExpressions.Regex.Replace(inspectRow.Elem.ToString(), "[^0-9]+", "")
                 Dim ele As Element = m_doc.GetElement(New ElementId(CInt(eleids)))
                 If chbResColor.Checked Then
                     Dim OverrideGraphic As New OverrideGraphicSettings
@@ -413,7 +413,7 @@ Partial Public Class InspectForm
             Dim basey1 As XYZ = XYZ.BasisY
             ' The label shows only the digits of the row name. Its width is 0.005 ft per digit, so
             ' 3 digits give 0.015 ft.
-            Dim str As String = Text.RegularExpressions.Regex.Replace(inspectRow.Name.ToString(), "[^0-9]+", "")
+            Dim str As String = System.Text.RegularExpressions.Regex.Replace(inspectRow.Name.ToString(), "[^0-9]+", "")
             Dim flagtext As TextNote = Nothing
             flagtext = NewTextNote(m_doc, m_doc.ActiveView, TextNoteType, ptnt, basex1, basey1, str.Length * 0.005, TextAlignFlags.TEF_ALIGN_CENTER, str)
             If flagtext Is Nothing Then Exit Sub

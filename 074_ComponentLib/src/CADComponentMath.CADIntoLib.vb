@@ -1,4 +1,4 @@
-' What 069 CADIntoLibIxreVik's lane conversion (LaneChange) calls on CADComponentMath and the class lacks, written
+' What 069 CADIntoLibIxreVik's lane conversion (LaneChange) and check list (InspectForm) call on CADComponentMath and the class lacks, written
 ' from those calls.
 Imports CadLib
 
@@ -13,4 +13,10 @@ Partial Public Class CADComponentMath
             Global.GraphicsMathLib.PubModule.CadObj = value
         End Set
     End Property
+    ''' <summary>True when the two angles (degrees) name the same direction within Tolerance degrees, across the
+    ''' 360° wrap: an arc whose start and end angles agree so is closed (InspectForm writes it as a circle).</summary>
+    Public Shared Function IsSameAngle(ByVal Angle1 As Double, ByVal Angle2 As Double, ByVal Tolerance As Double) As Boolean
+        Dim d As Double = Math.Abs(Angle1 - Angle2) Mod 360
+        Return d <= Tolerance OrElse 360 - d <= Tolerance
+    End Function
 End Class

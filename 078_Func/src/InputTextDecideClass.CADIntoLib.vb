@@ -1,6 +1,6 @@
 ' RebarChange.InputTextDecideClass: the key filter of the size and offset boxes that 069 CADIntoLibIxreVik's batch
 ' dialogs (BacthForm, CableTrayBacthForm, DuctBacthForm, SprayBacthForm, VerticaBacthForm, BatchModifideFrm) and its
-' conversion preview (ComPreviewFrm) call from KeyPress, written from those calls, with the kinds of input they name. A control key (Backspace, Ctrl+C ...) always passes.
+' conversion preview (ComPreviewFrm) and check list (InspectForm) call from KeyPress, written from those calls, with the kinds of input they name. A control key (Backspace, Ctrl+C ...) always passes.
 Namespace Global.RebarChange
     Partial Public Class InputTextDecideClass
         Public Enum InputType
@@ -18,6 +18,9 @@ Namespace Global.RebarChange
             holeDepth
             ''' <summary>a whole number with a sign: digits and "-"</summary>
             NumberInput
+            ''' <summary>a size or thickness in the check list's grid (InspectForm): digits, "." and the "x"/"*" between
+            ''' width and height (400x400, 400*400)</summary>
+            Size
         End Enum
 
         ''' <summary>Drops the typed key (e.Handled) unless it fits the kind of input.</summary>
@@ -28,6 +31,8 @@ Namespace Global.RebarChange
                     e.Handled = e.KeyChar <> "."c AndAlso e.KeyChar <> "-"c
                 Case InputType.holeDepth, InputType.NumberInput
                     e.Handled = e.KeyChar <> "-"c
+                Case InputType.Size
+                    e.Handled = "xX*.".IndexOf(e.KeyChar) < 0
                 Case Else
                     e.Handled = True
             End Select

@@ -156,7 +156,6 @@ namespace DevExpress.XtraGrid.Views.Grid
     }
     public partial class GridOptionsSelection : ColumnViewOptionsSelection
     {
-        public int CheckBoxSelectorColumnWidth { get; set; }
         public bool UseIndicatorForSelection { get; set; } = true;
         public bool ResetSelectionClickOutsideCheckboxSelector { get; set; }
     }

@@ -417,7 +417,7 @@ namespace DevExpress.XtraVerticalGrid.Events
         public CellValueChangedEventArgs(BaseRow row, int recordIndex, int cellIndex, object value) : base(row) { RecordIndex = recordIndex; CellIndex = cellIndex; Value = value; }
         public int RecordIndex { get; }
         public int CellIndex { get; }
-        public object Value { get; }
+        public object Value { get; set; }
     }
     public delegate void CellValueChangedEventHandler(object sender, CellValueChangedEventArgs e);
     public partial class FocusedRowChangedEventArgs : RowEventArgs

@@ -61,10 +61,18 @@ namespace Autodesk.Revit.DB
 
         public SetComparisonResult Intersect(Curve curve) => Intersect(curve, out _);
 
-        /// <summary>Where this curve meets <paramref name="curve"/>: Disjoint when nowhere, Overlap with the meeting
+        /// <summary>Where this curve meets <paramref name="curve"/> (the array Nothing when they share no point): Disjoint when nowhere, Overlap with the meeting
         /// points when they cross or touch, and for two lines on one straight line Equal, Subset (this one lies within
         /// the other), Superset or Overlap (they share a piece; no points are given).</summary>
         public SetComparisonResult Intersect(Curve curve, out IntersectionResultArray resultArray)
+        {
+            // no meeting points: no array (callers such as 015's BeamToColumnClass test the array for Nothing)
+            var r = IntersectPoints(curve, out resultArray);
+            if (resultArray.IsEmpty) resultArray = null;
+            return r;
+        }
+
+        private SetComparisonResult IntersectPoints(Curve curve, out IntersectionResultArray resultArray)
         {
             if (curve == null) throw new Exceptions.ArgumentNullException(nameof(curve));
             resultArray = new IntersectionResultArray();

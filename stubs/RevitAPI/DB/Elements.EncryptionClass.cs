@@ -242,7 +242,8 @@ namespace Autodesk.Revit.DB
 
     // ---------------------------------------------------------------- family parameters
     public enum BuiltInParameterGroup { INVALID = -1, PG_IDENTITY_DATA, PG_ADSK_MODEL_PROPERTIES, PG_ELECTRICAL_CIRCUITING,  // the others: 052
-        PG_GEOMETRY = -5000101 }  // 036: SubstructureForm reads its families' size parameters by -5000101 where RoadCommonClass names PG_GEOMETRY
+        PG_GEOMETRY = -5000101,  // 036: SubstructureForm reads its families' size parameters by -5000101 where RoadCommonClass names PG_GEOMETRY
+        PG_CONSTRUCTION = -5904101 }  // 041
 
     public partial class FamilyParameter
     {

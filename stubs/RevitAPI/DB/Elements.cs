@@ -87,8 +87,11 @@ namespace Autodesk.Revit.DB
 
     public partial class ElementType : Element
     {
-        internal ElementType(BuiltInCategory category) : base(category) =>
+        internal ElementType(BuiltInCategory category) : base(category)
+        {
             AddBuiltIn(BuiltInParameter.SYMBOL_FAMILY_NAME_PARAM, StorageType.String, ParameterType.Text, "", readOnly: true, get: () => FamilyName);
+            AddBuiltIn(BuiltInParameter.ELEM_FAMILY_PARAM, StorageType.String, ParameterType.Text, "", readOnly: true, get: () => FamilyName);
+        }
 
         /// <summary>A copy of this type, with its parameters, under a new name.</summary>
         public ElementType Duplicate(string name)

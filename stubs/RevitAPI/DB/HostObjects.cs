@@ -82,8 +82,11 @@ namespace Autodesk.Revit.DB
     public partial class FloorType : HostObjAttributes
     {
         internal FloorType() : base(BuiltInCategory.OST_Floors) { BindParameters(); }
-        internal override void BindParameters() =>
+        internal override void BindParameters()
+        {
             AddBuiltIn(BuiltInParameter.FLOOR_ATTR_DEFAULT_THICKNESS_PARAM, StorageType.Double, ParameterType.Length, 0.0);
+            AddBuiltIn(BuiltInParameter.FLOOR_ATTR_MATERIAL_PARAM, StorageType.ElementId, ParameterType.Invalid, ElementId.InvalidElementId);
+        }
         internal bool IsFoundationSlab;
     }
 

@@ -23,7 +23,8 @@ Namespace DalvonoTests
         Public ReadOnly Cad As CadCore
         Public ReadOnly Db As SqlDB.DbClass
 
-        Public Sub New()
+        ''' <param name="prepare">runs on the project database before the program opens it (a project saved earlier)</param>
+        Public Sub New(Optional prepare As Action(Of SqlDB.DbClass) = Nothing)
             SysPath = Path.Combine(Path.GetTempPath(), "dalvono-" & Guid.NewGuid().ToString("N"))
             ' the files as the program ships them (081's data\default): the test exe's own folder also serves the
             ' installation add-in, whose Data\Default holds other databases of the same names
@@ -49,6 +50,7 @@ Namespace DalvonoTests
                 For i As Integer = 0 To 3
                     Exec(made, "insert into prj_paper (id, pid, layerfrom, layerto, name, code, memo) values (" & (i + 1) & ", " & i & ", 1, 1, '" & papers(i) & "', '', '')")
                 Next
+                If prepare IsNot Nothing Then prepare(made)
             made.Dispose()
 
             DALVONO.PubProc.SysPath = SysPath
@@ -109,7 +111,7 @@ Namespace DalvonoTests
             Return GetType(DALVONO.MainForm).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).Invoke(Main, args)
         End Function
 
-        Private Shared Sub Exec(db As SqlDB.DbClass, sql As String)
+        Public Shared Sub Exec(db As SqlDB.DbClass, sql As String)
             db.SqlParameters.Clear()
             Assert.That(db.ExecSQLPara(sql, True, ""), [Is].True, sql)
         End Sub

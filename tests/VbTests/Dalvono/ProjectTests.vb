@@ -38,5 +38,83 @@ Namespace DalvonoTests
                 Assert.That(watcher.Texts, [Is].Empty)
             End Using
         End Sub
+
+        <Test>
+        Public Sub OpeningAnOlderProjectUpgradesItToTheProgramsVersion()
+            ' a project saved by the program at version 0241: without the tables that later versions add, with the
+            ' beam-end conditions its 工程设置 saved
+            Using watcher As New MessageBoxWatcher(),
+                  p As New DalvonoProject(Sub(db)
+                                              DalvonoProject.Exec(db, "update prj_project set no='0241', name='楼1'")
+                                              DalvonoProject.Exec(db, "insert into prj_cpt_GirderTJ (hntqd, xs, pj, bjcs) values (30, 1.5, 45, 0)")
+                                              For Each added As String In {"lay_Param", "prj_cpt_TQD2", "sys_tipmsg"}
+                                                  DalvonoProject.Exec(db, "drop table " & added)
+                                              Next
+                                          End Sub)
+                ' opening it runs every upgrade step from 0241 up to the program's 0267 (ProjectSJClass)
+                Assert.That(DALVONO.PubProc.g_lastMainFile, [Is].EqualTo(p.ProjectFile))
+                Dim project As DataRow = p.Rows("select no, name from prj_project")(0)
+                Assert.That({CStr(project("no")), CStr(project("name"))}, [Is].EqualTo({"0267", "楼1"}))
+                Dim girder As DataRow = p.Rows("select hntqd, xs, pj, bjcs from prj_cpt_GirderTJ")(0)
+                Assert.That({CDbl(girder("hntqd")), CDbl(girder("xs")), CDbl(girder("pj")), CDbl(girder("bjcs"))}, [Is].EqualTo({30, 1.5, 45, 500}))
+                ' the steps' rows: the 门联窗 layer, its class's layers and properties, the 腰线 layer, the concrete grades
+                Assert.That(p.Rows("select parentname, layername from prj_layer where id=77")(0).ItemArray, [Is].EqualTo({"门窗洞", "门窗洞"}))
+                Assert.That(p.Rows("select parentname from prj_layer where id=76")(0)(0), [Is].EqualTo("杂项"))
+                Assert.That(p.Rows("select pencode from prj_layer_sub where id=65")(0)(0), [Is].EqualTo(11))
+                Assert.That(p.Rows("select name, value, ispublic from pub_cpt_property where pid=66 and id=258")(0).ItemArray, [Is].EqualTo({"门宽(mm)", "800", 1}))
+                Assert.That(p.Rows("select fno from pub_class_fno where pid=66 order by fno").Cast(Of DataRow).Select(Function(r) CInt(r(0))), [Is].EqualTo({301, 302, 303}))
+                Assert.That(p.Rows("select type_value from prj_type_dict where id=116")(0)(0), [Is].EqualTo("随工程设置"))
+                Assert.That(p.Rows("select tqd from prj_cpt_TQD2 where cptclass='基础梁'")(0)(0), [Is].EqualTo("C30"))
+                Assert.That(watcher.Texts, [Is].Empty)
+            End Using
+        End Sub
+
+        <Test>
+        Public Sub SavingProjectSettingsWritesTheProjectAndItsBeamEndConditions()
+            ' the project's floors as 工程设置 saves them: floor 1 above the foundation floor (基础层), each with its
+            ' concrete grade
+            Using p As New DalvonoProject(Sub(db)
+                                              DalvonoProject.Exec(db, "update prj_floor set tqd='C30'")
+                                              DalvonoProject.Exec(db, "insert into prj_floor (floorNum, floorheight, ldm_height, tqd) values ('基础层', 1000, 0, 'C30')")
+                                          End Sub),
+                  watcher As New MessageBoxWatcher()
+                Dim failure As Exception = Nothing
+                ' Mono validates every child of a closing form (Form.WmClose → ValidateChildren), also the grids' hidden
+                ' cell editors (006 WGridComboBox) that no cell has opened, whose Validated then throws; .NET validates
+                ' only the active control. Anything else that the closing throws fails the test.
+                Dim closing As Threading.ThreadExceptionEventHandler =
+                    Sub(o, a)
+                        If Not (TypeOf a.Exception Is NullReferenceException AndAlso a.Exception.TargetSite.DeclaringType Is GetType(SolvoTixLib.WGridComboBox)) Then failure = a.Exception
+                    End Sub
+                AddHandler Application.ThreadException, closing
+                Using t = DalvonoProject.Answer(Of DALVONO.FormProj)(
+                    Sub(f)
+                        ' 工程设置: a new name, the beam-end conditions (梁头计算条件), then 保存
+                        f.txtGCMC.Text = "楼2"
+                        f.txtSWBG.Text = "-300"
+                        f.txtZRBG.Text = "-450"
+                        f.txthntqd.Text = "30"
+                        f.txtxs.Text = "1.5"
+                        f.txtpj.Text = "45"
+                        f.txtbjcs.Text = "500"
+                        Try
+                            f.btnSave.PerformClick()
+                        Catch ex As Exception
+                            failure = ex
+                        End Try
+                        ' a check that refused leaves the dialog open
+                        If Not f.IsDisposed Then f.DialogResult = DialogResult.Cancel
+                    End Sub)
+                    p.Main.mniProjInfo.PerformClick()
+                End Using
+                RemoveHandler Application.ThreadException, closing
+                Assert.That(failure, [Is].Null)
+                Assert.That(watcher.Texts, [Is].Empty)
+                Dim project As DataRow = p.Rows("select name, swsj_height, zrsj_height, IsStudy from prj_project")(0)
+                Assert.That({CStr(project("name")), CDbl(project("swsj_height")), CDbl(project("zrsj_height")), CInt(project("IsStudy"))}, [Is].EqualTo({"楼2", -300, -450, 0}))
+                Dim girder As DataRow = p.Rows("select hntqd, xs, pj, bjcs from prj_cpt_GirderTJ")(0)
+                Assert.That({CDbl(girder("hntqd")), CDbl(girder("xs")), CDbl(girder("pj")), CDbl(girder("bjcs"))}, [Is].EqualTo({30, 1.5, 45, 500}))
+            End Using
+        End Sub
     End Class
 End Namespace

@@ -23,7 +23,9 @@ Public Class RebarSettingsTests
         "create table ins_cpt_item_rebar_lab (id int, name nvarchar(100), caption nvarchar(100), value nvarchar(100))",
         "create table gj_calcPrecision (id nvarchar(10), name nvarchar(100), value nvarchar(100))",
         "create table pub_cpt_GridSetting (className nvarchar(50), defaultName nvarchar(200), canName nvarchar(200))",
-        "create table tbl_category_sort_rules (Id nvarchar(50), 名称 nvarchar(50), [Key] nvarchar(200))"}
+        "create table tbl_category_sort_rules (Id nvarchar(50), 名称 nvarchar(50), [Key] nvarchar(200))",
+        "create table ins_cpt_item_rebar_dcjtcd (id int, name nvarchar(200), caption nvarchar(100), value nvarchar(100))",
+        "create table ins_cpt_item_rebar_proportion (id int, name nvarchar(50), value nvarchar(50), classify int)"}
 
     ''' <summary>The document of the open project, as the host part makes it (027 CalculateDocument); no model is open.</summary>
     Friend Class ProjectDocument
@@ -382,6 +384,47 @@ Public Class RebarSettingsTests
             Assert.That(Rows("select defaultName from pub_cpt_GridSetting")(0)(0), [Is].EqualTo("框架柱"))
             Assert.That(Part(Of Label)(page, "Label1").Text, [Is].EqualTo("梁的支座"))
             Assert.That(boxes.Texts, [Is].Empty)
+        End Using
+    End Sub
+    ''' <summary>
+    ''' 定尺长度: the cut-length page shows the file's diameter ranges with the project's common cut length (钢筋参数 dccd)
+    ''' until the project keeps its own; a range is checked against the diameters of its own group of the rebar standard
+    ''' (冷轧带肋: group 2), an edit rewrites the project's table, and the next load shows the kept values.
+    ''' </summary>
+    <Test>
+    Public Sub KCutLengthsAreCheckedByTheirGroupsDiametersAndKeptByTheProject()
+        Dim groups As String() = {"HPB235,HPB300", "HRB335,HRB335E,HRBF335,HRBF335E", "HRB400,HRB400E,HRBF400,HRBF400E,RRB400,HRB500,HRB500E,HRBF500,HRBF500E", "冷轧带肋钢筋", "冷轧扭钢筋"}
+        Dim row = Function(caption As String) "<Params>" & String.Concat(groups.Select(Function(g) "<Param Name=""" & g & """ Caption=""" & caption & """ default=""6~10"" CD=""8000""/>")) & "</Params>"
+        WriteConfig("定尺长度.xml", "<root Describe=""定尺长度""><criterion>" & row("直螺纹") & row("绑扎") & "</criterion></root>")
+        WriteConfig("钢筋参数.xml", "<root><Param Name=""dccd"" Caption=""定尺长度"" default=""9000""/></root>")
+        WriteConfig("钢筋比重.xml", "<root><Params Classify=""1""><Param Name=""6"" default=""0.222""/><Param Name=""32"" default=""6.31""/><Param Name=""10"" default=""0.617""/></Params>" &
+            "<Params Classify=""2""><Param Name=""4"" default=""0.099""/><Param Name=""12"" default=""0.888""/></Params></root>")
+
+        Using host As New Form, boxes As New MessageBoxWatcher
+            Dim page As New RebarUseControl.CutLengthsForm
+            host.Controls.Add(page)
+            host.Show()
+            Dim view = Part(Of DevExpress.XtraGrid.Views.BandedGrid.BandedGridView)(page, "BandedGridView1")
+            Dim table As DataTable = CType(Part(Of DevExpress.XtraGrid.GridControl)(page, "GridControl1").DataSource, DataTable)
+            Assert.That(table.Rows.Cast(Of DataRow).Select(Function(r) r("钢筋类型").ToString), [Is].EqualTo({"直螺纹", "绑扎"}))
+            Assert.That({table.Rows(1)("冷轧扭钢筋直径范围"), table.Rows(1)("冷轧扭钢筋长度")}, [Is].EqualTo({"6~10", "9000"}), "the project's common cut length")
+
+            view.SetRowCellValue(1, "HPB235,HPB300直径范围", "4~10")
+            Assert.That(table.Rows(1)("HPB235,HPB300直径范围"), [Is].EqualTo("6~10"), "ordinary bars begin at 6")
+            Assert.That(boxes.Texts, [Is].EqualTo({"直径不不能小于6！"}))
+            view.SetRowCellValue(0, "冷轧带肋钢筋直径范围", "4~12")
+            Assert.That(boxes.Texts.Count, [Is].EqualTo(1), "cold-rolled ribbed bars by their own diameters")
+            Dim saved = Rows("select name, caption, value from ins_cpt_item_rebar_dcjtcd order by id").Cast(Of DataRow).ToList()
+            Assert.That(saved.Count, [Is].EqualTo(10))
+            Assert.That({saved(3)("name"), saved(3)("caption"), saved(3)("value")}, [Is].EqualTo({"冷轧带肋钢筋_直螺纹", "4~12", "9000"}))
+        End Using
+
+        Using host As New Form
+            Dim page As New RebarUseControl.CutLengthsForm
+            host.Controls.Add(page)
+            host.Show()
+            Dim table As DataTable = CType(Part(Of DevExpress.XtraGrid.GridControl)(page, "GridControl1").DataSource, DataTable)
+            Assert.That({table.Rows(0)("冷轧带肋钢筋直径范围"), table.Rows(1)("冷轧带肋钢筋直径范围")}, [Is].EqualTo({"4~12", "6~10"}))
         End Using
     End Sub
 End Class

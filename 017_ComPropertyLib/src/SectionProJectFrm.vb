@@ -20,6 +20,8 @@ Public Class SectionProJectFrm
     Dim m_TypeIdColl As Collection
     Public m_Handler As SectionPro
     Public m_ExEvent As ExternalEvent
+    ''' <summary>The stage types (土建/安装) that the opening command offers; the handler hands them to AscriptionProjectFrm.</summary>
+    Public types As New List(Of String)
     Public Sub init(ByVal doc As Document)
         m_Handler = New SectionPro
         m_ExEvent = ExternalEvent.Create(m_Handler)
@@ -35,6 +37,7 @@ Public Class SectionProJectFrm
         ' a command name on the handler and raises the external event. Revit runs the handler
         ' later, not during this call.
         m_Handler.m_TypeIdColl = New Collection
+        m_Handler.specialtyTypes = types
         m_bCellValueChangedMsg = True
         m_Handler.m_bCellValueChangedMsg = True
         m_Handler.m_Command = "UpdateTypeGrid"
