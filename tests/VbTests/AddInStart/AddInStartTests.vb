@@ -86,14 +86,14 @@ Public Class AddInStartTests
         Assert.That(window.Ribbon.TabPages.Cast(Of TabPage)().Select(Function(p) p.Text),
                     [Is].EqualTo({"项目", "土建建模", "安装建模", "钢筋", "图纸", "道路桥梁"}))
         Assert.That(Page("项目").Controls(0).Controls.Cast(Of GroupBox)().Select(Function(b) b.Text),
-                    [Is].EqualTo({"项目数据", "工程设置", "构件属性", "族库", "帮助"}))
+                    [Is].EqualTo({"项目数据", "工程设置", "构件属性", "族库", "帮助", "其他"}))
         ' a button runs <AssemblyName>.<ClassName> from the add-in's folder; "/" in a text breaks the line
         Dim update = CType(Items("项目", "项目数据")(0).Tag, PushButton)
         Assert.That(update.ItemText, [Is].EqualTo("数据库" & vbCrLf & "重新连接"))
         Assert.That(update.ClassName, [Is].EqualTo("UIClassIxrevik.UpdateConnectionClass"))
         Assert.That(update.AssemblyName, [Is].EqualTo(addInFolder & "\UIClassIxrevik.dll"))
         ' stacked items, pull-down and split buttons
-        Assert.That(Items("项目", "工程设置").Select(Function(i) i.Name), [Is].EqualTo({"NewFormProj", "NewFormProj2", "NewGDFormProj"}))
+        Assert.That(Items("项目", "工程设置").Select(Function(i) i.Name), [Is].EqualTo({"NewFormProj", "NewFormProj2", "NewGDFormProj", "AZSetSectionProject", "SetSectionProject", "TJSetSectionProject"}))
         Dim manuals = CType(Items("项目", "帮助")(0), ToolStripDropDownButton)
         Assert.That(manuals.DropDownItems.Count, [Is].EqualTo(6))
         Assert.That(CType(Items("图纸", "尺寸标注")(0), ToolStripSplitButton).DropDownItems.Count, [Is].EqualTo(6))
