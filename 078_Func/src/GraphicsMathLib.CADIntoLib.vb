@@ -48,24 +48,31 @@ Namespace Global.GraphicsMathLib
             If kept.Count > 0 Then UnionObjs = kept.ToArray()
         End Sub
 
-        ''' <summary>
-        ''' The smallest closed areas that the outlines of the blocks make, cut where they cross, each with a point inside
-        ''' it and outside the other areas; False when they close none.
-        ''' </summary>
-        Friend Shared Function CloseFaces(ByVal objs() As GraphicsBlock, ByRef faces As List(Of UnionBlock), ByRef inner As List(Of PointDouble)) As Boolean
+        ''' <summary>All the closed areas that the outlines of the blocks make, cut where they cross; none when they close none.</summary>
+        Public Shared Function ClosedAreas(ByVal objs() As GraphicsBlock) As List(Of UnionBlock)
+            Dim all As New List(Of UnionBlock)
             Dim data As New GraphicsBlockDataClass
             data.DrawObj(objs)
             Dim closeObj As New CloseClassNew
             closeObj.SetData(data.Tkeylist, data.BlockInfoDic)
             Dim ps() As Collection = Nothing
             closeObj.GetAllClose(ps)
-            If ps Is Nothing Then Return False
-            Dim all As New List(Of UnionBlock)
+            If ps Is Nothing Then Return all
             For Each p As Collection In ps
                 Dim u As UnionBlock = Nothing
                 closeObj.UnionPsToUnion(p, u)
                 If u IsNot Nothing Then all.Add(u)
             Next
+            Return all
+        End Function
+
+        ''' <summary>
+        ''' The smallest closed areas that the outlines of the blocks make, cut where they cross, each with a point inside
+        ''' it and outside the other areas; False when they close none.
+        ''' </summary>
+        Friend Shared Function CloseFaces(ByVal objs() As GraphicsBlock, ByRef faces As List(Of UnionBlock), ByRef inner As List(Of PointDouble)) As Boolean
+            Dim all As List(Of UnionBlock) = ClosedAreas(objs)
+            If all.Count = 0 Then Return False
             faces = New List(Of UnionBlock)
             inner = New List(Of PointDouble)
             For Each u As UnionBlock In all

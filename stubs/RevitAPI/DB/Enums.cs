@@ -11,7 +11,7 @@ namespace Autodesk.Revit.DB
         OST_StructuralColumns = -2001330,  // 015, 040, 056: -2001330 and -2000100 are the two column categories
         OST_Columns = -2000100,
         OST_Walls = -2000011,  // 015: UpdateTypeName and ChengeEex list walls by -2000011
-        OST_Floors = -2900002,
+        OST_Floors = -2000032,  // 015 (CutFloorEx, SBTGClass), 058, 068, 069 compare floors with -2000032
         OST_Roofs = -2900003,
         OST_Ceilings = -2900004,
         OST_Doors = -2900005,
