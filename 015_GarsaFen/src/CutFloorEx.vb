@@ -162,7 +162,7 @@ Public Class CutFloorEx
                 alleles.AddRange(elements)
 
             Next
-            Dim pgb As New FuncIxreVik.ProgressClass1
+            Dim pgb As New FuncIxreVik.ProgressFormClass
             pgb.StartProgress("板处理中！")
             If alleles.Count > 0 Then
                 Dim deleteeles As New List(Of ElementId)
