@@ -33,8 +33,8 @@ Public Class EntityHeightSettingForm
     Private Sub gcHeightAnalysis_DoubleClick(sender As Object, e As EventArgs) Handles gcHeightAnalysis.DoubleClick
         ' Model changes are not made here. This form is set as the handler's target object and the
         ' handler is raised.
-        PubModule.m_RevitHandler.mIObj = Me
-        PubModule.m_RevitHandler.EventRaise("")
+        FuncIxreVik.PubModule.m_RevitHandler.mIObj = Me
+        FuncIxreVik.PubModule.m_RevitHandler.EventRaise("")
 
     End Sub
     Private Sub btnOk_Click(sender As Object, e As EventArgs) Handles btnOk.Click

@@ -17,7 +17,7 @@ Public Class MultiSelectExecute
         ' Initialisation runs on every call, before the form is built.
         CommInit.InitIncludeFuncAndProperty(commandData, New Init())
         RevitDevHelper.ExterEventHandler.Register()
-        WelreMex.App.RvtData.InitData(commandData)
+        RevitDevHelper.App.RvtData.InitData(commandData)
         doc = commandData.Application.ActiveUIDocument.Document
         Dim frm As New MultiSelectForm(doc)
         Dim frms = System.Windows.Forms.Application.OpenForms

@@ -12,4 +12,17 @@ Public Module PubModule
     Public m_commandData As ExternalCommandData = Nothing
     Public m_app As Autodesk.Revit.ApplicationServices.Application = Nothing
 
+    ''' <summary>The document the user works in (净高分析报告 shows a double-clicked row there).</summary>
+    Public ReadOnly Property CurUIDoc As UIDocument
+        Get
+            Return New UIApplication(m_app).ActiveUIDocument
+        End Get
+    End Property
+
+    Public ReadOnly Property CurDoc As Document
+        Get
+            Return CurUIDoc.Document
+        End Get
+    End Property
+
 End Module

@@ -71,7 +71,7 @@ Public Class LayeredPileFoundation
                     If ele Is Nothing OrElse Not ele.IsValidObject Then
                         Continue For
                     End If
-                    Dim para = ele.Parameter(name)
+                    Dim para = ele.Parameter(CType(name, BuiltInParameter))
                     If para Is Nothing Then
                         Continue For
                     End If
@@ -89,7 +89,7 @@ Public Class LayeredPileFoundation
                     If NameOfRockSoil IsNot Nothing AndAlso NameOfRockSoil.AsString() = "" AndAlso LayerNumber IsNot Nothing AndAlso LayerNumber.AsString() = "" Then
                         Dim BaseData = pForm.PoleDataDic(para.AsString())
                         Dim LastBottomDepth As Double = 0
-                        For Each data In BaseData
+                        For Each data As GdcDataClass In BaseData
                             ' The segment length passed is the distance between consecutive bottom
                             ' depths. For example, bottom depths 3, 8 and 15 give 3, 5 and 7.
                             ' BaseData must be in increasing depth order, and LastBottomDepth is
@@ -98,11 +98,11 @@ Public Class LayeredPileFoundation
                             LastBottomDepth = data.BottomDepth
                             Dim NameOfRockSoilParam As Parameter = RevitVersionClass.GetElemParameter(oElement, ResourceStrings.StringTable.GetString(2630))
                             If NameOfRockSoilParam IsNot Nothing Then
-                                Dim failID = oElement.Parameter(NameOfRockSoilParam.Id.IntegerValue).Set(data.NameOfRockSoil)
+                                Dim failID = oElement.Parameter(CType(NameOfRockSoilParam.Id.IntegerValue, BuiltInParameter)).Set(data.NameOfRockSoil)
                             End If
                             Dim LayerNumberParam As Parameter = RevitVersionClass.GetElemParameter(oElement, ResourceStrings.StringTable.GetString(2642))
                             If LayerNumberParam IsNot Nothing Then
-                                Dim failID = oElement.Parameter(LayerNumberParam.Id.IntegerValue).Set(data.LayerNumber)
+                                Dim failID = oElement.Parameter(CType(LayerNumberParam.Id.IntegerValue, BuiltInParameter)).Set(data.LayerNumber)
                             End If
                             ' The colour key is the rock/soil name joined directly to the layer
                             ' number. With no match the segment keeps its colour; with duplicates
@@ -155,7 +155,7 @@ Public Class LayeredPileFoundation
         For i As Integer = 0 To data.prow.Count - 1
             Dim dy As Parameter = RevitVersionClass.GetElemParameter(ele, data.prow(i).HeadStr)
             If dy IsNot Nothing Then
-                Dim failID = ele.Parameter(dy.Id.IntegerValue).Set(data.prow(i).CellValue)
+                Dim failID = ele.Parameter(CType(dy.Id.IntegerValue, BuiltInParameter)).Set(data.prow(i).CellValue)
             End If
         Next
     End Sub
@@ -181,7 +181,7 @@ Public Class LayeredPileFoundation
                     If ele Is Nothing OrElse Not ele.IsValidObject Then
                         Continue For
                     End If
-                    Dim para = ele.Parameter(name)
+                    Dim para = ele.Parameter(CType(name, BuiltInParameter))
                     If para Is Nothing Then
                         Continue For
                     End If

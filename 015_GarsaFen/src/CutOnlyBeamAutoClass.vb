@@ -315,7 +315,7 @@ Public Class CutOnlyBeamAutoClass
 
         For Each c_new As Curve In ls_new
             '获取新线的中点
-            Dim new_pt As XYZ = GetCenterPtForCurve(c_new)
+            Dim new_pt As XYZ = GeometryMath.GetCenterPtForCurve(c_new)
             Dim b_old As Boolean = True
             For Each b_item As Curve In linesBeam
                 '如果有一个线对的中点
@@ -397,7 +397,7 @@ Public Class CutOnlyBeamAutoClass
         Dim bInPlace As List(Of Curve) = New List(Of Curve)()
         Dim bInFloor As List(Of Curve) = New List(Of Curve)()
         For Each c As Curve In ls
-            Dim centerPoint As XYZ = GetCenterPtForCurve(c)
+            Dim centerPoint As XYZ = GeometryMath.GetCenterPtForCurve(c)
             Dim bIn As Boolean = True
             For Each cArr As CurveArray In listFloors
                 ' A piece is supported when its midpoint lies inside any floor outline.

@@ -135,8 +135,8 @@ Partial Public Class Decorate
 
         ' These vertical lines join matching ends of the bottom and top outlines, closing the
         ' four-sided outline.
-        Dim lowCurve1 As Curve = CreateLine(LowZ.GetEndPoint(0), HigZ.GetEndPoint(0))
-        Dim lowCurve2 As Curve = CreateLine(LowZ.GetEndPoint(1), HigZ.GetEndPoint(1))
+        Dim lowCurve1 As Curve = GeometryClass.CreateLine(LowZ.GetEndPoint(0), HigZ.GetEndPoint(0))
+        Dim lowCurve2 As Curve = GeometryClass.CreateLine(LowZ.GetEndPoint(1), HigZ.GetEndPoint(1))
 
 
         '再创建一个放样线集合

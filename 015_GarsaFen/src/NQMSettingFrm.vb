@@ -149,7 +149,7 @@ Public Class NQMSettingFrm
                 For Each col In colRoom
                     Dim roomElem As Room = col.Item(1)
                     Dim tn As New TreeNode
-                    tn.Tag = roomElem.Id.IntegerValue
+                    tn.Tag = roomElem.Parameter(BuiltInParameter.ROOM_NAME).AsString
                     tn.Text = roomElem.Parameter(BuiltInParameter.ROOM_NAME).AsString & "(" & col.Count.ToString & ")"
                     roomNode.Nodes.Add(tn)
                 Next

@@ -130,7 +130,7 @@ Public Class PickFaceEx
                     If fType.Category.Id = Category.GetCategory(m_activeDoc, BuiltInCategory.OST_StructuralFoundation).Id Then
                         newFloor = NewFoundationSlab(m_activeDoc, tempArr, fType, lvl, False, XYZ.BasisZ)
                     Else
-                        newFloor = NewFloor(m_activeDoc, tempArr, fType, lvl, False)
+                        newFloor = RevitVersionClass.NewFloor(m_activeDoc, tempArr, fType, lvl, False)
                     End If
 
                     ' Shape points at each boundary start point tilt the flat slab onto the sloped
@@ -157,7 +157,7 @@ Public Class PickFaceEx
                     If fType.Category.Id = Category.GetCategory(m_activeDoc, BuiltInCategory.OST_StructuralFoundation).Id Then
                         newFloor = NewFoundationSlab(m_activeDoc, floorArr, fType, lvl, False, p.ComputeNormal(New UV(0.5, 0.5)))
                     Else
-                        newFloor = NewFloor(m_activeDoc, floorArr, fType, lvl, False)
+                        newFloor = RevitVersionClass.NewFloor(m_activeDoc, floorArr, fType, lvl, False)
                     End If
                     ' 获取楼板厚度调整底标高
                     Dim slabTh As Double = floorArr(0).GetEndPoint(0).Z - lvl.Elevation

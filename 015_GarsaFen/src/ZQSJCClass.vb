@@ -572,7 +572,7 @@ Public Class ZQSJCClass
                 GeometryClass.GetPmCurveArrFromFloor(m_activeDoc, m_app, base, selectEdgeArr)
             Else
 
-                Dim newedgeArr As EdgeArray = GeometryClass.GetPmEdgeArrFromInstance(m_activeDoc, m_app, base, , 1)
+                Dim newedgeArr As EdgeArray = GeometryClass.GetPmEdgeArrFromInstance(m_activeDoc, m_app, base, 1)
                 selectEdgeArr = GeometryClass.EdgeArrToCurveArr(newedgeArr)
             End If
             t.RollBack()

@@ -31,8 +31,6 @@ Imports DevExpress.XtraTreeList.Data
 Partial Public Class ChaKanReportForm
     Inherits System.Windows.Forms.Form
 
-    Private Property tlCSQD_auto As DevExpress.XtraTreeList.TreeList
-    Private Property ItemTree As DevExpress.XtraTreeList.TreeList
 
     ''' <summary>
     ''' With bn True, the report always goes to level 5. Otherwise GetLevel of the visible tree

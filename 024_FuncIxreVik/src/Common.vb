@@ -43,6 +43,12 @@ Public Enum EnumButtonType
     车道关闭 = FormClose
     ZDYCloss = FreeForm '绘制区域 (AreaDraw) closes; the last alias names the last member, so one added below follows it
     InspectList '核查列表 (069 InspectForm): the check list asks for its list again after a model change
+    cut = FreeForm '区域分割 (069 LaneCut) closes
+    AreaMerge = FreeForm '区域合并 (069 AreaMerge) closes
+    Cache = FormClose '069 TableChangeForm closes with no conversion form linked: the handler saves the cache and lets it go
+    CadChangeRevit = ZH '069 TableChangeForm: convert the table's rows
+    TableAdd = OnePickBox '069 TableChangeForm: pick one more table area
+    ' (a new action added below these aliases needs an explicit value after InspectList's)
 End Enum
 
 ''' <summary>
@@ -66,6 +72,10 @@ Public Enum FormType
     ParkingChange = ParkingForm '069 ParkingChange
     车道 = 12 '069 LaneChange
     ZDY = 13 '069 AreaDraw
+    FilledCut = 14 '069 LaneCut
+    AreaMerge = 15 '069 AreaMerge
+    WallChange = WallSetForm '069 Command: wall conversion, and the parking, lane and area commands record it too
+    ButtonForConcreteWallTable = TableForm '069 Command: the concrete wall table (ConcreteWallTableFrm)
 End Enum
 
 Public Structure AxesArcType

@@ -80,7 +80,7 @@ Public Class CenterElemClass
 
     Private Sub SetSelect()
         If m_iselem Then
-            Call RevitClass.CenterInView(m_uidoc, doc.GetElement(selectElems(0)), 0)
+            Call GeometryClass.CenterInView(m_uidoc, doc.GetElement(selectElems(0)), 0)
         Else
             Call RevitVersionClass.SetSelectElemIds(m_uidoc, selectElems)
         End If

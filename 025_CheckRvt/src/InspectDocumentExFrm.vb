@@ -286,7 +286,7 @@ Public Class InspectDocumentExFrm
         ' Unjoining runs before joining, and both run before element collection.
         If m_IsUnJoin AndAlso isJion Then
             prg.SetProgress("碰撞检查", 0)
-            inspectClass.UnjoinAllGeometry(doc)
+            inspectClass.UnjoinAllGeometry(doc, New FilteredElementCollector(doc).WhereElementIsNotElementType().ToList())
         End If
 
         If m_IsJoin AndAlso isJion Then
@@ -305,7 +305,7 @@ Public Class InspectDocumentExFrm
                 Dim nowFloor As Element = Nothing
                 Dim topFloor As Element = Nothing
                 nowFloor = RevitFloorClass.GetLastFloorLevel(doc, selectLevel)
-                topFloor = RevitFloorClass.GetNextFloorLevel(doc, selectLevel, Nothing)
+                topFloor = RevitFloorClass.GetNextFloorLevel(doc, selectLevel, CType(Nothing, List(Of Element)))
                 ' Elevations are converted from feet to millimetres and kept as whole numbers.
                 Dim nowFloorE As Integer = RevitVersionClass.GetElemParameter(nowFloor, "标高").AsDouble * 304.8
                 Dim topFloorE As Integer = RevitVersionClass.GetElemParameter(topFloor, "标高").AsDouble * 304.8
@@ -653,8 +653,8 @@ Public Class InspectDocumentExFrm
     Public Function PtOnCurve_2D(pt As XYZ, curve As Curve) As Boolean
         Dim plane = RevitVersionClass.NewPlane(XYZ.BasisZ, New XYZ(0, 0, 0))
         Dim projectPt As XYZ = New XYZ(pt.X, pt.Y, 0)
-        Dim projectCurve = GeometryOperation.CurveToPlane(curve, plane)
-        Return InspectClass.PtOnCurve(projectPt, projectCurve)
+        Dim projectCurve = GeometryMath.CurveToPlane(curve, plane)
+        Return GeometryMath.PtOnCurve(projectPt, projectCurve)
     End Function
 
     Private Sub elemIntoJC(prg As ProgressClass)

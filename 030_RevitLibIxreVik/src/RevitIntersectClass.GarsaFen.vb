@@ -60,6 +60,14 @@ Partial Public Class RevitIntersectClass
     End Function
 
     ''' <summary>
+    ''' The same for the elements of the class and category that the view shows.
+    ''' </summary>
+    Public Shared Function GetElementByInteserct(ByVal doc As Document, ByVal viewId As ElementId, ByVal elemType As Type, ByVal category As BuiltInCategory, ByVal solid As Solid, ByRef Elems As IList(Of Element)) As Boolean
+        Elems = IntersectingElements(doc, solid, New FilteredElementCollector(doc, viewId).ToElementIds(), elemType, category)
+        Return Elems.Count > 0
+    End Function
+
+    ''' <summary>
     ''' 获取包围盒内的元素: the ids of the model's elements (not types) whose bounding box meets the box.
     ''' </summary>
     Public Shared Function GetElementIdByBox(ByVal doc As Document, ByVal Box As BoundingBoxXYZ) As List(Of ElementId)

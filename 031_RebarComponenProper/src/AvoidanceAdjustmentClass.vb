@@ -8,7 +8,7 @@ Imports RevitLib
 Imports RevitGeometryLib.GeometryGraphy
 Imports RevitGeometryLib.GeometryOperation
 
-Imports Rebaro = RevitLib.RevitDBOClass
+Imports Rebaro = RevitLibIxreVik.RevitDBOClass
 
 Imports System.Math
 

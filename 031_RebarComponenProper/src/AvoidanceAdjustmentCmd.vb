@@ -20,7 +20,7 @@ Public Class AvoidanceAdjustmentCmd
     ''' </summary>
     Public Function Execute(commandData As ExternalCommandData, ByRef message As String, elements As ElementSet) As Result Implements IExternalCommand.Execute
 
-        Func.WriteLogText("点击【避让调整】")
+        LogTextClass.WriteLogText("点击【避让调整】")
 
 
         Call InitRebarFuncCommandData(commandData)

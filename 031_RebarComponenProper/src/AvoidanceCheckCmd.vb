@@ -22,7 +22,7 @@ Public Class AvoidanceCheckCmd
     Public Function Execute(commandData As ExternalCommandData, ByRef message As String, elements As ElementSet) As Result Implements IExternalCommand.Execute
 
 
-        Func.WriteLogText("点击【避让检查】")
+        LogTextClass.WriteLogText("点击【避让检查】")
         '初始化CommandData
         Call InitRebarFuncCommandData(commandData)
 

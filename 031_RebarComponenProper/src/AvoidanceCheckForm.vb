@@ -44,7 +44,7 @@ Public Class AvoidanceCheckForm
         Next
         tsc.Commit()
         frm.m_UIdoc = UIdoc
-        frm.Show(System.Windows.Forms.Control.FromHandle(Func.PubModule.pub_handle))
+        frm.Show(System.Windows.Forms.Control.FromHandle(FuncIxreVik.PubModule.pub_handle))
 
     End Sub
     Private Sub AvoidanceCheckForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load

@@ -47,7 +47,7 @@ Public Class AvoidanceCheckReportClass
             Case AvoidanceCheckReportEnum.color
                 Dim sb As ElementId = Nothing
 
-                Dim ListElementFillPattern = New FilteredElementCollector(Global.Func.PubModule.doc).OfClass(GetType(FillPatternElement)).ToElements().ToList()
+                Dim ListElementFillPattern = New FilteredElementCollector(FuncIxreVik.PubModule.doc).OfClass(GetType(FillPatternElement)).ToElements().ToList()
 
                 ' The first fill pattern whose name contains the text is used. If none matches, sb
                 ' stays Nothing.
@@ -343,7 +343,7 @@ Public Class AvoidanceCheckReportClass
                     f.Init(ListCheckRebarClass)
 
                     ' The report window is owned by the main window handle, so it stays above it.
-                    f.Show(System.Windows.Forms.Control.FromHandle(Global.Func.PubModule.pub_handle))
+                    f.Show(System.Windows.Forms.Control.FromHandle(FuncIxreVik.PubModule.pub_handle))
                 Else
                     MsgBox("未查找到结果", MsgBoxStyle.OkOnly, "提示")
                 End If

@@ -20,7 +20,7 @@ Public Class BoardHaunchedCmd
     ''' Opens the slab chair window modeless, owned by the handle in pub_handle.
     ''' </summary>
     Public Function Execute(commandData As ExternalCommandData, ByRef message As String, elements As ElementSet) As Result Implements IExternalCommand.Execute
-        Func.WriteLogText("点击【板马凳】")
+        LogTextClass.WriteLogText("点击【板马凳】")
 
         Call InitRebarFuncCommandData(commandData)
 

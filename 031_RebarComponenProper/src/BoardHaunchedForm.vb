@@ -72,7 +72,7 @@ Public Class BoardHaunchedForm
 
     '加载族
     Private Sub LoadFamilySymbol()
-        Dim fss As List(Of Element) = New FilteredElementCollector(Func.PubModule.doc).OfClass(GetType(FamilySymbol)).ToElements
+        Dim fss As List(Of Element) = New FilteredElementCollector(FuncIxreVik.PubModule.doc).OfClass(GetType(FamilySymbol)).ToElements
         Me.fs = Nothing
         ' With ComboBox_JYXZ set to 加腋梁 and type C, this looks for "RB_板加腋梁加腋梁-C"; if several
         ' types share the name, the last one wins.
@@ -86,13 +86,13 @@ Public Class BoardHaunchedForm
 
         If Me.fs Is Nothing Then
 
-            Dim rebarTrans As New Transaction(Func.PubModule.doc, "Belberex:BoardHaunchedFS")
-            Dim rebarEntity As Entity = RevitLib.RevitDBOClass.GetEntity("板加腋布置", Func.PubModule.doc, Nothing, "")
+            Dim rebarTrans As New Transaction(FuncIxreVik.PubModule.doc, "Belberex:BoardHaunchedFS")
+            Dim rebarEntity As Entity = RevitLib.RevitDBOClass.GetEntity("板加腋布置", FuncIxreVik.PubModule.doc, Nothing, "")
             NewCustomRebarClass.TransactionStart(rebarTrans)
 
             ' The family named "RB_板加腋梁" plus ComboBox_JYXZ must already be loaded and must have
             ' at least one type to duplicate.
-            Dim fm1 As Family = CreateDetailElement.GetFamily(Func.PubModule.doc, "RB_板加腋梁" & Me.ComboBox_JYXZ.Text)
+            Dim fm1 As Family = CreateDetailElement.GetFamily(FuncIxreVik.PubModule.doc, "RB_板加腋梁" & Me.ComboBox_JYXZ.Text)
             Dim lst1 As List(Of Element) = RevitVersionClass.GetFamilySymbols(fm1)
             Me.fs = DirectCast(lst1(0), ElementType).Duplicate(symbolName)
             Me.fs.SetEntity(rebarEntity)
@@ -454,7 +454,7 @@ Public Class BoardHaunchedForm
     '获取构件类型
     Private Function FindFamilySymbol(ByVal side As String, ByVal length As Integer, ByVal width As Integer, ByVal height As Integer) As FamilySymbol
 
-        Dim components As List(Of Element) = New FilteredElementCollector(Func.PubModule.doc).OfCategory(BuiltInCategory.OST_StructConnections).OfClass(GetType(FamilySymbol)).ToElements
+        Dim components As List(Of Element) = New FilteredElementCollector(FuncIxreVik.PubModule.doc).OfCategory(BuiltInCategory.OST_StructConnections).OfClass(GetType(FamilySymbol)).ToElements
         For Each EnumberObj As Element In components
             ' Type names follow side-length x width x height. For example, C with 1500, 800 and
             ' 800 gives "RB_板加腋梁C-1500x800x800". Only structural connection types are searched.
@@ -462,7 +462,7 @@ Public Class BoardHaunchedForm
                 Return EnumberObj
             End If
         Next
-        Dim entity As Entity = RevitDBOClass.GetEntity("板加腋布置", Func.PubModule.doc, Nothing, "")
+        Dim entity As Entity = RevitDBOClass.GetEntity("板加腋布置", FuncIxreVik.PubModule.doc, Nothing, "")
         ' New sizes are duplicated from fs, so LoadFamilySymbol must have run first. This is only
         ' called inside an open transaction, which Duplicate needs.
         Dim fs2 As FamilySymbol = fs.Duplicate("RB_板加腋梁" & side & "-" & length & "x" & width & "x" & height)

@@ -20,7 +20,7 @@ Public Class CalcRevitReportFormClass
         If Not LockClass.WELSAVIOLockClass.GJCheckDog() Then
             Return Result.Failed
         End If
-        Func.LogTextClass.WriteLogText("Revit提量")
+        LogTextClass.WriteLogText("Revit提量")
         ' Only one report form at a time. A second call returns success without reading the
         ' model.
         If RebarPort.NewReport.IsOpen Then
@@ -46,7 +46,7 @@ Public Class CalcRevitReportFormClass
         Dim frm As System.Windows.Forms.Form = reportForm
         ControlHelper.FormTool.SetFormCurrentScreen(frm)
         reportForm = CType(frm, RebarPort.NewReport)
-        reportForm.Show(System.Windows.Forms.Control.FromHandle(Func.PubModule.pub_handle))
+        reportForm.Show(System.Windows.Forms.Control.FromHandle(FuncIxreVik.PubModule.pub_handle))
         Return result
     End Function
 
@@ -56,7 +56,7 @@ Public Class CalcRevitReportFormClass
     ''' left out.
     ''' </summary>
     Private Sub GetAreaInfo(cmd As RebarPort.Class1.EReportCmd, ByRef Reoib As Object)
-        Dim list As List(Of Element) = New FilteredElementCollector(Func.PubModule.doc).OfClass(GetType(FilledRegion)).WhereElementIsNotElementType().ToElements().ToList()
+        Dim list As List(Of Element) = New FilteredElementCollector(FuncIxreVik.PubModule.doc).OfClass(GetType(FilledRegion)).WhereElementIsNotElementType().ToElements().ToList()
         Dim dictionary As Dictionary(Of String, List(Of String)) = New Dictionary(Of String, List(Of String))()
         Dim list2 As List(Of RebarEngine.CalLevel) = New List(Of RebarEngine.CalLevel)()
         Dim list3 As List(Of String) = New List(Of String)()
@@ -70,7 +70,7 @@ Public Class CalcRevitReportFormClass
                     text = CStr(param.AsDouble() * 304.8 * 304.8 / 1000000.0)
                 End If
             Next
-            Dim properValue As String = RevitLib.RevitDBOClass.GetProperValue(item, Func.PubModule.doc, "构件编码")
+            Dim properValue As String = RevitLib.RevitDBOClass.GetProperValue(item, FuncIxreVik.PubModule.doc, "构件编码")
             If properValue Is Nothing Or properValue = "" Then
                 Continue For
             End If
@@ -80,9 +80,9 @@ Public Class CalcRevitReportFormClass
                 Continue For
             End If
             list3.Add(text)
-            Dim text2 As String = RevitLib.RevitDBOClass.GetProperValue(item, Func.PubModule.doc, "洞口后缀")
+            Dim text2 As String = RevitLib.RevitDBOClass.GetProperValue(item, FuncIxreVik.PubModule.doc, "洞口后缀")
             Dim s As String = ""
-            Dim elemFloorLevel As Level = RevitLib.RevitFloorClass.GetElemFloorLevel(Func.PubModule.doc, item)
+            Dim elemFloorLevel As Level = RevitLib.RevitFloorClass.GetElemFloorLevel(FuncIxreVik.PubModule.doc, item)
             ' Elevation is in feet, so multiplying by 304.8 gives millimetres; for example, 3
             ' ft gives 914.4.
             s = CStr(elemFloorLevel.Elevation * 304.8)

@@ -19,7 +19,7 @@ Public Class ChangeLengthCmd
         End If
         ' init must come first, because ChangeLengthClass.form is used on the next line.
         ChangeLengthClass.init(commandData)
-        ChangeLengthClass.form.Show(System.Windows.Forms.Control.FromHandle(Func.PubModule.pub_handle))
+        ChangeLengthClass.form.Show(System.Windows.Forms.Control.FromHandle(FuncIxreVik.PubModule.pub_handle))
 
         Return Result.Succeeded
     End Function

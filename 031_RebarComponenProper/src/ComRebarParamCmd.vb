@@ -32,7 +32,7 @@ Public Class ComRebarParamCmd
                             elements As Autodesk.Revit.DB.ElementSet) As Autodesk.Revit.UI.Result Implements IExternalCommand.Execute
         ' When the check fails, the command returns Failed before anything is logged or any dialog
         ' opens.
-        If Not WELSAVIOLockClass.GJCheckDog() Then
+        If Not LockClass.WELSAVIOLockClass.GJCheckDog() Then
             Return Autodesk.Revit.UI.Result.Failed
         End If
         LogTextClass.WriteLogText("锚固长度命令")

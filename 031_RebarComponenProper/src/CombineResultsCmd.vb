@@ -28,7 +28,7 @@ Public Class CombineResultsCmd
         End If
 
 
-        Func.WriteLogText("点击【合并结果】")
+        LogTextClass.WriteLogText("点击【合并结果】")
         Dim combineResultsCls As New CombineResultsClass
         combineResultsCls.init()
         Return Result.Succeeded

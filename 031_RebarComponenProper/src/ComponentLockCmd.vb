@@ -16,7 +16,7 @@ Public Class ComponentLockCmd
         If Not LockClass.WELSAVIOLockClass.GJCheckDog() Then
             aOK = Result.Failed
         Else
-            Func.LogTextClass.WriteLogText("批量锁定构件")
+            LogTextClass.WriteLogText("批量锁定构件")
             Dim doc As Document = commandData.Application.ActiveUIDocument.Document
             Dim listSelected As List(Of Element) = New List(Of Element)()
             If commandData.Application.ActiveUIDocument.Selection IsNot Nothing Then

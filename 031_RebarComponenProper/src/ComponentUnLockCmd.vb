@@ -16,7 +16,7 @@ Public Class ComponentUnLockCmd
         If Not LockClass.WELSAVIOLockClass.GJCheckDog() Then
             aOK = Result.Failed
         Else
-            Func.LogTextClass.WriteLogText("批量解锁构件")
+            LogTextClass.WriteLogText("批量解锁构件")
             Dim doc As Document = commandData.Application.ActiveUIDocument.Document
             Dim listSelected As List(Of Element) = New List(Of Element)()
             If commandData.Application.ActiveUIDocument.Selection IsNot Nothing Then

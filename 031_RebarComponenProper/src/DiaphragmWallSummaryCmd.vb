@@ -23,7 +23,7 @@ Public Class DiaphragmWallSummaryCmd
             Return Result.Failed
         End If
 
-        Func.WriteLogText("点击【地连墙汇总】")
+        LogTextClass.WriteLogText("点击【地连墙汇总】")
 
         Dim doc As Document = commandData.Application.ActiveUIDocument.Document
 

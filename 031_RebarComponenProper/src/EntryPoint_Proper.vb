@@ -69,7 +69,7 @@ Public Class OnePFSYClass
 		InitRebarFuncCommandData(commandData)
 		' In a 3D view, the user is only prompted to choose a floor and the form is not
 		' opened.
-		If (TypeOf (Func.PubModule.doc.ActiveView) Is View3D) Then
+		If (TypeOf (FuncIxreVik.PubModule.doc.ActiveView) Is View3D) Then
 			PromptWindow.SelectFloor(commandData.Application, "")
 			Return Result.Succeeded
 		End If
@@ -89,7 +89,7 @@ Public Class OnePFSYClass
 		dialogPF = New PFSRFrm()
 		dialogPF.commandData = commandData
 		BaseControlLib.ControlHelper.FormTool.SetFormCurrentScreen(dialogPF)
-		dialogPF.Show(Control.FromHandle(Func.PubModule.pub_handle))
+		dialogPF.Show(Control.FromHandle(FuncIxreVik.PubModule.pub_handle))
 		Return Result.Succeeded
 	End Function
 
@@ -289,7 +289,7 @@ Public Class NewPropertyClass
 		classP.app = app
 
 		BaseControlLib.ControlHelper.FormTool.SetFormCurrentScreen(classP)
-		classP.Show(Control.FromHandle(Func.PubModule.pub_handle))
+		classP.Show(Control.FromHandle(FuncIxreVik.PubModule.pub_handle))
 		Return Result.Succeeded
 	End Function
 
@@ -315,7 +315,7 @@ Public Class ErrorFrmClass
 		BaseControlLib.ControlHelper.FormTool.SetFormCurrentScreen(gj_error_Form)
 		gj_error_Form.InitData(commandData, gj_error_Form.GetGj_compute_errorlist())
 		gj_error_Form.GetGj_compute_errorlist()
-		DirectCast(gj_error_Form, System.Windows.Forms.Form).Show(Control.FromHandle(Func.PubModule.pub_handle))
+		DirectCast(gj_error_Form, System.Windows.Forms.Form).Show(Control.FromHandle(FuncIxreVik.PubModule.pub_handle))
 		Return Result.Succeeded
 	End Function
 End Class

@@ -57,7 +57,7 @@ Public Class NewRebarFBMJClass
         If Not NewFloorRebarDraw.IsFormOpen AndAlso rebarCollection.Init() Then
             rebarCollection.Panel1.Dock = DockStyle.Fill
             ControlHelper.FormTool.SetFormCurrentScreen(rebarCollection)
-            rebarCollection.Show(System.Windows.Forms.Control.FromHandle(Func.PubModule.pub_handle))
+            rebarCollection.Show(System.Windows.Forms.Control.FromHandle(FuncIxreVik.PubModule.pub_handle))
             rebarCollection.BringToFront()
         End If
         Return Result.Succeeded

@@ -10,7 +10,7 @@ Imports RevitLib
 Imports RevitLib.RevitDBOClass
 Imports NewUserControlProject
 Imports RebarFunc
-Imports Func.PubModule
+Imports FuncIxreVik.PubModule
 Imports Func.MathClass
 Imports Func.LogTextClass
 Imports RevitGeometryLib

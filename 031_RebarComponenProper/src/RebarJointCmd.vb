@@ -13,14 +13,14 @@ Public Class RebarJointCmd
         If Not LockClass.WELSAVIOLockClass.GJCheckDog() Then
             Return Result.Failed
         End If
-        Func.LogTextClass.WriteLogText("钢筋节点")
+        LogTextClass.WriteLogText("钢筋节点")
         ' The form's own open flag allows only one instance. A repeated call just returns
         ' success.
         If Not RebarJointForm.isOpen Then
             Dim jointForm As RebarJointForm = New RebarJointForm()
             ' The active UI document is handed to the form before it is shown.
             jointForm.newUIDoc = commandData.Application.ActiveUIDocument
-            jointForm.Show(System.Windows.Forms.Control.FromHandle(Func.PubModule.pub_handle))
+            jointForm.Show(System.Windows.Forms.Control.FromHandle(FuncIxreVik.PubModule.pub_handle))
         End If
         Return Result.Succeeded
     End Function

@@ -20,13 +20,13 @@ Public Class RebarTypeConvertCmd
         If Not LockClass.WELSAVIOLockClass.GJCheckDog() Then
             aok_A = Result.Failed
         Else
-            Func.LogTextClass.WriteLogText("钢筋类型转换")
+            LogTextClass.WriteLogText("钢筋类型转换")
             Dim pub_doc As Document = commandData.Application.ActiveUIDocument.Document
-            Dim revit_allfloor_number As Collection = RevitLib.RevitDBOClass.Get_Revit_AllFloorNumber(Func.PubModule.doc)
+            Dim revit_allfloor_number As Collection = RevitLib.RevitDBOClass.Get_Revit_AllFloorNumber(FuncIxreVik.PubModule.doc)
             ' With no floors defined the user is prompted, no form opens, and the command
             ' still reports success.
             If revit_allfloor_number.Count = 0 Then
-                NewUserControlProject.PromptWindow.FloorTips(Func.PubModule.doc, "楼层数为0，请先定义楼层信息")
+                NewUserControlProject.PromptWindow.FloorTips(FuncIxreVik.PubModule.doc, "楼层数为0，请先定义楼层信息")
                 aok_A = Result.Succeeded
             Else
                 Dim mainWindowHandle As IntPtr = Process.GetCurrentProcess().MainWindowHandle

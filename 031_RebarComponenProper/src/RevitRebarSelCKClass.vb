@@ -36,7 +36,7 @@ Public Class RevitRebarSelCKClass
             Return Result.Failed
         End If
 
-        Func.WriteLogText("点击【Revit选筋】")
+        LogTextClass.WriteLogText("点击【Revit选筋】")
 
         ' Only one selection report at a time; a second click while one is open does nothing.
         If NewReport.IsSelectOpen Then Return Result.Succeeded

@@ -58,7 +58,7 @@ Public Class StairDefiniteClass
         stairsForm.doc = m_doc
         stairsForm.app = app
         ControlHelper.FormTool.SetFormCurrentScreen(stairsForm)
-        stairsForm.Show(System.Windows.Forms.Control.FromHandle(Func.PubModule.pub_handle))
+        stairsForm.Show(System.Windows.Forms.Control.FromHandle(FuncIxreVik.PubModule.pub_handle))
         ' If the form was disposed during Show, the shared field is cleared so the next run
         ' can open a new form.
         If stairsForm.IsDisposed = False Then

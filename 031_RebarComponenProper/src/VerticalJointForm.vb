@@ -186,7 +186,7 @@ Public Class VerticalJointForm
             End If
 
             Dim newRebarData = RevitLib.RevitVersionClass.CreateRebarReinforcementData(i.Id, judge)
-            Dim newRebarSize = RevitLib.RevitVersionClass.CreateRebarCoupler(Func.PubModule.doc, JointId, newRebarData, Nothing, Nothing)
+            Dim newRebarSize = RevitLib.RevitVersionClass.CreateRebarCoupler(FuncIxreVik.PubModule.doc, JointId, newRebarData, Nothing, Nothing)
 
         Next
 

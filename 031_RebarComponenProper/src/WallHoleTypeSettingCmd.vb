@@ -22,14 +22,14 @@ Public Class WallHoleTypeSettingCmd
         If wallHoleForm IsNot Nothing Then
             Return Result.Succeeded
         End If
-        Func.LogTextClass.WriteLogText("墙洞类型设置")
+        LogTextClass.WriteLogText("墙洞类型设置")
         wallHoleForm = New ShearWallOpeningForm()
         Dim frm As System.Windows.Forms.Form = wallHoleForm
         ControlHelper.FormTool.SetFormCurrentScreen(frm)
         wallHoleForm = CType(frm, ShearWallOpeningForm)
         ' Shown modeless and owned by the window behind the shared handle. Execute returns
         ' while the form stays open.
-        wallHoleForm.Show(System.Windows.Forms.Control.FromHandle(Func.PubModule.pub_handle))
+        wallHoleForm.Show(System.Windows.Forms.Control.FromHandle(FuncIxreVik.PubModule.pub_handle))
         Return Result.Succeeded
     End Function
 End Class

@@ -20,7 +20,7 @@ Public Class CalcReportFormClass
         ' When this check fails the command returns Cancelled before anything is logged or any
         ' form is opened.
         If LockClass.WELSAVIOLockClass.GJCheckDog() = False Then Return Autodesk.Revit.UI.Result.Cancelled
-        Func.LogTextClass.WriteLogText("软件使用情况：钢筋计量统计")
+        LogTextClass.WriteLogText("软件使用情况：钢筋计量统计")
         Dim doc As Autodesk.Revit.DB.Document = commandData.Application.ActiveUIDocument.Document
         ' If the full report is already open, no second one is created. The command still returns
         ' Succeeded, so the user sees no error.
@@ -51,7 +51,7 @@ Public Class CalcReportFormClass
         BaseControlLib.ControlHelper.FormTool.SetFormCurrentScreen(CalForm)
         ' The form is shown modeless, owned by the window behind pub_handle, so Execute returns
         ' while the report stays open.
-        CalForm.Show(Control.FromHandle(Func.PubModule.pub_handle))
+        CalForm.Show(Control.FromHandle(FuncIxreVik.PubModule.pub_handle))
         Return Autodesk.Revit.UI.Result.Succeeded
     End Function
 
@@ -135,7 +135,7 @@ Public Class CalcReportFormClass
     ''' </summary>
     Private Sub GetAreaInfo(cmd As RebarPort.Class1.EReportCmd, ByRef Reoib As Object)
 
-        Dim Regions As List(Of Element) = New FilteredElementCollector(Func.PubModule.doc).OfClass(GetType(Autodesk.Revit.DB.FilledRegion)).WhereElementIsNotElementType().ToElements().ToList
+        Dim Regions As List(Of Element) = New FilteredElementCollector(FuncIxreVik.PubModule.doc).OfClass(GetType(Autodesk.Revit.DB.FilledRegion)).WhereElementIsNotElementType().ToElements().ToList
         Dim dic As New Dictionary(Of String, List(Of String))
         Dim ListLevels As New List(Of CalLevel)
         Dim gcPh As New List(Of String) '过滤重复的梁平
@@ -151,7 +151,7 @@ Public Class CalcReportFormClass
                     m_Sum = CDbl(para.AsDouble * 304.8 * 304.8 / 1000000) '合计结果
                 End If
             Next
-            Dim gc = RevitDBOClass.GetProperValue(ite, Func.PubModule.doc, "构件")
+            Dim gc = RevitDBOClass.GetProperValue(ite, FuncIxreVik.PubModule.doc, "构件")
             ' Regions without a 构件 value are left out of the result.
             If IsNothing(gc) Or gc = "" Then
                 Continue For
@@ -162,9 +162,9 @@ Public Class CalcReportFormClass
                 Continue For
             End If
             gcPh.Add(m_Sum)
-            Dim gcId = RevitDBOClass.GetProperValue(ite, Func.PubModule.doc, "来源")
+            Dim gcId = RevitDBOClass.GetProperValue(ite, FuncIxreVik.PubModule.doc, "来源")
             Dim Level = ""
-            Dim floor = RevitFloorClass.GetElemFloorLevel(Func.PubModule.doc, ite)
+            Dim floor = RevitFloorClass.GetElemFloorLevel(FuncIxreVik.PubModule.doc, ite)
             ' Elevation is stored in feet, so 10 ft becomes 3048 mm.
             Level = CDbl(floor.Elevation * 304.8)
 
@@ -190,7 +190,7 @@ Public Class ImcomingMaterialReport
     Implements Autodesk.Revit.UI.IExternalCommand
     Public Function Execute(ByVal commandData As Autodesk.Revit.UI.ExternalCommandData, ByRef message As String, ByVal elements As Autodesk.Revit.DB.ElementSet) As Autodesk.Revit.UI.Result Implements Autodesk.Revit.UI.IExternalCommand.Execute
         If LockClass.WELSAVIOLockClass.GJCheckDog() = False Then Return Autodesk.Revit.UI.Result.Cancelled
-        Func.LogTextClass.WriteLogText("软件使用情况：进料要求")
+        LogTextClass.WriteLogText("软件使用情况：进料要求")
         Dim doc As Autodesk.Revit.DB.Document = commandData.Application.ActiveUIDocument.Document
         If IncomingMaterialsReport.IsOpen = True Then Return Autodesk.Revit.UI.Result.Succeeded
         Dim AdStudy = False
@@ -208,7 +208,7 @@ Public Class ImcomingMaterialReport
         End If
         Dim CalForm As New IncomingMaterialsReport()
         BaseControlLib.ControlHelper.FormTool.SetFormCurrentScreen(CalForm)
-        CalForm.Show(Control.FromHandle(Func.PubModule.pub_handle))
+        CalForm.Show(Control.FromHandle(FuncIxreVik.PubModule.pub_handle))
         Return Autodesk.Revit.UI.Result.Succeeded
     End Function
 
@@ -224,7 +224,7 @@ Public Class RebarSelCKClass
     Implements Autodesk.Revit.UI.IExternalCommand
     Public Function Execute(ByVal commandData As Autodesk.Revit.UI.ExternalCommandData, ByRef message As String, ByVal elements As Autodesk.Revit.DB.ElementSet) As Autodesk.Revit.UI.Result Implements Autodesk.Revit.UI.IExternalCommand.Execute
         If LockClass.WELSAVIOLockClass.GJCheckDog() = False Then Return Autodesk.Revit.UI.Result.Cancelled
-        Func.LogTextClass.WriteLogText("软件使用情况：选中构件统计")
+        LogTextClass.WriteLogText("软件使用情况：选中构件统计")
 
         Dim doc As Autodesk.Revit.DB.Document = commandData.Application.ActiveUIDocument.Document
         ' This uses a different open flag from the full report, so only a second selection report
@@ -272,7 +272,7 @@ Public Class RebarSelCKClass
         CalForm.NodeManualCalSql = sqlStr2
 
         BaseControlLib.ControlHelper.FormTool.SetFormCurrentScreen(CalForm)
-        CalForm.Show(Control.FromHandle(Func.PubModule.pub_handle))
+        CalForm.Show(Control.FromHandle(FuncIxreVik.PubModule.pub_handle))
 
         Return Autodesk.Revit.UI.Result.Succeeded
     End Function
@@ -356,12 +356,12 @@ Public Class RebarSelCKClass
         Dim m_tch As String = ""
         Dim m_lc_id As String = ""
         For i As Integer = 0 To listHost.Count - 1
-            Dim GJMark As String = RevitDBOClass.GetPropertyValue(listHost(i), "来源", Func.PubModule.doc)
+            Dim GJMark As String = RevitDBOClass.GetPropertyValue(listHost(i), "来源", FuncIxreVik.PubModule.doc)
             ' Elements without a 来源 value add nothing to either list.
             If GJMark = "" Then Continue For
 
-            Dim levelElem As Level = RevitFloorClass.GetElemFloorLevel(Func.PubModule.doc, listHost(i))
-            Dim gcName As String = RevitDBOClass.GetPropertyValue(levelElem, "工程名称", Func.PubModule.doc)
+            Dim levelElem As Level = RevitFloorClass.GetElemFloorLevel(FuncIxreVik.PubModule.doc, listHost(i))
+            Dim gcName As String = RevitDBOClass.GetPropertyValue(levelElem, "工程名称", FuncIxreVik.PubModule.doc)
             If Not String.IsNullOrEmpty(GJMark) AndAlso GJMark <> "" AndAlso Not m_tch.Contains(GJMark) Then
                 ' Single quotes are doubled so the value stays inside its SQL string literal.
                 m_tch += ",'" + GJMark.Replace("'", "''") + "',"

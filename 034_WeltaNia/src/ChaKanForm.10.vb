@@ -256,7 +256,7 @@ Partial Public Class ChaKanForm
         End If
         frm.Show()
         If frm.DialogResult = DialogResult.Yes Then
-            InitData(True)
+            InitData()
             RepaintData()
         End If
     End Sub
@@ -288,24 +288,6 @@ Partial Public Class ChaKanForm
                 gjviewObj.LoadNodeLeve3(node)
             Case Else
         End Select
-    End Sub
-
-    Private Sub Btnjj_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btnjj.Click
-        Dim frmout As New XmlOutForm
-        frmout.ShowDialog()
-    End Sub
-
-    Private Sub Btnsg_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btnsg.Click
-        Dim shousl As New ShouGaoForm
-        ' This opens the same dialog as Btnsg17_Click; only Issl differs.
-        shousl.Issl = True
-        shousl.ShowDialog()
-    End Sub
-
-    Private Sub Btnsg17_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btnsg17.Click
-        Dim shousl As New ShouGaoForm
-        shousl.Issl = False
-        shousl.ShowDialog()
     End Sub
 
     Private Sub Treezdy_NodeMouseClick(sender As Object, e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles tvSwlmx.NodeMouseClick

@@ -351,7 +351,7 @@ Partial Public Class ChaKanForm
         '更新选中的节点
         Me.tvZdyhzb.SelectedNode = e.Node
         '通过当前选中的节点，去数据库中读取需要的类型的数据内容，并进行绑定
-        zdyhzbView.BindZdyhzbData(e.Node, m_isQDUserdefinedRule, tvZdyhzb, , , m_dicCharacter, m_dicCountItem, , , GetZdyDataTable(), tlZdyhzb)
+        zdyhzbView.BindZdyhzbData(e.Node, m_isQDUserdefinedRule, tvZdyhzb, False, "", m_dicCharacter, m_dicCountItem, CalculationMode.chakan, True, GetZdyDataTable(), tlZdyhzb)
         '更新最下面条状中各类型汇总个数的情况
         ShowInfoInUserdefineStatus(tlZdyhzb, tlStatusZdyhzb)
 

@@ -43,8 +43,8 @@ Partial Public Class ChaKanForm
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub btnReportExamine_Click(sender As Object, e As EventArgs) Handles btnReportExamine.Click
-        Dim m_objProjectManager As AZCommInit.ProjectDocment3DManager = AZCommInit.CommInit.ProjectDocment3DManager '3D项目管理者
-        Dim m_xmlConfig3D As AZCommInit.XmlConfig3D = AZCommInit.CommInit.AzXmlConfig3D '3D配置信息
+        Dim m_objProjectManager As AzData.ProjectDocument3D = AZCommInit.CommInit.ProjectDocment3DManager '3D项目管理者
+        Dim m_xmlConfig3D As AzXmlConfig3D = AZCommInit.CommInit.AzXmlConfig3D '3D配置信息
         Dim qddeapp = New AZAutoQDDEApplication(m_objProjectManager, m_xmlConfig3D)
         ' The unmatched bill and quota dictionaries are handed to ApplyQDDEByZdyResult before the
         ' check form receives the bill dictionary.
@@ -142,44 +142,6 @@ Public Class Command
 
         Dim reporting = New DllAddClass()
         reporting.LoadReport(AZCommInit.CommInit.ProjectDocment3DManager, AZCommInit.CommInit.AzXmlConfig3D)
-
-
-        Return Result.Succeeded
-
-    End Function
-
-End Class
-
-<Transaction(TransactionMode.Manual)> _
-<Regeneration(RegenerationOption.Manual)> _
-<Journaling(JournalingMode.NoCommandData)> _
-Public Class CommandArea
-    Implements IExternalCommand
-
-    Public Function Execute(ByVal commandData As ExternalCommandData, ByRef message As String, ByVal elements As ElementSet) As Result Implements IExternalCommand.Execute
-
-        If AZCommInit.CommInit.InitIncludeFuncAndProperty(commandData, New Init) = False Then
-            Return Result.Succeeded
-        End If
-        If LockClass.WELSAVIOLockClass.AZCheckDog = False Then
-            Return Result.Failed
-        End If
-
-
-        PubModule.m_doc = commandData.Application.ActiveUIDocument.Document '族文档
-        PubModule.m_uidoc = commandData.Application.ActiveUIDocument
-        Dim m_selElem As Element = Nothing         '选择要素
-        '判断选择的元素为模型元素
-        Dim elems As List(Of Element) = RevitCommonClass.GetSelectElems(commandData.Application.ActiveUIDocument)
-
-        Dim common As New ElteNex.CommonCalculate(PubModule.m_doc)
-
-        ' Builds the area-based bill and quota rules for the current selection. These are then
-        ' passed to LoadReport, so the report covers those elements.
-        Dim arearules As Dictionary(Of String, BillQuotaRules) = common.CalcAreaCPT_4_6(elems, True, True)
-
-        Dim reporting = New DllAddClass()
-        reporting.LoadReport(AZCommInit.CommInit.ProjectDocment3DManager, AZCommInit.CommInit.AzXmlConfig3D, arearules)
 
 
         Return Result.Succeeded

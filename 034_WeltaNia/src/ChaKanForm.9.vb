@@ -413,7 +413,7 @@ Partial Public Class ChaKanForm
         ' then swallowed, so a failed zoom never reaches the caller. An id whose element is no
         ' longer in the document ends up here.
         Try
-            Call RevitClass.CenterInView(uiDoc, ele, 5)
+            Call PeltaTia.RevitCommonClass.CenterInView(uiDoc, ele, 5)
         Catch ex As Exception
             Dim msgPrompt = New Prompt
             msgPrompt.ShowComponentDeletedMessage()

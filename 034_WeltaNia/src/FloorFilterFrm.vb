@@ -186,7 +186,7 @@ Public Class FloorFilterFrm
 
         If layerform = -100 Then
 
-            Dim lay As Integer = GetMinLay(m_doc)
+            Dim lay As Integer = RevitFloorClass.GetMinLay(m_doc)
             Dim height1 As Integer = GetFloorHeight(-100)
             Dim height2 As Integer = GetFloorHeight(lay)
             ' When the base layer has the same height as the lowest floor, it is merged into the
@@ -292,8 +292,8 @@ Public Class FloorFilterFrm
 
     Private Sub ResolveFloor(ByRef floors As ArrayList)
         floors.Clear()
-        Dim minLay As Integer = GetMinLay(m_doc)
-        Dim maxlay As Integer = GetMaxLay(m_doc)
+        Dim minLay As Integer = RevitFloorClass.GetMinLay(m_doc)
+        Dim maxlay As Integer = RevitFloorClass.GetMaxLay(m_doc)
         ' -100 stands for the base layer. While fromlay holds it, no numbered run has started, so
         ' a closed run is written as 基础层 or 基础层~n.
         Dim fromlay As Integer = -100
@@ -424,7 +424,7 @@ Public Class FloorFilterFrm
             fromlay = layerfrom1
 
             If layerfrom1 = -100 Then
-                layerfrom1 = GetMinLay(m_doc)
+                layerfrom1 = RevitFloorClass.GetMinLay(m_doc)
             End If
 
             ' An entry whose start ends up above its end is passed through as the bare base layer.

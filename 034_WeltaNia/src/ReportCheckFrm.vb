@@ -518,7 +518,7 @@ Public Class ReportCheckFrm
         ' GetElement returns Nothing for an id that is no longer in the document. Any failure here
         ' is reported as a deleted component.
         Try
-            RevitLib.RevitClass.CenterInView(uiDoc, element, 5.0)
+            PeltaTia.RevitCommonClass.CenterInView(uiDoc, element, 5.0)
 
         Catch ex As Exception
             Dim prompt As New Prompt

@@ -159,6 +159,7 @@ Partial Public Class RibbonAddClass
         CADIntoLibIxreVik.LaneUpdate.AnnotationSymbolStart(application.ActiveAddInId)
         RoomUpdate.AnnotationSymbolStart(application.ActiveAddInId)
         UpdaterCommand.AutoUnJoinStart(application.ActiveAddInId)
+        RevitLibIxreVik.ModelLineUpdater.RegisterUpdater(application.ActiveAddInId)
 
         '设置COPY的路径
         Dim destpath As String = Assembly.GetExecutingAssembly.Location & "\..\"

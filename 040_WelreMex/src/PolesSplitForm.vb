@@ -23,6 +23,8 @@ Public Class PolesSplitForm
 
     Public Sub New()
         InitializeComponent()
+        ' the foundation look-ups below (056 GetElementClass) read the document from 024's PubModule
+        PubModule.doc = doc
         ''柱和结构柱类型
         categoryList.Add(Category.GetCategory(doc, BuiltInCategory.OST_Columns))
         categoryList.Add(Category.GetCategory(doc, BuiltInCategory.OST_StructuralColumns))
@@ -338,7 +340,10 @@ Public Class PolesSplitForm
         For Each eleid In eleIds
             Dim ele As Element = doc.GetElement(eleid)
             Dim box As BoundingBoxXYZ = ele.BoundingBox(doc.ActiveView)
-            JcIds.AddRange(GetElementClass.GetElementIdListByBox(ModelCategory.struct_Foundation, box))
+            ' the foundations (struct_Foundation in another version of 056's kinds): rafts, isolated and strip footings
+            For Each kind In {GetElementClass.ElementType.筏板, GetElementClass.ElementType.独立基础, GetElementClass.ElementType.条形基础}
+                JcIds.AddRange(GetElementClass.GetElementIdListByBox(kind, box))
+            Next
         Next
 
         Dim JcDic As New Dictionary(Of Integer, Double)
@@ -374,7 +379,8 @@ Public Class PolesSplitForm
             ' the offset is set again in a new transaction.
             If ele.LookupParameter("自标高的高度偏移").AsDouble <> kv.Value Then
                 Dim box As BoundingBoxXYZ = ele.BoundingBox(doc.ActiveView)
-                Dim eleids As IList(Of ElementId) = GetElementClass.GetElementIdListByBox(ModelCategory.allCategoryId, box)
+                ' every kind of 056's GetElementClass (allCategoryId in another version of its kinds)
+                Dim eleids As IList(Of ElementId) = GetElementClass.GetAllElementIdDicByBox(box).Values.SelectMany(Function(ids) ids).Distinct().ToList()
                 Try
                     ts1.Start("Reset Offset")
                     For Each id As ElementId In eleids

@@ -4,7 +4,7 @@ Imports DevExpress.XtraTreeList
 ''' 分部清单 and 措施清单 (bill items by section, with their floors and elements) and their quantity summaries
 ''' (清单工程量汇总), as 034 ChaKanForm's tabs fill them. Written from its callers (the class is not in the tree).
 ''' </summary>
-Public Class FbQdView
+Partial Public Class FbQdView
     Inherits ViewClass
 
     Private m_result, m_sgResult, m_unionResult As Collection

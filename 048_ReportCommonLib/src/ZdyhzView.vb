@@ -592,8 +592,8 @@ Public Class ZdyhzView
                     Return Nothing
                 End If
                 dtSource = ds.Tables(0)
-            Case CalculationMode.AZ
-                ' In AZ mode the rows come from the caller's table instead of the database.
+            Case Else
+                ' In AZ mode, and the kinds of summary that the installation windows name, the rows come from the caller's table instead of the database.
                 dtSource = dtAddRows(dtData, specName, classname)
         End Select
 
@@ -958,7 +958,7 @@ Public Class ZdyhzView
                     Return Nothing
                 End If
                 dtSource = ds.Tables(0)
-            Case CalculationMode.AZ
+            Case Else
                 dtSource = dtAddRows(dtData, specName, classname)
         End Select
 
@@ -1213,7 +1213,7 @@ Public Class ZdyhzView
                     Return Nothing
                 End If
                 dtSource = ds.Tables(0)
-            Case CalculationMode.AZ
+            Case Else
                 dtSource = dtAddRows(dtData, specName, classname)
         End Select
 
@@ -1499,7 +1499,7 @@ Public Class ZdyhzView
                     Return Nothing
                 End If
                 dtSource = ds.Tables(0)
-            Case CalculationMode.AZ
+            Case Else
                 ' 从dtData中查找出专业名为specName、构件名称为classname的行
                 dtSource = dtAddRows(dtData, specName, classname)
 

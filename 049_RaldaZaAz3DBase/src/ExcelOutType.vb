@@ -6,4 +6,7 @@ Public Enum ExcelOutType
 	报表预览
 	pellaro
 	dalletix
+	' the quantities and materials only, which 034's export command (ReportingPreviewExcelOuptData) asks for; ExcelOut
+	' writes it as the preview report
+	OnlyNumAndMaterial
 End Enum

@@ -168,7 +168,10 @@ namespace RaldaZa.AzBase3D
         未定义,
         电气工程,
         水暖工程,
-        通风空调
+        通风空调,
+        // 061's PipeSystemModel: the category a Revit system row holds until its speciality is matched; no speciality
+        // maps to it.
+        MEP
     }
 
     /// <summary>系统专业类型。</summary>

@@ -43,7 +43,7 @@ Public Class ExportSheet
             Me.EXportCombo.Text = text
             ' The drop-down list is filled only when there is more than one setting.
             If listCombo.Count > 1 Then
-                For Each str In listCombo
+                For Each str As String In listCombo
                     If Not Me.EXportCombo.Properties.Items.Contains(str) Then Me.EXportCombo.Properties.Items.Add(str)
                 Next
             End If
@@ -1105,7 +1105,7 @@ Public Class ExportSheet
         Dim list = def.Keyword.Split(",")
         For Each key In list
             If def.Rules.Contains("包含") Then
-                For Each str In strlist
+                For Each str As String In strlist
                     If str.Contains(key) Then
                         judge = True
                         Exit For

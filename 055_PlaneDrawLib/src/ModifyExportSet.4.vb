@@ -60,7 +60,7 @@ Partial Public Class ModifyExportSet
     ''' AllSetting are not added.
     ''' </summary>
     Private Sub TreeList1_BeforeFocusNode(sender As Object, e As DevExpress.XtraTreeList.BeforeFocusNodeEventArgs) Handles TreeList1.BeforeFocusNode
-        Dim sdf As String = TreeList1.FocusedNode.GetDisplayText(0)
+        Dim sdf As String = TreeList1.FocusedNode?.GetDisplayText(0)
         If (sdf Is Nothing) Then
             Return
         End If

@@ -183,6 +183,8 @@ Partial Public Class ModifyExportSet
     ''' </summary>
     Private Sub ComboBoxEdit1_SelectedValueChanged(sender As Object, e As EventArgs) Handles ComboBoxEdit1.SelectedValueChanged
         Dim newVerson As String = CType(ComboBoxEdit1, DevExpress.XtraEditors.TextEdit).Text
+        ' SetCadVersion sets the first version while Load has not filled the tree yet: no setting to change then.
+        If TreeList1.FocusedNode Is Nothing Then Return
         Dim _SettingClass As SettingClass = AllSetting(TreeList1.FocusedNode.GetDisplayText(0))
         If newVerson <> "" Then _SettingClass._CadVersion = newVerson
     End Sub

@@ -60,7 +60,7 @@ Partial Public Class ModifyExportSet
     ''' </summary>
     Public AllSetting As Dictionary(Of String, SettingClass)
 
-    Private defaultpackage As Dictionary(Of String, List(Of DefinitionClass))
+    Private defaultpackage As New Dictionary(Of String, List(Of DefinitionClass))
 
     Public selectedNode As String
     ''' <summary>

@@ -1,4 +1,5 @@
-' The member of OtherClass that 015 GarsaFen's finishes windows call to check a property value typed into their grids,
+' The members of OtherClass that 015 GarsaFen calls (InspectNumValue: the sizes of its post-cast strip types; InspectValue:
+' its finishes windows check a property value typed into their grids),
 ' written from its callers: the value is checked against the property's definition in the component's property set
 ' (RevitDBOClass.m_GJPropertyColl: its value type and its list of values).
 Partial Public Class OtherClass
@@ -22,5 +23,16 @@ Partial Public Class OtherClass
         End Select
         If Not fits Then MsgBox("输入格式有误，请重新输入", MsgBoxStyle.Information, "提示")
         Return fits
+    End Function
+
+    ''' <summary>
+    ''' Whether a size typed for a post-cast strip (后浇带) type is a number (a negative one is a fraction of the member's
+    ''' height, "h/n" as HjdDrawForm.ConvertValue gives it); an empty or other value is told to the user under the
+    ''' size's name (e.g. "梁后浇带-总截宽").
+    ''' </summary>
+    Public Shared Function InspectNumValue(ByVal name As String, ByVal value As String) As Boolean
+        If value IsNot Nothing AndAlso IsNumeric(value) Then Return True
+        MsgBox(name & "输入格式有误，请重新输入", MsgBoxStyle.Information, "提示")
+        Return False
     End Function
 End Class

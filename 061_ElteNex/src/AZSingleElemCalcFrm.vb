@@ -122,7 +122,7 @@ Public Class AZSingleElemCalcFrm
         Dim uiapp As UIApplication = CType(sender, UIApplication)
         Dim uidoc As Document = uiapp.ActiveUIDocument.Document
 
-        Dim _mdgId As New DockablePaneId(PeltaTia.RevitDockablePaneId.GetRevitDockablePaneId(RevitDockablePaneEnum.构件信息))
+        Dim _mdgId As New DockablePaneId(PeltaTia.RevitDockablePaneId.GetRevitDockablePaneId(RevitDockablePaneEnum.单构件查量))
         Dim _pane As DockablePane = uiapp.GetDockablePane(_mdgId)
 
         Dim _SelElemIdList As New List(Of ElementId)

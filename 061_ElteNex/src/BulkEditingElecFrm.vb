@@ -16,7 +16,7 @@ Public Class BulkEditingElecFrm
     Public Event ConfirmEvent As ConfirmDelegateEvent
 
     Private Sub BulkEditingElecFrm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Dim specials = ComponentMethod.GetSpecialitiesByCategory(RaldaZa.AzBase3D.AzSpecialityCategory.电气)
+        Dim specials = ComponentMethod.GetSpecialitiesByCategory(RaldaZa.AzBase3D.AzSpecialityCategory.电气工程)
         Dim systems = EnumHelp.EnumToKeyValue(Of RaldaZa.AzBase3D.AzSystemType)()
         Dim wiringTypes = EnumHelp.EnumToKeyValueModelList(Of RaldaZa.AzBase3D.WiringType)(True)
 

@@ -55,14 +55,14 @@ Public Class BulkEditingHvacFrm
     End Sub
     '+ 28525 - 20170913 - 一开始需要默认显示选择的几个属性
     Private Sub BulkEditingHvacFrm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Dim tmp As AzBase3D.AzSpecialityType() = AzBase3D.ComponentMethod.GetSpecialitiesByCategory(AzBase3D.AzSpecialityCategory.HVAC)
+        Dim tmp As AzBase3D.AzSpecialityType() = AzBase3D.ComponentMethod.GetSpecialitiesByCategory(AzBase3D.AzSpecialityCategory.通风空调)
         FillDataByCmbox(Me.cmboxSpecialityType, tmp)
     End Sub
 
     '+ 28525 - 20170419 - 获取专业属性对应的材质
     Private Sub MaterialBingData(val As AzBase3D.AzSpecialityType)
         '+ 28525 - 20170717 - 水路的材料参考巡检勾选项
-        If val = AzBase3D.AzSpecialityType.WaterPipe Then
+        If val = AzBase3D.AzSpecialityType.空调水 Then
             ' The whole entry text, including the '|', is passed back as Material.
             Me.cmboxMaterial.Properties.Items.Clear()
             Me.cmboxMaterial.Properties.Items.Add("未定义")
@@ -75,7 +75,7 @@ Public Class BulkEditingHvacFrm
             Me.cmboxMaterial.Properties.Items.Add("钢|球墨铸铁管")
             Me.cmboxMaterial.Properties.Items.Add("铁|U-PVC")
             Me.cmboxMaterial.Properties.Items.Add("铁|PP-R")
-        ElseIf val = AzBase3D.AzSpecialityType.HVACAir Then
+        ElseIf val = AzBase3D.AzSpecialityType.空调风 Then
             ' Any other speciality leaves the previous material list in place.
             Me.cmboxMaterial.Properties.Items.Clear()
             Me.cmboxMaterial.Properties.Items.Add("未定义")

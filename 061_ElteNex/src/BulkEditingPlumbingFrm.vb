@@ -32,7 +32,7 @@ Public Class BulkEditingPlumbingFrm
     End Sub
 
     Private Sub BulkEditingPlumbingFrm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Dim spe As AzSpecialityType() = ComponentMethod.GetSpecialitiesByCategory(AzSpecialityCategory.Plumbing)
+        Dim spe As AzSpecialityType() = ComponentMethod.GetSpecialitiesByCategory(AzSpecialityCategory.水暖工程)
 
         FillDataByCmbox(Me.cmboxSpecialityType, spe)
 
@@ -41,7 +41,7 @@ Public Class BulkEditingPlumbingFrm
     Private Sub cmboxSpecialityType_SelectedValueChanged(sender As Object, e As EventArgs) Handles cmboxSpecialityType.SelectedValueChanged
         ' Clearing the items raises this event with no selection.
         If cmboxSpecialityType.SelectedItem Is Nothing Then Return
-        FillDataByCmbox(Me.cmboxSystemType, ComponentMethod.GetSystemTypes(CByte(Me.cmboxSpecialityType.SelectedItem)))
+        FillDataByCmbox(Me.cmboxSystemType, ComponentMethod.GetSystemTypes(CType(CByte(Me.cmboxSpecialityType.SelectedItem), AzSpecialityType)))
     End Sub
 
     '将list的内容添加到cmbox的List控件中，并选中第一项

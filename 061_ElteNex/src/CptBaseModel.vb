@@ -1,12 +1,12 @@
 Imports RaldaZa.AzBase3D
 
 Public Class CptBaseModel
-    Private _specialtyType As AzSpecialityType = AzSpecialityType.None
+    Private _specialtyType As AzSpecialityType = AzSpecialityType.未定义
     ''' <summary>
     ''' Starts at the enum's default value. Only the SpecialtyType and SystemType setters change it.
     ''' </summary>
     Private _specialtyCategory As AzSpecialityCategory
-    Private _systemType As AzSystemType = AzSystemType.None
+    Private _systemType As AzSystemType = AzSystemType.未定义
     Private _systemLoopName As String = "无"
     Private _cptType As String = "无"
     Private _levelNumber As String = CStr(0)
@@ -24,16 +24,16 @@ Public Class CptBaseModel
         Set(value As AzSpecialityType)
             ' Once a category is set, only types in that category are accepted. A type from
             ' another category throws.
-            If SpecialtyCategory <> AzSpecialityCategory.None Then
+            If SpecialtyCategory <> AzSpecialityCategory.未定义 Then
                 If Not ComponentMethod.GetSpecialitiesByCategory(_specialtyCategory).Contains(value) Then
                     Throw New Exception("赋值错误！")
                 End If
 
             End If
 
-            ' None keeps the current category, so clearing the type does not lift the category
+            ' 未定义 keeps the current category, so clearing the type does not lift the category
             ' check.
-            If value <> AzSpecialityType.None Then
+            If value <> AzSpecialityType.未定义 Then
                 _specialtyCategory = ComponentMethod.GetSpecialityCategoryByType(value)
             End If
             _specialtyType = value
@@ -44,9 +44,9 @@ Public Class CptBaseModel
             Return _systemType
         End Get
         Set(value As AzSystemType)
-            ' Skips the category check and overwrites both category and specialty type. None
+            ' Skips the category check and overwrites both category and specialty type. 未定义
             ' leaves them unchanged.
-            If value <> AzSystemType.None Then
+            If value <> AzSystemType.未定义 Then
                 _specialtyCategory = ComponentMethod.GetSpecialityCategoryBySystem(value)
                 _specialtyType = ComponentMethod.GetSpecialityTypeBySystem(value)
             End If

@@ -53,7 +53,7 @@ Public Class ElecSystemEditor
         btnExtractHorizSystem.Visible = ShowRecoSystemButton
         btnExtractVertSystem.Visible = ShowRecoSystemButton
         Me.gdcWiringCount2.DisplayFormat.Format = New WiringCoutFormat
-        Dim specialities = RaldaZa.AzBase3D.ComponentMethod.GetSpecialitiesByCategory(AzSpecialityCategory.电气)
+        Dim specialities = RaldaZa.AzBase3D.ComponentMethod.GetSpecialitiesByCategory(AzSpecialityCategory.电气工程)
         For Each spe In specialities
             ' Each speciality is parsed by name into AzSpecialityType. A name with no matching
             ' member makes Enum.Parse throw.

@@ -150,14 +150,14 @@ Public Class ExecuteEventnPickRevitSetSystemLoop
                 speDic.Add("系统类型", systemModel.SystemType.ToString)
                 speDic.Add("管道材质", systemModel.SectionMaterial)
                 '------------------- 照明系统(管道， 管线)----------------
-                If systemModel.SpecialityCategory = AzSpecialityCategory.电气照明专业 Then
+                If systemModel.SpecialityCategory = AzSpecialityCategory.电气工程 Then
                     '设置专业 回路编号 系统类型
                     speDic.Add("回路类型", systemModel.JunctionType)
                     ' The circuit number is "AZ" plus SystemId, e.g. SystemId 12 gives "AZ12";
                     ' categories other than these two get no circuit number.
                     speDic.Add("回路编号", String.Format("AZ{0}", systemModel.SystemId))
 
-                ElseIf systemModel.SpecialityCategory = AzSpecialityCategory.室内给水排水专业 Then
+                ElseIf systemModel.SpecialityCategory = AzSpecialityCategory.水暖工程 Then
 
                     '设置专业 回路编号
                     speDic.Add("回路编号", String.Format("AZ{0}", systemModel.SystemId))

@@ -37,7 +37,7 @@ Public Class HvacSystemEdit
     Private Sub HvacSystemEdit_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' Each speciality is parsed by its name into AzSpecialityType; Enum.Parse throws if a name
         ' is not a member.
-        Dim lst = ComponentMethod.GetSpecialitiesByCategory(AzSpecialityCategory.Hvac)
+        Dim lst = ComponentMethod.GetSpecialitiesByCategory(AzSpecialityCategory.通风空调)
         For Each sysType In lst
             riCmbSpecialityType.Items.Add(System.Enum.Parse(GetType(AzSpecialityType), (sysType.ToString())))
         Next
@@ -303,7 +303,7 @@ Public Class HvacSystemEdit
     End Sub
 
     Private Sub sbtnUpdateAttribute_Click(sender As Object, e As EventArgs) Handles sbtnUpdateAttribute.Click
-        Dim updateFrm As New UpdateSystemAttrFrm(AzSpecialityCategory.Hvac)
+        Dim updateFrm As New UpdateSystemAttrFrm(AzSpecialityCategory.通风空调)
         If updateFrm.ShowDialog(New PeltaTia.WindowsHandler) = DialogResult.OK Then
             Select Case updateFrm.SelectText
                 Case "材质"

@@ -114,7 +114,7 @@ Public Class PickRevitSystem
             Debug.WriteLine(cate)
             For Each sys In selectRetSysList.Where(Function(u) u.SystemCategory = cate)
                 Select Case sys.SpecialityCategory
-                    Case AzSpecialityCategory.MEP_AzSpeciality_Plumbing
+                    Case AzSpecialityCategory.水暖工程
                         If isOverwrite Then
                             ' projectSys stays set for the rest of this category, so only the
                             ' first row of a category looks up or creates the group. Later rows
@@ -146,7 +146,7 @@ Public Class PickRevitSystem
                         ' event carries the tree IDs.
                         sys.SystemId = pipesys.ID
                         projectSys.AddChildData(pipesys, True)
-                    Case AzSpecialityCategory.MEP_AzSpeciality_HVAC
+                    Case AzSpecialityCategory.通风空调
                         If isOverwrite Then
                             hvacProjSys = Me.HvacSys.SystemManager.ChildDatas.FirstOrDefault(Function(x) x.Name = cate)
                         End If

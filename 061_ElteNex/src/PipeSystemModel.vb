@@ -34,21 +34,21 @@ Public Class PipeSystemModel
         _systemClassification = systemClassif
         Select Case _systemClassification
             Case "给水"
-                MatchingSystem(AzSpecialityType.WaterSupply, AzSystemType.BackwaterSupplySystem)
+                MatchingSystem(AzSpecialityType.给排水, AzSystemType.给水)
                 _junctionType = "螺纹连接"
             Case "排水"
-                _specialityType = AzSpecialityType.WaterSupply
-                _systemType = AzSystemType.SoilVentSystem
+                _specialityType = AzSpecialityType.给排水
+                _systemType = AzSystemType.污水
                 _junctionType = "螺纹连接"
             Case "消防"
-                _specialityType = AzSpecialityType.CCTV
-                _systemType = AzSystemType.FireProtectionSystem
+                _specialityType = AzSpecialityType.消防
+                _systemType = AzSystemType.消防
                 _junctionType = "螺纹连接"
 
             Case "消火栓系统"
-                MatchingSystem(AzSpecialityType.Fire, AzSystemType.HydrantSystem)
+                MatchingSystem(AzSpecialityType.消防, AzSystemType.消防)
             Case "自动喷水系统"
-                MatchingSystem(AzSpecialityType.FireAlarm, AzSystemType.SprinklerSystem)
+                MatchingSystem(AzSpecialityType.消防, AzSystemType.喷淋)
             Case Else
                 MatchingVagueSystem(_systemCategory)
         End Select
@@ -86,7 +86,7 @@ Public Class PipeSystemModel
             Return SpecialityType.ToString()
         End Get
     End Property
-    Private _specialityType As AzSpecialityType = AzSpecialityType.NONE
+    Private _specialityType As AzSpecialityType = AzSpecialityType.未定义
     <DisplayName("安装系统类型")>
     Public ReadOnly Property SystemType() As AzSystemType
         Get
@@ -98,7 +98,7 @@ Public Class PipeSystemModel
             Return SystemType.ToString()
         End Get
     End Property
-    Private _systemType As AzSystemType = AzSystemType.NONE
+    Private _systemType As AzSystemType = AzSystemType.未定义
     <DisplayName("管段材质")>
     Public Property SectionMaterial() As String
         Get
@@ -148,13 +148,13 @@ Public Class PipeSystemModel
         Next
     End Sub
     ''' <summary>
-    ''' Returns NONE on no match so callers can try the next speciality. The speciality type is
+    ''' Returns 未定义 on no match so callers can try the next speciality. The speciality type is
     ''' overwritten even when nothing matches.
     ''' </summary>
     Private Function MatchingSystem(spectype As AzSpecialityType) As AzSystemType
         _specialityType = spectype
         Dim sysTypes As AzSystemType() = ComponentMethod.GetSystemTypes(_specialityType)
-        _systemType = AzSystemType.NONE
+        _systemType = AzSystemType.未定义
         For Each sysType As AzSystemType In sysTypes
             If _systemCategory.Contains(sysType.ToString()) Then
                 _systemType = sysType
@@ -168,14 +168,14 @@ Public Class PipeSystemModel
     ''' </summary>
     Private Sub MatchingVagueSystem(name As String)
         If name.Contains("WetPSP") Then
-            _specialityType = AzSpecialityType.Fire
-            _systemType = AzSystemType.FireFightingSystem
+            _specialityType = AzSpecialityType.消防
+            _systemType = AzSystemType.消防
         Else
             ' The order sets priority. If nothing matches, the speciality is left at
-            ' WaterSupply, the last entry, with system type NONE.
-            Dim systemArray As AzSpecialityType() = {AzSpecialityType.Fire, AzSpecialityType.FireAlarm, AzSpecialityType.Communication, AzSpecialityType.Broadcasting, AzSpecialityType.CCTV, AzSpecialityType.WaterSupply}
+            ' 给排水, the last entry, with system type 未定义.
+            Dim systemArray As AzSpecialityType() = {AzSpecialityType.消防, AzSpecialityType.弱电, AzSpecialityType.给排水}
             For Each systemType As AzSpecialityType In systemArray
-                If MatchingSystem(systemType) <> AzSystemType.NONE Then
+                If MatchingSystem(systemType) <> AzSystemType.未定义 Then
                     Exit For
                 End If
             Next

@@ -30,7 +30,7 @@ Public Class PlumbingSystemEdit
   End Sub
 
   Private Sub PlumbingSystemEdit_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-    For Each mySpeciality As AzSpecialityType In ComponentMethod.GetSpecialitiesByCategory(AzSpecialityCategory.Plumbings)
+    For Each mySpeciality As AzSpecialityType In ComponentMethod.GetSpecialitiesByCategory(AzSpecialityCategory.水暖工程)
       Me.riCmbSpecialityType.Items.Add([Enum].Parse(GetType(AzSpecialityType), mySpeciality.ToString))
     Next
 
@@ -230,7 +230,7 @@ Public Class PlumbingSystemEdit
   End Sub
 
   Private Sub sbtnUpdateAttribute_Click(sender As Object, e As EventArgs) Handles sbtnUpdateAttribute.Click
-    Dim updateSystemAttrFrm As UpdateSystemAttrFrm = New UpdateSystemAttrFrm(AzSpecialityCategory.Plumbings)
+    Dim updateSystemAttrFrm As UpdateSystemAttrFrm = New UpdateSystemAttrFrm(AzSpecialityCategory.水暖工程)
     Dim dr As DialogResult = updateSystemAttrFrm.ShowDialog(New WindowsHandler)
     If (dr = DialogResult.OK) Then
       ' SelectText is compared against the column captions. Any other value changes nothing, and

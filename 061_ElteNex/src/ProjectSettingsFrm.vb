@@ -587,7 +587,7 @@ Public Class ProjectSettingsFrm
 
 
         For Each provinceItem As System.Collections.Generic.KeyValuePair(Of String, Integer) In enumValue
-            If provinceItem.Value = Province.Unselected Then
+            If provinceItem.Value = Province.未定义 Then
 
             Else
                 provinceName = provinceItem.Key

@@ -17,10 +17,10 @@ Public Class UpdateSystemAttrFrm
     End Sub
 
     Private Sub UpdateConnectFrm1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        ' Categories other than HVAC and LSEC add no names, so the dialog opens with both lists
+        ' Categories other than 通风空调 and 电气工程 add no names, so the dialog opens with both lists
         ' empty.
         Select Case _SpecialityCategory
-            Case AzSpecialityCategory.HVAC
+            Case AzSpecialityCategory.通风空调
                 cmbEditName.Properties.Items.Add("所属系统")
                 cmbEditName.Properties.Items.Add("系统分类")
                 cmbEditName.SelectedIndex = 0
@@ -28,7 +28,7 @@ Public Class UpdateSystemAttrFrm
                 ' raise SelectedIndexChanged.
                 SelectValueItem("所属系统")
 
-            Case AzSpecialityCategory.LSEC
+            Case AzSpecialityCategory.电气工程
                 cmbEditName.Properties.Items.Add("路径管理器")
                 cmbEditName.Properties.Items.Add("连接件名称")
                 cmbEditName.Properties.Items.Add("所属链路")

@@ -818,7 +818,7 @@ Public MustInherit Class BaseComponet
         Dim a As Double = txtSize.Width
         Dim b As Double = txtSize.Height / 2 + Hight
         Dim Angle As Double = 0
-        Angle = GetLineAngle(pt1, pt2)
+        Angle = ComponentMath.GetLineAngle(pt1, pt2)
         obj.Angle = CInt(Angle)
         If obj.Angle >= 180 And obj.Angle < 360 Then
             obj.Angle = obj.Angle - 180
@@ -874,7 +874,7 @@ Public MustInherit Class BaseComponet
         Dim a As Double = txtSize.Width
         Dim b As Double = txtSize.Height / 2 + Hight
         Dim Angle As Double = 0
-        obj.Angle = CInt(GetLineAngle(pt1, pt2))
+        obj.Angle = CInt(ComponentMath.GetLineAngle(pt1, pt2))
         ' A full turn is treated as 0, so the folding below sees one value for a horizontal line.
         If obj.Angle = 360 Then
             obj.Angle = 0
@@ -914,7 +914,7 @@ Public MustInherit Class BaseComponet
         obj.X = orginpt.X - a / 2
         obj.Y = orginpt.Y
         Dim pt As New PointDouble(obj.X, obj.Y)
-        RotatePoint(pt, Angle - 90, orginpt)
+        ComponentMath.RotatePoint(pt, Angle - 90, orginpt)
         obj.X = pt.X
         obj.Y = pt.Y
 
@@ -938,7 +938,7 @@ Public MustInherit Class BaseComponet
         Dim a As Double = txtSize.Width
         Dim b As Double = txtSize.Height / 2 + Hight
         Dim Angle As Double = 0
-        obj.Angle = CInt(GetLineAngle(pt1, pt2))
+        obj.Angle = CInt(ComponentMath.GetLineAngle(pt1, pt2))
         If obj.Angle = 360 Then
             obj.Angle = 0
         End If
@@ -968,7 +968,7 @@ Public MustInherit Class BaseComponet
         obj.X = orginpt.X - a / 2
         obj.Y = orginpt.Y
         Dim pt As New PointDouble(obj.X, obj.Y)
-        RotatePoint(pt, Angle - 90, orginpt)
+        ComponentMath.RotatePoint(pt, Angle - 90, orginpt)
         obj.X = pt.X
         obj.Y = pt.Y
     End Sub
@@ -980,7 +980,7 @@ Public MustInherit Class BaseComponet
     ''' so its size depends on that surface's units.
     ''' </summary>
     Public Sub CalcLabPos1(ByRef obj As TextObjectBlock, ByVal pt1 As PointDouble, ByVal pt2 As PointDouble, ByVal Angle As Double, ByVal Hight As Integer)
-        obj.Angle = CInt(GetLineAngle(pt1, pt2))
+        obj.Angle = CInt(ComponentMath.GetLineAngle(pt1, pt2))
         If obj.Angle > 180 And obj.Angle < 360 Then
             obj.Angle = obj.Angle - 180
         End If
@@ -1021,7 +1021,7 @@ Public MustInherit Class BaseComponet
     End Sub
 
     Public Sub CalcLabDownPos1(ByRef obj As TextObjectBlock, ByVal pt1 As PointDouble, ByVal pt2 As PointDouble, ByVal Angle As Double, ByVal Hight As Integer)
-        obj.Angle = CInt(GetLineAngle(pt1, pt2))
+        obj.Angle = CInt(ComponentMath.GetLineAngle(pt1, pt2))
         If obj.Angle > 180 And obj.Angle < 360 Then
             obj.Angle = obj.Angle - 180
         End If
@@ -1069,7 +1069,7 @@ Public MustInherit Class BaseComponet
         Dim GetAngle As Double = (StartAngle + EndAngle) / 2
         Dim Cenpt As PointDouble = GetExtendPt(OriginPt, GetAngle, Radius)
         Dim Lineslope As Double
-        Lineslope = GetTangentSlope(Cenpt, OriginPt, Radius, StartAngle, EndAngle)
+        Lineslope = ComponentMath.GetTangentSlope(Cenpt, OriginPt, Radius, StartAngle, EndAngle)
         Dim Beg As PointDouble = GetExtendPt(Cenpt, Lineslope + 180, 1000)
         Dim endpt As PointDouble = GetExtendPt(Cenpt, Lineslope, 1000)
         CalcLabPos1(obj, Beg, endpt, CInt(GetAngle), Hight)
@@ -1078,7 +1078,7 @@ Public MustInherit Class BaseComponet
         Dim GetAngle As Double = (StartAngle + EndAngle) / 2
         Dim Cenpt As PointDouble = GetExtendPt(OriginPt, GetAngle, Radius)
         Dim Lineslope As Double
-        Lineslope = GetTangentSlope(Cenpt, OriginPt, Radius, StartAngle, EndAngle)
+        Lineslope = ComponentMath.GetTangentSlope(Cenpt, OriginPt, Radius, StartAngle, EndAngle)
         Dim Beg As PointDouble = GetExtendPt(Cenpt, Lineslope + 180, 1000)
         Dim endpt As PointDouble = GetExtendPt(Cenpt, Lineslope, 1000)
         CalcLabDownPos1(obj, Beg, endpt, CInt(GetAngle), Hight)
@@ -1707,7 +1707,7 @@ Public MustInherit Class BaseComponet
                     Dim j As Integer
                     For j = 0 To Lineobj.ps.Length - 2
                         Dim peakpt As PointDouble
-                        peakpt = NormalLineInterSect(pt, Lineobj.ps(j), Lineobj.ps(j + 1))
+                        peakpt = ComponentMath.NormalLineInterSect(pt, Lineobj.ps(j), Lineobj.ps(j + 1))
                         ' In a union, a segment counts only when the perpendicular foot from pt
                         ' falls on it. This keeps a far-off collinear extension from winning.
                         If IsBreakLine(Lineobj.ps(j), Lineobj.ps(j + 1), peakpt) = True Then
@@ -1734,7 +1734,7 @@ Public MustInherit Class BaseComponet
                     EndAgl = 360 - ArcObj.EndAng
                     startangle = 360 - ArcObj.StartAng
                     Dim L As Double
-                    L = GetLineAngle(pt, cenpt)
+                    L = ComponentMath.GetLineAngle(pt, cenpt)
                     Dim ExtendPt As PointDouble
                     ExtendPt = GetExtendPt(cenpt, L, radius)
                     If IsBreakArc(cenpt, radius, EndAgl, startangle, ExtendPt) = True Then
@@ -2544,7 +2544,7 @@ Public MustInherit Class BaseComponet
                 For j = 0 To pts.Length - 1
                     ' Points are rotated about pt by Angle first, then mapped through GetJXPt.
                     ' JXAngle −1 means no base-line mapping.
-                    RotatePoint(pts(j), Angle, pt)
+                    ComponentMath.RotatePoint(pts(j), Angle, pt)
                 Next
                 Dim lineobj As New PolyLineBlock
                 If JXAngle <> -1 Then
@@ -2621,7 +2621,7 @@ Public MustInherit Class BaseComponet
                 End If
                 Dim j As Integer
                 For j = 0 To pts.Length - 1
-                    RotatePoint(pts(j), Angle, pt)
+                    ComponentMath.RotatePoint(pts(j), Angle, pt)
                 Next
                 If JXAngle <> -1 Then
                     Dim tempx As PointDouble
@@ -2666,7 +2666,7 @@ Public MustInherit Class BaseComponet
     ''' Function, which returns the default False.
     ''' </summary>
     Protected Function IsSameDefind(ByVal obj As CadLib.GraphicsBlock, ByVal graphytype As Integer, ByRef angle As Double, ByRef insertpt As CadLib.PointDouble) As Boolean
-        If FuncIxreVik.ZDYAreaClass.IsZDYArea(graphytype) = False Then
+        If Func.ZDYAreaClass.IsZDYArea(graphytype) = False Then
             Return False
         End If
         Dim DefualInsertPt As New PointDouble(5000000, 5000000)
@@ -2855,8 +2855,8 @@ Public MustInherit Class BaseComponet
                             End If
                             Dim srcPt3 As CadLib.PointDouble
                             srcPt3 = SrcAreaInfo(0).pt1
-                            RotatePoint(srcPt3, angle, DefualInsertPt)
-                            insertpt = GetExtendPt(DefualInsertPt, GetLineAngle(BufAreaInfo(k).pt1, srcPt3), ComponentMath.CalcDistance(srcPt3, BufAreaInfo(k).pt1))
+                            ComponentMath.RotatePoint(srcPt3, angle, DefualInsertPt)
+                            insertpt = GetExtendPt(DefualInsertPt, ComponentMath.GetLineAngle(BufAreaInfo(k).pt1, srcPt3), ComponentMath.CalcDistance(srcPt3, BufAreaInfo(k).pt1))
                             Return True
                         End If
                     Else
@@ -3023,11 +3023,11 @@ Public MustInherit Class BaseComponet
                             End If
                             Dim srcPt3 As CadLib.PointDouble
                             srcPt3 = SrcAreaInfo(0).pt1
-                            RotatePoint(srcPt3, angle, DefualInsertPt)
+                            ComponentMath.RotatePoint(srcPt3, angle, DefualInsertPt)
                             ' The template's first edge point is turned about the template origin.
                             ' The origin is then moved by the gap between that point and the
                             ' matched edge point, giving the insertion point for obj.
-                            insertpt = GetExtendPt(DefualInsertPt, GetLineAngle(BufAreaInfo(k).pt1, srcPt3), ComponentMath.CalcDistance(srcPt3, BufAreaInfo(k).pt1))
+                            insertpt = GetExtendPt(DefualInsertPt, ComponentMath.GetLineAngle(BufAreaInfo(k).pt1, srcPt3), ComponentMath.CalcDistance(srcPt3, BufAreaInfo(k).pt1))
                             Return True
                         End If
                     Else
@@ -3079,8 +3079,8 @@ Public MustInherit Class BaseComponet
                             End If
                             Dim srcPt3 As CadLib.PointDouble
                             srcPt3 = SrcOtherinfo1(0).pt1
-                            RotatePoint(srcPt3, angle, DefualInsertPt)
-                            insertpt = GetExtendPt(DefualInsertPt, GetLineAngle(BufAreaInfo(k).pt1, srcPt3), ComponentMath.CalcDistance(srcPt3, BufAreaInfo(k).pt1))
+                            ComponentMath.RotatePoint(srcPt3, angle, DefualInsertPt)
+                            insertpt = GetExtendPt(DefualInsertPt, ComponentMath.GetLineAngle(BufAreaInfo(k).pt1, srcPt3), ComponentMath.CalcDistance(srcPt3, BufAreaInfo(k).pt1))
                             Return True
                         End If
                     Else
@@ -3194,7 +3194,7 @@ Public MustInherit Class BaseComponet
 
         Dim Distan1, Distan2, angl1, angl2 As Double
         Distan1 = ComponentMath.CalcDistance(pqps(1), pqps(0))
-        angl1 = GetLineAngle(pqps(1), pqps(0))
+        angl1 = ComponentMath.GetLineAngle(pqps(1), pqps(0))
         Dim v1 As Integer = 0
         Dim v2 As Integer = 0
         Dim i3 As Integer
@@ -3205,25 +3205,25 @@ Public MustInherit Class BaseComponet
 
                 Dim v6 As Integer = v1
                 Dim VCo As Boolean = True
-                angl2 = GetLineAngle(defps(v1), defps(i3))
+                angl2 = ComponentMath.GetLineAngle(defps(v1), defps(i3))
                 Dim tAngle1 As Double = angl1 - angl2
                 If tAngle1 < 0 Then
                     tAngle1 = tAngle1 + 360
                 End If
                 Dim tdefpts As CadLib.PointDouble
                 tdefpts = defps(i3)
-                RotatePoint(tdefpts, tAngle1, New PointDouble(0, 0))
+                ComponentMath.RotatePoint(tdefpts, tAngle1, New PointDouble(0, 0))
                 insertpt.X = pqps(0).X - tdefpts.X
                 insertpt.Y = pqps(0).Y - tdefpts.Y
                 Dim v3 As Integer
                 For v3 = 1 To pqps.Length - 2
                     Distan1 = ComponentMath.CalcDistance(pqps(v3), pqps(v3 + 1))
-                    angl1 = GetLineAngle(pqps(v3 + 1), pqps(v3))
+                    angl1 = ComponentMath.GetLineAngle(pqps(v3 + 1), pqps(v3))
                     v1 = (v6 + v3 - 1) Mod (pqps.Length)
                     v2 = (v1 + 1) Mod (pqps.Length)
                     Distan2 = ComponentMath.CalcDistance(defps(v1), defps(v2))
 
-                    angl2 = GetLineAngle(defps(v2), defps(v1))
+                    angl2 = ComponentMath.GetLineAngle(defps(v2), defps(v1))
                     If Math.Abs(Distan2 - Distan1) < 2 Then
                         If IssameAng(tAngle1, angl1 - angl2) Then
 
@@ -3232,7 +3232,7 @@ Public MustInherit Class BaseComponet
 
 
                             Distan1 = ComponentMath.CalcDistance(pqps(1), pqps(0))
-                            angl1 = GetLineAngle(pqps(1), pqps(0))
+                            angl1 = ComponentMath.GetLineAngle(pqps(1), pqps(0))
                             Exit For
 
                         End If
@@ -3240,7 +3240,7 @@ Public MustInherit Class BaseComponet
                     Else
                         VCo = False
                         Distan1 = ComponentMath.CalcDistance(pqps(1), pqps(0))
-                        angl1 = GetLineAngle(pqps(1), pqps(0))
+                        angl1 = ComponentMath.GetLineAngle(pqps(1), pqps(0))
                         Exit For
 
                     End If
@@ -3423,8 +3423,8 @@ Public MustInherit Class BaseComponet
                             If IsPtDblNothing(pt1) = True Then
                                 Dim lineAng1 As Double
                                 Dim lineAng2 As Double
-                                lineAng1 = GetLineAngle(BufAreaInfo(k).pt1, BufAreaInfo(k).pt2)
-                                lineAng2 = GetLineAngle(SrcAreaInfo(0).pt1, SrcAreaInfo(0).pt2)
+                                lineAng1 = ComponentMath.GetLineAngle(BufAreaInfo(k).pt1, BufAreaInfo(k).pt2)
+                                lineAng2 = ComponentMath.GetLineAngle(SrcAreaInfo(0).pt1, SrcAreaInfo(0).pt2)
                                 If IsSameAngle1(lineAng1, lineAng2) Then
                                     angle = 0
                                 Else
@@ -3440,7 +3440,7 @@ Public MustInherit Class BaseComponet
                             Dim Ang1, Ang2, Ang3, Ang4 As Double
                             Dim Dis1, dis2, Dis3, dis4 As Double
                             Dis1 = ComponentMath.CalcDistance(BufAreaInfo(k).pt1, SrcAreaInfo(0).pt1)
-                            Ang1 = GetLineAngle(BufAreaInfo(k).pt1, SrcAreaInfo(0).pt1)
+                            Ang1 = ComponentMath.GetLineAngle(BufAreaInfo(k).pt1, SrcAreaInfo(0).pt1)
                             srcPt3 = GetExtendPt(SrcAreaInfo(0).pt2, Ang1, Dis1)
 
                             Dim secpt(1) As PointDouble, Tpt As New PointDouble
@@ -3451,10 +3451,10 @@ Public MustInherit Class BaseComponet
                             srcPt1 = BufAreaInfo(k).pt1
                             srcPt2 = SrcAreaInfo(0).pt1
                             Dis1 = ComponentMath.CalcDistance(srcPt1, srcPt2)
-                            Ang1 = GetLineAngle(srcPt2, srcPt1)
+                            Ang1 = ComponentMath.GetLineAngle(srcPt2, srcPt1)
                             srcpt4 = GetExtendPt(New PointDouble(Defaultobj.DblMbr.XMin + (Defaultobj.DblMbr.XMax - Defaultobj.DblMbr.XMin) / 2, Defaultobj.DblMbr.YMin + (Defaultobj.DblMbr.YMax - Defaultobj.DblMbr.YMin) / 2), Ang1, Dis1)
 
-                            RotatePoint(srcpt4, angle, srcPt2)
+                            ComponentMath.RotatePoint(srcpt4, angle, srcPt2)
 
                             insertpt = srcpt4
 

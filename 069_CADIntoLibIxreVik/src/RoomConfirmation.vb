@@ -60,7 +60,7 @@ Public Class RoomConfirmation
     Public Sub FormReLoad() Implements FuncIxreVik.BaseFormInterFace.FormReLoad
     End Sub
 
-    Public Sub PickBoxChange(pickBox As Selection.PickedBox) Implements BaseFormInterFace.PickBoxChange
+    Public Sub PickBoxChange(pickBox As Autodesk.Revit.UI.Selection.PickedBox) Implements BaseFormInterFace.PickBoxChange
     End Sub
 
     ''' <summary>

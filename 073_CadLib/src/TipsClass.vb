@@ -429,6 +429,7 @@ Public Enum ToolInfo
     Normal = 150
     WallColumn = 151
     Cell = 152
+    选择 = SelectedTool '069 BaseComponet: the selection tool
 End Enum
 
 ''' <summary>

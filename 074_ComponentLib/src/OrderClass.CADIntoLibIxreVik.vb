@@ -16,3 +16,33 @@ Partial Public Class OrderClass
         Return b1 > b2 + 0.001
     End Function
 End Class
+
+''' <summary>
+''' A point that carries the object it stands for (069 CADChangeBase orders the texts along a line by their feet on it).
+''' </summary>
+Public Class PointType
+    Public X As Double
+    Public Y As Double
+    Public Tag As Object
+End Class
+
+Partial Public Class OrderClass
+    ''' <summary>
+    ''' PtOrder for points that carry their objects: the same order, by Y when the first two points lie within 2 degrees
+    ''' of vertical, by X otherwise, ascending.
+    ''' </summary>
+    Public Shared Sub PtOrder(ByRef pt() As PointType)
+        If pt Is Nothing OrElse pt.Length < 2 Then Exit Sub
+        Dim AngelAB As Double = Func.ComponentMath.GetLineAngle(New CadLib.PointDouble(pt(0).X, pt(0).Y), New CadLib.PointDouble(pt(1).X, pt(1).Y))
+        Dim byY As Boolean = Math.Abs(AngelAB - 90) < 2 OrElse Math.Abs(AngelAB - 270) < 2
+        For i As Integer = 0 To pt.Length - 2
+            For j As Integer = i + 1 To pt.Length - 1
+                If If(byY, pt(i).Y > pt(j).Y, pt(i).X > pt(j).X) Then
+                    Dim temp As PointType = pt(i)
+                    pt(i) = pt(j)
+                    pt(j) = temp
+                End If
+            Next
+        Next
+    End Sub
+End Class

@@ -307,10 +307,11 @@ Partial Public Class OverlayClass
         girderLayer.fno = fno
         girderLayer.UpdataPrj_Layer_set()
         Dim IOpath As String = PubModule.g_db.m_cn.ConnectionString
-        ' Takes the text between the first "=" and the last "\" of the connection string and
-        ' appends "\". For example, "Data Source=C:\proj\db.mdb" gives "C:\proj\". The string must
+        ' Takes the text between the last "=" (the data source comes last, after the password that
+        ' SqlDB.DbClass puts first) and the last "\" of the connection string and appends "\". For
+        ' example, "password=;Data Source=C:\proj\db.sdf" gives "C:\proj\". The string must
         ' contain "=" before a "\", or Substring throws.
-        IOpath = IOpath.Substring(IOpath.IndexOf("="c) + 1, IOpath.LastIndexOf("\"c) - IOpath.IndexOf("="c) - 1) & "\"
+        IOpath = IOpath.Substring(IOpath.LastIndexOf("="c) + 1, IOpath.LastIndexOf("\"c) - IOpath.LastIndexOf("="c) - 1) & "\"
         girderLayer.InitLayer(CadObj, "临时图层", IOpath)
         girderLayer.DrawObj(CadObj, fno, Line12, Arc12, Line21, Arc21)
         Dim CloseObj As New CloseClass

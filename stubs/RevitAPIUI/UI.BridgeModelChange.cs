@@ -20,7 +20,11 @@ namespace Autodesk.Revit.UI
         // 038
         UnjoinElement = 13,
         // 069
-        ImportCAD = 14, LoadFamily = 15
+        ImportCAD = 14, LoadFamily = 15,
+        // 015
+        ManageLinks = 16, ReferencePlane = 17, TypeProperties = 18,
+        // 012
+        Pipe = 19
     }
 
     /// <summary>The id of a command of the host.</summary>

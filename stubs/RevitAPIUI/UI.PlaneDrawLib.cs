@@ -1,5 +1,5 @@
 // Stand-in for the Revit API UI (RevitAPIUI.dll), written from the calls this program makes; not the maker's code.
-// What 055 PlaneDrawLib needs: a point pick (层高表 is placed at a picked point). There is no pointer here, so the
+// What 055 PlaneDrawLib needs: closing a view window (导出图纸), and a point pick (层高表 is placed at a picked point). There is no pointer here, so the
 // host or a test queues the points the user would click (QueuePoints); with none queued a point pick is cancelled.
 using System.Collections.Generic;
 using Autodesk.Revit.DB;
@@ -21,5 +21,14 @@ namespace Autodesk.Revit.UI.Selection
             _points = null;
             return null;
         }
+    }
+}
+
+namespace Autodesk.Revit.UI
+{
+    public partial class UIView
+    {
+        /// <summary>Closes the view's window; the stand-in shows no windows, so there is nothing to close.</summary>
+        public void Close() { }
     }
 }

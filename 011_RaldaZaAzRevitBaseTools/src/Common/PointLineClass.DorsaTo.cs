@@ -53,6 +53,11 @@ namespace RaldaZa.AzRevitBase.Common {
 		}
 
 		/// <summary>
+		/// 垂足: the foot of the perpendicular from the point to the line (taken endless), as the first item.
+		/// </summary>
+		public static Tuple<XYZ> LineVerticalPt(Line line, XYZ pt) => Tuple.Create(GetLineVerticalPt(line, pt));
+
+		/// <summary>
 		/// 点是否在线上: whether the point lies on the line between its ends, or with <paramref name="isExtend"/> anywhere
 		/// on the endless line.
 		/// </summary>

@@ -1,4 +1,4 @@
-Namespace NewUserControlProjectLorleRel
+Namespace NewUserControlProjectGongJinag
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class ChangeElemTypeFrm
     Inherits System.Windows.Forms.Form

@@ -5,7 +5,7 @@ Imports DevExpress.XtraEditors
 Imports RevitLibIxreVik
 Imports SqlDbOperating
 
-Namespace NewUserControlProjectLorleRel
+Namespace NewUserControlProjectGongJinag
 ''' <summary>
 ''' Dialog for reclassifying one element. Model changes go through ExternalEvent handlers because
 ''' Revit only accepts API calls from its own context, not from form events.

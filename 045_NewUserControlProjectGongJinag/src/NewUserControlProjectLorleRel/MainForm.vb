@@ -864,7 +864,7 @@ Public Class MainForm
         For Each item As Integer In Me.AllView.GetSelectedRows.ToList
             Dim eType As String = Me.AllView.GetDataRow(item).Item("ElemType").ToString
             Dim docName As String = Me.AllView.GetDataRow(item).Item("DocName").ToString
-            Dim ElemId As ElementId = New ElementId(Me.AllView.GetDataRow(item).Item("ElemID").ToString)
+            Dim ElemId As ElementId = New ElementId(CInt(Me.AllView.GetDataRow(item).Item("ElemID").ToString))
             ClassName = Me.AllView.GetDataRow(item).Item("LX").ToString
             If DirectCast(m_DataList(ClassName), Collection).Contains(ElemId.ToString & docName) = False Then Continue For
 
@@ -914,7 +914,7 @@ Public Class MainForm
     '未分类界面的修改
     Public Sub RefreshNoDataListId(comb1 As String, comb2 As String)
         For Each item As Integer In Me.AllView.GetSelectedRows.ToList
-            Dim ElemId As ElementId = New ElementId(Me.AllView.GetDataRow(item).Item("ElemID").ToString)
+            Dim ElemId As ElementId = New ElementId(CInt(Me.AllView.GetDataRow(item).Item("ElemID").ToString))
             Dim DocName As String = Me.AllView.GetDataRow(item).Item("DocName").ToString
             If comb2 <> "" OrElse comb2 <> Nothing Then
                 For Each nch In m_NoDataList
@@ -1120,7 +1120,7 @@ Public Class MainForm
     '更新算量类型和墙体材质
     Private Sub AllView_CellValueChanged(sender As Object, e As DevExpress.XtraGrid.Views.Base.CellValueChangedEventArgs) Handles AllView.CellValueChanged
         If e.Column.Name = "ElemType" Then
-            Dim ElemId As ElementId = New ElementId(Me.AllView.GetDataRow(e.RowHandle)("ElemID").ToString)
+            Dim ElemId As ElementId = New ElementId(CInt(Me.AllView.GetDataRow(e.RowHandle)("ElemID").ToString))
             Dim ClassName As String = Me.AllView.GetDataRow(e.RowHandle)("LX").ToString
             Dim DocName As String = Me.AllView.GetDataRow(e.RowHandle)("DocName").ToString
             If Me.RadioButton1.Checked = True Then
@@ -1312,7 +1312,7 @@ Public Class MainForm
         If AllView.SelectedRowsCount = 0 Then Exit Sub
         Dim list As List(Of ElementId) = New List(Of ElementId)
         For Each item As Integer In Me.AllView.GetSelectedRows.ToList
-            Dim ElemId As ElementId = New ElementId(Me.AllView.GetDataRow(item).Item("ElemID").ToString)
+            Dim ElemId As ElementId = New ElementId(CInt(Me.AllView.GetDataRow(item).Item("ElemID").ToString))
             '把所有选择的id全部取到
             If CType(m_AllElems(m_doc.PathName), Collection).Contains(ElemId.ToString) = False Then
                 Continue For
@@ -1350,7 +1350,7 @@ Public Class MainForm
     ''' </summary>
     Private Sub GC1_Paint(sender As Object, e As PaintEventArgs) Handles GC1.Paint
         Dim Pn As Pen = New Pen(System.Drawing.Color.FromArgb(206, 206, 206))
-        e.Graphics.DrawRectangle(Pn, New Rectangle(0, 0, GC1.Width - 1, GC1.Height - 1))
+        e.Graphics.DrawRectangle(Pn, New System.Drawing.Rectangle(0, 0, GC1.Width - 1, GC1.Height - 1))
     End Sub
 End Class
 End Namespace

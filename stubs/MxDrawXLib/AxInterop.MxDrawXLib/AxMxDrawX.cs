@@ -3,8 +3,8 @@
 // (MxDrawXLib.MxDrawDatabase), adds the entities the program draws, answers its queries (objects by id or handle,
 // explode, multiline text contents) and draws the model space simply (see MxDrawPainter) on a black ground. It saves
 // pictures of the drawing as JPEG. It needs no licence (MxDrawApplication.InitMxDrawOcx changes nothing); the commands
-// it runs and its undo history are in AxMxDrawX.RaldaZaMxBase.cs. No caller asks it for a point or a pick yet; such interactive
-// requests, when they are added, take their answers from MxDrawXLib.MxDrawUserInput (a queue a test or host fills)
+// it runs and its undo history are in AxMxDrawX.RaldaZaMxBase.cs. Its interactive requests (a point, an entity:
+// AxMxDrawX.MxDrawFunction.cs) take their answers from MxDrawXLib.MxDrawUserInput (a queue a test or host fills)
 // and end as cancelled when it is empty.
 using System;
 using System.Collections.Generic;

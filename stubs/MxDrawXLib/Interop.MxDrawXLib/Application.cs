@@ -144,7 +144,7 @@ namespace MxDrawXLib
 
         /// <summary>
         /// The next answer (an MxDrawPoint, an object id as Long, or a String); False when the request ends as
-        /// cancelled. The stand-in's interactive members take their answers here (none is called by the program yet).
+        /// cancelled. The stand-in's interactive members (MxDrawUiPrPoint, MxDrawUiPrEntity) take their answers here.
         /// </summary>
         internal static bool TryTake(out object answer)
         {

@@ -981,7 +981,7 @@ namespace Autodesk.Revit.Creation
             var plane = sketchPlane.GetPlane();
             if (curve.Tessellate().Any(p => Math.Abs(plane.SignedDistanceTo(p)) > 1e-6))
                 throw new Exceptions.ArgumentException("The curve does not lie in the sketch plane.");
-            return doc.Add(new ModelCurve(curve.Clone(), sketchPlane));
+            return doc.Add(curve is Line ? new ModelLine(curve.Clone(), sketchPlane) : new ModelCurve(curve.Clone(), sketchPlane));
         }
 
         internal static ModelCurveArray Models(DB.Document doc, CurveArray curves, SketchPlane sketchPlane)

@@ -2,7 +2,7 @@
 // What 069 CADIntoLibIxreVik calls: a face's triangulation, whether a connector's run is still in the document, the
 // transaction's modal-failure flag, the routing preferences (fitting rules) of a run type, pipe segments, a new pipe,
 // a face's parameter box, the parameter bindings and shared-parameter file name it reads and sets, a host's bottom
-// faces and an instance's type geometry.
+// faces, an instance's type geometry and a filled region's geometry (069's area cut and merge read its face).
 using System.Collections.Generic;
 using System.Linq;
 
@@ -157,6 +157,20 @@ namespace Autodesk.Revit.DB
     public partial class Categories
     {
         public Category Item(BuiltInCategory categoryId) => get_Item(categoryId);
+    }
+
+    public partial class FilledRegion
+    {
+        /// <summary>The region's geometry as the host gives it: a flat face on its outline (the first loop), with a
+        /// reference to it. The stand-in's faces are single polygons, so the region's holes are not in it.</summary>
+        internal override IEnumerable<GeometryObject> BuildGeometry()
+        {
+            if (Boundaries.Count == 0) yield break;
+            var solid = new Solid(new List<IList<XYZ>> { Solid.Outline(Boundaries[0]) });
+            foreach (var face in solid.FaceList)
+                face.Reference = new Reference(this) { Target = face, ElementReferenceType = ElementReferenceType.REFERENCE_TYPE_SURFACE };
+            yield return solid;
+        }
     }
 }
 

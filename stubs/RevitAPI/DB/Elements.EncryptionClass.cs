@@ -243,7 +243,9 @@ namespace Autodesk.Revit.DB
     // ---------------------------------------------------------------- family parameters
     public enum BuiltInParameterGroup { INVALID = -1, PG_IDENTITY_DATA, PG_ADSK_MODEL_PROPERTIES, PG_ELECTRICAL_CIRCUITING,  // the others: 052
         PG_GEOMETRY = -5000101,  // 036: SubstructureForm reads its families' size parameters by -5000101 where RoadCommonClass names PG_GEOMETRY
-        PG_CONSTRUCTION = -5904101 }  // 041
+        PG_CONSTRUCTION = -5904101,  // 041
+        PG_DATA = -5901301,  // 013
+        PG_ANALYSIS_RESULTS = -5000100 }  // 015
 
     public partial class FamilyParameter
     {

@@ -72,7 +72,7 @@ namespace Autodesk.Revit.DB
     public partial class PanelType : ElementType { internal PanelType() : base(BuiltInCategory.INVALID) { } }
     public partial class CurtainSystemType : ElementType { internal CurtainSystemType() : base(BuiltInCategory.OST_Curtain_Systems) { } }
     public partial class MullionType : ElementType { internal MullionType() : base(BuiltInCategory.INVALID) { } }
-    public partial class FilledRegion : Element { internal FilledRegion() : base(BuiltInCategory.INVALID) { } }
+    public partial class FilledRegion : Element { internal FilledRegion() : base(BuiltInCategory.OST_DetailComponents) { } }
 
     public partial class RevitLinkType
     {

@@ -170,9 +170,10 @@ namespace Autodesk.Revit.DB
         internal override bool Passes(Element e)
         {
             var b = e.get_BoundingBox(null);
-            return b != null && b.Min.X <= _outline.MaximumPoint.X && b.Max.X >= _outline.MinimumPoint.X &&
+            return (b != null && b.Min.X <= _outline.MaximumPoint.X && b.Max.X >= _outline.MinimumPoint.X &&
                    b.Min.Y <= _outline.MaximumPoint.Y && b.Max.Y >= _outline.MinimumPoint.Y &&
-                   b.Min.Z <= _outline.MaximumPoint.Z && b.Max.Z >= _outline.MinimumPoint.Z;
+                   b.Min.Z <= _outline.MaximumPoint.Z && b.Max.Z >= _outline.MinimumPoint.Z)
+                   != Inverted;   // the inverted filter (Openings.DorsaTo.cs) passes what the box misses
         }
     }
 

@@ -1,7 +1,9 @@
 // Stand-in for the Revit API (RevitAPI.dll), written from the calls this program makes; not the maker's code.
 // What 055 PlaneDrawLib calls: view filters (a named rule filter on categories that a view applies with its own
 // overrides and visibility; 楼板填充 colours slabs by offset or type name through them), their equals rules, the
-// invalid colour that means "no colour override", and the browser view types.
+// invalid colour that means "no colour override", and the browser view types; for 导出图纸 (ExportSheet) the DWG
+// export's colour mode and the schedules placed on sheets; for 图名 (DrawNameLogoClass) a view's origin, a transform's
+// determinant and line-based view-specific instances.
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -157,6 +159,51 @@ namespace Autodesk.Revit.DB
             var had = _filterVisibility.TryGetValue(k, out var old);
             Document?.Journal(() => { if (had) _filterVisibility[k] = old; else _filterVisibility.Remove(k); });
             _filterVisibility[k] = visibility;
+        }
+    }
+
+    /// <summary>How a DWG export colours its layers.</summary>
+    public enum ExportColorMode { IndexColors = 0, TrueColor = 1, TrueColorPerView = 2 }
+
+    public partial class DWGExportOptions
+    {
+        public ExportColorMode Colors { get; set; } = ExportColorMode.IndexColors;
+    }
+
+    /// <summary>A schedule placed on a sheet; a title block's revision schedule is one of them.</summary>
+    public partial class ScheduleSheetInstance : Element
+    {
+        internal ScheduleSheetInstance() : base(BuiltInCategory.INVALID) { }
+        public bool IsTitleblockRevisionSchedule { get; internal set; }
+    }
+
+    public partial class View
+    {
+        internal XYZ OriginOf;
+        /// <summary>The origin of the view's plane: for a plan, the model origin at its level's elevation.</summary>
+        public XYZ Origin => this is ViewPlan p ? new XYZ(0, 0, p.GenLevel?.Elevation ?? 0) : (OriginOf ?? XYZ.Zero);
+    }
+
+    public partial class Transform
+    {
+        /// <summary>The determinant of the basis (negative for a mirrored transform).</summary>
+        public double Determinant => BasisX.DotProduct(BasisY.CrossProduct(BasisZ));
+    }
+
+}
+
+namespace Autodesk.Revit.Creation
+{
+    using Autodesk.Revit.DB;
+    public partial class Document
+    {
+        /// <summary>A line-based view-specific instance (a detail or annotation family) along the line in the view.</summary>
+        public FamilyInstance NewFamilyInstance(Line line, FamilySymbol symbol, View specView)
+        {
+            if (line == null || symbol == null || specView == null) throw new Exceptions.ArgumentNullException(line == null ? "line" : symbol == null ? "symbol" : "specView");
+            var fi = new FamilyInstance(symbol, DB.Structure.StructuralType.NonStructural) { OwnerViewId = specView.Id };
+            fi.Location = new LocationCurve(line) { Owner = fi };
+            return _doc.Add(fi);
         }
     }
 }

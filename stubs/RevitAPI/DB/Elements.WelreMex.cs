@@ -312,3 +312,19 @@ namespace Autodesk.Revit.DB.Plumbing
         public ElementSet PipingNetwork => Network;
     }
 }
+
+namespace Autodesk.Revit.DB
+{
+    public partial class View
+    {
+        /// <summary>The plane that sketching in the view (model lines, …) draws on.</summary>
+        public SketchPlane SketchPlane { get; set; }
+    }
+
+    public partial class WallSweep
+    {
+        internal readonly List<ElementId> HostIds = new List<ElementId>();
+        /// <summary>The walls that the sweep runs along.</summary>
+        public IList<ElementId> GetHostIds() => HostIds.ToList();
+    }
+}

@@ -387,7 +387,7 @@ namespace Autodesk.Revit.DB
     {
         internal IndependentTag(ElementId tagged, XYZ head, bool leader, TagOrientation orientation) : base(BuiltInCategory.OST_GenericAnnotation)
         { TaggedLocalElementId = tagged; TagHeadPosition = head; HasLeader = leader; TagOrientation = orientation; }
-        internal readonly ElementId TaggedLocalElementId;
+        public readonly ElementId TaggedLocalElementId;
         public XYZ TagHeadPosition { get; set; }
         public bool HasLeader { get; set; }
         internal readonly TagOrientation TagOrientation;

@@ -188,6 +188,7 @@ namespace Autodesk.Revit.DB.Architecture
         {
             AddBuiltIn(BuiltInParameter.ROOM_LEVEL_ID, StorageType.ElementId, ParameterType.Invalid, ElementId.InvalidElementId);
             AddBuiltIn(BuiltInParameter.ROOM_NUMBER, StorageType.String, ParameterType.Text, "");
+            AddBuiltIn(BuiltInParameter.ROOM_NAME, StorageType.String, ParameterType.Text, "房间");
             AddBuiltIn(BuiltInParameter.ROOM_AREA, StorageType.Double, ParameterType.Area, null, true, () => Area);
         }
         public override ElementId LevelId => IdOf(BuiltInParameter.ROOM_LEVEL_ID);

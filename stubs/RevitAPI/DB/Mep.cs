@@ -116,6 +116,7 @@ namespace Autodesk.Revit.DB
         internal static FamilyInstance Elbow(Document doc, Connector a, Connector b)
         {
             if (a == null || b == null) throw new Exceptions.ArgumentNullException("connector");
+            if (a.Links.Count == 1 && a.Links[0] == b) a.DisconnectFrom(b);   // two runs joined end to end: the elbow goes between them
             if (a.IsConnected || b.IsConnected) throw new Exceptions.InvalidOperationException("A connector is already joined.");
             if (!a.Origin.IsAlmostEqualTo(b.Origin, 1e-4)) throw new Exceptions.InvalidOperationException("The connectors do not meet.");
             var cat = a.Owner.Category?.BuiltIn == BuiltInCategory.OST_DuctCurves ? BuiltInCategory.OST_DuctFitting

@@ -88,7 +88,7 @@ namespace Autodesk.Revit.DB
     internal partial class ParameterStore
     {
         internal readonly List<Parameter> Items = new List<Parameter>();
-        internal Parameter Find(BuiltInParameter bip) => bip == BuiltInParameter.INVALID ? null : Items.FirstOrDefault(p => p.BuiltIn == bip);
+        internal Parameter Find(BuiltInParameter bip) => bip == BuiltInParameter.INVALID ? null : Items.FirstOrDefault(p => p.BuiltIn == bip || ((int)bip > 0 && p.Id.IntegerValue == (int)bip));  // a positive value: the id of a parameter of the program's own (013)
         internal Parameter Find(string name) => Items.FirstOrDefault(p => p.Definition.Name == name);
         internal Parameter Add(Parameter p)
         {

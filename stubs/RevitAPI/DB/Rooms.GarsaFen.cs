@@ -139,7 +139,7 @@ namespace Autodesk.Revit.DB
         public GroupType GroupType => Document?.GetElement(GetTypeId()) as GroupType;
     }
 
-    public partial class FootPrintRoof
+    public partial class RoofBase
     {
         private SlabShapeEditor _shapeEditor;
         public SlabShapeEditor SlabShapeEditor => _shapeEditor ?? (_shapeEditor = new SlabShapeEditor(this));
@@ -174,7 +174,7 @@ namespace Autodesk.Revit.DB
     {
         private readonly Element _roof;
         internal readonly List<SlabShapeCrease> Creases = new List<SlabShapeCrease>();
-        internal SlabShapeEditor(FootPrintRoof roof) { _roof = roof; }
+        internal SlabShapeEditor(RoofBase roof) { _roof = roof; }
         private Document Doc => _floor?.Document ?? _roof?.Document;
 
         public SlabShapeVertexArray SlabShapeVertices => new SlabShapeVertexArray(Points);

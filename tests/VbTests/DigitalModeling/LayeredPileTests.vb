@@ -1,0 +1,43 @@
+Imports Autodesk.Revit.ApplicationServices
+Imports Autodesk.Revit.DB
+Imports NUnit.Framework
+Imports DigitalModelingLib
+
+''' <summary>
+''' 013's 桩分层算量 window (LayeredPileFoundationFrm, which LayeredPileFoundationExecute opens): closing it keeps the
+''' piles' soil layers and the colour settings beside the project (桩.xls, 颜色.xls), and the next window reads them back.
+''' The window's Init can't run here (its handler's GUIDs come from hidden strings), so the reading is called as Init
+''' calls it.
+''' </summary>
+<TestFixture>
+Public Class LayeredPileTests
+    <Test>
+    Public Sub LayersAndColoursKeptOnClosing_AreReadBackByTheNextWindow()
+        Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "piles-" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(folder)
+        Dim file As String = IO.Path.Combine(folder, "model.xml")
+        Call <Model version="2019"><Level id="2" name="F1" elevation="0"/></Model>.Save(file)
+        Dim doc As Document = New Application("2019").OpenDocumentFile(file)
+        Call New FuncIxreVik.Init().Init(folder & "\", doc)
+
+        Using first As New LayeredPileFoundationFrm()
+            first.PoleData.Add(New GdcDataClass("ZH1", 12.5, 3, "粉质黏土", "2",
+                                                New List(Of GdcDataClass.InfData) From {New GdcDataClass.InfData("A区", "分区")}))
+            first.PoleData.Add(New GdcDataClass("ZH1", 12.5, 8.25, "中风化岩", "5"))
+            first.ColorSettingData.Add(New DataClass("粉质黏土2", System.Drawing.Color.FromArgb(200, 120, 40)))
+            first.Show()
+            first.Close()
+        End Using
+
+        Using second As New LayeredPileFoundationFrm()
+            second.ReadData()
+            second.ReadColorData()
+            Assert.That(second.PoleData.Select(Function(p) String.Join("|", p.Id, p.Thickness, p.BottomDepth, p.NameOfRockSoil, p.LayerNumber)),
+                        [Is].EqualTo({"ZH1|12.5|3|粉质黏土|2", "ZH1|12.5|8.25|中风化岩|5"}))
+            ' the sheet's other columns ride along with every pile (headers from the first pile)
+            Assert.That(second.PoleData(0).prow.Select(Function(c) c.HeadStr & "=" & c.CellValue), [Is].EqualTo({"分区=A区"}))
+            Assert.That(second.ColorSettingData.Select(Function(c) c.Name & "=" & c.Fillcolor.R & "," & c.Fillcolor.G & "," & c.Fillcolor.B),
+                        [Is].EqualTo({"粉质黏土2=200,120,40"}))
+        End Using
+    End Sub
+End Class
