@@ -319,6 +319,11 @@ namespace Version2014
 			var indTag = doc.Create.NewTag(view, reabr, true, TagMode.TM_ADDBY_CATEGORY, TagOrientation.Horizontal, poi);
 			return indTag;
 		}
+		// The Reference form that 030's RevitVersionClass.IndependentTagCreate hands on to: tags the referenced element.
+		public static IndependentTag IndependentTagCreate(Document document, ElementId ownerDBViewId, Reference referenceToTag, bool addLeader, TagMode tagMode, TagOrientation tagOrientation, XYZ pnt)
+		{
+			return document.Create.NewTag((View)document.GetElement(ownerDBViewId), document.GetElement(referenceToTag), addLeader, tagMode, tagOrientation, pnt);
+		}
 		public static void UnjoinGeometry(Document doc, Element elem, bool isContainGirder)
 		{
 			bool currElemIsBeam = false;

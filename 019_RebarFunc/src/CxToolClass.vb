@@ -15,7 +15,6 @@ Imports CadLib.MathLib
 Imports CadLib
 Imports ElevationLib
 Imports CadLib.PubModule
-Imports Func
 Imports RevitGeometryLib
 Imports CadLib.RebarGeometry
 Imports RevitTranCxSolid
@@ -624,7 +623,7 @@ Public Class CxToolClass
         '上面
         Dim topHeight As Double
         Dim bottomHeigth As Double
-        MemoryProperDataClass.GetQFAbsoluteUDHeight(PubModule.m_doc, Func.PubModule.doc.Application, pEle, bottomHeigth, topHeight)
+        MemoryProperDataClass.GetQFAbsoluteUDHeight(PubModule.m_doc, FuncIxreVik.PubModule.doc.Application, pEle, bottomHeigth, topHeight)
 
         Dim tLine As Line = CType(GraphicOperation.PointDoubleToCurve(sPt, ePt, topHeight + 100, Nothing), Line)
         ' bLine runs from ePt back to sPt so the bottom, left, top and right lines join end to

@@ -5,7 +5,7 @@ Partial Public Class ChaKanReportForm
 
     '----------------------------------------------------------------------------------
 
-    Private Sub ChaKanForm_Load(sender As Object, e As EventArgs)
+    Private Sub ChaKanForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         '不显示的构件类型
         GetNotShowClassname(m_dicNotShowResultClassname)
         '不统计的构件类型
@@ -136,7 +136,7 @@ Partial Public Class ChaKanReportForm
     End Function
 
     '关闭窗体时，清空数据
-    Private Sub Form1_FormClosing(sender As Object, e As FormClosingEventArgs)
+    Private Sub Form1_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         '关闭找查询窗体
         isShow = True
         ' These shared collections outlive the form, so they are emptied here to keep the next

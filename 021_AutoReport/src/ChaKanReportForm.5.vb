@@ -96,7 +96,7 @@ Partial Public Class ChaKanReportForm
             Try
                 ' GetElement returns Nothing for an id that no longer exists. Any failure here is
                 ' reported with the deleted-component message.
-                RevitClass.CenterInView(uiDoc, ee, 5)
+                PeltaTia.RevitCommonClass.CenterInView(uiDoc, ee, 5)
             Catch ex As Exception
                 Dim pt As New Prompt
                 pt.ShowComponentDeletedMessage()

@@ -197,9 +197,9 @@ Partial Public Class ChaKanReportForm
         qdde.ApplyQDByZdyResult(Nothing, m_dicUnMatchedQD, m_dicUnMatchedDE, ReportCommonLib.TJ.AutoMode.AotuCal2)
 
         Dim checkfrm = New ReportCheckFrm()
-        checkfrm.m_dicUnMatchedQD = m_dicUnMatchedQD
+        checkfrm.m_dicUnMatchedQD = m_dicUnMatchedQD?.ToDictionary(Function(kv) CStr(kv.Key), Function(kv) kv.Value)
         checkfrm.m_dicNotShowResultType = m_dicNotShowResultType
-        checkfrm.isSWReport = True
+        checkfrm.isSw = True
         ' The flag allows only one check window at a time.
         If Not m_isCheckFrmShow Then
             Dim rvtWindow = System.Windows.Forms.Control.FromHandle(Autodesk.Windows.ComponentManager.ApplicationWindow)

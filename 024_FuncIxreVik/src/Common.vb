@@ -48,6 +48,15 @@ Public Enum EnumButtonType
     Cache = FormClose '069 TableChangeForm closes with no conversion form linked: the handler saves the cache and lets it go
     CadChangeRevit = ZH '069 TableChangeForm: convert the table's rows
     TableAdd = OnePickBox '069 TableChangeForm: pick one more table area
+    ButtonRoomName = TiQuZF '069 RoomChange: pick the layers of the room names
+    RoomNameDel = DelOne '069 RoomChange: drop the chosen room-name layer
+    RoomNameCler = DelAll '069 RoomChange: drop all room-name layers
+    RoomChange = ZH '069 RoomChange: convert (一键转化)
+    BomSupTransformation = PickBox '069 RoomChange: convert in picked boxes (补充转化)
+    HideWall = FormClose '069 RoomChange closes: the drawing shown again, the cache saved, the form let go
+    RoomNextNo = ZH '069 RoomConfirmation: name the rooms (下一步)
+    GetPointMarkUp = PickPoint '069 RoomSupplementChange: convert at picked points
+    GetBoxMarkUp = PickBox '069 RoomSupplementChange: convert in picked boxes
     ' (a new action added below these aliases needs an explicit value after InspectList's)
 End Enum
 
@@ -76,6 +85,7 @@ Public Enum FormType
     AreaMerge = 15 '069 AreaMerge
     WallChange = WallSetForm '069 Command: wall conversion, and the parking, lane and area commands record it too
     ButtonForConcreteWallTable = TableForm '069 Command: the concrete wall table (ConcreteWallTableFrm)
+    RoomSet = RoomForm '069 Command: room conversion (RoomChange)
 End Enum
 
 Public Structure AxesArcType

@@ -39,7 +39,7 @@ Public Class NodeForm
         pubId = publicId
         Me.insId = insId
         PropertyType = Type
-        imgpath = PubModule.CalDoc.SysPath & "\GjConfig\节点设置\" & SqlRebarData.GetGJGF() & "\" & _className & "节点图\" & _caption
+        imgpath = RebarEngine.PubModule.CalDoc.SysPath & "\GjConfig\节点设置\" & SqlRebarData.GetGJGF() & "\" & _className & "节点图\" & _caption
         '加载属性数据
         LoadNodeSetData(className, pubId, Me.insId)
     End Sub

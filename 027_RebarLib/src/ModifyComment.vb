@@ -43,7 +43,7 @@ Public Class ModifyComment
         ts2.Start()
         For Each ss As String In list
 
-            Dim pa1 As Parameter = doc.GetElement(New ElementId(ss)).get_Parameter(BuiltInParameter.ALL_MODEL_INSTANCE_COMMENTS)
+            Dim pa1 As Parameter = doc.GetElement(New ElementId(CInt(ss))).get_Parameter(BuiltInParameter.ALL_MODEL_INSTANCE_COMMENTS)
 
 
             pa1.Set(gjMode.Th)

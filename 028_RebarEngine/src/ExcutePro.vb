@@ -33,8 +33,8 @@ Public Interface IBExcutePro
     Function Excute(ExProInfo As ExcuteProInfo) As Boolean
 End Interface
 
-''' <summary>A page that edits one property in place: the control that edits it, and the edit's end.</summary>
+''' <summary>A page that edits one property in place (the control that edits it) and that also opens on its own.</summary>
 Public Interface IFExcutePro
-    Function Excute(ExProInfo As ExcuteProInfo) As Boolean
+    Inherits IBExcutePro
     Function GetControl(ExProInfo As ExcuteProInfo) As Windows.Forms.Control
 End Interface

@@ -998,13 +998,13 @@ Public Class NewReport
         Me.WindowState = FormWindowState.Minimized
     End Sub
 
-    Public Event Ruback(cmd As ReportCommandHost.EReportCmd, ByRef Reoib As Object)
+    Public Event Ruback(cmd As Class1.EReportCmd, ByRef Reoib As Object)
     ''' <summary>
     ''' Reoib is passed ByRef through the event, so a handler can set it and the caller sees the
     ''' result.
     ''' </summary>
     Public Sub Getinfo(ByRef Reoib As Object)
-        RaiseEvent Ruback(ReportCommandHost.EReportCmd.ReadJZMJ, Reoib)
+        RaiseEvent Ruback(Class1.EReportCmd.ReadJZMJ, Reoib)
     End Sub
     '关闭报表窗口 发送关闭消息命令
     Private Sub NewReport_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed

@@ -160,6 +160,8 @@ Partial Public Class RibbonAddClass
         RoomUpdate.AnnotationSymbolStart(application.ActiveAddInId)
         UpdaterCommand.AutoUnJoinStart(application.ActiveAddInId)
         RevitLibIxreVik.ModelLineUpdater.RegisterUpdater(application.ActiveAddInId)
+        LogoInfomation.ViewSectionUpdater.AnnotationSymbolStart(application.ActiveAddInId)
+        LogoInfomation.DetailViewUpdater.RegisterUpdater(application.ActiveAddInId)
 
         '设置COPY的路径
         Dim destpath As String = Assembly.GetExecutingAssembly.Location & "\..\"

@@ -145,6 +145,9 @@ Public Class ReportBaseClass
         AutoCalculate
         DORLETOR
         DORLETORCheck
+        ' the modes that 021's water-supply report window (ChaKanReportForm) names
+        rmAutoReports
+        DCitem2
     End Enum
 
     ''' <summary>

@@ -23,13 +23,13 @@ Public Class CreateDrawingTitleExecute
         Dim lev = (New FilteredElementCollector(doc).OfCategory(BuiltInCategory.OST_GenericAnnotation).OfClass(GetType(FamilySymbol)).FirstOrDefault(Function(f As Element) f.Name.Equals("图名标记")))
         If lev Is Nothing Then Return Result.Failed
         Dim symttele_zuo As FamilySymbol = lev
-        If symttele_zuo.IsActive = False Then symttele_zuo.Activate()
 
         Try
             Dim pickedPoint As XYZ = uiDoc.Selection.PickPoint("选取点位，放置图纸名称")
             If pickedPoint IsNot Nothing Then
                 Using ts As New Transaction(doc)
                     ts.Start("放置图纸名称")
+                    If symttele_zuo.IsActive = False Then symttele_zuo.Activate()
                     DrawNameLogoClass.CreateDrawingTitle(doc, doc.ActiveView, symttele_zuo, pickedPoint, doc.ActiveView.Name, False)
                     ts.Commit()
                 End Using

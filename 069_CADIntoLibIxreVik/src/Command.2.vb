@@ -1,5 +1,6 @@
 ' The rest of Command.vb, moved here unchanged so that it builds while Command.vb stays out: the commands of the concrete
-' wall table, the check list and the parking, lane and area forms. Command.vb keeps the structure and room conversions.
+' wall table, the check list, the parking, lane and area forms and the room conversion. Command.vb keeps the structure
+' conversions.
 Imports Autodesk.Revit
 Imports Autodesk.Revit.DB
 Imports Autodesk.Revit.UI
@@ -229,4 +230,50 @@ Public Class AreaMergeCmd
         m_Handler.m_Form = Form
         Return Autodesk.Revit.UI.Result.Succeeded
     End Function
+End Class
+''' <summary>
+''' 房间转化
+''' </summary>
+''' <remarks></remarks>
+<Autodesk.Revit.Attributes.Transaction(Autodesk.Revit.Attributes.TransactionMode.Manual)>
+<Autodesk.Revit.Attributes.Regeneration(Autodesk.Revit.Attributes.RegenerationOption.Manual)>
+<Autodesk.Revit.Attributes.Journaling(Autodesk.Revit.Attributes.JournalingMode.NoCommandData)>
+Public Class RoomChangleCmd
+    Implements Autodesk.Revit.UI.IExternalCommand
+    Public Shared EventType As Integer = -1  '1 选择
+    Public Function Execute(ByVal commandData As Autodesk.Revit.UI.ExternalCommandData, ByRef message As String, ByVal elements As Autodesk.Revit.DB.ElementSet) As Autodesk.Revit.UI.Result Implements Autodesk.Revit.UI.IExternalCommand.Execute
+        If RevitInit(commandData, True) = False Then Return Autodesk.Revit.UI.Result.Failed
+        Dim uiapp As Autodesk.Revit.UI.UIApplication = commandData.Application
+        If CheckViewPlan(uiapp, m_Doc) = False Then Return Autodesk.Revit.UI.Result.Failed
+        Call LogTextClass.WriteLogText("房间转化")
+        RevitDwgClass.InitData(commandData)
+        Dim Form As New RoomChange
+        Cache.SetCacheData("房间")
+        ' Wall, room, parking and lane forms also receive GJCol. The other converters get only the
+        ' three text and layer collections.
+        Form.Init(RevitDwgClass.ZFCol, RevitDwgClass.ZLCol, RevitDwgClass.GJCol, RevitDwgClass.AllLayerCol)
+        '生成数据存储处理方法
+        Call CreatDataSaveClass(Form)
+
+        ' Captured once after the plan-view check. If the user switches views while the form is
+        ' open, this name is not updated.
+        Form.ViewName = m_Doc.ActiveView.Name
+        Dim h As IntPtr
+        h = Process.GetCurrentProcess.MainWindowHandle
+        Form.Show(System.Windows.Forms.Control.FromHandle(h))
+        m_Handler.m_FormType = FormType.RoomSet
+        m_Handler.m_Form = Form
+        Return Autodesk.Revit.UI.Result.Succeeded
+    End Function
+    Sub CreatDataSaveClass(ByVal Form As RoomChange)
+        Dim t1 As New Transaction(m_Doc, "生成数据集")
+        Try
+            t1.Start()
+            Form.DataSaveClass = New RevitLibIxreVik.DataSaveInDataStorage(m_Doc)
+            t1.Commit()
+        Catch ex As Exception
+            t1.RollBack()
+            MsgBox(ex.StackTrace & ex.Message)
+        End Try
+    End Sub
 End Class

@@ -1023,7 +1023,7 @@ Public Class RoomChange
             If ds IsNot Nothing AndAlso ds.Tables.Count > 0 AndAlso ds.Tables(0).Rows.Count > 0 Then BottomClipPlane = CDbl(ds.Tables(0).Rows(0)("prjvalue").ToString()) * 1000
         End If
 
-        nextLevel = RevitFloorClass.GetNextFloorLevel(m_doc, curLevel, Nothing)
+        nextLevel = RevitFloorClass.GetNextFloorLevel(m_doc, curLevel)
         ' With no next level, or a next level equal to the current one, a fixed height in feet is
         ' used instead of the level difference.
         If nextLevel Is Nothing OrElse curLevel.Id.ToString() = nextLevel.Id.ToString() Then

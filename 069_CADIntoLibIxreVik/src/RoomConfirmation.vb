@@ -426,7 +426,7 @@ CONTINUENEXT:
             End Try
 
             If mRec IsNot Nothing Then
-                RevitClass.CenterInView(commandData.Application.ActiveUIDocument, mRec, 5)
+                ComponentFunctionLib.GeometryClass.CenterInView(commandData.Application.ActiveUIDocument, mRec, 5)
                 ' Cloud ids are kept so that 1 or 2 can remove them later.
                 DelList.Add(mRec.Id)
             End If

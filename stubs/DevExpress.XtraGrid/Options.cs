@@ -41,6 +41,7 @@ namespace DevExpress.XtraGrid.Views.Base
         public bool EnableAppearanceFocusedRow { get; set; } = true;
         public bool EnableAppearanceHideSelection { get; set; } = true;
         public bool InvertSelection { get; set; }
+        public bool UseIndicatorForSelection { get; set; } = true;
     }
     public partial class ColumnViewOptionsView : ViewOptionsBase
     {
@@ -156,7 +157,6 @@ namespace DevExpress.XtraGrid.Views.Grid
     }
     public partial class GridOptionsSelection : ColumnViewOptionsSelection
     {
-        public bool UseIndicatorForSelection { get; set; } = true;
         public bool ResetSelectionClickOutsideCheckboxSelector { get; set; }
     }
     public partial class GridOptionsBehavior : ColumnViewOptionsBehavior

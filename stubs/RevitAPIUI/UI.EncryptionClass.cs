@@ -22,11 +22,12 @@ namespace Autodesk.Revit.UI.Selection
     public partial class Selection
     {
         /// <summary>The user picks elements and finishes: here the elements the host or a test has selected, those
-        /// the filter allows. With none picked the user has cancelled (OperationCanceledException).</summary>
+        /// the filter allows, else those queued (UI.WelreMexJobs.cs). With none picked the user has cancelled (OperationCanceledException).</summary>
         public IList<Reference> PickObjects(ObjectType objectType, ISelectionFilter selectionFilter, string statusPrompt)
         {
             var picked = GetElementIds().Select(_doc.GetElement).Where(e => selectionFilter == null || selectionFilter.AllowElement(e))
                 .Select(e => new Reference(e)).ToList();
+            if (picked.Count == 0) picked = TakeQueuedPicks(selectionFilter);
             if (picked.Count == 0) throw new Autodesk.Revit.Exceptions.OperationCanceledException("The user cancelled the pick.");
             return picked;
         }

@@ -3,6 +3,9 @@ Public Enum AutoMode
     None = 0
     Auto = 1
     Water = 2
+    ' the modes that 021's water-supply report window (ChaKanReportForm) names; they sort as None
+    cjcb = 4
+    AotuCal2 = 8
 
 End Enum
 ''' <summary>

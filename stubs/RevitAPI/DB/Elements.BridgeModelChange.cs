@@ -357,10 +357,12 @@ namespace Autodesk.Revit.DB
     public static partial class BooleanOperationsUtils
     {
         /// <summary>The difference of two solids when the second lies inside the first (a hollow): the first solid with
-        /// the second as a void. Other cases are not computed here.</summary>
+        /// the second as a void; the intersection with a convex solid (Solids.RebarFunc.cs). Other cases are not computed
+        /// here.</summary>
         public static Solid ExecuteBooleanOperation(Solid solid0, Solid solid1, BooleanOperationsType booleanType)
         {
             if (solid0 == null || solid1 == null) throw new Exceptions.ArgumentNullException(solid0 == null ? nameof(solid0) : nameof(solid1));
+            if (booleanType == BooleanOperationsType.Intersect) return IntersectWithConvex(solid0, solid1);
             if (booleanType != BooleanOperationsType.Difference)
                 throw new Exceptions.InvalidOperationException("Only the difference of nested solids is computed here.");
             if (!solid1.Vertices.All(v => solid0.Contains(v, 1e-9)))

@@ -6,7 +6,6 @@ namespace Autodesk.Revit.DB
     public partial class View3D
     {
         internal View3D() { BindParameters(); }
-        internal override void BindParameters() =>
-            AddBuiltIn(BuiltInParameter.VIEW_PHASE, StorageType.ElementId, ParameterType.Invalid, ElementId.InvalidElementId);
+        internal override void BindParameters() { AddBuiltIn(BuiltInParameter.VIEW_PHASE, StorageType.ElementId, ParameterType.Invalid, ElementId.InvalidElementId); BindSectionBoxParameters(); }
     }
 }

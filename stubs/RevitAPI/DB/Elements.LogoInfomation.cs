@@ -405,7 +405,7 @@ namespace Autodesk.Revit.DB
         /// <summary>Whether the element is hidden in the view (by itself or by its category).</summary>
         public bool IsHidden(View view) =>
             view != null && (view.HiddenElements.Contains(Id.IntegerValue) || Category != null && view.HiddenCategories.Contains(Category.Id.IntegerValue));
-        public ElementId AssemblyInstanceId => ElementId.InvalidElementId;
+        public ElementId AssemblyInstanceId => Document?.Elements.Values.OfType<AssemblyInstance>().FirstOrDefault(a => a.Members.Contains(Id))?.Id ?? ElementId.InvalidElementId;
         public static ChangeType GetChangeTypeElementAddition() => ChangeType.Addition;
         public static ChangeType GetChangeTypeGeometry() => ChangeType.Geometry;
     }
@@ -763,6 +763,7 @@ namespace Autodesk.Revit.Creation
             if (origin == null || symbol == null || specView == null) throw new Exceptions.ArgumentNullException(origin == null ? "origin" : symbol == null ? "symbol" : "specView");
             var fi = new FamilyInstance(symbol, DB.Structure.StructuralType.NonStructural) { OwnerViewId = specView.Id };
             fi.Location = new LocationPoint(origin) { Owner = fi };
+            fi.TakeFamilyParameters(symbol);
             return _doc.Add(fi);
         }
 

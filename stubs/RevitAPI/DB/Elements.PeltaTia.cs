@@ -247,7 +247,7 @@ namespace Autodesk.Revit.DB
             switch (StorageType)
             {
                 case StorageType.String: return AsString();
-                case StorageType.Integer: return AsInteger().ToString(inv);
+                case StorageType.Integer: return ValueText?.Invoke() ?? AsInteger().ToString(inv);
                 case StorageType.ElementId: return AsElementId().IntegerValue.ToString(inv);
                 case StorageType.Double:
                     var v = AsDouble();

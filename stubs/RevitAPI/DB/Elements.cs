@@ -285,7 +285,7 @@ namespace Autodesk.Revit.DB
     public partial class View : Element
     {
         internal readonly HashSet<int> HiddenCategories = new HashSet<int>();
-        internal View() : base(BuiltInCategory.OST_Views) { }
+        internal View() : base(BuiltInCategory.OST_Views) { BindScaleParameter(); }
         public bool CanBePrinted => true;
 
         /// <summary>Shows or hides a category in this view.</summary>

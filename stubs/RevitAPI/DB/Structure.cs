@@ -18,7 +18,7 @@ namespace Autodesk.Revit.DB.Structure
         internal RebarLayoutRule Layout = RebarLayoutRule.Single;
         internal int Count = 1;
         internal double Spacing;
-        internal Rebar() : base(BuiltInCategory.OST_Rebar) { }
+        internal Rebar() : base(BuiltInCategory.OST_Rebar) { BindParameters(); }
 
         public XYZ Normal => _normal;
         public ElementId RebarShapeId

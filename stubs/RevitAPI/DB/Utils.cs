@@ -39,6 +39,7 @@ namespace Autodesk.Revit.DB
             else if (e.Location is LocationCurve lc) lc.Curve = lc.Curve.CreateTransformed(t);
             else if (e is SketchPlane sp) sp.MoveWith(t);
             else if (e is Grid g) { var c = g.Curve; g.Document?.Journal(() => g.Curve = c); g.Curve = c.CreateTransformed(t); }
+            else if (e is IndependentTag tag) { var h = tag.TagHeadPosition; tag.Document?.Journal(() => tag.TagHeadPosition = h); tag.TagHeadPosition = t.OfPoint(h); }
             else throw new Exceptions.ArgumentException("The element cannot be moved.");
         }
     }
