@@ -81,7 +81,7 @@ Public Enum FormType
     ParkingChange = ParkingForm '069 ParkingChange
     车道 = 12 '069 LaneChange
     ZDY = 13 '069 AreaDraw
-    FilledCut = 14 '069 LaneCut
+    FilledCut = 14 '069 LaneCut (14 and 15: chosen here, the next numbers after ZDY)
     AreaMerge = 15 '069 AreaMerge
     WallChange = WallSetForm '069 Command: wall conversion, and the parking, lane and area commands record it too
     ButtonForConcreteWallTable = TableForm '069 Command: the concrete wall table (ConcreteWallTableFrm)

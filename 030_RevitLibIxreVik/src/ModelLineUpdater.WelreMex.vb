@@ -16,7 +16,8 @@ Public Class ModelLineUpdater
 
     Public Event ModelLineCreated(modelLine As ModelLine)
 
-    ''' <summary>Registers the updater for added model lines (at the add-in's start, as the other updaters).</summary>
+    ''' <summary>Registers the updater for added model lines (at the add-in's start, as the other updaters). Its GUID and
+    ''' names are chosen here.</summary>
     Public Shared Sub RegisterUpdater(ByVal id As AddInId)
         m_updaterId = New UpdaterId(id, New Guid("6C0E7C55-2B43-4D0A-9E1D-51B5A1E0C2A4"))
         If UpdaterRegistry.IsUpdaterRegistered(m_updaterId) Then Return

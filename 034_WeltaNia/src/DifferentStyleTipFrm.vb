@@ -1,6 +1,7 @@
 ''' <summary>
 ''' The tip that the custom summary tab's link (ChaKanForm llblTip) opens: what its three summary styles do
-''' (ZdyhzView: 关闭合计选项, 单参数汇总, 多参数汇总, ReportCharacter.totalMode 0, 1, 2). Written from its caller.
+''' (ZdyhzView: 关闭合计选项, 单参数汇总, 多参数汇总, ReportCharacter.totalMode 0, 1, 2). Written from its caller; the
+''' wording is chosen here from what ZdyhzView does with each mode.
 ''' </summary>
 Public Class DifferentStyleTipFrm
     Inherits Form

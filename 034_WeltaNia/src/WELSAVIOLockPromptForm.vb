@@ -1,6 +1,7 @@
 ''' <summary>
 ''' The study-version notice (学习版提示) that Prompt.ShowWithOutElementMessage shows when no licence lets a result
-''' out: a plain modal notice. Written from its caller; it decides nothing itself.
+''' out: a plain modal notice. Written from its caller; it decides nothing itself. Its wording is chosen here (the
+''' caller shows none).
 ''' </summary>
 Public Class WELSAVIOLockPromptForm
     Inherits Form

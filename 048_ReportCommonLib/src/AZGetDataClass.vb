@@ -89,6 +89,7 @@ Public Class AZGetDataClass
         Return rules
     End Function
 
+    ' The unit of a count item by its keyword: a mapping chosen here (the rules model carries no unit).
     Private Shared Function GetUnit(ByVal countItem As String) As String
         If countItem.Contains("体积") Then Return "m3"
         If countItem.Contains("面积") Then Return "m2"

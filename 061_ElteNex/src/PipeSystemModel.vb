@@ -41,7 +41,7 @@ Public Class PipeSystemModel
                 _systemType = AzSystemType.污水
                 _junctionType = "螺纹连接"
             Case "消防"
-                _specialityType = AzSpecialityType.消防
+                _specialityType = AzSpecialityType.弱电
                 _systemType = AzSystemType.消防
                 _junctionType = "螺纹连接"
 

@@ -9,7 +9,7 @@
 Public Enum EnumshowType
     ShowRoom = 2
     CloseRoom = 3
-    Pickup = 4
+    Pickup = 4 ' chosen here: the next number after the two the callers share with the door and window form
 End Enum
 
 Friend Module TextObjectBlockReplace

@@ -24,6 +24,7 @@
 //     <TextNoteType id="21" name="..."/>   <ViewPlan id="22" name="..." level="2" [type="25"]/>   <TextNote id="23" type="21" view="22" at="..." text="..."/>
 //     <DataStorage id="24" name="..."/>   <ViewFamilyType id="25" name="..." family="FloorPlan"/>
 //     <FilledRegionType id="26" name="..."/>                      a filled region type (its parameters as <Param>)
+//     <DimensionType id="27" name="..." family="线性尺寸标注样式"/>   a dimension type of that system family (its parameters as <Param>)
 //     <Join a="5" b="11"/>                                        a geometry join
 //   </Model>
 // CURVE is <Line from="..." to="..."/> or <Arc from="..." to="..." through="..."/>. Any element may hold
@@ -65,7 +66,7 @@ namespace Autodesk.Revit.DB
         }
 
         private static bool IsTypeTag(string tag) =>
-            tag == "Level" || tag == "ProjectInfo" || tag == "WallType" || tag == "FloorType" || tag == "Family" || tag == "WallFoundationType" || tag == "TextNoteType" || tag == "ViewFamilyType" || tag == "FilledRegionType";
+            tag == "Level" || tag == "ProjectInfo" || tag == "WallType" || tag == "FloorType" || tag == "Family" || tag == "WallFoundationType" || tag == "TextNoteType" || tag == "ViewFamilyType" || tag == "FilledRegionType" || tag == "DimensionType";
 
         private static void ReadOne(Document doc, XElement x)
         {
@@ -135,6 +136,7 @@ namespace Autodesk.Revit.DB
                     e = run; break;
                 case "TextNoteType": e = new TextNoteType(); break;
                 case "FilledRegionType": e = new FilledRegionType(); break;
+                case "DimensionType": e = new DimensionType { StyleFamily = (string)x.Attribute("family") ?? DimensionType.LinearFamily }; break;
                 case "ViewPlan": var vp = new ViewPlan((Level)doc.GetElement(Id(x, "level"))); if (x.Attribute("type") != null) vp.LoadTypeId(Id(x, "type")); e = vp; break;
                 case "ViewFamilyType": e = new ViewFamilyType((ViewFamily)Enum.Parse(typeof(ViewFamily), (string)x.Attribute("family"))); break;
                 case "TextNote":
@@ -320,6 +322,7 @@ namespace Autodesk.Revit.DB
                         m.Shape != ConnectorProfileType.Round ? A("width", m.Width) : null, m.Shape != ConnectorProfileType.Round ? A("height", m.Height) : null), e);
                 case TextNoteType _: return Common(new XElement("TextNoteType"), e);
                 case ViewPlan v: return Common(new XElement("ViewPlan", I("level", v.GenLevel?.Id), I("type", v.GetTypeId())), e);
+                case DimensionType dt: return Common(new XElement("DimensionType", new XAttribute("family", dt.FamilyName)), e);
                 case ViewFamilyType vft: return Common(new XElement("ViewFamilyType", new XAttribute("family", vft.ViewFamily)), e);
                 case TextNote t: return Common(new XElement("TextNote", I("type", t.GetTypeId()), I("view", t.OwnerViewId), P("at", t.Coord),
                     D("rotation", ((LocationPoint)t.Location).Rotation), new XAttribute("text", t.Text)), e);

@@ -3,7 +3,8 @@ Public Enum AutoMode
     None = 0
     Auto = 1
     Water = 2
-    ' the modes that 021's water-supply report window (ChaKanReportForm) names; they sort as None
+    ' the modes that 021's water-supply report window (ChaKanReportForm) names; the values are chosen here (next free
+    ' bits), so they match none of the modes above
     cjcb = 4
     AotuCal2 = 8
 

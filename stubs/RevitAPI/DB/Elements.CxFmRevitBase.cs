@@ -329,6 +329,7 @@ namespace Autodesk.Revit.Creation
             if (!symbol.IsActive) throw new Exceptions.ArgumentException("The symbol is not active.");
             var fi = new FamilyInstance(symbol, structuralType);
             fi.Location = new LocationCurve(curve) { Owner = fi };
+            fi.TakeFamilyParameters(symbol);
             _doc.Add(fi);
             var reference = fi.get_Parameter(BuiltInParameter.INSTANCE_REFERENCE_LEVEL_PARAM);
             if (reference != null) { if (level != null) reference.Set(level.Id); }

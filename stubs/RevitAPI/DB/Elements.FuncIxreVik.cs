@@ -429,6 +429,7 @@ namespace Autodesk.Revit.Creation
             if (line == null || references == null) throw new Exceptions.ArgumentNullException(line == null ? "line" : "references");
             if (references.Size < 2) throw new Exceptions.ArgumentException("A dimension needs two references.");
             var dim = new DB.Dimension(view, line, references);
+            dim.TakeLinearDefaults(_doc);
             _doc.Add(dim);
             return dim;
         }

@@ -45,9 +45,8 @@ namespace Autodesk.Revit.DB
     /// <summary>A line drawn in one view only.</summary>
     public partial class DetailCurve : CurveElement
     {
-        private Curve _curve;
-        internal DetailCurve(View view, Curve curve) : base(BuiltInCategory.OST_Lines) { _curve = curve; OwnerViewId = view?.Id ?? ElementId.InvalidElementId; }
-        internal override Curve CurveOf() => _curve;
+        internal DetailCurve(View view, Curve curve) : base(BuiltInCategory.OST_Lines) { Location = new LocationCurve(curve) { Owner = this }; OwnerViewId = view?.Id ?? ElementId.InvalidElementId; }
+        internal override Curve CurveOf() => ((LocationCurve)Location).Curve;
     }
     public partial class DetailLine : DetailCurve { internal DetailLine(View v, Curve c) : base(v, c) { } }
     public partial class DetailArc : DetailCurve { internal DetailArc(View v, Curve c) : base(v, c) { } }
@@ -114,6 +113,7 @@ namespace Autodesk.Revit.DB
         public ElementId Duplicate(ViewDuplicateOption duplicateOption)
         {
             var copy = (View)CloneShallow();
+            copy.CopyStateFrom(this); copy.HiddenElements = new HashSet<int>(HiddenElements); copy.TemporaryHidden = new HashSet<int>(TemporaryHidden);
             copy.Id = ElementId.InvalidElementId; copy.UniqueId = null;
             var names = new HashSet<string>(Document.Elements.Values.OfType<View>().Select(v => v.Name));
             var n = 1; string name;
@@ -123,7 +123,7 @@ namespace Autodesk.Revit.DB
             if (duplicateOption == ViewDuplicateOption.WithDetailing)
                 foreach (var d in Document.Elements.Values.Where(e => e.OwnerViewId == Id).ToList())
                 {
-                    var dc = d.CloneShallow(); dc.Id = ElementId.InvalidElementId; dc.UniqueId = null; dc.OwnerViewId = copy.Id;
+                    var dc = d.CloneShallow(); dc.CopyStateFrom(d); dc.Id = ElementId.InvalidElementId; dc.UniqueId = null; dc.OwnerViewId = copy.Id;
                     Document.Add(dc);
                 }
             return copy.Id;

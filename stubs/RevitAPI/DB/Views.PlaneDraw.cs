@@ -17,6 +17,7 @@ namespace Autodesk.Revit.DB
             var p = Params.Add(new Parameter(this, "视图比例", BuiltInParameter.VIEW_SCALE_PULLDOWN_METRIC, StorageType.Integer, ParameterType.Integer,
                 null, false, () => Scale, v => Scale = Convert.ToInt32(v, CultureInfo.InvariantCulture)));
             p.ValueText = () => "1 : " + Scale.ToString(CultureInfo.InvariantCulture);
+            BindDisplayStyleParameter();
         }
 
         internal override void BindParameters() => BindScaleParameter();
