@@ -126,6 +126,7 @@ Public Class ClearHeightReport
         frm.uidoc = uidoc
         frm.doc = doc
         frm.IsRegionAnalysis = True
+        frm.ClearHightSet = RegionHeightAnalysisFrm.ClearHightSet
         '是否有缓存数据
         If RegionHeightAnalysisFrm.hisRegionReportData IsNot Nothing AndAlso RegionHeightAnalysisFrm.hisRegionReportData.Count > 0 Then
             frm.ReSetTable(RegionHeightAnalysisFrm.hisRegionReportData(0))

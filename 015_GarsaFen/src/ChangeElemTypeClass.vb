@@ -86,7 +86,7 @@ Public Class ChangeElemTypeClass
         ' command.
         Do While b
             Try
-                obj = m_revit.Application.ActiveUIDocument.Selection.PickObject(ObjectType.Element, New TJSelectFilter(), "选择构件")
+                obj = m_revit.Application.ActiveUIDocument.Selection.PickObject(ObjectType.Element, New ComponentFunctionLib.TJSelectFilter(), "选择构件")
             Catch ex As Exception
                 Return Result.Succeeded
             End Try

@@ -82,7 +82,7 @@ Public Class ChangeElemTypeJZClass
         ' command.
         Do While b
             Try
-                obj = m_revit.Application.ActiveUIDocument.Selection.PickObject(ObjectType.Element, New TJSelectFilter(), "选择构件")
+                obj = m_revit.Application.ActiveUIDocument.Selection.PickObject(ObjectType.Element, New ComponentFunctionLib.TJSelectFilter(), "选择构件")
             Catch ex As Exception
                 Return Result.Succeeded
             End Try

@@ -51,10 +51,10 @@ Public Class Part3DViewClass
             End If
 
 
-            ' A category that cannot be hidden is skipped, so the loop still reaches the rest.
+            ' A category that can't be shown is skipped, so the loop still reaches the rest.
             For Each Category As Category In doc.Settings.Categories
                 Try
-                    RevitLibIxreVik.RevitVersionClass.SetVisibility(V3, Category, False)
+                    RevitLibIxreVik.RevitVersionClass.SetVisibility(V3, Category, True)
                 Catch ex As Exception
 
                 End Try

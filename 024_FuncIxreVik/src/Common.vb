@@ -57,6 +57,34 @@ Public Enum EnumButtonType
     RoomNextNo = ZH '069 RoomConfirmation: name the rooms (下一步)
     GetPointMarkUp = PickPoint '069 RoomSupplementChange: convert at picked points
     GetBoxMarkUp = PickBox '069 RoomSupplementChange: convert in picked boxes
+    提取水平管标注图层 = TiQuZF '069 PipeChangeFrm (水平管转化): pick the layers of the diameter labels
+    提取水平管线图层 = TiQuZL '069 PipeChangeFrm: pick the layers of the pipe lines
+    删除水平管标注图层 = DelOne '069 PipeChangeFrm: drop the chosen layer
+    清空水平管标注图层 = DelAll '069 PipeChangeFrm: drop all layers of the list
+    管线管件转化 = ZH '069 PipeChangeFrm: convert
+    关闭 = FormClose '069 PipeChangeFrm closes
+    提取标注 = TiQuZF '069 VerticaPipeChangeFrm (立管转化): pick the layers of the labels
+    提取管线 = TiQuZL '069 VerticaPipeChangeFrm: pick the layers of the risers
+    删除 = DelOne '069 VerticaPipeChangeFrm: drop the chosen layer
+    清空 = DelAll '069 VerticaPipeChangeFrm: drop all layers of the list
+    转化 = ZH '069 VerticaPipeChangeFrm: convert
+    返回 = FormClose '069 VerticaPipeChangeFrm closes
+    选择关联文件 = DelUIAll '069 VerticaPipeChangeFrm: the linked drawing is gone, both layer lists are emptied
+    BZ = TiQuZF '069 BlockChangeMainForm (设备/附件/风口/开关照明转化): pick the layers of the labels
+    ChangeFormClosed = FormClose '069 BlockChangeMainForm closes
+    TQLayer = TiQuZL '069 RailingChangeForm (栏杆转化): pick the layers of the railings
+    TQFLayer = TiQuZF '069 RailingChangeForm: pick the layers of the guide lines (辅助图层)
+    CloseForm = FormClose '069 RailingChangeForm closes
+    btnGetBZ = TiQuZF '069 CableTrayChangeForm (桥架转化): pick the layers of the labels
+    btnGetGX = TiQuZL '069 CableTrayChangeForm: pick the layers of the tray lines
+    btnDelDZBZ = DelOne '069 CableTrayChangeForm: drop the chosen layer
+    btnDelALLBZ = DelAll '069 CableTrayChangeForm: drop all layers of the list
+    btnSoildByArea = ZH '069 CableTrayChangeForm: convert (一键转化)
+    getZF = TiQuZF '069 DuctChangeForm (风管转化): pick the layers of the labels
+    getZL = TiQuZL '069 DuctChangeForm: pick the layers of the duct lines
+    delSelectItem = DelOne '069 DuctChangeForm: drop the chosen layer
+    delAllItem = DelAll '069 DuctChangeForm: drop all layers of the list
+    ductChange = ZH '069 DuctChangeForm: convert (一键转化)
     ' (a new action added below these aliases needs an explicit value after InspectList's)
 End Enum
 

@@ -1,6 +1,7 @@
 Imports Autodesk.Revit.DB
 
 ' The members of RevitIntersectClass that 015 GarsaFen calls: GetElementByBox without a list of elements to search,
+' GetElementByBoxAndType (its columns),
 ' and the forms of GetElementByInteserct that it calls.
 Partial Public Class RevitIntersectClass
     ''' <summary>
@@ -87,5 +88,14 @@ Partial Public Class RevitIntersectClass
             ids.Add(elem.Id)
         Next
         Return ids
+    End Function
+
+    ''' <summary>
+    ''' 按包围盒和类型获取元素: the elements of the class (not types) whose bounding box meets the box.
+    ''' </summary>
+    Public Shared Function GetElementByBoxAndType(ByVal doc As Document, ByVal elemType As Type, ByVal box As BoundingBoxXYZ) As List(Of Element)
+        If box Is Nothing Then Return New List(Of Element)
+        Dim filter As New BoundingBoxIntersectsFilter(New Outline(box.Min, box.Max))
+        Return New FilteredElementCollector(doc).OfClass(elemType).WhereElementIsNotElementType().WherePasses(filter).ToElements().ToList()
     End Function
 End Class

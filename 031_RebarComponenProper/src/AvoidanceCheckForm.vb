@@ -31,8 +31,8 @@ Public Class AvoidanceCheckForm
         Dim tsc As New Transaction(m_doc, "创建三维视图")
         Dim strName As String = AvoidanceAdjustmentClass.GetNewViewName("避让3D")
 
-        tsc.Start()
         frm.V3D = Part3DViewClass.Create3DView(m_doc, strName, True)
+        tsc.Start()
         frm.V3D.DisplayStyle = DisplayStyle.HLR
         frm.V3D.DetailLevel = ViewDetailLevel.Fine
         ' Every rebar in the document is made solid and unobscured in the new view, so bars show

@@ -26,10 +26,10 @@ Public Class AvoidanceCheckReportForm
     Private Sub RepositoryItemButtonEdit1_Click(sender As Object, e As EventArgs) Handles RepositoryItemButtonEdit1.Click
         Dim Cls As CheckRebarClass = GridView1.GetFocusedRow
         Dim ElementIdstring = Cls.id1
-        Dim Element1 = PubModule.m_doc.GetElement(New ElementId(ElementIdstring))
+        Dim Element1 = PubModule.m_doc.GetElement(New ElementId(CInt(ElementIdstring)))
 
         Dim ElementIdstring2 = Cls.id2
-        Dim Element2 = PubModule.m_doc.GetElement(New ElementId(ElementIdstring2))
+        Dim Element2 = PubModule.m_doc.GetElement(New ElementId(CInt(ElementIdstring2)))
 
         Dim bBox1 As BoundingBoxXYZ
         bBox1 = Element1.get_BoundingBox(V3D) 'Get the bounding box for specific view
@@ -45,10 +45,10 @@ Public Class AvoidanceCheckReportForm
         bBoxCommon.Max += extend
         AvoidanceCheckReportClass.NewBox = bBoxCommon
         AvoidanceCheckReportClass.V3D = V3D
-        AvoidanceCheckReportClass.RebarId1 = New ElementId(Cls.gjid1)
-        AvoidanceCheckReportClass.RebarId2 = New ElementId(Cls.gjid2)
-        AvoidanceCheckReportClass.ElementId1 = New ElementId(Cls.id1)
-        AvoidanceCheckReportClass.ElementId2 = New ElementId(Cls.id2)
+        AvoidanceCheckReportClass.RebarId1 = New ElementId(CInt(Cls.gjid1))
+        AvoidanceCheckReportClass.RebarId2 = New ElementId(CInt(Cls.gjid2))
+        AvoidanceCheckReportClass.ElementId1 = New ElementId(CInt(Cls.id1))
+        AvoidanceCheckReportClass.ElementId2 = New ElementId(CInt(Cls.id2))
         AvoidanceCheckReportClass.NewAvoidanceCheckReportEnum = AvoidanceCheckReportEnum.color
         ' Revit model calls must run inside the external event handler, which reads the shared
         ' AvoidanceCheckReportClass fields, so every field is set before raising.
@@ -84,13 +84,13 @@ Public Class AvoidanceCheckReportForm
                 ' Description cells show the elements id1/id2. Volume cells show the rebars
                 ' gjid1/gjid2.
                 Case "GridColumn3"
-                    AvoidanceCheckReportClass.ShowElement = PubModule.m_doc.GetElement(New ElementId(Cls.id1))
+                    AvoidanceCheckReportClass.ShowElement = PubModule.m_doc.GetElement(New ElementId(CInt(Cls.id1)))
                 Case "GridColumn5"
-                    AvoidanceCheckReportClass.ShowElement = PubModule.m_doc.GetElement(New ElementId(Cls.gjid1))
+                    AvoidanceCheckReportClass.ShowElement = PubModule.m_doc.GetElement(New ElementId(CInt(Cls.gjid1)))
                 Case "GridColumn6"
-                    AvoidanceCheckReportClass.ShowElement = PubModule.m_doc.GetElement(New ElementId(Cls.id2))
+                    AvoidanceCheckReportClass.ShowElement = PubModule.m_doc.GetElement(New ElementId(CInt(Cls.id2)))
                 Case "GridColumn8"
-                    AvoidanceCheckReportClass.ShowElement = PubModule.m_doc.GetElement(New ElementId(Cls.gjid2))
+                    AvoidanceCheckReportClass.ShowElement = PubModule.m_doc.GetElement(New ElementId(CInt(Cls.gjid2)))
                 Case Else
                     Exit Sub
             End Select

@@ -612,6 +612,31 @@ Public Class CategoryConversion
     End Sub
 #End Region
 
+    ''' <summary>
+    ''' 楼层复制: the current floor's types of the selected class (all classes when the root 工程 is selected) go to
+    ''' every other floor; the target floors are loaded first, as CopyTypeToOtherLevel needs them cached.
+    ''' </summary>
+    Private Sub FloorCopyBtn_Click(sender As Object, e As EventArgs) Handles FloorCopyBtn.Click
+        If ComboBoxFloor.SelectedValue Is Nothing Then Return
+        Dim oriFloor = CInt(ComboBoxFloor.SelectedValue)
+        LoadFloorFamilyIns(oriFloor)
+        Dim copyFloorDic As New Dictionary(Of String, String)
+        For Each floor In FloorDic
+            If floor.Value = oriFloor.ToString Then Continue For
+            LoadFloorFamilyIns(CInt(floor.Value))
+            copyFloorDic.Add(floor.Key, floor.Value)
+        Next
+        Dim copyTypeList As New List(Of String)
+        Dim node = TreeViewClassName.SelectedNode
+        If node Is Nothing OrElse node.Parent Is Nothing Then
+            copyTypeList.AddRange(TreeClassTypes)
+        Else
+            copyTypeList.Add(node.Text)
+        End If
+        CopyTypeToOtherLevel(oriFloor, copyFloorDic, copyTypeList)
+        LoadTargetComponents(searchKeyWord)
+    End Sub
+
     '楼层复制
     Private Sub CopyTypeToOtherLevel(oriFloor As Integer, copyFloorDic As Dictionary(Of String, String), copyTypeList As List(Of String))
         Dim oriTypeGslbDic As New Dictionary(Of String, Dictionary(Of String, String)) ' (构件类型,Dic(构件名称,构件类型))

@@ -3,11 +3,6 @@ Imports RaldaZa.Az3D.Base
 Imports ReportCommonLib
 Partial Public Class ChaKanForm
 
-    Private Sub Btnjj_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btnjj.Click
-        Dim frmout As New XmlOutForm
-        frmout.ShowDialog()
-    End Sub
-
     Private Sub Btnsg_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btnsg.Click
         Dim shousl As New ShouGaoForm
         ' This opens the same dialog as Btnsg17_Click; only Issl differs.

@@ -290,6 +290,11 @@ Partial Public Class ChaKanForm
         End Select
     End Sub
 
+    Private Sub Btnjj_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btnjj.Click
+        Dim frmout As New XmlOutForm
+        frmout.ShowDialog()
+    End Sub
+
     Private Sub Treezdy_NodeMouseClick(sender As Object, e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles tvSwlmx.NodeMouseClick
         Selectzdy(e.Node, Me.m_isQDMxRule, Me.tvSwlmx, Me.tlSwlmx)
         ' The clicked node is stored as selected so RepaintData on the swlgj tab reloads the same

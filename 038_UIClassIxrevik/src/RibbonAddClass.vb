@@ -162,6 +162,7 @@ Partial Public Class RibbonAddClass
         RevitLibIxreVik.ModelLineUpdater.RegisterUpdater(application.ActiveAddInId)
         LogoInfomation.ViewSectionUpdater.AnnotationSymbolStart(application.ActiveAddInId)
         LogoInfomation.DetailViewUpdater.RegisterUpdater(application.ActiveAddInId)
+        PlaneDrawLib.AnnotationUpdater.RegisterUpdater(application.ActiveAddInId)
 
         '设置COPY的路径
         Dim destpath As String = Assembly.GetExecutingAssembly.Location & "\..\"

@@ -10,4 +10,9 @@ Public Enum DuctAccessoriesComputeMode
 	按大头计算 = 3
 
 	按斜线中心计算 = 4
+	' the end pieces that 061's calculation-rules editor (TabControlRulesParameters) offers for a branch's duct end
+	与主风管同宽扩管
+	软接头
+	帆布接头
+	侧风管扩管
 End Enum

@@ -4,7 +4,6 @@ Imports Autodesk.Revit.DB.Architecture
 Partial Public Class CreateStairPlanfrm
     Inherits System.Windows.Forms.Form
 
-    Public Declare Function SetActiveWindow Lib "user32.dll" Alias "SetActiveWindow" (ByVal hwnd As IntPtr) As IntPtr
 
     ''' <summary>
     ''' 设置模型构件类别可见

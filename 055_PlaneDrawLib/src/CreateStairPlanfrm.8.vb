@@ -138,7 +138,7 @@ Partial Public Class CreateStairPlanfrm
 
     End Sub
 
-    Private Function GetViewSet(Viewpm As View, viewInf As Dictionary(Of String, List(Of ElementId)), EleShowList As List(Of String)) As List(Of ElementId)
+    Private Function GetViewSet(Viewpm As Autodesk.Revit.DB.View, viewInf As Dictionary(Of String, List(Of ElementId)), EleShowList As List(Of String)) As List(Of ElementId)
 
         Dim ComList As List(Of String) = New List(Of String) From {"框架柱", "构造柱", "砌体柱",
                                                                    "框架梁", "次梁", "独立梁", "连梁", "楼梯梁", "现浇板",
@@ -186,7 +186,7 @@ Partial Public Class CreateStairPlanfrm
 
     End Function
 
-    Private Sub DrawSpotElevation(doc As Document, index As Integer, Viewpm As View, levelId As ElementId, LevelList As List(Of Double),
+    Private Sub DrawSpotElevation(doc As Document, index As Integer, Viewpm As Autodesk.Revit.DB.View, levelId As ElementId, LevelList As List(Of Double),
                                   InfDic As Dictionary(Of String, List(Of ElementId)),
                                   ByRef IdCol1 As List(Of ElementId))
         Dim sptType As Autodesk.Revit.DB.SpotDimensionType = Nothing

@@ -10,7 +10,6 @@ Imports DBArchitecture = Autodesk.Revit.DB.Architecture
 Partial Public Class CreateStairsFrm
     Inherits System.Windows.Forms.Form
 
-    Public Declare Function SetActiveWindow Lib "user32.dll" (ByVal hwnd As IntPtr) As IntPtr
 
     Partial Public Class Staircases
         Public Name As String = ""

@@ -19,7 +19,6 @@ Imports RevitGeometryLib
 Imports Autodesk.Revit.DB.Visual
 Imports RevitLibIxreVik.RevitPropertyClass
 
-Imports Autodesk.Revit.UI.IExternalCommand
 Imports Autodesk.Revit.UI.ExternalCommandData
 Imports System.Windows
 Imports RevitLibIxreVik.RevitClass

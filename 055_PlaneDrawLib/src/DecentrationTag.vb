@@ -76,7 +76,7 @@ Public Class DecentrationTag
     Public Shared Function GetNeed(comlist As List(Of String), doc As Document)
         Dim polelist As New List(Of Element)
 
-        For Each str In comlist
+        For Each str As String In comlist
             Dim ele = GetRevitElementClass.GetElementByClassName(doc, str, doc.ActiveView).ToList()
             polelist.AddRange(ele)
 

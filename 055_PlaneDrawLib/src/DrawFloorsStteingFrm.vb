@@ -214,7 +214,7 @@ Public Class DrawFloorsStteingFrm
             ' Every title property on every level is cleared first, so floors that no longer
             ' appear in any row are saved blank.
             For Each item In existingLevels
-                For Each str In listname
+                For Each str As String In listname
                     RevitDBOClass.SetPropertyValue(doc.GetElement(item.mElementId), str, "", doc)
                 Next
                 Dim proList = RevitDBOClass.GetProperties(doc.GetElement(item.mElementId))

@@ -60,7 +60,7 @@ Public Class FloorTilesDeleteClass
                 ElseIf dic.Count > 1 Then
                     Dim fd As New FloorTIleDel
                     Dim da As New List(Of DeleTileClass)
-                    For Each str In dic.Keys
+                    For Each str As String In dic.Keys
                         Dim dat As New DeleTileClass(True, str, CStr(dic.Item(str).Count))
                         da.Add(dat)
                     Next

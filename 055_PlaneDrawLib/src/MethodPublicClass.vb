@@ -142,12 +142,12 @@ Public Class MethodPublicClass
         For Each ele In comlist
             If TypeOf needview Is ViewSection Or isFoun = True Then
                 Dim elids As List(Of ElementId) =
-                    GetRevitElementClass.GetElementIdByClassName(PubModule.doc, ele).ToList
+                    GetRevitElementClass.GetElementIdByClassName(FuncIxreVik.PubModule.doc, ele).ToList
                 neweleid.AddRange(elids)
 
             Else
                 Dim elids As List(Of ElementId) =
-                    GetRevitElementClass.GetLevelBoxElementIdByClassName(PubModule.doc, ele, needview.GenLevel).ToList
+                    GetRevitElementClass.GetLevelBoxElementIdByClassName(FuncIxreVik.PubModule.doc, ele, needview.GenLevel).ToList
                 neweleid.AddRange(elids)
             End If
         Next
@@ -185,16 +185,16 @@ Public Class MethodPublicClass
             ' For "砼墙" in a non-section view, isFoun = True collects from the whole document
             ' rather than the view.
             If TypeOf needview Is ViewSection OrElse isFoun = False Then
-                neweleid.AddRange(GetRevitElementClass.GetElementIdByClassName(PubModule.doc, "砼内墙", needview).ToList)
-                neweleid.AddRange(GetRevitElementClass.GetElementIdByClassName(PubModule.doc, "砼外墙", needview).ToList)
+                neweleid.AddRange(GetRevitElementClass.GetElementIdByClassName(FuncIxreVik.PubModule.doc, "砼内墙", needview).ToList)
+                neweleid.AddRange(GetRevitElementClass.GetElementIdByClassName(FuncIxreVik.PubModule.doc, "砼外墙", needview).ToList)
 
             Else
                 If isFoun = True Then
-                    neweleid.AddRange(GetRevitElementClass.GetElementIdByClassName(PubModule.doc, "砼内墙").ToList)
-                    neweleid.AddRange(GetRevitElementClass.GetElementIdByClassName(PubModule.doc, "砼外墙").ToList)
+                    neweleid.AddRange(GetRevitElementClass.GetElementIdByClassName(FuncIxreVik.PubModule.doc, "砼内墙").ToList)
+                    neweleid.AddRange(GetRevitElementClass.GetElementIdByClassName(FuncIxreVik.PubModule.doc, "砼外墙").ToList)
                 Else
-                    neweleid.AddRange(GetRevitElementClass.GetLevelBoxElementIdByClassName(PubModule.doc, "砼内墙", needview.GenLevel).ToList)
-                    neweleid.AddRange(GetRevitElementClass.GetLevelBoxElementIdByClassName(PubModule.doc, "砼外墙", needview.GenLevel).ToList)
+                    neweleid.AddRange(GetRevitElementClass.GetLevelBoxElementIdByClassName(FuncIxreVik.PubModule.doc, "砼内墙", needview.GenLevel).ToList)
+                    neweleid.AddRange(GetRevitElementClass.GetLevelBoxElementIdByClassName(FuncIxreVik.PubModule.doc, "砼外墙", needview.GenLevel).ToList)
                 End If
 
             End If
@@ -202,22 +202,22 @@ Public Class MethodPublicClass
         ElseIf classname = "砌体墙" Then
 
             If TypeOf needview Is ViewSection OrElse isFoun = False Then
-                neweleid.AddRange(GetRevitElementClass.GetElementIdByClassName(PubModule.doc, "砌体内墙", needview).ToList)
-                neweleid.AddRange(GetRevitElementClass.GetElementIdByClassName(PubModule.doc, "砌体外墙", needview).ToList)
+                neweleid.AddRange(GetRevitElementClass.GetElementIdByClassName(FuncIxreVik.PubModule.doc, "砌体内墙", needview).ToList)
+                neweleid.AddRange(GetRevitElementClass.GetElementIdByClassName(FuncIxreVik.PubModule.doc, "砌体外墙", needview).ToList)
             Else
-                neweleid.AddRange(GetRevitElementClass.GetLevelBoxElementIdByClassName(PubModule.doc, "砌体内墙", needview.GenLevel).ToList)
-                neweleid.AddRange(GetRevitElementClass.GetLevelBoxElementIdByClassName(PubModule.doc, "砌体外墙", needview.GenLevel).ToList)
+                neweleid.AddRange(GetRevitElementClass.GetLevelBoxElementIdByClassName(FuncIxreVik.PubModule.doc, "砌体内墙", needview.GenLevel).ToList)
+                neweleid.AddRange(GetRevitElementClass.GetLevelBoxElementIdByClassName(FuncIxreVik.PubModule.doc, "砌体外墙", needview.GenLevel).ToList)
 
             End If
         ElseIf classname = "楼梯" OrElse classname = "栏杆" OrElse classname = "幕墙" OrElse classname = "门" OrElse classname = "窗" Then
-            neweleid.AddRange(GetRevitElementClass.GetElementIdByClassName(PubModule.doc, classname, needview).ToList)
+            neweleid.AddRange(GetRevitElementClass.GetElementIdByClassName(FuncIxreVik.PubModule.doc, classname, needview).ToList)
         Else
             ' For other names, a non-section view with isFoun = False finds elements by the view's
             ' GenLevel, which is Nothing for views without an associated level.
             If TypeOf needview Is ViewSection OrElse isFoun = True Then
-                neweleid.AddRange(GetRevitElementClass.GetElementIdByClassName(PubModule.doc, classname, needview).ToList)
+                neweleid.AddRange(GetRevitElementClass.GetElementIdByClassName(FuncIxreVik.PubModule.doc, classname, needview).ToList)
             Else
-                neweleid.AddRange(GetRevitElementClass.GetLevelBoxElementIdByClassName(PubModule.doc, classname, needview.GenLevel).ToList)
+                neweleid.AddRange(GetRevitElementClass.GetLevelBoxElementIdByClassName(FuncIxreVik.PubModule.doc, classname, needview.GenLevel).ToList)
             End If
         End If
         Return neweleid
@@ -232,7 +232,7 @@ Public Class MethodPublicClass
     Public Shared Function SetElement(viewPla As Autodesk.Revit.DB.View, applyPic As List(Of PlotSettingFrm.PicNameClass))
         Dim comViewName As New newComViewName
         Dim cplist As New CompentList
-        Select Case PubModule.doc.GetElement(viewPla.GetTypeId()).Name
+        Select Case FuncIxreVik.PubModule.doc.GetElement(viewPla.GetTypeId()).Name
             Case "板图"
                 For Each ele In cplist.banlist
                     Dim eleid As List(Of ElementId) = GeteleidByClassname(ele, viewPla)
@@ -396,13 +396,13 @@ Public Class MethodPublicClass
                         ' parentheses, angle brackets and 《》 marks. So a style naming "Dash (1)"
                         ' matches a pattern called "Dash（1）" or "Dash1". With no match the id
                         ' stays Nothing and the pattern override is cleared later.
-                        Dim fille = New FilteredElementCollector(PubModule.doc).OfClass(GetType(FillPatternElement)).FirstOrDefault(Function(f) f.Name.Replace(" ", "").Replace("(", "").Replace(")", "").Replace("（", "").Replace("）", "").Replace("<", "").Replace(">", "").Replace("《", "").Replace("》", "").Equals(Pic.FillPic.Replace(" ", "").Replace("(", "").Replace(")", "").Replace("（", "").Replace("）", "").Replace("<", "").Replace(">", "").Replace("《", "").Replace("》", "")))
+                        Dim fille = New FilteredElementCollector(FuncIxreVik.PubModule.doc).OfClass(GetType(FillPatternElement)).FirstOrDefault(Function(f) f.Name.Replace(" ", "").Replace("(", "").Replace(")", "").Replace("（", "").Replace("）", "").Replace("<", "").Replace(">", "").Replace("《", "").Replace("》", "").Equals(Pic.FillPic.Replace(" ", "").Replace("(", "").Replace(")", "").Replace("（", "").Replace("）", "").Replace("<", "").Replace(">", "").Replace("《", "").Replace("》", "")))
                         newElementSetting.FillPartId = fille?.Id
                     End If
 
                     newElementSetting.LineColor = Drawing.Color.FromArgb(Pic.LineColor.A, Pic.LineColor.R, Pic.LineColor.G, Pic.LineColor.B)
                     If Not String.IsNullOrEmpty(Pic.LineStyle) Then
-                        Dim linep = New FilteredElementCollector(PubModule.doc).OfClass(GetType(LinePatternElement)).FirstOrDefault(Function(f) f.Name.Replace(" ", "").Replace("(", "").Replace(")", "").Replace("（", "").Replace("）", "").Replace("<", "").Replace(">", "").Replace("《", "").Replace("》", "").Equals(Pic.LineStyle.Replace(" ", "").Replace("(", "").Replace(")", "").Replace("（", "").Replace("）", "").Replace("<", "").Replace(">", "").Replace("《", "").Replace("》", "")))
+                        Dim linep = New FilteredElementCollector(FuncIxreVik.PubModule.doc).OfClass(GetType(LinePatternElement)).FirstOrDefault(Function(f) f.Name.Replace(" ", "").Replace("(", "").Replace(")", "").Replace("（", "").Replace("）", "").Replace("<", "").Replace(">", "").Replace("《", "").Replace("》", "").Equals(Pic.LineStyle.Replace(" ", "").Replace("(", "").Replace(")", "").Replace("（", "").Replace("）", "").Replace("<", "").Replace(">", "").Replace("《", "").Replace("》", "")))
                         newElementSetting.LinePartId = linep?.Id
                     End If
                     Exit For
@@ -514,15 +514,15 @@ Public Class MethodPublicClass
     Public Shared Sub ViewStairsSetting(ByVal Viewpm As ViewPlan)
         ' Hides nine built-in categories, given by their numeric BuiltInCategory values, in the
         ' stair plan. This changes the view, so it needs an open transaction.
-        RevitLibIxreVik.RevitVersionClass.SetCategoryHidden(Viewpm, PubModule.doc.Settings.Categories(CType(-2000931, BuiltInCategory)), True)
-        RevitLibIxreVik.RevitVersionClass.SetCategoryHidden(Viewpm, PubModule.doc.Settings.Categories(CType(-2000124, BuiltInCategory)), True)
-        RevitLibIxreVik.RevitVersionClass.SetCategoryHidden(Viewpm, PubModule.doc.Settings.Categories(CType(-2000935, BuiltInCategory)), True)
-        RevitLibIxreVik.RevitVersionClass.SetCategoryHidden(Viewpm, PubModule.doc.Settings.Categories(CType(-2000937, BuiltInCategory)), True)
-        RevitLibIxreVik.RevitVersionClass.SetCategoryHidden(Viewpm, PubModule.doc.Settings.Categories(CType(-2000933, BuiltInCategory)), True)
-        RevitLibIxreVik.RevitVersionClass.SetCategoryHidden(Viewpm, PubModule.doc.Settings.Categories(CType(-2000132, BuiltInCategory)), True)
-        RevitLibIxreVik.RevitVersionClass.SetCategoryHidden(Viewpm, PubModule.doc.Settings.Categories(CType(-2000950, BuiltInCategory)), True)
-        RevitLibIxreVik.RevitVersionClass.SetCategoryHidden(Viewpm, PubModule.doc.Settings.Categories(CType(-2000951, BuiltInCategory)), True)
-        RevitLibIxreVik.RevitVersionClass.SetCategoryHidden(Viewpm, PubModule.doc.Settings.Categories(CType(-2000161, BuiltInCategory)), True)
+        RevitLibIxreVik.RevitVersionClass.SetCategoryHidden(Viewpm, FuncIxreVik.PubModule.doc.Settings.Categories(CType(-2000931, BuiltInCategory)), True)
+        RevitLibIxreVik.RevitVersionClass.SetCategoryHidden(Viewpm, FuncIxreVik.PubModule.doc.Settings.Categories(CType(-2000124, BuiltInCategory)), True)
+        RevitLibIxreVik.RevitVersionClass.SetCategoryHidden(Viewpm, FuncIxreVik.PubModule.doc.Settings.Categories(CType(-2000935, BuiltInCategory)), True)
+        RevitLibIxreVik.RevitVersionClass.SetCategoryHidden(Viewpm, FuncIxreVik.PubModule.doc.Settings.Categories(CType(-2000937, BuiltInCategory)), True)
+        RevitLibIxreVik.RevitVersionClass.SetCategoryHidden(Viewpm, FuncIxreVik.PubModule.doc.Settings.Categories(CType(-2000933, BuiltInCategory)), True)
+        RevitLibIxreVik.RevitVersionClass.SetCategoryHidden(Viewpm, FuncIxreVik.PubModule.doc.Settings.Categories(CType(-2000132, BuiltInCategory)), True)
+        RevitLibIxreVik.RevitVersionClass.SetCategoryHidden(Viewpm, FuncIxreVik.PubModule.doc.Settings.Categories(CType(-2000950, BuiltInCategory)), True)
+        RevitLibIxreVik.RevitVersionClass.SetCategoryHidden(Viewpm, FuncIxreVik.PubModule.doc.Settings.Categories(CType(-2000951, BuiltInCategory)), True)
+        RevitLibIxreVik.RevitVersionClass.SetCategoryHidden(Viewpm, FuncIxreVik.PubModule.doc.Settings.Categories(CType(-2000161, BuiltInCategory)), True)
 
     End Sub
 #Region "画楼梯走道"

@@ -56,13 +56,13 @@ Public Class newPicNameClass
         End Set
     End Property
 
-    Private _LineColor As Color = Nothing
+    Private _LineColor As System.Drawing.Color = Nothing
     <DisplayName("线颜色")>
-    Public Property LineColor() As Color
+    Public Property LineColor() As System.Drawing.Color
         Get
             Return _LineColor
         End Get
-        Set(ByVal Value As Color)
+        Set(ByVal Value As System.Drawing.Color)
             _LineColor = Value
         End Set
     End Property
@@ -78,13 +78,13 @@ Public Class newPicNameClass
         End Set
     End Property
 
-    Private _FillColor As Color = Nothing
+    Private _FillColor As System.Drawing.Color = Nothing
     <DisplayName("填充颜色")>
-    Public Property FillColor() As Color
+    Public Property FillColor() As System.Drawing.Color
         Get
             Return _FillColor
         End Get
-        Set(ByVal Value As Color)
+        Set(ByVal Value As System.Drawing.Color)
             _FillColor = Value
         End Set
     End Property

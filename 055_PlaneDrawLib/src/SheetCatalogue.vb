@@ -714,7 +714,7 @@ Public Class SheetCatalogue
     ''' </summary>
     Private Sub ReplaceValue_Click(sender As Object, e As EventArgs) Handles ReplaceValue.Click
         Dim listHead As New List(Of String) From {"序号", "图别", "图号", "图纸名称"}
-        Dim form = New CataRelplaceForm
+        Dim form = New FindReplace
         If form.ShowDialog = DialogResult.OK Then
             Dim findValue As String = form.Text_Find.Text
             Dim replaceText As String = form.Replace_Find.Text

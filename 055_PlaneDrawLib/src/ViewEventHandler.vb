@@ -64,7 +64,7 @@ Partial Public Class ViewEventHandler
                     ' first. This happens outside a transaction, because Revit will not switch
                     ' the active view while one is open.
                     If sheetId = (doc.ActiveView).Id Then
-                        Dim viewI As View = New FilteredElementCollector(doc).OfClass(GetType(ViewPlan)).Where(Function(x) x.Id <> sheetId).FirstOrDefault()
+                        Dim viewI As Autodesk.Revit.DB.View = New FilteredElementCollector(doc).OfClass(GetType(ViewPlan)).Where(Function(x) x.Id <> sheetId).FirstOrDefault()
                         app.ActiveUIDocument.ActiveView = viewI
                     End If
                     ' Each sheet is deleted in its own transaction so that the view switch
@@ -94,7 +94,7 @@ Partial Public Class ViewEventHandler
 
 
                 Dim viewSheetList As List(Of Element) = New FilteredElementCollector(doc).OfClass(GetType(ViewSheet)).ToElements
-                Dim floorViewTypes As IList(Of Element) = (New FilteredElementCollector(doc).OfClass(GetType(View))).Where(Function(e) TypeOf e IsNot ViewSheet).ToList()
+                Dim floorViewTypes As IList(Of Element) = (New FilteredElementCollector(doc).OfClass(GetType(Autodesk.Revit.DB.View))).Where(Function(e) TypeOf e IsNot ViewSheet).ToList()
 
                 '标题栏
                 Dim FamTitle As List(Of Element) = New FilteredElementCollector(doc).OfCategory(BuiltInCategory.OST_TitleBlocks).ToElements
@@ -227,7 +227,7 @@ Partial Public Class ViewEventHandler
             ' already on a sheet, other than a schedule or legend, makes that existing sheet
             ' the target, and the view is dropped from the placement list.
             For index = listPicId.Count - 1 To 0 Step -1
-                If sheetView.GetAllPlacedViews().Contains(listPicId(index)) AndAlso CType(doc.GetElement(listPicId(index)), View).ViewType <> ViewType.Schedule AndAlso CType(doc.GetElement(listPicId(index)), View).ViewType <> ViewType.Legend Then
+                If sheetView.GetAllPlacedViews().Contains(listPicId(index)) AndAlso CType(doc.GetElement(listPicId(index)), Autodesk.Revit.DB.View).ViewType <> ViewType.Schedule AndAlso CType(doc.GetElement(listPicId(index)), Autodesk.Revit.DB.View).ViewType <> ViewType.Legend Then
 
                     viewSheet = sheetView
                     listPicId.RemoveAt(index)

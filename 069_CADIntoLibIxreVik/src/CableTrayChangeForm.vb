@@ -791,7 +791,7 @@ Public Class CableTrayChangeForm
 
 #End Region
     Private Sub Panel2_Paint(sender As Object, e As PaintEventArgs) Handles Panel2.Paint
-        e.Graphics.DrawRectangle(Pens.Gray, New Rectangle(2, 2, Panel2.Width - 4, Panel2.Height - 4))
+        e.Graphics.DrawRectangle(Pens.Gray, New System.Drawing.Rectangle(2, 2, Panel2.Width - 4, Panel2.Height - 4))
     End Sub
 
     Private Sub Panel2_MouseClick(sender As Object, e As MouseEventArgs) Handles Panel2.MouseClick

@@ -1103,7 +1103,7 @@ REPEAT:
         bzStr = bzStr.Replace("X", "x")
         bzStr = bzStr.Replace("×", "x")
         If bzStr.Contains("x") = False Then
-            Dim str2 As String = Text.RegularExpressions.Regex.Replace(bzStr, "[^0-9]+", "")
+            Dim str2 As String = System.Text.RegularExpressions.Regex.Replace(bzStr, "[^0-9]+", "")
             If String.IsNullOrEmpty(str2) = False Then
                 ' txtlist is Nothing on the first call for the nearest text, so that text is not
                 ' collected for the fallback.
@@ -1158,7 +1158,7 @@ REPEAT:
                 line1.GetBegEndPoint(beg1, fin1)
                 ' Containment is tested both ways. The shorter line is removed; on equal length,
                 ' record i goes.
-                If ComponentLib.CADComponentMath.IsLineCantionLine(beg, fin, beg1, fin1, False) = True OrElse ComponentLib.CADComponentMath.IsLineCantionLine(beg1, fin1, beg, fin, False) = True Then
+                If ComponentMath.IsLineCantionLine(beg, fin, beg1, fin1, False) = True OrElse ComponentMath.IsLineCantionLine(beg1, fin1, beg, fin, False) = True Then
                     bool = True
                     If line.CalcLen > line1.CalcLen Then
                         DuctClassList.RemoveAt(j)

@@ -378,7 +378,7 @@ Public Class DuctChangeForm
                     Exit While
                 End If
                 If CADComponentMath.IsOnTheSameLine(pt1, pt2, pt11, pt21, 1, CADComponentMath.OnTheSameLineType.ZhiXian) AndAlso
-                    (CADComponentMath.IsSamePoint(pt1, pt11, 1) OrElse CADComponentMath.IsSamePoint(pt1, pt21, 1) OrElse CADComponentMath.IsSamePoint(pt2, pt11, 1) OrElse CADComponentMath.IsSamePoint(pt2, pt21, 1)) Then
+                    (ComponentMath.IsSamePoint(pt1, pt11, 1) OrElse ComponentMath.IsSamePoint(pt1, pt21, 1) OrElse ComponentMath.IsSamePoint(pt2, pt11, 1) OrElse ComponentMath.IsSamePoint(pt2, pt21, 1)) Then
                     Dim tmpLine = New PointDouble() {pt1, pt2, pt11, pt21}
                     OrderClass.PtOrder(tmpLine, 2)
                     ' After ordering, the first and last of the four points are taken as the ends

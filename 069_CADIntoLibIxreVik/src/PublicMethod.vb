@@ -292,7 +292,7 @@ Public Class PublicMethod
     ''' <param name="tagCheck">添加标记时，是否包含其他图层的单个构件标记。true包含，即都加上。</param>
     ''' <param name="typeNames">添加标记的名字集合</param>
     ''' <param name="elems"></param>
-    Public Shared Sub LayerVisibleAndTagCreate(ByVal typeInt As Integer, ByVal showCheck As Boolean, ByVal tagCheck As Boolean, ByVal typeNames As List(Of String), Optional ByVal elems As List(Of Element) = Nothing)
+    Public Shared Sub LayerVisibleAndTagCreate(ByVal typeInt As Integer, ByVal showCheck As Boolean, Optional ByVal tagCheck As Boolean = False, Optional ByVal typeNames As List(Of String) = Nothing, Optional ByVal elems As List(Of Element) = Nothing)
         ' typeInt 1 shows the selected layer, 2 the selected DWG, and 3 creates tags. Any
         ' other value does nothing, and elems is used only for 3.
         If typeInt = 1 Then

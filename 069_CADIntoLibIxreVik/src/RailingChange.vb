@@ -188,7 +188,7 @@ Public Class RailingChange
         Dim high As Double = 0
 
         Dim floorlevel As Level = RevitCPUClass.GetFloorLevel(m_doc, m_doc.ActiveView.GenLevel)
-        Dim nextfloorlevel As Level = RevitFloorClass.GetNextFloorLevel(m_doc, floorlevel, Nothing)
+        Dim nextfloorlevel As Level = RevitFloorClass.GetNextFloorLevel(m_doc, floorlevel)
 
         ' Sketch curves sit at an elevation equal to the storey height. When either level is not
         ' found they sit at 3000 mm, about 9.84 ft.

@@ -98,7 +98,7 @@ Namespace Global.GraphicsMathLib
                     c = New PointDouble(mbr.XMin + (mbr.XMax - mbr.XMin) * ((k Mod n) + 0.5) / n, mbr.YMin + (mbr.YMax - mbr.YMin) * ((k \ n) + 0.5) / n)
                 End If
                 If Not Global.Func.LayerObjectClass.IsVisible(area, c) Then Continue For
-                If others.Any(Function(o) o IsNot area AndAlso Global.Func.LayerObjectClass.IsVisible(o, c)) Then Continue For
+                If others.Any(Function(o) o IsNot area AndAlso mbr.FullContain(o.DblMbr) AndAlso Global.Func.LayerObjectClass.IsVisible(o, c)) Then Continue For
                 pt = c
                 Return True
             Next

@@ -1,6 +1,6 @@
 ' RebarChange.InputTextDecideClass: the key filter of the size and offset boxes that 069 CADIntoLibIxreVik's batch
 ' dialogs (BacthForm, CableTrayBacthForm, DuctBacthForm, SprayBacthForm, VerticaBacthForm, BatchModifideFrm) and its
-' conversion preview (ComPreviewFrm) and check list (InspectForm) call from KeyPress, written from those calls, with the kinds of input they name. A control key (Backspace, Ctrl+C ...) always passes.
+' conversion preview (ComPreviewFrm), check list (InspectForm) and cable tray and duct forms (CableTrayChangeForm, DuctChangeForm) call from KeyPress, written from those calls, with the kinds of input they name. A control key (Backspace, Ctrl+C ...) always passes.
 Namespace Global.RebarChange
     Partial Public Class InputTextDecideClass
         Public Enum InputType
@@ -21,6 +21,18 @@ Namespace Global.RebarChange
             ''' <summary>a size or thickness in the check list's grid (InspectForm): digits, "." and the "x"/"*" between
             ''' width and height (400x400, 400*400)</summary>
             Size
+            ''' <summary>a length or diameter with up to two decimals (069 PipeChangeFrm): digits and "."</summary>
+            两位小数
+            ''' <summary>a whole number above 0 (069 CableTrayChangeForm's 最大长度, 最大高度): digits</summary>
+            NumberIntPlus
+            ''' <summary>a list of widths (069 CableTrayChangeForm's 默认宽度, split at ",", "，" and "、"): digits, "." and
+            ''' the separators</summary>
+            FushChar
+            ''' <summary>a whole number above 0 (069 DuctChangeForm's 最大长度, 最大高度): digits</summary>
+            PositiveInteger
+            ''' <summary>a list of whole numbers (069 DuctChangeForm's 默认宽度): digits and the separators ",", "，" and
+            ''' "、"</summary>
+            PositiveIntegerSplit
         End Enum
 
         ''' <summary>Drops the typed key (e.Handled) unless it fits the kind of input.</summary>
@@ -31,6 +43,12 @@ Namespace Global.RebarChange
                     e.Handled = e.KeyChar <> "."c AndAlso e.KeyChar <> "-"c
                 Case InputType.holeDepth, InputType.NumberInput
                     e.Handled = e.KeyChar <> "-"c
+                Case InputType.两位小数
+                    e.Handled = e.KeyChar <> "."c
+                Case InputType.FushChar
+                    e.Handled = ".,，、 ".IndexOf(e.KeyChar) < 0
+                Case InputType.PositiveIntegerSplit
+                    e.Handled = ",，、 ".IndexOf(e.KeyChar) < 0
                 Case InputType.Size
                     e.Handled = "xX*.".IndexOf(e.KeyChar) < 0
                 Case Else

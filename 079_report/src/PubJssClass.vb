@@ -432,7 +432,7 @@ Public Class PubJssClass
 
     End Sub
 
-    Public Shared Sub GetDeNamedqmode(ByRef dename As String, ByVal remark As String, ByVal addfloorcol As Collection)
+    Public Shared Sub GetDeNamedqmode(ByRef dename As String, ByVal remark As String, Optional ByVal addfloorcol As Collection = Nothing)
         If remark IsNot Nothing Then
             If Trim(remark) <> "" Then
                 dename = dename & " " & remark

@@ -547,6 +547,7 @@ namespace DevExpress.XtraEditors
             int i = IndexOfValue(EditValue);
             if (i == lastIndex) return;
             lastIndex = i;
+            if (Properties.Initialising) return;
             OnSelectedIndexChanged(EventArgs.Empty);
         }
         protected virtual void OnSelectedIndexChanged(EventArgs e)
@@ -593,6 +594,7 @@ namespace DevExpress.XtraEditors
             OnPropertiesChanged();
         }
         internal override RepositoryItem CreateRepositoryItem() => new RepositoryItemCheckedComboBoxEdit();
+        [DesignerSerializationVisibility(DesignerSerializationVisibility.Content)]
         public new RepositoryItemCheckedComboBoxEdit Properties => (RepositoryItemCheckedComboBoxEdit)base.Properties;
         internal override void OnPropertiesChanged()
         {

@@ -52,7 +52,9 @@ namespace DevExpress.XtraEditors.Repository
         protected internal void OnPropertiesChanged() { if (lockCount == 0) PropertiesChanged?.Invoke(this, EventArgs.Empty); }
 
         public void BeginInit() => lockCount++;
-        public void EndInit() { if (lockCount > 0 && --lockCount == 0) OnPropertiesChanged(); }
+        /// <summary>True while EndInit hands the settings made during initialisation to the editor: no change events then.</summary>
+        internal bool Initialising { get; private set; }
+        public void EndInit() { if (lockCount > 0 && --lockCount == 0) { Initialising = true; try { OnPropertiesChanged(); } finally { Initialising = false; } } }
         public void BeginUpdate() => lockCount++;
         public void EndUpdate() => EndInit();
         public void CancelUpdate() => lockCount--;

@@ -140,6 +140,7 @@ namespace DevExpress.XtraGrid.Views.Base
         public event EventHandler RowCountChanged;
 
         // ---------- data ----------
+        object shownSource;
         internal override void OnDataSourceChanged()
         {
             if (bindingList != null) bindingList.ListChanged -= OnListChanged;
@@ -156,7 +157,8 @@ namespace DevExpress.XtraGrid.Views.Base
             }
             unboundValues.Clear();
             if (Columns.Count == 0 && props != null && OptionsBehavior.AutoPopulateColumns && !IsLoading) PopulateColumns();
-            RaiseDataSourceChanged();
+            if (ds != null || shownSource != null) RaiseDataSourceChanged();   // none before and none now: no change to tell
+            shownSource = ds;
             RefreshData();
         }
         void OnListChanged(object sender, ListChangedEventArgs e)

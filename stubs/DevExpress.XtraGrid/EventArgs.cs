@@ -132,7 +132,7 @@ namespace DevExpress.XtraGrid.Views.Base
 
 namespace DevExpress.XtraGrid.Views.Grid
 {
-    public enum GridMultiSelectMode { RowSelect, CellSelect, CheckBoxRowSelect }
+    public enum GridMultiSelectMode { RowSelect, CellSelect, CheckBoxRowSelect, None }
     public enum DrawFocusRectStyle { None, CellFocus, RowFocus, RowFullFocus }
     public enum GridMenuType { User, Summary, Column, Group, Row, AutoFilter, Footer }
     public enum NewItemRowPosition { None, Top, Bottom }

@@ -79,7 +79,7 @@ namespace Autodesk.Revit.Creation
                 fi.get_Parameter(BuiltInParameter.FAMILY_TOP_LEVEL_PARAM).Set((above ?? level).Id);
                 if (above == null) fi.get_Parameter(BuiltInParameter.FAMILY_TOP_LEVEL_OFFSET_PARAM).Set(symbol.Size("H"));
             }
-            else fi.LoadLevel(level.Id);
+            else { fi.LoadLevel(level.Id); fi.BindPlacedOnLevel(); }
             return fi;
         }
 

@@ -25,6 +25,9 @@
 //     <DataStorage id="24" name="..."/>   <ViewFamilyType id="25" name="..." family="FloorPlan"/>
 //     <FilledRegionType id="26" name="..."/>                      a filled region type (its parameters as <Param>)
 //     <DimensionType id="27" name="..." family="线性尺寸标注样式"/>   a dimension type of that system family (its parameters as <Param>)
+//     <PipeSegment id="28" name="..."> <Size nominal="50" inner="47" outer="53"/> </PipeSegment>   <PipingSystemType id="29" name="..."/>
+//     <PipeType id="30" name="..." segment="28" minSize="15" maxSize="300"/>   its segment rule, for the sizes from minSize to maxSize
+//     <CableTrayType id="31" name="..."/>   <CableTray id="32" type="31" level="2" from to width="200" height="100"/>
 //     <Join a="5" b="11"/>                                        a geometry join
 //   </Model>
 // CURVE is <Line from="..." to="..."/> or <Arc from="..." to="..." through="..."/>. Any element may hold
@@ -145,7 +148,7 @@ namespace Autodesk.Revit.DB
                     tn.LoadText((string)x.Attribute("text") ?? ""); tn.LoadTypeId(Id(x, "type"));
                     e = tn; break;
                 case "DataStorage": e = new DataStorage(); break;
-                default: throw new Exceptions.InvalidOperationException("Unknown model-file element: " + x.Name);
+                default: e = ReadDorsaToS6(x) ?? ReadLogoS6(doc, x) ?? ReadWelreMexS6(doc, x) ?? throw new Exceptions.InvalidOperationException("Unknown model-file element: " + x.Name); break;
             }
             Common(doc, e, x);
         }
@@ -327,7 +330,7 @@ namespace Autodesk.Revit.DB
                 case TextNote t: return Common(new XElement("TextNote", I("type", t.GetTypeId()), I("view", t.OwnerViewId), P("at", t.Coord),
                     D("rotation", ((LocationPoint)t.Location).Rotation), new XAttribute("text", t.Text)), e);
                 case DataStorage _: return Common(new XElement("DataStorage"), e);
-                default: return null;
+                default: return WriteLogoS6(e);
             }
         }
 

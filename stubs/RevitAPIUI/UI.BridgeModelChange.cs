@@ -24,7 +24,9 @@ namespace Autodesk.Revit.UI
         // 015
         ManageLinks = 16, ReferencePlane = 17, TypeProperties = 18,
         // 012
-        Pipe = 19
+        Pipe = 19,
+        // 055
+        Line = 20, SheetManager = 21
     }
 
     /// <summary>The id of a command of the host.</summary>

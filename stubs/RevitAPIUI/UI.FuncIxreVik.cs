@@ -26,7 +26,7 @@ namespace Autodesk.Revit.UI.Selection
             var e = NextPick(selectionFilter);   // queued picks, else the selection (UI.BridgeModelChange.cs)
             if (e == null) throw new Autodesk.Revit.Exceptions.OperationCanceledException("The user cancelled the pick.");
             // a point on the element: where a pick without a pointer lands (Elements.BridgeModelChange.cs)
-            return objectType == ObjectType.PointOnElement ? Reference.PointOn(e) : new Reference(e);
+            return Clicked(objectType == ObjectType.PointOnElement ? Reference.PointOn(e) : new Reference(e));   // where the user clicked, when queued (UI.DorsaToS6.cs)
         }
         public Reference PickObject(ObjectType objectType, string statusPrompt) => PickObject(objectType, null, statusPrompt);
         public Reference PickObject(ObjectType objectType) => PickObject(objectType, null, "");
@@ -37,6 +37,6 @@ namespace Autodesk.Revit.UI.Selection
 
         public PickedBox PickBox(PickBoxStyle style) => PickBox(style, "");
         public PickedBox PickBox(PickBoxStyle style, string statusPrompt) =>
-            throw new Autodesk.Revit.Exceptions.OperationCanceledException("No box was picked.");
+            NextBox() ?? throw new Autodesk.Revit.Exceptions.OperationCanceledException("No box was picked.");   // a box queued with QueueBoxes (UI.CADIntoS6b.cs)
     }
 }

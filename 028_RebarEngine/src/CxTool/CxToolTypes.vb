@@ -99,6 +99,8 @@ Namespace CxTool
         Public dfb1 As Double
         Public ratio As Double
         Public isShow As Integer
+        ''' <summary>The bar's notation, where the row keeps one (gj_ins_gjzs_cjinfo.Info: a column section's bar).</summary>
+        Public info As String = ""
     End Class
 
     ''' <summary>A point bar (a row of CxTool_cjinfo): Pid the bar's id, PxId the view's, R its radius.</summary>

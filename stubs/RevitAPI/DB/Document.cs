@@ -28,7 +28,7 @@ namespace Autodesk.Revit.DB
         private static readonly Dictionary<BuiltInCategory, Category> All = new Dictionary<BuiltInCategory, Category>();
         private Category(BuiltInCategory bic) { Id = new ElementId(bic); Name = bic.ToString().Replace("OST_", ""); }
         public ElementId Id { get; }
-        public string Name { get; }
+        public string Name { get => HostName(); private set => _builtInName = value; }
         internal BuiltInCategory BuiltIn => (BuiltInCategory)Id.IntegerValue;
         internal static Category Of(BuiltInCategory bic)
         {

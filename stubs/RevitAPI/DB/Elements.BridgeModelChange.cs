@@ -782,7 +782,7 @@ namespace Autodesk.Revit.DB
                         var c = new XYZ(F(10), F(20), F(30)) * mm; var r = F(40) * mm;
                         double s0 = kind == "ARC" ? F(50) * Math.PI / 180 : 0, s1 = kind == "ARC" ? F(51) * Math.PI / 180 : 2 * Math.PI;
                         if (s1 <= s0) s1 += 2 * Math.PI;
-                        if (r > 0) piece = Arc.Create(c, r, s0, s1, XYZ.BasisX, XYZ.BasisY);
+                        if (r > 0) { var arc = Arc.Create(c, r, s0, s1, XYZ.BasisX, XYZ.BasisY); if (kind == "CIRCLE") arc.MakeUnbound(); piece = arc; }   // a circle imports as an unbound arc
                         break;
                 }
                 if (piece != null) { piece.GraphicsStyleId = StyleOf(layer); _drawing.Add(piece); }
@@ -790,13 +790,10 @@ namespace Autodesk.Revit.DB
             return _drawing;
         }
 
-        /// <summary>The drawing placed in the model by the import's transform.</summary>
+        /// <summary>The drawing placed in the model by the import's transform: one instance of it (Import.CADIntoS6.cs).</summary>
         internal override IEnumerable<GeometryObject> BuildGeometry()
         {
-            var t = GetTransform();
-            foreach (var g in Drawing())
-                if (g is Curve c) { var m = c.CreateTransformed(t); m.GraphicsStyleId = c.GraphicsStyleId; yield return m; }
-                else if (g is PolyLine p) yield return p.GetTransformed(t);
+            if (Drawing().Count > 0) yield return new GeometryInstance(new ImportSymbol(this), GetTransform());
         }
     }
 
@@ -983,7 +980,7 @@ namespace Autodesk.Revit.Creation
             var plane = sketchPlane.GetPlane();
             if (curve.Tessellate().Any(p => Math.Abs(plane.SignedDistanceTo(p)) > 1e-6))
                 throw new Exceptions.ArgumentException("The curve does not lie in the sketch plane.");
-            return doc.Add(curve is Line ? new ModelLine(curve.Clone(), sketchPlane) : new ModelCurve(curve.Clone(), sketchPlane));
+            return doc.Add(curve is Line ? new ModelLine(curve.Clone(), sketchPlane) : curve is Arc ? new ModelArc(curve.Clone(), sketchPlane) : new ModelCurve(curve.Clone(), sketchPlane));
         }
 
         internal static ModelCurveArray Models(DB.Document doc, CurveArray curves, SketchPlane sketchPlane)

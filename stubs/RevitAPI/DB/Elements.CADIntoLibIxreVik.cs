@@ -184,6 +184,7 @@ namespace Autodesk.Revit.DB.Plumbing
             var pipe = new Pipe(Line.CreateBound(startPoint, endPoint)) { SystemTypeId = systemTypeId };
             pipe.LoadTypeId(pipeTypeId);
             pipe.LoadLevel(levelId);
+            pipe.BindShownSizeNames(document);
             return document.Add(pipe);
         }
         internal ElementId SystemTypeId;

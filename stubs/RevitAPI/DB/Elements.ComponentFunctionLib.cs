@@ -66,7 +66,7 @@ namespace Autodesk.Revit.DB
 
     /// <summary>A sweep along edges of a host (slab edges, fascias).</summary>
     public partial class HostedSweep : HostObject { internal HostedSweep(BuiltInCategory category) : base(category) { } }
-    public partial class SlabEdge : HostedSweep { internal SlabEdge() : base(BuiltInCategory.INVALID) { } }
+    public partial class SlabEdge : HostedSweep { internal SlabEdge() : base(BuiltInCategory.OST_EdgeSlab) { } }
 
     /// <summary>The sketch of a sketch-based element (only tested for).</summary>
     public partial class Sketch : Element

@@ -23,6 +23,7 @@ namespace Autodesk.Revit.DB
             this is FamilySymbol s ? s.Family?.Name ?? ""
             : this is WallType ? "基本墙"
             : this is FloorType f ? (f.IsFoundationSlab ? "基础底板" : "楼板")
+            : this is Mechanical.DuctType ? "矩形风管"   // the stand-in's ducts are rectangular (Mep.CADIntoS6b.cs)
             : "";
     }
 
@@ -148,7 +149,7 @@ namespace Autodesk.Revit.DB
     }
 
     // ---------------------------------------------------------------- views
-    public enum ViewType { Undefined = 0, FloorPlan = 1, CeilingPlan = 2, Elevation = 3, ThreeD = 4, EngineeringPlan = 115, AreaPlan = 116, Section = 117, ProjectBrowser = 7, SystemBrowser = 12 }
+    public enum ViewType { Undefined = 0, FloorPlan = 1, CeilingPlan = 2, Elevation = 3, ThreeD = 4, EngineeringPlan = 115, AreaPlan = 116, Section = 117, ProjectBrowser = 7, SystemBrowser = 12, DrawingSheet = 6, DraftingView = 10, Legend = 11, Schedule = 122 }
 
     public partial class View
     {
@@ -159,6 +160,7 @@ namespace Autodesk.Revit.DB
             this is ViewPlan ? ViewType.FloorPlan
             : this is View3D ? ViewType.ThreeD
             : this is ViewSection ? ((Document?.GetElement(GetTypeId()) as ViewFamilyType)?.ViewFamily == ViewFamily.Elevation ? ViewType.Elevation : ViewType.Section)
+            : this is ViewSchedule ? ViewType.Schedule : this is ViewSheet ? ViewType.DrawingSheet
             : ViewType.Undefined;
 
         /// <summary>The box the view shows (null for a view without one).</summary>

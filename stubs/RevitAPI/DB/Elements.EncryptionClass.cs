@@ -204,7 +204,7 @@ namespace Autodesk.Revit.DB
     /// <summary>A dimension in a view; its label parameter ("标签") names the family parameter it drives.</summary>
     public partial class Dimension : Element
     {
-        internal Dimension(DimensionShape shape) : base(BuiltInCategory.INVALID) { DimensionShape = shape; }
+        internal Dimension(DimensionShape shape) : base(BuiltInCategory.OST_Dimensions) { DimensionShape = shape; }
         public DimensionShape DimensionShape { get; }
     }
 
@@ -369,8 +369,8 @@ namespace Autodesk.Revit.ApplicationServices
 {
     public partial class Application
     {
-        /// <summary>The shared parameter file; none is set up in this host, so null, as in the host without one.</summary>
-        public DB.DefinitionFile OpenSharedParameterFile() => null;
+        /// <summary>The shared parameter file that SharedParametersFilename names (Parameters.ElteNexS6.cs); null without one.</summary>
+        public DB.DefinitionFile OpenSharedParameterFile() => DB.DefinitionFile.Open(SharedParametersFilename);
 
         internal void Closed(DB.Document doc)
         {

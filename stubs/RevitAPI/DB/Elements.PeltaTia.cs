@@ -248,7 +248,7 @@ namespace Autodesk.Revit.DB
             {
                 case StorageType.String: return AsString();
                 case StorageType.Integer: return ValueText?.Invoke() ?? AsInteger().ToString(inv);
-                case StorageType.ElementId: return AsElementId().IntegerValue.ToString(inv);
+                case StorageType.ElementId: return ValueText?.Invoke() ?? AsElementId().IntegerValue.ToString(inv);
                 case StorageType.Double:
                     var v = AsDouble();
                     switch (Definition.ParameterType)

@@ -261,8 +261,10 @@ namespace Autodesk.Revit.DB
         /// <summary>The line style the curve is drawn with (its category's style).</summary>
         public Element LineStyle
         {
+            set { var old = _lineStyle; Document?.Journal(() => _lineStyle = old); _lineStyle = value; }
             get
             {
+                if (_lineStyle != null) return _lineStyle;
                 var cat = Category;
                 return Document?.Elements.Values.OfType<GraphicsStyle>().FirstOrDefault(g => g.GraphicsStyleCategory == cat)
                        ?? Document?.Elements.Values.OfType<GraphicsStyle>().FirstOrDefault();
@@ -279,7 +281,7 @@ namespace Autodesk.Revit.DB
     public partial class Transform
     {
         /// <summary>The basis vectors by index: 0 X, 1 Y, 2 Z.</summary>
-        public XYZ Basis(int index) => index == 0 ? BasisX : index == 1 ? BasisY : index == 2 ? BasisZ : throw new Exceptions.ArgumentOutOfRangeException(nameof(index));
+        [System.Runtime.CompilerServices.IndexerName("Basis")] public XYZ this[int index] { get => index == 0 ? BasisX : index == 1 ? BasisY : index == 2 ? BasisZ : throw new Exceptions.ArgumentOutOfRangeException(nameof(index)); set { if (index == 0) BasisX = value; else if (index == 1) BasisY = value; else if (index == 2) BasisZ = value; else throw new Exceptions.ArgumentOutOfRangeException(nameof(index)); } }
     }
 
     /// <summary>A sweep of a family: a profile family type swept along a path. The stand-in makes none itself; a

@@ -390,7 +390,7 @@ namespace Autodesk.Revit.DB
         public readonly ElementId TaggedLocalElementId;
         public XYZ TagHeadPosition { get; set; }
         public bool HasLeader { get; set; }
-        internal readonly TagOrientation TagOrientation;
+        public TagOrientation TagOrientation { get; set; }
         internal override bool DependsOn(ElementId id) => base.DependsOn(id) || OwnerViewId == id || TaggedLocalElementId == id;
     }
 

@@ -57,6 +57,7 @@ namespace Autodesk.Revit.DB
         OST_Revisions = -2903606,  // 036
         OST_ReferencePoints = -2903607,  // 036
         OST_Viewports = -2906801,  // 068
+        OST_SpotElevations = -2000263,  // 055
         OST_Parts = -2000260,  // 068 DrawDimensionsProlife collects parts by -2000260
         OST_FabricAreas = -2904101,  // 041
         OST_FabricReinforcement = -2904102,  // 041
@@ -245,5 +246,6 @@ namespace Autodesk.Revit.DB
         RBS_CABLETRAY_WIDTH_PARAM = -1912002, RBS_CABLETRAY_HEIGHT_PARAM = -1912003, RBS_CONDUIT_DIAMETER_PARAM = -1912004,  // 012
         START_EXTENSION = -1902501, END_EXTENSION = -1902502,  // 025
         REBAR_BAR_DIAMETER = -1931001,  // 031
+        INSTANCE_SCHEDULE_ONLY_LEVEL_PARAM = -1906911, INSTANCE_FREE_HOST_PARAM = -1906912, FAMILY_HOSTING_BEHAVIOR = -1906913,  // 069
     }
 }

@@ -99,6 +99,11 @@ namespace Autodesk.Revit.DB
                 AddBuiltIn(BuiltInParameter.FAMILY_TOP_LEVEL_PARAM, StorageType.ElementId, ParameterType.Invalid, ElementId.InvalidElementId);
                 AddBuiltIn(BuiltInParameter.FAMILY_BASE_LEVEL_OFFSET_PARAM, StorageType.Double, ParameterType.Length, 0.0);
                 AddBuiltIn(BuiltInParameter.FAMILY_TOP_LEVEL_OFFSET_PARAM, StorageType.Double, ParameterType.Length, 0.0);
+                // the schedule's base and top offsets of a column are these two offsets under other names
+                AddBuiltIn(BuiltInParameter.SCHEDULE_BASE_LEVEL_OFFSET_PARAM, StorageType.Double, ParameterType.Length, 0.0, false,
+                    () => DoubleOf(BuiltInParameter.FAMILY_BASE_LEVEL_OFFSET_PARAM), v => Params.Find(BuiltInParameter.FAMILY_BASE_LEVEL_OFFSET_PARAM).Set(Convert.ToDouble(v)));
+                AddBuiltIn(BuiltInParameter.SCHEDULE_TOP_LEVEL_OFFSET_PARAM, StorageType.Double, ParameterType.Length, 0.0, false,
+                    () => DoubleOf(BuiltInParameter.FAMILY_TOP_LEVEL_OFFSET_PARAM), v => Params.Find(BuiltInParameter.FAMILY_TOP_LEVEL_OFFSET_PARAM).Set(Convert.ToDouble(v)));
             }
             else if (IsBeam)
                 AddBuiltIn(BuiltInParameter.INSTANCE_REFERENCE_LEVEL_PARAM, StorageType.ElementId, ParameterType.Invalid, ElementId.InvalidElementId);

@@ -105,6 +105,9 @@ namespace Autodesk.Revit.DB
         {
             AddBuiltIn(BuiltInParameter.LEVEL_PARAM, StorageType.ElementId, ParameterType.Invalid, ElementId.InvalidElementId);
             AddBuiltIn(BuiltInParameter.FLOOR_HEIGHTABOVELEVEL_PARAM, StorageType.Double, ParameterType.Length, 0.0);
+            // the slab's thickness: its type's (read only)
+            AddBuiltIn(BuiltInParameter.FLOOR_ATTR_THICKNESS_PARAM, StorageType.Double, ParameterType.Length, 0.0, true,
+                () => FloorType?.DoubleOf(BuiltInParameter.FLOOR_ATTR_DEFAULT_THICKNESS_PARAM) ?? 0.0);
         }
         public override ElementId LevelId => IdOf(BuiltInParameter.LEVEL_PARAM);
         public FloorType FloorType => Document?.GetElement(GetTypeId()) as FloorType;

@@ -66,6 +66,7 @@ namespace Autodesk.Revit.DB
             ConnectorManager = new ConnectorManager(this);
             ConnectorManager.List.Add(new Connector(this, 0, () => ((LocationCurve)Location).Curve.GetEndPoint(0), shape));
             ConnectorManager.List.Add(new Connector(this, 1, () => ((LocationCurve)Location).Curve.GetEndPoint(1), shape));
+            BindParameters();
         }
         internal ConnectorProfileType Shape;
         private double _diameter, _width, _height;

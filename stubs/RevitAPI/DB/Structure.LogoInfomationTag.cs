@@ -24,8 +24,9 @@ namespace Autodesk.Revit.DB.Structure
             Params.Add(new Parameter(this, "数量", BuiltInParameter.INVALID, StorageType.Integer, ParameterType.Integer, null, true, () => Count));
             AddParameter("注释", StorageType.String, ParameterType.Text, Text("注释"));
             AddParameter("标记", StorageType.String, ParameterType.Text, Text("标记"));
-            Params.Add(new Parameter(this, "钢筋直径", BuiltInParameter.INVALID, StorageType.Double, ParameterType.Length, null, true, () => (Document?.GetElement(GetTypeId()) as RebarBarType)?.BarDiameter ?? 0.0));
+            Params.Add(new Parameter(this, "钢筋直径", BuiltInParameter.REBAR_BAR_DIAMETER, StorageType.Double, ParameterType.Length, null, true, () => (Document?.GetElement(GetTypeId()) as RebarBarType)?.BarDiameter ?? 0.0));
             Params.Add(new Parameter(this, "钢筋长度", BuiltInParameter.INVALID, StorageType.Double, ParameterType.Length, null, true, () => Curves.Sum(c => c.Length)));
+            BindHookParameters();
         }
 
         internal override IEnumerable<XYZ> ExtentPoints()

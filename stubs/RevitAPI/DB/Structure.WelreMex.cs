@@ -17,7 +17,7 @@ namespace Autodesk.Revit.DB.Structure
     public partial class Rebar
     {
         /// <summary>One bar along the curves, placed in the host, in the plane of the normal given (inside a
-        /// transaction). Hooks and shapes are not modelled.</summary>
+        /// transaction). Its hooks and style are kept (hooks add no curves); no shape is made.</summary>
         public static Rebar CreateFromCurves(Document doc, RebarStyle style, RebarBarType barType, RebarHookType startHook, RebarHookType endHook,
             Element host, XYZ norm, IList<Curve> curves, RebarHookOrientation startHookOrient, RebarHookOrientation endHookOrient,
             bool useExistingShapeIfPossible, bool createNewShape)
@@ -26,6 +26,7 @@ namespace Autodesk.Revit.DB.Structure
             if (curves == null || curves.Count == 0) throw new Exceptions.ArgumentException("The bar needs curves.");
             var bar = new Rebar { HostId = host.Id, _normal = norm.Normalize() };
             bar.Curves = curves.Select(c => c.Clone()).ToList();
+            bar.LoadHooks(startHook?.Id ?? ElementId.InvalidElementId, endHook?.Id ?? ElementId.InvalidElementId); bar.LoadStyle(style);
             bar.LoadTypeId(barType.Id);
             return doc.Add(bar);
         }

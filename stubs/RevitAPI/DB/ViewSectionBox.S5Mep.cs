@@ -13,6 +13,9 @@ namespace Autodesk.Revit.DB
             AddBuiltIn(BuiltInParameter.VIEWER_BOUND_ACTIVE, StorageType.Integer, ParameterType.YesNo, 0,
                 get: () => IsSectionBoxActive ? 1 : 0, set: v => IsSectionBoxActive = System.Convert.ToInt32(v) != 0);
             AddBuiltIn(BuiltInParameter.VIEWER_BOUND_ACTIVE_FAR, StorageType.Integer, ParameterType.YesNo, 0);
+            // 015's 3D views (区域三维, 楼层三维) also switch these two on
+            AddBuiltIn(BuiltInParameter.VIEWER_MODEL_CLIP_BOX_ACTIVE, StorageType.Integer, ParameterType.YesNo, 0);
+            AddBuiltIn(BuiltInParameter.VIEWER_CROP_REGION, StorageType.Integer, ParameterType.YesNo, 0);
         }
     }
 }

@@ -1,0 +1,65 @@
+Imports Autodesk.Revit.DB
+Imports Autodesk.Revit.UI
+Imports GarsaFen
+Imports NUnit.Framework
+Imports VbTests.RevitModels
+
+''' <summary>
+''' 015's 构造柱 (ColumnApp, G08), behind its licence check: its window (AutoColumnForm) places constructional columns
+''' of the project's CX构造柱 family on the masonry walls of the levels chosen in 自动布置, through the window's external
+''' event (AutoColEx); by rule 5 a wall longer than 5 m gets columns at most 5 m apart, of a type as wide as the wall.
+''' </summary>
+<TestFixture, Apartment(Threading.ApartmentState.STA)>
+Public Class AutoColumnTests
+    <Test>
+    Public Sub AutoColumn_PlacesColumnsAlongALongWallOfTheChosenLevel()
+        Dim doc As Document = Open(
+            <Model version="2019">
+                <Level id="2" name="F1" elevation="0"/>
+                <Level id="3" name="F2" elevation="3000"/>
+                <WallType id="7" name="200" width="200"/>
+                <Wall id="8" type="7" baseLevel="2" topLevel="3" from="0,0,0" to="12000,0,0"><Param name="结构" type="YesNo" value="0"/></Wall>
+                <Family id="5" name="CX构造柱" category="OST_StructuralColumns">
+                    <Symbol id="6" name="GZ(BxH)"><Param name="b" type="Length" value="200"/><Param name="h" type="Length" value="200"/></Symbol>
+                </Family>
+                <Family id="9" name="洞口剪切" category="OST_GenericModel"><Symbol id="10" name="洞口剪切"/></Family>
+            </Model>)
+        ' the project's settings store (工匠数据集) and the class of the columns (构造柱)
+        Dim props As String = IO.Path.Combine(IO.Path.GetTempPath(), "revit-props-" & Guid.NewGuid().ToString("N") & ".xml")
+        Call <Properties>
+                 <Params GUID=<%= Guid.NewGuid().ToString() %> NewGuid=<%= Guid.NewGuid().ToString() %> Name="工匠数据集">
+                     <Param Name="布置构造柱0" Value=""/><Param Name="构造柱规则1" Value=""/><Param Name="构造柱规则2" Value=""/><Param Name="构造柱规则3" Value=""/>
+                 </Params>
+                 <Params GUID=<%= Guid.NewGuid().ToString() %> NewGuid=<%= Guid.NewGuid().ToString() %> Name="构造柱">
+                     <Param Name="构件类型" Value="构造柱"/>
+                 </Params>
+             </Properties>.Save(props)
+        RevitLibIxreVik.RevitDBOClass.NewInitProPerties(doc, props)
+        Dim ui As New UIApplication(doc.Application)
+        Dim form As New AutoColumnForm
+        Using boxes As New MessageBoxWatcher()
+            form.Init(doc)
+            FuncIxreVik.PubModule.m_Handler.m_Form = form
+            form.Show()
+            Try
+                form.CheckBox5.Checked = True
+                Using levels As New ModalFormDriver(Of SelectLevelForm)(Sub(f)
+                                                                            f.BtnAll.PerformClick()
+                                                                            f.BtnOk.PerformClick()
+                                                                        End Sub)
+                    form.BtnAuto.PerformClick()
+                    If levels.Failure IsNot Nothing Then Throw levels.Failure
+                    Assert.That(levels.Seen)
+                End Using
+            Finally
+                form.Close()
+                form.Dispose()
+            End Try
+            Assert.That(boxes.Texts, [Is].Empty)
+        End Using
+        Dim columns = New FilteredElementCollector(doc).OfCategory(BuiltInCategory.OST_StructuralColumns).OfClass(GetType(FamilyInstance)).Cast(Of FamilyInstance)().ToList()
+        Assert.That(columns.Select(Function(c) c.Symbol.Name).Distinct(), [Is].EqualTo({"GZ(200x200)"}))
+        Dim at = columns.Select(Function(c) CType(c.Location, LocationPoint).Point).Select(Function(p) Math.Round(p.X / Mm) & "," & Math.Round(p.Y / Mm)).OrderBy(Function(t) t.Length).ThenBy(Function(t) t)
+        Assert.That(at, [Is].EqualTo({"4000,0", "8000,0"}))
+    End Sub
+End Class
