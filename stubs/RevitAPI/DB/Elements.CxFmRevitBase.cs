@@ -157,7 +157,7 @@ namespace Autodesk.Revit.DB
 
         /// <summary>The kind of view: plans, 3D views, and sections or elevations after their type's family.</summary>
         public ViewType ViewType =>
-            this is ViewPlan ? ViewType.FloorPlan
+            this is ViewPlan ? ((Document?.GetElement(GetTypeId()) as ViewFamilyType)?.ViewFamily == ViewFamily.StructuralPlan ? ViewType.EngineeringPlan : ViewType.FloorPlan)
             : this is View3D ? ViewType.ThreeD
             : this is ViewSection ? ((Document?.GetElement(GetTypeId()) as ViewFamilyType)?.ViewFamily == ViewFamily.Elevation ? ViewType.Elevation : ViewType.Section)
             : this is ViewSchedule ? ViewType.Schedule : this is ViewSheet ? ViewType.DrawingSheet

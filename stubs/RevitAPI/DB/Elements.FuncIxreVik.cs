@@ -406,11 +406,11 @@ namespace Autodesk.Revit.DB
             if (string.IsNullOrEmpty(file) || !System.IO.File.Exists(file)) return false;
             // a full path is kept as the user gave it (with its \ separators), as the host keeps it
             var imp = new ImportInstance { FilePath = System.IO.Path.IsPathRooted(file) ? file : System.IO.Path.GetFullPath(file), IsLinked = false };
-            var type = new ElementType(BuiltInCategory.INVALID);
+            var type = new CADLinkType();
             type.LoadName(file.Substring(Math.Max(file.LastIndexOf('/'), file.LastIndexOf('\\')) + 1));   // as on Windows: after the last \ or /
             Add(type);
             imp.LoadTypeId(type.Id);
-            Add(imp);
+            Add(imp); imp.Category = imp.DrawingCategory();
             var level = (pDBView as ViewPlan)?.GenLevel;
             imp.AddBuiltIn(BuiltInParameter.IMPORT_BASE_LEVEL, StorageType.ElementId, ParameterType.Invalid, level?.Id ?? ElementId.InvalidElementId, true);
             elementId = imp.Id;

@@ -381,6 +381,7 @@ namespace Autodesk.Revit.DB
             ProjectionFillPatternId = other.ProjectionFillPatternId; CutFillPatternId = other.CutFillPatternId;
             ProjectionLineColor = other.ProjectionLineColor; Transparency = other.Transparency;
             CutLineColor = other.CutLineColor; CutLineWeight = other.CutLineWeight;
+            ProjectionLinePatternId = other.ProjectionLinePatternId; CutLinePatternId = other.CutLinePatternId; IsProjectionFillPatternVisible = other.IsProjectionFillPatternVisible; IsSurfaceBackgroundPatternVisible = other.IsSurfaceBackgroundPatternVisible;
         }
         public Color ProjectionLineColor { get; private set; }
         public int Transparency { get; private set; }

@@ -93,7 +93,7 @@ namespace Autodesk.Revit.DB
 
         internal override void BindParameters()
         {
-            if (IsColumn)
+            BindOpeningParameters(); if (IsColumn)
             {
                 AddBuiltIn(BuiltInParameter.FAMILY_BASE_LEVEL_PARAM, StorageType.ElementId, ParameterType.Invalid, ElementId.InvalidElementId);
                 AddBuiltIn(BuiltInParameter.FAMILY_TOP_LEVEL_PARAM, StorageType.ElementId, ParameterType.Invalid, ElementId.InvalidElementId);
@@ -106,7 +106,7 @@ namespace Autodesk.Revit.DB
                     () => DoubleOf(BuiltInParameter.FAMILY_TOP_LEVEL_OFFSET_PARAM), v => Params.Find(BuiltInParameter.FAMILY_TOP_LEVEL_OFFSET_PARAM).Set(Convert.ToDouble(v)));
             }
             else if (IsBeam)
-                AddBuiltIn(BuiltInParameter.INSTANCE_REFERENCE_LEVEL_PARAM, StorageType.ElementId, ParameterType.Invalid, ElementId.InvalidElementId);
+                { AddBuiltIn(BuiltInParameter.INSTANCE_REFERENCE_LEVEL_PARAM, StorageType.ElementId, ParameterType.Invalid, ElementId.InvalidElementId); BindJustificationParameters(); }
         }
 
         private double LevelZ(BuiltInParameter bip) => (Document?.GetElement(IdOf(bip)) as Level)?.Elevation ?? 0;
@@ -114,6 +114,7 @@ namespace Autodesk.Revit.DB
         internal override IEnumerable<GeometryObject> BuildGeometry()
         {
             foreach (var g in DefinitionInstance()) yield return g;   // a family with a definition (Elements.BridgeModelChange.cs)
+            foreach (var g in OpeningBody()) yield return g;   // a door or window in a wall (Openings.GarsaFenS6c.cs)
             var sym = Symbol;
             if (sym == null) yield break;
             double b = sym.Size("b"), h = sym.Size("h");

@@ -1,0 +1,66 @@
+Imports Autodesk.Revit.DB
+Imports Autodesk.Revit.UI
+Imports GarsaFen
+Imports NUnit.Framework
+Imports RevitLibIxreVik
+Imports VbTests.RevitModels
+
+''' <summary>
+''' 015's 圈梁 (BeamAutoQL, G10), behind its licence check: what the command runs once the check has passed (its window's
+''' Init), then the window's 按楼层布置 with its default settings (方式1: a wall higher than 4 m gets a ring beam at half
+''' its height), the storey chosen in its storey list: a plain (not structural) wall 4.5 m high gets a ring beam as wide
+''' and as high as the wall along it.
+''' </summary>
+<TestFixture, Apartment(Threading.ApartmentState.STA)>
+Public Class RingBeamTests
+    <Test>
+    Public Sub RingBeam_APlainWallHigherThan4mGetsARingBeamAtHalfItsHeight()
+        Dim doc As Document = Open(
+            <Model version="2019">
+                <Level id="2" name="F1" elevation="0"/>
+                <ViewFamilyType id="25" name="楼层平面" family="FloorPlan"/>
+                <ViewPlan id="22" name="F1" level="2" type="25"/>
+                <WallType id="4" name="200" width="200"/>
+                <Wall id="5" type="4" baseLevel="2" baseOffset="0" height="4500"><Line from="0,0,0" to="6000,0,0"/></Wall>
+                <Family id="9" name="CX圈梁" category="OST_StructuralFraming">
+                    <Symbol id="10" name="QL"><Param name="b" type="Length" value="200"/><Param name="h" type="Length" value="100"/></Symbol>
+                </Family>
+            </Model>)
+        ' the program's property sets this job reads: the ring beam's, and the project data set where the rules are kept
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "revit-props-" & Guid.NewGuid().ToString("N") & ".xml")
+        Call <Properties>
+                 <%= From c In {({"圈梁", "构件类型"}), ({"工匠数据集"})}
+                     Select <Params GUID=<%= Guid.NewGuid().ToString() %> NewGuid=<%= Guid.NewGuid().ToString() %> Name=<%= c(0) %>>
+                                <%= From n In c.Skip(1) Select <Param Name=<%= n %> Value=""/> %>
+                            </Params> %>
+             </Properties>.Save(file)
+        RevitDBOClass.NewInitProPerties(doc, file)
+        Dim ui As New UIApplication(doc.Application)
+        ui.ActiveUIDocument.ActiveView = CType(doc.GetElement(New ElementId(22)), View)
+        FuncIxreVik.PubModule.doc = doc   ' what the add-in's start hands the shared handlers for the open document
+
+        Dim form As New AutoQLForm()
+        Using boxes As New MessageBoxWatcher()
+            Try
+                Assert.That(form.Init(doc), [Is].True)
+                form.Show()
+                Using levels As New ModalFormDriver(Of SelectLevelForm)(Sub(f)
+                                                                             f.FloorList.SetItemChecked(0, True)
+                                                                             CType(f.Controls.Find("BtnOk", True).Single(), Windows.Forms.Button).PerformClick()
+                                                                         End Sub)
+                    CType(form.Controls.Find("BtnOk", True).Single(), Windows.Forms.Button).PerformClick()
+                    Assert.That(levels.Seen, [Is].True)
+                    If levels.Failure IsNot Nothing Then Throw levels.Failure
+                End Using
+            Finally
+                form.Close()
+            End Try
+            Assert.That(boxes.Texts, [Is].Empty)
+        End Using
+        Dim beams = New FilteredElementCollector(doc).OfClass(GetType(FamilyInstance)).OfCategory(BuiltInCategory.OST_StructuralFraming).Cast(Of FamilyInstance)().ToList()
+        Assert.That(beams.Select(Function(s) s.Symbol.Name), [Is].EqualTo({"QL(200x200)"}))
+        Dim line = CType(beams(0).Location, LocationCurve).Curve
+        Assert.That({line.GetEndPoint(0), line.GetEndPoint(1)}.Select(Function(p) Math.Round(p.X / Mm) & "," & Math.Round(p.Y / Mm) & "," & Math.Round(p.Z / Mm)),
+                    [Is].EquivalentTo({"0,0,2250", "6000,0,2250"}))
+    End Sub
+End Class
