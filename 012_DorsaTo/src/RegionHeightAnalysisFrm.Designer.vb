@@ -1,3 +1,4 @@
+' The window's layout, its texts and the default required height (2200) are chosen here: the tree has no designer of it.
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class RegionHeightAnalysisFrm
     Inherits System.Windows.Forms.Form

@@ -3,6 +3,7 @@ Imports Autodesk.Revit.DB.Architecture
 Imports Autodesk.Revit.UI
 
 ''' <summary>
+''' (Its titles, messages and the region names 区域n are chosen here.)
 ''' 净高分析, the window of RegionHeightAnalysisForm (a region the user draws in the floor plan, IsRegionAnalysis) and
 ''' RoomHeightAnalysisForm (each room of the plan's level), written from its callers. A component stands over a region
 ''' when its plan box overlaps the region's outline and its underside lies above the plan's level and below the next

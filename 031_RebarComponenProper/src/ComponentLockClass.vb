@@ -6,6 +6,7 @@ Imports Autodesk.Revit.DB
 
 Public Class ComponentLockClass
     Private Const LockPropertyName As String = "锁定信息"
+    ' the text written is chosen here: 027 reads the property back, but no file shows its value
     Private Const LockedText As String = "锁定"
 
     Private m_doc As Document = Nothing

@@ -11,8 +11,9 @@ Public Enum DuctAccessoriesComputeMode
 
 	按斜线中心计算 = 4
 	' the end pieces that 061's calculation-rules editor (TabControlRulesParameters) offers for a branch's duct end
-	与主风管同宽扩管
-	软接头
-	帆布接头
-	侧风管扩管
+	' (their values are chosen here: no file gives them)
+	与主风管同宽扩管 = 5
+	软接头 = 6
+	帆布接头 = 7
+	侧风管扩管 = 8
 End Enum

@@ -1,5 +1,6 @@
 ' Written for the build from its caller (CreateSheet's 查找替换 button: New FindReplace with PicHost, Text_Find,
 ' Replace_Find, ShowDialog = OK): the window that asks what to find in the sheet numbers and what to put in its place.
+' Its title, size and label texts are chosen here.
 Imports System.Windows.Forms
 
 Public Class FindReplace

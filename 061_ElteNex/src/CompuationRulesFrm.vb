@@ -19,6 +19,7 @@ Public Class CompuationRulesFrm
     Private WithEvents btnOk As New Button
     Private WithEvents btnCancel As New Button
 
+    ' The title, size, tab names and button texts are chosen here: the tree has no layout of this window.
     Public Sub New()
         Name = "CompuationRulesFrm"
         Text = "计算规则设置"

@@ -37,7 +37,7 @@ Namespace Global.RebarChange
         Private verticalLines As List(Of GraphicsBlock)
         Private maxLen As Double
         Private defaultDiameter As Double
-        ''' <summary>Ends closer than this (mm) are one point.</summary>
+        ''' <summary>Ends closer than this (mm) are one point (a value chosen here).</summary>
         Private Const JoinTolerance As Double = 5
 
         Public Sub Init(pipeDatas As List(Of AZFMDataClass), bzTextList As List(Of TextObjectBlock), bzLineList As List(Of GraphicsBlock),
@@ -83,7 +83,8 @@ Namespace Global.RebarChange
             Return pipeDatas
         End Function
 
-        ''' <summary>The number after DN, De, φ, D or d in the label text; 0 if there is none.</summary>
+        ''' <summary>The number after DN, De, φ, D or d in the label text; 0 if there is none (the prefixes are chosen here
+        ''' from the labels the windows name).</summary>
         Friend Shared Function ReadDiameter(text As String) As Double
             If String.IsNullOrEmpty(text) Then Return 0
             Dim m = System.Text.RegularExpressions.Regex.Match(text, "(DN|De|φ|D|d)\s*(\d+(\.\d+)?)")
@@ -153,6 +154,7 @@ Namespace Global.RebarChange
         Private bzLineList As List(Of GraphicsBlock)
         Private defaultDiameter As Double
         Private size As Double
+        ' (mm; a value chosen here)
         Private Const SameTolerance As Double = 5
 
         Public Sub Init(pipeDatas As List(Of AZFMDataClass), diameterTexts As List(Of TextObjectBlock), numberTexts As List(Of TextObjectBlock),

@@ -37,6 +37,7 @@ Namespace Global.AZFMRevit
                     If joint Is Nothing Then joints.Add(New List(Of Connector) From {conn}) Else joint.Add(conn)
                 Next
             Next
+            ' the transaction name and the failure texts below are chosen here
             Using tr As New Transaction(doc, "连接管线")
                 tr.Start()
                 For Each joint In joints.Where(Function(j) j.Count >= 2)
@@ -90,7 +91,7 @@ Namespace Global.AZFMRevit
             Next
         End Sub
 
-        ''' <summary>Ends closer than this (feet, about 3 mm) meet.</summary>
+        ''' <summary>Ends closer than this (feet, about 3 mm; a value chosen here) meet.</summary>
         Private Const JoinTolerance As Double = 0.01
 
         ''' <summary>The way the run goes from this end.</summary>

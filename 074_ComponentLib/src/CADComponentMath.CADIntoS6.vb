@@ -23,12 +23,6 @@ End Class
 Partial Public Class OrderClass
     ''' <summary>PtOrder for the two ends of one line: by Y when it lies within 2 degrees of vertical, by X otherwise.</summary>
     Public Shared Sub PtOrder(ByRef pt1 As PointDouble, ByRef pt2 As PointDouble)
-        Dim angle As Double = Func.ComponentMath.GetLineAngle(pt1, pt2)
-        Dim byY As Boolean = Math.Abs(angle - 90) < 2 OrElse Math.Abs(angle - 270) < 2
-        If If(byY, pt1.Y > pt2.Y, pt1.X > pt2.X) Then
-            Dim t As PointDouble = pt1
-            pt1 = pt2
-            pt2 = t
-        End If
+        Global.GraphicsMathLib.ComponentMath.OrderLine(pt1, pt2)
     End Sub
 End Class
