@@ -160,7 +160,7 @@ Partial Public Class AutoRoomForm
         If roomSetDics.Count = 0 Then
             textRoom = GeometryClass.NewTextNoteType(doc, "RoomSet", -1, 0, False, 0.004938)
 
-            Dim roomCol As Collection = RevitDBOClass.GetEntity("房间设置", doc, Nothing, "")
+            Dim roomCol = RevitDBOClass.GetEntity("房间设置", doc, Nothing, "")
             RevitDBOClass.AddProperty(textRoom, roomCol)
         Else
             textRoom = roomSetDics(0)

@@ -307,15 +307,15 @@ Partial Public Class AutoRoomForm
     End Class
 
     Private Sub TypeGrid_Paint(sender As Object, e As Windows.Forms.PaintEventArgs) Handles TypeGrid.Paint
-        Dim pe As New Drawing.Pen(Drawing.Color.FromArgb(206, 206, 206))
+        Dim pe As New System.Drawing.Pen(System.Drawing.Color.FromArgb(206, 206, 206))
         '由外向内，并且要减1
-        e.Graphics.DrawRectangle(pe, New Drawing.Rectangle(0, 0, TypeGrid.Width - 1, TypeGrid.Height - 1))
+        e.Graphics.DrawRectangle(pe, New System.Drawing.Rectangle(0, 0, TypeGrid.Width - 1, TypeGrid.Height - 1))
     End Sub
 
     Private Sub PropertyGrid_Paint(sender As Object, e As Windows.Forms.PaintEventArgs) Handles PropertyGrid.Paint
-        Dim pe As New Drawing.Pen(Drawing.Color.FromArgb(206, 206, 206))
+        Dim pe As New System.Drawing.Pen(System.Drawing.Color.FromArgb(206, 206, 206))
         '由外向内，并且要减1
-        e.Graphics.DrawRectangle(pe, New Drawing.Rectangle(0, 0, PropertyGrid.Width - 1, PropertyGrid.Height - 1))
+        e.Graphics.DrawRectangle(pe, New System.Drawing.Rectangle(0, 0, PropertyGrid.Width - 1, PropertyGrid.Height - 1))
     End Sub
 
     Private Sub Btn_CreateRoom_Click(sender As Object, e As EventArgs) Handles Btn_CreateRoom.Click

@@ -83,7 +83,7 @@ Public Class FsEx
                         Dim eles As IList(Of Element) = Nothing
                         ' For a model element the owner view is empty, so this yields the raft's
                         ' model bounding box.
-                        eles = RevitIntersectClass.GetElementByBoxAndType(doc, GetType(Wall), baseEle.BoundingBox(CType(doc.GetElement(baseEle.OwnerViewId), View)))
+                        eles = RevitIntersectClass.GetElementByBoxAndType(doc, GetType(Wall), baseEle.BoundingBox(CType(doc.GetElement(baseEle.OwnerViewId), DB.View)))
                         Dim wallids As New List(Of ElementId)
                         For Each ee In eles
                             Dim wazLb = RevitDBOClass.GetProperValue(ee, doc, "构件类型")

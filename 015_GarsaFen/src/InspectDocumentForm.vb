@@ -18,9 +18,9 @@ Public Class InspectDocumentForm
     ''' <summary>
     ''' Shared, so results outlive this form after Me.Close. Each entry is {id1, id2, name1(id1),
     ''' name2(id2), sub-category text, parent category text}. It is cleared at the start of each
-    ''' overlap search.
+    ''' overlap search. It is the list that the overlap window (CheckOverForm) reads, checkRepeatedForm.m_OverElems.
     ''' </summary>
-    Public Shared m_OverElems As New List(Of String())
+    Public Shared m_OverElems As List(Of String()) = checkRepeatedForm.m_OverElems
 
     Public Function Init(ByVal doc As Document) As Boolean
         Me.doc = doc

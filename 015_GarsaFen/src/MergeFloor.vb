@@ -140,7 +140,7 @@ Public Class MergeFloor
 
                                                                                                   For i As Integer = 0 To floorinfo.hole.Item(j).Size - 1
                                                                                                       Dim curve As Autodesk.Revit.DB.Curve = floorinfo.hole.Item(j).Item(i)
-                                                                                                      cad = CadClass.GetLineOrArc_Curev(curve)
+                                                                                                      cad = CADIntoLibIxreVik.RevitTransCadGraphy.GetLineOrArc_Curev(curve)
 
                                                                                                       If curveloop Is Nothing Then
                                                                                                           ReDim Preserve curveloop(0)
@@ -182,7 +182,7 @@ Public Class MergeFloor
                 Next
                 Dim MaxAreas As List(Of CadLib.GraphicsBlock) = New List(Of CadLib.GraphicsBlock)
                 '求最大面积外轮廓
-                CadClass.GetAllMaxArea(fAlignLayercol, MaxAreas)
+                CADIntoLibIxreVik.LaneChange.GetAllMaxArea(fAlignLayercol, MaxAreas)
 
                 ' Falls back to the closest level when the slab reports none.
                 Dim CurLevel As Level = ComponentFunctionLib.RevitElemParamClass.GetElemLevel(m_activeDoc, SelectFloor.Item(0))
@@ -206,7 +206,7 @@ Public Class MergeFloor
                 Next
                 Dim holeMaxAreas As List(Of CadLib.GraphicsBlock) = New List(Of CadLib.GraphicsBlock)
                 '求最大面积外轮廓
-                CadClass.GetAllMaxArea(FIndexList, holeMaxAreas)
+                CADIntoLibIxreVik.LaneChange.GetAllMaxArea(FIndexList, holeMaxAreas)
 
                 ' Creation, openings and deletions share one transaction and commit together.
                 Dim trans As Transaction = New Transaction(m_activeDoc, "CreateFloor")

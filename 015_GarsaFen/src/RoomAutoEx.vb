@@ -647,8 +647,8 @@ Public Class RoomAutoEx
             vrange.SetOffset(PlanViewPlane.TopClipPlane, 6.889763779527558)
             vrange.SetLevelId(PlanViewPlane.CutPlane, VPlan.GenLevel.Id)
             vrange.SetOffset(PlanViewPlane.CutPlane, 6.889763779527558)
-            vrange.SetLevelId(PlanViewPlane.ViewDepth, VPlan.GenLevel.Id)
-            vrange.SetOffset(PlanViewPlane.ViewDepth, 0)
+            vrange.SetLevelId(PlanViewPlane.ViewDepthPlane, VPlan.GenLevel.Id)
+            vrange.SetOffset(PlanViewPlane.ViewDepthPlane, 0)
             vrange.SetLevelId(PlanViewPlane.BottomClipPlane, VPlan.GenLevel.Id)
             vrange.SetOffset(PlanViewPlane.BottomClipPlane, 0)
             VPlan.SetViewRange(vrange)
@@ -966,7 +966,7 @@ Public Class RoomAutoEx
         Dim selectRooms As List(Of String) = RoomForm.m_selectRoomName
 
         ' This flag stays True while finishes are created and is reset after both branches.
-        RevitLibIxreVik.RoomUpdater.m_bNewDreateForRoom = True
+        RoomUpdater.m_bNewDreateForRoom = True
 
         If RoomForm.m_bPickObject Then
             If Decorate.CheckViewPlan(m_uiapp, m_uiapp.ActiveUIDocument.Document) = False Then
@@ -991,8 +991,8 @@ Public Class RoomAutoEx
                 VRangeView.SetOffset(PlanViewPlane.TopClipPlane, topOffset / 304.8)
                 VRangeView.SetLevelId(PlanViewPlane.CutPlane, curViewPlan.GenLevel.Id)
                 VRangeView.SetOffset(PlanViewPlane.CutPlane, cutOffset / 304.8)
-                VRangeView.SetLevelId(PlanViewPlane.ViewDepth, curViewPlan.GenLevel.Id)
-                VRangeView.SetOffset(PlanViewPlane.ViewDepth, depthOffset / 304.8)
+                VRangeView.SetLevelId(PlanViewPlane.ViewDepthPlane, curViewPlan.GenLevel.Id)
+                VRangeView.SetOffset(PlanViewPlane.ViewDepthPlane, depthOffset / 304.8)
                 VRangeView.SetLevelId(PlanViewPlane.BottomClipPlane, curViewPlan.GenLevel.Id)
                 VRangeView.SetOffset(PlanViewPlane.BottomClipPlane, bottomOffset / 304.8)
                 curViewPlan.SetViewRange(VRangeView)
@@ -1128,11 +1128,11 @@ Public Class RoomAutoEx
 
                 Dim newserItem As List(Of Element) = Nothing
                 Try
-                    RevitLibIxreVik.RoomUpdater.m_bNewDreateForRoom = True
+                    RoomUpdater.m_bNewDreateForRoom = True
                     newserItem = NewRoomsDecoration(viewPlan, fliterRooms, Decorate.m_roomDataCol, crs, PBar, allCurve, True)
                     decorateItems.AddRange(newserItem)
                 Finally
-                    RevitLibIxreVik.RoomUpdater.m_bNewDreateForRoom = False
+                    RoomUpdater.m_bNewDreateForRoom = False
                 End Try
 
                 ZS.Commit()
@@ -1194,7 +1194,7 @@ Public Class RoomAutoEx
             End If
 
         End If
-        RevitLibIxreVik.RoomUpdater.m_bNewDreateForRoom = False
+        RoomUpdater.m_bNewDreateForRoom = False
         If crs.Count <> 0 Then
             ' The report opens modeless, owned by Revit's main window, so it stays above Revit
             ' without blocking it.

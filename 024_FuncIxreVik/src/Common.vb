@@ -85,6 +85,28 @@ Public Enum EnumButtonType
     delSelectItem = DelOne '069 DuctChangeForm: drop the chosen layer
     delAllItem = DelAll '069 DuctChangeForm: drop all layers of the list
     ductChange = ZH '069 DuctChangeForm: convert (一键转化)
+    EnumBtnGetZF = TiQuZF '069 AxisFrom (轴网转化): pick the layers of the axis signs
+    EnumBtnGetZL = TiQuZL '069 AxisFrom: pick the layers of the axis lines
+    EnumBtnControlListZF = DelOne '069 AxisFrom: drop the chosen layer
+    EnumBtnControlListZFQX = DelAll '069 AxisFrom: drop all layers of the list
+    EnumBtnAuto = ZH '069 AxisFrom: convert (一键转化)
+    EnumBtnSelectBox = PickBox '069 AxisFrom: convert in picked boxes
+    EnumBtnClose = FormClose '069 AxisFrom closes
+    DeleteZF = DelOne '069 PavementChangeFrm (道面转化; its GetZF/GetZL are DuctChangeForm's getZF/getZL above): drop the chosen layer
+    DeleteZFAll = DelAll '069 PavementChangeFrm: drop all layers of the list
+    PavementChange = ZH '069 PavementChangeFrm: convert (一键转化)
+    PavementSelectChange = PickBox '069 PavementChangeFrm: convert in picked boxes
+    PointChange = PickPoint '069 PavementChangeFrm: convert at picked points
+    PavementClose = FormClose '069 PavementChangeFrm closes
+    ZFTQ = TiQuZF '069 ExpansionJointChangeFrm (分隔缝): pick the layers of the joints
+    ZFDelete = DelOne '069 ExpansionJointChangeFrm: drop the chosen layer
+    ZFClear = DelAll '069 ExpansionJointChangeFrm: drop all layers of the list
+    ZFCHANGE = ZH '069 ExpansionJointChangeFrm: convert (一键转化)
+    ZFPICKBOXCHANGE = PickBox '069 ExpansionJointChangeFrm: convert in picked boxes
+    CHANGECLOSE = FormClose '069 ExpansionJointChangeFrm closes
+    BaseTable = OnePickBox '069 DLJCTableChangeFrm (独立基础表转化): pick the table area
+    BaseTableChange = ZH '069 DLJCTableChangeFrm: convert the table's rows
+    CloseBaseTable = FormClose '069 DLJCTableChangeFrm closes with no DLJForm linked
     ' (a new action added below these aliases needs an explicit value after InspectList's)
 End Enum
 
@@ -114,6 +136,8 @@ Public Enum FormType
     WallChange = WallSetForm '069 Command: wall conversion, and the parking, lane and area commands record it too
     ButtonForConcreteWallTable = TableForm '069 Command: the concrete wall table (ConcreteWallTableFrm)
     RoomSet = RoomForm '069 Command: room conversion (RoomChange)
+    AxisChangeForm = AxisFrom '069 AxisChangeCmd: axis conversion (AxisFrom)
+    DoorAndWindowForm = TableForm '069 the table commands: 独立基础表 (DLJCTableChangeFrm), door/window, beam and column tables (TableChangeForm)
 End Enum
 
 Public Structure AxesArcType

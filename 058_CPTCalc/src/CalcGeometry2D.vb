@@ -254,7 +254,7 @@ Public Class CalcGeometry2D
         CloseClass.GetMaxCloseArea(outAreaCol, outLineObjName)
 
         If outAreaCol Is Nothing Then
-            SyncLock PubModule.CadObj.threadLock
+            SyncLock GraphicsMathLib.PubModule.CadObj.threadLock
             End SyncLock
             Return Allobjs
         End If
@@ -269,7 +269,7 @@ Public Class CalcGeometry2D
             End If
             Allobjs(UBound(Allobjs)) = unionbl
         Next
-        SyncLock PubModule.CadObj.threadLock
+        SyncLock GraphicsMathLib.PubModule.CadObj.threadLock
         End SyncLock
         Return Allobjs
     End Function

@@ -394,22 +394,6 @@ Partial Public Class CalcGeometry3D
         ConstructXYZByPoint = originPt + vectorX * sourcePt.X / 304.8 + vectorY * sourcePt.Y / 304.8
     End Function
 
-    Public Shared Sub GetBoundingBoxMaxMin(ByVal doc As Document, ByVal elem As Element, ByRef max As XYZ, ByRef min As XYZ)
-        Dim bounding As BoundingBoxXYZ = Nothing
-        If TypeOf (elem) Is Panel Then '面层
-        Else
-            ' For a model element OwnerViewId is invalid, GetElement returns Nothing, and the
-            ' model-space box is read.
-            bounding = elem.get_BoundingBox(doc.GetElement(elem.OwnerViewId))
-        End If
-
-        ' For a Panel, or an element with no box, max and min are left as the caller passed them.
-        If Not bounding Is Nothing Then
-            max = bounding.Max
-            min = bounding.Min
-        End If
-    End Sub
-
 
     ''' <summary>
     ''' 获取面内所有边界线的最大最小z值，平面内变化的曲线都考虑

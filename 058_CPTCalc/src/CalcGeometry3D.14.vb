@@ -76,13 +76,6 @@ Partial Public Class CalcGeometry3D
         End If
     End Function
 
-#Region "平面信息数组"
-    Private Class PlData
-        Public Pl As PlanarFace
-        Public Count As Integer
-        Public Dist As Double
-    End Class
-#End Region
 
     Public Enum XYZDirection
         X

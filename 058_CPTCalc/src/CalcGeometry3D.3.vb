@@ -262,69 +262,6 @@ Partial Public Class CalcGeometry3D
 
 
     ''' <summary>
-    ''' 获取面边界曲线组
-    ''' </summary>
-    <Runtime.CompilerServices.MethodImpl(Runtime.CompilerServices.MethodImplOptions.NoInlining)>
-    Public Shared Function GetFaceEdgesToCurveArray(face As Face) As CurveArray
-        Dim res As New CurveArray
-        Dim itr As EdgeArrayArrayIterator = face.EdgeLoops.ForwardIterator
-        Do While itr.MoveNext
-            If TypeOf (itr.Current) Is EdgeArray Then
-                '将EdgeArray转化成CurveArray
-                Dim eA As EdgeArray = itr.Current
-                If eA IsNot Nothing Then
-                    For Each e As Edge In eA
-                        Dim c As Curve = e.AsCurve
-                        res.Append(c)
-                    Next
-                End If
-            End If
-            ' Returns after the first loop that yields any curve, so later loops of the face are
-            ' not included. A loop that yields nothing is passed over.
-            If res.Size > 0 Then
-                Return res
-            End If
-        Loop
-        Return res
-    End Function
-
-    ''' <summary>
-    ''' 获取面边界曲线组
-    ''' </summary>
-    ''' <returns>Line ,Arc,HermiteSpline</returns>
-    <Runtime.CompilerServices.MethodImpl(Runtime.CompilerServices.MethodImplOptions.NoInlining)>
-    Public Shared Function GetFaceEdgesToLineArc(face As Face) As Collection
-        Dim res As New Collection
-
-        Dim itr As EdgeArrayArrayIterator = face.EdgeLoops.ForwardIterator
-        Do While itr.MoveNext
-            If TypeOf (itr.Current) Is EdgeArray Then
-                '将EdgeArray转化成CurveArray
-                Dim eA As EdgeArray = itr.Current
-                If eA IsNot Nothing Then
-                    For Each e As Edge In eA
-                        Dim c As Curve = e.AsCurve
-                        If TypeOf (c) Is Line Then
-                            res.Add(CType(c, Line))
-                        ElseIf TypeOf (c) Is Arc Then
-                            res.Add(CType(c, Arc))
-                        ElseIf TypeOf (c) Is HermiteSpline Then
-                            res.Add(CType(c, HermiteSpline))
-                        End If
-                    Next
-                End If
-            End If
-            ' Only the first loop that yields curves is kept, as in the curve array version. Edges
-            ' of other curve types are left out, so that loop can come back with fewer edges than
-            ' the face has.
-            If res.Count > 0 Then
-                Return res
-            End If
-        Loop
-        Return res
-    End Function
-
-    ''' <summary>
     ''' 获取插入三维实体曲线边框
     ''' </summary>
     <Runtime.CompilerServices.MethodImpl(Runtime.CompilerServices.MethodImplOptions.NoInlining)>

@@ -505,38 +505,6 @@ Partial Public Class CalcGeometry3D
         Return total
 
     End Function
-    ''' <summary>
-    ''' 获取构件的实体：用于进行连续计算工程量则调用2017_3_6 施工区实体工程量变更需要用到
-    ''' </summary>
-    ''' <param name="elem"></param>
-    ''' <returns></returns>
-    ''' <remarks></remarks>
-    Public Shared Function ExtraSolid(elem As Autodesk.Revit.DB.Element) As Solid
-        ' The cache is used only while colElementSolid is not Nothing. An entry is never
-        ' refreshed, so edits to the element are not seen until the collection is cleared.
-        If CalcGeometry3D.colElementSolid IsNot Nothing AndAlso CalcGeometry3D.colElementSolid.ContainsKey(elem.Id.IntegerValue) Then
-            '连续计算的时候重复的元素用原来的实体
-            Return CalcGeometry3D.colElementSolid(elem.Id.IntegerValue)
-        End If
-        Dim opt As New Options
-        opt.ComputeReferences = True
-        ' Geometry is read here only on a cache miss.
-        Dim com As GeometryElement = elem.Geometry(opt)
-        If com Is Nothing Then
-            Return Nothing
-        End If
-        Dim solids As Solid() = Nothing
-        CalcGeometry3D.GetSolidsFromGeometryObject(com, solids, False)
-        Dim ElemSolid As Solid = Intersect.GetUnionSolid(solids)
-
-        ' ContainsKey was checked above, so Add does not hit an existing key here.
-        If CalcGeometry3D.colElementSolid IsNot Nothing Then
-            '连续计算的时候重复的元素用原来的实体缓存下来
-            CalcGeometry3D.colElementSolid.Add(elem.Id.IntegerValue, ElemSolid)
-        End If
-
-        Return ElemSolid
-    End Function
 
     Public Shared Function ExtraSolid1(elem As Autodesk.Revit.DB.Element) As Solid
 
@@ -648,80 +616,7 @@ Partial Public Class CalcGeometry3D
 
     End Function
 
-    ''' <summary>
-    ''' 获取单个构件所有Solid 2015年3月06日
-    ''' </summary>
-    ''' <param name="elem"></param>
-    ''' <param name="isVisible"></param>
-    ''' <param name="DetailLevel"></param>
-    ''' <returns></returns>
-    ''' <remarks></remarks>
-    Public Shared Function GetSolids(elem As Autodesk.Revit.DB.Element, Optional isVisible As Boolean = False, Optional DetailLevel As ViewDetailLevel = ViewDetailLevel.Fine) As Solid()
-        Dim retSolids As Solid() = Nothing
 
-        '定义并初始化Options   
-        Dim opt As New Options()
-        opt.ComputeReferences = True
-        ' isVisible sets IncludeNonVisibleObjects, so True also collects geometry that is not
-        ' normally shown.
-        opt.IncludeNonVisibleObjects = isVisible
-        opt.DetailLevel = DetailLevel
-
-        '获取构件的几何信息   
-        Dim com As GeometryElement = elem.Geometry(opt)
-
-        If com Is Nothing Then
-            ' Returns Nothing both when the element has no geometry and when no solid passes the
-            ' filters.
-            Return Nothing
-        End If
-        CalcGeometry3D.GetSolidsFromGeometryObject(com, retSolids, isVisible)
-        Return retSolids
-
-    End Function
-
-    ''' <summary>
-    ''' 从构建的几何体中获取实体，可以获取几何的所有实体
-    ''' </summary>
-    ''' <param name="geoElem"></param>
-    ''' <param name="solids"></param>
-    ''' <remarks></remarks>
-    Public Shared Sub GetSolidsFromGeometryObject(geoElem As GeometryElement, ByRef solids As Solid(), isVisible As Boolean)
-        For Each geoObj As GeometryObject In geoElem
-            If TypeOf geoObj Is Solid Then
-                Dim sold As Solid = CType(geoObj, Solid)
-                ' This volume threshold is lower than the one in GetSolidFromGeometryObject, so
-                ' this path keeps smaller solids.
-                If Not sold Is Nothing AndAlso sold.Faces.Size() > 0 AndAlso Math.Abs(sold.Volume) >= 0.000001 Then
-                    If sold.Volume < 0 Then
-                        '掉头
-                        Dim topFace As PlanarFace = Nothing
-                        Dim bottomFace As PlanarFace = Nothing
-                        ' A negative volume is rebuilt from top to bottom only for solids that
-                        ' IsStretchSolid accepts. Otherwise, or if the blend throws, the negative
-                        ' solid is added as it is, and volume sums drop by its size.
-                        If CalcGeometry3D.IsStretchSolid(sold, topFace, bottomFace) Then
-                            Try
-                                sold = GeometryCreationUtilities.CreateBlendGeometry(topFace.GetEdgesAsCurveLoops()(0), bottomFace.GetEdgesAsCurveLoops()(0), Nothing)
-                            Catch ex As Exception
-                            End Try
-                        End If
-                    End If
-                    ' The array grows by one slot per solid, and ReDim Preserve copies it each
-                    ' time. It stays Nothing when no solid qualifies, so callers must test for
-                    ' Nothing rather than for zero length.
-                    If solids Is Nothing Then
-                        ReDim solids(0)
-                    Else
-                        ReDim Preserve solids(solids.Length)
-                    End If
-                    solids(solids.Length - 1) = sold
-                End If
-            ElseIf TypeOf geoObj Is GeometryInstance Then
-                CalcGeometry3D.GetSolidsFromGeometryObject(CType(geoObj, GeometryInstance).GetInstanceGeometry(), solids, isVisible)
-            End If
-        Next
-    End Sub
     ''' <summary>
     ''' 获取实体的高：用于计算墙体单个实体的高度提供给截取面及他们的边面计算
     ''' </summary>
@@ -744,25 +639,6 @@ Partial Public Class CalcGeometry3D
         End If
     End Function
 
-    ''' <summary>
-    ''' 判断两个实体是否相同
-    ''' </summary>
-    ''' <param name="s1"></param>
-    ''' <param name="s2"></param>
-    ''' <returns></returns>
-    ''' <remarks></remarks>
-    Public Shared Function IsSameSolid(s1 As Solid, s2 As Solid) As Boolean
-        If s1 Is Nothing OrElse s2 Is Nothing Then
-            Return False
-        End If
-        Dim h1 As Integer = s1.GetHashCode()
-        Dim h2 As Integer = s2.GetHashCode()
-        If h1 = h2 Then
-            Return True
-        Else
-            Return False
-        End If
-    End Function
 
     Public Shared Function GetSolidSideFaceArray(solid As Solid) As FaceArray
 

@@ -3,23 +3,6 @@ Imports Autodesk.Revit.DB
 
 Partial Public Class CalcGeometry3D
 
-    Public Shared Function GetSolidsFaces(ByVal solids As Solid()) As FaceArray
-
-        Dim faces As New FaceArray
-
-        If solids Is Nothing OrElse solids.Length = 0 Then Return faces
-
-        For Each s As Solid In solids
-
-            If s Is Nothing OrElse s.Faces.Size = 0 Then Continue For
-
-            For Each f As Face In s.Faces
-                faces.Append(f)
-            Next
-        Next
-        Return faces
-    End Function
-
     Public Shared Function GetSolidFaces(ByVal s As Solid) As FaceArray
         Dim faces As New FaceArray
         If s Is Nothing OrElse s.Faces.Size = 0 Then Return faces

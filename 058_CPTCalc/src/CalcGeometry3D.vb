@@ -2,12 +2,6 @@ Imports Autodesk.Revit.ApplicationServices
 Imports Autodesk.Revit.DB
 
 Partial Public Class CalcGeometry3D
-    '误差
-    Public Const PRECISION As Double = 0.001
-    ''' <summary>
-    ''' This dictionary is shared by all callers, since it is Shared.
-    ''' </summary>
-    Public Shared colElementSolid As Dictionary(Of Integer, Solid) '存放每个元素Solid
 
     ''' <summary>
     ''' Returns Nothing when the location is not a curve, when the curve is neither Line nor

@@ -33,9 +33,6 @@ Public Class CalcLogClass
         If Not IsSingleComponentCalc AndAlso Not IsSomeComponentCalc AndAlso curCalcElem IsNot Nothing AndAlso projCalcErrorComponent IsNot Nothing AndAlso Not projCalcErrorComponent.Contains(CStr(curCalcElem.Id.IntegerValue)) Then projCalcErrorComponent.Add(curCalcElem, CStr(curCalcElem.Id.IntegerValue))
     End Sub
 
-    Public Shared Sub SolidBoolErrorLog(curCalcElem As Element)
-        If Not IsSingleComponentCalc AndAlso Not IsSomeComponentCalc AndAlso curCalcElem IsNot Nothing AndAlso projCalcErrorComponent IsNot Nothing AndAlso Not projCalcErrorComponent.Contains(CStr(curCalcElem.Id.IntegerValue)) Then projCalcErrorComponent.Add(curCalcElem, CStr(curCalcElem.Id.IntegerValue))
-    End Sub
 
     Public Shared Sub CptSubErrorlog(elem As Element, ByRef colErrorCpt As Collection)
         ' Stores only the integer id, keyed by its string form.

@@ -722,27 +722,6 @@ NextOne:        If Not floorholearray.floor Is Nothing Then
         End If
     End Function
     ''' <summary>
-    ''' The default direction is (1,1,2), and a length of 0 returns the same solid instance.
-    ''' </summary>
-    Shared Function MoveBasicsSolid(originalSolid As Solid, pt As XYZ, lenght As Integer, Optional direction As XYZ = Nothing) As Solid
-        If direction Is Nothing Then
-            direction = New XYZ(1, 1, 2)
-        End If
-        If originalSolid Is Nothing Then
-            Return Nothing
-        End If
-        If lenght = 0 Then
-            Return originalSolid
-        End If
-        Dim movetransform As Transform = Transform.CreateTranslation(direction.Normalize() * lenght / 304.8)
-        Dim movedsolid As Solid = SolidUtils.CreateTransformed(originalSolid, movetransform)
-        If movedsolid Is Nothing Then
-            Return originalSolid
-        Else
-            Return movedsolid
-        End If
-    End Function
-    ''' <summary>
     ''' Same as the other overload, but scales the given solid and uses 1.005 for every class except
     ''' boards.
     ''' </summary>

@@ -14,11 +14,6 @@ Imports System.Windows
 
 Partial Public Class Intersect
 
-    '查找碰撞点时选中的元素
-    Public Shared s_curCalcElem As Element = Nothing
-
-    '查找碰撞点时循环次数
-    Private Shared LoopNum As Integer = 10
 
 #Region "找交点"
 

@@ -87,11 +87,6 @@ Module PubModule
     Public JLCGConditions() As Double
     Public JLZJCConditions() As Double
 
-    ''' <summary>
-    ''' ProjectCalc sets this and IsSomeComponentCalc to False before a whole-project take-off.
-    ''' </summary>
-    Public IsSingleComponentCalc As Boolean                    '是否提量指定构件
-    Public IsSomeComponentCalc As Boolean                     '是否提量部分构件
     Public IsIndividualComponentCalc As Boolean                '是否计算个性化定义的构件 主要用于定义圈梁时需要计算出墙边对齐梁高等
     Public IsZdyParam As Boolean
     Public m_IndividualName As String = ""
@@ -103,7 +98,6 @@ Module PubModule
     Public sysPath As String = ""
     Public g_projectdb As SqlDB.DbClass
     Public calcComponentCount As Double
-    Public projCalcErrorComponent As Collection '计算错误群；记录在计算时出现的错误元素。
     Public projCalcErrorString As Collection    '记录错误原因。
 
 

@@ -178,13 +178,13 @@ Public Class AxisFrom : Implements BaseFormInterFace
                 ' A polyline with one point gives none. No closing segment is added unless the
                 ' last point repeats the first.
                 For j As Integer = 0 To ps.Length - 2
-                    Dim l As New GraphicsMathLib.LineShape
+                    Dim l As New Func.LineShape
                     l.Pt1 = ps(j)
                     l.pt2 = ps(j + 1)
                     lines.Add(l)
                 Next
             ElseIf TypeOf (data) Is CadLib.ArcBlock Then
-                Dim item As New GraphicsMathLib.ArcShape
+                Dim item As New Func.ArcShape
                 item.OriginPt = GraphicsMathLib.ComponentMath.GetOriginPtByMbr(CType(data, CadLib.ArcBlock).DblMbr)
                 item.Radius = GraphicsMathLib.ComponentMath.GetRadiusByMbr(CType(data, CadLib.ArcBlock).DblMbr)
                 ' An arc's angles are reflected with 360 minus the angle, and start and end are

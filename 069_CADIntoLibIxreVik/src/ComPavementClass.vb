@@ -33,7 +33,7 @@ Public Class ComPavementClass
 	Public Function PavementChangeMain(Optional pickPoint As PointDouble = Nothing) As List(Of PavementDataClass)
 		Dim identify = New ComPavementIdentify()
 		identify.InitData(floorName, ply, pickBoxMbr, bzLineList, bzTextList, graphyObjList)
-		Return identify.PavementChangeMain(Nothing)
+		Return identify.PavementChangeMain(pickPoint)
 	End Function
 	Protected Overrides Sub Changle()
 

@@ -97,7 +97,7 @@ Public Class PavementChange
                     Dim cv = RevitTransCadGraphy.GetCurveLineOrArc_Obj(gr, 0)
                     m_curArra.Append(cv)
                 Next
-                Dim m_curArrs = GeometryGraphy.GetCloseCurveArrArray(m_curArra, True)
+                Dim m_curArrs = ComponentFunctionLib.GeometryMath.GetCloseCurveArr(m_curArra, True)
                 If m_curArrs Is Nothing OrElse m_curArrs.Size = 0 Then
                     issueSlab.ErrList.Add(IssueEnum.NonLineErr)
                     issueSlab.NoUseObj = unionPave

@@ -33,6 +33,8 @@ Namespace Global.RebarChange
             ''' <summary>a list of whole numbers (069 DuctChangeForm's 默认宽度): digits and the separators ",", "，" and
             ''' "、"</summary>
             PositiveIntegerSplit
+            ''' <summary>a number with a fraction (069 PavementChangeFrm's area limit): digits and "."</summary>
+            NumberDecimal
         End Enum
 
         ''' <summary>Drops the typed key (e.Handled) unless it fits the kind of input.</summary>
@@ -43,7 +45,7 @@ Namespace Global.RebarChange
                     e.Handled = e.KeyChar <> "."c AndAlso e.KeyChar <> "-"c
                 Case InputType.holeDepth, InputType.NumberInput
                     e.Handled = e.KeyChar <> "-"c
-                Case InputType.两位小数
+                Case InputType.两位小数, InputType.NumberDecimal
                     e.Handled = e.KeyChar <> "."c
                 Case InputType.FushChar
                     e.Handled = ".,，、 ".IndexOf(e.KeyChar) < 0

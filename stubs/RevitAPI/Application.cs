@@ -29,6 +29,7 @@ namespace Autodesk.Revit.ApplicationServices
         public Document OpenDocumentFile(string fileName)
         {
             var doc = new Document(this, fileName);
+            if (string.Equals(System.IO.Path.GetExtension(fileName), ".rfa", StringComparison.OrdinalIgnoreCase)) doc.FamilyName = System.IO.Path.GetFileNameWithoutExtension(fileName);   // a family file opens as a family document
             ModelFile.Read(doc, fileName);
             if (doc.ProjectInformation == null) doc.Place(new ProjectInfo(), doc.NextId);
             Opened(doc);

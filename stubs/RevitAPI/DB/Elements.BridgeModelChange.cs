@@ -297,7 +297,7 @@ namespace Autodesk.Revit.DB
 
     public partial class Blend : GenericForm
     {
-        internal Blend(Solid body, bool isSolid) : base(body, isSolid) { }
+        internal Blend(Solid body, bool isSolid) : base(body, isSolid) { BindParameters(); }
     }
 
     /// <summary>A family's solid of any shape, made from a solid.</summary>

@@ -235,7 +235,7 @@ namespace Autodesk.Revit.DB
     /// <summary>The type of grid lines (their heads and line style).</summary>
     public partial class GridType : ElementType
     {
-        internal GridType() : base(BuiltInCategory.OST_GridChains) { }
+        internal GridType() : base(BuiltInCategory.OST_Grids) { }
     }
 
     // ---------------------------------------------------------------- geometry

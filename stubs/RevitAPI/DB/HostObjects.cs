@@ -88,7 +88,7 @@ namespace Autodesk.Revit.DB
             AddBuiltIn(BuiltInParameter.FLOOR_ATTR_DEFAULT_THICKNESS_PARAM, StorageType.Double, ParameterType.Length, 0.0);
             AddBuiltIn(BuiltInParameter.FLOOR_ATTR_MATERIAL_PARAM, StorageType.ElementId, ParameterType.Invalid, ElementId.InvalidElementId);
         }
-        internal bool IsFoundationSlab;
+        public bool IsFoundationSlab { get; internal set; }
     }
 
     public partial class CeilingAndFloor : HostObject
@@ -108,6 +108,7 @@ namespace Autodesk.Revit.DB
             // the slab's thickness: its type's (read only)
             AddBuiltIn(BuiltInParameter.FLOOR_ATTR_THICKNESS_PARAM, StorageType.Double, ParameterType.Length, 0.0, true,
                 () => FloorType?.DoubleOf(BuiltInParameter.FLOOR_ATTR_DEFAULT_THICKNESS_PARAM) ?? 0.0);
+            BindAngleParameters();
         }
         public override ElementId LevelId => IdOf(BuiltInParameter.LEVEL_PARAM);
         public FloorType FloorType => Document?.GetElement(GetTypeId()) as FloorType;
@@ -191,8 +192,9 @@ namespace Autodesk.Revit.DB.Architecture
         {
             AddBuiltIn(BuiltInParameter.ROOM_LEVEL_ID, StorageType.ElementId, ParameterType.Invalid, ElementId.InvalidElementId);
             AddBuiltIn(BuiltInParameter.ROOM_NUMBER, StorageType.String, ParameterType.Text, "");
-            AddBuiltIn(BuiltInParameter.ROOM_NAME, StorageType.String, ParameterType.Text, "房间");
+            Params.Add(new Parameter(this, "名称", BuiltInParameter.ROOM_NAME, StorageType.String, ParameterType.Text, "房间"));  // the name the host shows it under, which the program looks up
             AddBuiltIn(BuiltInParameter.ROOM_AREA, StorageType.Double, ParameterType.Area, null, true, () => Area);
+            BindHeightParameter();
         }
         public override ElementId LevelId => IdOf(BuiltInParameter.ROOM_LEVEL_ID);
         public Level Level => Document?.GetElement(LevelId) as Level;

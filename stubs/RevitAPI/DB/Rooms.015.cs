@@ -247,7 +247,7 @@ namespace Autodesk.Revit.Creation
             var outline = RoomBoundary.Around(_doc, level, point)
                           ?? throw new Exceptions.InvalidOperationException("The point is not enclosed by room-bounding elements.");
             var number = _doc.Elements.Values.OfType<Room>().Select(r => int.TryParse(r.Number, out var k) ? k : 0).DefaultIfEmpty(0).Max() + 1;
-            var room = new Room(outline);
+            var room = new Room(outline); room.Location = new DB.LocationPoint(at) { Owner = room };   // placed at the point
             _doc.Add(room);
             room.get_Parameter(DB.BuiltInParameter.ROOM_LEVEL_ID).Set(level.Id);
             room.get_Parameter(DB.BuiltInParameter.ROOM_NUMBER).Set(number.ToString());

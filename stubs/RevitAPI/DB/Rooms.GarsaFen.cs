@@ -61,6 +61,7 @@ namespace Autodesk.Revit.DB
             AddBuiltIn(BuiltInParameter.ROOF_LEVEL_OFFSET_PARAM, StorageType.Double, ParameterType.Length, 0.0);
             AddBuiltIn(BuiltInParameter.ROOF_CONSTRAINT_OFFSET_PARAM, StorageType.Double, ParameterType.Length, 0.0);
             AddBuiltIn(BuiltInParameter.ROOF_FOOTPRINT_LOCATION_PARAM, StorageType.Integer, ParameterType.Invalid, 0);
+            BindSlopeParameter();
         }
         public override ElementId LevelId => IdOf(BuiltInParameter.ROOF_BASE_LEVEL_PARAM);
         internal override IEnumerable<XYZ> ExtentPoints()
