@@ -17,7 +17,8 @@ Public Class BaseTFForm
     Public m_DBG As String = ""
     Public m_QDSD As String = ""
     Public m_QPGD As Integer = 0
-    ' Shared as BaseDraw reads them without a window, so the last accepted values fill the next window.
+    ' Shared as BaseDraw reads them without a window, so the last accepted values fill the next window. The starting
+    ' values (300 mm working width, slope 1:0.5, 三类土) are chosen here.
     Public Shared m_bJKKW As Boolean = False
     Public Shared m_GZMK As Integer = 300
     Public Shared m_GZMK_1 As Integer = 300
@@ -55,6 +56,7 @@ Public Class BaseTFForm
         ' the soil classes of the project's calculation settings (014 CalcSetUserCtrl)
         ComboBox1.Items.AddRange(New Object() {"中型土", "三类土", "88定额三类土", "四类估", "一、二类土", "三类土（接触能）", "普通硬", "坚硬土", "中密卵石砾石"})
         ComboBox1.Text = m_TRLB
+        ' the slope, depth, working-width and level lists below, and their defaults, are chosen here (the boxes are editable)
         ComboBox2.Items.AddRange(New Object() {"1:0.33", "1:0.5", "1:0.67", "1:0.75", "1:1"})
         ComboBox2.Text = m_FPXS
         ComboBox3.Items.AddRange(New Object() {"1200", "1500", "2000"})

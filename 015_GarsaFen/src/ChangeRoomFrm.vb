@@ -1,6 +1,7 @@
 ''' <summary>
 ''' The new name of a room type (RoomAutoEx.ReNameRoom): the caller hands the names in use (names) and the current one
 ''' (oldName), puts the current one in TextBox1 and reads TextBox1 after OK. Written from that caller; the tree lacks it.
+''' Its title, texts, messages and layout are chosen here.
 ''' </summary>
 Public Class ChangeRoomFrm
     Public names As List(Of String)

@@ -3,6 +3,7 @@
 ''' walls, 1 slabs) and reads ComboBox2's text after OK, which goes into the grid's 分类类型 column, so the types are that
 ''' column's. 045's ChangeTypeForm is another version of this window (its components come from a tree handed to Init, its
 ''' type box is cboType, it answers Yes), which this caller can't use. Written from that caller.
+''' Its title, texts, messages and layout are chosen here.
 ''' </summary>
 Public Class ChangeTypeForm
     Private ReadOnly m_types As String()() = {

@@ -2,6 +2,7 @@
 ''' The levels of a room copy (RoomAutoEx.CopyLevel): the caller lists the levels in ComboBox1 (the source, preselected
 ''' from the plan view) and CheckedListBox1 (the targets) and reads both after OK. Written from that caller; the tree
 ''' lacks it.
+''' Its title, texts, messages and layout are chosen here.
 ''' </summary>
 Public Class CopyLevelRoomFrm
     ''' <summary>OK needs a source level and at least one target level.</summary>

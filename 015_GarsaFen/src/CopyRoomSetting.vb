@@ -4,6 +4,7 @@ Imports Autodesk.Revit.DB
 ''' 做法复制 (RoomAutoEx.CopyRoomSet): copies the finishes of one room type (ceiling, floor, skirting, inner walls, dado)
 ''' to the room types checked, in the settings that the caller hands over (Decorate.m_roomDataCol, keyed by room name);
 ''' the caller redraws the finish tree after OK. Written from that caller; the tree lacks it.
+''' Its title, texts, messages and layout are chosen here.
 ''' </summary>
 Public Class CopyRoomSetting
     Private m_roomDataCol As Collection

@@ -433,7 +433,7 @@ Public Class SlabEdgeForm
                 If lstSlabEdge IsNot Nothing AndAlso lstSlabEdge.Count > 0 Then
                     Dim areaGraphy1 As GraphicsBlock = Nothing
                     For Each edgeElem As SlabEdge In lstSlabEdge
-                        areaGraphy1 = Nothing : Graphics2DLib.Graphics2D.GetLowestTopestAreaGraphy(m_fdoc, m_fapp, edgeElem, Nothing, areaGraphy1, 0, 0, 0)
+                        areaGraphy1 = CalcGeometry2D.GetLowestTopestAreaGraphy(m_fdoc, m_fapp, edgeElem).topestGraphy
 
                         If areaGraphy1 Is Nothing Then
                             MemoryProperDataClass.GetComponentAreaGraphy(m_fdoc, m_fapp, edgeElem, areaGraphy1)

@@ -107,6 +107,10 @@ Public Enum EnumButtonType
     BaseTable = OnePickBox '069 DLJCTableChangeFrm (独立基础表转化): pick the table area
     BaseTableChange = ZH '069 DLJCTableChangeFrm: convert the table's rows
     CloseBaseTable = FormClose '069 DLJCTableChangeFrm closes with no DLJForm linked
+    GIRDERNAMECHANGE_GETZF = TiQuZF '069 GirderNameChangeForm (梁名称转化): pick the layers of the beam labels
+    GIRDERNAMECHANGE_DELZF = DelOne '069 GirderNameChangeForm: drop the chosen layer
+    GIRDERNAMECHANGE_CHANGEZD = ZH '069 GirderNameChangeForm: make the beam types of the list (确定)
+    GIRDERNAMECHANGE_CLOSE = FormClose '069 GirderNameChangeForm closes
     ' (a new action added below these aliases needs an explicit value after InspectList's)
 End Enum
 

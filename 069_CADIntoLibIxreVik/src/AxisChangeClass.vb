@@ -5,6 +5,11 @@ Imports RevitLibIxreVik.CreateDetailElement
 Imports CadLib
 Imports RebarChange
 Imports GraphicsMathLib
+' the helpers this file calls without their class: 078's line geometry, 074's sorters, 030's floors and grids
+Imports GraphicsMathLib.ComponentMath
+Imports ComponentLib.OrderClass
+Imports RevitLibIxreVik.RevitDBOClass
+Imports RevitLibIxreVik.RevitVersionClass
 
 ''' <summary>
 ''' Converts recognized CAD axis lines and arcs into Revit grids, then dimensions groups of parallel
@@ -114,7 +119,7 @@ Public Class AxisChangeClass
         ' Sorts the endpoints and writes them back into le. The nearest-end test and the grid
         ' direction below depend on this fixed order.
         Dim templinept() As PointDouble = {le.linept0, le.linept1}
-        OrderClass.PtOrder(templinept, 2)
+        PtOrder(templinept, 2)
         le.linept0 = templinept(0)
         le.linept1 = templinept(1)
 
@@ -141,9 +146,9 @@ Public Class AxisChangeClass
             ' perpendicularly onto the axis, so the grid spans between the symbols instead of the
             ' drawn segment's ends.
             Dim leCalPt() As PointDouble = {le.zfsign(0).origpt, le.zfsign(1).origpt}
-            OrderClass.PtOrder(leCalPt, 2)
-            startpt = ComponentMath.NormalLineInterSect(leCalPt(0), le.linept0, le.linept1)
-            endPt = ComponentMath.NormalLineInterSect(leCalPt(1), le.linept0, le.linept1)
+            PtOrder(leCalPt, 2)
+            startpt = NormalLineInterSect(leCalPt(0), le.linept0, le.linept1)
+            endPt = NormalLineInterSect(leCalPt(1), le.linept0, le.linept1)
 
 
         ElseIf le.zfsign.Length = 1 Then
@@ -154,16 +159,16 @@ Public Class AxisChangeClass
                 ' point. An exact tie in distance takes the "BottomNone" branch.
                 ty = TypeGird.NewGirdInstance(m_doc, "TopNone")
                 startpt = le.linept0
-                endPt = ComponentMath.NormalLineInterSect(le.zfsign(0).origpt, le.linept0, le.linept1)
+                endPt = NormalLineInterSect(le.zfsign(0).origpt, le.linept0, le.linept1)
             Else
                 ty = TypeGird.NewGirdInstance(m_doc, "BottomNone")
-                startpt = ComponentMath.NormalLineInterSect(le.zfsign(0).origpt, le.linept0, le.linept1)
+                startpt = NormalLineInterSect(le.zfsign(0).origpt, le.linept0, le.linept1)
                 endPt = le.linept1
             End If
         End If
 
         ' Requires at least one level; the first level returned supplies the elevation.
-        Dim floorList As List(Of FloorDefinition) = RevitDBOClass.GetRevitFloor(m_doc)
+        Dim floorList As List(Of FloorDefinition) = GetRevitFloor(m_doc)
         Dim floor As Level = m_doc.GetElement(floorList.Item(0).mElementId)
 
         Dim elvation As Double = floor.Elevation
@@ -192,7 +197,7 @@ Public Class AxisChangeClass
         End Try
 
 
-        grid = RevitVersionClass.NewGrid(m_doc, gridLine, True, 0, 0)
+        grid = NewGrid(m_doc, gridLine, True, 0, 0)
         grid.ChangeTypeId(ty.Id)
 
 
@@ -281,10 +286,10 @@ Public Class AxisChangeClass
                 End If
                 Dim axisLine2 As LineType = TransLine(sbAxisData2.curve)
                 axisLine2.Tag = sbAxisData2
-                If ComponentMath.IsParallel(axisLine1.Pt1, axisLine1.Pt2, axisLine2.Pt1, axisLine2.Pt2) Then
+                If IsParallel(axisLine1.Pt1, axisLine1.Pt2, axisLine2.Pt1, axisLine2.Pt2) Then
                     ' Sorting each line's endpoints makes Pt1 and Pt2 refer to the same side
                     ' across a group. The end-based probes in DrawGridX rely on this.
-                    OrderClass.PtOrder(axisLine2.Pt1, axisLine2.Pt2)
+                    PtOrder(axisLine2.Pt1, axisLine2.Pt2)
                     listCompose.Add(axisLine2)
                     mGridCol.Remove(m)
                 Else
@@ -293,7 +298,7 @@ Public Class AxisChangeClass
             End While
             ' The seed line is appended last. ParallelLineSort later restores the spatial order.
             If listCompose.Count <> 0 Then
-                OrderClass.PtOrder(axisLine1.Pt1, axisLine1.Pt2)
+                PtOrder(axisLine1.Pt1, axisLine1.Pt2)
                 listCompose.Add(axisLine1)
                 groupCol.Add(listCompose)
             End If
@@ -304,7 +309,7 @@ Public Class AxisChangeClass
         For Each compose As ArrayList In groupCol
             ' Each group is classified by its first line, but both branches call DrawGridX.
             Dim tempLine As LineType = CType(compose.Item(0), LineType)
-            Dim angle As Double = ComponentMath.GetLineAngle(tempLine.Pt1, tempLine.Pt2)
+            Dim angle As Double = GetLineAngle(tempLine.Pt1, tempLine.Pt2)
             If IsSameAngle(angle, 90) Then
                 DrawGridX(compose)
             Else
@@ -322,7 +327,7 @@ Public Class AxisChangeClass
         ' Example: sorted grids A, B, C, D give A–B, B–C and C–D dimensions at offset 7, plus an
         ' overall A–D dimension at the given offset. point is used as the end index for both
         ' grids.
-        OrderClass.ParallelLineSort(arr)
+        ParallelLineSort(arr)
         '绘制内部轴网标注
         For n As Integer = 0 To arr.Count - 2
             Dim tempLine As LineType = CType(arr.Item(n), LineType)
@@ -362,7 +367,7 @@ Public Class AxisChangeClass
             Dim listCompose As New ArrayList
             While m < arrButtonNone.Count
                 Dim tempCOlumn As LineType = CType(arrButtonNone.Item(m), LineType)
-                If ComponentMath.IsSameLine(tempLine.Pt1, tempLine.Pt2, tempCOlumn.Pt1, tempCOlumn.Pt2) Then
+                If IsSameLine(tempLine.Pt1, tempLine.Pt2, tempCOlumn.Pt1, tempCOlumn.Pt2) Then
                     m += 1
                     Continue While
                 End If
@@ -370,7 +375,7 @@ Public Class AxisChangeClass
                     m += 1
                     Continue While
                 End If
-                Dim pttrs As PointDouble = ComponentMath.GetTowLineIntersecPt(offsetLine.Pt1, offsetLine.Pt2, tempCOlumn.Pt1, tempCOlumn.Pt2)
+                Dim pttrs As PointDouble = GetTowLineIntersecPt(offsetLine.Pt1, offsetLine.Pt2, tempCOlumn.Pt1, tempCOlumn.Pt2)
                 If ComponentMath.CalcDistance(pttrs, tempCOlumn.Pt1) > 3000 Then
                     m += 1
                     Continue While
@@ -383,7 +388,7 @@ Public Class AxisChangeClass
             m = 0
             While m < arrAll.Count
                 Dim tempCOlumn As LineType = CType(arrAll.Item(m), LineType)
-                If ComponentMath.IsSameLine(tempLine.Pt1, tempLine.Pt2, tempCOlumn.Pt1, tempCOlumn.Pt2) Then
+                If IsSameLine(tempLine.Pt1, tempLine.Pt2, tempCOlumn.Pt1, tempCOlumn.Pt2) Then
                     m += 1
                     Continue While
                 End If
@@ -391,7 +396,7 @@ Public Class AxisChangeClass
                     m += 1
                     Continue While
                 End If
-                Dim pttrs As PointDouble = ComponentMath.GetTowLineIntersecPt(offsetLine.Pt1, offsetLine.Pt2, tempCOlumn.Pt1, tempCOlumn.Pt2)
+                Dim pttrs As PointDouble = GetTowLineIntersecPt(offsetLine.Pt1, offsetLine.Pt2, tempCOlumn.Pt1, tempCOlumn.Pt2)
                 If ComponentMath.CalcDistance(pttrs, tempCOlumn.Pt1) > 3000 Then
                     m += 1
                     Continue While
@@ -435,7 +440,7 @@ Public Class AxisChangeClass
             Dim listCompose As New ArrayList
             While m < arrTopNone.Count
                 Dim tempCOlumn As LineType = CType(arrTopNone.Item(m), LineType)
-                If ComponentMath.IsSameLine(tempLine.Pt1, tempLine.Pt2, tempCOlumn.Pt1, tempCOlumn.Pt2) Then
+                If IsSameLine(tempLine.Pt1, tempLine.Pt2, tempCOlumn.Pt1, tempCOlumn.Pt2) Then
                     m += 1
                     Continue While
                 End If
@@ -443,7 +448,7 @@ Public Class AxisChangeClass
                     m += 1
                     Continue While
                 End If
-                Dim pttrs As PointDouble = ComponentMath.GetTowLineIntersecPt(offsetLine.Pt1, offsetLine.Pt2, tempCOlumn.Pt1, tempCOlumn.Pt2)
+                Dim pttrs As PointDouble = GetTowLineIntersecPt(offsetLine.Pt1, offsetLine.Pt2, tempCOlumn.Pt1, tempCOlumn.Pt2)
                 If ComponentMath.CalcDistance(pttrs, tempCOlumn.Pt2) > 3000 Then
                     m += 1
                     Continue While
@@ -456,7 +461,7 @@ Public Class AxisChangeClass
             m = 0
             While m < arrAll.Count
                 Dim tempCOlumn As LineType = CType(arrAll.Item(m), LineType)
-                If ComponentMath.IsSameLine(tempLine.Pt1, tempLine.Pt2, tempCOlumn.Pt1, tempCOlumn.Pt2) Then
+                If IsSameLine(tempLine.Pt1, tempLine.Pt2, tempCOlumn.Pt1, tempCOlumn.Pt2) Then
                     m += 1
                     Continue While
                 End If
@@ -464,7 +469,7 @@ Public Class AxisChangeClass
                     m += 1
                     Continue While
                 End If
-                Dim pttrs As PointDouble = ComponentMath.GetTowLineIntersecPt(offsetLine.Pt1, offsetLine.Pt2, tempCOlumn.Pt1, tempCOlumn.Pt2)
+                Dim pttrs As PointDouble = GetTowLineIntersecPt(offsetLine.Pt1, offsetLine.Pt2, tempCOlumn.Pt1, tempCOlumn.Pt2)
                 If ComponentMath.CalcDistance(pttrs, tempCOlumn.Pt2) > 3000 Then
                     m += 1
                     Continue While
@@ -542,7 +547,7 @@ Public Class AxisChangeClass
             Dim listCompose As New ArrayList
             While m < arrall.Count
                 Dim tempCOlumn As LineType = CType(arrall.Item(m), LineType)
-                If ComponentMath.IsSameLine(templine.Pt1, templine.Pt2, tempCOlumn.Pt1, tempCOlumn.Pt2) Then
+                If IsSameLine(templine.Pt1, templine.Pt2, tempCOlumn.Pt1, tempCOlumn.Pt2) Then
                     m += 1
                     Continue While
                 End If
@@ -551,7 +556,7 @@ Public Class AxisChangeClass
                     m += 1
                     Continue While
                 End If
-                Dim pttrs As PointDouble = ComponentMath.GetTowLineIntersecPt(tempLineTop.Pt1, tempLineTop.Pt2, tempCOlumn.Pt1, tempCOlumn.Pt2)
+                Dim pttrs As PointDouble = GetTowLineIntersecPt(tempLineTop.Pt1, tempLineTop.Pt2, tempCOlumn.Pt1, tempCOlumn.Pt2)
                 If ComponentMath.CalcDistance(pttrs, tempCOlumn.Pt2) > 3000 Then
                     m += 1
                     Continue While
@@ -578,14 +583,14 @@ Public Class AxisChangeClass
         ' point GetExtendPt gives for -offer. It is used only through IsLineChLine.
         Dim tempLine As New LineType
 
-        Dim pttrs As PointDouble = ComponentMath.GetExtendPt(pt1, pt2, 0 - offer)
+        Dim pttrs As PointDouble = GetExtendPt(pt1, pt2, 0 - offer)
 
-        Dim angle As Double = ComponentMath.GetLineAngle(pt1, pt2)
+        Dim angle As Double = GetLineAngle(pt1, pt2)
 
-        Dim pttrstwo As PointDouble = ComponentMath.GetExtendPt(pttrs, angle - 90, offer)
+        Dim pttrstwo As PointDouble = GetExtendPt(pttrs, angle - 90, offer)
         tempLine.Pt1 = pttrs
         tempLine.Pt2 = pttrstwo
-        tempLine.Angle = ComponentMath.GetLineAngle(pttrs, pttrstwo)
+        tempLine.Angle = GetLineAngle(pttrs, pttrstwo)
         Return tempLine
     End Function
 
@@ -630,7 +635,7 @@ Public Class AxisChangeClass
         Dim arcRevit As Autodesk.Revit.DB.Arc = Autodesk.Revit.DB.Arc.Create(orig, radius / 304.8, stAngle, endAngle, XYZ.BasisX, XYZ.BasisY)
         Dim grid As Grid = Nothing
         Try
-            grid = RevitVersionClass.NewGrid(m_doc, arcRevit, True, 0, 0)
+            grid = NewGrid(m_doc, arcRevit, True, 0, 0)
         Catch ex As Exception
 
         End Try
@@ -694,15 +699,15 @@ Public Class AxisChangeClass
     ''' </summary>
     Private Function IsLineChLine(ByVal pt1 As PointDouble, ByVal pt2 As PointDouble, ByVal linept1 As PointDouble, ByVal linept2 As PointDouble) As Boolean
         '如果是共线，返回假，交点在断线上，且两线垂直，返回真
-        If ComponentMath.IsSameLine(pt1, pt2, linept1, linept2) Then
+        If IsSameLine(pt1, pt2, linept1, linept2) Then
             Return False
         End If
-        Dim pttrs As PointDouble = ComponentMath.GetTowLineIntersecPt(pt1, pt2, linept1, linept2)
-        If Not ComponentMath.IsBreakLine(linept1, linept2, pttrs) Then
+        Dim pttrs As PointDouble = GetTowLineIntersecPt(pt1, pt2, linept1, linept2)
+        If Not IsBreakLine(linept1, linept2, pttrs) Then
             Return False
         End If
-        Dim angle1 As Double = ComponentMath.GetLineAngle(pt1, pt2)
-        Dim angle2 As Double = ComponentMath.GetLineAngle(linept1, linept2)
+        Dim angle1 As Double = GetLineAngle(pt1, pt2)
+        Dim angle2 As Double = GetLineAngle(linept1, linept2)
         If Not CADComponentMath.IsVerticalAngle(angle1, angle2, 2) Then
             Return False
         End If

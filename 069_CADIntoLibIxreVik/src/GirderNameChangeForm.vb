@@ -346,7 +346,7 @@ Public Class GirderNameChangeForm
 
     Private Sub GraphicsLbZAdd(ByVal obj As GraphicsBlock)
         If TypeOf obj Is PolyLineBlock Then
-            Dim lineTmp As New PublicClass.GirderLineShape
+            Dim lineTmp As New GirderLineShape
             lbzLineId += 1
             lineTmp.id = lbzLineId
             ' Only the first two vertices of a polyline are used as the line.
@@ -356,7 +356,7 @@ Public Class GirderNameChangeForm
             lineTmp.lineObj = CType(obj, PolyLineBlock)
             LbzLineCol.Add(lineTmp)
         ElseIf TypeOf obj Is ArcBlock Then
-            Dim arcTmp As New PublicClass.GirderArcShape
+            Dim arcTmp As New GirderArcShape
             lbzArcid += 1
             arcTmp.id = lbzArcid
             arcTmp.OriginPt = ComponentMath.GetOriginPtByMbr(obj.DblMbr)
@@ -761,7 +761,7 @@ Public Class GirderNameChangeForm
     Private Sub GraphicsAdd(ByVal obj As GraphicsBlock)
         Dim i As Integer, count As Integer, newcol As Collection
         If TypeOf obj Is PolyLineBlock Then
-            Dim lineTmp As New PublicClass.GirderLineShape
+            Dim lineTmp As New GirderLineShape
             leLineId += 1
             lineTmp.id = leLineId
             lineTmp.Pt1 = CType(obj, PolyLineBlock).ps(0)
@@ -773,7 +773,7 @@ Public Class GirderNameChangeForm
             count = lines.Count
             For i = 1 To count
                 newcol = lines(i)
-                Dim angle As Double = CType(newcol(1), PublicClass.GirderLineShape).Angle
+                Dim angle As Double = CType(newcol(1), GirderLineShape).Angle
                 If ComponentMath.IsSameAngle(lineTmp.Angle, angle) Then
                     newcol.Add(lineTmp)
                     Exit Sub
@@ -783,7 +783,7 @@ Public Class GirderNameChangeForm
             newcol.Add(lineTmp)
             lines.Add(newcol)
         ElseIf TypeOf obj Is ArcBlock Then
-            Dim arcTmp As New PublicClass.GirderArcShape
+            Dim arcTmp As New GirderArcShape
             leArcId += 1
             arcTmp.id = leArcId
             arcTmp.OriginPt = ComponentMath.GetOriginPtByMbr(obj.DblMbr)
@@ -794,7 +794,7 @@ Public Class GirderNameChangeForm
             count = arcs.Count
             For i = 1 To count
                 newcol = arcs(i)
-                Dim originPt As PointDouble = CType(newcol(1), PublicClass.GirderArcShape).OriginPt
+                Dim originPt As PointDouble = CType(newcol(1), GirderArcShape).OriginPt
                 If ComponentMath.IsSamePoint(arcTmp.OriginPt, originPt) Then
                     newcol.Add(arcTmp)
                     Exit Sub
@@ -863,7 +863,7 @@ Public Class GirderNameChangeForm
         For Each g In lbzList
             ' 304.8 converts millimetres to Revit feet; 300 mm is about 0.984 ft. Only types
             ' actually returned are counted.
-            Dim beamType = RevitLibIxreVik.CreateDetailElement.NewBeamType(PubModule.m_doc, "CX矩形梁", g.name, g.width / 304.8, g.higth / 304.8, False)
+            Dim beamType = ComponentFunctionLib.GeometryClass.NewBeamType(PubModule.m_doc, "CX矩形梁", g.name, g.width / 304.8, g.higth / 304.8, False)
             If beamType Is Nothing Then
                 Continue For
                 '不计入到num
@@ -947,7 +947,7 @@ Public Class GirderNameChangeForm
     Private Sub dgv_CellMouseDoubleClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles dgv.CellMouseDoubleClick
         If dgv.CurrentRow Is Nothing Then Exit Sub
         ' Cells 2 and 3 hold the text point in millimetres, divided by 304.8 to get feet.
-        RevitClass.CenterInView(PubModule.commandData.Application.ActiveUIDocument, New XYZ(dgv.CurrentRow.Cells(2).Value / 304.8, dgv.CurrentRow.Cells(3).Value / 304.8, 0), 15)
+        RevitCPUClass.CenterInView(PubModule.commandData.Application.ActiveUIDocument, New XYZ(dgv.CurrentRow.Cells(2).Value / 304.8, dgv.CurrentRow.Cells(3).Value / 304.8, 0), 15)
     End Sub
 
     Public Sub ChangeModel(obj As Object) Implements IModelChangeUpdata.ChangeModel

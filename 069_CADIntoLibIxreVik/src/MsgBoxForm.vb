@@ -1,7 +1,8 @@
 ''' <summary>
 ''' The message window that 069's forms show after a change the user may want to stop hearing of (PavementChangeFrm's
 ''' type changes, SupplementRecogniFrm's, TableChangeFrm's clearing), written from those callers; the tree lacks it: the
-''' message (Init), 确定 (OK) and 取消 (Cancel), and 不再提示, which the caller reads back from NoDialog after OK.
+''' message (Init), 确定 (OK) and 取消 (Cancel), and 不再提示, which the caller reads back from NoDialog after OK. Its title, texts
+''' and layout are chosen here.
 ''' </summary>
 Public Class MsgBoxForm
     Inherits System.Windows.Forms.Form

@@ -10,7 +10,7 @@ Public Enum RevitEventType
     LayerVisibleAndTagCreate = 4 'the layer lists or 显示 changed: the chosen layers shown
     IModelChangeDelete = 5 'the form closes: its settings saved in the document
     ' the codes of the pavement conversion form (PavementChangeFrm.ChangeModel), named as it names them; SetSelect is
-    ' also the code it hands PublicMethod.LayerVisibleAndTagCreate, where 2 shows the drawing as 显示 asks
+    ' also the code it hands PublicMethod.LayerVisibleAndTagCreate, where 2 shows the drawing as 显示 asks; 7-12 are chosen here
     SetSelect = 2 'the drawing or the chosen layers shown
     ModelChangeUpdateData = 7 'one picked slab takes the chosen type
     CalWaterHiddenData = 8 'the slabs in a window take the chosen type

@@ -135,9 +135,9 @@ Namespace Global.RebarChange
             Dim rest As New List(Of ComponentLib.ArcShape)(arcs)
             While rest.Count > 0
                 Dim seed As ComponentLib.ArcShape = rest(0)
-                Dim same = rest.Where(Function(a) ComponentMath.IsSamePoint(a.OriginPt, seed.OriginPt) AndAlso Math.Abs(a.Radius - seed.Radius) <= 1).ToList()
+                Dim same = rest.Where(Function(a) ComponentMath.IsSamePoint(a.OriginPt, seed.OriginPt) AndAlso Math.Abs(a.Radius - seed.Radius) <= 1).ToList()   ' radius within 1: chosen here
                 rest.RemoveAll(Function(a) same.Contains(a))
-                If same.Sum(Function(a) a.EndAngle - a.StartAngle) >= 359.99 Then
+                If same.Sum(Function(a) a.EndAngle - a.StartAngle) >= 359.99 Then   ' a full circle, less rounding: chosen here
                     seed.StartAngle = 0
                     seed.EndAngle = 360
                     circles.Add(seed)
@@ -222,7 +222,7 @@ Namespace Global.RebarChange
             Dim tolerance As Double = sign.r * 2
             If sign.lines IsNot Nothing AndAlso sign.lines.Length >= 2 Then
                 pt = sign.lines(sign.lines.Length - 1)
-                tolerance = 10
+                tolerance = 10   ' chosen here
             End If
             Dim best As Integer = -1
             Dim bestDist As Double = 0, bestEnd As Double = 0
@@ -231,7 +231,7 @@ Namespace Global.RebarChange
                 Dim dist As Double = ComponentMath.GetPtToLine(le.linept0, le.linept1, pt)
                 If dist > tolerance Then Continue For
                 Dim endDist As Double = Math.Min(ComponentMath.CalcDistance(le.linept0, pt), ComponentMath.CalcDistance(le.linept1, pt))
-                If best < 0 OrElse (Math.Abs(bestDist - dist) < 2 AndAlso endDist < bestEnd) OrElse (Math.Abs(bestDist - dist) >= 2 AndAlso dist < bestDist) Then
+                If best < 0 OrElse (Math.Abs(bestDist - dist) < 2 AndAlso endDist < bestEnd) OrElse (Math.Abs(bestDist - dist) >= 2 AndAlso dist < bestDist) Then   ' ties within 2: chosen here
                     best = i
                     bestDist = dist
                     bestEnd = endDist

@@ -6,7 +6,7 @@ Imports CadLib
 Namespace Global.RebarChange
     Public Class CADCommTextClass
         ''' <summary>Texts whose insertion points lie closer than this (drawing units) stand at the same point.</summary>
-        Private Const SamePointTolerance As Double = 1
+        Private Const SamePointTolerance As Double = 1   ' chosen here
 
         ''' <summary>Moves the insertion point of the text to the middle of its box, so that one string drawn with
         ''' another alignment lands on the same point. A text without a box keeps its point.</summary>

@@ -80,7 +80,7 @@ Namespace Global.RebarChange
                 If corners.Any(Function(c) ComponentMath.IsSamePoint(c, e.Key)) Then Continue For
                 Dim angles = ends.Where(Function(o) ComponentMath.IsSamePoint(o.Key, e.Key)).Select(Function(o) o.Value).ToList()
                 Dim straight As Boolean = angles.Count = 2 AndAlso angles(0) >= 0 AndAlso
-                    (Math.Abs(angles(0) - angles(1)) < 0.5 OrElse Math.Abs(angles(0) - angles(1)) > 179.5)
+                    (Math.Abs(angles(0) - angles(1)) < 0.5 OrElse Math.Abs(angles(0) - angles(1)) > 179.5)   ' half a degree either way: chosen here
                 If straight AndAlso FindHeightText(e.Key) Is Nothing Then Continue For
                 corners.Add(e.Key)
             Next

@@ -9,7 +9,7 @@ Imports CadLib
 Namespace Global.RebarChange
     Public Class TableChange
         ''' <summary>Edges closer than this (drawing units) are one grid line.</summary>
-        Private Const EdgeTolerance As Double = 1
+        Private Const EdgeTolerance As Double = 1   ' chosen here
 
         ''' <summary>The number of columns of the last table read (the largest ColumnIndex).</summary>
         Public Shared XMaxColumnCount As Integer = 0

@@ -35,6 +35,9 @@ Namespace Global.RebarChange
             PositiveIntegerSplit
             ''' <summary>a number with a fraction (069 PavementChangeFrm's area limit): digits and "."</summary>
             NumberDecimal
+            ''' <summary>a list of words (069 ExpansionJointChangeFrm's keywords of the joint types): letters and the separators
+            ''' ",", "，" and "、"</summary>
+            ONLYCHAR
         End Enum
 
         ''' <summary>Drops the typed key (e.Handled) unless it fits the kind of input.</summary>
@@ -51,6 +54,8 @@ Namespace Global.RebarChange
                     e.Handled = ".,，、 ".IndexOf(e.KeyChar) < 0
                 Case InputType.PositiveIntegerSplit
                     e.Handled = ",，、 ".IndexOf(e.KeyChar) < 0
+                Case InputType.ONLYCHAR
+                    e.Handled = Not Char.IsLetter(e.KeyChar) AndAlso ",，、".IndexOf(e.KeyChar) < 0
                 Case InputType.Size
                     e.Handled = "xX*.".IndexOf(e.KeyChar) < 0
                 Case Else

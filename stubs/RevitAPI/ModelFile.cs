@@ -148,7 +148,7 @@ namespace Autodesk.Revit.DB
                     tn.LoadText((string)x.Attribute("text") ?? ""); tn.LoadTypeId(Id(x, "type"));
                     e = tn; break;
                 case "DataStorage": e = new DataStorage(); break;
-                default: e = ReadDorsaToS6(x) ?? ReadLogoS6(doc, x) ?? ReadWelreMexS6(doc, x) ?? ReadJobsS7(x) ?? throw new Exceptions.InvalidOperationException("Unknown model-file element: " + x.Name); break;
+                default: e = ReadDorsaToS6(x) ?? ReadLogoS6(doc, x) ?? ReadWelreMexS6(doc, x) ?? ReadJobsS7(x) ?? ReadPickS7(x) ?? throw new Exceptions.InvalidOperationException("Unknown model-file element: " + x.Name); break;
             }
             Common(doc, e, x);
         }

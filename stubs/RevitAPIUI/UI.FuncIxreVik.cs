@@ -23,6 +23,7 @@ namespace Autodesk.Revit.UI.Selection
         /// none: cancelled.</summary>
         public Reference PickObject(ObjectType objectType, ISelectionFilter selectionFilter, string statusPrompt)
         {
+            if (objectType == ObjectType.Face || objectType == ObjectType.Edge) return PickPiece(objectType, selectionFilter);   // a face or edge (UI.PickS7.cs)
             var e = NextPick(selectionFilter);   // queued picks, else the selection (UI.BridgeModelChange.cs)
             if (e == null) throw new Autodesk.Revit.Exceptions.OperationCanceledException("The user cancelled the pick.");
             // a point on the element: where a pick without a pointer lands (Elements.BridgeModelChange.cs)

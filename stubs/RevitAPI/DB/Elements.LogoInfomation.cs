@@ -454,7 +454,7 @@ namespace Autodesk.Revit.DB
             var s = e?.UniqueId ?? ElementId.ToString();
             if (Target != null && e != null)
             {
-                var i = e.BuildGeometry().ToList().IndexOf(Target);
+                var i = GeometryIndex(e, Target);   // a face or edge of a body too (Geometry.PickS7.cs)
                 if (i >= 0) s += ":" + i.ToString(CultureInfo.InvariantCulture);
             }
             return s;
@@ -464,7 +464,7 @@ namespace Autodesk.Revit.DB
             var parts = (representation ?? "").Split(':');
             var e = document.GetElement(parts[0]) ?? throw new Exceptions.ArgumentException("The representation names no element of the document.");
             var r = new Reference(e);
-            if (parts.Length > 1 && int.TryParse(parts[parts.Length - 1], out var i)) r.Target = e.BuildGeometry().ElementAtOrDefault(i);
+            if (parts.Length > 1 && int.TryParse(parts[parts.Length - 1], out var i)) r.Target = GeometryAt(e, i);
             return r;
         }
     }

@@ -202,6 +202,7 @@ namespace Autodesk.Revit.Creation
         {
             if (line == null || symbol == null || specView == null) throw new Exceptions.ArgumentNullException(line == null ? "line" : symbol == null ? "symbol" : "specView");
             var fi = new FamilyInstance(symbol, DB.Structure.StructuralType.NonStructural) { OwnerViewId = specView.Id };
+            fi.TakeFamilyParameters(symbol);
             fi.Location = new LocationCurve(line) { Owner = fi };
             return _doc.Add(fi);
         }

@@ -64,6 +64,8 @@ namespace Autodesk.Revit.DB
         public GeometryElement get_Geometry(Options options)
         {
             var items = BuildGeometry().ToList();
+            if (options != null && options.ComputeReferences) // with references, as dimensions and spot elevations need
+                foreach (var f in items.OfType<Solid>().SelectMany(s => s.FaceList).Where(f => f.Reference == null)) f.Reference = new Reference(this) { Target = f, ElementReferenceType = ElementReferenceType.REFERENCE_TYPE_SURFACE };
             return items.Count == 0 ? null : new GeometryElement(items);
         }
         public GeometryElement Geometry(Options options) => get_Geometry(options);

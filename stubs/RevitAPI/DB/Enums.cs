@@ -26,7 +26,7 @@ namespace Autodesk.Revit.DB
         OST_Rooms = -2000160,  // 015 (ChangeRoomName, Decorate, AutoFLEx), 040, 068 compare -2000160 and -2000480: the room and room-tag categories
         OST_Views = -2900015,
         OST_TextNotes = -2900016,
-        OST_StructuralFoundation = -2900017,
+        OST_StructuralFoundation = -2001300,  // 015 (SlabEdgeForm, CutFloorEx), 030, 056, 058, 068 compare foundations with -2001300
         OST_PipeCurves = -2900018,
         OST_DuctCurves = -2900019,
         OST_Conduit = -2900020,

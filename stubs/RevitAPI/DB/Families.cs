@@ -106,7 +106,7 @@ namespace Autodesk.Revit.DB
                     () => DoubleOf(BuiltInParameter.FAMILY_TOP_LEVEL_OFFSET_PARAM), v => Params.Find(BuiltInParameter.FAMILY_TOP_LEVEL_OFFSET_PARAM).Set(Convert.ToDouble(v)));
             }
             else if (IsBeam)
-                { AddBuiltIn(BuiltInParameter.INSTANCE_REFERENCE_LEVEL_PARAM, StorageType.ElementId, ParameterType.Invalid, ElementId.InvalidElementId); BindJustificationParameters(); BindBeamOffsetParameters(); }
+                { AddBuiltIn(BuiltInParameter.INSTANCE_REFERENCE_LEVEL_PARAM, StorageType.ElementId, ParameterType.Invalid, ElementId.InvalidElementId); BindJustificationParameters(); BindBeamOffsetParameters(); BindBeamElevationParameters(); }
         }
 
         private double LevelZ(BuiltInParameter bip) => (Document?.GetElement(IdOf(bip)) as Level)?.Elevation ?? 0;
