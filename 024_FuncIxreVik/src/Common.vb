@@ -111,6 +111,24 @@ Public Enum EnumButtonType
     GIRDERNAMECHANGE_DELZF = DelOne '069 GirderNameChangeForm: drop the chosen layer
     GIRDERNAMECHANGE_CHANGEZD = ZH '069 GirderNameChangeForm: make the beam types of the list (确定)
     GIRDERNAMECHANGE_CLOSE = FormClose '069 GirderNameChangeForm closes
+    BtnGetZF = TiQuZF '069 SprayChangeFrm (喷淋转化): pick the layers of the labels
+    BtnGetZL = TiQuZL '069 SprayChangeFrm: pick the layers of the sprinkler pipes
+    BtnGetGJ = TiQuGJ '069 SprayChangeFrm: pick the layers of the sprinklers
+    BtnDelZF = DelOne '069 SprayChangeFrm: drop the chosen layer (or start point)
+    BtnDelZFAll = DelAll '069 SprayChangeFrm: drop all layers (or start points) of the list
+    BtnDelAll = DelUIAll '069 SprayChangeFrm: the linked drawing is gone, both layer lists are emptied
+    BtnChange = ZH '069 SprayChangeFrm: convert (一键转化)
+    BtnGetSystemStartPoint = PickPoint '069 SprayChangeFrm: mark system start points at picked points
+    BtnClose = FormClose '069 SprayChangeFrm closes
+    GetWallLine = TiQuZL '069 WallSetForm (墙转化): pick the layers of the wall lines
+    GetMCD = TiQuGJ '069 WallSetForm: pick the layers of the doors and windows (门窗洞)
+    GetWallName = TiQuZF '069 WallSetForm: pick the layers of the wall labels
+    DelZFCol = DelOne '069 WallSetForm: drop the chosen layer
+    DelALLZFCol = DelAll '069 WallSetForm: drop all layers of the list
+    ClickButtonChangZD = ZH '069 WallSetForm: convert (一键转化)
+    PickBoxWall = PickBox '069 WallSetForm: convert in picked boxes
+    UpDateDataState = FormClose '069 WallSetForm closes
+    CRWS = ZH '069 WallDisConfirmation: make the walls of the chosen thicknesses
     ' (a new action added below these aliases needs an explicit value after InspectList's)
 End Enum
 
@@ -142,6 +160,7 @@ Public Enum FormType
     RoomSet = RoomForm '069 Command: room conversion (RoomChange)
     AxisChangeForm = AxisFrom '069 AxisChangeCmd: axis conversion (AxisFrom)
     DoorAndWindowForm = TableForm '069 the table commands: 独立基础表 (DLJCTableChangeFrm), door/window, beam and column tables (TableChangeForm)
+    Wall = WallSetForm '069 WallSetForm (墙转化) records itself under this name
 End Enum
 
 Public Structure AxesArcType

@@ -16,7 +16,7 @@ Partial Public Class GetRevitElementClass
     ''' <summary>
     ''' The elements of class className that the view shows (the view's elements).
     ''' </summary>
-    Public Shared Function GetElementByClassName(doc As Document, className As String, view As View) As IList(Of Element)
+    Public Shared Function GetElementByClassName(doc As Document, className As String, view As View) As List(Of Element)
         Dim list As New List(Of Element)
         For Each elem As Element In New FilteredElementCollector(doc, view.Id).WhereElementIsNotElementType().ToElements()
             If RevitDBOClass.GetPropertyValue(elem, "构件类型", doc) = className Then list.Add(elem)

@@ -103,7 +103,7 @@ Partial Public Class ComPoleChangeClass
         IsSetting = IsSettingCmd
         intoDis = pintoDis
     End Sub
-    Public Overridable Sub ChanglePole(ByVal polescol As List(Of ComponentLib.pole))
+    Public Overridable Sub ChanglePole(ByVal polescol As List(Of RebarChange.pole))
         CPTProDic = GetColumnData(m_doc, m_app)
         ' Only "柱转化" keeps the levels given to InitData. Other modes use the first floor level and
         ' the one above it.
@@ -142,7 +142,7 @@ Partial Public Class ComPoleChangeClass
     Private Sub Drawpole(ByVal polescol As List(Of pole))
         If polescol.Count = 0 Then Exit Sub
         For i As Integer = 0 To polescol.Count - 1
-            Dim dl As ComponentLib.pole = polescol(i)
+            Dim dl As RebarChange.pole = polescol(i)
 
             ' An outline without label text is skipped unless unlabelled items are allowed.
             If dl.zBzStr Is Nothing Then
@@ -161,7 +161,7 @@ Partial Public Class ComPoleChangeClass
                 If ps.Length < 4 Then
                     Continue For
                 Else
-                    If Not IsSamePoint(ps(0), ps(ps.Length - 1)) Then
+                    If Not ComponentMath.IsSamePoint(ps(0), ps(ps.Length - 1)) Then
                         Continue For
                     End If
                 End If
@@ -388,7 +388,7 @@ Partial Public Class ComPoleChangeClass
         End If
     End Function
 
-    Private Function drawJuXPole(ByVal dl As ComponentLib.pole) As Boolean
+    Private Function drawJuXPole(ByVal dl As RebarChange.pole) As Boolean
 
 
         Dim newColumnType As FamilySymbol
@@ -537,7 +537,7 @@ Partial Public Class ComPoleChangeClass
                     newColumnType = NewDLJCType_JX(m_doc, New List(Of String) From {"矩形桩"}, name.Trim(), width / 304.8, height / 304.8, False, False)
                 End If
             Else
-                newColumnType = CreateDetailElement.NewDLJCType_JX(m_doc, "矩形桩", name.Trim(), width / 304.8, height / 304.8, False)
+                newColumnType = ComponentFunctionLib.GeometryClass.NewDLJCType_JX(m_doc, "矩形桩", name.Trim(), width / 304.8, height / 304.8, False)
             End If
         ElseIf typeName = "独立基础转化" Then
             '可选独立基础尺寸类型
@@ -548,12 +548,12 @@ Partial Public Class ComPoleChangeClass
                     newColumnType = NewDLJCType_JX(m_doc, typeNames, name1.Trim(), height / 304.8, width / 304.8, False, True)
                 End If
                 If newColumnType Is Nothing Then
-                    newColumnType = CreateDetailElement.NewDLJCType_JX(m_doc, "独立基础-矩形", name.Trim(), width / 304.8, height / 304.8, False)
+                    newColumnType = ComponentFunctionLib.GeometryClass.NewDLJCType_JX(m_doc, "独立基础-矩形", name.Trim(), width / 304.8, height / 304.8, False)
                 End If
             Else
                 newColumnType = NewDLJCType_JX(m_doc, typeNames, name.Trim(), width / 304.8, height / 304.8, False, True)
                 If newColumnType Is Nothing Then
-                    newColumnType = CreateDetailElement.NewDLJCType_JX(m_doc, "独立基础-矩形", name.Trim(), width / 304.8, height / 304.8, False)
+                    newColumnType = ComponentFunctionLib.GeometryClass.NewDLJCType_JX(m_doc, "独立基础-矩形", name.Trim(), width / 304.8, height / 304.8, False)
                 End If
             End If
             ' The list then holds only the stepped families. "厚度" is set to mDepth for any other
@@ -591,7 +591,7 @@ Partial Public Class ComPoleChangeClass
     ''' optional "/n" or "~n" part and an optional closing bracket. Every match is removed.
     ''' </summary>
     Dim regexSize1 As New Regex("(\(|\（)?\d+(×|X|x|\*)\d+(/\d+|~\d+)?(\)|\）)?")
-    Private Function DrawOtherPole(ByVal dl As ComponentLib.pole) As Boolean
+    Private Function DrawOtherPole(ByVal dl As RebarChange.pole) As Boolean
 
         Dim newColumnType As FamilySymbol = Nothing
         Dim polygonInfo1 As GraphicsBlock = dl.graphyObj
@@ -786,7 +786,7 @@ Partial Public Class ComPoleChangeClass
     ''' and SizeErr when the outline check fails. Circles pass no outline, so they never get
     ''' SizeErr.
     ''' </summary>
-    Private Sub AddFailData(ByVal dl As ComponentLib.pole, ByVal insertpt As PointDouble, ByVal Angle As Double, ByVal defaultObj As GraphicsBlock, ByVal newType As FamilySymbol, ByVal elem As Element)
+    Private Sub AddFailData(ByVal dl As RebarChange.pole, ByVal insertpt As PointDouble, ByVal Angle As Double, ByVal defaultObj As GraphicsBlock, ByVal newType As FamilySymbol, ByVal elem As Element)
 
         Dim failedEle As InspectClass = Nothing
         Dim IsSame As Boolean = True
@@ -840,7 +840,7 @@ Partial Public Class ComPoleChangeClass
 
     End Sub
 
-    Private Function DrawCirclePole(ByVal dl As ComponentLib.pole) As Boolean
+    Private Function DrawCirclePole(ByVal dl As RebarChange.pole) As Boolean
 
         ' Radius comes from the bounding box, rounded to whole millimetres.
         Dim radius As Double = Math.Round(GetRadiusByMbr(dl.graphyObj.DblMbr))
@@ -974,7 +974,7 @@ Partial Public Class ComPoleChangeClass
                 m_doc.Delete(poleid)
                 pole = GetJxElement()
                 If Not pole Is Nothing Then
-                    GeometryOperation.RotateElement(m_doc, pole, SumTheta, drawPt)
+                    ComponentFunctionLib.GeometryClass.RotateElement(m_doc, pole, SumTheta, drawPt)
                     poleid = pole.Id
                 End If
             Else
@@ -1050,7 +1050,7 @@ Partial Public Class ComPoleChangeClass
                     MirrorElement(m_doc, pole, drawPt)
                     m_doc.Delete(poleid)
                     Dim pe As Element = GetJxElement()
-                    GeometryOperation.RotateElement(m_doc, pe, SumTheta, drawPt)
+                    ComponentFunctionLib.GeometryClass.RotateElement(m_doc, pe, SumTheta, drawPt)
                     pole = pe
                     poleid = pe.Id
                 End If
@@ -1254,7 +1254,7 @@ Partial Public Class ComPoleChangeClass
         Dim propEntity As ExtensibleStorage.Entity = Nothing
         Dim newType As FamilySymbol = Nothing
         If bAddSuffix Then
-            CreateDetailElement.ElementTypeDuplicate(typeCol, Nothing, newType, typeName, 1, "")
+            RevitCPUClass.ElementTypeDuplicate(typeCol, Nothing, newType, typeName, 1, "")
         Else
             ' An existing type is returned with its b and h unchanged. With isSameName True
             ' nothing is created. Otherwise the first symbol is duplicated, so at least one must
@@ -1305,7 +1305,7 @@ Partial Public Class ComPoleChangeClass
         Dim propEntity As ExtensibleStorage.Entity = Nothing
         Dim newType As FamilySymbol = Nothing
         If bAddSuffix Then
-            CreateDetailElement.ElementTypeDuplicate(typeCol, Nothing, newType, typeName, 1, "")
+            RevitCPUClass.ElementTypeDuplicate(typeCol, Nothing, newType, typeName, 1, "")
         Else
             ' Same rules as NewColumnType_JX, using "宽度" and "长度" for the size.
             If typeCol.Contains(typeName) Then

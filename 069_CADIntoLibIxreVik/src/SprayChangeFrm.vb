@@ -250,7 +250,7 @@ Public Class SprayChangeFrm
         Dim ilteredElementCollector As IEnumerable(Of FilledRegionType) = FDilterCollector.Cast(Of FilledRegionType)()
         ' The marker type is duplicated from the type named Diagonal Crosshatch. First throws
         ' below if the document has no such type.
-        Dim FilterElement As IEnumerable(Of FilledRegionType) = ilteredElementCollector.Where(Of FilledRegionType)(Function(pattern As FilledRegionType) pattern.Name.Equals("Diagonal Crosshatch"))
+        Dim FilterElement As IEnumerable(Of FilledRegionType) = ilteredElementCollector.Where(Function(pattern As FilledRegionType) pattern.Name.Equals("Diagonal Crosshatch"))
         Dim FilterFilledRegionTypeElement As IEnumerable(Of FilledRegionType) = FilterElement.Select(Of FilledRegionType)(Function(pattern As FilledRegionType) pattern)
         ' 创建一个新的FilteredElementCollector类来获取FillPatternElement类
         Dim fillpatternCollector = New FilteredElementCollector(m_doc)
@@ -680,7 +680,7 @@ Public Class SprayChangeFrm
         Dim selectedString As String = ListPoint.Items.Item(ListPoint.SelectedIndex).ToString
         Dim starPoint As SystemStarPointClass = systemStarPointDic(selectedString)
         Dim selectEleid As New ElementId(starPoint.Id)
-        RevitClass.CenterInView(commandData.Application.ActiveUIDocument, m_doc.GetElement(selectEleid))
+        RevitCPUClass.CenterInView(commandData.Application.ActiveUIDocument, m_doc.GetElement(selectEleid))
     End Sub
 
     ''' <summary>

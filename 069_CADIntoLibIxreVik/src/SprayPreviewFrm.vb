@@ -58,10 +58,10 @@ Partial Public Class SprayPreviewFrm
     ''' form's subsection text.
     ''' </summary>
     Friend Sub Init(zFCol As Microsoft.VisualBasic.Collection, zLCol As Microsoft.VisualBasic.Collection, gJCol As Microsoft.VisualBasic.Collection, allLayerCol As Microsoft.VisualBasic.Collection, sprayChangeFrm As SprayChangeFrm)
-        ZFCol = zFCol
-        ZLCol = zLCol
-        GJCol = gJCol
-        AllLayerCol = allLayerCol
+        Me.ZFCol = zFCol
+        Me.ZLCol = zLCol
+        Me.GJCol = gJCol
+        Me.AllLayerCol = allLayerCol
         frm = sprayChangeFrm
     End Sub
 

@@ -375,7 +375,7 @@ Public Class WallDisConfirmation
         ' DelList ends up holding only this preview group, and the next preview or close deletes
         ' it.
         DelList.Add(group.Id)
-        RevitClass.CenterInView(commandData.Application.ActiveUIDocument, group, 5)
+        RevitCPUClass.CenterInView(commandData.Application.ActiveUIDocument, group, 5)
         commandData.Application.ActiveUIDocument.Selection.SetElementIds(listId)
     End Sub
 

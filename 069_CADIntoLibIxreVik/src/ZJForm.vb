@@ -242,7 +242,7 @@ Public Class ZJForm
         bzkeys = bzkeys.Replace("，", "、")
         keys = bzkeys.Split("、")
         Dim pole As New ComPoleClass
-        Dim planDLJ As New List(Of ComponentLib.pole)
+        Dim planDLJ As New List(Of RebarChange.pole)
         pole.Init(ZFCol, ZLCol, Nothing, AllLayerCol, Me)
         pole.SetCol(mReFailList, keys.ToList)
         Dim mjlx As String = ""
@@ -535,7 +535,7 @@ Public Class ZJForm
         bzkeys = bzkeys.Replace("，", "、")
         keys = bzkeys.Split("、")
         Dim pole As New ComPoleClass
-        Dim planDLJ As New List(Of ComponentLib.pole)
+        Dim planDLJ As New List(Of RebarChange.pole)
         pole.Init(ZFCol, ZLCol, Nothing, AllLayerCol, Me)
         pole.SetCol(mReFailList, keys.ToList)
         Dim mjlx As String = ""

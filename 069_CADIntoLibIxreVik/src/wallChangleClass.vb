@@ -7,6 +7,7 @@ Imports GraphicsMathLib
 Imports PublicFunctionClass = RebarChange.CADCommGraphyClass
 Imports System.Math
 Imports PublicType = RebarChange.PublicClass
+Imports Wall = ComponentLib.Wall
 Public Class wallChangleClass
     Inherits BaseComponet
 

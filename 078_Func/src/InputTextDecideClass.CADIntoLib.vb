@@ -38,6 +38,8 @@ Namespace Global.RebarChange
             ''' <summary>a list of words (069 ExpansionJointChangeFrm's keywords of the joint types): letters and the separators
             ''' ",", "，" and "、"</summary>
             ONLYCHAR
+            ''' <summary>a name (069 WallSetForm's name prefix): anything but \ : { } [ ] | ; &lt; &gt; ? ` ~</summary>
+            NameString
         End Enum
 
         ''' <summary>Drops the typed key (e.Handled) unless it fits the kind of input.</summary>
@@ -58,6 +60,8 @@ Namespace Global.RebarChange
                     e.Handled = Not Char.IsLetter(e.KeyChar) AndAlso ",，、".IndexOf(e.KeyChar) < 0
                 Case InputType.Size
                     e.Handled = "xX*.".IndexOf(e.KeyChar) < 0
+                Case InputType.NameString
+                    e.Handled = "\:{}[]|;<>?`~".IndexOf(e.KeyChar) >= 0
                 Case Else
                     e.Handled = True
             End Select

@@ -501,7 +501,7 @@ namespace Autodesk.Revit.DB
             {
                 var a = p0 + (p1 - p0) * ts[i - 1]; var b = p0 + (p1 - p0) * ts[i];
                 if (a.DistanceTo(b) < 1e-6) continue;
-                if (Contains((a + b) / 2)) res.Pieces.Add(Line.CreateBound(a, b));
+                if (Contains((a + b) / 2) || OnBoundary((a + b) / 2)) res.Pieces.Add(Line.CreateBound(a, b));   // Geometry.JobsS7b.cs
             }
             return res;
         }

@@ -87,8 +87,8 @@ namespace Autodesk.Revit.DB
             Category?.BuiltIn == BuiltInCategory.OST_StructuralColumns || Category?.BuiltIn == BuiltInCategory.OST_Columns;
         internal bool IsBeam => StructuralType == StructuralType.Beam || StructuralType == StructuralType.Brace;
 
-        /// <summary>A column's level is its base level; a beam has none (its level is the reference-level parameter).</summary>
-        public override ElementId LevelId => IsColumn ? IdOf(BuiltInParameter.FAMILY_BASE_LEVEL_PARAM) : IsBeam ? ElementId.InvalidElementId : _levelId;
+        /// <summary>A column's level is its base level; a beam's is its reference level.</summary>
+        public override ElementId LevelId => IsColumn ? IdOf(BuiltInParameter.FAMILY_BASE_LEVEL_PARAM) : IsBeam ? IdOf(BuiltInParameter.INSTANCE_REFERENCE_LEVEL_PARAM) : _levelId;
         internal void LoadLevel(ElementId id) => _levelId = id;
 
         internal override void BindParameters()
