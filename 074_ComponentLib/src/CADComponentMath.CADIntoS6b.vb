@@ -120,7 +120,7 @@ Partial Public Class CADComponentMath
                Math.Abs((linept1.X - pt0.X) * uy - (linept1.Y - pt0.Y) * ux) <= tolerance
     End Function
 
-    Private Shared Function PointToSegment(ByVal p As PointDouble, ByVal a As PointDouble, ByVal b As PointDouble) As Double
+    Friend Shared Function PointToSegment(ByVal p As PointDouble, ByVal a As PointDouble, ByVal b As PointDouble) As Double
         Dim dx As Double = b.X - a.X, dy As Double = b.Y - a.Y
         Dim len2 As Double = dx * dx + dy * dy
         Dim t As Double = If(len2 = 0, 0, Math.Max(0, Math.Min(1, ((p.X - a.X) * dx + (p.Y - a.Y) * dy) / len2)))

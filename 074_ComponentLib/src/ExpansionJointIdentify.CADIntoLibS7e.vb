@@ -99,7 +99,7 @@ Namespace Global.RebarChange
 
             Dim ps() As PointDouble = CType(part, PolyLineBlock).ps
             Dim a As PointDouble = ps(0), b As PointDouble = ps(ps.Length - 1)
-            Dim len As Double = Distance(a, b)
+            Dim len As Double = ComponentMath.CalcDistance(a, b)
             If len < Tolerance Then Return pieces
 
             ' where the line meets the slab's outline and its edges or creases
@@ -113,7 +113,7 @@ Namespace Global.RebarChange
                 If SegmentCross(a, b, seg(0), seg(1), t) Then ts.Add(t)
                 ' the ends of an edge that runs along the line
                 For Each pt As PointDouble In seg
-                    If PointToSegment(pt, a, b) < Tolerance Then ts.Add(Projection(pt, a, b))
+                    If Global.ComponentLib.CADComponentMath.PointToSegment(pt, a, b) < Tolerance Then ts.Add(Projection(pt, a, b))
                 Next
             Next
             ts = ts.Where(Function(t) t >= 0 AndAlso t <= 1).OrderBy(Function(t) t).ToList()
@@ -143,7 +143,7 @@ Namespace Global.RebarChange
         Private Shared Function IsOnPiece(ByVal piece As SlabShapeDataClass, ByVal other As SlabShapeDataClass) As Boolean
             Dim ends As List(Of PointDouble) = other.ptDataDic.Keys.ToList()
             If ends.Count < 2 Then Return False
-            Return piece.ptDataDic.Keys.All(Function(pt) PointToSegment(pt, ends(0), ends(1)) < Tolerance)
+            Return piece.ptDataDic.Keys.All(Function(pt) Global.ComponentLib.CADComponentMath.PointToSegment(pt, ends(0), ends(1)) < Tolerance)
         End Function
 
         ''' <summary>
@@ -160,13 +160,13 @@ Namespace Global.RebarChange
                     Dim arc As ArcBlock = CType(edge.obj, ArcBlock)
                     Dim center As PointDouble = ComponentMath.GetOriginPtByMbr(arc.DblMbr)
                     Dim radius As Double = ComponentMath.GetRadiusByMbr(arc.DblMbr)
-                    If Math.Abs(Distance(center, pt) - radius) >= Tolerance Then Continue For
+                    If Math.Abs(ComponentMath.CalcDistance(center, pt) - radius) >= Tolerance Then Continue For
                     ' on the circle: on the arc when near one of its chords (a chord lies within 2% of the radius of it)
-                    If Flatten(arc).Min(Function(seg) PointToSegment(pt, seg(0), seg(1))) >= radius * 0.02 + Tolerance Then Continue For
-                    Dim d0 As Double = Distance(pt, ends(0)), d1 As Double = Distance(pt, ends(1))
+                    If Flatten(arc).Min(Function(seg) Global.ComponentLib.CADComponentMath.PointToSegment(pt, seg(0), seg(1))) >= radius * 0.02 + Tolerance Then Continue For
+                    Dim d0 As Double = ComponentMath.CalcDistance(pt, ends(0)), d1 As Double = ComponentMath.CalcDistance(pt, ends(1))
                     ratio = If(d0 + d1 = 0, 0, d0 / (d0 + d1))
                 Else
-                    If PointToSegment(pt, ends(0), ends(1)) >= Tolerance Then Continue For
+                    If Global.ComponentLib.CADComponentMath.PointToSegment(pt, ends(0), ends(1)) >= Tolerance Then Continue For
                     ratio = Projection(pt, ends(0), ends(1))
                 End If
                 Return h0 + (h1 - h0) * ratio
@@ -174,7 +174,7 @@ Namespace Global.RebarChange
             Dim weightSum As Double = 0, heightSum As Double = 0
             For Each edge As SlabShapeDataClass In slab.slabShapeDatas
                 For Each kv As KeyValuePair(Of PointDouble, Double) In edge.ptDataDic
-                    Dim d As Double = Distance(pt, kv.Key)
+                    Dim d As Double = ComponentMath.CalcDistance(pt, kv.Key)
                     If d < Tolerance Then Return kv.Value
                     weightSum += 1 / (d * d)
                     heightSum += kv.Value / (d * d)
@@ -225,7 +225,7 @@ Namespace Global.RebarChange
         Private Shared Function IsInside(ByVal outline As List(Of PointDouble()), ByVal pt As PointDouble) As Boolean
             Dim inside As Boolean = False
             For Each seg As PointDouble() In outline
-                If PointToSegment(pt, seg(0), seg(1)) < Tolerance Then Return True
+                If Global.ComponentLib.CADComponentMath.PointToSegment(pt, seg(0), seg(1)) < Tolerance Then Return True
                 If (seg(0).Y > pt.Y) <> (seg(1).Y > pt.Y) Then
                     Dim x As Double = seg(0).X + (pt.Y - seg(0).Y) * (seg(1).X - seg(0).X) / (seg(1).Y - seg(0).Y)
                     If x > pt.X Then inside = Not inside
@@ -255,14 +255,6 @@ Namespace Global.RebarChange
             Dim len2 As Double = dx * dx + dy * dy
             If len2 = 0 Then Return 0
             Return Math.Max(0, Math.Min(1, ((p.X - a.X) * dx + (p.Y - a.Y) * dy) / len2))
-        End Function
-
-        Private Shared Function PointToSegment(ByVal p As PointDouble, ByVal a As PointDouble, ByVal b As PointDouble) As Double
-            Return Distance(p, PointAt(a, b, Projection(p, a, b)))
-        End Function
-
-        Private Shared Function Distance(ByVal p As PointDouble, ByVal q As PointDouble) As Double
-            Return ComponentMath.CalcDistance(p, q)
         End Function
     End Class
 End Namespace
