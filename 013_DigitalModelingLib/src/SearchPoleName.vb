@@ -43,9 +43,17 @@ Public Class SearchPoleName
     End Sub
 
     Private Sub SearchAndReplaceForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        Init()
+    End Sub
+
+    ''' <summary>
+    ''' The table windows of 069 (as SearchAndReplaceForm) hand in their grid and call it before Show; Load calls it
+    ''' too, and a window already set up (type set) is left as it is.
+    ''' </summary>
+    Public Sub Init()
         ' gridViewControl must be set before the form loads. Otherwise no handler is attached and
         ' the search button does nothing.
-        If gridViewControl Is Nothing Then
+        If gridViewControl Is Nothing OrElse type <> 0 Then
             Return
         End If
 
