@@ -129,7 +129,50 @@ Public Enum EnumButtonType
     PickBoxWall = PickBox '069 WallSetForm: convert in picked boxes
     UpDateDataState = FormClose '069 WallSetForm closes
     CRWS = ZH '069 WallDisConfirmation: make the walls of the chosen thicknesses
+    ZF = TiQuZF '069 ZJForm (桩基转化): pick the layers of the pile labels
+    ZL = TiQuZL '069 ZJForm: pick the layers of the pile outlines
+    SignalDel = DelOne '069 ZJForm: drop the chosen layer
+    AllDel = DelAll '069 ZJForm: drop all layers of the list
+    AllChangeZJ = ZH '069 ZJForm: convert (一键转化)
+    SelectChangZJ = PickBox '069 ZJForm: convert in picked boxes
+    PointChangZJ = PickPoint '069 ZJForm: convert at picked points
+    closeUI = FormClose '069 ZJForm closes
+    delListBox = DelOne '069 GirderChangleForm (梁转化): drop the chosen layer
+    delAllListBox = DelAll '069 GirderChangleForm: drop all layers of the list
+    comparison = ZH '069 GirderChangleForm: convert (一键转化)
+    SelectChange = PickBox '069 GirderChangleForm: convert in picked boxes
+    WindowClose = FormClose '069 GirderChangleForm closes
+    Button1 = TiQuZF '069 JCLForm (基础梁转化): pick the layers of the labels
+    Button2 = TiQuZL '069 JCLForm: pick the layers of the beam lines
+    Button7 = DelOne '069 JCLForm: drop the chosen layer
+    Button8 = DelAll '069 JCLForm: drop all layers of the list
+    Button11 = ZH '069 JCLForm: convert (一键转化)
+    Button12 = FormClose '069 JCLForm closes
+    Button13 = PickBox '069 JCLForm: convert in picked boxes
+    按钮_提取柱标注图层 = TiQuZF '069 PoleForm (柱转化): pick the layers of the column labels
+    按钮_提取柱边线图层 = TiQuZL '069 PoleForm: pick the layers of the column outlines
+    按钮_删除提取图层 = DelOne '069 PoleForm: drop the chosen layer
+    按钮_删除所有提取图层 = DelAll '069 PoleForm: drop all layers of the list
+    按钮_一键转化柱 = ZH '069 PoleForm: convert (一键转化)
+    按钮_框选转化柱 = PickBox '069 PoleForm: convert in picked boxes
+    按钮_点选转化柱 = PickPoint '069 PoleForm: convert at picked points
+    按钮_关闭转化柱 = FormClose '069 PoleForm closes
+    GetBZ = TiQuZF '069 DLJForm (独立基础转化): pick the layers of the footing labels
+    GetBX = TiQuZL '069 DLJForm: pick the layers of the footing outlines
+    DelBzOne = DelOne '069 DLJForm: drop the chosen layer
+    DelBzAll = DelAll '069 DLJForm: drop all layers of the list
+    YJTaohui = ZH '069 DLJForm: convert (一键转化)
+    BoxChangeModel = PickBox '069 DLJForm: convert in picked boxes
+    DlgSinglePick = PickPoint '069 DLJForm: convert at picked points
+    CloseDlg = FormClose '069 DLJForm closes
     ' (a new action added below these aliases needs an explicit value after InspectList's)
+    getMCDSign = TiQuZF '069 ChangleMCDForm (门窗洞转化): pick the layers of the door/window labels
+    getMCDLines = TiQuZL '069 ChangleMCDForm: pick the layers of the door/window outlines
+    deleteOneLayer = DelOne '069 ChangleMCDForm: drop the chosen layer
+    deleteAllLayer = DelAll '069 ChangleMCDForm: drop all layers of the list
+    changeMCD = ZH '069 ChangleMCDForm: convert (一键转化)
+    changeMCDBySelect = PickBox '069 ChangleMCDForm: convert in picked boxes
+    closedFormUi = FormClose '069 ChangleMCDForm closes
 End Enum
 
 ''' <summary>
@@ -161,6 +204,20 @@ Public Enum FormType
     AxisChangeForm = AxisFrom '069 AxisChangeCmd: axis conversion (AxisFrom)
     DoorAndWindowForm = TableForm '069 the table commands: 独立基础表 (DLJCTableChangeFrm), door/window, beam and column tables (TableChangeForm)
     Wall = WallSetForm '069 WallSetForm (墙转化) records itself under this name
+    PileChange = ZJForm '069 ZJChangeCmd (桩基转化)
+    DoorChange = MCDForm '069 DoorChangeCmd: door/window conversion (ChangleMCDForm)
+    MCD = MCDForm '069 ChangleMCDForm records itself again under this name when the table window hands back
+    TABLE = TableForm '069 ChangleMCDForm: the table window (TableChangeForm) it opens
+    GirderChange = GirderForm '069 GirderChangeCmd: beam conversion (GirderChangleForm)
+    ModelChange = GirderForm '069 GirderChangleForm back from its beam table (SetCache)
+    TableChange = TableForm '069 GirderChangleForm: its beam table (TableChangeForm)
+    JCLCForm = JCLForm '069 JCLChangeCmd: foundation beam conversion (JCLForm)
+    PoleChange = PoleForm '069 PoleChangeCmd: column conversion (PoleForm)
+    柱表 = TableForm '069 PoleForm: the column table (TableChangeForm) opened from the column conversion
+    空 = -1 '069 PoleForm takes the handler back from the column table: no window kind recorded (-1: chosen here)
+    DLJCForm = DLJForm '069 DLJCChangeCmd: isolated foundation conversion (DLJForm)
+    独立基础转化 = DLJForm '069 DLJForm records itself under this name when its table window closes
+    独立基础转化表 = TableForm '069 DLJForm's table window (DLJCTableChangeFrm), opened from 识别基础表
 End Enum
 
 Public Structure AxesArcType

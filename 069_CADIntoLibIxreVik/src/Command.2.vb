@@ -1,6 +1,5 @@
-' The rest of Command.vb, moved here unchanged so that it builds while Command.vb stays out: the commands of the concrete
-' wall table, the check list, the parking, lane and area forms and the room conversion. Command.vb keeps the structure
-' conversions.
+' The rest of Command.vb, moved here unchanged: the commands of the concrete wall table, the check list, the parking, lane
+' and area forms and the room conversion. The structure conversions stand in Command.Pile/Door/Girder/Pole/Wall.vb.
 Imports Autodesk.Revit
 Imports Autodesk.Revit.DB
 Imports Autodesk.Revit.UI

@@ -1,5 +1,4 @@
-' PoleChangeCmd (柱转化), moved here whole from Command.vb so that it builds as soon as its form does; Command.vb keeps
-' the other structure conversions.
+' PoleChangeCmd (柱转化), moved here whole from Command.vb (whose commands now stand each in a Command.*.vb).
 Imports Autodesk.Revit
 Imports Autodesk.Revit.DB
 Imports Autodesk.Revit.UI

@@ -1,4 +1,4 @@
-' WallChangleCmd, moved here unchanged from Command.vb so that it builds while Command.vb stays out (as Command.2.vb was made).
+' WallChangleCmd, moved here unchanged from Command.vb (whose commands now stand each in a Command.*.vb).
 Imports Autodesk.Revit
 Imports Autodesk.Revit.DB
 Imports Autodesk.Revit.UI

@@ -174,14 +174,17 @@ Public Class DLJCTableChangeFrm
                 Continue For
             End If
             Dim col As Collection = xtable(index.ToString)
-            Dim arr(maxColumn) As Object
+            ' One value per grid column (0 to maxColumn - 1): a workaround for this runtime (Mono), where a longer row
+            ' gets cells beyond the columns; .NET ignores the extra value.
+            Dim arr(maxColumn - 1) As Object
             ' Numbering continues from the rows already in the grid, so an appended pick carries
             ' on the sequence.
             arr(0) = (grddestData.Rows.Count + 1).ToString
             arr(1) = "自动判断阶形"
             For j As Integer = 1 To col.Count
-                ' Each cell's text goes to the array slot given by its ColumnIndex.
-                arr(CType(col.Item(j), Cell).ColumnIndex) = CType(col.Item(j), Cell).Text
+                ' ColumnIndex counts the table's columns from 1, and they follow the two fixed columns:
+                ' table column 1 goes to grid column 2.
+                arr(CType(col.Item(j), Cell).ColumnIndex + 1) = CType(col.Item(j), Cell).Text
             Next
             grddestData.Rows.Add(arr)
         Next

@@ -4,7 +4,7 @@
 ' whose family or type name holds one of the key words the window gives (by default "缝").
 Imports Autodesk.Revit.DB
 
-Public Class FilteredClass(Of T)
+Partial Public Class FilteredClass(Of T)
 
     ''' <summary>The structural-framing types of the active model whose family name or type name contains one of the
     ''' key words.</summary>

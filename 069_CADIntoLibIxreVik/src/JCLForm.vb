@@ -158,7 +158,7 @@ Public Class JCLForm
             beforeNameStr = tNameBefore.Text
         End If
         girderchange.beforeNameStr = beforeNameStr
-        girderchange.maxWidth = CInt(tbMinWidth.Text)
+        girderchange.minWidth = CInt(tbMinWidth.Text)
         girderchange.maxWidth = CInt(tbMaxWidth.Text)
         girderchange.mReFailList = mReFailList
         ' cbLevel must have a selection whose index lines up with LevelList.
@@ -230,7 +230,7 @@ Public Class JCLForm
     ''' <summary>
     ''' A box with a diagonal under 1 is ignored silently, and PickedBox keeps its previous value.
     ''' </summary>
-    Public Sub PickBoxChange(ByVal pickBox As Selection.PickedBox) Implements BaseFormInterFace.PickBoxChange
+    Public Sub PickBoxChange(ByVal pickBox As Autodesk.Revit.UI.Selection.PickedBox) Implements BaseFormInterFace.PickBoxChange
         If BaseComponet.CalcDistance(pickBox.Max, pickBox.Min) < 1 Then Exit Sub
         Me.PickedBox = pickBox
         If Me.ListZL.Items.Count = 0 Then

@@ -391,7 +391,7 @@ Public Class GirderChangleClass
             End If
             Dim width As Integer = girder.lbz.width '获得梁宽度
             Dim height As Integer = girder.lbz.higth '获得梁高度
-            Dim arcPs As New GraphicsMathLib.ArcShape
+            Dim arcPs As New Func.ArcShape
             arcPs.EndAngle = girder.endAng
             arcPs.StartAngle = girder.startang
             arcPs.Radius = girder.radius
@@ -434,11 +434,11 @@ Public Class GirderChangleClass
         '找梁类型图元
         If Not isJCL Then
             If type Is Nothing Then
-                type = RevitLibIxreVik.CreateDetailElement.NewBeamType(PubModule.m_doc, "CX矩形梁", Name, Width / 304.8, Height / 304.8, False)
+                type = ComponentFunctionLib.GeometryClass.NewBeamType(PubModule.m_doc, "CX矩形梁", Name, Width / 304.8, Height / 304.8, False)
             End If
         Else
             If type Is Nothing Then
-                type = RevitLibIxreVik.CreateDetailElement.NewBeamType(PubModule.m_doc, "CX基础梁", Name, Width / 304.8, Height / 304.8, False)
+                type = ComponentFunctionLib.GeometryClass.NewBeamType(PubModule.m_doc, "CX基础梁", Name, Width / 304.8, Height / 304.8, False)
             End If
             If type Is Nothing Then Return Nothing
         End If
@@ -447,16 +447,16 @@ Public Class GirderChangleClass
         Dim girderElementid As ElementId = Nothing '构件ElementId
         For Each value In GirderPsCol
             Dim crv As Curve = Nothing
-            If TypeOf value Is GraphicsMathLib.LineShape Then '获得直线
-                Dim pt1 As CadLib.PointDouble = CType(value, GraphicsMathLib.LineShape).Pt1
-                Dim pt2 As CadLib.PointDouble = CType(value, GraphicsMathLib.LineShape).pt2
+            If TypeOf value Is Func.LineShape Then '获得直线
+                Dim pt1 As CadLib.PointDouble = CType(value, Func.LineShape).Pt1
+                Dim pt2 As CadLib.PointDouble = CType(value, Func.LineShape).pt2
                 ' Drawing coordinates are in mm and Revit works in feet, 304.8 mm to the foot. Z
                 ' is the elevation of the level in use.
                 Dim pst1 As New XYZ(pt1.X / 304.8, pt1.Y / 304.8, elevation)
                 Dim pst2 As New XYZ(pt2.X / 304.8, pt2.Y / 304.8, elevation)
                 crv = Line.CreateBound(pst1, pst2)
-            ElseIf TypeOf value Is GraphicsMathLib.ArcShape Then '获得圆弧
-                Dim newArc As GraphicsMathLib.ArcShape = CType(value, GraphicsMathLib.ArcShape)
+            ElseIf TypeOf value Is Func.ArcShape Then '获得圆弧
+                Dim newArc As Func.ArcShape = CType(value, Func.ArcShape)
                 Dim tempOriginPt As CadLib.PointDouble = newArc.OriginPt
                 Dim originPt As New XYZ(newArc.OriginPt.X / 304.8, newArc.OriginPt.Y / 304.8, elevation)
                 Dim Radius As Double = newArc.Radius / 304.8
@@ -569,7 +569,7 @@ Public Class GirderChangleClass
             GraphicsMathLib.ComponentMath.MoveByCross(outpts(0), outpts(1), CInt(width / 2), outpts(2))
             GraphicsMathLib.ComponentMath.MoveByCross(outpts(2), outpts(3), CInt(width / 2), outpts(0))
             ComponentLib.OrderClass.PtOrder(outpts, 2)
-            Dim lineObj As New GraphicsMathLib.LineShape
+            Dim lineObj As New Func.LineShape
             lineObj.Pt1 = outpts(0)
             lineObj.pt2 = outpts(3)
             GirderPsCol.Add(lineObj)
@@ -577,7 +577,7 @@ Public Class GirderChangleClass
             Dim beg As CadLib.PointDouble = Nothing
             Dim [end] As CadLib.PointDouble = Nothing
             girder.CenterLine.GetBegEndPoint(beg, [end])
-            Dim lineObj As New GraphicsMathLib.LineShape
+            Dim lineObj As New Func.LineShape
             lineObj.Pt1 = beg
             lineObj.pt2 = [end]
             GirderPsCol.Add(lineObj)

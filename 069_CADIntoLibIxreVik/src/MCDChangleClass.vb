@@ -394,7 +394,7 @@ Public Class MCDChangleClass
         Dim begPt As CadLib.PointDouble = Nothing
         Dim endPt As CadLib.PointDouble = Nothing
         cmd.Obj.GetBegEndPoint(begPt, endPt)
-        Dim insertPt = RebarChange.CADCommGraphyClass.GetLineCenterPoint(begPt, endPt)
+        Dim insertPt = CADComponentMath.GetCenterPtByLine(begPt, endPt)
         cmd.HostObj.GetBegEndPoint(begPt, endPt)
         ' The insertion point is the midpoint of the opening line, projected onto the wall centre
         ' line so that the instance sits inside its host.
@@ -512,7 +512,7 @@ Public Class MCDChangleClass
         End If
 
 
-        Dim insertPt = RebarChange.CADCommGraphyClass.GetLineCenterPoint(cmd.MCDCenterLine.Pt1, cmd.MCDCenterLine.Pt2)
+        Dim insertPt = CADComponentMath.GetCenterPtByLine(cmd.MCDCenterLine.Pt1, cmd.MCDCenterLine.Pt2)
         insertPt = ComponentMath.NormalLineInterSect(insertPt, cmd.WallCenterLine.Pt1, cmd.WallCenterLine.Pt2)
 
         Dim type As FamilySymbol = Nothing
@@ -626,7 +626,7 @@ Public Class MCDChangleClass
 
             Dim pt1 = ComponentMath.NormalLineInterSect(pt2, line.Pt1, line.Pt2)
             Dim ptCenter = ComponentMath.NormalLineInterSect( _
-                RebarChange.CADCommGraphyClass.GetLineCenterPoint(ptBer, pt2), line.Pt1, line.Pt2)
+                CADComponentMath.GetCenterPtByLine(ptBer, pt2), line.Pt1, line.Pt2)
 
             If Not (ComponentMath.IsBreakLine(line.Pt1, line.Pt2, ptCenter) OrElse _
                     ComponentMath.IsBreakLine(line.Pt1, line.Pt2, pt0) OrElse
@@ -745,7 +745,7 @@ Public Class MCDChangleClass
             wallWidth = wallWidth + 4
 
             Dim GraphyPs1() As CadLib.PointDouble = Nothing, GraphyPs2() As CadLib.PointDouble = Nothing
-            FuncIxreVik.GraphySizeClass.GetGirderPs(wallline.Pt1, wallline.Pt2, CInt(wallWidth / 2), GraphyPs1, GraphyPs2)
+            Func.GraphySizeClass.GetGirderPs(wallline.Pt1, wallline.Pt2, CInt(wallWidth / 2), GraphyPs1, GraphyPs2)
             Dim wallGraphy = GraphicsMathLib.LayerObjectClass.ConstructGraphy(GraphyPs2)
             Dim result As Boolean = GraphicsMathLib.LayerObjectClass.IsVisible(wallGraphy, pt2) And GraphicsMathLib.LayerObjectClass.IsVisible(wallGraphy, pt1)
             If result Then

@@ -1250,13 +1250,13 @@ Public Class MCDLogicServe
     ''' <returns></returns>
     Private Function IsTowSectHaveSamePoint(pt1 As PointDouble, pt2 As PointDouble, lept1 As PointDouble, lept2 As PointDouble) As Boolean
         ' True when any endpoint of one segment meets any endpoint of the other within 1.
-        If CADComponentMath.IsSamePoint(pt1, lept1, 1) Then
+        If GraphicsMathLib.ComponentMath.IsSamePoint(pt1, lept1, 1) Then
             Return True
-        ElseIf CADComponentMath.IsSamePoint(pt1, lept2, 1) Then
+        ElseIf GraphicsMathLib.ComponentMath.IsSamePoint(pt1, lept2, 1) Then
             Return True
-        ElseIf CADComponentMath.IsSamePoint(pt2, lept1, 1) Then
+        ElseIf GraphicsMathLib.ComponentMath.IsSamePoint(pt2, lept1, 1) Then
             Return True
-        ElseIf CADComponentMath.IsSamePoint(pt2, lept2, 1) Then
+        ElseIf GraphicsMathLib.ComponentMath.IsSamePoint(pt2, lept2, 1) Then
             Return True
         Else
 

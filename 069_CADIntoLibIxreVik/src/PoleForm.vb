@@ -236,7 +236,7 @@ Public Class PoleForm
     Private Function GetPoleSortInfo() As Dictionary(Of String, String())
         Dim result As Dictionary(Of String, String()) = New Dictionary(Of String, String())
         Dim Strs As String()
-        Strs = Me.txtBSF.Text.Split(",", "，", "、")
+        Strs = Me.txtBSF.Text.Split(","c, "，"c, "、"c)
         If Strs IsNot Nothing Then
             result.Add("框架柱", Strs)
         End If

@@ -1143,7 +1143,7 @@ Public Class RevitCPUClass
     ''' <param name="TopClip"></param>
     ''' <param name="Offset"></param>
     ''' <param name="Depth"></param>
-    Public Shared Sub SetViewPlanAndDepthPlane(style As Integer, TopClip As Double, Offset As Double, Depth As Double)
+    Public Shared Sub SetViewPlanAndDepthPlane(style As Integer, TopClip As Double, Offset As Double, Optional Depth As Double = 0)
         Dim curView As View = m_doc.ActiveView
         If Not curView.Parameter(BuiltInParameter.VIEW_DETAIL_LEVEL).IsReadOnly Then
             curView.Parameter(BuiltInParameter.VIEW_DETAIL_LEVEL).Set(style)

@@ -823,11 +823,11 @@ Public Class TableChangeForm
             col = New Collection
             For i As Integer = 0 To grddestData.Columns.Count - 1
                 If grddestData.Columns(i).HeaderText.Contains("尺寸") Then
-                    col.Add(i, grddestData.Columns(i).HeaderText)
+                    col.Add(i, "尺寸")
                     col.Add(i, "宽")
                     col.Add(i, "高")
                 Else
-                    col.Add(i, grddestData.Columns(i).HeaderText)
+                    col.Add(i, grddestData.Columns(i).HeaderText.Replace("(mm)", ""))
                 End If
             Next
 
@@ -906,6 +906,7 @@ Public Class TableChangeForm
 
             Next
 
+            numRow = 0
             For i As Integer = 0 To Me.grdSrcData.Rows.Count - 2
                 Dim bFirstValue As Boolean = True
                 If Not IsNeedRow(Me.grdSrcData.Rows(i), selectColkeyIndexcol) Then Continue For
@@ -913,7 +914,7 @@ Public Class TableChangeForm
                     Dim columnindex As Integer = selectColkeyIndexcol(j)
                     Dim value As String = grdSrcData.Columns(columnindex).HeaderText
                     If Not col.Contains(value) Then Continue For
-                    If value = "门窗洞底高(mm)" Then
+                    If value = "门窗洞底高" Then
                         Dim ss As Object = grdSrcData.Rows(i).Cells(selectColkeyIndexcol(j)).Value
                         If ss Is Nothing Then
                             If grddestData.Rows(numRow).Cells(col("构件类型")).Value.ToString = "门" Then
@@ -927,6 +928,7 @@ Public Class TableChangeForm
                         End If
                     End If
                 Next
+                numRow += 1
             Next
 
         ElseIf ComboBoxLX.Text.Contains("梁表") Then

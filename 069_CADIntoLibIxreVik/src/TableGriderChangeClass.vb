@@ -132,7 +132,7 @@ Public Class TableGriderChangeClass
 			' "300×600" gives 0.984 by 1.969 ft.
 			Dim widht As Double = CDbl(stl(0)) / 304.8
 			Dim height As Double = CDbl(stl(1)) / 304.8
-			Dim newType As FamilySymbol = CreateDetailElement.NewBeamType(m_doc, "CX矩形梁", name, widht, height, False)
+			Dim newType As FamilySymbol = ComponentFunctionLib.GeometryClass.NewBeamType(m_doc, "CX矩形梁", name, widht, height, False)
 			If newType Is Nothing Then
 				Return False
 			End If

@@ -169,7 +169,7 @@ Public Class TablePoleChangeClass
 		' Millimetres to feet: 900 / 304.8 ≈ 2.953 ft.
 		Dim width As Double = CDbl(strArr(0)) / 304.8
 		Dim height As Double = CDbl(strArr(1)) / 304.8
-		Dim curType As FamilySymbol = NewColumnType_JX(m_doc, "CX矩形柱", typeName, width, height, False)
+		Dim curType As FamilySymbol = ComponentFunctionLib.GeometryClass.NewColumnType_JX(m_doc, "CX矩形柱", typeName, width, height, False)
 		If curType Is Nothing Then
 			Return False
 		End If

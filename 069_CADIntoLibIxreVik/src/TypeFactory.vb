@@ -55,7 +55,7 @@ Public Class TypeFactory
         Dim suffix As String = "(" & 0 & "x" & 0 & ")"
         ' VB Collection indices start at 1, so Item(1) is the first conduit type and serves as the
         ' source for the copy.
-        RevitLibIxreVik.CreateDetailElement.ElementTypeDuplicate(col, col.Item(1), newType, newName, 1, suffix)
+        RevitCPUClass.ElementTypeDuplicate(col, col.Item(1), newType, newName, 1, suffix)
 
         Return newType
 
@@ -97,7 +97,7 @@ Public Class TypeFactory
         Dim newInstance As FamilySymbol = Nothing
         Dim newTypeName As String = TypeName
         If bAddSuffix Then
-            CreateDetailElement.ElementTypeDuplicate(FamSymbols, Nothing, newInstance, TypeName, 1, "")
+            RevitCPUClass.ElementTypeDuplicate(FamSymbols, Nothing, newInstance, TypeName, 1, "")
         Else
             '当不加后缀时，如果已经存在相应的类型就直接返回
             If FamSymbols.Contains(newTypeName) Then
@@ -208,7 +208,7 @@ Public Class TypeFactory
 
         newName = TypeName & suffix
         If bAddSuffix Then
-            CreateDetailElement.ElementTypeDuplicate(FamSymbols, Nothing, newInstance, TypeName, 1, suffix)
+            RevitCPUClass.ElementTypeDuplicate(FamSymbols, Nothing, newInstance, TypeName, 1, suffix)
         Else
             ' '判断包含不包含
             If FamSymbols.Contains(newName) = True Then
@@ -249,7 +249,7 @@ Public Class TypeFactory
         ' Placed as UnknownFraming on the given level, then rotated by angle about pt.
         newInstance = m_doc.Create.NewFamilyInstance(pt, type, level, Autodesk.Revit.DB.Structure.StructuralType.UnknownFraming)
         If newInstance IsNot Nothing Then
-            RevitGeometryLib.GeometryOperation.RotateElement(m_doc, newInstance, angle, pt)
+            ComponentFunctionLib.GeometryClass.RotateElement(m_doc, newInstance, angle, pt)
         End If
         Return newInstance
 

@@ -16,8 +16,6 @@ Namespace Global.RebarChange
         Private graphyObjList As List(Of GraphicsBlock)
         ''' <summary>The column marks a label starts with.</summary>
         Private keys As List(Of String)
-        ''' <summary>Whether columns with no label are kept (they are named by the conversion).</summary>
-        Private isChange As Boolean
 
         Private Shared ReadOnly sizeRegex As New Regex("(\d+)\s*(×|X|x|\*)\s*(\d+)")
 
@@ -27,8 +25,8 @@ Namespace Global.RebarChange
             Me.bzLineList = bzLineList
             Me.graphyObjList = graphyObjList
             Me.keys = keys
-            Me.isChange = isChange
-            ' defName (the name the form gives unlabelled columns) is the conversion's (ComPoleChangeClass) to use
+            ' isChange (make columns with no label) and defName (their name) are the conversion's (ComPoleChangeClass) to
+            ' use: the pile and footing windows pass False here and give theirs to the conversion
         End Sub
 
         ''' <summary>
@@ -39,7 +37,7 @@ Namespace Global.RebarChange
             Dim poles As New List(Of pole)
             For Each area As GraphicsBlock In CADCommGraphyClass.GetCloseGraphy(graphyObjList, False)
                 If Not ComponentMath.IsPtDblNothing(pickPoint) AndAlso Not Global.GraphicsMathLib.OverlayClass.IsPointInGraphy(area, pickPoint) Then Continue For
-                poles.Add(New pole With {.graphyObj = area})
+                poles.Add(New pole With {.graphyObj = AsCircle(area)})
             Next
             If poles.Count = 0 Then Return
 
@@ -56,9 +54,9 @@ Namespace Global.RebarChange
             Next
 
             For Each p As pole In poles
-                If p.zBzStr Is Nothing Then
-                    If Not isChange Then Continue For
-                Else
+                ' an unlabelled column is kept too: whether it is made, and under which name, is the conversion's choice
+                ' (ComPoleChangeClass: IsZHNOName and the default name), where the pile and footing windows give theirs
+                If p.zBzStr IsNot Nothing Then
                     bzTextList.Remove(p.zBzStr)
                     Dim size As Match = sizeRegex.Match(p.zBzStr.TextStr)
                     If size.Success Then
@@ -69,6 +67,26 @@ Namespace Global.RebarChange
                 polesDataList.Add(p)
             Next
         End Sub
+
+        ''' <summary>
+        ''' A round outline (arcs of one circle close it) as that circle (EllipseBlock), which the conversion places as a
+        ''' round column or pile (ComPoleChangeClass.DrawCirclePole) and measures by its box (ComPoleClass); any other
+        ''' outline as it is.
+        ''' </summary>
+        Private Shared Function AsCircle(ByVal area As GraphicsBlock) As GraphicsBlock
+            Dim union As UnionBlock = TryCast(area, UnionBlock)
+            If union Is Nothing OrElse union.data.Count = 0 Then Return area
+            Dim first As MBRDoubleVar = Nothing
+            For Each g As Object In union.data
+                If Not TypeOf g Is ArcBlock Then Return area
+                Dim box As MBRDoubleVar = CType(g, ArcBlock).DblMbr
+                If first Is Nothing Then first = box
+                ' the same box within 1 (chosen here)
+                If Math.Abs(box.XMin - first.XMin) > 1 OrElse Math.Abs(box.YMin - first.YMin) > 1 OrElse
+                   Math.Abs(box.XMax - first.XMax) > 1 OrElse Math.Abs(box.YMax - first.YMax) > 1 Then Return area
+            Next
+            Return LayerObjectClass.ConstructGraphy(ComponentMath.GetOriginPtByMbr(first), ComponentMath.GetRadiusByMbr(first))
+        End Function
 
         Private Function IsPoleName(ByVal str As String) As Boolean
             If String.IsNullOrWhiteSpace(str) Then Return False
@@ -118,21 +136,21 @@ Namespace Global.RebarChange
             Return best
         End Function
 
-        Private Shared Function TextMiddle(ByVal text As TextObjectBlock) As PointDouble
+        Friend Shared Function TextMiddle(ByVal text As TextObjectBlock) As PointDouble
             Dim box As MBRDoubleVar = text.DblMbr
             If box IsNot Nothing AndAlso box.XMax > box.XMin Then Return ComponentMath.GetOriginPtByMbr(box)
             Return New PointDouble(text.X, text.Y)
         End Function
 
         ''' <summary>How far the point lies from the label: from its box, or from its insertion point when it has none.</summary>
-        Private Shared Function TextDistance(ByVal text As TextObjectBlock, ByVal pt As PointDouble) As Double
+        Friend Shared Function TextDistance(ByVal text As TextObjectBlock, ByVal pt As PointDouble) As Double
             Dim box As MBRDoubleVar = text.DblMbr
             If box IsNot Nothing AndAlso box.XMax > box.XMin Then Return BoxDistance(box, pt)
             Return ComponentMath.CalcDistance(pt, New PointDouble(text.X, text.Y))
         End Function
 
         ''' <summary>How far the point lies from the box (0 inside it).</summary>
-        Private Shared Function BoxDistance(ByVal box As MBRDoubleVar, ByVal pt As PointDouble) As Double
+        Friend Shared Function BoxDistance(ByVal box As MBRDoubleVar, ByVal pt As PointDouble) As Double
             If box Is Nothing OrElse box.XMax < box.XMin Then Return Double.MaxValue
             Dim dx As Double = Math.Max(0, Math.Max(box.XMin - pt.X, pt.X - box.XMax))
             Dim dy As Double = Math.Max(0, Math.Max(box.YMin - pt.Y, pt.Y - box.YMax))

@@ -40,17 +40,44 @@ Namespace Global.RebarChange
             ONLYCHAR
             ''' <summary>a name (069 WallSetForm's name prefix): anything but \ : { } [ ] | ; &lt; &gt; ? ` ~</summary>
             NameString
+            ''' <summary>a level offset in metres (069 ZJForm's 指定桩基标高): digits, "." and "-"</summary>
+            decimals
+            ''' <summary>a whole number (069 ZJForm's pile length and perimeter/area bounds): digits</summary>
+            [Integer]
+            ''' <summary>a name (069 ZJForm's name prefix and pile name): as NameString</summary>
+            character
+            ''' <summary>a length (069 GirderChangleForm's 最大距离): digits and "."</summary>
+            JustDouble
+            ''' <summary>a width (069 GirderChangleForm's 最小宽度, 最大宽度): digits and "."</summary>
+            Calculation
+            ''' <summary>a name (069 GirderChangleForm's 默认名称): as NameString</summary>
+            Name
+            ''' <summary>a length or width (069 JCLForm): digits and "."</summary>
+            FloatInput
+            ''' <summary>a name or name prefix (069 JCLForm): as NameString</summary>
+            StringInput
+            ''' <summary>a size, perimeter or area without a sign (069 PoleForm's limits): digits and "."</summary>
+            数字无符号
+            ''' <summary>a name or a list of names (069 PoleForm's column name, name prefix and label keys "KZ,LZ"): letters,
+            ''' digits, "-" and the separators ",", "，" and "、"</summary>
+            横线隔开
+            ''' <summary>a size, thickness or perimeter (069 DLJForm): digits</summary>
+            OnlyNumAndBs
+            ''' <summary>an elevation offset above or below (069 DLJForm): digits and "-"</summary>
+            OnlyNumAndMinusAndBs
+            ''' <summary>a name or name prefix (069 DLJForm): English letters and digits</summary>
+            OnlyInputEnglishAndNumAndBs
         End Enum
 
         ''' <summary>Drops the typed key (e.Handled) unless it fits the kind of input.</summary>
         Public Shared Sub InputTextlimited(ByVal e As System.Windows.Forms.KeyPressEventArgs, ByVal type As InputType)
             If Char.IsControl(e.KeyChar) OrElse Char.IsDigit(e.KeyChar) Then Exit Sub
             Select Case type
-                Case InputType.Double
+                Case InputType.Double, InputType.decimals
                     e.Handled = e.KeyChar <> "."c AndAlso e.KeyChar <> "-"c
-                Case InputType.holeDepth, InputType.NumberInput
+                Case InputType.holeDepth, InputType.NumberInput, InputType.OnlyNumAndMinusAndBs
                     e.Handled = e.KeyChar <> "-"c
-                Case InputType.两位小数, InputType.NumberDecimal
+                Case InputType.两位小数, InputType.NumberDecimal, InputType.JustDouble, InputType.Calculation, InputType.FloatInput, InputType.数字无符号
                     e.Handled = e.KeyChar <> "."c
                 Case InputType.FushChar
                     e.Handled = ".,，、 ".IndexOf(e.KeyChar) < 0
@@ -60,8 +87,12 @@ Namespace Global.RebarChange
                     e.Handled = Not Char.IsLetter(e.KeyChar) AndAlso ",，、".IndexOf(e.KeyChar) < 0
                 Case InputType.Size
                     e.Handled = "xX*.".IndexOf(e.KeyChar) < 0
-                Case InputType.NameString
+                Case InputType.横线隔开
+                    e.Handled = Not Char.IsLetter(e.KeyChar) AndAlso "-,，、".IndexOf(e.KeyChar) < 0
+                Case InputType.NameString, InputType.character, InputType.Name, InputType.StringInput
                     e.Handled = "\:{}[]|;<>?`~".IndexOf(e.KeyChar) >= 0
+                Case InputType.OnlyInputEnglishAndNumAndBs
+                    e.Handled = Not ((e.KeyChar >= "a"c AndAlso e.KeyChar <= "z"c) OrElse (e.KeyChar >= "A"c AndAlso e.KeyChar <= "Z"c))
                 Case Else
                     e.Handled = True
             End Select

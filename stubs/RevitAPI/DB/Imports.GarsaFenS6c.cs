@@ -23,7 +23,7 @@ namespace Autodesk.Revit.DB
         {
             var category = Category.NewSub(null, FilePath.Substring(System.Math.Max(FilePath.LastIndexOf('/'), FilePath.LastIndexOf('\\')) + 1));
             foreach (var layer in Drawing().Select(g => (Document.GetElement(g.GraphicsStyleId) as GraphicsStyle)?.GraphicsStyleCategory?.Name)
-                                           .Where(n => n != null).Distinct())
+                                           .Where(n => n != null).Concat(TextLayers()).Distinct())
                 category.SubCategories.Items[layer] = Category.NewSub(category, layer);
             return category;
         }
