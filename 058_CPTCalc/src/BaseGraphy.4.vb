@@ -379,11 +379,7 @@ Partial Public Class BaseGraphy
     End Function
 
     Public Function CTDbl(ByVal value As Double, ByVal ws As Integer) As String
-        If Not IsNumeric(value) Then Return ""
-        ' Rounding to 6 places first, away from zero, keeps float noise such as 2.4999999999 from
-        ' deciding the last shown digit.
-        value = Math.Round(value, 6, MidpointRounding.AwayFromZero)
-        Return ComponentMath.ClearXSLPart(value.ToString("f" & ws))
+        Return ComponentMath.CTDbl(value, ws)
     End Function
 
     Protected Sub SetPosValue(Optional ByVal OnePointDouble As Boolean = False)

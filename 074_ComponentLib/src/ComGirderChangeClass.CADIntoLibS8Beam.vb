@@ -556,7 +556,7 @@ Namespace Global.RebarChange
             UnitDir(e0, ux, uy)
             UnitDir(e1, vx, vy)
             If Math.Abs(ux * vy - uy * vx) > 0.0087 Then Return False
-            Return Math.Abs((e1.a.X - e0.a.X) * uy - (e1.a.Y - e0.a.Y) * ux) <= 1 AndAlso Math.Abs((e1.b.X - e0.a.X) * uy - (e1.b.Y - e0.a.Y) * ux) <= 1
+            Return Global.ComponentLib.CADComponentMath.IsOnTheSameLine(e0.a, e0.b, e1.a, e1.b, 1, Global.ComponentLib.CADComponentMath.OnTheSameLineType.ZhiXian)
         End Function
 #End Region
     End Class

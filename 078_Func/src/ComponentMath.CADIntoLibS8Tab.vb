@@ -1,6 +1,6 @@
 ' ComponentMath.CTDbl with a number of decimals: 069 CADIntoLibIxreVik's table window (TableChangeForm) keys the cells
-' of a table by their corners with it. Written from that caller with the rule of the same two-argument CTDbl that
-' 058's BaseGraphy holds (058 stands above this library, so it can't be called from here).
+' of a table by their corners with it. Written from that caller with the rule that 058's BaseGraphy held in its own
+' two-argument CTDbl, which now hands on to this one as its one-argument CTDbl does.
 
 Partial Public Class ComponentMath
     ''' <summary>
