@@ -32,12 +32,12 @@ Public Class ChangeHandler
         If ChangeElemTypeFrm.elemtype Is Nothing Then
             '再重新赋默认属性
             RevitLib.RevitDBOClass.ClearProperty(ChangeElemTypeFrm.elem)
-            Dim featurelist As Collection
+            Dim featurelist As ExtensibleStorage.Entity
             featurelist = RevitLib.RevitDBOClass.GetEntity(ChangeElemTypeFrm.m_ClassName, m_activeDoc)
             RevitLib.RevitDBOClass.AddProperty(ChangeElemTypeFrm.elem, featurelist)
         Else
             RevitLib.RevitDBOClass.ClearProperty(ChangeElemTypeFrm.elemtype)
-            Dim featurelist As Collection
+            Dim featurelist As ExtensibleStorage.Entity
             featurelist = RevitLib.RevitDBOClass.GetEntity(ChangeElemTypeFrm.m_ClassName, m_activeDoc)
             RevitLib.RevitDBOClass.AddProperty(ChangeElemTypeFrm.elemtype, featurelist)
             ChangeElemTypeFrm.RefreshAllData(ChangeElemTypeFrm.elemtype)

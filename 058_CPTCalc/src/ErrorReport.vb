@@ -16,7 +16,7 @@ Public Class ErrorReport
             Dim sFilePath As String = System.Reflection.Assembly.GetExecutingAssembly().Location
 
             ' The log file must sit in the same folder as this assembly.
-            sFilePath = sFilePath.Substring(0, sFilePath.LastIndexOf("\")) & "\发生错误的构件.txt"
+            sFilePath = sFilePath.Substring(0, sFilePath.LastIndexOfAny({"\"c, "/"c})) & "\发生错误的构件.txt"
 
             Dim fs As New System.IO.FileStream(sFilePath, System.IO.FileMode.Open, System.IO.FileAccess.Read)
             ' The file is read with the system ANSI code page, so it must be written in that
@@ -71,7 +71,7 @@ Public Class ErrorReport
 
         Catch exp As Exception
             Dim sFilePath As String = System.Reflection.Assembly.GetExecutingAssembly().Location
-            sFilePath = sFilePath.Substring(0, sFilePath.LastIndexOf("\")) & "\发生错误的构件.txt"
+            sFilePath = sFilePath.Substring(0, sFilePath.LastIndexOfAny({"\"c, "/"c})) & "\发生错误的构件.txt"
             ' A missing file is created here, and an existing one is truncated.
             System.IO.File.Create(sFilePath).Close()
         End Try

@@ -93,7 +93,6 @@ Module PubModule
     Public times As String = ""
     Public IsAutoShutDown As Boolean = False
     Public IsCompleteCalc As Boolean = False
-    Public ProCalForm As CalcComponent
     Public GirderLTTJParam As Collection
     Public sysPath As String = ""
     Public g_projectdb As SqlDB.DbClass
@@ -104,7 +103,6 @@ Module PubModule
     Public someCalcComponentCount As Double
     Public stageCalcComponentCount As Double
     Public someCalcErrorComponent As Collection    '部分构件计算时，记录在计算时出现的错误元素。
-    Public FrmSomeCalcError As SomeCalcErrorReport
     Public colIntersetElems As Collection
     Public curCalcRuleName As String
     Public curProvinceMTJZJCIndex As Integer
@@ -179,5 +177,4 @@ Module PubModule
 
     Public StudyCount As Integer = 2000
     Public StudySomeCount As Integer = 50
-    Public DicDocContent As Dictionary(Of Document, DocContent)     '记录文档条件
 End Module

@@ -36,7 +36,7 @@ Public Class SelectHandler
         ' A null result and an empty list both lead to creating a new type.
         If elems Is Nothing OrElse elems.Count = 0 Then
             '没有文字类型，创建一个新的
-            ChangeElemTypeFrm.WallMaterial = RevitLib.CreateDetailElement.NewTextNoteType(m_activeDoc, "3.5_国标_仿宋", -1, 0, False, 0.004938)
+            ChangeElemTypeFrm.WallMaterial = ComponentFunctionLib.GeometryClass.NewTextNoteType(m_activeDoc, "3.5_国标_仿宋", -1, 0, False, 0.004938)
 
             ' The property definitions are read from PubModule.m_doc, while the type is created
             ' and its values are written in m_activeDoc.
