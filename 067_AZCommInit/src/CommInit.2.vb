@@ -457,11 +457,9 @@ Public Class CommShared
     ''' <remarks></remarks>
     Private Function GetDocName(ByVal path As String) As String
         Dim docName As String = path.Substring(path.LastIndexOf("\") + 1)
-        ' Only a ".rvt" extension is stripped, case-insensitively, e.g. "D:\p\Plant.RVT" gives
-        ' "Plant".
-        If path.ToLower.LastIndexOf(".rvt") > -1 Then
-            If docName.Substring(docName.LastIndexOf("."), 4).ToLower = ".rvt" Then docName = docName.Substring(0, docName.LastIndexOf("."))
-        End If
+        ' The extension is stripped, e.g. "D:\p\Plant.rvt" gives "Plant", so that ExistDB copies the template to the
+        ' file that mProjetDB opens (the model path with its extension replaced by .sdf).
+        If docName.LastIndexOf("."c) > -1 Then docName = docName.Substring(0, docName.LastIndexOf("."c))
         Return docName
     End Function
 

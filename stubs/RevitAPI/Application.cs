@@ -25,10 +25,11 @@ namespace Autodesk.Revit.ApplicationServices
         public string VersionNumber { get; }
         public Autodesk.Revit.Creation.Application Create { get; }
 
-        /// <summary>Reads a model file (see ModelFile.cs for its format).</summary>
+        /// <summary>Reads a model file (see ModelFile.cs for its format). The document's PathName is the path in the
+        /// host's Windows form: on Linux its separators are '\' (which MONO_IOMAP=all opens).</summary>
         public Document OpenDocumentFile(string fileName)
         {
-            var doc = new Document(this, fileName);
+            var doc = new Document(this, System.IO.Path.DirectorySeparatorChar == '/' ? fileName.Replace('/', '\\') : fileName);
             if (string.Equals(System.IO.Path.GetExtension(fileName), ".rfa", StringComparison.OrdinalIgnoreCase)) doc.FamilyName = System.IO.Path.GetFileNameWithoutExtension(fileName);   // a family file opens as a family document
             ModelFile.Read(doc, fileName);
             if (doc.ProjectInformation == null) doc.Place(new ProjectInfo(), doc.NextId);
