@@ -47,7 +47,7 @@ Public Class AccreditTests
         ' The project set-up asks a fixed address named in the code for the newest version, once a session; no test
         ' calls it, so these run as a session where that has happened.
         GetType(CommInit).GetField("mIsUpdateInfo", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, False)
-        AzProjects.WriteTemplate("1.0.0.1")
+        AzProjects.UseShippedFiles()
     End Sub
 
     <OneTimeTearDown>
@@ -57,15 +57,15 @@ Public Class AccreditTests
         File.Delete(Path.Combine(lockDir, "TokenID.config"))
     End Sub
 
-    ''' <summary>Saves a one-level model as the given file in a folder of its own (the path written with a backslash,
-    ''' as the program builds it) and opens it in a new host session; the command data is that session's.</summary>
+    ''' <summary>Saves a one-level model as the given file in a folder of its own and opens it in a new host session;
+    ''' the command data is that session's.</summary>
     Private Shared Function Open(fileName As String) As ExternalCommandData
         Dim folder As String = Path.Combine(Path.GetTempPath(), "az-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(folder)
         Call <Model version="2019"><Level id="2" name="F1" elevation="0"/></Model>.Save(Path.Combine(folder, fileName))
         Dim app As New Application("2019")
         Dim ui As New UIApplication(app)
-        app.OpenDocumentFile(folder & "\" & fileName)
+        app.OpenDocumentFile(Path.Combine(folder, fileName))
         Return New ExternalCommandData(ui)
     End Function
 

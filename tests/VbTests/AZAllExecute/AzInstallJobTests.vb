@@ -11,8 +11,7 @@ Public Class AzInstallJobTests
     <OneTimeSetUp>
     Public Sub Session()
         ElteNexWindows.NoUpdateCheck()
-        AzProjects.WriteTemplate("1.0.0.1")
-        AzProjects.WriteConfig(ElteNexWindows.Config())
+        AzProjects.UseShippedFiles()
     End Sub
 
     <Test>

@@ -15,7 +15,7 @@ Public Class AzMepCommandTests
     <OneTimeSetUp>
     Public Sub Session()
         ElteNexWindows.NoUpdateCheck()
-        AzProjects.WriteTemplate("1.0.0.1")
+        AzProjects.UseShippedFiles()
         ' the configuration of ElteNexWindows with the property-name formats that 工程量参数 reads, and the
         ' properties that it offers (IsShow)
         Dim config = ElteNexWindows.Config()

@@ -18,8 +18,7 @@ Public Class AzRingAndCasingS6bTests
     <Test>
     Public Sub DrainRiserGetsACollarAtEachLevelAndAWaterproofCasingAtTheRoof()
         ElteNexWindows.NoUpdateCheck()
-        AzProjects.WriteTemplate("1.0.0.1")
-        AzProjects.WriteConfig(ElteNexWindows.Config())
+        AzProjects.UseShippedFiles()
         ' a drain riser through F1, F2 and the roof RF, and a supply riser beside it; the pipes carry the three shared
         ' parameters (the stand-in's binding gives the elements of a bound category none)
         Dim doc = AzProjects.OpenModel(<Model version="2019">

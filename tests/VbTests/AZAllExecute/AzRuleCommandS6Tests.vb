@@ -48,8 +48,7 @@ Public Class AzRuleCommandS6Tests
     <Test>
     Public Sub CalculationRuleSettingStoresTheEditedRulesOnOk()
         ElteNexWindows.NoUpdateCheck()
-        AzProjects.WriteTemplate("1.0.0.1")
-        AzProjects.WriteConfig(ElteNexWindows.Config())
+        AzProjects.UseShippedFiles()
         Dim doc = AzProjects.OpenModel(<Model version="2019"><Level id="2" name="F1" elevation="0"/></Model>, "CalcRules")
         Dim data As New ExternalCommandData(New UIApplication(doc.Application))
         Assert.That(CommInit.InitIncludeFuncAndProperty(data, New ElteNex.Init()), [Is].True)

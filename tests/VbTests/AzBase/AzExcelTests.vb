@@ -13,7 +13,7 @@ Imports RaldaZa.Az3D.Base
 <TestFixture>
 Public Class AzExcelTests
     Private Shared Function OpenProject(name As String) As Autodesk.Revit.DB.Document
-        AzProjects.WriteTemplate("1.0.0.1")
+        AzProjects.UseShippedFiles()
         Dim doc = AzProjects.OpenModel(<Model version="2019"><Level id="2" name="F1" elevation="0"/></Model>, name)
         CommInit.InitProperty(doc)
         Assert.That(CommInit.ProjectDocment3DManager, [Is].Not.Null)

@@ -16,20 +16,21 @@ Public Class AzProjectTests
     End Function
 
     Private Shared Function ProjectDatabase(doc As Autodesk.Revit.DB.Document) As String
-        Return doc.PathName.Replace("\", "/").Replace(".rvt", ".sdf")
+        Return Path.ChangeExtension(doc.PathName.Replace("\", "/"), ".sdf")
     End Function
 
     <Test>
     Public Sub OpeningAModelMakesItsProjectDatabaseFromTheTemplateAndUpgradesIt()
-        AzProjects.WriteTemplate("1.0.0.1")
-        Dim doc = AzProjects.OpenModel(SmallModel())
+        AzProjects.UseShippedFiles()
+        ' a model file as the example host opens one (README), which is not named .rvt
+        Dim doc = AzProjects.OpenModel(SmallModel(), "Tower", ".xml")
         Using box As New MessageBoxWatcher()
             CommInit.InitProperty(doc)
             Assert.That(CommInit.ProjectDocment3DManager, [Is].Not.Null)
             Assert.That(box.Texts, [Is].Empty)
         End Using
 
-        ' "Tower.rvt" gets "Tower.sdf" beside it, upgraded step by step to the last version; the template stays as it was
+        ' "Tower.xml" gets "Tower.sdf" beside it, upgraded step by step to the last version; the template stays as it was
         Dim file = ProjectDatabase(doc)
         Assert.That(IO.File.Exists(file), [Is].True)
         Assert.That(AzProjects.Scalar(file, "select Version from Proj_DataBase"), [Is].EqualTo("2.1.6.3"))
@@ -44,7 +45,7 @@ Public Class AzProjectTests
 
     <Test>
     Public Sub TheProjectDocumentIsSavedInTheProjectDatabaseAndReadBackOnTheNextOpen()
-        AzProjects.WriteTemplate("1.0.0.1")
+        AzProjects.UseShippedFiles()
         Dim doc = AzProjects.OpenModel(SmallModel(), "Plant")
         CommInit.InitProperty(doc)
         Dim first = CommInit.ProjectDocment3DManager

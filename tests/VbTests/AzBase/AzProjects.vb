@@ -3,9 +3,10 @@ Imports System.Data.SqlServerCe
 Imports Autodesk.Revit.DB
 
 ''' <summary>
-''' The files that an installation (AZ) project opens beside the add-in and the model, made by the tests: the project
-''' database template (a .sdf, served by the SQL Server Compact stand-in over SQLite) with the tables that opening a
-''' project reads, and a model saved as a .rvt. None of them is in the tree.
+''' The files that an installation (AZ) project opens beside the add-in and the model: the installation part's shipped
+''' project database template (Data\Default\MainDB.sdf) and configuration (PropertyConfig\AZConfig.xml), which the
+''' build copies beside AZCommInit.dll, a configuration of a test's own where its case needs one, and a model saved as
+''' a .rvt.
 ''' </summary>
 Public NotInheritable Class AzProjects
     ''' <summary>The folder of the add-in's assemblies (CommInit looks for its files there).</summary>
@@ -15,15 +16,18 @@ Public NotInheritable Class AzProjects
         End Get
     End Property
 
-    ''' <summary>The tables of an early project database: its version and its stored files. The upgrade steps that
-    ''' follow version 1.0.0.1 make the rest.</summary>
+    ''' <summary>The tables of an early project database: its version and its stored files.</summary>
     Public Shared ReadOnly TemplateTables As String() = {
         "create table Proj_DataBase (Version nvarchar(20))",
         "create table Proj_FileStorage (ID int identity(1,1) primary key, FileName nvarchar(200), FileByte image, FileType nvarchar(20), FileVersion nvarchar(20))"}
 
-    ''' <summary>Writes the project database template at the place CommInit copies new project databases from.</summary>
-    Public Shared Sub WriteTemplate(version As String)
-        WriteDatabase(Path.Combine(AddInFolder, "Data", "Default", "MainDB.sdf"), version)
+    ''' <summary>Puts the files that the installation part ships (067's sources) beside the add-in as the build copies
+    ''' them, in place of any that a test before wrote there.</summary>
+    Public Shared Sub UseShippedFiles()
+        Dim shipped As String = Path.GetFullPath(Path.Combine(AddInFolder, "..", "..", "..", "..", "..", "067_AZCommInit", "src"))
+        For Each file In {Path.Combine("Data", "Default", "MainDB.sdf"), Path.Combine("PropertyConfig", "AZConfig.xml")}
+            IO.File.Copy(Path.Combine(shipped, file), Path.Combine(AddInFolder, file), True)
+        Next
     End Sub
 
     ''' <summary>Writes the add-in's property configuration (kept encrypted, as the program reads it) at the place
@@ -57,15 +61,15 @@ Public NotInheritable Class AzProjects
         End Using
     End Sub
 
-    ''' <summary>Saves the model as "&lt;name&gt;.rvt" in a folder of its own (the path written with a backslash, as
-    ''' the program builds it) and opens it in a new session.</summary>
-    Public Shared Function OpenModel(model As XElement, Optional name As String = "Tower") As Document
+    ''' <summary>Saves the model as "&lt;name&gt;.rvt" (or with the extension given) in a folder of its own and opens it
+    ''' in a new session.</summary>
+    Public Shared Function OpenModel(model As XElement, Optional name As String = "Tower", Optional extension As String = ".rvt") As Document
         Dim folder As String = Path.Combine(Path.GetTempPath(), "az-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(folder)
-        model.Save(Path.Combine(folder, name & ".rvt"))
+        model.Save(Path.Combine(folder, name & extension))
         Dim app As New Autodesk.Revit.ApplicationServices.Application(CStr(model.@version))
         Dim ui As New Autodesk.Revit.UI.UIApplication(app)
-        Return app.OpenDocumentFile(folder & "\" & name & ".rvt")
+        Return app.OpenDocumentFile(Path.Combine(folder, name & extension))
     End Function
 
     ''' <summary>Runs statements on a database file.</summary>

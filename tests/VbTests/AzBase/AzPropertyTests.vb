@@ -38,7 +38,7 @@ Public Class AzPropertyTests
 
     ''' <summary>Opens the model as an installation project whose valve type carries the property set 材质=铸铁.</summary>
     Private Shared Function OpenValves() As Document
-        AzProjects.WriteTemplate("1.0.0.1")
+        AzProjects.UseShippedFiles()
         AzProjects.WriteConfig(Config())
         Dim doc = AzProjects.OpenModel(Model(), "Valves")
         CommInit.InitProperty(doc)
@@ -107,7 +107,7 @@ Public Class AzPropertyTests
 
     <Test>
     Public Sub AnElementWhoseTypeHasNoPropertySetIsLeftAlone()
-        AzProjects.WriteTemplate("1.0.0.1")
+        AzProjects.UseShippedFiles()
         AzProjects.WriteConfig(Config())
         Dim doc = AzProjects.OpenModel(Model(), "Bare")
         CommInit.InitProperty(doc)

@@ -34,7 +34,7 @@ Public Class DorsaToCheckReportTests
 
     ''' <summary>Three tray pieces (14, 15, 16); 14 carries the wiring row DL1, 16 an empty wiring list.</summary>
     Private Shared Function OpenTrays() As Document
-        AzProjects.WriteTemplate("1.0.0.1")
+        AzProjects.UseShippedFiles()
         AzProjects.WriteConfig(Config())
         Dim doc = AzProjects.OpenModel(<Model version="2019">
                                            <Level id="2" name="F1" elevation="0"/>

@@ -17,8 +17,7 @@ Public Class DorsaToFamilyPlacementTests
     <OneTimeSetUp>
     Public Sub Library()
         ElteNexWindows.NoUpdateCheck()
-        AzProjects.WriteTemplate("1.0.0.1")
-        AzProjects.WriteConfig(ElteNexWindows.Config())
+        AzProjects.UseShippedFiles()
         folder = Path.Combine(Path.GetDirectoryName(GetType(DorsaTo.DuctAccessoryFrm).Assembly.Location), "RFA", "2019", "风管阀件")
         Directory.CreateDirectory(folder)
         For Each name In {"防火阀", "止回阀"}

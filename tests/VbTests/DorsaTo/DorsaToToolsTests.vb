@@ -74,8 +74,7 @@ Public Class DorsaToToolsTests
     <Test>
     Public Sub MultiSelectSumsThePickedBodiesByCategory()
         ElteNexWindows.NoUpdateCheck()
-        AzProjects.WriteTemplate("1.0.0.1")
-        AzProjects.WriteConfig(ElteNexWindows.Config())
+        AzProjects.UseShippedFiles()
         Dim doc = AzProjects.OpenModel(<Model version="2019">
                                            <Level id="2" name="F1" elevation="0"/>
                                            <WallType id="3" name="200" width="200"/>

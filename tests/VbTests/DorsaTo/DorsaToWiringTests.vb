@@ -16,8 +16,7 @@ Public Class DorsaToWiringTests
     <OneTimeSetUp>
     Public Sub Session()
         ElteNexWindows.NoUpdateCheck()
-        AzProjects.WriteTemplate("1.0.0.1")
-        AzProjects.WriteConfig(ElteNexWindows.Config())
+        AzProjects.UseShippedFiles()
     End Sub
 
     ''' <summary>Runs the command and lets the test act on its modeless window until the window closes.</summary>

@@ -13,8 +13,7 @@ Public Class ElteNex3DViewTests
     <OneTimeSetUp>
     Public Sub Session()
         ElteNexWindows.NoUpdateCheck()
-        AzProjects.WriteTemplate("1.0.0.1")
-        AzProjects.WriteConfig(ElteNexWindows.Config())
+        AzProjects.UseShippedFiles()
     End Sub
 
     ''' <summary>Two floors (F2 at 3000); steel pipes 10 on F1 and 11 on F2 of the class 给排水 / 管道; duct 12 beside

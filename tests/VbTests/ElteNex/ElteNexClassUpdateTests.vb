@@ -29,7 +29,7 @@ Public Class ElteNexClassUpdateTests
     End Function
 
     Private Shared Function Run(pick As Func(Of TreeView, TreeNode), ByRef texts As List(Of String)) As Document
-        AzProjects.WriteTemplate("1.0.0.1")
+        AzProjects.UseShippedFiles()
         AzProjects.WriteConfig(ElteNexWindows.Config())
         Dim doc = AzProjects.OpenModel(Model(), "Valves")
         Dim data As New ExternalCommandData(New UIApplication(doc.Application))
@@ -73,7 +73,7 @@ Public Class ElteNexClassUpdateTests
 
     <Test>
     Public Sub WithNothingSelectedNoWindowOpens()
-        AzProjects.WriteTemplate("1.0.0.1")
+        AzProjects.UseShippedFiles()
         AzProjects.WriteConfig(ElteNexWindows.Config())
         Dim doc = AzProjects.OpenModel(Model(), "NoPick")
         Dim data As New ExternalCommandData(New UIApplication(doc.Application))

@@ -15,7 +15,7 @@ Public Class ElteNexClassifyTests
     <Test>
     Public Sub ComponentTypesAreMatchedToTheirClassByTheConfiguredKeywords()
         ElteNexWindows.NoUpdateCheck()
-        AzProjects.WriteTemplate("1.0.0.1")
+        AzProjects.UseShippedFiles()
         Dim config = ElteNexWindows.Config()
         config.<ClassificationKeyConvert>.Single().Add(
             <Key Name="喷头" GroupName="喷淋" KeyWord="ZSTX" OrderId="1" Speciality="给排水"/>)
@@ -46,7 +46,7 @@ Public Class ElteNexClassifyTests
     <Test>
     Public Sub KeywordsJoinedBySemicolonNeedAllPartsBarEitherSideAndTheLowestOrderWins()
         ElteNexWindows.NoUpdateCheck()
-        AzProjects.WriteTemplate("1.0.0.1")
+        AzProjects.UseShippedFiles()
         Dim config = ElteNexWindows.Config()
         config.<ClassificationKeyConvert>.Single().Add(
             <Key Name="喷头" GroupName="喷淋" KeyWord="ZSTX" OrderId="2" Speciality="给排水"/>,

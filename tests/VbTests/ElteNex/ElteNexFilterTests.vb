@@ -24,8 +24,7 @@ Public Class ElteNexFilterTests
 
     <Test>
     Public Sub TheSelectionIsListedByTypeAndSize()
-        AzProjects.WriteTemplate("1.0.0.1")
-        AzProjects.WriteConfig(ElteNexWindows.Config())
+        AzProjects.UseShippedFiles()
         Dim doc = AzProjects.OpenModel(<Model version="2019">
                                            <Level id="2" name="F1" elevation="0"/>
                                            <%= Pipe(10, 0, "DN100") %>

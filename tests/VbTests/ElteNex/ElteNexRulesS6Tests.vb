@@ -13,8 +13,7 @@ Public Class ElteNexRulesS6Tests
     <Test>
     Public Sub AnOutputAddedToAComponentIsStoredInTheProjectDatabaseOnOk()
         ElteNexWindows.NoUpdateCheck()
-        AzProjects.WriteTemplate("1.0.0.1")
-        AzProjects.WriteConfig(ElteNexWindows.Config())
+        AzProjects.UseShippedFiles()
         Dim doc = AzProjects.OpenModel(<Model version="2019"><Level id="2" name="F1" elevation="0"/></Model>, "Outputs")
         Dim data As New ExternalCommandData(New UIApplication(doc.Application))
         Assert.That(CommInit.InitIncludeFuncAndProperty(data, New ElteNex.Init()), [Is].True)
@@ -61,8 +60,7 @@ Public Class ElteNexRulesS6Tests
     <Test>
     Public Sub RestoreDefaultTakesBackTheDefaultRulesOfTheProjectDatabase()
         ElteNexWindows.NoUpdateCheck()
-        AzProjects.WriteTemplate("1.0.0.1")
-        AzProjects.WriteConfig(ElteNexWindows.Config())
+        AzProjects.UseShippedFiles()
         ' the project database's bill rules (national bill of 2013, the project's default): 给排水 / 管道 takes 加弯头
         Dim template As String = IO.Path.Combine(AzProjects.AddInFolder, "Data", "Default", "MainDB.sdf")
         AzProjects.Execute(template,

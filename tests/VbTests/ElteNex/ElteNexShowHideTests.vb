@@ -43,8 +43,7 @@ Public Class ElteNexShowHideTests
 
     <Test>
     Public Sub UncheckingAClassHidesItsComponentsInTheActiveView()
-        AzProjects.WriteTemplate("1.0.0.1")
-        AzProjects.WriteConfig(ElteNexWindows.Config())
+        AzProjects.UseShippedFiles()
         Dim doc = AzProjects.OpenModel(Model(), "ShowHide")
         Dim data As New ExternalCommandData(New UIApplication(doc.Application))
         CommInit.InitProperty(doc)

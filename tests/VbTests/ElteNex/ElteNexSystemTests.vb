@@ -27,8 +27,7 @@ Public Class ElteNexSystemTests
 
     <Test>
     Public Sub BulkEditingGivesTheSelectedCircuitsTheChosenSpecialityAndSystem()
-        AzProjects.WriteTemplate("1.0.0.1")
-        AzProjects.WriteConfig(ElteNexWindows.Config())
+        AzProjects.UseShippedFiles()
         Dim doc = AzProjects.OpenModel(<Model version="2019"><Level id="2" name="F1" elevation="0"/></Model>, "Systems")
         Dim data As New ExternalCommandData(New UIApplication(doc.Application))
 
@@ -98,7 +97,7 @@ Public Class ElteNexSystemTests
         For Each name In {"回路编号", "备注"}
             config.<Root>.<Params>.Single().Add(<Param Name=<%= name %> Value=""/>)
         Next
-        AzProjects.WriteTemplate("1.0.0.1")
+        AzProjects.UseShippedFiles()
         AzProjects.WriteConfig(config)
         Dim doc = AzProjects.OpenModel(<Model version="2019">
                                            <Level id="2" name="F1" elevation="0"/>

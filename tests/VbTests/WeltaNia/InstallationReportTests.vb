@@ -16,8 +16,7 @@ Public Class InstallationReportTests
     <OneTimeSetUp>
     Public Sub Session()
         ElteNexWindows.NoUpdateCheck()
-        AzProjects.WriteTemplate("1.0.0.1")
-        AzProjects.WriteConfig(ElteNexWindows.Config())
+        AzProjects.UseShippedFiles()
     End Sub
 
     Private Shared Function Find(Of T As Control)(frm As Form, name As String) As T

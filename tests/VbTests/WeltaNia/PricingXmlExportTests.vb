@@ -16,8 +16,7 @@ Public Class PricingXmlExportTests
     <OneTimeSetUp>
     Public Sub Session()
         ElteNexWindows.NoUpdateCheck()
-        AzProjects.WriteTemplate("1.0.0.1")
-        AzProjects.WriteConfig(ElteNexWindows.Config())
+        AzProjects.UseShippedFiles()
     End Sub
 
     ''' <summary>One division (给排水), one bill (031001001 镀锌钢管, m) with one quota (10-1), bound to three pipes: two
