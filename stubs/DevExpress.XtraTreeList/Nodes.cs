@@ -119,7 +119,8 @@ namespace DevExpress.XtraTreeList.Nodes
         public TreeList TreeList => treeList ?? parentNode?.TreeList;
         public TreeListNode ParentNode => parentNode;
         public int Count => list.Count;
-        public TreeListNode this[int index] => list[index];
+        /// <summary>The node at the index; none (null) past the ends, as the callers take it (<c>Nodes(0)?.Nodes(0)</c>).</summary>
+        public TreeListNode this[int index] => index >= 0 && index < list.Count ? list[index] : null;
         public TreeListNode FirstNode => list.Count > 0 ? list[0] : null;
         public TreeListNode LastNode => list.Count > 0 ? list[list.Count - 1] : null;
         /// <summary>Adds a node whose column values are nodeData (an array of values, one a column).</summary>

@@ -7,8 +7,9 @@ Imports NUnit.Framework
 ''' 017's 构件名称检查 (CheckNameCmd, civil; AZCheckNameCmd, installation; no licence check) on a model of the Revit
 ''' stand-in: the window loads the naming rules (civil: PropertyConfig\GJXY.xml; installation: the encrypted
 ''' 晨曦安装属性设置new.xml), the civil and decoration category lists (TJOST.xml, JZOST.xml) into 045's PubModule,
-''' and finds the placed types through a temporary 3D view that it deletes again. The rows it lists are filtered by the
-''' host's (Chinese) category names, which the stand-in doesn't give (see the README).
+''' and finds the placed types through a temporary 3D view that it deletes again. The add-in ships these files (045,
+''' 010, 017: no rule and no category in them); a test that needs rules writes its own over them and puts the shipped
+''' ones back. The rows it lists are filtered by the host's (Chinese) category names.
 ''' </summary>
 <TestFixture>
 Public Class CheckNameTests
@@ -16,17 +17,11 @@ Public Class CheckNameTests
     Private _data As ExternalCommandData
     Private _dir As String
     Private _written As New List(Of String)
+    Private _shipped As New Dictionary(Of String, Byte())
 
     <SetUp>
     Public Sub OpenModel()
         _dir = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(ComPropertyLib.CheckClassNameFrm).Assembly.Location), "PropertyConfig")
-        IO.Directory.CreateDirectory(_dir)
-        Write("GJXY.xml", <Rules>
-                              <Rule name="墙"><Item name="砖墙" tag="砖,墙"/><Item name="砼墙" tag="砼,墙;混凝土,墙"/></Rule>
-                          </Rules>)
-        ' a number that names no category is dropped; names and numbers that do are kept
-        Write("TJOST.xml", <Osts><Ost value="OST_Walls"/><Ost value=<%= CInt(BuiltInCategory.OST_Floors).ToString() %>/><Ost value="12345"/></Osts>)
-        Write("JZOST.xml", <Osts><Ost value="OST_Doors"/></Osts>)
         Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "chk-" & Guid.NewGuid().ToString("N") & ".xml")
         _written.Add(file)
         Call <Model version="2019">
@@ -49,12 +44,21 @@ Public Class CheckNameTests
         For Each f In _written
             If IO.File.Exists(f) Then IO.File.Delete(f)
         Next
+        For Each kv In _shipped
+            IO.File.WriteAllBytes(kv.Key, kv.Value)
+        Next
+        _shipped.Clear()
     End Sub
 
-    Private Sub Write(name As String, xml As XElement)
+    ''' <summary>The path of a file the add-in ships beside it, which the test then writes its own over (put back after).</summary>
+    Private Function Own(name As String) As String
         Dim path As String = IO.Path.Combine(_dir, name)
-        xml.Save(path)
-        _written.Add(path)
+        _shipped.Add(path, IO.File.ReadAllBytes(path))
+        Return path
+    End Function
+
+    Private Sub Write(name As String, xml As XElement)
+        xml.Save(Own(name))
     End Sub
 
     Private Function Run(cmd As IExternalCommand) As ComPropertyLib.CheckClassNameFrm
@@ -69,7 +73,30 @@ Public Class CheckNameTests
     End Function
 
     <Test>
+    Public Sub CivilCheckOpensOnTheShippedFilesWithThePlacedTypes()
+        Dim frm = Run(New ComPropertyLib.CheckNameCmd())
+        Assert.That(frm.CheckType, [Is].EqualTo("土建"))
+        Assert.That(frm.m_dicXmlKeyRule, [Is].Empty)
+        Assert.That(NewUserControlProjectGongJinag.PubModule.TJElem, [Is].Empty)
+        Assert.That(frm.TaesList.Select(Function(t) t.TypeId.IntegerValue), [Is].EqualTo({4}))
+    End Sub
+
+    <Test>
+    Public Sub InstallationCheckOpensOnTheShippedKeywordTable()
+        Dim frm = Run(New ComPropertyLib.AZCheckNameCmd())
+        Assert.That(frm.CheckType, [Is].EqualTo("安装"))
+        Assert.That(frm.m_dicXmlKeyRule, [Is].Empty)
+        Assert.That(frm.AllClassNames, [Is].Empty)
+    End Sub
+
+    <Test>
     Public Sub CivilCheckLoadsTheRulesAndCategoryListsAndFindsThePlacedTypes()
+        Write("GJXY.xml", <Rules>
+                              <Rule name="墙"><Item name="砖墙" tag="砖,墙"/><Item name="砼墙" tag="砼,墙;混凝土,墙"/></Rule>
+                          </Rules>)
+        ' a number that names no category is dropped; names and numbers that do are kept
+        Write("TJOST.xml", <Osts><Ost value="OST_Walls"/><Ost value=<%= CInt(BuiltInCategory.OST_Floors).ToString() %>/><Ost value="12345"/></Osts>)
+        Write("JZOST.xml", <Osts><Ost value="OST_Doors"/></Osts>)
         Dim frm = Run(New ComPropertyLib.CheckNameCmd())
         Assert.That(frm.CheckType, [Is].EqualTo("土建"))
         Assert.That(frm.m_dicXmlKeyRule("墙")("砼墙"), [Is].EqualTo("砼,墙;混凝土,墙"))
@@ -89,9 +116,7 @@ Public Class CheckNameTests
                              </ClassificationKeyConvert></AZConfig>
         Dim xml As New Xml.XmlDocument()
         xml.LoadXml(conv.ToString())
-        Dim path As String = IO.Path.Combine(_dir, "晨曦安装属性设置new.xml")
-        _written.Add(path)
-        PeltaTia.XmlHelp.SaveEncryptContent(path, xml)
+        PeltaTia.XmlHelp.SaveEncryptContent(Own("晨曦安装属性设置new.xml"), xml)
         Dim frm = Run(New ComPropertyLib.AZCheckNameCmd())
         Assert.That(frm.CheckType, [Is].EqualTo("安装"))
         Assert.That(frm.m_dicXmlKeyRule.Keys, [Is].EqualTo({"给排水", "电气"}))

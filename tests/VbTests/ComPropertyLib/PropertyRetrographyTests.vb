@@ -15,15 +15,10 @@ Public Class PropertyRetrographyTests
     Private _data As ExternalCommandData
     Private _form As ComPropertyLib.PropertyRetrographyFrm
     Private _files As New List(Of String)
-    Private _config As String
 
     <SetUp>
     Public Sub OpenModel()
-        ' the window's groups of categories, beside the add-in (the tree ships no copy)
-        Dim dir As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(ComPropertyLib.PropertyRetrographyFrm).Assembly.Location), "PropertyConfig")
-        IO.Directory.CreateDirectory(dir)
-        _config = IO.Path.Combine(dir, "属性反写.xml")
-        Call <Root><Group name="土建"><Category name="Walls"/></Group></Root>.Save(_config)
+        ' the window's groups of categories are the shipped PropertyConfig\属性反写.xml beside the add-in
         Dim file As String = Temp(".xml")
         Call <Model version="2019">
                  <Level id="2" name="F1" elevation="0"/><Level id="3" name="F2" elevation="3000"/>
@@ -46,7 +41,7 @@ Public Class PropertyRetrographyTests
     <TearDown>
     Public Sub CloseAll()
         If _form IsNot Nothing AndAlso Not _form.IsDisposed Then _form.Close()
-        For Each f In _files.Concat({_config})
+        For Each f In _files
             If IO.File.Exists(f) Then IO.File.Delete(f)
         Next
     End Sub

@@ -5,8 +5,9 @@ Imports System.Reflection
 ''' <summary>
 ''' What the bill-rule and template windows of 010 CommonLib open on, made by the tests: a civil (土建) project
 ''' database (a .sdf, served by the SQL Server Compact stand-in over SQLite) with the bill library, the component
-''' types and their calculation items, and the configuration files the windows read beside CommonLib.dll. None of
-''' them is in the tree; the tables take the columns in the order the windows' inserts give them.
+''' types and their calculation items (none of it is in the tree; the tables take the columns in the order the windows'
+''' inserts give them), and the tests' own configuration files written over the ones the add-in ships beside
+''' CommonLib.dll (with no entries), which Dispose puts back.
 ''' </summary>
 Public NotInheritable Class BillRuleProject
     Implements IDisposable
@@ -67,8 +68,9 @@ Public NotInheritable Class BillRuleProject
         "insert into pub_cpt_count_proper values (102, 'm2', '')",
         "insert into pub_cpt_count_proper values (103, 'm3', '')"}
 
-    Public Sub New()
-        WriteConfig()
+    ''' <param name="ownConfig">False: the windows read the configuration the add-in ships</param>
+    Public Sub New(Optional ownConfig As Boolean = True)
+        If ownConfig Then WriteConfig()
         Folder = Path.Combine(Path.GetTempPath(), "billrule-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Folder)
         File = Path.Combine(Folder, "Project.sdf")
@@ -111,13 +113,15 @@ Public NotInheritable Class BillRuleProject
         End Get
     End Property
 
+    ''' <summary>The shipped files that WriteConfig wrote over, to be put back.</summary>
+    Private Shared ReadOnly Shipped As New Dictionary(Of String, Byte())
+
     ''' <summary>
-    ''' The configuration the windows read beside CommonLib.dll (shipped plain here): the component types, the
+    ''' The configuration the windows read beside CommonLib.dll (plain): the component types, the
     ''' features per type, where each library bill belongs (分部 and 清单 kind), the bill kinds, the keywords that
     ''' match a bill to a component type, and the calculation item that a unit and name pick.
     ''' </summary>
     Public Shared Sub WriteConfig()
-        Directory.CreateDirectory(ConfigFolder)
         Dim files As New Dictionary(Of String, XElement) From {
             {"ComponentType.xml", <root><Type Name="混凝土"/></root>},
             {"土建工程特征.xml", <root IsShowUserProperty="0"><Type Name="矩形柱"><Property Name="截面尺寸"/></Type></root>},
@@ -126,12 +130,18 @@ Public NotInheritable Class BillRuleProject
             {"BillKeyName.xml", <root><param name="混凝土"><param name="矩形柱" tag="矩形柱"/><param name="有梁板" tag="有梁;板"/></param></root>},
             {"匹配计算项目.xml", <root><item name="矩形柱" tag="柱" unit="m3" calcItem="体积"/></root>}}
         For Each kv In files
-            kv.Value.Save(Path.Combine(ConfigFolder, kv.Key))
+            Dim target As String = Path.Combine(ConfigFolder, kv.Key)
+            If Not Shipped.ContainsKey(target) Then Shipped.Add(target, IO.File.ReadAllBytes(target))
+            kv.Value.Save(target)
         Next
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Db.Dispose()
+        For Each kv In Shipped
+            IO.File.WriteAllBytes(kv.Key, kv.Value)
+        Next
+        Shipped.Clear()
         Try
             Directory.Delete(Folder, True)
         Catch ex As IOException

@@ -9,17 +9,25 @@ Imports CxFmRevitBase
 ''' </summary>
 <TestFixture>
 Public Class ElementCreateTests
-    ''' <summary>The classification table beside the library (read once, on first use).</summary>
+    Private Shared ReadOnly Table As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(ElementCreate).Assembly.Location), "Data", "AiFmData", "Config", "AiFmAutoClassifyConfig.xml")
+    Private _shipped As Byte()
+
+    ''' <summary>The classification table beside the library (read once, on first use): the tests' own classes over the
+    ''' shipped table (which has none), put back after.</summary>
     <OneTimeSetUp>
     Public Sub WriteClassificationTable()
-        Dim folder As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(ElementCreate).Assembly.Location), "Data", "AiFmData", "Config")
-        IO.Directory.CreateDirectory(folder)
+        _shipped = IO.File.ReadAllBytes(Table)
         Call <Config>
                  <Catagry>
                      <Type Name="柱"><Item ClassifyName="构造柱" Keyword="GZ"/></Type>
                      <Type Name="砌体墙"><Item ClassifyName="砌体外墙" Keyword="WQ"/></Type>
                  </Catagry>
-             </Config>.Save(IO.Path.Combine(folder, "AiFmAutoClassifyConfig.xml"))
+             </Config>.Save(Table)
+    End Sub
+
+    <OneTimeTearDown>
+    Public Sub PutBackTheShippedTable()
+        IO.File.WriteAllBytes(Table, _shipped)
     End Sub
 
     Private Shared Function LevelNamed(doc As Document, name As String) As Level

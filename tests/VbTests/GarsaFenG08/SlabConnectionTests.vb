@@ -15,12 +15,22 @@ Imports VbTests.RevitModels
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA)>
 Public Class SlabConnectionTests
+    ''' <summary>The window's settings files as the add-in ships them beside it (no pair yet); 确定 adds the pair joined,
+    ''' so each test puts them back.</summary>
+    Private Shared ReadOnly Settings As Dictionary(Of String, Byte()) =
+        {"BaseFloorSlabEdgeSet.xml", "FloorSlabEdgeSet.xml"}.ToDictionary(
+            Function(n) IO.Path.Combine(IO.Path.GetDirectoryName(GetType(SlabEdgeForm).Assembly.Location), "PropertyConfig", n),
+            Function(n) IO.File.ReadAllBytes(IO.Path.Combine(IO.Path.GetDirectoryName(GetType(SlabEdgeForm).Assembly.Location), "PropertyConfig", n)))
+
     <TearDown>
     Public Sub CloseWindows()
         For Each f In Application.OpenForms.OfType(Of SlabEdgeForm)().ToList()
             f.Close()
         Next
         FuncIxreVik.PubModule.m_Handler.m_Form = Nothing
+        For Each kv In Settings
+            IO.File.WriteAllBytes(kv.Key, kv.Value)
+        Next
     End Sub
 
     Private Shared Function Find(Of T As Control)(f As Control, name As String) As T
@@ -28,8 +38,8 @@ Public Class SlabConnectionTests
     End Function
 
     ''' <summary>Two slabs side by side (x 0-4000 and 4000-8000), the second of type 8 and its top at topOffset; the
-    ''' joint families with their profile parameters; the window's settings file as installed, with no pair yet.</summary>
-    Private Shared Function TwoSlabs(tag As String, type8Thickness As Integer, topOffset As Integer, settingsFile As String, jointName As String) As Document
+    ''' joint families with their profile parameters.</summary>
+    Private Shared Function TwoSlabs(tag As String, type8Thickness As Integer, topOffset As Integer, jointName As String) As Document
         Dim slab = Function(id As Integer, type As Integer, x0 As Integer, offset As Integer)
                        Return New XElement(tag, New XAttribute("id", id), New XAttribute("type", type), New XAttribute("level", 2), New XAttribute("offset", offset),
                                            <Line from=<%= x0 & ",0,0" %> to=<%= x0 + 4000 & ",0,0" %>/>, <Line from=<%= x0 + 4000 & ",0,0" %> to=<%= x0 + 4000 & ",3000,0" %>/>,
@@ -54,9 +64,6 @@ Public Class SlabConnectionTests
                 <SlabEdgeType id="30" name="楼板边缘"/>
             </Model>)
         RevitDBOClass.NewInitProPerties(doc, PropertyFile(jointName, Guid.NewGuid().ToString(), Guid.NewGuid().ToString(), "S", "E", "线类型", "连接板", "所属构件"))
-        Dim dir As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(SlabEdgeForm).Assembly.Location), "PropertyConfig")
-        IO.Directory.CreateDirectory(dir)
-        Call <Params/>.Save(IO.Path.Combine(dir, settingsFile))
         Return doc
     End Function
 
@@ -75,7 +82,7 @@ Public Class SlabConnectionTests
     <Test>
     Public Sub RaftConnection_BottomFlushSlabsGetAJointAlongTheLowerSlabsEdge()
         ' the slabs' bottoms are flush (-500); the second's top is 300 higher
-        Dim doc = TwoSlabs("FoundationSlab", 800, 300, "BaseFloorSlabEdgeSet.xml", "筏板连接体")
+        Dim doc = TwoSlabs("FoundationSlab", 800, 300, "筏板连接体")
         Dim ui As New UIApplication(doc.Application)
         FuncIxreVik.PubModule.doc = doc
         ui.ActiveUIDocument.Selection.SetElementIds({New ElementId(10), New ElementId(11)})
@@ -99,7 +106,7 @@ Public Class SlabConnectionTests
     <Test>
     Public Sub UpDownConnection_TopFlushSlabsGetAJointUnderTheShallowerSlab()
         ' floors with flush tops (0); the second is 800 thick, so its bottom is 300 lower
-        Dim doc = TwoSlabs("Floor", 800, 0, "FloorSlabEdgeSet.xml", "升降板连接体")
+        Dim doc = TwoSlabs("Floor", 800, 0, "升降板连接体")
         Dim ui As New UIApplication(doc.Application)
         FuncIxreVik.PubModule.doc = doc
         ui.ActiveUIDocument.Selection.SetElementIds({New ElementId(10), New ElementId(11)})

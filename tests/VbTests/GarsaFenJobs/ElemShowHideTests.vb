@@ -25,10 +25,7 @@ Public Class ElemShowHideTests
                 <Wall id="6" type="4" baseLevel="2" baseOffset="0" height="3000"><Line from="0,2000,0" to="4000,2000,0"/></Wall>
                 <Wall id="7" type="3" baseLevel="2" baseOffset="0" height="3000"><Line from="0,4000,0" to="4000,4000,0"/></Wall>
             </Model>)
-        ' the installation tab's classes, beside the add-in (the tree ships no copy): one with nothing in this model
-        Dim dir As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(ComponentFunctionLib.GetElementClass).Assembly.Location), "PropertyConfig")
-        IO.Directory.CreateDirectory(dir)
-        Call <Root><Group name="给排水"><Category name="管道"/></Group></Root>.Save(IO.Path.Combine(dir, "属性反写.xml"))
+        ' the installation tab's classes come from the shipped PropertyConfig\属性反写.xml (none of them in this model)
         FuncIxreVik.PubModule.doc = doc
         Dim ui As New UIApplication(doc.Application)
         Dim plan = CType(doc.GetElement(New ElementId(22)), View)
@@ -58,7 +55,6 @@ Public Class ElemShowHideTests
         Finally
             form.Close()
             form.Dispose()
-            IO.File.Delete(IO.Path.Combine(dir, "属性反写.xml"))
         End Try
         Assert.That({5, 6, 7}.Where(Function(id) doc.GetElement(New ElementId(id)).IsHidden(plan)), [Is].EqualTo({5, 6}))
     End Sub

@@ -14,6 +14,7 @@ Imports VbTests.RevitModels
 Public Class SelectElemsTests
     <Test>
     Public Sub SelectElems_TheComponentsOfTheTickedTypeOnTheTickedStoreysAreSelected()
+        ' a host that names categories in Chinese, as the shipped classes (PropertyConfig\属性反写.xml) name them
         Dim doc = Open(
             <Model version="2019">
                 <Level id="2" name="F1" elevation="0"/>
@@ -26,12 +27,9 @@ Public Class SelectElemsTests
                 <Wall id="6" type="4" baseLevel="2" baseOffset="0" height="3000"><Line from="0,2000,0" to="4000,2000,0"/></Wall>
                 <Wall id="7" type="8" baseLevel="2" baseOffset="0" height="3000"><Line from="0,4000,0" to="4000,4000,0"/></Wall>
                 <Wall id="9" type="4" baseLevel="3" baseOffset="0" height="3000"><Line from="0,0,3000" to="4000,0,3000"/></Wall>
-            </Model>)
-        ' the classes to filter by, beside the add-in (the tree ships no copy): walls, by the category name the host gives
+            </Model>, "2019", Autodesk.Revit.ApplicationServices.LanguageType.Chinese_Simplified)
         Dim wallCategory As String = doc.GetElement(New ElementId(5)).Category.Name
-        Dim dir As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(ComponentFunctionLib.GetElementClass).Assembly.Location), "PropertyConfig")
-        IO.Directory.CreateDirectory(dir)
-        Call <Root><Group name="建筑专业"><Category name=<%= wallCategory %>/></Group></Root>.Save(IO.Path.Combine(dir, "属性反写.xml"))
+        Assert.That(wallCategory, [Is].EqualTo("墙"))
         FuncIxreVik.PubModule.doc = doc
         Dim ui As New UIApplication(doc.Application)
         ui.ActiveUIDocument.ActiveView = CType(doc.GetElement(New ElementId(22)), View)
@@ -54,7 +52,6 @@ Public Class SelectElemsTests
         Finally
             form.Close()
             form.Dispose()
-            IO.File.Delete(IO.Path.Combine(dir, "属性反写.xml"))
         End Try
         Assert.That(ui.ActiveUIDocument.Selection.GetElementIds().Select(Function(id) id.IntegerValue).Distinct(), [Is].EquivalentTo({5, 6}))
     End Sub

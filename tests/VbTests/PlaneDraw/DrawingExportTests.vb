@@ -15,10 +15,7 @@ Public Class DrawingExportTests
 
     <Test>
     Public Sub ExportSettingWindow_WritesEachTabOfTheSettingToASheetOfItsOwn()
-        ' the window reads the default rules from PropertyConfig\DwgLayerSet.xml beside the library (not shipped)
-        Dim config = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(ModifyExportSet).Assembly.Location), "PropertyConfig")
-        IO.Directory.CreateDirectory(config)
-        Call <root/>.Save(IO.Path.Combine(config, "DwgLayerSet.xml"))
+        ' the window reads the default rules from the shipped PropertyConfig\DwgLayerSet.xml beside the library (none in it)
         Dim book = IO.Path.Combine(IO.Path.GetTempPath(), "export-setting-" & Guid.NewGuid().ToString("N") & ".xls")
         ' as ExportSheet opens it: the settings it read from the project, the chosen one named
         Dim form As New ModifyExportSet With {

@@ -8,11 +8,12 @@ Imports Autodesk.Revit.UI
 Public NotInheritable Class RevitModels
     Public Const Mm As Double = 1 / 304.8
 
-    ''' <summary>Writes the model to a file of its own and opens it in a new session of the given Revit version.</summary>
-    Public Shared Function Open(model As XElement, Optional version As String = "2019") As Document
+    ''' <summary>Writes the model to a file of its own and opens it in a new session of the given Revit version (and host
+    ''' language, which names the categories).</summary>
+    Public Shared Function Open(model As XElement, Optional version As String = "2019", Optional language As LanguageType = LanguageType.English_USA) As Document
         Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "revit-model-" & Guid.NewGuid().ToString("N") & ".xml")
         model.Save(path)
-        Dim app As New Application(version)
+        Dim app As New Application(version, language)
         Dim ui As New UIApplication(app)
         RevitLibIxreVik.RevitVersion.Init(app)
         Return app.OpenDocumentFile(path)

@@ -7,22 +7,23 @@ Imports P = VbTests.WelreMexProject
 
 ''' <summary>
 ''' 040 WelreMex, 选型规则 (SelectionCriteriaClass, G14): the support-selection rules are read from the user's own rules
-''' file under PropertyConfig, and from the shipped default when the user has none; each rule gives its pipe-diameter
-''' groups as one line ("DN15~DN50(1~3) + DN65~DN100(1)").
+''' file under PropertyConfig, and from the shipped default (HangersTypeSelect.xml, with no rule) when the user has none;
+''' each rule gives its pipe-diameter groups as one line ("DN15~DN50(1~3) + DN65~DN100(1)"). A test that needs default
+''' rules writes its own over the shipped file and puts it back.
 ''' </summary>
 <TestFixture>
 Public Class SelectionCriteriaTests
     Private Shared ReadOnly ConfigDir As String = Path.Combine(RevitDevHelper.App.RootPath, "PropertyConfig")
+    Private Shared ReadOnly Shipped As Byte() = File.ReadAllBytes(Path.Combine(ConfigDir, "HangersTypeSelect.xml"))
 
     <TearDown>
     Public Sub RemoveFiles()
-        For Each f In {"HangersTypeSelect.xml", "HangersTypeSelectModify.xml", "SpecificationsSetting.xml"}
-            If File.Exists(Path.Combine(ConfigDir, f)) Then File.Delete(Path.Combine(ConfigDir, f))
-        Next
+        ' the user's own rules are the window's to write; the shipped default is put back
+        If File.Exists(Path.Combine(ConfigDir, "HangersTypeSelectModify.xml")) Then File.Delete(Path.Combine(ConfigDir, "HangersTypeSelectModify.xml"))
+        File.WriteAllBytes(Path.Combine(ConfigDir, "HangersTypeSelect.xml"), Shipped)
     End Sub
 
     Private Shared Sub WriteDefaultRules()
-        Directory.CreateDirectory(ConfigDir)
         Dim x = <root>
                     <rule>
                         <pipes><pipe mindiameter="DN15" maxdiameter="DN50" mincount="1" maxcount="3"/><pipe mindiameter="DN65" maxdiameter="DN100" mincount="1" maxcount="1"/></pipes>
@@ -68,10 +69,7 @@ Public Class SelectionCriteriaTests
     End Sub
 
     <Test>
-    Public Sub TheCommandShowsTheRules()
-        WriteDefaultRules()
-        ' the steel sizes the window looks up (none needed here)
-        Call <root/>.Save(Path.Combine(ConfigDir, "SpecificationsSetting.xml"))
+    Public Sub TheCommandOpensOnTheShippedFiles()
         Dim p As New P()
         Dim shown As Integer = -1
         Dim timer As New Timer With {.Interval = 50}
@@ -86,6 +84,7 @@ Public Class SelectionCriteriaTests
         timer.Start()
         Dim message As String = ""
         Assert.That(New SelectionCriteriaClass().Execute(p.CommandData, message, New ElementSet()), [Is].EqualTo(Result.Succeeded))
-        Assert.That(shown, [Is].EqualTo(2))
+        ' the shipped default holds no rule
+        Assert.That(shown, [Is].EqualTo(0))
     End Sub
 End Class
