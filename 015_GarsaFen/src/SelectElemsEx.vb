@@ -18,8 +18,7 @@ Imports System.Windows.Forms
 
 
 ''' <summary>
-''' Opens SelectElemsForm modelessly with ComboBox1 at index 0. SelectElemsExJZ opens the same
-''' form starting at index 8.
+''' Opens SelectElemsForm modelessly with ComboBox1 at index 0, as SelectElemsExJZ does.
 ''' </summary>
 <TransactionAttribute(TransactionMode.Manual)> _
 <RegenerationAttribute(RegenerationOption.Manual)> _

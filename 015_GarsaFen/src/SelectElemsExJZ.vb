@@ -18,8 +18,7 @@ Imports System.Windows.Forms
 
 
 ''' <summary>
-''' Opens SelectElemsForm modelessly with ComboBox1 starting at index 8. SelectElemsEx opens the
-''' same form starting at index 0.
+''' Opens SelectElemsForm modelessly with ComboBox1 at index 0, as SelectElemsEx does.
 ''' </summary>
 <TransactionAttribute(TransactionMode.Manual)> _
 <RegenerationAttribute(RegenerationOption.Manual)> _
@@ -39,9 +38,9 @@ Public Class SelectElemsExJZ
             Return Result.Succeeded
         End If
 
-        ' Set before Init. Index 8 throws ArgumentOutOfRangeException if the combo holds fewer
-        ' than nine items at this point.
-        frm.ComboBox1.SelectedIndex = 8
+        ' Set before Init. Index 0 throws ArgumentOutOfRangeException if the combo is empty at
+        ' this point.
+        frm.ComboBox1.SelectedIndex = 0
 
         Dim LevelLst As New List(Of Level)
         ' The levels from GetFloorLevels fill the form, replacing the empty list created

@@ -1,7 +1,7 @@
 // Stand-in for the Revit API UI (RevitAPIUI.dll), written from the calls this program makes; not the maker's code.
 // What 036 BridgeModelChange calls: posting one of the host's own commands to run after the current command ends
-// (this host has no commands of its own to run, so a posted command is only kept, PostedCommands, for the host to
-// read); picks answered one after another, then cancelled (QueuePicks, for the host or a test as the user).
+// (this host has no commands of its own to run, so a posted command is only kept, PostedCommands, until the host takes
+// it); picks answered one after another, then cancelled (QueuePicks, for the host or a test as the user).
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -39,7 +39,7 @@ namespace Autodesk.Revit.UI
 
     public partial class UIApplication
     {
-        /// <summary>The commands posted so far, in order; the host runs none of its own.</summary>
+        /// <summary>The commands posted and not yet taken by the host (RunPostedCommand), in order.</summary>
         public IList<RevitCommandId> PostedCommands { get; } = new List<RevitCommandId>();
 
         public bool CanPostCommand(RevitCommandId commandId) => commandId != null;

@@ -1,9 +1,9 @@
 // The example host: a stand-in for the Revit host program's part towards its add-ins, not the host itself. It reads
 // an add-in manifest, loads and starts the add-ins (IExternalApplication.OnStartup with a UIControlledApplication of
 // the API stand-in), raises ApplicationInitialized, opens a model file or makes a new project (the API stand-in raises
-// DocumentOpened / DocumentCreated), runs a ribbon button's command class on the open document, and at the end
-// closes the documents and shuts the add-ins down (OnShutdown). Where the runtime lacks WPF, it supplies the WPF
-// image types that add-ins give its ribbon.
+// DocumentOpened / DocumentCreated), runs a ribbon button's command class on the open document (and then the host's
+// command that it posted), and at the end closes the documents and shuts the add-ins down (OnShutdown). Where the
+// runtime lacks WPF, it supplies the WPF image types that add-ins give its ribbon.
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -137,7 +137,9 @@ namespace RevitHost
             string.IsNullOrEmpty(modelPath) ? Application.NewProjectDocument(UnitSystem.Metric) : Application.OpenDocumentFile(Path.GetFullPath(modelPath));
 
         /// <summary>Runs the button's command class on the active document, after raising the ribbon's
-        /// PreviewExecute. A command that throws has failed, with the exception as its message.</summary>
+        /// PreviewExecute. A command that throws has failed, with the exception as its message, but for the user's
+        /// cancel (OperationCanceledException), which is cancelled. Once it has returned, the host takes the command
+        /// that it posted (RunPostedCommand), so that the next command can post one.</summary>
         public Result RunCommand(PushButton button, out string message)
         {
             message = "";
@@ -151,12 +153,16 @@ namespace RevitHost
                 if (command == null) { message = button.ClassName + " is not an external command."; return Result.Failed; }
             }
             catch (Exception ex) { message = "The command's assembly " + button.AssemblyName + " can't be loaded: " + ex.Message; return Result.Failed; }
+            Result result;
             try
             {
                 Autodesk.Windows.ComponentManager.RaisePreviewExecute(button);
-                return command.Execute(new ExternalCommandData(UIApplication), ref message, new ElementSet());
+                result = command.Execute(new ExternalCommandData(UIApplication), ref message, new ElementSet());
             }
-            catch (Exception ex) { message = ex.ToString(); return Result.Failed; }
+            catch (Autodesk.Revit.Exceptions.OperationCanceledException) { result = Result.Cancelled; }
+            catch (Exception ex) { message = ex.ToString(); result = Result.Failed; }
+            UIApplication.RunPostedCommand();
+            return result;
         }
 
         /// <summary>Closes the open documents (unsaved changes are dropped) and calls each started add-in's

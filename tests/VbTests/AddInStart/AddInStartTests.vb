@@ -131,4 +131,24 @@ Public Class AddInStartTests
         ' the click went past PreviewExecute: with no licence the locked tabs stay locked
         Assert.That(Page("土建建模").Enabled, [Is].False)
     End Sub
+
+    ''' <summary>尺寸标注 (068) 线性 then 角度, run by the host from the (locked) 图纸 tab's buttons: each posts its tool of
+    ''' the host, which the host takes when the command returns, so the second post is taken too.</summary>
+    <Test>
+    Public Sub TwoDimensionCommandsInARowEachPostTheirToolOfTheHost()
+        Dim tools = CType(Items("图纸", "尺寸标注")(0), ToolStripSplitButton).DropDownItems
+        For Each name In {"LinearDimensionClass", "AngularDimensionClass"}
+            Dim message As String = Nothing
+            Assert.That(host.RunCommand(CType(tools(name).Tag, PushButton), message), [Is].EqualTo(Result.Succeeded), message)
+        Next
+    End Sub
+
+    ''' <summary>钢筋线查看 (040 ViewRebarCurveExecute, from the locked 钢筋 tab's button) with nothing picked: the user's
+    ''' cancel leaves the command, and the host counts it as cancelled.</summary>
+    <Test>
+    Public Sub RebarCurveViewWithNothingPickedIsCancelled()
+        Dim button = CType(Items("钢筋", "钢筋查看").Single(Function(i) i.Name = "ViewRebarCurveExecute").Tag, PushButton)
+        Dim message As String = Nothing
+        Assert.That(host.RunCommand(button, message), [Is].EqualTo(Result.Cancelled), message)
+    End Sub
 End Class

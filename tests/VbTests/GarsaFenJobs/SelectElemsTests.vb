@@ -5,7 +5,7 @@ Imports NUnit.Framework
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 构件选择 (SelectElemsEx, G10; no licence check; SelectElemsExJZ opens the same window): in its window
+''' 015's 构件选择 (SelectElemsEx, G10; no licence check; 构件选择(家装), SelectElemsExJZ, opens the same window): in its window
 ''' (SelectElemsForm), filtered by class on the ticked storeys (刷新过滤结果), the types found are listed under their class;
 ''' with one type ticked, 选中构件 selects that type's components on those storeys through the window's event
 ''' (SelectElemsFormEx).
@@ -57,5 +57,25 @@ Public Class SelectElemsTests
             IO.File.Delete(IO.Path.Combine(dir, "属性反写.xml"))
         End Try
         Assert.That(ui.ActiveUIDocument.Selection.GetElementIds().Select(Function(id) id.IntegerValue).Distinct(), [Is].EquivalentTo({5, 6}))
+    End Sub
+
+    ''' <summary>构件选择(家装) (SelectElemsExJZ) opens the same window, set to filter by family name, as 构件选择 does.</summary>
+    <Test>
+    Public Sub SelectElemsJZ_OpensTheWindowFilteringByFamilyName()
+        Dim doc = Open(
+            <Model version="2019">
+                <Level id="2" name="F1" elevation="0"/>
+                <ViewFamilyType id="25" name="楼层平面" family="FloorPlan"/>
+                <ViewPlan id="22" name="F1" level="2" type="25"/>
+            </Model>)
+        Dim ui As New UIApplication(doc.Application)
+        Assert.That(New SelectElemsExJZ().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
+        Dim form = Application.OpenForms.OfType(Of SelectElemsForm)().Single()
+        Try
+            Assert.That(form.ComboBox1.SelectedItem, [Is].EqualTo("族名称"))
+        Finally
+            form.Close()
+            form.Dispose()
+        End Try
     End Sub
 End Class
