@@ -47,6 +47,7 @@ namespace Autodesk.Revit.DB
             AddBuiltIn(BuiltInParameter.WALL_USER_HEIGHT_PARAM, StorageType.Double, ParameterType.Length, 0.0);
             AddBuiltIn(BuiltInParameter.WALL_ATTR_ROOM_BOUNDING, StorageType.Integer, ParameterType.YesNo, 1); BindStructuralParameter(); BindLocationLineParameter(); NameTopConstraintParameter();   // Walls.PickS7.cs, Walls.CADIntoLibS7w.cs
             BindExtensionParameter();   // Parameters.JobsS7b.cs
+            AddBuiltIn(BuiltInParameter.ELEM_TYPE_PARAM, StorageType.ElementId, ParameterType.Invalid, ElementId.InvalidElementId, readOnly: true, get: () => GetTypeId());   // 056 GetWallMaterials: the wall's type
         }
         public override ElementId LevelId => IdOf(BuiltInParameter.WALL_BASE_CONSTRAINT);
         public WallType WallType => Document?.GetElement(GetTypeId()) as WallType;

@@ -27,7 +27,7 @@ Public Class SubstructureTests
                                <Model version="2019"><Family id="1" name=<%= name %> category="OST_GenericModel"><Symbol id="2" name=<%= name %>/></Family></Model>)
         Next
         ' the add-in registers its stored properties when it starts; the placed parts are marked with 桥梁
-        RevitLibIxreVik.RevitDBOClass.NewInitProPerties(project.Doc, RevitModels.PropertyFile("桥梁", "c1f2e3d4-0000-0000-0000-000000000036", "c1f2e3d4-0000-0000-0000-000000000037", "桥梁"))
+        RevitModels.ShippedPropertyClasses(project.Doc)
         PublicModule.doc = project.Doc
         RoadCommonClass.CreateThreeLine(New List(Of List(Of XYZ)) From {New List(Of XYZ) From {XYZ.Zero, BridgeProject.Pt(200000, 0, 0)}})
         Dim route = project.InstancesOf("三维线").Single()

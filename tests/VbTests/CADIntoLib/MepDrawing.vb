@@ -31,12 +31,7 @@ Namespace CADIntoLibTests
             RevitLibIxreVik.RevitVersion.Init(app)
             Doc = app.OpenDocumentFile(file)
             ui.ActiveUIDocument.ActiveView = CType(Doc.GetElement(New ElementId(22)), View)
-            Dim props As String = IO.Path.Combine(folder, "props.xml")
-            Call <Properties>
-                     <Params GUID=<%= Guid.NewGuid().ToString() %> NewGuid=<%= Guid.NewGuid().ToString() %> Name="工匠数据集">
-                     </Params>
-                 </Properties>.Save(props)
-            RevitLibIxreVik.RevitDBOClass.NewInitProPerties(Doc, props)
+            RevitModels.ShippedPropertyClasses(Doc)
             ' what the commands' start (AZRevitInit) hands the conversions
             CADIntoLibIxreVik.PubModule.m_doc = Doc
             CADIntoLibIxreVik.PubModule.m_app = app

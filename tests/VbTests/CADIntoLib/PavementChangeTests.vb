@@ -16,14 +16,7 @@ Namespace CADIntoLibTests
         Private Shared Function OpenForm(ByRef drawing As MepDrawing) As CADIntoLibIxreVik.PavementChangeFrm
             drawing = New MepDrawing({<FloorType id="30" name="道面C40" thickness="400"/>})
             ' the program's property classes: its data set and the slab's (现浇板), which the slabs and their type get
-            Dim props As String = IO.Path.Combine(IO.Path.GetTempPath(), "pavement-props-" & Guid.NewGuid().ToString("N") & ".xml")
-            Call <Properties>
-                     <Params GUID=<%= Guid.NewGuid().ToString() %> NewGuid=<%= Guid.NewGuid().ToString() %> Name="工匠数据集"/>
-                     <Params GUID=<%= Guid.NewGuid().ToString() %> NewGuid=<%= Guid.NewGuid().ToString() %> Name="现浇板">
-                         <Param Name="构件类型" Value="现浇板"/>
-                     </Params>
-                 </Properties>.Save(props)
-            RevitLibIxreVik.RevitDBOClass.NewInitProPerties(drawing.Doc, props)
+            RevitModels.ShippedPropertyClasses(drawing.Doc)
             ' the plan's detail level and discipline, which a Revit plan has and the conversion sets
             drawing.Doc.ActiveView.AddBuiltIn(BuiltInParameter.VIEW_DETAIL_LEVEL, StorageType.Integer, ParameterType.Integer, 1)
             drawing.Doc.ActiveView.AddBuiltIn(BuiltInParameter.VIEW_DISCIPLINE, StorageType.Integer, ParameterType.Integer, 1)

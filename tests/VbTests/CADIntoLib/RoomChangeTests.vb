@@ -36,13 +36,7 @@ Namespace CADIntoLibTests
             Dim doc As Document = app.OpenDocumentFile(file)
             ui.ActiveUIDocument.ActiveView = CType(doc.GetElement(New ElementId(22)), View)
             ' the program's data set in the document, where the form keeps its settings
-            Dim props As String = IO.Path.Combine(IO.Path.GetTempPath(), "room-props-" & Guid.NewGuid().ToString("N") & ".xml")
-            Call <Properties>
-                     <Params GUID=<%= Guid.NewGuid().ToString() %> NewGuid=<%= Guid.NewGuid().ToString() %> Name="工匠数据集">
-                         <Param Name="房间转化设置" Value=""/>
-                     </Params>
-                 </Properties>.Save(props)
-            RevitLibIxreVik.RevitDBOClass.NewInitProPerties(doc, props)
+            RevitModels.ShippedPropertyClasses(doc)
             ' what the command's start (RevitInit) hands the conversion
             CADIntoLibIxreVik.PubModule.m_doc = doc
             CADIntoLibIxreVik.PubModule.commandData = New ExternalCommandData(ui)

@@ -38,9 +38,7 @@ Public Class PropertyRetrographyTests
         _doc = app.OpenDocumentFile(file)
         _data = New ExternalCommandData(ui)
         ' the add-in's start registers its stored properties (the data set the window keeps its settings in)
-        Dim props As String = RevitModels.PropertyFile("工匠数据集", Guid.NewGuid().ToString(), Guid.NewGuid().ToString(), "属性反写功能")
-        _files.Add(props)
-        RevitLibIxreVik.RevitDBOClass.NewInitProPerties(_doc, props)
+        RevitModels.ShippedPropertyClasses(_doc)
     End Sub
 
     <TearDown>

@@ -21,14 +21,7 @@ Public Class SectionProjectTests
                 <FloorType id="9" name="施工段A" thickness="1" foundation="true"/>
                 <FloorType id="10" name="XJB-120" thickness="120"/>
             </Model>)
-        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "revit-props-" & Guid.NewGuid().ToString("N") & ".xml")
-        Call <Properties>
-                 <Params GUID=<%= Guid.NewGuid().ToString() %> NewGuid=<%= Guid.NewGuid().ToString() %> Name="施工段">
-                     <Param Name="构件类型" Value="施工段"/><Param Name="顺序号" Value=""/><Param Name="备注" Value=""/>
-                     <Param Name="楼层ID" Value=""/><Param Name="施工段类型" Value=""/>
-                 </Params>
-             </Properties>.Save(file)
-        RevitDBOClass.NewInitProPerties(doc, file)
+        ShippedPropertyClasses(doc)
         Change(doc, Sub()
                         For Each t In {({8, "3"}), ({9, "1"})}
                             Dim e = doc.GetElement(New ElementId(CInt(t(0))))

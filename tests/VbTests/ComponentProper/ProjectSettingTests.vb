@@ -24,7 +24,7 @@ Public Class ProjectSettingTests
     <SetUp>
     Public Sub OpenProject()
         _doc = Open(<Model version="2019"><Level id="2" name="F1" elevation="0"/></Model>)
-        RevitDBOClass.NewInitProPerties(_doc, PropertyFile("工匠数据集", Guid.NewGuid().ToString(), Guid.NewGuid().ToString(), Names))
+        ShippedPropertyClasses(_doc)
         FuncIxreVik.PubModule.doc = _doc
     End Sub
 

@@ -84,7 +84,7 @@ Public Class PropertyTests
     <Test>
     Public Sub ConstructionProperties_EditsTheValuesOfTheComponents()
         Dim doc As Document = Open(<Model version="2019"><Level id="2" name="F1" elevation="0"/><Level id="3" name="F2" elevation="3000"/></Model>)
-        RevitDBOClass.NewInitProPerties(doc, PropertyFile("楼层属性", Guid.NewGuid().ToString(), Guid.NewGuid().ToString(), "构件类型", "楼层编号", "楼层类型"))
+        ShippedPropertyClasses(doc)
         Dim level As Element = doc.GetElement(New ElementId(2))
         Change(doc, Sub()
                         RevitDBOClass.AddProperty(level, RevitDBOClass.GetEntity("楼层属性", doc))
@@ -116,6 +116,7 @@ Public Class PropertyTests
     <Test>
     Public Sub CustomProperties_EditsTheProjectsDataSet()
         Dim doc As Document = Open(<Model version="2019"><Level id="2" name="F1" elevation="0"/></Model>)
+        ' a project whose data set holds two custom properties of its own
         RevitDBOClass.NewInitProPerties(doc, PropertyFile("工匠数据集", Guid.NewGuid().ToString(), Guid.NewGuid().ToString(), "工程名称", "结构类型"))
         Change(doc, Sub() Call New DataSaveInDataStorage(doc).SetPropertyValue("工程名称", "一号楼"))
         FuncIxreVik.PubModule.doc = doc

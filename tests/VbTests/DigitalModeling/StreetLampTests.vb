@@ -41,9 +41,7 @@ Public Class StreetLampTests
         End Using
         Call New FuncIxreVik.Init().Init(IO.Path.GetDirectoryName(file) & "\", _doc)
         ' the add-in's start registers its stored properties (the data set the window keeps its history in)
-        Dim props As String = RevitModels.PropertyFile("工匠数据集", Guid.NewGuid().ToString(), Guid.NewGuid().ToString(), "StreerLampChangeMinFormF1VentilDuctChangeMinFormId")
-        _files.Add(props)
-        RevitLibIxreVik.RevitDBOClass.NewInitProPerties(_doc, props)
+        RevitModels.ShippedPropertyClasses(_doc)
     End Sub
 
     <TearDown>

@@ -25,16 +25,7 @@ Public Class AutoColumnTests
                 <Family id="9" name="洞口剪切" category="OST_GenericModel"><Symbol id="10" name="洞口剪切"/></Family>
             </Model>)
         ' the project's settings store (工匠数据集) and the class of the columns (构造柱)
-        Dim props As String = IO.Path.Combine(IO.Path.GetTempPath(), "revit-props-" & Guid.NewGuid().ToString("N") & ".xml")
-        Call <Properties>
-                 <Params GUID=<%= Guid.NewGuid().ToString() %> NewGuid=<%= Guid.NewGuid().ToString() %> Name="工匠数据集">
-                     <Param Name="布置构造柱0" Value=""/><Param Name="构造柱规则1" Value=""/><Param Name="构造柱规则2" Value=""/><Param Name="构造柱规则3" Value=""/>
-                 </Params>
-                 <Params GUID=<%= Guid.NewGuid().ToString() %> NewGuid=<%= Guid.NewGuid().ToString() %> Name="构造柱">
-                     <Param Name="构件类型" Value="构造柱"/>
-                 </Params>
-             </Properties>.Save(props)
-        RevitLibIxreVik.RevitDBOClass.NewInitProPerties(doc, props)
+        ShippedPropertyClasses(doc)
         Dim ui As New UIApplication(doc.Application)
         Dim form As New AutoColumnForm
         Using boxes As New MessageBoxWatcher()

@@ -20,13 +20,7 @@ Public Class AutoFloorTests
                 <FloorType id="9" name="XJB-120" thickness="120"/>
             </Model>)
         ' the class's property set, whose 构件类型 starts as the class name
-        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "revit-props-" & Guid.NewGuid().ToString("N") & ".xml")
-        Call <Properties>
-                 <Params GUID=<%= Guid.NewGuid().ToString() %> NewGuid=<%= Guid.NewGuid().ToString() %> Name="现浇板">
-                     <Param Name="构件类型" Value="现浇板"/><Param Name="描述" Value=""/><Param Name="厚度" Value=""/><Param Name="偏移" Value="0"/>
-                 </Params>
-             </Properties>.Save(file)
-        RevitDBOClass.NewInitProPerties(doc, file)
+        ShippedPropertyClasses(doc)
         Dim slab As Element = doc.GetElement(New ElementId(9))
         Change(doc, Sub()
                         RevitDBOClass.AddProperty(slab, RevitDBOClass.GetEntity("现浇板", doc))

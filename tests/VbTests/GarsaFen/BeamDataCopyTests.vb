@@ -14,9 +14,8 @@ Public Class BeamDataCopyTests
     <Test>
     Public Sub DataImport_WritesTheColumnRulesOfTheFileIntoTheProject()
         Dim doc As Document = Open(<Model version="2019"><Level id="2" name="F1" elevation="0"/></Model>)
-        ' the project's settings store (工匠数据集) with room for three rule rows and the three settings
-        RevitDBOClass.NewInitProPerties(doc, PropertyFile("工匠数据集", Guid.NewGuid().ToString(), Guid.NewGuid().ToString(),
-                                                          "布置构造柱0", "布置构造柱1", "布置构造柱2", "构造柱规则1", "构造柱规则2", "构造柱规则3"))
+        ' the project's settings store (工匠数据集), as the add-in's property classes give it
+        ShippedPropertyClasses(doc)
         FuncIxreVik.PubModule.doc = doc
         Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "beam-data-" & Guid.NewGuid().ToString("N") & ".txt")
         IO.File.WriteAllText(file, "{""构造柱规则"":{" &

@@ -39,14 +39,7 @@ Public Class CeilingHeightTests
                 </Floor>
             </Model>)
         ' the program's property sets: the ceilings' and the rooms' (which keep the ids of their finishes)
-        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "revit-props-" & Guid.NewGuid().ToString("N") & ".xml")
-        Call <Properties>
-                 <%= From c In {({"天棚", "构件类型", "天棚吊顶高度"}), ({"房间", "装饰ID集合"})}
-                     Select <Params GUID=<%= Guid.NewGuid().ToString() %> NewGuid=<%= Guid.NewGuid().ToString() %> Name=<%= c(0) %>>
-                                <%= From n In c.Skip(1) Select <Param Name=<%= n %> Value=""/> %>
-                            </Params> %>
-             </Properties>.Save(file)
-        RevitDBOClass.NewInitProPerties(doc, file)
+        ShippedPropertyClasses(doc)
         Change(doc, Sub()
                         For Each pair In {({10, 12}), ({11, 13})}
                             Dim room = doc.GetElement(New ElementId(pair(0)))

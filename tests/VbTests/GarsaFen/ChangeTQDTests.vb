@@ -14,11 +14,11 @@ Public Class ChangeTQDTests
     ''' <summary>Two components preselected: level 2 holds the program's 强度 properties, level 3 holds none of the program's properties.</summary>
     Private Shared Function Model(ByRef withGrade As Element, ByRef without As Element) As ExternalCommandData
         Dim doc As Document = Open(<Model version="2019"><Level id="2" name="F1" elevation="0"/><Level id="3" name="F2" elevation="3000"/></Model>)
-        RevitDBOClass.NewInitProPerties(doc, PropertyFile("柱属性", Guid.NewGuid().ToString(), Guid.NewGuid().ToString(), "构件类型", "强度", "强度随工程"))
+        ShippedPropertyClasses(doc)
         Dim a As Element = doc.GetElement(New ElementId(2))
         Dim b As Element = doc.GetElement(New ElementId(3))
         Change(doc, Sub()
-                        RevitDBOClass.AddProperty(a, RevitDBOClass.GetEntity("柱属性", doc))
+                        RevitDBOClass.AddProperty(a, RevitDBOClass.GetEntity("框架柱", doc))
                         RevitDBOClass.SetPropertyValue(a, "强度", "C25", doc)
                     End Sub)
         withGrade = a : without = b

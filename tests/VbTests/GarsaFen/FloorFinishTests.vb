@@ -33,22 +33,10 @@ Public Class FloorFinishTests
                     <Line from="3900,2900,0" to="100,2900,0"/><Line from="100,2900,0" to="100,100,0"/>
                 </Room>
             </Model>)
-        RevitDBOClass.NewInitProPerties(doc, PropertyFile("装饰构件", Guid.NewGuid().ToString(), Guid.NewGuid().ToString(), "构件类型", "楼地面底高度", "楼地面顶高度", "楼地面描述"))
-        ' the program's property sets that this job reads: the finish types' and the room settings'
-        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "revit-props-" & Guid.NewGuid().ToString("N") & ".xml")
-        Call <Properties>
-                 <%= From c In {({"装饰构件", "构件类型", "楼地面底高度", "楼地面顶高度", "楼地面描述"}),
-                                ({"房间设置", "房间名", "天棚", "楼地面", "踢脚线", "内墙面", "墙裙", "房间设置"}),
-                                ({"房间", "装饰ID集合", "面积"})}
-                     Select <Params GUID=<%= Guid.NewGuid().ToString() %> NewGuid=<%= Guid.NewGuid().ToString() %> Name=<%= c(0) %>>
-                                <%= From n In c.Skip(1) Select <Param Name=<%= n %> Value="" List=<%= If(n.EndsWith("高度"), "0", "") %>/> %>
-                            </Params> %>
-             </Properties>.Save(file)
-        RevitDBOClass.NewInitProPerties(doc, file)
+        ShippedPropertyClasses(doc)
         Dim finish As Element = doc.GetElement(New ElementId(9))
         Change(doc, Sub()
                         RevitDBOClass.AddProperty(finish, RevitDBOClass.GetEntity("装饰构件", doc))
-                        RevitDBOClass.SetPropertyValue(finish, "构件类型", "装饰构件", doc)
                         RevitDBOClass.SetPropertyValue(finish, "楼地面底高度", "层底标高", doc)
                     End Sub)
         Return doc

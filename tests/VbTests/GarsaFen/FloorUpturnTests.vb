@@ -27,15 +27,7 @@ Public Class FloorUpturnTests
                 </Floor>
                 <WallType id="4" name="起卷20" width="20"/>
             </Model>)
-        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "revit-props-" & Guid.NewGuid().ToString("N") & ".xml")
-        Call <Properties>
-                 <%= From c In {({"装饰构件", "构件类型", "起卷高度"}), ({"房间设置", "房间名", "楼地面"}),
-                                ({"工匠数据集", "布置楼地面起卷规则", "布置楼地面起卷关键字"})}
-                     Select <Params GUID=<%= Guid.NewGuid().ToString() %> NewGuid=<%= Guid.NewGuid().ToString() %> Name=<%= c(0) %>>
-                                <%= From n In c.Skip(1) Select <Param Name=<%= n %> Value="" List=""/> %>
-                            </Params> %>
-             </Properties>.Save(file)
-        RevitDBOClass.NewInitProPerties(doc, file)
+        ShippedPropertyClasses(doc)
         Dim upturn As Element = doc.GetElement(New ElementId(4))
         Change(doc, Sub()
                         RevitDBOClass.AddProperty(upturn, RevitDBOClass.GetEntity("装饰构件", doc))

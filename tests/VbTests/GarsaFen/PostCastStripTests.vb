@@ -37,15 +37,7 @@ Public Class PostCastStripTests
                 </Family>
             </Model>)
         ' the program's data set in the document, with the window's settings, and the property sets of the strip types
-        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "revit-props-" & Guid.NewGuid().ToString("N") & ".xml")
-        Call <Properties>
-                 <%= From c In {({"工匠数据集", "hjd_sel", "hjd_JXHJD", "hjd_JXXCHJD", "hjd_JTXHJD", "hjd_JTXXCHJD", "hjd_SZXHJD", "hjd_SZXXCHJD", "hjd_XCNJHJD", "hjd_XCWJHJD"}),
-                                ({"梁板墙后浇带", "截面类型"}), ({"底板后浇带", "截面类型"})}
-                     Select <Params GUID=<%= Guid.NewGuid().ToString() %> NewGuid=<%= Guid.NewGuid().ToString() %> Name=<%= c(0) %>>
-                                <%= From n In c.Skip(1) Select <Param Name=<%= n %> Value=""/> %>
-                            </Params> %>
-             </Properties>.Save(file)
-        RevitLibIxreVik.RevitDBOClass.NewInitProPerties(doc, file)
+        ShippedPropertyClasses(doc)
         Dim ui As New UIApplication(doc.Application)
         FuncIxreVik.PubModule.doc = doc
         Dim form = OpenWindow(doc)

@@ -21,7 +21,7 @@ Public Class ViewRangeCommandTests
                 <ViewFamilyType id="25" name="平面" family="FloorPlan"/>
                 <ViewPlan id="22" name="F1" level="2" type="25"/>
             </Model>)
-        RevitDBOClass.NewInitProPerties(doc, PropertyFile("门窗视图范围", Guid.NewGuid().ToString(), Guid.NewGuid().ToString(), "门窗范围", "梁板范围", "基础范围"))
+        ShippedPropertyClasses(doc)
         Dim data As New ExternalCommandData(New UIApplication(doc.Application))
         data.Application.ActiveUIDocument.ActiveView = CType(doc.GetElement(New ElementId(22)), View)
         Return data

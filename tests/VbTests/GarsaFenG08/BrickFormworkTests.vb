@@ -26,7 +26,7 @@ Public Class BrickFormworkTests
                 </Family>
                 <FamilyInstance id="11" symbol="10" level="2" at="0,0,-600" rotation="0"><Param name="标高" type="ElementId" value="2"/></FamilyInstance>
             </Model>)
-        RevitDBOClass.NewInitProPerties(doc, PropertyFile("砖模", Guid.NewGuid().ToString(), Guid.NewGuid().ToString(), "构件类型", "所属构件"))
+        ShippedPropertyClasses(doc)
         Dim ui As New UIApplication(doc.Application)
         FuncIxreVik.PubModule.doc = doc
         BaseDraw.m_revit = New ExternalCommandData(ui)

@@ -23,7 +23,7 @@ Public Class CushionTests
                     <Line from="4000,3000,0" to="0,3000,0"/><Line from="0,3000,0" to="0,0,0"/>
                 </Floor>
             </Model>)
-        RevitDBOClass.NewInitProPerties(doc, PropertyFile("垫层", Guid.NewGuid().ToString(), Guid.NewGuid().ToString(), "构件类型", "伸出宽度", "所属构件"))
+        ShippedPropertyClasses(doc)
         Dim ui As New UIApplication(doc.Application)
         FuncIxreVik.PubModule.doc = doc
         Dim data As New ExternalCommandData(ui)

@@ -30,7 +30,7 @@ Public Class InspectDocumentTests
                 <FloorType id="7" name="B-120" thickness="120"/>
                 <%= Slab(8, 0, 4000) %><%= Slab(9, 0, 4000) %><%= Slab(10, 3000, 7000) %>
             </Model>)
-        RevitDBOClass.NewInitProPerties(doc, PropertyFile("现浇板", Guid.NewGuid().ToString(), Guid.NewGuid().ToString(), "构件类型"))
+        ShippedPropertyClasses(doc)
         Change(doc, Sub()
                         For Each id In {7, 8, 9, 10}
                             Dim e = doc.GetElement(New ElementId(id))

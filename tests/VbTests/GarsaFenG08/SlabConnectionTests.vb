@@ -53,7 +53,7 @@ Public Class SlabConnectionTests
                 </Family>
                 <SlabEdgeType id="30" name="楼板边缘"/>
             </Model>)
-        RevitDBOClass.NewInitProPerties(doc, PropertyFile(jointName, Guid.NewGuid().ToString(), Guid.NewGuid().ToString(), "S", "E", "线类型", "连接板", "所属构件"))
+        ShippedPropertyClasses(doc)
         Dim dir As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(SlabEdgeForm).Assembly.Location), "PropertyConfig")
         IO.Directory.CreateDirectory(dir)
         Call <Params/>.Save(IO.Path.Combine(dir, settingsFile))

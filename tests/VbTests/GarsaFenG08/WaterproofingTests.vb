@@ -28,15 +28,7 @@ Public Class WaterproofingTests
                     <Line from="5000,3000,0" to="0,3000,0"/><Line from="0,3000,0" to="0,0,0"/>
                 </Floor>
             </Model>)
-        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "revit-props-" & Guid.NewGuid().ToString("N") & ".xml")
-        Call <Properties>
-                 <%= From c In {({"筏板基础", "侧壁防水ID集合", "底板防水ID集合", "上口防水ID集合"}), ({"侧壁防水"}), ({"底板防水"}), ({"上口防水"})}
-                     Select <Params GUID=<%= Guid.NewGuid().ToString() %> NewGuid=<%= Guid.NewGuid().ToString() %> Name=<%= c(0) %>>
-                                <Param Name="构件类型" Value=<%= c(0) %>/><Param Name="所属构件" Value=""/><Param Name="做法描述" Value=""/>
-                                <%= From n In c.Skip(1) Select <Param Name=<%= n %> Value=""/> %>
-                            </Params> %>
-             </Properties>.Save(file)
-        RevitDBOClass.NewInitProPerties(doc, file)
+        ShippedPropertyClasses(doc)
         Change(doc, Sub() RevitDBOClass.AddProperty(doc.GetElement(New ElementId(8)), RevitDBOClass.GetEntity("筏板基础", doc)))
         Dim ui As New UIApplication(doc.Application)
         ui.ActiveUIDocument.ActiveView = CType(doc.GetElement(New ElementId(22)), View)

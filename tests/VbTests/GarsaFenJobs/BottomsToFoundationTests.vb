@@ -30,7 +30,7 @@ Public Class BottomsToFoundationTests
                 <Column id="11" symbol="10" at="0,0,0" rotation="0" baseLevel="2" baseOffset="0" topLevel="3" topOffset="0"/>
                 <Column id="12" symbol="10" at="20000,0,0" rotation="0" baseLevel="2" baseOffset="0" topLevel="3" topOffset="0"/>
             </Model>)
-        RevitDBOClass.NewInitProPerties(doc, PropertyFile("框架柱", Guid.NewGuid().ToString(), Guid.NewGuid().ToString(), "构件类型"))
+        ShippedPropertyClasses(doc)
         Change(doc, Sub()
                         For Each id In {11, 12}
                             Dim e = doc.GetElement(New ElementId(id))

@@ -27,7 +27,7 @@ Public Class PoleGzDimensionTests
                 <Column id="11" symbol="10" at="1000,1000,0" rotation="0" baseLevel="2" baseOffset="0" topLevel="3" topOffset="0"/>
                 <Column id="12" symbol="10" at="5000,1000,0" rotation="0" baseLevel="2" baseOffset="0" topLevel="3" topOffset="0"/>
             </Model>)
-        RevitDBOClass.NewInitProPerties(doc, PropertyFile("构造柱", Guid.NewGuid().ToString(), Guid.NewGuid().ToString(), "构件类型"))
+        ShippedPropertyClasses(doc)
         ' column 11 is a constructional column of the program; 12 is a plain column
         Dim column = doc.GetElement(New ElementId(11))
         Change(doc, Sub()

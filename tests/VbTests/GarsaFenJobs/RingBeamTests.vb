@@ -27,14 +27,7 @@ Public Class RingBeamTests
                 </Family>
             </Model>)
         ' the program's property sets this job reads: the ring beam's, and the project data set where the rules are kept
-        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "revit-props-" & Guid.NewGuid().ToString("N") & ".xml")
-        Call <Properties>
-                 <%= From c In {({"圈梁", "构件类型"}), ({"工匠数据集"})}
-                     Select <Params GUID=<%= Guid.NewGuid().ToString() %> NewGuid=<%= Guid.NewGuid().ToString() %> Name=<%= c(0) %>>
-                                <%= From n In c.Skip(1) Select <Param Name=<%= n %> Value=""/> %>
-                            </Params> %>
-             </Properties>.Save(file)
-        RevitDBOClass.NewInitProPerties(doc, file)
+        ShippedPropertyClasses(doc)
         Dim ui As New UIApplication(doc.Application)
         ui.ActiveUIDocument.ActiveView = CType(doc.GetElement(New ElementId(22)), View)
         FuncIxreVik.PubModule.doc = doc   ' what the add-in's start hands the shared handlers for the open document

@@ -36,7 +36,7 @@ Public Class SingleBeamTests
                     <Line from="7000,3000,0" to="-1000,3000,0"/><Line from="-1000,3000,0" to="-1000,-3000,0"/>
                 </Floor>
             </Model>)
-        RevitDBOClass.NewInitProPerties(doc, PropertyFile("框架梁", Guid.NewGuid().ToString(), Guid.NewGuid().ToString(), "构件类型"))
+        ShippedPropertyClasses(doc)
         Change(doc, Sub()
                         For Each id In {20, 21}
                             Dim e = doc.GetElement(New ElementId(id))

@@ -30,14 +30,7 @@ Public Class TopsToSlabTests
                     <Line from="2000,2000,0" to="-2000,2000,0"/><Line from="-2000,2000,0" to="-2000,-2000,0"/>
                 </Floor>
             </Model>)
-        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "revit-props-" & Guid.NewGuid().ToString("N") & ".xml")
-        Call <Properties>
-                 <%= From c In {"框架柱", "现浇板"}
-                     Select <Params GUID=<%= Guid.NewGuid().ToString() %> NewGuid=<%= Guid.NewGuid().ToString() %> Name=<%= c %>>
-                                <Param Name="构件类型" Value=<%= c %>/>
-                            </Params> %>
-             </Properties>.Save(file)
-        RevitDBOClass.NewInitProPerties(doc, file)
+        ShippedPropertyClasses(doc)
         Change(doc, Sub()
                         For Each pair In {({11, "框架柱"}), ({12, "框架柱"}), ({8, "现浇板"})}
                             Dim e = doc.GetElement(New ElementId(CInt(pair(0))))

@@ -21,7 +21,7 @@ Public Class UpturnHeightTests
                 <Wall id="5" type="4" baseLevel="2" baseOffset="0" height="300"><Line from="0,0,0" to="4000,0,0"/></Wall>
                 <Wall id="6" type="4" baseLevel="2" baseOffset="0" height="300"><Line from="0,2000,0" to="4000,2000,0"/></Wall>
             </Model>)
-        RevitDBOClass.NewInitProPerties(doc, PropertyFile("楼地面起卷", Guid.NewGuid().ToString(), Guid.NewGuid().ToString(), "构件类型"))
+        ShippedPropertyClasses(doc)
         ' wall 5 is an upturn of the program; wall 6 is a plain wall of the same type
         Dim upturn = doc.GetElement(New ElementId(5))
         Change(doc, Sub()

@@ -26,14 +26,7 @@ Public Class WallInsulationTests
                 <Wall id="8" type="4" baseLevel="2" baseOffset="0" height="3000"><Line from="0,4000,0" to="0,0,0"/></Wall>
                 <WallType id="9" name="保温50" width="50"/>
             </Model>)
-        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "revit-props-" & Guid.NewGuid().ToString("N") & ".xml")
-        Call <Properties>
-                 <%= From c In {"砼外墙", "砼墙保温", "工匠数据集"}
-                     Select <Params GUID=<%= Guid.NewGuid().ToString() %> NewGuid=<%= Guid.NewGuid().ToString() %> Name=<%= c %>>
-                                <Param Name="构件类型" Value=""/>
-                            </Params> %>
-             </Properties>.Save(file)
-        RevitDBOClass.NewInitProPerties(doc, file)
+        ShippedPropertyClasses(doc)
         Change(doc, Sub()
                         For Each pair In {({5, "砼外墙"}), ({6, "砼外墙"}), ({7, "砼外墙"}), ({8, "砼外墙"}), ({9, "砼墙保温"})}
                             Dim e = doc.GetElement(New ElementId(CInt(pair(0))))

@@ -31,14 +31,7 @@ Public Class WindowSillTests
                 </Family>
             </Model>)
         ' the program's property sets this job reads: the sill's, and the project data set where the rules are kept
-        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "revit-props-" & Guid.NewGuid().ToString("N") & ".xml")
-        Call <Properties>
-                 <%= From c In {({"窗台", "构件类型"}), ({"工匠数据集"})}
-                     Select <Params GUID=<%= Guid.NewGuid().ToString() %> NewGuid=<%= Guid.NewGuid().ToString() %> Name=<%= c(0) %>>
-                                <%= From n In c.Skip(1) Select <Param Name=<%= n %> Value=""/> %>
-                            </Params> %>
-             </Properties>.Save(file)
-        RevitDBOClass.NewInitProPerties(doc, file)
+        ShippedPropertyClasses(doc)
         Dim ui As New UIApplication(doc.Application)
         ui.ActiveUIDocument.ActiveView = CType(doc.GetElement(New ElementId(22)), View)
 

@@ -30,14 +30,7 @@ Public Class BeamFaceFinishTests
                 </Beam>
                 <WallType id="13" name="梁面20" width="20"/>
             </Model>)
-        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "revit-props-" & Guid.NewGuid().ToString("N") & ".xml")
-        Call <Properties>
-                 <%= From n In {"装饰构件", "框架梁"}
-                     Select <Params GUID=<%= Guid.NewGuid().ToString() %> NewGuid=<%= Guid.NewGuid().ToString() %> Name=<%= n %>>
-                                <Param Name="构件类型" Value=""/>
-                            </Params> %>
-             </Properties>.Save(file)
-        RevitDBOClass.NewInitProPerties(doc, file)
+        ShippedPropertyClasses(doc)
         Change(doc, Sub()
                         Dim finish = doc.GetElement(New ElementId(13))
                         RevitDBOClass.AddProperty(finish, RevitDBOClass.GetEntity("装饰构件", doc))

@@ -6,9 +6,10 @@ Imports RevitLibIxreVik
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 柱面 (DecorateZM, no licence check; 柱保温, DecorateZBW, takes the same path with its own class name): what the
-''' window's event runs for 选柱布置 (Decorate.NewZMForColumn): a finish wall of the chosen type along each side of each
-''' picked column, from the column's base to its top; placing again replaces the column's finishes of that kind.
+''' 015's 柱面 (DecorateZM, no licence check; 柱保温, DecorateZBW, takes the same path with its own class name), on the
+''' add-in's shipped property classes: the command's window lists the finish types of the class, and its 选柱布置 hands
+''' the event (Decorate.NewZMForColumn) the picked column: a finish wall of the chosen type along each side of it, from
+''' the column's base to its top; placing again replaces the column's finishes of that kind.
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA)>
 Public Class ColumnFaceFinishTests
@@ -25,27 +26,35 @@ Public Class ColumnFaceFinishTests
                 </Family>
                 <Column id="11" symbol="10" at="0,0,0" rotation="0" baseLevel="2" baseOffset="0" topLevel="3" topOffset="0"/>
                 <WallType id="13" name="柱面20" width="20"/>
+                <TextNoteType id="30" name="3.5mm"/>
             </Model>)
-        Dim file As String = PropertyFile("装饰构件", Guid.NewGuid().ToString(), Guid.NewGuid().ToString(), "构件类型", "底高度", "顶高度")
-        RevitDBOClass.NewInitProPerties(doc, file)
+        ShippedPropertyClasses(doc)
+        ' the finish type as the window's 新建 makes it (a wall type of the 独立柱面 class), from the column's base to its top
         Change(doc, Sub()
                         Dim finish = doc.GetElement(New ElementId(13))
-                        RevitDBOClass.AddProperty(finish, RevitDBOClass.GetEntity("装饰构件", doc))
-                        RevitDBOClass.SetPropertyValue(finish, "构件类型", "独立柱面", doc)
+                        RevitDBOClass.AddProperty(finish, RevitDBOClass.GetEntity("独立柱面", doc))
                         RevitDBOClass.SetPropertyValue(finish, "底高度", "同柱底", doc)
                         RevitDBOClass.SetPropertyValue(finish, "顶高度", "同柱顶", doc)
                     End Sub)
         Dim ui As New UIApplication(doc.Application)
         ui.ActiveUIDocument.ActiveView = CType(doc.GetElement(New ElementId(22)), View)
-        Assert.That(Decorate.Init(ui, ui.ActiveUIDocument, Decorate.dlzmClassid), [Is].True)
-        Decorate.m_TypeId = New ElementId(13)
-        Decorate.m_drawType = DrawType.PickColumn
         Dim finishes = Function() New FilteredElementCollector(doc).OfClass(GetType(Wall)).Cast(Of Wall)().ToList()
         For Each round In {1, 2}
-            ' the user picks the column
-            ui.ActiveUIDocument.Selection.SetElementIds({New ElementId(11)})
-            Dim made = Decorate.NewZMForColumn()
-            Assert.That(made.Select(Function(e) e.Id), [Is].EquivalentTo(finishes().Select(Function(e) e.Id)), "round " & round)
+            Using boxes As New MessageBoxWatcher()
+                Try
+                    Assert.That(New DecorateZM().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
+                    Dim form = Windows.Forms.Application.OpenForms.OfType(Of DecorateForm)().Single()
+                    Assert.That(form.m_TypeIdColl.Contains("柱面20"), [Is].True)
+                    ' 选柱布置, the column picked
+                    ui.ActiveUIDocument.Selection.SetElementIds({New ElementId(11)})
+                    form.Button2.PerformClick()
+                Finally
+                    For Each f In Windows.Forms.Application.OpenForms.OfType(Of DecorateForm)().ToList()
+                        f.Close()
+                    Next
+                End Try
+                Assert.That(boxes.Texts, [Is].EqualTo({"布置完成是否查看布置效果。"}), "round " & round)
+            End Using
         Next
         Dim walls = finishes()
         Assert.That(walls.Count, [Is].EqualTo(4))

@@ -27,7 +27,7 @@ Public Class ManualSingleBeamTests
                     <Param builtIn="STRUCTURAL_BEAM_END1_ELEVATION" type="Length" value="0"/>
                 </Beam>
             </Model>)
-        RevitDBOClass.NewInitProPerties(doc, PropertyFile("独立梁", Guid.NewGuid().ToString(), Guid.NewGuid().ToString(), "构件类型"))
+        ShippedPropertyClasses(doc)
         Dim ui As New UIApplication(doc.Application)
         ui.ActiveUIDocument.ActiveView = CType(doc.GetElement(New ElementId(22)), View)
         ' the user has the beam selected and clicks two points on it

@@ -28,7 +28,7 @@ Public Class RaftFloorTests
                 <Wall id="8" type="4" baseLevel="2" baseOffset="0" height="3000"><Line from="0,4000,0" to="0,0,0"/></Wall>
                 <FloorType id="9" name="FB-500" thickness="500" foundation="true"/>
             </Model>)
-        RevitDBOClass.NewInitProPerties(doc, PropertyFile("筏板基础", Guid.NewGuid().ToString(), Guid.NewGuid().ToString(), "构件类型", "描述", "厚度", "偏移"))
+        ShippedPropertyClasses(doc)
         Change(doc, Sub()
                         Dim raft = doc.GetElement(New ElementId(9))
                         RevitDBOClass.AddProperty(raft, RevitDBOClass.GetEntity("筏板基础", doc))

@@ -36,7 +36,7 @@ Public Class RoofUpturnTests
                     <Line from="3900,2900,0" to="100,2900,0"/><Line from="100,2900,0" to="100,100,0"/>
                 </Room>
             </Model>)
-        RevitDBOClass.NewInitProPerties(doc, PropertyFile("屋面起卷", Guid.NewGuid().ToString(), Guid.NewGuid().ToString(), "构件类型", "起卷高度"))
+        ShippedPropertyClasses(doc)
         Change(doc, Sub()
                         Dim upturn = doc.GetElement(New ElementId(13))
                         RevitDBOClass.AddProperty(upturn, RevitDBOClass.GetEntity("屋面起卷", doc))

@@ -8,7 +8,8 @@ Imports VbTests.RevitModels
 ''' <summary>
 ''' 015's finishes placed by room (选房间绘制), behind the licence check of 天棚/踢脚线/内墙面 (DecorateTP, DecorateTJX,
 ''' DecorateNQM: Decorate.Init for the class, then what the window's event runs for the picked rooms,
-''' Decorate.NewDecorateElemForRoom) and behind no check for 电梯井壁 (DecorateDTJB). 墙裙 (DecorateQQ) takes 内墙面's room
+''' Decorate.NewDecorateElemForRoom) and behind no check for 电梯井壁 (DecorateDTJB: from the command, whose window lists the
+''' lining types and hands 选房间绘制 to its event). The project's property classes are the add-in's shipped ones. 墙裙 (DecorateQQ) takes 内墙面's room
 ''' loop and 踢脚线's height rule, so these tests cover it.
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA)>
@@ -40,19 +41,9 @@ Public Class RoomFinishTests
                     <Line from="3900,2900,0" to="100,2900,0"/><Line from="100,2900,0" to="100,100,0"/>
                 </Room>
             </Model>)
-        Dim finishNames = {"构件类型", "天棚吊顶高度", "踢脚线无连接高度", "踢脚线底高度", "内墙面顶高度", "内墙面底高度"}
-        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "revit-props-" & Guid.NewGuid().ToString("N") & ".xml")
-        Call <Properties>
-                 <%= From c In {({"装饰构件"}.Concat(finishNames).ToArray()),
-                                ({"房间", "装饰ID集合", "面积"}),
-                                ({"砼外墙", "构件类型"}), ({"砌体外墙", "构件类型"})}
-                     Select <Params GUID=<%= Guid.NewGuid().ToString() %> NewGuid=<%= Guid.NewGuid().ToString() %> Name=<%= c(0) %>>
-                                <%= From n In c.Skip(1) Select <Param Name=<%= n %> Value=""/> %>
-                            </Params> %>
-             </Properties>.Save(file)
-        RevitDBOClass.NewInitProPerties(doc, file)
+        ShippedPropertyClasses(doc)
         Change(doc, Sub()
-                        For Each id In {9, 13}
+                        For Each id In If(finishValues.Length = 0, {}, {9, 13})
                             Dim finish = doc.GetElement(New ElementId(id))
                             RevitDBOClass.AddProperty(finish, RevitDBOClass.GetEntity("装饰构件", doc))
                             For i = 0 To finishValues.Length - 1 Step 2
@@ -60,9 +51,7 @@ Public Class RoomFinishTests
                             Next
                         Next
                         For Each pair In {({5, "砼外墙"}), ({6, "砼外墙"}), ({7, "砼外墙"}), ({8, "砌体外墙"})}
-                            Dim e = doc.GetElement(New ElementId(CInt(pair(0))))
-                            RevitDBOClass.AddProperty(e, RevitDBOClass.GetEntity(CStr(pair(1)), doc))
-                            RevitDBOClass.SetPropertyValue(e, "构件类型", CStr(pair(1)), doc)
+                            RevitDBOClass.AddProperty(doc.GetElement(New ElementId(CInt(pair(0)))), RevitDBOClass.GetEntity(CStr(pair(1)), doc))
                         Next
                     End Sub)
         Return doc
@@ -143,12 +132,30 @@ Public Class RoomFinishTests
 
     <Test>
     Public Sub LiftShaftLining_GoesOnConcreteWallsOnlyAndReportsTheBrickOne()
-        Dim doc = Model("构件类型", "电梯井壁")
-        Dim crs As New List(Of ComponentFunctionLib.CheckResult)
-        PlaceInRoom(doc, Decorate.dtjbClassid, 13, crs)
+        ' the lining type as the window's 新建 makes it: a wall type of the 电梯井壁 class
+        Dim doc = Model()
+        Change(doc, Sub() RevitDBOClass.AddProperty(doc.GetElement(New ElementId(13)), RevitDBOClass.GetEntity("电梯井壁", doc)))
+        Dim ui As New UIApplication(doc.Application)
+        ui.ActiveUIDocument.ActiveView = CType(doc.GetElement(New ElementId(22)), View)
+        Using boxes As New MessageBoxWatcher()
+            Try
+                Assert.That(New DecorateDTJB().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
+                Dim form = Windows.Forms.Application.OpenForms.OfType(Of DecorateForm)().Single()
+                Assert.That(form.m_TypeIdColl.Contains("面层20"), [Is].True)
+                ' 选房间绘制, room 10 picked
+                ui.ActiveUIDocument.Selection.SetElementIds({New ElementId(10)})
+                form.Button2.PerformClick()
+                ' the brick wall is reported in the window of misplacements
+                Assert.That(Windows.Forms.Application.OpenForms.OfType(Of ComponentFunctionLib.MisplacementForm)().Count(), [Is].EqualTo(1))
+            Finally
+                For Each f In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().ToList()
+                    f.Close()
+                Next
+            End Try
+            Assert.That(boxes.Texts, [Is].EqualTo({"布置完成是否查看布置效果。"}))
+        End Using
         Dim linings = Placed(doc, 13).Cast(Of Wall)().ToList()
         Assert.That(linings.Count, [Is].EqualTo(3))
-        Assert.That(crs.Select(Function(c) c.FailReason & ":" & c.ElemID), [Is].EqualTo({"构件非砼墙:8"}))
         ' linings keep the host wall's height
         For Each w In linings
             Assert.That(w.get_Parameter(BuiltInParameter.WALL_USER_HEIGHT_PARAM).AsDouble() / Mm, [Is].EqualTo(3000).Within(0.5))

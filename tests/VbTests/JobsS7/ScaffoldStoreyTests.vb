@@ -33,14 +33,7 @@ Public Class ScaffoldStoreyTests
         Dim ui As New UIApplication(app)
         RevitVersion.Init(app)
         Dim doc = app.OpenDocumentFile(path)
-        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "revit-props-" & Guid.NewGuid().ToString("N") & ".xml")
-        Call <Properties>
-                 <%= From c In {({"外墙脚手架", "构件类型", "底高度", "顶高度"}), ({"砼外墙", "构件类型"})}
-                     Select <Params GUID=<%= Guid.NewGuid().ToString() %> NewGuid=<%= Guid.NewGuid().ToString() %> Name=<%= c(0) %>>
-                                <%= From n In c.Skip(1) Select <Param Name=<%= n %> Value=""/> %>
-                            </Params> %>
-             </Properties>.Save(file)
-        RevitDBOClass.NewInitProPerties(doc, file)
+        ShippedPropertyClasses(doc)
         Change(doc, Sub()
                         Dim scaffold = doc.GetElement(New ElementId(13))
                         RevitDBOClass.AddProperty(scaffold, RevitDBOClass.GetEntity("外墙脚手架", doc))

@@ -31,15 +31,7 @@ Public Class StoreyFinishTests
                 <WallType id="15" name="面砖砖墙" width="20"/>
                 <FilledRegionType id="17" name="建筑面积"/>
             </Model>)
-        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "revit-props-" & Guid.NewGuid().ToString("N") & ".xml")
-        Call <Properties>
-                 <%= From c In {({"装饰构件", "构件类型", "底高度", "顶高度", "依附墙体材质"}),
-                                ({"砼外墙", "构件类型", "墙体材质"})}
-                     Select <Params GUID=<%= Guid.NewGuid().ToString() %> NewGuid=<%= Guid.NewGuid().ToString() %> Name=<%= c(0) %>>
-                                <%= From n In c.Skip(1) Select <Param Name=<%= n %> Value=""/> %>
-                            </Params> %>
-             </Properties>.Save(file)
-        RevitDBOClass.NewInitProPerties(doc, file)
+        ShippedPropertyClasses(doc)
         Change(doc, Sub()
                         For Each id In {13, 14, 15, 17}
                             Dim finish = doc.GetElement(New ElementId(id))

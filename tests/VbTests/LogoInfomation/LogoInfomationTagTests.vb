@@ -52,11 +52,7 @@ Public Class LogoInfomationTagTests
         Dim doc As Document = Open(Model)
         ' the program's property classes, as the add-in reads them at start (each records its own name as 构件类型):
         ' the tags are filed under 板标记
-        Dim props = Path.Combine(Path.GetTempPath(), "logo-props-" & Guid.NewGuid().ToString("N") & ".xml")
-        Call <Properties><Params GUID="d1f2e3d4-0000-0000-0000-000000000068" NewGuid="d1f2e3d4-0000-0000-0000-000000000069" Name="板标记">
-                                 <Param Name="构件类型" Value="板标记"/></Params></Properties>.Save(props)
-        RevitLibIxreVik.RevitDBOClass.NewInitProPerties(doc, props)
-        File.Delete(props)
+        RevitModels.ShippedPropertyClasses(doc)
         Dim run = Sub()
                       Dim frm As New DrawTagFrm With {.doc = doc}
                       Using driver As New ModalFormDriver(Of DrawTagFrm)(Sub(f)

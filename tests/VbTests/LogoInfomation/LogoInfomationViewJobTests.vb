@@ -74,14 +74,7 @@ Public Class LogoInfomationViewJobTests
         FuncIxreVik.PubModule.doc = doc
         ' the program's property classes, as the add-in reads them at start: drawn lines are filed under 板标记,
         ' dimensions under 尺寸标记
-        Dim props = Path.Combine(_folder, "props.xml")
-        Call <Properties>
-                 <Params GUID="d1f2e3d4-0000-0000-0000-000000000068" NewGuid="d1f2e3d4-0000-0000-0000-000000000069" Name="板标记">
-                     <Param Name="构件类型" Value=""/><Param Name="备注" Value=""/></Params>
-                 <Params GUID="d1f2e3d4-0000-0000-0000-000000000070" NewGuid="d1f2e3d4-0000-0000-0000-000000000071" Name="尺寸标记">
-                     <Param Name="描述" Value=""/><Param Name="所属功能" Value=""/><Param Name="所属id" Value=""/></Params>
-             </Properties>.Save(props)
-        RevitLibIxreVik.RevitDBOClass.NewInitProPerties(doc, props)
+        RevitModels.ShippedPropertyClasses(doc)
         Return doc
     End Function
 

@@ -80,15 +80,6 @@ Public Class ChangeElemTypeTests
     ''' </summary>
     <Test>
     Public Sub WallClasses_StoreTheChosenMaterialOrTheClassDefault()
-        Dim props As String = IO.Path.Combine(_folder, "props.xml")
-        Call <Properties>
-                 <Params GUID="d4f2e3d4-0000-0000-0000-000000000007" NewGuid="d4f2e3d4-0000-0000-0000-000000000008" Name="墙体材质类型">
-                     <Param Name="构件类型" Value="墙体材质类型"/><Param Name="砼墙材质" Value=""/><Param Name="砌体墙材质" Value=""/><Param Name="栏板材质" Value=""/>
-                 </Params>
-                 <Params GUID="e5a3c1d0-0000-0000-0000-000000000001" NewGuid="e5a3c1d0-0000-0000-0000-000000000002" Name="砌体内墙">
-                     <Param Name="构件类型" Value="砌体内墙"/><Param Name="墙体材质" Value=""/>
-                 </Params>
-             </Properties>.Save(props)
         Dim doc As Document = RevitModels.Open(
             <Model version="2019">
                 <Level id="2" name="F1" elevation="0"/><Level id="3" name="F2" elevation="3000"/>
@@ -103,7 +94,7 @@ Public Class ChangeElemTypeTests
                     <Param builtIn="TEXT_WIDTH_SCALE" type="Number" value="1"/>
                 </TextNoteType>
             </Model>)
-        RevitDBOClass.NewInitProPerties(doc, props)
+        RevitModels.ShippedPropertyClasses(doc)
         Dim ui As New UIApplication(doc.Application)
         Dim wall As Element = doc.GetElement(New ElementId(8))
         Dim type = DirectCast(doc.GetElement(New ElementId(7)), ElementType)

@@ -29,7 +29,7 @@ Public Class EccentricityDimensionTests
                        </Model>)
         Dim col = CType(doc.GetElement(New ElementId(41)), FamilyInstance)
         Dim mm = 1 / 304.8
-        RevitDBOClass.NewInitProPerties(doc, PropertyFile("框架柱", "a7f2e3d4-0000-0000-0000-000000000001", "a7f2e3d4-0000-0000-0000-000000000002", "构件类型"))
+        ShippedPropertyClasses(doc)
         Dim old As Dimension = Nothing
         Change(doc, Sub()
                         col.get_Parameter(BuiltInParameter.FAMILY_BASE_LEVEL_PARAM).Set(New ElementId(11))

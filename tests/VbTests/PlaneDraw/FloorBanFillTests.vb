@@ -27,8 +27,8 @@ Public Class FloorBanFillTests
                 </Floor>
                 <ViewPlan id="22" name="F1" level="2"/>
             </Model>)
-        ' the project's data set (工匠数据集) with the window's entry, as the property configuration gives it
-        RevitLibIxreVik.RevitDBOClass.NewInitProPerties(doc, PropertyFile("工匠数据集", Guid.NewGuid().ToString(), Guid.NewGuid().ToString(), "楼板填充设置"))
+        ' the project's data set (工匠数据集) with the window's entry, as the add-in's property classes give it
+        ShippedPropertyClasses(doc)
         Dim hatch As FillPatternElement = Nothing
         Change(doc, Sub() hatch = FillPatternElement.Create(doc, New FillPattern("斜线", FillPatternTarget.Model, FillPatternHostOrientation.ToHost, Math.PI / 4, 0.01, 0.01)))
         ' the window's settings, as its 保存 keeps them in the model

@@ -22,12 +22,11 @@ Public Class FloorDrawingNamesTests
                            <Level id="13" name="F3" elevation="6000"/>
                            <Level id="14" name="RF" elevation="9000"/>
                        </Model>)
-        RevitDBOClass.NewInitProPerties(doc, PropertyFile("标高", "a5f2e3d4-0000-0000-0000-000000000001", "a5f2e3d4-0000-0000-0000-000000000002",
-                                                          {"楼层编号"}.Concat(Kinds).ToArray()))
+        ShippedPropertyClasses(doc)
         Dim levels = Enumerable.Range(11, 4).Select(Function(i) doc.GetElement(New ElementId(i))).ToList()
         Change(doc, Sub()
                         For i As Integer = 0 To levels.Count - 1
-                            RevitDBOClass.AddProperty(levels(i), RevitDBOClass.GetEntity("标高", doc))
+                            RevitDBOClass.AddProperty(levels(i), RevitDBOClass.GetEntity("楼层属性", doc))
                             RevitDBOClass.SetPropertyValue(levels(i), "楼层编号", (i + 1).ToString(), doc)
                         Next
                     End Sub)

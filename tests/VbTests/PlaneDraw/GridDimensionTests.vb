@@ -32,7 +32,7 @@ Public Class GridDimensionTests
                            <Grid id="6" name="A" from="-1000,0,0" to="13000,0,0" bottom="0" top="3000"/>
                            <Grid id="7" name="B" from="-1000,8000,0" to="13000,8000,0" bottom="0" top="3000"/>
                        </Model>)
-        RevitDBOClass.NewInitProPerties(doc, PropertyFile("尺寸标记", "a9f2e3d4-0000-0000-0000-000000000001", "a9f2e3d4-0000-0000-0000-000000000002", "描述", "备注", "所属功能", "所属id"))
+        ShippedPropertyClasses(doc)
         Dim ui As New UIApplication(doc.Application)
 
         Assert.That(New AxisTagClass().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))

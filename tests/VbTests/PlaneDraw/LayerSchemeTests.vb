@@ -41,7 +41,7 @@ Public Class LayerSchemeTests
                            <Column id="41" symbol="31" at="0,0,0" baseLevel="2" baseOffset="0" topLevel="3" topOffset="0"/>
                        </Model>)
         FuncIxreVik.PubModule.doc = doc
-        RevitDBOClass.NewInitProPerties(doc, PropertyFile("框架柱", "a6f2e3d4-0000-0000-0000-000000000011", "a6f2e3d4-0000-0000-0000-000000000012", "构件类型"))
+        ShippedPropertyClasses(doc)
         Dim column = doc.GetElement(New ElementId(41))
         Change(doc, Sub()
                         RevitDBOClass.AddProperty(column, RevitDBOClass.GetEntity("框架柱", doc))

@@ -19,10 +19,10 @@ Public Class SideLineDrawingTests
                            <Level id="11" name="F1" elevation="0"/>
                            <Level id="12" name="F2" elevation="3000"/>
                        </Model>)
-        RevitDBOClass.NewInitProPerties(doc, PropertyFile("标高", "a5f2e3d4-0000-0000-0000-000000000011", "a5f2e3d4-0000-0000-0000-000000000012", "楼层编号"))
+        ShippedPropertyClasses(doc)
         Change(doc, Sub()
                         For Each i In {11, 12}
-                            RevitDBOClass.AddProperty(doc.GetElement(New ElementId(i)), RevitDBOClass.GetEntity("标高", doc))
+                            RevitDBOClass.AddProperty(doc.GetElement(New ElementId(i)), RevitDBOClass.GetEntity("楼层属性", doc))
                             RevitDBOClass.SetPropertyValue(doc.GetElement(New ElementId(i)), "楼层编号", (i - 10).ToString(), doc)
                         Next
                     End Sub)

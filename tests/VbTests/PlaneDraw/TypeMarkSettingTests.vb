@@ -41,7 +41,7 @@ Public Class TypeMarkSettingTests
                                </Symbol>
                            </Family>
                        </Model>)
-        RevitDBOClass.NewInitProPerties(doc, PropertyFile("框架柱", "a6f2e3d4-0000-0000-0000-000000000001", "a6f2e3d4-0000-0000-0000-000000000002", "构件类型"))
+        ShippedPropertyClasses(doc)
         Dim types = {doc.GetElement(New ElementId(31)), doc.GetElement(New ElementId(32))}
         Change(doc, Sub()
                         For Each t In types

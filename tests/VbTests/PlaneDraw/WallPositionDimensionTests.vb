@@ -31,14 +31,7 @@ Public Class WallPositionDimensionTests
                            <Wall id="5" type="4" baseLevel="11" topLevel="12" height="3000"><Line from="0,0,0" to="6000,0,0"/></Wall>
                            <Wall id="6" type="4" baseLevel="11" topLevel="12" height="3000"><Line from="0,4000,0" to="6000,4000,0"/></Wall>
                        </Model>)
-        Dim properties = IO.Path.Combine(IO.Path.GetTempPath(), "revit-props-" & Guid.NewGuid().ToString("N") & ".xml")
-        Call <Properties>
-                 <Params GUID="a8f2e3d4-0000-0000-0000-000000000001" NewGuid="a8f2e3d4-0000-0000-0000-000000000002" Name="砼外墙"><Param Name="构件类型" Value=""/></Params>
-                 <Params GUID="a8f2e3d4-0000-0000-0000-000000000003" NewGuid="a8f2e3d4-0000-0000-0000-000000000004" Name="尺寸标记">
-                     <Param Name="描述" Value=""/><Param Name="所属功能" Value=""/><Param Name="所属id" Value=""/>
-                 </Params>
-             </Properties>.Save(properties)
-        RevitDBOClass.NewInitProPerties(doc, properties)
+        ShippedPropertyClasses(doc)
         Change(doc, Sub()
                         For Each id In {5, 6}
                             Dim wall = doc.GetElement(New ElementId(id))

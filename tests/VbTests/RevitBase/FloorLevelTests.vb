@@ -34,11 +34,11 @@ Public Class FloorLevelTests
     <Test>
     Public Sub NumberedLevelsAloneAreFloorsNumberedWithoutGaps()
         Dim doc As Document = Open(Levels(0, 3000, 6000))
-        RevitDBOClass.NewInitProPerties(doc, PropertyFile("标高", "a1f2e3d4-0000-0000-0000-000000000001", "a1f2e3d4-0000-0000-0000-000000000002", "楼层编号"))
+        ShippedPropertyClasses(doc)
         Change(doc, Sub()
                         For Each pair In {(0, "3"), (6000, "7")}
                             Dim lv As Level = LevelAt(doc, pair.Item1)
-                            RevitDBOClass.AddProperty(lv, RevitDBOClass.GetEntity("标高", doc))
+                            RevitDBOClass.AddProperty(lv, RevitDBOClass.GetEntity("楼层属性", doc))
                             RevitDBOClass.SetPropertyValue(lv, "楼层编号", pair.Item2, doc)
                         Next
                     End Sub)

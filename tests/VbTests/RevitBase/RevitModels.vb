@@ -27,7 +27,14 @@ Public NotInheritable Class RevitModels
         End Using
     End Sub
 
-    ''' <summary>A property file for RevitDBOClass.NewInitProPerties: one class with the given properties.</summary>
+    ''' <summary>The property classes the add-in ships (PropertyConfig\属性设置.xml beside it), loaded as the add-in loads
+    ''' them when a project opens.</summary>
+    Public Shared Sub ShippedPropertyClasses(doc As Document)
+        Call New UIClassIxrevik.RibbonAddClass().InitProjectEx(doc)
+    End Sub
+
+    ''' <summary>A property file of a test's own case for RevitDBOClass.NewInitProPerties: one class with the given
+    ''' properties.</summary>
     Public Shared Function PropertyFile(className As String, guid As String, newGuid As String, ParamArray names() As String) As String
         Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "revit-props-" & System.Guid.NewGuid().ToString("N") & ".xml")
         Dim params = <Params GUID=<%= guid %> NewGuid=<%= newGuid %> Name=<%= className %>>
