@@ -39,7 +39,7 @@ Public Class SlabConnectionTests
 
     ''' <summary>Two slabs side by side (x 0-4000 and 4000-8000), the second of type 8 and its top at topOffset; the
     ''' joint families with their profile parameters.</summary>
-    Private Shared Function TwoSlabs(tag As String, type8Thickness As Integer, topOffset As Integer, jointName As String) As Document
+    Private Shared Function TwoSlabs(tag As String, type8Thickness As Integer, topOffset As Integer) As Document
         Dim slab = Function(id As Integer, type As Integer, x0 As Integer, offset As Integer)
                        Return New XElement(tag, New XAttribute("id", id), New XAttribute("type", type), New XAttribute("level", 2), New XAttribute("offset", offset),
                                            <Line from=<%= x0 & ",0,0" %> to=<%= x0 + 4000 & ",0,0" %>/>, <Line from=<%= x0 + 4000 & ",0,0" %> to=<%= x0 + 4000 & ",3000,0" %>/>,
@@ -63,7 +63,7 @@ Public Class SlabConnectionTests
                 </Family>
                 <SlabEdgeType id="30" name="楼板边缘"/>
             </Model>)
-        RevitDBOClass.NewInitProPerties(doc, PropertyFile(jointName, Guid.NewGuid().ToString(), Guid.NewGuid().ToString(), "S", "E", "线类型", "连接板", "所属构件"))
+        ShippedPropertyClasses(doc)
         Return doc
     End Function
 
@@ -82,7 +82,7 @@ Public Class SlabConnectionTests
     <Test>
     Public Sub RaftConnection_BottomFlushSlabsGetAJointAlongTheLowerSlabsEdge()
         ' the slabs' bottoms are flush (-500); the second's top is 300 higher
-        Dim doc = TwoSlabs("FoundationSlab", 800, 300, "筏板连接体")
+        Dim doc = TwoSlabs("FoundationSlab", 800, 300)
         Dim ui As New UIApplication(doc.Application)
         FuncIxreVik.PubModule.doc = doc
         ui.ActiveUIDocument.Selection.SetElementIds({New ElementId(10), New ElementId(11)})
@@ -106,7 +106,7 @@ Public Class SlabConnectionTests
     <Test>
     Public Sub UpDownConnection_TopFlushSlabsGetAJointUnderTheShallowerSlab()
         ' floors with flush tops (0); the second is 800 thick, so its bottom is 300 lower
-        Dim doc = TwoSlabs("Floor", 800, 0, "升降板连接体")
+        Dim doc = TwoSlabs("Floor", 800, 0)
         Dim ui As New UIApplication(doc.Application)
         FuncIxreVik.PubModule.doc = doc
         ui.ActiveUIDocument.Selection.SetElementIds({New ElementId(10), New ElementId(11)})
