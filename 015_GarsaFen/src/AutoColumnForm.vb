@@ -149,33 +149,33 @@ Public Class AutoColumnForm
                     Continue For
                 End If
 
-                If f.Name = "LORDAVIO-构造柱-一字型" Then
+                If f.Name = "CX-构造柱-一字型" Then
                     m_familyMYC_y = f
-                ElseIf f.Name = "LORDAVIO-构造柱-单边型" Then
+                ElseIf f.Name = "CX-构造柱-单边型" Then
                     m_familyMYC_d = f
-                ElseIf f.Name = "LORDAVIO-构造柱-L型" Then
+                ElseIf f.Name = "CX-构造柱-L型" Then
                     m_familyMYC_l = f
-                ElseIf f.Name = "LORDAVIO-构造柱-T型" Then
+                ElseIf f.Name = "CX-构造柱-T型" Then
                     m_familyMYC_t = f
-                ElseIf f.Name = "LORDAVIO-构造柱-十字型" Then
+                ElseIf f.Name = "CX-构造柱-十字型" Then
                     m_familyMYC_s = f
                 End If
             Next
             prgfrm.SetProgressCPT("正在导入CX-构造柱-一字型", 20)
-            GeometryClass.CheckTypeCount(doc, "LORDAVIO-构造柱-一字型")
-            m_familyMYC_y = GeometryClass.GetFamily(doc, "LORDAVIO-构造柱-一字型")
+            GeometryClass.CheckTypeCount(doc, "CX-构造柱-一字型")
+            m_familyMYC_y = GeometryClass.GetFamily(doc, "CX-构造柱-一字型")
             prgfrm.SetProgressCPT("正在导入CX-构造柱-单边型", 40)
-            GeometryClass.CheckTypeCount(doc, "LORDAVIO-构造柱-单边型")
-            m_familyMYC_d = GeometryClass.GetFamily(doc, "LORDAVIO-构造柱-单边型")
+            GeometryClass.CheckTypeCount(doc, "CX-构造柱-单边型")
+            m_familyMYC_d = GeometryClass.GetFamily(doc, "CX-构造柱-单边型")
             prgfrm.SetProgressCPT("正在导入CX-构造柱-L型", 60)
-            GeometryClass.CheckTypeCount(doc, "LORDAVIO-构造柱-L型")
-            m_familyMYC_l = GeometryClass.GetFamily(doc, "LORDAVIO-构造柱-L型")
+            GeometryClass.CheckTypeCount(doc, "CX-构造柱-L型")
+            m_familyMYC_l = GeometryClass.GetFamily(doc, "CX-构造柱-L型")
             prgfrm.SetProgressCPT("正在导入CX-构造柱-T型", 80)
-            GeometryClass.CheckTypeCount(doc, "LORDAVIO-构造柱-T型")
-            m_familyMYC_t = GeometryClass.GetFamily(doc, "LORDAVIO-构造柱-T型")
+            GeometryClass.CheckTypeCount(doc, "CX-构造柱-T型")
+            m_familyMYC_t = GeometryClass.GetFamily(doc, "CX-构造柱-T型")
             prgfrm.SetProgressCPT("正在导入CX-构造柱-十字型", 100)
-            GeometryClass.CheckTypeCount(doc, "LORDAVIO-构造柱-十字型")
-            m_familyMYC_s = GeometryClass.GetFamily(doc, "LORDAVIO-构造柱-十字型")
+            GeometryClass.CheckTypeCount(doc, "CX-构造柱-十字型")
+            m_familyMYC_s = GeometryClass.GetFamily(doc, "CX-构造柱-十字型")
         End If
         If prgfrm IsNot Nothing Then prgfrm.EndProgress()
     End Sub

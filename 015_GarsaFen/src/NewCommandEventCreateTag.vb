@@ -361,7 +361,7 @@ Public Class NewCommandEventCreateTag
         ElseIf frm.cb_CableVerType.Checked AndAlso frm.cb_CableVerSize.Checked Then
             verpipetypeName = "桥架类型 尺寸"
         ElseIf frm.cb_CableVerSysType.Checked Then
-            verpipetypeName = "设备类型 "
+            verpipetypeName = "设备类型"
         ElseIf frm.cb_CableVerType.Checked Then
             verpipetypeName = "桥架类型"
         ElseIf frm.cb_CableVerSize.Checked Then

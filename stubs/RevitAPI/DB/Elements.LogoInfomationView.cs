@@ -1,7 +1,8 @@
 // Stand-in for the Revit API (RevitAPI.dll), written from the calls this program makes; not the maker's code.
 // Dimension types: their system family (kept in the model file as <DimensionType family="...">) and the document's
 // default linear dimension type, which a new linear dimension takes (with its leader off); a linear dimension's extent;
-// a view's visual style parameter; the extent of a line-based instance without a body (a detail component); a bar
+// a view's visual style parameter; the extent of a line-based instance without a body (a detail component) and of a
+// title block (its insertion point: the shipped title-block families are blank placeholders); a bar
 // type's diameter (a bar reads it as 钢筋直径).
 using System.Collections.Generic;
 using System.Linq;
@@ -29,11 +30,14 @@ namespace Autodesk.Revit.DB
 
     public partial class FamilyInstance
     {
-        /// <summary>A line-based instance without a body of its own (a detail component) spans its location line.</summary>
+        /// <summary>A line-based instance without a body of its own (a detail component) spans its location line; a
+        /// title block without one, its insertion point.</summary>
         internal override IEnumerable<XYZ> ExtentPoints()
         {
             var points = base.ExtentPoints().ToList();
-            return points.Count == 0 && Location is LocationCurve lc ? lc.Curve.Tessellate() : points;
+            if (points.Count > 0) return points;
+            if (Location is LocationCurve lc) return lc.Curve.Tessellate();
+            return Category?.BuiltIn == BuiltInCategory.OST_TitleBlocks && Location is LocationPoint lp ? new List<XYZ> { lp.Point } : points;
         }
     }
 

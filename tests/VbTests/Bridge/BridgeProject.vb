@@ -8,7 +8,8 @@ Imports NPOI.SS.UserModel
 ''' <summary>
 ''' A session of the Revit stand-in on a model that the test writes (lengths in millimetres), handed to the bridge
 ''' commands as the host hands it, and the files the commands read beside BridgeModelChange.dll: the adaptive family
-''' template (RFT\2019\自适应公制常规模型.rft), bridge families (RFA\2019\桥梁族\*.rfa) and workbooks the test writes.
+''' template (RFT\2019\自适应公制常规模型.rft) and workbooks the test writes (the bridge families are the add-in's shipped
+''' RFA\2019\桥梁族\*.rfa).
 ''' Disposing closes the commands' windows and removes the files.
 ''' </summary>
 Public NotInheritable Class BridgeProject

@@ -10,22 +10,17 @@ Imports NUnit.Framework
 
 ''' <summary>
 ''' 桥梁下部 (SubStructureClass, SubstructureForm): picks the bridge's route line (a 3D line family), loads the bridge
-''' families from RFA\2019\桥梁族, reads a coordinate workbook (each pile, pier and tie beam by station, offset from the
-''' route and elevation) and places the families along the route.
+''' families the add-in ships in RFA\2019\桥梁族, reads a coordinate workbook (each pile, pier and tie beam by station,
+''' offset from the route and elevation) and places the families along the route.
 ''' </summary>
 <TestFixture, Apartment(ApartmentState.STA)>
 Public Class SubstructureTests
-    Private Shared ReadOnly Families As String() = {"背墙", "挡块（桥台）", "典型承台", "典型墩系梁", "典型桩-桥台", "典型肋身", "典型桥墩", "典型桩", "典型桩系梁", "垫石", "耳墙", "盖梁", "工字承台", "台帽", "台帽及耳背墙"}
     Private Const TRANS As Double = 1000 / 304.8
 
-    ''' <summary>The route along +X from 0 to 200 m, as the route commands make it; the bridge families.</summary>
+    ''' <summary>The route along +X from 0 to 200 m, as the route commands make it.</summary>
     Private Shared Function OpenBridge() As BridgeProject
         Dim project As New BridgeProject(<Model version="2019"><Level id="2" name="F1" elevation="0"/></Model>)
         project.WriteTemplate()
-        For Each name In Families
-            project.WriteModel(Path.Combine("RFA", "2019", "桥梁族", name & ".rfa"),
-                               <Model version="2019"><Family id="1" name=<%= name %> category="OST_GenericModel"><Symbol id="2" name=<%= name %>/></Family></Model>)
-        Next
         ' the add-in registers its stored properties when it starts; the placed parts are marked with 桥梁
         RevitLibIxreVik.RevitDBOClass.NewInitProPerties(project.Doc, RevitModels.PropertyFile("桥梁", "c1f2e3d4-0000-0000-0000-000000000036", "c1f2e3d4-0000-0000-0000-000000000037", "桥梁"))
         PublicModule.doc = project.Doc

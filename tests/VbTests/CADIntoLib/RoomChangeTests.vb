@@ -28,7 +28,6 @@ Namespace CADIntoLibTests
                      <Wall id="7" type="4" baseLevel="2" height="3000"><Line from="8000,5000,0" to="0,5000,0"/></Wall>
                      <Wall id="8" type="4" baseLevel="2" height="3000"><Line from="0,5000,0" to="0,0,0"/></Wall>
                      <Wall id="9" type="4" baseLevel="2" height="3000"><Line from="4000,0,0" to="4000,5000,0"/></Wall>
-                     <Family id="30" name="房间转化标记-橄榄绿-2.5-黑体" category="OST_RoomTags"><Symbol id="31" name="标记"/></Family>
                  </Model>.Save(file)
             Dim app As New Application("2019")
             Dim ui As New UIApplication(app)
@@ -83,7 +82,8 @@ Namespace CADIntoLibTests
                 Assert.That(rooms.Select(Function(r) Math.Round(r.Area * 304.8 * 304.8 / 1000000.0, 2)), [Is].EqualTo({18.24, 18.24}))
                 Dim tags = New FilteredElementCollector(doc).OfCategory(BuiltInCategory.OST_RoomTags).WhereElementIsNotElementType().Cast(Of Architecture.RoomTag)().ToList()
                 Assert.That(tags.Select(Function(g) g.Room.Name).OrderBy(Function(n) n), [Is].EqualTo({"主卧室", "客厅"}.OrderBy(Function(n) n)))
-                Assert.That(tags.All(Function(g) g.GetTypeId().IntegerValue = 31), [Is].True)
+                ' of the room tag family the add-in ships (RFA\2019\房间转化标记-橄榄绿-2.5-黑体.rfa)
+                Assert.That(tags.All(Function(g) CType(doc.GetElement(g.GetTypeId()), FamilySymbol).Family.Name = "房间转化标记-橄榄绿-2.5-黑体"), [Is].True)
             Finally
                 For Each f As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().Where(Function(x) TypeOf x Is CADIntoLibIxreVik.RoomConfirmation).ToList()
                     f.Dispose()

@@ -94,13 +94,7 @@ Public Class ElementCreateTests
 
     <Test>
     Public Sub DoorTypesComeFromTheFamilyLibrary()
-        Dim library As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(RevitLibIxreVik.CreateDetailElement).Assembly.Location), "RFA", "2019")
-        IO.Directory.CreateDirectory(library)
-        Call <Model version="2019">
-                 <Family id="2" name="门" category="OST_Doors">
-                     <Symbol id="3" name="默认"><Param name="宽度" type="Length" value="900"/><Param name="高度" type="Length" value="2100"/></Symbol>
-                 </Family>
-             </Model>.Save(IO.Path.Combine(library, "CX门.rfa"))
+        ' the library is the add-in's shipped RFA\2019 (CX门.rfa, CX窗.rfa)
         Dim doc As Document = CxFmModels.Open(<Model version="2019"><Level id="2" name="F1" elevation="0"/></Model>)
         CxFmModels.LoadClasses(doc, "门", "窗")
         Dim door, window As FamilySymbol
@@ -109,10 +103,9 @@ Public Class ElementCreateTests
                             door = ElementCreate.NewDoorType(doc, "M1", 1000, 2400)
                             window = ElementCreate.NewWindowType(doc, "C1", 1500, 1500)
                         End Sub)
-            ' the library has no window family: the user is told, and no type is made
-            Assert.That(box.Texts, [Is].EqualTo({"无法找到 CX窗.rfa"}))
+            Assert.That(box.Texts, [Is].Empty)
         End Using
-        Assert.That(window, [Is].Null)
+        Assert.That(window.Family.Name, [Is].EqualTo("CX窗"))
         Assert.That(door.Family.Name, [Is].EqualTo("CX门"))
         Assert.That(door.Name, [Is].EqualTo("M1(1000x2400)"))
         Assert.That(door.LookupParameter("宽度").AsDouble() / Mm, [Is].EqualTo(1000).Within(0.001))

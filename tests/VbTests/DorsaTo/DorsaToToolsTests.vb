@@ -1,4 +1,3 @@
-Imports System.IO
 Imports System.Reflection
 Imports NUnit.Framework
 Imports Autodesk.Revit.DB
@@ -28,47 +27,34 @@ Public Class DorsaToToolsTests
     <Test>
     Public Sub APipeThroughAWallGetsARoundOpeningFamilyWithTheClearance()
         Dim doc = WallAndPipe()
-        ' the round wall opening family, in the family library's 套管 folder
-        Dim folder = DorsaTo.CommFun.GetFamilyFilePath("套管")
-        Directory.CreateDirectory(folder)
-        Dim file = Path.Combine(folder, "墙圆形开洞.rfa")
-        Call <Model version="2019">
-                 <Family id="2" name="墙圆形开洞" category="OST_GenericModel">
-                     <Param name="直径" type="Length" value="0"/>
-                     <Symbol id="3" name="墙圆形开洞"/>
-                 </Family>
-             </Model>.Save(file)
-        Try
-            Dim ui As New UIApplication(doc.Application)
-            ' what AZOpenHole runs once the dongle check has passed
-            Dim frm As New DorsaTo.OpenFrm(ui)
-            frm._exEvent = ExternalEvent.Create(New DorsaTo.ExecuteEventOpenHole())
-            Using box As New MessageBoxWatcher()
-                frm.Show()
-                Application.DoEvents()
-                ' the user box-selects the pipe (pipes, ducts and walls are ticked by the window) and 选择构件 runs
-                ui.ActiveUIDocument.Selection.SetElementIds(New List(Of ElementId) From {New ElementId(5)})
-                frm.GetType().GetMethod("button1_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {frm, EventArgs.Empty})
-                Application.DoEvents()
-                Assert.That(box.Texts, [Is].Empty)
-            End Using
-            Assert.That(frm.IsDisposed, [Is].True, "the window closes after its pass")
+        ' (the round wall opening family is the one the add-in ships in RFA\2019\套管)
+        Dim ui As New UIApplication(doc.Application)
+        ' what AZOpenHole runs once the dongle check has passed
+        Dim frm As New DorsaTo.OpenFrm(ui)
+        frm._exEvent = ExternalEvent.Create(New DorsaTo.ExecuteEventOpenHole())
+        Using box As New MessageBoxWatcher()
+            frm.Show()
+            Application.DoEvents()
+            ' the user box-selects the pipe (pipes, ducts and walls are ticked by the window) and 选择构件 runs
+            ui.ActiveUIDocument.Selection.SetElementIds(New List(Of ElementId) From {New ElementId(5)})
+            frm.GetType().GetMethod("button1_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {frm, EventArgs.Empty})
+            Application.DoEvents()
+            Assert.That(box.Texts, [Is].Empty)
+        End Using
+        Assert.That(frm.IsDisposed, [Is].True, "the window closes after its pass")
 
-            Dim holes = New FilteredElementCollector(doc).OfClass(GetType(FamilyInstance)).Cast(Of FamilyInstance)().ToList()
-            Assert.That(holes.Count, [Is].EqualTo(1))
-            Dim hole = holes(0)
-            Assert.That(hole.Symbol.Family.Name, [Is].EqualTo("墙圆形开洞"))
-            Assert.That(hole.Host.Id.IntegerValue, [Is].EqualTo(4))
-            ' DN100 with the window's 100 mm clearance: a 300 mm hole, its bottom 150 mm under the pipe's axis, on the
-            ' wall's face the pipe crosses
-            Assert.That(hole.LookupParameter("直径").AsDouble() * 304.8, [Is].EqualTo(300).Within(0.001))
-            Assert.That(hole.get_Parameter(BuiltInParameter.INSTANCE_ELEVATION_PARAM).AsDouble() * 304.8, [Is].EqualTo(1350).Within(0.001))
-            Dim at = CType(hole.Location, LocationPoint).Point
-            Assert.That(at.X * 304.8, [Is].EqualTo(2000).Within(0.001))
-            Assert.That(Math.Abs(at.Y * 304.8), [Is].EqualTo(100).Within(0.001))
-        Finally
-            IO.File.Delete(file)
-        End Try
+        Dim holes = New FilteredElementCollector(doc).OfClass(GetType(FamilyInstance)).Cast(Of FamilyInstance)().ToList()
+        Assert.That(holes.Count, [Is].EqualTo(1))
+        Dim hole = holes(0)
+        Assert.That(hole.Symbol.Family.Name, [Is].EqualTo("墙圆形开洞"))
+        Assert.That(hole.Host.Id.IntegerValue, [Is].EqualTo(4))
+        ' DN100 with the window's 100 mm clearance: a 300 mm hole, its bottom 150 mm under the pipe's axis, on the
+        ' wall's face the pipe crosses
+        Assert.That(hole.LookupParameter("直径").AsDouble() * 304.8, [Is].EqualTo(300).Within(0.001))
+        Assert.That(hole.get_Parameter(BuiltInParameter.INSTANCE_ELEVATION_PARAM).AsDouble() * 304.8, [Is].EqualTo(1350).Within(0.001))
+        Dim at = CType(hole.Location, LocationPoint).Point
+        Assert.That(at.X * 304.8, [Is].EqualTo(2000).Within(0.001))
+        Assert.That(Math.Abs(at.Y * 304.8), [Is].EqualTo(100).Within(0.001))
     End Sub
 
     <Test>

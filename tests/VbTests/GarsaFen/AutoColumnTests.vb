@@ -19,10 +19,6 @@ Public Class AutoColumnTests
                 <Level id="3" name="F2" elevation="3000"/>
                 <WallType id="7" name="200" width="200"/>
                 <Wall id="8" type="7" baseLevel="2" topLevel="3" from="0,0,0" to="12000,0,0"><Param name="结构" type="YesNo" value="0"/></Wall>
-                <Family id="5" name="CX构造柱" category="OST_StructuralColumns">
-                    <Symbol id="6" name="GZ(BxH)"><Param name="b" type="Length" value="200"/><Param name="h" type="Length" value="200"/></Symbol>
-                </Family>
-                <Family id="9" name="洞口剪切" category="OST_GenericModel"><Symbol id="10" name="洞口剪切"/></Family>
             </Model>)
         ' the project's settings store (工匠数据集) and the class of the columns (构造柱)
         Dim props As String = IO.Path.Combine(IO.Path.GetTempPath(), "revit-props-" & Guid.NewGuid().ToString("N") & ".xml")

@@ -32,9 +32,6 @@ Public Class PostCastStripTests
                 <Level id="2" name="F1" elevation="0"/>
                 <ViewFamilyType id="25" name="楼层平面" family="FloorPlan"/>
                 <ViewPlan id="22" name="F1" level="2" type="25"/>
-                <Family id="9" name="矩形后浇带" category="OST_GenericModel">
-                    <Symbol id="10" name="HJD"><Param name="总截宽" type="Length" value="1000"/></Symbol>
-                </Family>
             </Model>)
         ' the program's data set in the document, with the window's settings, and the property sets of the strip types
         Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "revit-props-" & Guid.NewGuid().ToString("N") & ".xml")

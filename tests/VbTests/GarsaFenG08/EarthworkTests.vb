@@ -13,9 +13,7 @@ Imports VbTests.RevitModels
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA)>
 Public Class EarthworkTests
-    Private _rfa As String
-
-    ''' <summary>A 2 x 1.5 m pad footing 600 mm deep under F1, of the class 独立基础, and the add-in's earthwork family.</summary>
+    ''' <summary>A 2 x 1.5 m pad footing 600 mm deep under F1, of the class 独立基础 (the earthwork family is the add-in's shipped RFA\2019\CX土方.rfa).</summary>
     Private Function Model() As Document
         ' (the footing's level parameter as the host's Chinese interface names it, which the jobs read by name)
         Dim doc As Document = Open(
@@ -42,20 +40,11 @@ Public Class EarthworkTests
              </Properties>.Save(file)
         RevitDBOClass.NewInitProPerties(doc, file)
         Change(doc, Sub() RevitDBOClass.AddProperty(doc.GetElement(New ElementId(11)), RevitDBOClass.GetEntity("独立基础", doc)))
-        ' the earthwork family the add-in ships beside itself (the tree holds no copy): a generic model family
-        _rfa = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(BaseDraw).Assembly.Location), "RFA", "2019", "CX土方.rfa")
-        IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(_rfa))
-        Call <Model version="2019"><Family id="1" name="CX土方" category="OST_GenericModel"/></Model>.Save(_rfa)
         Dim ui As New UIApplication(doc.Application)
         ui.ActiveUIDocument.ActiveView = CType(doc.GetElement(New ElementId(22)), View)
         FuncIxreVik.PubModule.doc = doc
         Return doc
     End Function
-
-    <TearDown>
-    Public Sub RemoveFamilyFile()
-        If _rfa IsNot Nothing Then IO.File.Delete(_rfa)
-    End Sub
 
     ''' <summary>Runs the command and its window's 自动布置 with the window's settings (the dig level in m as given).</summary>
     Private Shared Sub Dig(command As IExternalCommand, Optional digLevel As String = "0")

@@ -27,8 +27,9 @@ Public Class SlabConnectionTests
         Return CType(f.Controls.Find(name, True).Single(), T)
     End Function
 
-    ''' <summary>Two slabs side by side (x 0-4000 and 4000-8000), the second of type 8 and its top at topOffset; the
-    ''' joint families with their profile parameters; the window's settings file as installed, with no pair yet.</summary>
+    ''' <summary>Two slabs side by side (x 0-4000 and 4000-8000), the second of type 8 and its top at topOffset (the
+    ''' joint families are the add-in's shipped ones, which the command loads); the window's settings file as installed,
+    ''' with no pair yet.</summary>
     Private Shared Function TwoSlabs(tag As String, type8Thickness As Integer, topOffset As Integer, settingsFile As String, jointName As String) As Document
         Dim slab = Function(id As Integer, type As Integer, x0 As Integer, offset As Integer)
                        Return New XElement(tag, New XAttribute("id", id), New XAttribute("type", type), New XAttribute("level", 2), New XAttribute("offset", offset),
@@ -42,15 +43,6 @@ Public Class SlabConnectionTests
                 <FloorType id="8" name=<%= "B-" & type8Thickness %> thickness=<%= type8Thickness %> foundation=<%= tag = "FoundationSlab" %>/>
                 <%= slab(10, 7, 0, 0) %>
                 <%= slab(11, 8, 4000, topOffset) %>
-                <Family id="20" name="底平筏板高低差" category="OST_ProfileFamilies">
-                    <Symbol id="21" name="底平"><Param name="外扩长" type="Length" value="0"/><Param name="筏板高低差" type="Length" value="0"/></Symbol>
-                </Family>
-                <Family id="22" name="顶平筏板高低差" category="OST_ProfileFamilies">
-                    <Symbol id="23" name="顶平"><Param name="底边外扩长" type="Length" value="0"/><Param name="筏板高低差" type="Length" value="0"/><Param name="角度" type="Angle" value="45"/></Symbol>
-                </Family>
-                <Family id="24" name="筏板三角形连接体" category="OST_ProfileFamilies">
-                    <Symbol id="25" name="三角形"><Param name="B" type="Length" value="0"/><Param name="H" type="Length" value="0"/><Param name="角度" type="Angle" value="45"/></Symbol>
-                </Family>
                 <SlabEdgeType id="30" name="楼板边缘"/>
             </Model>)
         RevitDBOClass.NewInitProPerties(doc, PropertyFile(jointName, Guid.NewGuid().ToString(), Guid.NewGuid().ToString(), "S", "E", "线类型", "连接板", "所属构件"))

@@ -10,6 +10,7 @@ Imports VbTests.RevitModels
 ''' Init), then what the window's 按楼层布置 hands its event (the chosen storey): over each window in a plain (not
 ''' structural) wall, a lintel as wide as the wall and as high as the first default band gives (a 1000 mm opening: 120
 ''' mm), the opening's width plus 250 mm bearing each side, its top 120 mm above the opening's head.
+''' The lintel family is the one the add-in ships (RFA\2019\CX过梁.rfa), which the window's Init loads.
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA)>
 Public Class LintelTests
@@ -26,9 +27,6 @@ Public Class LintelTests
                     <Symbol id="7" name="C1015"><Param name="宽度" type="Length" value="1000"/><Param name="高度" type="Length" value="1500"/></Symbol>
                 </Family>
                 <FamilyInstance id="8" symbol="7" level="2" at="3000,0,900" rotation="0" host="5"/>
-                <Family id="9" name="CX过梁" category="OST_StructuralFraming">
-                    <Symbol id="10" name="GL"><Param name="b" type="Length" value="200"/><Param name="h" type="Length" value="100"/></Symbol>
-                </Family>
             </Model>)
         ' the program's property sets this job reads: the lintel's, and the project data set where the rules are kept
         Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "revit-props-" & Guid.NewGuid().ToString("N") & ".xml")

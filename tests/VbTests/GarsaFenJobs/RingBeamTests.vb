@@ -10,6 +10,7 @@ Imports VbTests.RevitModels
 ''' Init), then the window's 按楼层布置 with its default settings (方式1: a wall higher than 4 m gets a ring beam at half
 ''' its height), the storey chosen in its storey list: a plain (not structural) wall 4.5 m high gets a ring beam as wide
 ''' and as high as the wall along it.
+''' The ring beam family is the one the add-in ships (RFA\2019\CX圈梁.rfa), which the window's Init loads.
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA)>
 Public Class RingBeamTests
@@ -22,9 +23,6 @@ Public Class RingBeamTests
                 <ViewPlan id="22" name="F1" level="2" type="25"/>
                 <WallType id="4" name="200" width="200"/>
                 <Wall id="5" type="4" baseLevel="2" baseOffset="0" height="4500"><Line from="0,0,0" to="6000,0,0"/></Wall>
-                <Family id="9" name="CX圈梁" category="OST_StructuralFraming">
-                    <Symbol id="10" name="QL"><Param name="b" type="Length" value="200"/><Param name="h" type="Length" value="100"/></Symbol>
-                </Family>
             </Model>)
         ' the program's property sets this job reads: the ring beam's, and the project data set where the rules are kept
         Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "revit-props-" & Guid.NewGuid().ToString("N") & ".xml")

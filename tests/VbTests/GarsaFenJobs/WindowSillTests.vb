@@ -10,6 +10,7 @@ Imports VbTests.RevitModels
 ''' Init), then what the window's 按楼层布置 hands its event (the chosen storey): under each window in a plain (not
 ''' structural) wall, a sill beam as wide and as high as the wall (the default rule), the window's width plus 250 mm each
 ''' side, at the window's sill.
+''' The sill family is the one the add-in ships (RFA\2019\CX窗台.rfa), which the window's Init loads.
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA)>
 Public Class WindowSillTests
@@ -26,9 +27,6 @@ Public Class WindowSillTests
                     <Symbol id="7" name="C0915"><Param name="宽度" type="Length" value="900"/><Param name="高度" type="Length" value="1500"/></Symbol>
                 </Family>
                 <FamilyInstance id="8" symbol="7" level="2" at="3000,0,900" rotation="0" host="5"/>
-                <Family id="9" name="CX窗台" category="OST_StructuralFraming">
-                    <Symbol id="10" name="CT"><Param name="b" type="Length" value="200"/><Param name="h" type="Length" value="100"/></Symbol>
-                </Family>
             </Model>)
         ' the program's property sets this job reads: the sill's, and the project data set where the rules are kept
         Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "revit-props-" & Guid.NewGuid().ToString("N") & ".xml")

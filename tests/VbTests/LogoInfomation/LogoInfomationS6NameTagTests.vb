@@ -22,7 +22,6 @@ Public Class LogoInfomationS6NameTagTests
             <Wall id="5" type="4" baseLevel="2" baseOffset="0" height="3000"><Line from="0,0,0" to="6000,0,0"/></Wall>
             <Wall id="6" type="4" baseLevel="2" baseOffset="0" height="3000"><Line from="0,4000,0" to="6000,4000,0"/></Wall>
             <Wall id="8" type="7" baseLevel="2" baseOffset="0" height="3000"><Line from="0,8000,0" to="6000,8000,0"/></Wall>
-            <Family id="30" name="CX_墙标记" category="OST_WallTags"><Symbol id="31" name="墙名称 3mm"/><Symbol id="32" name="墙名称 6mm"/></Family>
         </Model>
 
     <TearDown>
@@ -59,7 +58,8 @@ Public Class LogoInfomationS6NameTagTests
         End Using
         Dim tags = New FilteredElementCollector(doc).OfClass(GetType(IndependentTag)).Cast(Of IndependentTag)().ToList()
         Assert.That(tags.Select(Function(t) RevitLibIxreVik.RevitVersionClass.TaggedLoaclElementid(t).IntegerValue), [Is].EquivalentTo({5, 6}))
-        Assert.That(tags.Select(Function(t) t.GetTypeId().IntegerValue), [Is].All.EqualTo(31))
+        ' the 3mm type of the wall name tag family the add-in ships (RFA\2019\CX_墙标记.rfa)
+        Assert.That(tags.Select(Function(t) doc.GetElement(t.GetTypeId()).Name), [Is].All.EqualTo("CX_墙标记 3mm"))
         Dim offset = doc.ActiveView.Scale * 5 * Mm
         Dim wall5Tag = tags.Single(Function(t) RevitLibIxreVik.RevitVersionClass.TaggedLoaclElementid(t).IntegerValue = 5)
         Assert.That({wall5Tag.TagHeadPosition.X, wall5Tag.TagHeadPosition.Y}, [Is].EqualTo({3000 * Mm, offset}).Within(0.0001))

@@ -22,11 +22,6 @@ Public Class LogoInfomationTagTests
             <WallType id="4" name="墙200" width="200"/>
             <Wall id="5" type="4" baseLevel="2" baseOffset="0" height="3000"><Param name="标记" type="Text" value="Q1"/><Line from="0,0,0" to="6000,0,0"/></Wall>
             <Wall id="6" type="4" baseLevel="2" baseOffset="0" height="3000"><Param name="标记" type="Text" value=""/><Line from="0,4000,0" to="6000,4000,0"/></Wall>
-            <Family id="30" name="墙编号标记" category="OST_WallTags"><Symbol id="31" name="墙编号"/></Family>
-            <Family id="32" name="柱编号标记" category="OST_StructuralColumnTags"><Symbol id="33" name="柱编号"/></Family>
-            <Family id="34" name="梁编号标记" category="OST_StructuralFramingTags"><Symbol id="35" name="梁编号"/></Family>
-            <Family id="36" name="楼板编号标记" category="OST_FloorTags"><Symbol id="37" name="板编号"/></Family>
-            <Family id="38" name="其它族类型标记" category="OST_GenericModel"><Symbol id="39" name="其它"/></Family>
         </Model>
 
     <TearDown>
@@ -74,7 +69,8 @@ Public Class LogoInfomationTagTests
         run()
         Dim made = Tags(doc)
         Assert.That(made.Select(Function(t) RevitLibIxreVik.RevitVersionClass.TaggedLoaclElementid(t).IntegerValue), [Is].EqualTo({5}))
-        Assert.That(made(0).GetTypeId().IntegerValue, [Is].EqualTo(31))
+        ' of the wall number tag family the add-in ships (RFA\2019\墙编号标记.rfa)
+        Assert.That(doc.GetElement(made(0).GetTypeId()).Name, [Is].EqualTo("墙编号标记"))
         Assert.That({made(0).TagHeadPosition.X / Mm, made(0).TagHeadPosition.Y / Mm}, [Is].EqualTo({3000, 0}).Within(0.001))
         run()
         Assert.That(Tags(doc).Count, [Is].EqualTo(1))

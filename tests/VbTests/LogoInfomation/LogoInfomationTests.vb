@@ -76,7 +76,6 @@ Public Class LogoInfomationTests
         Dim ui As New UIApplication(doc.Application)
         Using watcher As New MessageBoxWatcher()
             handler.Execute(ui)
-            ' (the title-block families 'A0 公制' … are not in the tree: each is reported missing first)
             Assert.That(watcher.Texts.Last(), [Is].EqualTo("生成图纸成功"))
         End Using
         Dim sheets = New FilteredElementCollector(doc).OfClass(GetType(ViewSheet)).Cast(Of ViewSheet)().ToList()

@@ -17,10 +17,6 @@ Public Class AnnotationLineTests
                            <Level id="11" name="F1" elevation="3000"/>
                            <ViewFamilyType id="25" name="楼层平面" family="FloorPlan"/>
                            <ViewPlan id="21" name="F1" level="11" type="25"/>
-                           <Family id="30" name="CX_注释线" category="OST_DetailComponents">
-                               <Param name="注释内容" type="Text" value=""/><Param name="文字定位" type="Length" value="0"/>
-                               <Symbol id="31" name="注释线"/>
-                           </Family>
                        </Model>)
         Dim ui As New UIApplication(doc.Application)
         Dim mm = 1 / 304.8
@@ -38,7 +34,9 @@ Public Class AnnotationLineTests
         End Using
 
         Dim line = New FilteredElementCollector(doc).OfClass(GetType(FamilyInstance)).Cast(Of FamilyInstance)().Single()
-        Assert.That({line.GetTypeId().IntegerValue, line.OwnerViewId.IntegerValue}, [Is].EqualTo({31, 21}))
+        ' the add-in's shipped annotation line family (RFA\2019\CX_注释线.rfa), placed in the plan
+        Assert.That(line.Symbol.Family.Name, [Is].EqualTo("CX_注释线"))
+        Assert.That(line.OwnerViewId.IntegerValue, [Is].EqualTo(21))
         Dim curve = CType(line.Location, LocationCurve).Curve
         Assert.That({curve.GetEndPoint(0).Z, curve.GetEndPoint(1).Z}, [Is].All.EqualTo(3000 * mm).Within(0.000001))
         Assert.That(line.GetParameters("注释内容")(0).AsString(), [Is].EqualTo("详见大样"))

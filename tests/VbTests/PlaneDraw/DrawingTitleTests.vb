@@ -11,19 +11,13 @@ Imports VbTests.RevitModels
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA)>
 Public Class DrawingTitleTests
-    ''' <summary>A plan of the given name and the title mark family with its instance parameters (not yet active).</summary>
+    ''' <summary>A plan of the given name; the title mark family is the one the add-in ships (RFA\2019\图名标记.rfa), which
+    ''' 图名 loads.</summary>
     Private Shared Function PlanWithTitleFamily(viewName As String) As Document
         Return Open(
             <Model version="2019">
                 <Level id="2" name="F1" elevation="0"/>
                 <ViewPlan id="22" name=<%= viewName %> level="2"/>
-                <Family id="30" name="图名标记" category="OST_GenericAnnotation">
-                    <Param name="图名注释" type="Text" value=""/>
-                    <Param name="比例" type="Text" value=""/>
-                    <Param name="左侧标记线长度" type="Length" value="0"/>
-                    <Param name="右侧标记线长度" type="Length" value="0"/>
-                    <Symbol id="31" name="图名标记"/>
-                </Family>
             </Model>)
     End Function
 
@@ -42,7 +36,7 @@ Public Class DrawingTitleTests
         Assert.That(New DrawNameLogoClass().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
 
         Dim title = Titles(doc).Single()
-        Assert.That(title.Symbol.Id.IntegerValue, [Is].EqualTo(31))
+        Assert.That(title.Symbol.Name, [Is].EqualTo("图名标记"))
         Assert.That(title.OwnerViewId.IntegerValue, [Is].EqualTo(22))
         Dim at = CType(title.Location, LocationPoint).Point
         Assert.That({Math.Round(at.X / Mm), Math.Round(at.Y / Mm)}, [Is].EqualTo({3000, -2000}))
@@ -58,6 +52,9 @@ Public Class DrawingTitleTests
     <Test>
     Public Sub DrawingTitleMark_PlacesTheTitleWithAnInactiveSymbolAndKeepsALettersHyphen()
         Dim doc = PlanWithTitleFamily("B-2区二层平面")
+        ' 图名标记 places the family that is in the project: the shipped one, as 图名 loads it (its type not yet active)
+        Dim file = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(DrawNameLogoClass).Assembly.Location), "RFA", "2019", "图名标记.rfa")
+        Change(doc, Sub() doc.LoadFamily(file, Nothing))
         Dim ui As New UIApplication(doc.Application)
         ui.ActiveUIDocument.Selection.QueuePoints(New XYZ(1000 * Mm, 500 * Mm, 0))
 

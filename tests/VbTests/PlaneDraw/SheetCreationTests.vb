@@ -41,11 +41,12 @@ Public Class SheetCreationTests
                            <Level id="2" name="F1" elevation="0"/>
                            <ViewFamilyType id="25" name="建筑平面图" family="FloorPlan"/>
                            <ViewPlan id="22" name="一层平面" level="2" type="25"/>
-                           <Family id="30" name="A1 公制" category="OST_TitleBlocks"><Symbol id="31" name="A1 公制"/></Family>
                        </Model>)
         FuncIxreVik.PubModule.doc = doc
         Dim ui As New UIApplication(doc.Application)
         Assert.That(New FlatCreateDrawing().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
+        ' the model has no title block: the command loads the four the add-in ships
+        Assert.That(New FilteredElementCollector(doc).OfClass(GetType(Family)).Select(Function(f) f.Name), [Is].EquivalentTo({"A0 公制", "A1 公制", "A2 公制", "A3 公制"}))
         Dim window = Application.OpenForms.OfType(Of CreateSheet)().Single()
         Try
             Using pick As New ModalFormDriver(Of AddView)(
@@ -79,7 +80,8 @@ Public Class SheetCreationTests
         Assert.That(sheet.Name, [Is].EqualTo("一层建筑平面图"))
         Assert.That(sheet.GetAllPlacedViews(), [Is].EqualTo({New ElementId(22)}))
         Dim titleBlock = New FilteredElementCollector(doc).OfClass(GetType(FamilyInstance)).Cast(Of FamilyInstance)().Single()
-        Assert.That({titleBlock.GetTypeId().IntegerValue, titleBlock.OwnerViewId.IntegerValue}, [Is].EqualTo({31, sheet.Id.IntegerValue}))
+        Assert.That(titleBlock.Symbol.Name, [Is].EqualTo("A0 公制"))
+        Assert.That(titleBlock.OwnerViewId, [Is].EqualTo(sheet.Id))
         Dim rows As DataSet = Nothing
         SqlDbOperating.SqlPublicModule.g_db.QueryInterfacePara("select * from pub_cpt_class_viewMajor", rows, Nothing)
         Assert.That(rows.Tables(0).Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("sheetID"))), [Is].EqualTo({sheet.SheetNumber}))

@@ -21,9 +21,6 @@ Public Class VerticalJointTests
                 <Level id="2" name="F1" elevation="0"/>
                 <WallType id="3" name="200" width="200"/>
                 <Wall id="5" type="3" baseLevel="2" height="6000"><Line from="0,0,0" to="4000,0,0"/></Wall>
-                <Family id="9" name="垂直接头" category="OST_GenericModel">
-                    <Symbol id="10" name="垂直接头 16"/><Symbol id="11" name="垂直接头 20"/>
-                </Family>
                 <RebarBarType id="40" name="16 HRB400" diameter="16"/>
                 <Rebar id="43" type="40" host="5" normal="0,1,0"><Line from="1000,0,0" to="1000,0,3000"/></Rebar>
                 <Rebar id="44" type="40" host="5" normal="0,1,0"><Line from="1000,0,6000" to="1000,0,3000"/></Rebar>
@@ -46,7 +43,8 @@ Public Class VerticalJointTests
         End Try
         Dim couplers = New FilteredElementCollector(doc).OfClass(GetType(RebarCoupler)).Cast(Of RebarCoupler)().ToList()
         Assert.That(couplers, Has.Count.EqualTo(1))
-        Assert.That(couplers(0).GetTypeId().IntegerValue, [Is].EqualTo(10))
+        ' the coupler type for 16 mm bars, from the family the add-in ships (RFA\2019\垂直接头.rfa)
+        Assert.That(doc.GetElement(couplers(0).GetTypeId()).Name, [Is].EqualTo("垂直接头 16"))
         Dim joined = couplers(0).GetCoupledReinforcementData().Cast(Of RebarReinforcementData)().Single()
         Assert.That(joined.RebarId.IntegerValue, [Is].EqualTo(44), "only the bar standing on bar 43 gets one")
         Assert.That(joined.End, [Is].EqualTo(1), "bar 44 runs downward, so its lower end is its end 1")

@@ -1,4 +1,3 @@
-Imports System.IO
 Imports Autodesk.Revit.DB
 Imports Autodesk.Revit.UI
 Imports NUnit.Framework
@@ -7,24 +6,13 @@ Imports P = VbTests.WelreMexProject
 
 ''' <summary>
 ''' 040 WelreMex, 支管支架 at picked points (PickBranchPipeSupportClass, G14): the command loads its two support
-''' families (侧抱支架, 防晃支架) from the add-in's RFA\&lt;version&gt;\支吊架族 folder before the user picks. (Placing
-''' them needs the point where a pipe was picked, which element picks in the Revit stand-in don't give.)
+''' families (侧抱支架, 防晃支架) from the add-in's RFA\&lt;version&gt;\支吊架族 folder (the shipped files) before the user
+''' picks. (Placing them needs the point where a pipe was picked, which element picks in the Revit stand-in don't give.)
 ''' </summary>
 <TestFixture>
 Public Class BranchSupportTests
-    Private Shared ReadOnly FamilyDir As String = Path.Combine(RevitDevHelper.App.RootPath, "RFA", "2019", "支吊架族")
-
-    <SetUp>
-    Public Sub WriteFamilies()
-        Directory.CreateDirectory(FamilyDir)
-        For Each name In {"侧抱支架", "防晃支架"}
-            Call <Model version="2019"><Family id="1" name=<%= name %> category="OST_PipeAccessory"><Symbol id="2" name=<%= name %>/></Family></Model>.Save(Path.Combine(FamilyDir, name & ".rfa"))
-        Next
-    End Sub
-
     <TearDown>
-    Public Sub CloseAndRemove()
-        Directory.Delete(Path.Combine(RevitDevHelper.App.RootPath, "RFA"), True)
+    Public Sub CloseWindows()
         For Each f In Application.OpenForms.OfType(Of PickBranchPipeSupportForm)().ToList()
             f.Close()
         Next
