@@ -11,14 +11,17 @@ Imports VbTests.RevitModels
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA)>
 Public Class AutoColumnTests
-    <Test>
-    Public Sub AutoColumn_PlacesColumnsAlongALongWallOfTheChosenLevel()
+    ''' <summary>The window's 自动布置 over every level (端部 ticked; with toothed joints, 马牙槎, when asked) on one
+    ''' 12 m plain wall; the column families are the ones the add-in ships (RFA\2019\CX构造柱.rfa, CX-构造柱-*.rfa).</summary>
+    Private Shared Function Place(toothed As Boolean) As List(Of FamilyInstance)
         Dim doc As Document = Open(
             <Model version="2019">
                 <Level id="2" name="F1" elevation="0"/>
                 <Level id="3" name="F2" elevation="3000"/>
                 <WallType id="7" name="200" width="200"/>
                 <Wall id="8" type="7" baseLevel="2" topLevel="3" from="0,0,0" to="12000,0,0"><Param name="结构" type="YesNo" value="0"/></Wall>
+                <!-- a family as every project holds one (the window looks for the toothed families among them) -->
+                <Family id="9" name="窗" category="OST_Windows"><Symbol id="10" name="C1"/></Family>
             </Model>)
         ' the project's settings store (工匠数据集) and the class of the columns (构造柱)
         Dim props As String = IO.Path.Combine(IO.Path.GetTempPath(), "revit-props-" & Guid.NewGuid().ToString("N") & ".xml")
@@ -39,6 +42,7 @@ Public Class AutoColumnTests
             form.Show()
             Try
                 form.CheckBox5.Checked = True
+                form.CheckBox8.Checked = toothed
                 Using levels As New ModalFormDriver(Of SelectLevelForm)(Sub(f)
                                                                             f.BtnAll.PerformClick()
                                                                             f.BtnOk.PerformClick()
@@ -53,9 +57,20 @@ Public Class AutoColumnTests
             End Try
             Assert.That(boxes.Texts, [Is].Empty)
         End Using
-        Dim columns = New FilteredElementCollector(doc).OfCategory(BuiltInCategory.OST_StructuralColumns).OfClass(GetType(FamilyInstance)).Cast(Of FamilyInstance)().ToList()
+        Return New FilteredElementCollector(doc).OfCategory(BuiltInCategory.OST_StructuralColumns).OfClass(GetType(FamilyInstance)).Cast(Of FamilyInstance)().ToList()
+    End Function
+
+    <Test>
+    Public Sub AutoColumn_PlacesColumnsAlongALongWallOfTheChosenLevel()
+        Dim columns = Place(False)
         Assert.That(columns.Select(Function(c) c.Symbol.Name).Distinct(), [Is].EqualTo({"GZ(200x200)"}))
         Dim at = columns.Select(Function(c) CType(c.Location, LocationPoint).Point).Select(Function(p) Math.Round(p.X / Mm) & "," & Math.Round(p.Y / Mm)).OrderBy(Function(t) t.Length).ThenBy(Function(t) t)
         Assert.That(at, [Is].EqualTo({"4000,0", "8000,0"}))
+    End Sub
+
+    <Test>
+    Public Sub AutoColumn_ToothedJointsTakeTheToothedColumnFamilies()
+        Dim columns = Place(True)
+        Assert.That(columns.Select(Function(c) c.Symbol.Family.Name).Distinct(), [Is].EqualTo({"CX-构造柱-一字型"}))
     End Sub
 End Class

@@ -42,4 +42,23 @@ Public Class AnnotationLineTests
         Assert.That(line.GetParameters("注释内容")(0).AsString(), [Is].EqualTo("详见大样"))
         Assert.That(line.GetParameters("文字定位")(0).AsDouble(), [Is].EqualTo(2000 * mm).Within(0.000001))
     End Sub
+
+    ''' <summary>开洞符号 (OpenHoleClass, in the same file): in a plan the command loads the hole symbol family the add-in
+    ''' ships (RFA\2019\CX_开洞符号.rfa), makes its type ready and hands it to the user to place.</summary>
+    <Test>
+    Public Sub HoleSymbol_TheShippedFamilyIsLoadedAndOfferedForPlacement()
+        Dim doc = Open(<Model version="2019">
+                           <Level id="11" name="F1" elevation="0"/>
+                           <ViewPlan id="21" name="F1" level="11"/>
+                       </Model>)
+        FuncIxreVik.PubModule.doc = doc
+        Dim ui As New UIApplication(doc.Application)
+        Using boxes As New MessageBoxWatcher()
+            Assert.That(New OpenHoleClass().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
+            Assert.That(boxes.Texts, [Is].Empty)
+        End Using
+        Dim offered = ui.ActiveUIDocument.PostedPlacementType
+        Assert.That(offered.Name, [Is].EqualTo("CX_开洞符号"))
+        Assert.That(CType(offered, FamilySymbol).IsActive, [Is].True)
+    End Sub
 End Class
