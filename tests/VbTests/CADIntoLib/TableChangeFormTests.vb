@@ -50,10 +50,11 @@ Namespace CADIntoLibTests
             End Using
         End Function
 
-        ''' <summary>The types of the family made by the conversion, as "name: b x h (mm)".</summary>
+        ''' <summary>The types of the family made by the conversion (not the family's own: 默认 in a model here, the
+        ''' family's name in a shipped one), as "name: b x h (mm)".</summary>
         Private Shared Function Types(drawing As MepDrawing, family As String, ParamArray sizes As String()) As List(Of String)
             Return New FilteredElementCollector(drawing.Doc).OfClass(GetType(FamilySymbol)).Cast(Of FamilySymbol)().
-                Where(Function(s) s.FamilyName = family AndAlso s.Name <> "默认").
+                Where(Function(s) s.FamilyName = family AndAlso s.Name <> "默认" AndAlso s.Name <> family).
                 Select(Function(s) s.Name & ": " & String.Join("x", sizes.Select(Function(n) Math.Round(s.LookupParameter(n).AsDouble() * 304.8)))).
                 OrderBy(Function(s) s).ToList()
         End Function
@@ -89,15 +90,8 @@ Namespace CADIntoLibTests
 
         <Test>
         Public Sub ADoorAndWindowTableBecomesATypePerRowWithTheTablesSizes()
-            Dim drawing As New MepDrawing({
-                <Family id="30" name="CX门" category="OST_Doors">
-                    <Symbol id="31" name="默认"><Param name="宽度" type="Length" value="900"/><Param name="高度" type="Length" value="2100"/>
-                        <Param name="默认底高度" type="Length" value="0"/></Symbol>
-                </Family>,
-                <Family id="32" name="CX窗" category="OST_Windows">
-                    <Symbol id="33" name="默认"><Param name="宽度" type="Length" value="1200"/><Param name="高度" type="Length" value="1500"/>
-                        <Param name="默认窗台高度" type="Length" value="900"/></Symbol>
-                </Family>})
+            ' the door and window families are the ones the add-in ships (RFA\2019\CX门.rfa, CX窗.rfa)
+            Dim drawing As New MepDrawing({})
             ' the program's property classes of doors and windows, which the types made are given
             Dim props As String = IO.Path.Combine(IO.Path.GetTempPath(), "mcd-props-" & Guid.NewGuid().ToString("N") & ".xml")
             Call <Properties>

@@ -29,10 +29,6 @@ Public Class LogoInfomationViewJobTests
                 <Param name="尺寸界线延伸" type="Length" value="2"/><Param name="读取规则" type="Integer" value="0"/>
                 <Param name="文字字体" type="Text" value="宋体"/><Param name="文字大小" type="Length" value="3"/><Param name="粗体" type="Integer" value="1"/>
             </DimensionType>
-            <Family id="30" name="标记_墙" category="OST_WallTags"><Symbol id="31" name="墙编号"/></Family>
-            <Family id="32" name="标记_结构柱" category="OST_StructuralColumnTags"><Symbol id="33" name="柱编号"/></Family>
-            <Family id="34" name="标记_结构梁" category="OST_StructuralFramingTags"><Symbol id="35" name="梁编号"/></Family>
-            <Family id="36" name="标记_楼板" category="OST_FloorTags"><Symbol id="37" name="板编号"/></Family>
             <!-- the plan drawing's own families (板图): number tags of its members and the slab's bar symbols -->
             <Family id="40" name="楼板编号标记" category="OST_FloorTags"><Symbol id="41" name="板编号"/></Family>
             <Family id="42" name="柱编号标记" category="OST_StructuralColumnTags"><Symbol id="43" name="柱编号"/></Family>
@@ -162,7 +158,9 @@ Public Class LogoInfomationViewJobTests
         Assert.That({doc.GetElement(New ElementId(5)).IsHidden(view), bar.IsHidden(view)}, [Is].All.False)
         Assert.That({doc.GetElement(New ElementId(6)).IsHidden(view), doc.GetElement(New ElementId(6)).IsHidden(plan)}, [Is].EqualTo({True, False}))
         Dim tag = New FilteredElementCollector(doc).OfClass(GetType(IndependentTag)).Cast(Of IndependentTag)().Single()
-        Assert.That({tag.TaggedLocalElementId, tag.OwnerViewId, tag.GetTypeId()}, [Is].EqualTo({New ElementId(5), view.Id, New ElementId(31)}))
+        Assert.That({tag.TaggedLocalElementId, tag.OwnerViewId}, [Is].EqualTo({New ElementId(5), view.Id}))
+        ' of the wall tag family the add-in ships (RFA\2019\标记_墙.rfa)
+        Assert.That(doc.GetElement(tag.GetTypeId()).Name, [Is].EqualTo("标记_墙"))
         Assert.That(Notes(doc, view), [Is].EqualTo({"N-1-C12-6000mm -纵筋 | 标注出图文字2", "6000 | 标注出图文字1"}))
         Dim line = New FilteredElementCollector(doc).OfClass(GetType(CurveElement)).Cast(Of CurveElement)().Single(Function(c) c.OwnerViewId = view.Id)
         Assert.That(line.GeometryCurve.Length / Mm, [Is].EqualTo(6000).Within(0.001))
@@ -177,7 +175,8 @@ Public Class LogoInfomationViewJobTests
         Assert.That({doc.GetElement(New ElementId(10)).IsHidden(view), bar.IsHidden(view)}, [Is].All.False)
         Assert.That({5, 6, 13, 15}.Select(Function(i) doc.GetElement(New ElementId(i)).IsHidden(view)), [Is].All.True)
         Dim tag = New FilteredElementCollector(doc).OfClass(GetType(IndependentTag)).Cast(Of IndependentTag)().Single()
-        Assert.That({tag.TaggedLocalElementId, tag.GetTypeId()}, [Is].EqualTo({New ElementId(10), New ElementId(33)}))
+        Assert.That(tag.TaggedLocalElementId, [Is].EqualTo(New ElementId(10)))
+        Assert.That(doc.GetElement(tag.GetTypeId()).Name, [Is].EqualTo("标记_结构柱"))
         Assert.That(Notes(doc, view), [Is].EqualTo({"N-1-C12-2900mm -纵筋 | 标注出图文字2", "2900 | 标注出图文字1"}))
         Dim line = New FilteredElementCollector(doc).OfClass(GetType(CurveElement)).Cast(Of CurveElement)().Single(Function(c) c.OwnerViewId = view.Id)
         Assert.That(line.GeometryCurve.Length / Mm, [Is].EqualTo(2900).Within(0.001))
@@ -193,7 +192,8 @@ Public Class LogoInfomationViewJobTests
         Assert.That({doc.GetElement(New ElementId(13)).IsHidden(view), bar.IsHidden(view)}, [Is].All.False)
         Assert.That({5, 6, 10, 15}.Select(Function(i) doc.GetElement(New ElementId(i)).IsHidden(view)), [Is].All.True)
         Dim tag = New FilteredElementCollector(doc).OfClass(GetType(IndependentTag)).Cast(Of IndependentTag)().Single()
-        Assert.That({tag.TaggedLocalElementId, tag.GetTypeId()}, [Is].EqualTo({New ElementId(13), New ElementId(35)}))
+        Assert.That(tag.TaggedLocalElementId, [Is].EqualTo(New ElementId(13)))
+        Assert.That(doc.GetElement(tag.GetTypeId()).Name, [Is].EqualTo("标记_结构梁"))
         Assert.That(Notes(doc, view), [Is].EqualTo({"N-1-C12-6000mm -面筋 | 标注出图文字2", "6000 | 标注出图文字1"}))
     End Sub
 
