@@ -17,10 +17,6 @@ Public Class AnnotationLineTests
                            <Level id="11" name="F1" elevation="3000"/>
                            <ViewFamilyType id="25" name="楼层平面" family="FloorPlan"/>
                            <ViewPlan id="21" name="F1" level="11" type="25"/>
-                           <Family id="30" name="CX_注释线" category="OST_DetailComponents">
-                               <Param name="注释内容" type="Text" value=""/><Param name="文字定位" type="Length" value="0"/>
-                               <Symbol id="31" name="注释线"/>
-                           </Family>
                        </Model>)
         Dim ui As New UIApplication(doc.Application)
         Dim mm = 1 / 304.8
@@ -38,10 +34,31 @@ Public Class AnnotationLineTests
         End Using
 
         Dim line = New FilteredElementCollector(doc).OfClass(GetType(FamilyInstance)).Cast(Of FamilyInstance)().Single()
-        Assert.That({line.GetTypeId().IntegerValue, line.OwnerViewId.IntegerValue}, [Is].EqualTo({31, 21}))
+        ' the add-in's shipped annotation line family (RFA\2019\CX_注释线.rfa), placed in the plan
+        Assert.That(line.Symbol.Family.Name, [Is].EqualTo("CX_注释线"))
+        Assert.That(line.OwnerViewId.IntegerValue, [Is].EqualTo(21))
         Dim curve = CType(line.Location, LocationCurve).Curve
         Assert.That({curve.GetEndPoint(0).Z, curve.GetEndPoint(1).Z}, [Is].All.EqualTo(3000 * mm).Within(0.000001))
         Assert.That(line.GetParameters("注释内容")(0).AsString(), [Is].EqualTo("详见大样"))
         Assert.That(line.GetParameters("文字定位")(0).AsDouble(), [Is].EqualTo(2000 * mm).Within(0.000001))
+    End Sub
+
+    ''' <summary>开洞符号 (OpenHoleClass, in the same file): in a plan the command loads the hole symbol family the add-in
+    ''' ships (RFA\2019\CX_开洞符号.rfa), makes its type ready and hands it to the user to place.</summary>
+    <Test>
+    Public Sub HoleSymbol_TheShippedFamilyIsLoadedAndOfferedForPlacement()
+        Dim doc = Open(<Model version="2019">
+                           <Level id="11" name="F1" elevation="0"/>
+                           <ViewPlan id="21" name="F1" level="11"/>
+                       </Model>)
+        FuncIxreVik.PubModule.doc = doc
+        Dim ui As New UIApplication(doc.Application)
+        Using boxes As New MessageBoxWatcher()
+            Assert.That(New OpenHoleClass().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
+            Assert.That(boxes.Texts, [Is].Empty)
+        End Using
+        Dim offered = ui.ActiveUIDocument.PostedPlacementType
+        Assert.That(offered.Name, [Is].EqualTo("CX_开洞符号"))
+        Assert.That(CType(offered, FamilySymbol).IsActive, [Is].True)
     End Sub
 End Class
