@@ -162,6 +162,8 @@ Public Class WGridComboBox
 
     '离开控件的时候执行，这时候将内容写入grid
     Private Sub WGridComboBox_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Validated
+        ' Mono validates every child of a closing form, also this editor while no cell has opened (shown) it.
+        If Not Visible Then Exit Sub
         grid.Rows(curRow).Cells(curCol).Value = Text
         Hide()
     End Sub

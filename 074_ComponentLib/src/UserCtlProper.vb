@@ -122,9 +122,11 @@ Public Class UserCtlProper
     ''' <summary>The class's components entered on the current paper; the id is the entry (ins_cpt_item) id.</summary>
     Public Sub LoadIns_cpt_item()
         Dim ds As DataSet = Nothing
+        ' the class's id first: its query clears the parameters
+        Dim classId As Integer = Func.DBOperationClass.GetCptClassID(ComboType.Text, ComboClass.Text)
         g_db.SqlParameters.Clear()
         g_db.SqlParameters.Add(PaperId)
-        g_db.SqlParameters.Add(Func.DBOperationClass.GetCptClassID(ComboType.Text, ComboClass.Text))
+        g_db.SqlParameters.Add(classId)
         If Not g_db.QueryInterfacePara("select b.id, b.pub_id, a.name, a.descript, a.graphytype from pub_cpt_item a, ins_cpt_item b where b.pid=? and b.pub_id=a.id and a.pid=? order by b.orderid", ds, "查询构件实例表出错！") Then Return
         FillList(ds)
     End Sub

@@ -28,6 +28,8 @@ Public Class MarqueeProgressClass
             ' on this thread.
             System.Windows.Forms.Application.DoEvents()
         End While
+        ' Windows destroys a thread's windows when the thread ends; Mono leaves the form on screen, so it is closed here.
+        _frm.Close()
     End Sub
     ''' <summary>
     ''' Each call starts a new thread; calling it twice runs two loops that share the same flags.

@@ -54,7 +54,7 @@ Namespace ComponentProper075Tests
                         quotas = Cells(Find(Of DataGridView)(f, "grdDE"), 2, 3, 4)
                         trees = {"TreeViewQD", "TreeViewDE"}.Select(Function(n) Find(Of TreeView)(f, n).Nodes(0).Text).ToList()
                         Find(Of Button)(f, "BtnAdd").PerformClick()
-                        f.DialogResult = DialogResult.Cancel
+                        Find(Of Button)(f, "BtnClose").PerformClick()
                     End Sub),
                       t2 = ProjectDb.Answer(Of FormulaForm)(
                     Sub(f)

@@ -12,7 +12,7 @@ Namespace DalvonoTests
     ''' with floor 1 (3000 high) and its four papers. MainForm (the default instance that the program's classes name)
     ''' is shown without its Shown handler: that handler asks the dongle (CadCore.IsRunning, the gate, which refuses
     ''' here) and then runs InitProject, which the fixture runs itself; the drawing's periodic check is held
-    ''' (CadCore.Lock). FormBegin is answered as a user who picks the project.
+    ''' (CadCore.Lock). FormBegin is answered as a user who picks the project, or who makes it through 新建工程.
     ''' </summary>
     Friend NotInheritable Class DalvonoProject
         Implements IDisposable
@@ -24,7 +24,8 @@ Namespace DalvonoTests
         Public ReadOnly Db As SqlDB.DbClass
 
         ''' <param name="prepare">runs on the project database before the program opens it (a project saved earlier)</param>
-        Public Sub New(Optional prepare As Action(Of SqlDB.DbClass) = Nothing)
+        ''' <param name="settings">the project is made through FormBegin's 新建工程 instead (named ProjectFile in the file dialog); it answers 工程设置, which then opens on it</param>
+        Public Sub New(Optional prepare As Action(Of SqlDB.DbClass) = Nothing, Optional settings As Action(Of DALVONO.FormProj) = Nothing)
             SysPath = Path.Combine(Path.GetTempPath(), "dalvono-" & Guid.NewGuid().ToString("N"))
             ' the files as the program ships them (081's data\default): the test exe's own folder also serves the
             ' installation add-in, whose Data\Default holds other databases of the same names
@@ -36,22 +37,24 @@ Namespace DalvonoTests
             Next
             ' the project as 新建工程 lays it out (ProjClass.CopyProjInfo): <folder>\<name>\<name>.sdf beside the empty drawing
             Dim projectFolder As String = Path.Combine(SysPath, "Project", "楼1")
-            Directory.CreateDirectory(projectFolder)
-            File.Copy(Path.Combine(sysDefault, "MainDB.sdf"), Path.Combine(projectFolder, "楼1.sdf"))
             ' as Mono's file dialogs give it (the program splits its paths at either separator)
             ProjectFile = Path.Combine(projectFolder, "楼1.sdf")
-            For Each ext As String In {".DAM", ".DAD", ".DAI", ".DAX"}
-                File.Copy(Path.Combine(sysDefault, "CadEmpty" & ext), Path.Combine(projectFolder, "CadEmpty" & ext))
-            Next
-            Dim made As New SqlDB.DbClass()
-            made.DbLogin(ProjectFile, "")
+            If settings Is Nothing Then
+                Directory.CreateDirectory(projectFolder)
+                File.Copy(Path.Combine(sysDefault, "MainDB.sdf"), ProjectFile)
+                For Each ext As String In {".DAM", ".DAD", ".DAI", ".DAX"}
+                    File.Copy(Path.Combine(sysDefault, "CadEmpty" & ext), Path.Combine(projectFolder, "CadEmpty" & ext))
+                Next
+                Dim made As New SqlDB.DbClass()
+                made.DbLogin(ProjectFile, "")
                 Exec(made, "insert into prj_floor (floorNum, floorheight, ldm_height) values ('1', 3000, 0)")
                 Dim papers As String() = {"轴网", "柱网平面图", "结构平面图", "建筑平面图"}
                 For i As Integer = 0 To 3
                     Exec(made, "insert into prj_paper (id, pid, layerfrom, layerto, name, code, memo) values (" & (i + 1) & ", " & i & ", 1, 1, '" & papers(i) & "', '', '')")
                 Next
                 If prepare IsNot Nothing Then prepare(made)
-            made.Dispose()
+                made.Dispose()
+            End If
 
             DALVONO.PubProc.SysPath = SysPath
             ' the view a fresh start of the program has (Prjparam's shared defaults; an earlier test's project changed them)
@@ -69,6 +72,21 @@ Namespace DalvonoTests
             Main.Show()
             Cad.SetSysPath(SysPath)
             SetField("IsFirst", True)
+            If settings IsNot Nothing Then
+                ' 新建工程 (the file named <folder>\楼1.sdf), then 工程设置; the welcome window shown again (the project
+                ' not made) is cancelled
+                Dim again As Timer = Nothing
+                Using files As New FileDialogDriver(projectFolder & ".sdf"),
+                      t1 = Answer(Of DALVONO.FormBegin)(Sub(f) f.BtnNew.PerformClick()),
+                      t2 = Answer(Of DALVONO.FormProj)(Sub(f)
+                                                           settings(f)
+                                                           again = Answer(Of DALVONO.FormBegin)(Sub(b) b.DialogResult = DialogResult.Cancel)
+                                                       End Sub)
+                    Invoke("InitProject", False)
+                End Using
+                again?.Dispose()
+                Return
+            End If
             Using Answer(Of DALVONO.FormBegin)(Sub(f)
                                                     f.projpathName = ProjectFile
                                                     f.reValue = 1

@@ -101,5 +101,34 @@ Namespace DalvonoTests
                 Assert.That(watcher.Texts, [Is].Empty)
             End Using
         End Sub
+
+        <Test>
+        Public Sub FloorCopyCopiesAColumnToTheFloorTicked()
+            ' floor 2 with its 柱网平面图 (paper 6: floor 2, type 1); the class 框架柱 (2) drawn on the column layer 101
+            Using p As New DalvonoProject(Sub(db)
+                                              DalvonoProject.Exec(db, "insert into prj_floor (floorNum, floorheight, ldm_height) values ('2', 3000, 0)")
+                                              DalvonoProject.Exec(db, "insert into prj_paper (id, pid, layerfrom, layerto, name, code, memo) values (6, 1, 2, 2, '柱网平面图', '', '')")
+                                              DalvonoProject.Exec(db, "insert into pub_class_fno (pid, fno) values (2, 101)")
+                                          End Sub),
+                  watcher As New MessageBoxWatcher()
+                p.PlaceColumn(5000, 5000)
+                ' 楼层复制 from 柱网平面图 1~1: the floor 2~2 and the class 框架柱 ticked, 确定, then 关闭 (the component
+                ' panel lists the paper's components again)
+                Using t = DalvonoProject.Answer(Of CopyFloordlg)(
+                    Sub(f)
+                        f.TreeViewFloor.SetItemChecked(f.TreeViewFloor.Items.IndexOf("2~2"), True)
+                        f.TreeViewCom.Nodes(0).Nodes(0).Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "框架柱").Checked = True
+                        f.OK_Button.PerformClick()
+                        f.Btnclose.PerformClick()
+                    End Sub)
+                    p.Main.楼层复制ToolStripMenuItem.PerformClick()
+                End Using
+                Assert.That(watcher.Texts, [Is].EqualTo({"楼层复制成功！"}))
+                Dim copied = p.Objects(600101).Values.ToList()
+                Assert.That(copied.Count, [Is].EqualTo(1))
+                Dim mbr As MBRDoubleVar = copied(0).Key.DblMbr
+                Assert.That({mbr.XMin, mbr.YMin, mbr.XMax, mbr.YMax}, [Is].EqualTo({4700.0, 4700.0, 5300.0, 5300.0}).Within(0.001))
+            End Using
+        End Sub
     End Class
 End Namespace

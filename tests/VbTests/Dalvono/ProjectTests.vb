@@ -78,15 +78,6 @@ Namespace DalvonoTests
                                               DalvonoProject.Exec(db, "insert into prj_floor (floorNum, floorheight, ldm_height, tqd) values ('基础层', 1000, 0, 'C30')")
                                           End Sub),
                   watcher As New MessageBoxWatcher()
-                Dim failure As Exception = Nothing
-                ' Mono validates every child of a closing form (Form.WmClose → ValidateChildren), also the grids' hidden
-                ' cell editors (006 WGridComboBox) that no cell has opened, whose Validated then throws; .NET validates
-                ' only the active control. Anything else that the closing throws fails the test.
-                Dim closing As Threading.ThreadExceptionEventHandler =
-                    Sub(o, a)
-                        If Not (TypeOf a.Exception Is NullReferenceException AndAlso a.Exception.TargetSite.DeclaringType Is GetType(SolvoTixLib.WGridComboBox)) Then failure = a.Exception
-                    End Sub
-                AddHandler Application.ThreadException, closing
                 Using t = DalvonoProject.Answer(Of DALVONO.FormProj)(
                     Sub(f)
                         ' 工程设置: a new name, the beam-end conditions (梁头计算条件), then 保存
@@ -97,23 +88,61 @@ Namespace DalvonoTests
                         f.txtxs.Text = "1.5"
                         f.txtpj.Text = "45"
                         f.txtbjcs.Text = "500"
-                        Try
-                            f.btnSave.PerformClick()
-                        Catch ex As Exception
-                            failure = ex
-                        End Try
+                        f.btnSave.PerformClick()
                         ' a check that refused leaves the dialog open
                         If Not f.IsDisposed Then f.DialogResult = DialogResult.Cancel
                     End Sub)
                     p.Main.mniProjInfo.PerformClick()
                 End Using
-                RemoveHandler Application.ThreadException, closing
-                Assert.That(failure, [Is].Null)
+                ' (closing the window validates its controls under Mono, also the hidden cell editors of its grids)
                 Assert.That(watcher.Texts, [Is].Empty)
                 Dim project As DataRow = p.Rows("select name, swsj_height, zrsj_height, IsStudy from prj_project")(0)
                 Assert.That({CStr(project("name")), CDbl(project("swsj_height")), CDbl(project("zrsj_height")), CInt(project("IsStudy"))}, [Is].EqualTo({"楼2", -300, -450, 0}))
                 Dim girder As DataRow = p.Rows("select hntqd, xs, pj, bjcs from prj_cpt_GirderTJ")(0)
                 Assert.That({CDbl(girder("hntqd")), CDbl(girder("xs")), CDbl(girder("pj")), CDbl(girder("bjcs"))}, [Is].EqualTo({30, 1.5, 45, 500}))
+            End Using
+        End Sub
+
+        <Test>
+        Public Sub ANewProjectIsMadeFromTheWelcomeWindowAndOpensAgain()
+            ' 欢迎 → 新建工程 → 楼1.sdf → 工程设置 on the new project: floor 1 (增加楼层), a paper on each of the four
+            ' tabs (增加图纸), the beam-end conditions (which the blank project leaves empty), then 保存
+            Using watcher As New MessageBoxWatcher(),
+                  p As New DalvonoProject(settings:=
+                    Sub(f)
+                        f.TabControl1.SelectedTab = f.TabPage4
+                        f.BtnAddFloor.PerformClick()
+                        f.TabControl1.SelectedTab = f.TabPage2
+                        For Each page In {f.TabPage9, f.TabPage5, f.TabPage6, f.TabPage7}
+                            f.tabPaper.SelectedTab = page
+                            page.Controls.OfType(Of Button)().Single(Function(b) b.Text = "增加图纸").PerformClick()
+                        Next
+                        f.txthntqd.Text = "30"
+                        f.txtxs.Text = "1.5"
+                        f.txtpj.Text = "45"
+                        f.txtbjcs.Text = "500"
+                        f.btnSave.PerformClick()
+                        ' a check that refused leaves the dialog open
+                        If Not f.IsDisposed Then f.DialogResult = DialogResult.Cancel
+                    End Sub)
+                Assert.That(watcher.Texts, [Is].Empty)
+                ' the project file made, named, with its floor and papers; MainForm open on it
+                Assert.That(IO.File.Exists(p.ProjectFile), [Is].True)
+                Assert.That(p.Rows("select name from prj_project")(0)(0), [Is].EqualTo("楼1"))
+                Assert.That(p.Rows("select floorNum, floorheight from prj_floor")(0).ItemArray, [Is].EqualTo({"1", 3000}))
+                Assert.That(p.Rows("select pid from prj_paper order by pid").Cast(Of DataRow).Select(Function(r) CInt(r(0))), [Is].EqualTo({0, 1, 2, 3}))
+                Assert.That(IO.Path.GetFullPath(DALVONO.PubProc.g_lastMainFile.Replace("\", "/")), [Is].EqualTo(p.ProjectFile))
+                Assert.That(p.Main.Text, Does.Contain("楼1"))
+                Assert.That(p.Main.ComboPaperType.Text, [Is].EqualTo("轴网"))
+
+                ' 保存, then 打开工程: the welcome window lists it first, 确认 opens it again
+                p.Main.mniSave.PerformClick()
+                Using t = DalvonoProject.Answer(Of DALVONO.FormBegin)(Sub(f) f.ButtonYes.PerformClick())
+                    p.Main.mniOpenProj.PerformClick()
+                End Using
+                Assert.That(IO.Path.GetFullPath(DALVONO.PubProc.g_lastMainFile.Replace("\", "/")), [Is].EqualTo(p.ProjectFile))
+                Assert.That(p.Main.ComboPaperType.Text, [Is].EqualTo("轴网"))
+                Assert.That(watcher.Texts, [Is].Empty)
             End Using
         End Sub
     End Class
