@@ -66,6 +66,14 @@ namespace Autodesk.Revit.UI.Selection
         /// none queued a pick takes the current selection.</summary>
         public void QueuePicks(params ElementId[] elementIds) => _picks = new Queue<ElementId>(elementIds);
 
+        /// <summary>A pick that nothing answers: the host keeps its windows live while it waits for the user (a modeless
+        /// window may close, or its handler end the pick), so their pending messages run; then it ends as the user's Esc.</summary>
+        internal static Exception Cancelled(string message)
+        {
+            System.Windows.Forms.Application.DoEvents();
+            return new Autodesk.Revit.Exceptions.OperationCanceledException(message);
+        }
+
         /// <summary>The element a pick takes (null: cancelled).</summary>
         internal Element NextPick(ISelectionFilter filter)
         {

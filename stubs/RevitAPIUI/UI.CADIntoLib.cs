@@ -25,7 +25,7 @@ namespace Autodesk.Revit.UI.Selection
         public IList<Element> PickElementsByRectangle(ISelectionFilter filter, string statusPrompt)
         {
             var picked = GetElementIds().Select(_doc.GetElement).Where(e => filter == null || filter.AllowElement(e)).ToList();
-            if (picked.Count == 0) throw new Autodesk.Revit.Exceptions.OperationCanceledException("The user cancelled the pick.");
+            if (picked.Count == 0) throw Cancelled("The user cancelled the pick.");
             return picked;
         }
     }

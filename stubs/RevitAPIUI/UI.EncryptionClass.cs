@@ -29,7 +29,7 @@ namespace Autodesk.Revit.UI.Selection
             var picked = GetElementIds().Select(_doc.GetElement).Where(e => selectionFilter == null || selectionFilter.AllowElement(e))
                 .Select(e => new Reference(e)).ToList();
             if (picked.Count == 0) picked = TakeQueuedPicks(selectionFilter);
-            if (picked.Count == 0) throw new Autodesk.Revit.Exceptions.OperationCanceledException("The user cancelled the pick.");
+            if (picked.Count == 0) throw Cancelled("The user cancelled the pick.");
             return picked;
         }
     }

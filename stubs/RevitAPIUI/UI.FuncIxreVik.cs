@@ -25,7 +25,7 @@ namespace Autodesk.Revit.UI.Selection
         {
             if (objectType == ObjectType.Face || objectType == ObjectType.Edge) return PickPiece(objectType, selectionFilter);   // a face or edge (UI.PickS7.cs)
             var e = NextPick(selectionFilter);   // queued picks, else the selection (UI.BridgeModelChange.cs)
-            if (e == null) throw new Autodesk.Revit.Exceptions.OperationCanceledException("The user cancelled the pick.");
+            if (e == null) throw Cancelled("The user cancelled the pick.");
             // a point on the element: where a pick without a pointer lands (Elements.BridgeModelChange.cs)
             return Clicked(objectType == ObjectType.PointOnElement ? Reference.PointOn(e) : new Reference(e));   // where the user clicked, when queued (UI.DorsaToS6.cs)
         }
@@ -34,10 +34,10 @@ namespace Autodesk.Revit.UI.Selection
 
         public XYZ PickPoint() => PickPoint("");
         public XYZ PickPoint(string statusPrompt) =>
-            NextPoint() ?? throw new Autodesk.Revit.Exceptions.OperationCanceledException("No point was picked.");
+            NextPoint() ?? throw Cancelled("No point was picked.");
 
         public PickedBox PickBox(PickBoxStyle style) => PickBox(style, "");
         public PickedBox PickBox(PickBoxStyle style, string statusPrompt) =>
-            NextBox() ?? throw new Autodesk.Revit.Exceptions.OperationCanceledException("No box was picked.");   // a box queued with QueueBoxes (UI.CADIntoS6b.cs)
+            NextBox() ?? throw Cancelled("No box was picked.");   // a box queued with QueueBoxes (UI.CADIntoS6b.cs)
     }
 }

@@ -19,9 +19,9 @@ namespace Autodesk.Revit.UI.Selection
         internal Reference PickPiece(ObjectType objectType, ISelectionFilter filter)
         {
             var e = NextPick(filter);   // queued picks, else the selection (UI.BridgeModelChange.cs)
-            if (e == null) throw new Autodesk.Revit.Exceptions.OperationCanceledException("The user cancelled the pick.");
+            if (e == null) throw Cancelled("The user cancelled the pick.");
             var at = _clicks != null && _clicks.Count > 0 ? _clicks.Dequeue() : null;
-            return PieceOf(e, objectType, at, filter) ?? throw new Autodesk.Revit.Exceptions.OperationCanceledException("The user cancelled the pick.");
+            return PieceOf(e, objectType, at, filter) ?? throw Cancelled("The user cancelled the pick.");
         }
 
         /// <summary>Several faces or edges picked at once: one on each element the user picks (the selection, else the
@@ -40,7 +40,7 @@ namespace Autodesk.Revit.UI.Selection
                 if (r != null) picked.Add(r);
             }
             if (queued) { _picks.Clear(); _pickedAt = null; }
-            if (picked.Count == 0) throw new Autodesk.Revit.Exceptions.OperationCanceledException("The user cancelled the pick.");
+            if (picked.Count == 0) throw Cancelled("The user cancelled the pick.");
             return picked;
         }
 
