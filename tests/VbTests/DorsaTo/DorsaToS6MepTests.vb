@@ -17,7 +17,8 @@ Public Class DorsaToS6MepTests
 
     <Test>
     Public Sub APipeRiserRunsBetweenTheLevelsAndAddsItsSizeToThePipeTypesSegment()
-        ' 绘制立管 (pipes): DN50 typed (the window's default), F1 + 100 mm up to F2 - 200 mm, at (1000, 1000)
+        ' 绘制立管 (pipes), its window opened as AZDrawGDPipe opens it past its check (modal, in a plan view): DN50 typed
+        ' (the window's default), F1 + 100 mm up to F2 - 200 mm, at (1000, 1000)
         Dim doc = DorsaToMepTests.OpenModel(<Model version="2019">
                                                 <Level id="2" name="F1" elevation="0"/>
                                                 <Level id="3" name="F2" elevation="3000"/>
@@ -33,13 +34,14 @@ Public Class DorsaToS6MepTests
         Dim ui As New UIApplication(doc.Application)
         ui.ActiveUIDocument.ActiveView = CType(doc.GetElement(New ElementId(5)), View)
         ui.ActiveUIDocument.Selection.QueuePoints(New XYZ(1000 / 304.8, 1000 / 304.8, 0))
-        Using frm As New DorsaTo.DrawGDForm(ui)
-            frm.Show()
-            Application.DoEvents()
-            CType(frm.Controls.Find("txtBottom", True).Single(), TextBox).Text = "100"
-            CType(frm.Controls.Find("txtTop", True).Single(), TextBox).Text = "-200"
-            CType(frm.Controls.Find("btnDraw", True).Single(), Button).PerformClick()
-            Application.DoEvents()
+        Using drive As New ModalFormDriver(Of DorsaTo.DrawGDForm)(Sub(shown)
+                                                                       CType(shown.Controls.Find("txtBottom", True).Single(), TextBox).Text = "100"
+                                                                       CType(shown.Controls.Find("txtTop", True).Single(), TextBox).Text = "-200"
+                                                                       CType(shown.Controls.Find("btnDraw", True).Single(), Button).PerformClick()
+                                                                   End Sub),
+              frm As New DorsaTo.DrawGDForm(ui)
+            frm.ShowDialog()
+            If drive.Failure IsNot Nothing Then Throw drive.Failure
         End Using
 
         Dim riser = New FilteredElementCollector(doc).OfClass(GetType(Pipe)).Cast(Of Pipe)().Single()
