@@ -73,9 +73,9 @@ Public Class StreerLampChangeMainForm
     Public Sub ChangeModel(obj As Object) Implements IModelChangeUpdata.ChangeModel
         Dim tran As New Transaction(doc, "拆分:CADConvert,CreateGroup,SetOverrice")
 
-        ' Integer codes come from EventRaise: 1 converts blocks, 2 works from a history row, 3
-        ' turns lamps toward a picked curve. Any non-integer argument removes the history model
-        ' lines.
+        ' Integer codes come from EventRaise: 1 converts blocks, 2 (the window closing) removes the
+        ' history model lines, 3 turns lamps toward a picked curve. A history row's cell arguments
+        ' draw that row's lines.
         If TypeOf obj Is Integer Then
             If CInt(obj) = 1 Then
                 ' Repeats until no more blocks are picked. Each pass clears the previous CAD data
@@ -126,8 +126,7 @@ Public Class StreerLampChangeMainForm
                     tran.Commit()
                 End Try
             ElseIf CInt(obj) = 2 Then
-                Dim e As DataGridViewCellEventArgs = obj
-                CreateModelLine(e.RowIndex)
+                DeleteModelCurve()
             ElseIf CInt(obj) = 3 Then
                 ' Cancelling either the curve pick or the lamp pick ends the loop.
                 Do
@@ -149,7 +148,8 @@ Public Class StreerLampChangeMainForm
                 Loop
             End If
         Else
-            DeleteModelCurve()
+            Dim e As DataGridViewCellEventArgs = obj
+            CreateModelLine(e.RowIndex)
         End If
 
     End Sub

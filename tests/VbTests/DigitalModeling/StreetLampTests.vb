@@ -46,7 +46,6 @@ Public Class StreetLampTests
 
     <TearDown>
     Public Sub CloseAll()
-        ' closing raises the window's model-change event with a code its handler can't take (see the README)
         Using New MessageBoxWatcher()
             If _form IsNot Nothing AndAlso Not _form.IsDisposed Then _form.Close()
         End Using
@@ -84,7 +83,8 @@ Public Class StreetLampTests
 
     ''' <summary>
     ''' The window lists only the 路灯 families (category:family, the first chosen), that family's types, and the three
-    ''' placement rules; closing it ends its registration, so the tool commands may start again.
+    ''' placement rules; closing it (which clears the history's model lines) shows nothing and ends its registration, so
+    ''' the tool commands may start again.
     ''' </summary>
     <Test>
     Public Sub Window_OffersTheLampFamiliesTypesAndRules_AndClosingFreesTheCommands()
@@ -98,8 +98,9 @@ Public Class StreetLampTests
         Assert.That(Find(Of ComboBox)("cmbDependOn").Items.Cast(Of String)(), [Is].EqualTo({"按与路灯表面的垂线", "按与路灯表面的垂线延长", "按路灯插入点找房间"}))
         Assert.That(FuncIxreVik.PubModule.m_Handler.m_Form, [Is].SameAs(_form))
 
-        Using New MessageBoxWatcher()
+        Using boxes As New MessageBoxWatcher()
             _form.Close()
+            Assert.That(boxes.Texts, [Is].Empty)
         End Using
 
         Assert.That(FuncIxreVik.PubModule.m_Handler.m_Form, [Is].Null)
