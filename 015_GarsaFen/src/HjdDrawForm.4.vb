@@ -688,6 +688,26 @@ Partial Public Class HjdDrawForm
             e.Handled = True
         End If
     End Sub
+    Private Sub TextBox_T4_7_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TextBox_T4_7.KeyPress, TextBox_T4_8.KeyPress,
+            TextBox_T5_1.KeyPress, TextBox_T5_5.KeyPress, TextBox_T6_1.KeyPress, TextBox_T6_5.KeyPress, TextBox_T6_6.KeyPress,
+            TextBox_T6_7.KeyPress, TextBox_T6_8.KeyPress, TextBox_T6_9.KeyPress, TextBox_T7_1.KeyPress, TextBox_T7_4.KeyPress,
+            TextBox_T7_5.KeyPress, TextBox_T7_6.KeyPress, TextBox_T7_7.KeyPress, TextBox_T8_1.KeyPress, TextBox_T8_4.KeyPress,
+            TextBox_T8_5.KeyPress, TextBox_T8_6.KeyPress, TextBox_T8_7.KeyPress
+        If Not Char.IsNumber(e.KeyChar) AndAlso e.KeyChar <> ChrW(Keys.Back) Then
+            e.Handled = True
+        End If
+    End Sub
+    Private Sub TextBox_T5_3_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TextBox_T5_3.KeyPress, TextBox_T5_4.KeyPress,
+            TextBox_T6_3.KeyPress, TextBox_T6_4.KeyPress, TextBox_T7_3.KeyPress, TextBox_T8_3.KeyPress
+        ' The "h/n" boxes (Tag "h"), as TextBox_T3_3 and TextBox_T4_3.
+        If Not Char.IsNumber(e.KeyChar) AndAlso e.KeyChar <> ChrW(Keys.Back) AndAlso e.KeyChar <> "/"c AndAlso e.KeyChar <> "H"c AndAlso e.KeyChar <> "h"c Then
+            e.Handled = True
+        End If
+    End Sub
+    Private Sub HjdDrawForm_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
+        ' Hjd.Execute registers this window in PubModule.m_Handler, and the commands open theirs only while none is: closing it frees them.
+        If FuncIxreVik.PubModule.m_Handler.m_Form Is Me Then FuncIxreVik.PubModule.m_Handler.m_Form = Nothing
+    End Sub
 
 
 End Class
