@@ -5,14 +5,15 @@ Imports NUnit.Framework
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 轴网 (Axes, G07), behind its licence check: what the command runs once the axis window is filled and the
-''' insertion point picked, in its transaction: the orthogonal builder (CreateOrthogonalGridsData) draws a grid per
-''' label of each side at the side's running distances from the point, named by the labels.
+''' 015's 轴网 (Axes, G07), behind its licence check, as the command runs it: its window (CreateAxesForm, modal, with
+''' the icon of its .resx) opens on the default spacings and 布置 closes it with OK; the insertion point is picked, and
+''' in the command's transaction the window's data (SetSqlData, AxesOrder) goes to the orthogonal builder, which draws a
+''' grid per label of each side at the side's running distances from the point, named by the labels.
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA)>
 Public Class AxesTests
     <Test>
-    Public Sub Axes_OrthogonalGridsStandAtTheRunningDistancesAndCarryTheLabels()
+    Public Sub Axes_TheWindowOpensAndItsDefaultGridsStandFromThePickedPoint()
         Dim doc = Open(
             <Model version="2019">
                 <Level id="2" name="F1" elevation="0"/>
@@ -20,31 +21,47 @@ Public Class AxesTests
                 <ViewFamilyType id="25" name="楼层平面" family="FloorPlan"/>
                 <ViewPlan id="22" name="F1" level="2" type="25"/>
             </Model>)
+        ' the program's data set in the document, where the window keeps its spacings
+        ShippedPropertyClasses(doc)
         Dim ui As New UIApplication(doc.Application)
-        ' what the window (CreateAxesForm.SetSqlData) hands on: labels and running distances (feet) of each side
-        Dim order As New AxesOrderClass With {.ZHAngle = Math.PI / 2, .InsertIndex = 1}
-        order.AxesLeft.AddRange({"A", "B"}) : order.FxAxesLeft.AddRange({"A", "B"}) : order.LeftValue.AddRange({0.0, 6000 * Mm})
-        order.AxesRight.AddRange({"A", "B"}) : order.FxAxesRight.AddRange({"A", "B"}) : order.RightValue.AddRange({0.0, 6000 * Mm})
-        order.Down.AddRange({"1", "2", "3"}) : order.FxDown.AddRange({"1", "2", "3"}) : order.DownValue.AddRange({0.0, 3000 * Mm, 7000 * Mm})
-        order.Up.AddRange({"1", "2", "3"}) : order.FxUp.AddRange({"1", "2", "3"}) : order.UpValue.AddRange({0.0, 3000 * Mm, 7000 * Mm})
-
-        Using boxes As New MessageBoxWatcher()
-            Change(doc, Sub()
-                            Dim data As New CreateOrthogonalGridsData(ui, New ArrayList())
-                            data.XOrigin = 1000 * Mm
-                            data.YOrigin = 2000 * Mm
-                            data.InitData(order)
-                            data.CreateGrids()
-                        End Sub)
+        FuncIxreVik.PubModule.doc = doc
+        Dim form As New CreateAxesForm
+        Using window As New ModalFormDriver(Of CreateAxesForm)(
+            Sub(f)
+                ' the defaults: one 3000 mm bay below (1-2) and on the left (A-B)
+                Assert.That(f.Icon, [Is].Not.Null)
+                Assert.That(f.grdDown.Rows(0).Cells(1).Value, [Is].EqualTo(3000))
+                f.BtnOk.PerformClick()
+            End Sub), boxes As New MessageBoxWatcher()
+            Assert.That(form.ShowDialog(), [Is].EqualTo(DialogResult.OK))
+            If window.Failure IsNot Nothing Then Throw window.Failure
+            Assert.That(window.Seen)
             Assert.That(boxes.Texts, [Is].Empty)
         End Using
 
+        ui.ActiveUIDocument.Selection.QueuePoints(New XYZ(1000 * Mm, 2000 * Mm, 0))
+        Using boxes As New MessageBoxWatcher()
+            Dim origin = ui.ActiveUIDocument.Selection.PickPoint()
+            Dim data As New CreateOrthogonalGridsData(ui, New ArrayList())
+            Change(doc, Sub()
+                            form.SetSqlData()
+                            Assert.That(form.AxesOrder.IsLine)
+                            data.XOrigin = origin.X
+                            data.YOrigin = origin.Y
+                            data.InitData(form.AxesOrder)
+                            data.CreateGrids()
+                        End Sub)
+            data.CreateGridsDimension()
+            Assert.That(boxes.Texts, [Is].Empty)
+        End Using
+        form.Dispose()
+
         Dim grids = New FilteredElementCollector(doc).OfClass(GetType(Grid)).Cast(Of Grid)().ToDictionary(Function(g) g.Name)
-        Assert.That(grids.Keys, [Is].EquivalentTo({"A", "B", "1", "2", "3"}))
-        ' A and B run along X at y = 2000 and 8000 mm; 1, 2, 3 along Y at x = 1000, 4000, 8000 mm
-        Assert.That(grids("B").Curve.GetEndPoint(0).Y / Mm, [Is].EqualTo(8000).Within(0.01))
-        Assert.That(grids("B").Curve.GetEndPoint(1).Y / Mm, [Is].EqualTo(8000).Within(0.01))
-        Assert.That(grids("3").Curve.GetEndPoint(0).X / Mm, [Is].EqualTo(8000).Within(0.01))
+        Assert.That(grids.Keys, [Is].EquivalentTo({"A", "B", "1", "2"}))
+        ' A and B run along X at y = 2000 and 5000 mm; 1 and 2 along Y at x = 1000 and 4000 mm
+        Assert.That(grids("B").Curve.GetEndPoint(0).Y / Mm, [Is].EqualTo(5000).Within(0.01))
+        Assert.That(grids("B").Curve.GetEndPoint(1).Y / Mm, [Is].EqualTo(5000).Within(0.01))
+        Assert.That(grids("1").Curve.GetEndPoint(0).X / Mm, [Is].EqualTo(1000).Within(0.01))
         Assert.That(grids("2").Curve.GetEndPoint(1).X / Mm, [Is].EqualTo(4000).Within(0.01))
     End Sub
 End Class
