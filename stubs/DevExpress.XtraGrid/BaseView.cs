@@ -36,7 +36,8 @@ namespace DevExpress.XtraGrid.Views.Base
         }
         internal virtual void OnGridControlChanged() { }
         internal virtual GridSurface Surface => null;
-        public object DataSource => grid?.DataSource;
+        /// <summary>The list the view shows: a DataTable's DataView (DataMember's in a DataSet), else the source itself.</summary>
+        public object DataSource => grid?.DataSource == null ? null : ListBindingHelper.GetList(grid.DataSource, grid.DataMember);
         public bool IsFocusedView => grid != null && grid.MainView == this;
         public bool IsLoading { get; private set; }
 

@@ -137,7 +137,7 @@ namespace DevExpress.XtraGrid.Columns
             {
                 if (visible == value) return;
                 visible = value;
-                if (value && visibleIndex < 0) visibleIndex = ownerView != null ? ownerView.NextVisibleIndex(this) : 0;
+                if (value && visibleIndex < 0 && ownerView != null) visibleIndex = ownerView.NextVisibleIndex(this);   // else when it is added
                 if (!value) visibleIndex = -1;
                 LayoutChanged();
             }

@@ -17,7 +17,7 @@
 //     </Family>
 //     <Column id="11" symbol="10" at="0,0,0" rotation="0" baseLevel="2" baseOffset="0" topLevel="6" topOffset="0"/>
 //     <Beam id="12" symbol="13" level="6" from="0,0,3000" to="6000,0,3000"/>
-//     <FamilyInstance id="14" symbol="15" level="2" at="1000,1000,0" rotation="0"/>
+//     <FamilyInstance id="14" symbol="15" level="2" at="1000,1000,0" rotation="0" [view="40"]/>   view: the view that owns it
 //     <Room id="16" name="..." number="101" level="2"> CURVE ... </Room>
 //     <WallFoundationType id="17" name="..." width="600" thickness="300"/>   <WallFoundation id="18" type="17" wall="5"/>
 //     <Pipe id="19" level="2" from="..." to="..." diameter="100"/>   <Duct id="20" level="2" from to width="400" height="200"/>
@@ -29,6 +29,7 @@
 //     <PipeType id="30" name="..." segment="28" minSize="15" maxSize="300"/>   its segment rule, for the sizes from minSize to maxSize
 //     <CableTrayType id="31" name="..."/>   <CableTray id="32" type="31" level="2" from to width="200" height="100"/>
 //     <Join a="5" b="11"/>                                        a geometry join
+//     <ViewSheet id="40" .../>  <DetailLine id="41" view="22" .../>   sheets and detail lines: ModelFile.Sheets.cs
 //   </Model>
 // CURVE is <Line from="..." to="..."/> or <Arc from="..." to="..." through="..."/>. Any element may hold
 //   <Param name="..." type="Text|Integer|Number|Length|Area|Volume|Angle|YesNo|ElementId" value="..."/>  (the program's
@@ -122,7 +123,7 @@ namespace Autodesk.Revit.DB
                 case "FamilyInstance":
                     var fi = new FamilyInstance(Symbol(doc, x), StructuralType.NonStructural);
                     fi.Location = new LocationPoint(Point(x, "at"), Deg(x, "rotation")) { Owner = fi };
-                    fi.LoadLevel(Id(x, "level")); fi.HostId = Id(x, "host");
+                    fi.LoadLevel(Id(x, "level")); fi.HostId = Id(x, "host"); fi.OwnerViewId = Id(x, "view");
                     e = fi; break;
                 case "Room":
                     var room = new Room(Curves(x));
@@ -148,7 +149,7 @@ namespace Autodesk.Revit.DB
                     tn.LoadText((string)x.Attribute("text") ?? ""); tn.LoadTypeId(Id(x, "type"));
                     e = tn; break;
                 case "DataStorage": e = new DataStorage(); break;
-                default: e = ReadDorsaToS6(x) ?? ReadLogoS6(doc, x) ?? ReadWelreMexS6(doc, x) ?? ReadJobsS7(x) ?? ReadPickS7(x) ?? throw new Exceptions.InvalidOperationException("Unknown model-file element: " + x.Name); break;
+                default: e = ReadDorsaToS6(x) ?? ReadLogoS6(doc, x) ?? ReadWelreMexS6(doc, x) ?? ReadJobsS7(x) ?? ReadPickS7(x) ?? ReadSheets(doc, x) ?? throw new Exceptions.InvalidOperationException("Unknown model-file element: " + x.Name); break;
             }
             Common(doc, e, x);
         }
@@ -315,7 +316,7 @@ namespace Autodesk.Revit.DB
                         CurveAttrs(lc.Curve)), e);
                 case FamilyInstance fi when fi.Location is LocationPoint lp:
                     return Common(new XElement("FamilyInstance", I("symbol", fi.GetTypeId()), I("level", fi.LevelId), P("at", lp.Point),
-                        D("rotation", lp.Rotation), I("host", fi.HostId)), e);
+                        D("rotation", lp.Rotation), I("host", fi.HostId), I("view", fi.OwnerViewId)), e);
                 case Room r:
                     return Common(new XElement("Room", new XAttribute("number", r.Number), I("level", r.LevelId), r.Outline.Select(CurveElement)), e);
                 case ContFooting wf: return Common(new XElement("WallFoundation", I("type", wf.GetTypeId()), I("wall", wf.WallId)), e);
@@ -330,7 +331,7 @@ namespace Autodesk.Revit.DB
                 case TextNote t: return Common(new XElement("TextNote", I("type", t.GetTypeId()), I("view", t.OwnerViewId), P("at", t.Coord),
                     D("rotation", ((LocationPoint)t.Location).Rotation), new XAttribute("text", t.Text)), e);
                 case DataStorage _: return Common(new XElement("DataStorage"), e);
-                default: return WriteLogoS6(e);
+                default: return WriteLogoS6(e) ?? WriteSheets(e);
             }
         }
 

@@ -20,12 +20,13 @@ namespace Autodesk.Revit.UI
         public UIApplication(Application application) { Application = application; Session = this; }
         public Application Application { get; }
 
-        /// <summary>The document opened last that is still open.</summary>
+        /// <summary>The document opened last that is still open; a family file that a command opens in the background
+        /// (Application.OpenDocumentFile) does not take the place of the open project.</summary>
         public UIDocument ActiveUIDocument
         {
             get
             {
-                var doc = Application.Documents.LastOrDefault();
+                var doc = Application.Documents.LastOrDefault(d => !d.IsFamilyDocument) ?? Application.Documents.LastOrDefault();
                 if (doc == null) return null;
                 if (!_uiDocs.TryGetValue(doc, out var ui)) _uiDocs[doc] = ui = new UIDocument(doc, this);
                 return ui;

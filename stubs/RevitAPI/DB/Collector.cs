@@ -1,5 +1,6 @@
 // Stand-in for the Revit API (RevitAPI.dll), written from the calls this program makes; not the maker's code.
-// FilteredElementCollector: the document's elements (or a given set of them) passed through filters, in id order.
+// FilteredElementCollector: the document's elements (or a given set of them) passed through filters, in id order (in a
+// family document, without the family's own types).
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -32,7 +33,10 @@ namespace Autodesk.Revit.DB
         {
             if (_filters.Count == 0 && _only == null)
                 throw new Exceptions.InvalidOperationException("The collector has no filter applied.");
-            return _doc.Elements.Values.Where(e => (_only == null || _only.Contains(e.Id.IntegerValue)) && _filters.All(f => f(e))).ToList();
+            // in a family document the family's own types are its FamilyManager's, not elements of the document
+            var own = _doc.OwnerFamily?.Id;
+            return _doc.Elements.Values.Where(e => (_only == null || _only.Contains(e.Id.IntegerValue)) && !(own != null && e is FamilySymbol s && s.FamilyId == own)
+                                                   && _filters.All(f => f(e))).ToList();
         }
 
         public IList<Element> ToElements() => Run().ToList();

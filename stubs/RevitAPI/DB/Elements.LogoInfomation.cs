@@ -21,7 +21,7 @@ namespace Autodesk.Revit.DB
     /// <summary>A sheet: a view that holds other views (through viewports) under a title block.</summary>
     public partial class ViewSheet : View
     {
-        internal ViewSheet() { }
+        internal ViewSheet() { BindIssueDate(); }   // ModelFile.Sheets.cs
         public string SheetNumber { get; set; } = "";
         /// <summary>A new sheet with an instance of the title block type (inside a transaction).</summary>
         public static ViewSheet Create(Document document, ElementId titleBlockTypeId)

@@ -82,6 +82,7 @@ namespace Autodesk.Revit.Creation
         {
             if (view == null || geometryCurve == null) throw new Exceptions.ArgumentNullException(view == null ? "view" : "geometryCurve");
             DetailCurve dc = geometryCurve is Arc ? (DetailCurve)new DetailArc(view, geometryCurve) : new DetailLine(view, geometryCurve);
+            dc.Category = _doc.OwnerFamily?.FamilyCategory ?? dc.Category;   // a family's lines are of its category
             return _doc.Add(dc);
         }
     }

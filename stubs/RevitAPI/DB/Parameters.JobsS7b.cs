@@ -14,6 +14,7 @@ namespace Autodesk.Revit.DB
         {
             { BuiltInParameter.INSTANCE_REFERENCE_LEVEL_PARAM, "参照标高" }, { BuiltInParameter.WALL_BASE_OFFSET, "底部偏移" },
             { BuiltInParameter.START_EXTENSION, "始端延伸" },
+            { BuiltInParameter.SHEET_ISSUE_DATE, "图纸发布日期" },   // 055
         };
 
         /// <summary>The name the running host shows (called from Name).</summary>
