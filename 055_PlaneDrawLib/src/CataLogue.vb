@@ -242,9 +242,9 @@ Public Class CataLogue
             Dim se As Element = doc.GetElement(New ElementId(CInt(sheetGrid.GetDataRow(i)(1))))
             RevitDBOClass.AddProperty(se, RevitDBOClass.GetEntity("图纸设置", doc, Nothing, ""))
             Dim newstr As String = ""
-            ' j starts at 2 to skip SelectBox and SheetId.
+            ' j starts at 2 to skip SelectBox and SheetId; a column's cell is at its visible index + 1 (after the hidden SheetId).
             For j As Integer = 2 To columnCaption.Count - 1
-                RevitDBOClass.SetPropertyValue(se, columnCaption.Values(j), sheetGrid.GetDataRow(i)(columnCaption.Keys(j + 1)), doc)
+                RevitDBOClass.SetPropertyValue(se, columnCaption.Values(j), sheetGrid.GetDataRow(i)(columnCaption.Keys(j) + 1), doc)
                 newstr &= columnCaption.Values(j) & "∷"
             Next
             ' 排序 stores the captions joined by "∷", which records the column order on the sheet.
