@@ -256,13 +256,10 @@ namespace Autodesk.Revit.DB
 
     public partial class PlanarFace
     {
-        /// <summary>The face's boundary as a loop of lines, counterclockwise seen against the face's normal.</summary>
-        public IList<CurveLoop> GetEdgesAsCurveLoops()
-        {
-            var lines = new List<Curve>();
-            for (int i = 0; i < Vertices.Count; i++) lines.Add(Line.CreateBound(Vertices[i], Vertices[(i + 1) % Vertices.Count]));
-            return new List<CurveLoop> { CurveLoop.Create(lines) };
-        }
+        /// <summary>The face's boundary as loops of lines, one a ring (Rings): outlines counterclockwise seen against the
+        /// face's normal, holes the other way.</summary>
+        public IList<CurveLoop> GetEdgesAsCurveLoops() =>
+            Rings.Select(r => CurveLoop.Create(r.Select((v, i) => (Curve)Line.CreateBound(v, r[(i + 1) % r.Count])).ToList())).ToList();
     }
 
     public abstract partial class Curve

@@ -121,6 +121,12 @@ namespace Autodesk.Revit.DB
         {
             var t = FloorType?.DoubleOf(BuiltInParameter.FLOOR_ATTR_DEFAULT_THICKNESS_PARAM) ?? 0;
             if (t <= 0 || Profile.Count == 0) yield break;
+            var loops = Solid.Loops(Profile);   // a sketch of several outlines (or with holes): one body, its top one face
+            if (loops.Count > 1)
+            {
+                yield return Solid.Extrude(loops.Select(l => (IList<XYZ>)Solid.Outline(l).Select(p => new XYZ(p.X, p.Y, TopZ)).ToList()).ToList(), new XYZ(0, 0, -t));
+                yield break;
+            }
             var outline = Solid.Outline(Profile).Select(p => new XYZ(p.X, p.Y, TopZ)).ToList();
             yield return Solid.Extrude(outline, new XYZ(0, 0, -t));
         }

@@ -1,6 +1,7 @@
 // Stand-in for the Revit API (RevitAPI.dll), written from the calls this program makes; not the maker's code.
-// Element geometry: closed solids made of flat polygon faces (arcs are split into short chords), with their
-// faces, edges, areas and volumes computed from the vertices.
+// Element geometry: closed solids made of flat polygon faces (arcs are split into short chords; the ends of a
+// sketch's body are one face bounded by all its loops), with their faces, edges, areas and volumes computed from the
+// vertices.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -31,17 +32,21 @@ namespace Autodesk.Revit.DB
         internal readonly List<PlanarFace> FaceList = new List<PlanarFace>();
         internal readonly List<Edge> EdgeList = new List<Edge>();
 
-        internal Solid(IEnumerable<IList<XYZ>> facePolygons)
+        internal Solid(IEnumerable<IList<XYZ>> facePolygons) : this(facePolygons.Select(p => (IEnumerable<IList<XYZ>>)new[] { p })) { }
+
+        /// <summary>A solid of faces each bounded by one or more polygons (rings; see PlanarFace.Rings).</summary>
+        internal Solid(IEnumerable<IEnumerable<IList<XYZ>>> faceRings)
         {
-            foreach (var poly in facePolygons) FaceList.Add(new PlanarFace(this, poly));
+            foreach (var rings in faceRings) FaceList.Add(new PlanarFace(this, rings));
             // each edge is shared by the two faces that run along it in opposite directions
             var open = new Dictionary<string, Edge>();
             foreach (var f in FaceList)
+            foreach (var ring in f.Rings)
             {
                 var loop = new EdgeArray();
-                for (int i = 0; i < f.Vertices.Count; i++)
+                for (int i = 0; i < ring.Count; i++)
                 {
-                    var a = f.Vertices[i]; var b = f.Vertices[(i + 1) % f.Vertices.Count];
+                    var a = ring[i]; var b = ring[(i + 1) % ring.Count];
                     var key = Key(b) + "|" + Key(a);
                     if (open.TryGetValue(key, out var shared)) { shared.Faces[1] = f; open.Remove(key); loop.Append(shared); }
                     else
@@ -73,6 +78,51 @@ namespace Autodesk.Revit.DB
             return new Solid(faces);
         }
 
+        /// <summary>The solid swept by the flat closed polygons of one sketch (outlines, and holes inside them) along
+        /// <paramref name="extrusion"/>: each end is one face holding every polygon, as the host makes a sketch's body.</summary>
+        internal static Solid Extrude(IList<IList<XYZ>> polygons, XYZ extrusion)
+        {
+            var rings = polygons.Select(r => r.ToList()).ToList();
+            foreach (var r in rings.Where(r => r.Count > 1 && r[0].IsAlmostEqualTo(r[r.Count - 1], 1e-9))) r.RemoveAt(r.Count - 1);
+            // a polygon inside an odd number of others is a hole: it runs the other way
+            var depth = rings.ToDictionary(r => r, r => rings.Count(o => o != r && Architecture.RoomBoundary.Inside(o.Select(p => new UV(p.X, p.Y)).ToList(), new UV(r[0].X, r[0].Y))));
+            rings = rings.OrderBy(r => depth[r]).ToList();
+            foreach (var r in rings)
+                if ((Plane.FromPoints(r).Normal.DotProduct(extrusion) > 0) != (depth[r] % 2 == 0)) r.Reverse();
+            var faces = new List<IEnumerable<IList<XYZ>>>
+            {
+                rings.Select(r => (IList<XYZ>)Enumerable.Reverse(r).ToList()).ToList(),
+                rings.Select(r => (IList<XYZ>)r.Select(p => p + extrusion).ToList()).ToList()
+            };
+            foreach (var r in rings)
+                for (int i = 0; i < r.Count; i++)
+                {
+                    var a = r[i]; var b = r[(i + 1) % r.Count];
+                    faces.Add(new[] { (IList<XYZ>)new List<XYZ> { a, b, b + extrusion, a + extrusion } });
+                }
+            return new Solid(faces);
+        }
+
+        /// <summary>The closed chains of a sketch's curves, as they follow each other (all of them as one when they don't
+        /// follow each other).</summary>
+        internal static List<List<Curve>> Loops(IEnumerable<Curve> curves)
+        {
+            var all = curves.ToList();
+            var loops = new List<List<Curve>>();
+            List<Curve> chain = null; XYZ start = null, end = null;
+            bool Touches(Curve c, XYZ p) => c.GetEndPoint(0).IsAlmostEqualTo(p, 1e-6) || c.GetEndPoint(1).IsAlmostEqualTo(p, 1e-6);
+            foreach (var c in all)
+            {
+                if (chain == null) { chain = new List<Curve> { c }; loops.Add(chain); start = c.GetEndPoint(0); end = c.GetEndPoint(1); continue; }
+                if (chain.Count == 1 && !Touches(c, end) && Touches(c, start)) { var s = start; start = end; end = s; }
+                if (!Touches(c, end)) return new List<List<Curve>> { all };
+                chain.Add(c);
+                end = c.GetEndPoint(0).IsAlmostEqualTo(end, 1e-6) ? c.GetEndPoint(1) : c.GetEndPoint(0);
+                if (end.IsAlmostEqualTo(start, 1e-6)) chain = null;
+            }
+            return loops;
+        }
+
         /// <summary>The outline polygon of a closed chain of curves, arcs split into chords.</summary>
         internal static List<XYZ> Outline(IEnumerable<Curve> curves)
         {
@@ -98,18 +148,18 @@ namespace Autodesk.Revit.DB
             get
             {
                 double v = 0;
-                foreach (var f in FaceList)
-                    for (int i = 1; i + 1 < f.Vertices.Count; i++)
-                        v += f.Vertices[0].DotProduct(f.Vertices[i].CrossProduct(f.Vertices[i + 1]));
+                foreach (var r in FaceList.SelectMany(f => f.Rings))
+                    for (int i = 1; i + 1 < r.Count; i++)
+                        v += r[0].DotProduct(r[i].CrossProduct(r[i + 1]));
                 return v / 6;
             }
         }
 
         public BoundingBoxXYZ GetBoundingBox() => BoundingBoxXYZ.Of(FaceList.SelectMany(f => f.Vertices));
-        internal IEnumerable<XYZ> Vertices => FaceList.SelectMany(f => f.Vertices);
+        internal IEnumerable<XYZ> Vertices => FaceList.SelectMany(f => f.Rings.SelectMany(r => r));
         internal XYZ Centroid { get { var v = Vertices.ToList(); return v.Aggregate(XYZ.Zero, (s, p) => s + p) / v.Count; } }
 
-        internal Solid Transformed(Transform t) => new Solid(FaceList.Select(f => (IList<XYZ>)f.Vertices.Select(t.OfPoint).ToList()));
+        internal Solid Transformed(Transform t) => new Solid(FaceList.Select(f => f.Rings.Select(r => (IList<XYZ>)r.Select(t.OfPoint).ToList())));
 
         /// <summary>Strictly inside (farther than <paramref name="tol"/> from every face): odd number of crossings of a skew ray.</summary>
         internal bool Contains(XYZ p, double tol = 1e-6)
@@ -169,12 +219,16 @@ namespace Autodesk.Revit.DB
     public partial class PlanarFace : Face
     {
         internal readonly List<XYZ> Vertices;
+        /// <summary>Every polygon that bounds the face, Vertices first; more than one on an end of a sketch's body
+        /// (several outlines, holes: Solid.Extrude of polygons).</summary>
+        internal readonly List<List<XYZ>> Rings;
         internal readonly Plane Plane;
         internal readonly Solid Owner;
-        internal PlanarFace(Solid owner, IList<XYZ> vertices)
+        internal PlanarFace(Solid owner, IEnumerable<IList<XYZ>> rings)
         {
             Owner = owner;
-            Vertices = vertices.ToList();
+            Rings = rings.Select(r => r.ToList()).ToList();
+            Vertices = Rings[0];
             var n = Plane.FromPoints(Vertices).Normal; // Newell normal follows the vertex order
             var x = (Vertices[1] - Vertices[0]).Normalize();
             Plane = new Plane(x, n.CrossProduct(x), Vertices[0]);
@@ -183,7 +237,7 @@ namespace Autodesk.Revit.DB
         public XYZ XVector => Plane.XVec;
         public XYZ YVector => Plane.YVec;
         public XYZ FaceNormal => Plane.Normal;
-        public override double Area => Plane.FromPointsNewellLength(Vertices) / 2;
+        public override double Area => Rings.Sum(r => Math.Sign(Plane.Newell(r).DotProduct(FaceNormal)) * Plane.FromPointsNewellLength(r)) / 2;
         public override XYZ Evaluate(UV params_) => Origin + XVector * params_.U + YVector * params_.V;
         public override XYZ ComputeNormal(UV point) => FaceNormal;
 
@@ -192,13 +246,16 @@ namespace Autodesk.Revit.DB
         internal bool ContainsInPlane(XYZ p, double margin)
         {
             var q = p - Origin; double px = q.DotProduct(XVector), py = q.DotProduct(YVector);
-            var uv = Vertices.Select(v => { var d = v - Origin; return (x: d.DotProduct(XVector), y: d.DotProduct(YVector)); }).ToList();
             bool inside = false; double minDist = double.MaxValue;
-            for (int i = 0, j = uv.Count - 1; i < uv.Count; j = i++)
+            foreach (var ring in Rings)
             {
-                var (xi, yi) = uv[i]; var (xj, yj) = uv[j];
-                if ((yi > py) != (yj > py) && px < (xj - xi) * (py - yi) / (yj - yi) + xi) inside = !inside;
-                minDist = Math.Min(minDist, SegmentDistance(px, py, xi, yi, xj, yj));
+                var uv = ring.Select(v => { var d = v - Origin; return (x: d.DotProduct(XVector), y: d.DotProduct(YVector)); }).ToList();
+                for (int i = 0, j = uv.Count - 1; i < uv.Count; j = i++)
+                {
+                    var (xi, yi) = uv[i]; var (xj, yj) = uv[j];
+                    if ((yi > py) != (yj > py) && px < (xj - xi) * (py - yi) / (yj - yi) + xi) inside = !inside;
+                    minDist = Math.Min(minDist, SegmentDistance(px, py, xi, yi, xj, yj));
+                }
             }
             if (margin < 0 && minDist <= -margin) return true;
             return inside && minDist > margin;
