@@ -35,6 +35,11 @@ Public Class ChangeRoomName
             TaskDialog.Show("提示", "没有检测到加密狗")
             Return -1
         End If
+        Return ChangeNames(commandData)
+    End Function
+
+    ''' <summary>What the command runs once its licence check has passed.</summary>
+    Private Function ChangeNames(ByVal commandData As ExternalCommandData) As Result
         ' Refuses to run while a form occupies the shared handler slot, such as the one set by
         ' PickFaceZS.
         If FuncIxreVik.PubModule.m_Handler.m_Form IsNot Nothing Then

@@ -67,6 +67,13 @@ Public Class RoomAuto
     Public Function Execute(ByVal commandData As Autodesk.Revit.UI.ExternalCommandData, _
     ByRef message As String, ByVal elements As Autodesk.Revit.DB.ElementSet) _
     As Autodesk.Revit.UI.Result Implements Autodesk.Revit.UI.IExternalCommand.Execute
+        If Not Decorate.Init(commandData.Application, commandData.Application.ActiveUIDocument, Decorate.roomClassid) Then
+            Return Result.Succeeded
+        End If
+        Dim form As New AutoRoomForm
+        form.Init(Decorate.m_activeDoc)
+        form.Show(Control.FromHandle(Process.GetCurrentProcess().MainWindowHandle))
+        Return Result.Succeeded
     End Function
 
 End Class

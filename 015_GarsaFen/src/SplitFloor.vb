@@ -29,6 +29,11 @@ Public Class SplitFloorClass
             TaskDialog.Show("提示", "没有检测到加密狗")
             Return Result.Failed
         End If
+        Return SplitFloors(commandData)
+    End Function
+
+    ''' <summary>What the command runs once its licence check has passed.</summary>
+    Private Function SplitFloors(ByVal commandData As ExternalCommandData) As Result
 
         ' While the shared handler's form is open, the command refuses to run rather than editing
         ' the model underneath it.

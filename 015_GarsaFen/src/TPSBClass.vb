@@ -30,6 +30,11 @@ Public Class TPSBClass
             TaskDialog.Show("提示", "没有检测到加密狗")
             Return Result.Failed
         End If
+        Return LevelFloors(commandData)
+    End Function
+
+    ''' <summary>What the command runs once its licence check has passed.</summary>
+    Private Function LevelFloors(ByVal commandData As ExternalCommandData) As Result
         ' Only one run at a time: if the shared handler already holds a form, the command fails
         ' before touching the document.
         If FuncIxreVik.PubModule.m_Handler.m_Form IsNot Nothing Then

@@ -1,0 +1,68 @@
+Imports System.Reflection
+Imports Autodesk.Revit.DB
+Imports Autodesk.Revit.UI
+Imports GarsaFen
+Imports NUnit.Framework
+Imports RevitLibIxreVik
+Imports VbTests.RevitModels
+
+''' <summary>
+''' 015's 房间检查 (RoomAuto, G09; no licence check): the command opens the room-finish window (AutoRoomForm, 房间装饰布置)
+''' on the active plan's level, listing its rooms by name with their five finish classes; a finish type double-clicked
+''' in the type list hangs on the selected room name, and 选择布置 places the hung finishes in the rooms picked.
+''' </summary>
+<TestFixture, Apartment(Threading.ApartmentState.STA)>
+Public Class RoomFinishWindowTests
+    <Test>
+    Public Sub RoomFinishWindow_AFloorFinishHungOnARoomNameIsPlacedInThePickedRoom()
+        ' a 3800x2800 room 卧室 on F1 inside four 200 mm walls, and a 30 mm finish floor type (a 装饰构件)
+        Dim doc As Document = Open(
+            <Model version="2019">
+                <Level id="2" name="F1" elevation="0"/>
+                <Level id="3" name="F2" elevation="3000"/>
+                <ViewFamilyType id="25" name="楼层平面" family="FloorPlan"/>
+                <ViewPlan id="22" name="F1" level="2" type="25"/>
+                <WallType id="4" name="200" width="200"/>
+                <Wall id="5" type="4" baseLevel="2" baseOffset="0" height="3000"><Line from="0,0,0" to="4000,0,0"/></Wall>
+                <Wall id="6" type="4" baseLevel="2" baseOffset="0" height="3000"><Line from="4000,0,0" to="4000,3000,0"/></Wall>
+                <Wall id="7" type="4" baseLevel="2" baseOffset="0" height="3000"><Line from="4000,3000,0" to="0,3000,0"/></Wall>
+                <Wall id="8" type="4" baseLevel="2" baseOffset="0" height="3000"><Line from="0,3000,0" to="0,0,0"/></Wall>
+                <FloorType id="9" name="地砖30" thickness="30"/>
+                <TextNoteType id="30" name="3.5mm"/>
+                <Room id="10" number="1" level="2"><Param builtIn="ROOM_NAME" value="卧室"/>
+                    <Line from="100,100,0" to="3900,100,0"/><Line from="3900,100,0" to="3900,2900,0"/>
+                    <Line from="3900,2900,0" to="100,2900,0"/><Line from="100,2900,0" to="100,100,0"/>
+                </Room>
+            </Model>)
+        ShippedPropertyClasses(doc)
+        Dim finish As Element = doc.GetElement(New ElementId(9))
+        Change(doc, Sub()
+                        RevitDBOClass.AddProperty(finish, RevitDBOClass.GetEntity("装饰构件", doc))
+                        RevitDBOClass.SetPropertyValue(finish, "楼地面底高度", "层底标高", doc)
+                    End Sub)
+        Dim ui As New UIApplication(doc.Application)
+        ui.ActiveUIDocument.ActiveView = CType(doc.GetElement(New ElementId(22)), View)
+        Using boxes As New MessageBoxWatcher(DialogResult.No)
+            Assert.That(New RoomAuto().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
+            Dim form = Application.OpenForms.OfType(Of AutoRoomForm)().Single()
+            Try
+                Assert.That(form.TreeViewRoom.Nodes(0).Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text), [Is].EqualTo({"卧室"}))
+                ' the user selects 楼地面 under the room, double-clicks the type 地砖30, then 选择布置 and picks the room;
+                ' the question whether to look at the result is answered No
+                form.TreeViewRoomZS.SelectedNode = form.TreeViewRoomZS.Nodes(0).Nodes(1)
+                Assert.That(form.TypeGrid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells(1).Value)), [Is].EqualTo({"地砖30"}))
+                GetType(DataGridView).GetMethod("OnCellDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).
+                    Invoke(form.TypeGrid, {New DataGridViewCellEventArgs(1, 0)})
+                ui.ActiveUIDocument.Selection.QueuePicks(New ElementId(10))
+                form.BtnPick.PerformClick()
+            Finally
+                form.Close()
+            End Try
+            Assert.That(boxes.Texts, [Is].EqualTo({"布置完成是否查看布置效果。"}))
+        End Using
+        Dim finishes = New FilteredElementCollector(doc).OfClass(GetType(Floor)).Cast(Of Floor)().Where(Function(f) f.GetTypeId().IntegerValue = 9).ToList()
+        Assert.That(finishes.Count, [Is].EqualTo(1))
+        Dim box = finishes(0).BoundingBox(Nothing)
+        Assert.That({box.Min.X, box.Min.Y, box.Max.X, box.Max.Y}.Select(Function(v) Math.Round(v / Mm)), [Is].EqualTo({100, 100, 3900, 2900}))
+    End Sub
+End Class
