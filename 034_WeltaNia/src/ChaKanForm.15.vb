@@ -208,6 +208,11 @@ Public Class DeleteDataCommand
         If LockClass.WELSAVIOLockClass.CheckDog = False Then
             Return Result.Failed
         End If
+        Return DeleteReportData()
+    End Function
+
+    ''' <summary>What the command runs once its licence check has passed.</summary>
+    Private Function DeleteReportData() As Result
         ' Data is removed only when the user answers Yes. Any other answer returns Succeeded
         ' without touching the database.
         If MsgBox("是否确定删除报表数据！", vbYesNo, "清除报表") = vbYes Then
