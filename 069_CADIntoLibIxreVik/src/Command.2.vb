@@ -49,12 +49,13 @@ Public Class ConcreteWallTableCmd
         h = Process.GetCurrentProcess.MainWindowHandle
 
         ' The handler is pointed at this form before PickBox runs. When chooseAlow is False the
-        ' method returns without showing the form, but m_Handler still refers to it.
+        ' method returns without showing the form, and m_Handler lets it go.
         m_Handler.m_FormType = FormType.ButtonForConcreteWallTable
         m_Handler.m_Form = Form
         Form.PickBox(False)
         ' chooseAlow is shared and is read right after PickBox, so it reflects the pick just made.
         If ConcreteWallTableFrm.chooseAlow = False Then
+            m_Handler.m_Form = Nothing
             Return True
         End If
         Form.Show(System.Windows.Forms.Control.FromHandle(h))

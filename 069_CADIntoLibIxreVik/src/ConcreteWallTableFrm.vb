@@ -57,4 +57,9 @@ Public Class ConcreteWallTableFrm
 
     Public Sub PickPointChange(pickPoint As XYZ) Implements BaseFormInterFace.PickPointChange
     End Sub
+
+    ''' <summary>The command registers the window while it is open: closing it frees the commands.</summary>
+    Private Sub ConcreteWallTableFrm_FormClosed(sender As Object, e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+        If FuncIxreVik.PubModule.m_Handler.m_Form Is Me Then FuncIxreVik.PubModule.m_Handler.m_Form = Nothing
+    End Sub
 End Class

@@ -411,6 +411,7 @@ Partial Public Class InspectForm
     Private Sub InspectForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         m_RevitHandler.mIObj = Me
         m_RevitHandler.EventRaise(3)
+        If FuncIxreVik.PubModule.m_Handler.m_Form Is Me Then FuncIxreVik.PubModule.m_Handler.m_Form = Nothing
     End Sub
 
     Private Sub btnDeleColor_Click(sender As Object, e As EventArgs) Handles btnDeleColor.Click

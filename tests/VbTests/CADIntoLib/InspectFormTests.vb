@@ -32,5 +32,26 @@ Namespace CADIntoLibTests
                 Assert.That(form.Controls.Find("Label12", True)(0).Text, [Is].EqualTo("端点无高程问题：0个；未使用边线问题：1个"))
             End Using
         End Sub
+
+        ''' <summary>
+        ''' 机场检查 (AirportInspectFormCmd, once its licence check has passed) opens the airport check list as the add-in's
+        ''' open window, and the commands refuse to start while it is open; the user closes it, and they start again.
+        ''' </summary>
+        <Test>
+        Public Sub TheAirportCheckListClosedByTheUserLetsTheCommandsStartAgain()
+            Dim drawing As New MepDrawing({})
+            Dim data = CADIntoLibIxreVik.PubModule.commandData
+            ' what the command runs once its check has passed
+            Assert.That(CADIntoLibIxreVik.RevitCPUClass.CheckViewPlan(data.Application, drawing.Doc), [Is].True)
+            FuncIxreVik.RevitDwgClass.InitData(data)
+            Dim form As New CADIntoLibIxreVik.InspectForm()
+            form.InspectType = "机场"
+            FuncIxreVik.PubModule.m_Handler.m_Form = form
+            form.Show()
+            Assert.That(CommandStart.Boxes(New CADIntoLibIxreVik.AirportInspectFormCmd(), data), [Is].Empty)
+
+            form.Close()
+            Assert.That(CommandStart.Boxes(New CADIntoLibIxreVik.AirportInspectFormCmd(), data), [Is].EqualTo({"没有检测到加密狗"}))
+        End Sub
     End Class
 End Namespace
