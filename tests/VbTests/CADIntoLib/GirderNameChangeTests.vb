@@ -7,7 +7,8 @@ Namespace CADIntoLibTests
     ''' <summary>
     ''' 梁名称转化 (069 GirderNameChangeForm, opened by GirderNameChangeCmd once its licence check has passed): 梁名称识别
     ''' lists the beam names and sizes that the labels of the chosen layers give (KL, DL, LL, L rules), one row a name;
-    ''' 确定 makes a type of the rectangular beam family (CX矩形梁) for each row, named by the beam and its size.
+    ''' 确定 makes a type of the rectangular beam family (CX矩形梁) for each row, named by the beam and its size; closing
+    ''' the window saves its rules and lets the commands start again.
     ''' </summary>
     <TestFixture, Apartment(Threading.ApartmentState.STA)>
     Public Class GirderNameChangeTests
@@ -37,7 +38,6 @@ Namespace CADIntoLibTests
 
         <TearDown>
         Public Sub Close()
-            FuncIxreVik.PubModule.m_Handler.m_Form = Nothing
             SqlDbOperating.SqlPublicModule.g_db = Nothing
             _db.Dispose()
         End Sub
@@ -65,7 +65,14 @@ Namespace CADIntoLibTests
                 Button(form, "BtnSB").PerformClick()
                 Button(form, "BtnSure").PerformClick()
                 Assert.That(boxes.Texts, Has.Some.StartsWith("成功识别2个梁类型"))
+                ' the user closes the window (its rules are saved): the commands start again (as far as their licence check)
+                form.Close()
             End Using
+            Assert.That(CommandStart.Boxes(New CADIntoLibIxreVik.GirderNameChangeCmd(), CADIntoLibIxreVik.PubModule.commandData), [Is].EqualTo({"没有检测到加密狗"}))
+            Dim saved As DataSet = Nothing
+            _db.SqlParameters.Clear()
+            Assert.That(_db.QueryInterfacePara("select BJinfo from fm_bjsb_history where BJName='GirderNameChange UIData'", saved, ""), [Is].True)
+            Assert.That(saved.Tables(0).Rows.Count, [Is].EqualTo(1))
             Dim types = New FilteredElementCollector(drawing.Doc).OfClass(GetType(FamilySymbol)).Cast(Of FamilySymbol)().
                 Select(Function(s) s.Name & " " & Math.Round(s.LookupParameter("b").AsDouble() * 304.8) & "x" & Math.Round(s.LookupParameter("h").AsDouble() * 304.8)).OrderBy(Function(s) s).ToList()
             Assert.That(types, [Is].EqualTo({"KL1(2)(300x600) 300x600", "L2(1)(200x400) 200x400", "矩形梁 250x500"}))

@@ -8,7 +8,8 @@ Namespace CADIntoLibTests
     ''' <summary>
     ''' 名称标记 (069 IndependentTagCreateCmd; its licence check refuses here, so the test runs what it runs once the check
     ''' has passed: the tag window, kept as the add-in's open window): ticking 结构柱 tags each structural column of the
-    ''' plan's floor in the plan, at the column's centre (columns of other floors stay untagged).
+    ''' plan's floor in the plan, at the column's centre (columns of other floors stay untagged); closing the window lets
+    ''' the commands start again.
     ''' </summary>
     <TestFixture, Apartment(Threading.ApartmentState.STA)>
     Public Class IndependentTagTests
@@ -49,10 +50,13 @@ Namespace CADIntoLibTests
                 Dim columns = form.TreeList1.Nodes(0).Nodes.Cast(Of DevExpress.XtraTreeList.Nodes.TreeListNode)().Single(Function(n) n.GetDisplayText(form.TreeListColumn1) = "结构柱")
                 ' the user ticks the node
                 GetType(DevExpress.XtraTreeList.TreeList).GetMethod("ToggleCheckByUser", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form.TreeList1, {columns})
+                ' while the window is open, the commands refuse to start
+                Assert.That(CommandStart.Boxes(New CADIntoLibIxreVik.IndependentTagCreateCmd(), New ExternalCommandData(ui)), [Is].Empty)
             Finally
                 form.Close()
-                FuncIxreVik.PubModule.m_Handler.m_Form = Nothing
             End Try
+            ' the user has closed the window: the commands start again (as far as their licence check)
+            Assert.That(CommandStart.Boxes(New CADIntoLibIxreVik.IndependentTagCreateCmd(), New ExternalCommandData(ui)), [Is].EqualTo({"没有检测到加密狗"}))
 
             Dim tags = New FilteredElementCollector(doc).OfClass(GetType(IndependentTag)).Cast(Of IndependentTag)().ToList()
             Assert.That(tags.Select(Function(t) t.TaggedLocalElementId.IntegerValue).OrderBy(Function(i) i), [Is].EqualTo({8, 9}))
