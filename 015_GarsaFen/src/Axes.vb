@@ -27,6 +27,11 @@ Public Class Axes
             TaskDialog.Show("提示", "没有检测到加密狗")
             Return Autodesk.Revit.UI.Result.Failed
         End If
+        Return CreateAxes(commandData)
+    End Function
+
+    ''' <summary>What the command runs once its licence check has passed.</summary>
+    Private Function CreateAxes(commandData As ExternalCommandData) As Result
         ' A tool window is already registered in the shared handler, so this command refuses
         ' to start a second one.
         If PubModule.m_Handler.m_Form IsNot Nothing Then
@@ -40,7 +45,7 @@ Public Class Axes
             Return Result.Succeeded
         End If
         ' Registered only after OK, so cancelling the dialog leaves the handler free for other
-        ' commands.
+        ' commands; let go once the grids are placed or the pick is cancelled.
         PubModule.m_Handler.m_Form = form
         Dim app As Autodesk.Revit.ApplicationServices.Application = commandData.Application.Application
         Dim doc As Document = commandData.Application.ActiveUIDocument.Document
@@ -56,6 +61,7 @@ Public Class Axes
             ' before any transaction starts.
             ptEleOrigin = uidoc.Selection.PickPoint()
         Catch ex As Exception
+            PubModule.m_Handler.m_Form = Nothing
             Return Result.Succeeded
         End Try
         Dim trans = New Transaction(doc, "CreateGrids")
@@ -85,6 +91,7 @@ Public Class Axes
         Else '弧形轴网
             radialAndArcData.CreateGridsDimension()
         End If
+        PubModule.m_Handler.m_Form = Nothing
         Return Result.Succeeded
     End Function
 

@@ -5,10 +5,9 @@ Imports NUnit.Framework
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 轴网 (Axes, G07), behind its licence check, as the command runs it: its window (CreateAxesForm, modal, with
-''' the icon of its .resx) opens on the default spacings and 布置 closes it with OK; the insertion point is picked, and
-''' in the command's transaction the window's data (SetSqlData, AxesOrder) goes to the orthogonal builder, which draws a
-''' grid per label of each side at the side's running distances from the point, named by the labels.
+''' 015's 轴网 (Axes, G07), behind its licence check: its window (CreateAxesForm, modal, with the icon of its .resx)
+''' opens on the default spacings and 布置 closes it with OK; the insertion point is picked, and the orthogonal builder
+''' draws a grid per label of each side at the side's running distances from the point, named by the labels.
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA)>
 Public Class AxesTests
@@ -25,7 +24,8 @@ Public Class AxesTests
         ShippedPropertyClasses(doc)
         Dim ui As New UIApplication(doc.Application)
         FuncIxreVik.PubModule.doc = doc
-        Dim form As New CreateAxesForm
+        ui.ActiveUIDocument.Selection.QueuePoints(New XYZ(1000 * Mm, 2000 * Mm, 0))
+        Dim job = GetType(Axes).GetMethod("CreateAxes", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
         Using window As New ModalFormDriver(Of CreateAxesForm)(
             Sub(f)
                 ' the defaults: one 3000 mm bay below (1-2) and on the left (A-B)
@@ -33,28 +33,13 @@ Public Class AxesTests
                 Assert.That(f.grdDown.Rows(0).Cells(1).Value, [Is].EqualTo(3000))
                 f.BtnOk.PerformClick()
             End Sub), boxes As New MessageBoxWatcher()
-            Assert.That(form.ShowDialog(), [Is].EqualTo(DialogResult.OK))
+            Assert.That(job.Invoke(New Axes(), {New ExternalCommandData(ui)}), [Is].EqualTo(Result.Succeeded))
             If window.Failure IsNot Nothing Then Throw window.Failure
             Assert.That(window.Seen)
             Assert.That(boxes.Texts, [Is].Empty)
         End Using
-
-        ui.ActiveUIDocument.Selection.QueuePoints(New XYZ(1000 * Mm, 2000 * Mm, 0))
-        Using boxes As New MessageBoxWatcher()
-            Dim origin = ui.ActiveUIDocument.Selection.PickPoint()
-            Dim data As New CreateOrthogonalGridsData(ui, New ArrayList())
-            Change(doc, Sub()
-                            form.SetSqlData()
-                            Assert.That(form.AxesOrder.IsLine)
-                            data.XOrigin = origin.X
-                            data.YOrigin = origin.Y
-                            data.InitData(form.AxesOrder)
-                            data.CreateGrids()
-                        End Sub)
-            data.CreateGridsDimension()
-            Assert.That(boxes.Texts, [Is].Empty)
-        End Using
-        form.Dispose()
+        ' the grids placed, the command lets go of the shared handler, so the next command can start
+        Assert.That(FuncIxreVik.PubModule.m_Handler.m_Form, [Is].Null)
 
         Dim grids = New FilteredElementCollector(doc).OfClass(GetType(Grid)).Cast(Of Grid)().ToDictionary(Function(g) g.Name)
         Assert.That(grids.Keys, [Is].EquivalentTo({"A", "B", "1", "2"}))
