@@ -994,7 +994,7 @@ Public Class MIGraphy
                 Dim p As PtD = Capture(x, y)
                 p = New PtD(p.X + pendingX, p.Y + pendingY)
                 fixedPts.Add(p)
-                floating = p : hasFloating = True
+                floating = p : hasFloating = (_tool <> 9)
                 Dim need As Integer = PointsToFinish()
                 If need > 0 AndAlso fixedPts.Count >= need Then
                     traceDone = True

@@ -125,7 +125,7 @@ Public Class BoardQGClass
             Selectfid = Me.CadObj.SelectFid(0)
             Me.CadObj.ClearSelected()
             StepCount = 1
-            Me.CadObj.SetTool(CadLib.ToolInfo.None, Nothing)
+            Me.CadObj.SetTool(CadLib.ToolInfo.PLineTool, Nothing)
             Me.CadObj.SetTipInfo(CadLib.TipType.Point, "", "")
         Else
             MouseMoveFlag = True

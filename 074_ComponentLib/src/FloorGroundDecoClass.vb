@@ -101,7 +101,7 @@ Public Class FloorGroundDecoClass
     Private Sub SetInitState()
         CadObj.SetTipInfo(TipType.MoveTip, "单击房间区域内一点", "")
         CadObj.SetStatusTip("单击房间区域内一点")
-        CadObj.SetTool(ToolInfo.SelectTool)
+        CadObj.SetTool(ToolInfo.PointTool)
         CadObj.SetCursor(CursorType.SelectCursor)
         CadObj.ResetTracePS()
         Dim PaperIds() As Integer = Nothing

@@ -101,7 +101,7 @@ Public Class SKFSClass
     Private Sub SetCreateInitState()
         CadObj.SetTipInfo(TipType.PromptingTip, "单击侧壁防水或者外墙防水围成闭合区域内一点", "")
         CadObj.SetStatusTip("单击闭合区域内一点")
-        CadObj.SetTool(ToolInfo.DrawPolyline, Nothing, True)
+        CadObj.SetTool(ToolInfo.PointTool, Nothing, True)
         CadObj.SetCursor(CursorType.DrawCursor)
         CadObj.ResetTracePS()
     End Sub

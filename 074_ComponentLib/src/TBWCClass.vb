@@ -334,7 +334,7 @@ Public Class TBWCClass
         ' Clears the buffered pieces so the next trace starts empty.
         lineObjs = Nothing : ArcObjs = Nothing : ps = Nothing
         Msg = ""
-        CadObj.SetTool(CadLib.ToolInfo.None)
+        CadObj.SetTool(CadLib.ToolInfo.PLineTool)
         CadObj.SetTipInfo(CadLib.TipType.Clear)
         CadObj.SetCursor(CursorType.Default)
         CadObj.ResetTracePS()

@@ -918,7 +918,7 @@ Public Class gjdlg
         DrawAreaObj = New DrawAreaModleClass
         DrawAreaObj.subInit(srcCad, False)
 
-        srcCad.SetTool(CadLib.ToolInfo.Wall, Nothing, True)
+        srcCad.SetTool(CadLib.ToolInfo.PLineTool, Nothing, True)
         srcCad.SetTipInfo(CadLib.TipType.MouseMove, "绘制线", "")
         srcCad.SetCursor(CadLib.CursorType.None)
 
