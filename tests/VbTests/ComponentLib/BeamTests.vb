@@ -21,8 +21,7 @@ Namespace ComponentLibTests
                 Assert.That({placing.ComboLeftWidth.Text, placing.ComboDBG.Text}, [Is].EqualTo({"居中", "随属性"}))
 
                 Click(p.Reckon, New PointDouble(1000, 2000))
-                Click(p.Reckon, New PointDouble(1000, 2000), New PointDouble(7000, 2000))
-                p.Cad.TraceReal = {New PointDouble(1000, 2000), New PointDouble(7000, 2000)}
+                Click(p.Reckon, New PointDouble(7000, 2000))
                 RightClick(p.Cad)
 
                 ' KL1 (300 wide) is entered on paper 3; the beam is its centre line along the clicks on the paper's first

@@ -85,16 +85,14 @@ Namespace ComponentLibTests
                 Assert.That(cadLayers.Nodes(0).Nodes(0).Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text), [Is].EqualTo({"AXIS", "AXIS_NUM"}))
                 import.Close()
 
-                ' 转化轴网: pick the sign layer and the line layer by one of their objects each, then convert
+                ' 转化轴网: pick the sign layer and the line layer by a click on one of their objects each (a bubble's leader, an axis line), then convert
                 p.Reckon.SetComponentMode(ComponentType.AxisChangle)
                 Dim convert As AxisFrom = Application.OpenForms.OfType(Of AxisFrom)().Single()
                 convert.BtnGetZF.PerformClick()
-                SelectObjects(p.Cad, signLayer, p.Objects(signLayer).Keys.First())
-                Click(p.Cad)
+                Click(p.Cad, New PointDouble(1000, 800))
                 RightClick(p.Cad)
                 convert.BtnGetZL.PerformClick()
-                SelectObjects(p.Cad, axisLayer, p.Objects(axisLayer).Keys.First())
-                Click(p.Cad)
+                Click(p.Cad, New PointDouble(1000, 6000))
                 RightClick(p.Cad)
                 Assert.That(convert.ListZF.Items.Cast(Of String)(), [Is].EqualTo({"AXIS_NUM,1101"}))
                 Assert.That(convert.ListZL.Items.Cast(Of String)(), [Is].EqualTo({"AXIS,1100"}))

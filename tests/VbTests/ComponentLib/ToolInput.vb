@@ -7,33 +7,44 @@ Namespace ComponentLibTests
     ''' <summary>The drawing's input as the program's tools and windows receive it.</summary>
     Friend Module ToolInput
         ''' <summary>
-        ''' A left click on drawing cad with the real points the engine traced for it (CadCore.TraceReal), reaching
-        ''' every listener of the drawing's click as the click does: the library's current tool (through
-        ''' ReckonFormClass) and the windows that listen to the drawing (the CAD import window).
+        ''' A left click of the user on drawing cad at the real point p: the view is moved so that p lies under a pixel
+        ''' of the drawing panel (as the user scrolls the drawing), then the panel gets the pointer's move, press,
+        ''' release and click there. The engine traces the point (or picks what lies there) under the current tool, and
+        ''' every listener of the drawing's click gets it: the library's current tool (through ReckonFormClass) and the
+        ''' windows that listen to the drawing (the CAD import window).
         ''' </summary>
-        Public Sub Click(cad As CadCore, ParamArray trace As PointDouble())
-            cad.TraceReal = trace
-            Raise(cad, "ComponentLeftClickEvent")
+        Public Sub Click(cad As CadCore, p As PointDouble)
+            Dim x, y, scale As Double
+            cad.GetCurView(x, y, scale)
+            Dim size As Size = cad.PanelDraw.ClientSize
+            Dim at As New Point(size.Width \ 2, size.Height \ 2)
+            cad.SetCurView(p.X, p.Y, scale)
+            Dim there As PointDouble = cad.SrcToReal(at)
+            cad.SetCurView(2 * p.X - there.X, 2 * p.Y - there.Y, scale)
+            Press(cad, MouseButtons.Left, at)
         End Sub
 
-        Public Sub Click(reckon As ReckonFormClass, ParamArray trace As PointDouble())
-            Click(reckon.CadObj, trace)
+        Public Sub Click(reckon As ReckonFormClass, p As PointDouble)
+            Click(reckon.CadObj, p)
         End Sub
 
+        ''' <summary>A right click of the user in the middle of drawing cad.</summary>
         Public Sub RightClick(cad As CadCore)
-            Raise(cad, "ComponentRightClickEvent")
+            Dim size As Size = cad.PanelDraw.ClientSize
+            Press(cad, MouseButtons.Right, New Point(size.Width \ 2, size.Height \ 2))
         End Sub
 
-        Private Sub Raise(cad As CadCore, listenersField As String)
-            Dim listeners = CType(GetType(CadCore).GetField(listenersField, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(cad), [Delegate])
-            If listeners IsNot Nothing Then listeners.DynamicInvoke(0, 0, False)
+        Private Sub Press(cad As CadCore, button As MouseButtons, at As Point)
+            Dim panel As Control = cad.PanelDraw
+            If Not panel.Focused Then panel.Focus()
+            Mouse(panel, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, at.X, at.Y, 0))
+            Mouse(panel, "OnMouseDown", New MouseEventArgs(button, 1, at.X, at.Y, 0))
+            Mouse(panel, "OnMouseUp", New MouseEventArgs(button, 1, at.X, at.Y, 0))
+            Mouse(panel, "OnMouseClick", New MouseEventArgs(button, 1, at.X, at.Y, 0))
         End Sub
 
-        ''' <summary>Objects of the drawing selected as the engine selects them (by layer and fid).</summary>
-        Public Sub SelectObjects(cad As CadCore, fno As Integer, ParamArray fids As Integer())
-            For Each fid As Integer In fids
-                cad.AppendSelected(fno, fid, False)
-            Next
+        Private Sub Mouse(panel As Control, handler As String, e As MouseEventArgs)
+            GetType(Control).GetMethod(handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(panel, {e})
         End Sub
 
     End Module

@@ -26,15 +26,13 @@ Namespace ComponentLibTests
             Using p As New ComponentProject("结构平面图")
                 p.Reckon.SetComponentMode(ComponentType.DrawGirder)
                 Click(p.Reckon, New PointDouble(1000, 2000))
-                p.Cad.TraceReal = {New PointDouble(1000, 2000)}
                 RightClick(p.Cad)
                 Assert.That(p.Objects(300301), [Is].Empty)
                 Assert.That(p.Rows("select pid from lay_cpt_property").Count, [Is].EqualTo(0))
                 ' the tool is left (its placing window closes): further clicks lay nothing
                 Assert.That(Application.OpenForms.OfType(Of GirderAttribute)().Any(Function(f) f.Visible), [Is].False)
                 Click(p.Reckon, New PointDouble(0, 0))
-                Click(p.Reckon, New PointDouble(0, 0), New PointDouble(0, 4000))
-                p.Cad.TraceReal = {New PointDouble(0, 0), New PointDouble(0, 4000)}
+                Click(p.Reckon, New PointDouble(0, 4000))
                 RightClick(p.Cad)
                 Assert.That(p.Objects(300301), [Is].Empty)
             End Using

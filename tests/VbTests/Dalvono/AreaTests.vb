@@ -38,8 +38,8 @@ Namespace DalvonoTests
                 End Using
                 Assert.That(ReckonFormClass.CurComponentType, [Is].EqualTo(ComponentType.JZMJ))
                 Dim corners = {New PointDouble(0, 0), New PointDouble(12000, 0), New PointDouble(12000, 9000), New PointDouble(0, 9000)}
-                For n As Integer = 1 To corners.Length
-                    Click(p.Cad, corners.Take(n).ToArray())
+                For Each corner In corners
+                    Click(p.Cad, corner)
                 Next
                 RightClick(p.Cad)
 

@@ -75,16 +75,14 @@ Namespace DalvonoTests
                 Assert.That(p.Main.TreeCADLayer.Nodes(0).Nodes(0).Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text), [Is].EqualTo({"AXIS", "AXIS_NUM"}))
                 import.Close()
 
-                ' 转化轴网: the labels' layer and the lines' layer picked by one object each, then 转化
+                ' 转化轴网: the labels' layer and the lines' layer picked by a click on one object each (a bubble's leader, an axis line), then 转化
                 p.Main.转化轴网ToolStripMenuItem.PerformClick()
                 Dim convert As AxisFrom = Application.OpenForms.OfType(Of AxisFrom)().Single()
                 convert.BtnGetZF.PerformClick()
-                SelectObjects(p.Cad, signLayer, p.Objects(signLayer).Keys.First())
-                Click(p.Cad)
+                Click(p.Cad, New PointDouble(7000, 6800))
                 RightClick(p.Cad)
                 convert.BtnGetZL.PerformClick()
-                SelectObjects(p.Cad, axisLayer, p.Objects(axisLayer).Keys.First())
-                Click(p.Cad)
+                Click(p.Cad, New PointDouble(7000, 10000))
                 RightClick(p.Cad)
                 convert.BtnChange.PerformClick()
                 Assert.That(watcher.Texts.Last(), [Is].EqualTo("转化轴网完成"))

@@ -35,10 +35,9 @@ Namespace DalvonoTests
                 calc.Calc()
                 Assert.That(watcher.Texts, [Is].EqualTo({CPTCalc.Calc.NotInTree}))
 
-                ' 单构件查量 from the menu, then a click on the column: the result window opens with nothing calculated
+                ' 单构件查量 from the menu, then a click on the column's edge: the result window opens with nothing calculated
                 p.Main.单构件查量ToolStripMenuItem.PerformClick()
-                SelectObjects(p.Cad, DalvonoProject.ColumnLayer, fid)
-                Click(p.Cad, New PointDouble(5000, 5000))
+                Click(p.Cad, New PointDouble(5300, 5000))
                 Assert.That(watcher.Texts, [Is].EqualTo({CPTCalc.Calc.NotInTree, CPTCalc.Calc.NotInTree}))
                 Dim window = Application.OpenForms.OfType(Of ComponentLib.SingleCPTResultForm)().Single()
                 Assert.That(window.grdJG.Rows.Cast(Of DataGridViewRow)().Count(Function(r) Not r.IsNewRow), [Is].EqualTo(0))
