@@ -281,6 +281,8 @@ Public Class CadCore
         TipTool.SetTipInfo(UserTip, TipLabel, TipValue)
         If Not PanelForm Is Nothing Then
             PanelForm.Focus()
+            ' the form hands its focus to the drawing, so the keys typed for the tip reach Map_KeyPress
+            PanelDraw.Focus()
         End If
     End Sub
 

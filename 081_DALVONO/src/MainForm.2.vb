@@ -68,4 +68,13 @@ Partial Public Class MainForm
         ' Runs on both paths so the base form still releases its window handle.
         MyBase.Dispose(disposing)
     End Sub
+
+    ''' <summary>
+    ''' A key typed in the drawing goes to its tool (a value for the tip); as on Windows, where a menu takes its
+    ''' letter only with Alt held, it opens no menu (Mono's menus take the plain letter too).
+    ''' </summary>
+    Protected Overrides Function ProcessMnemonic(ByVal charCode As Char) As Boolean
+        If pnlDraw.Focused AndAlso (Control.ModifierKeys And Keys.Alt) <> Keys.Alt Then Return False
+        Return MyBase.ProcessMnemonic(charCode)
+    End Function
 End Class

@@ -36,9 +36,9 @@ Public Class WHotKey
         Dim keyName As String = ""
         Dim keyLevel As Integer = 0
         Dim paperType As String = ""
-        ' KeyValue is a key code, not a typed character. The A key gives "A" whether Shift is held
-        ' or not, so stored keywords must be uppercase letters or digits to match.
-        If GetKeyValue(Chr(e.KeyValue), keyName, keyLevel, paperType) = False Then
+        ' The key code, not a typed character (and without the modifiers, which Mono's KeyValue keeps). The A key
+        ' gives "A" whether Shift is held or not, so stored keywords must be uppercase letters or digits to match.
+        If GetKeyValue(Chr(e.KeyCode), keyName, keyLevel, paperType) = False Then
             Exit Sub
         End If
         ' Only acts while the drawing panel has focus, so typing into other controls never toggles
