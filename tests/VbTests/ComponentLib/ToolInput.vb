@@ -34,6 +34,26 @@ Namespace ComponentLibTests
             Press(cad, MouseButtons.Right, New Point(size.Width \ 2, size.Height \ 2))
         End Sub
 
+        ''' <summary>
+        ''' Text typed by the user into drawing cad, then Enter: the first key reaches the drawing panel (its tool's tip
+        ''' opens the input box beside the cursor and gives it the focus), the others and Enter the box.
+        ''' </summary>
+        Public Sub Type(cad As CadCore, text As String)
+            Key(cad.PanelDraw, text(0))
+            Dim box As TextBox = cad.PanelDraw.Controls.OfType(Of TextBox)().Single()
+            For Each c As Char In text.Substring(1)
+                If Not Key(box, c) Then box.SelectedText = c
+            Next
+            Key(box, ChrW(13))
+        End Sub
+
+        ''' <summary>A key typed on control; True when its handlers took it.</summary>
+        Private Function Key(control As Control, c As Char) As Boolean
+            Dim e As New KeyPressEventArgs(c)
+            GetType(Control).GetMethod("OnKeyPress", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(control, {e})
+            Return e.Handled OrElse e.KeyChar <> c
+        End Function
+
         Private Sub Press(cad As CadCore, button As MouseButtons, at As Point)
             Dim panel As Control = cad.PanelDraw
             If Not panel.Focused Then panel.Focus()
