@@ -56,9 +56,10 @@ Namespace DalvonoTests
 
         <Test>
         Public Sub AnImportedAxisDrawingBecomesTheFloorsAxisGrid()
-            Using p As New DalvonoProject(), watcher As New MessageBoxWatcher(),
+            Using p As New DalvonoProject(settings:=AddressOf DalvonoProject.FillNewProject), watcher As New MessageBoxWatcher(),
                   files As New FileDialogDriver(WriteDxf(IO.Path.Combine(p.SysPath, "grid.dxf")))
-                ' 导入CAD文件: open the file, then put it in with its centre (3000, 2000) at (10000, 10000) of the drawing
+                ' on a project made through 新建工程, 导入CAD文件: open the file, then put it in with its centre (3000, 2000)
+                ' at (10000, 10000) of the drawing
                 p.Main.导入CAD文件ToolStripMenuItem.PerformClick()
                 Dim import As InForm = Application.OpenForms.OfType(Of InForm)().Single()
                 Assert.That(import.Owner, [Is].SameAs(p.Main))
@@ -88,9 +89,19 @@ Namespace DalvonoTests
                 Assert.That(watcher.Texts.Last(), [Is].EqualTo("转化轴网完成"))
                 convert.Close()
 
-                ' one grid on the axis paper, its axes named from their labels, where the drawing put them
-                Assert.That(p.Rows("select id from prj_axes where pid=1").Count, [Is].EqualTo(1))
-                Dim axes = p.Objects(100001).Values.ToDictionary(Function(a) a.Value.caption, Function(a) CType(a.Key, PolyLineBlock).ps)
+                ' one grid on the axis paper, its axes named from their labels, where the drawing put them; kept through
+                ' 保存 and 打开工程
+                Dim axisPaper As Integer = CInt(p.Rows("select id from prj_paper where pid=0")(0)(0))
+                Assert.That(p.Rows("select id from prj_axes where pid=" & axisPaper).Count, [Is].EqualTo(1))
+                p.Main.mniSave.PerformClick()
+                Using t = DalvonoProject.Answer(Of DALVONO.FormBegin)(Sub(f)
+                                                                          f.projpathName = p.ProjectFile
+                                                                          f.reValue = 1
+                                                                          f.DialogResult = DialogResult.OK
+                                                                      End Sub)
+                    p.Main.mniOpenProj.PerformClick()
+                End Using
+                Dim axes = p.Objects(p.PaperLayer(0, 1)).Values.ToDictionary(Function(a) a.Value.caption, Function(a) CType(a.Key, PolyLineBlock).ps)
                 Assert.That(axes.Keys, [Is].EquivalentTo({"1", "2", "A", "B"}))
                 Assert.That(Math.Round(axes("2")(0).X), [Is].EqualTo(13000))
                 Assert.That(Math.Round(axes("B")(0).Y), [Is].EqualTo(12500))

@@ -117,6 +117,32 @@ Namespace DalvonoTests
         ''' <summary>The column layer of the paper 柱网平面图 (paper 2, layer 101).</summary>
         Public Const ColumnLayer As Integer = 200101
 
+        ''' <summary>
+        ''' 工程设置 as a user fills it on a project made through 新建工程: floor 1 (增加楼层), a paper on each of the four
+        ''' tabs (增加图纸), the beam-end conditions (which the blank project leaves empty), then 保存.
+        ''' </summary>
+        Public Shared Sub FillNewProject(f As DALVONO.FormProj)
+            f.TabControl1.SelectedTab = f.TabPage4
+            f.BtnAddFloor.PerformClick()
+            f.TabControl1.SelectedTab = f.TabPage2
+            For Each page In {f.TabPage9, f.TabPage5, f.TabPage6, f.TabPage7}
+                f.tabPaper.SelectedTab = page
+                page.Controls.OfType(Of Button)().Single(Function(b) b.Text = "增加图纸").PerformClick()
+            Next
+            f.txthntqd.Text = "30"
+            f.txtxs.Text = "1.5"
+            f.txtpj.Text = "45"
+            f.txtbjcs.Text = "500"
+            f.btnSave.PerformClick()
+            ' a check that refused leaves the dialog open
+            If Not f.IsDisposed Then f.DialogResult = DialogResult.Cancel
+        End Sub
+
+        ''' <summary>Layer fno of the floor's paper of that type (prj_paper.pid: 0 轴网 … 3 建筑平面图), as the drawing numbers it.</summary>
+        Public Function PaperLayer(paperType As Integer, fno As Integer) As Integer
+            Return Cad.GetRealFno(CInt(Rows("select id from prj_paper where pid=" & paperType)(0)(0)), fno)
+        End Function
+
         Public Function Field(name As String) As Object
             Return GetType(DALVONO.MainForm).GetField(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(Main)
         End Function

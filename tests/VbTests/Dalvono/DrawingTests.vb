@@ -14,8 +14,9 @@ Namespace DalvonoTests
 
         <Test>
         Public Sub DrawAxesFromTheAxisMenuSaveAndOpenTheProjectAgain()
-            Using p As New DalvonoProject()
-                ' 轴网 → 绘制轴网: the grid dialog (one span of 6000 down, one of 4500 left), then a click places it
+            Using p As New DalvonoProject(settings:=AddressOf DalvonoProject.FillNewProject)
+                ' on a project made through 新建工程 (its papers numbered by 工程设置), 轴网 → 绘制轴网: the grid dialog (one
+                ' span of 6000 down, one of 4500 left), then a click places it
                 Using t = DalvonoProject.Answer(Of CreateAxesForm)(
                     Sub(f)
                         f.grdDown.Rows(0).Cells(1).Value = 6000
@@ -32,13 +33,14 @@ Namespace DalvonoTests
                 Assert.That(ReckonFormClass.CurComponentType, [Is].EqualTo(ComponentType.AxesDraw))
                 Click(p.Cad, New PointDouble(1000, 2000))
 
-                Dim captions = p.Objects(100001).Values.Select(Function(a) a.Value.caption)
+                Dim axisLayer As Integer = p.PaperLayer(0, 1)
+                Dim captions = p.Objects(axisLayer).Values.Select(Function(a) a.Value.caption)
                 Assert.That(captions, [Is].EquivalentTo({"1", "2", "A", "B"}))
                 Assert.That(p.Rows("select id from prj_axes").Count, [Is].EqualTo(1))
 
                 ' 保存: the paper's axis layer is written beside the project database
                 p.Main.mniSave.PerformClick()
-                Dim layerFile As String = IO.Path.Combine(IO.Path.GetDirectoryName(p.ProjectFile), "100001.DAM")
+                Dim layerFile As String = IO.Path.Combine(IO.Path.GetDirectoryName(p.ProjectFile), axisLayer & ".DAM")
                 Assert.That(IO.File.Exists(layerFile), [Is].True, layerFile)
                 Assert.That(p.Cad.DataChanged, [Is].False)
 
@@ -50,7 +52,20 @@ Namespace DalvonoTests
                                                                       End Sub)
                     p.Main.mniOpenProj.PerformClick()
                 End Using
-                Assert.That(p.Objects(100001).Values.Select(Function(a) a.Value.caption), [Is].EquivalentTo({"1", "2", "A", "B"}))
+                Assert.That(p.Objects(axisLayer).Values.Select(Function(a) a.Value.caption), [Is].EquivalentTo({"1", "2", "A", "B"}))
+            End Using
+        End Sub
+
+        <Test>
+        Public Sub ADimensionIsLaidOnItsLayersByTwoPointsAndTheOffset()
+            Using p As New DalvonoProject(settings:=AddressOf DalvonoProject.FillNewProject)
+                ' 编辑 → 尺寸标注: the measured line from (1000, 2000) to (7000, 2000), then the click that sets it off
+                p.Main.尺寸标注ToolStripMenuItem.PerformClick()
+                Click(p.Cad, New PointDouble(1000, 2000))
+                Click(p.Cad, New PointDouble(7000, 2000))
+                Click(p.Cad, New PointDouble(4000, 3000))
+                Assert.That(p.Objects(p.PaperLayer(0, 95)).Count, [Is].EqualTo(1))
+                Assert.That(p.Objects(p.PaperLayer(0, 94)).Values.Select(Function(d) d.Value.caption), [Is].EqualTo({"6000"}))
             End Using
         End Sub
 

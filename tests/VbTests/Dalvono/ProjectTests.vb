@@ -108,23 +108,7 @@ Namespace DalvonoTests
             ' 欢迎 → 新建工程 → 楼1.sdf → 工程设置 on the new project: floor 1 (增加楼层), a paper on each of the four
             ' tabs (增加图纸), the beam-end conditions (which the blank project leaves empty), then 保存
             Using watcher As New MessageBoxWatcher(),
-                  p As New DalvonoProject(settings:=
-                    Sub(f)
-                        f.TabControl1.SelectedTab = f.TabPage4
-                        f.BtnAddFloor.PerformClick()
-                        f.TabControl1.SelectedTab = f.TabPage2
-                        For Each page In {f.TabPage9, f.TabPage5, f.TabPage6, f.TabPage7}
-                            f.tabPaper.SelectedTab = page
-                            page.Controls.OfType(Of Button)().Single(Function(b) b.Text = "增加图纸").PerformClick()
-                        Next
-                        f.txthntqd.Text = "30"
-                        f.txtxs.Text = "1.5"
-                        f.txtpj.Text = "45"
-                        f.txtbjcs.Text = "500"
-                        f.btnSave.PerformClick()
-                        ' a check that refused leaves the dialog open
-                        If Not f.IsDisposed Then f.DialogResult = DialogResult.Cancel
-                    End Sub)
+                  p As New DalvonoProject(settings:=AddressOf DalvonoProject.FillNewProject)
                 Assert.That(watcher.Texts, [Is].Empty)
                 ' the project file made, named, with its floor and papers; MainForm open on it
                 Assert.That(IO.File.Exists(p.ProjectFile), [Is].True)

@@ -182,3 +182,9 @@ insert into prj_layer_pen (fno, id, pencolorr, pencolorg, pencolorb, penwidth) v
 insert into prj_layer_fno (id, fno, name) values (19, 99, '临时图层');
 insert into prj_layer_style (fno, selected, usestyle, penwidth, pencolor, brushpattern, brushforecolor, brushbackcolor, GraphySize, GraphyFontColor, labelneed, LabelColor, LabelFont, LabelSize) values (99, 1, 0, 1, 0, 0, 0, 0, 0, 0, 0, 0, '', 0);
 insert into prj_layer_pen (fno, id, pencolorr, pencolorg, pencolorb, penwidth) values (99, 1, 255, 255, 255, 1);
+insert into prj_layer_fno (id, fno, name) values (20, 94, '尺寸标注');
+insert into prj_layer_style (fno, selected, usestyle, penwidth, pencolor, brushpattern, brushforecolor, brushbackcolor, GraphySize, GraphyFontColor, labelneed, LabelColor, LabelFont, LabelSize) values (94, 1, 0, 1, 0, 0, 0, 0, 0, 0, 0, 0, '', 0);
+insert into prj_layer_pen (fno, id, pencolorr, pencolorg, pencolorb, penwidth) values (94, 1, 255, 255, 255, 1);
+insert into prj_layer_fno (id, fno, name) values (21, 95, '尺寸标注');
+insert into prj_layer_style (fno, selected, usestyle, penwidth, pencolor, brushpattern, brushforecolor, brushbackcolor, GraphySize, GraphyFontColor, labelneed, LabelColor, LabelFont, LabelSize) values (95, 1, 0, 1, 0, 0, 0, 0, 0, 0, 0, 0, '', 0);
+insert into prj_layer_pen (fno, id, pencolorr, pencolorg, pencolorb, penwidth) values (95, 1, 255, 255, 255, 1);
