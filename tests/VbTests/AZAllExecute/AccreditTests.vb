@@ -23,6 +23,8 @@ Public Class AccreditTests
     Private server As RefusingServer
     Private ReadOnly lockDir As String = Path.GetDirectoryName(GetType(LockDAL).Assembly.Location)
     Private ReadOnly configFile As String = Path.Combine(lockDir, "Areaconfig", "UrlConfig.xml")
+    ' the file that was there before the class wrote its own (the shipped one, or none), put back after it
+    Private shipped As String
 
     <OneTimeSetUp>
     Public Sub StartServerAndWriteConfig()
@@ -40,6 +42,7 @@ Public Class AccreditTests
                              <Authorize><a name="安装" code="21603"/></Authorize>
                          </UrlType>
                      </xml>
+        shipped = If(File.Exists(configFile), File.ReadAllText(configFile), Nothing)
         File.WriteAllText(configFile, DEncrypt.Encrypt(config.ToString()))
         GetType(WELSAVIOLockClass).GetField("_lockBLL", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
         CommonBase.SharesysAPIObj = Nothing
@@ -53,7 +56,7 @@ Public Class AccreditTests
     <OneTimeTearDown>
     Public Sub StopServer()
         server.Dispose()
-        File.Delete(configFile)
+        If shipped Is Nothing Then File.Delete(configFile) Else File.WriteAllText(configFile, shipped)
         File.Delete(Path.Combine(lockDir, "TokenID.config"))
     End Sub
 

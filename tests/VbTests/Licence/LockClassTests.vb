@@ -18,6 +18,8 @@ Public Class LockClassTests
     Private server As RefusingServer
     Private ReadOnly lockDir As String = Path.GetDirectoryName(GetType(LockDAL).Assembly.Location)
     Private ReadOnly configFile As String = Path.Combine(lockDir, "Areaconfig", "UrlConfig.xml")
+    ' the file that was there before the class wrote its own (the shipped one, or none), put back after it
+    Private shipped As String
 
     <OneTimeSetUp>
     Public Sub StartServerAndWriteConfig()
@@ -38,13 +40,14 @@ Public Class LockClassTests
                              </Authorize>
                          </UrlType>
                      </xml>
+        shipped = If(File.Exists(configFile), File.ReadAllText(configFile), Nothing)
         File.WriteAllText(configFile, DEncrypt.Encrypt(config.ToString()))
     End Sub
 
     <OneTimeTearDown>
     Public Sub StopServer()
         server.Dispose()
-        File.Delete(configFile)
+        If shipped Is Nothing Then File.Delete(configFile) Else File.WriteAllText(configFile, shipped)
         File.Delete(Path.Combine(lockDir, "TokenID.config"))
     End Sub
 

@@ -1,15 +1,9 @@
 Imports System.Data.SqlServerCe
 Imports System.IO
-Imports System.Net
-Imports System.Net.Sockets
-Imports System.Reflection
 Imports Autodesk.Revit.DB
 Imports Autodesk.Revit.UI
-Imports LicenceServer
-Imports LockClass
 Imports LogoInfomation
 Imports NUnit.Framework
-Imports PeltaTia
 Imports VbTests.RevitModels
 
 ''' <summary>
@@ -29,21 +23,8 @@ Public Class LogoInfomationCutListTests
             <ViewPlan id="23" name="二层结构平面" level="6"/>
         </Model>
 
-    ''' <summary>The lock and its server client are made once per process from UrlConfig.xml: let the next use make
-    ''' them anew.</summary>
-    Private Shared Sub ForgetLock()
-        GetType(WELSAVIOLockClass).GetField("_lockBLL", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
-        CommonBase.SharesysAPIObj = Nothing
-        UrlType.UrlTypeList = Nothing
-    End Sub
-
     <Test>
     Public Sub TagLabelAndCutListCommandsStopAtTheirLicenceCheck()
-        Dim configFile As String = Path.Combine(Path.GetDirectoryName(GetType(LockDAL).Assembly.Location), "Areaconfig", "UrlConfig.xml")
-        Dim probe As New TcpListener(IPAddress.Loopback, 0)
-        probe.Start()
-        Dim port = CType(probe.LocalEndpoint, IPEndPoint).Port
-        probe.Stop()
         Dim doc As Document = Open(Model)
         Dim data As New ExternalCommandData(New UIApplication(doc.Application))
         Dim commands As IExternalCommand() = {
@@ -53,23 +34,13 @@ Public Class LogoInfomationCutListTests
             New TagBeamClass(), New TagBathBeamClass(), New TagFloorClass(), New TagBathFloorClass(), New TagotherClass(),
             New TagBathotherClass(), New ElementDimensionClass(), New ExportDwgClass(),
             New LogoRebarInfomationClass(), New TagBathCompoundClass(), New TagCompoundClass()}
-        Using server As New RefusingServer("http://127.0.0.1:" & port & "/")
-            server.Start()
-            Directory.CreateDirectory(Path.GetDirectoryName(configFile))
-            File.WriteAllText(configFile, DEncrypt.Encrypt(
-                <xml><UrlType url=<%= server.Prefix %> typeId="1" ID="key-id" Key="key" Default="1"><SortLock SortValue="硬件锁,云锁,会员账户锁"/></UrlType></xml>.ToString()))
-            ForgetLock()
-            Try
-                Using New MessageBoxWatcher()
-                    For Each cmd In commands
-                        Assert.That(cmd.Execute(data, "", New ElementSet()), [Is].EqualTo(Result.Failed), cmd.GetType().Name)
-                    Next
-                End Using
-            Finally
-                ForgetLock()
-                File.Delete(configFile)
-            End Try
-        End Using
+        RefusedLicence.Run(Sub()
+                               Using New MessageBoxWatcher()
+                                   For Each cmd In commands
+                                       Assert.That(cmd.Execute(data, "", New ElementSet()), [Is].EqualTo(Result.Failed), cmd.GetType().Name)
+                                   Next
+                               End Using
+                           End Sub)
         Assert.That(New FilteredElementCollector(doc).OfClass(GetType(ViewSheet)).ToElements(), [Is].Empty)
     End Sub
 

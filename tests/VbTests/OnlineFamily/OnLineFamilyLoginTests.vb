@@ -22,6 +22,8 @@ Public Class OnLineFamilyLoginTests
     Private server As RefusingServer
     Private ReadOnly lockDir As String = Path.GetDirectoryName(GetType(LockDAL).Assembly.Location)
     Private ReadOnly configFile As String = Path.Combine(lockDir, "Areaconfig", "UrlConfig.xml")
+    ' the file that was there before the class wrote its own (the shipped one, or none), put back after it
+    Private shipped As String
     Private ReadOnly familyDir As String = Path.Combine(Path.GetDirectoryName(GetType(LoadFamilyEx).Assembly.Location), "OnLineFamily")
 
     <OneTimeSetUp>
@@ -40,6 +42,7 @@ Public Class OnLineFamilyLoginTests
                              <Authorize><a name="土建" code="21601"/></Authorize>
                          </UrlType>
                      </xml>
+        shipped = If(File.Exists(configFile), File.ReadAllText(configFile), Nothing)
         File.WriteAllText(configFile, DEncrypt.Encrypt(config.ToString()))
         ForgetLock()
     End Sub
@@ -48,7 +51,7 @@ Public Class OnLineFamilyLoginTests
     Public Sub StopServer()
         ForgetLock()
         server.Dispose()
-        File.Delete(configFile)
+        If shipped Is Nothing Then File.Delete(configFile) Else File.WriteAllText(configFile, shipped)
         File.Delete(Path.Combine(lockDir, "TokenID.config"))
         If Directory.Exists(familyDir) Then Directory.Delete(familyDir, True)
     End Sub
