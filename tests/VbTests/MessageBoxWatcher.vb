@@ -20,7 +20,7 @@ Public NotInheritable Class MessageBoxWatcher
     End Sub
 
     Private Sub Answer(sender As Object, e As EventArgs) Handles _timer.Tick
-        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+        For Each f As Form In OpenFormsNow()
             If f.GetType().Name <> "MessageBoxForm" OrElse Not f.Visible Then Continue For
             If f.DialogResult <> DialogResult.None Then Continue For
             Dim text = CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))

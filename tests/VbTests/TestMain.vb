@@ -19,7 +19,7 @@ Public Module TestMain
             Dim tag = If(status = TestStatus.Passed, "PASS", If(status = TestStatus.Failed, "FAIL", status.ToString().ToUpperInvariant()))
             Out.WriteLine(tag & " " & r.FullName)
             If status = TestStatus.Failed Then Out.WriteLine("    " & r.Message.Replace(vbLf, vbLf & "    "))
-            If status = TestStatus.Failed AndAlso r.StackTrace IsNot Nothing Then Out.WriteLine("    " & r.StackTrace.Split(ChrW(10)).FirstOrDefault())
+            If status = TestStatus.Failed AndAlso r.StackTrace IsNot Nothing Then Out.WriteLine("    " & String.Join(vbLf & "    ", r.StackTrace.Split(ChrW(10)).Take(8)))
         End Sub
         Public Sub TestOutput(output As TestOutput) Implements ITestListener.TestOutput
             Out.Write(output.Text)

@@ -37,7 +37,7 @@ Public Class AzMepCommandTests
         Try
             Using box As New MessageBoxWatcher()
                 Assert.That(cmd.Execute(data, "", Nothing), [Is].EqualTo(Result.Succeeded))
-                Dim frm As T = Application.OpenForms.OfType(Of T)().FirstOrDefault()
+                Dim frm As T = OpenFormsNow().OfType(Of T)().FirstOrDefault()
                 Assert.That(frm, [Is].Not.Null, "the window did not open")
                 Application.DoEvents()
                 act(frm)

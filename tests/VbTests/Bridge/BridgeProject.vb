@@ -149,7 +149,7 @@ Public NotInheritable Class BridgeProject
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each f As Form In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().ToList()
+        For Each f As Form In OpenFormsNow()
             If f.GetType().Assembly Is GetType(BridgeModelChange.RoadCommonClass).Assembly Then f.Close()
         Next
         For Each f In _files

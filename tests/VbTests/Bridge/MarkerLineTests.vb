@@ -37,7 +37,7 @@ Public Class MarkerLineTests
             project.CommandData.Application.ActiveUIDocument.Selection.QueuePicks(drawing.Id)
             Using boxes As New MessageBoxWatcher()
                 Assert.That(New MarkerLineModelChangeCmd().Execute(project.CommandData, "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
-                Dim form = System.Windows.Forms.Application.OpenForms.OfType(Of MarkerLineModelFrm)().Single()
+                Dim form = OpenFormsNow().OfType(Of MarkerLineModelFrm)().Single()
                 form.rbDashedLine.Checked = True
                 Assert.That(form.cbeDashedLine.Text, [Is].EqualTo("虚线6-9"))
                 Assert.That(form.tbDiatance.Text, [Is].EqualTo("5000"))

@@ -12,7 +12,7 @@ Imports NUnit.Framework
 Public Class RouteCurveTests
 
     Private Shared Function Frm(Of T As Form)() As T
-        Return System.Windows.Forms.Application.OpenForms.OfType(Of T)().Single()
+        Return OpenFormsNow().OfType(Of T)().Single()
     End Function
 
     ''' <summary>

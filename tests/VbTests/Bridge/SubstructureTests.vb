@@ -73,7 +73,7 @@ Public Class SubstructureTests
             {("典型桩系梁", "桩基间距", 0), ("典型桩系梁", "系梁高", 1.2)})
         Try
             Assert.That(New SubStructureClass().Execute(project.CommandData, "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
-            Dim form = System.Windows.Forms.Application.OpenForms.OfType(Of SubstructureForm)().Single()
+            Dim form = OpenFormsNow().OfType(Of SubstructureForm)().Single()
             Using New FileDialogDriver(xls)
                 form.importExcel.PerformClick()
             End Using

@@ -23,13 +23,13 @@ Namespace CADIntoLibTests
 
             ' the user cancels the frame
             RunPastTheCheck()
-            Assert.That(Application.OpenForms.OfType(Of CADIntoLibIxreVik.ConcreteWallTableFrm)(), [Is].Empty)
+            Assert.That(OpenFormsNow().OfType(Of CADIntoLibIxreVik.ConcreteWallTableFrm)(), [Is].Empty)
             Assert.That(CommandStart.Boxes(New CADIntoLibIxreVik.ConcreteWallTableCmd(), data), [Is].EqualTo({"没有检测到加密狗"}))
 
             ' the user frames the table
             data.Application.ActiveUIDocument.Selection.QueueBoxes(New XYZ(0, 0, 0), New XYZ(3000, 2000, 0) / 304.8)
             RunPastTheCheck()
-            Dim form = Application.OpenForms.OfType(Of CADIntoLibIxreVik.ConcreteWallTableFrm)().Single()
+            Dim form = OpenFormsNow().OfType(Of CADIntoLibIxreVik.ConcreteWallTableFrm)().Single()
             Assert.That(Math.Round(form.TableBox.Max.X * 304.8), [Is].EqualTo(3000))
             Assert.That(Math.Round(form.TableBox.Max.Y * 304.8), [Is].EqualTo(2000))
             Assert.That(CommandStart.Boxes(New CADIntoLibIxreVik.ConcreteWallTableCmd(), data), [Is].Empty)

@@ -118,7 +118,7 @@ Namespace CADIntoLibTests
                 Assert.That(footings, [Is].EqualTo({"J-1(2000x2000) 2000x2000 1000 (1000,1000)"}))
             End Using
             ' the check list that the two outlines left out open
-            For Each check In Application.OpenForms.OfType(Of CADIntoLibIxreVik.InspectForm)().ToList()
+            For Each check In OpenFormsNow().OfType(Of CADIntoLibIxreVik.InspectForm)().ToList()
                 check.Dispose()
             Next
         End Sub

@@ -52,7 +52,7 @@ Namespace CADIntoLibTests
                 form.Dispose()
                 ' the check list (InspectForm) that a run with failures opens
                 CheckListOpened = False
-                For Each f In Application.OpenForms.OfType(Of CADIntoLibIxreVik.InspectForm)().ToList()
+                For Each f In OpenFormsNow().OfType(Of CADIntoLibIxreVik.InspectForm)().ToList()
                     CheckListOpened = True
                     f.Close()
                 Next

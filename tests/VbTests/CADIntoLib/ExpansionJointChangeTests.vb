@@ -45,7 +45,7 @@ Namespace CADIntoLibTests
                 form.Init(New Collection From {drawing.Layer("JOINT")}, drawing.Layers)
                 form.Show()
                 Assert.That(form.ChangZD(), [Is].True)
-                Using preview = Application.OpenForms.OfType(Of CADIntoLibIxreVik.ExpansionJointPreviewFrm)().Single()
+                Using preview = OpenFormsNow().OfType(Of CADIntoLibIxreVik.ExpansionJointPreviewFrm)().Single()
                     ' the user picks the joint type of the layer's row in the preview's grid
                     For Each row As RebarChange.LayerDataClass In CType(Control(Of DevExpress.XtraGrid.GridControl)(preview, "GridControl1").DataSource, IEnumerable)
                         row.ExpansionJointName = "道路胀缝"
@@ -55,7 +55,7 @@ Namespace CADIntoLibTests
                 Assert.That(boxes.Texts, Has.Some.StartsWith(expected))
             End Using
             ' the check list the preview opens on what it could not place
-            For Each f In Application.OpenForms.OfType(Of CADIntoLibIxreVik.InspectForm)().ToList()
+            For Each f In OpenFormsNow().OfType(Of CADIntoLibIxreVik.InspectForm)().ToList()
                 f.Close()
             Next
             Return drawing.Elements(Of FamilyInstance)().Select(Function(j) drawing.Doc.GetElement(j.GetTypeId()).Name & " " &

@@ -53,7 +53,7 @@ Namespace CADIntoLibTests
                 End Using
             Finally
                 ' the check list the conversion opens on the beams it flags
-                For Each f In System.Windows.Forms.Application.OpenForms.OfType(Of CADIntoLibIxreVik.InspectForm)().ToList()
+                For Each f In OpenFormsNow().OfType(Of CADIntoLibIxreVik.InspectForm)().ToList()
                     f.Close()
                 Next
                 CType(form, System.Windows.Forms.Form).Dispose()

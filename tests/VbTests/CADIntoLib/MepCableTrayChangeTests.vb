@@ -22,7 +22,7 @@ Namespace CADIntoLibTests
                 form.Init(New Collection, New Collection From {drawing.Layer("E-QJ")}, drawing.Layers, New Collection)
                 form.Show()
                 form.ChangZD()
-                Dim preview = System.Windows.Forms.Application.OpenForms.OfType(Of CADIntoLibIxreVik.CableTrayChangPreviewFrm)().Single()
+                Dim preview = OpenFormsNow().OfType(Of CADIntoLibIxreVik.CableTrayChangPreviewFrm)().Single()
                 Using boxes As New MessageBoxWatcher()
                     CType(preview.Controls.Find("BtnChange", True)(0), System.Windows.Forms.Button).PerformClick()
                     Assert.That(boxes.Texts.Select(Function(s) s.Split(ChrW(13))(0)), [Is].EqualTo({"转化成功1个桥架实例"}))
@@ -33,7 +33,7 @@ Namespace CADIntoLibTests
                 Assert.That(Math.Round(line.Length * 304.8), [Is].EqualTo(6000))
                 Assert.That(Math.Round(tray.Width * 304.8), [Is].EqualTo(300))
             Finally
-                For Each f In System.Windows.Forms.Application.OpenForms.OfType(Of CADIntoLibIxreVik.CableTrayChangPreviewFrm)().ToList()
+                For Each f In OpenFormsNow().OfType(Of CADIntoLibIxreVik.CableTrayChangPreviewFrm)().ToList()
                     f.Dispose()
                 Next
                 form.Dispose()

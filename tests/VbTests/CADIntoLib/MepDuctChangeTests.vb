@@ -29,7 +29,7 @@ Namespace CADIntoLibTests
                 form.Init(New Collection From {drawing.Layer("M-DIM")}, New Collection From {drawing.Layer("M-DUCT")}, drawing.Layers, New Collection)
                 form.Show()
                 form.ChangZD()
-                Dim preview = System.Windows.Forms.Application.OpenForms.OfType(Of CADIntoLibIxreVik.DuctChangePreviewFrm)().Single()
+                Dim preview = OpenFormsNow().OfType(Of CADIntoLibIxreVik.DuctChangePreviewFrm)().Single()
                 ' the user keeps the system and duct types the rows show (Mono's combo cells don't give their shown
                 ' default as their value, so they are picked here as the user would)
                 For Each row As System.Windows.Forms.DataGridViewRow In CType(preview.Controls.Find("dgvChange", True)(0), System.Windows.Forms.DataGridView).Rows
@@ -45,7 +45,7 @@ Namespace CADIntoLibTests
                 Assert.That({Math.Round(line.GetEndPoint(0).Y * 304.8), Math.Round(line.GetEndPoint(1).Y * 304.8)}, [Is].EqualTo({315, 315}))
                 Assert.That({Math.Round(duct.Width * 304.8), Math.Round(duct.Height * 304.8)}, [Is].EqualTo({630, 320}))
             Finally
-                For Each f In System.Windows.Forms.Application.OpenForms.OfType(Of CADIntoLibIxreVik.DuctChangePreviewFrm)().ToList()
+                For Each f In OpenFormsNow().OfType(Of CADIntoLibIxreVik.DuctChangePreviewFrm)().ToList()
                     f.Dispose()
                 Next
                 form.Dispose()

@@ -26,7 +26,7 @@ Namespace CADIntoLibTests
                 form.Init(New Collection From {drawing.Layer("WS-DIM")}, New Collection From {drawing.Layer("WS-PIPE")}, drawing.Layers, New Collection)
                 form.Show()
                 form.ChangZD()
-                Dim preview = System.Windows.Forms.Application.OpenForms.OfType(Of CADIntoLibIxreVik.PipePreviewFrm)().Single()
+                Dim preview = OpenFormsNow().OfType(Of CADIntoLibIxreVik.PipePreviewFrm)().Single()
                 Using boxes As New MessageBoxWatcher()
                     CType(preview.Controls.Find("BtnChange", True)(0), System.Windows.Forms.Button).PerformClick()
                     Assert.That(boxes.Texts.Select(Function(s) s.Split(ChrW(13))(0)), [Is].EqualTo({"转化成功3个管道实例"}))
@@ -40,7 +40,7 @@ Namespace CADIntoLibTests
                 Assert.That(pipes.Take(2).All(Function(p) p.ConnectorManager.Connectors.Cast(Of Connector)().Count(Function(c) c.IsConnected) = 1), [Is].True)
                 Assert.That(pipes(2).ConnectorManager.Connectors.Cast(Of Connector)().Any(Function(c) c.IsConnected), [Is].False)
             Finally
-                For Each f In System.Windows.Forms.Application.OpenForms.OfType(Of CADIntoLibIxreVik.PipePreviewFrm)().ToList()
+                For Each f In OpenFormsNow().OfType(Of CADIntoLibIxreVik.PipePreviewFrm)().ToList()
                     f.Dispose()
                 Next
                 form.Dispose()
@@ -64,7 +64,7 @@ Namespace CADIntoLibTests
                 form.Init(New Collection From {drawing.Layer("WS-DIM")}, New Collection From {drawing.Layer("WS-PIPE")}, drawing.Layers, New Collection)
                 form.Show()
                 form.ChangZD()
-                Dim preview = System.Windows.Forms.Application.OpenForms.OfType(Of CADIntoLibIxreVik.PipePreviewFrm)().Single()
+                Dim preview = OpenFormsNow().OfType(Of CADIntoLibIxreVik.PipePreviewFrm)().Single()
                 Using boxes As New MessageBoxWatcher()
                     CType(preview.Controls.Find("BtnChange", True)(0), System.Windows.Forms.Button).PerformClick()
                 End Using
@@ -77,7 +77,7 @@ Namespace CADIntoLibTests
                 Assert.That(fittings.Count, [Is].EqualTo(1))
                 Assert.That(fittings(0).MEPModel.ConnectorManager.Connectors.Cast(Of Connector)().Count(Function(c) c.IsConnected), [Is].EqualTo(3))
             Finally
-                For Each f In System.Windows.Forms.Application.OpenForms.OfType(Of CADIntoLibIxreVik.PipePreviewFrm)().ToList()
+                For Each f In OpenFormsNow().OfType(Of CADIntoLibIxreVik.PipePreviewFrm)().ToList()
                     f.Dispose()
                 Next
                 form.Dispose()

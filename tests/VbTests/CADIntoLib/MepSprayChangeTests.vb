@@ -31,7 +31,7 @@ Namespace CADIntoLibTests
 
         Private Shared Function Convert(drawing As MepDrawing, form As CADIntoLibIxreVik.SprayChangeFrm) As List(Of String)
             form.ChangZD()
-            Dim preview = System.Windows.Forms.Application.OpenForms.OfType(Of CADIntoLibIxreVik.SprayPreviewFrm)().Single()
+            Dim preview = OpenFormsNow().OfType(Of CADIntoLibIxreVik.SprayPreviewFrm)().Single()
             Using boxes As New MessageBoxWatcher()
                 CType(preview.Controls.Find("BtnChange", True)(0), System.Windows.Forms.Button).PerformClick()
                 Return boxes.Texts.Select(Function(s) s.Split(ChrW(13))(0)).ToList()
@@ -39,7 +39,7 @@ Namespace CADIntoLibTests
         End Function
 
         Private Shared Sub Close(form As CADIntoLibIxreVik.SprayChangeFrm)
-            For Each f In System.Windows.Forms.Application.OpenForms.OfType(Of CADIntoLibIxreVik.SprayPreviewFrm)().ToList()
+            For Each f In OpenFormsNow().OfType(Of CADIntoLibIxreVik.SprayPreviewFrm)().ToList()
                 f.Dispose()
             Next
             form.Dispose()

@@ -27,7 +27,7 @@ Namespace CADIntoLibTests
                 form.Init(New Collection From {drawing.Layer("WS-LABEL")}, New Collection From {drawing.Layer("WS-RISER")}, drawing.Layers, New Collection)
                 form.Show()
                 form.ChangZD()
-                Dim preview = System.Windows.Forms.Application.OpenForms.OfType(Of CADIntoLibIxreVik.VerticalPipePreviewFrm)().Single()
+                Dim preview = OpenFormsNow().OfType(Of CADIntoLibIxreVik.VerticalPipePreviewFrm)().Single()
                 Using boxes As New MessageBoxWatcher()
                     CType(preview.Controls.Find("BtnChange", True)(0), System.Windows.Forms.Button).PerformClick()
                     Assert.That(boxes.Texts.Select(Function(s) s.Split(ChrW(13))(0)), [Is].EqualTo({"转化成功2个管道实例"}))
@@ -40,7 +40,7 @@ Namespace CADIntoLibTests
                 Assert.That(risers.Select(Function(p) Math.Round(p.Diameter * 304.8)), [Is].EqualTo({150, 100}))
                 Assert.That(risers(0).LookupParameter("管道编号").AsString(), [Is].EqualTo("JL-1"))
             Finally
-                For Each f In System.Windows.Forms.Application.OpenForms.OfType(Of CADIntoLibIxreVik.VerticalPipePreviewFrm)().ToList()
+                For Each f In OpenFormsNow().OfType(Of CADIntoLibIxreVik.VerticalPipePreviewFrm)().ToList()
                     f.Dispose()
                 Next
                 form.Dispose()

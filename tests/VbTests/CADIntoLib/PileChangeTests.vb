@@ -149,7 +149,7 @@ Namespace CADIntoLibTests
         ''' <summary>The check list (InspectForm) that a run with failures opens beside the form.</summary>
         <TearDown>
         Public Sub CloseCheckList()
-            For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Name = "InspectForm").ToList()
+            For Each f In OpenFormsNow().Where(Function(x) x.Name = "InspectForm").ToList()
                 f.Dispose()
             Next
         End Sub

@@ -79,7 +79,7 @@ Namespace CADIntoLibTests
                 ' of the room tag family the add-in ships (RFA\2019\房间转化标记-橄榄绿-2.5-黑体.rfa)
                 Assert.That(tags.All(Function(g) CType(doc.GetElement(g.GetTypeId()), FamilySymbol).Family.Name = "房间转化标记-橄榄绿-2.5-黑体"), [Is].True)
             Finally
-                For Each f As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().Where(Function(x) TypeOf x Is CADIntoLibIxreVik.RoomConfirmation).ToList()
+                For Each f As System.Windows.Forms.Form In OpenFormsNow().Where(Function(x) TypeOf x Is CADIntoLibIxreVik.RoomConfirmation).ToList()
                     f.Dispose()
                 Next
                 form.Dispose()

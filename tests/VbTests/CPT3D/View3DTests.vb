@@ -114,7 +114,7 @@ Namespace CPT3DTests
             Dim t As New Timer With {.Interval = 50}
             AddHandler t.Tick,
                 Sub()
-                    Dim dlg As Form = Application.OpenForms.OfType(Of CPT3D.ViewComponent)().FirstOrDefault(Function(f) f.Visible)
+                    Dim dlg As Form = OpenFormsNow().OfType(Of CPT3D.ViewComponent)().FirstOrDefault(Function(f) f.Visible)
                     If dlg Is Nothing Then Return
                     t.Stop()
                     Dim tree As TreeView = CType(dlg.Controls.Find("TreeViewCom", True).Single(), TreeView)

@@ -34,7 +34,7 @@ Public Class CardShowHideTests
     Private Sub Run()
         Dim data As New ExternalCommandData(New UIApplication(New Application("2019")))
         Assert.That(New ComPropertyLib.CardShowHideCmd().Execute(data, "", Nothing), [Is].EqualTo(Result.Succeeded))
-        _form = Windows.Forms.Application.OpenForms.OfType(Of ComPropertyLib.CardShoeHideForm)().Single()
+        _form = OpenFormsNow().OfType(Of ComPropertyLib.CardShoeHideForm)().Single()
     End Sub
 
     Private ReadOnly Property List As CheckedListBox

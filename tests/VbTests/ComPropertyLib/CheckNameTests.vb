@@ -38,7 +38,7 @@ Public Class CheckNameTests
 
     <TearDown>
     Public Sub CloseAll()
-        For Each f In Windows.Forms.Application.OpenForms.OfType(Of ComPropertyLib.CheckClassNameFrm)().ToList()
+        For Each f In OpenFormsNow().OfType(Of ComPropertyLib.CheckClassNameFrm)().ToList()
             f.Close()
         Next
         For Each f In _written
@@ -69,7 +69,7 @@ Public Class CheckNameTests
         End Using
         ' the temporary 3D view is gone again
         Assert.That(New FilteredElementCollector(_doc).OfClass(GetType(View3D)).Count(), [Is].EqualTo(views))
-        Return Windows.Forms.Application.OpenForms.OfType(Of ComPropertyLib.CheckClassNameFrm)().Single()
+        Return OpenFormsNow().OfType(Of ComPropertyLib.CheckClassNameFrm)().Single()
     End Function
 
     <Test>

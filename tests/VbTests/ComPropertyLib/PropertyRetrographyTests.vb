@@ -84,7 +84,7 @@ Public Class PropertyRetrographyTests
             Using boxes As New MessageBoxWatcher()
                 Assert.That(New ComPropertyLib.PropertyRetrographyCmd().Execute(_data, "", Nothing), [Is].EqualTo(Result.Succeeded))
                 Assert.That(boxes.Texts, [Is].Empty)
-                _form = Windows.Forms.Application.OpenForms.OfType(Of ComPropertyLib.PropertyRetrographyFrm)().Single()
+                _form = OpenFormsNow().OfType(Of ComPropertyLib.PropertyRetrographyFrm)().Single()
                 DirectCast(_form.Controls.Find("btnImport", True).Single(), Windows.Forms.Button).PerformClick()
                 Assert.That(dialogs.Shown, [Is].EqualTo({"OpenFileDialog"}))
                 Return boxes.Texts

@@ -166,7 +166,7 @@ Public Class ApplyBillRuleTests
         SelectBills("现浇混凝土柱", "现浇混凝土板")
         Configure(0, "混凝土", "矩形柱", "体积", "柱体积")
         _frm.btnCheckConfigure.PerformClick()
-        Dim check = Application.OpenForms.OfType(Of CheckBillRulefrm)().Single()
+        Dim check = OpenFormsNow().OfType(Of CheckBillRulefrm)().Single()
         Try
             Assert.That(check.lisCheckRuleData.Select(Function(c) c.qd_name & ":" & c.message), [Is].EqualTo({
                 "矩形柱:未设置规则;" & vbCrLf,

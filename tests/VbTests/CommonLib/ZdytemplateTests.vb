@@ -26,7 +26,7 @@ Public Class ZdytemplateTests
 
     <TearDown>
     Public Sub Close()
-        For Each f In Application.OpenForms.OfType(Of BillNavigateFrm)().ToList()
+        For Each f In OpenFormsNow().OfType(Of BillNavigateFrm)().ToList()
             f.Close()
         Next
         _frm.Close()
@@ -48,7 +48,7 @@ Public Class ZdytemplateTests
         Assert.That({rule.Name, CStr(rule.Pid)}, [Is].EqualTo({"规则1", "11"}))
 
         _frm.btnAddQd.PerformClick()
-        Dim nav = Application.OpenForms.OfType(Of BillNavigateFrm)().Single()
+        Dim nav = OpenFormsNow().OfType(Of BillNavigateFrm)().Single()
         Dim chapter As TreeNode = nav.tvwStandardList_QD.Nodes(0).Nodes(1)
         chapter.Expand()
         nav.tvwStandardList_QD.SelectedNode = chapter.Nodes(0)

@@ -17,7 +17,7 @@ Namespace ComponentLibTests
                 p.Reckon.SetComponentMode(ComponentType.DrawGirder)
                 Assert.That({p.Proper.ComboType.Text, p.Proper.ComboClass.Text}, [Is].EqualTo({"梁", "框架梁"}))
                 ' the placing window offers 居中 (centred on the clicks) and the top height 随属性 (from the properties)
-                Dim placing As GirderAttribute = Application.OpenForms.OfType(Of GirderAttribute)().Single()
+                Dim placing As GirderAttribute = OpenFormsNow().OfType(Of GirderAttribute)().Single()
                 Assert.That({placing.ComboLeftWidth.Text, placing.ComboDBG.Text}, [Is].EqualTo({"居中", "随属性"}))
 
                 Click(p.Reckon, New PointDouble(1000, 2000))

@@ -87,7 +87,7 @@ Namespace ComponentLibTests
 
                 ' 转化轴网: pick the sign layer and the line layer by a click on one of their objects each (a bubble's leader, an axis line), then convert
                 p.Reckon.SetComponentMode(ComponentType.AxisChangle)
-                Dim convert As AxisFrom = Application.OpenForms.OfType(Of AxisFrom)().Single()
+                Dim convert As AxisFrom = OpenFormsNow().OfType(Of AxisFrom)().Single()
                 convert.BtnGetZF.PerformClick()
                 Click(p.Cad, New PointDouble(1000, 800))
                 RightClick(p.Cad)

@@ -165,7 +165,7 @@ Namespace ComponentLibTests
             Dim timer As New Timer With {.Interval = 50}
             AddHandler timer.Tick,
                 Sub()
-                    Dim dlg As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible)
+                    Dim dlg As T = OpenFormsNow().OfType(Of T)().FirstOrDefault(Function(f) f.Visible)
                     If dlg Is Nothing Then Return
                     timer.Stop()
                     reply(dlg)

@@ -30,7 +30,7 @@ Namespace ComponentLibTests
                 Assert.That(p.Objects(300301), [Is].Empty)
                 Assert.That(p.Rows("select pid from lay_cpt_property").Count, [Is].EqualTo(0))
                 ' the tool is left (its placing window closes): further clicks lay nothing
-                Assert.That(Application.OpenForms.OfType(Of GirderAttribute)().Any(Function(f) f.Visible), [Is].False)
+                Assert.That(OpenFormsNow().OfType(Of GirderAttribute)().Any(Function(f) f.Visible), [Is].False)
                 Click(p.Reckon, New PointDouble(0, 0))
                 Click(p.Reckon, New PointDouble(0, 4000))
                 RightClick(p.Cad)
@@ -42,7 +42,7 @@ Namespace ComponentLibTests
         Public Sub AnAxisConversionNeedsTheLayerOfTheAxisLines()
             Using p As New ComponentProject("轴网"), watcher As New MessageBoxWatcher()
                 p.Reckon.SetComponentMode(ComponentType.AxisChangle)
-                Dim convert As AxisFrom = Application.OpenForms.OfType(Of AxisFrom)().Single()
+                Dim convert As AxisFrom = OpenFormsNow().OfType(Of AxisFrom)().Single()
                 convert.BtnChange.PerformClick()
                 Assert.That(watcher.Texts, [Is].EqualTo({"轴线图层没提取"}))
                 Assert.That(p.Rows("select id from prj_axes").Count, [Is].EqualTo(0))

@@ -27,6 +27,6 @@ Public Class ComponentProperCommandTests
                                End Using
                            End Sub)
         ' the two modeless windows (the others are modal and would have held the test up)
-        Assert.That(Application.OpenForms.Cast(Of Form)().Where(Function(f) TypeOf f Is CommonLib.ApplyBillRuleFrm OrElse TypeOf f Is CommonLib.ZdytemplateFrm), [Is].Empty)
+        Assert.That(OpenFormsNow().Where(Function(f) TypeOf f Is CommonLib.ApplyBillRuleFrm OrElse TypeOf f Is CommonLib.ZdytemplateFrm), [Is].Empty)
     End Sub
 End Class

@@ -42,14 +42,14 @@ Public Class PropertyTests
             SqlDbOperating.SqlPublicModule.g_db = project.Db
             Try
                 Assert.That(New BillRuleSetClass().ShowBillRuleForm(data), [Is].EqualTo(Result.Succeeded))
-                Dim frm = Application.OpenForms.OfType(Of ApplyBillRuleFrm)().Single()
+                Dim frm = OpenFormsNow().OfType(Of ApplyBillRuleFrm)().Single()
                 Assert.That(frm.allTextProperty, [Is].EqualTo("*%截面尺寸*%混凝土强度等级"))
                 Assert.That(frm.g_db, [Is].SameAs(project.Db))
                 Assert.That(frm.IsAz, [Is].False)
 
                 ' while it is open, the command opens no second one
                 Call New BillRuleSetClass().ShowBillRuleForm(data)
-                Assert.That(Application.OpenForms.OfType(Of ApplyBillRuleFrm)().Count(), [Is].EqualTo(1))
+                Assert.That(OpenFormsNow().OfType(Of ApplyBillRuleFrm)().Count(), [Is].EqualTo(1))
 
                 Using New MessageBoxWatcher()
                     Using New ModalFormDriver(Of TipMessageFrm)(Sub(f) f.btnApply.PerformClick())
@@ -70,7 +70,7 @@ Public Class PropertyTests
             SqlDbOperating.SqlPublicModule.g_db = project.Db
             Try
                 Assert.That(New TemplateClass().ShowTemplateForm(data), [Is].EqualTo(Result.Succeeded))
-                Dim frm = Application.OpenForms.OfType(Of ZdytemplateFrm)().Single()
+                Dim frm = OpenFormsNow().OfType(Of ZdytemplateFrm)().Single()
                 Assert.That(frm.allTextProperty, [Is].EqualTo("*%超高*%系数"))
                 Assert.That(frm.g_db, [Is].SameAs(project.Db))
                 frm.Close()

@@ -43,7 +43,7 @@ Namespace ComponentProper075Tests
             Dim timer As New Timer With {.Interval = 50}
             AddHandler timer.Tick,
                 Sub()
-                    Dim dlg As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible)
+                    Dim dlg As T = OpenFormsNow().OfType(Of T)().FirstOrDefault(Function(f) f.Visible)
                     If dlg Is Nothing Then Return
                     If New StackTrace().GetFrames().Any(Function(fr) fr.GetMethod().Name = "OnLoad") Then Return
                     timer.Stop()

@@ -92,7 +92,7 @@ Namespace ComponentProper075Tests
                     Assert.That(ProperForm.ZDYPaperID, [Is].EqualTo(paper))
                     Assert.That({ProperForm.ZDYClassType, ProperForm.ZDYClassName}, [Is].EqualTo({"柱", "框架柱"}))
                     Assert.That(DeFinedAreaClass.defindType, [Is].EqualTo(1))
-                    Assert.That(Application.OpenForms.OfType(Of ProperForm)(), [Is].Empty)
+                    Assert.That(OpenFormsNow().OfType(Of ProperForm)(), [Is].Empty)
                     ' nothing of the component changes until the section is drawn
                     Assert.That(CInt(p.Rows("select graphytype from pub_cpt_item where id=31")(0)(0)), [Is].EqualTo(1))
                 Finally

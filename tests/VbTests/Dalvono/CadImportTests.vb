@@ -61,7 +61,7 @@ Namespace DalvonoTests
                 ' on a project made through 新建工程, 导入CAD文件: open the file, then put it in with its centre (3000, 2000)
                 ' at (10000, 10000) of the drawing
                 p.Main.导入CAD文件ToolStripMenuItem.PerformClick()
-                Dim import As InForm = Application.OpenForms.OfType(Of InForm)().Single()
+                Dim import As InForm = OpenFormsNow().OfType(Of InForm)().Single()
                 Assert.That(import.Owner, [Is].SameAs(p.Main))
                 import.srcCad.Lock()
                 import.BtnOpen.PerformClick()
@@ -78,7 +78,7 @@ Namespace DalvonoTests
 
                 ' 转化轴网: the labels' layer and the lines' layer picked by a click on one object each (a bubble's leader, an axis line), then 转化
                 p.Main.转化轴网ToolStripMenuItem.PerformClick()
-                Dim convert As AxisFrom = Application.OpenForms.OfType(Of AxisFrom)().Single()
+                Dim convert As AxisFrom = OpenFormsNow().OfType(Of AxisFrom)().Single()
                 convert.BtnGetZF.PerformClick()
                 Click(p.Cad, New PointDouble(7000, 6800))
                 RightClick(p.Cad)

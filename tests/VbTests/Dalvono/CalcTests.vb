@@ -39,7 +39,7 @@ Namespace DalvonoTests
                 p.Main.单构件查量ToolStripMenuItem.PerformClick()
                 Click(p.Cad, New PointDouble(5300, 5000))
                 Assert.That(watcher.Texts, [Is].EqualTo({CPTCalc.Calc.NotInTree, CPTCalc.Calc.NotInTree}))
-                Dim window = Application.OpenForms.OfType(Of ComponentLib.SingleCPTResultForm)().Single()
+                Dim window = OpenFormsNow().OfType(Of ComponentLib.SingleCPTResultForm)().Single()
                 Assert.That(window.grdJG.Rows.Cast(Of DataGridViewRow)().Count(Function(r) Not r.IsNewRow), [Is].EqualTo(0))
                 window.Close()
 

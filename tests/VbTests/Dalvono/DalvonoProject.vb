@@ -190,7 +190,7 @@ Namespace DalvonoTests
             Dim timer As New Timer With {.Interval = 50}
             AddHandler timer.Tick,
                 Sub()
-                    Dim dlg As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible AndAlso f.IsHandleCreated)
+                    Dim dlg As T = OpenFormsNow().OfType(Of T)().FirstOrDefault(Function(f) f.Visible AndAlso f.IsHandleCreated)
                     If dlg Is Nothing Then Return
                     timer.Stop()
                     ' posted, so the reply runs inside the dialog's own modal loop (its Load may pump messages first)

@@ -34,7 +34,7 @@ Namespace DalvonoTests
                 ' and floor boxes, MainForm as owner
                 p.Invoke("SetNoneState")
                 Call New report.DllAddClass().LoadReport(p.Db, DALVONO.PubProc.sysData, p.Cad, p.Main.ComboPaperType, p.Main.combofloor, p.Main)
-                Dim window = Application.OpenForms.OfType(Of report.ChaKanForm)().Single()
+                Dim window = OpenFormsNow().OfType(Of report.ChaKanForm)().Single()
                 Try
                     Assert.That(window.Owner, [Is].SameAs(p.Main))
                     window.TabZong.SelectedIndex = 3   ' 工程量

@@ -63,7 +63,7 @@ Public Class DorsaToS6ClearHeightTests
             CType(frm.Controls.Find("txtClearHeight", True).Single(), TextBox).Text = required
             CType(frm.Controls.Find("btnAnalysis", True).Single(), Button).PerformClick()
             Application.DoEvents()
-            For Each reportForm In Application.OpenForms.OfType(Of DorsaTo.EntityHeightSettingForm)().ToList()
+            For Each reportForm In OpenFormsNow().OfType(Of DorsaTo.EntityHeightSettingForm)().ToList()
                 reportForm.Close()
             Next
         End Using

@@ -99,7 +99,7 @@ Public Class DorsaToToolsTests
         Dim texts As List(Of String) = Nothing
         Using box As New MessageBoxWatcher()
             Assert.That(New DorsaTo.PipeCreateTaCmd().Execute(New ExternalCommandData(ui), "", Nothing), [Is].EqualTo(Result.Succeeded))
-            Dim frm = Application.OpenForms.OfType(Of GarsaFen.PipeTagCreateFrm)().Single()
+            Dim frm = OpenFormsNow().OfType(Of GarsaFen.PipeTagCreateFrm)().Single()
             Application.DoEvents()
             ' 管道 tab with no field ticked: 框选标注 asks for one and tags nothing
             For Each cb In {frm.cb_PipeSysType, frm.cb_PipeSize, frm.cb_PipeLevel, frm.cb_VerPipeSize, frm.cb_VerPipeSysType}

@@ -23,7 +23,7 @@ Public Class DorsaToWiringTests
     Friend Shared Sub RunModeless(Of T As Form)(cmd As IExternalCommand, data As ExternalCommandData, act As Action(Of T))
         Using box As New MessageBoxWatcher()
             Assert.That(cmd.Execute(data, "", Nothing), [Is].EqualTo(Result.Succeeded))
-            Dim frm As T = Application.OpenForms.OfType(Of T)().FirstOrDefault()
+            Dim frm As T = OpenFormsNow().OfType(Of T)().FirstOrDefault()
             Assert.That(frm, [Is].Not.Null, "the window did not open")
             Application.DoEvents()
             act(frm)

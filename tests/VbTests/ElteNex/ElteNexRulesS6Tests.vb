@@ -32,7 +32,7 @@ Public Class ElteNexRulesS6Tests
         Dim host = ElteNexWindows.HostWindow()
         Try
             Assert.That(New ElteNex.CptRules().Execute(data, "", Nothing), [Is].EqualTo(Result.Succeeded))
-            Dim frm = Application.OpenForms.OfType(Of ElteNex.CompuationRulesFrm)().Single()
+            Dim frm = OpenFormsNow().OfType(Of ElteNex.CompuationRulesFrm)().Single()
             Application.DoEvents()
             ' 项目输出 tab of the bill panel: the component is selected, 添加 gives it a numbered output
             Dim tabs = frm.BillRules.Controls.Find("tabRulseParameter", True).OfType(Of TabControl)().First()
@@ -77,7 +77,7 @@ Public Class ElteNexRulesS6Tests
         Dim host = ElteNexWindows.HostWindow()
         Try
             Assert.That(New ElteNex.CptRules().Execute(data, "", Nothing), [Is].EqualTo(Result.Succeeded))
-            Dim frm = Application.OpenForms.OfType(Of ElteNex.CompuationRulesFrm)().Single()
+            Dim frm = OpenFormsNow().OfType(Of ElteNex.CompuationRulesFrm)().Single()
             Application.DoEvents()
             ' 加三通 is taken in, then 恢复默认 puts back the default rule
             Dim lists = frm.BillRules.Controls.Find("dmsListBox", True).OfType(Of ElteNex.DoubleMoveSelectionListbox)().First().Controls.OfType(Of ListBox)().ToList()

@@ -35,7 +35,7 @@ Public Class ElteNexShowHideTests
 
     <TearDown>
     Public Sub CloseTheWindow()
-        For Each f In Application.OpenForms.OfType(Of ElteNex.GJXYFrm)().ToList()
+        For Each f In OpenFormsNow().OfType(Of ElteNex.GJXYFrm)().ToList()
             f.Close()
         Next
         ElteNex.ExecuteShowHideHandler.ElemIdList.Clear()
@@ -59,7 +59,7 @@ Public Class ElteNexShowHideTests
 
         Using host = ElteNexWindows.HostWindow(), box As New MessageBoxWatcher()
             Assert.That(New ElteNex.CPTShowHideClass().Execute(data, "", Nothing), [Is].EqualTo(Result.Succeeded))
-            Dim frm = Application.OpenForms.OfType(Of ElteNex.GJXYFrm)().Single()
+            Dim frm = OpenFormsNow().OfType(Of ElteNex.GJXYFrm)().Single()
             Dim tree = CType(frm.Controls.Find("treeCPT", True).Single(), DevExpress.XtraTreeList.TreeList)
             Dim all = tree.Nodes(0)
             Assert.That(all.Nodes.Cast(Of DevExpress.XtraTreeList.Nodes.TreeListNode)().Select(Function(n) CStr(n.GetValue("NAME"))), Has.Member("给排水"))

@@ -36,7 +36,7 @@ Public Class ElteNexSystemTests
         Dim circuit As PlumbingProjectSystem
         Using host = ElteNexWindows.HostWindow(), box As New MessageBoxWatcher()
             Assert.That(New ElteNex.SpecialtySystemOperation().Execute(data, "", Nothing), [Is].EqualTo(Result.Succeeded))
-            Dim frm = Application.OpenForms.OfType(Of ElteNex.SpecialtySystemOperationFrm)().Single()
+            Dim frm = OpenFormsNow().OfType(Of ElteNex.SpecialtySystemOperationFrm)().Single()
             Dim tabs = Named(Of TabControl)(frm, "tagContSet")
             tabs.SelectedTab = Named(Of TabPage)(frm, "tabPagPlumbing")
             Dim plum = Find(Of ElteNex.PlumbingSystemEdit)(tabs.SelectedTab)
@@ -125,7 +125,7 @@ Public Class ElteNexSystemTests
 
         Using host = ElteNexWindows.HostWindow(), box As New MessageBoxWatcher()
             Assert.That(New ElteNex.SpecialtySystemClear().Execute(data, "", Nothing), [Is].EqualTo(Result.Succeeded))
-            Dim frm = Application.OpenForms.OfType(Of ElteNex.SpecialtySystemClearFrm)().Single()
+            Dim frm = OpenFormsNow().OfType(Of ElteNex.SpecialtySystemClearFrm)().Single()
             frm.tcSystemLoop.SelectedIndex = 1
             frm.tvPlumbing.RefreshSystemView()
             frm.tvPlumbing.ActiveSystem = circuit

@@ -57,7 +57,7 @@ Public Class ChangeElemTypeCommandTests
             Assert.That(command.Execute(data, "", Nothing), [Is].EqualTo(Result.Succeeded))
             Assert.That(boxes.Texts, [Is].Empty)
         End Using
-        Dim form = Application.OpenForms.OfType(Of ChangeElemTypeFrm)().Single()
+        Dim form = OpenFormsNow().OfType(Of ChangeElemTypeFrm)().Single()
         Try
             form.ComboBox1.SelectedItem = group
             form.ComboBox2.SelectedItem = className

@@ -23,7 +23,7 @@ Public Class UpdateTypeNameTests
         ui.ActiveUIDocument.Selection.SetElementIds({New ElementId(5)})
 
         Assert.That(New UpdateTypeName().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
-        Dim form = Application.OpenForms.OfType(Of ChangeE)().Single()
+        Dim form = OpenFormsNow().OfType(Of ChangeE)().Single()
         Try
             Assert.That(form.GridView1.RowCount, [Is].EqualTo(1))
             Assert.That(form.GridView1.GetDataRow(0)("ElemName").ToString(), [Is].EqualTo("200"))

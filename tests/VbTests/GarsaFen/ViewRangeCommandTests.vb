@@ -35,7 +35,7 @@ Public Class ViewRangeCommandTests
             Assert.That(New ViewRangeClass().Execute(data, "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
             Assert.That(boxes.Texts, [Is].Empty)
         End Using
-        Dim form = Application.OpenForms.OfType(Of ViewRangeForm)().Single()
+        Dim form = OpenFormsNow().OfType(Of ViewRangeForm)().Single()
         Try
             Dim plan = doc.GetElement(New ElementId(22))
             Assert.That({"门窗范围", "梁板范围", "基础范围"}.Select(Function(p) RevitDBOClass.GetPropertyValue(plan, p, doc)),

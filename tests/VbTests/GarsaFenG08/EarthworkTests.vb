@@ -49,7 +49,7 @@ Public Class EarthworkTests
     ''' <summary>Runs the command and its window's 自动布置 with the window's settings (the dig level in m as given).</summary>
     Private Shared Sub Dig(command As IExternalCommand, Optional digLevel As String = "0")
         Assert.That(command.Execute(New ExternalCommandData(UIApplication.Session), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
-        Dim form = Windows.Forms.Application.OpenForms.OfType(Of BaseTFForm)().Single()
+        Dim form = OpenFormsNow().OfType(Of BaseTFForm)().Single()
         form.ComboBox5.Text = digLevel
         Try
             Using boxes As New MessageBoxWatcher()
@@ -98,7 +98,7 @@ Public Class EarthworkTests
         Dig(New BaseTF(), "-1")
         Assert.That(New FilteredElementCollector(doc).OfClass(GetType(FamilyInstance)).ToElementIds().Select(Function(i) i.IntegerValue), [Is].EqualTo({11}))
         ' the footing's bottom (-0.6 m) lies above the dig level: listed in the misplacement window
-        Dim listed = Windows.Forms.Application.OpenForms.OfType(Of ComponentFunctionLib.MisplacementForm)().Single()
+        Dim listed = OpenFormsNow().OfType(Of ComponentFunctionLib.MisplacementForm)().Single()
         Try
             Assert.That(listed.TreeView1.Nodes.Cast(Of Windows.Forms.TreeNode)().Select(Function(n) n.Text), [Is].EqualTo({"坑槽土方开挖底面高于开挖面"}))
         Finally

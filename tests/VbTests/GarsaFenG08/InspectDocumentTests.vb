@@ -54,10 +54,10 @@ Public Class InspectDocumentTests
                 Assert.That(New InspectDocumentClass().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
                 If driver.Failure IsNot Nothing Then Throw driver.Failure
                 Assert.That(driver.Seen)
-                Dim overlaps = Application.OpenForms.OfType(Of CheckOverForm)().Single()
+                Dim overlaps = OpenFormsNow().OfType(Of CheckOverForm)().Single()
                 found = CType(overlaps.Controls.Find("GridControl1", True).Single(), DevExpress.XtraGrid.GridControl).DataSource
             Finally
-                For Each f In Application.OpenForms.OfType(Of CheckOverForm)().ToList()
+                For Each f In OpenFormsNow().OfType(Of CheckOverForm)().ToList()
                     f.Close()
                 Next
             End Try

@@ -14,7 +14,7 @@ Imports VbTests.RevitModels
 Public Class PickFaceFinishTests
     <TearDown>
     Public Sub CloseWindows()
-        For Each f In Application.OpenForms.OfType(Of DecorateXM)().ToList()
+        For Each f In OpenFormsNow().OfType(Of DecorateXM)().ToList()
             f.Close()
         Next
         FuncIxreVik.PubModule.m_Handler.m_Form = Nothing

@@ -24,7 +24,7 @@ Public Class SlabConnectionTests
 
     <TearDown>
     Public Sub CloseWindows()
-        For Each f In Application.OpenForms.OfType(Of SlabEdgeForm)().ToList()
+        For Each f In OpenFormsNow().OfType(Of SlabEdgeForm)().ToList()
             f.Close()
         Next
         FuncIxreVik.PubModule.m_Handler.m_Form = Nothing
@@ -78,7 +78,7 @@ Public Class SlabConnectionTests
         FuncIxreVik.PubModule.doc = doc
         ui.ActiveUIDocument.Selection.SetElementIds({New ElementId(10), New ElementId(11)})
         Assert.That(New FloorConnectionCommand().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
-        Dim frm = Application.OpenForms.OfType(Of SlabEdgeForm)().Single()
+        Dim frm = OpenFormsNow().OfType(Of SlabEdgeForm)().Single()
         Assert.That(frm.m_mode, [Is].EqualTo(ConnectionMode.BottomEqual))
         ' the user sets the joint's reach over the lower slab
         Find(Of TextBox)(frm, "txtBottomEqual").Text = "400"

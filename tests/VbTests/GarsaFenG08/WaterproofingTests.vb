@@ -40,7 +40,7 @@ Public Class WaterproofingTests
     Private Shared Sub LayOn(doc As Document, command As IExternalCommand)
         Dim ui As UIApplication = UIApplication.Session
         Assert.That(command.Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
-        Dim form = Windows.Forms.Application.OpenForms.OfType(Of BaseFSForm)().Single()
+        Dim form = OpenFormsNow().OfType(Of BaseFSForm)().Single()
         Try
             Using boxes As New MessageBoxWatcher(Windows.Forms.DialogResult.No)
                 form.BtnAdd.PerformClick()

@@ -34,7 +34,7 @@ Public Class CADShowHideTests
         Using boxes As New MessageBoxWatcher()
             Try
                 Assert.That(New CADShowHide().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
-                form = Windows.Forms.Application.OpenForms.OfType(Of CADListForm)().Single()
+                form = OpenFormsNow().OfType(Of CADListForm)().Single()
                 Dim tree = CType(form.Controls.Find("TreeView1", True).Single(), Windows.Forms.TreeView)
                 Assert.That(tree.Nodes.Cast(Of Windows.Forms.TreeNode)().Select(Function(n) n.Text & ":" & String.Join(",", n.Nodes.Cast(Of Windows.Forms.TreeNode)().Select(Function(c) c.Name))),
                             [Is].EqualTo({"F1:" & importId.ToString()}))

@@ -35,7 +35,7 @@ Public Class ElemShowHideTests
             Assert.That(New ElemShowHide().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
             Assert.That(boxes.Texts, [Is].Empty)
         End Using
-        Dim form = Application.OpenForms.OfType(Of ElemListForm)().Single()
+        Dim form = OpenFormsNow().OfType(Of ElemListForm)().Single()
         Try
             Dim walls = form.TreeView1.Nodes(0).Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "墙")
             Assert.That(walls.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text), [Is].EquivalentTo({"200", "300"}))

@@ -17,13 +17,13 @@ Public Class ProblemReportTests
         Using boxes As New MessageBoxWatcher()
             Assert.That(New UserProbClass().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
             Assert.That(boxes.Texts, [Is].Empty)
-            Dim form = Application.OpenForms.OfType(Of UserProbLib.Form1)().Single()
+            Dim form = OpenFormsNow().OfType(Of UserProbLib.Form1)().Single()
             Try
                 Assert.That(form.Visible And Not form.Modal, [Is].True)
                 form.btnSend.PerformClick()
                 Assert.That(boxes.Texts, [Is].EqualTo({"请填写您遇到的问题。"}))
                 form.btnClose.PerformClick()
-                Assert.That(Application.OpenForms.OfType(Of UserProbLib.Form1)(), [Is].Empty)
+                Assert.That(OpenFormsNow().OfType(Of UserProbLib.Form1)(), [Is].Empty)
             Finally
                 form.Dispose()
             End Try

@@ -44,7 +44,7 @@ Public Class RoomFinishWindowTests
         ui.ActiveUIDocument.ActiveView = CType(doc.GetElement(New ElementId(22)), View)
         Using boxes As New MessageBoxWatcher(DialogResult.No)
             Assert.That(New RoomAuto().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
-            Dim form = Application.OpenForms.OfType(Of AutoRoomForm)().Single()
+            Dim form = OpenFormsNow().OfType(Of AutoRoomForm)().Single()
             Try
                 Assert.That(form.TreeViewRoom.Nodes(0).Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text), [Is].EqualTo({"卧室"}))
                 ' the user selects 楼地面 under the room, double-clicks the type 地砖30, then 选择布置 and picks the room;

@@ -35,7 +35,7 @@ Public Class SelectElemsTests
         ui.ActiveUIDocument.ActiveView = CType(doc.GetElement(New ElementId(22)), View)
 
         Assert.That(New SelectElemsEx().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
-        Dim form = Application.OpenForms.OfType(Of SelectElemsForm)().Single()
+        Dim form = OpenFormsNow().OfType(Of SelectElemsForm)().Single()
         Try
             Using boxes As New MessageBoxWatcher()
                 ' by storey: F1 only
@@ -67,7 +67,7 @@ Public Class SelectElemsTests
             </Model>)
         Dim ui As New UIApplication(doc.Application)
         Assert.That(New SelectElemsExJZ().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
-        Dim form = Application.OpenForms.OfType(Of SelectElemsForm)().Single()
+        Dim form = OpenFormsNow().OfType(Of SelectElemsForm)().Single()
         Try
             Assert.That(form.ComboBox1.SelectedItem, [Is].EqualTo("族名称"))
         Finally

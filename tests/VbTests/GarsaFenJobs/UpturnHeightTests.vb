@@ -32,7 +32,7 @@ Public Class UpturnHeightTests
         ui.ActiveUIDocument.Selection.QueuePicks(New ElementId(5), New ElementId(6))
 
         Assert.That(New ChangeQjHigh().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
-        Dim form = Application.OpenForms.OfType(Of ChangeQJHighForm)().Single()
+        Dim form = OpenFormsNow().OfType(Of ChangeQJHighForm)().Single()
         Try
             Assert.That(form.RadioButton1.Checked, [Is].True)
             Using boxes As New MessageBoxWatcher()

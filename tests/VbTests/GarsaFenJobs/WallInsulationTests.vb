@@ -41,7 +41,7 @@ Public Class WallInsulationTests
         Using boxes As New MessageBoxWatcher()
             Try
                 Assert.That(New DecorateQBW().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
-                form = Windows.Forms.Application.OpenForms.OfType(Of BaoWenForm)().Single()
+                form = OpenFormsNow().OfType(Of BaoWenForm)().Single()
                 ' what 按楼层布置 hands the event once F1 is chosen: the type its first list shows, by storey
                 Assert.That(form.ComboBox1.Text, [Is].EqualTo("保温50"))
                 Decorate.m_TypeId_tqbw = CType(form.m_TypeIdColl_tq.Item(form.ComboBox1.Text), ElementId)

@@ -43,13 +43,13 @@ Public Class ColumnFaceFinishTests
             Using boxes As New MessageBoxWatcher()
                 Try
                     Assert.That(New DecorateZM().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
-                    Dim form = Windows.Forms.Application.OpenForms.OfType(Of DecorateForm)().Single()
+                    Dim form = OpenFormsNow().OfType(Of DecorateForm)().Single()
                     Assert.That(form.m_TypeIdColl.Contains("柱面20"), [Is].True)
                     ' 选柱布置, the column picked
                     ui.ActiveUIDocument.Selection.SetElementIds({New ElementId(11)})
                     form.Button2.PerformClick()
                 Finally
-                    For Each f In Windows.Forms.Application.OpenForms.OfType(Of DecorateForm)().ToList()
+                    For Each f In OpenFormsNow().OfType(Of DecorateForm)().ToList()
                         f.Close()
                     Next
                 End Try

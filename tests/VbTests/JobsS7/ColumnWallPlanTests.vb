@@ -14,7 +14,7 @@ Imports NUnit.Framework
 Public Class ColumnWallPlanTests
     <TearDown>
     Public Sub CloseWindows()
-        For Each f In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().ToList()
+        For Each f In OpenFormsNow()
             f.Close()
         Next
     End Sub

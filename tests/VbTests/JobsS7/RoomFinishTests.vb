@@ -140,15 +140,15 @@ Public Class RoomFinishTests
         Using boxes As New MessageBoxWatcher()
             Try
                 Assert.That(New DecorateDTJB().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
-                Dim form = Windows.Forms.Application.OpenForms.OfType(Of DecorateForm)().Single()
+                Dim form = OpenFormsNow().OfType(Of DecorateForm)().Single()
                 Assert.That(form.m_TypeIdColl.Contains("面层20"), [Is].True)
                 ' 选房间绘制, room 10 picked
                 ui.ActiveUIDocument.Selection.SetElementIds({New ElementId(10)})
                 form.Button2.PerformClick()
                 ' the brick wall is reported in the window of misplacements
-                Assert.That(Windows.Forms.Application.OpenForms.OfType(Of ComponentFunctionLib.MisplacementForm)().Count(), [Is].EqualTo(1))
+                Assert.That(OpenFormsNow().OfType(Of ComponentFunctionLib.MisplacementForm)().Count(), [Is].EqualTo(1))
             Finally
-                For Each f In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().ToList()
+                For Each f In OpenFormsNow()
                     f.Close()
                 Next
             End Try

@@ -121,7 +121,7 @@ Public Class LockClassTests
         End Sub
 
         Private Sub Drive(sender As Object, e As EventArgs) Handles _timer.Tick
-            Dim window = Application.OpenForms.OfType(Of LoginForm)().FirstOrDefault(Function(f) f.Visible)
+            Dim window = OpenFormsNow().OfType(Of LoginForm)().FirstOrDefault(Function(f) f.Visible)
             If window Is Nothing Then Return
             _timer.Stop()
             If Attempts = 0 Then

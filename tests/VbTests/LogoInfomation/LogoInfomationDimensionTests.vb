@@ -27,7 +27,7 @@ Public Class LogoInfomationDimensionTests
 
     <TearDown>
     Public Sub CloseWindows()
-        For Each f In Application.OpenForms.Cast(Of Form)().ToList()
+        For Each f In OpenFormsNow()
             f.Close()
         Next
     End Sub
@@ -122,7 +122,7 @@ Public Class LogoInfomationDimensionTests
         Dim run = Sub()
                       Dim timer As New Timer With {.Interval = 50}
                       AddHandler timer.Tick, Sub()
-                                                 Dim frm = Application.OpenForms.OfType(Of TagFrm)().FirstOrDefault()
+                                                 Dim frm = OpenFormsNow().OfType(Of TagFrm)().FirstOrDefault()
                                                  If frm Is Nothing OrElse Not frm.Visible Then Return
                                                  timer.Stop()
                                                  frm.TreeView1.Nodes(0).Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "墙").Checked = True
@@ -169,7 +169,7 @@ Public Class LogoInfomationDimensionTests
         Dim data As New ExternalCommandData(ui)
         Assert.That(New CreateViewSectionClass().Execute(data, "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
         Assert.That(New CreateViewSectionClass().Execute(data, "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
-        Dim frm = Application.OpenForms.OfType(Of CreateSectionFrm)().Single()
+        Dim frm = OpenFormsNow().OfType(Of CreateSectionFrm)().Single()
         Dim ok = Find(Of Button)(frm, "BtnOk")
         Try
             Using watcher As New MessageBoxWatcher()
@@ -223,7 +223,7 @@ Public Class LogoInfomationDimensionTests
         ui.ActiveUIDocument.Selection.SetElementIds({New ElementId(5)})
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick, Sub()
-                                   Dim rename = Application.OpenForms.OfType(Of ViewRenameForm)().FirstOrDefault()
+                                   Dim rename = OpenFormsNow().OfType(Of ViewRenameForm)().FirstOrDefault()
                                    If rename Is Nothing OrElse Not rename.Visible Then Return
                                    timer.Stop()
                                    ui.ActiveUIDocument.Selection.SetElementIds(New List(Of ElementId))   ' the next round: Esc
@@ -283,7 +283,7 @@ Public Class LogoInfomationDimensionTests
         Dim answer As Action(Of Form) = Nothing
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick, Sub()
-                                   For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso x.GetType().Name <> "MessageBoxForm").ToList()
+                                   For Each f In OpenFormsNow().Where(Function(x) x.Visible AndAlso x.GetType().Name <> "MessageBoxForm").ToList()
                                        If TypeOf f Is ViewRenameForm Then
                                            ui.ActiveUIDocument.Selection.SetElementIds(New List(Of ElementId))   ' the next round: Esc
                                            Find(Of Button)(f, "btnOk").PerformClick()

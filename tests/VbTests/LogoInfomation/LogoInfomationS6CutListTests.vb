@@ -79,7 +79,7 @@ Public Class LogoInfomationS6CutListTests
 
     <TearDown>
     Public Sub CloseProject()
-        For Each f In Application.OpenForms.Cast(Of Form)().ToList()
+        For Each f In OpenFormsNow()
             f.Close()
         Next
         FuncIxreVik.PubModule.doc = Nothing

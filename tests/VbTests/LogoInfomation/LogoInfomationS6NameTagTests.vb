@@ -26,7 +26,7 @@ Public Class LogoInfomationS6NameTagTests
 
     <TearDown>
     Public Sub CloseWindows()
-        For Each f In System.Windows.Forms.Application.OpenForms.OfType(Of ElementNameTagForm)().ToList()
+        For Each f In OpenFormsNow().OfType(Of ElementNameTagForm)().ToList()
             f.Close()
         Next
     End Sub
@@ -44,7 +44,7 @@ Public Class LogoInfomationS6NameTagTests
         Using New MessageBoxWatcher()
             Assert.That(New ElementNameTagExecute().Execute(New ExternalCommandData(uiApp), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
         End Using
-        Dim frm = System.Windows.Forms.Application.OpenForms.OfType(Of ElementNameTagForm)().Single()
+        Dim frm = OpenFormsNow().OfType(Of ElementNameTagForm)().Single()
         Dim tree = CType(frm.Controls.Find("treeElementType", True).Single(), DevExpress.XtraTreeList.TreeList)
         Assert.That(tree.Nodes.Cast(Of DevExpress.XtraTreeList.Nodes.TreeListNode)().Select(Function(n) CStr(n.GetValue(0))), [Is].EqualTo({"墙"}))
         Dim types = tree.Nodes(0).Nodes

@@ -43,9 +43,9 @@ Public Class LogoInfomationSettingsTests
             Dim shown As List(Of String) = Nothing
             Dim timer As New Timer With {.Interval = 50}
             AddHandler timer.Tick, Sub()
-                                       Dim frm = Application.OpenForms.OfType(Of ExportInstalFrm)().FirstOrDefault()
+                                       Dim frm = OpenFormsNow().OfType(Of ExportInstalFrm)().FirstOrDefault()
                                        ' (the messages of its loading, answered by the watcher, come first)
-                                       If frm Is Nothing OrElse Not frm.Visible OrElse Application.OpenForms.Cast(Of Form)().Any(Function(f) f.GetType().Name = "MessageBoxForm") Then Return
+                                       If frm Is Nothing OrElse Not frm.Visible OrElse OpenFormsNow().Any(Function(f) f.GetType().Name = "MessageBoxForm") Then Return
                                        timer.Stop()
                                        Dim groups = CType(frm.sp.Controls.Find("ListClassify", True).Single(), ListBox)
                                        shown = groups.Items.Cast(Of Object)().Select(Function(o) o.ToString()).ToList()

@@ -26,7 +26,7 @@ Public Class LogoInfomationTagTests
 
     <TearDown>
     Public Sub CloseWindows()
-        For Each f In Application.OpenForms.Cast(Of Form)().ToList()
+        For Each f In OpenFormsNow()
             f.Close()
         Next
     End Sub

@@ -76,7 +76,7 @@ Public Class LogoInfomationViewJobTests
 
     <TearDown>
     Public Sub CloseProject()
-        For Each f In Application.OpenForms.Cast(Of Form)().ToList()
+        For Each f In OpenFormsNow()
             f.Close()
         Next
         FuncIxreVik.PubModule.doc = Nothing

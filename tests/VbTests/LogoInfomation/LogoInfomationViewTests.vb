@@ -28,7 +28,7 @@ Public Class LogoInfomationViewTests
 
     <TearDown>
     Public Sub CloseWindows()
-        For Each f In Application.OpenForms.Cast(Of Form)().ToList()
+        For Each f In OpenFormsNow()
             f.Close()
         Next
     End Sub
@@ -38,7 +38,7 @@ Public Class LogoInfomationViewTests
     End Function
 
     Private Shared Function OpenForm(Of T As Form)() As T
-        Return Application.OpenForms.OfType(Of T)().Single()
+        Return OpenFormsNow().OfType(Of T)().Single()
     End Function
 
     ''' <summary>构件显示/隐藏: clearing a category's line hides its elements in the active view, checking it shows
@@ -62,7 +62,7 @@ Public Class LogoInfomationViewTests
         Assert.That(doc.GetElement(New ElementId(5)).IsHidden(view), [Is].False)
 
         Assert.That(New HideShowClass().Execute(data, "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
-        Assert.That(Application.OpenForms.OfType(Of ElemetHideFrm)().Count(), [Is].EqualTo(1))
+        Assert.That(OpenFormsNow().OfType(Of ElemetHideFrm)().Count(), [Is].EqualTo(1))
         frm.Close()
         Assert.That(ElemetHideFrm.IsOpen, [Is].False)
     End Sub
@@ -90,7 +90,7 @@ Public Class LogoInfomationViewTests
         ' the new view is named in the rename dialog that follows
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick, Sub()
-                                   Dim rename = Application.OpenForms.OfType(Of ViewRenameForm)().FirstOrDefault()
+                                   Dim rename = OpenFormsNow().OfType(Of ViewRenameForm)().FirstOrDefault()
                                    If rename Is Nothing OrElse Not rename.Visible Then Return
                                    timer.Stop()
                                    Find(Of TextBox)(rename, "txtNewName").Text = "A-B/1-2 详图"

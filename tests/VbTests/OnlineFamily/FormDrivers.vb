@@ -22,7 +22,7 @@ Public NotInheritable Class FileDialogDriver
     End Sub
 
     Private Sub Answer(sender As Object, e As EventArgs) Handles _timer.Tick
-        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+        For Each f As Form In OpenFormsNow()
             If f.GetType().Name <> "DialogForm" OrElse Not f.Visible Then Continue For
             Dim dialog = f.GetType().GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)
             Shown.Add(dialog.GetType().Name)
@@ -74,7 +74,7 @@ Public NotInheritable Class ModalFormDriver(Of TForm As Form)
     End Sub
 
     Private Sub Drive(sender As Object, e As EventArgs) Handles _timer.Tick
-        Dim form = Application.OpenForms.OfType(Of TForm)().FirstOrDefault(Function(f) f.Visible)
+        Dim form = OpenFormsNow().OfType(Of TForm)().FirstOrDefault(Function(f) f.Visible)
         If form Is Nothing Then Return
         _timer.Stop()
         Seen = True

@@ -76,7 +76,7 @@ Public Class OnLineFamilyLoginTests
         End Using
 
         Assert.That(result, [Is].EqualTo(Result.Failed))
-        Assert.That(Application.OpenForms.OfType(Of FamilyForm)(), [Is].Empty)
+        Assert.That(OpenFormsNow().OfType(Of FamilyForm)(), [Is].Empty)
         Assert.That(CType(WELSAVIOLockClass.SysAPIObj(), UcSysAPI).IsTokenID, [Is].False)
     End Sub
 

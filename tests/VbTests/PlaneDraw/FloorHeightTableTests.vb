@@ -24,7 +24,7 @@ Public Class FloorHeightTableTests
         ui.ActiveUIDocument.Selection.QueuePoints(New XYZ(1000 * Mm, 2000 * Mm, 0))
 
         Assert.That(New FloorHeightTableClass().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
-        Dim form = Application.OpenForms.OfType(Of FloorTableCreateForm)().Single()
+        Dim form = OpenFormsNow().OfType(Of FloorTableCreateForm)().Single()
         Try
             CType(form.Controls.Find("rdoPoleWall", True).Single(), RadioButton).Checked = True
             CType(form.Controls.Find("btnPickSingle", True).Single(), Button).PerformClick()

@@ -42,7 +42,7 @@ Public Class FloorTileDeleteTests
             If window.Failure IsNot Nothing Then Throw window.Failure
             Assert.That(window.Seen, [Is].True)
         End Using
-        For Each f In Application.OpenForms.OfType(Of TileDelete)().ToList()
+        For Each f In OpenFormsNow().OfType(Of TileDelete)().ToList()
             f.Close()
         Next
 

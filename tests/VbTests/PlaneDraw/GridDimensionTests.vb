@@ -36,7 +36,7 @@ Public Class GridDimensionTests
         Dim ui As New UIApplication(doc.Application)
 
         Assert.That(New AxisTagClass().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
-        Dim window = Application.OpenForms.OfType(Of AxisDimen)().Single()
+        Dim window = OpenFormsNow().OfType(Of AxisDimen)().Single()
         Try
             For Each box In {"firstTag", "secondTag", "down_direc"}
                 CType(window.Controls.Find(box, True).Single(), CheckEdit).Checked = True

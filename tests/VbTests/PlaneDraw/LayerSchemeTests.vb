@@ -50,7 +50,7 @@ Public Class LayerSchemeTests
         Dim ui As New UIApplication(doc.Application)
 
         Assert.That(New PlaneDrawClass().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
-        Dim window = Application.OpenForms.OfType(Of CompSet)().Single()
+        Dim window = OpenFormsNow().OfType(Of CompSet)().Single()
         Try
             Using boxes As New MessageBoxWatcher(),
                   pick As New ModalFormDriver(Of ApplyToView)(

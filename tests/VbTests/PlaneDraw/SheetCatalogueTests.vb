@@ -51,7 +51,7 @@ Public Class SheetCatalogueTests
         Dim expected = {"1 JS 01 一层平面图 A1 公制 V1.0 2024.05 ", "2 JS 02 二层平面图 A1 公制 V1.0 2024.06 "}
 
         Assert.That(New CreateDrawingCatalogue().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
-        Dim frm = Application.OpenForms.OfType(Of SheetCatalogue)().Single()
+        Dim frm = OpenFormsNow().OfType(Of SheetCatalogue)().Single()
         Try
             Dim grid = CType(CType(frm.Controls.Find("GridControl1", True).Single(), DevExpress.XtraGrid.GridControl).MainView, DevExpress.XtraGrid.Views.Grid.GridView)
             Assert.That(Enumerable.Range(0, grid.RowCount).Select(Function(i) String.Join(" ", CType(grid.GetRow(i), DataRowView).Row.ItemArray.Skip(2))), [Is].EqualTo(expected))

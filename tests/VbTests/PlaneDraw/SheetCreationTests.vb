@@ -47,7 +47,7 @@ Public Class SheetCreationTests
         Assert.That(New FlatCreateDrawing().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
         ' the model has no title block: the command loads the four the add-in ships
         Assert.That(New FilteredElementCollector(doc).OfClass(GetType(Family)).Select(Function(f) f.Name), [Is].EquivalentTo({"A0 公制", "A1 公制", "A2 公制", "A3 公制"}))
-        Dim window = Application.OpenForms.OfType(Of CreateSheet)().Single()
+        Dim window = OpenFormsNow().OfType(Of CreateSheet)().Single()
         Try
             Using pick As New ModalFormDriver(Of AddView)(
                     Sub(f)

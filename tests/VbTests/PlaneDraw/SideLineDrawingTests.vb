@@ -29,7 +29,7 @@ Public Class SideLineDrawingTests
         Dim ui As New UIApplication(doc.Application)
 
         Assert.That(New DrawSideLineClass().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
-        Dim frm = Application.OpenForms.OfType(Of DrawSideLine)().Single()
+        Dim frm = OpenFormsNow().OfType(Of DrawSideLine)().Single()
         Try
             Assert.That(frm.ComBox_Level.SelectedItem, [Is].EqualTo("F2"))
             frm.BtnLev.Checked = True

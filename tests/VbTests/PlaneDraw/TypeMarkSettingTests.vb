@@ -52,7 +52,7 @@ Public Class TypeMarkSettingTests
         Dim ui As New UIApplication(doc.Application)
 
         Assert.That(New DrawStteingClass().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
-        Dim window = Application.OpenForms.OfType(Of PlotSettingFrm)().Single()
+        Dim window = OpenFormsNow().OfType(Of PlotSettingFrm)().Single()
         Try
             CType(window.Controls.Find("BeforeModify", True).Single(), TextBox).Text = "（*）"
             CType(window.Controls.Find("AfterModify", True).Single(), TextBox).Text = "B"

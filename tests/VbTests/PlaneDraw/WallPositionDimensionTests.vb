@@ -42,7 +42,7 @@ Public Class WallPositionDimensionTests
         Dim ui As New UIApplication(doc.Application)
 
         Assert.That(New WallAndBeamTagClass().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
-        Dim window = Application.OpenForms.OfType(Of WallAndBeamTag)().Single()
+        Dim window = OpenFormsNow().OfType(Of WallAndBeamTag)().Single()
         Try
             CType(window.Controls.Find("CheckEdit1", True).Single(), CheckEdit).Checked = False
             CType(window.Controls.Find("CheckEdit2", True).Single(), CheckEdit).Checked = True

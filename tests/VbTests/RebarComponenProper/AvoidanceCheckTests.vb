@@ -56,16 +56,16 @@ Public Class AvoidanceCheckTests
         Try
             Using boxes As New MessageBoxWatcher()
                 Assert.That(New AvoidanceCheckCmd().Execute(data, "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
-                Dim checkWindow = Application.OpenForms.OfType(Of AvoidanceCheckForm)().Single()
+                Dim checkWindow = OpenFormsNow().OfType(Of AvoidanceCheckForm)().Single()
                 Ctl(Of Button)(checkWindow, "Button1").PerformClick()
                 Assert.That(boxes.Texts, [Is].Empty)
             End Using
-            Dim report = Application.OpenForms.OfType(Of AvoidanceCheckReportForm)().Single()
+            Dim report = OpenFormsNow().OfType(Of AvoidanceCheckReportForm)().Single()
             Dim rows = CType(Ctl(Of DevExpress.XtraGrid.GridControl)(report, "GridControl1").DataSource, List(Of CheckRebarClass))
             Assert.That(rows.Select(Function(r) r.gjid1 & "/" & r.gjid2), [Is].EqualTo({"43/44"}), "bar 45 stands beside bar 43, not across it")
             Assert.That({rows(0).xh.ToString(), rows(0).bg, rows(0).name1, rows(0).name2}, [Is].EqualTo({"1", "1层", "200(5)", "200(6)"}))
         Finally
-            For Each f In Application.OpenForms.OfType(Of Form)().Where(Function(w) TypeOf w Is AvoidanceCheckForm OrElse TypeOf w Is AvoidanceCheckReportForm).ToList()
+            For Each f In OpenFormsNow().OfType(Of Form)().Where(Function(w) TypeOf w Is AvoidanceCheckForm OrElse TypeOf w Is AvoidanceCheckReportForm).ToList()
                 f.Close()
             Next
             SqlDbOperating.SqlPublicModule.g_db = Nothing

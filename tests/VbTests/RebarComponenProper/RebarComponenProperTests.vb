@@ -18,7 +18,7 @@ Public Class RebarComponenProperTests
         Dim data As New ExternalCommandData(New UIApplication(doc.Application))
         Try
             Assert.That(New AvoidanceAdjustmentCmd().Execute(data, "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
-            Dim windows = Application.OpenForms.OfType(Of AvoidanceAdjustmentForm)().ToList()
+            Dim windows = OpenFormsNow().OfType(Of AvoidanceAdjustmentForm)().ToList()
             Assert.That(windows, Has.Count.EqualTo(1))
             Assert.That(AvoidanceAdjustmentForm.IsOpen, [Is].True)
             Assert.That(AvoidanceAdjustmentClass.NewAvoidanceAdjustmentForm, [Is].SameAs(windows(0)))
@@ -26,9 +26,9 @@ Public Class RebarComponenProperTests
             Assert.That(windows(0).m_Event, [Is].Not.Null)
 
             Assert.That(New AvoidanceAdjustmentCmd().Execute(data, "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
-            Assert.That(Application.OpenForms.OfType(Of AvoidanceAdjustmentForm)().Count(), [Is].EqualTo(1))
+            Assert.That(OpenFormsNow().OfType(Of AvoidanceAdjustmentForm)().Count(), [Is].EqualTo(1))
         Finally
-            For Each f In Application.OpenForms.OfType(Of AvoidanceAdjustmentForm)().ToList()
+            For Each f In OpenFormsNow().OfType(Of AvoidanceAdjustmentForm)().ToList()
                 f.Close()
             Next
         End Try

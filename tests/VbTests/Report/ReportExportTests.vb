@@ -25,7 +25,7 @@ Public Class ReportExportTests
     <Test>
     Public Sub BillReportExportsItsRowsToExcel()
         Call New report.DllAddClass().LoadReport(_project.Project, _project.SystemDb, Nothing, New ToolStripComboBox(), New ToolStripComboBox(), New Form())
-        Dim window = Application.OpenForms.OfType(Of report.ChaKanForm)().Single()
+        Dim window = OpenFormsNow().OfType(Of report.ChaKanForm)().Single()
         Dim target = Path.Combine(_project.Folder, "分部清单.xls")
         Try
             window.TabZong.SelectedIndex = 1

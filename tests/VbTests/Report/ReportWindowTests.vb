@@ -18,7 +18,7 @@ Public Class ReportWindowTests
         ' 081 MainForm.BtnJSSPreView_Click: the project, the system database, the drawing and the main window's
         ' paper and floor boxes
         Call New report.DllAddClass().LoadReport(_project.Project, _project.SystemDb, Nothing, New ToolStripComboBox(), New ToolStripComboBox(), New Form())
-        _window = Application.OpenForms.OfType(Of report.ChaKanForm)().Single()
+        _window = OpenFormsNow().OfType(Of report.ChaKanForm)().Single()
     End Sub
 
     <TearDown>
@@ -45,7 +45,7 @@ Public Class ReportWindowTests
         Assert.That(_window.TreeGouJian.Nodes(0).Nodes(0).Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text), [Is].EqualTo({"框架柱", "构造柱"}))
         ' a second click on the menu while the window is open opens none
         Call New report.DllAddClass().LoadReport(_project.Project, _project.SystemDb, Nothing, New ToolStripComboBox(), New ToolStripComboBox(), New Form())
-        Assert.That(Application.OpenForms.OfType(Of report.ChaKanForm)().Count(), [Is].EqualTo(1))
+        Assert.That(OpenFormsNow().OfType(Of report.ChaKanForm)().Count(), [Is].EqualTo(1))
 
         _window.TabZong.SelectedIndex = 1   ' 分部分项 → 清单
         Dim section = _window.TreeFbQdFormula.Items(0)
@@ -59,7 +59,7 @@ Public Class ReportWindowTests
 
         _window.Close()
         Call New report.DllAddClass().LoadReport(_project.Project, _project.SystemDb, Nothing, New ToolStripComboBox(), New ToolStripComboBox(), New Form())
-        _window = Application.OpenForms.OfType(Of report.ChaKanForm)().Single()
+        _window = OpenFormsNow().OfType(Of report.ChaKanForm)().Single()
         Assert.That(_window.Visible, [Is].True)
     End Sub
 
@@ -150,8 +150,8 @@ Public Class ReportWindowTests
             Call New report.DllAddClass().LoadShouGaoOut(_project.Project)  ' 导出手稿
             Assert.That(boxes.Texts, [Is].EqualTo(Enumerable.Repeat("识别不到正式版狗！", 4)))
         End Using
-        Assert.That(Application.OpenForms.OfType(Of report.PreviewForm)().Any(), [Is].False)
-        Assert.That(Application.OpenForms.OfType(Of report.XmlOutForm)().Any(), [Is].False)
-        Assert.That(Application.OpenForms.OfType(Of report.ShouGaoForm)().Any(), [Is].False)
+        Assert.That(OpenFormsNow().OfType(Of report.PreviewForm)().Any(), [Is].False)
+        Assert.That(OpenFormsNow().OfType(Of report.XmlOutForm)().Any(), [Is].False)
+        Assert.That(OpenFormsNow().OfType(Of report.ShouGaoForm)().Any(), [Is].False)
     End Sub
 End Class

@@ -29,7 +29,7 @@ Public Class RoadAndBridgeTests
 
     <TearDown>
     Public Sub CloseModel()
-        For Each f As Form In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().ToList()
+        For Each f As Form In OpenFormsNow()
             If f.GetType().Assembly Is GetType(RoadAndBridge.SetDrawingClass).Assembly Then f.Close()
         Next
         File.Delete(_file)
@@ -52,7 +52,7 @@ Public Class RoadAndBridgeTests
     <TestCase(GetType(RoadAndBridge.CreateRoadLMClass), GetType(RoadAndBridge.CreateRailGdForm), "布置路面", "路面")>
     Public Sub PlacementCommand_OpensItsWindowOnTheModel(command As Type, window As Type, title As String, key As String)
         Assert.That(Run(CType(Activator.CreateInstance(command), IExternalCommand)), [Is].EqualTo(Result.Succeeded))
-        Dim form As Object = System.Windows.Forms.Application.OpenForms.Cast(Of Form)().Single(Function(f) f.GetType() Is window)
+        Dim form As Object = OpenFormsNow().Single(Function(f) f.GetType() Is window)
         Assert.That(form.Visible, [Is].True)
         Assert.That(form.Text, [Is].EqualTo(title))
         Assert.That(form.Key, [Is].EqualTo(key))
@@ -64,7 +64,7 @@ Public Class RoadAndBridgeTests
     <TestCase(GetType(RoadAndBridge.GentleLinesClass), "选线布置族", "选线")>
     Public Sub HighwayCommand_OpensTheHighwayFamilyWindow(command As Type, title As String, mode As String)
         Assert.That(Run(CType(Activator.CreateInstance(command), IExternalCommand)), [Is].EqualTo(Result.Succeeded))
-        Dim form = System.Windows.Forms.Application.OpenForms.OfType(Of RoadAndBridge.CreateHighwayAllFamilyForm)().Single()
+        Dim form = OpenFormsNow().OfType(Of RoadAndBridge.CreateHighwayAllFamilyForm)().Single()
         Assert.That(form.Visible, [Is].True)
         Assert.That((form.Text, form.Key, form.Mode), [Is].EqualTo((title, "", mode)))
         Assert.That(form.Doc, [Is].SameAs(_doc))

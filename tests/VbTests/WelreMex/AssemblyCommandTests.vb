@@ -13,7 +13,7 @@ Imports P = VbTests.WelreMexProject
 Public Class AssemblyCommandTests
     <TearDown>
     Public Sub CloseWindows()
-        For Each f In Application.OpenForms.Cast(Of Form)().ToList()
+        For Each f In OpenFormsNow()
             f.Close()
         Next
     End Sub
@@ -47,12 +47,12 @@ Public Class AssemblyCommandTests
         Dim p = Model()
         ' the window of a first run stays open (Esc at its pick); the user sets it up and runs the command again
         Assert.That(New AssemblyInstanceExecute().Execute(p.CommandData, "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
-        Dim form = Application.OpenForms.OfType(Of AssemblyInstanceForm)().Single()
+        Dim form = OpenFormsNow().OfType(Of AssemblyInstanceForm)().Single()
         CType(form.Controls.Find("rdoMulti", True).Single(), RadioButton).Checked = True
         form.Controls.Find("txtPrefix", True).Single().Text = "构件"
         p.Pick(40, 41, 42)
         Assert.That(New AssemblyInstanceExecute().Execute(p.CommandData, "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
-        Assert.That(Application.OpenForms.OfType(Of AssemblyInstanceForm)().Count(), [Is].EqualTo(1))
+        Assert.That(OpenFormsNow().OfType(Of AssemblyInstanceForm)().Count(), [Is].EqualTo(1))
         Dim made = Assemblies(p).Single()
         Assert.That(made.AssemblyTypeName, [Is].EqualTo("构件 001"))
         Assert.That(made.GetMemberIds().Select(Function(i) i.IntegerValue).OrderBy(Function(i) i), [Is].EqualTo({40, 41, 42}))
@@ -77,7 +77,7 @@ Public Class AssemblyCommandTests
             t.Commit()
         End Using
         Assert.That(New AssemblyRenameExecute().Execute(p.CommandData, "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
-        Dim form = Application.OpenForms.OfType(Of AssemblyReportForm)().Single()
+        Dim form = OpenFormsNow().OfType(Of AssemblyReportForm)().Single()
         Dim tree = CType(form.Controls.Find("treeReport", True).Single(), DevExpress.XtraTreeList.TreeList)
         Dim rows = Function() CType(tree.DataSource, IEnumerable(Of ComponentFunctionLib.TreeNodeItem)).Select(Function(r) If(r.ParentID = -1, "", "  ") & r.Text).ToArray()
         Assert.That(rows(), [Is].EqualTo({"部件 3", "  预制件", "部件 12", "  预制件"}))

@@ -15,7 +15,7 @@ Imports P = VbTests.WelreMexProject
 Public Class BranchCommandTests
     <TearDown>
     Public Sub CloseWindows()
-        For Each f In Application.OpenForms.Cast(Of Form)().ToList()
+        For Each f In OpenFormsNow()
             f.Close()
         Next
     End Sub
@@ -68,7 +68,7 @@ Public Class BranchCommandTests
         Join(p, 10, 11)
         Dim fitting = New FilteredElementCollector(p.Doc).OfCategory(BuiltInCategory.OST_PipeFitting).OfClass(GetType(FamilyInstance)).Single()
         Assert.That(New BranchPipeCuttingMaterialClass().Execute(p.CommandData, "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
-        Dim form = Application.OpenForms.OfType(Of BranchPipeCuttingMaterialForm)().Single()
+        Dim form = OpenFormsNow().OfType(Of BranchPipeCuttingMaterialForm)().Single()
         form.Controls.Find("ComboBoxEdit1", True).Single().Text = "500"
         ' 单根: the user picks the pipe, then the fitting
         p.UIApp.ActiveUIDocument.Selection.QueuePicks(New ElementId(10), fitting.Id)

@@ -13,7 +13,7 @@ Imports P = VbTests.WelreMexProject
 Public Class BranchSupportTests
     <TearDown>
     Public Sub CloseWindows()
-        For Each f In Application.OpenForms.OfType(Of PickBranchPipeSupportForm)().ToList()
+        For Each f In OpenFormsNow().OfType(Of PickBranchPipeSupportForm)().ToList()
             f.Close()
         Next
     End Sub

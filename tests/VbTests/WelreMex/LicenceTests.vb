@@ -22,7 +22,7 @@ Public Class WelreMexLicenceTests
                                    Next
                                End Using
                            End Sub)
-        Assert.That(Application.OpenForms.Cast(Of Form)().Select(Function(f) f.Name), Has.None.EqualTo("DeleteHangerForm"))
+        Assert.That(OpenFormsNow().Select(Function(f) f.Name), Has.None.EqualTo("DeleteHangerForm"))
         Assert.That(p.Element(40), [Is].Not.Null)
     End Sub
 End Class

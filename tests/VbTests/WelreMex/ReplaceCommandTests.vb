@@ -14,7 +14,7 @@ Imports P = VbTests.WelreMexProject
 Public Class ReplaceCommandTests
     <TearDown>
     Public Sub CloseWindows()
-        For Each f In Application.OpenForms.Cast(Of Form)().ToList()
+        For Each f In OpenFormsNow()
             f.Close()
         Next
     End Sub
@@ -43,7 +43,7 @@ Public Class ReplaceCommandTests
         Try
             Assert.That(New BeamReplaceExecute().Execute(p.CommandData, "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
             savedTo = p.Doc.PathName
-            Dim form = Application.OpenForms.OfType(Of ElementReplaceForm)().Single()
+            Dim form = OpenFormsNow().OfType(Of ElementReplaceForm)().Single()
             CType(form.Controls.Find("rdoPole", True).Single(), RadioButton).Checked = True
             ' the user picks one label (the labels of its type are taken with it), then presses Esc
             p.UIApp.ActiveUIDocument.Selection.QueuePicks(New ElementId(50))
@@ -73,7 +73,7 @@ Public Class ReplaceCommandTests
                        </Family>,
                        beam(40, 0, "1"), beam(41, 3000, "1"), beam(42, 6000, "2"), beam(43, 9000, "3"))
         Assert.That(New ReplaceByParamsExecute().Execute(p.CommandData, "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
-        Dim form = Application.OpenForms.OfType(Of ElementReplaceByParamsForm)().Single()
+        Dim form = OpenFormsNow().OfType(Of ElementReplaceByParamsForm)().Single()
         Using driver As New ModalFormDriver(Of ParametersSelectForm)(
             Sub(f)
                 Dim tree = CType(f.Controls.Find("treeParams", True).Single(), DevExpress.XtraTreeList.TreeList)

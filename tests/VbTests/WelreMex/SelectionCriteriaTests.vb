@@ -74,7 +74,7 @@ Public Class SelectionCriteriaTests
         Dim shown As Integer = -1
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick, Sub()
-                                   Dim f = Application.OpenForms.OfType(Of SelectionCriteriaForm)().FirstOrDefault(Function(x) x.Visible)
+                                   Dim f = OpenFormsNow().OfType(Of SelectionCriteriaForm)().FirstOrDefault(Function(x) x.Visible)
                                    If f Is Nothing Then Return
                                    timer.Stop()
                                    Dim grid = CType(f.Controls.Find("GridControl1", True)(0), DevExpress.XtraGrid.GridControl)

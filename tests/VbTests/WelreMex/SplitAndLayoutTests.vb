@@ -13,7 +13,7 @@ Public Class SplitAndLayoutTests
 
     <TearDown>
     Public Sub CloseWindows()
-        For Each f In Application.OpenForms.Cast(Of Form)().ToList()
+        For Each f In OpenFormsNow()
             f.Close()
         Next
         FuncIxreVik.PubModule.m_Handler.m_Form = Nothing
@@ -53,7 +53,7 @@ Public Class SplitAndLayoutTests
     Public Sub LayoutTakesThePickedPlaneAndTheModelLineDrawnOnIt()
         Dim p As New P(<ViewPlan id="20" name="F1" level="2"/>)
         Assert.That(New LayoutInstanceExecute().Execute(p.CommandData, "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
-        Dim form = Application.OpenForms.OfType(Of LayoutInstanceForm)().Single()
+        Dim form = OpenFormsNow().OfType(Of LayoutInstanceForm)().Single()
         p.Pick(2)
         Using watcher As New MessageBoxWatcher()
             Find(Of Button)(form, "btnStart").PerformClick()

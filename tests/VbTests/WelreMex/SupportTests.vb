@@ -58,7 +58,7 @@ Public Class SupportTests
         ' the user types the split distance in the settings window and presses OK
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick, Sub()
-                                   Dim f = Application.OpenForms.OfType(Of MEPCurveSupportConfigFrom)().FirstOrDefault(Function(x) x.Visible)
+                                   Dim f = OpenFormsNow().OfType(Of MEPCurveSupportConfigFrom)().FirstOrDefault(Function(x) x.Visible)
                                    If f Is Nothing Then Return
                                    timer.Stop()
                                    f.Controls.Find("txtSplitDistance", True)(0).Text = splitDistance

@@ -45,7 +45,7 @@ Public Class InstallationReportTests
         Try
             Using box As New MessageBoxWatcher()
                 Call New WeltaNia.DllAddClass().LoadReport(CommInit.ProjectDocment3DManager, CommInit.AzXmlConfig3D)
-                Dim frm = Application.OpenForms.OfType(Of WeltaNia.ChaKanForm)().SingleOrDefault()
+                Dim frm = OpenFormsNow().OfType(Of WeltaNia.ChaKanForm)().SingleOrDefault()
                 Assert.That(frm, [Is].Not.Null, "the report window did not open")
                 Application.DoEvents()
                 Assert.That(box.Texts, [Is].Empty)
@@ -92,7 +92,7 @@ Public Class InstallationReportTests
                 Assert.That(CommInit.ProjectDocment3DManager.ExcelOut(file, RaldaZa.Az3D.Base.ExcelOutType.OnlyNumAndMaterial), [Is].True)
                 Assert.That(box.Texts, [Is].Empty)
             End Using
-            Assert.That(Application.OpenForms.OfType(Of WeltaNia.ChaKanForm)(), [Is].Empty)
+            Assert.That(OpenFormsNow().OfType(Of WeltaNia.ChaKanForm)(), [Is].Empty)
             Using stream As New FileStream(file, FileMode.Open, FileAccess.Read)
                 Dim sheet = New XSSFWorkbook(stream).GetSheetAt(0)
                 Dim head = sheet.GetRow(0)
