@@ -1,6 +1,4 @@
 Imports System.IO
-Imports System.Net
-Imports System.Net.Sockets
 Imports System.Reflection
 Imports Autodesk.Revit.ApplicationServices
 Imports Autodesk.Revit.DB
@@ -11,7 +9,6 @@ Imports FENLALIO
 Imports LicenceServer
 Imports LockClass
 Imports NUnit.Framework
-Imports PeltaTia
 
 ''' <summary>
 ''' 041 Accredit (授权管理, G02): the command sets up the installation project of the model, then signs in through
@@ -20,33 +17,19 @@ Imports PeltaTia
 ''' </summary>
 <TestFixture>
 Public Class AccreditTests
-    Private server As RefusingServer
+    ' the lock's server for the whole class: the refusing stand-in
+    Private licence As RefusedLicence
     Private ReadOnly lockDir As String = Path.GetDirectoryName(GetType(LockDAL).Assembly.Location)
-    Private ReadOnly configFile As String = Path.Combine(lockDir, "Areaconfig", "UrlConfig.xml")
-    ' the file that was there before the class wrote its own (the shipped one, or none), put back after it
-    Private shipped As String
 
     <OneTimeSetUp>
     Public Sub StartServerAndWriteConfig()
-        Dim probe As New TcpListener(IPAddress.Loopback, 0)
-        probe.Start()
-        Dim port = CType(probe.LocalEndpoint, IPEndPoint).Port
-        probe.Stop()
-        server = New RefusingServer("http://127.0.0.1:" & port & "/")
-        server.Start()
-        Directory.CreateDirectory(Path.GetDirectoryName(configFile))
-        Dim config = <xml>
-                         <UrlType url=<%= server.Prefix %> typeId="1" ID="key-id" Key="key" Default="1"
-                             YunRuleAPIUrl=<%= server.Prefix %> OnlineFamilyLibraryUrl=<%= server.Prefix %>>
-                             <SortLock SortValue="硬件锁,云锁,会员账户锁"/>
-                             <Authorize><a name="安装" code="21603"/></Authorize>
-                         </UrlType>
-                     </xml>
-        shipped = If(File.Exists(configFile), File.ReadAllText(configFile), Nothing)
-        File.WriteAllText(configFile, DEncrypt.Encrypt(config.ToString()))
-        GetType(WELSAVIOLockClass).GetField("_lockBLL", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
-        CommonBase.SharesysAPIObj = Nothing
-        UrlType.UrlTypeList = Nothing
+        licence = New RefusedLicence(Function(prefix) <xml>
+                             <UrlType url=<%= prefix %> typeId="1" ID="key-id" Key="key" Default="1"
+                                 YunRuleAPIUrl=<%= prefix %> OnlineFamilyLibraryUrl=<%= prefix %>>
+                                 <SortLock SortValue="硬件锁,云锁,会员账户锁"/>
+                                 <Authorize><a name="安装" code="21603"/></Authorize>
+                             </UrlType>
+                         </xml>)
         ' The project set-up asks a fixed address named in the code for the newest version, once a session; no test
         ' calls it, so these run as a session where that has happened.
         GetType(CommInit).GetField("mIsUpdateInfo", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, False)
@@ -55,8 +38,7 @@ Public Class AccreditTests
 
     <OneTimeTearDown>
     Public Sub StopServer()
-        server.Dispose()
-        If shipped Is Nothing Then File.Delete(configFile) Else File.WriteAllText(configFile, shipped)
+        licence.Dispose()
         File.Delete(Path.Combine(lockDir, "TokenID.config"))
     End Sub
 

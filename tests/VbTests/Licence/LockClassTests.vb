@@ -1,11 +1,8 @@
 Imports System.IO
-Imports System.Net
-Imports System.Net.Sockets
 Imports FENLALIO
 Imports LicenceServer
 Imports LockClass
 Imports NUnit.Framework
-Imports PeltaTia
 
 ''' <summary>
 ''' 002 LockClass, as the commands and the add-in's start call it, with the dongle stand-in (no key) and the
@@ -15,39 +12,27 @@ Imports PeltaTia
 ''' </summary>
 <TestFixture>
 Public Class LockClassTests
-    Private server As RefusingServer
+    ' the lock's server for the whole class: the refusing stand-in
+    Private licence As RefusedLicence
     Private ReadOnly lockDir As String = Path.GetDirectoryName(GetType(LockDAL).Assembly.Location)
-    Private ReadOnly configFile As String = Path.Combine(lockDir, "Areaconfig", "UrlConfig.xml")
-    ' the file that was there before the class wrote its own (the shipped one, or none), put back after it
-    Private shipped As String
 
     <OneTimeSetUp>
     Public Sub StartServerAndWriteConfig()
-        Dim probe As New TcpListener(IPAddress.Loopback, 0)
-        probe.Start()
-        Dim port = CType(probe.LocalEndpoint, IPEndPoint).Port
-        probe.Stop()
-        server = New RefusingServer("http://127.0.0.1:" & port & "/")
-        server.Start()
-        Directory.CreateDirectory(Path.GetDirectoryName(configFile))
-        Dim config = <xml>
-                         <UrlType url=<%= server.Prefix %> typeId="1" ID="key-id" Key="key" Default="1"
-                             YunRuleAPIUrl=<%= server.Prefix %> OnlineFamilyLibraryUrl=<%= server.Prefix %>>
-                             <SortLock SortValue="硬件锁,云锁,会员账户锁"/>
-                             <Authorize>
-                                 <a name="土建" code="21601"/><a name="钢筋" code="21602"/><a name="安装" code="21603"/>
-                                 <a name="RevitGJ" code="21607"/>
-                             </Authorize>
-                         </UrlType>
-                     </xml>
-        shipped = If(File.Exists(configFile), File.ReadAllText(configFile), Nothing)
-        File.WriteAllText(configFile, DEncrypt.Encrypt(config.ToString()))
+        licence = New RefusedLicence(Function(prefix) <xml>
+                             <UrlType url=<%= prefix %> typeId="1" ID="key-id" Key="key" Default="1"
+                                 YunRuleAPIUrl=<%= prefix %> OnlineFamilyLibraryUrl=<%= prefix %>>
+                                 <SortLock SortValue="硬件锁,云锁,会员账户锁"/>
+                                 <Authorize>
+                                     <a name="土建" code="21601"/><a name="钢筋" code="21602"/><a name="安装" code="21603"/>
+                                     <a name="RevitGJ" code="21607"/>
+                                 </Authorize>
+                             </UrlType>
+                         </xml>)
     End Sub
 
     <OneTimeTearDown>
     Public Sub StopServer()
-        server.Dispose()
-        If shipped Is Nothing Then File.Delete(configFile) Else File.WriteAllText(configFile, shipped)
+        licence.Dispose()
         File.Delete(Path.Combine(lockDir, "TokenID.config"))
     End Sub
 
@@ -89,16 +74,16 @@ Public Class LockClassTests
 
     <Test>
     Public Sub WithoutUrlConfigNoLockIsMade()
-        Dim saved = File.ReadAllText(configFile)
+        Dim saved = File.ReadAllText(RefusedLicence.ConfigFile)
         Dim logFile = Path.Combine(lockDir, "LockClass.log")
         File.Delete(logFile)
-        File.Delete(configFile)
+        File.Delete(RefusedLicence.ConfigFile)
         UrlType.UrlTypeList = Nothing
         Try
             Assert.That(Function() New LockDAL(), Throws.Exception)
             Assert.That(File.ReadAllText(logFile), Does.Contain("UrlConfig.xml失败"))
         Finally
-            File.WriteAllText(configFile, saved)
+            File.WriteAllText(RefusedLicence.ConfigFile, saved)
             UrlType.UrlTypeList = Nothing
         End Try
     End Sub

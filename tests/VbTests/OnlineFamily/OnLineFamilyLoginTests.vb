@@ -1,7 +1,4 @@
 Imports System.IO
-Imports System.Net
-Imports System.Net.Sockets
-Imports System.Reflection
 Imports Autodesk.Revit.DB
 Imports Autodesk.Revit.UI
 Imports FENLALIO
@@ -9,7 +6,6 @@ Imports LicenceServer
 Imports LockClass
 Imports NUnit.Framework
 Imports OnLineFamily
-Imports PeltaTia
 
 ''' <summary>
 ''' 039's online family library (族加载): the command signs in first, through 002 LockClass against the licence-server
@@ -19,49 +15,27 @@ Imports PeltaTia
 ''' </summary>
 <TestFixture>
 Public Class OnLineFamilyLoginTests
-    Private server As RefusingServer
+    ' the lock's server for the whole class: the refusing stand-in
+    Private licence As RefusedLicence
     Private ReadOnly lockDir As String = Path.GetDirectoryName(GetType(LockDAL).Assembly.Location)
-    Private ReadOnly configFile As String = Path.Combine(lockDir, "Areaconfig", "UrlConfig.xml")
-    ' the file that was there before the class wrote its own (the shipped one, or none), put back after it
-    Private shipped As String
     Private ReadOnly familyDir As String = Path.Combine(Path.GetDirectoryName(GetType(LoadFamilyEx).Assembly.Location), "OnLineFamily")
 
     <OneTimeSetUp>
     Public Sub StartServerAndWriteConfig()
-        Dim probe As New TcpListener(IPAddress.Loopback, 0)
-        probe.Start()
-        Dim port = CType(probe.LocalEndpoint, IPEndPoint).Port
-        probe.Stop()
-        server = New RefusingServer("http://127.0.0.1:" & port & "/")
-        server.Start()
-        Directory.CreateDirectory(Path.GetDirectoryName(configFile))
-        Dim config = <xml>
-                         <UrlType url=<%= server.Prefix %> typeId="1" ID="key-id" Key="key" Default="1"
-                             YunRuleAPIUrl=<%= server.Prefix %> OnlineFamilyLibraryUrl=<%= server.Prefix %>>
-                             <SortLock SortValue="硬件锁,云锁,会员账户锁"/>
-                             <Authorize><a name="土建" code="21601"/></Authorize>
-                         </UrlType>
-                     </xml>
-        shipped = If(File.Exists(configFile), File.ReadAllText(configFile), Nothing)
-        File.WriteAllText(configFile, DEncrypt.Encrypt(config.ToString()))
-        ForgetLock()
+        licence = New RefusedLicence(Function(prefix) <xml>
+                             <UrlType url=<%= prefix %> typeId="1" ID="key-id" Key="key" Default="1"
+                                 YunRuleAPIUrl=<%= prefix %> OnlineFamilyLibraryUrl=<%= prefix %>>
+                                 <SortLock SortValue="硬件锁,云锁,会员账户锁"/>
+                                 <Authorize><a name="土建" code="21601"/></Authorize>
+                             </UrlType>
+                         </xml>)
     End Sub
 
     <OneTimeTearDown>
     Public Sub StopServer()
-        ForgetLock()
-        server.Dispose()
-        If shipped Is Nothing Then File.Delete(configFile) Else File.WriteAllText(configFile, shipped)
+        licence.Dispose()
         File.Delete(Path.Combine(lockDir, "TokenID.config"))
         If Directory.Exists(familyDir) Then Directory.Delete(familyDir, True)
-    End Sub
-
-    ''' <summary>The lock and its server client are made once per process from UrlConfig.xml: let the next use make
-    ''' them anew from this one.</summary>
-    Private Shared Sub ForgetLock()
-        GetType(WELSAVIOLockClass).GetField("_lockBLL", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
-        CommonBase.SharesysAPIObj = Nothing
-        UrlType.UrlTypeList = Nothing
     End Sub
 
     <Test>
