@@ -94,13 +94,7 @@ Namespace DalvonoTests
                 Dim axisPaper As Integer = CInt(p.Rows("select id from prj_paper where pid=0")(0)(0))
                 Assert.That(p.Rows("select id from prj_axes where pid=" & axisPaper).Count, [Is].EqualTo(1))
                 p.Main.mniSave.PerformClick()
-                Using t = DalvonoProject.Answer(Of DALVONO.FormBegin)(Sub(f)
-                                                                          f.projpathName = p.ProjectFile
-                                                                          f.reValue = 1
-                                                                          f.DialogResult = DialogResult.OK
-                                                                      End Sub)
-                    p.Main.mniOpenProj.PerformClick()
-                End Using
+                p.OpenAgain()
                 Dim axes = p.Objects(p.PaperLayer(0, 1)).Values.ToDictionary(Function(a) a.Value.caption, Function(a) CType(a.Key, PolyLineBlock).ps)
                 Assert.That(axes.Keys, [Is].EquivalentTo({"1", "2", "A", "B"}))
                 Assert.That(Math.Round(axes("2")(0).X), [Is].EqualTo(13000))

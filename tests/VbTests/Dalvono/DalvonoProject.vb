@@ -143,6 +143,17 @@ Namespace DalvonoTests
             Return Cad.GetRealFno(CInt(Rows("select id from prj_paper where pid=" & paperType)(0)(0)), fno)
         End Function
 
+        ''' <summary>打开工程 on this project, picked in the welcome window by its file.</summary>
+        Public Sub OpenAgain()
+            Using t = Answer(Of DALVONO.FormBegin)(Sub(f)
+                                                       f.projpathName = ProjectFile
+                                                       f.reValue = 1
+                                                       f.DialogResult = DialogResult.OK
+                                                   End Sub)
+                Main.mniOpenProj.PerformClick()
+            End Using
+        End Sub
+
         Public Function Field(name As String) As Object
             Return GetType(DALVONO.MainForm).GetField(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(Main)
         End Function

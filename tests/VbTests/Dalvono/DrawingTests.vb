@@ -45,13 +45,7 @@ Namespace DalvonoTests
                 Assert.That(p.Cad.DataChanged, [Is].False)
 
                 ' 打开工程 (the same project, picked in the welcome list): the saved grid is read back from its layer file
-                Using t = DalvonoProject.Answer(Of DALVONO.FormBegin)(Sub(f)
-                                                                          f.projpathName = p.ProjectFile
-                                                                          f.reValue = 1
-                                                                          f.DialogResult = DialogResult.OK
-                                                                      End Sub)
-                    p.Main.mniOpenProj.PerformClick()
-                End Using
+                p.OpenAgain()
                 Assert.That(p.Objects(axisLayer).Values.Select(Function(a) a.Value.caption), [Is].EquivalentTo({"1", "2", "A", "B"}))
             End Using
         End Sub
