@@ -88,14 +88,18 @@ Public Class MIGraphy
         End Get
     End Property
 
-    ''' <summary>The drawing tool (CadLib.ToolInfo): 0 select, 1 pan, 2 line, 3 polyline, 4 point, 5 custom, 6 text, 7 rectangle, 8 ellipse, 9 arc.</summary>
+    ''' <summary>
+    ''' The drawing tool (CadLib.ToolInfo): 0 select, 1 pan, 2 line, 3 polyline, 4 point, 5 custom, 6 text, 7 rectangle,
+    ''' 8 ellipse, 9 arc. Another tool starts a new trace; the same tool again keeps the points clicked so far (the tools
+    ''' set theirs again with each step's tip, and reset the trace themselves when they start over).
+    ''' </summary>
     Public Property Tool As Integer
         Get
             Return _tool
         End Get
         Set(ByVal value As Integer)
+            If value <> _tool Then ResetTrace()
             _tool = value
-            ResetTrace()
         End Set
     End Property
 

@@ -356,6 +356,8 @@ Public Class AutoPoleClass
             If len = 0 Or hight = 0 Then Exit Sub
         End If
         ComPolePalm(len, hight, poleData.poleType)
+        ' The drawn column's type is the entry of that item on this paper, as every tool records it.
+        poleData.poleType = GetTypeBypubid(poleData.poleType)
     End Sub
     '得到弧线上柱的角度
     ' 输入：wallfids墙的fid，curPoleP，当前选中的柱点击坐标
@@ -503,8 +505,8 @@ Public Class AutoPoleClass
         End If
         Dim iflag As Integer = 0
         ' This refreshes the member paper id, which every later GetRealCNO call in this class
-        ' uses.
-        wPaperId = Func.PaperClass.GetPaperId("建筑平面图", "1~1")
+        ' uses: the 建筑平面图 of the current paper's floor.
+        wPaperId = Func.PaperClass.GetPaperId("建筑平面图", Func.PaperClass.Getlayerfrom(CadObj.CurPaper))
         For i As Integer = 0 To wSelCptItem.Tables(0).Rows.Count - 1
             '得到实例选中的ID
             Dim wInsCptItem As DataSet = Nothing

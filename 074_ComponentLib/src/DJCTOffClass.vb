@@ -25,7 +25,7 @@ Public Class DJCTOffClass : Inherits DJCTClass
             Next
         End If
 
-        InitLayer("独基承台")
+        InitLayer("独立承台")
         ReDim CNOArry(1)
         CNOArry(0) = RealCTCNO : CNOArry(1) = RealCTFCNO
         LayerVisibleClass.SetLayerVisible(CadObj, CNOArry, True)

@@ -19,7 +19,7 @@ Public Class StairsClass
             KeyPress(0)
             Return
         End If
-        InitLayer("板,楼梯")
+        InitLayer("楼梯")
         CNOArry = New Integer() {GetRealCNO(LTCNO), GetRealCNO(LTFCNO)}
         LayerVisibleClass.SetLayerVisible(CadObj, CNOArry, True)
         StairDlg.Show()

@@ -775,13 +775,13 @@ Partial Public Class MainForm
 
     '弧形梁三点
     Private Sub 弧形梁三点ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 弧形梁三点ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.DrawArcGirder1)
+        ReckonObj.SetComponentMode(ComponentType.DrawArcGirder)
     End Sub
 
     '弧形梁弦加半径
 
     Private Sub 弧形梁弦加半径ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 弧形梁弦加半径ToolStripMenuItem.Click
-        ReckonObj.SetComponentMode(ComponentType.DrawArcGirder)
+        ReckonObj.SetComponentMode(ComponentType.DrawArcGirder1)
     End Sub
 
     '绘制自由板

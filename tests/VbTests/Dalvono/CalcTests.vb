@@ -17,7 +17,7 @@ Namespace DalvonoTests
         Public Sub ChecksListTheMissingBillAndCalculationsLeaveTheStoredResults()
             Using p As New DalvonoProject(), watcher As New MessageBoxWatcher(DialogResult.Yes)
                 Dim fid As Integer = p.PlaceColumn(5000, 5000)
-                p.Exec("insert into pub_cpt_item_detail (id, pid, parent_id, property, qd_no, qd_name, qd_dw, countitem) values (1, 31, 0, '清单', '010502001', '矩形柱', 'm3', '体积')")
+                p.Exec("insert into pub_cpt_item_detail (id, pid, parent_id, property, qd_no, qd_name, qd_dw, countitem) values (1, 1, 0, '清单', '010502001', '矩形柱', 'm3', '体积')")
                 p.Exec("insert into ins_compute_result (floorfrom, floorto, id, pid, cptclass, fno, fid, name, formula, result) values (1, 1, 1, 1, '框架柱', 101, " & fid & ", 'KZ1', '0.6*0.6*3', 1.08)")
                 Dim stored = Function() String.Join("|", p.Rows("select fid, formula, result from ins_compute_result").Cast(Of DataRow)().Select(Function(r) r(0) & ";" & r(1) & ";" & r(2)))
                 Dim before As String = stored()

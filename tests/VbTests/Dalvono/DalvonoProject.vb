@@ -97,17 +97,10 @@ Namespace DalvonoTests
         End Sub
 
         ''' <summary>
-        ''' The project's component library (构件定义) gets the class 框架柱 with KZ1, 600 x 600 (pub id 31); on the paper
-        ''' 柱网平面图, 柱 → 点击布置柱 and a click place it centred on (x, y). Gives its fid on layer 200101.
+        ''' On the paper 柱网平面图, 柱 → 点击布置柱 and a click place the blank project's 框架柱 KZ1 (600 x 600, item 1)
+        ''' centred on (x, y). Gives its fid on layer 200101.
         ''' </summary>
         Public Function PlaceColumn(x As Double, y As Double) As Integer
-            Exec("insert into prj_layer_sub (id, name, pencode, layername) values (1, '框架柱', 1, '柱')")
-            Exec("insert into pub_cpt_type (id, cpttype, offerstuff) values (1, '柱', 0)")
-            Exec("insert into pub_cpt_class (pid, id, typename, prename, descript) values (1, 2, '框架柱', 'KZ', '')")
-            Exec("insert into pub_cpt_item (pid, id, name, descript, graphytype, orderid) values (2, 31, 'KZ1', '', 1, 1)")
-            Exec("insert into pub_cpt_item_param (pid, id, value) values (31, 1, 600)")
-            Exec("insert into pub_cpt_item_param (pid, id, value) values (31, 2, 600)")
-            Exec("insert into pub_cpt_property (pid, id, name, value, ispublic) values (2, 1, '砼强度', 'C30', 0)")
             Main.ComboPaperType.SelectedIndex = 1
             Main.mnDrawPole.PerformClick()
             ComponentLibTests.ToolInput.Click(Cad, New PointDouble(x, y))

@@ -83,41 +83,11 @@ Namespace DalvonoTests
         End Sub
 
         <Test>
-        Public Sub AColumnOfTheLibraryIsPlacedFromTheColumnMenu()
-            Using p As New DalvonoProject(), watcher As New MessageBoxWatcher()
-                ' the project's component library (构件定义): the class 框架柱 with KZ1, 600 x 600
-                p.Exec("insert into prj_layer_sub (id, name, pencode, layername) values (1, '框架柱', 1, '柱')")
-                p.Exec("insert into pub_cpt_type (id, cpttype, offerstuff) values (1, '柱', 0)")
-                p.Exec("insert into pub_cpt_class (pid, id, typename, prename, descript) values (1, 2, '框架柱', 'KZ', '')")
-                p.Exec("insert into pub_cpt_item (pid, id, name, descript, graphytype, orderid) values (2, 31, 'KZ1', '', 1, 1)")
-                p.Exec("insert into pub_cpt_item_param (pid, id, value) values (31, 1, 600)")
-                p.Exec("insert into pub_cpt_item_param (pid, id, value) values (31, 2, 600)")
-                p.Exec("insert into pub_cpt_property (pid, id, name, value, ispublic) values (2, 1, '砼强度', 'C30', 0)")
-                ' the paper 柱网平面图, then 柱 → 绘制柱 and a click
-                p.Main.ComboPaperType.SelectedIndex = 1
-                p.Main.mnDrawPole.PerformClick()
-                Assert.That(ReckonFormClass.CurComponentType, [Is].EqualTo(ComponentType.DrawZ))
-                Assert.That(p.Main.CtlProper.ComboClass.Text, [Is].EqualTo("框架柱"))
-                Click(p.Cad, New PointDouble(5000, 5000))
-
-                Dim entries = p.Rows("select pid, pub_id from ins_cpt_item")
-                Assert.That(entries.Count, [Is].EqualTo(1))
-                Assert.That(CInt(entries(0)("pub_id")), [Is].EqualTo(31))
-                Dim columns = p.Objects(200101).Values.ToList()
-                Assert.That(columns.Count, [Is].EqualTo(1))
-                Dim mbr As MBRDoubleVar = columns(0).Key.DblMbr
-                Assert.That({mbr.XMin, mbr.YMin, mbr.XMax, mbr.YMax}, [Is].EqualTo({4700.0, 4700.0, 5300.0, 5300.0}).Within(0.001))
-                Assert.That(watcher.Texts, [Is].Empty)
-            End Using
-        End Sub
-
-        <Test>
         Public Sub FloorCopyCopiesAColumnToTheFloorTicked()
-            ' floor 2 with its 柱网平面图 (paper 6: floor 2, type 1); the class 框架柱 (2) drawn on the column layer 101
+            ' floor 2 with its 柱网平面图 (paper 6: floor 2, type 1); the class 框架柱 drawn on the column layer 101
             Using p As New DalvonoProject(Sub(db)
                                               DalvonoProject.Exec(db, "insert into prj_floor (floorNum, floorheight, ldm_height) values ('2', 3000, 0)")
                                               DalvonoProject.Exec(db, "insert into prj_paper (id, pid, layerfrom, layerto, name, code, memo) values (6, 1, 2, 2, '柱网平面图', '', '')")
-                                              DalvonoProject.Exec(db, "insert into pub_class_fno (pid, fno) values (2, 101)")
                                           End Sub),
                   watcher As New MessageBoxWatcher()
                 p.PlaceColumn(5000, 5000)

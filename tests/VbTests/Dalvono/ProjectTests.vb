@@ -41,14 +41,17 @@ Namespace DalvonoTests
 
         <Test>
         Public Sub OpeningAnOlderProjectUpgradesItToTheProgramsVersion()
-            ' a project saved by the program at version 0241: without the tables that later versions add, with the
-            ' beam-end conditions its 工程设置 saved
+            ' a project saved by the program at version 0241: without the tables that later versions add, nor the
+            ' library rows that they add to the tables checked here, with the beam-end conditions its 工程设置 saved
             Using watcher As New MessageBoxWatcher(),
                   p As New DalvonoProject(Sub(db)
                                               DalvonoProject.Exec(db, "update prj_project set no='0241', name='楼1'")
                                               DalvonoProject.Exec(db, "insert into prj_cpt_GirderTJ (hntqd, xs, pj, bjcs) values (30, 1.5, 45, 0)")
                                               For Each added As String In {"lay_Param", "prj_cpt_TQD2", "sys_tipmsg"}
                                                   DalvonoProject.Exec(db, "drop table " & added)
+                                              Next
+                                              For Each added As String In {"prj_layer where id in (76, 77)", "prj_layer_sub where id=65", "pub_cpt_property where pid=66", "pub_class_fno where pid=66", "prj_type_dict where type_no=21"}
+                                                  DalvonoProject.Exec(db, "delete from " & added)
                                               Next
                                           End Sub)
                 ' opening it runs every upgrade step from 0241 up to the program's 0267 (ProjectSJClass)

@@ -20,11 +20,8 @@ Namespace DalvonoTests
                 p.Exec("insert into pub_fb (id, name, orderid) values (1, '混凝土及钢筋混凝土工程', 1)")
                 p.Exec("insert into pub_qdk (pid, qd_id, is_cs, qd_no, qd_na, dw, orderid) values (1, 1, 0, '010502001', '矩形柱', 'm3', 1)")
                 p.Exec("insert into pub_dek (fx_no, de_no, de_na, de_dw, orderid) values ('010502001', '10-1', '现浇混凝土矩形柱', 'm3', 1)")
-                p.Exec("insert into pub_cpt_type (id, cpttype, offerstuff) values (1, '柱', 0)")
-                p.Exec("insert into pub_cpt_class (pid, id, typename, prename, descript) values (1, 2, '框架柱', 'KZ', '')")
-                p.Exec("insert into pub_cpt_item (pid, id, name, descript, graphytype, orderid) values (2, 31, 'KZ1', '', 1, 1)")
-                p.Exec("insert into pub_cpt_item_detail (id, pid, parent_id, property, qd_no, qd_name, qd_dw, countitem) values (11, 31, 0, '清单', '010502001', '矩形柱', 'm3', '体积')")
-                p.Exec("insert into pub_cpt_item_detail (id, pid, parent_id, property, qd_no, qd_name, qd_dw, countitem) values (12, 31, 11, '定额', '10-1', '现浇混凝土矩形柱', 'm3', '体积')")
+                p.Exec("insert into pub_cpt_item_detail (id, pid, parent_id, property, qd_no, qd_name, qd_dw, countitem) values (11, 1, 0, '清单', '010502001', '矩形柱', 'm3', '体积')")
+                p.Exec("insert into pub_cpt_item_detail (id, pid, parent_id, property, qd_no, qd_name, qd_dw, countitem) values (12, 1, 11, '定额', '10-1', '现浇混凝土矩形柱', 'm3', '体积')")
                 For Each pid As Integer In {11, 12}
                     p.Exec("insert into ins_compute_result (pid, floorfrom, floorto, papername, cptclass, fno, fid, name, position, formula, result, pfid, orderid, remark, TQD) values (" &
                            pid & ", 1, 1, '', '框架柱', 1, 101, 'KZ1', 'A/1', '0.5*0.5*3', 0.75, 0, 1, '', '')")
