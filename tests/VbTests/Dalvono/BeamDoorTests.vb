@@ -19,21 +19,8 @@ Namespace DalvonoTests
         <Test>
         Public Sub BeamsAreDrawnMadeFromAnAxisAndLaidAsArcs()
             Using p As New DalvonoProject(settings:=AddressOf DalvonoProject.FillNewProject), watcher As New MessageBoxWatcher()
-                ' 轴网 → 绘制轴网 as DrawingTests does: axes 1 and 2 at x 1000 and 7000, A and B at y 2000 and 6500
-                Using t = DalvonoProject.Answer(Of CreateAxesForm)(
-                    Sub(f)
-                        f.grdDown.Rows(0).Cells(1).Value = 6000
-                        f.grdDown.Rows(0).Cells(2).Value = 1
-                        f.grdLeft.Rows(0).Cells(1).Value = 4500
-                        f.AxesOrder.UD_AxesOrder(f.grdDown, f.grdUp)
-                        f.AxesOrder.LR_AxesOrder(f.grdLeft, f.grdRight)
-                        f.CheckBoxUp.Checked = False
-                        f.CheckBoxRight.Checked = False
-                        f.BtnOk.PerformClick()
-                    End Sub)
-                    p.Main.mnAxesAdd.PerformClick()
-                End Using
-                Click(p.Cad, New PointDouble(1000, 2000))
+                ' 轴网 → 绘制轴网: axes 1 and 2 at x 1000 and 7000, A and B at y 2000 and 6500
+                p.DrawAxes()
 
                 p.Main.ComboPaperType.SelectedIndex = 2
                 Dim centres As Integer = p.PaperLayer(2, 301)

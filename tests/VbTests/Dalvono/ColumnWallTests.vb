@@ -19,7 +19,8 @@ Namespace DalvonoTests
         <Test>
         Public Sub ColumnsAreClickedGeneratedOnTheAxesAndSetAtTheWallEndsThenKept()
             Using p As New DalvonoProject(settings:=AddressOf DalvonoProject.FillNewProject), watcher As New MessageBoxWatcher()
-                DrawAxes(p)
+                p.DrawAxes()
+                Assert.That(p.Objects(p.PaperLayer(0, 1)).Count, [Is].EqualTo(4))
 
                 ' 柱网平面图, 柱 → 点击布置柱: the class 框架柱 with KZ1 (600 x 600), centred on the click
                 p.Main.ComboPaperType.SelectedIndex = 1
@@ -84,7 +85,8 @@ Namespace DalvonoTests
         <Test>
         Public Sub WallsAreGeneratedOnTheAxesDrawnAsArcsAndDrawnStraight()
             Using p As New DalvonoProject(settings:=AddressOf DalvonoProject.FillNewProject), watcher As New MessageBoxWatcher()
-                DrawAxes(p)
+                p.DrawAxes()
+                Assert.That(p.Objects(p.PaperLayer(0, 1)).Count, [Is].EqualTo(4))
                 Dim walls As Integer = p.PaperLayer(3, 201)
                 p.Main.ComboPaperType.SelectedIndex = 3
 
@@ -136,25 +138,6 @@ Namespace DalvonoTests
                 Assert.That(p.Objects(p.PaperLayer(3, 204)).ContainsKey(straight.Single().Value.fid), [Is].True)
                 Assert.That(watcher.Texts, [Is].Empty)
             End Using
-        End Sub
-
-        ''' <summary>轴网 → 绘制轴网 as DrawingTests draws it: one span of 6000 down, one of 4500 left, placed by a click at (1000, 2000).</summary>
-        Private Shared Sub DrawAxes(p As DalvonoProject)
-            Using t = DalvonoProject.Answer(Of CreateAxesForm)(
-                Sub(f)
-                    f.grdDown.Rows(0).Cells(1).Value = 6000
-                    f.grdDown.Rows(0).Cells(2).Value = 1
-                    f.grdLeft.Rows(0).Cells(1).Value = 4500
-                    f.AxesOrder.UD_AxesOrder(f.grdDown, f.grdUp)
-                    f.AxesOrder.LR_AxesOrder(f.grdLeft, f.grdRight)
-                    f.CheckBoxUp.Checked = False
-                    f.CheckBoxRight.Checked = False
-                    f.BtnOk.PerformClick()
-                End Sub)
-                p.Main.mnAxesAdd.PerformClick()
-            End Using
-            Click(p.Cad, New PointDouble(1000, 2000))
-            Assert.That(p.Objects(p.PaperLayer(0, 1)).Count, [Is].EqualTo(4))
         End Sub
 
         ''' <summary>The new arc wall: one arc whose box is its circle's, ending on the horizontal through the centre at x 1000 and 7000.</summary>

@@ -107,6 +107,28 @@ Namespace DalvonoTests
             Return Objects(ColumnLayer).Keys.Last()
         End Function
 
+        ''' <summary>
+        ''' 轴网 → 绘制轴网: the grid dialog answered with one span of 6000 down and one of 4500 left, then (its tool
+        ''' entered) a click places the grid at (1000, 2000): axes 1 and 2 at x 1000 and 7000, A and B at y 2000 and 6500.
+        ''' </summary>
+        Public Sub DrawAxes()
+            Using t = Answer(Of ComponentLib.CreateAxesForm)(
+                Sub(f)
+                    f.grdDown.Rows(0).Cells(1).Value = 6000
+                    f.grdDown.Rows(0).Cells(2).Value = 1
+                    f.grdLeft.Rows(0).Cells(1).Value = 4500
+                    f.AxesOrder.UD_AxesOrder(f.grdDown, f.grdUp)
+                    f.AxesOrder.LR_AxesOrder(f.grdLeft, f.grdRight)
+                    f.CheckBoxUp.Checked = False
+                    f.CheckBoxRight.Checked = False
+                    f.BtnOk.PerformClick()
+                End Sub)
+                Main.mnAxesAdd.PerformClick()
+            End Using
+            Assert.That(ComponentLib.ReckonFormClass.CurComponentType, [Is].EqualTo(ComponentLib.ComponentType.AxesDraw))
+            ComponentLibTests.ToolInput.Click(Cad, New PointDouble(1000, 2000))
+        End Sub
+
         ''' <summary>The column layer of the paper 柱网平面图 (paper 2, layer 101).</summary>
         Public Const ColumnLayer As Integer = 200101
 

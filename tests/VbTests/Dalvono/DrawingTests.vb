@@ -17,21 +17,7 @@ Namespace DalvonoTests
             Using p As New DalvonoProject(settings:=AddressOf DalvonoProject.FillNewProject)
                 ' on a project made through 新建工程 (its papers numbered by 工程设置), 轴网 → 绘制轴网: the grid dialog (one
                 ' span of 6000 down, one of 4500 left), then a click places it
-                Using t = DalvonoProject.Answer(Of CreateAxesForm)(
-                    Sub(f)
-                        f.grdDown.Rows(0).Cells(1).Value = 6000
-                        f.grdDown.Rows(0).Cells(2).Value = 1
-                        f.grdLeft.Rows(0).Cells(1).Value = 4500
-                        f.AxesOrder.UD_AxesOrder(f.grdDown, f.grdUp)
-                        f.AxesOrder.LR_AxesOrder(f.grdLeft, f.grdRight)
-                        f.CheckBoxUp.Checked = False
-                        f.CheckBoxRight.Checked = False
-                        f.BtnOk.PerformClick()
-                    End Sub)
-                    p.Main.mnAxesAdd.PerformClick()
-                End Using
-                Assert.That(ReckonFormClass.CurComponentType, [Is].EqualTo(ComponentType.AxesDraw))
-                Click(p.Cad, New PointDouble(1000, 2000))
+                p.DrawAxes()
 
                 Dim axisLayer As Integer = p.PaperLayer(0, 1)
                 Dim captions = p.Objects(axisLayer).Values.Select(Function(a) a.Value.caption)
