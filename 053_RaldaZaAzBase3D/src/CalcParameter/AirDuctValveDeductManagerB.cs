@@ -136,6 +136,7 @@ namespace RaldaZa.AzBase3D.CalcParameter
                 //只考虑阀门类型相同的
                 if (data.ValveType != airValve.ValveType)
                     continue;
+                AirDuctValveDeductDataB prevNormalData = normalData;
 
                 //寻找对应的风管阀门截面类型数据
                 switch (data.CrossSectionType)
@@ -163,8 +164,7 @@ namespace RaldaZa.AzBase3D.CalcParameter
                 //找到条件匹配的公式就记录并回退
                 if (!string.IsNullOrEmpty(data.Condition))
                 {
-                    // A failed condition skips this entry, but formulaData or normalData may
-                    // already have been set from it before the check.
+                    // A failed condition skips this entry and undoes what was set from it above.
                     string newCondition = data.Condition;
                     //按字典中的属性替换得到形如“【直径】>200&(【宽度】+【深度】)<800”的字符串
                     foreach (var kv in componentProperty)
@@ -172,7 +172,11 @@ namespace RaldaZa.AzBase3D.CalcParameter
 
                     //调用逻辑表达式计算引擎计算
                     if (!StringOperate.CalcSeriesLogicExpression(newCondition, '&', '|'))
+                    {
+                        formulaData = null;
+                        normalData = prevNormalData;
                         continue;
+                    }
                 }
                 // The loop stops at the first shape-specific match; a generic match alone keeps
                 // the scan going.

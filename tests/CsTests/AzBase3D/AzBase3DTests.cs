@@ -84,4 +84,31 @@ namespace CsTests
             Assert.AreEqual(9 / 1.5 * 2.422 * 2, large.Value, 1e-9);
         }
     }
+
+    /// <summary>
+    /// Duct valve deductions, scheme B: the first entry for the valve's type and section whose
+    /// condition holds gives the deduction; the generic entry stands in when none does.
+    /// </summary>
+    [TestFixture]
+    public class AirDuctValveDeductTests
+    {
+        [Test]
+        public void AnEntryWhoseConditionFailsLeavesTheGenericFormula()
+        {
+            var doc = new XmlDocument();
+            doc.LoadXml(
+                "<Parameter DataName='风管阀门扣减' FormatType='B' CodeName=''>" +
+                "<Formula CrossSection='矩形' ValveType='蝶阀' Condition='宽度(mm)&gt;800' Formula='0.3'/>" +
+                "<Formula CrossSection='通用' ValveType='蝶阀' Formula='0.2'/>" +
+                "</Parameter>");
+            var manager = new AirDuctValveDeductManagerB();
+            manager.ReadXmlNode(doc.DocumentElement);
+            var valve = new AirDuctValve();
+
+            Assert.AreEqual(0.2, manager.Calculate(valve, 1).Value, 1e-9);
+
+            valve.Width = 1000;
+            Assert.AreEqual(0.3, manager.Calculate(valve, 1).Value, 1e-9);
+        }
+    }
 }
