@@ -21,12 +21,12 @@ namespace MetadataSupport
 		}
 
 		/// <summary>
-		/// The instance constructor hands the new object to kIH.
+		/// The instance constructor hands the new object to OnInstanceCreated.
 		/// </summary>
 		[MethodImpl(MethodImplOptions.NoInlining)]
 		public MetadataTokenResolver()
 		{
-			kIH(this);
+			OnInstanceCreated(this);
 		}
 
 		[MethodImpl(MethodImplOptions.NoInlining)]

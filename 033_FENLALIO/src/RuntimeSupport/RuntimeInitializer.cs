@@ -15,12 +15,12 @@ namespace RuntimeSupport
 		}
 
 		/// <summary>
-		/// The instance constructor hands the new object to DIB.
+		/// The instance constructor hands the new object to OnInstanceCreated.
 		/// </summary>
 		[MethodImpl(MethodImplOptions.NoInlining)]
 		public RuntimeInitializer()
 		{
-			DIB(this);
+			OnInstanceCreated(this);
 		}
 
 		[MethodImpl(MethodImplOptions.NoInlining)]
