@@ -149,7 +149,7 @@ namespace Autodesk.Revit.DB
                     tn.LoadText((string)x.Attribute("text") ?? ""); tn.LoadTypeId(Id(x, "type"));
                     e = tn; break;
                 case "DataStorage": e = new DataStorage(); break;
-                default: e = ReadDorsaToS6(x) ?? ReadLogoS6(doc, x) ?? ReadWelreMexS6(doc, x) ?? ReadJobsS7(x) ?? ReadPickS7(x) ?? ReadSheets(doc, x) ?? throw new Exceptions.InvalidOperationException("Unknown model-file element: " + x.Name); break;
+                default: e = ReadMepTypes(x) ?? ReadBars(doc, x) ?? ReadLinks(doc, x) ?? ReadRoofTypes(x) ?? ReadSlabEdges(x) ?? ReadSheets(doc, x) ?? throw new Exceptions.InvalidOperationException("Unknown model-file element: " + x.Name); break;
             }
             Common(doc, e, x);
         }
@@ -331,7 +331,7 @@ namespace Autodesk.Revit.DB
                 case TextNote t: return Common(new XElement("TextNote", I("type", t.GetTypeId()), I("view", t.OwnerViewId), P("at", t.Coord),
                     D("rotation", ((LocationPoint)t.Location).Rotation), new XAttribute("text", t.Text)), e);
                 case DataStorage _: return Common(new XElement("DataStorage"), e);
-                default: return WriteLogoS6(e) ?? WriteSheets(e);
+                default: return WriteBars(e) ?? WriteSheets(e);
             }
         }
 

@@ -25,7 +25,7 @@ namespace Autodesk.Revit.UI.Selection
         /// the filter allows, else those queued (UI.WelreMexJobs.cs). With none picked the user has cancelled (OperationCanceledException).</summary>
         public IList<Reference> PickObjects(ObjectType objectType, ISelectionFilter selectionFilter, string statusPrompt)
         {
-            if (objectType == ObjectType.Face || objectType == ObjectType.Edge) return PickPieces(objectType, selectionFilter);   // faces or edges (UI.PickS7.cs)
+            if (objectType == ObjectType.Face || objectType == ObjectType.Edge) return PickPieces(objectType, selectionFilter);   // faces or edges (UI.FacePicks.cs)
             var picked = GetElementIds().Select(_doc.GetElement).Where(e => selectionFilter == null || selectionFilter.AllowElement(e))
                 .Select(e => new Reference(e)).ToList();
             if (picked.Count == 0) picked = TakeQueuedPicks(selectionFilter);

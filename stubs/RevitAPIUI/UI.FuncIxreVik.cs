@@ -23,11 +23,11 @@ namespace Autodesk.Revit.UI.Selection
         /// none: cancelled.</summary>
         public Reference PickObject(ObjectType objectType, ISelectionFilter selectionFilter, string statusPrompt)
         {
-            if (objectType == ObjectType.Face || objectType == ObjectType.Edge) return PickPiece(objectType, selectionFilter);   // a face or edge (UI.PickS7.cs)
+            if (objectType == ObjectType.Face || objectType == ObjectType.Edge) return PickPiece(objectType, selectionFilter);   // a face or edge (UI.FacePicks.cs)
             var e = NextPick(selectionFilter);   // queued picks, else the selection (UI.BridgeModelChange.cs)
             if (e == null) throw Cancelled("The user cancelled the pick.");
             // a point on the element: where a pick without a pointer lands (Elements.BridgeModelChange.cs)
-            return Clicked(objectType == ObjectType.PointOnElement ? Reference.PointOn(e) : new Reference(e));   // where the user clicked, when queued (UI.DorsaToS6.cs)
+            return Clicked(objectType == ObjectType.PointOnElement ? Reference.PointOn(e) : new Reference(e));   // where the user clicked, when queued (UI.QueuedClicks.cs)
         }
         public Reference PickObject(ObjectType objectType, string statusPrompt) => PickObject(objectType, null, statusPrompt);
         public Reference PickObject(ObjectType objectType) => PickObject(objectType, null, "");
@@ -38,6 +38,6 @@ namespace Autodesk.Revit.UI.Selection
 
         public PickedBox PickBox(PickBoxStyle style) => PickBox(style, "");
         public PickedBox PickBox(PickBoxStyle style, string statusPrompt) =>
-            NextBox() ?? throw Cancelled("No box was picked.");   // a box queued with QueueBoxes (UI.CADIntoS6b.cs)
+            NextBox() ?? throw Cancelled("No box was picked.");   // a box queued with QueueBoxes (UI.QueuedBoxes.cs)
     }
 }

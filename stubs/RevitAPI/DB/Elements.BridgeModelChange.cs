@@ -790,7 +790,7 @@ namespace Autodesk.Revit.DB
             return _drawing;
         }
 
-        /// <summary>The drawing placed in the model by the import's transform: one instance of it (Import.CADIntoS6.cs).</summary>
+        /// <summary>The drawing placed in the model by the import's transform: one instance of it (Import.DrawingGeometry.cs).</summary>
         internal override IEnumerable<GeometryObject> BuildGeometry()
         {
             if (Drawing().Count > 0) yield return new GeometryInstance(new ImportSymbol(this), GetTransform());

@@ -23,7 +23,7 @@ namespace Autodesk.Revit.DB
             this is FamilySymbol s ? s.Family?.Name ?? ""
             : this is WallType ? "基本墙"
             : this is FloorType f ? (f.IsFoundationSlab ? "基础底板" : "楼板")
-            : this is Mechanical.DuctType ? "矩形风管"   // the stand-in's ducts are rectangular (Mep.CADIntoS6b.cs)
+            : this is Mechanical.DuctType ? "矩形风管"   // the stand-in's ducts are rectangular (Mep.CADIntoBlocks.cs)
             : "";
     }
 

@@ -369,7 +369,7 @@ namespace Autodesk.Revit.ApplicationServices
 {
     public partial class Application
     {
-        /// <summary>The shared parameter file that SharedParametersFilename names (Parameters.ElteNexS6.cs); null without one.</summary>
+        /// <summary>The shared parameter file that SharedParametersFilename names (Parameters.SharedParameterFile.cs); null without one.</summary>
         public DB.DefinitionFile OpenSharedParameterFile() => DB.DefinitionFile.Open(SharedParametersFilename);
 
         internal void Closed(DB.Document doc)

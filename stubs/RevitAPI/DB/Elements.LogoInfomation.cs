@@ -454,7 +454,7 @@ namespace Autodesk.Revit.DB
             var s = e?.UniqueId ?? ElementId.ToString();
             if (Target != null && e != null)
             {
-                var i = GeometryIndex(e, Target);   // a face or edge of a body too (Geometry.PickS7.cs)
+                var i = GeometryIndex(e, Target);   // a face or edge of a body too (Geometry.FaceReferences.cs)
                 if (i >= 0) s += ":" + i.ToString(CultureInfo.InvariantCulture);
             }
             return s;
@@ -501,7 +501,7 @@ namespace Autodesk.Revit.DB
             {
                 var a = p0 + (p1 - p0) * ts[i - 1]; var b = p0 + (p1 - p0) * ts[i];
                 if (a.DistanceTo(b) < 1e-6) continue;
-                if (Contains((a + b) / 2) || OnBoundary((a + b) / 2)) res.Pieces.Add(Line.CreateBound(a, b));   // Geometry.JobsS7b.cs
+                if (Contains((a + b) / 2) || OnBoundary((a + b) / 2)) res.Pieces.Add(Line.CreateBound(a, b));   // Geometry.IntersectWithCurve.cs
             }
             return res;
         }

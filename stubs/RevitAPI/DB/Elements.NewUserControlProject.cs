@@ -1,6 +1,6 @@
 // Stand-in for the Revit API (RevitAPI.dll), written from the calls this program makes; not the maker's code.
 // What 045 NewUserControlProjectGongJinag names: linked models (a link's instance and type; a model file names its
-// links as ModelFile.WelreMexS6.cs says), the unload callback, a plan's view range, a list
+// links as ModelFile.Links.cs says), the unload callback, a plan's view range, a list
 // of filters joined by Or, and the types that its collectors name.
 namespace Autodesk.Revit.DB
 {

@@ -93,7 +93,7 @@ namespace Autodesk.Revit.DB
         {
             AddBuiltIn(BuiltInParameter.SYMBOL_FAMILY_NAME_PARAM, StorageType.String, ParameterType.Text, "", readOnly: true, get: () => FamilyName);
             AddBuiltIn(BuiltInParameter.ELEM_FAMILY_PARAM, StorageType.String, ParameterType.Text, "", readOnly: true, get: () => FamilyName);
-            BindTypeNames();   // Elements.GarsaFenRoomS7.cs
+            BindTypeNames();   // Elements.TypeNames.cs
         }
 
         /// <summary>A copy of this type, with its parameters, under a new name.</summary>

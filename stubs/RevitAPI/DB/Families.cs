@@ -114,7 +114,7 @@ namespace Autodesk.Revit.DB
         internal override IEnumerable<GeometryObject> BuildGeometry()
         {
             foreach (var g in DefinitionInstance()) yield return g;   // a family with a definition (Elements.BridgeModelChange.cs)
-            foreach (var g in OpeningBody()) yield return g;   // a door or window in a wall (Openings.GarsaFenS6c.cs)
+            foreach (var g in OpeningBody()) yield return g;   // a door or window in a wall (Openings.GarsaFenLintels.cs)
             var sym = Symbol;
             if (sym == null) yield break;
             double b = sym.Size("b"), h = sym.Size("h");

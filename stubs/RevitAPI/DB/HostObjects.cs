@@ -45,8 +45,8 @@ namespace Autodesk.Revit.DB
             AddBuiltIn(BuiltInParameter.WALL_HEIGHT_TYPE, StorageType.ElementId, ParameterType.Invalid, ElementId.InvalidElementId);
             AddBuiltIn(BuiltInParameter.WALL_TOP_OFFSET, StorageType.Double, ParameterType.Length, 0.0);
             AddBuiltIn(BuiltInParameter.WALL_USER_HEIGHT_PARAM, StorageType.Double, ParameterType.Length, 0.0);
-            AddBuiltIn(BuiltInParameter.WALL_ATTR_ROOM_BOUNDING, StorageType.Integer, ParameterType.YesNo, 1); BindStructuralParameter(); BindLocationLineParameter(); NameTopConstraintParameter();   // Walls.PickS7.cs, Walls.CADIntoLibS7w.cs
-            BindExtensionParameter();   // Parameters.JobsS7b.cs
+            AddBuiltIn(BuiltInParameter.WALL_ATTR_ROOM_BOUNDING, StorageType.Integer, ParameterType.YesNo, 1); BindStructuralParameter(); BindLocationLineParameter(); NameTopConstraintParameter();   // Walls.LocationLine.cs, Walls.TopConstraint.cs
+            BindExtensionParameter();   // Parameters.ChineseNames.cs
             AddBuiltIn(BuiltInParameter.ELEM_TYPE_PARAM, StorageType.ElementId, ParameterType.Invalid, ElementId.InvalidElementId, readOnly: true, get: () => GetTypeId());   // 056 GetWallMaterials: the wall's type
         }
         public override ElementId LevelId => IdOf(BuiltInParameter.WALL_BASE_CONSTRAINT);
@@ -89,7 +89,7 @@ namespace Autodesk.Revit.DB
         {
             AddBuiltIn(BuiltInParameter.FLOOR_ATTR_DEFAULT_THICKNESS_PARAM, StorageType.Double, ParameterType.Length, 0.0);
             AddBuiltIn(BuiltInParameter.FLOOR_ATTR_MATERIAL_PARAM, StorageType.ElementId, ParameterType.Invalid, ElementId.InvalidElementId);
-            BindThicknessParameter();   // Parameters.JobsS7b.cs
+            BindThicknessParameter();   // Parameters.ChineseNames.cs
         }
         public bool IsFoundationSlab { get; internal set; }
     }

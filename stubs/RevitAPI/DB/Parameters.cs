@@ -15,7 +15,7 @@ namespace Autodesk.Revit.DB
 
     public abstract partial class Definition
     {
-        public string Name { get => HostName(); internal set => _name = value; }   // Parameters.JobsS7b.cs
+        public string Name { get => HostName(); internal set => _name = value; }   // Parameters.ChineseNames.cs
         public ParameterType ParameterType { get; internal set; }
     }
 

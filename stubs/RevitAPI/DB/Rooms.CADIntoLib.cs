@@ -2,7 +2,7 @@
 // What 069 CADIntoLibIxreVik's room conversion (RoomChange, RoomConfirmation) calls: a level's plan topology (the
 // closed circuits that its room-bounding walls and room separation lines make), a room placed in a circuit, a room
 // in every circuit that holds none (NewRooms2), and a room's geometry (its outline from its level up to its top) and
-// location point. Straight bounding lines only, as for NewRoom at a point (Rooms.015.cs).
+// location point. Straight bounding lines only, as for NewRoom at a point (Rooms.Boundaries.cs).
 using System;
 using System.Collections;
 using System.Collections.Generic;

@@ -1,7 +1,7 @@
 // Stand-in for the Revit API (RevitAPI.dll), written from the calls this program makes; not the maker's code.
 // What 040 WelreMex's TestExecute names: linked models (a link type names a model file; an instance of it shows that
 // file opened as its link document), copying elements from one document into another, the options these take, and
-// the model arc. A model file names its links as ModelFile.WelreMexS6.cs says.
+// the model arc. A model file names its links as ModelFile.Links.cs says.
 using System;
 using System.Collections.Generic;
 using System.IO;

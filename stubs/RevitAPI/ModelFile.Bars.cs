@@ -1,6 +1,6 @@
 // Stand-in for the Revit API (RevitAPI.dll), written from the calls this program makes; not the maker's code.
 // The model file's bars, with their types, hooks and shapes (068 LogoInfomation's tags and cut lists read them; see
-// DB/Structure.LogoS6.cs for what a bar reads off them). Read in file order: a bar comes after its type, hooks, shape
+// DB/Structure.HooksAndShapes.cs for what a bar reads off them). Read in file order: a bar comes after its type, hooks, shape
 // and host. Saved back in the same form.
 //
 //   <RebarBarType id="40" name="16 HRB400" diameter="16"/>        a bar type (its bend diameters, 标准弯钩弯曲直径 and
@@ -26,7 +26,7 @@ namespace Autodesk.Revit.DB
     internal static partial class ModelFile
     {
         /// <summary>The element of a tag read here; null for a tag that is not.</summary>
-        private static Element ReadLogoS6(Document doc, XElement x)
+        private static Element ReadBars(Document doc, XElement x)
         {
             switch (x.Name.LocalName)
             {
@@ -64,7 +64,7 @@ namespace Autodesk.Revit.DB
             x.Attribute(name) == null ? RebarHookOrientation.Left : (RebarHookOrientation)System.Enum.Parse(typeof(RebarHookOrientation), (string)x.Attribute(name));
 
         /// <summary>The element written here; null for one that is not of these kinds.</summary>
-        private static XElement WriteLogoS6(Element e)
+        private static XElement WriteBars(Element e)
         {
             XElement x;
             switch (e)

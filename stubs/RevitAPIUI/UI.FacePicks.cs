@@ -1,7 +1,7 @@
 // Stand-in for the Revit UI API (RevitAPIUI.dll), written from the calls this program makes; not the maker's code.
 // Picking a face or an edge of an element's body (015's 选面装饰 picks wall and slab faces, 068's rebar tags pick a
 // face). There is no pointer here: the elements picked are taken as element picks take them (queued, else the
-// selection), and the point of each click as the host or a test queues it (QueueClicks, UI.DorsaToS6.cs; or QueuePicks
+// selection), and the point of each click as the host or a test queues it (QueueClicks, UI.QueuedClicks.cs; or QueuePicks
 // with points, UI.WelreMexJobs.cs). The pick gives the face of the element's body that the click lies on (the nearest
 // one to it), or the edge nearest to it; without a point, the body's first face or edge; an element without a body (a
 // level, a reference plane) is a plane itself, and the pick gives the element. The face is one of those that

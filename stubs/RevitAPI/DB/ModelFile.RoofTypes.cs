@@ -9,6 +9,6 @@ namespace Autodesk.Revit.DB
     internal static partial class ModelFile
     {
         /// <summary>The element of a tag read here; null for a tag that is not.</summary>
-        private static Element ReadJobsS7(XElement x) => x.Name.LocalName == "RoofType" ? new RoofType() : null;
+        private static Element ReadRoofTypes(XElement x) => x.Name.LocalName == "RoofType" ? new RoofType() : null;
     }
 }

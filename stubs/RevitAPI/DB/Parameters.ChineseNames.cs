@@ -1,7 +1,7 @@
 // Stand-in for the Revit API (RevitAPI.dll), written from the calls this program makes; not the maker's code.
 // What 015's 集水井/自动底板装饰 and 068's 柱墙平面图 need of the host: a host made with Chinese_Simplified shows the
 // built-in parameters these jobs look up by name under their Chinese names (参照标高, 底部偏移, 始端延伸), the way it
-// names categories (Categories.LogoS6.cs); a wall keeps a start extension; a floor type's thickness is its layers'.
+// names categories (Categories.HostLanguage.cs); a wall keeps a start extension; a floor type's thickness is its layers'.
 using System.Collections.Generic;
 
 namespace Autodesk.Revit.DB

@@ -1,6 +1,6 @@
 // Stand-in for the Revit API (RevitAPI.dll), written from the calls this program makes; not the maker's code.
 // The model file's linked models (040 WelreMex's TestExecute copies a wall into the model a link shows and links it
-// again; see DB/Links.WelreMexS6.cs). Read in file order: an instance comes after its type. These elements are read
+// again; see DB/Links.LinkedModels.cs). Read in file order: an instance comes after its type. These elements are read
 // only (a saved model keeps them as comments, as other elements the file has no form for).
 //
 //   <RevitLinkType id="50" name="linked.xml" path="linked.xml"/>   a linked model file: a full path, or one relative to
@@ -15,7 +15,7 @@ namespace Autodesk.Revit.DB
     internal static partial class ModelFile
     {
         /// <summary>The element of a tag read here; null for a tag that is not.</summary>
-        private static Element ReadWelreMexS6(Document doc, XElement x)
+        private static Element ReadLinks(Document doc, XElement x)
         {
             switch (x.Name.LocalName)
             {

@@ -13,7 +13,7 @@ namespace Autodesk.Revit.DB
     internal static partial class ModelFile
     {
         /// <summary>The element of a tag read here; null for a tag that is not.</summary>
-        private static Element ReadDorsaToS6(XElement x)
+        private static Element ReadMepTypes(XElement x)
         {
             switch (x.Name.LocalName)
             {

@@ -17,7 +17,7 @@ namespace Autodesk.Revit.DB
         internal const BuiltInParameter SlabEdgeProfile = (BuiltInParameter)(-1012837);
 
         /// <summary>The element of a tag read here; null for a tag that is not.</summary>
-        private static Element ReadPickS7(XElement x)
+        private static Element ReadSlabEdges(XElement x)
         {
             switch (x.Name.LocalName)
             {
