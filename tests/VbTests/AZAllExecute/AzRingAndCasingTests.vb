@@ -10,7 +10,7 @@ Imports AZCommInit
 ''' them to the pipe's shared parameters of those names.
 ''' </summary>
 <TestFixture>
-Public Class AzRingAndCasingS6bTests
+Public Class AzRingAndCasingTests
     Private Shared Function Counts() As XElement()
         Return {"阻火圈", "套管", "防水套管"}.Select(Function(n) <Param name=<%= n %> type="Text" value="" shared="true"/>).ToArray()
     End Function

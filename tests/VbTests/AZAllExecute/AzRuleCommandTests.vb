@@ -12,7 +12,7 @@ Imports RaldaZa.Az3D.Base
 ''' calculation rules in CompuationRulesFrm (shown modally). Neither has a licence check.
 ''' </summary>
 <TestFixture>
-Public Class AzRuleCommandS6Tests
+Public Class AzRuleCommandTests
     <Test>
     Public Sub RebarMarkSettingBindsItsSharedParameterToRebarAndFabric()
         Dim doc = AzProjects.OpenModel(<Model version="2019"><Level id="2" name="F1" elevation="0"/></Model>, "Marks")

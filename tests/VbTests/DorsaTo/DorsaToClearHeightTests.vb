@@ -8,7 +8,7 @@ Imports Autodesk.Revit.UI
 ''' they run once it has passed: the analysis window RegionHeightAnalysisFrm and the report window EntityHeightSettingForm.
 ''' </summary>
 <TestFixture>
-Public Class DorsaToS6ClearHeightTests
+Public Class DorsaToClearHeightTests
     ''' <summary>F1 (0) and F2 (3000) with 120 mm slabs; an office (0-6000) and a corridor (6000-9000) on F1. Under F2: a
     ''' 300x600 beam at 3000 (underside 2400) and a DN100 pipe at 2000 (1950) over the office, a 400x200 duct at 2800
     ''' (2700) over the corridor.</summary>

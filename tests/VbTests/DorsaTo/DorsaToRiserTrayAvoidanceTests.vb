@@ -10,7 +10,7 @@ Imports Autodesk.Revit.UI
 ''' what they run once it has passed (their window's work), on small models of runs and MEP types.
 ''' </summary>
 <TestFixture>
-Public Class DorsaToS6MepTests
+Public Class DorsaToRiserTrayAvoidanceTests
     Private Shared Function Mm(v As Double) As Double
         Return Math.Round(v * 304.8)
     End Function

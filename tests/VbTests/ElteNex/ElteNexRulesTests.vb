@@ -9,7 +9,7 @@ Imports RaldaZa.Az3D.Base
 ''' project outputs in the project database. No licence check.
 ''' </summary>
 <TestFixture>
-Public Class ElteNexRulesS6Tests
+Public Class ElteNexRulesTests
     <Test>
     Public Sub AnOutputAddedToAComponentIsStoredInTheProjectDatabaseOnOk()
         ElteNexWindows.NoUpdateCheck()

@@ -13,7 +13,7 @@ Imports VbTests.RevitModels
 ''' refuses here (LogoInfomationCutListTests): the tests begin behind it, with what the command runs once it has passed.
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA)>
-Public Class LogoInfomationS6CutListTests
+Public Class LogoInfomationBarShapeCutListTests
     ''' <summary>Two walls and a column on F1, each with bars of a shape: an L bar (2700 up, 5000 along, a 90° hook at
     ''' its start) four times in wall 5, a straight bar (3000) twice in wall 6, and a straight bar (2900) eight times in
     ''' the column.</summary>

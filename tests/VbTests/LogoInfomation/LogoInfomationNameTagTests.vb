@@ -12,7 +12,7 @@ Imports VbTests.RevitModels
 ''' a type tags its elements with the name tag of their category.
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA)>
-Public Class LogoInfomationS6NameTagTests
+Public Class LogoInfomationNameTagTests
     Private Shared ReadOnly Model As XElement =
         <Model version="2019">
             <Level id="2" name="F1" elevation="0"/>
