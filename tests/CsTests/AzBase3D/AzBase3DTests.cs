@@ -8,7 +8,7 @@ using RaldaZa.AzBase3D.Component;
 namespace CsTests
 {
     /// <summary>
-    /// Installation quantities (G12): components are rebuilt from their stored type through
+    /// Installation quantities: components are rebuilt from their stored type through
     /// ComponentMethod's type table, and a system type decides the speciality.
     /// </summary>
     [TestFixture]

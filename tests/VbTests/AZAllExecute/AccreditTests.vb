@@ -11,7 +11,7 @@ Imports LockClass
 Imports NUnit.Framework
 
 ''' <summary>
-''' 041 Accredit (授权管理, G02): the command sets up the installation project of the model, then signs in through
+''' 041 Accredit (授权管理): the command sets up the installation project of the model, then signs in through
 ''' 002 LockClass against the licence-server stand-in on 127.0.0.1 that UrlConfig.xml names. The sign-in is refused,
 ''' so the command fails, and nothing it does unlocks a check.
 ''' </summary>

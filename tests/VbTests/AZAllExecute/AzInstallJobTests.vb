@@ -3,7 +3,7 @@ Imports Autodesk.Revit.UI
 Imports AZCommInit
 
 ''' <summary>
-''' 041's 断开数据库 (ClearDataConnectionClass, G05): the command sets up the installation project of the model, then
+''' 041's 断开数据库 (ClearDataConnectionClass): the command sets up the installation project of the model, then
 ''' saves the project document into the project database and lets the database go. It has no licence check.
 ''' </summary>
 <TestFixture>

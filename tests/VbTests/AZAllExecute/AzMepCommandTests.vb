@@ -5,8 +5,8 @@ Imports Autodesk.Revit.UI
 Imports AZCommInit
 
 ''' <summary>
-''' 041's installation commands that open 012 DorsaTo's MEP tools (G13: 管线对齐 AZAlignment, 绘制立管 AZDrawStandPipe)
-''' and 061 ElteNex's settings windows (G05: 工程量参数 PropertyNameSetting, 清单定额规则 QDRuleSettings_YJ). Each
+''' 041's installation commands that open 012 DorsaTo's MEP tools (管线对齐 AZAlignment, 绘制立管 AZDrawStandPipe)
+''' and 061 ElteNex's settings windows (工程量参数 PropertyNameSetting, 清单定额规则 QDRuleSettings_YJ). Each
 ''' command first sets up the installation project of the model (CommInit); these commands have no licence check of
 ''' their own.
 ''' </summary>

@@ -4,7 +4,7 @@ Imports Autodesk.Revit.UI
 Imports AZCommInit
 
 ''' <summary>
-''' 041's 套管 (AZRingAndCasing, G13; no licence check): sets up the installation project, then 012's
+''' 041's 套管 (AZRingAndCasing; no licence check): sets up the installation project, then 012's
 ''' RingAndCasingClass counts for each vertical drain pipe (管道 whose name holds 排水 or 雨水) the fire collars
 ''' (阻火圈), casings (套管) and waterproof casings (防水套管, at a level named RF) where it passes a level, and writes
 ''' them to the pipe's shared parameters of those names.

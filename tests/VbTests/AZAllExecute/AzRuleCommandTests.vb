@@ -6,9 +6,9 @@ Imports AZCommInit
 Imports RaldaZa.Az3D.Base
 
 ''' <summary>
-''' 041's 钢筋属性设置 (RabarPropertySetting, G05): binds the shared parameter it creates (through the version layer's
+''' 041's 钢筋属性设置 (RabarPropertySetting): binds the shared parameter it creates (through the version layer's
 ''' ExternalDefinitionCreationOptions) in the host's shared parameter file to rebar and fabric, then lets the user pick
-''' rebar until cancelled. 041's 设置计算规则 (SetCalcRule, G05): sets up the installation project, then edits its
+''' rebar until cancelled. 041's 设置计算规则 (SetCalcRule): sets up the installation project, then edits its
 ''' calculation rules in CompuationRulesFrm (shown modally). Neither has a licence check.
 ''' </summary>
 <TestFixture>

@@ -3,7 +3,7 @@ Imports Autodesk.Revit.UI
 Imports NUnit.Framework
 
 ''' <summary>
-''' The add-in's start (G00) and its database link (G01, 038 UpdateConnectionClass), as a user meets them: the example
+''' The add-in's start and its database link (038 UpdateConnectionClass), as a user meets them: the example
 ''' host starts the add-in from its manifest (RibbonAddClass.OnStartup reads the shipped Areaconfig.ini and
 ''' TabConfiguration.xml), makes a new project, and shows the ribbon in its window, where a click runs the command.
 ''' The licence stand-ins refuse, so the tabs of the licensed disciplines stay locked, as the start leaves them.

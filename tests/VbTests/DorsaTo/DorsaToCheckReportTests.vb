@@ -7,7 +7,7 @@ Imports Newtonsoft.Json
 Imports RevitExtension
 
 ''' <summary>
-''' 012 DorsaTo, layout check list (核查列表, command LayoutCheckReportExecute, G13): trays, conduits and trenches
+''' 012 DorsaTo, layout check list (核查列表, command LayoutCheckReportExecute): trays, conduits and trenches
 ''' (installation property 构件类型) are listed as wired or not wired by the wiring kept in their property 配线信息.
 ''' </summary>
 <TestFixture>
@@ -86,7 +86,7 @@ Public Class DorsaToCheckReportTests
         Return JsonConvert.DeserializeObject(Of List(Of ConduitLineItem))(json).Select(Function(i) i.Name).ToList()
     End Function
 
-    ''' <summary>电气配线's 桥架配线 (the wiring window, G13): the checked row is added to the wiring of each picked
+    ''' <summary>电气配线's 桥架配线 (the wiring window): the checked row is added to the wiring of each picked
     ''' tray, after what the tray already has (覆盖 not checked); picking goes on until the user cancels.</summary>
     <Test>
     Public Sub TrayWiringAddsTheCheckedRowToThePickedTrays()

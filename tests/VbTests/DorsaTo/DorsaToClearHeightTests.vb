@@ -3,7 +3,7 @@ Imports Autodesk.Revit.DB
 Imports Autodesk.Revit.UI
 
 ''' <summary>
-''' 012 DorsaTo, clear-height analysis (G13): 区域净高分析 (RegionHeightAnalysisForm), 房间净高分析 (RoomHeightAnalysisForm)
+''' 012 DorsaTo, clear-height analysis: 区域净高分析 (RegionHeightAnalysisForm), 房间净高分析 (RoomHeightAnalysisForm)
 ''' and 净高分析报告 (ClearHeightReport). The commands begin with the dongle check, which refuses here; the tests run what
 ''' they run once it has passed: the analysis window RegionHeightAnalysisFrm and the report window EntityHeightSettingForm.
 ''' </summary>

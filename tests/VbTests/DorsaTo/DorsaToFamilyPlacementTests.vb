@@ -6,7 +6,7 @@ Imports Autodesk.Revit.UI
 Imports AZCommInit
 
 ''' <summary>
-''' 风管阀件 (041 AZDuctAccessory, G13), which runs 012 DorsaTo's tools (AZCommTools): the window lists the
+''' 风管阀件 (041 AZDuctAccessory), which runs 012 DorsaTo's tools (AZCommTools): the window lists the
 ''' thumbnails of the family library's 风管阀件 folder; a double-click loads the family of that name into the model
 ''' through the external event ExecuteEventLoadFamily and asks the host to place it.
 ''' </summary>

@@ -6,7 +6,7 @@ Imports Autodesk.Revit.DB.Plumbing
 Imports Autodesk.Revit.UI
 
 ''' <summary>
-''' 012 DorsaTo, MEP modelling (G13): 倒角 (AZChamfer), 管道/风管连接 (GDConnectPipe, FGConnectPipe), 智能避让 (ZNConnect),
+''' 012 DorsaTo, MEP modelling: 倒角 (AZChamfer), 管道/风管连接 (GDConnectPipe, FGConnectPipe), 智能避让 (ZNConnect),
 ''' 管线对齐 (AZAlignment) and 绘制立管 for ducts (AZDrawStandPipe). The commands begin with the dongle check, which
 ''' refuses here; the tests run what they run once it has passed (their window's work), on small models of runs.
 ''' </summary>

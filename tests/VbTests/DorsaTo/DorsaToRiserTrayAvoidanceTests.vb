@@ -5,7 +5,7 @@ Imports Autodesk.Revit.DB.Plumbing
 Imports Autodesk.Revit.UI
 
 ''' <summary>
-''' 012 DorsaTo, MEP modelling (G13): 绘制立管 for pipes (AZDrawGDPipe, DrawGDForm), 桥架连接 (QJConnectPipe, QJConnectFrm)
+''' 012 DorsaTo, MEP modelling: 绘制立管 for pipes (AZDrawGDPipe, DrawGDForm), 桥架连接 (QJConnectPipe, QJConnectFrm)
 ''' and 手动避让 (SDConnect, ManualFrm). The commands begin with the dongle check, which refuses here; the tests run
 ''' what they run once it has passed (their window's work), on small models of runs and MEP types.
 ''' </summary>

@@ -5,7 +5,7 @@ Imports Autodesk.Revit.DB.Plumbing
 Imports Autodesk.Revit.UI
 
 ''' <summary>
-''' 012 DorsaTo (G13): 开洞 (AZOpenHole: openings where runs pass walls), 卫浴设备连接 (AZWYClass), 多选方量
+''' 012 DorsaTo: 开洞 (AZOpenHole: openings where runs pass walls), 卫浴设备连接 (AZWYClass), 多选方量
 ''' (MultiSelectExecute) and 标注 (PipeCreateTaCmd). 开洞 and 卫浴设备连接 begin with the dongle check, which refuses
 ''' here; their tests run what the command runs once it has passed (its window and the window's pass).
 ''' </summary>

@@ -7,7 +7,7 @@ Imports RevitExtension
 Imports WelreMex
 
 ''' <summary>
-''' 012 DorsaTo, electrical wiring layout (电气配线, command LinesLayoutExecute, G13): the window lists the model's
+''' 012 DorsaTo, electrical wiring layout (电气配线, command LinesLayoutExecute): the window lists the model's
 ''' wiring rows (ConduitLineItem), kept in the model's data storage; 新增 adds the next free DL row and closing the
 ''' window writes the rows back through the host's external event.
 ''' </summary>

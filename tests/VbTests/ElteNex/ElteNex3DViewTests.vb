@@ -4,7 +4,7 @@ Imports Autodesk.Revit.UI
 Imports AZCommInit
 
 ''' <summary>
-''' 061 ElteNex's 3D views of part of the model (G05, no licence check): 楼层三维 (LCSWClass with its window LCSWForm)
+''' 061 ElteNex's 3D views of part of the model (no licence check): 楼层三维 (LCSWClass with its window LCSWForm)
 ''' cuts a new 3D view to the chosen floors and hides the classes left unchecked; 区域三维 (QYSWClass) cuts a view to
 ''' the picked components and hides what lies within 3 feet of them.
 ''' </summary>

@@ -4,7 +4,7 @@ Imports Autodesk.Revit.UI
 Imports AZCommInit
 
 ''' <summary>
-''' 061 ElteNex's 构件分类 (AZCptSort, G05, no licence check). Its window AZClassificationSortShow3DFrm holds the host's
+''' 061 ElteNex's 构件分类 (AZCptSort, no licence check). Its window AZClassificationSortShow3DFrm holds the host's
 ''' WPF preview (an ElementHost of WindowsFormsIntegration, which Mono lacks), so neither the window nor the command
 ''' that names it loads here. The test runs what the command and the window do before it is shown: the project's
 ''' set-up, then the window's InitData — the model's component types (MateClassification.GetAllElement and

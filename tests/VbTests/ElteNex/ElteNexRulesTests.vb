@@ -4,7 +4,7 @@ Imports AZCommInit
 Imports RaldaZa.Az3D.Base
 
 ''' <summary>
-''' 061's 构件计算规则 (CptRules, G05): sets up the installation project, then opens the calculation-rules window
+''' 061's 构件计算规则 (CptRules): sets up the installation project, then opens the calculation-rules window
 ''' (CompuationRulesFrm, modeless) on the project's rules; 确定 stores the edited copy in the project document and its
 ''' project outputs in the project database. No licence check.
 ''' </summary>

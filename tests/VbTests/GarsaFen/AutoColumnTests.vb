@@ -5,7 +5,7 @@ Imports NUnit.Framework
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 构造柱 (ColumnApp, G08), behind its licence check: its window (AutoColumnForm) places constructional columns
+''' 015's 构造柱 (ColumnApp), behind its licence check: its window (AutoColumnForm) places constructional columns
 ''' of the project's CX构造柱 family on the masonry walls of the levels chosen in 自动布置, through the window's external
 ''' event (AutoColEx); by rule 5 a wall longer than 5 m gets columns at most 5 m apart, of a type as wide as the wall.
 ''' </summary>

@@ -6,7 +6,7 @@ Imports RevitLibIxreVik
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 自动生成楼板 (AutoFloorClass, G07), behind its licence check: the command's window (AutoFloorForm, for the
+''' 015's 自动生成楼板 (AutoFloorClass), behind its licence check: the command's window (AutoFloorForm, for the
 ''' cast-in-place slab class) lists the slab types, and its 新建 goes through the window's event (AutoFloorEx) to make a
 ''' new slab type of the class, which the list then shows selected.
 ''' </summary>

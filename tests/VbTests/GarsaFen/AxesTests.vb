@@ -5,7 +5,7 @@ Imports NUnit.Framework
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 轴网 (Axes, G07), behind its licence check: its window (CreateAxesForm, modal, with the icon of its .resx)
+''' 015's 轴网 (Axes), behind its licence check: its window (CreateAxesForm, modal, with the icon of its .resx)
 ''' opens on the default spacings and 布置 closes it with OK; the insertion point is picked, and the orthogonal builder
 ''' draws a grid per label of each side at the side's running distances from the point, named by the labels.
 ''' </summary>

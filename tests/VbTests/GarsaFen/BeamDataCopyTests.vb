@@ -5,7 +5,7 @@ Imports RevitLibIxreVik
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 数据导入 (CopyBeamDataClass, G10), behind its licence check: its window (BeamDataCopy) reads the types checked
+''' 015's 数据导入 (CopyBeamDataClass), behind its licence check: its window (BeamDataCopy) reads the types checked
 ''' in its tree from a data file that another project exported and writes them into this project's settings; here the
 ''' constructional-column rules (构造柱规则: the rule rows and the three placement settings) that 构造柱 then places by.
 ''' </summary>

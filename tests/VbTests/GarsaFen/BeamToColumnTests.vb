@@ -4,7 +4,7 @@ Imports NUnit.Framework
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 墙转梁布置 (WallToColumn, G07), behind its licence check: with the range its window (BeamToColumnForm) gives,
+''' 015's 墙转梁布置 (WallToColumn), behind its licence check: with the range its window (BeamToColumnForm) gives,
 ''' the walls near a column (BeamToColumnClass.GetBeams) are made to meet inside it (BeamToBeam), in one transaction,
 ''' as the command runs them; what can't meet is reported for the result window.
 ''' </summary>

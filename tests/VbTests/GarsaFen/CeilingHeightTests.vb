@@ -7,7 +7,7 @@ Imports RevitLibIxreVik
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 吊顶高度设置 (NQMSettingCommand, G09; no licence check): with rooms selected in a plan, the window
+''' 015's 吊顶高度设置 (NQMSettingCommand; no licence check): with rooms selected in a plan, the window
 ''' (NQMSettingFrm) lists them by name and shows the ceiling height of the ceilings (天棚) that the rooms keep; 应用
 ''' writes the height chosen on every ceiling of the rooms of that name (NQMEventHandler).
 ''' </summary>

@@ -8,7 +8,7 @@ Imports NewUserControlProjectGongJinag
 
 ''' <summary>
 ''' 015's 构件分类 commands (ChangeElemTypeClass for the civil components, ChangeElemTypeJZClass for the home-finishing
-''' ones, G10): the one preselected component of the command's categories opens 045's classification window, whose
+''' ones): the one preselected component of the command's categories opens 045's classification window, whose
 ''' 应用 gives the component's type and its instances the class chosen from the project database's groups.
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA)>

@@ -6,7 +6,7 @@ Imports RevitLibIxreVik
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 修改砼强度 (ChangeTQD, G06): the concrete grade chosen in its window is written on the preselected components
+''' 015's 修改砼强度 (ChangeTQD): the concrete grade chosen in its window is written on the preselected components
 ''' that hold the 强度 property; the others are counted as unchanged.
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA)>

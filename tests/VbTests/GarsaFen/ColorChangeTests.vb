@@ -5,7 +5,7 @@ Imports NUnit.Framework
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 图元变色 (ColorChangeClass, G10): in a floor plan, each element picked until Esc is drawn in solid red in that
+''' 015's 图元变色 (ColorChangeClass): in a floor plan, each element picked until Esc is drawn in solid red in that
 ''' view (red lines, a red solid fill, cut lines of weight 3); elements not picked keep their look.
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA)>

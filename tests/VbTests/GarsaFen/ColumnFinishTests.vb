@@ -5,7 +5,7 @@ Imports NUnit.Framework
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 柱装饰 (SetColumnZs, G09), behind its licence check: the window (SetColumnZsForm) and its event (SetColumnEx)
+''' 015's 柱装饰 (SetColumnZs), behind its licence check: the window (SetColumnZsForm) and its event (SetColumnEx)
 ''' turn the picked finish walls that lie against a column's faces into column finishes: a finish wall wholly inside a
 ''' column takes the type "&lt;type&gt;-&lt;name&gt;" (or is deleted when 删除 is ticked).
 ''' </summary>

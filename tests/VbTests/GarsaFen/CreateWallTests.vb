@@ -6,7 +6,7 @@ Imports NUnit.Framework
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 墙板 from Excel (CreateWallClass, G07): a structural wall read from the first sheet of a workbook, with an
+''' 015's 墙板 from Excel (CreateWallClass): a structural wall read from the first sheet of a workbook, with an
 ''' insulation wall and a finish wall on each of its faces, each of a wall type made for it.
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA)>

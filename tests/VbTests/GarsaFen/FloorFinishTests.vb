@@ -7,7 +7,7 @@ Imports RevitLibIxreVik
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 布置楼地面 (DecorateLDM, G09), behind its licence check: the command's Decorate.Init for the floor-finish class,
+''' 015's 布置楼地面 (DecorateLDM), behind its licence check: the command's Decorate.Init for the floor-finish class,
 ''' then what its window's event (DecorateTransaction.DecorateLDM, 选房间绘制) runs for the picked rooms: a floor of the
 ''' chosen finish type over each room's outline, whose id the room keeps.
 ''' </summary>

@@ -5,7 +5,7 @@ Imports NUnit.Framework
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 隐藏构件及钢筋 (HileElemsInCurrentView, G10): the selected members, with the bars they host, are hidden in the
+''' 015's 隐藏构件及钢筋 (HileElemsInCurrentView): the selected members, with the bars they host, are hidden in the
 ''' active view (RebarShowTool.HileElementAndRear); the rest stays shown.
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA)>

@@ -5,7 +5,7 @@ Imports NUnit.Framework
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 一键连接 (CutSettingClass, G07/G18), behind its licence check: the window (CutSetting) and its event
+''' 015's 一键连接 (CutSettingClass), behind its licence check: the window (CutSetting) and its event
 ''' (CutEventHandler) join, on the ticked storeys, each element of a ticked kind to the elements of the other kind that
 ''' its box meets, the first kind cutting the second.
 ''' </summary>

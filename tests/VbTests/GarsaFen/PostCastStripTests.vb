@@ -5,7 +5,7 @@ Imports NUnit.Framework
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 后浇带 (Hjd, G07), behind its licence check: the window the command opens (HjdDrawForm, with the document's
+''' 015's 后浇带 (Hjd), behind its licence check: the window the command opens (HjdDrawForm, with the document's
 ''' data storage) shows the sizes of the chosen section type; a size typed in is kept in the document (its event,
 ''' HjdEx "ts") for the tab in use, 选择类型 makes the tab's strip type of that size, and the window shows the size
 ''' again when it is next opened: closing it lets go of the shared handler's window (m_Form), which the command sets.

@@ -5,7 +5,7 @@ Imports NUnit.Framework
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 按标注选择构件 (SelectElementFromTagClass, G10; no licence check): in a floor plan, each tag picked until Esc
+''' 015's 按标注选择构件 (SelectElementFromTagClass; no licence check): in a floor plan, each tag picked until Esc
 ''' selects the element it tags, which is shown in red while the next tag is picked and drawn as before at the end.
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA)>

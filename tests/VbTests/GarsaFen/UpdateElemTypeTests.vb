@@ -5,7 +5,7 @@ Imports NUnit.Framework
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 构件更换 (UpdateElemType, G06), behind its licence check: what the command runs once 按类型更换 is chosen: the
+''' 015's 构件更换 (UpdateElemType), behind its licence check: what the command runs once 按类型更换 is chosen: the
 ''' elements of the reference type are handed to its type window (SelectChangedFrm), which lists the category's types
 ''' and, with one chosen and 确定 pressed, gives those elements that type.
 ''' </summary>

@@ -5,7 +5,7 @@ Imports NUnit.Framework
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 类型改名 (UpdateTypeName, G06): the selected elements' type names are listed in its window (ChangeE); with a
+''' 015's 类型改名 (UpdateTypeName): the selected elements' type names are listed in its window (ChangeE); with a
 ''' prefix typed and 确定 pressed each listed element moves to a copy of its type named with the prefix.
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA)>

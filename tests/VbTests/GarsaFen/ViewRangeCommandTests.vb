@@ -7,7 +7,7 @@ Imports RevitLibIxreVik
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 视图范围 (ViewRangeClass, G10): on the active plan it opens the view-range window and, the first time, stores
+''' 015's 视图范围 (ViewRangeClass): on the active plan it opens the view-range window and, the first time, stores
 ''' the plan's three presets (openings, beams and slabs, foundations: "top;cut;bottom;depth" in millimetres), whose top
 ''' is the storey height up to the next floor level.
 ''' </summary>

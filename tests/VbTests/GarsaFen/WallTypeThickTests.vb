@@ -5,7 +5,7 @@ Imports NUnit.Framework
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 墙类型厚度管理 (WallTypeThickManage, G07; the command has no licence check): its window lists the wall types
+''' 015's 墙类型厚度管理 (WallTypeThickManage; the command has no licence check): its window lists the wall types
 ''' with their thickness, and a thickness typed in becomes the type's width through the add-in's external event.
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA)>

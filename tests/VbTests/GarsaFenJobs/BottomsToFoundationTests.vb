@@ -7,7 +7,7 @@ Imports RevitLibIxreVik
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 柱墙随基础 (ZQSJCClass, G07, behind its licence check) and its rebar product's variant 钢筋柱墙随基础
+''' 015's 柱墙随基础 (ZQSJCClass, behind its licence check) and its rebar product's variant 钢筋柱墙随基础
 ''' (GJZQSJCClass, no licence check): a column over a foundation is lowered onto the foundation's top; one with no
 ''' foundation under it keeps its base.
 ''' </summary>

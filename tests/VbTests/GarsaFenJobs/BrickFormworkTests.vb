@@ -6,7 +6,7 @@ Imports RevitLibIxreVik
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 砖模 (BaseZM, G08), behind its licence check: what the command runs once the check has passed (BaseDraw's
+''' 015's 砖模 (BaseZM), behind its licence check: what the command runs once the check has passed (BaseDraw's
 ''' session, its window's Init), then the window's 手选布置 on a picked pad footing: a wall type "ZM-100" and brick
 ''' formwork walls around the footing, their inner faces on its sides, as high as the footing.
 ''' </summary>

@@ -5,7 +5,7 @@ Imports NUnit.Framework
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 修改类型名 (ChangeElemsName, G06; no licence check): the picked components are listed by type in its window
+''' 015's 修改类型名 (ChangeElemsName; no licence check): the picked components are listed by type in its window
 ''' (ChangeElemsNameFrm); a new name typed for a type moves that type's picked components to a copy of it of that
 ''' name, and types left blank keep theirs.
 ''' </summary>

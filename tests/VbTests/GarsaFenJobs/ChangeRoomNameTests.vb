@@ -7,7 +7,7 @@ Imports NUnit.Framework
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 修改房间名称 (ChangeRoomName, G09), behind its licence check: what the command runs once the check has passed
+''' 015's 修改房间名称 (ChangeRoomName), behind its licence check: what the command runs once the check has passed
 ''' (in a floor plan): the room picked gives its name; each point clicked after it names the room there so, or where
 ''' no room stands places one, tagged in the plan, under that name; Esc ends it.
 ''' </summary>

@@ -5,7 +5,7 @@ Imports NUnit.Framework
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 添加名称后缀 (ChangeTypeName, G06; no licence check): the selected components of the listed categories move to a
+''' 015's 添加名称后缀 (ChangeTypeName; no licence check): the selected components of the listed categories move to a
 ''' copy of their type named "type-suffix" (the suffix typed in ChangeTypeNameFrm); a copy of that name already there is
 ''' reused, and components of other categories keep their type.
 ''' </summary>

@@ -6,7 +6,7 @@ Imports RevitLibIxreVik
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 垫层 (BaseDC, G08), behind its licence check: what the command runs once the check has passed (BaseDraw's
+''' 015's 垫层 (BaseDC), behind its licence check: what the command runs once the check has passed (BaseDraw's
 ''' session, its window's Init), then the window's 手选布置 on a picked slab: a cushion type "DC-100" and, under the
 ''' slab, a cushion floor reaching 100 mm beyond its outline, shaped to the slab's underside.
 ''' </summary>

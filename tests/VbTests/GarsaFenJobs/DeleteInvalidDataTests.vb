@@ -5,7 +5,7 @@ Imports NUnit.Framework
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 删除无效数据 (DeleteInvalidData, G05; no licence check): its window (DeleteElemForm) deletes the element whose
+''' 015's 删除无效数据 (DeleteInvalidData; no licence check): its window (DeleteElemForm) deletes the element whose
 ''' id is typed in; the rest of the model stays.
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA)>

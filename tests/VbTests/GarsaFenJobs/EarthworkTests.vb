@@ -6,7 +6,7 @@ Imports RevitLibIxreVik
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 土方 (BaseTF) and 基坑开挖 (BaseJKKW) (G08; the commands hold no licence check): the command opens its window,
+''' 015's 土方 (BaseTF) and 基坑开挖 (BaseJKKW) (the commands hold no licence check): the command opens its window,
 ''' whose 自动布置 digs every listed foundation with the window's settings (dig level 0, work face 300 mm, no slope for
 ''' a dig shallower than 1500 mm): a family of its own, made from the add-in's earthwork family file, placed for each
 ''' foundation and recorded on it, its type carrying the settings.

@@ -6,7 +6,7 @@ Imports NUnit.Framework
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 构件显隐 (ElemShowHide, G10; no licence check; ElemShowHideJZ and GJElemShowHide open the same window): its
+''' 015's 构件显隐 (ElemShowHide; no licence check; ElemShowHideJZ and GJElemShowHide open the same window): its
 ''' window (ElemListForm) lists the model's components by class and type, each marked shown; a type clicked is marked
 ''' hidden and its components are hidden in the active view through the window's event (HideEventHandler).
 ''' </summary>

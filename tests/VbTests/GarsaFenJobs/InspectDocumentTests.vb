@@ -6,7 +6,7 @@ Imports RevitLibIxreVik
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 模型检查 (InspectDocumentClass, G10; no licence check): in its window the user ticks a class of members (a
+''' 015's 模型检查 (InspectDocumentClass; no licence check): in its window the user ticks a class of members (a
 ''' click on an unmarked node marks it unticked, the next ticks it) and 查重 looks for members of that class that
 ''' stand twice (one inside the other by more than 80% of the smaller); the pairs found are listed in the overlap
 ''' window (CheckOverForm).

@@ -6,7 +6,7 @@ Imports NUnit.Framework
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 调平 (TPSBClass, G07), behind its licence check: what the command runs once the check has passed: a slab
+''' 015's 调平 (TPSBClass), behind its licence check: what the command runs once the check has passed: a slab
 ''' picked that has a slab of at least 80 mm of structure or beams above it is rebuilt in pieces, the closed regions of
 ''' its outline and the beams' lines under a slab above, each of its type on its level; the picked slab goes.
 ''' </summary>

@@ -5,7 +5,7 @@ Imports NUnit.Framework
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 链接管理 (ManagingLinkClass, G10) and 土建导航 (TJProcess, G03), neither with a licence check: the first posts
+''' 015's 链接管理 (ManagingLinkClass) and 土建导航 (TJProcess), neither with a licence check: the first posts
 ''' the host's link management; the second shows the civil workflow guide, seven steps that 下一步 walks through,
 ''' marking each step's thumbnail, until the last.
 ''' </summary>

@@ -6,7 +6,7 @@ Imports RevitLibIxreVik
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 过梁 (BeamAutoGL, G10), behind its licence check: what the command runs once the check has passed (its window's
+''' 015's 过梁 (BeamAutoGL), behind its licence check: what the command runs once the check has passed (its window's
 ''' Init), then what the window's 按楼层布置 hands its event (the chosen storey): over each window in a plain (not
 ''' structural) wall, a lintel as wide as the wall and as high as the first default band gives (a 1000 mm opening: 120
 ''' mm), the opening's width plus 250 mm bearing each side, its top 120 mm above the opening's head.

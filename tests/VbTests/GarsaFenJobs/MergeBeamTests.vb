@@ -5,7 +5,7 @@ Imports NUnit.Framework
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 梁合并 (MergeBeamClass, G07), behind its licence check: what the command runs once the check has passed
+''' 015's 梁合并 (MergeBeamClass), behind its licence check: what the command runs once the check has passed
 ''' (IsolateBeamAndMerge): two collinear beams of one type and level that meet, picked one after the other, become one
 ''' beam of that type along both; the pick after them is cancelled, which ends the command.
 ''' </summary>

@@ -5,7 +5,7 @@ Imports NUnit.Framework
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 板合并 (MergeFloorClass, G07), behind its licence check: what the command runs once the check has passed
+''' 015's 板合并 (MergeFloorClass), behind its licence check: what the command runs once the check has passed
 ''' (MergeFloor with the command's context): the slabs picked, if of one type, offset, thickness and plane and
 ''' touching, become one slab of their type over their joint outline, and the picked slabs go.
 ''' </summary>

@@ -6,7 +6,7 @@ Imports NUnit.Framework
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 选面装饰 (PickFaceZS, G08), behind its licence check: what the command runs once the check has passed (the
+''' 015's 选面装饰 (PickFaceZS), behind its licence check: what the command runs once the check has passed (the
 ''' finishes window DecorateXM on the document, shown and held in the shared handler slot), then 选面布置 with a wall
 ''' finish type chosen: the face the user picks on a wall gets a finish wall of that type over it.
 ''' </summary>

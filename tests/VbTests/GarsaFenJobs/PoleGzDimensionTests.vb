@@ -6,7 +6,7 @@ Imports RevitLibIxreVik
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 构造柱尺寸标注 (PoleGzDimensionCreate, G18), behind its licence check: in the active plan, what the command runs
+''' 015's 构造柱尺寸标注 (PoleGzDimensionCreate), behind its licence check: in the active plan, what the command runs
 ''' for the constructional columns picked (DimensionPoleGzForm.SelectPoleGzNewDimension): each gets a dimension along
 ''' its top face's upper and left edges, of a dimension type 构造柱尺寸标注 made from the diagonal linear style.
 ''' </summary>

@@ -5,7 +5,7 @@ Imports NUnit.Framework
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 问题反馈 (UserProbClass, G03; no licence check): the command opens the problem-report window (UserProbLib.Form1)
+''' 015's 问题反馈 (UserProbClass; no licence check): the command opens the problem-report window (UserProbLib.Form1)
 ''' beside the host, modeless; 发送 with nothing written asks for the problem first, and 关闭 closes the window.
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA)>

@@ -6,7 +6,7 @@ Imports RevitLibIxreVik
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 自动底板装饰 (AutoBaseFloorClass, G09), behind its licence check: what Execute runs once the check has passed
+''' 015's 自动底板装饰 (AutoBaseFloorClass), behind its licence check: what Execute runs once the check has passed
 ''' (the window AutoFloorForm for the raft class, with PubModule.doc set as the add-in does); its 选墙梁布置 picks the
 ''' walls on the lowest storey, and the window's event makes a raft of the selected foundation-slab type in the area
 ''' they close, out to their outer faces (056 AutoCreateBaseFloor, through the version layer's NewFoundationSlab).

@@ -6,7 +6,7 @@ Imports NUnit.Framework
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's rebar views of part of the model (G10; no licence check), on walls 5 and 6 side by side (600 mm apart) that
+''' 015's rebar views of part of the model (no licence check), on walls 5 and 6 side by side (600 mm apart) that
 ''' each host a bar, and wall 7 far off: the selected or picked member and its own bar stay shown, what stands around
 ''' it is hidden, and what stands far off keeps its look.
 ''' </summary>

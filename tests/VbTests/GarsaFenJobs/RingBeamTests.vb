@@ -6,7 +6,7 @@ Imports RevitLibIxreVik
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 圈梁 (BeamAutoQL, G10), behind its licence check: what the command runs once the check has passed (its window's
+''' 015's 圈梁 (BeamAutoQL), behind its licence check: what the command runs once the check has passed (its window's
 ''' Init), then the window's 按楼层布置 with its default settings (方式1: a wall higher than 4 m gets a ring beam at half
 ''' its height), the storey chosen in its storey list: a plain (not structural) wall 4.5 m high gets a ring beam as wide
 ''' and as high as the wall along it.

@@ -7,7 +7,7 @@ Imports RevitLibIxreVik
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 房间检查 (RoomAuto, G09; no licence check): the command opens the room-finish window (AutoRoomForm, 房间装饰布置)
+''' 015's 房间检查 (RoomAuto; no licence check): the command opens the room-finish window (AutoRoomForm, 房间装饰布置)
 ''' on the active plan's level, listing its rooms by name with their five finish classes; a finish type double-clicked
 ''' in the type list hangs on the selected room name, and 选择布置 places the hung finishes in the rooms picked.
 ''' </summary>

@@ -5,7 +5,7 @@ Imports NUnit.Framework
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 构件选择 (SelectElemsEx, G10; no licence check; 构件选择(家装), SelectElemsExJZ, opens the same window): in its window
+''' 015's 构件选择 (SelectElemsEx; no licence check; 构件选择(家装), SelectElemsExJZ, opens the same window): in its window
 ''' (SelectElemsForm), filtered by class on the ticked storeys (刷新过滤结果), the types found are listed under their class;
 ''' with one type ticked, 选中构件 selects that type's components on those storeys through the window's event
 ''' (SelectElemsFormEx).

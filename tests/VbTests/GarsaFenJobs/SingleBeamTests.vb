@@ -6,7 +6,7 @@ Imports RevitLibIxreVik
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 自动设置单梁 (CutOnlyBeamAutoClass, G07; no licence check): asked to go on, it gives each frame beam (框架梁)
+''' 015's 自动设置单梁 (CutOnlyBeamAutoClass; no licence check): asked to go on, it gives each frame beam (框架梁)
 ''' that has no slab in the active view over it a copy of its type named "-单" (a single beam); a beam wholly under a slab
 ''' keeps its type.
 ''' </summary>

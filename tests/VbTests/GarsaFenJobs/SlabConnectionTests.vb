@@ -7,7 +7,7 @@ Imports RevitLibIxreVik
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 筏板连接 (FloorConnectionCommand, G08, no licence check) and 升降板连接 (UpDownFloorCommand, G08), behind its
+''' 015's 筏板连接 (FloorConnectionCommand, no licence check) and 升降板连接 (UpDownFloorCommand), behind its
 ''' licence check: what the command runs once the check has passed (the joint families looked up, SlabEdgeForm set up
 ''' for the kind of joint and the two slabs the user picks, then shown); 确定 places, through the window's event, a slab
 ''' edge along the lower slab's edge where the two slabs meet, of a new slab-edge type whose profile is a copy of the

@@ -6,7 +6,7 @@ Imports NUnit.Framework
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 楼板拆分 (SplitFloorClass, G07), behind its licence check: what the command runs once the check has passed: a
+''' 015's 楼板拆分 (SplitFloorClass), behind its licence check: what the command runs once the check has passed: a
 ''' slab picked whose sketch holds separate outlines becomes one slab of its type, level and offset per outline, and
 ''' the picked slab goes.
 ''' </summary>

@@ -6,7 +6,7 @@ Imports NUnit.Framework
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 钢筋楼层三维 (GJLCSWClass, G10; no licence check): with a storey ticked in its window (LCSWForm) and a class
+''' 015's 钢筋楼层三维 (GJLCSWClass; no licence check): with a storey ticked in its window (LCSWForm) and a class
 ''' unticked, a new 3D view named after the storey is cut from 3 m below it (the lowest storey) up to the next storey
 ''' and made active; what belongs to the unticked class (here the bars) is hidden in it.
 ''' </summary>

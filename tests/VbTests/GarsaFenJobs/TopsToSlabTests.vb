@@ -7,7 +7,7 @@ Imports RevitLibIxreVik
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 随板调高 (SBTGClass, G07, behind its licence check) and its rebar product's variant 钢筋随板调高 (GJSBTGClass, no
+''' 015's 随板调高 (SBTGClass, behind its licence check) and its rebar product's variant 钢筋随板调高 (GJSBTGClass, no
 ''' licence check): a column under a slab of the storey above is raised to the slab's top; one with no slab above keeps
 ''' its top (SBTGClass reports it for its result list).
 ''' </summary>

@@ -6,7 +6,7 @@ Imports RevitLibIxreVik
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 属性升级 (UpdateProperty, G05; no licence check): the properties that an older version kept aside
+''' 015's 属性升级 (UpdateProperty; no licence check): the properties that an older version kept aside
 ''' (Users\UpdateProperty.xml beside the add-in) are given back to their components under the class's current property
 ''' set, old values carried over to this version's rules (a dado's top 同墙顶 becomes 1200); the file is then deleted.
 ''' </summary>

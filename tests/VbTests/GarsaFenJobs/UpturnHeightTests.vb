@@ -6,7 +6,7 @@ Imports RevitLibIxreVik
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 楼地面起卷设置 (ChangeQjHigh, G09; no licence check): in its window (ChangeQJHighForm) 选择 with 选择起卷 picks
+''' 015's 楼地面起卷设置 (ChangeQjHigh; no licence check): in its window (ChangeQJHighForm) 选择 with 选择起卷 picks
 ''' the upturns (walls whose 构件类型 is 楼地面起卷) through its event (LDMQJSetEx) and names them; a height typed in
 ''' becomes the height of those upturns, not of other walls.
 ''' </summary>

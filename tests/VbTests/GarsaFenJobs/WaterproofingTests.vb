@@ -6,7 +6,7 @@ Imports RevitLibIxreVik
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's waterproofing of a raft (G08; the commands hold no licence check): 侧壁防水 (BaseCBFS), 底板防水 (BaseDBFS) and
+''' 015's waterproofing of a raft (the commands hold no licence check): 侧壁防水 (BaseCBFS), 底板防水 (BaseDBFS) and
 ''' 上口防水 (BaseSKFS) open one window, whose 新建 makes the layer's type and whose 自动布置 lays the layer on every raft
 ''' (a slab of the class 筏板基础) and records it on the raft.
 ''' </summary>

@@ -6,7 +6,7 @@ Imports RevitLibIxreVik
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 015's 窗台 (OtherAutoCT, G10), behind its licence check: what the command runs once the check has passed (its window's
+''' 015's 窗台 (OtherAutoCT), behind its licence check: what the command runs once the check has passed (its window's
 ''' Init), then what the window's 按楼层布置 hands its event (the chosen storey): under each window in a plain (not
 ''' structural) wall, a sill beam as wide and as high as the wall (the default rule), the window's width plus 250 mm each
 ''' side, at the window's sill.

@@ -7,7 +7,7 @@ Imports NUnit.Framework
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 068 LogoInfomation's tag, label, cut-list and DWG-export jobs (G17), with the rebar standard (钢筋比重) of 028 that
+''' 068 LogoInfomation's tag, label, cut-list and DWG-export jobs, with the rebar standard (钢筋比重) of 028 that
 ''' the cut list weighs its bars by.
 ''' The commands ask the rebar licence first (GJCheckDog): here the licence-server stand-in refuses, so they stop;
 ''' the jobs are run from behind that check, through the code the command runs once it has passed.

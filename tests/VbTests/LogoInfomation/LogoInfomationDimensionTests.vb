@@ -8,7 +8,7 @@ Imports NUnit.Framework
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 068 LogoInfomation's dimension, view and tag jobs (G17/G18) that need no licence: the host's own dimension tools
+''' 068 LogoInfomation's dimension, view and tag jobs that need no licence: the host's own dimension tools
 ''' (对齐 … 坐标) posted to run after the command, hiding picked members (隐藏构件), detail views of picked members
 ''' (构件大样), sections (剖面), numbering members by level (板钢筋绘图) and the rebar tags' refusals (钢筋标记, 复合一), on small
 ''' models in the Revit stand-in.

@@ -7,7 +7,7 @@ Imports NUnit.Framework
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 068 LogoInfomation's rebar tag, label and export jobs (G17), on small models in the Revit stand-in. Each command asks
+''' 068 LogoInfomation's rebar tag, label and export jobs, on small models in the Revit stand-in. Each command asks
 ''' the rebar licence first (GJCheckDog), which refuses here (LogoInfomationCutListTests): the tests begin behind it,
 ''' with what the command runs once the check has passed (its window, given what the command gives it).
 ''' </summary>

@@ -5,7 +5,7 @@ Imports NUnit.Framework
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 068 LogoInfomation's jobs of rebar drawings, tags and cut lists (G17), on small models in the Revit stand-in.
+''' 068 LogoInfomation's jobs of rebar drawings, tags and cut lists, on small models in the Revit stand-in.
 ''' The commands ask the rebar licence first (GJCheckDog): here the licence-server stand-in refuses, so they stop;
 ''' the jobs are run from behind that check, through the code the command runs once it has passed.
 ''' </summary>

@@ -5,7 +5,7 @@ Imports NUnit.Framework
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 068 LogoInfomation's view jobs (G17/G18) whose windows are written from their callers: element hide/show
+''' 068 LogoInfomation's view jobs whose windows are written from their callers: element hide/show
 ''' (HideShowClass → ElemetHideFrm → HideClass), detail views bounded by grids (DetailViewExecute →
 ''' CreateDetailViewForm → SelectAxeFrm), and plan drawings by level (BeamPlaneDrawClass → SelectLevelFrm, run from
 ''' behind its licence check).

@@ -5,7 +5,7 @@ Imports PlaneDrawLib
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 055's CommentlinesClass (注释线, G18; not in the ribbon's TabConfiguration.xml): between two points picked in a floor
+''' 055's CommentlinesClass (注释线; not in the ribbon's TabConfiguration.xml): between two points picked in a floor
 ''' plan a CX_注释线 line is placed in the view, flat on the plan's level, carrying the text asked for, positioned at
 ''' the line's middle.
 ''' </summary>

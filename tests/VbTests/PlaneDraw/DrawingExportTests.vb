@@ -3,7 +3,7 @@ Imports NUnit.Framework
 Imports PlaneDrawLib
 
 ''' <summary>
-''' 055's 出图设置 (ModifyExportSet, opened from 导出图纸's ExportSheet, G18): the export setting's architecture, structure
+''' 055's 出图设置 (ModifyExportSet, opened from 导出图纸's ExportSheet): the export setting's architecture, structure
 ''' and annotation layer rules are written to an Excel workbook through print links, one sheet per tab, each under a
 ''' note row. (ExportSheet itself hosts Revit's WPF preview and doesn't start on Mono.)
 ''' </summary>

@@ -6,7 +6,7 @@ Imports RevitLibIxreVik
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 055's DecentrationTagClass (偏心标注, G18; not in the ribbon's TabConfiguration.xml): each column of the plan is
+''' 055's DecentrationTagClass (偏心标注; not in the ribbon's TabConfiguration.xml): each column of the plan is
 ''' dimensioned to its nearest grid and to the nearest grid across it, from the grid to the column's two faces along
 ''' the grid's normal, in the 柱偏心距 type; the view's earlier 柱偏心距 dimensions are drawn anew.
 ''' </summary>

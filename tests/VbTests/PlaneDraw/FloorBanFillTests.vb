@@ -5,7 +5,7 @@ Imports PlaneDrawLib
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 055's 楼板填充 (FloorBanFillClass → FloorBanFill, G18; the command's dongle check refuses here, so the test opens the
+''' 055's 楼板填充 (FloorBanFillClass → FloorBanFill; the command's dongle check refuses here, so the test opens the
 ''' window it opens): 应用到当前视图 gives the plan one view filter per row of the settings, "楼板偏移填充# 偏移" and the
 ''' offset, that takes the slabs at that offset above their level and fills them with the row's colour and pattern.
 ''' </summary>

@@ -6,7 +6,7 @@ Imports RevitLibIxreVik
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 055's DrawFloorsStteingClass (图名定义, G18; not in the ribbon's TabConfiguration.xml): per kind of plan drawing,
+''' 055's DrawFloorsStteingClass (图名定义; not in the ribbon's TabConfiguration.xml): per kind of plan drawing,
 ''' the floors checked in the window get one drawing name, stored on the floors' levels; a run of consecutive floors is
 ''' written as a range in Chinese numerals, and a beam plan is named after the floor above.
 ''' </summary>

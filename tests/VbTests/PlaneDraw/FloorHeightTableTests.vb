@@ -5,7 +5,7 @@ Imports PlaneDrawLib
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 055's 层高表 (FloorHeightTableClass, G18): in a floor plan, the table of the project's floors is drawn at the picked
+''' 055's 层高表 (FloorHeightTableClass): in a floor plan, the table of the project's floors is drawn at the picked
 ''' point, highest floor first: number, elevation and storey height in metres, and the concrete grade, under a header.
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA)>

@@ -5,7 +5,7 @@ Imports PlaneDrawLib
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 055's FloorTilesDeleteClass (地砖删除, G18; not in the ribbon's TabConfiguration.xml): of the picked elements, the tiles
+''' 055's FloorTilesDeleteClass (地砖删除; not in the ribbon's TabConfiguration.xml): of the picked elements, the tiles
 ''' (types named DZ-size-n) are grouped by size; with more than one size a window lists them with their counts, and the
 ''' sizes left ticked are deleted.
 ''' </summary>

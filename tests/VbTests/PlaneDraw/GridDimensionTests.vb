@@ -7,7 +7,7 @@ Imports RevitLibIxreVik
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 055's AxisTagClass (轴号标记, G18; not in the ribbon's TabConfiguration.xml): on 当前视图 the grids of the plan are
+''' 055's AxisTagClass (轴号标记; not in the ribbon's TabConfiguration.xml): on 当前视图 the grids of the plan are
 ''' dimensioned on the sides chosen, in the CX-轴网尺寸标记 type (made when the model lacks it): the first row across
 ''' the side's two outer grids, the second across all of them.
 ''' </summary>

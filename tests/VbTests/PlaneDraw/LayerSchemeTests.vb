@@ -7,7 +7,7 @@ Imports RevitLibIxreVik
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 055's PlaneDrawClass (图层管理, G18): the window starts from the default scheme of PropertyConfig\PlotComponentColor.xml
+''' 055's PlaneDrawClass (图层管理): the window starts from the default scheme of PropertyConfig\PlotComponentColor.xml
 ''' (no scheme is stored yet); 应用到视图 applies the scheme to the picked views: each component class of the view's
 ''' drawing type gets the file's line colour as its override in that view.
 ''' </summary>

@@ -7,7 +7,7 @@ Imports PlaneDrawLib
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 055's FlatCreateDrawing (生成图纸, G18; not in the ribbon's TabConfiguration.xml): in the sheet window a new sheet is
+''' 055's FlatCreateDrawing (生成图纸; not in the ribbon's TabConfiguration.xml): in the sheet window a new sheet is
 ''' described (新建: name, number, title block, direction, and the views picked in the view tree) and made in the model on
 ''' 确定, with its title block and the views in viewports; the sheet's number and major are kept in the database.
 ''' </summary>

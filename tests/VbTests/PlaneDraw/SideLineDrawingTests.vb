@@ -6,7 +6,7 @@ Imports RevitLibIxreVik
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 055's DrawSideLineClass (边线绘制, G18; not in the ribbon's TabConfiguration.xml): the window's handler puts a sketch
+''' 055's DrawSideLineClass (边线绘制; not in the ribbon's TabConfiguration.xml): the window's handler puts a sketch
 ''' plane on the chosen floor's level and posts the host's line command; each line the user then draws is handed back
 ''' by AnnotationUpdater and given the red "CX-边界线" line style.
 ''' </summary>

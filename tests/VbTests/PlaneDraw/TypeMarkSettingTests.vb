@@ -6,7 +6,7 @@ Imports RevitLibIxreVik
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 055's DrawStteingClass (名称设置, G18; not in the ribbon's TabConfiguration.xml): the window lists the column types with
+''' 055's DrawStteingClass (名称设置; not in the ribbon's TabConfiguration.xml): the window lists the column types with
 ''' the marks the drawings write (类型标记, or the type's name where it has none); "(*)" replaces what stands in brackets
 ''' in every column's mark, and the marks are written to the types.
 ''' </summary>

@@ -7,7 +7,7 @@ Imports RevitLibIxreVik
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 055's WallAndBeamTagClass (墙梁定位标注, G18; not in the ribbon's TabConfiguration.xml): with 墙厚 ticked, one wall of
+''' 055's WallAndBeamTagClass (墙梁定位标注; not in the ribbon's TabConfiguration.xml): with 墙厚 ticked, one wall of
 ''' each wall type in the plan gets its thickness dimensioned across its middle, face to face, in the
 ''' 对角线_1.4mm_RomanD type; the dimension carries the wall type, so a type already dimensioned is left alone.
 ''' </summary>

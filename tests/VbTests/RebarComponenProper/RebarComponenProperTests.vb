@@ -6,7 +6,7 @@ Imports RebarComponenProper
 Imports VbTests.RevitModels
 
 ''' <summary>
-''' 031 RebarComponenProper's rebar commands (G15) on a small model in the Revit stand-in.
+''' 031 RebarComponenProper's rebar commands on a small model in the Revit stand-in.
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA)>
 Public Class RebarComponenProperTests

@@ -5,7 +5,7 @@ Imports NUnit.Framework
 Imports RebarEngine
 
 ''' <summary>
-''' The rebar settings (G15) as the pages of 026 RebarUseControl keep them: each page shows the defaults of its settings
+''' The rebar settings as the pages of 026 RebarUseControl keep them: each page shows the defaults of its settings
 ''' file under the system folder (GjConfig) with the project's changed values over them, and writes an edit to the
 ''' project database. The test makes the project database (SQL Server Compact through its stand-in), hands it on as
 ''' the add-in does (SqlDbOperating.InitClass), makes the system folder and starts the engine on them (InitRebarEngine).
@@ -232,7 +232,7 @@ Public Class RebarSettingsTests
     End Sub
 
     ''' <summary>
-    ''' 报表导出项 (G16): the Excel export of the rebar report offers the items of ProductConfig.xml; an area selection
+    ''' 报表导出项: the Excel export of the rebar report offers the items of ProductConfig.xml; an area selection
     ''' leaves out the groups that don't serve it, and OK hands on the checked items.
     ''' </summary>
     <Test>

@@ -4,7 +4,7 @@ Imports WelreMex
 Imports P = VbTests.WelreMexProject
 
 ''' <summary>
-''' 040 WelreMex, assemblies (G07): 部件生成 makes one assembly of each picked element in order along the model, numbers
+''' 040 WelreMex, assemblies: 部件生成 makes one assembly of each picked element in order along the model, numbers
 ''' them on from the highest number there is and makes each new assembly type its views; 核查列表 closes the gaps in the
 ''' numbering. Then the rule that a type still used by an assembly not picked keeps its name.
 ''' </summary>

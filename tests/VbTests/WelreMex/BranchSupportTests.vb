@@ -5,7 +5,7 @@ Imports WelreMex
 Imports P = VbTests.WelreMexProject
 
 ''' <summary>
-''' 040 WelreMex, 支管支架 at picked points (PickBranchPipeSupportClass, G14): the command loads its two support
+''' 040 WelreMex, 支管支架 at picked points (PickBranchPipeSupportClass): the command loads its two support
 ''' families (侧抱支架, 防晃支架) from the add-in's RFA\&lt;version&gt;\支吊架族 folder (the shipped files) before the user
 ''' picks. (Placing them needs the point where a pipe was picked, which element picks in the Revit stand-in don't give.)
 ''' </summary>

@@ -4,7 +4,7 @@ Imports WelreMex
 Imports P = VbTests.WelreMexProject
 
 ''' <summary>
-''' 040 WelreMex, renaming components (G06, 属性改名 and 图形改名 end in the same replacement): each picked column gets
+''' 040 WelreMex, renaming components (属性改名 and 图形改名 end in the same replacement): each picked column gets
 ''' the type named for it, duplicated from its own type once per name; a type of that name in the family, in any case,
 ''' is taken as it is.
 ''' </summary>

@@ -6,7 +6,7 @@ Imports WelreMex
 Imports P = VbTests.WelreMexProject
 
 ''' <summary>
-''' 040 WelreMex, 选型规则 (SelectionCriteriaClass, G14): the support-selection rules are read from the user's own rules
+''' 040 WelreMex, 选型规则 (SelectionCriteriaClass): the support-selection rules are read from the user's own rules
 ''' file under PropertyConfig, and from the shipped default (HangersTypeSelect.xml, with no rule) when the user has none;
 ''' each rule gives its pipe-diameter groups as one line ("DN15~DN50(1~3) + DN65~DN100(1)"). A test that needs default
 ''' rules writes its own over the shipped file and puts it back.

@@ -5,7 +5,7 @@ Imports WelreMex
 Imports P = VbTests.WelreMexProject
 
 ''' <summary>
-''' 040 WelreMex, supports and hangers (G14): placing a support under the runs the user picks, the common settings that
+''' 040 WelreMex, supports and hangers: placing a support under the runs the user picks, the common settings that
 ''' the model stores and the layout reads, deleting the hangers on a pipeline; then the rules they rest on (the runs
 ''' must be parallel, the bars a support needs, hangers known by their names).
 ''' </summary>

@@ -5,7 +5,7 @@ Imports Autodesk.Revit.UI
 Imports AZCommInit
 
 ''' <summary>
-''' 导出计价格式文件 (034 OutPutLORVEVIACommand, G12). The command's dongle check (AZCheckDog) refuses here, so the test
+''' 导出计价格式文件 (034 OutPutLORVEVIACommand). The command's dongle check (AZCheckDog) refuses here, so the test
 ''' starts behind it: the command's set-up of the project (CommInit with the part's Init), then its window XmlOutForm,
 ''' whose 导出 button asks where to save, loads the project's bill and quota results (the report loader, 048's
 ''' AZGetDataClass, in its automatic mode) and writes them as a pricing XML file (XmlFbCsQdDeClass). The project
