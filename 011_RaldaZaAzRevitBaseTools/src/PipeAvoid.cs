@@ -45,8 +45,8 @@ namespace RaldaZa.AzRevitBase.Tools {
 		/// <param name="dirEnum">偏移方向,上下左右等方向偏移躲避</param>
 		/// <returns>返回A管,C管,D管,元素集合,这里只返回管道,其他类型元素不做处理</returns>
 		public IList<MEPCurve> SingleAvoidPipe(MEPCurve mepCurve, XYZ point, XYZ twoPoint, int iDistance, double dAngle, AvoidDirectionEnum dirEnum) {
-			// The result always holds three curves: the start-side copy, the rotated copy and the
-			// original.
+			// On success the result holds three curves: the start-side copy, the rotated copy and
+			// the original. It is empty when the offset end point cannot be found.
 			IList<MEPCurve> lstMepcurve = new List<MEPCurve>();
 			// 获取mepcurve 的曲线
 			LocationCurve locCurve = mepCurve.Location as LocationCurve;
@@ -59,6 +59,9 @@ namespace RaldaZa.AzRevitBase.Tools {
 			bool isCondition = sPoint.DistanceTo(point) > sPoint.DistanceTo(twoPoint);
 			// This converts the millimetre offset into feet to match the geometry.
 			double dis = iDistance / TOMETER;
+			if (CurveEvaluateXYZ(isCondition ? newCurve : secondNewCurve, dis, dAngle) == null) {
+				return lstMepcurve;
+			}
 			Line line1 = locCurve.Curve as Line;
 			//方向向量
 			XYZ dirXYZ = DirectionAxisPt(line1, dirEnum, dis);
@@ -175,10 +178,6 @@ namespace RaldaZa.AzRevitBase.Tools {
 			// rejoined once the run is rebuilt.
 			Connector connectOne = mepCurve.GetByConnector(sLnPt);
 			Connector connectTwo = mepCurve.GetByConnector(eLnPt);
-			//如果连接了，断开连接
-			foreach (Connector conn in lstconnect) {
-				mepCurve.DisconnectFromConnector(conn);
-			}
 			//偏移方向(根据原MEP线方向)
 			double dis = iDistance / TOMETER;
 			Line line1 = locCurve.Curve as Line;
@@ -190,6 +189,19 @@ namespace RaldaZa.AzRevitBase.Tools {
 			// This is the same segment reversed, so evaluating it measures from the ePoint end
 			// instead of the sPoint end.
 			Curve newCurve2 = Line.CreateBound(ePoint2, sPoint1);
+			// Both ends of the offset middle piece are pulled inward by the same projected
+			// distance, so the rise and drop lean toward each other.
+			XYZ newEndPoint1 = CurveEvaluateXYZ(newCurve1, dis, angle);
+			XYZ newEndPoint2 = CurveEvaluateXYZ(newCurve2, dis, angle);
+			// When either end cannot be found, the method returns an empty list before anything
+			// in the document is changed.
+			if (newEndPoint1 == null || newEndPoint2 == null) {
+				return lstMepCurve;
+			}
+			//如果连接了，断开连接
+			foreach (Connector conn in lstconnect) {
+				mepCurve.DisconnectFromConnector(conn);
+			}
 			Curve workCurveOne = Line.CreateBound(sPoint1, sPoint);
 			Curve workCurveTwo = Line.CreateBound(ePoint2, ePoint);
 			Curve workELnPt = Line.CreateBound(ePoint, eLnPt);
@@ -223,15 +235,6 @@ namespace RaldaZa.AzRevitBase.Tools {
 			Element pipe4 = this._document.GetElement(Autodesk.Revit.DB.ElementTransformUtils.CopyElement(this._document, mepCurve.Id, new XYZ(0, 0, 0)).ElementAt(0)) as MEPCurve;
 			MEPCurve m4 = pipe4 as MEPCurve;
 			LocationCurve lc4 = m4.Location as LocationCurve;
-			// Both ends of the offset middle piece are pulled inward by the same projected
-			// distance, so the rise and drop lean toward each other.
-			XYZ newEndPoint1 = CurveEvaluateXYZ(newCurve1, dis, angle);
-			XYZ newEndPoint2 = CurveEvaluateXYZ(newCurve2, dis, angle);
-			// When either end cannot be found, the method returns an empty list. The copies
-			// already made remain in the document with their copied geometry.
-			if (newEndPoint1 == null || newEndPoint2 == null) {
-				return lstMepCurve;
-			}
 			newCurve1 = Line.CreateBound(newEndPoint1, newEndPoint2);
 			workCurveOne = Line.CreateBound(newEndPoint1, sPoint);
 			workCurveTwo = Line.CreateBound(newEndPoint2, ePoint);
@@ -296,9 +299,9 @@ namespace RaldaZa.AzRevitBase.Tools {
 			double distanceOne = leveValue / (double)(newChildOne.Length * TOMETER);
 			double distanceTwo = leveValue / (double)(newChildTwo.Length * TOMETER);
 
-			// A point is produced only when at least one fraction is under half. Each point is
+			// A point is produced only when both fractions are under half. Each point is
 			// then measured from the intersection point toward its end.
-			if (distanceOne < 0.5 || distanceTwo < 0.5) {
+			if (distanceOne < 0.5 && distanceTwo < 0.5) {
 				sXYZ = newChildOne.Evaluate(distanceOne, true);
 				eXYZ = newChildTwo.Evaluate(distanceTwo, true);
 				bFlag = true;

@@ -109,5 +109,21 @@ namespace CsTests
             Assert.That(rise.GetEndPoint(1).DistanceTo(start.GetEndPoint(0)), Is.LessThan(1e-9));
             Assert.That(new FilteredElementCollector(doc).OfCategory(BuiltInCategory.OST_PipeFitting).GetElementCount(), Is.EqualTo(2));
         }
+
+        [Test]
+        public void DoubleAvoidThatCannotLeanLeavesTheRunAsItWas()
+        {
+            var doc = Open(Run("Pipe", 10, "0,0,3000", "6000,0,3000"), Run("Pipe", 9, "-2000,0,3000", "0,0,3000"));
+            var pipe = (MEPCurve)doc.GetElement(new ElementId(10));
+            var before = (MEPCurve)doc.GetElement(new ElementId(9));
+            Change(doc, () => { End(before, 1).ConnectTo(End(pipe, 0)); return 0; });
+
+            // the clashes are 400 apart, too close for a lean of cos(0.3) x 300 at each end
+            var pieces = Change(doc, () => new PipeAvoid(doc).DoubleAvoidPipe(pipe, new XYZ(2400 * Mm, 0, 3000 * Mm), new XYZ(2000 * Mm, 0, 3000 * Mm),
+                                                                               300, 0.3, AvoidDirectionEnum.Up));
+            Assert.That(pieces, Is.Empty);
+            Assert.That(new FilteredElementCollector(doc).OfClass(typeof(MEPCurve)).GetElementCount(), Is.EqualTo(2));
+            Assert.That(End(before, 1).AllRefs.Cast<Connector>().Single().Owner.Id, Is.EqualTo(pipe.Id));
+        }
     }
 }
