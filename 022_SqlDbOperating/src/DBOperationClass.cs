@@ -518,8 +518,10 @@ namespace SqlDbOperating
             SqlPublicModule.g_db.SqlParameters.Add(eleId, default, default, default);
             if (!SqlPublicModule.g_db.QueryInterfacePara(sql, ref ds))
                 return null;
-            // Only the query result is checked. If no item has this RevitId, Rows[0] throws
-            // instead of returning null. When several rows match, the first one is used.
+            // If no item has this RevitId, null is returned. When several rows match, the first
+            // one is used.
+            if (ds.Tables[0].Rows.Count == 0)
+                return null;
             return ds.Tables[0].Rows[0]["ClassName"].ToString();
         }
         [MethodImpl(MethodImplOptions.NoInlining)]
