@@ -664,8 +664,8 @@ namespace FENLALIO.APICode
 
             dynamic resultData = JsonConvert.DeserializeObject(iRet, typeof(object));
 
-            // The chunk reply is checked through Result, while the other file calls check Success.
-            if (resultData.Result)
+            // The chunk reply is checked through Success, as the other file calls are.
+            if (resultData.Success)
             {
                 return Tuple.Create("", buffer);
             }
