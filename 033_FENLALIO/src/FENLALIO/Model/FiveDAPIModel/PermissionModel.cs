@@ -148,7 +148,7 @@ namespace FENLALIO.Model.FiveDAPIModel
         /// <summary>
         /// 菜单中的按钮权限
         /// </summary>
-        private List<PermissionBtnItem> PermissionBtns { get; set; }
+        public List<PermissionBtnItem> PermissionBtns { get; set; }
     }
 
     //菜单中的按钮权限
