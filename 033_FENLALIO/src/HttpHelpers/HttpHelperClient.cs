@@ -238,9 +238,10 @@ namespace HttpHelpers
         public RequestResult Request_Body_FormData(string url, Dictionary<string, string> heads, Dictionary<string, object> dic, MethodType method = MethodType.POST)
         {
             // The dictionary is encoded with the query-string builder, then the leading '?' is
-            // dropped by the server as part of the form body only if it tolerates it. For example,
-            // {a:1} gives "?a=1".
+            // dropped from the form body. For example,
+            // {a:1} gives "a=1".
             string postContent = ParameterStr(dic);
+            if (postContent.StartsWith("?")) postContent = postContent.Substring(1);
             byte[] bufferContent = Encoding.UTF8.GetBytes(postContent);
 
             HttpWebRequest request = null;
@@ -340,7 +341,16 @@ namespace HttpHelpers
                 mp.Encoding = encoding;
 
                 //调用上传
-                callback(MultipleUploadFile(mp.Url, null, mp));
+                RequestResult uploadResult = null;
+                try
+                {
+                    uploadResult = MultipleUploadFile(mp.Url, null, mp);
+                }
+                catch (Exception ex)
+                {
+                    CatchProcessorLog(ref uploadResult, mp.Url, MethodType.POST, ex);
+                }
+                callback(uploadResult);
             }).Start(jsonModel);
 
         }
@@ -1040,7 +1050,29 @@ namespace HttpHelpers
 
 
             //调用API接口执行上传
-            result = Request_Body_Json(url, heads, Encoding.UTF8.GetString(bodyBytes), method);
+            HttpWebRequest request = (HttpWebRequest)WebRequest.Create(url);
+            SetHttpWebRequestHeaders(ref request, heads);
+            request.Method = method.ToString();
+            request.ContentType = "multipart/form-data; boundary=\"" + boundary + "\"";
+            request.ContentLength = bodyBytes.Length;
+            using (var requestStream = request.GetRequestStream())
+                requestStream.Write(bodyBytes, 0, bodyBytes.Length);
+            HttpWebResponse response;
+            try
+            {
+                response = (HttpWebResponse)request.GetResponse();
+            }
+            catch (Exception ex)
+            {
+                CatchProcessorLog(ref result, url, method, ex);
+                return result;
+            }
+            if ((int)response.StatusCode != 200)
+            {
+                CatchProcessorLog(ref result, url, method);
+                return result;
+            }
+            result = new RequestResult { IsSuccess = true, Result = response.GetResponseStream().ReadToString(Encoding.UTF8) };
 
             return result;
         }
@@ -1126,6 +1158,7 @@ namespace HttpHelpers
             //如果目标文件不存在且已有缓冲文件,就先复制缓冲文件
             if (!File.Exists(filePath) && File.Exists(tempFile)) File.Copy(tempFile, filePath, true);
 
+            bool downloaded = false;
             try
             {
                 //如果缓冲目录不存在,就新增
@@ -1140,6 +1173,7 @@ namespace HttpHelpers
                     while ((bytesRead = netStream.Read(buffer, 0, buffer.Length)) != 0)
                         fileStream.Write(buffer, 0, bytesRead);
                 }
+                downloaded = true;
             }
             catch (Exception exp)
             {
@@ -1158,16 +1192,16 @@ namespace HttpHelpers
                 response.Close();
                 result = new RequestResult { IsSuccess = true, Message = "文件下载成功", Result = filePath };
 
-                // At most 5 attempts, 500 ms apart, so about 2.5 s in total. Each attempt starts a
-                // background copy, then copies once more in place if the target now exists.
+                // Only after a complete download. At most 5 attempts, 500 ms apart, so about 2.5 s in total. Each attempt copies
+                // in place, then copies once more if the target now exists.
                 var count = 6;
-                while (true)
+                while (downloaded)
                 {
                     count -= 1;
                     if (count <= 0) break;
-                    // The copy on this thread is not awaited. Its exceptions are not caught by
+                    // This copy runs on the calling thread. Its exceptions are not caught by
                     // this method.
-                    new Thread(() => File.Copy(tempFile, filePath, true)).Start();
+                    File.Copy(tempFile, filePath, true);
 
                     Thread.Sleep(500);
 
@@ -1275,7 +1309,9 @@ namespace HttpHelpers
             Stream stream = httpWebResponse.GetResponseStream();
             // GDI+ decodes from the stream. Failure to recognise the image throws
             // ArgumentException.
-            System.Drawing.Bitmap bitmap = new System.Drawing.Bitmap(stream);
+            System.Drawing.Bitmap bitmap;
+            using (var source = new System.Drawing.Bitmap(stream))
+                bitmap = new System.Drawing.Bitmap(source);
             stream.Close();
             return bitmap;
         }
