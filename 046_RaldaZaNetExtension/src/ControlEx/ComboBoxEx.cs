@@ -16,6 +16,8 @@ namespace RaldaZa.NetExtension.ControlEx
         {
             // Sets the tip text once at construction; later text changes are not picked up.
             tipItem.SetToolTip(this, this.Text);
+            this.MouseEnter += ComboboxEx_MouseEnter;
+            tipItem.Popup += tipItem_Popup;
         }
 
         #region 重写方法
