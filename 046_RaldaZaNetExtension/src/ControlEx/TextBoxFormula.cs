@@ -206,7 +206,7 @@ namespace RaldaZa.NetExtension.ControlEx
             {
                 // Any other character is rejected unless remarks are allowed, in which case
                 // everything else, including letters, is accepted.
-                if (!AllowRemark) e.Handled = true;
+                if (!AllowRemark && !char.IsControl(e.KeyChar)) e.Handled = true;
             }
 
             base.OnKeyPress(e);
