@@ -36,9 +36,9 @@ namespace RaldaZa.NetExtension.ControlEx
         {
             get
             {
-                // Throws if nothing is selected (SelectedItem null) or an item is not a
+                // Returns false if nothing is selected; throws if an item is not a
                 // KeyValuePair<string, Color>.
-                return ((KeyValuePair<string,Color>)SelectedItem).Key == "ByLayer";
+                return SelectedItem != null && ((KeyValuePair<string,Color>)SelectedItem).Key == "ByLayer";
             }
         }
 
