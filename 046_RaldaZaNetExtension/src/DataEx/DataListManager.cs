@@ -29,7 +29,7 @@ namespace RaldaZa.NetExtension.DataEx
         /// </summary>
         bool IListSource.ContainsListCollection
         {
-            get { return true; }
+            get { return false; }
         }
         IList IListSource.GetList()
         {
