@@ -186,23 +186,29 @@ namespace RaldaZa.NetExtension.DataEx
             }
             else
             {
-                // The right operands are parsed as doubles; a non-numeric value throws
-                // FormatException. Example: "x < 10" contains "x < 5" because 5 < 10.
+                // The right operands are parsed as doubles; a non-numeric value gives false.
+                // Example: "x < 10" contains "x < 5" because 5 < 10.
+                int c;
                 switch (_operatorType)
                 {
                     case LogicOperatorType.Less:
-                        return Convert.ToDouble(other._rightOperand) < Convert.ToDouble(_rightOperand);
+                        return (other._operatorType == LogicOperatorType.Less || other._operatorType == LogicOperatorType.LessOrEqual || other._operatorType == LogicOperatorType.Equal)
+                            && TryCompareNumbers(other._rightOperand, _rightOperand, out c) && c < 0;
                     case LogicOperatorType.LessOrEqual:
-                        return Convert.ToDouble(other._rightOperand) <= Convert.ToDouble(_rightOperand);
+                        return (other._operatorType == LogicOperatorType.Less || other._operatorType == LogicOperatorType.LessOrEqual || other._operatorType == LogicOperatorType.Equal)
+                            && TryCompareNumbers(other._rightOperand, _rightOperand, out c) && c <= 0;
                     case LogicOperatorType.Greater:
-                        return Convert.ToDouble(other._rightOperand) > Convert.ToDouble(_rightOperand);
+                        return (other._operatorType == LogicOperatorType.Greater || other._operatorType == LogicOperatorType.GreaterOrEqual || other._operatorType == LogicOperatorType.Equal)
+                            && TryCompareNumbers(other._rightOperand, _rightOperand, out c) && c > 0;
                     case LogicOperatorType.GreaterOrEqual:
-                        return Convert.ToDouble(other._rightOperand) >= Convert.ToDouble(_rightOperand);
+                        return (other._operatorType == LogicOperatorType.Greater || other._operatorType == LogicOperatorType.GreaterOrEqual || other._operatorType == LogicOperatorType.Equal)
+                            && TryCompareNumbers(other._rightOperand, _rightOperand, out c) && c >= 0;
                     case LogicOperatorType.Contain:
                         // For Contain, a longer required substring narrows the set: "x contains
-                        // ab" includes "x contains abc" because "ab" is in... reversed: this
-                        // checks this operand contains the other's.
-                        return _rightOperand.Contains(other._rightOperand);
+                        // ab" includes "x contains abc" because "ab" is in "abc", so this
+                        // checks the other operand contains this one.
+                        return (other._operatorType == LogicOperatorType.Contain || other._operatorType == LogicOperatorType.Equal)
+                            && other._rightOperand.Contains(_rightOperand);
                     case LogicOperatorType.NoEqual:
                         // Not-equal to A contains equal to B exactly when A and B differ.
                         return other._operatorType == LogicOperatorType.Equal ? _rightOperand != other._rightOperand : false;
@@ -248,7 +254,7 @@ namespace RaldaZa.NetExtension.DataEx
                         return "'" + leftOperandWithoutSymbol + "'='" + _rightOperand.Replace("'", "''") + "'";
                     }
                 case LogicOperatorType.NoEqual:
-                    return leftOperandWithoutSymbol + "<>" + _rightOperand;
+                    return StringOperate.IsNumeric(_rightOperand) ? leftOperandWithoutSymbol + "<>" + _rightOperand : "'" + leftOperandWithoutSymbol + "'<>'" + _rightOperand.Replace("'", "''") + "'";
                 case LogicOperatorType.Less:
                     return leftOperandWithoutSymbol + "<" + _rightOperand;
                 case LogicOperatorType.LessOrEqual:
@@ -359,7 +365,7 @@ namespace RaldaZa.NetExtension.DataEx
                         return true;
                     }
                     else if ((operatorType == LogicOperatorType.Greater || operatorType == LogicOperatorType.GreaterOrEqual)
-                        && (Convert.ToDouble(rightOperand) > Convert.ToDouble(RightOperand))
+                        && (Convert.ToDouble(rightOperand) > Convert.ToDouble(RightOperand) || (operatorType == LogicOperatorType.Greater && Convert.ToDouble(rightOperand) >= Convert.ToDouble(RightOperand)))
                         )
                     {
                         errMsg = "已存在条件“" + this.ToString() + "”与条件“" + ToString(leftOperand, operatorType, rightOperand) + "”不存在交集！";
@@ -399,7 +405,7 @@ namespace RaldaZa.NetExtension.DataEx
                         return true;
                     }
                     else if ((operatorType == LogicOperatorType.Less || operatorType == LogicOperatorType.LessOrEqual)
-                        && (Convert.ToDouble(rightOperand) < Convert.ToDouble(RightOperand))
+                        && (Convert.ToDouble(rightOperand) < Convert.ToDouble(RightOperand) || (operatorType == LogicOperatorType.Less && Convert.ToDouble(rightOperand) <= Convert.ToDouble(RightOperand)))
                         )
                     {
                         errMsg = "已存在条件“" + this.ToString() + "”与条件“" + ToString(leftOperand, operatorType, rightOperand) + "”不存在交集！";
@@ -438,6 +444,19 @@ namespace RaldaZa.NetExtension.DataEx
         }
 
         #region 静态成员
+
+        /// <summary>
+        /// Compares two numeric strings; returns false when either does not parse.
+        /// </summary>
+        static bool TryCompareNumbers(string a, string b, out int result)
+        {
+            double x, y;
+            result = 0;
+            if (!double.TryParse(a, out x) || !double.TryParse(b, out y)) return false;
+
+            result = x.CompareTo(y);
+            return true;
+        }
 
         /// <summary>
         /// 计算特征极值公式

@@ -1,6 +1,7 @@
 using NUnit.Framework;
 using RaldaZa.NetExtension;
 using RaldaZa.NetExtension.ControlEx;
+using RaldaZa.NetExtension.DataEx;
 
 namespace CsTests
 {
@@ -101,6 +102,39 @@ namespace CsTests
             Assert.IsFalse(StringOperate.CalcLogicExpression("MIN(2)*/3>1", out result));
             Assert.IsTrue(StringOperate.CalcLogicExpression("'钢管'='钢管'", out result));
             Assert.IsTrue(result);
+        }
+
+        [Test]
+        public void TextConditionOfASumGroupIsEvaluatedOnTheValue()
+        {
+            // the group's condition "材质 ≠ 钢管" tested on a component whose 材质 is 铸铁
+            bool result;
+            string formula = new LogicExpression("CZ", LogicOperatorType.NoEqual, "钢管").GetLogicFormula("铸铁");
+            Assert.IsTrue(StringOperate.CalcLogicExpression(formula, out result), formula);
+            Assert.IsTrue(result);
+            formula = new LogicExpression("CZ", LogicOperatorType.NoEqual, "钢管").GetLogicFormula("钢管");
+            Assert.IsTrue(StringOperate.CalcLogicExpression(formula, out result), formula);
+            Assert.IsFalse(result);
+            formula = new LogicExpression("CZ", LogicOperatorType.Equal, "钢管").GetLogicFormula("钢管");
+            Assert.IsTrue(StringOperate.CalcLogicExpression(formula, out result), formula);
+            Assert.IsTrue(result);
+        }
+
+        [Test]
+        public void RuleContainsOnlyNarrowerConditionsAndRefusesDisjointOnes()
+        {
+            // a quota rule "DN > 100" takes a group "DN > 200" but not "DN < 200"; "名称 包含 管" takes "名称 包含 钢管"
+            var rule = new LogicExpression("DN", LogicOperatorType.Greater, "100");
+            Assert.IsTrue(rule.Contains(new LogicExpression("DN", LogicOperatorType.Greater, "200")));
+            Assert.IsFalse(rule.Contains(new LogicExpression("DN", LogicOperatorType.Less, "200")));
+            Assert.IsTrue(new LogicExpression("MC", LogicOperatorType.Contain, "管").Contains(new LogicExpression("MC", LogicOperatorType.Contain, "钢管")));
+
+            // "DN ≤ 50" and "DN > 50" leave no value, "DN ≤ 50" and "DN ≥ 50" leave 50
+            string errMsg;
+            Assert.IsTrue(new LogicExpression("DN", LogicOperatorType.LessOrEqual, "50").IsConflict("DN", LogicOperatorType.Greater, "50", out errMsg));
+            Assert.IsNotEmpty(errMsg);
+            Assert.IsTrue(new LogicExpression("DN", LogicOperatorType.GreaterOrEqual, "50").IsConflict("DN", LogicOperatorType.Less, "50", out errMsg));
+            Assert.IsFalse(new LogicExpression("DN", LogicOperatorType.LessOrEqual, "50").IsConflict("DN", LogicOperatorType.GreaterOrEqual, "50", out errMsg));
         }
     }
 }
