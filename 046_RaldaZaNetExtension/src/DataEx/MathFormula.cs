@@ -44,10 +44,12 @@ namespace RaldaZa.NetExtension.DataEx
                     // Each symbol name is replaced by 1 so only the shape of the formula is
                     // tested. Example: "a*b+2" with symbols a and b becomes "1*1+2".
                     string t = value;
-                    foreach (MathSymbol ms in SymbolItem)
+                    List<MathSymbol> ordered = new List<MathSymbol>(SymbolItem);
+                    ordered.Sort((x, y) => y.Name.Length.CompareTo(x.Name.Length));
+                    foreach (MathSymbol ms in ordered)
                     {
-                        // Replacement runs in list order, so a name that is part of another name
-                        // can break the longer one first.
+                        // Replacement runs from the longest name down, so a name that is part of
+                        // another name cannot break the longer one first.
                         t = t.Replace(ms.Name, "1");
                     }
 
