@@ -124,6 +124,7 @@ namespace RaldaZa.NetExtension.IOExtension
                 customFile.Value.Close();
                 customFile.Value.Dispose();
             }
+            dicCustomStream.Clear();
 
             if (FileClosed != null)
                 FileClosed(this, new EventArgs());
@@ -484,7 +485,7 @@ namespace RaldaZa.NetExtension.IOExtension
             {
                 foreach (PackagePart part in package.GetParts())
                 {
-                    string fileUri = part.Uri.ToString();
+                    string fileUri = Uri.UnescapeDataString(part.Uri.ToString());
                     Stream partStream = part.GetStream();
 
                     var stream = new MemoryStream();
@@ -546,7 +547,7 @@ namespace RaldaZa.NetExtension.IOExtension
 
             // 文件版本
             Version fileVersion;
-            var matchV = Regex.Match(fileHeaderString, @"Version:(?<A>(\d+\.){3}\d+)");
+            var matchV = Regex.Match(fileHeaderString, @"Version:(?<A>\d+(\.\d+){1,3})");
             if (matchV.Success) fileVersion = new Version(matchV.Groups["A"].Value);
             else return null;
 
