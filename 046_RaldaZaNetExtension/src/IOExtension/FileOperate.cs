@@ -126,8 +126,9 @@ namespace RaldaZa.NetExtension.IOExtension
         public static Bitmap ConvertByteToBitmap(byte[] buffer)
         {
             using (MemoryStream m = new MemoryStream(buffer))
+            using (var bitmap = new Bitmap(m))
             {
-                return new Bitmap(m);
+                return new Bitmap(bitmap);//创建一个不依赖内存数据流的bitmap副本
             }
         }
 
@@ -278,7 +279,14 @@ namespace RaldaZa.NetExtension.IOExtension
                 {
                     var partUri = PackUriHelper.CreatePartUri(new Uri("/" + file.Key, UriKind.Relative));
                     PackagePart packagePart = package.CreatePart(partUri, "", CompressionOption.Maximum);
-                    file.Value.CopyTo(packagePart.GetStream());
+                    if (file.Value is MemoryStream)
+                    {
+                        ((MemoryStream)file.Value).WriteTo(packagePart.GetStream());
+                    }
+                    else
+                    {
+                        file.Value.CopyTo(packagePart.GetStream());
+                    }
                 }
             }
         }
@@ -350,7 +358,7 @@ namespace RaldaZa.NetExtension.IOExtension
                 PackagePartCollection packageParts = package.GetParts();//获取压缩包中所有文件
                 foreach (PackagePart packagePart in packageParts) //遍历压缩包中的文件并解压
                 {
-                    string strUri = packagePart.Uri.ToString();//返回压缩包的文件路径：/123.txt
+                    string strUri = Uri.UnescapeDataString(packagePart.Uri.ToString());//返回压缩包的文件路径：/123.txt
 
                     if (!isOverride && File.Exists(decompressFolder + strUri)) //不覆盖同名文件
                     {
@@ -415,7 +423,7 @@ namespace RaldaZa.NetExtension.IOExtension
             {
                 firstStr += fileBytes[i].ToString("x2");
             }
-            return firstStr == FileOperate.ZipFileHeader;
+            return firstStr == FileOperate.ZipFileHeader || firstStr == FileOperate.ZipFileHeader2;
         }
 
         /// <summary>判断文件是否为zip压缩包的文件格式
