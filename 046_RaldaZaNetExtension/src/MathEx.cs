@@ -67,6 +67,8 @@ namespace RaldaZa.NetExtension
             // Example: value 7, multiple 5 gives remain 2, so the result is 10. A multiple of 0
             // makes remain NaN, and the result is NaN.
             double remain = value % multiple;
+            if (remain < 0)
+                remain += multiple;
 
             if (remain == 0)
                 return value;
@@ -85,6 +87,8 @@ namespace RaldaZa.NetExtension
             // Example: value 7, multiple 5 gives 5. Exact multiples are returned unchanged, and a
             // multiple of 0 gives NaN.
             double remain = value % multiple;
+            if (remain < 0)
+                remain += multiple;
 
             if (remain == 0)
                 return value;
