@@ -23,7 +23,7 @@ namespace RaldaZa.NetExtension
             {
                 return sourceFormula;
             }
-            else if (!testFormula.Contains("+") || testFormula.Contains("-"))
+            else if (!testFormula.Contains("+") && !testFormula.Contains("-"))
             {
                 return sourceFormula;
             }
@@ -535,11 +535,11 @@ namespace RaldaZa.NetExtension
         /// <returns>Hash值</returns>
         public static int GetComponentPropertyHash(Dictionary<string, string> dicProperty)
         {
-            string plainTextString = null;
+            string plainTextString = "";
             foreach (var item in dicProperty)
             {
                 // The result depends on the dictionary's enumeration order. An empty dictionary
-                // leaves the string null.
+                // leaves the string empty.
                 plainTextString += (";" + item.Key + "=" + item.Value);
             }
             return GetBKDRHash(plainTextString);
