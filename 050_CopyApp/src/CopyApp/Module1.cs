@@ -44,9 +44,12 @@ namespace CopyApp
                 string text = enumerator.Current;
                 Module1.copyRevitModle(text, directoryName);
                 string startupPath = Module1.GetStartupPath(text);
-                // An empty startup path makes copyclicfg target "\e4ncli.ini", the root of the
-                // current drive, when the version is not found in the registry.
-                Module1.copyclicfg(startupPath, directoryName);
+                // An empty startup path means the version is not found in the registry, so the
+                // ini copy is skipped for it.
+                if (!string.IsNullOrEmpty(startupPath))
+                {
+                    Module1.copyclicfg(startupPath, directoryName);
+                }
             }
             // The icon is registered once, after every version is handled, and does not depend on
             // which versions were given.
