@@ -425,18 +425,20 @@ Public Class SumConditionEditor
 
 
                 ' Runs of ASCII letters are taken as abbreviations. Only runs that map to a
-                ' non-empty name are replaced, and only their first occurrence is replaced.
+                ' non-empty name are replaced, each at its own position.
                 Dim r = New Regex("[a-zA-Z]+")
 
                 Dim ms = r.Matches(Item.LeftOperand)
+                Dim offset As Integer = 0
                 For i = 0 To ms.Count - 1 Step +1
                     Dim Key = ms(i).Value
                     Dim value = BaseData.BaseConfig.GetPropertyNameByAbbreviation(ms(i).Value)
 
                     If value <> "" Then
-                        Dim ind = PropertyValueString.IndexOf(ms(i).ToString)
+                        Dim ind = ms(i).Index + offset
                         PropertyValueString = PropertyValueString.Remove(ind, ms(i).Length)
                         PropertyValueString = PropertyValueString.Insert(ind, value)
+                        offset += value.Length - ms(i).Length
                     End If
 
 
@@ -622,14 +624,16 @@ Public Class SumConditionEditor
                 Dim r = New Regex("[a-zA-Z]+")
 
                 Dim ms = r.Matches(_componentProperty)
+                Dim offset As Integer = 0
                 For i = 0 To ms.Count - 1 Step +1
                     Dim key = ms(i).Value
                     Dim value2 = BaseData.BaseConfig.GetPropertyNameByAbbreviation(ms(i).Value)
 
                     If (value2 <> "") Then
-                        Dim ind = value.IndexOf(ms(i).ToString)
+                        Dim ind = ms(i).Index + offset
                         value = value.Remove(ind, ms(i).Length)
                         value = value.Insert(ind, value2)
+                        offset += value2.Length - ms(i).Length
                     End If
 
 

@@ -32,6 +32,7 @@ namespace RaldaZa.AzBase3D.AzFormat
                 MatchCollection matches = rgxAbbreviation.Matches(strArg);
                 if (matches.Count > 0)
                 {
+                    int offset = 0;
                     foreach (Match match in matches)
                     {
                         string newPropName =
@@ -39,10 +40,11 @@ namespace RaldaZa.AzBase3D.AzFormat
                         // Abbreviations with no known full name are left unchanged.
                         if (!string.IsNullOrEmpty(newPropName))
                         {
-                            // Replace changes every occurrence of the match in the whole string,
-                            // including occurrences inside longer words.
+                            // Only the matched letter run at its own position is replaced.
                             strArg =
-                                strArg.Replace(match.Value, newPropName);
+                                strArg.Remove(match.Index + offset, match.Length)
+                                    .Insert(match.Index + offset, newPropName);
+                            offset += newPropName.Length - match.Length;
                         }
                     }
                     return strArg;
