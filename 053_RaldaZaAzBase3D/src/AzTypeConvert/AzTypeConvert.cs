@@ -123,7 +123,7 @@ namespace RaldaZa.AzBase3D.AzTypeConvert
                 {
                     // "H" or "h" stands for a height given symbolically and is stored as -1;
                     // ConvertTo maps -1 back to "H".
-                    return -1;
+                    return -1.0;
                 }
                 if (temp.IsNumeric())
                 {
@@ -385,8 +385,9 @@ namespace RaldaZa.AzBase3D.AzTypeConvert
         /// 它包含从给定上下文所获取的标准值的集合。</returns>
         public override TypeConverter.StandardValuesCollection GetStandardValues(ITypeDescriptorContext context)
         {
-            AzSpecialityType specType = (AzSpecialityType)context.Instance.
-                GetType().GetProperty("SpecialityType").GetValue(context.Instance, null);
+            object instance = context.Instance is Array ? ((Array)context.Instance).GetValue(0) : context.Instance;
+            AzSpecialityType specType = (AzSpecialityType)instance.
+                GetType().GetProperty("SpecialityType").GetValue(instance, null);
             // For 空调水 the list switches to pipe materials instead of the duct materials of the
             // base list.
             if (specType == AzSpecialityType.空调水)
