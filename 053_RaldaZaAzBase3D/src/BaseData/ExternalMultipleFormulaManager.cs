@@ -75,6 +75,7 @@ namespace RaldaZa.AzBase3D.BaseData
         /// </summary>
         public override void ReadXmlNode(XmlElement nodeXml)
         {
+            base.ReadXmlNode(nodeXml);
             // Both lists are cleared before reading, so a reload replaces the old contents instead
             // of adding to them.
             lisSymbol.Clear();
