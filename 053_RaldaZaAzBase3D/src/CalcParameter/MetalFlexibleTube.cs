@@ -299,17 +299,15 @@ namespace RaldaZa.AzBase3D.CalcParameter
         {
             foreach (var item in this.Item)
             {
-                // A start that lies inside an existing range, including its start and excluding
-                // its end, is an overlap.
-                if (data.StartLength >= item.StartLength && data.StartLength < item.EndLength)
+                // A range that starts before an existing range ends and ends after it starts
+                // is an overlap.
+                if (data.StartLength < item.EndLength && data.EndLength > item.StartLength)
                 {
                     return false;
                 }
-                // The same test applies to the end. A new range that wholly encloses an existing
-                // one passes this check. An end equal to an existing start is also rejected, so
-                // ranges 0–500 and 500–1000 can chain, but a new range ending exactly at an
-                // existing start cannot.
-                if (data.EndLength >= item.StartLength && data.EndLength < item.EndLength)
+                // An end that lies inside an existing range, excluding its start and including
+                // its end, is an overlap. Ranges that only touch at a bound can chain either way.
+                if (data.EndLength > item.StartLength && data.EndLength <= item.EndLength)
                 {
                     return false;
                 }
