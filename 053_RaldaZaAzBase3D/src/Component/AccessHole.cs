@@ -112,6 +112,10 @@ namespace RaldaZa.AzBase3D.Component
             {
                 SuperElevation = bAttribute;
             }
+            if (dicProperty.ContainsKey("计量单位"))
+            {
+                MeasureUnit = dicProperty["计量单位"];
+            }
             // The size keys are read after the shared ones. Parsing goes straight into the fields,
             // so text that fails to parse or exceeds 65535 leaves 0.
             if (dicProperty.ContainsKey("宽度(mm)"))
@@ -131,14 +135,16 @@ namespace RaldaZa.AzBase3D.Component
         public override Dictionary<string, string> GetComponentProperty()
         {
             // The dictionary is built fresh rather than taken from base. The size keys read by
-            // InitComponentProperty are not among these five.
+            // InitComponentProperty are included.
             Dictionary<string, string> dic = new Dictionary<string, string>()
             {
                 {"构件名称", Name},
                 {"构件类型", ComponentType.ToString()},
                 {"系统类型", SystemType.ToString()},
                 {"计量单位", MeasureUnit},
-                {"超高",this.SuperElevation.ToString()}
+                {"超高",this.SuperElevation.ToString()},
+                {"宽度(mm)", Width.ToString()},
+                {"高度(mm)", Height.ToString()}
             };
             return dic;
         }

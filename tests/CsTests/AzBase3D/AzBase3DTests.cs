@@ -111,4 +111,46 @@ namespace CsTests
             Assert.AreEqual(0.3, manager.Calculate(valve, 1).Value, 1e-9);
         }
     }
+
+    /// <summary>
+    /// Component properties: what GetComponentProperty saves, InitComponentProperty restores,
+    /// and a size set on a wire keeps its name in step.
+    /// </summary>
+    [TestFixture]
+    public class ComponentPropertyTests
+    {
+        [Test]
+        public void AnAccessHoleKeepsItsSizeAndUnitWhenReloaded()
+        {
+            var hole = new AccessHole();
+            hole.Width = 600;
+            hole.Height = 400;
+            hole.MeasureUnit = "套";
+            var restored = new AccessHole();
+            restored.InitComponentProperty(hole.GetComponentProperty());
+            Assert.AreEqual(600, restored.Width);
+            Assert.AreEqual(400, restored.Height);
+            Assert.AreEqual("套", restored.MeasureUnit);
+        }
+
+        [Test]
+        public void APipeWiringLaidInTrayReloadsAsTrayLaid()
+        {
+            var wiring = new WiringPipe();
+            wiring.LayType = "CT";
+            var restored = new WiringPipe();
+            restored.InitComponentProperty(wiring.GetComponentProperty());
+            Assert.AreEqual("CT", restored.LayType);
+            Assert.AreEqual(WiringLayType.桥架, ((GeneralWiring)restored).LayType);
+        }
+
+        [Test]
+        public void ANewSectionAreaOnASingleCoreWireReplacesTheArea()
+        {
+            var wire = new Wiring();
+            Assert.AreEqual("BV-2.5", wire.Name);
+            wire.SectionArea = 4;
+            Assert.AreEqual("BV-4", wire.Name);
+        }
+    }
 }
