@@ -438,9 +438,9 @@ namespace RaldaZa.AzBase3D.Component
 			}
 			set
 			{
-				// Rounds to a whole number, e.g. 2.6 becomes 3, so fractional heights in metres
-				// are lost.
-				this._position.Z = Math.Round(value,0);
+				// Stores the value as given, so fractional heights in metres
+				// are kept.
+				this._position.Z = value;
 			}
 		}
 
