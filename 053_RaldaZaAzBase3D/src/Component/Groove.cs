@@ -52,13 +52,16 @@ namespace RaldaZa.AzBase3D.Component
                 value = Math.Round(value, 4);
                 if (value > 0)
                 {
-                    // The name is kept in step by finding the old diameter's text in it and
-                    // splicing in the new value, e.g. "刨沟(砖结构) DN16" set to 20 becomes "刨沟(砖结构)
-                    // DN20".
-                    int idx = base.Name.IndexOf(_diameter.ToString());
-                    base.Name = base.Name.Substring(0,idx)+value.ToString()+base.Name.Substring(idx+_diameter.ToString().Length);
-                    // The field is updated only after the name splice, because the splice searches
-                    // for the old value's text.
+                    // The name is kept in step by locating the diameter text matched by the "A" group
+                    // of AzRegex.RgxGrooveName and splicing in the new value, e.g. "刨沟(砖结构) DN16"
+                    // set to 20 becomes "刨沟(砖结构) DN20".
+                    Match mh = AzRegex.RgxGrooveName.Match(base.Name);
+                    if (mh.Success)
+                    {
+                        Group grp = mh.Groups["A"];
+                        base.Name = base.Name.Substring(0, grp.Index) + value.ToString() + base.Name.Substring(grp.Index + grp.Length);
+                    }
+                    // The field is updated after the name splice.
                     _diameter = value;
                 }
                 else
