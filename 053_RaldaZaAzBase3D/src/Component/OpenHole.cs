@@ -49,7 +49,7 @@ namespace RaldaZa.AzBase3D.Component
         /// <param name="dicProperty">用于初始化构件属性的字符串。参见GetComponentProperty函数的返回值类型。</param>
         public override void InitComponentProperty(Dictionary<string, string> dicProperty)
         {
-            // Base is not called, so only the name, system type and 超高 are restored.
+            // Base is not called, so only the name, system type, 超高 and 计量单位 are restored.
             if (dicProperty.ContainsKey("构件名称"))
             {
                 Name = dicProperty["构件名称"];
@@ -64,6 +64,10 @@ namespace RaldaZa.AzBase3D.Component
             if (dicProperty.ContainsKey("超高") && Boolean.TryParse(dicProperty["超高"], out bAttribute))
             {
                 SuperElevation = bAttribute;
+            }
+            if (dicProperty.ContainsKey("计量单位"))
+            {
+                MeasureUnit = dicProperty["计量单位"];
             }
         }
 
