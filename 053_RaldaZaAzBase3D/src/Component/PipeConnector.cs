@@ -116,10 +116,10 @@ namespace RaldaZa.AzBase3D.Component
                 // The cast assumes that an equal ComponentType means other is also a
                 // PipeConnector.
                 var dia2 = ((PipeConnector)other).GetDiameters();
-                // Sizes are compared element by element only when both names hold two or more
+                // Sizes are compared element by element only when both names hold one or more
                 // sizes. Otherwise the result of the text comparison, which is 0 at this point, is
                 // returned.
-                if (dia1.Length > 1 && dia2.Length > 1)
+                if (dia1.Length > 0 && dia2.Length > 0)
                 {
                     var num = Math.Min(dia1.Length, dia2.Length);
                     for (int i = 0; i < num; i++)
