@@ -154,21 +154,31 @@ namespace RaldaZa.AzBase3D.Component
                 SystemType = (AzSystemType)Enum.Parse(typeof(AzSystemType), dicProperty["系统类型"]);
             }
 
+            UInt16 uSize;
             if (dicProperty.ContainsKey("宽度(mm)"))
             {
-                // Parsing goes straight into the field, so the setter's nonzero check is skipped.
-                // Text that fails to parse or is out of the 0–65535 range leaves 0.
-                UInt16.TryParse(dicProperty["宽度(mm)"], out _width);
+                // Parsing goes into a local first, and only a nonzero value reaches the field.
+                // Text that fails to parse, is out of range or is 0 keeps the current value.
+                if (UInt16.TryParse(dicProperty["宽度(mm)"], out uSize) && uSize != 0)
+                {
+                    _width = uSize;
+                }
             }
 
             if (dicProperty.ContainsKey("高度(mm)"))
             {
-                UInt16.TryParse(dicProperty["高度(mm)"], out _height);
+                if (UInt16.TryParse(dicProperty["高度(mm)"], out uSize) && uSize != 0)
+                {
+                    _height = uSize;
+                }
             }
 
             if (dicProperty.ContainsKey("厚度(mm)"))
             {
-                UInt16.TryParse(dicProperty["厚度(mm)"], out _thickness);
+                if (UInt16.TryParse(dicProperty["厚度(mm)"], out uSize) && uSize != 0)
+                {
+                    _thickness = uSize;
+                }
             }
 
             bool bAttribute;
