@@ -86,15 +86,18 @@ namespace RaldaZa.AzBase3D.Component
             set
             {
                 // Example: with the name 刨沟(砖结构) DN16 and diameter 16, setting 20 replaces the
-                // first "16" in the name, giving 刨沟(砖结构) DN20. The input is rounded to 4 decimals
+                // last "16" in the name, giving 刨沟(砖结构) DN20. The input is rounded to 4 decimals
                 // first, so 20.123456 becomes 20.1235.
                 value = Math.Round(value, 4);
                 if (value > 0)
                 {
                     //名称中有管径字符串与原来的匹配时，修改名称字符串中管径字符串，确保名称与管径尺寸一致
-                    int nSubscript = base.Name.IndexOf(_diameter.ToString());
+                    int nSubscript = base.Name.LastIndexOf(_diameter.ToString());
 
-                    base.Name = base.Name.Substring(0, nSubscript) + value.ToString() + base.Name.Substring(nSubscript + _diameter.ToString().Length);
+                    if (nSubscript >= 0)
+                    {
+                        base.Name = base.Name.Substring(0, nSubscript) + value.ToString() + base.Name.Substring(nSubscript + _diameter.ToString().Length);
+                    }
 
                     _diameter = value;
                 }
@@ -174,6 +177,12 @@ namespace RaldaZa.AzBase3D.Component
             {
                 // Text that fails to parse leaves 0 in the field.
                 Double.TryParse(strValue, out _diameter);
+            }
+
+            //计量单位
+            if (dicProperty.TryGetValue("计量单位", out strValue))
+            {
+                MeasureUnit = strValue;
             }
 
             bool bValue;
