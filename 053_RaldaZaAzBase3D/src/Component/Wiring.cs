@@ -114,7 +114,8 @@ namespace RaldaZa.AzBase3D.Component
                 // The material prefix is removed before the core count is searched for, so that
                 // digits inside the material do not match. The material is then put back in front.
                 // For example, BV3*2.5 with 4 cores becomes BV4*2.5.
-                base.Name = _material + base.Name.ReplaceFirstMatch(_material, "").ReplaceFirstMatch(_coreNum.ToString(), value.ToString());
+                if (Regex.IsMatch(base.Name.ReplaceFirstMatch(_material, ""), @"\d+[^\d.]\d+"))
+                    base.Name = _material + base.Name.ReplaceFirstMatch(_material, "").ReplaceFirstMatch(_coreNum.ToString(), value.ToString());
                 _coreNum = value;
             }
         }
@@ -139,10 +140,10 @@ namespace RaldaZa.AzBase3D.Component
                 // A name in core*area form has every core-separator-area run rewritten with the
                 // current core count. Otherwise only the first copy of the old area after the
                 // material is replaced.
-                var match = Regex.Match(base.Name, @"(?<A>\d+)\D(?<B>\d+(\.\d+)?)");
+                var match = Regex.Match(base.Name, @"(?<A>\d+)[^\d.](?<B>\d+(\.\d+)?)");
                 if (match.Success)
                 {
-                    var regex = new Regex(@"\d+\D\d+(\.\d+)?");
+                    var regex = new Regex(@"\d+[^\d.]\d+(\.\d+)?");
                     base.Name = regex.Replace(base.Name, _coreNum + "*" + value.ToString());
                 }
                 else
