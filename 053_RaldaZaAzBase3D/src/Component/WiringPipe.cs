@@ -315,9 +315,9 @@ namespace RaldaZa.AzBase3D.Component
             this._pipe.InitComponentProperty(dicProperty);
             if (dicProperty.TryGetValue("敷设方式", out string layType))
             {
-                // The field is assigned directly, so the code is neither trimmed nor upper-cased,
-                // and the wirings' enum lay type is not remapped from it.
-                this._layType = layType;
+                // The property setter trims and upper-cases the code and remaps the wirings' enum
+                // lay type from it.
+                this.LayType = layType;
                 // Removing the key changes the caller's dictionary, so later readers of the same
                 // dictionary will not see it.
                 dicProperty.Remove("敷设方式");
