@@ -1261,7 +1261,7 @@ namespace RaldaZa.AzBase3D
             dliaProperty.SetValue(component, propertyValue,null);
             // Success is judged by Equals on the value read back. A setter that changes or
             // normalises the value makes this return false even though the set ran.
-            return dliaProperty.GetValue(component, null).Equals(propertyValue);
+            return object.Equals(dliaProperty.GetValue(component, null), propertyValue);
         }
 
         /// <summary>
