@@ -317,13 +317,12 @@ namespace RaldaZa.AzBase3D.Document
             foreach (String str in arrStr)
             {
                 if (String.IsNullOrEmpty(str)) continue;
-                strCondition += ".*" + str;
+                strCondition += ".*" + Regex.Escape(str);
             }
             // Each non-blank word becomes ".*word", so "a b" builds ".*a.*b" and Substring(2)
-            // drops the leading ".*" to give "a.*b". The words are used as regex text, so a word
-            // with regex symbols changes the pattern. A search string with no words leaves
-            // strCondition null, and Substring then throws.
-            strCondition = strCondition.Substring(2);
+            // drops the leading ".*" to give "a.*b". The words are escaped and matched as plain
+            // text. A search string with no words gives an empty pattern that matches every item.
+            strCondition = strCondition == null ? "" : strCondition.Substring(2);
 
             return from billData in _billItem
                    where System.Text.RegularExpressions.Regex.IsMatch(billData.ItemCode, strCondition) ||
@@ -342,11 +341,11 @@ namespace RaldaZa.AzBase3D.Document
             foreach (String str in arrStr)
             {
                 if (String.IsNullOrEmpty(str)) continue;
-                strCondition += ".*" + str;
+                strCondition += ".*" + Regex.Escape(str);
             }
-            // Same pattern build as in QuerBillItem: "a b" becomes "a.*b". The words are regex
-            // text, and a blank search string leaves strCondition null before Substring runs.
-            strCondition = strCondition.Substring(2);
+            // Same pattern build as in QuerBillItem: "a b" becomes "a.*b". The words are escaped,
+            // and a blank search string gives an empty pattern that matches every item.
+            strCondition = strCondition == null ? "" : strCondition.Substring(2);
 
             return from quotaData in _quotaItem
                    where System.Text.RegularExpressions.Regex.IsMatch(quotaData.ItemCode, strCondition) ||
@@ -1029,22 +1028,23 @@ namespace RaldaZa.AzBase3D.Document
 
             // 清空数据
             sqlDB.ExecuteNonQuerySQL(String.Format("Delete From {0} Where ProvinceId={1} And Year={2}",
-                tableName, Convert.ToInt32(_billProvince), _billYear), false);
+                tableName, Convert.ToInt32(isBill ? _billProvince : _quotaProvince), isBill ? _billYear : _quotaYear), false);
 
             // 写新数据
             String strTextInsertSQL = String.Format("Insert Into {0}(ProvinceId,Year,Type,Keyword,Condition,ItemId,OrderId) Values({1},{2}",
-                tableName, Convert.ToInt32(_billProvince), BillYear);
+                tableName, Convert.ToInt32(isBill ? _billProvince : _quotaProvince), isBill ? BillYear : QuotaYear);
             for (Int32 i = 0; i < allCondition.Count; i++)
             {
                 BillQuotaMatch match = allCondition[i];
-                // Conditions with no item are not written. Only the first item id is stored, so a
-                // quota condition with several ids keeps just ItemIds[0].
+                // Conditions with no item are not written. A bill condition stores its first item
+                // id, and a quota condition stores all of its ids as a comma list.
                 if (match.ItemIds.Count < 1)
                     continue;
                 String conditionItem = String.Join(";",match.ConditionItem);
 
                 sqlDB.ExecuteNonQuerySQL(String.Format("{0},?,?,?,?,?)", strTextInsertSQL), false,
-                    match.ComponentType.ToString(), match.Keyword, conditionItem, match.ItemIds[0], match.OrderId);
+                    match.ComponentType.ToString(), match.Keyword, conditionItem,
+                    isBill ? (Object)match.ItemIds[0] : String.Join(",", match.ItemIds), match.OrderId);
             }
         }
 
