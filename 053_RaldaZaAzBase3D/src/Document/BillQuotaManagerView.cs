@@ -212,9 +212,14 @@ namespace RaldaZa.AzBase3D.Document
             int startIndex = lisActiveData.IndexOf(viewData);
             if (startIndex >= 0)
             {
-                // Moves to the last row of viewData's match so the new match is not placed inside
-                // that match's block of rows.
-                while (startIndex + 1 < lisActiveData.Count && 
+                // Moves to the first row of viewData's match when inserting before, or to its last
+                // row otherwise, so the new match is not placed inside that match's block of rows.
+                while (isBefore && startIndex > 0 &&
+                    lisActiveData[startIndex].BillQuotaMatch == lisActiveData[startIndex - 1].BillQuotaMatch)
+                {
+                    startIndex--;
+                }
+                while (!isBefore && startIndex + 1 < lisActiveData.Count && 
                     lisActiveData[startIndex].BillQuotaMatch == lisActiveData[startIndex + 1].BillQuotaMatch)
                 {
                     startIndex++;
@@ -442,8 +447,8 @@ namespace RaldaZa.AzBase3D.Document
             }
             string strCondition = null;
             // Space-separated words become a regex that needs them in that order with anything
-            // between; e.g. "wall brick" becomes "wall.*brick". Words are not escaped, so regex
-            // characters in them act as patterns.
+            // between; e.g. "wall brick" becomes "wall.*brick". Words are escaped, so regex
+            // characters in them match literally.
             string[] lisValues = searchString.Split(' ');
             foreach (string value in lisValues)
             {
@@ -451,7 +456,7 @@ namespace RaldaZa.AzBase3D.Document
                 {
                     continue;
                 }
-                strCondition += ".*" + value;
+                strCondition += ".*" + Regex.Escape(value);
             }
             // Blank or all-space input returns every quota item.
             if (strCondition == null)
@@ -633,12 +638,15 @@ namespace RaldaZa.AzBase3D.Document
         {
             // The HashSet stores each match once, however many of its rows were selected.
             HashSet<BillQuotaMatch> copyData = new HashSet<BillQuotaMatch>();
+            bool isBillCopy = true;
             foreach (var viewItem in viewDatas)
             {
                 if (viewItem == null)
                     continue;
 
                 copyData.Add(viewItem.BillQuotaMatch);
+                if (lisActiveQuotaConditionData.Contains(viewItem))
+                    isBillCopy = false;
             }
 
             // Nothing usable leaves the old clipboard unchanged.
@@ -652,11 +660,11 @@ namespace RaldaZa.AzBase3D.Document
             {
                 BillQuotaMatch cdm = source.DeepClone();
                 // Key keeps the source match and is cloned again at paste time; Value holds rows
-                // built from a clone, taken as bill rows.
+                // built from a clone, as bill or quota rows according to the copied rows.
                 clipboardConditionData.Key.Add(source);
 
                 // 只保存包含条件或项目数据的条件数据
-                List<BillQuotaMatchView> lisView = GetMatchViewDatas(cdm, true);
+                List<BillQuotaMatchView> lisView = GetMatchViewDatas(cdm, isBillCopy);
                 foreach (BillQuotaMatchView item in lisView)
                 {
                     // Rows with no condition and no item add nothing to a paste, so they are not
@@ -755,7 +763,7 @@ namespace RaldaZa.AzBase3D.Document
             List<BillQuotaMatchView> lisInsertData = new List<BillQuotaMatchView>();
             foreach (BillQuotaMatchView viewData in lisSameType.ToArray())
             {
-                if (!hsMatch.Contains(viewData.BillQuotaMatch))
+                if (!hsMatch.Contains(viewData.BillQuotaMatch) || viewData.BillQuotaMatch == targetData.BillQuotaMatch)
                 {
                     continue;
                 }
