@@ -169,10 +169,15 @@ namespace RaldaZa.AzBase3D.Document
 			_constructUnit = nodeData.GetAttribute("ConstructUnit");
 			_writeUnit = nodeData.GetAttribute("WriteUnit");
 			_writer = nodeData.GetAttribute("Writer");
-			// If parsing fails, TryParse sets the field to DateTime.MinValue instead of keeping
-			// the previous value.
-			DateTime.TryParse(nodeData.GetAttribute("WriteDate"), out _writeDate);
-			DateTime.TryParse(nodeData.GetAttribute("CreateDate"), out _createDate);
+			// If parsing fails, the field keeps its previous value.
+			_writeDate = ParseDate(nodeData.GetAttribute("WriteDate"), _writeDate);
+			_createDate = ParseDate(nodeData.GetAttribute("CreateDate"), _createDate);
+		}
+
+		private static DateTime ParseDate(string text, DateTime previous)
+		{
+			DateTime result;
+			return DateTime.TryParse(text, out result) ? result : previous;
 		}
 	}
 }
