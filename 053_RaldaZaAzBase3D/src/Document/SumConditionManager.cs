@@ -163,9 +163,9 @@ namespace RaldaZa.AzBase3D.Document
                     ReadFromXml((XmlElement)nodeSum);
                 return;
             }
-            // The single-type lookup ignores the speciality category and takes the first
-            // SumCondition node that has this type.
-            XmlNode nodeComponentSum = document.SelectSingleNode("/Template/SumCondition/ComponentType[@Type='" + componentType.ToString() + "']");
+            // The single-type lookup takes the node for this type from the SumCondition node of
+            // this speciality category.
+            XmlNode nodeComponentSum = document.SelectSingleNode("/Template/SumCondition[@SpecialityCategory='" + specialityCategory.ToString() + "']/ComponentType[@Type='" + componentType.ToString() + "']");
             if (nodeComponentSum == null)
             {
                 // With no template for this type, the type's current data is dropped.
@@ -265,7 +265,7 @@ namespace RaldaZa.AzBase3D.Document
             // including "未定义", are skipped.
             dicCondition.Clear();
             AzComponentType componentType;
-            foreach (XmlElement element in nodeData.ChildNodes)
+            foreach (XmlElement element in nodeData.SelectNodes("*"))
             {
                 if (!Enum.TryParse(element.GetAttribute("Type"), out componentType))
                 {
@@ -326,7 +326,7 @@ namespace RaldaZa.AzBase3D.Document
                 conditionData.ExcludeProperties.Add(propertyItem);
             }
             LogicOperatorType logicOperatorType;
-            foreach (XmlElement element in nodeData.ChildNodes)
+            foreach (XmlElement element in nodeData.SelectNodes("*"))
             {
                 // Children with an unknown operator are skipped.
                 if (!Enum.TryParse(element.GetAttribute("Operator"), out logicOperatorType))
