@@ -180,7 +180,7 @@ namespace RaldaZa.AzBase3D.Document
 		public override string ToString()
 		{
 			int idx = 1;
-			string exp = null;
+			string exp = "";
 			// Sorting gives a stable text no matter what order conditions were added in, but it
 			// reorders the underlying list, which ConditionItem also shows.
 			lisCondition.Sort();
@@ -189,8 +189,7 @@ namespace RaldaZa.AzBase3D.Document
 				exp += "\r\n" + idx.ToString() + "、" + ((object)item).ToString();
 				idx++;
 			}
-			// With no conditions, exp stays null and Trim throws, so ID requires at least one
-			// condition.
+			// With no conditions, exp stays empty and an empty text is returned.
 			return exp.Trim();
 		}
 	}
