@@ -148,17 +148,17 @@ namespace RaldaZa.AzBase3D.Document
             if (matches.Count == 0) throw new Exception("方法参数“condition.LeftOperand”属性为常数表达式，无法充当条件运算左操作数！");
             string formula = condition.LeftOperand;
             var dicProperty = ComponentMethod.CreateComponent(_componentType).GetComponentProperty();
-            foreach (Match match in matches)
+            foreach (string propertySymbol in GetPropertySymbols(condition.LeftOperand))
             {
                 // Letter runs that are math operators stay in the formula and are not looked up as
                 // properties.
-                if (StringOperate.IsMathOperator(match.Value)) continue;
+                if (StringOperate.IsMathOperator(propertySymbol)) continue;
                 // Throws KeyNotFoundException when the abbreviation does not map to a property of
                 // this type.
-                string strPropertyName = dicProperty[BaseConfig.GetPropertyNameByAbbreviation(match.Value)];
+                string strPropertyName = dicProperty[BaseConfig.GetPropertyNameByAbbreviation(propertySymbol)];
                 // Swaps each abbreviation for the value text from the component's property
                 // dictionary, so the test below runs on real data.
-                formula = formula.Replace(match.Value, strPropertyName);
+                formula = formula.Replace(propertySymbol, strPropertyName);
             }
             string strLogicFormula = condition.GetLogicFormula(formula);
             bool blnResult = false;
