@@ -140,6 +140,7 @@ namespace EncryptionClass
                 var result = form.ShowDialog();
                 if (result == DialogResult.OK)
                 {
+                    m_Handle.localPaths.Clear();
                     foreach (DataGridViewRow item in form.GetDataGridView().Rows)
                     {
                         var cell = item.Cells[0] as DataGridViewCheckBoxCell;
@@ -154,6 +155,7 @@ namespace EncryptionClass
                                     m_Handle.isSelect = false;
                                     m_Handle.isLocal = true;
                                     m_Handle.savePath = path;
+                                    m_Handle.localPaths.Add(path);
                                     if (radioButton1.Checked)//加密
                                     {
                                         m_Handle.eventName = "Encryption";
@@ -379,6 +381,7 @@ namespace EncryptionClass
             public EncryptionForm form = null;
             public string passWord = "";
             public string savePath = "";
+            public List<string> localPaths = new List<string>();
             public bool isWarrior = false;
             public bool isEncryption = false;
             public void Execute(UIApplication app)
@@ -387,6 +390,11 @@ namespace EncryptionClass
                 m_doc = app.ActiveUIDocument.Document;
                 if (isLocal)
                 {
+                    if (localPaths.Count > 0)
+                    {
+                        savePath = localPaths[0];
+                        localPaths.RemoveAt(0);
+                    }
                     Transaction trans = new Transaction(m_doc, "载入族");
                     trans.Start();
                     localDocument = null;
@@ -408,6 +416,11 @@ namespace EncryptionClass
                         break;
                 }
                 #endregion
+                if (localPaths.Count > 0)
+                {
+                    isLocal = true;
+                    Execute(app);
+                }
 
             }
             public string GetName()
@@ -620,6 +633,13 @@ namespace EncryptionClass
                     {
                         Family muFamily = null;
                         DecrypFamily(muFamily);
+                        if (isWarrior)
+                        {
+                            localDocument.Close(false);
+                            isLocal = false;
+                            MessageBox.Show("解密失败！", "提示");
+                            return;
+                        }
                         try
                         {
                             localDocument.Close(true);
@@ -763,10 +783,7 @@ namespace EncryptionClass
                                 {
                                     diff |= expected[i] ^ actual[i];
                                 }
-                                if (diff == 0)
-                                {
-                                    return true;
-                                }
+                                return diff == 0;
                             }
                         }
                     }
@@ -849,6 +866,9 @@ namespace EncryptionClass
                 {
 
                     trans.RollBack();
+                    // 只在有带标签的尺寸（要建隐藏参数）时中止加密
+                    if (dimensions.Exists(d => !d.Name.Contains("cx_") && d.GetParameters("标签")?.Count > 0
+                        && doc.GetElement(d.GetParameters("标签")[0].AsElementId()) != null)) throw;
                 }
             }
             /// <summary>
