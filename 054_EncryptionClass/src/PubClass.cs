@@ -31,14 +31,15 @@ namespace EncryptionClass
             fieldbuilder.SetDocumentation("Property Name");
             Schema schema;
             // Finish throws when a schema with this GUID already exists in the session, so a
-            // second call returns null instead of an entity.
+            // second call looks up the registered schema instead.
             try //防止重复schema
             {
                 schema = builder.Finish();
             }
             catch (Exception)
             {
-                return null;
+                schema = Schema.Lookup(shemaId);
+                if (schema == null) return null;
             }
             // 生成新的属性数据
             IDictionary<string, string> dataDic = new Dictionary<string, string>();
@@ -158,7 +159,7 @@ namespace EncryptionClass
 
             Dictionary<string, ElementId> paraDic = new Dictionary<string, ElementId>();
             foreach (Element ele in paraList)
-                paraDic.Add(ele.Name, ele.Id);
+                if (!paraDic.ContainsKey(ele.Name)) paraDic.Add(ele.Name, ele.Id);
             return paraDic;
         }
         #endregion
