@@ -99,7 +99,7 @@ namespace CADImport.Export
             else
             {
                 rect = this.ComputeRectForSize(this.PageHeight - (2.0 * this.Margin));
-                if (((rect.right - rect.left) * this.Quality) * MMPerPDFUnit > this.PageHeight)
+                if (((rect.right - rect.left) * this.Quality) * MMPerPDFUnit > this.PageWidth)
                 {
                     rect = this.ComputeRectForSize(this.PageWidth - (2.0 * this.Margin));
                 }
