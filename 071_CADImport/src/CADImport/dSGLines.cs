@@ -286,7 +286,7 @@ namespace CADImport
                         distance = (float)Math.Sqrt(CADMath.Sqr((double)(end.X - basePoint.X)) + CADMath.Sqr(
                             (double)(end.Y - basePoint.Y)));
                     }
-                    if ((basePoint.X > first.X) || (basePoint.Y > end.Y))
+                    if ((basePoint.X > first.X) || (basePoint.X > end.X))
                     {
                         steps = FloorToInt((double)(distance / this.patternLength)) + 1;
                         basePoint.X -= this.patternLength * steps;
@@ -585,7 +585,7 @@ namespace CADImport
             double ratio = 0.0;
             double segmentLength = 0.0;
             // Lengths are filled from the last segment backwards, so segment k is read as
-            // lengths[Count - 1 - k]. Zero-length segments are removed from points during the same
+            // lengths[points.Count - 2 - k]. Zero-length segments are removed from points during the same
             // pass.
             double[] lengths = new double[points.Count - 1];
             try
@@ -736,7 +736,7 @@ namespace CADImport
                                             segment++;
                                             point = points[segment];
                                             next = points[segment + 1];
-                                            segmentLength = lengths[(points.Count - 1) - segment] / ratio;
+                                            segmentLength = lengths[(points.Count - 2) - segment] / ratio;
                                             direction = new DPoint(next.X - point.X, next.Y - ((double)point.Y), next.Z -
                                                 point.Z);
                                         }
