@@ -210,7 +210,7 @@ namespace DxfTextConvertLibrary
                 {
                     // The remaining tail is appended only if an earlier marker was replaced.
                     // Otherwise text2 stays empty and the original string is returned at the end.
-                    if ((index_Of_UNICODE == -1) && replaced_Once)
+                    if (replaced_Once)
                     {
                         text2 = text2 + text3;
                     }

@@ -39,10 +39,8 @@ Public Class DxfTextConvert
             ' A \U+ escape needs num4 + 7 <= Length, so "\U+0041" at index 0 (length 7) is
             ' decoded.
             If num4 = -1 OrElse num4 >= text3.Length - (2 + num3 - 1) Then
-                If num4 = -1 Then
-                    If boolean1 Then
-                        text2 = text2 & text3
-                    End If
+                If boolean1 Then
+                    text2 = text2 & text3
                 End If
                 Exit While
             End If
