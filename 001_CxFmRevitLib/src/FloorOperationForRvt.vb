@@ -38,10 +38,11 @@ Public Class FloorOperationForRvt
             ts.Start()
             '更改标高
             Call UpdateLevels(levels)
-        Catch ex As Exception
-            MsgBox(ex.Message & ex.StackTrace)
-        Finally
             ts.Commit()
+        Catch ex As Exception
+            If ts.HasStarted() Then ts.RollBack()
+            MsgBox(ex.Message & ex.StackTrace)
+            Exit Sub
         End Try
         m_doc.Save()
 
@@ -53,6 +54,7 @@ Public Class FloorOperationForRvt
                 st.Commit()
             Catch ex As Exception
                 st.RollBack()
+                MsgBox(ex.Message & ex.StackTrace)
             End Try
         End Using
         m_doc.Save()
@@ -357,7 +359,7 @@ Public Class FloorOperationForRvt
         Dim rvtLevelCount = rvtLevelList.Count
         ' An ElementId of 0 marks a floor not yet in the model, so it can never match an existing
         ' level.
-        Dim rvtLevelHashCode As IEnumerable(Of Integer) = (From l In levels Where l.ElementId <> 0 Select l.ElementId)
+        Dim rvtLevelHashCode As IEnumerable(Of Integer) = (From l In levels Where l.ElementId <> 0 Select l.ElementId).Concat(From l In levels Where l.IsInterFloor AndAlso l.NextElementId <> 0 Select l.NextElementId)
         Dim resultLevels = (From l In rvtLevelList Where Not rvtLevelHashCode.Contains(l.Id.IntegerValue)).ToList
         For nInt As Integer = 0 To resultLevels.Count - 1
             '判断是否含有楼层中为删除的标高

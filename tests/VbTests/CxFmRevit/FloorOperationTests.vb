@@ -18,6 +18,7 @@ Public Class FloorOperationTests
                    <Level id="3" name="F1" elevation="0"><%= storey %></Level>
                    <Level id="4" name="F2" elevation="3000"><%= storey %></Level>
                    <Level id="5" name="F3" elevation="6000"><%= storey %></Level>
+                   <ViewFamilyType id="9" name="楼层平面" family="FloorPlan"/>
                </Model>
     End Function
 
@@ -70,5 +71,34 @@ Public Class FloorOperationTests
         End Using
         Assert.That(LevelsOf(doc).Select(Function(l) l.Name), [Is].EqualTo({"B1", "F1", "F2", "F3"}))
         Assert.That(LevelsOf(doc).Select(Function(l) Math.Round(l.Elevation / Mm, 3)), [Is].EqualTo({-3000.0, 0.0, 3000.0, 6000.0}))
+    End Sub
+
+    <Test>
+    Public Sub AMezzaninesTopLevelIsKeptWhenTheFloorsAreSavedAgain()
+        Dim storey = <Param builtIn="LEVEL_IS_BUILDING_STORY" type="YesNo" value="0"/>
+        Dim doc As Document = CxFmModels.Open(<Model version="2019">
+                                                  <Level id="3" name="F1" elevation="0"><%= storey %></Level>
+                                                  <Level id="4" name="F2" elevation="3000"><%= storey %></Level>
+                                                  <ViewFamilyType id="9" name="楼层平面" family="FloorPlan"/>
+                                              </Model>)
+        Dim floors As List(Of FloorLevel) = FloorOperationForRvt.GetFloorList()
+        Dim mezzanine = FloorLevel.CreateInterFloorLevel(floors(0), 1, 1.5)
+        mezzanine.Name = "F1夹层"
+        mezzanine.Height = 1000
+        floors.Insert(1, mezzanine)
+        Using box As New MessageBoxWatcher()
+            FloorOperationForRvt.SaveRvtFloor(floors)
+            Assert.That(box.Texts, [Is].Empty)
+        End Using
+        Dim topId As Integer = mezzanine.NextElementId
+        Assert.That(LevelsOf(doc).Select(Function(l) l.Id.IntegerValue), Has.Member(topId))
+
+        ' saved again, the mezzanine's top level stays the same element
+        Using box As New MessageBoxWatcher()
+            FloorOperationForRvt.SaveRvtFloor(floors)
+            Assert.That(box.Texts, [Is].Empty)
+        End Using
+        Assert.That(mezzanine.NextElementId, [Is].EqualTo(topId))
+        Assert.That(LevelsOf(doc).Select(Function(l) l.Name), [Is].EqualTo({"F1", "F1夹层", "F1夹层顶", "F2"}))
     End Sub
 End Class
