@@ -1,6 +1,7 @@
 Public Class UserInfo
     ''' <summary>
-    ''' Set to Yes once LoadModel finds account info and to No when login is closed. FormClosing
+    ''' Set by LoadModel to Yes when it finds account info and to No when it finds none, and to No
+    ''' when login is closed. FormClosing
     ''' copies it into DialogResult.
     ''' </summary>
     Private mResult As DialogResult = DialogResult.No
@@ -77,6 +78,7 @@ Public Class UserInfo
             lbUnit.Text = user?.UnitName
             lbPhone.Text = user?.UserName
         Else
+            mResult = DialogResult.No
             lbUser.Text = String.Empty
             lbUserName.Text = String.Empty
             lbUnit.Text = String.Empty
