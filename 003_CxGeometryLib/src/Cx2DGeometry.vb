@@ -279,8 +279,8 @@ Public Class Cx2DGeometry
             If ComponentMath.IsSamePoint(pt, orgPt) Then
                 tmpPs.Add(pt)
                 ' A point at the centroid has no direction, so it takes the angle of the point
-                ' added just before it.
-                ptAng.Add(ptAng(ptAng.Count - 1))
+                ' added just before it, or 0 when it is the first point.
+                ptAng.Add(If(ptAng.Count > 0, ptAng(ptAng.Count - 1), 0))
             Else
                 Dim tempAng As Double = ComponentMath.GetLineAngle(pt, orgPt)
                 tmpPs.Add(pt)
