@@ -445,14 +445,14 @@ Public Class TransformCx2DAnd3D
             eAng = eAng + 360
         End If
         ' Mirroring reverses the order of the two angles, so one of the two tests is true whenever
-        ' the angles differ. The rate is then -7 unless they are equal.
+        ' the angles differ. The rate is -7 when the start angle is the larger, else 7.
         If sAng > eAng Then
             tempRate = -7
         End If
         sAng = 360 - sAng
         eAng = 360 - eAng
         If sAng > eAng Then '默认按顺时针，全负数
-            tempRate = -7
+            tempRate = 7
         End If
         ' The offset in degrees is 650 / r × 7. For example, r = 1300 gives 3.5, and r = 0 gives
         ' an infinite value.
@@ -518,6 +518,11 @@ Public Class TransformCx2DAnd3D
                 perXyz = newVec
                 newListXyz.Add(curXyz)
             Else
+                If BaseCalculation.BoolEqualDouble(perXyz.X, 0) AndAlso BaseCalculation.BoolEqualDouble(perXyz.Y, 0) AndAlso BaseCalculation.BoolEqualDouble(perXyz.Z, 0) Then
+                    perXyz = newVec
+                    nextXyz = nexXyz
+                    Continue For
+                End If
                 ' The angle is compared with 0 and 180, so it is in degrees. Each new segment is
                 ' compared with the segment that starts at the last kept point.
                 Dim tempAng = newVec.GetTowVectorAngle(perXyz)
