@@ -104,8 +104,7 @@ Public Class Version2016
 
         Dim levels As List(Of Element) = New FilteredElementCollector(doc).OfClass(GetType(Level)).ToElements()
         ' The seeds 9999 and -9999 are replaced by the lowest and highest level elevations. If no
-        ' level is found, or the named levels are absent, the seeds stay, and with bMax the padded
-        ' range becomes inverted: 9984 to -9984.
+        ' level is found, or the named levels are absent, btm and top are used for that end.
         Dim beta As Double = 9999
         Dim theta As Double = -9999
         If bMax Then
@@ -124,6 +123,12 @@ Public Class Version2016
                     theta = level.Elevation
                 End If
             Next
+        End If
+        If beta = 9999 Then
+            beta = btm
+        End If
+        If theta = -9999 Then
+            theta = top
         End If
 
         ' The extents are padded by 15 at each end. For example, levels at 0 and 30 give extents
@@ -159,10 +164,10 @@ Public Class Version2016
     strText As String _
     ) As TextNote
         Dim options As New TextNoteOptions()
-        ' AngleTo returns an unsigned angle from 0 to pi. A base pointing below the X axis
-        ' therefore gets the same rotation as its mirror above it.
-        options.Rotation = base.AngleTo(XYZ.BasisX)
-        options.HorizontalAlignment = HorizontalTextAlignment.Right
+        ' AngleOnPlaneTo returns the counterclockwise angle from the X axis, from 0 to 2 pi, so a
+        ' base pointing below the X axis keeps its own rotation.
+        options.Rotation = XYZ.BasisX.AngleOnPlaneTo(base, XYZ.BasisZ)
+        options.HorizontalAlignment = If((textAlign And TextAlignFlags.TEF_ALIGN_LEFT) = TextAlignFlags.TEF_ALIGN_LEFT, HorizontalTextAlignment.Left, If((textAlign And TextAlignFlags.TEF_ALIGN_CENTER) = TextAlignFlags.TEF_ALIGN_CENTER, HorizontalTextAlignment.Center, HorizontalTextAlignment.Right))
         options.TypeId = textT.Id
 
         Dim myNote As TextNote = TextNote.Create(doc, view.Id, origin, strText, options)
