@@ -126,6 +126,7 @@ Public Class WGridComboBox
                 Text = CStr(grid.CurrentCell.Value)
             Else
                 Text = Chr(preKey)
+                preKey = 0
                 If Text = "" Then
                     Text = CStr(grid.CurrentCell.Value)
                 End If
