@@ -22,6 +22,8 @@ Public Class AirDuctHangerPaintEditor
                 tvwSystemList.Nodes.Clear()
                 gcAirDuctHangerPaint.DataSource = Nothing
                 tsrSystemList.Enabled = False
+                _kindProject = value
+                Me.hangerPaintManager = Nothing
             Else
                 _kindProject = value
                 ' Work on a clone so that grid and tree edits leave the project untouched until
@@ -123,8 +125,12 @@ Public Class AirDuctHangerPaintEditor
                     If tvwSystemList.SelectedNode.Text <> materialR.Material Then
                         Continue For
                     End If
+                    Dim hangers As New List(Of AirDuctHangerPaintB)
                     For Each rowID As Integer In selectRows
                         Dim hanger As AirDuctHangerPaintB = gvwAirDuctHangerPaint.GetRow(rowID)
+                        hangers.Add(hanger)
+                    Next
+                    For Each hanger As AirDuctHangerPaintB In hangers
                         materialR.Remove(hanger)
                     Next
                     Exit For
@@ -218,6 +224,7 @@ Public Class AirDuctHangerPaintEditor
                     Exit For
                 End If
             Next
+            Exit For
         Next
     End Sub
 
