@@ -28,17 +28,18 @@ Public Class AirDuctValveDeductEditor
         Set(value As HvacKindProject)
             '1
             If value Is Nothing OrElse value.AirDuctValveDeduct Is Nothing Then
-                ' _kindProject is not reset here, so the getter still returns the previous
-                ' project.
+                ' _kindProject is reset too, so Save writes nothing into the previous project.
                 Me.tvwSystemList.Nodes.Clear()
                 Me.gcAirDuctValveDeduct.DataSource = Nothing
 
                 Me.tsrSystemList.Enabled = False
+                _kindProject = value
+                valveDeductManager = Nothing
                 Exit Property
             End If
             '2
             _kindProject = value
-            valveDeductManager = CType(_kindProject.AirDuctValveDeduct, AirDuctValveDeductManagerB)
+            valveDeductManager = TryCast(_kindProject.AirDuctValveDeduct, AirDuctValveDeductManagerB)
 
             ' Only format "B" is loaded. For other formats the tree and grid keep their earlier
             ' content.
@@ -73,15 +74,15 @@ Public Class AirDuctValveDeductEditor
             ' that text, so both must keep the same form.
             Me.tvwSystemList.Nodes.Add(key)
         Next
+        '加载数据到dgv
+        Me.gcAirDuctValveDeduct.DataSource = source
+
         '选定第一个节点
         If Me.tvwSystemList.Nodes.Count > 0 Then
             ' Setting SelectedNode raises AfterSelect, which fills the grid with the rows of that
             ' cross-section.
             Me.tvwSystemList.SelectedNode = Me.tvwSystemList.Nodes(0)
         End If
-
-        '加载数据到dgv
-        Me.gcAirDuctValveDeduct.DataSource = source
     End Sub
 
     Public Sub Add()
@@ -98,7 +99,7 @@ Public Class AirDuctValveDeductEditor
             Dim tableNames As New HashSet(Of String)
 
             '获取名称集合
-            If selectedNode.Text = "圆形" Then
+            If selectedNode IsNot Nothing AndAlso selectedNode.Text = "圆形" Then
                 For Each element In subDuctDeductManager.Item
                     If element.CrossSectionType = AirDuctCrossSectionType.圆形 Then
                         tableNames.Add(element.ValveType)
@@ -134,7 +135,11 @@ Public Class AirDuctValveDeductEditor
             End If
             '操作后
             Dim rowHandle As Integer = Me.gvwAirDuctValveDeduct.RowCount
-            RefeshNodeDataB()
+            If selectedNode Is Nothing Then
+                LoadValveDeductParamB(subDuctDeductManager)
+            Else
+                RefeshNodeDataB()
+            End If
             Me.gvwAirDuctValveDeduct.FocusedRowHandle = rowHandle
         End If
     End Sub
