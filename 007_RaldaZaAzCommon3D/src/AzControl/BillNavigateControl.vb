@@ -105,11 +105,12 @@ Public Class BillNavigateControl
     DefaultValue(False)> _
     Public Property ShowCallTypePanel() As Boolean
         Get
-            ' Visible reads False while this control or a parent is hidden.
-            Return lblItemCallType.Visible
+            ' The panel counts as shown while its controls are in the layout, whether or not a
+            ' parent is hidden.
+            Return tpnlMain.Controls.Contains(lblItemCallType)
         End Get
         Set(ByVal value As Boolean)
-            If value = lblItemCallType.Visible Then Exit Property
+            If value = tpnlMain.Controls.Contains(lblItemCallType) Then Exit Property
             If value Then
                 ' Shrinks the grid to rows 0 and 1 so that row 2 can hold the call-type controls.
                 tpnlMain.SetRowSpan(gcBillItem, 2)
@@ -160,7 +161,11 @@ Public Class BillNavigateControl
         If billItem Is Nothing Then Return False
         Dim findNode As TreeNode = FindListNode(billItem)
         If findNode Is Nothing Then Return False
-        Me.tvwBillList.SelectedNode = findNode
+        If Me.tvwBillList.SelectedNode Is findNode Then
+            tvwBillList_AfterSelect(tvwBillList, New TreeViewEventArgs(findNode))
+        Else
+            Me.tvwBillList.SelectedNode = findNode
+        End If
         ' Selecting the node first reloads the grid with that node's items, so the row lookup runs
         ' against that list.
         gvwBillItem.FocusedRowHandle = gvwBillItem.FindRow(billItem)
