@@ -362,7 +362,7 @@ Public Class BillQuotaQuantityReport
         ' A left click on the name header toggles whether names can be edited. A blue header marks
         ' the column as locked.
         If e.Button = Windows.Forms.MouseButtons.Left AndAlso HitInfo.InColumnPanel _
-          AndAlso HitInfo.Column.Equals(tlcItemName) Then
+          AndAlso HitInfo.Column IsNot Nothing AndAlso HitInfo.Column.Equals(tlcItemName) Then
             If tlcItemName.OptionsColumn.AllowEdit Then
                 tlcItemName.OptionsColumn.AllowEdit = False
                 tlcItemName.AppearanceHeader.ForeColor = Color.Blue
