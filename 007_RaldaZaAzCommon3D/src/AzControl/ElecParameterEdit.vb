@@ -19,6 +19,7 @@ Public Class ElecParameterEdit
             If value Is Nothing Then
                 gcPipeDiameter.DataSource = Nothing
                 _dataSource = Nothing
+                LoadCalcParam()
             Else
                 If Not _dataSource Is Nothing Then
                     If value.Equals(_dataSource) Then
@@ -71,6 +72,7 @@ Public Class ElecParameterEdit
             If value Is Nothing Then
                 gcPipeDiameter.DataSource = Nothing
                 _kindProject = Nothing
+                LoadCalcParam()
             Else
                 If Not _kindProject Is Nothing Then
                     If value.Equals(_kindProject) Then
@@ -99,6 +101,7 @@ Public Class ElecParameterEdit
     End Sub
 
     Private Sub btnAddParam_Click(sender As Object, e As EventArgs) Handles btnAddParam.Click
+        If tacElecParam.SelectedTab Is Nothing Then Return
         ' The tabs are told apart by their captions, so renaming a tab page's Text stops both
         ' buttons from acting on it.
         If tacElecParam.SelectedTab.Text = "配管管径" Then
@@ -133,6 +136,7 @@ Public Class ElecParameterEdit
     End Sub
 
     Private Sub btnDeleteParam_Click(sender As Object, e As EventArgs) Handles btnDeleteParam.Click
+        If tacElecParam.SelectedTab Is Nothing Then Return
         If tacElecParam.SelectedTab.Text = "配管管径" Then
             gvwPipeDiameter.DeleteSelectedRows()
         ElseIf tacElecParam.SelectedTab.Text = "金属软管长度类别" Then
