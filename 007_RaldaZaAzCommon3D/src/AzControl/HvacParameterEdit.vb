@@ -33,6 +33,7 @@ Public Class HvacParameterEdit
                     Exit Property
                 End If
                 If _dataSource IsNot Nothing AndAlso Value.Equals(_dataSource) Then
+                    .DataBindings.Add("Text", _dataSource, "AirDuctInsulateThickness", False, DataSourceUpdateMode.OnPropertyChanged)
                     Exit Property
                 End If
                 _dataSource = Value
@@ -71,6 +72,7 @@ Public Class HvacParameterEdit
                     Exit Property
                 End If
                 If _kindProject IsNot Nothing AndAlso Value.Equals(_kindProject) Then
+                    .DataBindings.Add("Text", _kindProject, "AirDuctInsulateThickness", False, DataSourceUpdateMode.OnPropertyChanged)
                     Exit Property
                 End If
                 _kindProject = Value
@@ -200,6 +202,10 @@ Public Class HvacParameterEdit
                     With DirectCast(PipeCaliber, ConduitDiameterManagerB)
                         ' For ManagerB the selected tree node text names the material that
                         ' receives the new row.
+                        If DiameterCondition.tvwConduitDiameter.SelectedNode Is Nothing Then
+                            MessageBox.Show(Me, "当前类型的管径数据无法添加！", "提示", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                            Exit Sub
+                        End If
                         Dim type As String = DiameterCondition.tvwConduitDiameter.SelectedNode.Text
                         If .GetMaterial(type, True).Add(type) Then
                             DiameterCondition.gvwConduitDiameter.RefreshData()
@@ -216,7 +222,7 @@ Public Class HvacParameterEdit
             Case "管道连接"
                 ' Level 0 here is the system-type node. Connection types are added under its child
                 ' material node, whose parent text is parsed as AzSystemType.
-                If hvacConduitConnect.tvwConduitConnect.SelectedNode.Level = 0 Then
+                If hvacConduitConnect.tvwConduitConnect.SelectedNode Is Nothing OrElse hvacConduitConnect.tvwConduitConnect.SelectedNode.Level = 0 Then
                     MessageBox.Show("请先定义管道材质节点或选择要添加连接方式的管道材质节点。", "提示", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End If
@@ -225,6 +231,7 @@ Public Class HvacParameterEdit
                 hvacConduitConnect.gvwConduitConnectMaterial.FocusedRowHandle = PipeConnect.AddConnectType(pipeType, connectNode.Text)
                 hvacConduitConnect.gvwConduitConnectMaterial.RefreshData()
             Case "管道保温厚度"
+                If havcConduitInsulateThickness.tvwConduitInsulateThickness.SelectedNode Is Nothing Then Exit Sub
                 Dim pipeType As AzSystemType = [Enum].Parse(GetType(AzSystemType), havcConduitInsulateThickness.tvwConduitInsulateThickness.SelectedNode.Text)
                 ' Add runs before the DataSource check so GetSystemData has an entry to bind when
                 ' the grid was empty.
