@@ -102,14 +102,14 @@ Public Class HvacSumParamForm
             Me.btnAdd.Visible = True
             Me.btnDelete.Visible = True
         ElseIf Me.tacConvertparam.SelectedTab.Equals(Me.tapAirDuctHanger) Then
-            If Me.ConduitHangerEditor.KindProject Is Nothing Then
+            If Me.AirDuctHangerEditor.KindProject Is Nothing Then
                 Return
             End If
-            Dim shadowIConvertParam As IConvertParam = Me.ConduitHangerEditor.KindProject.ConduitHanger
+            Dim shadowIConvertParam As IConvertParam = Me.AirDuctHangerEditor.KindProject.AirDuctHanger
             If shadowIConvertParam Is Nothing Then
                 Return
             End If
-            If shadowIConvertParam.FormatType = "B" OrElse shadowIConvertParam.FormatType = "C" Then
+            If shadowIConvertParam.FormatType = "B" Then
                 Me.btnAdd.Visible = True
                 Me.btnDelete.Visible = True
             End If
