@@ -520,7 +520,8 @@ Public Class PhysicalCustomSumForm
         If chkSumByCustom.Checked AndAlso list.Count > 0 Then
             MessageBox.Show(Me, "采用自定义分级汇总模式，实物量报表将不支持编辑！", "提示", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End If
-        _quantityItem.VertGxFormulaRemarkType = dicRemarkType(cboRemarkType.Text)
+        Dim remarkType As VertGxFormulaRemarkType
+        If dicRemarkType.TryGetValue(If(cboRemarkType.Text, ""), remarkType) Then _quantityItem.VertGxFormulaRemarkType = remarkType
         ' Levels are saved even when custom summing is unchecked; SumByCustomGroup alone says
         ' whether they are used.
         _quantityItem.GroupLevel = list
