@@ -95,6 +95,7 @@ Partial Public Class PhysicalQuantityReport
                 tvwCheckList.Nodes.Item(1).Nodes.Clear()
                 tlReportList.DataSource = Nothing
             End If
+            Dim oldDocument = If(_physicalQuantityItem Is Nothing, Nothing, _physicalQuantityItem.KindProject.SingleProject.ProjectDocument)
             _physicalQuantityItem = value
             tsrTxtReportCptListSearch.Text = ""
             ' The flag is raised around rebinding so handlers can tell expand changes caused by
@@ -113,7 +114,7 @@ Partial Public Class PhysicalQuantityReport
 
                 Me.SetElecColumnVisible(_physicalQuantityItem.KindProject.SpecialityCategory = AzBase3D.AzSpecialityCategory.电气工程)
 
-                If value.KindProject.SingleProject.ProjectDocument Is _physicalQuantityItem.KindProject.SingleProject.ProjectDocument Then
+                If oldDocument Is Nothing OrElse value.KindProject.SingleProject.ProjectDocument Is oldDocument Then
                 Else
                     '实物量上下文内容清空
                     AzData.PhysicalQuantityItem.ClearClipboardData()
@@ -333,8 +334,9 @@ Partial Public Class PhysicalQuantityReport
     End Function
     Public Sub ShowCustomSumEditor()
         If PhysicalQuantityItem Is Nothing Then Exit Sub
-        Dim frm As New PhysicalCustomSumForm(Me.PhysicalQuantityItem)
-        If frm.ShowDialog(Me) = DialogResult.OK Then Me.RefreshData
+        Using frm As New PhysicalCustomSumForm(Me.PhysicalQuantityItem)
+            If frm.ShowDialog(Me) = DialogResult.OK Then Me.RefreshData
+        End Using
     End Sub
 
     Private Sub barBtnCopy_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles barBtnCopy.ItemClick
