@@ -79,6 +79,7 @@ Partial Public Class PhysicalQuantityReport
     Private Sub barBtnClearSelected_ItemClick(sender As Object, e As ItemClickEventArgs) Handles barBtnClearSelected.ItemClick
         ' The flag is true only while the selection is cleared and false again before the last
         ' node is re-selected, which leaves only that node selected.
+        If tlPhysicalQuantity.Selection.Count = 0 Then Return
         isOnSelectChild = True
         Dim lastNode As New DevExpress.XtraTreeList.Nodes.TreeListNode
         lastNode = tlPhysicalQuantity.Selection.Last
@@ -197,6 +198,7 @@ Partial Public Class PhysicalQuantityReport
             Return
         End If
         Dim result As String = FormulaInputForm.ShowDialog(Me, "预留填充")
+        If result Is Nothing Then Return
         For Each node In resultNodeSet
             node.SetValue(tlcReserveUser, result)
         Next
@@ -351,7 +353,7 @@ Partial Public Class PhysicalQuantityReport
 
     Private Sub barTxtSearch_HiddenEditor(sender As Object, e As ItemClickEventArgs) Handles barTxtQuantitySearch.HiddenEditor
         '过滤构件标签
-        Dim searchStr As String = UCase(barTxtQuantitySearch.EditValue.ToString.Trim)
+        Dim searchStr As String = UCase(Convert.ToString(barTxtQuantitySearch.EditValue).Trim)
         ' The formula column is shown only while the find filter runs, so its text can match too,
         ' and is then hidden again.
         tlcFormula.Visible = True
