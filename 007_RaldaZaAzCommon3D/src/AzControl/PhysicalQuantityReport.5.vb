@@ -110,8 +110,10 @@ Partial Public Class PhysicalQuantityReport
 
             ' A component row under an unselected component parent is redirected, so the parent
             ' record is the one updated.
+            Dim updatedNode As TreeListNode = nodeFocused
             If parentQuantity IsNot Nothing AndAlso parentQuantity.IsComponentData = True Then
                 physicalQuantityFocused = DirectCast(tlPhysicalQuantity.GetDataRecordByNode(nodeFocused.ParentNode), PhysicalQuantity)
+                updatedNode = nodeFocused.ParentNode
             End If
 
             Dim isUpdater As Boolean = False
@@ -125,9 +127,9 @@ Partial Public Class PhysicalQuantityReport
             End If
 
             If isUpdater Then
-                ' Only the focused node and its direct children are redrawn after an update.
-                tlPhysicalQuantity.RefreshNode(tlPhysicalQuantity.FocusedNode)
-                For Each node As TreeListNode In tlPhysicalQuantity.FocusedNode.Nodes
+                ' Only the updated node and its direct children are redrawn after an update.
+                tlPhysicalQuantity.RefreshNode(updatedNode)
+                For Each node As TreeListNode In updatedNode.Nodes
                     tlPhysicalQuantity.RefreshNode(node)
                 Next
 
@@ -376,7 +378,7 @@ Partial Public Class PhysicalQuantityReport
         tvwCheckList.Nodes(1).Nodes.Clear()
 
         ' This return comes before BeginUpdate, which keeps BeginUpdate and EndUpdate paired.
-        If record.IsComponentData = False Then
+        If record Is Nothing OrElse record.IsComponentData = False Then
             Return
         End If
 
