@@ -78,11 +78,10 @@ Namespace AzControl
                         barBtnCut_ItemClick(barBtnCut, New ItemClickEventArgs(barBtnCut, barBtnCut.Links.Item(0)))
                     End If
                 Case Keys.V
-                    If e.Control Then
+                    If e.Control AndAlso Not e.Shift Then
                         barBtnPaste_ItemClick(barBtnPaste, New ItemClickEventArgs(barBtnPaste, barBtnPaste.Links.Item(0)))
                     End If
-                    ' Shift is tested separately from Control. Ctrl+Shift+V therefore runs Paste
-                    ' and then PasteTo, and Shift+V alone runs PasteTo.
+                    ' Ctrl+V runs Paste. Ctrl+Shift+V and Shift+V alone run only PasteTo.
                     If e.Shift Then
                         barBtnPasteTo_ItemClick(barBtnPasteTo, New ItemClickEventArgs(barBtnPasteTo, barBtnPasteTo.Links.Item(0)))
                     End If
@@ -298,12 +297,12 @@ Namespace AzControl
             Dim lstReportListFilter As New List(Of TreeData)
             Dim lstReportList() As TreeData = TryCast(tlReportList.DataSource, TreeData())
             If lstReportList IsNot Nothing Then
-                ' The keyword is upper-cased and String.Contains is ordinal and case-sensitive, so
-                ' a name matches only where it contains the upper-case text.
+                ' The keyword and each name are upper-cased before the comparison, so matching
+                ' ignores case.
                 Dim strKeywords As String = UCase(tsrTxtReportCptListSearch.Text.Trim)
                 If strKeywords = "" Then Exit Sub
                 For Each td As TreeData In lstReportList
-                    If td.Name.Contains(strKeywords) Then
+                    If UCase(td.Name).Contains(strKeywords) Then
                         lstReportListFilter.Add(td)
                     End If
                 Next
