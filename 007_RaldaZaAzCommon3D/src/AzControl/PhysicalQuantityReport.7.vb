@@ -36,19 +36,19 @@ Partial Public Class PhysicalQuantityReport
         Public ReadOnly Property Result As List(Of TreeListNode) = New List(Of TreeListNode)
 
         Public Overrides Sub Execute(ByVal node As TreeListNode)
-            Dim name As String = node.GetValue("Name").ToString()
-            Dim formula As String = node.GetValue("Formula").ToString()
-            Dim remark As String = node.GetValue("Remark").ToString()
+            Dim name As String = UCase(node.GetValue("Name").ToString())
+            Dim formula As String = UCase(node.GetValue("Formula").ToString())
+            Dim remark As String = UCase(node.GetValue("Remark").ToString())
             Dim wiringModel As String = ""
             ' A row may have no WiringModel value, so null is read as an empty string for
             ' matching.
             Dim wiringModelObject As Object = node.GetValue("WiringModel")
             If wiringModelObject IsNot Nothing Then
-                wiringModel = wiringModelObject.ToString()
+                wiringModel = UCase(wiringModelObject.ToString())
             End If
             For Each searchText As String In searchTexts
-                ' A node is kept when any one search text occurs in any of the four fields, and
-                ' Contains is case-sensitive. For example, texts {"YJV","DN50"} and a Name of
+                ' A node is kept when any one search text occurs in any of the four fields, which
+                ' are upper-cased like the texts. For example, texts {"YJV","DN50"} and a Name of
                 ' "YJV-4x25" add the node once, on the first text.
                 If (Not name.Contains(searchText)) AndAlso (Not formula.Contains(searchText)) AndAlso (Not wiringModel.Contains(searchText)) AndAlso (Not remark.Contains(searchText)) Then
                     Continue For
@@ -104,6 +104,7 @@ Partial Public Class PhysicalQuantityReport
             Me.barBtnPasteOtherProjectData.Enabled = Clipboard.ContainsData("RaldaZa.Azsl.PhysicalData")
         Else
             Me.barBtnPaste.Enabled = False
+            Me.barBtnDelete.Enabled = False
             Me.barBtnInsert.Enabled = False
             Me.barBtnInsertTerminal.Enabled = False
             Me.barBtnInsertCableHeader.Enabled = False
