@@ -120,7 +120,11 @@ Public Class QuotaNavigateControl
 
         Dim matchTreeNode As TreeNode = FindListNode(billItem)
         If matchTreeNode Is Nothing Then Return False
-        tvwQuotaList.SelectedNode = matchTreeNode
+        If tvwQuotaList.SelectedNode Is matchTreeNode Then
+            tvwQuotaList_AfterSelect(tvwQuotaList, New TreeViewEventArgs(matchTreeNode))
+        Else
+            tvwQuotaList.SelectedNode = matchTreeNode
+        End If
         ' FindRow only finds the item if AfterSelect has loaded the node's items into the grid.
         gvwQuotaItem.FocusedRowHandle = gvwQuotaItem.FindRow(billItem)
 
