@@ -143,10 +143,12 @@ Public Class SumQuantityReport
         End Select
         ' Case Else returns above, so a form always exists here. Quantities are recalculated only
         ' after OK.
-        If sumParamForm.ShowDialog(Me) = DialogResult.OK AndAlso (SumQuantityItem IsNot Nothing) Then
-            SumQuantityItem.KindProjData.SumQuantityItem.RefreshQuantity()
-            gvwSumQuantity.RefreshData()
-        End If
+        Using sumParamForm
+            If sumParamForm.ShowDialog(Me) = DialogResult.OK AndAlso (SumQuantityItem IsNot Nothing) Then
+                SumQuantityItem.KindProjData.SumQuantityItem.RefreshQuantity()
+                gvwSumQuantity.RefreshData()
+            End If
+        End Using
     End Sub
 
 #End Region
