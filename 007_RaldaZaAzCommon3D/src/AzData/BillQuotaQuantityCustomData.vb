@@ -32,6 +32,8 @@ Namespace AzData
                        ByVal sumQuantity As SumQuantityData,
                        ByVal matchBillAndQuota As Boolean)
             MyBase.New(quantityItem, sumQuantity, matchBillAndQuota)
+            _billQuotaQuantityItem = quantityItem
+            _sumQuanity = sumQuantity
         End Sub
         ''' <summary>
         ''' 定额数据
@@ -193,7 +195,7 @@ Namespace AzData
                 ' Display only, and the setter always throws. For example, quantity 12.5 and unit
                 ' "m" show as "12.5m".
                 Return String.Format("{0}：{1} | {2}|{3}",
-                                   ItemCode, ItemName, _itemQuantity & ItemUnit, _itemPrice & _sumPrice)
+                                   ItemCode, ItemName, _itemQuantity & ItemUnit, ItemPrice & "|" & SumPrice)
             End Get
             Set(value As String)
                 Throw New Exception("""BillQuotaQuantityData""对象实例的""Name""属性不支持修改！")
@@ -380,7 +382,12 @@ Namespace AzData
                 End If
                 Dim qmatch As New List(Of QuotaItemData)(Qdatas.Length)
                 For Each qd As BillQuotaQuantityData In Qdatas
-                    qmatch.Add(DirectCast(qd.BillOrQuotaData, QuotaItemData))
+                    Dim cd = TryCast(qd, BillQuotaQuantityCustomData)
+                    If cd IsNot Nothing Then
+                        qmatch.Add(DirectCast(cd.BillOrQuotaData, QuotaItemData))
+                    Else
+                        qmatch.Add(DirectCast(qd.BillOrQuotaData, QuotaItemData))
+                    End If
                 Next
                 _billQuotaQuantityItem.KindProjData.UpdateUserQuotaMatch(_sumQuanity.ID, qmatch)
             End If
