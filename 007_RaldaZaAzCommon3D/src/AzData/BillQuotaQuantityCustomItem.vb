@@ -21,6 +21,7 @@ Namespace AzData
 
         Public Sub New(kindProjData As KindProjectBase)
             MyBase.New(kindProjData)
+            _kindProjData = kindProjData
         End Sub
 
         ''' <summary>
