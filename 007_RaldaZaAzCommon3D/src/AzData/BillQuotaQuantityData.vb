@@ -248,7 +248,7 @@ Namespace AzData
             Get
                 ' Uses the stored _itemPrice and _sumPrice fields, not the computed properties, so
                 ' for bills the text may differ from ItemPrice and SumPrice.
-                Return String.Format("{0}：{1} | {2}|{3}", ItemCode, ItemName, CStr(_itemQuantity) & ItemUnit, CStr(_itemPrice) & CStr(_sumPrice))
+                Return String.Format("{0}：{1} | {2}|{3}|{4}", ItemCode, ItemName, CStr(_itemQuantity) & ItemUnit, CStr(_itemPrice), CStr(_sumPrice))
             End Get
             Set(value As String)
                 Throw New Exception("""BillQuotaQuantityData""对象实例的""Name""属性不支持修改！")
