@@ -29,6 +29,10 @@ Namespace AzData
         ''' Last serial used for each BillOrQuotaData code.
         ''' </summary>
         Private ReadOnly dicBillCodeCounter As New Dictionary(Of String, Integer)()
+        ''' <summary>
+        ''' Serialises price refreshes with each other and with rebuilding the quantity list.
+        ''' </summary>
+        Private ReadOnly quotaPriceLock As New Object()
 
         Private ReadOnly _kindProjData As KindProjectBase
         Public ReadOnly Property KindProjData As KindProjectBase
@@ -113,6 +117,7 @@ Namespace AzData
         End Function
         '刷新
         Friend Sub RefreshQuantity()
+            SyncLock quotaPriceLock
             Dim oldBillOrQuotaDic As Dictionary(Of Integer, BillQuotaQuantityData) = New Dictionary(Of Integer, BillQuotaQuantityData)(Me.childDatas.Count)
 
             '记录现有的清单信息  
@@ -155,6 +160,7 @@ Namespace AzData
             For Each cur As BillQuotaQuantityData In datas
                 _item.Add(cur)
             Next
+            End SyncLock
         End Sub
         '刷新清单项的价格
         Friend Sub RefreshBillPrice(quotaQuantityData As BillQuotaQuantityData)
@@ -162,6 +168,7 @@ Namespace AzData
             ' Unlike RefreshQuantity, this path overwrites the price even when it is already
             ' positive.
             Dim trans As New Threading.Tasks.Task(Sub()
+                                                      SyncLock quotaPriceLock
                                                       If _kindProjData.SingleProject.ProjectDocument.IsExistQuotaPrice(quotaQuantityData.ItemCode) = False Then
                                                           If _kindProjData.SingleProject.ProjectDocument.IsDisplayPrice = True Then
                                                               '刷新定额单价
@@ -170,7 +177,9 @@ Namespace AzData
                                                       End If
                                                       Dim itemPrice As Double = _kindProjData.SingleProject.ProjectDocument.GetQuotaItemPrice(quotaQuantityData.ItemCode)
                                                       quotaQuantityData.ItemPrice = itemPrice
+                                                      End SyncLock
                                                   End Sub)
+            trans.ContinueWith(Sub(t) System.Diagnostics.Trace.TraceError(t.Exception.ToString()), Threading.Tasks.TaskContinuationOptions.OnlyOnFaulted)
             trans.Start()
         End Sub
         '导出到Excel中去
