@@ -107,7 +107,7 @@ Namespace AzData.CalcParameter
 
         Private ReadOnly Property ContainsListCollection As Boolean Implements IListSource.ContainsListCollection
             Get
-                Return True
+                Return False
             End Get
         End Property
 
