@@ -256,13 +256,13 @@ Namespace AzData.CalcParameter
             '获取指定材质、指定配线根数起止值的最大的配线根数
             Dim wiringCountMax As Integer =
                 (From dataObj As PipeDiameterDataA In _dataItems
-                 Where dataObj.PipeMaterial = pipeMaterial
-                 Select dataObj.EndWiringCount).Max
+                 Where dataObj.PipeMaterial = UCase(pipeMaterial.Trim)
+                 Select dataObj.EndWiringCount).DefaultIfEmpty().Max
             '新建一个配管管径数据对象
             Dim newItem As New PipeDiameterDataA
             newItem.PipeMaterial = pipeMaterial
-            ' wiringCountMax is the highest end count for this exact material text. Max throws
-            ' InvalidOperationException when no item has that material.
+            ' wiringCountMax is the highest end count for this material in upper case. It is 0
+            ' when no item has that material.
             If wiringCountMax > 0 Then
                 Dim by As Byte = Byte.MaxValue
                 Byte.TryParse((wiringCountMax + 1).ToString, by)
