@@ -194,8 +194,8 @@ Namespace AzData.CalcParameter
                     System.Enum.TryParse(xmlSystem.Name, itemSystem.SystemType)
                     For Each xmlIT As XmlElement In xmlSystem.ChildNodes
                         itemIT = New ConduitInsulateThicknessDataA
-                        itemIT.StartSize = xmlIT.GetAttribute("StartSize")
                         itemIT.EndSize = xmlIT.GetAttribute("EndSize")
+                        itemIT.StartSize = xmlIT.GetAttribute("StartSize")
                         itemIT.Thickness = xmlIT.GetAttribute("Value")
 
                         itemSystem.InsulateThicknessItem.Add(itemIT)
@@ -241,7 +241,7 @@ Namespace AzData.CalcParameter
 
             dataSystem.InsulateThicknessItem.Add(dataThickness)
 
-            Return _dataItems.Count - 1
+            Return dataSystem.InsulateThicknessItem.Count - 1
         End Function
 
         Public Function GetSystemData(systemType As AzSystemType) As ConduitInsulateSystemA
