@@ -41,8 +41,8 @@ Namespace AzData.CalcParameter
                 value = value.Trim
                 If value.Length = 0 Then Throw New Exception("计算公式不能为空！")
 
-                ' Without symbols the formula is stored unchecked. ReadXmlNode sets Formula before
-                ' it rebuilds Symbols, so on a new object a loaded formula is never
+                ' Without symbols the formula is stored unchecked. ReadXmlNode clears Symbols and
+                ' sets Formula before it rebuilds them, so a loaded formula is never
                 ' test-evaluated.
                 If Symbols Is Nothing Then
                     _formula = value
@@ -75,7 +75,9 @@ Namespace AzData.CalcParameter
             Dim xmlDoc As New XmlDocument
             Dim xmlNode = xmlDoc.CreateElement(Me.DataName)
             Me.WriteToXml(xmlNode)
-            destConvertFormula.ReadXmlNode(CType(xmlNode.ChildNodes(0), XmlElement))
+            If Not destConvertFormula.ReadXmlNode(CType(xmlNode.ChildNodes(0), XmlElement)) Then
+                Throw New Exception("参数克隆失败！")
+            End If
         End Sub
 
         ''' <summary>
@@ -95,6 +97,7 @@ Namespace AzData.CalcParameter
                     Me.FormatType = nodeXml.GetAttribute("参数类型")
                 End If
 
+                Me.Symbols = Nothing
                 Me.Formula = nodeXml.GetAttribute("Formula")
 
                 ' There is one Symbol per child node. A child that is not an element fails the
