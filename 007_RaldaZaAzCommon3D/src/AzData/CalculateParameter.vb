@@ -813,15 +813,14 @@ Namespace AzData
                 Case Else
                     Return Nothing
             End Select
-            ' An exception thrown during parsing is caught and discarded here, and the manager is
-            ' returned holding whatever it read before the failure. Read functions without this
-            ' Try let parse exceptions reach the caller instead.
+            ' An exception thrown during parsing is rethrown here, so it reaches the caller just
+            ' as it does in the Read functions without this Try.
             Try
                 retManager.ReadXmlNode(nodeData)
             Catch ex As Exception
-
+                Throw
             End Try
-            ' On this path the result is never Nothing, even when ReadXmlNode threw part-way.
+            ' On this path the result is never Nothing.
             Return retManager
         End Function
 
@@ -873,7 +872,7 @@ Namespace AzData
             Try
                 retManager.ReadXmlNode(nodeData)
             Catch ex As Exception
-
+                Throw
             End Try
             Return retManager
         End Function
@@ -997,7 +996,7 @@ Namespace AzData
             Try
                 retManager.ReadXmlNode(nodeData)
             Catch ex As Exception
-
+                Throw
             End Try
 
             Return retManager
