@@ -368,7 +368,7 @@ Namespace AzData
             If reserveFormula = Me._reserveGraphic Then
                 Return True
             End If
-            Dim reserveValue1 As Double = 0
+            Dim reserveValue1 As Double = If(String.IsNullOrEmpty(reserveFormula), StringOperate.CalcSimpleStrValue3(Me._reserveUser), 0.0)
             ' The graphic formula is accepted only if "graphic+manual" evaluates. TrimEnd removes
             ' the trailing "+" when there is no manual part. An empty formula is always accepted.
             If String.IsNullOrEmpty(reserveFormula) OrElse StringOperate.CalcSimpleStrValue5($"{reserveFormula}+{Me._reserveUser}".TrimEnd("+"c), reserveValue1) Then
@@ -385,7 +385,7 @@ Namespace AzData
                             If String.IsNullOrEmpty(userValue) OrElse StringOperate.CalcSimpleStrValue5($"{reserveFormula}+{item._reserveUser}".TrimEnd("+"c), reserveValue1) Then
                                 item._reserveGraphic = reserveFormula
                                 item.reserveValue = reserveValue1
-                                Me.ReCalculate()
+                                item.ReCalculate()
                             End If
 
                         End If
@@ -710,7 +710,7 @@ Namespace AzData
             End If
             Dim other As ElectricPhysicalQuantity = CType(otherPhysical, ElectricPhysicalQuantity)
             If ComponentMethod.IsNeedFactorComponent(Me.ComponentType) Then
-                Me._factor = other.Factor
+                Me._factor = other._factor
             End If
             Me._reserveUser = other._reserveUser
             ' For a user-added row, the source's graphic reserve is merged into the manual text,
