@@ -271,9 +271,9 @@ Public Class HvacKindProject
     ''' 从Xml的节点读取计算参数
     ''' </summary>
     Friend Overrides Sub ReadCalcParamFromXml(nodeData As XmlElement, Optional paramItem As HashSet(Of CalculateParameterType) = Nothing)
-        ' The paramItem filter is not passed on, so the base class reads its own parameters in
-        ' full even on a partial read.
-        MyBase.ReadCalcParamFromXml(nodeData)
+        ' The paramItem filter is passed on, so the base class reads only the listed parameters
+        ' on a partial read.
+        MyBase.ReadCalcParamFromXml(nodeData, paramItem)
 
         ' TryParse writes straight into the field, bypassing the property's rounding and negative
         ' check. Both this parse and ToString on writing use the current culture.
