@@ -466,8 +466,8 @@ Namespace AzData
             Get
                 If _isComponentData Then
                     Return MyBase.Name
-                ElseIf Not _quantityItem.SumByCustomGroup Then
-                    ' Non-component lines without custom grouping show the system name.
+                ElseIf Not _quantityItem.SumByCustomGroup AndAlso _system IsNot Nothing Then
+                    ' Non-component system lines without custom grouping show the system name.
                     Return _system.Name
                 ElseIf _system IsNot Nothing Then
                     ' With custom grouping, each ancestor name of the system is followed by ">".
