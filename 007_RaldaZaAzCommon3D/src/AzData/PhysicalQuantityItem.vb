@@ -213,7 +213,7 @@ Namespace AzData
                     If KindProject.SpecialityCategory = AzSpecialityCategory.电气工程 Then
                         singlePhysicalData = New ElectricPhysicalQuantity(Me, sysPhysical, singleQuantity.PropertyId, False, True)
                     Else
-                        singlePhysicalData = New PhysicalQuantity(Me, sysPhysical, singleQuantity.PropertyId, True, False)
+                        singlePhysicalData = New PhysicalQuantity(Me, sysPhysical, singleQuantity.PropertyId, False)
                     End If
                     dicSubPhysicals.Add(singleQuantity.PropertyId, singlePhysicalData)
                     e = New PhysicalQuantityChangedEventArgs(singlePhysicalData, AzEnum.PhysicalQuantityChangedType.Create)
@@ -863,9 +863,11 @@ Namespace AzData
             Dim componentQuantity As ComponentsPartsModel = GetDicComponentQuantityByPhysical(graphicId, computationalItem)
             If componentQuantity Is Nothing Then Return False
             Dim dicOut2 As Dictionary(Of Integer, PhysicalQuantity) = Nothing
-            ' This removes the graphic's entry for every computational item, not only the one
-            ' asked for.
-            dicComponentQuantity.Remove(graphicId)
+            ' This removes only the computational item asked for; the graphic's entry goes once it
+            ' holds no item.
+            Dim dicItems As Dictionary(Of ComputationalItemType, ComponentsPartsModel) = dicComponentQuantity(graphicId)
+            dicItems.Remove(computationalItem)
+            If dicItems.Count = 0 Then dicComponentQuantity.Remove(graphicId)
             If Not dicGraphicPhysical.TryGetValue(componentQuantity.SystemId, dicOut2) Then Return True ' 这种情况不应该发生
             Dim singlePhysicalData As PhysicalQuantity = Nothing
             If Not dicOut2.TryGetValue(componentQuantity.PropertyId, singlePhysicalData) Then Return True ' 这种情况不应该发生
@@ -1087,7 +1089,8 @@ Namespace AzData
                     _item.AddRange(newChildNodes)
                 Else
                     For Each childNode As TreeData In newChildNodes
-                        _item.Insert(curPhysicalIndex + 1, childNode)
+                        curPhysicalIndex += 1
+                        _item.Insert(curPhysicalIndex, childNode)
                     Next
                 End If
             End If
@@ -1196,11 +1199,12 @@ Namespace AzData
                         cellText = cellText.Remove(0, maxChars)
                         cellDatas.Add(subString)
                     Loop
+                    If cellText.Length > 0 Then cellDatas.Add(cellText)
                 Else
                     cellDatas.Add(cellText)
                 End If
                 For forCellIndex As Integer = 0 To cellDatas.Count - 1
-                    workSheet.Cells(rowIndex + forCellIndex, i).Value = cellText
+                    workSheet.Cells(rowIndex + forCellIndex, i).Value = cellDatas(forCellIndex)
                     If forCellIndex > 0 Then
                         Dim oriRange As DevExpress.Spreadsheet.Cell = workSheet.Cells(rowIndex, i)
                         Dim range As DevExpress.Spreadsheet.Cell = workSheet.Cells(rowIndex + forCellIndex, i)
@@ -1213,7 +1217,7 @@ Namespace AzData
                         range.Alignment.Vertical = DevExpress.Spreadsheet.SpreadsheetVerticalAlignment.Center
                         range.Alignment.Horizontal = DevExpress.Spreadsheet.SpreadsheetHorizontalAlignment.Left
                     End If
-                    If forCellIndex > maxSpanRow Then maxSpanRow = forCellIndex
+                    If forCellIndex + 1 > maxSpanRow Then maxSpanRow = forCellIndex + 1
                 Next
             Next
             For i = 0 To maxSpanRow - 1
@@ -1401,10 +1405,10 @@ Namespace AzData
             Next
             tempRoot.AllocateTempID(False)
             _item.AddRange(tempRoot.GetChildDatas())
-            ' The graphic mapping is rebuilt on a separate task; GetPhysicalQuantity(graphicId)
-            ' reads it.
+            ' The graphic mapping is rebuilt by a task run on the calling thread;
+            ' GetPhysicalQuantity(graphicId) reads it.
             Dim uiRefreshTask As Task = New Task(AddressOf UpdateGraphicMapping)
-            uiRefreshTask.Start()
+            uiRefreshTask.RunSynchronously()
         End Sub
 
         ''' <summary>
@@ -1880,7 +1884,7 @@ Namespace AzData
                 _item.AddRange(tempRoot.GetChildDatas)
             End If
             Dim uiRefreshTask As Task = New Task(AddressOf UpdateGraphicMapping)
-            uiRefreshTask.Start()
+            uiRefreshTask.RunSynchronously()
             _kindProject.SingleProject.ProjectDocument.OnRefreshedPhysicalQuantity(New RefreshPhysicalQuantityEventArgs(_kindProject))
         End Sub
 
