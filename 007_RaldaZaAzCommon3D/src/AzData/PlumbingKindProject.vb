@@ -95,9 +95,7 @@ Namespace AzData
         ''' <returns></returns>
         Public ReadOnly Property ConduitProtectiveLayer As IConvertParam
             Get
-                ' Unlike the other settings, this returns only the section's own value and never
-                ' the project default. It is Nothing when nothing was read or copied.
-                Return Me._conduitProtectiveLayer
+                Return If(Me._conduitProtectiveLayer Is Nothing, Me.SingleProject.ProjectDocument.CalculateParameter.ConduitProtectiveLayer, Me._conduitProtectiveLayer)
             End Get
         End Property
 
@@ -134,8 +132,8 @@ Namespace AzData
 
             ' kindProject must be a PlumbingKindProject, or the implicit conversion throws. The
             ' source is read through its public properties, so settings it inherits from the
-            ' project default are copied as this section's own. The protective layer is the
-            ' exception: it is copied only if the source has its own.
+            ' project default are copied as this section's own. The protective layer is copied
+            ' the same way.
             Dim src As PlumbingKindProject = kindProject
             Me.CopyCalcParam(src.ConduitConnect, src.ConduitDiameter, src.ConduitHanger, src.ConduitInsulateThickness, src.ConduitPaint, src.ConduitProtectiveLayer, src.ConduitInsulate, src.SprayConduitDiameter)
         End Sub
