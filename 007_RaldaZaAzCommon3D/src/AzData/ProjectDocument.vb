@@ -311,7 +311,7 @@ Namespace AzData
                 _hvacSystemManager = New BaseData.AzSystemManager(Me, AzSpecialityCategory.通风空调)
             End If
 
-            Me.ReadFromXml(xmlProject)
+            If Me.ReadFromXml(xmlProject) = False Then Throw New Exception("读取工程文档数据失败，工程文件版本不受支持！")
         End Sub
 
         ''' <summary>
@@ -734,8 +734,8 @@ Namespace AzData
         ''' <returns></returns>
         ''' <remarks></remarks>
         Public Function GetComponentBillWorkCharacter(propertyId As Integer) As String
-            Dim componentData As AzComponent = dicComponent(propertyId)
-            If componentData Is Nothing Then Return Nothing
+            Dim componentData As AzComponent = Nothing
+            If dicComponent.TryGetValue(propertyId, componentData) = False OrElse componentData Is Nothing Then Return Nothing
 
             Dim cptConfig = BaseConfig.GetComponentConfig(componentData.ComponentType)
             If cptConfig.BillFeatureNames Is Nothing Then Return Nothing
@@ -754,7 +754,7 @@ Namespace AzData
             Next
 
             ' Trim removes the line break placed before the first item.
-            Return strCharacter.Trim()
+            Return If(strCharacter Is Nothing, Nothing, strCharacter.Trim())
         End Function
 
         ''' <summary>
@@ -1559,7 +1559,7 @@ Namespace AzData
             '重新设置自定义清单匹配数据，将清单ID重新选择为0，并检查是否存在需要进行删除的定额定额匹配
             Dim hashUserComponentMatchs As New Dictionary(Of Integer, KeyValuePair(Of Integer, Integer()))
             For Each kvr In _userComponentMatchs
-                If kvr.Value.Value Is Nothing Then Continue For
+                If kvr.Value.Key <= 0 Then Continue For
 
                 hashUserComponentMatchs.Add(kvr.Key, New KeyValuePair(Of Integer, Integer())(kvr.Value.Key, Nothing))
             Next
@@ -1692,7 +1692,7 @@ Namespace AzData
                     ' see the 3.1 layout.
                     Dim nodeAddDateItem = xmlDoc.CreateElement("QuantityDatas")
                     Dim listQuantityDatas As New List(Of XmlElement)(nodeSumItem.ChildNodes.Count)
-                    For Each elemQuantityFunc As XmlElement In nodeAddDateItem.ChildNodes
+                    For Each elemQuantityFunc As XmlElement In nodeSumItem.ChildNodes
                         listQuantityDatas.Add(elemQuantityFunc)
                     Next
                     For Each elemQuantityData In listQuantityDatas
