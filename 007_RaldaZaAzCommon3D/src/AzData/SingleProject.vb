@@ -267,6 +267,9 @@ Namespace AzData
             Dim index As Integer = lisKindProject.IndexOf(curKindProject)
             If index < 0 Then Throw New Exception("给定的分项工程""curKindProject""不属于当前单项工程！")
             If String.IsNullOrWhiteSpace(name) Then Throw New Exception("待插入的分项工程名称不能为空！")
+            If IsKindProjectExist(name.Trim()) Then
+                Throw New Exception($"插入分项工程失败，当前单项工程已存在名为""{name.Trim()}""分项工程。")
+            End If
 
             '新建的分项工程
             Dim kindProj As KindProjectBase = CreateKindProject(specialityCategory)
