@@ -460,7 +460,7 @@ Namespace AzData
 
                     Dim rowItem = workSheet.Rows.Item(rowIndex)
 
-                    If rowItem.Height <= 107 Then
+                    If rowItem.Height <= 99 Then
                         workSheet.Rows.Item(rowIndex).Height = 100
                     End If
 
@@ -1777,13 +1777,13 @@ Namespace AzData
                         End If
 
                         '支架刷漆
-                        If formula.StartsWith("支架刷漆：", StringComparison.InvariantCulture) Then
-                            Dim str As String = formula.Replace("支架刷漆：", "") & "【" & _KindProjData.GetComponentById(sumQuantity.ID).Name & "】"
+                        If formula.StartsWith("支吊架刷漆：", StringComparison.InvariantCulture) Then
+                            Dim str As String = formula.Replace("支吊架刷漆：", "") & "【" & _KindProjData.GetComponentById(sumQuantity.ID).Name & "】"
 
                             lisHangerPaint.Add(str)
 
-                            If Not dicItem.ContainsKey("支架刷漆：") Then
-                                dicItem.Add("支架刷漆：", lisHangerPaint)
+                            If Not dicItem.ContainsKey("支吊架刷漆：") Then
+                                dicItem.Add("支吊架刷漆：", lisHangerPaint)
                             End If
                         End If
                     Next formula
