@@ -70,10 +70,10 @@ Public Class BillQuotaPriceEditForm
                     ' Invoke, which needs a created handle.
                     Invoke(Sub()
                                lbcMaterialPrice.Items.Clear()
-                               ' Is compares references, so the single entry is listed only when
-                               ' both properties hold the same string instance. Equal but separate
-                               ' strings take the next branch.
-                               If Not String.IsNullOrEmpty(ActiveSingleProject.MaterialPrice) AndAlso ActiveSingleProject.MaterialPrice Is ProjectDocument.MaterialPrice Then
+                               ' The values are compared as text, so the single entry is listed
+                               ' when both properties hold equal strings. Different strings take
+                               ' the next branch.
+                               If Not String.IsNullOrEmpty(ActiveSingleProject.MaterialPrice) AndAlso ActiveSingleProject.MaterialPrice = ProjectDocument.MaterialPrice Then
                                    lbcMaterialPrice.Items.Add(ActiveSingleProject.MaterialPrice)
                                    lbcMaterialPrice.Items.Add("===以上为工程自带价格包===")
                                ElseIf Not String.IsNullOrEmpty(ActiveSingleProject.MaterialPrice) AndAlso Not String.IsNullOrEmpty(ProjectDocument.MaterialPrice) Then
@@ -133,9 +133,9 @@ Public Class BillQuotaPriceEditForm
     End Sub
 
     Private Sub pceMaterialPrice_Closed(sender As Object, e As DevExpress.XtraEditors.Controls.ClosedEventArgs) Handles pceMaterialPrice.Closed
-        If e.CloseMode <> DevExpress.XtraEditors.PopupCloseMode.Cancel Then
-            ' Any close other than Cancel commits the highlighted list item, even without a
-            ' double-click.
+        If e.CloseMode <> DevExpress.XtraEditors.PopupCloseMode.Cancel AndAlso Not "===以上为工程自带价格包===".Equals(lbcMaterialPrice.SelectedItem) Then
+            ' Any close other than Cancel commits the highlighted list item, other than the
+            ' separator, even without a double-click.
             pceMaterialPrice.EditValue = lbcMaterialPrice.SelectedItem
         End If
     End Sub
