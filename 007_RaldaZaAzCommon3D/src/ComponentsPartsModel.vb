@@ -156,9 +156,10 @@ Public Class ComponentsPartsModel
         ' ignored silently.
         If Not (_propertyId = otherQuantity._propertyId AndAlso _systemId = otherQuantity._systemId) _
                 OrElse Not (_graphicId = otherQuantity._graphicId) Then Return
-        ' Only the formula text and region are copied; Quantity and Multiple keep this instance's
-        ' values.
+        ' Only the formula text, its quantity and region are copied; Multiple keeps this
+        ' instance's value.
         _formula = otherQuantity._formula
+        _quantity = otherQuantity._quantity
         _regionId = otherQuantity._regionId
     End Sub
     Public Overrides Function ToString() As String
