@@ -189,7 +189,7 @@ Public Class ConduitConnectTypeEdit
                 MessageBox.Show("管道材质""" & label & """已存在。", "提示", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
             Else
                 Dim systemType As AzBase3D.AzSystemType = CType([Enum].Parse(GetType(AzBase3D.AzSystemType), e.Node.Parent.Text), Byte)
-                If ConduitConnect.ModifyMaterialName(systemType, e.Node.Text, e.Label) Then
+                If ConduitConnect.ModifyMaterialName(systemType, e.Node.Text, label) Then
                     e.Node.Text = label
                 End If
             End If
