@@ -11,11 +11,13 @@ Public Class ConduitInsulationEditor
 		End Get
 		Set(value As AzData.PlumbingKindProject)
 			' On a null project or one without ConduitInsulate, the panel is cleared and hidden,
-			' and _kindProject keeps its earlier value.
+			' and _kindProject is reset too, so Save writes nothing into the earlier project.
 			If value Is Nothing OrElse value.ConduitInsulate Is Nothing Then
 				Me.tvwSystemList.Nodes.Clear()
 				Me.gcConduitInsulation.DataSource = Nothing
 				Me.Visible = False
+				_kindProject = value
+				insulationManager = Nothing
 			Else
 				_kindProject = value
 				' Only format "B" is loaded; other formats leave visibility and insulationManager
@@ -39,10 +41,12 @@ Public Class ConduitInsulationEditor
 			Dim insulationManager As ConduitInsulationManagerB = DirectCast(Me.insulationManager, ConduitInsulationManagerB)
 			Dim addMaterial As ConduitInsulationMaterialB = Nothing
 			Dim materialName As String = Me.tvwSystemList.SelectedNode.Text
-			' When no table is bound, the row goes into a new material built from the node text,
-			' which is not added to the manager.
+			' When no table is bound, the row goes into the node's material, which is made and
+			' added to the manager when it is missing, and the grid is bound to it.
 			If Me.gcConduitInsulation.DataSource Is Nothing Then
 				addMaterial = New ConduitInsulationMaterialB(materialName, materialName)
+				If Not insulationManager.Add(addMaterial) Then addMaterial = insulationManager.GetData(materialName)
+				Me.gcConduitInsulation.DataSource = addMaterial
 			Else
 				'当前是哪个材质
 				For Each itemMaterial As ConduitInsulationMaterialB In insulationManager.Item
@@ -80,10 +84,13 @@ Public Class ConduitInsulationEditor
 			Dim insulationManager As ConduitInsulationManagerB = DirectCast(Me.insulationManager, ConduitInsulationManagerB)
 			For Each itemMaterial As ConduitInsulationMaterialB In insulationManager.Item
 				If Me.tvwSystemList.SelectedNode.Text = itemMaterial.Material Then
+					Dim items As New List(Of ConduitInsulateDataB)()
 					For Each Index As Integer In selectedRows
-						' Rows are read by handle inside the loop; the grid is refreshed only
-						' after it.
-						Dim item As ConduitInsulateDataB = DirectCast(Me.gvwConduitInsulation.GetRow(Index), ConduitInsulateDataB)
+						' Rows are read by handle before any removal; the grid is refreshed only
+						' after the removals.
+						items.Add(DirectCast(Me.gvwConduitInsulation.GetRow(Index), ConduitInsulateDataB))
+					Next
+					For Each item As ConduitInsulateDataB In items
 						itemMaterial.Remove(item)
 					Next
 				End If
