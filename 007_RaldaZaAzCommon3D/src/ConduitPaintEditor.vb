@@ -21,6 +21,8 @@ Public Class ConduitPaintEditor
                 Me.tvwSystemList.Nodes.Clear()
                 Me.gcConduitPaint.DataSource = Nothing
                 Me.Visible = False
+                _kindProject = value
+                paintManager = Nothing
             Else
                 _kindProject = value
                 ' Edits go to this deep copy, so the project changes only when Save runs CopyFrom.
@@ -48,6 +50,8 @@ Public Class ConduitPaintEditor
 
                 If Me.gcConduitPaint.DataSource Is Nothing Then
                     paintSystemData = New ConduitPaintMaterialB(systemName, systemName)
+                    If Not paintManagerB.Add(paintSystemData) Then paintSystemData = paintManagerB.GetData(systemName)
+                    Me.gcConduitPaint.DataSource = paintSystemData.Item
                 Else
                     For Each paintMaterialData As ConduitPaintMaterialB In paintManagerB.Item
                         If paintMaterialData.Material = systemName Then
@@ -100,8 +104,11 @@ Public Class ConduitPaintEditor
                     Dim paintManagerB As ConduitPaintManagerB = paintManager
                     For Each paintMaterialData As ConduitPaintMaterialB In paintManagerB.Item
                         If Me.tvwSystemList.SelectedNode.Text = paintMaterialData.Material Then
+                            Dim paintDataList As New List(Of ConduitPaintDataB)
                             For Each rowNO As Integer In selectRows
-                                Dim paintData As ConduitPaintDataB = Me.gvwConduitPaint.GetRow(rowNO)
+                                paintDataList.Add(DirectCast(Me.gvwConduitPaint.GetRow(rowNO), ConduitPaintDataB))
+                            Next
+                            For Each paintData As ConduitPaintDataB In paintDataList
                                 paintMaterialData.Remove(paintData)
                             Next
 
@@ -133,6 +140,7 @@ Public Class ConduitPaintEditor
 
     '========================================================================================================
     Private Sub LoadPaintParamB(paintManager As ConduitPaintManagerB)
+        Me.tvwSystemList.Nodes.Clear()
         For Each paintMaterialData As ConduitPaintMaterialB In paintManager.Item
             Me.tvwSystemList.Nodes.Add(paintMaterialData.Material.ToString())
         Next
