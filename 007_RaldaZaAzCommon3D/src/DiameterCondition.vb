@@ -66,7 +66,7 @@ Public Class DiameterCondition
 
                 mData.Keyword = form.txtKeyEdit.Text.Trim()
             End If
-        ElseIf mData.Material = "通用" Then
+        ElseIf mData IsNot Nothing AndAlso mData.Material = "通用" Then
             MessageBox.Show(Me, "该项不允许编辑关键字!", "提示", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End If
     End Sub
@@ -153,6 +153,10 @@ Public Class DiameterCondition
         If matM IsNot Nothing AndAlso Not String.IsNullOrEmpty(e.Label) Then
             Try
                 matM.Material = e.Label.Trim()
+                If matM.Material <> e.Label Then
+                    e.CancelEdit = True
+                    e.Node.Text = matM.Material
+                End If
             Catch ex As Exception
                 ' Cancelling keeps the old node text, so the tree still matches the material name
                 ' when the setter throws.
