@@ -44,7 +44,7 @@ Partial Class FormulaCalcForm
         '
         'btnOK
         '
-        Me.btnOK.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.btnOK.DialogResult = System.Windows.Forms.DialogResult.None
         Me.btnOK.Location = New System.Drawing.Point(32, 111)
         Me.btnOK.Name = "btnOK"
         Me.btnOK.Size = New System.Drawing.Size(68, 23)
