@@ -126,10 +126,10 @@ Public Class ItemNameRegexEditForm
             Dim isFindMatchWholeWord = replaceForm.MatchWholeWord AndAlso Not (expressionText.Length = replaceForm.SearchString.Length)
             If isFindMatchWholeWord Then Continue For
 
-            Dim result = expressionText.Replace(replaceForm.SearchString, replaceForm.ReplaceString)
-            gvwRegexEdit.SetRowCellValue(i, replaceObj, expressionText.Replace(replaceForm.SearchString, replaceForm.ReplaceString))
-            isReplaceSucceed = True
-            ' The empty value has already been written before the loop stops.
+            Dim result = If(replaceForm.CaseSensitive,
+                            expressionText.Replace(replaceForm.SearchString, replaceForm.ReplaceString),
+                            Regex.Replace(expressionText, Regex.Escape(replaceForm.SearchString), Function(m) replaceForm.ReplaceString, RegexOptions.IgnoreCase))
+            ' The empty value is not written; the loop stops here.
             If result = vbNullString Then
                 MessageBox.Show(Me, "替换字符串不可为空!",
                             "提示",
@@ -137,6 +137,8 @@ Public Class ItemNameRegexEditForm
                            MessageBoxIcon.Exclamation)
                 Exit For
             End If
+            gvwRegexEdit.SetRowCellValue(i, replaceObj, result)
+            isReplaceSucceed = True
             ' Stops at the first row whose stored value differs from the computed text.
             If result <> gvwRegexEdit.GetRowCellValue(i, replaceObj).ToString Then
                 Exit For
