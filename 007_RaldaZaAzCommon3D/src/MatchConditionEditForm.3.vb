@@ -163,9 +163,9 @@ Partial Public Class MatchConditionEditForm
 
     Private Sub MatchConditionEditForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
         Try
-            ' The save prompt is shown only while the shared counter is exactly 2; at any other
-            ' count the window closes without asking and without committing.
-            If existItem = 2 Then
+            ' The save prompt is shown while the shared counter is at most 2; a third window, which
+            ' closes itself on load, closes without asking and without committing.
+            If existItem <= 2 Then
                 Select Case MessageBox.Show(Me, "是否保存当前更改！", "提示", MessageBoxButtons.YesNoCancel, MessageBoxIcon.Information)
                     Case DialogResult.Yes
                         billQuotaManagerView.Commit()
@@ -244,6 +244,8 @@ Partial Public Class MatchConditionEditForm
             MessageBox.Show(Me, "粘贴项为空，粘贴失败！", "提示", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Return
         Else
+            gridView.RefreshData()
+            gridView.ClearSelection()
             Dim targetRowHandle As Integer
             For Each item In pasteValues
                 targetRowHandle = gridView.FindRow(item)
@@ -251,7 +253,6 @@ Partial Public Class MatchConditionEditForm
                 If targetRowHandle < 0 Then Continue For
                 gridView.SelectRow(targetRowHandle)
             Next
-            gridView.RefreshData()
             gridView.FocusedRowHandle = gridView.FindRow(pasteValues(0))
         End If
     End Sub
@@ -417,6 +418,11 @@ Partial Public Class MatchConditionEditForm
 
                                                               moveRowData.Add(rowData.SerialNum, rowData)
                                                           Next
+
+                                                          If moveRowData.Count = 0 OrElse targetRowData Is Nothing Then
+                                                              MessageBox.Show(Me, "未找到要移动的行或目标行！", "提示", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                                                              Return
+                                                          End If
 
                                                           '执行交换
                                                           billQuotaManagerView.SwapViewData(moveRowData.Values, targetRowData)
