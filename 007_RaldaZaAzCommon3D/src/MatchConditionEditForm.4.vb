@@ -120,7 +120,7 @@ Partial Public Class MatchConditionEditForm
 
         If e.Column.Equals(crntColumn) Then
 
-            Dim crntMatchView As BillQuotaMatchView = TryCast(crntView.GetFocusedRow, BillQuotaMatchView)
+            Dim crntMatchView As BillQuotaMatchView = TryCast(crntView.GetRow(e.RowHandle), BillQuotaMatchView)
 
             If crntMatchView Is Nothing Then Return
 
@@ -252,6 +252,7 @@ Partial Public Class MatchConditionEditForm
             If keywordForm.ShowDialog(Me) = System.Windows.Forms.DialogResult.OK Then
                 view.RefreshRowCell(e.RowHandle, e.Column)
             End If
+            keywordForm.Dispose()
 
         ElseIf e.Column.Equals(gdcBillCode) Then
             ' A single click on a code cell locates that code in the navigation list.
@@ -260,7 +261,7 @@ Partial Public Class MatchConditionEditForm
         ElseIf e.Column.Equals(gdcQuotaCode) Then
             Dim matchView As BillQuotaMatchView = TryCast(bvwQuotaCondition.GetFocusedRow, BillQuotaMatchView)
 
-            If e.CellValue.ToString Is "" AndAlso matchView.BillQuotaMatch.ItemIds.Count = 1 Then
+            If e.CellValue.ToString = "" AndAlso matchView.BillQuotaMatch.ItemIds.Count = 1 Then
                 quotaNavigation.LocateItemByCode(RowCellClick_ItemCode(matchView).ItemCode)
             Else
                 quotaNavigation.LocateItemByCode(e.CellValue.ToString)
@@ -353,13 +354,13 @@ Partial Public Class MatchConditionEditForm
                 Try
                     If quotaMatchView.BillQuotaMatch.ItemIds.Count = 1 Then
                         Dim serialNumValue = bvwQuotaCondition.GetRowCellValue(bvwQuotaCondition.FocusedRowHandle, gdcQuotaSerialNum)
-                        ' The position in QuotaConditionItem is used as the grid row handle, so
-                        ' this relies on the grid listing QuotaConditionItem in its own order.
+                        ' The grid row handle of each matching item in QuotaConditionItem is found
+                        ' from the item itself, so the grid's sorting and grouping do not matter.
                         Dim lstRowHandle = New List(Of Integer)
                         Dim rowHandle = 0
                         For Each br In Me.billQuotaManagerView.QuotaConditionItem
                             If br.SerialNum.Equals(serialNumValue) Then
-                                lstRowHandle.Add(rowHandle)
+                                lstRowHandle.Add(bvwQuotaCondition.FindRow(br))
                             End If
                             rowHandle += 1
                         Next
@@ -398,7 +399,7 @@ Partial Public Class MatchConditionEditForm
                     Dim rowHandle = 0
                     For Each br In Me.billQuotaManagerView.QuotaConditionItem
                         If br.SerialNum.Equals(serialNumValue) Then
-                            lstRowHandle.Add(rowHandle)
+                            lstRowHandle.Add(bvwQuotaCondition.FindRow(br))
                         End If
                         rowHandle += 1
                     Next
