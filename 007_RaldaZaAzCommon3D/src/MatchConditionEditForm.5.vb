@@ -43,8 +43,10 @@ Partial Public Class MatchConditionEditForm
     Private Function RowCellClick_ItemCode(viewData As BillQuotaMatchView) As BillQuotaMatchView
         ' A row with an empty item code takes its code from the nearest row above it, found by
         ' stepping back one row at a time.
-        If viewData.ItemCode Is "" Then
-            viewData = TryCast(bvwQuotaCondition.GetRow(billQuotaManagerView.QuotaConditionItem.IndexOf(viewData) - 1), BillQuotaMatchView)
+        If String.IsNullOrEmpty(viewData.ItemCode) Then
+            Dim index As Integer = billQuotaManagerView.QuotaConditionItem.IndexOf(viewData)
+            If index <= 0 Then Return viewData
+            viewData = TryCast(billQuotaManagerView.QuotaConditionItem(index - 1), BillQuotaMatchView)
             Return RowCellClick_ItemCode(viewData)
         End If
         Return viewData
@@ -69,6 +71,7 @@ Partial Public Class MatchConditionEditForm
     ''' </summary>
     Private Sub tspBtnOpen_Click(sender As Object, e As EventArgs) Handles tspBtnOpen.Click
         tvwComponentList.ExpandAll()
+        If tvwComponentList.SelectedNode Is Nothing Then Return
         ' Expanding raises no selection event, so the filter and grouping for the current node are
         ' reapplied here.
         tvwComponentList_BeforeSelect(
