@@ -59,7 +59,7 @@ Friend Class MoveMatchConditionForm
             MessageBox.Show(Me, "目标行序号不能为空！", "提示", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Return
         End If
-        If Not Regex.IsMatch(txtTargetSerialNum.Text.Trim, "\d+") Then
+        If Not Regex.IsMatch(txtTargetSerialNum.Text.Trim, "^\d{1,9}$") Then
             MessageBox.Show(Me, "目标行序号必须为数值！", "提示", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Return
         End If
@@ -71,8 +71,9 @@ Friend Class MoveMatchConditionForm
             If String.IsNullOrWhiteSpace(collectionItem) Then
                 Continue For
             ElseIf Regex.IsMatch(collectionItem.Trim, "^\d+$") Then
-                moveRowSet.Add(CInt(collectionItem))
-            ElseIf Regex.IsMatch(collectionItem.Trim, "^\d+[-~]\d+$") Then
+                Dim rowNum As Integer
+                If Integer.TryParse(collectionItem.Trim, rowNum) Then moveRowSet.Add(rowNum)
+            ElseIf Regex.IsMatch(collectionItem.Trim, "^\d{1,9}[-~]\d{1,9}$") Then
                 Dim arr = collectionItem.Trim.Split("-"c, "~"c)
                 ' A range may be written in either direction: "8-4" and "4~8" both give 4 to 8.
                 Dim startIndex = Math.Max(CInt(arr(0)), CInt(arr(1)))
@@ -115,7 +116,6 @@ Friend Class MoveMatchConditionForm
                 currentControl.SelectedText = intChar
                 e.Handled = True
             Else
-                currentControl.SelectedText = Nothing
                 e.Handled = True
             End If
         Next
