@@ -99,16 +99,18 @@ Public Class QuotaImportForm
                 sysDB.ExecuteNonQuerySQL($"DROP table DE_{provinceName}_ML ", False)
                 sysDB.ExecuteNonQuerySQL($"DROP table DE_{provinceName}_XM ", False)
             Else
+                sysDB.RollbackTransaction()
                 Return
             End If
         End If
-        bwCreatedTable.RunWorkerAsync()
+        bwCreatedTable.RunWorkerAsync(New String() {beOpenFile.Text, cboProvince.Text, cboYear.Text})
     End Sub
 
     Private Sub bwCreatedTable_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles bwCreatedTable.DoWork
 
-        Dim newDB As ISqlDB = funcCreateDB.Invoke(beOpenFile.Text)
-        Dim provinceName As String = sysDB.ExecuteQuerySQL($"SELECT Abbreviation from Province_List where Name = '{cboProvince.Text.Replace("'", "''")}'").Rows(0).ItemArray(0).ToString + cboYear.Text
+        Dim args As String() = CType(e.Argument, String())
+        Dim newDB As ISqlDB = funcCreateDB.Invoke(args(0))
+        Dim provinceName As String = sysDB.ExecuteQuerySQL($"SELECT Abbreviation from Province_List where Name = '{args(1).Replace("'", "''")}'").Rows(0).ItemArray(0).ToString + args(2)
         bwCreatedTable.ReportProgress(0, WorkProgress.ProgressShow)
         Dim dicLevelID As Dictionary(Of Integer, Tuple(Of String, Integer, Integer)) = ReadCatalog(newDB)
         bwCreatedTable.ReportProgress(0, WorkProgress.ProgressTipTextChanged1)
@@ -118,10 +120,12 @@ Public Class QuotaImportForm
         bwCreatedTable.ReportProgress(0, WorkProgress.ProgressInit)
         WritedProjectTable(provinceName, newDB, dicLevelID)
         ' This requires an existing Quota_Year row for the province.
-        Dim resOldYear As String = sysDB.ExecuteQuerySQL($"select Year from Quota_Year where ProvinceName = '{cboProvince.Text.Replace("'", "''")}'").Rows(0).ItemArray(0).ToString
+        Dim resOldYear As String = sysDB.ExecuteQuerySQL($"select Year from Quota_Year where ProvinceName = '{args(1).Replace("'", "''")}'").Rows(0).ItemArray(0).ToString
         ' Year holds a comma-separated list, and the new year is appended to it. For example,
         ' "2018" becomes "2018,2020".
-        sysDB.ExecuteNonQuerySQL($"update Quota_Year set Year = '{resOldYear.Replace("'", "''")},{cboYear.Text.Replace("'", "''")}' WHERE ProvinceName = '{cboProvince.Text.Replace("'", "''")}'", False)
+        If Not resOldYear.Split(","c).Contains(args(2)) Then
+            sysDB.ExecuteNonQuerySQL($"update Quota_Year set Year = '{resOldYear.Replace("'", "''")},{args(2).Replace("'", "''")}' WHERE ProvinceName = '{args(1).Replace("'", "''")}'", False)
+        End If
 
         ' The loops only stop writing early on cancel, and the Quota_Year update still runs. The
         ' rollback here discards both the partial tables and that update.
@@ -160,6 +164,7 @@ Public Class QuotaImportForm
 
     Private Sub bwCreatedTable_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bwCreatedTable.RunWorkerCompleted
         If e.Error IsNot Nothing Then
+            sysDB.RollbackTransaction()
             MessageBox.Show(e.Error.ToString)
             Return
         End If
@@ -268,7 +273,7 @@ Public Class QuotaImportForm
                               Where keyLevel.Value.Item2 <= localBhBm AndAlso keyLevel.Value.Item3 >= localBhBm
 
             ' ReplaceFormat and RgxID are left empty.
-            sysDB.ExecuteNonQuerySQL($"INSERT INTO {tableName}(ID,BH,MC,DW,LevelID) VALUES({CInt(drProject("ID"))},'{drProject("BH").ToString.Replace("'", "''")}','{drProject("MC").ToString.Replace("'", "''")}','{drProject("DW").ToString.Replace("'", "''")}','{resKeyLevel.LastOrDefault.Value.Item1}');", False)
+            sysDB.ExecuteNonQuerySQL($"INSERT INTO {tableName}(ID,BH,MC,DW,LevelID) VALUES({CInt(drProject("ID"))},'{drProject("BH").ToString.Replace("'", "''")}','{drProject("MC").ToString.Replace("'", "''")}','{drProject("DW").ToString.Replace("'", "''")}','{resKeyLevel.LastOrDefault.Value?.Item1}');", False)
             WritedTableProgress(CType(drProject("id"), Integer), resProject.Rows.Count)
         Next
     End Sub
