@@ -125,11 +125,14 @@ Public Class SdfDB
     Public Function QueryInterfacePara(ByVal sSql As String, ByRef pRowSet As DataSet, ByVal sErrInfo As String) As Boolean
         Dim ReConnected As Boolean = False
         Dim i As Integer
+        Dim queuedValues As New ArrayList(SQLParameters)
+        Dim originalSql As String = sSql
 Re:     QueryInterfacePara = False
         i = 1
+        sSql = originalSql
         Try
             dbCommand.Parameters.Clear()
-            For Each item In SQLParameters
+            For Each item In queuedValues
                 ' Each value replaces the first remaining '?', so "A = ? AND B = ?" becomes "A =
                 ' @p1 AND B = @p2". Fewer markers than values makes IndexOf return -1 and
                 ' Substring throw.
@@ -176,12 +179,15 @@ Re:     QueryInterfacePara = False
         Dim ReConnected As Boolean = False
         Dim i As Integer
         Dim tableSet As DataSet
+        Dim queuedValues As New ArrayList(SQLParameters)
+        Dim originalSql As String = sSql
 Re:     QueryInterfacePara = False
         i = 1
+        sSql = originalSql
         tableSet = New DataSet
         Try
             dbCommand.Parameters.Clear()
-            For Each item In SQLParameters
+            For Each item In queuedValues
                 sSql = sSql.Substring(0, sSql.IndexOf("?")) & "@p" & i & sSql.Substring(sSql.IndexOf("?") + 1)
                 dbCommand.Parameters.AddWithValue("@p" & i, item)
                 i += 1
@@ -221,11 +227,14 @@ Re:     QueryInterfacePara = False
                                       ByVal errMsg As String) As Boolean Implements ISqlDB.ExecuteSQLCommand
         Dim ReConnected As Boolean = False
         Dim i As Integer
+        Dim queuedValues As New ArrayList(SQLParameters)
+        Dim originalSql As String = sql
 Re:     ExecuteSQLCommand = False
         i = 1
+        sql = originalSql
         Try
             dbCommand.Parameters.Clear()
-            For Each item In SQLParameters
+            For Each item In queuedValues
                 sql = sql.Substring(0, sql.IndexOf("?")) & "@p" & i & sql.Substring(sql.IndexOf("?") + 1)
                 dbCommand.Parameters.AddWithValue("@p" & i, item)
                 i += 1
@@ -269,8 +278,11 @@ Re:     ExecuteSQLCommand = False
         dbCommand.CommandText = sqlQuery
         Dim sdvAdapter As New SqlCeDataAdapter(dbCommand)
         dtQuery.Tables.Clear()
-        sdvAdapter.Fill(dtQuery)
-        dbCommand.Parameters.Clear()
+        Try
+            sdvAdapter.Fill(dtQuery)
+        Finally
+            dbCommand.Parameters.Clear()
+        End Try
 
         If dtQuery.Tables.Count > 0 Then
             Return dtQuery.Tables(0)

@@ -173,12 +173,15 @@ Public Class SdfDB
 
     Public Function QueryInterfacePara(sSql As String, ByRef pRowSet As DataSet, sErrInfo As String) As Boolean Implements ISqlDB.QueryInterfacePara
         Dim reopen = False '是否链接已被关闭？
+        Dim queuedValues As New ArrayList(SQLParameters)
+        Dim originalSql As String = sSql
 Label1:
+        sSql = originalSql
         Dim bResult As Boolean = False
         Try
             Dim nParaPos As Integer = 1
             dbCommand.Parameters.Clear()
-            For Each objTemp In SQLParameters
+            For Each objTemp In queuedValues
                 sSql = sSql.Substring(0, sSql.IndexOf("?")) & "@p" & nParaPos & sSql.Substring(sSql.IndexOf("?") + 1)
                 dbCommand.Parameters.AddWithValue("@p" & nParaPos, objTemp)
                 nParaPos += 1
@@ -232,12 +235,15 @@ Label1:
     ''' </summary>
     Public Function ExecuteSQLCommand(sql As String, commit As Boolean, errMsg As String) As Boolean Implements ISqlDB.ExecuteSQLCommand
         Dim reopen = False '是否链接已被关闭？
+        Dim queuedValues As New ArrayList(SQLParameters)
+        Dim originalSql As String = sql
 Label1:
+        sql = originalSql
         Dim bResult As Boolean = False
         Try
             Dim nParaPos As Integer = 1
             dbCommand.Parameters.Clear()
-            For Each objTemp In SQLParameters
+            For Each objTemp In queuedValues
                 sql = sql.Substring(0, sql.IndexOf("?")) & "@p" & nParaPos & sql.Substring(sql.IndexOf("?") + 1)
                 dbCommand.Parameters.AddWithValue("@p" & nParaPos, objTemp)
                 nParaPos += 1
@@ -280,8 +286,11 @@ Label1:
         dbCommand.CommandText = sqlQuery
         Dim adapter = New SqlCeDataAdapter(dbCommand)
         dtQuery.Tables.Clear()
-        adapter.Fill(dtQuery)
-        dbCommand.Parameters.Clear()
+        Try
+            adapter.Fill(dtQuery)
+        Finally
+            dbCommand.Parameters.Clear()
+        End Try
         If dtQuery.Tables.Count > 0 Then
             Return dtQuery.Tables(0)
         End If
