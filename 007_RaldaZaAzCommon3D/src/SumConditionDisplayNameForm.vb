@@ -68,6 +68,7 @@ Public Class SumConditionDisplayNameForm
         Dim editQuantityItemData = rtbDisplayValue.Text
         ' Both grids are bound to lists of SumComditionProPerty, so the focused row casts to it.
         Dim data As SumComditionProPerty = gvwSumConditionValue.GetFocusedRow()
+        If data Is Nothing Then Exit Sub
         ' A caret at 0 appends to the end rather than inserting at the start, and the caret then
         ' goes to the end.
         If rtbDisplayValue.SelectionStart = 0 Then
@@ -97,6 +98,7 @@ Public Class SumConditionDisplayNameForm
     Private Sub ribeProperty_Click(sender As Object, e As EventArgs) Handles ribeProperty.Click
         Dim editQuantityItemData = rtbDisplayValue.Text
         Dim data As SumComditionProPerty = gvwProperty.GetFocusedRow()
+        If data Is Nothing Then Exit Sub
         If rtbDisplayValue.SelectionStart = 0 Then
             editQuantityItemData = editQuantityItemData + "[" + data.SumComditionProPerty.ToString + "]"
             rtbDisplayValue.Text = editQuantityItemData
