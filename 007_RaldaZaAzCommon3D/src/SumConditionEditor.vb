@@ -182,19 +182,19 @@ Public Class SumConditionEditor
             Return
         End If
         Dim CustomForm As New SumConditionCustomForm(hashNumProperty, type)
-        CustomForm.ShowDialog()
-        If Not CustomForm.DialogResult = DialogResult.OK Then Return
+        Dim customResult = CustomForm.ShowDialog()
+        CustomForm.Dispose()
+        If Not customResult = DialogResult.OK Then Return
         Dim nodeName = Me.tvwCondition.SelectedNode.Name
         Dim PropertyComponentDic = ComponentMethod.CreateComponent(nodeName).GetComponentProperty
         Dim CustomItem = SumConditionCustomForm.customleftOperand
-        ' Selecting by position assumes the combo lists the built-in properties in the same order
-        ' as this dictionary.
+        ' A built-in property is selected by its item in the combo.
         If PropertyComponentDic.ContainsKey(CustomItem) Then
 
             Dim num As Integer = 0
             For Each kv In PropertyComponentDic
                 If kv.Key = CustomItem Then
-                    Me.cbeComponentProperty.SelectedIndex = num
+                    Me.cbeComponentProperty.SelectedItem = CustomItem
                     Return
                 End If
                 num += 1
@@ -245,10 +245,11 @@ Public Class SumConditionEditor
         displayNameEditForm.SumConditionManager = SumConditionManager.DeepClone()
         displayNameEditForm.ShowDialog()
         If Not displayNameEditForm.DialogResult = DialogResult.OK Then
-
+            displayNameEditForm.Dispose()
             Return
         End If
         SumConditionManager.CopyFrom(displayNameEditForm.SumConditionManager)
+        displayNameEditForm.Dispose()
 
         RefeshDisplayName()
 
@@ -377,7 +378,7 @@ Public Class SumConditionEditor
             If com Is Nothing Then Continue For
             Dim PropertyComponentDic2 = com.GetComponentProperty()
             For Each kv In PropertyComponentDic2
-                If CurrentValue IsNot kv.Key Then
+                If CurrentValue.ToString() <> kv.Key Then
                     Continue For
                 End If
                 ConditionValueHashSet.Add(kv.Value)
@@ -463,6 +464,7 @@ Public Class SumConditionEditor
         End If
         Dim PropertyComponentDic = ComponentMethod.CreateComponent(componentType).GetComponentProperty
 
+        hashNumProperty.Clear()
         For Each kv In PropertyComponentDic
             ComponentPropertyHashSet.Add(kv.Key)
             If ComponentMethod.IsNumericalProperty(kv.Key) Then
