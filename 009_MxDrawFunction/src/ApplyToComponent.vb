@@ -89,6 +89,9 @@ Public Class ApplyToComponent
                 End If
                 Dim baseRebarInfos As DataSet
                 baseRebarInfos = InsertCxTool_Steel_Propterty(deGraph, eid, copyData)
+                If baseRebarInfos Is Nothing Then
+                    Continue For
+                End If
 
                 Dim angle As Double
                 InsertCxTool_cjinfo(baseRebarInfos, deGraph, eid, angle, isNeedCopy, nameNow, calbase, m_doc, m_Tdoc)
@@ -110,8 +113,8 @@ Public Class ApplyToComponent
         Dim doc As Autodesk.Revit.DB.Document = app.ActiveUIDocument.Document
         Dim tran As New Autodesk.Revit.DB.Transaction(doc, "UpdateParameters")
         tran.Start()
-        ' An exception ends the loop without a message. Commit in Finally keeps the changes
-        ' already made to earlier elements.
+        ' An exception ends the loop, rolls back the changes already made to earlier elements and
+        ' shows a message. Otherwise Finally commits.
         Try
             For Each ele In eids
                 Dim eledoc As Autodesk.Revit.DB.Element = doc.GetElement(New Autodesk.Revit.DB.ElementId(ele))
@@ -121,9 +124,10 @@ Public Class ApplyToComponent
                 RevitLib.RevitDBOClass.SetPropertyValue(eledoc, "强度", tqd, doc)
             Next
         Catch ex As Exception
-
+            tran.RollBack()
+            MessageBox.Show("修改强度失败！" & ex.Message)
         Finally
-            tran.Commit()
+            If tran.GetStatus() = Autodesk.Revit.DB.TransactionStatus.Started Then tran.Commit()
         End Try
 
     End Sub
@@ -209,6 +213,9 @@ Public Class ApplyToComponent
         Dim baseCxview = CreatePmView(m_doc, nameNow, deGraph)
         '获取粘贴构件的CxView
         Dim destCxview = CreatePmView(m_doc, applyCalBase, getpmInfo.Tables(0).Rows(0))
+        If baseCxview Is Nothing OrElse destCxview Is Nothing Then
+            Return
+        End If
         Dim BaseMxXCad = TransGraphyObjToMxPolyline(baseCxview.lineObjpm)
         Dim destMxcad = TransGraphyObjToMxPolyline(destCxview.lineObjpm)
         Dim bsaeBox As New RaldaZa.MxBase.MxBox(BaseMxXCad.GetBoundingBox2)
@@ -511,8 +518,11 @@ Public Class ApplyToComponent
     Private Shared Sub DelectAllInfo(id As Integer)
         ' CxTool_xdata rows are found through this profile's rebar rows, so they must be deleted
         ' before Delete_CxTool_Steel_Propterty removes those rows. Afterwards the subquery would
-        ' match nothing.
-        Dim sqlDeletexData = "delete from CxTool_xdata where objectId In (Select id from CxTool_Steel_Propterty where pid = " & id & ")"
+        ' match nothing. The profile's own xdata (category 1) goes with them.
+        Dim sqlDeletexData = "delete from CxTool_xdata where (categoryId = 2 and objectId In (Select id from CxTool_Steel_Propterty where pid = ?)) or (categoryId = 1 and objectId = ?)"
+        g_db.SqlParameters.Clear()
+        g_db.SqlParameters.Add(id, Nothing, Nothing, Nothing)
+        g_db.SqlParameters.Add(id, Nothing, Nothing, Nothing)
         g_db.ExecSQLPara(sqlDeletexData, True, "删除失败", CommandType.Text)
         Delete_CxTool_PX(id)
         Delete_CxTool_Steel_Propterty(id)
