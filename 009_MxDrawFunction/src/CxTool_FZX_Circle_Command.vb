@@ -155,10 +155,11 @@ Public Class CxTool_FZX_Circle_Command
         '3.获得封闭polyline对应几何体列表
         Dim identifyBlock = TransfromCxAndMxCad.TransMxPolylineToUnionBlock(firePolyline)
 
-        ' When the circle would overlap existing horizontal rebar, the points are kept, so the
-        ' next pick adds to them.
+        ' When the circle would overlap existing horizontal rebar, nothing is drawn and the points
+        ' are cleared, so the next pick sets a new centre.
         If CadObj.IsOverPXGJ(identifyBlock) Then
             MsgBox("此位置已布置水平筋，不允许重复布置。", MsgBoxStyle.OkOnly, "提示")
+            mMgrOrderData.Clear()
         Else
             CType(CadObj, CxToolCadObj).Draw_CxTool_FZX(ArrayCurves)
 
