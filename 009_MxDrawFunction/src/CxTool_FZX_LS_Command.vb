@@ -28,8 +28,8 @@ Public Class CxTool_FZX_LS_Command
 
         ' The per-layer call must come after the all-layers call, or the all-layers call would
         ' override it.
-        Layer.LayerOperate.SetAllLayerLocked(CadObj.MxDraw, False)
-        Layer.LayerOperate.SetLayerLocked(CadObj.MxDraw, "辅助线", True)
+        Layer.LayerOperate.SetAllLayerLocked(CadObj.MxDraw, True)
+        Layer.LayerOperate.SetLayerLocked(CadObj.MxDraw, "辅助线", False)
 
         CadObj.MxDraw.UpdateDisplay()
 

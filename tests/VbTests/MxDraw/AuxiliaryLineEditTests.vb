@@ -26,8 +26,8 @@ Public Class AuxiliaryLineEditTests
             cad.Excute(cmd)
             Assert.That(cad.IsRuningCommand, [Is].True, "the command lives on until it is ended")
             Assert.That(cad.MxDraw.EditGripPoint AndAlso cad.MxDraw.SingleSelection AndAlso cad.MxDraw.EnableIntelliSelect, [Is].True)
-            Assert.That(layers.GetAt("纵筋图层", False).Lock, [Is].False)
-            Assert.That(layers.GetAt("辅助线", False).Lock, [Is].True)
+            Assert.That(layers.GetAt("纵筋图层", False).Lock, [Is].True)
+            Assert.That(layers.GetAt("辅助线", False).Lock, [Is].False, "only the auxiliary lines are open to editing")
             Assert.That(MxCustomMethod.CanUndo(cad.MxDraw), [Is].False)
 
             ' Esc pressed on the drawing reaches the command through the window's key hook
