@@ -93,11 +93,11 @@ Public Class CxTool_Move
                         End If
                     Else
                         Dim BoolCheck As Boolean = False
-                        If Not IsNumeric(pa.GetDynInputValue()) Then
+                        If Not IsNumeric(pa1.GetDynInputValue()) Then
                             MsgBox("请输入正确格式，数值为正整数", , "提示")
                             Continue Do
                         End If
-                        Dim MoveDis As Double = pa.GetDynInputValue()
+                        Dim MoveDis As Double = pa1.GetDynInputValue()
                         ' Zero and negative distances are ignored and the prompt repeats.
                         If MoveDis > 0 Then
                             If alignPt Is Nothing Then
@@ -119,6 +119,7 @@ Public Class CxTool_Move
                 Next
                 ' Emptying the list sends the outer loop back to picking bars.
                 ClearCommandData()
+                CadObj.MxDraw.ClearCurrentSelect()
             End If
         Loop
     End Sub
