@@ -139,8 +139,8 @@ Public Class Delete_Range_Command
 
     Private Function ScreenRangeLines(rangeView As DataTable)
         Dim tips As String = ""
-        ' Quotes are doubled for the SQL literal. The match is by substring of rangeView.
-        Dim sql As String = $"select * from CxTool_Steel_Propterty where rangeView like '%{Convert.ToString(rangeView.Rows(0).Item("rangeId")).Replace("'", "''")}%'"
+        ' Quotes are doubled for the SQL literal. The match is by whole comma-separated item of rangeView.
+        Dim sql As String = $"select * from CxTool_Steel_Propterty where ',' + rangeView + ',' like '%,{Convert.ToString(rangeView.Rows(0).Item("rangeId")).Replace("'", "''")},%'"
         Dim ds As DataSet = Nothing
         g_db.QueryInterfacePara(sql, ds, Nothing)
         ' No rows, or a null first column, counts as unused.
