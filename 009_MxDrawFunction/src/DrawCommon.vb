@@ -292,6 +292,7 @@ Public Class DrawCommon
         Dim arc As CadLib.ArcBlock = Nothing
         Dim MBRVals As New List(Of MBRDoubleVar)
         For Each ent In allarcEntity
+            arc = Nothing
             Dim mxcurEntity As MxDrawXLib.MxDrawCustomEntity = ent
             Dim str_num As String = mxcurEntity.GetString("num")
             Dim lb As CadLib.GraphicsBlock = TransfromCxAndMxCad.TransMxEntityToUnionBlock(mxcurEntity)
