@@ -95,6 +95,7 @@ GetSelectEntity:
                     ClearCommand()
                 End If
             Else
+                If selectEntity IsNot Nothing Then selectEntity.colorIndex = MxDrawXLib.MCAD_COLOR.mcYellow
                 Exit Sub
             End If
         End If
@@ -222,6 +223,9 @@ GetSelectEntity:
             End If
         ElseIf result = 0 Then
             BaseControlLib.MessageHelper.MessageBoxEx.ShowMessageBox("点再线上，无法绘制线段", "提示", "", MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1, MessageBoxOptions.ServiceNotification)
+            selectEntity.colorIndex = MxDrawXLib.MCAD_COLOR.mcYellow
+            selectEntity = Nothing
+            spt = Nothing
             Return
         End If
 
@@ -298,7 +302,8 @@ GetSelectEntity:
     End Sub
 
     ''' <summary>
-    ''' Names are "S" plus one more than the number of names containing "S". A missing table or no
+    ''' Names are "S" plus one more than the larger of the number of names containing "S" and the
+    ''' highest number that follows "S" in those names. A missing table or no
     ''' matching rows gives S1.
     ''' </summary>
     Private Shared Function GetRangeName(rangeDataTable As DataTable) As String
@@ -306,15 +311,19 @@ GetSelectEntity:
         If rangeDataTable Is Nothing Then
             Return "S1"
         End If
+        Dim maxNum As Integer = 0
         For Each row As DataRow In rangeDataTable.Rows
             If row("name").ToString.Contains("S") Then
                 rows.Add(row)
+                Dim n As Integer
+                Dim rowName As String = row("name").ToString
+                If Integer.TryParse(rowName.Substring(rowName.IndexOf("S") + 1), n) AndAlso n > maxNum Then maxNum = n
             End If
         Next
         If rows.Count = 0 Then
             Return "S1"
         End If
-        Return $"S{rows.Count + 1}"
+        Return $"S{Math.Max(rows.Count, maxNum) + 1}"
     End Function
     Protected Overrides Sub OnClosed()
         MyBase.OnClosed()
