@@ -71,20 +71,22 @@ Public Class Draw_ProfileView_LDHZ_Command : Inherits CxTool_Base_Command
             Exit Sub
         End If
         '创建范围线
-        Dim geoBlock = TransfromCxAndMxCad.TransMxEntityToUnionBlock(_rangeView)
-        Dim verts = geoBlock.GetValues()
-        Dim bpt As New PointDouble(verts(0), verts(1))
-        Dim ept1 As New PointDouble(verts(2), verts(3))
         Dim checkAngle As Boolean = True
         ' A horizontal line takes its x extents from the guide line's endpoints, and a vertical
         ' line takes its y extents, so the cut spans the whole guide line. Any other angle keeps
-        ' the picked points.
-        If lineAngle = 0 Then
-            spt.x = bpt.X
-            Ept.x = ept1.X
-        ElseIf lineAngle = 90 Then
-            spt.y = bpt.Y
-            Ept.y = ept1.Y
+        ' the picked points, as does having no guide line.
+        If _rangeView IsNot Nothing Then
+            Dim geoBlock = TransfromCxAndMxCad.TransMxEntityToUnionBlock(_rangeView)
+            Dim verts = geoBlock.GetValues()
+            Dim bpt As New PointDouble(verts(0), verts(1))
+            Dim ept1 As New PointDouble(verts(2), verts(3))
+            If lineAngle = 0 Then
+                spt.x = bpt.X
+                Ept.x = ept1.X
+            ElseIf lineAngle = 90 Then
+                spt.y = bpt.Y
+                Ept.y = ept1.Y
+            End If
         End If
         ' The duplicate check runs before a name and id are taken, so a rejected line writes no
         ' row.
@@ -145,8 +147,8 @@ Public Class Draw_ProfileView_LDHZ_Command : Inherits CxTool_Base_Command
         CType(CadObj, CxToolCadObj).m_Tdoc.RaiseCutViewChanged(Me, ce)
     End Sub
     ''' <summary>
-    ''' The name is S plus one more than the count of rows whose name contains "S". For example,
-    ''' rows S1 and S2 give "S3". No table, or no such rows, gives "S1".
+    ''' The name is S plus one more than the highest number among rows whose name contains "S".
+    ''' For example, rows S1 and S3 give "S4". No table, or no such rows, gives "S1".
     ''' </summary>
     Private Shared Function GetRangeName(ByVal rangeDataTable As DataTable) As String
         Dim rangeList As List(Of DataRow) = New List(Of DataRow)
@@ -163,7 +165,15 @@ Public Class Draw_ProfileView_LDHZ_Command : Inherits CxTool_Base_Command
         If rangeList.Count = 0 Then
             Return "S1"
         Else
-            Return $"S{rangeList.Count + 1}"
+            Dim maxNum As Integer = 0
+            For Each row As DataRow In rangeList
+                Dim rowName = row.Item("name").ToString
+                Dim num As Integer
+                If Integer.TryParse(rowName.Substring(rowName.IndexOf("S") + 1), num) AndAlso num > maxNum Then
+                    maxNum = num
+                End If
+            Next
+            Return $"S{maxNum + 1}"
         End If
     End Function
     Private Sub DrawAssistLine(ByVal mousePt As MxDrawPoint, ByVal pDraw As MxDrawWorldDraw)
@@ -171,9 +181,9 @@ Public Class Draw_ProfileView_LDHZ_Command : Inherits CxTool_Base_Command
         Dim pdb As PointDouble = New PointDouble()
         Dim Distance As Double = 0.0
         Dim rslnList = DrawCommon.GetPxLayerEntity("2")
-        ' _rangeView is always the first entity on layer "2", not the nearest one.
+        ' _rangeView is the entity on layer "2" nearest the mouse, or Nothing when there is none.
         ' SetNewProfileView snaps to its endpoints.
-        _rangeView = rslnList(0)
+        _rangeView = Nothing
         Dim xxEntityColor = Color.FromArgb(225, 225, 225)
 
         For Each e In rslnList
@@ -201,8 +211,13 @@ Public Class Draw_ProfileView_LDHZ_Command : Inherits CxTool_Base_Command
 
             Distance = tmpDistance
             rslnLineDic.Add(rslnEx, tmpDistance)
+            _rangeView = rslnEx
             pdb = pPoint
         Next
+
+        If _rangeView Is Nothing Then
+            Exit Sub
+        End If
 
         Dim pPoint1 As MxDrawPoint = MxDrawCreate.NewMxDrawPoint(pdb.X, pdb.Y)
         DrawingDynLine({pPoint1, mousePt}, pDraw, xxEntityColor)
