@@ -210,7 +210,7 @@ Public Class SelectProfileViewForm
             ' the same and ShowForm returns False.
             ComboBox2.SelectedIndex = Listfs.Count - 1
             c2First = ComboBox2.Text
-            ComboBox1.SelectedItem = Listfs(0)
+            If Listfs.Count > 0 Then ComboBox1.SelectedItem = Listfs(0)
             c1First = ComboBox1.Text
             IsFrist = False
         Else
@@ -404,7 +404,7 @@ Public Class SelectProfileViewForm
         ' The list is rebuilt from the drawn range lines so that lines added or deleted by the
         ' commands appear, then the last choice is restored by name.
         ComboBox1.DataSource = GetRangeLines()
-        If aa1 Is Nothing Then
+        If c1First IsNot Nothing Then
             ComboBox1.Text = c1First
         Else
             ComboBox1.Text = aa1
@@ -414,7 +414,7 @@ Public Class SelectProfileViewForm
     Private Sub ComboBox2_Click(sender As Object, e As EventArgs) Handles ComboBox2.Click
 
         ComboBox2.DataSource = GetRangeLines()
-        If aa2 Is Nothing Then
+        If c2First IsNot Nothing Then
             ComboBox2.Text = c2First
         Else
             ComboBox2.Text = aa2
@@ -495,14 +495,22 @@ Public Class SelectProfileViewForm
     End Sub
 
     ''' <summary>
-    ''' If both boxes now match, the other box jumps to a random index in 0 to Count-1, which can be
-    ''' the same item again.
+    ''' If both boxes now match, the other box jumps to an item with a different name, searched from
+    ''' a random index; it stays if no item differs.
     ''' </summary>
     Private Sub ComboBox1_SelectionChangeCommitted(sender As Object, e As EventArgs) Handles ComboBox1.SelectionChangeCommitted
         If IsFrist Then Exit Sub
         Dim ClassRan As Random = New Random
         If ComboBox1.Text = ComboBox2.Text Then
-            ComboBox2.SelectedIndex = ClassRan.Next(0, ComboBox2.Items.Count)
+            Dim start As Integer = ClassRan.Next(0, ComboBox2.Items.Count)
+            For k As Integer = 0 To ComboBox2.Items.Count - 1
+                Dim idx As Integer = (start + k) Mod ComboBox2.Items.Count
+                If ComboBox2.GetItemText(ComboBox2.Items(idx)) <> ComboBox1.Text Then
+                    ComboBox2.SelectedIndex = idx
+                    c2First = ComboBox2.Text
+                    Exit For
+                End If
+            Next
         End If
         c1First = ComboBox1.Text
     End Sub
@@ -511,7 +519,15 @@ Public Class SelectProfileViewForm
         If IsFrist Then Exit Sub
         Dim ClassRan As Random = New Random
         If ComboBox1.Text = ComboBox2.Text Then
-            ComboBox1.SelectedIndex = ClassRan.Next(0, ComboBox1.Items.Count)
+            Dim start As Integer = ClassRan.Next(0, ComboBox1.Items.Count)
+            For k As Integer = 0 To ComboBox1.Items.Count - 1
+                Dim idx As Integer = (start + k) Mod ComboBox1.Items.Count
+                If ComboBox1.GetItemText(ComboBox1.Items(idx)) <> ComboBox2.Text Then
+                    ComboBox1.SelectedIndex = idx
+                    c1First = ComboBox1.Text
+                    Exit For
+                End If
+            Next
         End If
         c2First = ComboBox2.Text
     End Sub
