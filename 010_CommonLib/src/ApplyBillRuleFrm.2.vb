@@ -89,9 +89,9 @@ Partial Public Class ApplyBillRuleFrm
         If IsAz = False Then
             Dim QdFbFxxmlPath As String = IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location) + "\PropertyConfig\qdkFbfx.xml"
             Dim qdkXml As Xml.XmlDocument = configX.loadXml(QdFbFxxmlPath)
-            ' If qdkFbfx.xml cannot be loaded, the form returns here, and the section list,
-            ' settings and rule grid are never loaded.
-            If qdkXml Is Nothing Then Return
+            ' If qdkFbfx.xml cannot be loaded, the section steps below are skipped, and the
+            ' section list, settings and rule grid are still loaded.
+            If qdkXml IsNot Nothing Then
 
             Dim qdFileNameList As New List(Of String)
             Dim rootNode1 As Xml.XmlNode = qdkXml.SelectSingleNode("root")
@@ -140,6 +140,7 @@ Partial Public Class ApplyBillRuleFrm
                     If _ds_fb IsNot Nothing AndAlso _ds_fb.Tables.Count > 0 AndAlso _ds_fb.Tables(0).Rows.Count = 0 Then
                         '建分部表数据 
                         Dim max_id As Integer = GetTableNextID("pub_fb" + tableKey + "")
+                        If max_id < 1 Then max_id = 1
                         If IsJz Then
                             max_id = GetMinTableNextID("pub_fb" + tableKey + "")
                         End If
@@ -156,6 +157,7 @@ Partial Public Class ApplyBillRuleFrm
                     End If
                 End If
             Next
+            End If
         End If
 
         ' Sections are written above first, so the section list read here already includes new
@@ -315,11 +317,14 @@ Partial Public Class ApplyBillRuleFrm
         ' The blank first item lets the user clear the count item.
         ricboCountItem.Items.Add("")
         If Not String.IsNullOrEmpty(billRuleData.ElementSort) Then
-            ' The specialty and element pair must exist in dicElementId, and its id in
-            ' dicElementCount, or the dictionary indexer throws.
-            For Each str As String In dicElementCount((dicElementId(billRuleData.Specialty + ":" + billRuleData.ElementSort)))
-                ricboCountItem.Items.Add(str)
-            Next
+            ' The specialty and element pair must exist in dicElementId. An id without entries in
+            ' dicElementCount adds no count items.
+            Dim elementId As String = dicElementId(billRuleData.Specialty + ":" + billRuleData.ElementSort)
+            If dicElementCount.ContainsKey(elementId) Then
+                For Each str As String In dicElementCount(elementId)
+                    ricboCountItem.Items.Add(str)
+                Next
+            End If
         End If
         ricboCountItem.EndUpdate()
     End Sub
