@@ -387,6 +387,10 @@ Partial Public Class ApplyBillRuleFrm
             End If
             ' The key has the form "Specialty:ElementSort", as built in AzTVClass_Load.
             ' Installation mode therefore needs both values set.
+            If Not dicElementId.ContainsKey(billRow.Specialty & ":" & billRow.ElementSort) Then
+                MsgBox("未找到该专业和构件类型的对应项，无法调用", vbOKOnly, "提示")
+                Exit Sub
+            End If
             elementId = dicElementId(billRow.Specialty & ":" & billRow.ElementSort)
         Else
             If String.IsNullOrEmpty(billRow.ElementSort) Then
