@@ -169,9 +169,13 @@ Partial Public Class ApplyBillRuleFrm
                             Else
                                 ' dicElementId maps "Specialty:ElementSort" to an id, and
                                 ' dicElementCount maps that id to its calc items. A pair missing
-                                ' from either one throws KeyNotFoundException. When there is only
-                                ' one calc item it is taken directly.
-                                If Me.dicElementCount(Me.dicElementId(billruledata.Specialty + ":" + billruledata.ElementSort)).Count > 1 Then
+                                ' from dicElementId throws KeyNotFoundException; an id without calc
+                                ' items leaves CalcItem empty. When there is only one calc item it
+                                ' is taken directly.
+                                Dim countItems As List(Of String) = Nothing
+                                If Not Me.dicElementCount.TryGetValue(Me.dicElementId(billruledata.Specialty + ":" + billruledata.ElementSort), countItems) Then
+                                    billruledata.CalcItem = ""
+                                ElseIf countItems.Count > 1 Then
                                     For Each keyCalcItem1 In lisKeyCalcItem
                                         If billruledata.ElementSort <> keyCalcItem1.elementSort Then
                                             Continue For
@@ -210,7 +214,7 @@ Partial Public Class ApplyBillRuleFrm
                                         End If
                                     Next
                                 Else
-                                    billruledata.CalcItem = Me.dicElementCount(Me.dicElementId(moduleDic.Key + ":" + item.Key))(0)
+                                    billruledata.CalcItem = countItems(0)
                                 End If
                             End If
                             ' Any rule match ends the search for this row, even when no calc item
@@ -418,6 +422,7 @@ Partial Public Class ApplyBillRuleFrm
                     fbId = GetMinTableNextID("pub_fb" + tableKey + "")
                 Else
                     fbId = GetTableNextID("pub_fb" + tableKey + "")
+                    If fbId < 1 Then fbId = 1
                 End If
                 infosql = "insert into pub_fb" + tableKey + " (id,name,orderid) values(?,?,?)"
                 Me.g_db.SqlParameters.Clear()
