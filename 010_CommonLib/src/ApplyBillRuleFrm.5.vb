@@ -29,6 +29,7 @@ Partial Public Class ApplyBillRuleFrm
         ' Only records found as exactly one row with islock = 1 are cached. Unlocked records are
         ' queried again on every call.
         If jmqdkColByqd_no.TryGetValue(qd_no, ds) Then
+            If IsJz Then TableNameKey = ""
             Return
         End If
         ds = Nothing
@@ -52,6 +53,7 @@ Partial Public Class ApplyBillRuleFrm
                 jmqdkColByqd_no.Add(qd_no, ds)
             End If
         Else
+            If IsJz Then TableNameKey = ""
             Return
         End If
         If IsJz Then
@@ -70,7 +72,7 @@ Partial Public Class ApplyBillRuleFrm
         Dim qd_id As Integer = GetSys_qdkid(pubqdno)
         Dim qdkRecord As DataSet = Nothing
         GetSys_qdkReCord(qd_id, qdkRecord)
-        If qdkRecord Is Nothing Then Exit Sub
+        If qdkRecord Is Nothing OrElse qdkRecord.Tables(0).Rows.Count = 0 Then Exit Sub
         Dim bm As String = qdkRecord.Tables(0).Rows(0)("qd_no")
         GetXmtzna(bm, xmtcna) '根据清单编码 获取 项目特征
         If xmtcna Is Nothing Then
@@ -284,8 +286,8 @@ Partial Public Class ApplyBillRuleFrm
                 Dim fxno As String = dr("fx_no")
                 Dim tzna2 As String = dr("tz_na")
                 Dim xmtz2 As New xmtz
-                xmtz2.tz_id = dr("tz_id")
-                xmtz2.tz_nr = dr("tz_nr")
+                xmtz2.tz_id = Convert.ToString(dr("tz_id"))
+                xmtz2.tz_nr = Convert.ToString(dr("tz_nr"))
                 If dicXmtz1.ContainsKey(fxno & "-" & tzna2) Then
                     Continue For
                 End If
@@ -407,7 +409,7 @@ Partial Public Class ApplyBillRuleFrm
                 HasError = True
                 '拼接错误序号
                 For Each value As Integer In item.Value
-                    For Each value1 In DicRuleNameId.Item(value)
+                    For Each value1 In If(DicRuleNameId.ContainsKey(value), DicRuleNameId.Item(value), New List(Of String))
                         errText = errText & value1 & "、"
                     Next
                 Next
@@ -471,7 +473,7 @@ Partial Public Class ApplyBillRuleFrm
                     For Each data As BillRuleSetData In lisBillRuleData
                         If String.IsNullOrEmpty(data.Specialty) = False Then
                             If String.IsNullOrEmpty(data.ElementSort) = False Then
-                                data.RuleName = data.qd_name
+                                If String.IsNullOrEmpty(data.RuleName) = True Then data.RuleName = data.qd_name
                             End If
                         End If
                     Next

@@ -176,6 +176,20 @@ Public Class ApplyBillRuleTests
         End Try
     End Sub
 
+    ''' <summary>Closing with a row that has no rule name: 确定 gives it the bill's name and leaves the names already set.</summary>
+    <Test>
+    Public Sub Closing_FillsOnlyTheEmptyRuleNames()
+        SelectBills("现浇混凝土柱", "现浇混凝土板")
+        Configure(0, "混凝土", "矩形柱", "体积", "柱体积")
+        _frm.gvwBillRule.SetRowCellValue(1, _frm.gdcSpecialty, "混凝土")
+        _frm.gvwBillRule.SetRowCellValue(1, _frm.gdcElementSort, "有梁板")
+        Using tip As New ModalFormDriver(Of TipMessageFrm)(Sub(f) f.btnOK.PerformClick())
+            _frm.Close()
+            Assert.That(tip.Seen, [Is].True)
+        End Using
+        Assert.That(_frm.lisBillRuleData.Select(Function(r) r.RuleName), [Is].EqualTo({"柱体积", "有梁板"}))
+    End Sub
+
     ''' <summary>清单关键字: a component type's keywords edited one alternative a line, saved to BillKeyName.xml.</summary>
     <Test>
     Public Sub BillKeywords_AreEditedAndSaved()
