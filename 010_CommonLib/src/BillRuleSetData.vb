@@ -490,10 +490,10 @@ Public Class BillRuleSetData
     Private Function GetRuleId() As String
         Dim strSql As String = ""
         If tableKey = "_AZ" Then
-            strSql = "select id from pub_calc_template" & tableKey & "  where pid = ? and name = ? and cast(ruleValue as nvarchar) = ?"
+            strSql = "select id from pub_calc_template" & tableKey & "  where pid = ? and name = ? and cast(ruleValue as nvarchar(4000)) = ?"
 
         Else
-            strSql = "select id from pub_calc_template  where pid = ? and name = ? and cast(ruleValue as nvarchar) = ?"
+            strSql = "select id from pub_calc_template  where pid = ? and name = ? and cast(ruleValue as nvarchar(4000)) = ?"
         End If
 
         Dim ds As DataSet = Nothing
@@ -699,6 +699,7 @@ Public Class BillRuleSetData
                 fbid = GetMinTableNextID("pub_fb" & tableKey & "")
             Else
                 fbid = GetTableNextID("pub_fb" & tableKey & "")
+                If fbid < 1 Then fbid = 1
             End If
 
             strSql = "insert into pub_fb" & tableKey & " (id,name,orderid) values(?,?,?)"
