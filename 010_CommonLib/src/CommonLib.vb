@@ -296,7 +296,7 @@ Public Class TableZdyRuleClass
         g_db.SqlParameters.Add(id)
         g_db.SqlParameters.Add(pid)
         g_db.SqlParameters.Add(name)
-        g_db.SqlParameters.Add(id)
+        g_db.SqlParameters.Add(orderid)
         Dim b As Boolean = g_db.ExecSQLPara(strSql, True, "")
     End Sub
 
@@ -306,7 +306,7 @@ Public Class TableZdyRuleClass
     ''' up. The Id is an Integer and is written straight into the SQL text.
     ''' </summary>
     Public Sub deleteData(dataobj As ZdyRuleClass, tablekey As String)
-        Dim strSql As String = "delete from sys_zdy_template_detail_add" & tablekey & " where pid in (select id from sys_zdy_template_detail where pid=" & dataobj.Id & ")"
+        Dim strSql As String = "delete from sys_zdy_template_detail_add" & tablekey & " where pid in (select id from sys_zdy_template_detail" & tablekey & " where pid=" & dataobj.Id & ")"
         g_db.SqlParameters.Clear()
         Dim b As Boolean = g_db.ExecSQLPara(strSql, True, "")
         strSql = "delete from sys_zdy_template_detail" & tablekey & " where pid=" & dataobj.Id & ""
