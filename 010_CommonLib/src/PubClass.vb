@@ -472,7 +472,7 @@ Public Class PubClass
                 Dim columnDw As Integer = ColumnKey.Item("单位")
                 Dim columnxh As Integer = ColumnKey.Item("序号")
                 '循环行
-                For IRow1 As Integer = IRow + 1 To IRowEnd - 1
+                For IRow1 As Integer = IRow + 1 To IRowEnd
                     Dim xh As String
                     If cursheet.GetRow(IRow1) Is Nothing Then
                         Continue For
