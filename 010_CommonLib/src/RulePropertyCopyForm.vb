@@ -66,7 +66,7 @@ Public Class RulePropertyCopyForm
 
             Dim key As String = xe.GetAttribute("Name")
             '通过分隔符，分割用id
-            If specilaties.Contains(",") Then
+            If Not String.IsNullOrEmpty(specilaties) Then
                 Dim idList() As String = specilaties.Split(New Char() {","})
                 For Each id As String In idList
                     If String.IsNullOrEmpty(id) Then
@@ -136,7 +136,7 @@ Public Class RulePropertyCopyForm
 
                 ' The comparison is case-sensitive; if several rows match, the last one read wins.
                 If (componentName.Equals(componentType) AndAlso systemName.Equals(systemType)) Then
-                    oldRuleData = dr.Item("AddedProperty")
+                    oldRuleData = dr.Item("AddedProperty").ToString()
                 End If
             Next
 
