@@ -126,6 +126,7 @@ Public Class RuleSetFrm
             xmlDoc = docConfig.loadXml(xmlPath)
         End If
         Dim IsAdd As Boolean = False
+        If xmlDoc Is Nothing Then Exit Sub
         Dim pNode As System.Xml.XmlElement = xmlDoc.SelectSingleNode("root")
         If pNode IsNot Nothing Then
             If pNode.HasAttribute("IsShowUserProperty") Then
@@ -263,6 +264,7 @@ Public Class RuleSetFrm
         End If
         If cmb.Text.ToString <> "" AndAlso cmb.Tag.ToString <> "" Then
             If Not ProperNodedic1.ContainsKey(cmb.Text.ToString) Then
+                isSelect = False
                 Exit Sub
             End If
             Dim ProperNode As System.Xml.XmlElement = ProperNodedic1(cmb.Text.ToString)
@@ -343,6 +345,7 @@ Public Class RuleSetFrm
             onData.Value = OneRule.RuleValue
             OkDic.Add(onData)
         Next
+        RefreshGridViewData()
         Dim lissss As List(Of ProperNameClass) = gvwPropertyNode.DataSource
         Dim delsql As String = "DELETE FROM CustomlRuleData WHERE SystemName = ? AND ComponentName = ?;"
         g_db.SqlParameters.Clear()
@@ -399,7 +402,7 @@ Public Class RuleSetFrm
 
                         If ProperNodedic1.ContainsKey(propername) Then
                             Dim ProperNode As System.Xml.XmlElement = ProperNodedic1(propername)
-                            Dim Type1 As String = ProperNode.GetAttribute("Type")
+                            Dim Type1 As String = ProperNode.GetAttribute("textType")
                             '在条件设置内验证输入内容是否符合类型
                             If Type1.ToLower = "double" Then
                                 Dim str1 As String = cmb.Text.ToString
@@ -623,6 +626,7 @@ Public Class RuleSetFrm
         Next
         For Each prp1 As ProperNameClass In canDeleteList
             preListdata.Remove(prp1)
+            Me.PreListData.Remove(prp1)
             currenShapePropertyList.Remove(prp1)
         Next
         Dim delsql As String = "DELETE FROM CustomlRuleData WHERE SystemName = ? AND ComponentName = ?;"
