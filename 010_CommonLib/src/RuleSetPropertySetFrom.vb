@@ -38,8 +38,11 @@ Public Class RuleSetPropertySetFrom
         Dim dtConstructDataSource As New DataSet
         Dim querySQL = String.Format("select * from CustomlRuleData ")
         Try
-            ' A failed query is ignored, so every field then shows as available.
-            g_db.QueryInterfacePara(querySQL, dtConstructDataSource, "")
+            ' A failed query leaves every field shown as available, so saving is turned off.
+            If Not g_db.QueryInterfacePara(querySQL, dtConstructDataSource, "-1") Then
+                btnOk.Enabled = False
+                btnCopyCall.Enabled = False
+            End If
         Catch ex As Exception
 
         End Try
