@@ -122,7 +122,7 @@ Public Class Sys_cpt_zdy_detail
 
         ' The ? markers are bound by position, so the Add calls must stay in the order Id,
         ' Pid, qd_no, qd_name.
-        Dim strDB = "insert into Sys_cpt_zdy_detail values(?,?,?,?)"
+        Dim strDB = "insert into Sys_cpt_zdy_detail(id,pid,qd_no,qd_name) values(?,?,?,?)"
         g_db.SqlParameters.Add(Id, Nothing, Nothing, Nothing)
         g_db.SqlParameters.Add(Pid, Nothing, Nothing, Nothing)
         g_db.SqlParameters.Add(qd_no, Nothing, Nothing, Nothing)
