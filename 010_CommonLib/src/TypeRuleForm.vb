@@ -16,7 +16,7 @@ Public Class TypeRuleForm
     ''' </summary>
     Public m_dicXmlKeyRule As New Dictionary(Of String, Dictionary(Of String, String))
     ''' <summary>
-    ''' Each entry uses ElemName &amp; Specialty as its key and ElemName as its item. For Each
+    ''' Each entry uses ElemName &amp; Specialty as both its key and its item. For Each
     ''' yields the items, while Contains and Remove use the keys.
     ''' </summary>
     Public UpdateCol As New Collection
@@ -109,7 +109,7 @@ Public Class TypeRuleForm
 
             Dim xmlDoc As Xml.XmlDocument = docConfigLib.loadXml(xmlpath)
             Dim xmlElem As Xml.XmlElement = xmlDoc.DocumentElement
-            m_dicXmlKeyRule.Clear()
+            Dim newDicXmlKeyRule As New Dictionary(Of String, Dictionary(Of String, String))
             ' Every child of the root and of each param node must be an element. Anything else
             ' fails the cast and the import stops in the Catch.
             For Each ElemNode As Xml.XmlElement In xmlElem.ChildNodes
@@ -119,11 +119,14 @@ Public Class TypeRuleForm
                     Dim ChildNodeName As String = ChildNode.GetAttribute("name")
                     Dim ChildNodeRulelist As String = ChildNode.GetAttribute("tag")
                     ' A repeated name within one discipline, or a repeated discipline, makes Add
-                    ' throw. By then m_dicXmlKeyRule has been cleared and holds only what was read
-                    ' so far.
+                    ' throw before m_dicXmlKeyRule is changed.
                     ElemNodeRulelist.Add(ChildNodeName, ChildNodeRulelist)
                 Next
-                m_dicXmlKeyRule.Add(ElemNodeName, ElemNodeRulelist)
+                newDicXmlKeyRule.Add(ElemNodeName, ElemNodeRulelist)
+            Next
+            m_dicXmlKeyRule.Clear()
+            For Each m_KeyValuePair1 As KeyValuePair(Of String, Dictionary(Of String, String)) In newDicXmlKeyRule
+                m_dicXmlKeyRule.Add(m_KeyValuePair1.Key, m_KeyValuePair1.Value)
             Next
             ' Pending edits refer to the replaced rules, so they are dropped.
             UpdateCol.Clear()
@@ -216,7 +219,7 @@ Public Class TypeRuleForm
             For Each m_TypeRuleData In Me.TypeRuleDatas
 
 
-                If m_TypeRuleData.ElemName = m_key Then
+                If m_TypeRuleData.ElemName & m_TypeRuleData.Specialty = m_key Then
                     Dim keyString As String = m_TypeRuleData.KeyWords
                     If keyString Is Nothing Then
                         keyString = ""
@@ -281,7 +284,7 @@ Public Class TypeRuleForm
             If KeyNames <> CStr(Me.DGVMappingFrom.CurrentRow.Cells(2).Value) Then
                 If Not UpdateCol.Contains(ElemName & Specialty) Then
                     ' Collection.Add throws on a duplicate key, hence the Contains check.
-                    UpdateCol.Add(ElemName, ElemName & Specialty)
+                    UpdateCol.Add(ElemName & Specialty, ElemName & Specialty)
                 End If
 
                 For Each m_TypeRuleData In Me.TypeRuleDatas
@@ -436,7 +439,7 @@ Public Class TypeRuleForm
                 For Each tvn As TreeNode In tvwComponentType.SelectedNode.Nodes
                     componentTypes.Add(tvn.Text)
                 Next
-                updateDGV(componentTypes, "")
+                updateDGV(componentTypes, tvwComponentType.SelectedNode.Text)
                 Return
             ElseIf tvwComponentType.SelectedNode.Level = 2 Then
                 componentTypes.Add(tvwComponentType.SelectedNode.Text)
@@ -500,7 +503,7 @@ Public Class TypeRuleForm
                     m_TypeRuleData.ID = CStr(n)
                     m_TypeRuleData.Specialty = m_KeyValuePair1.Key
                     Me.TypeRuleDatas.Add(m_TypeRuleData)
-                    UpdateCol.Add(m_KeyValuePair2.Key, m_KeyValuePair2.Key & m_KeyValuePair1.Key)
+                    UpdateCol.Add(m_KeyValuePair2.Key & m_KeyValuePair1.Key, m_KeyValuePair2.Key & m_KeyValuePair1.Key)
 
                 Next
             Next
@@ -532,7 +535,7 @@ Public Class TypeRuleForm
                             UpdateCol.Remove(m_KeyValuePair2.Key + m_KeyValuePair1.Key)
                         End If
 
-                        If m_TypeRuleData.ElemName.Equals(m_KeyValuePair2.Key) Then
+                        If m_TypeRuleData.ElemName.Equals(m_KeyValuePair2.Key) AndAlso m_TypeRuleData.Specialty.Equals(m_KeyValuePair1.Key) Then
 
 
                             TypeRuleDatas.Remove(m_TypeRuleData)
@@ -541,7 +544,7 @@ Public Class TypeRuleForm
                             NewTypeRuleData.ElemName = m_KeyValuePair2.Key
                             NewTypeRuleData.KeyWords = m_KeyValuePair2.Value
                             NewTypeRuleData.ID = CStr(n)
-                            NewTypeRuleData.Specialty = ""
+                            NewTypeRuleData.Specialty = m_KeyValuePair1.Key
                             TypeRuleDatas.Add(NewTypeRuleData)
                             ' TypeRuleDatas was changed inside its own For Each, so the loop must
                             ' end here. The next iteration would throw InvalidOperationException.

@@ -190,6 +190,30 @@ Public Class ApplyBillRuleTests
         Assert.That(_frm.lisBillRuleData.Select(Function(r) r.RuleName), [Is].EqualTo({"柱体积", "有梁板"}))
     End Sub
 
+    ''' <summary>清单关键字 where two specialties hold a component type of the same name: the edit reaches the edited specialty.</summary>
+    <Test>
+    Public Sub BillKeywords_EditOfASharedTypeNameReachesItsSpecialty()
+        Dim rules As New Dictionary(Of String, Dictionary(Of String, String)) From {
+            {"混凝土", New Dictionary(Of String, String) From {{"矩形柱", "矩形柱"}}},
+            {"模板", New Dictionary(Of String, String) From {{"矩形柱", "柱"}}}}
+        Using f As New TypeRuleForm(rules)
+            f.Show()
+            Application.DoEvents()
+            f.DGVMappingFrom.CurrentCell = f.DGVMappingFrom.Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells(4).Value) = "模板").Cells(2)
+            Using edit As New ModalFormDriver(Of CategoriesFrom)(
+                Sub(c)
+                    c.txtKeywords.Lines = {"柱", "框架柱"}
+                    c.btnOK.PerformClick()
+                End Sub)
+                GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.DGVMappingFrom, {EventArgs.Empty})
+                If edit.Failure IsNot Nothing Then Throw edit.Failure
+            End Using
+            f.OK.PerformClick()
+        End Using
+        Assert.That(rules("模板")("矩形柱"), [Is].EqualTo("柱,框架柱"))
+        Assert.That(rules("混凝土")("矩形柱"), [Is].EqualTo("矩形柱"))
+    End Sub
+
     ''' <summary>清单关键字: a component type's keywords edited one alternative a line, saved to BillKeyName.xml.</summary>
     <Test>
     Public Sub BillKeywords_AreEditedAndSaved()
