@@ -69,7 +69,7 @@ Public Class XmtzCallFrom
         keyDownShitfOrCtrl = False
     End Sub
 
-    Private Sub btnCannel_LostFocus(sender As Object, e As EventArgs) Handles btnCannel.LostFocus
+    Private Sub btnCannel_LostFocus(sender As Object, e As EventArgs) Handles btnCannel.LostFocus, treeCxTypes.LostFocus
         keyDownShitfOrCtrl = False
     End Sub
 End Class
