@@ -49,7 +49,7 @@ Partial Public Class ZdytemplateFrm
         End If
 
         Dim IsShowUserProp As Boolean = False '是否显示用户自定义工程特征
-        Dim xmlRoot As XmlElement = xmldoc.SelectSingleNode("root")
+        Dim xmlRoot As XmlElement = xmldoc?.SelectSingleNode("root")
         If xmlRoot IsNot Nothing Then
             If xmlRoot.HasAttribute("IsShowUserProperty") Then
                 If xmlRoot.GetAttribute("IsShowUserProperty") IsNot Nothing Then
@@ -142,6 +142,9 @@ Partial Public Class ZdytemplateFrm
                         ' count up from max(id)+1. LoadFenBuData relies on this split, since it
                         ' filters on id<0 or id>0.
                         Dim id = GetTableNextID("pub_fb" & tableKey1 & tableKey & "")
+                        If id < 1 Then
+                            id = 1
+                        End If
                         If Me.IsJz Then
                             id = GetMinTableNextID("pub_fb" & tableKey1 & Me.tableKey & "")
                         End If
@@ -321,6 +324,7 @@ Partial Public Class ZdytemplateFrm
         Dim AzXmlConfig As AzXmlConfig3D = New AzXmlConfig3D(XmlConfig)
         Dim XmlTypeList As ArrayList = GetAzXmlTypeData(AzXmlConfig)
         If XmlTypeList Is Nothing OrElse XmlTypeList.Count = 0 Then
+            Me.treeCxTypes.EndInit()
 
             Return
         End If
