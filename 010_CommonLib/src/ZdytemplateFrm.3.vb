@@ -217,7 +217,7 @@ and b.de_no=a.qd_no order by a.id"
             Else
                 Dim rules As List(Of ZdyRuleClass) = Me.GridViewRule.DataSource
                 Dim rule As ZdyRuleClass = Me.GridViewRule.GetFocusedRow
-                Dim isSame As Boolean = rules.Any(Function(a) a.Name.Equals(rule.Name))
+                Dim isSame As Boolean = rules.Any(Function(a) a IsNot rule AndAlso a.Name.Equals(CStr(e.Value)))
                 If isSame Then
                     e.Value = rule.Name
                     MessageBox.Show("名称不能重复", "提示")
@@ -307,7 +307,7 @@ and b.de_no=a.qd_no order by a.id"
                 iNextScrollCount = dataCount
                 Me.qdScrollRowCount = iNextScrollCount
             Else
-                Me.deScrollRowCount = iNextScrollCount - 50
+                Me.qdScrollRowCount = iNextScrollCount - 50
             End If
             Dim newNode As TreeNode = Nothing
             For j As Integer = iNodeCount To iNextScrollCount - 1
@@ -451,17 +451,23 @@ and b.de_no=a.qd_no order by a.id"
         If CountSize Is Nothing Then
             CountSize = ""
         End If
-        ' Not filtered by pid, so it matches rows with this qd_no in any template. Each match gets
-        ' its own new 定额 child.
-        Dim sqlbase = "select * from sys_zdy_template_detail" + tableKey + " where qd_no=?"
+        ' Filtered by pid, so it matches rows with this qd_no in the focused template only. Each
+        ' match gets its own new 定额 child.
+        Dim sqlbase = "select * from sys_zdy_template_detail" + tableKey + " where qd_no=? and pid=?"
         Dim dsSource As New DataSet
         g_db.SqlParameters.Clear()
         g_db.SqlParameters.Add(Qd_NO, Nothing, Nothing, Nothing)
+        g_db.SqlParameters.Add(pid, Nothing, Nothing, Nothing)
         g_db.QueryInterfacePara(sqlbase, dsSource, "")
         For i As Integer = 0 To dsSource.Tables(0).Rows.Count - 1
             Dim domerid1 As Integer
 
-            domerid1 = GetTableNextID("sys_zdy_template_detail" + Me.tableKey & "")
+            If i = 0 Then
+                domerid1 = domerid
+            Else
+                domerid1 = GetTableNextID("sys_zdy_template_detail" + Me.tableKey & "")
+                If CountItem <> "" Then Updatesys_zdy_template_detail_add(fxtypeId, CountItem, domerid1)
+            End If
             Insertsys_zdy_template_detail(domerid1, pid,
                     dsSource.Tables(0).Rows(i).Item("id"),
                     pubqdno,

@@ -94,6 +94,26 @@ Public Class ZdytemplateTests
         Assert.That(Rules.Select(Function(r) r.Name), [Is].EqualTo({"规则2", "规则1"}))
     End Sub
 
+    ''' <summary>A rule's name edited in the grid to a name that no other rule has is kept and saved.</summary>
+    <Test>
+    Public Sub RenamedRule_KeepsTheNewName()
+        _frm.BtnAdd.PerformClick()
+        _frm.BtnAdd.PerformClick()
+        Dim view = _frm.GridViewRule
+        view.FocusedRowHandle = 0
+        view.FocusedColumn = _frm.GridColumn2
+        view.ShowEditor()
+        view.ActiveEditor.EditValue = "柱体积"
+        view.ActiveEditor.IsModified = True
+        Using watcher As New MessageBoxWatcher()
+            view.CloseEditor()
+            Assert.That(watcher.Texts, [Is].Empty)
+        End Using
+        Assert.That(Rules.Select(Function(r) r.Name), [Is].EqualTo({"柱体积", "规则2"}))
+        Assert.That(_project.Query("select name from pub_calc_template order by orderid").Rows.Cast(Of DataRow)().Select(Function(r) r(0).ToString()),
+                    [Is].EqualTo({"柱体积", "规则2"}))
+    End Sub
+
     ''' <summary>恢复默认 for the focused type: its rules and their bill rows give way to the program's default rules.</summary>
     <Test>
     Public Sub RestoreDefault_ReplacesTheTypesRulesWithTheDefaults()
