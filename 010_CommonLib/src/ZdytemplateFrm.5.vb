@@ -194,7 +194,7 @@ Partial Public Class ZdytemplateFrm
             Dim QdNo = e.Value
             If String.IsNullOrEmpty(QdNo) Then
                 MessageBox.Show("编码不能为空")
-                Dim qdRow = _dtTemplateDefault.AsEnumerable().FirstOrDefault(Function(x) x("qd_no").Equals(CurrentRow("qd_no")))
+                Dim qdRow = _dtTemplateDefault.AsEnumerable().FirstOrDefault(Function(x) x("id").Equals(CurrentRow("id")))
                 CurrentRow("qd_no") = qdRow("qd_no")
 
                 Return
@@ -229,7 +229,7 @@ Partial Public Class ZdytemplateFrm
 
             If String.IsNullOrEmpty(e.Value) Then
                 MessageBox.Show("分部名称不能为空")
-                Dim qdRow = _dtTemplateDefault.AsEnumerable().FirstOrDefault(Function(x) x("fbName").Equals(CurrentRow("fbName")))
+                Dim qdRow = _dtTemplateDefault.AsEnumerable().FirstOrDefault(Function(x) x("id").Equals(CurrentRow("id")))
                 CurrentRow("fbName") = qdRow("fbName")
 
                 Return
@@ -608,6 +608,8 @@ Partial Public Class ZdytemplateFrm
             dlg.qdid = deId
             dlg.dw = tmpdw
             dlg.ShowDialog()
+            StrDw = Unite_dw
+            Unite_dw = ""
         Else
             StrDw = tmpdw
         End If
