@@ -154,7 +154,7 @@ Partial Public Class ZdytemplateFrm
     End Function
     Private Sub UpdateDbTemplateDetail(row As DataRow)
         Dim sql As String
-        Dim defaultRow As DataRow = _dtTemplateDefault.AsEnumerable.FirstOrDefault(Function(r) r("qd_no").Equals(row("qd_no")))
+        Dim defaultRow As DataRow = _dtTemplateDefault.AsEnumerable.FirstOrDefault(Function(r) r("id").Equals(row("id")))
         ' The template row is updated first, before either branch below runs.
         sql = "update sys_zdy_template_detail" + tableKey + " set qd_no =? where ID=?"
         g_db.SqlParameters.Clear()
@@ -343,6 +343,7 @@ Partial Public Class ZdytemplateFrm
                     newID = GetMinTableNextID("pub_fb" + tableKey1 + tableKey + "")
                 Else
                     newID = GetTableNextID("pub_fb" + tableKey1 + tableKey + "")
+                    If newID < 1 Then newID = 1
                 End If
                 ' A new section's orderid is set equal to its id.
                 sql = "insert into pub_fb" + tableKey1 + tableKey + " (id,name,orderid) values(?,?,?)"
