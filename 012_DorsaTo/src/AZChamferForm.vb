@@ -402,7 +402,7 @@ Public Class AZChamferForm
                     Return ll
                 End If
                 Dim d1 As Double = l1 / len1
-                Dim d2 As Double = l1 / len2
+                Dim d2 As Double = l2 / len2
                 Dim linePt1 As XYZ = line1.Evaluate(d1, True)
                 Dim linePt2 As XYZ = line2.Evaluate(d2, True)
                 Dim tx As New Transaction(m_doc)
