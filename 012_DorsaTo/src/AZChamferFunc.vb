@@ -52,7 +52,7 @@ Public Class AZChamferFunc
                 Exit For
             End If
         Next
-        If connEle IsNot Nothing Then
+        If connEle IsNot Nothing AndAlso SetComparisonResult.Equal <> compar Then
             Using tr As New Transaction(m_doc)
                 tr.Start("倒角")
                 Dim paramR As Parameter = RevitCommonClass.GetElemParameter(connEle, "公称半径")
@@ -130,13 +130,18 @@ Public Class AZChamferFunc
         ' far end, so nothing is changed.
         If length1 < distance1 * 1.3 Or length2 < distance2 * 1.3 Then '如果管的长度不满足倒角最小数，则不生成倒角
             TaskDialog.Show("提示", "选择的管长度太短无法倒角")
+            Using tr As New Transaction(m_doc)
+                tr.Start("倒角")
+                SetPipeZj(If(pi = 1, p1, p2), minZJ)
+                tr.Commit()
+            End Using
             Return isChanged
         End If
         ' Evaluate with normalized = True reads this as a fraction of the line. For example,
         ' distance 0.5 on a line of length 5 gives 0.05, a point a quarter-unit from the line's
         ' start.
         Dim par1 As Double = distance1 / length1 / 2.0
-        Dim par2 As Double = distance1 / length2 / 2.0
+        Dim par2 As Double = distance2 / length2 / 2.0
 
         Dim lnp1 As XYZ = line1.Evaluate(par1, True)
         Dim lnp2 As XYZ = line2.Evaluate(par2, True)
