@@ -197,7 +197,7 @@ Public Class AnalysisTypeSettingForm
         Dim lis As List(Of KeyWordRule) = Me.gvwAnalysisType.DataSource
         For i As Integer = 0 To lis.Count - 1
             ' Skips the row being edited so its value is not matched against itself.
-            If i = Me.gvwAnalysisType.FocusedRowHandle Then
+            If i = Me.gvwAnalysisType.GetDataSourceRowIndex(Me.gvwAnalysisType.FocusedRowHandle) Then
                 Continue For
             End If
 
