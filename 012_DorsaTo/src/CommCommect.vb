@@ -256,7 +256,7 @@ Public Class CommCommect
         Dim midCurve3 As MEPCurve = TryCast(doc.GetElement(ElementTransformUtils.CopyElement(doc, Cur1.Id, New XYZ(0, 0, 0)).ElementAt(0)), MEPCurve)
         Dim mLoc3 = TryCast(midCurve3.Location, LocationCurve)
 
-        mLoc3.Curve = Line.CreateBound(ToPt, ToPt2)
+        mLoc3.Curve = Line.CreateBound(ToPt, ToPtProject)
 
         ' If the ducts are at different heights, the second line is shifted by the height gap and
         ' the unbound lines compared. Ducts that do not then coincide are refused.
@@ -290,8 +290,8 @@ Public Class CommCommect
         ' not remove it.
         doc.Create.NewElbowFitting(Conn1, Conn2)
 
-        Dim Conn3 As Connector = Comm.ConnectorByXYZ(Cur2, ToPt2, bb1)
-        Dim Conn4 As Connector = Comm.ConnectorByXYZ(midCurve3, ToPt2, bb2)
+        Dim Conn3 As Connector = Comm.ConnectorByXYZ(Cur2, ToPtProject, bb1)
+        Dim Conn4 As Connector = Comm.ConnectorByXYZ(midCurve3, ToPtProject, bb2)
 
         If bb1 OrElse bb2 Then
             TaskDialog.Show("提示", "创建失败：连接点已经连接")
@@ -584,6 +584,7 @@ Public Class CommCommect
         Dim Conn1 As Connector = Nothing
         Dim Conn2 As Connector = Nothing
         Dim Conn3 As Connector = Nothing
+        Dim Conn4 As Connector = Nothing
         Dim Slice As Boolean = False
         ' A meeting point inside Cur1 but within 0.5 of an end uses that end. Further inside, Cur1
         ' is split at the point so that both halves meet there.
@@ -619,8 +620,11 @@ Public Class CommCommect
                 End If
             Else
                 Dim midCurve22 As MEPCurve = Comm.SliceMEPCurve(doc, Cur2, jdPt)
-                ' Only Cur2 is split here, so Cur2 becomes the run. Cur1's connector moves to
+                ' Cur2 is split here, so Cur2 becomes the run. Cur1's connector moves to
                 ' Conn3, and the two halves of Cur2 take Conn1 and Conn2.
+                If Slice Then
+                    Conn4 = Conn2
+                End If
                 Conn3 = Conn1
                 Conn1 = Comm.ConnectorByXYZ(Cur2, jdPt, Isb1)
                 Conn2 = Comm.ConnectorByXYZ(midCurve22, jdPt, Isb2)
@@ -641,7 +645,7 @@ Public Class CommCommect
             Return False
         End If
         ' If neither curve was split, Conn3 stays Nothing and only two connectors are passed.
-        Comm.RoutingFitting(doc, Conn1, Conn2, Conn3, Nothing)
+        Comm.RoutingFitting(doc, Conn1, Conn2, Conn3, Conn4)
         Return True
     End Function
     ''' <summary>
