@@ -491,8 +491,13 @@ Public Class ConduitLinesForm
         impFolder.Filter = "*.json|*.JSON"
         If impFolder.ShowDialog = DialogResult.OK Then
             Dim conduitConfigPath = impFolder.FileName.ToString()
-            Dim conduitConfigBuffer = File.ReadAllText(conduitConfigPath)
-            Dim conduitItems = JsonConvert.DeserializeObject(Of List(Of ConduitLineItem))(conduitConfigBuffer)
+            Dim conduitItems As List(Of ConduitLineItem)
+            Try
+                Dim conduitConfigBuffer = File.ReadAllText(conduitConfigPath)
+                conduitItems = JsonConvert.DeserializeObject(Of List(Of ConduitLineItem))(conduitConfigBuffer)
+            Catch ex As Exception
+                Return
+            End Try
 
             If conduitItems IsNot Nothing AndAlso conduitItems.Count > 0 Then
                 ' Import replaces every row. Clear and AddRange keep the same list instance that
