@@ -85,7 +85,7 @@ Public Class ConfiguraColorFrm
         t.Fillcolor = Drawing.Color.FromArgb(random.Next(-255255255, 0))
         ClearHightData.ColorSetting.Add(t)
         gvwColorSetting.RefreshData()
-        gvwColorSetting.FocusedRowHandle = data.Count - 1
+        gvwColorSetting.FocusedRowHandle = data.Count
     End Sub
 
     Private Sub gvwColorSetting_ValidatingEditor(sender As Object, e As BaseContainerValidateEditorEventArgs) Handles gvwColorSetting.ValidatingEditor
@@ -111,14 +111,15 @@ Public Class ConfiguraColorFrm
         If focusedColumn.FieldName.ToString().ToLower = "heightmax" OrElse focusedColumn.FieldName.ToString().ToLower = "heightmin" Then '如果修改的是这两列，则进行判断
 
             Dim value As Double = CDbl(e.Value.ToString)
+            Dim isMax As Boolean = focusedColumn.FieldName.ToString().ToLower = "heightmax"
             For i As Integer = 0 To gvwColorSetting.RowCount - 1
                 If i = focusedRowIndex Then
                     Continue For
                 End If
                 Dim row As DataClass = DirectCast(gvwColorSetting.GetRow(i), DataClass)
                 ' Ranges are treated as min <= value < max. With a row of 0–500, entering 500
-                ' elsewhere passes but 499 is rejected.
-                If row.HeightMin <= value AndAlso row.HeightMax > value Then
+                ' elsewhere passes but 499 is rejected. A new maximum is tested as min < value <= max.
+                If (Not isMax AndAlso row.HeightMin <= value AndAlso row.HeightMax > value) OrElse (isMax AndAlso row.HeightMin < value AndAlso row.HeightMax >= value) Then
                     e.Valid = False
                     e.ErrorText = "数值范围与其他净高范围冲突，请重新设置！"
                     Exit For
