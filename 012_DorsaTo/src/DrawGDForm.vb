@@ -252,7 +252,7 @@ Public Class DrawGDForm
                         oRPR.RemoveCriteron(iCriterion)
                         oRPR.AddCriterion(oCriterion)
                         tempPipeType.RoutingPreferenceManager.RemoveRule(RoutingPreferenceRuleGroupType.Segments, 0)
-                        tempPipeType.RoutingPreferenceManager.AddRule(RoutingPreferenceRuleGroupType.Segments, oRPR)
+                        tempPipeType.RoutingPreferenceManager.AddRule(RoutingPreferenceRuleGroupType.Segments, oRPR, 0)
                     End If
                 Next
 
@@ -381,7 +381,7 @@ Public Class DrawGDForm
                     Dim connector2 As Connector = Comm.ConnectorByXYZ(pipe2, dp, False)
                     Dim connector21 As Connector = Comm.ConnectorByXYZ(cpId, dp, False)
 
-                    doc.Create.NewTeeFitting(connector1, connector21, connector2)
+                    doc.Create.NewTeeFitting(connector2, connector21, connector1)
                     Return True
                 End If
             End If
@@ -414,7 +414,7 @@ Public Class DrawGDForm
                         Dim connector2 As Connector = Comm.ConnectorByXYZ(pipe2, dp, False)
                         Dim connector21 As Connector = Comm.ConnectorByXYZ(cpId, dp, False)
 
-                        doc.Create.NewTeeFitting(connector1, connector21, connector2)
+                        doc.Create.NewTeeFitting(connector2, connector21, connector1)
                         Return True
                     End If
                 End If
@@ -867,6 +867,8 @@ Public Class DrawGDForm
             Try
                 Dim angPara As Parameter = teeEle.LookupParameter("角度")
                 If angPara Is Nothing Then
+                    doc.Delete(teeEle.Id)
+                    MEPCurveRollBackInfo(tMEPCurList, paramDic, lstNameO, vTemMEPCur)
                     resultMsg = RaldaZa.AzRevitBase.Info.ResultMessage.构件没有角度参数
                     MEPCurveTee = False
                     GoTo lb_GetReturnVal
@@ -1228,6 +1230,10 @@ lb_GetReturnVal:
     End Function
 
     Private Sub DrawGDForm_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        ' Hiding the modal window for a placement (btnDraw_Click) ends the dialog and can raise
+        ' FormClosing with the window already hidden; the raised event shows it again, so the
+        ' event is released only when a shown window closes.
+        If Visible AndAlso _exEvent IsNot Nothing Then _exEvent.Dispose()
     End Sub
 
     Private Sub cmbBoxWidth_Enter(sender As Object, e As System.EventArgs) Handles cmbBoxWidth.Enter

@@ -58,6 +58,44 @@ Public Class DorsaToRiserTrayAvoidanceTests
     End Sub
 
     <Test>
+    Public Sub ARiserPassingThroughAPipesEndTakesThePipeAsTheTeesBranch()
+        ' 绘制立管 (pipes) as above, at (1000, 1000), where a DN50 pipe at 1500 mm ends: the riser runs on past it
+        Dim doc = DorsaToMepTests.OpenModel(<Model version="2019">
+                                                <Level id="2" name="F1" elevation="0"/>
+                                                <Level id="3" name="F2" elevation="3000"/>
+                                                <ViewFamilyType id="4" name="楼层平面" family="FloorPlan"/>
+                                                <ViewPlan id="5" name="F1" level="2" type="4"/>
+                                                <ViewPlan id="6" name="F2" level="3" type="4"/>
+                                                <PipeSegment id="7" name="PVC-U">
+                                                    <Size nominal="50" inner="47" outer="53"/>
+                                                </PipeSegment>
+                                                <PipingSystemType id="8" name="家用冷水"/>
+                                                <PipeType id="9" name="标准" segment="7" minSize="50" maxSize="50"/>
+                                                <Pipe id="10" level="2" from="0,1000,1500" to="1000,1000,1500" diameter="50"/>
+                                            </Model>, "PipeRiserTee")
+        Dim ui As New UIApplication(doc.Application)
+        ui.ActiveUIDocument.ActiveView = CType(doc.GetElement(New ElementId(5)), View)
+        ui.ActiveUIDocument.Selection.QueuePoints(New XYZ(1000 / 304.8, 1000 / 304.8, 0))
+        Using drive As New ModalFormDriver(Of DorsaTo.DrawGDForm)(Sub(shown)
+                                                                       CType(shown.Controls.Find("txtBottom", True).Single(), TextBox).Text = "100"
+                                                                       CType(shown.Controls.Find("txtTop", True).Single(), TextBox).Text = "-200"
+                                                                       CType(shown.Controls.Find("btnDraw", True).Single(), Button).PerformClick()
+                                                                   End Sub),
+              frm As New DorsaTo.DrawGDForm(ui)
+            frm.ShowDialog()
+            If drive.Failure IsNot Nothing Then Throw drive.Failure
+        End Using
+
+        ' the riser's two pieces are the tee's run (its first two ends) and the pipe its branch (the third)
+        Dim tee = New FilteredElementCollector(doc).OfCategory(BuiltInCategory.OST_PipeFitting).OfClass(GetType(FamilyInstance)).
+            Cast(Of FamilyInstance)().Single()
+        Dim joined = tee.MEPModel.ConnectorManager.Connectors.Cast(Of Connector)().
+            Select(Function(c) c.AllRefs.Cast(Of Connector)().Single().Owner.Id.IntegerValue).ToList()
+        Assert.That(joined.Count, [Is].EqualTo(3))
+        Assert.That(joined(2), [Is].EqualTo(10))
+    End Sub
+
+    <Test>
     Public Sub TrayConnectionJoinsABranchTrayToTheMainTrayWithATee()
         ' 桥架连接: the branch stops 300 mm short of the main tray, which runs past the meeting point on both sides
         Dim doc = DorsaToMepTests.OpenModel(<Model version="2019">
