@@ -34,10 +34,14 @@ Public Class DuctAccessoryFrm
             ' typed.
             If curName.Contains(fgName) Then
                 listName.Add(curName)
-                imgList.Images.Add(Image.FromFile(item))
+                Using img As Image = Image.FromFile(item)
+                    imgList.Images.Add(New Bitmap(img))
+                End Using
             End If
         Next
+        Dim oldImgList As ImageList = listView1.LargeImageList
         listView1.LargeImageList = imgList
+        If oldImgList IsNot Nothing Then oldImgList.Dispose()
         listView1.BeginUpdate()
         ' ImageIndex i works only because listName and imgList are filled in the same loop,
         ' keeping their positions in step.
