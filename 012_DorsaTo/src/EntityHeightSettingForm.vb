@@ -117,6 +117,9 @@ Public Class EntityHeightSettingForm
         If gcHeightAnalysis.DataSource Is Nothing Then
             Return
         End If
+        If gcHeightAnalysis.DataSource Is ClearHightSet.ClearHeightDatas Then
+            Return
+        End If
         ClearHightSet.ClearHeightDatas.Clear()
         For Each itemData As ClearHeightData In gcHeightAnalysis.DataSource
             ClearHightSet.ClearHeightDatas.Add(itemData)
@@ -185,13 +188,12 @@ Public Class EntityHeightSettingForm
             Try
                 tran.Start()
                 parameter.Set(1)
-                CurUIDoc.ActiveView = targetView
                 tran.Commit()
             Catch ex As Exception
                 tran.RollBack()
             End Try
-            ' This makes the view active even when the activation inside the transaction failed
-            ' and was rolled back.
+            ' This makes the view active outside any transaction, because the active view cannot
+            ' change while one is open.
             If targetView.Id <> CurUIDoc.ActiveView.Id Then
                 CurUIDoc.ActiveView = targetView
             End If

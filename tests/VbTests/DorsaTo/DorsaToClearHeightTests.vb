@@ -118,4 +118,23 @@ Public Class DorsaToClearHeightTests
         End Using
         Assert.That(DorsaTo.RegionHeightAnalysisFrm.ClearHightSet.ClearHeightDatas.Select(Function(r) r.ID).OrderBy(Function(i) i), [Is].EqualTo({11, 12}))
     End Sub
+
+    <Test>
+    Public Sub TheSavedReportKeepsItsRowsWhenOpenedAndClosedAgain()
+        ' 净高分析报告 with no analysis cached: the window shows the saved rows (OpenReprot), as ClearHeightReport opens it
+        Dim doc = Storey("SavedClearHeightReport")
+        Analyse(doc, False, "2500")
+        Dim ui = New UIApplication(doc.Application)
+        Using frm As New DorsaTo.EntityHeightSettingForm()
+            frm.uidoc = ui.ActiveUIDocument
+            frm.doc = doc
+            frm.IsRegionAnalysis = True
+            frm.ClearHightSet = DorsaTo.RegionHeightAnalysisFrm.ClearHightSet
+            frm.OpenReprot()
+            frm.Show()
+            Application.DoEvents()
+            frm.Close()
+        End Using
+        Assert.That(DorsaTo.RegionHeightAnalysisFrm.ClearHightSet.ClearHeightDatas.Select(Function(r) r.ID).OrderBy(Function(i) i), [Is].EqualTo({11, 12}))
+    End Sub
 End Class
