@@ -20,12 +20,14 @@ Public Class ExecuteEventDrawPipe : Implements IExternalEventHandler
         Dim doc = app.ActiveUIDocument.Document
         Dim uidoc = app.ActiveUIDocument
 
-        ' If CurrentFrm is unset or OperationElement throws, Show is skipped and the error is
-        ' dropped.
+        ' If CurrentFrm is unset or OperationElement throws, the error is reported and the
+        ' form, when set, is shown again.
         Try
             m_CurrentFrm.OperationElement()
-            m_CurrentFrm.Show()
         Catch ex As Exception
+            TaskDialog.Show(GetName(), ex.Message)
+        Finally
+            If m_CurrentFrm IsNot Nothing Then m_CurrentFrm.Show()
         End Try
     End Sub
 
