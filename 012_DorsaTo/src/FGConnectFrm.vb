@@ -340,7 +340,7 @@ Public Class FGConnectFrm
                                         Dim connectPt1 As XYZ = ducrIntersectionRstArray1.Item(0).XYZPoint
                                         Dim connectPt2 As XYZ = ducrIntersectionRstArray2.Item(0).XYZPoint
                                         If (connectPt1.DistanceTo(connectPt2) < 0.01) Then
-                                            If comDuct1.Diameter = comDuct2.Diameter Then
+                                            If IsSameSectionSize(comDuct1, comDuct2) Then
                                                 Dim isMerge As Boolean = False
                                                 ' isMerge comes back True when no transition was
                                                 ' made and comDuct2 was deleted into comDuct1, so
@@ -355,11 +355,11 @@ Public Class FGConnectFrm
                                                     End If
                                                 Else
                                                     Dim line1IsPt = PointLineClass.IsXYZInLine(comDuct1, connectPt1, False)
-                                                    Dim line2IsPt = PointLineClass.IsXYZInLine(comCurve2, connectPt1, False)
+                                                    Dim line2IsPt = PointLineClass.IsXYZInLine(comDuct2, connectPt1, False)
                                                     If line1IsPt AndAlso Not line2IsPt Then
                                                         isSucceedLink = CreateTeeFitting(comDuct1, comDuct3, connectPt1)
                                                     ElseIf Not line1IsPt AndAlso line2IsPt Then
-                                                        isSucceedLink = CreateTeeFitting(comDuct3, comDuct1, connectPt1)
+                                                        isSucceedLink = CreateTeeFitting(comDuct2, comDuct3, connectPt1)
                                                     ElseIf line1IsPt AndAlso line2IsPt Then
                                                     End If
                                                 End If
@@ -505,6 +505,22 @@ Public Class FGConnectFrm
             End If
         End If
 
+    End Function
+
+    ''' <summary>
+    ''' True when both curves have the same section shape and size: diameter for round sections,
+    ''' width and height otherwise.
+    ''' </summary>
+    Private Function IsSameSectionSize(curve1 As MEPCurve, curve2 As MEPCurve) As Boolean
+        Dim isRound1 As Boolean = ElementCommon.GetElementSectionShape(document, curve1) = "圆形"
+        Dim isRound2 As Boolean = ElementCommon.GetElementSectionShape(document, curve2) = "圆形"
+        If isRound1 <> isRound2 Then
+            Return False
+        End If
+        If isRound1 Then
+            Return curve1.Diameter = curve2.Diameter
+        End If
+        Return curve1.Width = curve2.Width AndAlso curve1.Height = curve2.Height
     End Function
 
     ''' <summary>
