@@ -31,7 +31,7 @@ Public Class FloorForm
     ' elemList positions.
     For Each i As Autodesk.Revit.DB.ViewPlan In elemList
       Dim Vtype As Autodesk.Revit.DB.ViewFamilyType = TryCast(doc.GetElement(i.GetTypeId()), Autodesk.Revit.DB.ViewFamilyType)
-      If Vtype Is Nothing Then
+      If Vtype Is Nothing OrElse i.IsTemplate Then
         Continue For
       End If
       Dim TypeName As String = Vtype.Name
@@ -61,7 +61,7 @@ Public Class FloorForm
     ' repeat.
     For Each i As Autodesk.Revit.DB.ViewPlan In elemList
       Dim Vtype As Autodesk.Revit.DB.ViewFamilyType = TryCast(doc.GetElement(i.GetTypeId()), Autodesk.Revit.DB.ViewFamilyType)
-      If Vtype Is Nothing Then
+      If Vtype Is Nothing OrElse i.IsTemplate Then
         Continue For
       End If
       If vTypeName.Equals(Vtype.Name) AndAlso vPlanName.Equals(i.Name) Then

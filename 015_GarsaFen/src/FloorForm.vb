@@ -31,7 +31,7 @@ Public Class FloorForm
         elemList = collector.ToElements()
         For Each viewPlan As ViewPlan In elemList
             Dim family As ViewFamilyType = TryCast(doc.GetElement(viewPlan.GetTypeId()), ViewFamilyType)
-            If family Is Nothing Then
+            If family Is Nothing OrElse viewPlan.IsTemplate Then
                 Continue For
             End If
             Dim strFamilyName As String = family.Name
@@ -60,7 +60,7 @@ Public Class FloorForm
         ' wins.
         For Each elem As ViewPlan In elemList
             Dim family As ViewFamilyType = TryCast(doc.GetElement(elem.GetTypeId()), ViewFamilyType)
-            If family Is Nothing Then
+            If family Is Nothing OrElse elem.IsTemplate Then
                 Continue For
             End If
             Dim strFamilyName As String = family.Name

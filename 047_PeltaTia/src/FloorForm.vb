@@ -29,11 +29,11 @@ Public Class FloorForm
         Dim col As New FilteredElementCollector(doc)
         col.OfClass(GetType(ViewPlan))
         elemList = col.ToElements()
-        ' Views whose type is not a ViewFamilyType are skipped, so list positions do not line up
+        ' Views whose type is not a ViewFamilyType, and view templates, are skipped, so list positions do not line up
         ' with elemList.
         For Each vPlan As ViewPlan In elemList
             Dim viewPlanType As ViewFamilyType = TryCast(doc.GetElement(vPlan.GetTypeId()), ViewFamilyType)
-            If viewPlanType Is Nothing Then
+            If viewPlanType Is Nothing OrElse vPlan.IsTemplate Then
                 Continue For
             End If
             Dim typeName As String = viewPlanType.Name
@@ -60,7 +60,7 @@ Public Class FloorForm
         Dim existVp As ViewPlan = Nothing
         For Each vPlan As ViewPlan In elemList
             Dim viewPlanType As ViewFamilyType = TryCast(doc.GetElement(vPlan.GetTypeId()), ViewFamilyType)
-            If viewPlanType Is Nothing Then
+            If viewPlanType Is Nothing OrElse vPlan.IsTemplate Then
                 Continue For
             End If
 

@@ -130,10 +130,14 @@ namespace Autodesk.Revit.DB
         public bool LoadFamily(string filename) => LoadFamily(filename, out Family _);
     }
 
+    public partial class View
+    {
+        public bool IsTemplate => false;
+    }
+
     public partial class View3D
     {
         private bool _sectionBoxActive;
-        public bool IsTemplate => false;
         public bool IsSectionBoxActive { get => _sectionBoxActive; set { var o = _sectionBoxActive; Document?.Journal(() => _sectionBoxActive = o); _sectionBoxActive = value; } }
     }
 
