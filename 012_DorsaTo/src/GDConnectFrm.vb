@@ -157,7 +157,7 @@ Public Class GDConnectFrm
                                                     CType(mepCur2.Location, LocationCurve).Curve = newCurLine3
                                                     CType(mepCur22.Location, LocationCurve).Curve = newCurLine4
 
-                                                    pipeConnectResult = pipeConnectResult = pipeCon.MEPCurveCross(mepCur1, mepCur11, mepCur2, mepCur22)
+                                                    pipeConnectResult = pipeCon.MEPCurveCross(mepCur1, mepCur11, mepCur2, mepCur22)
 
                                                 Else
                                                     '单点相交，可以创建管件
@@ -246,11 +246,11 @@ Public Class GDConnectFrm
                                             End If
                                         Else
 
-                                            If oneptOfcurvel11.DistanceTo(intercnrt) > 0.05 AndAlso oneptOfcurvel11.DistanceTo(intercnrt) > radius2 / 2 Then
+                                            If oneptOfcurvel12.DistanceTo(intercnrt) > 0.05 AndAlso oneptOfcurvel12.DistanceTo(intercnrt) > radius2 / 2 Then
                                                 'mepCurve1的00点在交点一侧
                                                 newCurveL3 = Line.CreateBound(mepCurLoc2.GetEndPoint(1), intercnrt)
                                             End If
-                                            If oneptOfcurvel12.DistanceTo(intercnrt) > 0.05 AndAlso oneptOfcurvel12.DistanceTo(intercnrt) > radius2 / 2 Then
+                                            If oneptOfcurvel11.DistanceTo(intercnrt) > 0.05 AndAlso oneptOfcurvel11.DistanceTo(intercnrt) > radius2 / 2 Then
                                                 'mepCurve1的00点在交点一侧
                                                 newCurveL4 = Line.CreateBound(intercnrt, mepCurLoc2.GetEndPoint(0))
                                             End If
@@ -320,7 +320,7 @@ Public Class GDConnectFrm
                                                 CType(mepCur1.Location(), LocationCurve).Curve = newCurveL1
                                                 CType(copyMEPCur.Location(), LocationCurve).Curve = newCurveL2
                                                 CType(mepCur2.Location(), LocationCurve).Curve = newCurveL4
-                                                pipeConnectResult = pipeConnectResult = pipeCon.MEPCurveTee(mepCur1, copyMEPCur, mepCur2)
+                                                pipeConnectResult = pipeCon.MEPCurveTee(mepCur1, copyMEPCur, mepCur2)
                                             ElseIf newCurveL4 Is Nothing Then
                                                 Dim copyMEPCur As Pipe = doc.GetElement(System.Linq.Enumerable.ElementAt(Of ElementId)(ElementTransformUtils.CopyElement(
                                                 doc, mepCur1.Id, New XYZ(0, 0, 0)), 0))
@@ -966,6 +966,8 @@ Public Class GDConnectFrm
                     ' the function returns False.
                     Dim teeCheckAnglePara As Parameter = teeFitting.LookupParameter("角度")
                     If teeCheckAnglePara Is Nothing Then
+                        doc.Delete(teeFitting.Id)
+                        MEPCurveRollBackInfo(curMEPCurveList, mepCurveParameters, paraNameList, firstEmptyPipeMEPCur)
                         resultMsg = ResultMessage.NotFoundParameterFault
                         Return False
                     End If
