@@ -33,10 +33,14 @@ Public Class HVACFrm
             ' The match is case-sensitive. Typed text must appear exactly as in the file name.
             If curName.Contains(fgName) Then
                 listName.Add(curName)
-                imgList.Images.Add(Image.FromFile(item))
+                Using img As Image = Image.FromFile(item)
+                    imgList.Images.Add(New Bitmap(img))
+                End Using
             End If
         Next
+        Dim oldImgList As ImageList = listView1.LargeImageList
         listView1.LargeImageList = imgList
+        If oldImgList IsNot Nothing Then oldImgList.Dispose()
         listView1.BeginUpdate()
         ' ImageIndex i relies on listName and imgList being filled together above, so index i is
         ' the same entry in both.
