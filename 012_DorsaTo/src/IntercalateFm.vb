@@ -67,6 +67,7 @@ Public Class IntercalateFm
 
             If textMin.Text.Length <= 0 Then
                 e.Handled = True ' Don't allow . at beginning
+                Exit Sub
             End If
 
             Dim canParse As Boolean = False
@@ -112,6 +113,7 @@ Public Class IntercalateFm
 
             If textMax.Text.Length <= 0 Then
                 e.Handled = True ' Don't allow . at beginning
+                Exit Sub
             End If
 
             Dim canParse As Boolean = False
