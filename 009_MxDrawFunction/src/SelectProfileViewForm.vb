@@ -502,15 +502,7 @@ Public Class SelectProfileViewForm
         If IsFrist Then Exit Sub
         Dim ClassRan As Random = New Random
         If ComboBox1.Text = ComboBox2.Text Then
-            Dim start As Integer = ClassRan.Next(0, ComboBox2.Items.Count)
-            For k As Integer = 0 To ComboBox2.Items.Count - 1
-                Dim idx As Integer = (start + k) Mod ComboBox2.Items.Count
-                If ComboBox2.GetItemText(ComboBox2.Items(idx)) <> ComboBox1.Text Then
-                    ComboBox2.SelectedIndex = idx
-                    c2First = ComboBox2.Text
-                    Exit For
-                End If
-            Next
+            If SelectOtherItem(ComboBox2, ComboBox1.Text, ClassRan) Then c2First = ComboBox2.Text
         End If
         c1First = ComboBox1.Text
     End Sub
@@ -519,17 +511,25 @@ Public Class SelectProfileViewForm
         If IsFrist Then Exit Sub
         Dim ClassRan As Random = New Random
         If ComboBox1.Text = ComboBox2.Text Then
-            Dim start As Integer = ClassRan.Next(0, ComboBox1.Items.Count)
-            For k As Integer = 0 To ComboBox1.Items.Count - 1
-                Dim idx As Integer = (start + k) Mod ComboBox1.Items.Count
-                If ComboBox1.GetItemText(ComboBox1.Items(idx)) <> ComboBox2.Text Then
-                    ComboBox1.SelectedIndex = idx
-                    c1First = ComboBox1.Text
-                    Exit For
-                End If
-            Next
+            If SelectOtherItem(ComboBox1, ComboBox2.Text, ClassRan) Then c1First = ComboBox1.Text
         End If
         c2First = ComboBox2.Text
     End Sub
+
+    ''' <summary>
+    ''' Selects in box an item whose name differs from otherText, searched from a random index; returns
+    ''' False and leaves box as it is when no item differs.
+    ''' </summary>
+    Private Function SelectOtherItem(box As ComboBox, otherText As String, rnd As Random) As Boolean
+        Dim start As Integer = rnd.Next(0, box.Items.Count)
+        For k As Integer = 0 To box.Items.Count - 1
+            Dim idx As Integer = (start + k) Mod box.Items.Count
+            If box.GetItemText(box.Items(idx)) <> otherText Then
+                box.SelectedIndex = idx
+                Return True
+            End If
+        Next
+        Return False
+    End Function
 
 End Class
