@@ -349,7 +349,7 @@ Partial Public Class GriderClass
                 sideSubArea += GetGirderSideSubModule(curEle, girderSides(1), xs, colInterSEZG, colInterStairsLanding, colParallelGirder, colParallelGirderParam, colParamSide2, colInterTYTGParam, colInterYX, colInterLJYParam, colInterYP, False, sideCrossArea, subArea1, subArea2, subArea3, subArea4, subArea5, listElem)
             End If
             If vBase Then
-                subArea4 += GetGirderBottomSubArea(colInterLJY, colParamBottom, colInterSEZG, colParallelGirderParam, colParallelGirderParam, sideCrossArea, sideSubArea, listElem)
+                subArea4 += GetGirderBottomSubArea(colInterLJY, colParamBottom, colInterSEZG, colParallelGirder, colParallelGirderParam, sideCrossArea, sideSubArea, listElem)
             End If
             ' The side-found crossing area goes into both crossArea and crossArea2, so it is
             ' deducted whichever result formula is used.
