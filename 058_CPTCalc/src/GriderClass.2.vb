@@ -256,7 +256,7 @@ Partial Public Class GriderClass
             & "+" & CTDbl(actualInfo.interGirderVol / 1000 / 1000 / 1000) & "(与混凝土梁体积)" _
             & "+" & CTDbl(actualInfo.interTWallVol / 1000 / 1000 / 1000) & "(与混凝土墙体积)" _
             & "+" & CTDbl(actualInfo.interBoardVol / 1000 / 1000 / 1000) & "(与板相交体积)" _
-            & "+" & CTDbl(actualInfo.interTYTGVol / 1000 / 1000 / 1000)
+            & "+" & CTDbl(actualInfo.interTYTGVol / 1000 / 1000 / 1000) & ")"
             '实际模型求得，体积相减
             calcResult.result -= (actualInfo.interYZZVol + actualInfo.interYZLVol + actualInfo.interYZQVol + actualInfo.InterYZNEQVol _
                      + actualInfo.interYZBVol + actualInfo.interYZYTBVol + actualInfo.interYZKTBVol + actualInfo.interYZLTVol + actualInfo.interXGVol _
@@ -332,11 +332,11 @@ Partial Public Class GriderClass
             & "-" & CTDbl(interGirderVol / 1000 / 1000 / 1000) & "(与混凝土梁体积)" _
             & "-" & CTDbl(interGroovVol / 1000 / 1000 / 1000) & "(起步板阶下斜梁嵌入梁的体积)" _
             & "-" & CTDbl(interYuTingliangVol / 1000 / 1000 / 1000) & "(与砖墙体积)" _
-            & "+" & CTDbl(interHandVol / 1000 / 1000 / 1000) & "(与曲墙柱子体积)" _
-            & "+" & CTDbl(interYZVol / 1000 / 1000 / 1000) & "(与混凝土梁体积)" _
-            & "+" & CTDbl(interSTwallVol / 1000 / 1000 / 1000) & "(与圆弧线体积)" _
-            & "+" & CTDbl(interTopLen / 1000 / 1000 / 1000) & "(与混凝土墙体积)" _
-            & "+" & CTDbl(boardInterVol / 1000 / 1000 / 1000) & "(梁上与板重合部分体积)" _
+            & "-" & CTDbl(interHandVol / 1000 / 1000 / 1000) & "(与曲墙柱子体积)" _
+            & "-" & CTDbl(interYZVol / 1000 / 1000 / 1000) & "(与混凝土梁体积)" _
+            & "-" & CTDbl(interSTwallVol / 1000 / 1000 / 1000) & "(与圆弧线体积)" _
+            & "-" & CTDbl(interTopLen / 1000 / 1000 / 1000) & "(与混凝土墙体积)" _
+            & "-" & CTDbl(boardInterVol / 1000 / 1000 / 1000) & "(梁上与板重合部分体积)" _
             & "-" & CTDbl(gjIntCutVol) & "(梁三角体积)" _
             & "-" & CTDbl(notMergeBoardVol / 1000 / 1000 / 1000)
             ' Section and lengths are in mm, so mm³ is divided by 1000³ to give m³. For example,
