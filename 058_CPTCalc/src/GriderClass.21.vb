@@ -262,8 +262,7 @@ Partial Public Class GriderClass
             End If
             If isPolygon Then
                 ' xs counts as 1 within 0.00001, and the factor is then left out of the formula
-                ' text. At this point xs only changes the text; the value on the next lines does
-                ' not use it.
+                ' text. The value on the next lines is multiplied by xs as well.
                 If Math.Abs(xs - 1) < 0.00001 Then
                     calcResult.formula = btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(14322) & CTDbl(width / 1000) & "*" & CTDbl(height / 1000) & "*" & CTDbl(length / 1000)
                 Else
@@ -271,7 +270,7 @@ Partial Public Class GriderClass
                 End If
                 ' Gross area of the bottom plus two sides. For example, width 300, height 600 and
                 ' length 6000 give (2*0.6+0.3)*6 = 9.0.
-                calcResult.result = (2 * (height / 1000) + (width / 1000)) * (length / 1000)
+                calcResult.result = (2 * (height / 1000) + (width / 1000)) * (length / 1000) * xs
             Else
                 If Math.Abs(xs - 1) < 0.00001 Then
                     calcResult.formula = btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(14374) & CTDbl(height / 1000) & "*" & CTDbl(length / 1000)
@@ -280,7 +279,7 @@ Partial Public Class GriderClass
                 End If
                 ' Two sides only, with no bottom. With height 600 and length 6000 this gives
                 ' 2*0.6*6 = 7.2.
-                calcResult.result = 2 * (height / 1000) * (length / 1000)
+                calcResult.result = 2 * (height / 1000) * (length / 1000) * xs
             End If
             ' Deductions are applied to calcResult before the 按节 scaling, so the scaling covers
             ' the adjusted value and the formula text together.
