@@ -287,7 +287,7 @@ Partial Public Class GriderClass
                                ")-端部砼轴线体积(m³," + CTDbl(interQHVol / 1000 / 1000 / 1000) + ")-相交砼柱(m³," + CTDbl(interHJDVol / 1000 / 1000 / 1000) + _
                                ")-相后浇带(m³," + CTDbl(interTWallVol / 1000 / 1000 / 1000) + ")-相交墙(m³," + CTDbl(interJCLVol / 1000 / 1000 / 1000) + _
                                ")-相交梁(m³," + CTDbl(crossGirderLegnth / 1000 / 1000 / 1000) + ")-相交板(m³," + CTDbl(girderVol / 1000 / 1000 / 1000) + _
-                               ")-扣减加腋(m²," + CTDbl(girderTJVol) + ")-相交砼柱(m³," + CTDbl(crossGirderQHQVol / 1000 / 1000 / 1000)
+                               ")-扣减加腋(m³," + CTDbl(girderTJVol) + ")-相交砼柱(m³," + CTDbl(crossGirderQHQVol / 1000 / 1000 / 1000)
             ' interPoleLength and interPoleVol2 are taken off the length before multiplying by the
             ' section, so they are lengths in mm. The other terms are mm³ volumes. Example: 300 ×
             ' 600 × (6000 − 400 − 0) = 1.008e9 mm³, which is 1.008 m³ before the volume
