@@ -242,7 +242,7 @@ ErrHand:
                     ' mm² → 2 m². For a slanted girder nothing is written here, so calcResult
                     ' keeps its incoming value.
                     calcResult.result = lowestArea / 1000 / 1000
-                    calcResult.formula += "-(预制墙:" & CTDbl(moduleInfo.interYZLModule) & "+预制墙梁柱:" & CTDbl(moduleInfo.interYZQModule) & "+预制墙梁柱主体:" & CTDbl(moduleInfo.interYZNEQModule) &
+                    calcResult.formula += "-(预制墙:" & CTDbl(moduleInfo.interYZZModule) & "+预制柱:" & CTDbl(moduleInfo.interYZLModule) & "+预制墙梁柱:" & CTDbl(moduleInfo.interYZQModule) & "+预制墙梁柱主体:" & CTDbl(moduleInfo.interYZNEQModule) &
                     "+预制板:" & CTDbl(moduleInfo.interYZBModule) &
                     "+预制梯板:" & CTDbl(moduleInfo.interYZYTBModule) & "+外保温梯板:" & CTDbl(moduleInfo.interYZKTBModule) & "+预制楼梯梯梁:" & CTDbl(moduleInfo.interYZLTModule) & "+机电套管:" & CTDbl(moduleInfo.interMTJModule) &
                     "+钢板螺母筋:" & CTDbl(moduleInfo.interDLJCModule) & "+集水井:" & CTDbl(moduleInfo.interJSJModule) & "+尖撑螺栓:" & CTDbl(moduleInfo.interJCLModule) & "+通线接插件:" & CTDbl(moduleInfo.interTXJCModule) &
@@ -250,7 +250,7 @@ ErrHand:
                     "+预留金属格栅:" & CTDbl(moduleInfo.interZMModule) & "+预制立柱:" & CTDbl(moduleInfo.interPoleModule) & "+悬挂管网(预制):" & CTDbl(moduleInfo.interHJDModule) & "+扣减构件数量:" & CTDbl(moduleInfo.interGirderModule) &
                     "+扣减圆形墙模数:" & CTDbl(moduleInfo.interTWallModule) &
                     "+留洞模型:" & CTDbl(moduleInfo.interBoardModule) &
-                    "+斜梁扣楼梯底板模块化:" & CTDbl(moduleInfo.interStairsModule) & "+楼梯踏步模型:" & CTDbl(moduleInfo.interStairsLandingModule) & "+预埋件模型:" & CTDbl(moduleInfo.interYPModule) & "+吊模极端情况模型图形:" & CTDbl(moduleInfo.interTYTGModule) & "+悬挂管网模型图形:" & CTDbl(moduleInfo.interYXModule) & "+螺杆洞锥台模型:" & CTDbl(moduleInfo.interLJYModule) & "+多边形梁底面积:" & CTDbl(dtArea / 1000 / 1000)
+                    "+斜梁扣楼梯底板模块化:" & CTDbl(moduleInfo.interStairsModule) & "+楼梯踏步模型:" & CTDbl(moduleInfo.interStairsLandingModule) & "+预埋件模型:" & CTDbl(moduleInfo.interYPModule) & "+吊模极端情况模型图形:" & CTDbl(moduleInfo.interTYTGModule) & "+悬挂管网模型图形:" & CTDbl(moduleInfo.interYXModule) & "+螺杆洞锥台模型:" & CTDbl(moduleInfo.interLJYModule) & ")+多边形梁底面积:" & CTDbl(dtArea / 1000 / 1000)
                     ' The result is the bottom area plus the cross-section area less every
                     ' deduction. The formula text above is for display only and is not parsed, so
                     ' adding a deduction needs an edit in both places.
