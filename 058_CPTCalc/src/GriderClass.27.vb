@@ -261,7 +261,8 @@ Partial Public Class GriderClass
                 End If
                 ' The formula text lists each deduction field in m² and appends dtArea converted
                 ' from mm².
-                calcResult.formula = calcResult.formula & "-(" & CTDbl(girderModuleInfo.interYZLModule) & _
+                calcResult.formula = calcResult.formula & "-(" & CTDbl(girderModuleInfo.interYZZModule) & _
+                                                        "+" & CTDbl(girderModuleInfo.interYZLModule) & _
                                                         "+" & CTDbl(girderModuleInfo.interYZQModule) & _
                                                         "+" & CTDbl(girderModuleInfo.interYZNEQModule) & _
                                                         "+" & CTDbl(girderModuleInfo.interYZBModule) & _
@@ -286,7 +287,7 @@ Partial Public Class GriderClass
                                                         "+" & CTDbl(girderModuleInfo.interTYTGModule) & _
                                                         "+" & CTDbl(girderModuleInfo.interYXModule) & _
                                                         "+" & CTDbl(girderModuleInfo.interLJYModule) & _
-                                                        "+" & CTDbl(dtArea / 1000 / 1000)
+                                                        ")+" & CTDbl(dtArea / 1000 / 1000)
 
                 ' The deduction fields are added as they stand, while dtArea is still in mm² and
                 ' is divided by 1000 twice; e.g. 7.2 + 2,000,000/1e6 − 0.8 gives 8.4.
