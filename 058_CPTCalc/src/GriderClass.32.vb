@@ -695,6 +695,8 @@ Partial Public Class GriderClass
                                             CalcKJLVol(mjjsblock, girderXs, userDefineRuleColl, dcbhj, blockAddColl, blockClldel, blockClldel, girderEndTwallColl _
                                                        , bjlArr, tytgColl, jgs, pClassName, method4, method1, PubModule.ZJCCondition, zcHeight, PubModule.CGCondition, _characteristic)
 
+                                            jgs2.col3DCheckAddContent = jgs.col3DCheckAddContent
+                                            jgs2.col3DCheckDedContent = jgs.col3DCheckDedContent
                                             jgs2.remark = bzQDBZ + jgs.remark
                                             jgs.remark = bzYJBZ + jgs.remark
                                             jgs2.formula = jgs.formula
@@ -720,16 +722,14 @@ Partial Public Class GriderClass
 
                             End If
                             If Not method2qd.mode = KeyStrings.硬算 Then
-                                If zcHeight > maxHeight_add Then
+                                If zcHeightQD > maxHeight_add Then
 
-                                    If zcHeight > maxHeight OrElse gjhdhj > maxDepth OrElse width * height > maxArea OrElse isMinDepth Then
+                                    If zcHeightQD > maxHeight OrElse gjhdhj > maxDepth OrElse width * height > maxArea OrElse isMinDepth Then
                                         CalcKJLVol(mjjsblock, girderXs, userDefineRuleBaseParam, dcbhj, blockAddColl, blockClldel, blockClldel, girderEndTwallColl _
                                                    , bjlArr, tytgColl, jgs2, pClassName, method4qd, method1qd, PubModule.ZJCCondition, zcHeightQD, PubModule.CGCondition, _characteristic)
                                     End If
                                 End If
                             End If
-                            jgs2.col3DCheckAddContent = jgs.col3DCheckAddContent
-                            jgs2.col3DCheckDedContent = jgs.col3DCheckDedContent
                             jgs.remark = bzYJBZ + jgs.remark
                             jgs2.remark = bzQDBZ + jgs2.remark
                             clResult.Add(jgs, pClassName)
@@ -768,9 +768,9 @@ Partial Public Class GriderClass
                             Dim bzQDBZ As String = ""
                             GetBigBiasInstanceRemark(bzFomula, bzFomula2, floorParam.calcCondition, floorParam.calcConditionQD, slopeAgl, bzYJBZ, bzQDBZ)
 
-                            If GetUserDefineRule(curType, pClassName, userDefineRuleColl, userDefineRuleBaseParam) AndAlso zcHeight = zcHeightQD Then
+                            If GetUserDefineRule(curType, pClassName, userDefineRuleColl, userDefineRuleBaseParam) AndAlso zcHeight = zcHeightQD AndAlso method4.mode = method4qd.mode AndAlso method1.mode = method1qd.mode Then
                                 CalcKJLVol(mjjsblock, girderXs, userDefineRuleColl, dcbhj, blockAddColl, blockClldel, blockClldel, girderEndTwallColl _
-                                           , bjlArr, tytgColl, jgs, pClassName, method4qd, method1qd, PubModule.ZJCCondition, zcHeightQD, PubModule.CGCondition, _characteristic)
+                                           , bjlArr, tytgColl, jgs, pClassName, method4, method1, PubModule.ZJCCondition, zcHeight, PubModule.CGCondition, _characteristic)
 
                                 jgs2.col3DCheckAddContent = jgs.col3DCheckAddContent
                                 jgs2.col3DCheckDedContent = jgs.col3DCheckDedContent
@@ -1020,7 +1020,7 @@ Partial Public Class GriderClass
                                     ' clResult3 and clResultModify.
                                     For i As Integer = 1 To heightColl.Count Step 2
                                         If cgColl.Contains(CStr(heightColl(i))) Then
-                                            jgs2 = CType(cgColl(heightColl(i)), CalcResult)
+                                            jgs2 = CType(cgColl(CStr(heightColl(i))), CalcResult).Copy()
                                             clCalcRule.Add(jgs2.Copy(), CStr(heightColl(i + 1)))
                                         Else
                                             Dim cgHeight As Double = CDbl(heightColl(i) * 1000)
@@ -1043,7 +1043,7 @@ Partial Public Class GriderClass
                                 If heightCollQD.Count > 0 Then
                                     For i As Integer = 1 To heightCollQD.Count Step 2
                                         If cgColl.Contains(CStr(heightCollQD(i))) Then
-                                            jgs = CType(cgColl(heightCollQD(i)), CalcResult)
+                                            jgs = CType(cgColl(CStr(heightCollQD(i))), CalcResult).Copy()
                                             clResult3.Add(jgs.Copy(), CStr(heightCollQD(i + 1)))
                                         Else
                                             Dim cgHeight As Double = CDbl(heightCollQD(i) * 1000)
@@ -1068,7 +1068,7 @@ Partial Public Class GriderClass
                             If heightColl.Count > 0 Then
                                 For i As Integer = 1 To heightColl.Count Step 2
                                     If cgColl1.Contains(CStr(heightColl(i))) Then
-                                        jgs2 = CType(cgColl1(heightColl(i)), CalcResult)
+                                        jgs2 = CType(cgColl1(CStr(heightColl(i))), CalcResult).Copy()
                                         clCalcRule.Add(jgs2.Copy(), CStr(heightColl(i + 1)))
                                     Else
                                         Dim cgHeight As Double = CDbl(heightColl(i) * 1000)
@@ -1085,7 +1085,7 @@ Partial Public Class GriderClass
                             If heightCollQD.Count > 0 Then
                                 For i As Integer = 1 To heightCollQD.Count Step 2
                                     If cgColl2.Contains(CStr(heightCollQD(i))) Then
-                                        jgs = CType(cgColl2(heightCollQD(i)), CalcResult)
+                                        jgs = CType(cgColl2(CStr(heightCollQD(i))), CalcResult).Copy()
                                         clResult3.Add(jgs.Copy(), CStr(heightCollQD(i + 1)))
                                     Else
                                         Dim cgHeight As Double = CDbl(heightCollQD(i) * 1000)
@@ -1131,7 +1131,7 @@ Partial Public Class GriderClass
                                 If heightColl.Count > 0 Then
                                     For i As Integer = 1 To heightColl.Count Step 2
                                         If cgColl.Contains(CStr(heightColl(i))) Then
-                                            jgs2 = CType(cgColl(heightColl(i)), CalcResult)
+                                            jgs2 = CType(cgColl(CStr(heightColl(i))), CalcResult).Copy()
                                             clCalcRule.Add(jgs2.Copy(), CStr(heightColl(i + 1)))
                                         Else
                                             Dim cgHeight As Double = CDbl(heightColl(i) * 1000)
@@ -1154,7 +1154,7 @@ Partial Public Class GriderClass
                                 If heightCollQD.Count > 0 Then
                                     For i As Integer = 1 To heightCollQD.Count Step 2
                                         If cgColl.Contains(CStr(heightCollQD(i))) Then
-                                            jgs = CType(cgColl(heightCollQD(i)), CalcResult)
+                                            jgs = CType(cgColl(CStr(heightCollQD(i))), CalcResult).Copy()
                                             clResult3.Add(jgs.Copy(), CStr(heightCollQD(i + 1)))
                                         Else
                                             Dim cgHeight As Double = CDbl(heightCollQD(i) * 1000)
@@ -1176,7 +1176,7 @@ Partial Public Class GriderClass
                             If heightColl.Count > 0 Then
                                 For i As Integer = 1 To heightColl.Count Step 2
                                     If cgColl1.Contains(CStr(heightColl(i))) Then
-                                        jgs2 = CType(cgColl1(heightColl(i)), CalcResult)
+                                        jgs2 = CType(cgColl1(CStr(heightColl(i))), CalcResult).Copy()
                                         clCalcRule.Add(jgs2.Copy(), CStr(heightColl(i + 1)))
                                     Else
                                         Dim cgHeight As Double = CDbl(heightColl(i) * 1000)
@@ -1193,7 +1193,7 @@ Partial Public Class GriderClass
                             If heightCollQD.Count > 0 Then
                                 For i As Integer = 1 To heightCollQD.Count Step 2
                                     If cgColl2.Contains(CStr(heightCollQD(i))) Then
-                                        jgs = CType(cgColl2(heightCollQD(i)), CalcResult)
+                                        jgs = CType(cgColl2(CStr(heightCollQD(i))), CalcResult).Copy()
                                         clResult3.Add(jgs.Copy(), CStr(heightCollQD(i + 1)))
                                     Else
                                         Dim cgHeight As Double = CDbl(heightCollQD(i) * 1000)
@@ -1473,7 +1473,7 @@ Partial Public Class GriderClass
 
                         ' GetMass receives jgs for both of its result arguments and fills tb1YL
                         ' and tb2YL. tb2YL is stored in clResult and tb1YL in clResultModify.
-                        If resultVal = 0 Then
+                        If resultVal <> 0 Then
                             jgs.formula = CTDbl(resultVal)
                             jgs.result = resultVal
                             GetMass(pClassName, jgs, jgs, tb1YL, tb2YL)
