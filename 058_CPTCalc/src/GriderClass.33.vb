@@ -484,7 +484,7 @@ Partial Public Class GriderClass
                             If Me.zcHeight > gbWidth1 OrElse width * height > bhHeight1 Then
                                 Call Me.CalcPolygonKjlVol(girderVol, GirderEndArea, GirderArea2, GirderStartArea, IsBzc, Me.zcHeight, iniMode, yxList, result, compName)
                             End If
-                            If Me.zcHeight > gbWidth2 OrElse width * height > bhHeight2 Then
+                            If Me.zcHeightQD > gbWidth2 OrElse width * height > bhHeight2 Then
                                 Call Me.CalcPolygonKjlVol(girderVol, GirderEndArea, GirderArea2, GirderStartArea, IsBzc, Me.zcHeightQD, qdMode, yxList, resultQD, compName)
                             End If
                             resultQD.remark = remark2 + resultQD.remark
@@ -546,8 +546,8 @@ Partial Public Class GriderClass
                                 End If
                             End If
 
-                            If ljmjMbsHeightbottomQD.mode <> Ds(11608) AndAlso Me.zcHeight > gbHeight2 Then
-                                If Me.zcHeight > gbWidth2 OrElse width * height > bhHeight2 Then
+                            If ljmjMbsHeightbottomQD.mode <> Ds(11608) AndAlso Me.zcHeightQD > gbHeight2 Then
+                                If Me.zcHeightQD > gbWidth2 OrElse width * height > bhHeight2 Then
                                     Call Me.CalcPolygonKjlVol(girderVol, GirderEndArea, GirderArea2, GirderStartArea, IsBzc, Me.zcHeightQD, qdMode, yxList, resultQD, compName)
                                 End If
                             End If
@@ -567,10 +567,8 @@ Partial Public Class GriderClass
                                 result.result *= Zcount
                             End If
 
-                            ' Even when the two sides are computed separately, resultQD's 3D check
-                            ' content is replaced with result's.
-                            resultQD.col3DCheckAddContent = result.col3DCheckAddContent
-                            resultQD.col3DCheckDedContent = result.col3DCheckDedContent
+                            ' When the two sides are computed separately, resultQD keeps the 3D
+                            ' check content from its own calculation.
                             resultQD.remark = remark2 + resultQD.remark
                             result.remark = remark1 + result.remark
                             zdyResultList.Add(result, compName)
