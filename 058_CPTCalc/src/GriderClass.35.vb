@@ -299,7 +299,7 @@ Partial Public Class GriderClass
                         End If
                         Dim desi As ArrayList = Nothing, desiQD As ArrayList = Nothing
                         ' Sharing here needs every method mode pair to match as well as the rule.
-                        If GetUserDefineRule(type1, classname1, desi, desiQD) AndAlso 长度方法2.mode = 长度方法2qd.mode AndAlso
+                        If GetUserDefineRule(type1, classname1, desi, desiQD) AndAlso zcHeight = zcHeightQD AndAlso 长度方法2.mode = 长度方法2qd.mode AndAlso
                             长面积方法2.mode = 长面积方法2qd.mode AndAlso 长度方法1.mode = 长度方法1qd.mode Then
                             ' The over-height volume is only computed above the CGCondition height
                             ' and when the length method mode differs from the excluded one.
