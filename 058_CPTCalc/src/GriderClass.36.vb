@@ -743,7 +743,7 @@ Partial Public Class GriderClass
                                     ' 1 run past the end.
                                     For i As Integer = 1 To outColIn.Count Step 2
                                         If colCalcResultZD.Contains(outColIn(i)) Then
-                                            CalcQD = colCalcResultZD(outColIn(i))
+                                            CalcQD = colCalcResultZD(CStr(outColIn(i))).Copy()
                                             colOutCalcQD.Add(CalcQD.Copy(), outColIn(i + 1))
                                         Else
                                             Dim nameValue As Double
@@ -771,7 +771,7 @@ Partial Public Class GriderClass
 
                                     For i As Integer = 1 To OutColQD.Count Step 2
                                         If colCalcResultZD.Contains(OutColQD(i)) Then
-                                            CalcResult = colCalcResultZD(OutColQD(i))
+                                            CalcResult = colCalcResultZD(CStr(OutColQD(i))).Copy()
                                             colOutCalcResult.Add(CalcResult.Copy(), OutColQD(i + 1))
                                         Else
                                             Dim nameValue As Double
@@ -803,13 +803,13 @@ Partial Public Class GriderClass
                                 If outColIn.Count > 0 Then
                                     For i As Integer = 1 To outColIn.Count Step 2
                                         If colCalcResultZD.Contains(outColIn(i)) Then
-                                            CalcQD = colCalcResultZD(outColIn(i))
+                                            CalcQD = colCalcResultZD(CStr(outColIn(i))).Copy()
                                             colOutCalcQD.Add(CalcQD.Copy(), outColIn(i + 1))
                                         Else
                                             Dim nameValue As Double
                                             nameValue = outColIn(i) * 1000
                                             If method2.mode <> "GJ3899" AndAlso zcHeight > nameValue AndAlso zcHeight <= zhValue AndAlso Width * Height <= zDValue And boardThick <= WValue AndAlso Not json Then
-                                                CalcGirderCGModule(CurEle, vluePdMj, colWallSideParallel, NeedCalcDTLines, nameValue, zhValue, colQd, method4.mode, method1.mode, NeedCalculateGirderLines, colEndCrossWall, ColParallelGirder, ColtytgValue, Nothing, colLjyValue, colJsonData, CalcQD, colAreaface2, objColGirder2, Characte, zcHeight, False)
+                                                CalcGirderCGModule(CurEle, vluePdMj, colWallSideParallel, NeedCalcDTLines, nameValue, zhValue, colin, method4.mode, method1.mode, NeedCalculateGirderLines, colEndCrossWall, ColParallelGirder, ColtytgValue, Nothing, colLjyValue, colJsonData, CalcQD, colAreaface2, objColGirder2, Characte, zcHeight, False)
                                             End If
                                             colOutCalcQD.Add(CalcQD.Copy(), outColIn(i + 1))
                                             colCalcResultZD.Add(CalcQD.Copy(), outColIn(i))
@@ -820,7 +820,7 @@ Partial Public Class GriderClass
                                 If OutColQD.Count > 0 Then
                                     For i As Integer = 1 To OutColQD.Count Step 2
                                         If colCalcResultZH.Contains(OutColQD(i)) Then
-                                            CalcResult = colCalcResultZH(OutColQD(i))
+                                            CalcResult = colCalcResultZH(CStr(OutColQD(i))).Copy()
                                             colOutCalcResult.Add(CalcResult.Copy(), OutColQD(i + 1))
                                         Else
                                             Dim nameValue As Double
@@ -888,7 +888,7 @@ Partial Public Class GriderClass
                                 If outColIn.Count > 0 Then
                                     For i As Integer = 1 To outColIn.Count Step 2
                                         If colCalcResultZD.Contains(outColIn(i)) Then
-                                            CalcQD = colCalcResultZD(outColIn(i))
+                                            CalcQD = colCalcResultZD(CStr(outColIn(i))).Copy()
                                             colQD.Add(CalcQD.Copy(), outColIn(i + 1))
                                         Else
                                             Dim nameValue As Double
@@ -910,7 +910,7 @@ Partial Public Class GriderClass
 
                                     For i As Integer = 1 To OutColQD.Count Step 2
                                         If colCalcResultZD.Contains(OutColQD(i)) Then
-                                            CalcResult = colCalcResultZD(OutColQD(i))
+                                            CalcResult = colCalcResultZD(CStr(OutColQD(i))).Copy()
                                             colIn.Add(CalcResult.Copy(), OutColQD(i + 1))
                                         Else
                                             Dim nameValue As Double
@@ -934,7 +934,7 @@ Partial Public Class GriderClass
                                 If outColIn.Count > 0 Then
                                     For i As Integer = 1 To outColIn.Count Step 2
                                         If colCalcResultZD.Contains(outColIn(i)) Then
-                                            CalcQD = colCalcResultZD(outColIn(i))
+                                            CalcQD = colCalcResultZD(CStr(outColIn(i))).Copy()
                                             colQD.Add(CalcQD.Copy(), outColIn(i + 1))
                                         Else
                                             Dim nameValue As Double
@@ -951,7 +951,7 @@ Partial Public Class GriderClass
                                 If OutColQD.Count > 0 Then
                                     For i As Integer = 1 To OutColQD.Count Step 2
                                         If colCalcResultZH.Contains(OutColQD(i)) Then
-                                            CalcResult = colCalcResultZH(OutColQD(i))
+                                            CalcResult = colCalcResultZH(CStr(OutColQD(i))).Copy()
                                             colIn.Add(CalcResult.Copy(), OutColQD(i + 1))
                                         Else
                                             Dim nameValue As Double
