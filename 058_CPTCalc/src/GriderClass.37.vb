@@ -54,7 +54,8 @@ Partial Public Class GriderClass
         '边距离 '公用参数 
         Dim minSLC As Double = Integer.MaxValue
         Dim minPLC As Double = Integer.MaxValue
-        GetConditionValue(caclDTC, minSLC, minPLC)
+        Dim caclSLC As String = "/边距离/,/以上部分/,/以下部分/,"
+        GetConditionValue(caclSLC, minSLC, minPLC)
 
         '弯弯的构件长度 '公用参数 
         Dim minXLC As Double = Integer.MaxValue
