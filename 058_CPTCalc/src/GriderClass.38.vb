@@ -252,9 +252,9 @@ Partial Public Class GriderClass
             For p1 As Integer = 1 To collineGetBottomTopH.Count
                 Dim startz = CType(collineGetBottomTopH(p1), Autodesk.Revit.DB.Curve).GetEndPoint(0).Z
                 Dim endz = CType(collineGetBottomTopH(p1), Autodesk.Revit.DB.Curve).GetEndPoint(1).Z
-                ' Only the last edge that is horizontal within PRECISION is kept. If none is
-                ' horizontal, both heights stay 0 and the factor is 1.
-                If Math.Abs(startz - endz) < PRECISION Then
+                ' Only the last edge that is sloped beyond PRECISION is kept. If none is
+                ' sloped, both heights stay 0 and the factor is 1.
+                If Math.Abs(startz - endz) >= PRECISION Then
                     longline = CType(collineGetBottomTopH(p1), Autodesk.Revit.DB.Curve).Length * ft_mm
                     _bottomHValue = startz * ft_mm
                     _topHValue = endz * ft_mm
