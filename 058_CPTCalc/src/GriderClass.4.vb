@@ -319,7 +319,7 @@ Partial Public Class GriderClass
                 ' Three-face mould counts both sides and the bottom: w=300, h=600, L=6000 mm gives
                 ' (2×0.6+0.3)×6 = 9.0 m².
                 If isHasInterCrossGirder3 Then
-                    calcResult.formula = "2(" & CTDbl(width / 1000) & "+" & CTDbl(height / 1000) & ")" & "x" & CTDbl(length / 1000)
+                    calcResult.formula = "(2x" & CTDbl(height / 1000) & "+" & CTDbl(width / 1000) & ")" & "x" & CTDbl(length / 1000)
                     calcResult.result = (2 * (height / 1000) + width / 1000) * (length / 1000)
                 Else
                     ' Sides only: the same beam gives 2×0.6×6 = 7.2 m².
@@ -443,7 +443,7 @@ Partial Public Class GriderClass
             If isHasInterCrossGirder Then
                 If zcHeight > zcHeightCondition OrElse subThickestBoardPly > plyCondition OrElse _
                       width * height > crossCondition OrElse sizeCondition Then
-                    calcResult.formula = "2(" & CTDbl(width / 1000) & "+" & CTDbl(height / 1000) & ")" & "x" & _
+                    calcResult.formula = "(2x" & CTDbl(height / 1000) & "+" & CTDbl(width / 1000) & ")" & "x" & _
                         CTDbl(length / 1000) & "-" & CTDbl(crossGirderLength / 1000) & "-" & CTDbl(hjdLength / 1000) & _
                         "-" & CTDbl(crossGirderArea / 1000 / 1000) & "-" & CTDbl(totalSubYZZArea / 1000 / 1000) & _
                         "-" & CTDbl(totalSubPoleArea / 1000 / 1000) & "-" & CTDbl(totalSubYZLArea / 1000 / 1000) & _
@@ -462,7 +462,7 @@ Partial Public Class GriderClass
                 End If
             ElseIf zcHeight > zcHeightCondition OrElse subThickestBoardPly > plyCondition OrElse _
                 width * height > crossCondition OrElse sizeCondition Then
-                calcResult.formula = "2(" & CTDbl(width / 1000) & "+" & CTDbl(height / 1000) & ")" & "x" & _
+                calcResult.formula = "(2x" & CTDbl(height / 1000) & "+" & CTDbl(width / 1000) & ")" & "x" & _
                     CTDbl(length / 1000) & "-" & CTDbl(subLeftLength / 1000) & "-" & CTDbl(subRightLength / 1000) & _
                     "-" & CTDbl(hjdLength / 1000) & "-" & CTDbl(totalSubYZZArea / 1000 / 1000) & _
                     "-" & CTDbl(totalSubPoleArea / 1000 / 1000) & "-" & CTDbl(totalSubYZLArea / 1000 / 1000) & _
