@@ -187,7 +187,7 @@ Next_2:
                             kExtendLen1_End = GetGirderExtendLen1(EndPt, BegPt, CrossGirder)
                         End If
                     Else
-                        If GirderLineBtm >= MHeight AndAlso bIsOutWall = True Then
+                        If GirderLineBtm >= MHeight Then
                             bExtendFlag1_End = False
                         Else
                             If kExtendLen1_End < (GirderLineHeight / 2) Then
