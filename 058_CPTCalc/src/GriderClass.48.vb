@@ -427,7 +427,7 @@ Partial Public Class GriderClass
                         End If
 
                         ' Girder areas reach the result only here, never in the girder loop. Each
-                        ' is added once for every kept wall whose midline is parallel to the
+                        ' is added at most once, when some kept wall's midline is parallel to the
                         ' girder line, and only when neither parallel flag is set. If no wall
                         ' survives the filters, no girder area is returned.
                         If colSlabEdgeLine.Count <> 0 Then
@@ -436,7 +436,7 @@ Partial Public Class GriderClass
                                 '的砌体墙，对于方向不平行的砌体墙不考虑获取的实体区域    2018/08/08
                                 If Not isDedParallel1 AndAlso Not isDedParallel2 Then
                                     Dim isPara As Boolean = GraphicsMathLib.LayerObjectClass.IsParallelObj(deviceLineArea.lineObj, wallMiddleLine)
-                                    If isPara Then  '方向相同
+                                    If isPara AndAlso Not colCrossArea.Exists(Function(o) o Is deviceLineArea.OverObjClass) Then  '方向相同
                                         objParam.Add(deviceLineArea.OverObjClass)
                                         colCrossArea.Add(deviceLineArea.OverObjClass)
                                     End If
