@@ -62,7 +62,7 @@ Partial Public Class GriderClass
             ' passed. A top of 4000 has its bottom raised to 3500.
             If girderUpHeight <= girderZCDHeight + CGCondition Then
                 Exit Sub
-            Else
+            ElseIf girderDownHeight < girderZCDHeight + CGCondition Then
                 ' The Integer assignment rounds the sum to whole millimetres, so the later
                 ' comparisons stay on whole values.
                 girderDownHeight = girderZCDHeight + CGCondition
