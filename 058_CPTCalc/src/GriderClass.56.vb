@@ -297,7 +297,7 @@ Partial Public Class GriderClass
                 If qtOverObj.obj Is Nothing OrElse IsDBNull(qtOverObj.id) OrElse qtOverObj.id = 0 Then
                     Continue For
                 End If
-                Dim eleTmpMy As Element
+                Dim eleTmpMy As Element = Nothing
                 ' The last element with a matching id wins. If none matches, eleTmpMy stays
                 ' Nothing when it is passed to the intersection test.
                 For Each ele As Element In colTYTG
@@ -369,7 +369,7 @@ Partial Public Class GriderClass
                                 '计算没有空洞的部分如楼板层线
                                 For Each hole As GraphicsBlock In qtOverObj.holes
                                     Dim holeOverAry As GraphicsBlock() = Nothing
-                                    Call OverlayClass.GetOverObj1Line(GraphicsMathLib.PubModule.CadObj, overObj, hole, holeOverAry)
+                                    Call OverlayClass.GetNotOverObjLine(GraphicsMathLib.PubModule.CadObj, overObj, hole, holeOverAry)
                                     If holeOverAry IsNot Nothing Then
                                         For Each holeOverObj As GraphicsBlock In holeOverAry
                                             '生成结果
@@ -412,11 +412,16 @@ Partial Public Class GriderClass
                                 OverlayClass.GetNotOverGraphy1(GraphicsMathLib.PubModule.CadObj, bottomAreaGraphy, girderAreaGraphy, notOverObjAry)
                                 For Each notOverObj As GraphicsBlock In overObjAry
                                     If notOverObjAry IsNot Nothing Then
+                                        Dim bNotIn As Boolean = True
                                         For Each notPart As UnionBlock In notOverObjAry
                                             If OverlayClass.IsOverGraphy(notPart, notOverObj) Then
+                                                bNotIn = False
                                                 Exit For
                                             End If
                                         Next
+                                        If bNotIn Then
+                                            Continue For
+                                        End If
                                     End If
                                     Dim tmpOverObj As New OverObjClass
                                     tmpOverObj.obj = notOverObj
