@@ -381,10 +381,9 @@ Partial Public Class GriderClass
 		Dim resultRes As New Collection
 		For Each eitr As Element In colCrossTYTG
 			Dim solidArr() As Solid = CalcGeometry3D.GetSolids(eitr, False, ViewDetailLevel.Fine)
-			' An element with no solids makes the whole call return Nothing, dropping entries
-			' already gathered for earlier elements, so callers read it as "no through-height
-			' members".
-			If solidArr Is Nothing OrElse solidArr.Length = 0 Then Return Nothing
+			' An element with no solids is skipped; entries gathered for the other elements are
+			' kept.
+			If solidArr Is Nothing OrElse solidArr.Length = 0 Then Continue For
 			Dim resolid As Solid = Intersect.GetUnionSolid(solidArr)
 			Dim box As BoundingBoxXYZ = resolid.GetBoundingBox()
 			' Kept as a Double and rounded only when stored at 368.
