@@ -31,9 +31,10 @@ Partial Public Class GriderClass
                 Dim faceArr As FaceArray = solid.Faces
                 Dim curCuttingSolid As Solid = Intersect.GetIntersectSolid(curSolid, solid)
                 ' If the beam solid and this solid share no volume above PRECISION, the whole
-                ' crossing solid is used and InterSolid is set. It is never reset for the
-                ' element's later solids, so every band from this element after that point goes
-                ' straight into YXParmInter.
+                ' crossing solid is used and InterSolid is set. It is cleared again for each of
+                ' the element's solids, so only bands from such a solid go straight into
+                ' YXParmInter.
+                InterSolid = False
                 If curCuttingSolid Is Nothing OrElse curCuttingSolid.Volume < PRECISION Then
                     curCuttingSolid = solid
                     InterSolid = True
@@ -45,7 +46,7 @@ Partial Public Class GriderClass
                         ' (0.5, 0.5).
                         If Math.Abs(CType(curFace, PlanarFace).ComputeNormal(New UV(0.5, 0.5)).Z) < 0.1 Then
                             Dim abcMinheight As Double = 2.147483647E+09
-                            Dim abcMaxheight As Double = 0
+                            Dim abcMaxheight As Double = -2.147483647E+09
                             Dim curline As PolyLineBlock = Nothing
                             Dim curInt As Integer = 0
                             For Each curEdgeArr As EdgeArray In curFace.EdgeLoops
@@ -113,7 +114,7 @@ Partial Public Class GriderClass
                         End If
                     ElseIf TypeOf curFace Is CylindricalFace Then
                         Dim abcMinheight As Double = 2.147483647E+09
-                        Dim abcMaxheight As Double = 0
+                        Dim abcMaxheight As Double = -2.147483647E+09
                         Dim GirderArcblock As ArcBlock = Nothing
                         Dim curInt As Integer = 0
                         For Each curEdgeArr As EdgeArray In curFace.EdgeLoops
@@ -122,10 +123,10 @@ Partial Public Class GriderClass
                                 curInt = curInt + 1
                                 If TypeOf curline Is Arc Then
                                     Dim arc As Arc = CType(curline, Arc)
-                                    ' Only arcs whose normal is fully vertical, that is arcs in a
+                                    ' Only arcs whose normal is vertical within 1e-5, that is arcs in a
                                     ' horizontal plane, give heights. Every edge still counts
                                     ' toward curInt, so the face needs exactly four edges in all.
-                                    If Math.Abs(arc.Normal.Z) < 1 Then Continue For
+                                    If Math.Abs(arc.Normal.Z) < 1 - 0.00001 Then Continue For
                                     Dim abchei As Double = arc.GetEndPoint(0).Z * 304.8
                                     If abcMinheight > abchei Then
                                         abcMinheight = abchei
@@ -296,9 +297,8 @@ Partial Public Class GriderClass
                 Return Elevation.GetElementElevation(m_doc, elem, listLevels).Parameter(CType(-1007102, BuiltInParameter)).AsDouble * 304.8
             Case Name_membotton1
                 If colCrossFloor Is Nothing OrElse colCrossFloor.Count = 0 Then Return UpHeight
-                ' The highest value wins, starting from 0. If no slab qualifies, or every value is
-                ' at or below 0, the result is 0 rather than UpHeight.
-                Dim maxbcxg As Double = 0
+                ' The highest value wins. If no slab qualifies, the result is UpHeight.
+                Dim maxbcxg As Double = Double.MinValue
                 Dim boardBottomArea As GraphicsBlock = Nothing
                 For Each boardElem As Element In colCrossFloor
                     Dim bottomHeight As Double = 0
@@ -330,6 +330,7 @@ Partial Public Class GriderClass
                         End If
                     End If
                 Next
+                If maxbcxg = Double.MinValue Then Return UpHeight
                 Return maxbcxg
             ' An unknown mode gives 0.
             Case Else
@@ -384,7 +385,7 @@ Partial Public Class GriderClass
                 Return Elevation.GetElementElevation(m_doc, elem, listLevels).Parameter(CType(-1007102, BuiltInParameter)).AsDouble * 304.8
             Case Name_membotton1
                 If colCrossFloor Is Nothing OrElse colCrossFloor.Count = 0 Then Return UpHeight
-                Dim maxbcxg As Double = 0
+                Dim maxbcxg As Double = Double.MinValue
                 Dim boardBottomArea As GraphicsBlock = Nothing
                 For Each boardElem As Element In colCrossFloor
                     Dim bottomHeight As Double = 0
@@ -411,6 +412,7 @@ Partial Public Class GriderClass
                         End If
                     End If
                 Next
+                If maxbcxg = Double.MinValue Then Return UpHeight
                 Return maxbcxg
             Case Else
                 Return 0
