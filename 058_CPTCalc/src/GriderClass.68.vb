@@ -350,7 +350,7 @@ Partial Public Class GriderClass
                 GetAreaGraphyParam(areaGraphy, curface, isHorizontal, interStairs1, axisInfo, 18, lstOverObj)
                 GetAreaGraphyParam(areaGraphy, curface, isHorizontal, interStairsLanding1, axisInfo, 19, lstOverObj)
                 If lstOverObj Is Nothing OrElse lstOverObj.Count = 0 Then
-                    Return girderModuleInfo
+                    Continue For
                 End If
 
                 ' The face polygon itself enters with priority 0, below every neighbour tag, as
@@ -363,7 +363,7 @@ Partial Public Class GriderClass
                 ' polygon. Each piece keeps its priority tag and source component id.
                 GetModuleOverObj(baseObj, lstOverObj, lstModuleOverObj)
                 If lstModuleOverObj Is Nothing OrElse lstModuleOverObj.Count = 0 Then
-                    Return girderModuleInfo
+                    Continue For
                 End If
 
                 For Each overObj As BasicOverObjClass In lstModuleOverObj
