@@ -754,13 +754,13 @@ Partial Public Class GriderClass : Inherits BaseGraphy
         ' The formula text leaves out the xs factor that the result is multiplied by.
         calcResult.formula = "梁宽" & CTDbl(width / 1000) & "*" & "梁长" & CTDbl(girderLen / 1000) &
             "-两侧面" & CTDbl((otherLength + crossGirderLength) / 1000) &
-            "-柱水平投影" & CTDbl(bandd / 1000) &
+            "-柱水平投影" & CTDbl(bandd / 1000) & "-" & Tools.ReadStrFromXmlNode(8316) & CTDbl(zcArea / 1000) &
             "-其它构件" & CTDbl(subArea4 / 1000 / 1000) & "-断面上柱帽" & CTDbl(crossGirderArea2 / 1000 / 1000) &
             "-断面上墙垛" & CTDbl(slabTopIntersectArea1 / 1000 / 1000) & "-断面上板" & CTDbl(slabArea2 / 1000 / 1000)
 
         ' Example: width 300, girderLen 6000, bandd 400, other lengths 0, areas 0, xs 1. That
         ' gives 0.3 * 5600 / 1000 = 1.68 m².
-        calcResult.result = (width / 1000.0 * (girderLen - bandd - otherLength - crossGirderLength) / 1000.0 - (subArea4 + crossGirderArea2 + slabTopIntersectArea1 + slabArea2) / 1000.0 / 1000.0) * xs
+        calcResult.result = (width / 1000.0 * (girderLen - bandd - zcArea - otherLength - crossGirderLength) / 1000.0 - (subArea4 + crossGirderArea2 + slabTopIntersectArea1 + slabArea2) / 1000.0 / 1000.0) * xs
 
         ' Called last, so colComInter holds the elements added by every step above.
         GetDedectionsCheckContent(listTopFace, colComInter, MemoryProperDataClass.CurType, countItem, calcResult)
