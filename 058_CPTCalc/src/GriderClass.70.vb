@@ -187,7 +187,7 @@ Partial Public Class GriderClass
 
                 GetAreaGraphyParam(curAreaGraphy, curface, faceNormalIsZ, listDiffTWallSolid, listInterTWallSolid, axisInformation, 11, tmpInfoList)
                 GetAreaGraphyParam(curAreaGraphy, curface, faceNormalIsZ, listDiffGirderSolid, listInterGirderSolid, axisInformation, 12, tmpInfoList)
-                GetAreaGraphyParam(curAreaGraphy, curface, faceNormalIsZ, listDiffGirder2Solid, axisInformation, 12, tmpInfoList)
+                GetAreaGraphyParam(curAreaGraphy, curface, faceNormalIsZ, listDiffGirder2Solid, listInterGirder2Solid, axisInformation, 12, tmpInfoList)
                 GetAreaGraphyParam(curAreaGraphy, curface, faceNormalIsZ, listDiffBoardSolid, listInterBoardSolid, axisInformation, 13, tmpInfoList)
                 GetAreaGraphyParam(curAreaGraphy, curface, faceNormalIsZ, listDiffTYTGSolid, listInterTYTGSolid, axisInformation, 14, tmpInfoList)
                 GetAreaGraphyParam(curAreaGraphy, curface, faceNormalIsZ, listDiffYXSolid, listInterYXSolid, axisInformation, 15, tmpInfoList)
@@ -195,9 +195,9 @@ Partial Public Class GriderClass
                 GetAreaGraphyParam(curAreaGraphy, curface, faceNormalIsZ, listDiffLJYSolid, listInterLJYSolid, axisInformation, 17, tmpInfoList)
                 GetAreaGraphyParam(curAreaGraphy, curface, faceNormalIsZ, listDiffStairsSolid, listInterStairsSolid, axisInformation, 18, tmpInfoList)
                 GetAreaGraphyParam(curAreaGraphy, curface, faceNormalIsZ, listDiffStairsLandingSolid, listInterStairsLandingSolid, axisInformation, 19, tmpInfoList)
-                ' A face piece that no neighbour touches ends the method here.
+                ' A face piece that no neighbour touches is skipped; the next piece is still read.
                 If tmpInfoList Is Nothing OrElse tmpInfoList.Count = 0 Then
-                    Return girderModuleInfo
+                    Continue For
                 End If
                 ' The face piece goes in at priority 0, below every neighbour type (1 to 19), when
                 ' GetModuleOverObj sorts out the overlaps.
@@ -207,7 +207,7 @@ Partial Public Class GriderClass
                 Dim pProcessList As List(Of BasicOverObjClass) = Nothing
                 GetModuleOverObj(tmpObjClass, tmpInfoList, pProcessList)
                 If pProcessList Is Nothing OrElse pProcessList.Count = 0 Then
-                    Return girderModuleInfo
+                    Continue For
                 End If
 
                 For Each tmp As BasicOverObjClass In pProcessList
