@@ -374,13 +374,14 @@ Partial Public Class GriderClass
         For Each oEle As Element In colInterElem
             Dim ply As Integer = CInt(ElevationLib.MemoryProperDataClass.GetWallPlyByType(m_doc, oEle))
             Dim midLine As CadLib.GraphicsBlock = GetWallMidlineObj(oEle)
-            If midLine IsNot Nothing Then Continue For
+            If midLine Is Nothing Then Continue For
             '可能是UniteObject
             Dim oSolids() As Solid = CalcGeometry3D.GetSolids(oEle, False, ViewDetailLevel.Fine)
             Dim unionSolid As Solid = Intersect.GetUnionSolid(oSolids)
             Try
                 Dim interSolid As Solid = Intersect.GetIntersectSolidNotTry(diffSolid, unionSolid)
                 If interSolid Is Nothing Then
+                    unionSolid.Dispose()
                     Continue For
                 Else
                     ' The difference is taken before the volume is added. If it throws, nothing is
@@ -397,8 +398,7 @@ Partial Public Class GriderClass
                     ' Ids are keyed by their string form. The Contains check avoids adding a
                     ' duplicate key to the Collection, which would throw. An element already
                     ' listed still has its volume counted.
-                    If col3DCheckId.Contains(CStr(oEle.Id.IntegerValue)) Then Continue For
-                    col3DCheckId.Add(oEle.Id.IntegerValue, oEle.Id.IntegerValue.ToString)
+                    If Not col3DCheckId.Contains(CStr(oEle.Id.IntegerValue)) Then col3DCheckId.Add(oEle.Id.IntegerValue, oEle.Id.IntegerValue.ToString)
                 End If
             Catch ex As Exception
                 CalcLogClass.CptSubErrorlog(oEle, colErrorCpt)
