@@ -71,8 +71,9 @@ Partial Public Class GriderClass
             Catch ex As Exception
                 CalcLogClass.CptSubErrorlog(interElem, colErrorCpt)
                 isError = True
+            Finally
+                interElemSolidList.Dispose()
             End Try
-            interElemSolidList.Dispose()
         Next
         Return vol
     End Function
