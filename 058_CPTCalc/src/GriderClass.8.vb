@@ -37,9 +37,9 @@ Partial Public Class GriderClass
         Dim colParallelParam As Collection = Nothing
         Dim colStepParam As Collection = Nothing
         Dim deductTJ As Boolean = False
-        Dim deductWall1 As Boolean = True
-        Dim deductWall2 As Boolean = True
-        Dim deductWall3 As Boolean = True
+        Dim deductWall1 As Boolean = False
+        Dim deductWall2 As Boolean = False
+        Dim deductWall3 As Boolean = False
 
         ' With a null or empty rule list, no intersection collections are filled and
         ' hasSpecialInter stays False. The ordinary path then runs with these empty inputs.
