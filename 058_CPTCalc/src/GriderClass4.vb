@@ -758,6 +758,8 @@ Partial Public Class GriderClass
                 Dim startAng As Double = 360 - CType(curLocation, ArcBlock).EndAng
                 Dim endAng As Double = 360 - CType(curLocation, ArcBlock).StartAng
                 tmpGraphy = LayerObjectClass.ConstructGraphy1(origin, r, startAng, endAng)
+            Else
+                tmpGraphy = curLocation
             End If
             ' Contains was checked above, so Add never meets a duplicate key, which a
             ' Collection would reject with an exception.
