@@ -338,7 +338,7 @@ Partial Public Class GriderClass
                 ' Unlike the polygon path, this branch replaces calcgirderTJ instead of
                 ' subtracting from it. Each deduction term is in cubic millimetres before the
                 ' final division by 1000³.
-                calcgirderTJ = (width * height * (length - girderVolInterLen / 1000 - girderVolInterHArea) - sum1Result - sum2Result - sum3Result - TjArea1 - subsYZBVal - _
+                calcgirderTJ = (width * height * (length - girderVolInterLen - girderVolInterHArea) - sum1Result - sum2Result - sum3Result - TjArea1 - subsYZBVal - _
                                  subsPoleVal - subsHJDVal - subsTWallWidthArea - upCollarVol - girderCrossVol - boardAddupArea) / 1000 / 1000 / 1000 - inputGirdTJ
 
             End If
