@@ -381,11 +381,11 @@ Partial Public Class GriderClass
             Dim tempUp As Integer = 0
             Dim tempDown As Integer = 0
             MemoryProperDataClass.GetGriderHeight(m_doc, ele, tempUp, tempDown, m_app)
-            ' maxDown is not updated in this loop. The last tied beam whose bottom exceeds the
-            ' first pick's bottom wins. Example: bottoms 100, 300, 200 with equal tops gives the
-            ' one with 200.
+            ' maxDown follows the current pick in this loop, so the tied beam with the highest
+            ' bottom wins. Example: bottoms 100, 300, 200 with equal tops gives the one with 300.
             If tempDown > maxDown Then
                 maxGirder = ele
+                maxDown = tempDown
             End If
         Next
         Return maxGirder
