@@ -380,6 +380,7 @@ Partial Public Class Intersect
         Dim liel As New List(Of Autodesk.Revit.DB.Element)
         Dim lieCust = CreateCustomBoxList(doc, elems)
         Dim bouding = InElem.get_BoundingBox(view3DElem)
+        If bouding Is Nothing Then Return Nothing
         ' These names do not follow their values. maxx holds Min.X and maxy holds Max.X, and Y and
         ' Z are paired the same way.
         Dim maxx = Math.Round(bouding.Min.X, 5)
