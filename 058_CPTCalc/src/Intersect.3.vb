@@ -145,6 +145,9 @@ Partial Public Class Intersect
             End If
         Next
 
+        If _3Dview Is Nothing Then
+            Exit Sub
+        End If
         Dim sectionBox As BoundingBoxXYZ = _3Dview.GetSectionBox
         If sectionBox Is Nothing Then
             Exit Sub
@@ -232,6 +235,9 @@ Partial Public Class Intersect
             End If
         Next
 
+        If _3Dview Is Nothing Then
+            Exit Sub
+        End If
         Dim sectionBox As BoundingBoxXYZ = _3Dview.GetSectionBox
         If sectionBox Is Nothing Then
             Exit Sub
