@@ -349,7 +349,7 @@ Partial Public Class Intersect
         ' Feet times 304.8 gives millimetres; the Integer conversion rounds to whole mm.
         Dim minElve As Integer = ((CType(upper1, Level)).ProjectElevation) * 304.8
         Dim maxElve As Integer = ((CType(upper2, Level)).ProjectElevation) * 304.8
-        If curlevel.Id.IntegerValue = upper1.Id.IntegerValue Then
+        If lower.Id.IntegerValue = upper1.Id.IntegerValue Then
             minElve = minElve - 20000
         End If
 
