@@ -284,6 +284,7 @@ Partial Public Class Intersect
         ' GetAllInterElems.
         Dim bResult As Boolean = False, cResult As Boolean = False, tpResult As Boolean = False, lineResult As Boolean = False
         For Each curElem As Element In elems
+            bResult = False : cResult = False : tpResult = False : lineResult = False
 
             Dim curBox As BoundingBoxXYZ
             If curElem IsNot Nothing Then
