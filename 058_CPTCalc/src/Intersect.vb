@@ -223,10 +223,13 @@ Partial Public Class Intersect
                                                       ByVal classname As String) As List(Of Element)
         Dim curView As View = doc.GetElement(elem.OwnerViewId)
         Dim boundingBoxXYZ As BoundingBoxXYZ = elem.get_BoundingBox(curView)
+        If boundingBoxXYZ Is Nothing Then
+            Return Nothing
+        End If
         '获取包围盒找交点
-        Dim elemids = RevitLib.RevitIntersectClass.GetElementIdByBox(PubModule.m_doc, boundingBoxXYZ)
+        Dim elemids = RevitLib.RevitIntersectClass.GetElementIdByBox(doc, boundingBoxXYZ)
         '过滤指定族
-        Dim elems = RevitLib.GetRevitElementClass.GetElementByClassName(PubModule.m_doc, classname, elemids)
+        Dim elems = RevitLib.GetRevitElementClass.GetElementByClassName(doc, classname, elemids)
         Return elems
     End Function
 #End Region
@@ -523,14 +526,26 @@ Partial Public Class Intersect
     '找到相交的boundingbox
     Private Shared Function FilterBoxXYZ(ByVal solid As Solid, ByVal listBoxXYZ As List(Of BoxXYZ))
         ' The solid's box is used as given; no margin is added before the overlap test.
-        Dim smin = solid.GetBoundingBox().Min
-        Dim smax = solid.GetBoundingBox().Max
-        Dim sminx = smin.X
-        Dim sminy = smin.Y
-        Dim sminz = smin.Z
-        Dim smaxx = smax.X
-        Dim smaxy = smax.Y
-        Dim smaxz = smax.Z
+        Dim sbox As BoundingBoxXYZ = solid.GetBoundingBox()
+        Dim sminx As Double = Double.MaxValue
+        Dim sminy As Double = Double.MaxValue
+        Dim sminz As Double = Double.MaxValue
+        Dim smaxx As Double = Double.MinValue
+        Dim smaxy As Double = Double.MinValue
+        Dim smaxz As Double = Double.MinValue
+        For Each cx As Double In {sbox.Min.X, sbox.Max.X}
+            For Each cy As Double In {sbox.Min.Y, sbox.Max.Y}
+                For Each cz As Double In {sbox.Min.Z, sbox.Max.Z}
+                    Dim p As XYZ = sbox.Transform.OfPoint(New XYZ(cx, cy, cz))
+                    sminx = Min(sminx, p.X)
+                    sminy = Min(sminy, p.Y)
+                    sminz = Min(sminz, p.Z)
+                    smaxx = Max(smaxx, p.X)
+                    smaxy = Max(smaxy, p.Y)
+                    smaxz = Max(smaxz, p.Z)
+                Next
+            Next
+        Next
 
         '第一步使用linq过滤box
         Dim eleBoxS = listBoxXYZ.Where(Function(x)
