@@ -50,7 +50,7 @@ Partial Public Class JCLClass
         Dim colInterBottom As New Collection
         Dim colInterOverCast As Collection = Nothing
         ' Mtj and slab-edge members are merged so that both are subtracted under priority 2 on
-        ' planar faces. The curved-face branch below uses colInterMtj alone.
+        ' planar faces, and together on curved faces too.
         AddTwoCollection(jclInterElem.colInterMtj, jclInterElem.colInterSlabEdge, colInterOverCast)
 
         Dim lstInterHJD As New List(Of SolidInfo)
@@ -154,10 +154,10 @@ Partial Public Class JCLClass
         Dim lstInterDc As New List(Of SolidInfo)
         Dim lstSideDc As New List(Of SolidInfo)
         Dim lstDifferenceDc As New List(Of SolidInfo)
-        GetInterAndDiffSolid(curBottomSolid, jclInterElem.colInterDC, lstSideDc, lstDifferenceDc, colInterMerge, False)
+        GetInterAndDiffSolid(curBottomSolid, colInterDC, lstSideDc, lstDifferenceDc, colInterMerge, False)
         Dim lstBottomDc As New List(Of SolidInfo)
         Dim lstCrossDc As New List(Of SolidInfo)
-        GetInterSolid(curBottomSolid, jclInterElem.colInterDC, lstBottomDc, lstCrossDc, colInterMerge, False)
+        GetInterSolid(curBottomSolid, colInterDC, lstBottomDc, lstCrossDc, colInterMerge, False)
         Dim lstInterZM As New List(Of SolidInfo)
         Dim lstSideZM As New List(Of SolidInfo)
         Dim lstDifferenceZM As New List(Of SolidInfo)
@@ -423,9 +423,7 @@ Partial Public Class JCLClass
                     ' These lists are built only when a curved face appears, so a foundation with
                     ' only planar faces never pays for this 3D intersection.
                     lstInterHJD = GetInterSolidHJD(jclInterElem.colInterDBHJD, curBottomSolid, colInterMerge, False)
-                    ' Slab edges are absent here, unlike the planar path, which used the merged
-                    ' colInterOverCast.
-                    lstInterMtj = GetInterSolid(jclInterElem.colInterMtj, curBottomSolid, colInterMerge, False)
+                    lstInterMtj = GetInterSolid(colInterOverCast, curBottomSolid, colInterMerge, False)
                     lstInterDlct = GetInterSolid(jclInterElem.colInterDLJC, curBottomSolid, colInterMerge, False)
                     lstInterZD = GetInterSolid(jclInterElem.colInterZD, curBottomSolid, colInterMerge, False)
                     lstInterJSJ = GetInterSolid(jclInterElem.colInterJSJ, curBottomSolid, colInterMerge, False)
@@ -439,7 +437,7 @@ Partial Public Class JCLClass
                     lstInterLL = GetInterSolid(jclInterElem.colInterLL, curBottomSolid, colInterMerge, False)
                     lstInterTQ = GetInterSolid(jclInterElem.colInterTQ, curBottomSolid, colInterMerge, False)
                     lstInterXJB = GetInterSolid(jclInterElem.colInterXJB, curBottomSolid, colInterMerge, False)
-                    lstInterDc = GetInterSolid(jclInterElem.colInterDC, curBottomSolid, colInterMerge, False)
+                    lstInterDc = GetInterSolid(colInterDC, curBottomSolid, colInterMerge, False)
                     lstInterZM = GetInterSolid(jclInterElem.colInterZM, curBottomSolid, colInterMerge, False)
                     isFirst = False
                 End If
@@ -447,7 +445,7 @@ Partial Public Class JCLClass
                 ' pass. Their amounts go to toTal and zmBrushInfo but never to
                 ' bottomFaceModuleInfo, so a curved face always counts as side area. No element
                 ' ids are recorded for it in either 3D check collection.
-                toTal.interZJModule = toTal.interZJModule + GetNeedSubArea(currFace, lstInterHJD, True)
+                toTal.interHJDModule = toTal.interHJDModule + GetNeedSubArea(currFace, lstInterHJD, True)
                 toTal.interMtjModule = toTal.interMtjModule + GetNeedSubArea(currFace, lstInterMtj, True)
                 toTal.interDlctModule = toTal.interDlctModule + GetNeedSubArea(currFace, lstInterDlct, True)
                 toTal.interZDModule = toTal.interZDModule + GetNeedSubArea(currFace, lstInterZD, True)
@@ -469,7 +467,7 @@ Partial Public Class JCLClass
                 ' GetNeedSubArea is called again with the same face and list, so zmBrushInfo gets
                 ' the same amounts as the toTal lines above. Both lines of a pair must change
                 ' together, or the side split will stop matching the total.
-                zmBrushInfo.interZJModule = zmBrushInfo.interZJModule + GetNeedSubArea(currFace, lstInterHJD, True)
+                zmBrushInfo.interHJDModule = zmBrushInfo.interHJDModule + GetNeedSubArea(currFace, lstInterHJD, True)
                 zmBrushInfo.interMtjModule = zmBrushInfo.interMtjModule + GetNeedSubArea(currFace, lstInterMtj, True)
                 zmBrushInfo.interDlctModule = zmBrushInfo.interDlctModule + GetNeedSubArea(currFace, lstInterDlct, True)
                 zmBrushInfo.interZDModule = zmBrushInfo.interZDModule + GetNeedSubArea(currFace, lstInterZD, True)
@@ -586,7 +584,7 @@ Partial Public Class JCLClass
                     ' here instead of being intersected again.
                     If isFirst Then
                         lstInterHJD = GetInterSolidHJD(jclInterElem.colInterDBHJD, curBottomSolid, colInterMerge, False)
-                        lstInterMtj = GetInterSolid(jclInterElem.colInterMtj, curBottomSolid, colInterMerge, False)
+                        lstInterMtj = GetInterSolid(colInterOverCast, curBottomSolid, colInterMerge, False)
                         lstInterDlct = GetInterSolid(jclInterElem.colInterDLJC, curBottomSolid, colInterMerge, False)
                         lstInterZD = GetInterSolid(jclInterElem.colInterZD, curBottomSolid, colInterMerge, False)
                         lstInterJSJ = GetInterSolid(jclInterElem.colInterJSJ, curBottomSolid, colInterMerge, False)
@@ -600,7 +598,7 @@ Partial Public Class JCLClass
                         lstInterLL = GetInterSolid(jclInterElem.colInterLL, curBottomSolid, colInterMerge, False)
                         lstInterTQ = GetInterSolid(jclInterElem.colInterTQ, curBottomSolid, colInterMerge, False)
                         lstInterXJB = GetInterSolid(jclInterElem.colInterXJB, curBottomSolid, colInterMerge, False)
-                        lstInterDc = GetInterSolid(jclInterElem.colInterDC, curBottomSolid, colInterMerge, False)
+                        lstInterDc = GetInterSolid(colInterDC, curBottomSolid, colInterMerge, False)
                         lstInterZM = GetInterSolid(jclInterElem.colInterZM, curBottomSolid, colInterMerge, False)
                         isFirst = False
                     End If
