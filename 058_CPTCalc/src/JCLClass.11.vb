@@ -240,16 +240,16 @@ Partial Public Class JCLClass
         Dim tmpSameElseDC2 As New List(Of SolidInfo)
         Dim oTmpSameElseDC2 As New List(Of SolidInfo)
         Dim tmpDiffElseDC2 As New List(Of SolidInfo)
-        ' colInterDC also went through FilterDc at the start. Here its diff list and intersection
-        ' list feed priority 16 on side and bottom faces.
-        GetInterAndDiffSolid(bottomEle, jclInterElem.colInterDC, oTmpSameElseDC2, tmpDiffElseDC2, colCalc, isError)
+        ' colInterDC went through FilterDc at the start, into colJcl. Here its diff list and
+        ' intersection list feed priority 16 on side and bottom faces.
+        GetInterAndDiffSolid(bottomEle, colJcl, oTmpSameElseDC2, tmpDiffElseDC2, colCalc, isError)
         If isError Then
             Return Nothing
         End If
 
         Dim tmpSameElseDC2DC As New List(Of SolidInfo)
         Dim oTmpSameElseDC2DC As New List(Of SolidInfo)
-        GetInterSolid(bottomEle, jclInterElem.colInterDC, tmpSameElseDC2DC, oTmpSameElseDC2DC, colCalc, isError)
+        GetInterSolid(bottomEle, colJcl, tmpSameElseDC2DC, oTmpSameElseDC2DC, colCalc, isError)
         If isError Then
             Return Nothing
         End If
@@ -282,6 +282,7 @@ Partial Public Class JCLClass
         ' GetRelativeCoordinate overwrites it. xRef and yRef stay 0 for all faces.
         Dim sideAxisInfo As New MTJClass.AxisInformation()
         Dim isSide As Boolean = True
+        Dim sideSameElseHJD As List(Of SolidInfo) = Nothing
         ' Planar faces are split into pieces and their pieces are charged per member type. Any
         ' non-planar face is handled in the Else branch and is always counted as side area.
         For Each curFace As Face In curFaceArr
@@ -577,10 +578,8 @@ Partial Public Class JCLClass
                 If isSide Then
                     Dim newOSideSameElse As Collection = jclInterElem.colInterZJ
                     tmpSameElseZJ = GetInterSolid(newOSideSameElse, bottomEle, colCalc, False)
-                    ' The HJD result from this call is not kept. Curved faces therefore add
-                    ' nothing to interHJDModule.
-                    GetInterSolidHJD(jclInterElem.colInterDBHJD, bottomEle, colCalc, False)
-                    tmpSameElseMtj = GetInterSolid(jclInterElem.colInterMtj, bottomEle, colCalc, False)
+                    sideSameElseHJD = GetInterSolidHJD(jclInterElem.colInterDBHJD, bottomEle, colCalc, False)
+                    tmpSameElseMtj = GetInterSolid(col, bottomEle, colCalc, False)
                     tmpSameElseDLJC = GetInterSolid(jclInterElem.colInterDLJC, bottomEle, colCalc, False)
                     tmpSameElseZD = GetInterSolid(jclInterElem.colInterZD, bottomEle, colCalc, False)
                     tmpSameElseJSJ = GetInterSolid(jclInterElem.colInterJSJ, bottomEle, colCalc, False)
@@ -595,7 +594,7 @@ Partial Public Class JCLClass
                     tmpSameElseLL = GetInterSolid(jclInterElem.colInterLL, bottomEle, colCalc, False)
                     tmpSameElseTQ = GetInterSolid(jclInterElem.colInterTQ, bottomEle, colCalc, False)
                     tmpSameElseXJB = GetInterSolid(jclInterElem.colInterXJB, bottomEle, colCalc, False)
-                    tmpSameElseDC2 = GetInterSolid(jclInterElem.colInterDC, bottomEle, colCalc, False)
+                    tmpSameElseDC2 = GetInterSolid(colJcl, bottomEle, colCalc, False)
                     tmpSameElseZM = GetInterSolid(jclInterElem.colInterZM, bottomEle, colCalc, False)
 
                     isSide = False
@@ -603,6 +602,7 @@ Partial Public Class JCLClass
 
                 '计算面积时需扣掉的遮蔽面积
                 volumeModuleInfo.interZJModule += GetNeedSubArea(curFace, tmpSameElseZJ, True)
+                volumeModuleInfo.interHJDModule += GetNeedSubArea(curFace, sideSameElseHJD, True)
                 volumeModuleInfo.interMtjModule += GetNeedSubArea(curFace, tmpSameElseMtj, True)
                 volumeModuleInfo.interDlctModule += GetNeedSubArea(curFace, tmpSameElseDLJC, True)
                 volumeModuleInfo.interZDModule += GetNeedSubArea(curFace, tmpSameElseZD, True)
@@ -625,6 +625,7 @@ Partial Public Class JCLClass
                 ' This block adds the same per-face amounts as the one above, so for curved faces
                 ' the side total grows by the same value as the overall total.
                 zmBrushInfo.interZJModule += GetNeedSubArea(curFace, tmpSameElseZJ, True)
+                zmBrushInfo.interHJDModule += GetNeedSubArea(curFace, sideSameElseHJD, True)
                 zmBrushInfo.interMtjModule += GetNeedSubArea(curFace, tmpSameElseMtj, True)
                 zmBrushInfo.interDlctModule += GetNeedSubArea(curFace, tmpSameElseDLJC, True)
                 zmBrushInfo.interZDModule += GetNeedSubArea(curFace, tmpSameElseZD, True)
