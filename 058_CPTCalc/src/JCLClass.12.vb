@@ -64,8 +64,8 @@ Partial Public Class JCLClass
         Dim collTotal As New Collection
         Dim colDiffId As New Collection
         Dim colTmp As Collection = Nothing
-        ' Slab edges are merged into the Mtj list for the planar-face pass, so their contact area
-        ' is booked under code 3 together with Mtj.
+        ' Slab edges are merged into the Mtj list, so their contact area is booked under code 3
+        ' together with Mtj, on planar and curved faces.
         AddTwoCollection(jclInterElem.colInterMtj, jclInterElem.colInterSlabEdge, colTmp)
 
         Dim listHJDSy As New List(Of SolidInfo)
@@ -192,11 +192,11 @@ Partial Public Class JCLClass
 
         Dim listDcSy As New List(Of SolidInfo)
         Dim ltInterDcIn As New List(Of SolidInfo), ltInterDcOut As New List(Of SolidInfo)
-        GetInterAndDiffSolid(resultSolid, jclInterElem.colInterDC, ltInterDcIn, ltInterDcOut, collTotal, isError)
+        GetInterAndDiffSolid(resultSolid, colInterDC, ltInterDcIn, ltInterDcOut, collTotal, isError)
         If isError Then Return Nothing
 
         Dim ltInterDcIn1 As New List(Of SolidInfo), ltInterDcOut1 As New List(Of SolidInfo)
-        GetInterSolid(resultSolid, jclInterElem.colInterDC, ltInterDcIn1, ltInterDcOut1, collTotal, isError)
+        GetInterSolid(resultSolid, colInterDC, ltInterDcIn1, ltInterDcOut1, collTotal, isError)
         If isError Then Return Nothing
 
         Dim listZmSy As New List(Of SolidInfo)
@@ -478,7 +478,7 @@ Partial Public Class JCLClass
                 If isInter Then
                     listZJSy = GetInterSolid(jclInterElem.colInterZJ, resultSolid, collTotal, False)
                     listHJDSy = GetInterSolidHJD(jclInterElem.colInterDBHJD, resultSolid, collTotal, False)
-                    listMTJSy = GetInterSolid(jclInterElem.colInterMtj, resultSolid, collTotal, False)
+                    listMTJSy = GetInterSolid(colTmp, resultSolid, collTotal, False)
                     listDJCSy = GetInterSolid(jclInterElem.colInterDLJC, resultSolid, collTotal, False)
                     listZDSy = GetInterSolid(jclInterElem.colInterZD, resultSolid, collTotal, False)
                     listJSJSy = GetInterSolid(jclInterElem.colInterJSJ, resultSolid, collTotal, False)
@@ -492,7 +492,7 @@ Partial Public Class JCLClass
                     listllSy = GetInterSolid(jclInterElem.colInterLL, resultSolid, collTotal, False)
                     listTqSy = GetInterSolid(jclInterElem.colInterTQ, resultSolid, collTotal, False)
                     listXjbSy = GetInterSolid(jclInterElem.colInterXJB, resultSolid, collTotal, False)
-                    listDcSy = GetInterSolid(jclInterElem.colInterDC, resultSolid, collTotal, False)
+                    listDcSy = GetInterSolid(colInterDC, resultSolid, collTotal, False)
                     listZmSy = GetInterSolid(jclInterElem.colInterZM, resultSolid, collTotal, False)
                     isInter = False
                 End If
@@ -500,6 +500,7 @@ Partial Public Class JCLClass
                 ' Curved faces are treated as side faces. Their deductions go to vmRtn and to
                 ' zmBrushInfo in equal amounts and never reach bottomFaceModuleInfo.
                 vmRtn.interZJModule += GetNeedSubArea(curFace, listZJSy, True)
+                vmRtn.interHJDModule += GetNeedSubArea(curFace, listHJDSy, True)
                 vmRtn.interMtjModule += GetNeedSubArea(curFace, listMTJSy, True)
                 vmRtn.interDlctModule += GetNeedSubArea(curFace, listDJCSy, True)
                 vmRtn.interZDModule += GetNeedSubArea(curFace, listZDSy, True)
@@ -520,6 +521,7 @@ Partial Public Class JCLClass
                 vmRtn.interZMModule += GetNeedSubArea(curFace, listZmSy, True)
 
                 zmBrushInfo.interZJModule += GetNeedSubArea(curFace, listZJSy, True)
+                zmBrushInfo.interHJDModule += GetNeedSubArea(curFace, listHJDSy, True)
                 zmBrushInfo.interMtjModule += GetNeedSubArea(curFace, listMTJSy, True)
                 zmBrushInfo.interDlctModule += GetNeedSubArea(curFace, listDJCSy, True)
                 zmBrushInfo.interZDModule += GetNeedSubArea(curFace, listZDSy, True)
@@ -650,7 +652,7 @@ Partial Public Class JCLClass
                     If isInter Then
                         listZJSy = GetInterSolid(jclInterElem.colInterZJ, resultSolid, collTotal, False)
                         listHJDSy = GetInterSolidHJD(jclInterElem.colInterDBHJD, resultSolid, collTotal, False)
-                        listMTJSy = GetInterSolid(jclInterElem.colInterMtj, resultSolid, collTotal, False)
+                        listMTJSy = GetInterSolid(colTmp, resultSolid, collTotal, False)
                         listDJCSy = GetInterSolid(jclInterElem.colInterDLJC, resultSolid, collTotal, False)
                         listZDSy = GetInterSolid(jclInterElem.colInterZD, resultSolid, collTotal, False)
                         listJSJSy = GetInterSolid(jclInterElem.colInterJSJ, resultSolid, collTotal, False)
@@ -664,13 +666,14 @@ Partial Public Class JCLClass
                         listllSy = GetInterSolid(jclInterElem.colInterLL, resultSolid, collTotal, False)
                         listTqSy = GetInterSolid(jclInterElem.colInterTQ, resultSolid, collTotal, False)
                         listXjbSy = GetInterSolid(jclInterElem.colInterXJB, resultSolid, collTotal, False)
-                        listDcSy = GetInterSolid(jclInterElem.colInterDC, resultSolid, collTotal, False)
+                        listDcSy = GetInterSolid(colInterDC, resultSolid, collTotal, False)
                         listZmSy = GetInterSolid(jclInterElem.colInterZM, resultSolid, collTotal, False)
                         isInter = False
                     End If
 
                     ' Each call subtracts one member type's contact with this curved face from the
                     ' running dtArea.
+                    dtArea -= GetNeedSubArea(curFaceItem, listZJSy, True)
                     dtArea -= GetNeedSubArea(curFaceItem, listHJDSy, True)
                     dtArea -= GetNeedSubArea(curFaceItem, listMTJSy, True)
                     dtArea -= GetNeedSubArea(curFaceItem, listDJCSy, True)
@@ -686,6 +689,8 @@ Partial Public Class JCLClass
                     dtArea -= GetNeedSubArea(curFaceItem, listllSy, True)
                     dtArea -= GetNeedSubArea(curFaceItem, listTqSy, True)
                     dtArea -= GetNeedSubArea(curFaceItem, listXjbSy, True)
+                    dtArea -= GetNeedSubArea(curFaceItem, listDcSy, True)
+                    dtArea -= GetNeedSubArea(curFaceItem, listZmSy, True)
                 End If
             Next
         End If
