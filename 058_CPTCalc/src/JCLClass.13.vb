@@ -61,6 +61,7 @@ Partial Public Class JCLClass
             sideModule.interJsjModule = jclSideBottomModuleInfo.interJsjModule - jclBottomModuleInfo.interJsjModule
             sideModule.interJCLModule = jclSideBottomModuleInfo.interJCLModule - jclBottomModuleInfo.interJCLModule
             sideModule.interTXJCModule = jclSideBottomModuleInfo.interTXJCModule - jclBottomModuleInfo.interTXJCModule
+            sideModule.interDGModule = jclSideBottomModuleInfo.interDGModule - jclBottomModuleInfo.interDGModule
             sideModule.interKJZModule = jclSideBottomModuleInfo.interKJZModule - jclBottomModuleInfo.interKJZModule
             sideModule.interQZModule = jclSideBottomModuleInfo.interQZModule - jclBottomModuleInfo.interQZModule
             sideModule.interGirderModule = jclSideBottomModuleInfo.interGirderModule - jclBottomModuleInfo.interGirderModule
@@ -165,7 +166,7 @@ Partial Public Class JCLClass
         Dim DCDiffSolidList As New List(Of CptLib.SolidInfo)
         Dim DCIntersectSolidList As New List(Of CptLib.SolidInfo)
         Dim DCBaseAreaGraphyList As New List(Of CptLib.SolidInfo)
-        Me.GetInterAndDiffSolid(totalInterDcSolid, jclInterElem.colInterDC, DCDiffSolidList, DCIntersectSolidList, colErrorSolids, False)
+        Me.GetInterAndDiffSolid(totalInterDcSolid, colFilteredInterDC, DCDiffSolidList, DCIntersectSolidList, colErrorSolids, False)
 
         Dim ZMDiffSolidList As New List(Of CptLib.SolidInfo)
         Dim ZMIntersectSolidList As New List(Of CptLib.SolidInfo)
@@ -298,7 +299,7 @@ Partial Public Class JCLClass
                         JCLBaseAreaGraphyList = GetInterSolid(jclInterElem.colInterJCL, totalInterDcSolid, colErrorSolids, False)
                         TXJCBaseAreaGraphyList = GetInterSolid(jclInterElem.colInterTXJC, totalInterDcSolid, colErrorSolids, False)
                         DGBaseAreaGraphyList = GetInterSolid(jclInterElem.colInterDG, totalInterDcSolid, colErrorSolids, False)
-                        DCBaseAreaGraphyList = GetInterSolid(jclInterElem.colInterDC, totalInterDcSolid, colErrorSolids, False)
+                        DCBaseAreaGraphyList = GetInterSolid(colFilteredInterDC, totalInterDcSolid, colErrorSolids, False)
                         ZMBaseAreaGraphyList = GetInterSolid(jclInterElem.colInterZM, totalInterDcSolid, colErrorSolids, False)
 
                         firstCal = False
