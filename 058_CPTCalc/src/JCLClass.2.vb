@@ -147,7 +147,7 @@ Partial Public Class JCLClass
             If isNsfsc Then
                 calcResult.formula = Chr(AscW("(")) & GlobeResource.JCLWidthText & CTDbl(Me.width / 1000) &
                      GlobeResource.JCLHeightText & CTDbl(Me.height / 1000) &
-                     "2" & ")" & GlobeResource.RevitMultiptyText & CTDbl(jclLen) &
+                     GlobeResource.RevitMultiptyText & "2" & ")" & GlobeResource.RevitMultiptyText & CTDbl(jclLen) &
                      GlobeResource.mergerText & CTDbl(girderMinArea) &
                      GlobeResource.RevitMinusText & CTDbl(jclModuleInfo.interZJModule) &
                      GlobeResource.RevitMinusText & CTDbl(jclModuleInfo.interHJDModule) &
@@ -188,7 +188,7 @@ Partial Public Class JCLClass
                 ' these side branches.
                 Dim sideModuleInfo As VolumeModuleInfo = GetSideModuleInfo(jclModuleInfo, maxModuleInfo)
                 calcResult.formula = Chr(AscW("(")) & GlobeResource.JCLHeightText & CTDbl(Me.height / 1000) &
-                     "2" & ")" & GlobeResource.RevitMultiptyText & CTDbl(jclLen) &
+                     GlobeResource.RevitMultiptyText & "2" & ")" & GlobeResource.RevitMultiptyText & CTDbl(jclLen) &
                      GlobeResource.mergerText & CTDbl(girderMinArea) &
                      GlobeResource.RevitMinusText & CTDbl(sideModuleInfo.interZJModule) &
                      GlobeResource.RevitMinusText & CTDbl(sideModuleInfo.interHJDModule) &
