@@ -79,15 +79,17 @@ Partial Public Class JCLClass
                     ss = ss + face.Area * 0.3048 * 0.3048
                 Next
             End If
-            ' This branch has no TXJC term in either the formula or the result. Keep the two in
+            ' This branch has a TXJC term in both the formula and the result. Keep the two in
             ' step.
             calcResult.formula = "底面积 = " & CTDbl(ss) & _
              " - " & CTDbl(jclDcIntersectModuleNotTangent.interMtjModule) & " - " & CTDbl(jclDcIntersectModuleNotTangent.interDlctModule) _
              & " - " & CTDbl(jclDcIntersectModuleNotTangent.interZDModule) & " - " & CTDbl(jclDcIntersectModuleNotTangent.interJsjModule) _
-              & " - " & CTDbl(jclDcIntersectModuleNotTangent.interPoleModule) & " - " & CTDbl(jclDcIntersectModuleNotTangent.interJCLModule) & " - " & CTDbl(jclDcIntersectModuleNotTangent.interDcModule)
+              & " - " & CTDbl(jclDcIntersectModuleNotTangent.interPoleModule) & " - " & CTDbl(jclDcIntersectModuleNotTangent.interJCLModule) & " - " & CTDbl(jclDcIntersectModuleNotTangent.interDcModule) _
+              & " - " & CTDbl(jclDcIntersectModuleNotTangent.interTXJCModule)
 
             calcResult.result = ss - jclDcIntersectModuleNotTangent.interMtjModule - jclDcIntersectModuleNotTangent.interDlctModule _
-                    - jclDcIntersectModuleNotTangent.interZDModule - jclDcIntersectModuleNotTangent.interJsjModule - jclDcIntersectModuleNotTangent.interJCLModule - jclDcIntersectModuleNotTangent.interDcModule - jclDcIntersectModuleNotTangent.interPoleModule
+                    - jclDcIntersectModuleNotTangent.interZDModule - jclDcIntersectModuleNotTangent.interJsjModule - jclDcIntersectModuleNotTangent.interJCLModule - jclDcIntersectModuleNotTangent.interDcModule - jclDcIntersectModuleNotTangent.interPoleModule _
+                    - jclDcIntersectModuleNotTangent.interTXJCModule
         End If
 
         ' Called last, so the check list goes into calcResult after the formula and result have
