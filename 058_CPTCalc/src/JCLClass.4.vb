@@ -411,8 +411,8 @@ Partial Public Class JCLClass
         '***********************************
         calcResult.formula = GetStringByKeyNode(ConstantSet.TJCHeight) & CTDbl(height / 1000) _
                              & GetStringByKeyNode(ConstantSet.JCLLen) & CTDbl(jclLen) _
-                             & GetStringByKeyNode(ConstantSet.Clmtj) & CTDbl(jclLen - jsjLen) _
-                             & GetStringByKeyNode(ConstantSet.Jzjsjl) & CTDbl(jclSideInterInfo.interZJModule) _
+                             & GetStringByKeyNode(ConstantSet.Jzjsjl) & CTDbl(jclLen - jsjLen) _
+                             & GetStringByKeyNode(ConstantSet.Clzj) & CTDbl(jclSideInterInfo.interZJModule) _
                              & GetStringByKeyNode(ConstantSet.Clct) & CTDbl(jclSideInterInfo.interHJDModule) _
                              & GetStringByKeyNode(ConstantSet.Clmtj) & CTDbl(jclSideInterInfo.interMtjModule) _
                              & GetStringByKeyNode(ConstantSet.Clhj) & CTDbl(jclSideInterInfo.interDlctModule) _
