@@ -373,14 +373,14 @@ Partial Public Class JCLClass
                         If IsBigger(jcl, tmpEle) Then
                             matchJCL.Add(tmpEle)
                             colCrossJCL1.Add(tmpEle)
-                            If Math.Abs(hQF - hJCL) < 1 Then
+                            If Math.Abs(hQF - hJCL) < 1 AndAlso hQF >= hJCL Then
                                 colBottomCrossJCL.Add(tmpEle)
                             End If
                         ElseIf ComponentMath.IsParallel(jclBegPt, jclEndPt, qtBegPt, qtEndPt) Then
                             If curEle.Id.IntegerValue < tmpEle.Id.IntegerValue Then
                                 matchJCL.Add(tmpEle)
                                 colCrossJCL1.Add(tmpEle)
-                                If Math.Abs(hQF - hJCL) < 1 Then
+                                If Math.Abs(hQF - hJCL) < 1 AndAlso hQF >= hJCL Then
                                     colBottomCrossJCL.Add(tmpEle)
                                 End If
                             Else
