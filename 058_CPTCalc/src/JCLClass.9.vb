@@ -91,8 +91,7 @@ Partial Public Class JCLClass
 
         Dim solidInfoMtjList As New List(Of SolidInfo), solidInterMtjList As New List(Of SolidInfo), solidDiffMtjList As New List(Of SolidInfo)
         ' The bottom collection merges the top-slab and slab-edge elements, so both are
-        ' measured under tag 3 and summed into interMtjModule. The non-planar branch uses
-        ' colInterMtj alone.
+        ' measured under tag 3 and summed into interMtjModule, on planar and non-planar faces.
         GetInterSolid(curSolidElem, colInterBottom, solidInterMtjList, solidDiffMtjList, colInterElemID, False)
 
         Dim solidInfoDLJCList As New List(Of SolidInfo), solidInterDLJCList As New List(Of SolidInfo), solidDiffDLJCList As New List(Of SolidInfo)
@@ -121,9 +120,9 @@ Partial Public Class JCLClass
         GetInterSolid(curSolidElem, jclInterElem.colInterTXJC, solidInterTxjcList, solidDiffTxjcList, colInterElemID, False)
 
         Dim solidInfoDCList As New List(Of SolidInfo), solidSideInterDCList As New List(Of SolidInfo), solidSideDiffDCList As New List(Of SolidInfo)
-        GetInterAndDiffSolid(curSolidElem, jclInterElem.colInterDC, solidSideInterDCList, solidSideDiffDCList, colInterElemID, False)
+        GetInterAndDiffSolid(curSolidElem, curDc, solidSideInterDCList, solidSideDiffDCList, colInterElemID, False)
         Dim solidInterDCList As New List(Of SolidInfo), solidDiffDCList As New List(Of SolidInfo)
-        GetInterSolid(curSolidElem, jclInterElem.colInterDC, solidInterDCList, solidDiffDCList, colInterElemID, False)
+        GetInterSolid(curSolidElem, curDc, solidInterDCList, solidDiffDCList, colInterElemID, False)
 
         Dim solidInfoZMList As New List(Of SolidInfo), solidSideInterZMList As New List(Of SolidInfo), solidSideDiffZMList As New List(Of SolidInfo)
         GetInterAndDiffSolid(curSolidElem, jclInterElem.colInterZM, solidSideInterZMList, solidSideDiffZMList, colInterElemID, False)
@@ -390,8 +389,8 @@ Partial Public Class JCLClass
                 ' colInterElemID again.
                 If isFirst Then
                     solidInfoZJList = GetInterSolid(jclInterElem.colInterZJ, curSolidElem, colInterElemID, False)
-                    GetInterSolidHJD(jclInterElem.colInterDBHJD, curSolidElem, colInterElemID, False)
-                    solidInfoMtjList = GetInterSolid(jclInterElem.colInterMtj, curSolidElem, colInterElemID, False)
+                    solidInfoHJDList = GetInterSolidHJD(jclInterElem.colInterDBHJD, curSolidElem, colInterElemID, False)
+                    solidInfoMtjList = GetInterSolid(colInterBottom, curSolidElem, colInterElemID, False)
                     solidInfoDLJCList = GetInterSolid(jclInterElem.colInterDLJC, curSolidElem, colInterElemID, False)
                     solidInfoZDList = GetInterSolid(jclInterElem.colInterZD, curSolidElem, colInterElemID, False)
                     solidInfoJSJList = GetInterSolid(jclInterElem.colInterJSJ, curSolidElem, colInterElemID, False)
@@ -405,7 +404,7 @@ Partial Public Class JCLClass
                     solidInfoLLList = GetInterSolid(jclInterElem.colInterLL, curSolidElem, colInterElemID, False)
                     solidInfoTQList = GetInterSolid(jclInterElem.colInterTQ, curSolidElem, colInterElemID, False)
                     solidInfoXJBList = GetInterSolid(jclInterElem.colInterXJB, curSolidElem, colInterElemID, False)
-                    solidInfoDCList = GetInterSolid(jclInterElem.colInterDC, curSolidElem, colInterElemID, False)
+                    solidInfoDCList = GetInterSolid(curDc, curSolidElem, colInterElemID, False)
                     solidInfoZMList = GetInterSolid(jclInterElem.colInterZM, curSolidElem, colInterElemID, False)
                     isFirst = False
                 End If
@@ -413,6 +412,7 @@ Partial Public Class JCLClass
                 ' split only. It never reaches bottomFaceModuleInfo or the 3D check id
                 ' collections.
                 columnVolume.interZJModule += GetNeedSubArea(curFace, solidInfoZJList, True)
+                columnVolume.interHJDModule += GetNeedSubArea(curFace, solidInfoHJDList, True)
                 columnVolume.interMtjModule += GetNeedSubArea(curFace, solidInfoMtjList, True)
                 columnVolume.interDlctModule += GetNeedSubArea(curFace, solidInfoDLJCList, True)
                 columnVolume.interZDModule += GetNeedSubArea(curFace, solidInfoZDList, True)
@@ -433,6 +433,7 @@ Partial Public Class JCLClass
                 ' GetNeedSubArea is evaluated a second time here with the same arguments, so
                 ' both results must match for the side split to agree with the overall total.
                 zmBrushInfo.interZJModule += GetNeedSubArea(curFace, solidInfoZJList, True)
+                zmBrushInfo.interHJDModule += GetNeedSubArea(curFace, solidInfoHJDList, True)
                 zmBrushInfo.interMtjModule += GetNeedSubArea(curFace, solidInfoMtjList, True)
                 zmBrushInfo.interDlctModule += GetNeedSubArea(curFace, solidInfoDLJCList, True)
                 zmBrushInfo.interZDModule += GetNeedSubArea(curFace, solidInfoZDList, True)
