@@ -173,9 +173,11 @@ Partial Public Class JCLClass
             If arrRule.Contains("圈梁") Then
                 JclInterElemData.colInterQZ = Me.FilterIntersectElement(Me.curEle, Me.colQZ, True)
             End If
-            ' This fills the same two collections as the rules above with identical filter calls,
-            ' so matching several of these rules gives the same sets, not larger ones.
+            ' Besides the pole collection, this fills the same two collections as the rules above
+            ' with identical filter calls, so matching several of these rules gives the same sets,
+            ' not larger ones.
             If arrRule.Contains("基础柱子") Then
+                JclInterElemData.colInterPole = Me.FilterIntersectElement(Me.curEle, Me.colPole, True)
                 JclInterElemData.colInterKJZ = Me.FilterIntersectElement(Me.curEle, Me.colKJZ, True)
                 JclInterElemData.colInterQZ = Me.FilterIntersectElement(Me.curEle, Me.colQZ, True)
             End If
