@@ -376,7 +376,7 @@ Public Class JKKWClass
                                 ' Results are cached by added value, so keys that share a
                                 ' value reuse one computation.
                                 If halftempRes.Contains(colAdd(i)) Then
-                                    CountHalfWallResult = halftempRes(colAdd(i))
+                                    CountHalfWallResult = halftempRes(colAdd(i)).Copy
                                     colCalcHalfWallStanderResult.Add(CountHalfWallResult.Copy, colAdd(i + 1))
                                 Else
                                     Dim tempAddedValue As Double = colAdd(i)
@@ -392,7 +392,7 @@ Public Class JKKWClass
                         If colHalfAdd.Count > 0 Then
                             For i As Integer = 1 To colHalfAdd.Count Step 2
                                 If tempRes.Contains(colHalfAdd(i)) Then
-                                    CountResult = tempRes(colHalfAdd(i))
+                                    CountResult = tempRes(colHalfAdd(i)).Copy
                                     colCalcStanderResult.Add(CountResult.Copy, colHalfAdd(i + 1))
                                 Else
                                     Dim tempAddedValue As Double = colHalfAdd(i)
