@@ -177,9 +177,9 @@ Partial Public Class JSJClass
         If Not (holeAreas Is Nothing) Then
             For Each holeArea As Double In holeAreas
                 calcResult.formula += " −洞口面积" & CTDbl(holeArea) & " +"
-                ' Each hole area is added to the result. Its term ends with " +" so the next term
+                ' Each hole area is subtracted from the result. Its term ends with " +" so the next term
                 ' can follow; the trailing "+" is trimmed below.
-                calcResult.result += holeArea
+                calcResult.result -= holeArea
             Next
         End If
         If Not (calcResult.formula Is Nothing) AndAlso calcResult.formula.Length > 0 Then
