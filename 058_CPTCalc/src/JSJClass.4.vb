@@ -725,7 +725,7 @@ Partial Public Class JSJClass : Inherits BasicClass
                             Dim dQdValue As Double = 0
                             For index As Integer = 1 To nQdCount Step 2
                                 If mergerResultByHole.Contains(subQdList(index)) Then
-                                    calcInfoOneKC = mergerResultByHole(subQdList(index))
+                                    calcInfoOneKC = CType(mergerResultByHole(subQdList(index)), CptLib.CalcResult).Copy()
                                     ' Copies are stored because calcInfoOneKC is reused and
                                     ' overwritten by the next CalcJsjGbArea call.
                                     textKCcjgByHole.Add(calcInfoOneKC.Copy(), subQdList(index + 1))
@@ -743,7 +743,7 @@ Partial Public Class JSJClass : Inherits BasicClass
                             Dim dKcValue As Double = 0
                             For index As Integer = 1 To nKcCount Step 2
                                 If mergerResultByHole.Contains(subKcList(index)) Then
-                                    calcInfoOne = mergerResultByHole(subKcList(index))
+                                    calcInfoOne = CType(mergerResultByHole(subKcList(index)), CptLib.CalcResult).Copy()
                                     textQDcjgByHole.Add(calcInfoOne.Copy(), subKcList(index + 1))
                                 Else
                                     dKcValue = subKcList(index)
@@ -1058,7 +1058,7 @@ Partial Public Class JSJClass : Inherits BasicClass
                             Dim dQdValue As Double = 0
                             For index As Integer = 1 To nQdCount Step 2
                                 If mergerResultByHole.Contains(subQdListByHole(index)) Then
-                                    calcInfoOneKC = mergerResultByHole(subQdListByHole(index))
+                                    calcInfoOneKC = CType(mergerResultByHole(subQdListByHole(index)), CptLib.CalcResult).Copy()
                                     textKJcjgByHT.Add(calcInfoOneKC.Copy(), subQdListByHole(index + 1))
                                 Else
                                     dQdValue = subQdListByHole(index)
@@ -1076,7 +1076,7 @@ Partial Public Class JSJClass : Inherits BasicClass
                             Dim dKcValue As Double = 0
                             For index As Integer = 1 To nKcCount Step 2
                                 If mergerResultByHtSolid.Contains(subKcListByHole(index)) Then
-                                    calcInfoOne = mergerResultByHtSolid(subKcListByHole(index))
+                                    calcInfoOne = CType(mergerResultByHtSolid(subKcListByHole(index)), CptLib.CalcResult).Copy()
                                     textQDcjgByHT.Add(calcInfoOne.Copy(), subKcListByHole(index + 1))
                                 Else
                                     dKcValue = subKcListByHole(index)
@@ -1133,7 +1133,7 @@ Partial Public Class JSJClass : Inherits BasicClass
                             Dim dQdValue As Double = 0
                             For index As Integer = 1 To nQdCount Step 2
                                 If mergerResultByHole.Contains(subQdListByHole(index)) Then
-                                    calcInfoOneKC = mergerResultByHole(subQdListByHole(index))
+                                    calcInfoOneKC = CType(mergerResultByHole(subQdListByHole(index)), CptLib.CalcResult).Copy()
                                     textKJcjgByHT.Add(calcInfoOneKC.Copy(), subQdListByHole(index + 1))
                                 Else
                                     dQdValue = subQdListByHole(index)
@@ -1149,7 +1149,7 @@ Partial Public Class JSJClass : Inherits BasicClass
                             Dim dKcValue As Double = 0
                             For index As Integer = 1 To nKcCount Step 2
                                 If mergerResultByHtSolid.Contains(subKcListByHole(index)) Then
-                                    calcInfoOne = mergerResultByHtSolid(subKcListByHole(index))
+                                    calcInfoOne = CType(mergerResultByHtSolid(subKcListByHole(index)), CptLib.CalcResult).Copy()
                                     textQDcjgByHT.Add(calcInfoOne.Copy(), subKcListByHole(index + 1))
                                 Else
                                     dKcValue = subKcListByHole(index)
