@@ -73,7 +73,7 @@ Partial Public Class JSJClass
         ' A negative union volume marks a twisted pit. It is rebuilt as a blend between the first
         ' loops of the first and last top or bottom faces. If the blend fails, the exception is
         ' swallowed and the union solid is kept.
-        If unionSolid.Volume < 0 Then '扭曲的集水井
+        If unionSolid IsNot Nothing AndAlso unionSolid.Volume < 0 Then '扭曲的集水井
             '获取集水井最顶面和最底面
             Dim lstTopBottomFace As List(Of PlanarFace) = CalcGeometry3D.GetAllTopBottomPlanarFacesList(unionSolid)
             Try
@@ -113,12 +113,28 @@ Partial Public Class JSJClass
         If jsjSolid Is Nothing Then Return
         colHole = New Collection()
         Dim topFaceCurveArrArray As EdgeArrayArray = Nothing
+        Dim bFoundLoops As Boolean = False
         ' This uses the first face with at least two edge loops, an outer boundary plus one or
-        ' more openings. Its loops are read as the top face and its holes.
+        ' more openings. Its loops are read as the top face and its holes. Without such a face,
+        ' the highest upward-facing planar face is used.
         For Each fa As Face In jsjSolid.Faces
             topFaceCurveArrArray = fa.EdgeLoops
-            If topFaceCurveArrArray IsNot Nothing AndAlso topFaceCurveArrArray.Size >= 2 Then Exit For
+            If topFaceCurveArrArray IsNot Nothing AndAlso topFaceCurveArrArray.Size >= 2 Then
+                bFoundLoops = True
+                Exit For
+            End If
         Next
+        If Not bFoundLoops Then
+            topFaceCurveArrArray = Nothing
+            Dim topZ As Double = Double.MinValue
+            For Each fa As Face In jsjSolid.Faces
+                Dim pf As PlanarFace = TryCast(fa, PlanarFace)
+                If pf IsNot Nothing AndAlso Abs(pf.ComputeNormal(New UV(0.5, 0.5)).Z - 1) < PRECISION AndAlso pf.Origin.Z > topZ Then
+                    topZ = pf.Origin.Z
+                    topFaceCurveArrArray = pf.EdgeLoops
+                End If
+            Next
+        End If
         If topFaceCurveArrArray IsNot Nothing Then
             Dim maxArea As Double = 0
             Dim tmpCurveArr As CurveArray = Nothing
