@@ -241,7 +241,7 @@ Partial Public Class JSJClass
                 ' operations.
                 If needCalc Then
                     zjInterAreaGraphyList = GetInterSolid(jsjInterElem.ColInterZJ, curRevitSolid, col2DCheckId, False)
-                    mtjInterAreaGraphyList = GetInterSolid(jsjInterElem.ColInterMtj, curRevitSolid, col2DCheckId, False)
+                    mtjInterAreaGraphyList = GetInterSolid(curColInter, curRevitSolid, col2DCheckId, False)
                     dljcInterAreaGraphyList = GetInterSolid(jsjInterElem.ColInterDLJC, curRevitSolid, col2DCheckId, False)
                     zdInterAreaGraphyList = GetInterSolid(jsjInterElem.ColInterZD, curRevitSolid, col2DCheckId, False)
                     jsjInterAreaGraphyList1 = GetInterSolid(jsjInterElem.ColInterJSJ1, curRevitSolid, col2DCheckId, False)
