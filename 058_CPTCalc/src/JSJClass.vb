@@ -338,7 +338,7 @@ Partial Public Class JSJClass
                              "-与线夹板CAD计算截面面积" & CTDbl(colSolid.interXJBVol) &
                              "-与地槽CAD计算截面面积" & CTDbl(colSolid.interDcVol) &
                              "-与轴墩CAD计算截面面积" & CTDbl(colSolid.interZMVol)
-        calcResult.result -= (colSolid.interMtjVol + colSolid.interDlctVol + colSolid.interZDVol + colSolid.interJsjVol + colSolid.interKJZVol + colSolid.interQZVol + colSolid.interGirderVol + colSolid.interLLVol + colSolid.interTQVol + colSolid.interXJBVol + colSolid.interJCLVol + colSolid.interTXJCVol + colSolid.interDcVol)
+        calcResult.result -= (colSolid.interMtjVol + colSolid.interDlctVol + colSolid.interZDVol + colSolid.interJsjVol + colSolid.interKJZVol + colSolid.interQZVol + colSolid.interGirderVol + colSolid.interLLVol + colSolid.interTQVol + colSolid.interXJBVol + colSolid.interJCLVol + colSolid.interTXJCVol + colSolid.interDcVol + colSolid.interZMVol)
         ' Deductions are recorded against the pier solid that supplied the volume.
         GetDedectionsCheckContent(zmSolid, colNull, MemoryProperDataClass.CurType, countItem, calcResult)
     End Sub
