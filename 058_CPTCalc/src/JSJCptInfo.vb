@@ -126,6 +126,7 @@ Public Class JSJCptInfo
                                 Me.ModuleFaces.Remove(notOnlyOneFaces(face.ComputeNormal().X.ToString() + face.ComputeNormal().Y.ToString()))
                                 Me.HoleModuleFaces.Add(notOnlyOneFaces(face.ComputeNormal().X.ToString() + face.ComputeNormal().Y.ToString()))
                                 Me.ModuleFaces.Add(face)
+                                notOnlyOneFaces(face.ComputeNormal().X.ToString() + face.ComputeNormal().Y.ToString()) = face
                                 Continue For
                             End If
                         Else
