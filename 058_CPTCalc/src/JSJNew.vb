@@ -170,7 +170,7 @@ Public Class BathroomClass
         cailiao = GetElemParameterString(curEle, "材料")
         AddCharacteristic("材料", cailiao, strClass)
         Dim cailiao1 As String
-        cailiao1 = GetElemParameterString(curEle, "材料")
+        cailiao1 = GetElemParameterString(curEle, "浴盆周边材料")
         AddCharacteristic("浴盆周边材料", cailiao1, strClass)
         AddAnnotation(curEle, strClass)
         ' Only the "换铁箍" item yields a result, fixed at one per element.
@@ -271,9 +271,8 @@ Public Class DoorHeadVIClass
             Dim max, min As Double
             max = solid.GetBoundingBox.Max.Z + solid.GetBoundingBox.Transform.Origin.Z
             min = solid.GetBoundingBox.Min.Z + solid.GetBoundingBox.Transform.Origin.Z
-            ' This branch uses the height of the union solid's box. Feet × 0.3048 gives metres,
-            ' not millimetres.
-            result = (max - min) * 0.3048
+            ' This branch uses the height of the union solid's box. Feet × 304.8 gives millimetres.
+            result = (max - min) * 304.8
         Else
             Dim unionsolid As Solid = Nothing '求融合体
             unionsolid = GetUnionSolid(GetSolids(curEle, False, ViewDetailLevel.Fine))
