@@ -187,7 +187,7 @@ Public Class JZMJClass : Inherits BaseGraphy
                             For pt = 1 To qdfenditems.Count Step 2
 
                                 If qdbfstyles.Contains(qdfenditems(pt)) Then
-                                    rulevalueQD = qdbfstyles(qdfenditems(pt))
+                                    rulevalueQD = CType(qdbfstyles(qdfenditems(pt)), CptLib.CalcResult).Copy
                                     qdbfstylesResult.Add(rulevalueQD.Copy, qdfenditems(pt + 1))
 
                                 Else
@@ -219,7 +219,7 @@ Public Class JZMJClass : Inherits BaseGraphy
                                 ' already computed for the quota side is reused here instead of
                                 ' being recomputed.
                                 If qdbfstyles.Contains(qdjishends(pt)) Then
-                                    rulevalue = qdbfstyles(qdjishends(pt))
+                                    rulevalue = CType(qdbfstyles(qdjishends(pt)), CptLib.CalcResult).Copy
                                     bfstylesResult.Add(rulevalue.Copy, qdjishends(pt + 1))
                                 Else
                                     Dim FsValue As Double = qdjishends(pt)
