@@ -43,7 +43,7 @@ Inherits BaseGraphy
         If BaseGraphy.CalcArea(CurGraphy, perimeter, area, length) = True Then
             formula = "(" + CTDbl(perimeter / 1000) + "/1000)*" + CTDbl(area / 1000)
         Else
-            formula = "(" + CTDbl(length / 1000 / 1000)
+            formula = "(" + CTDbl(length / 1000) + "/1000)"
         End If
 
         ' Thickness is read only for floors, ceilings and footprint roofs. For any other element
@@ -104,7 +104,7 @@ Inherits BaseGraphy
                     ' area. Example: 12000 and thickness 100 give 12 × 0.1 = 1.2.
                     Dim length1 As Double = GetKTBWCXLength(curEle)
                     If PubModule.isUserDefineRule = True Then
-                        CalcResult.formula = "(" + CTDbl(length1 / 1000) + "/1000)*" + CTDbl(curHeight / 1000)
+                        CalcResult.formula = "(" + CTDbl(length1 / 1000) + ")*" + CTDbl(curHeight / 1000)
                         CalcResult.result = length1 / 1000 * curHeight / 1000
                     End If
                     GetDedectionsCheckContent(curEle, CheckResultCol, ElevationLib.MemoryProperDataClass.CurType, ClassName, CalcResult)
