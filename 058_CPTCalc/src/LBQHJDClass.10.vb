@@ -71,7 +71,7 @@ Partial Public Class LBQHJDClass
                                 Dim radius As Double = GraphicsMathLib.ComponentMath.GetRadiusByMbr(GriderMidLine.DblMbr)
                                 Dim begAngle As Double = 0
                                 Dim endAngle As Double = 0
-                                GraphicsMathLib.LayerObjectClass.GetBegEndPtAngle(New CadLib.PointDouble(CInt(crossPts(1)), CInt(crossPts(2))), New CadLib.PointDouble(CInt(crossPts(3)), CInt(crossPts(4))), GriderMidLine, begAngle, endAngle)
+                                GraphicsMathLib.LayerObjectClass.GetBegEndPtAngle(New CadLib.PointDouble(CDbl(crossPts(1)), CDbl(crossPts(2))), New CadLib.PointDouble(CDbl(crossPts(3)), CDbl(crossPts(4))), GriderMidLine, begAngle, endAngle)
                                 overLine = GraphicsMathLib.LayerObjectClass.ConstructGraphy1(centerPt, radius, begAngle, endAngle)
                             End If
                             i = 0
@@ -153,7 +153,7 @@ Partial Public Class LBQHJDClass
                     GraphicsMathLib.OverlayClass.GetOverGraphy(GraphicsMathLib.PubModule.CadObj, crossGraphy, wallGraphy, overObjs)
                     If overObjs IsNot Nothing Then
                         ' Without poles, every overlap piece counts. With poles, an overlap
-                        ' piece counts once for each pole that does not fully contain it.
+                        ' piece counts once, and only when no pole fully contains it.
                         If poleObjs Is Nothing Then
                             For Each overObj As CadLib.GraphicsBlock In overObjs
                                 Dim lineObjs() As CadLib.GraphicsBlock = Nothing
@@ -163,16 +163,21 @@ Partial Public Class LBQHJDClass
                                 Next
                             Next
                         Else
-                            For Each poleObj As CadLib.GraphicsBlock In poleObjs
-                                For Each overObj As CadLib.GraphicsBlock In overObjs
-                                    If Not GraphicsMathLib.LayerObjectClass.IsFullContain(poleObj, overObj) Then
-                                        Dim lineObjs() As CadLib.GraphicsBlock = Nothing
-                                        GraphicsMathLib.OverlayClass.GetOverObj1Graphy(GraphicsMathLib.PubModule.CadObj, midLine, crossGraphy, lineObjs)
-                                        For Each lineObj As CadLib.GraphicsBlock In lineObjs
-                                            totalLen = CInt(totalLen + lineObj.CalcLen())
-                                        Next
+                            For Each overObj As CadLib.GraphicsBlock In overObjs
+                                Dim inPole As Boolean = False
+                                For Each poleObj As CadLib.GraphicsBlock In poleObjs
+                                    If GraphicsMathLib.LayerObjectClass.IsFullContain(poleObj, overObj) Then
+                                        inPole = True
+                                        Exit For
                                     End If
                                 Next
+                                If Not inPole Then
+                                    Dim lineObjs() As CadLib.GraphicsBlock = Nothing
+                                    GraphicsMathLib.OverlayClass.GetOverObj1Graphy(GraphicsMathLib.PubModule.CadObj, midLine, crossGraphy, lineObjs)
+                                    For Each lineObj As CadLib.GraphicsBlock In lineObjs
+                                        totalLen = CInt(totalLen + lineObj.CalcLen())
+                                    Next
+                                End If
                             Next
                         End If
                     End If
