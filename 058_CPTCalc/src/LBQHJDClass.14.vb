@@ -187,7 +187,7 @@ Partial Public Class LBQHJDClass
                         ' Pole entries from objPoleParam were never height-checked in this method.
                         ' That is why this vertical-overlap test is repeated before any area is
                         ' added.
-                        If classname = CStr(6798) OrElse classname = CStr(3206) OrElse classname = CStr(6780) OrElse classname = CStr(6788) Then
+                        If classname = CStr(6798) OrElse classname = CStr(3206) OrElse classname = CStr(6780) OrElse classname = CStr(6788) OrElse classname = CStr(6806) Then
                             If Not IsCross(upHeight, lowerHeight, objKQPole.upHeight, objKQPole.downHeight, 0) Then
                                 Continue For
                             End If
