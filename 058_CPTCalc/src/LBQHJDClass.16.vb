@@ -152,6 +152,7 @@ ByRef col3DCheckId As Collection)
                         Dim bigElem As Element = Nothing
                         Dim IsEqual As Boolean = False
                         Dim haspass As Boolean = False
+                        Dim paramAreaCover As CadLib.GraphicsBlock = girderAreaCover
                         ' This branches on the first value GetGriderHeight gives for both
                         ' beams. Within 1 unit counts toward relater. If the current beam is
                         ' higher, the item is skipped. If it is lower, the length counts
@@ -322,7 +323,7 @@ ByRef col3DCheckId As Collection)
 
                             ' Only this branch replaces the crossing beam's outline with its
                             ' extended outline before AddGirderParam.
-                            girderAreaCover = ConstructExtensionGirderAreaObj(elem, comGraphy, Me.colGirder, Poleobjs)
+                            paramAreaCover = ConstructExtensionGirderAreaObj(elem, comGraphy, Me.colGirder, Poleobjs)
                         End If
 
                         ' When the length is not counted (tops not level, or a column
@@ -393,7 +394,7 @@ ByRef col3DCheckId As Collection)
 
                         ' This runs once per overlap item that was not skipped, so a crossing
                         ' beam with several overlap lines is passed once per line.
-                        AddGirderParam(elem, girderAreaCover, CInt(subjectHeight), CInt(curbottom), girderParam, objParam, Poleobjs)
+                        AddGirderParam(elem, paramAreaCover, CInt(subjectHeight), CInt(curbottom), girderParam, objParam, Poleobjs)
                     Next
                 End If
             End If
@@ -440,6 +441,7 @@ ByRef col3DCheckId As Collection)
             ' Only beams overlapping the crossing beam's outline are considered.
             If IsOverGraphy(curGirderAreaGraphy, girderGraphy2) = False Then Continue For
             Dim girderCompGraphy As CadLib.GraphicsBlock = GetComponentLineGraphy(m_doc, m_app, curG)
+            If girderCompGraphy Is Nothing Then Continue For
             Dim sP As New CadLib.PointDouble
             Dim eP As New CadLib.PointDouble
             girderCompGraphy.GetBegEndPoint(sP, eP)
