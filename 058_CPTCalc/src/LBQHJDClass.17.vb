@@ -188,7 +188,7 @@ Partial Public Class LBQHJDClass
                         End If
                         If layerName = DB_LAYER_NAME_GB_000001 Then
                             Dim gbPly As Double = 0
-                            If (layerName = DB_LAYER_NAME_GB_000001) > 1000 Then
+                            If Math.Abs(obj.upHeight - obj.downHeight) > 1000 Then
                                 gbPly = GetBoardPlyByType(m_doc, m_doc.GetElement(New ElementId(obj.id)))
                                 If minusHeight > gbPly Then
                                     minusHeight = gbPly
