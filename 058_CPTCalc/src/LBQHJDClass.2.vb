@@ -164,7 +164,7 @@ Partial Public Class LBQHJDClass
                 Dim area As TWallAreaParam = Nothing
                 ' wallObjs1, wallObjs2 and walls are read at the same index as wallObjs, so each
                 ' must be at least as long.
-                GetWallParam(arrkQPole, arrGirder, arrFloor, arrkWallPole, wallObjs(i), wallObjs1(i), wallObjs2(i), walls(i), area, allDedection)
+                GetWallParam(arrkQGPole, arrGirder, arrFloor, arrkWallPole, wallObjs(i), wallObjs1(i), wallObjs2(i), walls(i), area, allDedection)
                 arrTWallHJD.Add(area)
             Next
         End If
