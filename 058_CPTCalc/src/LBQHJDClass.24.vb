@@ -495,7 +495,7 @@ Partial Public Class LBQHJDClass
         If wallArea - girderSubAreaSum > 0 Then
             girderAverPly = sumPly / (wallArea - girderSubAreaSum)
             If girderAverPly < 0 Then girderAverPly = 0
-            boardAverPly = girderSumPly / (wallArea - girderSubAreaSum)
+            boardAverPly = boardSumPly / (wallArea - girderSubAreaSum)
         End If
 
         ' The text shows both values divided by 1000. The beam part is the total minus the slab
