@@ -329,9 +329,9 @@ Partial Public Class LBQHJDClass
                                     ' multiplier reuses the first result. The key in item i+1
                                     ' must still be unique within each list, or Add throws.
                                     If addqdresultlist.Contains(zjList(i)) Then
-                                        ' On a cache hit, the cached entry becomes the working
-                                        ' result and a copy of it is stored under the new key.
-                                        zjresult = addqdresultlist(zjList(i))
+                                        ' On a cache hit, a copy of the cached entry becomes the
+                                        ' working result and a copy of it is stored under the new key.
+                                        zjresult = addqdresultlist(zjList(i)).Copy
                                         zjjgResultlist.Add(zjresult.Copy, zjList(i + 1))
                                     Else
                                         ' Example: a base area of 12.5 with multiplier 1.2
@@ -349,7 +349,7 @@ Partial Public Class LBQHJDClass
                             If qdList.Count > 0 Then
                                 For i = 1 To qdList.Count Step 2
                                     If addqdresultlist.Contains(qdList(i)) Then
-                                        zjresult = addqdresultlist(qdList(i))
+                                        zjresult = addqdresultlist(qdList(i)).Copy
                                         qdjgResultlist.Add(zjresult.Copy, qdList(i + 1))
                                     Else
                                         Dim addvalue As Double = qdList(i)
@@ -382,7 +382,7 @@ Partial Public Class LBQHJDClass
                                 CalcHjlGirderArea(hjdgriderrevitObj, hjdgriderObj, hjdGirderFace, zjdeList, qdresult, alresultvalue, alresult, cur)
                                 For i = 1 To zjList.Count Step 2
                                     If addqdresultlist.Contains(zjList(i)) Then
-                                        qdresult = addqdresultlist(zjList(i))
+                                        qdresult = addqdresultlist(zjList(i)).Copy
                                         zjjgResultlist.Add(qdresult.Copy, zjList(i + 1))
                                     Else
                                         Dim addvalue As Double = zjList(i)
@@ -402,7 +402,7 @@ Partial Public Class LBQHJDClass
 
                                 For i = 1 To qdList.Count Step 2
                                     If addqdedresultlist.Contains(qdList(i)) Then
-                                        zjresult = addqdedresultlist(qdList(i))
+                                        zjresult = addqdedresultlist(qdList(i)).Copy
                                         qdjgResultlist.Add(zjresult.Copy, qdList(i + 1))
                                     Else
                                         Dim addvalue As Double = qdList(i)
@@ -445,7 +445,7 @@ Partial Public Class LBQHJDClass
                             If zjList.Count > 0 Then
                                 For i = 1 To zjList.Count Step 2
                                     If addqdresultlist.Contains(zjList(i)) Then
-                                        zjresult = addqdresultlist(zjList(i))
+                                        zjresult = addqdresultlist(zjList(i)).Copy
                                         zjjgResultlist.Add(zjresult.Copy, zjList(i + 1))
                                     Else
 
@@ -460,7 +460,7 @@ Partial Public Class LBQHJDClass
                             If qdList.Count > 0 Then
                                 For i = 1 To qdList.Count Step 2
                                     If addqdresultlist.Contains(qdList(i)) Then
-                                        zjresult = addqdresultlist(qdList(i))
+                                        zjresult = addqdresultlist(qdList(i)).Copy
                                         qdjgResultlist.Add(zjresult.Copy, qdList(i + 1))
                                     Else
 
@@ -482,7 +482,7 @@ Partial Public Class LBQHJDClass
                                 CalcHjdBoardArea(hjdBoardrevitObj, hjdBoardObj, hjdBoardFace, scale, zjdeList, qdresult, alresultvalue, alresult, cur, minheight)
                                 For i = 1 To zjList.Count Step 2
                                     If addqdresultlist.Contains(zjList(i)) Then
-                                        qdresult = addqdresultlist(zjList(i))
+                                        qdresult = addqdresultlist(zjList(i)).Copy
                                         zjjgResultlist.Add(qdresult.Copy, zjList(i + 1))
                                     Else
 
@@ -498,10 +498,10 @@ Partial Public Class LBQHJDClass
                             If qdList.Count > 0 Then
                                 Dim alresult As String = ""
                                 Dim alresultvalue As Double = 0
-                                CalcHjdBoardArea(hjdBoardrevitObj, hjdBoardObj, hjdBoardFace, scale, qdedeList, zjresult, alresultvalue, alresult, cur, minheight)
+                                CalcHjdBoardArea(hjdBoardrevitObj, hjdBoardObj, hjdBoardFace, scale, qdedeList, zjresult, alresultvalue, alresult, cur, qdminheight)
                                 For i = 1 To qdList.Count Step 2
                                     If addqdedresultlist.Contains(qdList(i)) Then
-                                        zjresult = addqdedresultlist(qdList(i))
+                                        zjresult = addqdedresultlist(qdList(i)).Copy
                                         qdjgResultlist.Add(zjresult.Copy, qdList(i + 1))
                                     Else
 
@@ -542,7 +542,7 @@ Partial Public Class LBQHJDClass
                             If zjList.Count > 0 Then
                                 For i = 1 To zjList.Count Step 2
                                     If addqdresultlist.Contains(zjList(i)) Then
-                                        zjresult = addqdresultlist(zjList(i))
+                                        zjresult = addqdresultlist(zjList(i)).Copy
                                         zjjgResultlist.Add(zjresult.Copy, zjList(i + 1))
                                     Else
                                         Dim addvalue As Double = zjList(i)
@@ -556,7 +556,7 @@ Partial Public Class LBQHJDClass
                             If qdList.Count > 0 Then
                                 For i = 1 To qdList.Count Step 2
                                     If addqdresultlist.Contains(qdList(i)) Then
-                                        zjresult = addqdresultlist(qdList(i))
+                                        zjresult = addqdresultlist(qdList(i)).Copy
                                         qdjgResultlist.Add(zjresult.Copy, qdList(i + 1))
                                     Else
                                         Dim addvalue As Double = qdList(i)
@@ -578,7 +578,7 @@ Partial Public Class LBQHJDClass
                                 CalcHjdTWallArae(hjdWallrevitObj, hjdWallObj, hjdExWallObj, hjdBaseWallObj, hjdWallFace, zjdeList, qdresult, alresultvalue, alresult, cur)
                                 For i = 1 To zjList.Count Step 2
                                     If addqdresultlist.Contains(zjList(i)) Then
-                                        qdresult = addqdresultlist(zjList(i))
+                                        qdresult = addqdresultlist(zjList(i)).Copy
                                         zjjgResultlist.Add(qdresult.Copy, zjList(i + 1))
                                     Else
                                         Dim addvalue As Double = zjList(i)
@@ -597,7 +597,7 @@ Partial Public Class LBQHJDClass
                                 CalcHjdTWallArae(hjdWallrevitObj, hjdWallObj, hjdExWallObj, hjdBaseWallObj, hjdWallFace, qddeList, zjresult, alresultvalue, alresult, cur)
                                 For i = 1 To qdList.Count Step 2
                                     If addqdedresultlist.Contains(qdList(i)) Then
-                                        zjresult = addqdedresultlist(qdList(i))
+                                        zjresult = addqdedresultlist(qdList(i)).Copy
                                         qdjgResultlist.Add(zjresult.Copy, qdList(i + 1))
                                     Else
                                         Dim addvalue As Double = qdList(i)
