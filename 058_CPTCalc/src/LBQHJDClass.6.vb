@@ -149,6 +149,7 @@ Partial Public Class LBQHJDClass
                         ElseIf curJudgement.IsMainGirder(RelateComName) Then
                             Dim GirderArea As Double = CurOverClass.obj.CalcArea() * plyWall
                             GirderVol += GirderArea
+                            girderVolm += GirderArea
                             If Not col3DCheckId.Contains(CurOverClass.id.ToString) Then
                                 col3DCheckId.Add(CurOverClass.id, CurOverClass.id.ToString)
                             End If
