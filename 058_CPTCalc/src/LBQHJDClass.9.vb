@@ -286,8 +286,8 @@ Partial Public Class LBQHJDClass
                 ' runs in both directions.
                 If LayerObjectClass.HaveGirderUnderWall(GriderMidLine, girderHei, oneCrossGridercrossobj) Then Continue For
                 If LayerObjectClass.HaveGirderUnderWall(oneCrossGridercrossobj, girderHei, GriderMidLine) Then Continue For
-                Dim crossgraphObjbottomHei As Integer
-                MemoryProperDataClass.GetGriderHeight(m_doc, onegirder, crossgraphObjbottomHei, girderHei, m_app)
+                Dim crossgraphObjbottomHei As Integer, crossgraphObjHei As Integer
+                MemoryProperDataClass.GetGriderHeight(m_doc, onegirder, crossgraphObjbottomHei, crossgraphObjHei, m_app)
 
                 ' This area outline is used both to clip the midline and as the object stored in
                 ' girderParam.
@@ -308,8 +308,8 @@ Partial Public Class LBQHJDClass
                     ElseIf TypeOf GriderMidLine Is ArcBlock Then
                         Dim objOrigin As PointDouble = ComponentMath.GetOriginPtByMbr(GriderMidLine.DblMbr)
                         Dim rad As Double = ComponentMath.GetRadiusByMbr(GriderMidLine.DblMbr)
-                        Dim startAngle As Double = ComponentMath.GetLineAngle(New PointDouble(CInt(OverlayGraphyLine(1)), CInt(OverlayGraphyLine(2))), objOrigin)
-                        Dim endAngle As Double = ComponentMath.GetLineAngle(New PointDouble(CInt(OverlayGraphyLine(3)), CInt(OverlayGraphyLine(4))), objOrigin)
+                        Dim startAngle As Double = ComponentMath.GetLineAngle(New PointDouble(CDbl(OverlayGraphyLine(1)), CDbl(OverlayGraphyLine(2))), objOrigin)
+                        Dim endAngle As Double = ComponentMath.GetLineAngle(New PointDouble(CDbl(OverlayGraphyLine(3)), CDbl(OverlayGraphyLine(4))), objOrigin)
                         ' The angles are ordered so the arc is built from the smaller angle to the
                         ' larger.
                         If startAngle > endAngle Then
