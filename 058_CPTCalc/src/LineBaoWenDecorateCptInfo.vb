@@ -110,7 +110,7 @@ Public MustInherit Class LineBaoWenDecorateCptInfo
         ' Runs after Curve is set, because GetWallFaces branches on Curve.IsLine.
         Me.GetWallFaces(Me.SideFaces)
         ' SideFace is the first face found, so it depends on the solid's face order.
-        Me.SideFace = Me.SideFaces(0)
+        If Me.SideFaces.Count > 0 Then Me.SideFace = Me.SideFaces(0)
     End Sub
 
     ''' <summary>
