@@ -40,7 +40,7 @@ Public Class LineCptInfo
             Dim eleviation As Double = GetBPValueDbl(elem, StringTable.ElevationP) ''获取底坑的相对高程的值，这个参数来自要素类
 
             ' The fallback only runs when an exception is thrown. A missing or empty base line
-            ' leaves Curve as Nothing.
+            ' throws, so the fallback is used.
             If line IsNot Nothing AndAlso line.Data.Count > 0 Then
                 baseCurve = line.Data(0).GetCurve() '获取基线的曲线对象
                 ' The elevation value is used here as a sideways distance. Its sign picks the
@@ -72,6 +72,8 @@ Public Class LineCptInfo
                 '线对象
                 Me.Curve = New CptCurve(baseCurve) '将曲线的对象赋到这边线状构件上
 
+            Else
+                Throw New InvalidOperationException("Base line is empty.")
             End If
         Catch ex As Exception
             '如果没有基线，取实体轮廓线中边最长的一条
