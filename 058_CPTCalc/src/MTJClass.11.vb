@@ -57,6 +57,7 @@ Partial Public Class MTJClass
         ElevationLib.MemoryProperDataClass.GetBoardAbsoluteUDHeight(PubModule.m_doc, curEle, upHeight, downHeight)
         If colBoardEdge IsNot Nothing AndAlso colBoardEdge.Count > 0 Then
             area = 0
+            Dim formulaLen As Integer = Len(formula)
             Dim vecEdge As Collection
             Dim objOver As OverObjClass
             For Each vecEdge In colBoardEdge
@@ -348,15 +349,15 @@ Partial Public Class MTJClass
             Next
             ' Removes the "+" left by the last term before the whole sum is wrapped in
             ' parentheses.
-            If formula IsNot Nothing AndAlso formula.Length > 0 Then
+            If Len(formula) > formulaLen Then
                 formula = formula.Substring(0, formula.Length - 1)
             End If
-            ' In VB a Nothing string compares equal to String.Empty, so a Nothing formula comes
-            ' out as String.Empty rather than "()".
-            If formula <> String.Empty Then
+            ' A formula with no new term is kept as passed in, and a Nothing formula comes out as
+            ' String.Empty rather than "()".
+            If Len(formula) > formulaLen Then
                 formula = "(" + formula + ")"
             Else
-                formula = String.Empty
+                formula = If(formula, String.Empty)
             End If
         End If
         Return area
@@ -394,6 +395,7 @@ Partial Public Class MTJClass
 
         Dim solidArr() As Solid
         solidArr = Nothing
+        Dim formulaLen As Integer = Len(formula)
         Dim solid As Solid
         ' The slab's Fine-detail solids are united once here and reused for every edge solid.
         Dim elemSolidAll As Solid = Intersect.GetUnionSolid(CalcGeometry3D.GetSolids(elem, False, ViewDetailLevel.Fine))
@@ -452,7 +454,7 @@ Partial Public Class MTJClass
         slabSolid = Intersect.GetUnionSolid(solidArr)
         ' Only the trailing "+" is removed. This formula is not wrapped in parentheses, unlike the
         ' one built in GetBoardHoleArea.
-        If formula IsNot Nothing AndAlso formula.Length > 0 Then
+        If Len(formula) > formulaLen Then
             formula = formula.Substring(0, formula.Length - 1)
         End If
     End Sub
