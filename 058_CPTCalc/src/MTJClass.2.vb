@@ -501,7 +501,7 @@ Partial Public Class MTJClass
                     End If
                     If PubModule.IsUserDefineRule Then
                         tmpCalRes.formula = strMTJDl
-                        tmpCalRes.result = (dlArea * dlBarEleHeight) / 1000 / 1000 '结果
+                        tmpCalRes.result = dlArea / 1000 / 1000 '结果
                     End If
                     GetDedectionsCheckContent(facesMTJModule, d_col, ElevationLib.MemoryProperDataClass.CurType, aItem, tmpCalRes)
                     colResultN.Add(tmpCalRes, aItem)
