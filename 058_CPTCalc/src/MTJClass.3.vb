@@ -69,12 +69,12 @@ Partial Public Class MTJClass
                 If formula <> "" Then
                     formula += "、"
                 End If
-                formula += CTDbl(vol)
+                formula += CTDbl(MTJVolBeforeDic / 1000 / 1000 / 1000 - mtjiVol - txjcVol - dljcVol - jclVol - zdVol - jsjVol)
             End If
 
         Next
 
-        formula = "(" & formula & ")m³"
+        If formula <> "" Then formula = "(" & formula & ")m³"
     End Sub
 
 
