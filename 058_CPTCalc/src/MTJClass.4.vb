@@ -128,12 +128,12 @@ Partial Public Class MTJClass
                 If dbMtjDownHeight < colOrder(k + 2) Then
                     mi.upheight = colOrder(k + 2)
                     mi.downheight = dbMtjDownHeight
-                    mi.height = Math.Sqrt(colOrder(k + 2) - dbMtjDownHeight)
+                    mi.height = colOrder(k + 2) - dbMtjDownHeight
                 Else
                     If dbMtjUpHeight > colOrder(k + 1) Then
-                        mi.upheight = colOrder(k + 1)
-                        mi.downheight = dbMtjUpHeight
-                        mi.height = Math.Sqrt(colOrder(k + 1) - dbMtjUpHeight)
+                        mi.upheight = dbMtjUpHeight
+                        mi.downheight = colOrder(k + 1)
+                        mi.height = dbMtjUpHeight - colOrder(k + 1)
                     End If
                 End If
 
