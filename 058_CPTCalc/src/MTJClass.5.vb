@@ -23,6 +23,8 @@ Partial Public Class MTJClass
         If colInterSlabEdge Is Nothing OrElse colInterSlabEdge.Count = 0 Then Return
 
         Dim solidSlabs() As Solid = Nothing
+        Dim edgeVolSum As Double = 0
+        Dim edgeFormula As String = ""
 
         ' Elements that yield no solid are skipped. They add nothing to vol, to formula or to the
         ' union.
@@ -43,7 +45,8 @@ Partial Public Class MTJClass
                 ' example, 10 ft³ becomes about 0.283 m³.
                 Dim slabEdgeVol As Double = slabEdgeSolid.Volume * 0.3048 * 0.3048 * 0.3048
                 vol += slabEdgeVol
-                formula &= CTDbl(slabEdgeVol) & "+"
+                edgeVolSum += slabEdgeVol
+                edgeFormula &= CTDbl(slabEdgeVol) & "+"
             End If
         Next
 
@@ -57,7 +60,7 @@ Partial Public Class MTJClass
                 ' The sum of the separate volumes minus the volume of their union is the overlap
                 ' that was counted more than once. For example, edges of 1.0 and 1.5 m³ whose
                 ' union is 2.3 m³ give an overlap of 0.2.
-                interVol = vol - solidInters.Volume * 0.3048 * 0.3048 * 0.3048
+                interVol = edgeVolSum - solidInters.Volume * 0.3048 * 0.3048 * 0.3048
 
                 If colInterJSJ IsNot Nothing AndAlso colInterJSJ.Count > 0 Then
 
@@ -73,9 +76,9 @@ Partial Public Class MTJClass
             End If
         End If
 
-        ' An empty formula means no edge solid was extracted, so vol and formula are left as they
-        ' came in.
-        If formula IsNot Nothing AndAlso formula.Length > 0 Then
+        ' An empty edge formula means no edge solid was extracted, so vol and formula are left as
+        ' they came in.
+        If edgeFormula.Length > 0 Then
             ' Negative deductions are set to zero so that subtracting them can never raise vol.
             If jsjVol <= 0 Then
 
@@ -91,7 +94,7 @@ Partial Public Class MTJClass
 
             ' Drops the trailing "+" and builds a string like "SpecialVol={1.0+1.5}-0.2-0.1;",
             ' with each number formatted by CTDbl.
-            formula = "SpecialVol={" & formula.Substring(0, formula.Length - 1) & "}-" & CTDbl(interVol) & "-" & CTDbl(jsjVol) & ";"
+            formula &= "SpecialVol={" & edgeFormula.Substring(0, edgeFormula.Length - 1) & "}-" & CTDbl(interVol) & "-" & CTDbl(jsjVol) & ";"
         End If
 
 
