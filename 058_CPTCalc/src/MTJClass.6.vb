@@ -364,7 +364,7 @@ NextFace:
                         ' on the first non-planar face, and reused for every later one.
                         If isFirst Then
                             interHJDSolid = GetInterSolidHJD(mtjInterElem.ColInterDBHJD, mtjDcSolid, errorValue, False)
-                            interMTJSolid = GetInterSolid(mtjInterElem.ColInterMtj, mtjDcSolid, errorValue, False)
+                            interMTJSolid = GetInterSolid(colInterMtjThickSolid, mtjDcSolid, errorValue, False)
                             interDLCTSolid = GetInterSolid(mtjInterElem.ColInterDLJC, mtjDcSolid, errorValue, False)
                             interZDSolid = GetInterSolid(mtjInterElem.ColInterZD, mtjDcSolid, errorValue, False)
                             interJSJSolid = GetInterSolid(mtjInterElem.ColInterJSJ, mtjDcSolid, errorValue, False)
