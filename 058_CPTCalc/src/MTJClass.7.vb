@@ -284,11 +284,11 @@ Partial Public Class MTJClass
                         Dim elemId As String = RevitDBOClass.GetProperValue(elem, doc, "标记")
                         If elemId IsNot Nothing Then
                             If Not elemId.Length = 0 Then
-                                ' CInt throws if the mark is not a whole number. An edge marked
+                                ' A mark that is not numeric counts as another element's id. An edge marked
                                 ' with another element's id goes to colSlabEdge1 and is not
                                 ' classified further; one marked with this joint's id goes to
                                 ' colSlabEdge2 and falls through to the class switch.
-                                If CInt(elemId) <> mtj.Id.IntegerValue Then
+                                If Not IsNumeric(elemId) OrElse CInt(elemId) <> mtj.Id.IntegerValue Then
                                     colSlabEdge1.Add(elem)
                                     Continue For
                                 Else
