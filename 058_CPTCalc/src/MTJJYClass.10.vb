@@ -250,7 +250,7 @@ Partial Public Class MTJJYClass
         GetInterAndDiffSolid(moduleCutSolid, colCrossGirder, colInterGl, colOtherGl, tempCheckColl, False)
         Dim colInterLGirder As New List(Of CptLib.SolidInfo)
         Dim colOtherLGirder As New List(Of CptLib.SolidInfo)
-        GetInterAndDiffSolid(moduleCutSolid, colCrossGirder, colInterLGirder, colOtherLGirder, tempCheckColl, False)
+        GetInterAndDiffSolid(moduleCutSolid, colCrossLL, colInterLGirder, colOtherLGirder, tempCheckColl, False)
         '相交梁
         Dim colInterZd As New List(Of CptLib.SolidInfo)
         Dim colOtherZd As New List(Of CptLib.SolidInfo)
