@@ -116,7 +116,7 @@ Partial Public Class MTJJYClass
                                 Next
                                 ' When edges 0 and 2 share a direction, they are the compared pair
                                 ' and edge 1, ps(1) to ps(2), joins them. If neither pair matches,
-                                ' nothing at all is added for this opening.
+                                ' the full outline length is used for this opening.
                                 If IsSameAngle(angle1(0), angle1(2)) Then
                                     Dim len1 As Double, len2 As Double, len4 As Double, len5 As Double
                                     len1 = CalcDistance(CType(obj, PolyLineBlock).ps(0), CType(obj, PolyLineBlock).ps(1))
@@ -129,7 +129,7 @@ Partial Public Class MTJJYClass
                                             ' In this branch perimeter still receives the full
                                             ' outline length, while the formula gets the len1/len4
                                             ' terms instead of the outline length.
-                                            formula = formula & ChangeAutoAccount4("*") & CTDbl(len1 / 1000) & ChangeAutoAccount4("+") & CTDbl(len4 / 1000) & ChangeAutoAccount4("/2") & ChangeAutoAccount4("*") & CTDbl(Ply / 1000) & ChangeAutoAccount4("+")
+                                            formula = formula & ChangeAutoAccount4("(") & CTDbl(len1 / 1000) & ChangeAutoAccount4("+") & CTDbl(len4 / 1000) & ChangeAutoAccount4(")*2") & ChangeAutoAccount4("*") & CTDbl(Ply / 1000) & ChangeAutoAccount4("+")
                                             Dim extLen As Double = CTDbl(obj.CalcLen())
                                             perimeter = perimeter + extLen
                                         Else
@@ -151,7 +151,7 @@ Partial Public Class MTJJYClass
                                     '长边1与长边2长度相等
                                     If Abs(len1 - len2) < 100 * 0.001 Then
                                         If Abs(len4 - len5) < 100 * 0.001 Then
-                                            formula = formula & ChangeAutoAccount4("*") & CTDbl(len1 / 1000) & ChangeAutoAccount4("+") & CTDbl(len4 / 1000) & ChangeAutoAccount4("/2") & ChangeAutoAccount4("*") & CTDbl(Ply / 1000) & ChangeAutoAccount4("+")
+                                            formula = formula & ChangeAutoAccount4("(") & CTDbl(len1 / 1000) & ChangeAutoAccount4("+") & CTDbl(len4 / 1000) & ChangeAutoAccount4(")*2") & ChangeAutoAccount4("*") & CTDbl(Ply / 1000) & ChangeAutoAccount4("+")
                                             Dim extLen As Double = CTDbl(obj.CalcLen())
                                             perimeter = perimeter + extLen
                                         Else
@@ -164,6 +164,10 @@ Partial Public Class MTJJYClass
                                         perimeter = perimeter + extLen
                                         formula = formula & CTDbl(extLen / 1000) & ChangeAutoAccount4("*") & CTDbl(Ply / 1000) & ChangeAutoAccount4("+")
                                     End If
+                                Else
+                                    Dim extLen As Double = CTDbl(obj.CalcLen())
+                                    perimeter = perimeter + extLen
+                                    formula = formula & CTDbl(extLen / 1000) & ChangeAutoAccount4("*") & CTDbl(Ply / 1000) & ChangeAutoAccount4("+")
                                 End If
                             Else
                                 Dim extLen As Double = CTDbl(obj.CalcLen())
@@ -290,7 +294,7 @@ Partial Public Class MTJJYClass
                                         '长边1与长边2长度相等
                                         If Abs(len1 - len2) < 100 * 0.001 Then
                                             If Abs(len4 - len5) < 100 * 0.001 Then
-                                                formula = formula & ChangeAutoAccount4("*") & CTDbl(len1 / 1000) & ChangeAutoAccount4("+") & CTDbl(len4 / 1000) & ChangeAutoAccount4("/2") & ChangeAutoAccount4("*") & CTDbl(Ply / 1000) & ChangeAutoAccount4("+")
+                                                formula = formula & ChangeAutoAccount4("(") & CTDbl(len1 / 1000) & ChangeAutoAccount4("+") & CTDbl(len4 / 1000) & ChangeAutoAccount4(")*2") & ChangeAutoAccount4("*") & CTDbl(Ply / 1000) & ChangeAutoAccount4("+")
                                                 Dim extLen As Double = CTDbl(obj.CalcLen())
                                                 perimeter = perimeter + extLen
                                             Else
@@ -315,7 +319,7 @@ Partial Public Class MTJJYClass
                                         '长边1与长边2长度相等
                                         If Abs(len1 - len2) < 100 * 0.001 Then
                                             If Abs(len4 - len5) < 100 * 0.001 Then
-                                                formula = formula & ChangeAutoAccount4("*") & CTDbl(len1 / 1000) & ChangeAutoAccount4("+") & CTDbl(len4 / 1000) & ChangeAutoAccount4("/2") & ChangeAutoAccount4("*") & CTDbl(Ply / 1000) & ChangeAutoAccount4("+")
+                                                formula = formula & ChangeAutoAccount4("(") & CTDbl(len1 / 1000) & ChangeAutoAccount4("+") & CTDbl(len4 / 1000) & ChangeAutoAccount4(")*2") & ChangeAutoAccount4("*") & CTDbl(Ply / 1000) & ChangeAutoAccount4("+")
                                                 Dim extLen As Double = CTDbl(obj.CalcLen())
                                                 perimeter = perimeter + extLen
                                             Else
