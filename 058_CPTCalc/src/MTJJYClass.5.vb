@@ -413,7 +413,7 @@ Partial Public Class MTJJYClass
                                         kpoleVol += tmpOverObjClass.obj.CalcArea * eleHeight
                                     ElseIf classname = m_GJCOMPNAME_QPole Then
                                         qpoleVol += tmpOverObjClass.obj.CalcArea * eleHeight
-                                    ElseIf classname = m_GJCOMPNAME_LG Or classname = m_GJCOMPNAME_XG_RZT Or classname = m_GJCOMPNAME_XG_FBL Or classname = m_GJCOMPNAME_XG_CJT Then
+                                    ElseIf classname = m_GJCOMPNAME_XG_RZT Or classname = m_GJCOMPNAME_XG_FBL Or classname = m_GJCOMPNAME_XG_CJT Then
                                         GirderVol += tmpOverObjClass.obj.CalcArea * eleHeight
                                     ElseIf classname = m_GJCOMPNAME_LG Then
                                         LGirderVol += tmpOverObjClass.obj.CalcArea * eleHeight
