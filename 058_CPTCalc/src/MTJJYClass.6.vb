@@ -423,14 +423,14 @@ Label1:
     ''' <param name="pt"></param>
     ''' <remarks></remarks>
     Public Shared Sub sort(ByRef ps() As Double, ByRef pt As CadLib.PointDouble())
-        Dim temp As Integer = ps(0)
+        Dim temp As Double = ps(0)
         Dim pt1 As PointDouble = pt(0)
         ' Exchange sort in ascending order. Both arrays must have the same length, since every
         ' swap is applied to both.
         For ii As Integer = 0 To ps.Length - 2
             For jj As Integer = ii + 1 To ps.Length - 1
                 If ps(ii) > ps(jj) Then
-                    temp = CInt(ps(jj))
+                    temp = ps(jj)
                     pt1 = DirectCast(pt(jj), PointDouble)
                     ps(jj) = ps(ii)
                     pt(jj) = pt(ii)
