@@ -81,7 +81,7 @@ Partial Public Class MTJJYClass
 
                     Dim girderLineDiameter As Integer = 0
                     Dim girderLineMaxGirder As Integer = 0
-                    GetGriderHeight(m_doc, girder, girderLineMaxGirder, 0, m_app)
+                    GetGriderHeight(m_doc, girder, 0, girderLineMaxGirder, m_app)
                     ' The half-width is rounded to even. For example, 300 gives 150, and 301 also
                     ' gives 150.
                     girderLineDiameter = Round(girderLineMaxGirder / 2)
@@ -158,8 +158,8 @@ Partial Public Class MTJJYClass
 
                     Dim girderLineDiameter As Integer = 0
                     Dim girderLineMaxGirder As Integer = 0
-                    ' Unlike the girder block, which reads the third argument, the half-width here
-                    ' comes from the fourth argument of GetGriderHeight.
+                    ' As in the girder block, the half-width here comes from the fourth argument
+                    ' of GetGriderHeight.
                     GetGriderHeight(m_doc, girder, 0, girderLineMaxGirder, m_app)
                     girderLineDiameter = Round(girderLineMaxGirder / 2)
                     Dim tareaObj As GraphicsBlock = GetAreaObj(g, girderLineDiameter)
