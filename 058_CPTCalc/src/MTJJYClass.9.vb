@@ -32,7 +32,7 @@ Partial Public Class MTJJYClass
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
     Public Sub CalcGirderAndTWallArea(ByVal colCrossGirder As Collection, ByVal colCrossLGirder As Collection, ByVal colCrossTWall As Collection,
                                       ByVal colJSJParam As Collection, ByVal isDedGirder As Boolean, ByVal objPoleParam As Collection,
-                                      ByVal xs As Double, ByVal colEndCrossGirder As Collection, ByRef GirderArea As Double, ByVal LGirderArea As Double,
+                                      ByVal xs As Double, ByVal colEndCrossGirder As Collection, ByRef GirderArea As Double, ByRef LGirderArea As Double,
                                       ByRef TWallArea As Double, ByRef JSJArea As Double, ByRef GirderAndTWallObjParam As Collection, ByRef col3DCheckId As Collection)
         ' The totals are zeroed before any exit, so an early return reports zero rather than
         ' whatever the caller passed in.
@@ -90,7 +90,7 @@ Partial Public Class MTJJYClass
                     ' The wall top is raised by 5 before the overlap test, and the raised value is
                     ' what the records store.
                     ubeamp = ubeamp + 5
-                    If Me.IsCross(uHeight, dHeight, ubeamp + 5, dbeamp, 0) Then
+                    If Me.IsCross(uHeight, dHeight, ubeamp, dbeamp, 0) Then
                         Dim ObjWall As GraphicsBlock = Me.GetWallGraphy(ess)
                         Dim lineobj As GraphicsBlock = GetWallMidlineObj(ess)
                         Dim PerPly As Double = ElevationLib.MemoryProperDataClass.GetWallPlyByType(PubModule.m_doc, ess)
