@@ -333,6 +333,7 @@ Public Class OtherBase
         Dim co As Integer = 0, isTrue As Boolean = True, retFace As Autodesk.Revit.DB.Face = Nothing
         For Each f As Autodesk.Revit.DB.Face In fcArr
             co = 0
+            isTrue = True
             If Not TypeOf (f) Is Autodesk.Revit.DB.PlanarFace Then
                 Continue For
             Else
@@ -555,7 +556,7 @@ Public Class OtherBase
                     '其它面
                     If v1.AngleTo(Autodesk.Revit.DB.XYZ.BasisZ) > Math.PI / 3 Then '60度
                         sideFace.Add(f)
-                        sideArea = f.Area * 304.8 * 304.8
+                        sideArea += f.Area * 304.8 * 304.8
                         colTempliteFace.Add(f)
                         templeteArea += f.Area * 304.8 * 304.8
                     End If
@@ -700,7 +701,7 @@ Public Class OtherBase
             ' tested below, so the direction's sign does not matter.
             tmp.orgin = (wallSPT + wallEPT) / 2
             tmp.direction = wallSPT - wallEPT
-            If TypeOf wallCrv Is Autodesk.Revit.DB.Line Then tmp.isArc = True Else tmp.isArc = False
+            If TypeOf wallCrv Is Autodesk.Revit.DB.Line Then tmp.isArc = False Else tmp.isArc = True
             colWallInfo.Add(tmp)
         Next
         Dim maxTopGoffset As Double = Integer.MinValue, leastBottomGoffset As Double = Integer.MaxValue
@@ -811,7 +812,7 @@ Public Class OtherBase
                     Dim wallEPT As Autodesk.Revit.DB.XYZ = wallCrv.GetEndPoint(1)
                     tmp.orgin = (wallSPT + wallEPT) / 2
                     tmp.direction = wallSPT - wallEPT
-                    If TypeOf wallCrv Is Autodesk.Revit.DB.Line Then tmp.isArc = True Else tmp.isArc = False
+                    If TypeOf wallCrv Is Autodesk.Revit.DB.Line Then tmp.isArc = False Else tmp.isArc = True
                     colWallInfo.Add(tmp)
                 End If
             Next
