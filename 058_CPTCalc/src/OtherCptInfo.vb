@@ -22,13 +22,15 @@ Public MustInherit Class OtherCptInfo
             _solid = New CptSolid(s)
             Box = s.Box
             _solids.Add(_solid)
+        Else
+            Return
         End If
         ' Optional JSON base-line template. When a base line with data is present, only its first
         ' curve is used as the path.
         Dim Templete As String = MyBase.GetBPValueStr(elem, btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(32020))
         Dim bas As BaseCptInfo.BaseLine = Nothing
         If Not String.IsNullOrEmpty(Templete) Then
-            JsonHelper.JsonToT(Of BaseCptInfo.BaseLine)(Templete)
+            bas = JsonHelper.JsonToT(Of BaseCptInfo.BaseLine)(Templete)
         End If
         Dim Offset As Double = MyBase.GetBPValueDbl(elem, btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(32040))
         If Not bas Is Nothing AndAlso bas.Data.Count > 0 Then
@@ -53,6 +55,7 @@ Public MustInherit Class OtherCptInfo
             GetTempleteBrushLengthAndFace1(_solid.Solid, MouldFaces, BrushFaces, DtFaces, TopFaces, LowestFaces, SideFace, SideArea, MouldArea, BrushArea, DtArea)
         Else
             Dim ls = GetCurves(elem)
+            If ls Is Nothing Then ls = New List(Of CxCurve)
             ' Dispatch: no path curves goes to Face3 (face normals only). One curve goes to Face1.
             ' For several curves, a last end within 0.38 of the first start counts as a closed
             ' loop and goes to Face3; otherwise Face2 uses the outer end points.
