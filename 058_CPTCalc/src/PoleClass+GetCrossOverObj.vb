@@ -85,7 +85,7 @@ Partial Public Class PoleClass
         If colCrossFloor IsNot Nothing AndAlso colCrossFloor.Count > 0 Then
 
             For Each ent As Element In colCrossFloor
-                Dim curFloorPly As Double = GetBoardPlyByType(m_doc, Me.curEle)
+                Dim curFloorPly As Double = GetBoardPlyByType(m_doc, ent)
                 Dim xsFloor As Double = BoardClass.GetBoardXS(m_doc, m_app, ent, False)
                 Dim hostBottomFace As Face = CalcGeometry3D.GetHostObjectBottomFace(ent)
                 Dim hostTopFace As Face = CalcGeometry3D.GetHostObjectTopFace(ent)
