@@ -185,9 +185,7 @@ Partial Public Class PoleClass
             '------------2014年12月27日---end----
         End If
         Dim coefficient As Integer = 0
-        ' This branch does not exit. When zcHeight is above CGCondition the threshold block below
-        ' still runs, appends a second remark, and replaces formula and result.
-        ' GetDedectionsCheckContent then runs a second time at the end.
+        ' This branch exits after writing its own formula, result and check content.
         If curCalcRuleName.Contains(g_StrKJZ) Then '扣减砖公式
             If zcHeight > 0 AndAlso ZJCCondition > 0 Then
                 calcResult.remark &= GetAddfloor(zcHeight, CGCondition, ZJCCondition, CGAddFloorMethod.mode, coefficient) & vbCrLf
@@ -203,6 +201,7 @@ Partial Public Class PoleClass
                 calcResult.result = calcResult.result * coefficient
             End If
             GetDedectionsCheckContent(curEle, curColDifObj, MemoryProperDataClass.CurType, countItem, calcResult)
+            Exit Sub
         ElseIf CGVolMethod.mode = g_cStrFromGraph Then
             '圆柱目前没有图示
             CalcKJZSplitCGVol(elem, cursolid, zcHeight, hasInterObj, haps, curPoleVol, CGVolMethod, CGAddFloorMethod, CGSplitMethod, curInterXGObj, calcResult, countItem, characteristic)
@@ -241,7 +240,7 @@ Partial Public Class PoleClass
                 calcResult.result = ((radius * radius * 3.14) * (curheight - JCLCGCondition) / 1000 / 1000 / 1000) - (curPoleInfo.InterYZZVol + curPoleInfo.InterYZLVol + curPoleInfo.InterYZQVol + curPoleInfo.InterYZNEQVol + curPoleInfo.InterYZBVol _
                                                                                                              + curPoleInfo.InterYZYTBVol + curPoleInfo.InterYZKTBVol + curPoleInfo.InterYZLTVol + curPoleInfo.InterMTJVol + curPoleInfo.InterDLJCVol _
                                                                                                              + curPoleInfo.InterZDVol + curPoleInfo.InterJSJVol + curPoleInfo.InterJCLVol + curPoleInfo.InterTXJCVol + curPoleInfo.InterSBJCVol _
-                                                                                                             + curPoleInfo.InterZMVol + curPoleInfo.InterPoleVol _
+                                                                                                             + curPoleInfo.InterZMVol + curPoleInfo.InterPoleVol + curPoleInfo.InterXGVol _
                                                                                                              + curPoleInfo.InterTWallVol + curPoleInfo.InterGirderVol + curPoleInfo.InterBoardVol + curPoleInfo.InterMCDVol + curPoleInfo.InterRFQGirderVol + curPoleInfo.InterQLVol) / 1000 / 1000 / 1000
             Else
                 Dim colOverObjs As New List(Of OverObjClass) '只有二维板需要进行面积计算
@@ -271,7 +270,7 @@ Partial Public Class PoleClass
                                     & g_strs229 & CTDbl(curdljcX / 1000 / 1000 / 1000) & g_strs230 & CTDbl(curJsjX / 1000 / 1000 / 1000) & g_strs231 & CTDbl(curJclX / 1000 / 1000 / 1000) _
                                       & g_strs232 & CTDbl(curMultiFaceVol / 1000 / 1000 / 1000) & g_strs233 & CTDbl(curMTJVol / 1000 / 1000 / 1000) _
                                                                           & g_strs234 & CTDbl(curTxjcXPJ / 1000 / 1000 / 1000)
-                calcResult.result = ((radius * radius * 3.14 - curPoleArea) * (curheight - curAverPly - JCLCGCondition) - curdljcX - curJsjX - curMTJVol - curJclX - curTxjcXPJ) / 1000 / 1000 / 1000
+                calcResult.result = ((radius * radius * 3.14 - curPoleArea) * (curheight - curAverPly - JCLCGCondition) - curdljcX - curJsjX - curJclX - curMultiFaceVol - curMTJVol - curTxjcXPJ) / 1000 / 1000 / 1000
             End If
             ' The split mode multiplies both the bracketed formula and the result by coefficient.
             If CGSplitMethod.mode = g_cStrTrue Then
