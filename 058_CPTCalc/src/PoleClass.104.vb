@@ -367,6 +367,8 @@ Partial Public Class PoleClass
                                 girderArea = girderArea + (tmpPlane.obj.CalcLen * tmpup)
                             ElseIf tmpClass = BaseDataMemory.STR_承台 Then
                                 jclArea = jclArea + (tmpPlane.obj.CalcLen * tmpup)
+                            ElseIf tmpClass = BaseDataMemory.STR_栏板 Then
+                                ljyArea = ljyArea + (tmpPlane.obj.CalcLen * tmpup)
                             ElseIf TypeOf m_doc.GetElement(New ElementId(tmpPlane.id)) Is Architecture.StairsLanding Then
                                 '梯梁单独计算
                                 stairsArea = stairsArea + (tmpPlane.obj.CalcLen * tmpup)
