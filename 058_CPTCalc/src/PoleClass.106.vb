@@ -72,7 +72,7 @@ Partial Public Class PoleClass
         If colCrossFloor IsNot Nothing AndAlso colCrossFloor.Count > 0 Then
             For Each crossBoard As Element In colCrossFloor
                 '获取板的厚度及向外的宽度，如果求得的宽度小于1m，则默认为没有挑板
-                boardPly = MemoryProperDataClass.GetBoardPlyByType(m_doc, curEle)
+                boardPly = MemoryProperDataClass.GetBoardPlyByType(m_doc, crossBoard)
                 boardXS = BoardClass.GetBoardXS(m_doc, m_app, crossBoard, False)
                 Dim botFace As Face = CalcGeometry3D.GetHostObjectBottomFace(crossBoard)
                 Dim topFace As Face = CalcGeometry3D.GetHostObjectTopFace(crossBoard)
