@@ -109,10 +109,10 @@ Partial Public Class PoleClass
                             ' The layers stack up from intGroundH. Each pblock layer is btopheight
                             ' thick and each bblock layer is bbotheight thick, and the last layer
                             ' is cut off at intEletop. For 0..1000 with 300 and 200 this gives p
-                            ' 0-300, b 300-500, p 500-800, b 800-1000. Each pass rises only by
-                            ' these two heights, so both must be positive for the loop to end.
+                            ' 0-300, b 300-500, p 500-800, b 800-1000. Each pass rises by the
+                            ' sum of these two heights, so no layer is added when it is not positive.
                             Dim mbtopheight As Double = intGroundH
-                            Do While intEletop > mbtopheight
+                            Do While intEletop > mbtopheight AndAlso btopheight + bbotheight > 0
                                 If intEletop > mbtopheight + btopheight Then
                                     Dim wallBlock As New LevelAreaGraphy
                                     wallBlock.areaGraphy = pblock
