@@ -37,7 +37,7 @@ Partial Public Class PoleClass
             ' zcDownHeight 0, downHeight 0 and upCondition 3600, a column spanning 0..4500 is
             ' cut to 0..3600.
             If tempDownHeight < (Me.zcDownHeight + upCondition) Then
-                If tempUpHeight - downHeight > upCondition Then
+                If tempUpHeight - Me.zcDownHeight > upCondition Then
                     tempUpHeight = Me.zcDownHeight + upCondition
                 End If
             Else
@@ -95,7 +95,7 @@ Partial Public Class PoleClass
                                         End If
                                         Dim gzzmycLen2 As Parameter = RevitLib.RevitVersionClass.GetElemParameter(m_doc.GetElement(polegrp.GetTypeId()), "接地柜式2样式位置的偏差量")
                                         If gzzmycLen2 Is Nothing Then
-                                            gzzmycLen2 = RevitLib.RevitVersionClass.GetElemParameter(m_doc.GetElement(polegrp.GetTypeId()), "接地柜式2样式位置的偏差量")
+                                            gzzmycLen2 = RevitLib.RevitVersionClass.GetElemParameter(polegrp, "接地柜式2样式位置的偏差量")
                                         End If
                                         ' Each length is read from the column type first and
                                         ' from the column instance only if the type has no
@@ -137,7 +137,7 @@ Partial Public Class PoleClass
                                         ' from 0 to 3000, St1L2 = 1000 and St2L1 = 500, the
                                         ' pieces are 0-1000 (style 1), 1000-1500 (style 2),
                                         ' 1500-2500 (style 1) and 2500-3000 (style 2).
-                                        Do While poleUpHeight > areaUphight
+                                        Do While poleUpHeight > areaUphight AndAlso gzzmycSt1L2 + gzzmycSt2L1 > 0
                                             If poleUpHeight > areaUphight + gzzmycSt1L2 Then
                                                 tempLine = New LevelAreaGraphy()
                                                 tempLine.areaGraphy = gzzmycSt1Area
