@@ -275,14 +275,14 @@ Partial Public Class PoleClass
                 ' avePly is in mm and is subtracted from the column height in the result.
                 Dim avePly As Double = GetPoleBoardAverPly(curEle, CurGraphy, interelem.colInterBoard, Nothing, Nothing, allPolyeOver, False, PubModule.CGCondition, boardHeight, 0, 0, 0, colInterFindElem)
 
-                calcResult.formula = CTDbl(area / 1000 / 1000) & "-" & CTDbl(xgArea / 1000 / 1000) & "*" & CTDbl(Me.height / 1000) & "*" & CTDbl(avePly / 1000) & "-" &
+                calcResult.formula = "(" & CTDbl(area / 1000 / 1000) & "-" & CTDbl(xgArea / 1000 / 1000) & ")*(" & CTDbl(Me.height / 1000) & "-" & CTDbl(avePly / 1000) & ")-" &
                     CTDbl(interYZZVol / 1000 / 1000 / 1000) & "-" & CTDbl(interYZLVol / 1000 / 1000 / 1000) & "-" & CTDbl(interYZQVol / 1000 / 1000 / 1000) & "-" &
                     CTDbl(InterPoleVol / 1000 / 1000 / 1000) & "-" & CTDbl(InterPoleWallVol / 1000 / 1000 / 1000) & "-" & CTDbl(InterYZBVol / 1000 / 1000 / 1000)
                 ' Plan area less the area of the 效果图 is multiplied by the height less the average
                 ' board thickness. For example, (160000 - 10000) mm² * (3000 - 200) mm =
                 ' 420,000,000 mm³, which is 0.42 m³ before the sub-volumes are taken off.
                 calcResult.result = ((area - xgArea) * (Me.height - avePly) - InterYZBVol - interYZZVol -
-                    interYZLVol - InterPoleWallVol - interYZQVol) / 1000 / 1000 / 1000
+                    interYZLVol - InterPoleWallVol - interYZQVol - InterPoleVol) / 1000 / 1000 / 1000
             End If
 
         End If
