@@ -275,10 +275,10 @@ Partial Public Class PoleClass
                             ' Revit reports volume in cubic feet, so multiplying by 304.8
                             ' three times gives cubic millimetres, compared with bottom area
                             ' times height. For example, a 100 × 100 mm face with height 3000
-                            ' expects 30,000,000 mm³, about 1.0594 ft³ of solid. Any
-                            ' difference above zero, even rounding, sets isNotStanderXG, and
+                            ' expects 30,000,000 mm³, about 1.0594 ft³ of solid. A relative
+                            ' difference above PRECISION sets isNotStanderXG, and
                             ' nothing here sets it back to False.
-                            If Math.Abs(areaObj.CalcArea * height - solid.Volume * 304.8 * 304.8 * 304.8) > 0 Then
+                            If Math.Abs(areaObj.CalcArea * height - solid.Volume * 304.8 * 304.8 * 304.8) > PRECISION * Math.Abs(areaObj.CalcArea * height) Then
                                 isNotStanderXG = True
                             End If
                             ' Only the first downward face of the first Fam_BODY solid is
