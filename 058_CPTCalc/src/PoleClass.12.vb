@@ -275,6 +275,7 @@ Partial Public Class PoleClass
                                modInfo.InterYZBModule +
                                modInfo.InterYZYTBModule +
                                modInfo.InterYZKTBModule +
+                               modInfo.InterYZLTModule +
                                modInfo.InterMTJModule +
                                modInfo.InterDLJCModule +
                                modInfo.InterZDModule +
@@ -335,6 +336,7 @@ Partial Public Class PoleClass
                                    modInfo.InterYZBModule +
                                    modInfo.InterYZYTBModule +
                                    modInfo.InterYZKTBModule +
+                                   modInfo.InterYZLTModule +
                                    modInfo.InterMTJModule +
                                    modInfo.InterDLJCModule +
                                    modInfo.InterZDModule +
@@ -424,9 +426,9 @@ Partial Public Class PoleClass
         End If
         Dim averPly = GetPoleBoardAverPly(curEle, CurGraphy, colFloor1, Nothing, Nothing, Nothing, False, PubModule.CGCondition, Nothing,
                                           Nothing, Nothing, Nothing, colSpace)
-        calcResult.formula = "墙/柱窗间墙(窗间柱)侧/底面积=" +
-            CTDbl((len) / 1000) + "*" + CTDbl(height / 1000) + "-" +
-            CTDbl(averPly / 1000) + ""
+        calcResult.formula = "墙/柱窗间墙(窗间柱)侧/底面积=(" +
+            CTDbl((len) / 1000) + "+" + CTDbl(3600 / 1000) + ")*(" + CTDbl(height / 1000) + "-" +
+            CTDbl(averPly / 1000) + ")"
         ' The length is widened by a fixed 3600 and the height is reduced by the average slab
         ' thickness. For example, with len 600, height 3000 and averPly 120: (600 + 3600) ×
         ' (3000 − 120) = 12,096,000 mm², which is 12.096 m².
