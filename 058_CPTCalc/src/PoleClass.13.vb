@@ -314,6 +314,7 @@ Partial Public Class PoleClass
                                                                                     CurModule.InterYZBModule + _
                                                                                     CurModule.InterYZYTBModule + _
                                                                                     CurModule.InterYZKTBModule + _
+                                                                                    CurModule.InterYZLTModule + _
                                                                                     CurModule.InterMTJModule + _
                                                                                     CurModule.InterDLJCModule + _
                                                                                     CurModule.InterZDModule + _
@@ -380,6 +381,7 @@ Partial Public Class PoleClass
                                                                                     CurModule.InterYZBModule + _
                                                                                     CurModule.InterYZYTBModule + _
                                                                                     CurModule.InterYZKTBModule + _
+                                                                                    CurModule.InterYZLTModule + _
                                                                                     CurModule.InterMTJModule + _
                                                                                     CurModule.InterDLJCModule + _
                                                                                     CurModule.InterZDModule + _
