@@ -177,7 +177,7 @@ Partial Public Class PoleClass
             ' Example: a 240 x 240 column 3000 high gives 0.24*0.24*3 = 0.1728 m3, less the summed
             ' deductions divided by 1000 three times.
             calcResult.result = ((xVal / 1000) * (yVal / 1000) * (height / 1000) -
-                        (ret.InterYZZVol + ret.InterYZLVol + ret.InterYZQVol + ret.InterYZNEQVol + ret.InterYZBVol + ret.InterYZYTBVol + ret.InterYZKTBVol + ret.InterYZLTVol + ret.InterXGVol + ret.InterZDVol + ret.InterZMVol + ret.InterTWallVol + ret.InterGirderVol + ret.InterBoardVol + ret.InterMCDVol + ret.InterQLVol + ret.InterJSJVol + ret.InterMTJVol + ret.InterDLJCVol + ret.InterJCLVol + ret.InterTXJCVol + ret.InterSBJCVol) / 1000 / 1000 / 1000)
+                        (ret.InterYZZVol + ret.InterYZLVol + ret.InterYZQVol + ret.InterYZNEQVol + ret.InterYZBVol + ret.InterYZYTBVol + ret.InterYZKTBVol + ret.InterYZLTVol + ret.InterXGVol + ret.InterZDVol + ret.InterZMVol + ret.InterTWallVol + ret.InterGirderVol + ret.InterRFQGirderVol + ret.InterBoardVol + ret.InterMCDVol + ret.InterQLVol + ret.InterJSJVol + ret.InterMTJVol + ret.InterDLJCVol + ret.InterJCLVol + ret.InterTXJCVol + ret.InterSBJCVol) / 1000 / 1000 / 1000)
         Else
             Dim listOverObjClass As List(Of OverObjClass) = Nothing
             Dim interTwallVol As Double = 0
@@ -197,7 +197,7 @@ Partial Public Class PoleClass
             Dim interGirderLtjVol As Double = 0, bHasLtj As Boolean = False, interQLVol2 As Double = 0, integerBoardVol As Double = 0
             ' boardAverPly is a height in millimetres, not a volume; it shortens the column before
             ' the cross-section is multiplied by it.
-            Dim boardAverPly As Double = GetPoleBoardAverPly(curEle, CurGraphy, colFloor, colGirder, curinterele.listInterRFQGirder, listOverObjClass, False, PubModule.CGCondition, interGirderBoardAverPly, interGirderLtjVol, interRFQGirderVol, interBoardVol, bHasLtj, retCollItem, curinterele.colInterQL, interQLVol2, curinterele.colInterMCD, integerBoardVol)
+            Dim boardAverPly As Double = GetPoleBoardAverPly(curEle, CurGraphy, curinterele.colInterBoard, curinterele.colInterGirder, curinterele.listInterRFQGirder, listOverObjClass, False, PubModule.CGCondition, interGirderBoardAverPly, interGirderLtjVol, interRFQGirderVol, interBoardVol, bHasLtj, retCollItem, curinterele.colInterQL, interQLVol2, curinterele.colInterMCD, integerBoardVol)
             If bHasLtj Then
                 calcResult.formula = "计算公式:" & CTDbl(xVal / 1000) & "m*" & CTDbl(yVal / 1000) & "*" & CTDbl(height / 1000) & "-圈梁板间高:" & CTDbl(boardAverPly / 1000) & "-穿墙梁体积-" &
                 CTDbl(interTwallVol / 1000 / 1000 / 1000) & "-圈梁体积" & CTDbl(interGirderVol / 1000 / 1000 / 1000) & "-过人洞墙体体积" &
