@@ -246,7 +246,7 @@ Partial Public Class PoleClass
                      moduleInfo.InterZMModule + moduleInfo.InterPoleModule + moduleInfo.InterTWallModule + moduleInfo.InterGirderModule +
                      moduleInfo.InterJCLModule + moduleInfo.InterBoardModule + moduleInfo.InterStairsLandingModule + moduleInfo.InterMCDModule +
                      moduleInfo.InterLJYModule + moduleInfo.InterQWallModule + moduleInfo.InterDLJCModule + moduleInfo.InterMTJModule +
-                     moduleInfo.InterTXJCModule + moduleInfo.InterSBJCModule) + mcdSideArea
+                     moduleInfo.InterTXJCModule + moduleInfo.InterSBJCModule + moduleInfo.InterRFQGirderModule + moduleInfo.InterYZLTModule) + mcdSideArea
             Else
                 Dim yzzArea As Double = 0
                 Dim yzlArea As Double = 0
@@ -299,7 +299,7 @@ Partial Public Class PoleClass
                 ' All terms here are in mm², and the total is divided once at the end. Same
                 ' example with 0.5 m² of girder overlap: 5,280,000 − 500,000 = 4,780,000 mm² =
                 ' 4.78 m².
-                calcResult.result = (((xVal + yVal) * 2 + otherLength * otherCount) * (upheight - zcDownHeight - cgDeduct) - yzzArea - yzlArea - yzqArea - yzbArea - yzqExtraArea - coverArea - twallArea - qwallArea - girderArea - jclArea - boardArea - stairsArea + addBackArea - rfqGirderArea) / 1000 / 1000
+                calcResult.result = (((xVal + yVal) * 2 + otherLength * otherCount) * (upheight - zcDownHeight - cgDeduct) - yzzArea - yzlArea - yzqArea - yzbArea - yzqExtraArea - coverArea - twallArea - qwallArea - girderArea - jclArea - boardArea - stairsArea + addBackArea - rfqGirderArea - otherArea) / 1000 / 1000
             End If
 
             ' Multiplies by floorCount. If ZJCCondition is not positive, floorCount is 0, so the
