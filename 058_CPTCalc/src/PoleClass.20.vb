@@ -34,13 +34,13 @@ Partial Public Class PoleClass
             Dim ishavesplit As Boolean = False
             Dim CtrlCondition As Double
             Dim hasCGCondition As Boolean
+            GetJLCGZJCCondition(PubModule.JLCGConditions, PubModule.JLZJCConditions, zcHeight, PubModule.CGCondition, PubModule.ZJCCondition)
             If CGVolMethod.mode = "" Then
                 CtrlCondition = 0
                 hasCGCondition = False
             Else
-                ' This copies the limit now. If GetJLCGZJCCondition later changes
-                ' PubModule.CGCondition, CtrlCondition keeps the earlier value while the
-                ' height checks read the new one.
+                ' This copies the limit after GetJLCGZJCCondition has set it, so the
+                ' volume helpers and the height checks read the same value.
                 CtrlCondition = PubModule.CGCondition
                 hasCGCondition = True
             End If
@@ -185,9 +185,6 @@ Partial Public Class PoleClass
             ' and later read by GetDedectionsCheckContent.
             Dim thickestJCLBoardPly As Double = GetPoleBoardAverPly(curEle, CurGraphy, bl.colInterBoard, bl.colInterGirder,
                 bl.listInterRFQGirder, listCurveArray, hasCGCondition, PubModule.CGCondition, 0, 0, InterGirderVol, 0, hasGirderIntelem, intersectFloors, bl.colInterQL, InterQLVol, bl.colInterMCD, InterMCDVol)
-            ' This runs after both volume helpers, which have already been given the previous
-            ' PubModule.CGCondition.
-            GetJLCGZJCCondition(PubModule.JLCGConditions, PubModule.JLZJCConditions, zcHeight, PubModule.CGCondition, PubModule.ZJCCondition)
             Dim everynum As Integer = 0
             If PubModule.curCalcRuleName.Contains("添加未满高附加层") Then
                 ' Extra layers are added only when the height exceeds the limit and the layer
@@ -197,10 +194,6 @@ Partial Public Class PoleClass
                     calcResult.remark += GetAddfloor(zcHeight, PubModule.CGCondition, PubModule.ZJCCondition, CGAddFloorMethod.mode, everynum) & ""
                     calcResult.characteristic = characteristic & "，附加层分仓数：" & everynum & ""
                 End If
-                If CGSplitMethod.mode = "" Then
-                    calcResult.formula = "分仓后的柱筑高体积(" & calcResult.formula & ")*分仓数(" & everynum
-                    calcResult.result *= everynum
-                End If
                 calcResult.formula = "(" & CTDbl(xVal / 1000) & "*" & CTDbl(yVal / 1000) & "*(" & CTDbl(GZZHeight / 1000) & "-" & CTDbl(thickestJCLBoardPly / 1000) &
                     ")-" & CTDbl(YZZVol / 1000 / 1000 / 1000) & "-" & CTDbl(YZLVol / 1000 / 1000 / 1000) & "-" & CTDbl(intPlaneArr / 1000 / 1000 / 1000) &
                     "-" & CTDbl(TWallVol / 1000 / 1000 / 1000) & "-" & CTDbl(JSJVol / 1000 / 1000 / 1000) & "-" & CTDbl(InterJCLVol / 1000 / 1000 / 1000) &
@@ -208,7 +201,11 @@ Partial Public Class PoleClass
                 ' Lengths are in millimetres, so the result is in cubic millimetres divided by
                 ' 1000³. For example, 600 × 600 × (4000 − 120) = 1,396,800,000 mm³, which
                 ' gives 1.3968 m³ before deductions.
-                calcResult.result = (xVal * yVal * (GZZHeight - thickestJCLBoardPly) - YZZVol - YZLVol - JSJVol - intPlaneArr - InterJCLVol - InterGirderVol - InterQLVol - InterMCDVol) / 1000 / 1000 / 1000
+                calcResult.result = (xVal * yVal * (GZZHeight - thickestJCLBoardPly) - YZZVol - YZLVol - JSJVol - intPlaneArr - TWallVol - InterJCLVol - InterGirderVol - InterQLVol - InterMCDVol) / 1000 / 1000 / 1000
+                If CGSplitMethod.mode = "" Then
+                    calcResult.formula = "分仓后的柱筑高体积(" & calcResult.formula & ")*分仓数(" & everynum
+                    calcResult.result *= everynum
+                End If
                 ' The deduction check runs after result and formula are final, because it
                 ' receives calcResult.
                 GetDedectionsCheckContent(curEle, intersectFloors, MemoryProperDataClass.CurType, countItem, calcResult)
@@ -252,7 +249,7 @@ Partial Public Class PoleClass
                             ' Only the part above the limit is counted. For example, 600 × 600
                             ' mm with GZZHeight 4500 and CtrlCondition 3600 gives 0.6 × 0.6 ×
                             ' 0.9 = 0.324 m³ before deductions.
-                            calcResult.result = xVal / 1000 * (yVal / 1000) * ((GZZHeight - CtrlCondition) / 1000) - (polesubvol.InterYZZVol + polesubvol.InterYZLVol + polesubvol.InterYZQVol + polesubvol.InterYZNEQVol + polesubvol.InterYZBVol + polesubvol.InterYZYTBVol + polesubvol.InterYZKTBVol + polesubvol.InterYZLTVol + polesubvol.InterXGVol + polesubvol.InterZDVol + polesubvol.InterZMVol + polesubvol.InterTWallVol + polesubvol.InterGirderVol + polesubvol.InterBoardVol + polesubvol.InterMCDVol + polesubvol.InterJSJVol + polesubvol.InterQLVol + polesubvol.InterMTJVol + polesubvol.InterDLJCVol + polesubvol.InterJCLVol + polesubvol.InterTXJCVol + polesubvol.InterSBJCVol) / 1000 / 1000 / 1000
+                            calcResult.result = xVal / 1000 * (yVal / 1000) * ((GZZHeight - CtrlCondition) / 1000) - (polesubvol.InterYZZVol + polesubvol.InterYZLVol + polesubvol.InterYZQVol + polesubvol.InterYZNEQVol + polesubvol.InterYZBVol + polesubvol.InterYZYTBVol + polesubvol.InterYZKTBVol + polesubvol.InterYZLTVol + polesubvol.InterXGVol + polesubvol.InterZDVol + polesubvol.InterZMVol + polesubvol.InterTWallVol + polesubvol.InterGirderVol + polesubvol.InterRFQGirderVol + polesubvol.InterBoardVol + polesubvol.InterMCDVol + polesubvol.InterJSJVol + polesubvol.InterQLVol + polesubvol.InterMTJVol + polesubvol.InterDLJCVol + polesubvol.InterJCLVol + polesubvol.InterTXJCVol + polesubvol.InterSBJCVol) / 1000 / 1000 / 1000
                         Else
                             If hasGirderIntelem Then
                                 calcResult.formula = "(" & CTDbl(xVal / 1000) & "*" & CTDbl(yVal / 1000) & "*(" & CTDbl(GZZHeight / 1000) & "-" &
