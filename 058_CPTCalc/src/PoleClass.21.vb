@@ -150,7 +150,7 @@ Partial Public Class PoleClass
             ' m³ once, so every term must stay in the same unit.
             calcResult.result = (radius * radius * 3.14 * height / CLng(1000) / CLng(1000) / CLng(1000)) - (volProperty.InterYZZVol + volProperty.InterYZLVol + volProperty.InterYZQVol + volProperty.InterYZNEQVol + volProperty.InterYZBVol + volProperty.InterYZYTBVol + volProperty.InterYZKTBVol + volProperty.InterYZLTVol +
                 volProperty.InterXGVol + volProperty.InterZDVol + volProperty.InterZMVol + volProperty.InterTWallVol + volProperty.InterGirderVol + volProperty.InterBoardVol + volProperty.InterMCDVol + volProperty.InterQLVol +
-                volProperty.InterJSJVol + volProperty.InterMTJVol + volProperty.InterDLJCVol + volProperty.InterJCLVol + volProperty.InterTXJCVol + volProperty.InterSBJCVol) / CLng(1000) / CLng(1000) / CLng(1000)
+                volProperty.InterJSJVol + volProperty.InterMTJVol + volProperty.InterDLJCVol + volProperty.InterJCLVol + volProperty.InterTXJCVol + volProperty.InterSBJCVol + volProperty.InterRFQGirderVol) / CLng(1000) / CLng(1000) / CLng(1000)
         Else
             Dim listYZZObjs As List(Of OverObjClass) = Nothing
             Dim dYZQFlangeArea As Double = 0, dYZLFlangeArea As Double = 0, wallLArea As Double = 0,
@@ -162,10 +162,10 @@ Partial Public Class PoleClass
             ' as mm³ values, because the result divides them by 1000 three times.
             GetGZZWallVolume(curEle, CurGraphy, interElems.colInterYZZ, interElems.colInterYZL, interElems.colInterYZQ, interElems.colInterTWall, False, PubModule.CGCondition,
                              listYZZObjs, dYZQFlangeArea, wallQArea, wallLArea, dI, colDetectHole, dLength, interElems.colInterYZB, dArea)
-            ' colFloor and colGirder are passed from the fields whatever arrRule holds. The
+            ' The slab and beam collections are those kept above for their rules. The
             ' returned average floor thickness is taken off the column height instead of being
             ' subtracted as a solid.
-            avFloorHight = GetPoleBoardAverPly(curEle, CurGraphy, colFloor, colGirder, interElems.listInterRFQGirder, listYZZObjs,
+            avFloorHight = GetPoleBoardAverPly(curEle, CurGraphy, interElems.colInterBoard, interElems.colInterGirder, interElems.listInterRFQGirder, listYZZObjs,
                                                False, PubModule.CGCondition, dFloorArea, dQLArea, avFloorVol, dYZLFlangeArea, isAllEqual, colDetectHole, interElems.colInterQL, hQLArea, interElems.colInterMCD, hMCDArea)
             ' isAllEqual only selects the label placed before the average floor height in the
             ' formula. The result below does not depend on it.
@@ -184,7 +184,7 @@ Partial Public Class PoleClass
             ' Lengths are in mm, so the result is divided by 1000 three times to give m³. For
             ' example, radius 300, height 3000 and avFloorHight 120 give 300*300*3.14*2880 =
             ' 813,888,000 mm³, or 0.813888 m³, before the other deductions.
-            calcResult.result = (radius * radius * 3.14 * (height - avFloorHight) - dYZQFlangeArea - wallQArea - dLength - wallLArea - dI - avFloorVol - hQLArea - hMCDArea) / CLng(1000) / CLng(1000) / CLng(1000)
+            calcResult.result = (radius * radius * 3.14 * (height - avFloorHight) - dYZQFlangeArea - wallQArea - dArea - dLength - wallLArea - dI - avFloorVol - hQLArea - hMCDArea) / CLng(1000) / CLng(1000) / CLng(1000)
         End If
         ' colDetectHole is passed to the routines above and then handed on here, so the check
         ' content is built from the same deductions as the result.
