@@ -177,7 +177,7 @@ Partial Public Class PoleClass
             calcResult.result = radius * 3.14 * 2 * height / 1000 / 1000 - (poleSubArea.InterYZZModule + poleSubArea.InterYZLModule +
                                                                                     poleSubArea.InterYZQModule _
                 + poleSubArea.InterYZNEQModule + poleSubArea.InterYZBModule + poleSubArea.InterYZYTBModule + poleSubArea.InterYZKTBModule _
-                + poleSubArea.InterZDModule + poleSubArea.InterZMModule +
+                + poleSubArea.InterYZLTModule + poleSubArea.InterZDModule + poleSubArea.InterZMModule + poleSubArea.InterRFQGirderModule +
                 poleSubArea.InterPoleModule + poleSubArea.InterTWallModule +
                   poleSubArea.InterGirderModule + poleSubArea.InterJCLModule + poleSubArea.InterBoardModule +
                   poleSubArea.InterStairsLandingModule +
@@ -224,11 +224,11 @@ Partial Public Class PoleClass
                  CTDbl(yzlOverWallArea / 1000 / 1000) & "-" & CTDbl(yzlOverGirderArea / 1000 / 1000) & "-" & CTDbl(girderArea / 1000 / 1000) & "-" &
                  CTDbl(yzlOverYZBArea / 1000 / 1000) & "-" & CTDbl(fsThinkness / 1000 / 1000) & "-" & CTDbl(poleTWallQwallJCL / 1000 / 1000) & "-" & CTDbl(qwallMCDArea / 1000 / 1000) & "-" &
                  CTDbl(overGirderArea / 1000 / 1000) & "-" & CTDbl(overRFQGirderArea / 1000 / 1000) & "-" & CTDbl(overJCLArea / 1000 / 1000) & "-" & CTDbl(overBoardArea / 1000 / 1000) & "-" & CTDbl(overStairsArea / 1000 / 1000) & "-" &
-                 CTDbl(qwallArea / 1000 / 1000) & "-" & CTDbl(jsdArea / 1000 / 1000)
+                 CTDbl(qwallArea / 1000 / 1000) & "+" & CTDbl(jsdArea / 1000 / 1000)
             ' Every term here is in mm², and the whole expression is divided by 1000*1000 once at
             ' the end to give m².
             calcResult.result = (radius * 3.14 * 2 * height - yzzOverWallArea - yzlOverWallArea - yzlOverGirderArea - girderArea - yzlOverYZBArea - fsThinkness - poleTWallQwallJCL - qwallMCDArea - overGirderArea -
-                                 overJCLArea - overBoardArea - overStairsArea + jsdArea - overRFQGirderArea) / 1000 / 1000
+                                 overJCLArea - overBoardArea - overStairsArea + jsdArea - overRFQGirderArea - qwallArea) / 1000 / 1000
         End If
         ' Must run last, after every call has added its deductions to colDedection.
         GetDedectionsCheckContent(curFaceArr, colDedection, ElevationLib.MemoryProperDataClass.CurType, countItem, calcResult)
@@ -262,7 +262,7 @@ Partial Public Class PoleClass
         Call GetPoleModuleOverGirderAndBoardArea(curEle, 0, colInterWall, colInterGirder, interElemArea.listInterRFQGirder, True, False, PubModule.CGCondition,
                                                  Nothing, Nothing, jsdArea, jsjArea, floorArea, colDedection)
         calcResult.formula = "S=(" &
-                      CTDbl(radius / 1000) & "*3.14*2+3600)" & "*" & CTDbl(height / 1000) & "-" & CTDbl(jsjArea / 1000 / 1000) & "-" &
+                      CTDbl(radius / 1000) & "*3.14*2+" & CTDbl(3600 / 1000) & ")" & "*" & CTDbl(height / 1000) & "-" & CTDbl(jsjArea / 1000 / 1000) & "-" &
                       CTDbl(floorArea / 1000 / 1000) & "-" & CTDbl(jsdArea / 1000 / 1000)
 
         ' Each deduction is converted from mm² to m² separately before it is subtracted from the
