@@ -272,7 +272,7 @@ Partial Public Class PoleClass
                     ' mm² by /1000/1000. For example, radius 300, height 4500 and CGCondition
                     ' 3600 give 300*3.14*2*900 = 1,695,600 mm² = 1.6956 m². The module values
                     ' are subtracted as they stand, and mcdSideArea is added back.
-                    calcResult.result = (radius * 3.14 * 2 * (elevatorAreaByHeight - CGCondition) / 1000 / 1000) - (curInterModule.InterYZZModule + curInterModule.InterYZLModule + curInterModule.InterYZQModule + curInterModule.InterYZNEQModule + curInterModule.InterYZBModule + curInterModule.InterYZYTBModule + curInterModule.InterYZKTBModule + curInterModule.InterZDModule + curInterModule.InterZMModule + curInterModule.InterPoleModule + curInterModule.InterTWallModule + curInterModule.InterGirderModule + curInterModule.InterJCLModule + curInterModule.InterBoardModule + curInterModule.InterStairsLandingModule + curInterModule.InterMCDModule + curInterModule.InterLJYModule + curInterModule.InterQWallModule + curInterModule.InterDLJCModule + curInterModule.InterTXJCModule + curInterModule.InterSBJCModule + curInterModule.InterMTJModule) + mcdSideArea
+                    calcResult.result = (radius * 3.14 * 2 * (elevatorAreaByHeight - CGCondition) / 1000 / 1000) - (curInterModule.InterYZZModule + curInterModule.InterYZLModule + curInterModule.InterYZQModule + curInterModule.InterYZNEQModule + curInterModule.InterYZBModule + curInterModule.InterYZYTBModule + curInterModule.InterYZKTBModule + curInterModule.InterYZLTModule + curInterModule.InterZDModule + curInterModule.InterZMModule + curInterModule.InterPoleModule + curInterModule.InterTWallModule + curInterModule.InterGirderModule + curInterModule.InterRFQGirderModule + curInterModule.InterJCLModule + curInterModule.InterBoardModule + curInterModule.InterStairsLandingModule + curInterModule.InterMCDModule + curInterModule.InterLJYModule + curInterModule.InterQWallModule + curInterModule.InterDLJCModule + curInterModule.InterTXJCModule + curInterModule.InterSBJCModule + curInterModule.InterMTJModule) + mcdSideArea
                 Else
                     '采用常规相交的方式求面积
                     Dim CurJGWallArea As Double = 0
@@ -318,7 +318,7 @@ Partial Public Class PoleClass
                     ' Every term stays in mm² and there is a single /1000/1000 at the end.
                     ' CurQWallArea is added back, not subtracted. With the same 1,695,600 mm²
                     ' side area and 200,000 mm² of total deductions, the result is 1.4956 m².
-                    calcResult.result = (radius * 3.14 * 2 * (elevatorAreaByHeight - CGCondition) - CurJGWallArea - CurJCLArea - CurBoardArea - coverArea - CurMCDArea - coverSubArea - wallArea - qwallArea - girder1Area - mcdGirderArea - girder2Area - girder3Area + CurQWallArea - qwallGirderArea) / 1000 / 1000
+                    calcResult.result = (radius * 3.14 * 2 * (elevatorAreaByHeight - CGCondition) - CurJGWallArea - CurJCLArea - CurBoardArea - coverArea - CurMCDArea - coverSubArea - wallArea - qwallArea - girder1Area - mcdGirderArea - girder2Area - girder3Area + CurQWallArea - qwallGirderArea - CurGirderArea) / 1000 / 1000
                 End If
 
                 ' In split mode the per-layer result and its formula are multiplied by the
