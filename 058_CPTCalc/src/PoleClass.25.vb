@@ -278,7 +278,7 @@ Partial Public Class PoleClass
             ' by 1000 three times to give cubic metres. Radius 400, surcg 3600 and realFloor 120
             ' give 3.14*400*400*3480 = 1,748,352,000 mm³, about 1.748 m³. The value uses 3.14
             ' where the formula text prints Π.
-            calcResult.result = (radius * radius * 3.14 * (surcg - realFloor) - borderFloor - allwallVol - ylnqVol - allgirderVol - allJSAVol - ZJDeltaVol - WABVol - GRCVol) / 1000 / 1000 / 1000
+            calcResult.result = (radius * radius * 3.14 * (surcg - realFloor) - borderFloor - allwallVol - ylnqVol - allgirderVol - alljcbVol - allJSAVol - ZJDeltaVol - WABVol - GRCVol) / 1000 / 1000 / 1000
             If CGSplitMethod.mode = ApplyMode.SplitMode Then
                 '计算增加楼层 
                 calcResult.formula = "分层算量*" & calcResult.formula & "*分层数" & multiSingle
@@ -347,7 +347,7 @@ Partial Public Class PoleClass
                         calcResult.result = radius * radius * 3.14 * (surcg - maxfloor) / 1000 / 1000 / 1000 - (interVolInfo.InterYZZVol + interVolInfo.InterYZLVol + interVolInfo.InterYZQVol + interVolInfo.InterYZNEQVol + _
                                                interVolInfo.InterYZBVol + interVolInfo.InterYZYTBVol + interVolInfo.InterYZKTBVol + interVolInfo.InterYZLTVol + _
                                                interVolInfo.InterXGVol + interVolInfo.InterZDVol + interVolInfo.InterZMVol + _
-                                               interVolInfo.InterTWallVol + interVolInfo.InterGirderVol + interVolInfo.InterBoardVol + interVolInfo.InterMCDVol + interVolInfo.InterJSJVol + _
+                                               interVolInfo.InterTWallVol + interVolInfo.InterGirderVol + interVolInfo.InterRFQGirderVol + interVolInfo.InterBoardVol + interVolInfo.InterMCDVol + interVolInfo.InterJSJVol + _
                                                interVolInfo.InterQLVol + interVolInfo.InterMTJVol + interVolInfo.InterDLJCVol + interVolInfo.InterJCLVol + interVolInfo.InterTXJCVol + _
                                                interVolInfo.InterSBJCVol) / 1000 / 1000 / 1000
                     Else
@@ -387,7 +387,7 @@ Partial Public Class PoleClass
                         End If
                         ' Both the average slab thickness and the CGCondition height come off the
                         ' clear height before the cylinder volume is taken.
-                        calcResult.result = (radius * radius * 3.14 * (surcg - realFloor - maxfloor) - borderFloor - allwallVol - ylnqVol - allgirderVol - allJSAVol - ZJDeltaVol - WABVol - GRCVol) / 1000 / 1000 / 1000
+                        calcResult.result = (radius * radius * 3.14 * (surcg - realFloor - maxfloor) - borderFloor - allwallVol - ylnqVol - allgirderVol - alljcbVol - allJSAVol - ZJDeltaVol - WABVol - GRCVol) / 1000 / 1000 / 1000
                     End If
                     ' The split multiplier is applied after the formula is built, so the text and
                     ' the value scale together.
