@@ -257,7 +257,7 @@ Partial Public Class PoleClass
             curCalcResult.result = (area * height / 1000# / 1000# / 1000# _
                                  - (subVolInfo.InterYZZVol + subVolInfo.InterYZLVol + subVolInfo.InterYZQVol + subVolInfo.InterYZNEQVol + subVolInfo.InterYZBVol +
                                    subVolInfo.InterYZYTBVol + subVolInfo.InterYZKTBVol + subVolInfo.InterYZLTVol + subVolInfo.InterXGVol + subVolInfo.InterZDVol + subVolInfo.InterZMVol + subVolInfo.InterTWallVol +
-                                   subVolInfo.InterGirderVol + subVolInfo.InterBoardVol + subVolInfo.InterMCDVol + subVolInfo.InterJSJVol + subVolInfo.InterQLVol + subVolInfo.InterMTJVol + subVolInfo.InterDLJCVol + subVolInfo.InterJCLVol + subVolInfo.InterTXJCVol + subVolInfo.InterSBJCVol) / 1000 / 1000 / 1000)
+                                   subVolInfo.InterGirderVol + subVolInfo.InterRFQGirderVol + subVolInfo.InterBoardVol + subVolInfo.InterMCDVol + subVolInfo.InterJSJVol + subVolInfo.InterQLVol + subVolInfo.InterMTJVol + subVolInfo.InterDLJCVol + subVolInfo.InterJCLVol + subVolInfo.InterTXJCVol + subVolInfo.InterSBJCVol) / 1000 / 1000 / 1000)
 
         Else
             '如果柱子计算不需要与其它构件相交，则进行以下操作
@@ -293,12 +293,12 @@ Partial Public Class PoleClass
             Dim bzDifVol As Double = 0 '板的差异体积
             ' The return value is the slab's average thickness in mm, and it is subtracted
             ' from the height below. The ByRef arguments receive the slab, cap, difference and
-            ' pad volumes. This call always takes colFloor and colGirder directly, whether or
-            ' not the slab or beam rules are present.
+            ' pad volumes. This call takes the slab and beam collections kept above, which are
+            ' set only when the slab or beam rules are present.
             Dim bzDb As Double = GetPoleBoardAverPly(curEle,
                                                 CurGraphy,
-                                                colFloor,
-                                                colGirder,
+                                                poleVolInters.colInterBoard,
+                                                poleVolInters.colInterGirder,
                                                 poleVolInters.listInterRFQGirder,
                                                 outHoleNode,
                                                 False,
@@ -347,7 +347,7 @@ Partial Public Class PoleClass
             ' Example: 160000 × (3000 − 120) = 460,800,000 mm³, or 0.4608 m³, before the other
             ' deductions are subtracted. Both formula texts above lead to this same result.
             curCalcResult.result = (area * (height - bzDb) _
-                                 - gzzvol - zdvol - bzrp_vol - yzzvol - txjcVol - bzvol - bzDifVol - bzCapArea) / 1000 / 1000 / 1000
+                                 - gzzvol - zdvol - cqVol - bzrp_vol - yzzvol - txjcVol - bzvol - bzDifVol - bzCapArea) / 1000 / 1000 / 1000
         End If
         ' This runs after either path, so the check details always match the branch that
         ' produced the result.
