@@ -223,9 +223,10 @@ Partial Public Class PoleClass
             ' 6,000,000 mm², which is 6 m², before the module sum is taken off.
             calcResult.result = ((len + overGirderConLen * overGirderCount) * height) / 1000 / 1000 - (polemodule.InterYZZModule +
                                                  polemodule.InterYZLModule + polemodule.InterYZQModule + polemodule.InterYZNEQModule + polemodule.InterYZBModule + polemodule.InterYZYTBModule +
-                                                 polemodule.InterYZKTBModule + polemodule.InterZDModule + polemodule.InterZMModule + polemodule.InterPoleModule +
+                                                 polemodule.InterYZKTBModule + polemodule.InterYZLTModule + polemodule.InterZDModule + polemodule.InterZMModule + polemodule.InterPoleModule +
                                                  polemodule.InterTWallModule +
                                                  polemodule.InterGirderModule +
+                                                 polemodule.InterRFQGirderModule +
                                                  polemodule.InterJCLModule +
                                                  polemodule.InterBoardModule +
                                                  polemodule.InterStairsLandingModule +
@@ -307,7 +308,8 @@ Partial Public Class PoleClass
                                  dblBoardArea2 -
                                  pubZMArea +
                                  dblZDArea -
-                                 dblRFQGirderArea) / 1000 / 1000
+                                 dblRFQGirderArea -
+                                 dblWallArea) / 1000 / 1000
         End If
         ' Runs after either branch, once the result and formula are set, and uses the
         ' girderCutCol that both branches filled.
