@@ -298,7 +298,7 @@ Partial Public Class PoleClass
                     ' 6 m². The PoleModuleInfo values are subtracted after that conversion, so
                     ' they must already be in m².
                     calcResult.result = (xVal + yVal) * 2 * (hight - hBottomleft) / 1000 / 1000 - (PoleModuleInfo.InterYZZModule + PoleModuleInfo.InterYZLModule + PoleModuleInfo.InterYZQModule _
-                    + PoleModuleInfo.InterYZNEQModule + PoleModuleInfo.InterYZBModule + PoleModuleInfo.InterYZYTBModule + PoleModuleInfo.InterYZKTBModule + PoleModuleInfo.InterMTJModule _
+                    + PoleModuleInfo.InterYZNEQModule + PoleModuleInfo.InterYZBModule + PoleModuleInfo.InterYZYTBModule + PoleModuleInfo.InterYZKTBModule + PoleModuleInfo.InterYZLTModule + PoleModuleInfo.InterMTJModule _
                     + PoleModuleInfo.InterDLJCModule + PoleModuleInfo.InterZDModule + PoleModuleInfo.InterJSJModule + PoleModuleInfo.InterJCLModule + PoleModuleInfo.InterTXJCModule _
                     + PoleModuleInfo.InterSBJCModule + PoleModuleInfo.InterZMModule + PoleModuleInfo.InterPoleModule + PoleModuleInfo.InterTWallModule + PoleModuleInfo.InterGirderModule _
                     + PoleModuleInfo.InterRFQGirderModule + PoleModuleInfo.InterBoardModule + PoleModuleInfo.InterStairsLandingModule + PoleModuleInfo.InterMCDModule + PoleModuleInfo.InterLJYModule)
