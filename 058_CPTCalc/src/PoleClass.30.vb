@@ -239,7 +239,7 @@ Partial Public Class PoleClass
             ' deduction. The method returns straight after the deduction check.
             If curCalcRuleName.Contains(btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(27938)) Then
                 If zcHeight > CGCondition AndAlso ZJCCondition > 0 Then
-                    calcResult.remark &= GetAddfloor(zcHeight, CGCondition, ZJCCondition) & btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(4626)
+                    calcResult.remark &= GetAddfloor(zcHeight, CGCondition, ZJCCondition, CGAddFloorMethod.mode, curSecNum) & btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(4626)
                     calcResult.characteristic = characteristic & btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(11392) & curSecNum & btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(4646)
                 End If
                 ' The formula text shows area in m² (divided by 1000²), heights and floor
@@ -258,7 +258,7 @@ Partial Public Class PoleClass
                 ' Units: area is in mm², heights in mm, and the deductions in mm³, so dividing
                 ' by 1000³ gives m³. For example 250000 mm² × (3000 − 120) mm = 720,000,000
                 ' mm³ = 0.72 m³ before the wall, girder, pipe and plate deductions.
-                calcResult.result = (area * (tempHeight - AddFloorVolume) - curWallTotalOverVol _
+                calcResult.result = (area * (tempHeight - AddFloorVolume) - curWallTotalOverVol - curWallThroughOverVol _
                                 - curWallInOverVol - curWallSuperposeOverVol - curWallOutOverVol - curWallPassageVol _
                                 - AddGirderColVolume - pipeSectionsVol _
                                 - steelPlateScalpingsVol) _
@@ -289,7 +289,7 @@ Partial Public Class PoleClass
                     ' formula and result are left as passed in, and only the deduction check
                     ' below runs.
                     If ZJCCondition > 0 Then
-                        calcResult.remark &= GetAddfloor(zcHeight, CGCondition, ZJCCondition) & btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(4626)
+                        calcResult.remark &= GetAddfloor(zcHeight, CGCondition, ZJCCondition, CGAddFloorMethod.mode, curSecNum) & btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(4626)
                         calcResult.characteristic = characteristic & btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(11392) & curSecNum & btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(4646)
                     End If
                     '体积减去相交的体积
@@ -334,7 +334,7 @@ Partial Public Class PoleClass
                         calcResult.result = area * (tempHeight - curCondition) / 1000 / 1000 / 1000 - (volInfo.InterYZZVol + volInfo.InterYZLVol + volInfo.InterYZQVol + volInfo.InterYZNEQVol + volInfo.InterYZBVol + volInfo.InterYZYTBVol _
                             + volInfo.InterYZKTBVol + volInfo.InterYZLTVol + volInfo.InterXGVol _
                             + volInfo.InterZDVol + volInfo.InterZMVol + volInfo.InterTWallVol _
-                            + volInfo.InterGirderVol + volInfo.InterBoardVol + volInfo.InterMCDVol _
+                            + volInfo.InterGirderVol + volInfo.InterRFQGirderVol + volInfo.InterBoardVol + volInfo.InterMCDVol _
                             + volInfo.InterQLVol + volInfo.InterSBJCVol + volInfo.InterMTJVol + volInfo.InterDLJCVol + volInfo.InterJSJVol + volInfo.InterJCLVol + volInfo.InterTXJCVol) / 1000 / 1000 / 1000
 
                     Else
@@ -365,7 +365,7 @@ Partial Public Class PoleClass
                         ' Unlike the rule-name branch above, this path subtracts the joint
                         ' height curCondition as well as AddFloorVolume from the column
                         ' height.
-                        calcResult.result = (area * (tempHeight - AddFloorVolume - curCondition) - curWallTotalOverVol _
+                        calcResult.result = (area * (tempHeight - AddFloorVolume - curCondition) - curWallTotalOverVol - curWallThroughOverVol _
                                         - curWallInOverVol - curWallSuperposeOverVol - curWallOutOverVol - curWallPassageVol _
                                         - AddGirderColVolume - pipeSectionsVol _
                                         - steelPlateScalpingsVol) _
