@@ -250,7 +250,7 @@ Partial Public Class PoleClass
             calcResult.result = (GZZVol / 1000 / 1000 / 1000) - (subVolResult.InterYZZVol + subVolResult.InterYZLVol + subVolResult.InterYZQVol +
                                    subVolResult.InterYZNEQVol + subVolResult.InterYZBVol + subVolResult.InterYZYTBVol + subVolResult.InterYZKTBVol + subVolResult.InterYZLTVol +
                                     subVolResult.InterXGVol + subVolResult.InterZDVol + subVolResult.InterZMVol +
-                                    subVolResult.InterPoleVol + subVolResult.InterTWallVol + subVolResult.InterGirderVol + subVolResult.InterBoardVol + subVolResult.InterMCDVol +
+                                    subVolResult.InterPoleVol + subVolResult.InterTWallVol + subVolResult.InterGirderVol + subVolResult.InterRFQGirderVol + subVolResult.InterBoardVol + subVolResult.InterMCDVol +
                                     subVolResult.InterSBJCVol + subVolResult.InterTXJCVol + subVolResult.InterJCLVol + subVolResult.InterDLJCVol + subVolResult.InterJSJVol +
                                     subVolResult.InterMTJVol + subVolResult.InterQLVol) / 1000 / 1000 / 1000
         Else
