@@ -270,7 +270,8 @@ Partial Public Class PoleClass
             + elemSelectResult.InterYZBModule + elemSelectResult.InterYZYTBModule + elemSelectResult.InterYZKTBModule + elemSelectResult.InterZDModule _
             + elemSelectResult.InterZMModule + elemSelectResult.InterPoleModule + elemSelectResult.InterTWallModule + elemSelectResult.InterGirderModule _
             + elemSelectResult.InterSBJCModule + elemSelectResult.InterTXJCModule + elemSelectResult.InterJCLModule + elemSelectResult.InterBoardModule _
-            + elemSelectResult.InterStairsLandingModule + elemSelectResult.InterMCDModule + elemSelectResult.InterLJYModule + elemSelectResult.InterQWallModule) _
+            + elemSelectResult.InterStairsLandingModule + elemSelectResult.InterMCDModule + elemSelectResult.InterLJYModule + elemSelectResult.InterQWallModule _
+            + elemSelectResult.InterYZLTModule + elemSelectResult.InterRFQGirderModule) _
             + areaMCD
 
             ' This path passes the face array to the check list. The other paths pass curEle.
