@@ -309,6 +309,7 @@ Partial Public Class PoleClass
                 ' term added rather than subtracted.
                 calcResult.result = subTotalArea / 1000 / 1000 - (resultArea.InterYZZModule + resultArea.InterYZLModule + resultArea.InterYZQModule +
                                                                    resultArea.InterYZNEQModule + resultArea.InterYZBModule + resultArea.InterYZYTBModule + resultArea.InterYZKTBModule +
+                                                                   resultArea.InterYZLTModule + resultArea.InterRFQGirderModule +
                                                                    resultArea.InterZDModule + resultArea.InterZMModule +
                                                                    resultArea.InterPoleModule + resultArea.InterTWallModule + resultArea.InterGirderModule + resultArea.InterJCLModule +
                                                                    resultArea.InterBoardModule + resultArea.InterStairsLandingModule + resultArea.InterMTJModule + resultArea.InterDLJCModule + resultArea.InterJSJModule + resultArea.InterMCDModule + resultArea.InterLJYModule + resultArea.InterQWallModule + resultArea.InterTXJCModule + resultArea.InterSBJCModule) + InterMCD
@@ -338,6 +339,14 @@ Partial Public Class PoleClass
                 colMYC = Nothing
                 subInterMCDArea = 0
                 subInterLJYArea = 0
+                ' These totals are zeroed once before the boundaries, so each boundary adds to them
+                ' in the girder-and-board call.
+                subInterFLoorArea_QWall = 0
+                subInterGirderArea_QWall = 0
+                subInterZDArea = 0
+                subInterTWallArea = 0
+                subInterJCLArea = 0
+                subInterZMArea = 0
                 ' Every item in colGZZMYCParam must be a LevelAreaGraphy, or the loop throws an
                 ' InvalidCastException. A Nothing collection throws before any boundary is read.
                 For Each yMYC As LevelAreaGraphy In colGZZMYCParam
@@ -352,14 +361,6 @@ Partial Public Class PoleClass
                     If Not colMYC Is Nothing AndAlso colMYC.Count > 0 Then
                         colMYC1.AddRange(colMYC)
                     End If
-                    ' These totals are zeroed at the start of each boundary before they are passed
-                    ' to the girder-and-board call.
-                    subInterFLoorArea_QWall = 0
-                    subInterGirderArea_QWall = 0
-                    subInterZDArea = 0
-                    subInterTWallArea = 0
-                    subInterJCLArea = 0
-                    subInterZMArea = 0
 
                     GetGZZMYCModuleOverGirderAndBoardArea(CurEle, yMYC, 0, yInter.colInterBoard, colCGHeightOutRule, yInter.listInterRFQGirder, colPole,
                                                   yInter.colInterStairsLanding, True, True, cgHeightIsReal, CGCondition, colMYC, Nothing, colMYC1, subInterGirderArea_QWall, subInterFLoorArea_QWall, subInterZMArea, subInterZDArea, subInterTWallArea, Nothing, subInterJCLArea, colGZZINDednAllArea)
