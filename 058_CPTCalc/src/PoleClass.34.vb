@@ -263,7 +263,7 @@ Partial Public Class PoleClass
                 calcResult.result = cgysarea / 1000 / 1000 - (arrResultGzz.InterYZZModule + arrResultGzz.InterYZLModule + arrResultGzz.InterYZQModule + arrResultGzz.InterYZNEQModule + arrResultGzz.InterYZBModule + arrResultGzz.InterYZYTBModule _
                                                         + arrResultGzz.InterYZKTBModule + arrResultGzz.InterZDModule + arrResultGzz.InterZMModule + arrResultGzz.InterPoleModule + arrResultGzz.InterTWallModule + arrResultGzz.InterGirderModule _
                                                         + arrResultGzz.InterJCLModule + arrResultGzz.InterBoardModule + arrResultGzz.InterStairsLandingModule + arrResultGzz.InterMTJModule + arrResultGzz.InterDLJCModule + arrResultGzz.InterMCDModule + arrResultGzz.InterLJYModule + arrResultGzz.InterQWallModule _
-                                                        + arrResultGzz.InterJSJModule + arrResultGzz.InterTXJCModule + arrResultGzz.InterSBJCModule) _
+                                                        + arrResultGzz.InterJSJModule + arrResultGzz.InterTXJCModule + arrResultGzz.InterSBJCModule + arrResultGzz.InterYZLTModule + arrResultGzz.InterRFQGirderModule) _
                                                         + mgcmycSideArea
                 ' The split mode is compared with the FullHeight description of the area-method
                 ' enum. The formula is wrapped in parentheses so that the floor count applies to
