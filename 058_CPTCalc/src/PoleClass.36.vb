@@ -198,7 +198,7 @@ Partial Public Class PoleClass
         ' Deductions are only worked out when the height is above the condition value. Otherwise
         ' every volume, including poleVolume, stays 0, so the rule-name branch below writes a zero
         ' result.
-        If zcHeight > PubModule.CGCondition Then
+        If zcHeight > condition Then
             ' In this mode the split calculation writes calcResult itself. The method returns
             ' before any formula or deduction check is written here.
             If CGVolMethod.mode = "有开间按剪力墙应扣减部分单独计算" Then
@@ -291,7 +291,7 @@ Partial Public Class PoleClass
             ' The net volume is the total minus all twenty deductions, converted from mm³ to m³.
             calcResult.result = (poleVolume - interYZZVol - interYZLVol - interYZBVol - interYZQVol - interYZNEQVol - interZMVol - interZDVol - interTWallVol - interGirderVol - interOtherVol - interBoardVol - interMCDVol - interPoleVol - interQLVol - interMTJVol - interDLJCVol - interTXJCVol - interJCLVol - interJSJVol - interSBJCVol) / 1000 / 1000 / 1000
             If CGSplitMethod.mode = "有开间不按剪力墙做" Then
-                calcResult.formula = "构造柱芒钉长度=" + calcResult.formula + "；算式中““砖模体积””为扣除分割体积后的砖模体积" & SAddFloor
+                calcResult.formula = calcResult.formula + "；算式中““砖模体积””为扣除分割体积后的砖模体积" & SAddFloor
                 ' SAddFloor is only set by GetAddfloor. If that call is skipped because
                 ' ZJCCondition <= 0 or the height is not above the condition, the result is
                 ' multiplied by 0.
@@ -302,7 +302,7 @@ Partial Public Class PoleClass
         End If
         ' This is the same output as the rule-name branch, but it is only written when the height
         ' exceeds the condition value.
-        If zcHeight > PubModule.CGCondition Then
+        If zcHeight > condition Then
             If PubModule.ZJCCondition > 0 Then
                 calcResult.remark &= GetAddfloor(zcHeight, PubModule.CGCondition, PubModule.ZJCCondition, CGAddFloorMethod.mode, SAddFloor) + ";"
                 calcResult.characteristic = characteristic + "增加层层数：" & SAddFloor & ";"
@@ -330,7 +330,7 @@ Partial Public Class PoleClass
                     " -扣包含过梁、构造柱、墙垛等体积(m³)" & CTDbl(interQLVol / 1000 / 1000 / 1000)
             calcResult.result = (poleVolume - interYZZVol - interYZLVol - interYZBVol - interYZQVol - interYZNEQVol - interZMVol - interZDVol - interTWallVol - interGirderVol - interOtherVol - interBoardVol - interMCDVol - interPoleVol - interQLVol - interMTJVol - interDLJCVol - interTXJCVol - interJCLVol - interJSJVol - interSBJCVol) / 1000 / 1000 / 1000
             If CGSplitMethod.mode = "有开间不按剪力墙做" Then
-                calcResult.formula = "构造柱芒钉长度=" + calcResult.formula + "；算式中““砖模体积””为扣除分割体积后的砖模体积" & SAddFloor
+                calcResult.formula = calcResult.formula + "；算式中““砖模体积””为扣除分割体积后的砖模体积" & SAddFloor
                 calcResult.result *= SAddFloor
             End If
         End If
