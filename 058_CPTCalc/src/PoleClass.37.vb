@@ -154,7 +154,7 @@ Partial Public Class PoleClass
             ' All lengths are in millimetres, so the gross block divides by 1000 three times and
             ' each intersect volume in mm³ does too. For example, 400 × 500 × 3000 / 1e9 gives 0.6
             ' m³ before any deduction.
-            calcResult.result = (xVal * yVal * Me.height / 1000 / 1000 / 1000) - (interObj.InterYZZVol + interObj.InterYZLVol + interObj.InterYZQVol + interObj.InterYZNEQVol + interObj.InterYZBVol + interObj.InterYZYTBVol + interObj.InterYZKTBVol + interObj.InterYZLTVol + interObj.InterMTJVol + interObj.InterDLJCVol + interObj.InterZDVol + interObj.InterJSJVol + interObj.InterJCLVol + interObj.InterTXJCVol + interObj.InterSBJCVol + interObj.InterZMVol + interObj.InterPoleVol + interObj.InterTWallVol + interObj.InterGirderVol + interObj.InterBoardVol + interObj.InterMCDVol + interObj.InterRFQGirderVol + interObj.InterQLVol) / 1000 / 1000 / 1000
+            calcResult.result = (xVal * yVal * Me.height / 1000 / 1000 / 1000) - (interObj.InterYZZVol + interObj.InterYZLVol + interObj.InterYZQVol + interObj.InterYZNEQVol + interObj.InterYZBVol + interObj.InterYZYTBVol + interObj.InterYZKTBVol + interObj.InterYZLTVol + interObj.InterXGVol + interObj.InterMTJVol + interObj.InterDLJCVol + interObj.InterZDVol + interObj.InterJSJVol + interObj.InterJCLVol + interObj.InterTXJCVol + interObj.InterSBJCVol + interObj.InterZMVol + interObj.InterPoleVol + interObj.InterTWallVol + interObj.InterGirderVol + interObj.InterBoardVol + interObj.InterMCDVol + interObj.InterRFQGirderVol + interObj.InterQLVol) / 1000 / 1000 / 1000
         Else
             Dim boardVol As Double = 0
             Dim boardPly As Double = 0
@@ -198,7 +198,7 @@ Partial Public Class PoleClass
             ' The cross section minus the XG area is multiplied by the height minus the average
             ' board thickness, then the extra volumes are subtracted. For example, (400 × 500 − 0)
             ' × (3000 − 120) / 1e9 gives 0.576 m³.
-            calcResult.result = ((xVal * yVal - tempXGArea) * (Me.height - averageZC) - AddupVol - AddDownVol - AddQLVOL - AddGirderVol) / 1000 / 1000 / 1000
+            calcResult.result = ((xVal * yVal - tempXGArea) * (Me.height - averageZC) - AddupVol - AddDownVol - AddQLVOL - AddGirderVol - plyVol) / 1000 / 1000 / 1000
         End If
 
         ' This runs on both paths and receives dataItems as filled by whichever path ran.
