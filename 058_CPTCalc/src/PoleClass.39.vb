@@ -296,7 +296,7 @@ Partial Public Class PoleClass
                      (xVal + yVal) * 2 * (curpoleDownHeight - curJLCGCondition) / 1000 / 1000 -
                     (curPole.InterYZZModule + curPole.InterYZLModule + curPole.InterYZQModule +
                     curPole.InterYZNEQModule + curPole.InterYZBModule + curPole.InterYZYTBModule +
-                    curPole.InterYZKTBModule + curPole.InterMTJModule + curPole.InterDLJCModule +
+                    curPole.InterYZKTBModule + curPole.InterYZLTModule + curPole.InterMTJModule + curPole.InterDLJCModule +
                     curPole.InterZDModule + curPole.InterJSJModule + curPole.InterJCLModule +
                     curPole.InterTXJCModule + curPole.InterSBJCModule + curPole.InterZMModule +
                     curPole.InterPoleModule + curPole.InterTWallModule +
