@@ -482,9 +482,9 @@ Partial Public Class PoleClass
 
         End If
 
-        ' This test compares against PubModule.CGCondition, not the cgHeight argument. cgHeight is
-        ' still what gets passed on to the calculation.
-        If zcHeight > PubModule.CGCondition AndAlso "超高体积" <> CGAreaMethod.mode Then
+        ' This test compares against the cgHeight argument, which is also what gets passed on to
+        ' the calculation.
+        If zcHeight > cgHeight AndAlso "超高体积" <> CGAreaMethod.mode Then
             '添加长*宽的计算式
             calcResult.formula = "长：" & CTDbl(xVal / 1000) & "+宽" & CTDbl(yVal / 1000) & "）×2" & vbCrLf
 
