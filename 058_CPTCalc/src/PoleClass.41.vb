@@ -260,7 +260,7 @@ Partial Public Class PoleClass
                         ' deductions.
                         calcResult.result = xVal * yVal * (JBUpHeight - cgValue) / 1000 / 1000 / 1000 - (subVolElems.InterYZZVol + subVolElems.InterYZLVol +
                                              subVolElems.InterYZQVol + subVolElems.InterYZNEQVol + subVolElems.InterYZBVol + subVolElems.InterYZYTBVol + subVolElems.InterYZKTBVol + subVolElems.InterYZLTVol +
-                                             subVolElems.InterMTJVol + subVolElems.InterDLJCVol + subVolElems.InterZDVol + subVolElems.InterJSJVol + subVolElems.InterJCLVol +
+                                             subVolElems.InterXGVol + subVolElems.InterMTJVol + subVolElems.InterDLJCVol + subVolElems.InterZDVol + subVolElems.InterJSJVol + subVolElems.InterJCLVol +
                                              subVolElems.InterTXJCVol + subVolElems.InterSBJCVol + subVolElems.InterZMVol + subVolElems.InterPoleVol + subVolElems.InterTWallVol +
                                              subVolElems.InterGirderVol + subVolElems.InterBoardVol + subVolElems.InterMCDVol + subVolElems.InterRFQGirderVol + subVolElems.InterQLVol) / 1000 / 1000 / 1000
                     Else
@@ -290,7 +290,7 @@ Partial Public Class PoleClass
                         ' The hole area is taken off the section before multiplying by the net
                         ' height. For example, (600 x 500 - 40,000) x (5000 - 120 - 3600) =
                         ' 332,800,000 mm³ = 0.3328 m³ before the subtracted volumes.
-                        calcResult.result = ((xVal * yVal - XGarea) * (JBUpHeight - thickestBoardVol - cgValue) - dtArea - ZMArea - TxjsArea - ZDArea) / 1000 / 1000 / 1000
+                        calcResult.result = ((xVal * yVal - XGarea) * (JBUpHeight - thickestBoardVol - cgValue) - dtArea - ZMArea - TxjsArea - ZDArea - BoardArea) / 1000 / 1000 / 1000
                     End If
                     ' The same per-floor multiplication is applied to both the solid-based and the
                     ' area-based result.
