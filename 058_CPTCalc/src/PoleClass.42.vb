@@ -164,7 +164,7 @@ Partial Public Class PoleClass
             ' Uses 3.14 for pi. Example: radius 300, height 3000 gives 300*300*3.14*3000 =
             ' 847,800,000 mm³ = 0.8478 m³, before subtracting the summed deductions.
             calcResult.result = ((radius * radius * 3.14 * Me.height / 1000 / 1000 / 1000) - (subVol.InterYZZVol + subVol.InterYZLVol + subVol.InterYZQVol + subVol.InterYZNEQVol + subVol.InterYZBVol + subVol.InterYZYTBVol +
-                                            subVol.InterYZKTBVol + subVol.InterYZLTVol + subVol.InterMTJVol + subVol.InterDLJCVol + subVol.InterZDVol +
+                                            subVol.InterYZKTBVol + subVol.InterYZLTVol + subVol.InterXGVol + subVol.InterMTJVol + subVol.InterDLJCVol + subVol.InterZDVol +
                                             subVol.InterJSJVol + subVol.InterJCLVol + subVol.InterTXJCVol + subVol.InterSBJCVol + subVol.InterZMVol + subVol.InterPoleVol + subVol.InterTWallVol + subVol.InterGirderVol + subVol.InterBoardVol + subVol.InterMCDVol + subVol.InterRFQGirderVol + subVol.InterQLVol) / 1000 / 1000 / 1000)
         Else
             '提取框墙的、板的
@@ -197,7 +197,7 @@ Partial Public Class PoleClass
             ' Net section times net height. Example: 282,600 mm² section minus a 20,000 mm² XG
             ' area, times (3000 - 120) mm, gives 262,600*2880 mm³, about 0.7563 m³ before wall
             ' deductions.
-            calcResult.result = ((radius * radius * 3.14 - xgArea) * (Me.height - boardPly) - InterQDQVol - InterTCSVol - InterKQSVol - InterTSLSVol) / 1000 / 1000 / 1000
+            calcResult.result = ((radius * radius * 3.14 - xgArea) * (Me.height - boardPly) - InterQDQVol - InterTCSVol - InterKQSVol - InterTSLSVol - InterMCDVol) / 1000 / 1000 / 1000
         End If
         ' Runs on both branches, so deductions collected by either are recorded against countItem.
         GetDedectionsCheckContent(curEle, colDeductions, ElevationLib.MemoryProperDataClass.CurType, countItem, calcResult)
