@@ -222,7 +222,7 @@ Partial Public Class PoleClass
                             CTDbl(tmpVolInfo.InterMTJVol / 1000 / 1000 / 1000) & "-" & CTDbl(tmpVolInfo.InterDLJCVol / 1000 / 1000 / 1000) & "-" & CTDbl(tmpVolInfo.InterZDVol / 1000 / 1000 / 1000) & "-" & CTDbl(tmpVolInfo.InterJSJVol / 1000 / 1000 / 1000) & "-" & CTDbl(tmpVolInfo.InterJCLVol / 1000 / 1000 / 1000) & "-" & CTDbl(tmpVolInfo.InterTXJCVol / 1000 / 1000 / 1000) & "-" & CTDbl(tmpVolInfo.InterSBJCVol / 1000 / 1000 / 1000) & "-" &
                     CTDbl(tmpVolInfo.InterZMVol / 1000 / 1000 / 1000) & "-" & CTDbl(tmpVolInfo.InterPoleVol / 1000 / 1000 / 1000) & "-" & CTDbl(tmpVolInfo.InterTWallVol / 1000 / 1000 / 1000) & "-" & CTDbl(tmpVolInfo.InterGirderVol / 1000 / 1000 / 1000) & "-" & CTDbl(tmpVolInfo.InterRFQGirderVol / 1000 / 1000 / 1000) & "-" & CTDbl(tmpVolInfo.InterBoardVol / 1000 / 1000 / 1000) & "-" & CTDbl(tmpVolInfo.InterMCDVol / 1000 / 1000 / 1000) & "-" & CTDbl(tmpVolInfo.InterQLVol / 1000 / 1000 / 1000)
 
-                        calcResult.result = radius * radius * 3.14 * (PoleHeight - subFloorHeight) / 1000 / 1000 / 1000 - (tmpVolInfo.InterYZZVol + tmpVolInfo.InterYZLVol + tmpVolInfo.InterYZQVol + tmpVolInfo.InterYZNEQVol + tmpVolInfo.InterYZBVol + tmpVolInfo.InterYZYTBVol + tmpVolInfo.InterYZKTBVol + tmpVolInfo.InterYZLTVol +
+                        calcResult.result = radius * radius * 3.14 * (PoleHeight - subFloorHeight) / 1000 / 1000 / 1000 - (tmpVolInfo.InterYZZVol + tmpVolInfo.InterYZLVol + tmpVolInfo.InterYZQVol + tmpVolInfo.InterYZNEQVol + tmpVolInfo.InterYZBVol + tmpVolInfo.InterYZYTBVol + tmpVolInfo.InterYZKTBVol + tmpVolInfo.InterYZLTVol + tmpVolInfo.InterXGVol +
                             tmpVolInfo.InterMTJVol + tmpVolInfo.InterDLJCVol + tmpVolInfo.InterZDVol + tmpVolInfo.InterJSJVol + tmpVolInfo.InterJCLVol + tmpVolInfo.InterTXJCVol + tmpVolInfo.InterSBJCVol + tmpVolInfo.InterZMVol + tmpVolInfo.InterPoleVol + tmpVolInfo.InterTWallVol + tmpVolInfo.InterGirderVol + tmpVolInfo.InterBoardVol + tmpVolInfo.InterMCDVol + tmpVolInfo.InterRFQGirderVol + tmpVolInfo.InterQLVol) / 1000 / 1000 / 1000
 
                     Else
@@ -262,7 +262,7 @@ Partial Public Class PoleClass
                         ' For example, radius 300, XG area 20000 mm², PoleHeight 3000, BoardAvgPly
                         ' 100 and subFloorHeight 300 give (282600-20000)*2600/1e9 = 0.6828 m³
                         ' before the volume deductions.
-                        calcResult.result = ((radius * radius * 3.14 - calcPoleXGarea) * (PoleHeight - BoardAvgPly - subFloorHeight) - BWInterArea - GirderInterArea - MCDInterArea - TWallInterArea) / 1000 / 1000 / 1000
+                        calcResult.result = ((radius * radius * 3.14 - calcPoleXGarea) * (PoleHeight - BoardAvgPly - subFloorHeight) - BWInterArea - GirderInterArea - MCDInterArea - TWallInterArea - YZBAvgPly) / 1000 / 1000 / 1000
                     End If
 
                     ' Split mode repeats the volume once per floor layer set. If curAddFloor is 0,
