@@ -613,7 +613,7 @@ Partial Public Class BoardClass
                                     ' still be unique, because Collection.Add throws on a
                                     ' duplicate key.
                                     If tmpDZ.Contains(zmLXDgTsJs1(index)) Then
-                                        qdResult = tmpDZ(zmLXDgTsJs1(index))
+                                        qdResult = CType(tmpDZ(zmLXDgTsJs1(index)), CptLib.CalcResult).Copy()
                                         xzDgXuanZhu.Add(qdResult.Copy(), zmLXDgTsJs1(index + 1))
                                     Else
                                         ' Example: a value of 3.6 gives m = 3600, so a slab with
@@ -640,7 +640,7 @@ Partial Public Class BoardClass
                             If zmLXDgTsJs2.Count > 0 Then
                                 For index As Integer = 1 To zmLXDgTsJs2.Count Step 2
                                     If tmpDZ.Contains(zmLXDgTsJs2(index)) Then
-                                        curResult = tmpDZ(zmLXDgTsJs2(index))
+                                        curResult = CType(tmpDZ(zmLXDgTsJs2(index)), CptLib.CalcResult).Copy()
                                         xzXuanZhu.Add(curResult.Copy(), zmLXDgTsJs2(index + 1))
                                     Else
                                         Dim m As Double = zmLXDgTsJs2(index) * 1000
@@ -668,7 +668,7 @@ Partial Public Class BoardClass
                         If zmLXDgTsJs1.Count > 0 Then
                             For index As Integer = 1 To zmLXDgTsJs1.Count Step 2
                                 If tmpDZ1.Contains(zmLXDgTsJs1(index)) Then
-                                    qdResult = tmpDZ1(zmLXDgTsJs1(index))
+                                    qdResult = CType(tmpDZ1(zmLXDgTsJs1(index)), CptLib.CalcResult).Copy()
                                     xzDgXuanZhu.Add(qdResult.Copy(), zmLXDgTsJs1(index + 1))
                                 Else
                                     Dim m As Double = zmLXDgTsJs1(index) * 1000
@@ -685,7 +685,7 @@ Partial Public Class BoardClass
                         If zmLXDgTsJs2.Count > 0 Then
                             For index As Integer = 1 To zmLXDgTsJs2.Count Step 2
                                 If tmpDZ2.Contains(zmLXDgTsJs2(index)) Then
-                                    curResult = tmpDZ2(zmLXDgTsJs2(index))
+                                    curResult = CType(tmpDZ2(zmLXDgTsJs2(index)), CptLib.CalcResult).Copy()
                                     xzXuanZhu.Add(curResult.Copy(), zmLXDgTsJs2(index + 1))
                                 Else
                                     Dim m As Double = zmLXDgTsJs2(index) * 1000
@@ -716,7 +716,7 @@ Partial Public Class BoardClass
                             If zmLXDgTsJs1.Count > 0 Then
                                 For index As Integer = 1 To zmLXDgTsJs1.Count Step 2
                                     If tmpDZ.Contains(zmLXDgTsJs1(index)) Then
-                                        qdResult = tmpDZ(zmLXDgTsJs1(index))
+                                        qdResult = CType(tmpDZ(zmLXDgTsJs1(index)), CptLib.CalcResult).Copy()
                                         xzDgXuanZhu.Add(qdResult.Copy(), zmLXDgTsJs1(index + 1))
                                     Else
                                         Dim m As Double = zmLXDgTsJs1(index) * 1000
@@ -735,7 +735,7 @@ Partial Public Class BoardClass
                             If zmLXDgTsJs2.Count > 0 Then
                                 For index As Integer = 1 To zmLXDgTsJs2.Count Step 2
                                     If tmpDZ.Contains(zmLXDgTsJs2(index)) Then
-                                        curResult = tmpDZ(zmLXDgTsJs2(index))
+                                        curResult = CType(tmpDZ(zmLXDgTsJs2(index)), CptLib.CalcResult).Copy()
                                         xzXuanZhu.Add(curResult.Copy(), zmLXDgTsJs2(index + 1))
                                     Else
                                         Dim m As Double = zmLXDgTsJs2(index) * 1000
@@ -757,7 +757,7 @@ Partial Public Class BoardClass
                         If zmLXDgTsJs1.Count > 0 Then
                             For index As Integer = 1 To zmLXDgTsJs1.Count Step 2
                                 If tmpDZ1.Contains(zmLXDgTsJs1(index)) Then
-                                    qdResult = tmpDZ1(zmLXDgTsJs1(index))
+                                    qdResult = CType(tmpDZ1(zmLXDgTsJs1(index)), CptLib.CalcResult).Copy()
                                     xzDgXuanZhu.Add(qdResult.Copy(), zmLXDgTsJs1(index + 1))
                                 Else
                                     Dim m As Double = zmLXDgTsJs1(index) * 1000
@@ -774,7 +774,7 @@ Partial Public Class BoardClass
                         If zmLXDgTsJs2.Count > 0 Then
                             For index As Integer = 1 To zmLXDgTsJs2.Count Step 2
                                 If tmpDZ2.Contains(zmLXDgTsJs2(index)) Then
-                                    curResult = tmpDZ2(zmLXDgTsJs2(index))
+                                    curResult = CType(tmpDZ2(zmLXDgTsJs2(index)), CptLib.CalcResult).Copy()
                                     xzXuanZhu.Add(curResult.Copy(), zmLXDgTsJs2(index + 1))
                                 Else
                                     Dim m As Double = zmLXDgTsJs2(index) * 1000

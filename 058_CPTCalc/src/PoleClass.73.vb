@@ -439,7 +439,7 @@ Partial Public Class PoleClass
                                             ' is stored as a Copy because the same dResultQD is
                                             ' passed again and refilled for the next height.
                                             If colqz.Contains(yscol(i)) = True Then
-                                                dResultQD = colqz(yscol(i))
+                                                dResultQD = colqz(CStr(yscol(i))).Copy()
                                                 groupcolQD.Add(dResultQD.Copy(), oldstrType)
                                             Else
                                                 ' Band heights are multiplied by 1000 to match
@@ -463,7 +463,7 @@ Partial Public Class PoleClass
                                         For i As Integer = 1 To yxcol.Count Step 2
                                             Dim oldstrType = yxcol(i + 1)
                                             If colqz.Contains(yxcol(i)) = True Then
-                                                dResult = colqz(yxcol(i))
+                                                dResult = colqz(CStr(yxcol(i))).Copy()
                                                 groupcol.Add(dResult.Copy(), oldstrType)
                                             Else
                                                 ' Bill side: yxcol with zcHeightQD, maxRuleCol and
@@ -494,7 +494,7 @@ Partial Public Class PoleClass
                                         For i As Integer = 1 To yscol.Count Step 2
                                             Dim oldstrType = yscol(i + 1)
                                             If colqz.Contains(yscol(i)) = True Then
-                                                dResultQD = colqz(yscol(i))
+                                                dResultQD = colqz(CStr(yscol(i))).Copy()
                                                 groupcolQD.Add(dResultQD.Copy(), oldstrType)
                                             Else
                                                 Dim heightnum As Double = yscol(i) * 1000
@@ -516,7 +516,7 @@ Partial Public Class PoleClass
                                         For i As Integer = 1 To yxcol.Count Step 2
                                             Dim oldstrType = yxcol(i + 1)
                                             If colqz1.Contains(yxcol(i)) = True Then
-                                                dResult = colqz1(yxcol(i))
+                                                dResult = colqz1(CStr(yxcol(i))).Copy()
                                                 groupcol.Add(dResult.Copy(), oldstrType)
                                             Else
                                                 Dim heightnum As Double = yxcol(i) * 1000
@@ -541,7 +541,7 @@ Partial Public Class PoleClass
                                     For i As Integer = 1 To yscol.Count Step 2
                                         Dim oldstrType = yscol(i + 1)
                                         If colqz.Contains(yscol(i)) = True Then
-                                            dResultQD = colqz(yscol(i))
+                                            dResultQD = colqz(CStr(yscol(i))).Copy()
                                             groupcolQD.Add(dResultQD.Copy(), oldstrType)
                                         Else
                                             Dim heightnum As Double = yscol(i) * 1000
@@ -560,7 +560,7 @@ Partial Public Class PoleClass
                                     For i As Integer = 1 To yxcol.Count Step 2
                                         Dim oldstrType = yxcol(i + 1)
                                         If colqz1.Contains(yxcol(i)) = True Then
-                                            dResult = colqz1(yxcol(i))
+                                            dResult = colqz1(CStr(yxcol(i))).Copy()
                                             groupcol.Add(dResult.Copy(), oldstrType)
                                         Else
                                             Dim heightnum As Double = yxcol(i) * 1000
@@ -645,7 +645,7 @@ Partial Public Class PoleClass
                                 If qdAddCol.Count > 0 Then
                                     For i As Integer = 1 To qdAddCol.Count Step 2
                                         If colcg.Contains(qdAddCol(i)) = True Then
-                                            dResult = colcg(qdAddCol(i))
+                                            dResult = colcg(qdAddCol(i)).Copy()
                                             groupcol.Add(dResult.Copy(), qdAddCol(i + 1))
                                         Else
                                             qdHeight = qdAddCol(i) * 1000
@@ -708,7 +708,7 @@ Partial Public Class PoleClass
                                         For i As Integer = 1 To yscol.Count Step 2
                                             Dim oldstrType = yscol(i + 1)
                                             If colqz.Contains(yscol(i)) = True Then
-                                                dResultQD = colqz(yscol(i))
+                                                dResultQD = colqz(CStr(yscol(i))).Copy()
                                                 groupcolQD.Add(dResultQD.Copy(), oldstrType)
                                             Else
                                                 Dim heightnum As Double = yscol(i) * 1000
@@ -726,7 +726,7 @@ Partial Public Class PoleClass
                                         For i As Integer = 1 To yxcol.Count Step 2
                                             Dim oldstrType = yxcol(i + 1)
                                             If colqz.Contains(yxcol(i)) = True Then
-                                                dResult = colqz(yxcol(i))
+                                                dResult = colqz(CStr(yxcol(i))).Copy()
                                                 groupcol.Add(dResult.Copy(), oldstrType)
                                             Else
                                                 Dim heightnum As Double = yxcol(i) * 1000
@@ -754,7 +754,7 @@ Partial Public Class PoleClass
                                         For i As Integer = 1 To yscol.Count Step 2
                                             Dim oldstrType = yscol(i + 1)
                                             If colqz.Contains(yscol(i)) = True Then
-                                                dResultQD = colqz(yscol(i))
+                                                dResultQD = colqz(CStr(yscol(i))).Copy()
                                                 groupcolQD.Add(dResultQD.Copy(), oldstrType)
                                             Else
                                                 Dim heightnum As Double = yscol(i) * 1000
@@ -773,7 +773,7 @@ Partial Public Class PoleClass
                                         For i As Integer = 1 To yxcol.Count Step 2
                                             Dim oldstrType = yxcol(i + 1)
                                             If colqz1.Contains(yxcol(i)) = True Then
-                                                dResult = colqz1(yxcol(i))
+                                                dResult = colqz1(CStr(yxcol(i))).Copy()
                                                 groupcol.Add(dResult.Copy(), oldstrType)
                                             Else
                                                 Dim heightnum As Double = yxcol(i) * 1000
@@ -798,7 +798,7 @@ Partial Public Class PoleClass
                                     For i As Integer = 1 To yscol.Count Step 2
                                         Dim oldstrType = yscol(i + 1)
                                         If colqz.Contains(yscol(i)) = True Then
-                                            dResultQD = colqz(yscol(i))
+                                            dResultQD = colqz(CStr(yscol(i))).Copy()
                                             groupcolQD.Add(dResultQD.Copy(), oldstrType)
                                         Else
                                             Dim heightnum As Double = yscol(i) * 1000
@@ -817,7 +817,7 @@ Partial Public Class PoleClass
                                     For i As Integer = 1 To yxcol.Count Step 2
                                         Dim oldstrType = yxcol(i + 1)
                                         If colqz1.Contains(yxcol(i)) = True Then
-                                            dResult = colqz1(yxcol(i))
+                                            dResult = colqz1(CStr(yxcol(i))).Copy()
                                             groupcol.Add(dResult.Copy(), oldstrType)
                                         Else
                                             Dim heightnum As Double = yxcol(i) * 1000
@@ -889,7 +889,7 @@ Partial Public Class PoleClass
                                 If qdAddCol.Count > 0 Then
                                     For i As Integer = 1 To qdAddCol.Count Step 2
                                         If colcg.Contains(qdAddCol(i)) = True Then
-                                            dResult = colcg(qdAddCol(i))
+                                            dResult = colcg(qdAddCol(i)).Copy()
                                             groupcol.Add(dResult.Copy(), qdAddCol(i + 1))
                                         Else
                                             qdHeight = qdAddCol(i) * 1000

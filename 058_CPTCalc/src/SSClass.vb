@@ -460,7 +460,7 @@ Public Class SSClass
                             ' next even position, hence Step 2 and the reads at i and i + 1.
                             For i As Integer = 1 To colSpaceQD.Count Step 2
                                 If colCalculated.Contains(colSpaceQD(i)) Then
-                                    calcResult = CType(colCalculated(colSpaceQD(i)), CalcResult)
+                                    calcResult = CType(colCalculated(CStr(colSpaceQD(i))), CalcResult).Copy
                                     qdItemValue2.Add(calcResult.Copy, colSpaceQD(i + 1))
                                 Else
                                     Dim space As Double = colSpaceQD(i)
@@ -484,7 +484,7 @@ Public Class SSClass
                         If colSpaceItem.Count > 0 Then
                             For i As Integer = 1 To colSpaceItem.Count Step 2
                                 If colCalculated.Contains(colSpaceItem(i)) Then
-                                    calcitem = CType(colCalculated(colSpaceItem(i)), CalcResult)
+                                    calcitem = CType(colCalculated(CStr(colSpaceItem(i))), CalcResult).Copy
                                     qdItemValue1.Add(calcitem.Copy, colSpaceItem(i + 1))
                                 Else
                                     Dim space As Double = colSpaceItem(i)
@@ -565,7 +565,7 @@ Public Class SSClass
                         If colFormulaQD.Count > 0 Then
                             For i As Integer = 1 To colFormulaQD.Count Step 2
                                 If colCalculated.Contains(colFormulaQD(i)) Then
-                                    calcResult = CType(colCalculated(colFormulaQD(i)), CalcResult)
+                                    calcResult = CType(colCalculated(CStr(colFormulaQD(i))), CalcResult).Copy
                                     qdItemValue2.Add(calcResult.Copy, colFormulaQD(i + 1))
                                 Else
                                     Dim formual As Double = colFormulaQD(i)
@@ -592,7 +592,7 @@ Public Class SSClass
                         If colFormulaItem.Count > 0 Then
                             For i As Integer = 1 To colFormulaItem.Count Step 2
                                 If colCalculated.Contains(colFormulaItem(i)) Then
-                                    calcitem = CType(colCalculated(colFormulaItem(i)), CalcResult)
+                                    calcitem = CType(colCalculated(CStr(colFormulaItem(i))), CalcResult).Copy
                                     qdItemValue1.Add(calcitem.Copy, colFormulaItem(i + 1))
                                 Else
                                     Dim formual As Double = colFormulaItem(i)
@@ -680,7 +680,7 @@ Public Class SSClass
                         If colPlyQD.Count > 0 Then
                             For i As Integer = 1 To colPlyQD.Count Step 2
                                 If colCalculated.Contains(colPlyQD(i)) Then
-                                    calcResult = CType(colCalculated(colPlyQD(i)), CalcResult)
+                                    calcResult = CType(colCalculated(CStr(colPlyQD(i))), CalcResult).Copy
                                     qdItemValue2.Add(calcResult.Copy, colPlyQD(i + 1))
                                 Else
                                     Dim ply As Double = colPlyQD(i)
@@ -700,7 +700,7 @@ Public Class SSClass
                         If colPlyItem.Count > 0 Then
                             For i As Integer = 1 To colPlyItem.Count Step 2
                                 If colCalculated.Contains(colPlyItem(i)) Then
-                                    calcitem = CType(colCalculated(colPlyItem(i)), CalcResult)
+                                    calcitem = CType(colCalculated(CStr(colPlyItem(i))), CalcResult).Copy
                                     qdItemValue1.Add(calcitem.Copy, colPlyItem(i + 1))
                                 Else
                                     Dim ply As Double = colPlyItem(i)
