@@ -422,7 +422,7 @@ Partial Public Class DLCTClass
         ' zmVol is treated as mm² and zmHeight as mm, so dividing by 1000 three times gives m³.
         ' For example, 4,000,000 mm² × 100 mm gives 0.4 m³.
         Dim zmResultVol As Double = (zmVol * zmHeight / 1000 / 1000 / 1000) - _
-        (dcVolModule.interMtjVol + dcVolModule.interDlctVol + dcVolModule.interZDVol + dcVolModule.interJsjVol + dcVolModule.interJCLVol + dcVolModule.interTXJCVol + dcVolModule.interDcVol)
+        (dcVolModule.interMtjVol + dcVolModule.interDlctVol + dcVolModule.interZDVol + dcVolModule.interJsjVol + dcVolModule.interJCLVol + dcVolModule.interTXJCVol + dcVolModule.interDcVol + dcVolModule.interZMVol)
         calcResult.result = zmResultVol
         ' No clamp is applied here, so the returned value can be negative.
         Return zmResultVol

@@ -203,7 +203,7 @@ Partial Public Class PoleClass
                                     "，砖墙相交宽度：" & CTDbl(qzLength.InterTWallModule) & "，构造柱相交宽度：" & CTDbl(qzLength.InterGirderModule) & "，构造柱相交宽度（软查询）：" & CTDbl(qzLength.InterRFQGirderModule) & "，马道墙相交宽度：" & CTDbl(qzLength.InterBoardModule) & _
                                     "，楼梯平台相交宽度：" & CTDbl(qzLength.InterStairsLandingModule) & "，耳墙垛相交宽度：" & CTDbl(qzLength.InterMCDModule) & "，砌块墙相交宽度：" & CTDbl(qzLength.InterLJYModule)
                 Dim mdd As Double = qzLength.InterYZZModule + qzLength.InterYZLModule + qzLength.InterYZQModule + qzLength.InterYZNEQModule + qzLength.InterYZBModule + qzLength.InterYZYTBModule + qzLength.InterYZKTBModule + qzLength.InterYZLTModule + qzLength.InterMTJModule +
-                                qzLength.InterDLJCModule + qzLength.InterZDModule + qzLength.InterJSJModule + qzLength.InterJCLModule + qzLength.InterTXJCModule + qzLength.InterSBJCModule + qzLength.InterZMModule + qzLength.InterZMModule +
+                                qzLength.InterDLJCModule + qzLength.InterZDModule + qzLength.InterJSJModule + qzLength.InterJCLModule + qzLength.InterTXJCModule + qzLength.InterSBJCModule + qzLength.InterZMModule +
                                 qzLength.InterPoleModule + qzLength.InterTWallModule + qzLength.InterGirderModule + qzLength.InterRFQGirderModule + qzLength.InterBoardModule + qzLength.InterStairsLandingModule + qzLength.InterMCDModule + qzLength.InterLJYModule
 
                 calcResult.result -= mdd

@@ -98,7 +98,7 @@ Partial Public Class PoleClass
             ' in the other branch.
             calcResult.result -= (curPoleInfo.InterYZZModule + curPoleInfo.InterYZLModule + curPoleInfo.InterYZQModule +
                 curPoleInfo.InterYZNEQModule + curPoleInfo.InterYZBModule + curPoleInfo.InterYZYTBModule + curPoleInfo.InterYZKTBModule +
-                 curPoleInfo.InterZDModule +
+                 curPoleInfo.InterYZLTModule + curPoleInfo.InterRFQGirderModule + curPoleInfo.InterZDModule +
                 curPoleInfo.InterZMModule + curPoleInfo.InterPoleModule + curPoleInfo.InterTWallModule + curPoleInfo.InterGirderModule +
                 curPoleInfo.InterJCLModule + curPoleInfo.InterBoardModule + curPoleInfo.InterStairsLandingModule + curPoleInfo.InterMCDModule +
                 curPoleInfo.InterLJYModule + curPoleInfo.InterJSJModule + curPoleInfo.InterSBJCModule + curPoleInfo.InterDLJCModule +
@@ -142,7 +142,7 @@ Partial Public Class PoleClass
                  CTDbl(tempRFQGirder / 1000 / 1000) & "-" & CTDbl(tempCD / 1000 / 1000) & "-" & CTDbl(tempGirder / 1000 / 1000) & "-" & CTDbl(tempBoard / 1000 / 1000) & "-" & CTDbl(tempZD / 1000 / 1000) & "-" & CTDbl(bmszd / 1000 / 1000) & "-" & CTDbl(bms / 1000 / 1000)
             ' bms and the deductions are in mm², and dividing by 1000 twice gives m². For example,
             ' 2,400,000 − 400,000 = 2.0 m².
-            calcResult.result += (bms - (bmsyz + bmswall + bmstwall + bmscd + bmsqwall + temp1 + tempMCD + temp2 + tempCD + tempGirder + tempBoard + tempZD + tempRFQGirder)) / 1000 / 1000
+            calcResult.result += (bms - (bmsyz + bmswall + bmstwall + bmscd + bmsqwall + temp1 + tempMCD + temp2 + tempCD + tempGirder + tempBoard + tempZD + tempRFQGirder + bmszd)) / 1000 / 1000
         End If
 
         '计算割减后的结果
