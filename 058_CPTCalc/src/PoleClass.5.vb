@@ -176,9 +176,7 @@ Then calcXG = True
             ' addfloor stays 0 unless GetAddfloor sets it. If it stays 0, the "图形拆分" split
             ' multiplication zeroes the result.
             Dim addfloor As Integer = 0
-            ' The 吊杆 branch does not test the threshold. Execution then continues to the zcHeight
-            ' > CGCondition check below, which overwrites formula and result when the condition
-            ' holds.
+            ' The 吊杆 branch does not test the threshold and returns after its own check content.
             If curCalcRuleName.Contains("吊杆") Then
                 If zcHeight > 0 AndAlso ZJCCondition > 0 Then
                     calcResult.remark &= GetAddfloor(zcHeight, CGCondition, ZJCCondition, CGAddFloorMethod.mode, addfloor) & ";"
@@ -194,6 +192,7 @@ Then calcXG = True
                 End If
 
                 GetDedectionsCheckContent(curEle, YZTK, MemoryProperDataClass.CurType, countItem, calcResult)
+                Return
             ElseIf CGVolMethod.mode = "图形拆分" Then
 
                 '拆分计算
@@ -256,7 +255,7 @@ Then calcXG = True
                     ' 0.216 m³, before the deductions are subtracted.
                     calcResult.result = xVal * yVal * (cgHeight - CgHeightQD) / 1000 / 1000 / 1000 -
                                             (SubMtlVol.InterYZZVol + SubMtlVol.InterYZLVol + SubMtlVol.InterYZQVol + SubMtlVol.InterYZNEQVol + SubMtlVol.InterYZBVol +
-                                            SubMtlVol.InterYZYTBVol + SubMtlVol.InterYZKTBVol + SubMtlVol.InterYZLTVol +
+                                            SubMtlVol.InterYZYTBVol + SubMtlVol.InterYZKTBVol + SubMtlVol.InterYZLTVol + SubMtlVol.InterXGVol +
                                             SubMtlVol.InterMTJVol + SubMtlVol.InterDLJCVol + SubMtlVol.InterZDVol + SubMtlVol.InterJSJVol + SubMtlVol.InterJCLVol + SubMtlVol.InterTXJCVol + SubMtlVol.InterSBJCVol + SubMtlVol.InterZMVol + SubMtlVol.InterPoleVol + SubMtlVol.InterTWallVol + SubMtlVol.InterGirderVol +
                                              SubMtlVol.InterBoardVol + SubMtlVol.InterMCDVol + SubMtlVol.InterRFQGirderVol + SubMtlVol.InterQLVol) / 1000 / 1000 / 1000
                 Else
