@@ -303,7 +303,7 @@ Partial Public Class PoleClass
 
         ' The text shows the fixed addition as 2*1800 mm, which matches the 3600 used in the
         ' result.
-        calcResult.formula = "周长/m((" & CTDbl(xVal / 1000) & "-" & CTDbl(yVal / 1000) & ")*2+2*1800/1000)*(" &
+        calcResult.formula = "周长/m((" & CTDbl(xVal / 1000) & "+" & CTDbl(yVal / 1000) & ")*2+2*1800/1000)*(" &
                              "J深/m" & CTDbl(height / 1000) & "-板底厚" & CTDbl(dInterMcd / 1000) & ")"
 
         ' For example, a 1000 by 800 pit that is 1500 deep with 200 of board gives
