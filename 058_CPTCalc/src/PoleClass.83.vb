@@ -106,8 +106,8 @@ Partial Public Class PoleClass
                             ' upheight is reached. Example: a range of 0 to 2500 with widths 800
                             ' and 600 gives 0-800, 800-1400, 1400-2200, then a 2200-2500 pole
                             ' section cut short at the top. Each pass climbs by u_width1 plus
-                            ' u_width2, so the loop only ends if at least one of them is positive.
-                            While upheight > areaUpheight
+                            ' u_width2, so no section is added when that sum is not positive.
+                            While upheight > areaUpheight AndAlso u_width1 + u_width2 > 0
                                 If upheight > areaUpheight + u_width1 Then
                                     areaOverObj = New CptLib.OverObjClass
                                     areaOverObj.obj = areaGraphy

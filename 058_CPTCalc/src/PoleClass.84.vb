@@ -93,7 +93,7 @@ Partial Public Class PoleClass
                                         ' tmpdown 0, tmpup 3000, offsetm 1000 and offsetl 500,
                                         ' this yields cladding 0-1000, pole 1000-1500, cladding
                                         ' 1500-2500, then pole 2500-3000.
-                                        While (tmpup > tmpUpHeight)
+                                        While (tmpup > tmpUpHeight) AndAlso offsetm + offsetl > 0
 
                                             If (tmpup > tmpUpHeight + offsetm) Then
                                                 Dim overObjS As New OverObjClass

@@ -146,9 +146,9 @@ Partial Public Class QFGGirderClass
                                     ' 0, poleHeight = 1000 and girderHeight = 500: vu = 2500 gives
                                     ' [0,1000], [1000,1500] and [1500,2500]; vu = 1300 gives
                                     ' [0,1000], then the tail block adds [1000,1300]. Each full
-                                    ' pass raises upPartHeight by poleHeight + girderHeight, so
-                                    ' the loop relies on that sum being positive.
-                                    While vu > upPartHeight
+                                    ' pass raises upPartHeight by poleHeight + girderHeight; when
+                                    ' that sum is not positive, the tail block adds the whole height.
+                                    While vu > upPartHeight AndAlso poleHeight + girderHeight > 0
                                         ''柱底面比梁上面高
                                         If vu > upPartHeight + poleHeight Then
                                             ''构件上面部分的高度与土石方断面相交
@@ -204,7 +204,7 @@ Partial Public Class QFGGirderClass
 
                                     ''处理最上端的部分（即梁上 立柱高度与梁相同的部分）
                                     If vu > upPartHeight Then
-                                        ' Reached only through Exit While, when the remaining
+                                        ' Reached through Exit While, when the remaining
                                         ' height fits inside one girderHeight slice; that
                                         ' remainder is outlined by poleGraphy.
                                         If IsCross(upHeight, downHeight, vu, upPartHeight) Then
@@ -423,7 +423,7 @@ Partial Public Class QFGGirderClass
                                 If isDedMYC Then    ' 是否扣梁 上立柱下面包的梁体积
 
                                     Dim upPartHeight As Double = vd
-                                    While vu > upPartHeight
+                                    While vu > upPartHeight AndAlso poleHeight + girderHeight > 0
                                         ''柱底面比梁上面高
                                         If vu > upPartHeight + poleHeight Then
                                             ''构件上面部分的高度与土石方断面相交
