@@ -1383,7 +1383,7 @@ Public MustInherit Class BaseGirderCptInfo
                             PtExtendLength = Me.GetGirderExtendLength(basePt, basePo, CrossGirder)
                         End If
                     Else
-                        If CrossGirder.Height >= Me.Height AndAlso isGLdL Then
+                        If CrossGirder.Height >= Me.Height Then
                             PtExtend = False
                         Else
                             If PtExtendLength < CrossGirder.Width / 2 Then
