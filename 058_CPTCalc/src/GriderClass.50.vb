@@ -60,7 +60,7 @@ Partial Public Class GriderClass
             '大样图的起点切割值
             If curUpHeight <= girderZCDHeight + CGCondition Then Return 0.0
             ' curDownHeight is an Integer, so the Double sum is rounded to a whole number here.
-            curDownHeight = girderZCDHeight + CGCondition
+            If curDownHeight < girderZCDHeight + CGCondition Then curDownHeight = girderZCDHeight + CGCondition
         End If
         '获得梁的上下标高
         Dim upheight As Double = 0

@@ -48,7 +48,7 @@ Partial Public Class GriderClass
             ' rounded to a whole value.
             If isUltra AndAlso girderTopHeight <= girderZCDHeight + CGCondition Then
                 Exit Sub
-            ElseIf isUltra Then
+            ElseIf isUltra AndAlso girderBottomHeight < girderZCDHeight + CGCondition Then
                 girderBottomHeight = girderZCDHeight + CGCondition
             End If
             Dim dbb1 As Double = 0
