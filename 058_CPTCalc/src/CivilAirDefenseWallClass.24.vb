@@ -470,11 +470,8 @@ Partial Public Class CivilAirDefenseWallClass
         Dim colSourObj As New Collection
         For Each curEle As Element In colCrossTYTG
             Dim solids As Solid() = CalcGeometry3D.GetSolids(curEle, False, ViewDetailLevel.Fine)
-            ' One element without solids makes the whole result Nothing, discarding faces already
-            ' collected.
-            If solids Is Nothing OrElse solids.Length = 0 Then
-                Return Nothing
-            End If
+            ' An element without solids is skipped; faces collected for the other elements are kept.
+            If solids Is Nothing OrElse solids.Length = 0 Then Continue For
 
             Dim curSolid As Solid = Intersect.GetUnionSolid(solids)
 
