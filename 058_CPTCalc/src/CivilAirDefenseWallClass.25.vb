@@ -32,7 +32,7 @@ Partial Public Class CivilAirDefenseWallClass
                             ' The heights start at opposite extremes so the first horizontal edge
                             ' sets both. They are reset for each face.
                             Dim minHeight As Double = Integer.MaxValue
-                            Dim maxHeight As Double = 0
+                            Dim maxHeight As Double = Integer.MinValue
                             Dim plineObj As GraphicsBlock = Nothing
                             '记录线的数量，如果在同一个面上的线条数超过4，则不处理
                             Dim lineCount As Integer = 0
@@ -81,7 +81,7 @@ Partial Public Class CivilAirDefenseWallClass
                         End If
                     ElseIf TypeOf faceObj Is CylindricalFace Then
                         Dim minHeight As Double = Integer.MaxValue
-                        Dim maxHeight As Double = 0
+                        Dim maxHeight As Double = Integer.MinValue
                         Dim plineObj As GraphicsBlock = Nothing
                         '记录线的数量，如果在同一个面上的线条数超过4，则不处理
                         Dim lineCount As Integer = 0
@@ -93,10 +93,10 @@ Partial Public Class CivilAirDefenseWallClass
                                 lineCount += 1
                                 If TypeOf ed.AsCurve Is Arc Then
                                     Dim curve As Arc = ed.AsCurve
-                                    ' Only arcs whose normal is fully vertical (|Normal.Z| not
-                                    ' below 1) are used, that is arcs lying in a horizontal plane.
+                                    ' Only arcs whose normal is vertical (|Normal.Z| within 1e-5
+                                    ' of 1) are used, that is arcs lying in a horizontal plane.
                                     ' Tilted arcs add neither height nor outline.
-                                    If Not (Math.Abs(curve.Normal.Z) < 1) Then
+                                    If Not (Math.Abs(curve.Normal.Z) < 1 - 0.00001) Then
                                         Dim hh As Double = curve.GetEndPoint(0).Z * 304.8
                                         If minHeight > hh Then minHeight = hh
                                         If maxHeight < hh Then maxHeight = hh

@@ -49,7 +49,7 @@ Partial Public Class WallClass
                         If Math.Abs(face_.ComputeNormal(New UV(0.5, 0.5)).Z) < 0.1 Then
 
                             '获取拉伸面的线
-                            Dim minA As Double = Double.MaxValue, maxA As Double = 0.0, curve3 As CadLib.GraphicsBlock = Nothing
+                            Dim minA As Double = Double.MaxValue, maxA As Double = Double.MinValue, curve3 As CadLib.GraphicsBlock = Nothing
                             ' Only straight edges are counted here, so a face qualifies when it
                             ' has exactly four lines, whatever other edges it has.
                             Dim lineCount As Integer = 0
@@ -99,7 +99,7 @@ Partial Public Class WallClass
                     ElseIf TypeOf face_ Is CylindricalFace Then
 
                         '获取拉伸面的线
-                        Dim minA As Double = Double.MaxValue, maxA As Double = 0.0, arc1 As CadLib.GraphicsBlock = Nothing
+                        Dim minA As Double = Double.MaxValue, maxA As Double = Double.MinValue, arc1 As CadLib.GraphicsBlock = Nothing
                         ' Unlike the planar case, every edge is counted here, arcs included.
                         Dim lineCount As Integer = 0
 
@@ -108,9 +108,9 @@ Partial Public Class WallClass
                                 lineCount += 1
                                 If TypeOf edge1.AsCurve Is Arc Then
                                     Dim arcCurve As Arc = edge1.AsCurve
-                                    ' This passes only when |Normal.Z| is not below 1, that is,
+                                    ' This passes only when |Normal.Z| is within 1e-5 of 1, that is,
                                     ' for arcs lying flat in a horizontal plane.
-                                    If Not Math.Abs(arcCurve.Normal.Z) < 1 Then
+                                    If Not Math.Abs(arcCurve.Normal.Z) < 1 - 0.00001 Then
                                         Dim dA As Double = arcCurve.GetEndPoint(0).Z * 304.8
                                         If minA > dA Then
                                             minA = dA
