@@ -53,10 +53,11 @@ Partial Public Class QFGGirderClass
                 Dim tempDHeight As Integer = 0
                 Dim tempUHeight As Integer = 0
                 GetGriderHeight(m_doc, curGirder, tempDHeight, tempUHeight, m_app)
-                ' Each tied girder is compared with the first pick's up height, which is not
-                ' updated in this loop, so the last tied girder above that value wins.
+                ' curUHeight follows the current pick in this loop, so the tied girder with the
+                ' greatest up height wins.
                 If tempUHeight > curUHeight Then
                     tempGirder = curGirder
+                    curUHeight = tempUHeight
                 End If
             Next
             Return tempGirder
