@@ -301,6 +301,7 @@ Partial Public Class BaoWenClass
             If curGirderHig < curGirderHeight Then Continue For
             If Not OverlayClass.IsOverGraphy(ConstructGirderAreaObj(curNowGirder), curAreaObj) Then Continue For '判断范围区域是否与梁相交
             Dim curNowGirderGraphy As GraphicsBlock = GetComponentLineGraphy(PubModule.m_doc, PubModule.m_app, curNowGirder)
+            If curNowGirderGraphy Is Nothing Then Continue For
             Dim sbeg As PointDouble = New PointDouble
             Dim send As PointDouble = New PointDouble
             curNowGirderGraphy.GetBegEndPoint(sbeg, send) '获取同层更大的梁的起点终点

@@ -485,6 +485,7 @@ Partial Public Class CivilAirDefenseWallClass
                 If tUpHeight >= beginUpHeight Then
                     If OverlayClass.IsOverGraphy(ConstructGirderAreaObj(girderTemp), tempGirderArea) Then
                         Dim tGirderLine As GraphicsBlock = MemoryProperDataClass.GetComponentLineGraphy(PubModule.m_doc, PubModule.m_app, girderTemp)
+                        If tGirderLine Is Nothing Then Continue For
                         Dim tTmpBeg As New PointDouble
                         Dim tTmpEnd As New PointDouble
                         tGirderLine.GetBegEndPoint(tTmpBeg, tTmpEnd)

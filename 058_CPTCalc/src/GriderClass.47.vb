@@ -60,6 +60,7 @@ Partial Public Class GriderClass
                     OverlayClass.IsOverGraphy(ConstructGirderAreaObj(objEle), orgAreaObj) = True Then
 
                     Dim objlineObj As GraphicsBlock = MemoryProperDataClass.GetComponentLineGraphy(m_doc, m_app, objEle)
+                    If objlineObj Is Nothing Then Continue For
                     Dim objBegPt As PointDouble = New PointDouble
                     Dim objEndPt As PointDouble = New PointDouble
                     objlineObj.GetBegEndPoint(objBegPt, objEndPt)
