@@ -125,13 +125,13 @@ Partial Public Class CalcGeometry3D
         Dim solidFaces As FaceArray = GetSolidsFaces(GetSolids(elem, False, ViewDetailLevel.Fine))
 
         colCuttingFace = New Collection
-        ' allParallel is never reset, so once any face meets an oblique face, no later face is
-        ' added. colCuttingFace keeps every match and the return value is the last one.
+        ' colCuttingFace keeps every match and the return value is the last one.
         Dim allParallel As Boolean = True
         Dim objCuttingFace As Face = Nothing
 
         For Each face1 As Face In solidFaces
             Dim OverlapCount As Integer = 0
+            allParallel = True
 
             If TypeOf face1 Is PlanarFace Then
                 ' A planar face has the same normal everywhere, so the UV point only needs to be
