@@ -2479,7 +2479,7 @@ Public Class ZDClass
                 If islsmtj Then
                     ZJOtherModuleInterElemSolid = GetInterSolid(zdInterElem.ColInterZJ, _
                                interSolid, colAlreadyToBottom, False)
-                    OtherMtjModuleInterElemSolid = GetInterSolid(zdInterElem.ColInterMtj, _
+                    OtherMtjModuleInterElemSolid = GetInterSolid(colMtjAndSlabedge, _
                                 interSolid, colAlreadyToBottom, False)
                     DLCTOtherModuleInterElemSolid = GetInterSolid(zdInterElem.ColInterDLJC, _
                                 interSolid, colAlreadyToBottom, False)
