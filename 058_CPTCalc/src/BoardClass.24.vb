@@ -148,6 +148,10 @@ Partial Public Class BoardClass
                                         perimeter = perimeter + holeLen
                                         formula = formula + Convert.ToString(CTDbl(holeLen / 1000)) + GetRevitStringByKey("PerimeterWideFrom") + Convert.ToString(CTDbl(Ply / 1000)) + GetRevitStringByKey("Ply")
                                     End If
+                                Else
+                                    Dim holeLen As Double = CTDbl(b.CalcLen)
+                                    perimeter = perimeter + holeLen
+                                    formula = formula + Convert.ToString(CTDbl(holeLen / 1000)) + GetRevitStringByKey("PerimeterWideFrom") + Convert.ToString(CTDbl(Ply / 1000)) + GetRevitStringByKey("Ply")
                                 End If
                             Else
                                 Dim holeLen As Double = CTDbl(b.CalcLen)
@@ -401,12 +405,10 @@ Partial Public Class BoardClass
     End Function
     ''' <summary>
     ''' Sorts ps ascending and applies every swap to pt as well, so each height stays paired with
-    ''' its plan point. pt must be at least as long as ps. a is Integer, so any value moved into
-    ''' ps(i) by a swap is rounded to a whole number, while values never swapped keep their
-    ''' fractions.
+    ''' its plan point. pt must be at least as long as ps.
     ''' </summary>
     Public Shared Sub sort(ByRef ps() As Double, ByRef pt() As PointDouble)
-        Dim a As Integer = ps(0)
+        Dim a As Double = ps(0)
         Dim b As New PointDouble
         b = pt(0)
         For i As Integer = 0 To ps.Length - 2
