@@ -145,7 +145,7 @@ Partial Public Class PoleClass
                 "-" & cnInter & conCXG & CTDbl(curPoleInfo.InterMCDVol / 1000 / 1000 / 1000) & _
                 "-" & cnInter & conQL & CTDbl(curPoleInfo.InterQLVol / 1000 / 1000 / 1000)
             calcResult.result = poleVol / 1000 / 1000 / 1000 - (curPoleInfo.InterYZZVol + curPoleInfo.InterYZLVol + curPoleInfo.InterYZQVol _
-                                            + curPoleInfo.InterYZNEQVol + curPoleInfo.InterYZBVol + curPoleInfo.InterYZYTBVol + curPoleInfo.InterYZKTBVol + curPoleInfo.InterYZLTVol + curPoleInfo.InterMTJVol + curPoleInfo.InterDLJCVol _
+                                            + curPoleInfo.InterYZNEQVol + curPoleInfo.InterYZBVol + curPoleInfo.InterYZYTBVol + curPoleInfo.InterYZKTBVol + curPoleInfo.InterYZLTVol + curPoleInfo.InterXGVol + curPoleInfo.InterMTJVol + curPoleInfo.InterDLJCVol _
                                  + curPoleInfo.InterZDVol + curPoleInfo.InterJSJVol + curPoleInfo.InterJCLVol + curPoleInfo.InterTXJCVol + curPoleInfo.InterSBJCVol + curPoleInfo.InterZMVol _
                                  + curPoleInfo.InterPoleVol + curPoleInfo.InterTWallVol + curPoleInfo.InterGirderVol + curPoleInfo.InterBoardVol + curPoleInfo.InterMCDVol + curPoleInfo.InterRFQGirderVol + curPoleInfo.InterQLVol) / 1000 / 1000 / 1000
         ElseIf isNormal OrElse isGenericModel Then
@@ -180,7 +180,7 @@ Partial Public Class PoleClass
                                    "-" & cnInter & conCXG & CTDbl(curPoleInfo.InterMCDVol / 1000 / 1000 / 1000) & _
                                 "-" & cnInter & conQL & CTDbl(curPoleInfo.InterQLVol / 1000 / 1000 / 1000)
             calcResult.result = area * height / 1000 / 1000 / 1000 - (curPoleInfo.InterYZZVol + curPoleInfo.InterYZLVol + curPoleInfo.InterYZQVol _
-                                                  + curPoleInfo.InterYZNEQVol + curPoleInfo.InterYZBVol + curPoleInfo.InterYZYTBVol + curPoleInfo.InterYZKTBVol + curPoleInfo.InterYZLTVol + curPoleInfo.InterMTJVol + curPoleInfo.InterDLJCVol + curPoleInfo.InterZDVol + curPoleInfo.InterJSJVol + curPoleInfo.InterJCLVol _
+                                                  + curPoleInfo.InterYZNEQVol + curPoleInfo.InterYZBVol + curPoleInfo.InterYZYTBVol + curPoleInfo.InterYZKTBVol + curPoleInfo.InterYZLTVol + curPoleInfo.InterXGVol + curPoleInfo.InterMTJVol + curPoleInfo.InterDLJCVol + curPoleInfo.InterZDVol + curPoleInfo.InterJSJVol + curPoleInfo.InterJCLVol _
                                  + curPoleInfo.InterTXJCVol + curPoleInfo.InterSBJCVol + curPoleInfo.InterZMVol + curPoleInfo.InterPoleVol + curPoleInfo.InterTWallVol + curPoleInfo.InterGirderVol + curPoleInfo.InterBoardVol + curPoleInfo.InterMCDVol + curPoleInfo.InterRFQGirderVol + curPoleInfo.InterQLVol) / 1000 / 1000 / 1000
         Else
             Dim lstPoleOverInfo As New List(Of OverObjClass)
@@ -226,7 +226,7 @@ Partial Public Class PoleClass
             ' subtracted from height as a thickness. For example, a 400×400 section (160,000
             ' mm²) with no custom area, height 3000 and board 120 gives 160,000 × 2880 =
             ' 460,800,000 mm³, or 0.4608 m³.
-            calcResult.result = ((area - curXGArea) * (height - boardVol) - poleXGVol - zmVol - qlVol - poleBghkVol) / 1000 / 1000 / 1000
+            calcResult.result = ((area - curXGArea) * (height - boardVol) - poleXGVol - zmVol - qlVol - poleBghkVol - girderVol) / 1000 / 1000 / 1000
         End If
         ' This runs after whichever branch was taken, so the check reflects only the
         ' deductions gathered in that branch.
