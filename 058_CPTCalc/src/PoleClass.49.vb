@@ -248,8 +248,8 @@ Partial Public Class PoleClass : Inherits BaseGraphy
             End If
 
             If isPoleAmountByHeight Then
-                ' The remark records the clear height in metres, converted by CTDbl.
-                calcResult.remark += "按净高分段计算；" & CTDbl(zcHeight) & "m"
+                ' The remark records the clear height in metres, converted from millimetres.
+                calcResult.remark += "按净高分段计算；" & CTDbl(zcHeight / 1000) & "m"
             End If
             ' The region method is handled entirely by CalcKJZSplitCGArea. Exit Sub here also
             ' skips the deduction check at the end of this method.
