@@ -291,7 +291,7 @@ Then calcXG = True
 
                     ' The net plan area times the net height, minus hidden-part volumes, all in
                     ' mm³, is converted to m³.
-                    calcResult.result = ((xVal * yVal - interXGVol) * (cgHeight - boardTakeingUp - CgHeightQD) - interYZZVol - interYZLVol - interQLVol - interYZQVol - InterYZNEQVol - interYZBVol) / 1000 / 1000 / 1000
+                    calcResult.result = ((xVal * yVal - interXGVol) * (cgHeight - InterAverBoardPly - CgHeightQD) - interYZZVol - interYZLVol - interQLVol - interYZQVol - InterYZNEQVol - interYZBVol) / 1000 / 1000 / 1000
                 End If
                 If CGSplitMethod.mode = "图形拆分" Then
                     calcResult.formula = "（" & calcResult.formula & "）*" & addfloor
