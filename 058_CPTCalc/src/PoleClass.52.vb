@@ -250,7 +250,7 @@ Partial Public Class PoleClass
                         "-减V墙体体积" & CTDbl(interVol.InterPoleVol / 1000 / 1000 / 1000) & "-减V砖墙体积" & CTDbl(interVol.InterTWallVol / 1000 / 1000 / 1000) & "-减V梁体积" & CTDbl(interVol.InterGirderVol / 1000 / 1000 / 1000) & "-减V斜梁体积" & CTDbl(interVol.InterRFQGirderVol / 1000 / 1000 / 1000) & "-减V板体积" & CTDbl(interVol.InterBoardVol / 1000 / 1000 / 1000) &
                         "-减VMCD" & CTDbl(interVol.InterMCDVol / 1000 / 1000 / 1000) & "-减V墙裙" & CTDbl(interVol.InterQLVol / 1000 / 1000 / 1000)
                         calcResult.result = area * (calcheight - tmpTpyye) / 1000 / 1000 / 1000 - (
-                                          interVol.InterYZZVol + interVol.InterYZLVol + interVol.InterYZQVol + interVol.InterYZNEQVol +
+                                          interVol.InterYZZVol + interVol.InterYZLVol + interVol.InterYZQVol + interVol.InterYZNEQVol + interVol.InterXGVol +
                                            interVol.InterYZBVol + interVol.InterYZYTBVol + interVol.InterYZKTBVol + interVol.InterYZLTVol + interVol.InterMTJVol + interVol.InterDLJCVol +
                                            interVol.InterZDVol + interVol.InterJSJVol + interVol.InterJCLVol + interVol.InterTXJCVol + interVol.InterSBJCVol +
                                            interVol.InterZMVol + interVol.InterPoleVol + interVol.InterTWallVol + interVol.InterGirderVol + interVol.InterBoardVol + interVol.InterMCDVol + interVol.InterRFQGirderVol + interVol.InterQLVol) / 1000 / 1000 / 1000
@@ -281,7 +281,7 @@ Partial Public Class PoleClass
                         "-减V墙体体积" & CTDbl(interVol.InterPoleVol / 1000 / 1000 / 1000) & "-减V砖墙体积" & CTDbl(interVol.InterTWallVol / 1000 / 1000 / 1000) & "-减V梁体积" & CTDbl(interVol.InterGirderVol / 1000 / 1000 / 1000) & "-减V斜梁体积" & CTDbl(interVol.InterRFQGirderVol / 1000 / 1000 / 1000) & "-减V板体积" & CTDbl(interVol.InterBoardVol / 1000 / 1000 / 1000) &
                         "-减VMCD" & CTDbl(interVol.InterMCDVol / 1000 / 1000 / 1000) & "-减V墙裙" & CTDbl(interVol.InterQLVol / 1000 / 1000 / 1000)
                         calcResult.result = DelSolidVol / 1000 / 1000 / 1000 - (
-                                           interVol.InterYZZVol + interVol.InterYZLVol + interVol.InterYZQVol + interVol.InterYZNEQVol +
+                                           interVol.InterYZZVol + interVol.InterYZLVol + interVol.InterYZQVol + interVol.InterYZNEQVol + interVol.InterXGVol +
                                            interVol.InterYZBVol + interVol.InterYZYTBVol + interVol.InterYZKTBVol + interVol.InterYZLTVol + interVol.InterMTJVol + interVol.InterDLJCVol +
                                            interVol.InterZDVol + interVol.InterJSJVol + interVol.InterJCLVol + interVol.InterTXJCVol + interVol.InterSBJCVol +
                                            interVol.InterZMVol + interVol.InterPoleVol + interVol.InterTWallVol + interVol.InterGirderVol + interVol.InterBoardVol + interVol.InterMCDVol + interVol.InterRFQGirderVol + interVol.InterQLVol) / 1000 / 1000 / 1000
@@ -313,9 +313,9 @@ Partial Public Class PoleClass
                         calcResult.formula = "S" & CTDbl(area / 1000 / 1000) & "-减Va1" & CTDbl(hangingboardAreaValue / 1000 / 1000) & "*(h0" & CTDbl(calcheight / 1000) & "-H" & CTDbl(boardAverPly / 1000) & "-h3" & CTDbl(tmpTpyye / 1000) & ")"
                         ' Example: area 400000, hanging board 100000, calcheight 3000,
                         ' boardAverPly 120, tmpTpyye 600 gives 300000 × 2280 = 684,000,000
-                        ' mm³, or 0.684 m³, before the wall, frame, grid and tzz volumes are
+                        ' mm³, or 0.684 m³, before the wall, frame, grid, tzz and YZB volumes are
                         ' subtracted.
-                        calcResult.result = ((area - hangingboardAreaValue) * (calcheight - boardAverPly - tmpTpyye) - interWallVol - interFrameVol - interGridColVol - intertzzVol) / 1000 / 1000 / 1000
+                        calcResult.result = ((area - hangingboardAreaValue) * (calcheight - boardAverPly - tmpTpyye) - interWallVol - interFrameVol - interGridColVol - intertzzVol - interYZBVol) / 1000 / 1000 / 1000
                     End If
                     ' The split multiplier applies to whichever of the three paths ran. The
                     ' formula gets "n*" in front and "×addfloor" at the end.
