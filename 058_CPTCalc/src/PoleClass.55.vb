@@ -93,7 +93,7 @@ Partial Public Class PoleClass
         End If
 
 
-        calcResult.formula &= "(" & CTDbl(poleCGHeight / 1000) & "*" & CTDbl(compareHeight / 1000) & ")"
+        calcResult.formula &= "(" & CTDbl(poleCGHeight / 1000) & "-" & CTDbl(compareHeight / 1000) & ")"
 
         ' The incoming result is scaled by the height above compareHeight, in metres. For example,
         ' 3000 mm with a condition of 1200 mm gives a factor of 1.8, and in the oneSpaceName mode
@@ -285,7 +285,7 @@ Partial Public Class PoleClass
 
         End If
 
-        calcResult.formula &= "(" & CTDbl(poleCGHeight / 1000) & "*" & CTDbl(compareHeight / 1000) & ")"
+        calcResult.formula &= "(" & CTDbl(poleCGHeight / 1000) & "-" & CTDbl(compareHeight / 1000) & ")"
 
         ' Same scaling as in CalcPoleCGModule, but poleCGHeight is already capped at cgHeight: a
         ' 4500 mm column with cgHeight 3000 and condition 1200 gives 1.8.
