@@ -96,7 +96,7 @@ Partial Public Class PoleClass
                             Dim filletCy As Double = 0
                             Call CalcArea(CurGraphy, filletCx, filletCy)
                             str2 = "矩面积扣除面积=【" & CTDbl(filletCx / 1000) & "+" & CTDbl(filletCy / 1000) & "】*" & CTDbl(parkDH / 1000)
-                            calcResult.result = (filletCx + filletCy * 2) * parkDH / 1000 / 1000 / 1000
+                            surArea = (filletCx + filletCy) * 2 * parkDH / 1000 / 1000 / 1000
                         Case "圆"
                             ' The radius is recovered from the section area, r = √(A/π). For
                             ' example, an area of 785398 mm² gives r ≈ 500 mm.
@@ -141,7 +141,7 @@ Partial Public Class PoleClass
                        & CTDbl(cpArea.InterLJYModule)
                     ' These deductions are used as GetPoleSubArea returns them. Unlike the
                     ' size-based branch, they are not divided by 1000*1000.
-                    surArea += -(cpArea.InterYZZModule + cpArea.InterYZLModule + cpArea.InterYZQModule + cpArea.InterYZNEQModule + cpArea.InterYZBModule + cpArea.InterYZYTBModule + cpArea.InterYZKTBModule + cpArea.InterMTJModule + cpArea.InterDLJCModule + cpArea.InterZDModule + cpArea.InterJSJModule + cpArea.InterJCLModule + cpArea.InterTXJCModule + cpArea.InterSBJCModule + cpArea.InterZMModule + cpArea.InterPoleModule + cpArea.InterTWallModule + cpArea.InterGirderModule + cpArea.InterRFQGirderModule + cpArea.InterBoardModule + cpArea.InterStairsLandingModule + cpArea.InterMCDModule + cpArea.InterLJYModule)
+                    surArea += -(cpArea.InterYZZModule + cpArea.InterYZLModule + cpArea.InterYZQModule + cpArea.InterYZNEQModule + cpArea.InterYZBModule + cpArea.InterYZYTBModule + cpArea.InterYZKTBModule + cpArea.InterYZLTModule + cpArea.InterMTJModule + cpArea.InterDLJCModule + cpArea.InterZDModule + cpArea.InterJSJModule + cpArea.InterJCLModule + cpArea.InterTXJCModule + cpArea.InterSBJCModule + cpArea.InterZMModule + cpArea.InterPoleModule + cpArea.InterTWallModule + cpArea.InterGirderModule + cpArea.InterRFQGirderModule + cpArea.InterBoardModule + cpArea.InterStairsLandingModule + cpArea.InterMCDModule + cpArea.InterLJYModule)
                 Else  '尺寸柱
                     Dim onlyOverArea As Double = 0
                     Dim overGirderSideArea As Double = 0
@@ -155,7 +155,7 @@ Partial Public Class PoleClass
                             Dim filletCy As Double = 0
                             Call CalcArea(CurGraphy, filletCx, filletCy)
                             str2 = "矩面积扣除面积=【" & CTDbl(filletCx / 1000) & "+" & CTDbl(filletCy / 1000) & "】*" & CTDbl(parkDH / 1000)
-                            calcResult.result = (filletCx + filletCy * 2) * parkDH / 1000 / 1000 / 1000
+                            surArea = (filletCx + filletCy) * 2 * parkDH / 1000 / 1000 / 1000
                         Case "圆"
                             Dim cirCx As Double = System.Math.Abs(System.Math.Sqrt(CurGraphy.CalcArea / PI))
                             str2 = "圆面积扣除面积=【" & CTDbl(cirCx / 1000) & "】【2πR=" & CTDbl(parkDH / 1000) & "】"
