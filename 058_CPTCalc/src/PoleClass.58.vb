@@ -109,7 +109,7 @@ Partial Public Class PoleClass
                     ' The summed intersection volumes are in mm³ and are converted to m³ before
                     ' being subtracted.
                     result -= (planeInfo.InterYZZVol + planeInfo.InterYZLVol + planeInfo.InterYZQVol + planeInfo.InterYZNEQVol + planeInfo.InterYZBVol + planeInfo.InterYZYTBVol + planeInfo.InterYZKTBVol + planeInfo.InterYZLTVol +
-        planeInfo.InterMTJVol + planeInfo.InterDLJCVol + planeInfo.InterZDVol + planeInfo.InterJSJVol + planeInfo.InterJCLVol + planeInfo.InterTXJCVol + planeInfo.InterSBJCVol + planeInfo.InterZMVol + planeInfo.InterPoleVol +
+        planeInfo.InterXGVol + planeInfo.InterMTJVol + planeInfo.InterDLJCVol + planeInfo.InterZDVol + planeInfo.InterJSJVol + planeInfo.InterJCLVol + planeInfo.InterTXJCVol + planeInfo.InterSBJCVol + planeInfo.InterZMVol + planeInfo.InterPoleVol +
         planeInfo.InterTWallVol + planeInfo.InterGirderVol + planeInfo.InterBoardVol + planeInfo.InterMCDVol + planeInfo.InterRFQGirderVol + planeInfo.InterQLVol) / 1000 / 1000 / 1000
 
                 Else
@@ -147,11 +147,11 @@ Partial Public Class PoleClass
                         Case AreaTypeCircle
                             Dim girderR As Double = Abs(Sqrt(CurGraphy.CalcArea / PI))
                             formula = 找平标识 & CTDbl(girderR / 1000) & 乘号 & CTDbl(girderR / 1000) & 乘号 & 环绕 & CTDbl(area / 1000 / 1000) & 计算扣减梁占用面积 & CTDbl(curLayerHeight / 1000) & 长度单位 & CTDbl(averPly / 1000) & 下模沟槽扣减用于地面保温找平的柱子体积计算 & CTDbl(interYZZVol / 1000 / 1000 / 1000) & 上模沟槽扣减用于墙面保温找平的柱子体积计算 & CTDbl(interYZLVol / 1000 / 1000 / 1000) & 顶模沟槽扣减用于墙面保温找平的柱子体积计算 & CTDbl(interYZQVol / 1000 / 1000 / 1000) & 外包扣减墙面保温找平的柱子体积计算 & CTDbl(interYZLTVol / 1000 / 1000 / 1000) & 压条条扣减墙面保温找平的柱子体积计算 & CTDbl(interYZBVol / 1000 / 1000 / 1000) & 粮面沟槽板扣减墙面保温找平的柱子体积计算 & CTDbl(interYZNEQVol / 1000 / 1000 / 1000)
-                            result = ((girderR * girderR * 3.14 - area) * (curLayerHeight - averPly) - interYZZVol - interYZLVol - interYZBVol - interYZQVol - interYZNEQVol) / 1000 / 1000 / 1000
+                            result = ((girderR * girderR * 3.14 - area) * (curLayerHeight - averPly) - interYZZVol - interYZLVol - interYZBVol - interYZQVol - interYZNEQVol - interYZLTVol) / 1000 / 1000 / 1000
                         Case AreaTypeSector   '扇形
                             Dim girderArea As Double = CurGraphy.CalcArea
                             formula = 找平标识 & CTDbl(girderArea / 1000 / 1000) & 底模计算工作内容墙面找平体积计算 & CTDbl(area / 1000 / 1000) & 柱子长度 & CTDbl(curLayerHeight / 1000) & 长度单位 & CTDbl(averPly / 1000) & 下模沟槽扣减用于地面保温找平的柱子体积计算 & CTDbl(interYZZVol / 1000 / 1000 / 1000) & 上模沟槽扣减用于墙面保温找平的柱子体积计算 & CTDbl(interYZLVol / 1000 / 1000 / 1000) & 顶模沟槽扣减用于墙面保温找平的柱子体积计算 & CTDbl(interYZQVol / 1000 / 1000 / 1000) & 外包扣减墙面保温找平的柱子体积计算 & CTDbl(interYZLTVol / 1000 / 1000 / 1000) & 压条条扣减墙面保温找平的柱子体积计算 & CTDbl(interYZBVol / 1000 / 1000 / 1000) & 粮面沟槽板扣减墙面保温找平的柱子体积计算 & CTDbl(interYZNEQVol / 1000 / 1000 / 1000)
-                            result = ((girderArea - area) * (curLayerHeight - averPly) - interYZZVol - interYZLVol - interYZBVol - interYZQVol - interYZNEQVol) / 1000 / 1000 / 1000
+                            result = ((girderArea - area) * (curLayerHeight - averPly) - interYZZVol - interYZLVol - interYZBVol - interYZQVol - interYZNEQVol - interYZLTVol) / 1000 / 1000 / 1000
                         Case Else
                             formula = 找平标识 & 不带
                             result = 0.0
