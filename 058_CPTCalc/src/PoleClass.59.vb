@@ -125,7 +125,7 @@ Partial Public Class PoleClass
                             + curInterElem.InterDLJCVol + curInterElem.InterZDVol + curInterElem.InterJSJVol _
                             + curInterElem.InterJCLVol + curInterElem.InterTXJCVol + curInterElem.InterSBJCVol _
                             + curInterElem.InterZMVol + curInterElem.InterPoleVol + curInterElem.InterTWallVol _
-                            + curInterElem.InterGirderVol _
+                            + curInterElem.InterGirderVol + curInterElem.InterXGVol _
                             + curInterElem.InterBoardVol _
                             + curInterElem.InterMCDVol _
                             + curInterElem.InterRFQGirderVol _
@@ -179,7 +179,7 @@ Partial Public Class PoleClass
                                     & "-扣减内圆体积：" & CTDbl(interYZNEQVol / 1000 / 1000 / 1000) _
                                     & "-扣减马头墙体积：" & CTDbl(interMTJVol / 1000 / 1000 / 1000) _
                                     & "-扣减铁锚圈梁体积：" & CTDbl(interGirderVol / 1000 / 1000 / 1000)
-                            curVol = ((tempRadis * tempRadis * 3.14 - areaCurArea) * (curHeight - interBoardVol) - interYZZVol - interYZLVol - interMTJVol - interYZQVol - interGirderVol) / 1000 / 1000 / 1000
+                            curVol = ((tempRadis * tempRadis * 3.14 - areaCurArea) * (curHeight - interBoardVol) - interYZZVol - interYZLVol - interMTJVol - interYZQVol - interGirderVol - interYZNEQVol) / 1000 / 1000 / 1000
                         Case AreaType_Area
                             Dim maxArea As Double = CurGraphy.CalcArea()
                             curComment = "面积：" & CTDbl(maxArea / 1000 / 1000) & "圈梁：" & CTDbl(areaCurArea / 1000 / 1000) & "=" & CTDbl(curHeight / 1000) _
@@ -190,7 +190,7 @@ Partial Public Class PoleClass
                                     & "-扣减内圆体积：" & CTDbl(interYZNEQVol / 1000 / 1000 / 1000) _
                                     & "-扣减马头墙体积：" & CTDbl(interMTJVol / 1000 / 1000 / 1000) _
                                     & "-扣减铁锚圈梁体积：" & CTDbl(interGirderVol / 1000 / 1000 / 1000)
-                            curVol = ((maxArea - areaCurArea) * (curHeight - interBoardVol) - interYZZVol - interYZLVol - interMTJVol - interYZQVol - interGirderVol) / 1000 / 1000 / 1000
+                            curVol = ((maxArea - areaCurArea) * (curHeight - interBoardVol) - interYZZVol - interYZLVol - interMTJVol - interYZQVol - interGirderVol - interYZNEQVol) / 1000 / 1000 / 1000
                         Case Else
                             curComment = "未获取到区域类型，无法计算体积; "
                             curVol = 0
