@@ -136,7 +136,7 @@ Partial Public Class PoleClass
             ' m³. For example, radius 200 and height 3000 give 200*200*3.14*3000 = 376,800,000
             ' mm³, which is 0.3768 m³ before any deduction.
             calcResult.result = radius * radius * 3.14 * height / 1000 / 1000 / 1000 - (vol.InterYZZVol + vol.InterYZLVol + vol.InterYZQVol + vol.InterYZNEQVol + vol.InterYZBVol + vol.InterYZYTBVol + vol.InterYZKTBVol + vol.InterYZLTVol + vol.InterMTJVol + vol.InterDLJCVol +
-                vol.InterZDVol + vol.InterJSJVol + vol.InterJCLVol + vol.InterTXJCVol + vol.InterSBJCVol + vol.InterZMVol + vol.InterPoleVol + vol.InterTWallVol + vol.InterGirderVol + vol.InterBoardVol + vol.InterMCDVol + vol.InterRFQGirderVol + vol.InterQLVol) / 1000 / 1000 / 1000
+                vol.InterZDVol + vol.InterJSJVol + vol.InterJCLVol + vol.InterTXJCVol + vol.InterSBJCVol + vol.InterZMVol + vol.InterPoleVol + vol.InterTWallVol + vol.InterGirderVol + vol.InterBoardVol + vol.InterMCDVol + vol.InterRFQGirderVol + vol.InterQLVol + vol.InterXGVol) / 1000 / 1000 / 1000
         Else
             Dim colGvInfo As New List(Of CptLib.OverObjClass)
             Dim disObjInfo As CptLib.OverObjClass
@@ -177,7 +177,7 @@ Partial Public Class PoleClass
             ' deduction. For example, radius 200, xgSectionArea 10,000 mm², height 3000 and
             ' boardDelta 200 give (125,600 - 10,000)*2800 = 323,680,000 mm³, or 0.32368 m³,
             ' before the wall volumes are subtracted.
-            calcResult.result = ((radius * radius * 3.14 - xgSectionArea) * (height - boardDelta) - interXGVol - YZZVol - YZLVol - interTWallVol - YZQVol) / 1000 / 1000 / 1000
+            calcResult.result = ((radius * radius * 3.14 - xgSectionArea) * (height - boardDelta) - interXGVol - YZZVol - YZLVol - interTWallVol - YZQVol - interZmVol) / 1000 / 1000 / 1000
         End If
         '打印内容
         GetDedectionsCheckContent(curEle, colInterAreaElement, ElevationLib.MemoryProperDataClass.CurType, countItem, calcResult)
