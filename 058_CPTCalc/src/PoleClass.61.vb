@@ -314,12 +314,12 @@ Partial Public Class PoleClass
                 End If
             Else
                 Dim flgFind As Boolean = False
-                ' With three or more bounds, every pair i < j is tried, not only neighbours,
-                ' and the first match wins. Example: "10;20;30" with ang 25 gives "10<角度<=30".
+                ' With three or more bounds, only neighbouring bounds are paired,
+                ' and the first match wins. Example: "10;20;30" with ang 25 gives "20<角度<=30".
                 ' Angles at or below the first bound leave the remark empty.
                 For i As Integer = 0 To coefID.Length - 2
                     Dim coef1 As String = coefID(i)
-                    For j As Integer = i + 1 To coefID.Length - 1
+                    For j As Integer = i + 1 To i + 1
                         Dim coef2 As String = coefID(j)
                         If ang > CDbl(coef1) AndAlso ang <= CDbl(coef2) Then
 
