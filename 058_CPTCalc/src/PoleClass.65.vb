@@ -107,7 +107,7 @@ Partial Public Class PoleClass
 
         ' This uses 3.14 for pi. A radius of 300 gives 300 × 3.14 × 2 / 1000 = 1.884.
         Dim circlePeri As Double = r * 3.14 * 2 / 1000
-        AddCharacteristic("柱半径", CTDbl(circlePeri), strChar)
+        AddCharacteristic("柱半径", CTDbl(r / 1000), strChar)
         ' zcHeight is divided by 1000 here, so 3000 is shown as 3.
         AddCharacteristic("设计高度", CTDbl(zcHeight / 1000), strChar)
         '添加批注
@@ -130,8 +130,8 @@ Partial Public Class PoleClass
                     QDValueDic.Add(resValue, drawItemName, Nothing, Nothing)
                 Case "二维柱模周长"
                     resValue.formula = "柱半径(" & CTDbl(r / 1000) & ")*3.14*2+柱半径(" & CTDbl(r / 1000) & ")*3.14*2"
-                    ' A radius of 300 gives 300 × 300 × 3.14 / 1,000,000 = 0.2826.
-                    resValue.result = (r * r * 3.14 / 1000 / 1000)
+                    ' A radius of 300 gives (300 × 3.14 × 2 + 300 × 3.14 × 2) / 1000 = 3.768.
+                    resValue.result = (r * 3.14 * 2 + r * 3.14 * 2) / 1000
                     UserValueDic.Add(resValue, drawItemName, Nothing, Nothing)
                     QDValueDic.Add(resValue, drawItemName, Nothing, Nothing)
                 Case "二维柱模展开网面积"
@@ -211,8 +211,8 @@ Partial Public Class PoleClass
                     End If
 
                     If bWJL Then
-                        resValue.remark &= "计算中不计算柘木;"
-                        resValueQD.remark &= "计算中不计算柘木;"
+                        resValue.remark &= "计算中不计算禁溜;"
+                        resValueQD.remark &= "计算中不计算禁溜;"
                     End If
 
                     If Not isQDDERule Then Continue For '清单与定额规则统一
@@ -241,8 +241,8 @@ Partial Public Class PoleClass
                         resValueQD.remark &= "设计标高:" & CTDbl(zcHeightQD) & ";"
                     End If
                     If bWJL Then
-                        resValue.remark &= "计算中不计算柘木;"
-                        resValueQD.remark &= "计算中不计算柘木;"
+                        resValue.remark &= "计算中不计算禁溜;"
+                        resValueQD.remark &= "计算中不计算禁溜;"
                     End If
 
                     If Not isQDDERule Then Continue For '清单与定额规则统一
@@ -361,7 +361,7 @@ Partial Public Class PoleClass
                                 ' becomes 3600.
                                 For i = 1 To CGYSUserDic.Count Step 2
                                     If CGYSDic.Contains(CGYSUserDic(i)) Then
-                                        resValueQD = CGYSDic(CGYSUserDic(i))
+                                        resValueQD = CType(CGYSDic(CGYSUserDic(i)), CptLib.CalcResult).Copy
                                         ' A copy is stored because the same result variable is
                                         ' refilled on later iterations and reused from the cache.
                                         userValueDic1.Add(resValueQD.Copy, CGYSUserDic(i + 1))
@@ -376,7 +376,7 @@ Partial Public Class PoleClass
                             If CGYSQDDic.Count > 0 Then '有长高比构件
                                 For i = 1 To CGYSQDDic.Count Step 2
                                     If CGYSDic.Contains(CGYSQDDic(i)) Then
-                                        resValue = CGYSDic(CGYSQDDic(i))
+                                        resValue = CType(CGYSDic(CGYSQDDic(i)), CptLib.CalcResult).Copy
                                         qdValueDic1.Add(resValue.Copy, CGYSQDDic(i + 1))
                                     Else
                                         Dim cy As Double = CGYSQDDic(i) * 1000
@@ -399,7 +399,7 @@ Partial Public Class PoleClass
                             If CGYSUserDic.Count > 0 Then '有长高比构件
                                 For i = 1 To CGYSUserDic.Count Step 2
                                     If CGYSDic.Contains(CGYSUserDic(i)) Then
-                                        resValueQD = CGYSDic(CGYSUserDic(i))
+                                        resValueQD = CType(CGYSDic(CGYSUserDic(i)), CptLib.CalcResult).Copy
                                         userValueDic1.Add(resValueQD.Copy, CGYSUserDic(i + 1))
                                     Else
                                         Dim cy As Double = CGYSUserDic(i) * 1000
@@ -416,7 +416,7 @@ Partial Public Class PoleClass
                             If CGYSQDDic.Count > 0 Then '有长高比构件
                                 For i = 1 To CGYSQDDic.Count Step 2
                                     If CGYSDicQD.Contains(CGYSQDDic(i)) Then
-                                        resValue = CGYSDicQD(CGYSQDDic(i))
+                                        resValue = CType(CGYSDicQD(CGYSQDDic(i)), CptLib.CalcResult).Copy
                                         qdValueDic1.Add(resValue.Copy, CGYSQDDic(i + 1))
                                     Else
                                         Dim cy As Double = CGYSQDDic(i) * 1000
@@ -491,7 +491,7 @@ Partial Public Class PoleClass
                         If CGYSQDDic.Count > 0 Then '清单有长高比构件
                             For i = 1 To CGYSQDDic.Count Step 2
                                 If CGYSDic.Contains(CGYSQDDic(i)) Then
-                                    resValue = CGYSDic(CGYSQDDic(i))
+                                    resValue = CType(CGYSDic(CGYSQDDic(i)), CptLib.CalcResult).Copy
                                     qdValueDic1.Add(resValue.Copy, CGYSQDDic(i + 1))
                                 Else
                                     high = CGYSQDDic(i) * 1000
@@ -548,7 +548,7 @@ Partial Public Class PoleClass
                             If CGYSUserDic.Count > 0 Then '有长高比构件
                                 For i = 1 To CGYSUserDic.Count Step 2
                                     If CGYSDic.Contains(CGYSUserDic(i)) Then
-                                        resValueQD = CGYSDic(CGYSUserDic(i))
+                                        resValueQD = CType(CGYSDic(CGYSUserDic(i)), CptLib.CalcResult).Copy
                                         userValueDic1.Add(resValueQD.Copy, CGYSUserDic(i + 1))
                                     Else
                                         Dim cy As Double = CGYSUserDic(i) * 1000
@@ -561,7 +561,7 @@ Partial Public Class PoleClass
                             If CGYSQDDic.Count > 0 Then '有长高比构件
                                 For i = 1 To CGYSQDDic.Count Step 2
                                     If CGYSDic.Contains(CGYSQDDic(i)) Then
-                                        resValue = CGYSDic(CGYSQDDic(i))
+                                        resValue = CType(CGYSDic(CGYSQDDic(i)), CptLib.CalcResult).Copy
                                         qdValueDic1.Add(resValue.Copy, CGYSQDDic(i + 1))
                                     Else
                                         Dim cy As Double = CGYSQDDic(i) * 1000
@@ -582,7 +582,7 @@ Partial Public Class PoleClass
                             If CGYSUserDic.Count > 0 Then '有长高比构件
                                 For i = 1 To CGYSUserDic.Count Step 2
                                     If CGYSDic.Contains(CGYSUserDic(i)) Then
-                                        resValueQD = CGYSDic(CGYSUserDic(i))
+                                        resValueQD = CType(CGYSDic(CGYSUserDic(i)), CptLib.CalcResult).Copy
                                         userValueDic1.Add(resValueQD.Copy, CGYSUserDic(i + 1))
                                     Else
                                         Dim cy As Double = CGYSUserDic(i) * 1000
@@ -596,7 +596,7 @@ Partial Public Class PoleClass
                             If CGYSQDDic.Count > 0 Then '有长高比构件
                                 For i = 1 To CGYSQDDic.Count Step 2
                                     If CGYSDicQD.Contains(CGYSQDDic(i)) Then
-                                        resValue = CGYSDicQD(CGYSQDDic(i))
+                                        resValue = CType(CGYSDicQD(CGYSQDDic(i)), CptLib.CalcResult).Copy
                                         qdValueDic1.Add(resValue.Copy, CGYSQDDic(i + 1))
                                     Else
                                         Dim cy As Double = CGYSQDDic(i) * 1000
@@ -666,7 +666,7 @@ Partial Public Class PoleClass
                         If CGYSQDDic.Count > 0 Then '清单有长高比构件
                             For i = 1 To CGYSQDDic.Count Step 2
                                 If CGYSDic.Contains(CGYSQDDic(i)) Then
-                                    resValue = CGYSDic(CGYSQDDic(i))
+                                    resValue = CType(CGYSDic(CGYSQDDic(i)), CptLib.CalcResult).Copy
                                     qdValueDic1.Add(resValue.Copy, CGYSQDDic(i + 1))
                                 Else
                                     high = CGYSQDDic(i) * 1000
