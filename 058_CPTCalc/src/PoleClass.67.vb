@@ -107,7 +107,7 @@ Partial Public Class PoleClass
                         colQDResult.Add(contentValue, strNameID)
                     Case JZ_NoString
 
-                        contentValue.formula = pMultiply & CTDbl(radius / 1000) & pMultiply & CTDbl(radius / 1000) & pMultiply & PI
+                        contentValue.formula = DiagonalBracze & CTDbl(radius / 1000) & pMultiply & CTDbl(radius / 1000) & pMultiply & PI
                         ' For example, radius 300 gives 300 * 300 * 3.14 / 1e6 = 0.2826 m².
                         contentValue.result = ((radius * radius * 3.14 / 1000.0) / 1000)
 
