@@ -317,7 +317,7 @@ Partial Public Class PoleClass
                                                 ' through Copy because CRZCZFQD is overwritten on
                                                 ' the next height.
                                                 If results.Contains(QDAddZC(i)) Then '行折断面积已经计算过
-                                                    CRZCZFQD = results.Item(QDAddZC(i))
+                                                    CRZCZFQD = CType(results.Item(QDAddZC(i)), CalcResult).Copy
                                                     qtyOver.Add(CRZCZFQD.Copy, QDAddZC(i + 1))
                                                 Else
                                                     Dim tmpThickNess As Double = QDAddZC(i) * 1000
@@ -337,7 +337,7 @@ Partial Public Class PoleClass
                                                 ' reached after checks proving both heights and all
                                                 ' three method modes are equal.
                                                 If results.Contains(CGAddZC(i)) Then '行折断面积已经计算过
-                                                    CRZCZF = results.Item(CGAddZC(i))
+                                                    CRZCZF = CType(results.Item(CGAddZC(i)), CalcResult).Copy
                                                     tmpResult.Add(CRZCZF.Copy, CGAddZC(i + 1))
                                                 Else
                                                     Dim tmpThickNess As Double = CGAddZC(i) * 1000
@@ -372,7 +372,7 @@ Partial Public Class PoleClass
                             If QDAdd.Count > 0 Then
                                 For i As Integer = 1 To QDAdd.Count Step 2
                                     If qdResults.Contains(QDAdd(i)) Then '行折断面积已经计算过
-                                        CRZCZFQD = qdResults.Item(QDAdd(i))
+                                        CRZCZFQD = CType(qdResults.Item(QDAdd(i)), CalcResult).Copy
                                         qtyOver.Add(CRZCZFQD.Copy, QDAdd(i + 1))
                                     Else
                                         Dim tmpThickNess As Double = QDAdd(i) * 1000
@@ -389,7 +389,7 @@ Partial Public Class PoleClass
                                 For i As Integer = 1 To CGAdd.Count Step 2
                                     If cgResults.Contains(CGAdd(i)) Then
                                         '行折断面积已经计算过
-                                        CRZCZF = cgResults.Item(CGAdd(i))
+                                        CRZCZF = CType(cgResults.Item(CGAdd(i)), CalcResult).Copy
                                         tmpResult.Add(CRZCZF.Copy, CGAdd(i + 1))
                                     Else
                                         Dim tmpThickNess As Double = CGAdd(i) * 1000
@@ -471,7 +471,7 @@ Partial Public Class PoleClass
                                 ' zczGZGD caches by start height, so item keys sharing a height
                                 ' reuse one computed area instead of recomputing it.
                                 If zczGZGD.Contains(zcAdd(i)) Then
-                                    CRZCZF = zczGZGD.Item(zcAdd(i))
+                                    CRZCZF = CType(zczGZGD.Item(zcAdd(i)), CalcResult).Copy
                                     tmpResult.Add(CRZCZF.Copy, zcAdd(i + 1))
                                 Else
                                     zcAddHeight = zcAdd(i) * 1000
@@ -533,7 +533,7 @@ Partial Public Class PoleClass
                                         If QDAddZC.Count > 0 Then
                                             For i As Integer = 1 To QDAddZC.Count Step 2
                                                 If results.Contains(QDAddZC(i)) Then '行折断面积已经计算过
-                                                    CRZCZFQD = results.Item(QDAddZC(i))
+                                                    CRZCZFQD = CType(results.Item(QDAddZC(i)), CalcResult).Copy
                                                     qtyOver.Add(CRZCZFQD.Copy, QDAddZC(i + 1))
                                                 Else
                                                     Dim tmpThickNess As Double = QDAddZC(i) * 1000
@@ -546,7 +546,7 @@ Partial Public Class PoleClass
                                         If CGAddZC.Count > 0 Then
                                             For i As Integer = 1 To CGAddZC.Count Step 2
                                                 If results.Contains(CGAddZC(i)) Then '行折断面积已经计算过
-                                                    CRZCZF = results.Item(CGAddZC(i))
+                                                    CRZCZF = CType(results.Item(CGAddZC(i)), CalcResult).Copy
                                                     tmpResult.Add(CRZCZF.Copy, CGAddZC(i + 1))
                                                 Else
                                                     Dim tmpThickNess As Double = CGAddZC(i) * 1000
@@ -574,7 +574,7 @@ Partial Public Class PoleClass
                             If QDAdd.Count > 0 Then
                                 For i As Integer = 1 To QDAdd.Count Step 2
                                     If qdResults.Contains(QDAdd(i)) Then '行折断面积已经计算过
-                                        CRZCZFQD = qdResults.Item(QDAdd(i))
+                                        CRZCZFQD = CType(qdResults.Item(QDAdd(i)), CalcResult).Copy
                                         qtyOver.Add(CRZCZFQD.Copy, QDAdd(i + 1))
                                     Else
 
@@ -592,7 +592,7 @@ Partial Public Class PoleClass
                                 For i As Integer = 1 To CGAdd.Count Step 2
                                     If cgResults.Contains(CGAdd(i)) Then
                                         '行折断面积已经计算过
-                                        CRZCZF = cgResults.Item(CGAdd(i))
+                                        CRZCZF = CType(cgResults.Item(CGAdd(i)), CalcResult).Copy
                                         tmpResult.Add(CRZCZF.Copy, CGAdd(i + 1))
                                     Else
                                         Dim tmpThickNess As Double = CGAdd(i) * 1000
@@ -669,7 +669,7 @@ Partial Public Class PoleClass
                         If zcAdd.Count > 0 Then
                             For i As Integer = 1 To zcAdd.Count Step 2
                                 If zczGZGD.Contains(zcAdd(i)) Then
-                                    CRZCZF = zczGZGD.Item(zcAdd(i))
+                                    CRZCZF = CType(zczGZGD.Item(zcAdd(i)), CalcResult).Copy
                                     tmpResult.Add(CRZCZF.Copy, zcAdd(i + 1))
                                 Else
                                     zcAddHeight = zcAdd(i) * 1000
