@@ -224,7 +224,7 @@ Partial Public Class PoleClass
             ' subtracted unconverted, so they must already be in m². Example: r = 500, h = 3000
             ' gives 9,420,000 mm², which is 9.42 m².
             calcResult.result = radius * 3.14 * 2 * height / 1000 / 1000 - (resultInfo.InterYZZModule + resultInfo.InterYZLModule + resultInfo.InterYZQModule + resultInfo.InterYZNEQModule + resultInfo.InterYZBModule +
-                resultInfo.InterYZYTBModule + resultInfo.InterYZKTBModule + resultInfo.InterMTJModule + resultInfo.InterDLJCModule + resultInfo.InterZDModule + resultInfo.InterJSJModule + resultInfo.InterJCLModule +
+                resultInfo.InterYZYTBModule + resultInfo.InterYZKTBModule + resultInfo.InterYZLTModule + resultInfo.InterMTJModule + resultInfo.InterDLJCModule + resultInfo.InterZDModule + resultInfo.InterJSJModule + resultInfo.InterJCLModule +
                 resultInfo.InterTXJCModule + resultInfo.InterSBJCModule + resultInfo.InterZMModule + resultInfo.InterPoleModule + resultInfo.InterTWallModule + resultInfo.InterGirderModule + resultInfo.InterRFQGirderModule +
                 resultInfo.InterBoardModule + resultInfo.InterStairsLandingModule + resultInfo.InterMCDModule + resultInfo.InterLJYModule)
         Else
