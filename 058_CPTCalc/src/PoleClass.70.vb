@@ -142,7 +142,7 @@ Partial Public Class PoleClass
 					Exit Do
 				End If
 				If upheight > localDHeight1 Then
-					If upheight > localDHeight1 + tMaxHeight Then
+					If upheight > localDHeight1 + tMaxHeight AndAlso tBottomArea + tMaxHeight > 0 Then
 						Dim areaGraphy3 As LevelAreaGraphy = New LevelAreaGraphy
 						areaGraphy3.areaGraphy = tArea1
 						areaGraphy3.downheight = localDHeight1
@@ -391,7 +391,7 @@ Partial Public Class PoleClass
 									For i As Integer = 1 To count2 Step 2
 										' 已经存在，不在计算，直接赋值
 										If vResColumn1.Contains(CStr(resColumn1(i))) Then
-											curQDValue = CType(vResColumn1.Item(resColumn1(i)), CptLib.CalcResult)
+											curQDValue = CType(vResColumn1.Item(resColumn1(i)), CptLib.CalcResult).Copy
 											resCol4c.Add(curQDValue.Copy, resColumn1(i + 1))
 										Else
 											Dim girderStr As String = CStr(resColumn1(i))
@@ -419,7 +419,7 @@ Partial Public Class PoleClass
 									For j As Integer = 1 To count4 Step 2
 										' 已经存在，不在计算，直接赋值
 										If vResColumn1.Contains(CStr(resColumn3(j))) Then
-											curItemValue = CType(vResColumn1.Item(resColumn3(j)), CptLib.CalcResult)
+											curItemValue = CType(vResColumn1.Item(resColumn3(j)), CptLib.CalcResult).Copy
 											resCol1c.Add(curItemValue.Copy, resColumn3(j + 1))
 										Else
 											Dim girderStr As String = CStr(resColumn3(j))
@@ -458,7 +458,7 @@ Partial Public Class PoleClass
 									For i As Integer = 1 To count2 Step 2
 										' 已经存在，不在计算，直接赋值
 										If vResColumn1.Contains(CStr(resColumn1(i))) Then
-											curQDValue = CType(vResColumn1.Item(resColumn1(i)), CptLib.CalcResult)
+											curQDValue = CType(vResColumn1.Item(resColumn1(i)), CptLib.CalcResult).Copy
 											resCol4c.Add(curQDValue.Copy, resColumn1(i + 1))
 										Else
 											Dim girderStr As String = CStr(resColumn1(i))
@@ -489,7 +489,7 @@ Partial Public Class PoleClass
 									For j As Integer = 1 To count4 Step 2
 										' 已经存在，不在计算，直接赋值
 										If vResColumn11.Contains(CStr(resColumn3(j))) Then
-											curItemValue = CType(vResColumn11.Item(resColumn3(j)), CptLib.CalcResult)
+											curItemValue = CType(vResColumn11.Item(resColumn3(j)), CptLib.CalcResult).Copy
 											resCol1c.Add(curItemValue.Copy, resColumn3(j + 1))
 										Else
 											Dim girderStr As String = CStr(resColumn3(j))
@@ -501,7 +501,7 @@ Partial Public Class PoleClass
 												 surfaceAreaHeight,
 												 totalLen,
 												 colGZZMYC,
-												 zcHeight,
+												 zcHeightQD,
 												 userQDRuleArrayList,
 												 girderStr,
 												 isErr,
@@ -619,7 +619,7 @@ Partial Public Class PoleClass
 
 											' 已经存在，不在计算，直接赋值
 											If vResColumn1.Contains(CStr(resColumn1(i))) Then
-												curQDValue = CType(vResColumn1.Item(resColumn1(i)), CptLib.CalcResult)
+												curQDValue = CType(vResColumn1.Item(resColumn1(i)), CptLib.CalcResult).Copy
 												resCol4c.Add(curQDValue.Copy, resColumn1(i + 1))
 											Else
 												Dim girderStr As String = CStr(resColumn1(i))
@@ -657,7 +657,7 @@ Partial Public Class PoleClass
 
 											' 已经存在，不在计算，直接赋值
 											If vResColumn1.Contains(CStr(resColumn3(j))) Then
-												curItemValue = CType(vResColumn1.Item(resColumn3(j)), CptLib.CalcResult)
+												curItemValue = CType(vResColumn1.Item(resColumn3(j)), CptLib.CalcResult).Copy
 												resCol1c.Add(curItemValue.Copy, resColumn3(j + 1))
 											Else
 												Dim girderStr As String = CStr(resColumn3(j))
@@ -697,7 +697,7 @@ Partial Public Class PoleClass
 										For i As Integer = 1 To count2 Step 2
 											' 已经存在，不在计算，直接赋值
 											If vResColumn1.Contains(CStr(resColumn1(i))) Then
-												curQDValue = CType(vResColumn1.Item(resColumn1(i)), CptLib.CalcResult)
+												curQDValue = CType(vResColumn1.Item(resColumn1(i)), CptLib.CalcResult).Copy
 												resCol4c.Add(curQDValue.Copy, resColumn1(i + 1))
 											Else
 												Dim girderStr As String = CStr(resColumn1(i))
@@ -732,7 +732,7 @@ Partial Public Class PoleClass
 										For j As Integer = 1 To count4 Step 2
 											' 已经存在，不在计算，直接赋值
 											If vResColumn2.Contains(CStr(resColumn3(j))) Then
-												curItemValue = CType(vResColumn2.Item(resColumn3(j)), CptLib.CalcResult)
+												curItemValue = CType(vResColumn2.Item(resColumn3(j)), CptLib.CalcResult).Copy
 												resCol1c.Add(curItemValue.Copy, resColumn3(j + 1))
 											Else
 												Dim girderStr As String = CStr(resColumn3(j))
@@ -805,7 +805,7 @@ Partial Public Class PoleClass
 										For i As Integer = 1 To count2 Step 2
 											' 已经存在，不在计算，直接赋值
 											If vResColumn1.Contains(CStr(resColumn1(i))) Then
-												curQDValue = CType(vResColumn1.Item(resColumn1(i)), CptLib.CalcResult)
+												curQDValue = CType(vResColumn1.Item(resColumn1(i)), CptLib.CalcResult).Copy
 												resCol4c.Add(curQDValue.Copy, resColumn1(i + 1))
 											Else
 												Dim girderStr As String = CStr(resColumn1(i))
@@ -842,7 +842,7 @@ Partial Public Class PoleClass
 										For j As Integer = 1 To count4 Step 2
 											' 已经存在，不在计算，直接赋值
 											If vResColumn1.Contains(CStr(resColumn3(j))) Then
-												curItemValue = CType(vResColumn1.Item(resColumn3(j)), CptLib.CalcResult)
+												curItemValue = CType(vResColumn1.Item(resColumn3(j)), CptLib.CalcResult).Copy
 												resCol1c.Add(curItemValue.Copy, resColumn3(j + 1))
 											Else
 												Dim girderStr As String = CStr(resColumn3(j))
@@ -885,7 +885,7 @@ Partial Public Class PoleClass
 										For i As Integer = 1 To count2 Step 2
 											' 已经存在，不在计算，直接赋值
 											If vResColumn1.Contains(CStr(resColumn1(i))) Then
-												curQDValue = CType(vResColumn1.Item(resColumn1(i)), CptLib.CalcResult)
+												curQDValue = CType(vResColumn1.Item(resColumn1(i)), CptLib.CalcResult).Copy
 												resCol4c.Add(curQDValue.Copy, resColumn1(i + 1))
 											Else
 												Dim girderStr As String = CStr(resColumn1(i))
@@ -921,7 +921,7 @@ Partial Public Class PoleClass
 										For j As Integer = 1 To count4 Step 2
 											' 已经存在，不在计算，直接赋值
 											If vResColumn2.Contains(CStr(resColumn3(j))) Then
-												curItemValue = CType(vResColumn2.Item(resColumn3(j)), CptLib.CalcResult)
+												curItemValue = CType(vResColumn2.Item(resColumn3(j)), CptLib.CalcResult).Copy
 												resCol1c.Add(curItemValue.Copy, resColumn3(j + 1))
 											Else
 												Dim girderStr As String = CStr(resColumn3(j))
@@ -995,7 +995,7 @@ Partial Public Class PoleClass
 										For i As Integer = 1 To count2 Step 2
 											' 已经存在，不在计算，直接赋值
 											If vResColumn1.Contains(CStr(resColumn1(i))) Then
-												curQDValue = CType(vResColumn1.Item(resColumn1(i)), CptLib.CalcResult)
+												curQDValue = CType(vResColumn1.Item(resColumn1(i)), CptLib.CalcResult).Copy
 												resCol4c.Add(curQDValue.Copy, resColumn1(i + 1))
 											Else
 												Dim girderStr As String = CStr(resColumn1(i))
@@ -1028,7 +1028,7 @@ Partial Public Class PoleClass
 										For j As Integer = 1 To count4 Step 2
 											' 已经存在，不在计算，直接赋值
 											If vResColumn1.Contains(CStr(resColumn3(j))) Then
-												curItemValue = CType(vResColumn1.Item(resColumn3(j)), CptLib.CalcResult)
+												curItemValue = CType(vResColumn1.Item(resColumn3(j)), CptLib.CalcResult).Copy
 												resCol1c.Add(curItemValue.Copy, resColumn3(j + 1))
 											Else
 												Dim girderStr As String = CStr(resColumn3(j))
@@ -1071,7 +1071,7 @@ Partial Public Class PoleClass
 										For i As Integer = 1 To count2 Step 2
 											' 已经存在，不在计算，直接赋值
 											If vResColumn1.Contains(CStr(resColumn1(i))) Then
-												curQDValue = CType(vResColumn1.Item(resColumn1(i)), CptLib.CalcResult)
+												curQDValue = CType(vResColumn1.Item(resColumn1(i)), CptLib.CalcResult).Copy
 												resCol4c.Add(curQDValue.Copy, resColumn1(i + 1))
 											Else
 												Dim girderStr As String = CStr(resColumn1(i))
@@ -1107,7 +1107,7 @@ Partial Public Class PoleClass
 										For j As Integer = 1 To count4 Step 2
 											' 已经存在，不在计算，直接赋值
 											If vResColumn2.Contains(CStr(resColumn3(j))) Then
-												curItemValue = CType(vResColumn2.Item(resColumn3(j)), CptLib.CalcResult)
+												curItemValue = CType(vResColumn2.Item(resColumn3(j)), CptLib.CalcResult).Copy
 												resCol1c.Add(curItemValue.Copy, resColumn3(j + 1))
 											Else
 												Dim girderStr As String = CStr(resColumn3(j))
@@ -1171,7 +1171,7 @@ Partial Public Class PoleClass
 								GetPoleAbsoluteUDHeight(m_doc, curEle, downPirllerHeight, downPirllerElevation)
 								columnHeight = downPirllerHeight - downPirllerElevation
 							End If
-							GetJLCGZJCCondition(JLCGConditions, JLZJCConditions, zcHeight, CGCondition, ZJCCondition)
+							GetJLCGZJCCondition(JLCGConditions, JLZJCConditions, columnHeight - girderHeight, CGCondition, ZJCCondition)
 							If isQDDERule Then
 								Dim userRuleArrayList As ArrayList = Nothing
 								Dim userQDRuleArrayList As ArrayList = Nothing
