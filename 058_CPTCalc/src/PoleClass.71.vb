@@ -48,7 +48,7 @@ Partial Public Class PoleClass
         For Each memberR As LevelAreaGraphy In colGZZMYCParam
             ' This overload counts only the part of each layer inside the band from downHeight +
             ' CGCondition up to downHeight + cgHeight. Each branch below clips one end or both.
-            If memberR.upheight > downHeight + CGCondition AndAlso memberR.downheight < cgHeight Then
+            If memberR.upheight > downHeight + CGCondition AndAlso memberR.downheight < downHeight + cgHeight Then
                 If memberR.downheight > downHeight + CGCondition Then
                     If memberR.upheight > downHeight + cgHeight Then
                         curMycArea += (memberR.areaGraphy.CalcLen * (downHeight + cgHeight - memberR.downheight))
