@@ -267,7 +267,7 @@ Partial Public Class PoleClass
                         If isQDDERule = True Then          '投规度额情况下处理，先投规则分类，再按条件分类，并且条件自定义和按自定义规则不一致时特殊处理
                             Dim strFirstCount As ArrayList = Nothing
                             Dim strSecondCount As ArrayList = Nothing
-                            If GetUserDefineRule(curCptClass, strCptName, strFirstCount, strSecondCount) = True AndAlso zcHeight = zcHeightQD Then
+                            If GetUserDefineRule(curCptClass, strCptName, strFirstCount, strSecondCount) = True AndAlso zcHeight = zcHeightQD AndAlso mhdmcGCH.mode = qdmhdmcGCH.mode AndAlso mhdmcSJH.mode = qdmhdmcSJH.mode AndAlso mhdmcGJ.mode = qdmhdmcGJ.mode AndAlso minCGCondition = CGCondition Then
                                 Dim listHeight As Collection = Nothing
                                 Dim listHeightQD As Collection = Nothing
                                 ' Fills listHeight for the design side and listHeightQD for the
@@ -284,7 +284,7 @@ Partial Public Class PoleClass
                                         ' threshold with a different key reuses the earlier result
                                         ' instead of recalculating.
                                         If minAddedResult.Contains(CStr(listHeight(i))) = True Then
-                                            resultQD = minAddedResult.Item(listHeight(i))
+                                            resultQD = CType(minAddedResult.Item(listHeight(i)), CalcResult).Copy
                                             ' Stored as a Copy so that later calls writing into
                                             ' resultQD do not alter entries already placed in
                                             ' remarkQDHeight.
@@ -307,7 +307,7 @@ Partial Public Class PoleClass
                                         ' the same height and rule, so a bill-side threshold equal
                                         ' to a design-side one reuses that result.
                                         If minAddedResult.Contains(CStr(listHeightQD(i))) = True Then
-                                            result = minAddedResult.Item(listHeightQD(i))
+                                            result = CType(minAddedResult.Item(listHeightQD(i)), CalcResult).Copy
                                             remarkQDAcc.Add(result.Copy, CStr(listHeightQD(i + 1)))
                                         Else
                                             Dim minCheckQD As Double = listHeightQD(i) * 1000
@@ -332,7 +332,7 @@ Partial Public Class PoleClass
                                 If listHeight.Count > 0 Then
                                     For i As Integer = 1 To listHeight.Count Step 2
                                         If minAddedResult.Contains(CStr(listHeight(i))) = True Then
-                                            resultQD = minAddedResult.Item(listHeight(i))
+                                            resultQD = CType(minAddedResult.Item(listHeight(i)), CalcResult).Copy
                                             remarkQDHeight.Add(resultQD.Copy, CStr(listHeight(i + 1)))
                                         Else
                                             Dim minCheck As Double = listHeight(i) * 1000
@@ -351,7 +351,7 @@ Partial Public Class PoleClass
                                 If listHeightQD.Count > 0 Then
                                     For i As Integer = 1 To listHeightQD.Count Step 2
                                         If maxAddResult.Contains(CStr(listHeightQD(i))) = True Then
-                                            result = maxAddResult.Item(listHeightQD(i))
+                                            result = CType(maxAddResult.Item(listHeightQD(i)), CalcResult).Copy
                                             remarkQDAcc.Add(result.Copy, CStr(listHeightQD(i + 1)))
                                         Else
                                             Dim minCheckQD As Double = listHeightQD(i) * 1000
@@ -437,7 +437,7 @@ Partial Public Class PoleClass
                             If remarkQD.Count > 0 Then
                                 For i As Integer = 1 To remarkQD.Count Step 2
                                     If qdAddedResult.Contains(CStr(remarkQD(i))) = True Then
-                                        result = qdAddedResult.Item(remarkQD(i))
+                                        result = CType(qdAddedResult.Item(remarkQD(i)), CalcResult).Copy
                                         remarkQDAcc.Add(result.Copy, CStr(remarkQD(i + 1)))
                                     Else
                                         CGConditionQD = remarkQD(i) * 1000
@@ -497,7 +497,7 @@ Partial Public Class PoleClass
                                 If listHeight.Count > 0 Then
                                     For i As Integer = 1 To listHeight.Count Step 2
                                         If minAddedResult.Contains(CStr(listHeight(i))) = True Then
-                                            resultQD = minAddedResult.Item(listHeight(i))
+                                            resultQD = CType(minAddedResult.Item(listHeight(i)), CalcResult).Copy
                                             remarkQDHeight.Add(resultQD.Copy, CStr(listHeight(i + 1)))
                                         Else
                                             Dim minCheck As Double = listHeight(i) * 1000
@@ -511,7 +511,7 @@ Partial Public Class PoleClass
                                 If listHeightQD.Count > 0 Then
                                     For i As Integer = 1 To listHeightQD.Count Step 2
                                         If minAddedResult.Contains(CStr(listHeightQD(i))) = True Then
-                                            result = minAddedResult.Item(listHeightQD(i))
+                                            result = CType(minAddedResult.Item(listHeightQD(i)), CalcResult).Copy
                                             remarkQDAcc.Add(result.Copy, CStr(listHeightQD(i + 1)))
                                         Else
                                             Dim minCheckQD As Double = listHeightQD(i) * 1000
@@ -533,7 +533,7 @@ Partial Public Class PoleClass
                                 If listHeight.Count > 0 Then
                                     For i As Integer = 1 To listHeight.Count Step 2
                                         If minAddedResult.Contains(CStr(listHeight(i))) = True Then
-                                            resultQD = minAddedResult.Item(listHeight(i))
+                                            resultQD = CType(minAddedResult.Item(listHeight(i)), CalcResult).Copy
                                             remarkQDHeight.Add(resultQD.Copy, CStr(listHeight(i + 1)))
                                         Else
                                             Dim minCheck As Double = listHeight(i) * 1000
@@ -548,7 +548,7 @@ Partial Public Class PoleClass
                                 If listHeightQD.Count > 0 Then
                                     For i As Integer = 1 To listHeightQD.Count Step 2
                                         If maxAddResult.Contains(CStr(listHeightQD(i))) = True Then
-                                            result = maxAddResult.Item(listHeightQD(i))
+                                            result = CType(maxAddResult.Item(listHeightQD(i)), CalcResult).Copy
                                             remarkQDAcc.Add(result.Copy, CStr(listHeightQD(i + 1)))
                                         Else
                                             Dim minCheckQD As Double = listHeightQD(i) * 1000
@@ -622,7 +622,7 @@ Partial Public Class PoleClass
                             If remarkQD.Count > 0 Then
                                 For i As Integer = 1 To remarkQD.Count Step 2
                                     If qdAddedResult.Contains(CStr(remarkQD(i))) = True Then
-                                        result = qdAddedResult.Item(remarkQD(i))
+                                        result = CType(qdAddedResult.Item(remarkQD(i)), CalcResult).Copy
                                         remarkQDAcc.Add(result.Copy, CStr(remarkQD(i + 1)))
                                     Else
                                         CGConditionQD = remarkQD(i) * 1000
