@@ -142,11 +142,11 @@ Partial Public Class PoleClass
                                 ' This is the radius of a circle with the face's area. An area of
                                 ' 125,664 mm² gives about 200.
                                 Dim width = System.Math.Abs(System.Math.Sqrt(CurGraphy.CalcArea() / Math.PI))
-                                curResult.formula = "(" & CTDbl(width / 1000) & "×3.14+3600)×(" & CTDbl(height / 1000) & "-" & CTDbl(girderInfo / 1000) & ")×0.001×0.001"
+                                curResult.formula = "(" & CTDbl(width / 1000) & "×3.14×2+3600)×(" & CTDbl(height / 1000) & "-" & CTDbl(girderInfo / 1000) & ")×0.001×0.001"
                                 curResult.result = (width * 3.14 * 2 + 3600) * (height - girderInfo) / 1000 / 1000
                             Case UMode3
-                                curResult.formula = "(" & CTDbl(poleLen / 1000) & "+3600)×(" & CTDbl(height / 1000) & "-" & CTDbl(girderInfo / 1000) & ")×0.001×0.001"
-                                curResult.result = (poleLen + 3600) * (height - girderInfo) / 1000 / 1000
+                                curResult.formula = "(" & CTDbl(poleLen) & "+3600)×(" & CTDbl(height / 1000) & "-" & CTDbl(girderInfo / 1000) & ")×0.001×0.001"
+                                curResult.result = (poleLen * 1000 + 3600) * (height - girderInfo) / 1000 / 1000
                             Case Else
                                 curResult.formula = "无预设公式,女儿墙的高度是0所以结果是0"
                                 curResult.result = 0
