@@ -85,12 +85,12 @@ Partial Public Class PoleClass
                 If Not AreaGraghs Is Nothing Then
 
                     For Each eachAreaGraghy As GraphicsWithHole In AreaGraghs
+                        If eachAreaGraghy Is Nothing Then Continue For
+
                         ' Each face's full area goes into templeteArea first. Later only wall
                         ' overlaps (priority 1) are taken back out; girder, slab and trim
                         ' overlaps are counted in their own totals and stay in templeteArea.
                         templeteArea += eachAreaGraghy.areaObj.CalcArea
-
-                        If eachAreaGraghy Is Nothing Then Continue For
 
                         '处理环境中与模板相交的梁，板，木线，铁件，槽口（对模板有扣减）
                         Dim colOverObj As List(Of BasicOverObjClass1) = Nothing
