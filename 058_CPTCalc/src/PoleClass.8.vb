@@ -264,11 +264,11 @@ Partial Public Class PoleClass
                                      "+" & CTDbl(moduleInfo.InterYZYTBModule) & "+" & CTDbl(moduleInfo.InterYZKTBModule) & "+" & CTDbl(moduleInfo.InterYZLTModule) & "+" & CTDbl(moduleInfo.InterMTJModule) &
                                      "+" & CTDbl(moduleInfo.InterDLJCModule) & "+" & CTDbl(moduleInfo.InterZDModule) &
                                      "+" & CTDbl(moduleInfo.InterJSJModule) & "+" & CTDbl(moduleInfo.InterJCLModule) & "+" & CTDbl(moduleInfo.InterTXJCModule) & "+" & CTDbl(moduleInfo.InterSBJCModule) & "+" & CTDbl(moduleInfo.InterZMModule) & "+" & CTDbl(moduleInfo.InterPoleModule) & "+" & CTDbl(moduleInfo.InterTWallModule) & "+" & CTDbl(moduleInfo.InterGirderModule) & "+" & CTDbl(moduleInfo.InterRFQGirderModule) & "+" & CTDbl(moduleInfo.InterBoardModule) &
-                                     "+" & CTDbl(moduleInfo.InterStairsLandingModule) & "+" & CTDbl(moduleInfo.InterMCDModule) & "+" & CTDbl(moduleInfo.InterLJYModule)
+                                     "+" & CTDbl(moduleInfo.InterStairsLandingModule) & "+" & CTDbl(moduleInfo.InterMCDModule) & "+" & CTDbl(moduleInfo.InterLJYModule) & ")))"
                 calcResult.result = (radius * 3.14 * 2 * (upheight - cgHeight) / 1000 / 1000) -
                                     (moduleInfo.InterYZZModule +
                                     moduleInfo.InterYZLModule + moduleInfo.InterYZQModule + moduleInfo.InterYZNEQModule + moduleInfo.InterYZBModule +
-                                    moduleInfo.InterYZYTBModule + moduleInfo.InterYZKTBModule + moduleInfo.InterMTJModule +
+                                    moduleInfo.InterYZYTBModule + moduleInfo.InterYZKTBModule + moduleInfo.InterYZLTModule + moduleInfo.InterMTJModule +
                                     moduleInfo.InterDLJCModule + moduleInfo.InterZDModule + moduleInfo.InterJSJModule + moduleInfo.InterJCLModule +
                                     moduleInfo.InterTXJCModule + moduleInfo.InterSBJCModule + moduleInfo.InterZMModule +
                                     moduleInfo.InterPoleModule + moduleInfo.InterTWallModule + moduleInfo.InterGirderModule +
@@ -301,7 +301,7 @@ Partial Public Class PoleClass
                                    & "m2-" & CTDbl(upNoWallArea / 1000 / 1000) & "-" & CTDbl(doubleUpPoleArea / 1000 / 1000) _
                                    & "-" & CTDbl(overTWallArea / 1000 / 1000) & "-" & CTDbl(overYZBArea / 1000 / 1000) & "-" & CTDbl(doubleUpTWallArea / 1000 / 1000) & "-" & CTDbl(overPoleArea / 1000 / 1000) & "-" & CTDbl(upNoPoleGirderArea / 1000 / 1000) _
                                    & "-" & CTDbl(upNoPoleArea / 1000 / 1000) & "-" & CTDbl(doubleUpGirderArea / 1000 / 1000) & "-" & CTDbl(upNoGirderArea / 1000 / 1000) _
-                                   & "-" & CTDbl(overBoardArea / 1000 / 1000) & "-" & CTDbl(overGirderArea / 1000 / 1000) & "-" & CTDbl(upNoBoardArea / 1000 / 1000) & "-" & CTDbl(doubleUpBoardArea / 1000 / 1000)
+                                   & "-" & CTDbl(overBoardArea / 1000 / 1000) & "-" & CTDbl(overGirderArea / 1000 / 1000) & "-" & CTDbl(upNoBoardArea / 1000 / 1000) & "-" & CTDbl(doubleUpBoardArea / 1000 / 1000) & "))"
 
                 ' Every term here is in mm², and the whole difference is divided once by 1000000
                 ' to give m².
@@ -312,7 +312,7 @@ Partial Public Class PoleClass
             If CGSplitMethod.mode = RulePole_Cut Then
                 ' In Cut split mode the result is multiplied by the split count jjsl, and the
                 ' formula is wrapped to match.
-                calcResult.formula = "((" & calcResult.formula & ")*" & jjsl
+                calcResult.formula = "(" & calcResult.formula & ")*" & jjsl
                 calcResult.result = calcResult.result * jjsl
             End If
         End If
