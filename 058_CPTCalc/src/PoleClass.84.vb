@@ -280,7 +280,7 @@ Partial Public Class PoleClass
                 ' Second pass over the objects lying inside the pole's own area. Only walls are
                 ' handled here, and their volume is subtracted so they do not count toward
                 ' boardVol.
-                Dim notCrossOverObj As List(Of OverObjClass) = OrderAreaGraphysByElevation(poleAreaObjOver)
+                Dim notCrossOverObj As List(Of List(Of OverObjClass)) = OrderAreaGraphysByElevation(poleAreaObjOver)
 
                 '减去柱子面积体内的梁板体积
                 If Not notCrossOverObj Is Nothing AndAlso notCrossOverObj.Count > 0 Then
