@@ -275,7 +275,7 @@ Partial Public Class PoleClass
                 twallCompare.Add(GraphySymbol.TJBZM, GraphySymbol.TJBZM)
 
                 ' Levels are built from this entry's area and height range, not the pole's.
-                Dim levelAreaGraphys As List(Of LevelAreaGraphy) = GetLevelAreaGraphyWithWall(pole, 1, mycAreaGraphy, mycUpheight, mycDownheight, Nothing, colCrossYZZ, colCrossYZL, colCrossYZQ, colTwall, twallParam, colCrossYZB)
+                Dim levelAreaGraphys As List(Of LevelAreaGraphy) = GetLevelAreaGraphyWithWall(pole, 1, mycAreaGraphy, mycUpheight, mycDownheight, Nothing, colCrossYZZ, colCrossYZL, colCrossYZQ, colCrossTwall, twallParam, colCrossYZB)
                 Dim areaGraphyList As List(Of List(Of LevelAreaGraphy)) = OrderAreaGraphysByElevation(levelAreaGraphys)
                 If (Not areaGraphyList Is Nothing AndAlso areaGraphyList.Count > 0) Then
                     '围杆的，用于排除重复体积中的杆本身占到的体积，所以，这个只有一个strObj
