@@ -48,10 +48,10 @@ Partial Public Class PoleClass
             If colCrossYZZ Is Nothing OrElse colCrossYZZ.Count = 0 Then
                 If colCrossYZL Is Nothing OrElse colCrossYZL.Count = 0 Then
                     If colCrossYZQ Is Nothing OrElse colCrossYZQ.Count = 0 Then
-                        If colCrossYZB Is Nothing OrElse colCrossYZB.Count = 0 Then
-                            ' Returning here also skips the poleWallGirderAreaParam entries.
-                            ' When all five crossing collections are empty, passed-in entries
-                            ' are not returned and twallParam is left as an empty list.
+                        If (colCrossYZB Is Nothing OrElse colCrossYZB.Count = 0) AndAlso (poleWallGirderAreaParam Is Nothing OrElse poleWallGirderAreaParam.Count = 0) Then
+                            ' Returning here happens only when there are no passed-in entries.
+                            ' When all five crossing collections are empty, twallParam is left
+                            ' as an empty list.
                             Return result
                         End If
                     End If
