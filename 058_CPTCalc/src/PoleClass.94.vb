@@ -20,7 +20,7 @@ Partial Public Class PoleClass
                                                upCondition As Double, ByRef wallLineParam As List(Of OverObjClass), ByRef yzzArea As Double,
                                                ByRef yzlArea As Double, ByRef windowSideArea As Double, ByRef col3DCheckId As Collection,
                                                ByRef yzqarea As Double, colCrossYZQ As Collection, ByRef yzbArea As Double, colCrossYZB As Collection,
-                                               ByRef yzneqArea As Double, MCDArea As Double) As Double
+                                               ByRef yzneqArea As Double, ByRef MCDArea As Double) As Double
         ' Returns 0 when no wall, opening or YZ* part crosses the column. colCrossQFG is not
         ' checked, so girder crossings alone never get past this point.
         If (colCrossWall Is Nothing OrElse colCrossWall.Count = 0) AndAlso
