@@ -349,6 +349,8 @@ Partial Public Class PoleClass
                     curZmModule.interPoleModule += GetNeedSubArea(curFace, Pole_With, True)
                     '墙体
                     curZmModule.interTWallModule += GetNeedSubArea(curFace, TWall_With, True)
+                    '梁
+                    curZmModule.interGirderModule += GetNeedSubArea(curFace, Girder_With, True)
 
                 End If
             Next
