@@ -270,6 +270,7 @@ Partial Public Class PoleClass
                                      interVol.InterYZYTBVol +
                                      interVol.InterYZKTBVol +
                                      interVol.InterYZLTVol +
+                                     interVol.InterXGVol +
                                      interVol.InterMTJVol +
                                      interVol.InterDLJCVol +
                                      interVol.InterZDVol +
@@ -343,6 +344,7 @@ Partial Public Class PoleClass
                                  interVol.InterYZYTBVol +
                                  interVol.InterYZKTBVol +
                                  interVol.InterYZLTVol +
+                                 interVol.InterXGVol +
                                  interVol.InterMTJVol +
                                  interVol.InterDLJCVol +
                                  interVol.InterZDVol +
@@ -428,7 +430,7 @@ Partial Public Class PoleClass
                             ' and spacecg 0 give 240000 × 2880 = 691,200,000 mm³, which is 0.6912
                             ' m³ before the wall deductions. quedaoArea is subtracted and scaled
                             ' along with the volumes.
-                            calcResult.result = ((area - basearea) * (Upheight1 - boardAver - spacecg) - poleWallVol - WallVol - brickVol - YzybVol - quedaoArea) / 1000 / 1000 / 1000
+                            calcResult.result = ((area - basearea) * (Upheight1 - boardAver - spacecg) - poleWallVol - WallVol - brickVol - YzybVol - QtjyzVol - quedaoArea) / 1000 / 1000 / 1000
                         End If
                     End If
                     ' This applies to both column-face branches. When ZJCCondition was not
