@@ -65,7 +65,7 @@ Partial Public Class PoleClass
                 myCol3D.Add(strInnerTwall, strInnerTwall)
                 myCol3D.Add(strOuterTwall, strOuterTwall)
 
-                Dim poleWallGirderAreaParam = GetLevelAreaGraphyWithWall(pole, 1.0#, areaGraphy, upheight, downHeight, Nothing, colCrossYZZ, colCrossYZL, colCrossYZQ, colTwall, twallParam, colCrossYZB)
+                Dim poleWallGirderAreaParam = GetLevelAreaGraphyWithWall(pole, 1.0#, areaGraphy, upheight, downHeight, Nothing, colCrossYZZ, colCrossYZL, colCrossYZQ, colCrossTwall, twallParam, colCrossYZB)
                 Dim colLevelAreaNotRepeat = OrderAreaGraphysByElevation(poleWallGirderAreaParam)
                 If colLevelAreaNotRepeat Is Nothing OrElse colLevelAreaNotRepeat.Count <= 0 Then
                     Continue For
