@@ -86,8 +86,8 @@ Partial Public Class PoleClass
             CTDbl(re.InterBoardModule) & "+" & CTDbl(re.InterStairsLandingModule) & "+" & CTDbl(re.InterMCDModule) & "+" & CTDbl(re.InterLJYModule) & "+" &
                 CTDbl(sideclArea)
             calcResult.result = calcResult.result - (re.InterYZZModule + re.InterYZLModule + re.InterYZQModule + re.InterYZNEQModule +
-                re.InterYZBModule + re.InterYZYTBModule + re.InterYZKTBModule + re.InterZDModule + re.InterZMModule +
-                re.InterPoleModule + re.InterTWallModule + re.InterGirderModule + re.InterJCLModule + re.InterBoardModule + re.InterStairsLandingModule + re.InterMCDModule + re.InterLJYModule +
+                re.InterYZBModule + re.InterYZYTBModule + re.InterYZKTBModule + re.InterYZLTModule + re.InterZDModule + re.InterZMModule +
+                re.InterPoleModule + re.InterTWallModule + re.InterGirderModule + re.InterRFQGirderModule + re.InterJCLModule + re.InterBoardModule + re.InterStairsLandingModule + re.InterMCDModule + re.InterLJYModule +
                 re.InterSBJCModule + re.InterDLJCModule + re.InterTXJCModule + re.InterMTJModule +
                 sideclArea)
         Else '普通柱子
@@ -134,7 +134,7 @@ Partial Public Class PoleClass
             ' Areas come back in mm², and dividing by 1000 twice gives m², so 250000 mm² counts as
             ' 0.25. girderArea is added and the other terms are taken away.
             calcResult.result = calcResult.result + (girderArea - (girderHeight + girderOverWallLineLen + PSijiao + FengTopH + FengTop + wallBaseArea + wallBaseArea1 +
-                                                     FengTop1 + girderArea3 + girderHeight1 + girderOverWallLineLen3 + FengTopH1 + LJCDouWallLineLen1)) / 1000 / 1000
+                                                     FengTop1 + girderArea3 + girderHeight1 + girderOverWallLineLen3 + FengTopH1 + LJCDouWallLineLen1 + LJCDouWallLineLen)) / 1000 / 1000
         End If
 
         If CGSplitmode = Form1.CGArea Then
