@@ -192,7 +192,7 @@ Public Class ProjectCalc
         ' A parameter change needs an open transaction.
         Using t As New Transaction(doc, "ToggleSectionBox")
             t.Start()
-            V3D.Parameter(BuiltInParameter.VIEWER_MODEL_DISPLAY_MODE).Set(1)
+            If V3D IsNot Nothing Then V3D.Parameter(BuiltInParameter.VIEWER_MODEL_DISPLAY_MODE).Set(1)
             t.Commit()
         End Using
         If V3D IsNot Nothing Then
