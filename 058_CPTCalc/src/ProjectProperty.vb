@@ -98,9 +98,9 @@ Public Class ProjectProperty
         End If
 
         For Each dr As DataRow In tempDS.Tables(0).Rows
-            Dim strType As String = dr("Type")
-            Dim strJLCondtion As String = dr("CPT_JLCG")
-            Dim strJLZJCCondition As String = dr("CPT_JLZJC")
+            Dim strType As String = If(IsDBNull(dr("Type")), Nothing, CStr(dr("Type")))
+            Dim strJLCondtion As String = If(IsDBNull(dr("CPT_JLCG")), Nothing, CStr(dr("CPT_JLCG")))
+            Dim strJLZJCCondition As String = If(IsDBNull(dr("CPT_JLZJC")), Nothing, CStr(dr("CPT_JLZJC")))
 
             Select Case strType
                 Case JL_XMSZ_OPTION
@@ -226,8 +226,9 @@ Public Class ProjectProperty
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Shared Function GetArrayResult(ByVal strValue As String) As Double()
-        ' Each character is tested on its own: digits build up the current number and any other
-        ' character closes it. "0:200;2500:1000;" gives 0, 200, 2500, 1000. A number with no
+        ' Each character is tested on its own: digits and decimal points build up the current number
+        ' and any other character closes it; adjacent separators add nothing. "0:200;2500:1000;"
+        ' gives 0, 200, 2500, 1000. A number with no
         ' character after it is never stored, so the list must end with a separator. Empty or
         ' Nothing input returns Nothing, not an empty array.
         Dim result() As Double = Nothing
@@ -237,9 +238,9 @@ Public Class ProjectProperty
         Dim strTemp As String = String.Empty
 
         For i As Integer = 0 To strValue.Length - 1
-            If IsNumeric(strValue(i)) Then
+            If IsNumeric(strValue(i)) OrElse strValue(i) = "."c Then
                 strTemp = strTemp + strValue(i)
-            Else
+            ElseIf strTemp.Length > 0 Then
                 If result Is Nothing Then
                     ReDim result(0)
                 Else
