@@ -160,7 +160,7 @@ Partial Public Class QFGGirderClass : Inherits BaseGraphy
             calcResult.result = templiteArea / 1000 / 1000
         End If
 
-        calcResult.formula += "-预留面积" & CTDbl(insideArea / 1000 / 1000) & "-相交管件面积" & CTDbl(mchsdArea) & _
+        calcResult.formula += "-预留面积" & CTDbl(insideArea / 1000 / 1000) & "+相交管件面积" & CTDbl(mchsdArea) & _
             "-" & CTDbl(ydInfo.interPoleModule) & "-" & CTDbl(ydInfo.interGirderModule) & "-" & CTDbl(ydInfo.interTWallModule) & _
             "-" & CTDbl(ydInfo.interQWallModule) & "-" & CTDbl(ydInfo.interBoardModule) & "-" & CTDbl(ydInfo.interQFGModule) & _
             "-" & CTDbl(ydInfo.interCTModule) & "-" & CTDbl(ydInfo.interYDModule) & "-" & CTDbl(ydInfo.interMCDModule)
@@ -168,7 +168,7 @@ Partial Public Class QFGGirderClass : Inherits BaseGraphy
         ' so they are applied at the scale the helpers return them in.
         calcResult.result += insideArea / 1000 / 1000 - ydInfo.interPoleModule - ydInfo.interGirderModule - ydInfo.interTWallModule - _
             ydInfo.interQWallModule - ydInfo.interBoardModule - ydInfo.interQFGModule - _
-            ydInfo.interCTModule - ydInfo.interYDModule - ydInfo.interMCDModule
+            ydInfo.interCTModule - ydInfo.interYDModule - ydInfo.interMCDModule + mchsdArea
 
         ' Faces already listed in dtFaces are left out so they are not counted again in the
         ' deduction check. If dtFaces is Nothing or empty, every template face is kept.
@@ -299,7 +299,7 @@ Partial Public Class QFGGirderClass : Inherits BaseGraphy
             calcResult.result = brushArea / 1000 / 1000
         End If
 
-        calcResult.formula += "-预留面积" & CTDbl(insideArea / 1000 / 1000) & "-相交管件面积" & CTDbl(mchsdArea) & _
+        calcResult.formula += "-预留面积" & CTDbl(insideArea / 1000 / 1000) & "+相交管件面积" & CTDbl(mchsdArea) & _
             "-" & CTDbl(ydInfo.interPoleModule) & "-" & CTDbl(ydInfo.interGirderModule) & "-" & CTDbl(ydInfo.interTWallModule) & _
             "-" & CTDbl(ydInfo.interQWallModule) & "-" & CTDbl(ydInfo.interBoardModule) & "-" & CTDbl(ydInfo.interQFGModule) & _
             "-" & CTDbl(ydInfo.interCTModule) & "-" & CTDbl(ydInfo.interYDModule) & "-" & CTDbl(ydInfo.interMCDModule)
