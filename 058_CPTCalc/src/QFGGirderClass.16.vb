@@ -480,9 +480,9 @@ Partial Public Class QFGGirderClass
             wiTmp.orgin = (p0 + p1) / 2
             wiTmp.direction = p0 - p1
             If TypeOf wallCurve Is Line Then
-                wiTmp.isArc = True
-            Else
                 wiTmp.isArc = False
+            Else
+                wiTmp.isArc = True
             End If
             colWalls.Add(wiTmp)
         Next
