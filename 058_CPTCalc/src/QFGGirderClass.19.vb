@@ -123,9 +123,12 @@ Partial Public Class QFGGirderClass
                     '平行的洞口
 
                     If TypeOf (curMcd) Is FamilyInstance Then
-                        mwall = CType(curMcd, FamilyInstance).Host
+                        mwall = TryCast(CType(curMcd, FamilyInstance).Host, Autodesk.Revit.DB.Wall)
                     ElseIf TypeOf curMcd Is Opening Then
-                        mwall = CType(curMcd, Opening).Host
+                        mwall = TryCast(CType(curMcd, Opening).Host, Autodesk.Revit.DB.Wall)
+                    End If
+                    If mwall Is Nothing Then
+                        Continue For
                     End If
                     Dim wallMid As GraphicsBlock = BaseGraphy.GetWallMidlineObj(mwall)
                     Dim wallPly As Double = ElevationLib.MemoryProperDataClass.GetWallPlyByType(m_doc, mwall)
@@ -133,16 +136,17 @@ Partial Public Class QFGGirderClass
                     ' of the midline. For example, a 200 thick wall gives 100 per side.
                     Dim scopeObj As GraphicsBlock = BaseGraphy.GetAreaObj(wallMid, wallPly / 2)
                     Dim isIn As Boolean = True  '是否在内开洞口处理
+                    Dim curLineCad As GraphicsBlock = lineretCad
                     '判断柱与相交的墙的中线面
                     If Not OverlayClass.IsLineOverAreaGraphy(lineretCad, scopeObj) Then
                         '不相交,判断墙边界线
                         If OverlayClass.IsLineOverAreaGraphy(polygonLine1, scopeObj) Then
                             isIn = False
-                            lineretCad = polygonLine1
+                            curLineCad = polygonLine1
 
                         ElseIf OverlayClass.IsLineOverAreaGraphy(polygonLine2, scopeObj) Then
                             isIn = False
-                            lineretCad = polygonLine2
+                            curLineCad = polygonLine2
 
                         Else
                             ' Neither the component line nor either edge line touches the wall, so
@@ -170,8 +174,8 @@ Partial Public Class QFGGirderClass
                         Dim llObj As Double = levelitem.upheight
                         Dim lowObj As Double = levelitem.downheight
 
-                        ' Only level lines parallel to the current lineretCad are measured.
-                        If LayerObjectClass.IsParallelObj(levelitem.lineGraphy, lineretCad) Then
+                        ' Only level lines parallel to the current curLineCad are measured.
+                        If LayerObjectClass.IsParallelObj(levelitem.lineGraphy, curLineCad) Then
                             '平行线
                             Dim areaObj = BaseGraphy.GetAreaObj(levelitem.lineGraphy, wallPly / 2)
                             If areaObj IsNot Nothing Then
@@ -219,15 +223,15 @@ Partial Public Class QFGGirderClass
                                     Dim d1BMt = llObj
                                     Dim d1EMt = lowObj
 
+                                    crossHeight = 0
                                     BaseGraphy.IsCross(d1BMt, d1EMt, GBMt, GeMt, crossHeight)
                                     ' lineheight becomes crossHeight except when there is no
-                                    ' crossing and crossHeight is 0. In that case it is zeroed
-                                    ' only if the component's GPUpHeight equals the level line's
-                                    ' top. Otherwise it keeps the value left by the previous level
-                                    ' line or opening.
+                                    ' crossing and crossHeight is 0. In that case it is zeroed.
                                     If Not BaseGraphy.IsCross(d1BMt, d1EMt, GBMt, GeMt, 0) Then
                                         If crossHeight = 0 Then
                                             If GeMt = d1BMt Then
+                                                lineheight = 0
+                                            Else
                                                 lineheight = 0
                                             End If
                                         Else
@@ -289,13 +293,12 @@ Partial Public Class QFGGirderClass
                                                         End If
 
 
-                                                        ' toparea uses the running mcdarea, which includes
-                                                        ' lengths from earlier openings, times this
+                                                        ' toparea uses this opening's length ll times this
                                                         ' opening's column overlap. It is added only when
                                                         ' lineheight is more than 0.01 below the component
                                                         ' height GBMt - GeMt.
                                                         If ((lineheight - (GBMt - GeMt)) < -0.01) Then
-                                                            toparea = toparea + mcdarea * valiedLineLen
+                                                            toparea = toparea + ll * valiedLineLen
                                                         End If
 
                                                         ' This records the opening as counted. The Contains
@@ -333,7 +336,7 @@ Partial Public Class QFGGirderClass
 
 
                                                     If ((lineheight - (GBMt - GeMt)) < -0.01) Then
-                                                        toparea = toparea + mcdarea * valiedLineLen
+                                                        toparea = toparea + ll * valiedLineLen
                                                     End If
 
                                                     If Not col3DCheckId.Contains(curMcd.Id.IntegerValue.ToString) Then
@@ -374,7 +377,7 @@ Partial Public Class QFGGirderClass
                                                 ' Top area is added only when GBMt lies between the
                                                 ' level line's bottom and top, inclusive.
                                                 If (GBMt <= d1BMt) AndAlso (GBMt >= d1EMt) Then
-                                                    toparea = toparea + mcdarea * valiedLineLen
+                                                    toparea = toparea + ll * valiedLineLen
 
                                                 End If
 
