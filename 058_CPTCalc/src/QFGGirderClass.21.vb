@@ -143,7 +143,7 @@ Partial Public Class QFGGirderClass : Inherits BaseGraphy
 
                 ' totalWallLen adds up, over all walls, the parts of the mid-face edges that lie
                 ' inside the beam area. It then multiplies every T-wall segment below.
-                For Each overPart As GraphicsBlock In overInterObj '表示与面积区域的交集
+                For Each overPart As GraphicsBlock In If(overInterObj, New GraphicsBlock() {}) '表示与面积区域的交集
                     totalWallLen += overPart.CalcLen()
                 Next
                 ' allWallObjs is a flat list in groups of four: geometry, top height, bottom
