@@ -20,6 +20,7 @@ Partial Public Class QFGGirderClass
     Private Function GetLevelAreaGraphy2(ByVal elem As Element, ByVal isBottom As Boolean, ByVal isTop As Boolean, ByVal areaGraphy As GraphicsBlock, ByRef poleWallGirderAreaParam As Collection, ByVal colCrossGirder As Collection, ByVal colCrossCT As Collection, ByVal colCrossBoard As Collection, ByVal colCrossQWall As Collection, ByVal colEndGirder0 As Collection, ByVal colEndGirder1 As Collection, ByVal colSideGirder As Collection, ByVal colCrossMCD As Collection) As Collection
         Dim result As Collection
         Dim oLevelAreaGraphies As New Collection
+        Dim initialParamCount As Integer = If(poleWallGirderAreaParam Is Nothing, 0, poleWallGirderAreaParam.Count)
         ' When every input collection is Nothing or empty, this returns an empty collection at
         ' once, without querying any heights or geometry.
         If colCrossGirder Is Nothing OrElse colCrossGirder.Count = 0 Then
@@ -510,10 +511,11 @@ Partial Public Class QFGGirderClass
             Next
         End If
 
-        ' Every OverObjClass in poleWallGirderAreaParam goes through the same 1 mm top and bottom
-        ' filter. Its element is looked up again from its stored id.
+        ' Every OverObjClass that poleWallGirderAreaParam held on entry goes through the same 1 mm
+        ' top and bottom filter. Its element is looked up again from its stored id.
         If Not poleWallGirderAreaParam Is Nothing AndAlso poleWallGirderAreaParam.Count > 0 Then
-            For Each oGrider As CptLib.OverObjClass In poleWallGirderAreaParam
+            For paramIndex As Integer = 1 To initialParamCount
+                Dim oGrider As CptLib.OverObjClass = CType(poleWallGirderAreaParam(paramIndex), CptLib.OverObjClass)
                 If isBottom AndAlso oGrider.downHeight > AbsBottom AndAlso Math.Abs(oGrider.downHeight - AbsBottom) >= 1 Then
                     Continue For
                 End If
