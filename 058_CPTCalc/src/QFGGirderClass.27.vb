@@ -512,7 +512,7 @@ Partial Public Class QFGGirderClass
             End If
             ' These totals are not divided by 1000 twice, unlike the texts below, so callers
             ' receive model units here.
-            sideArea = CeZhuLiang + CeFuQiang + CeGeLiBan + CeBiaoPai + CeDuanSuo + CeBiLian
+            sideArea = CeZhuLiang + CeFuQiang + CeGeLiBan + CeBiaoPai + CeDuanSuo + CeBiLian + CeXiaoBan + CeSanTong
             bottomArea = DiZhuLiang + DiFuQiang + DiGeLiBan + DiBiaoPai + DiDuanSuo + DiBiLian + DiXiaoBan + DiSanTong
             ' formula combines the side, bottom and top sums of each category. sideformula below
             ' holds the side sums only.
