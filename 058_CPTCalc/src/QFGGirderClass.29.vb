@@ -73,8 +73,8 @@ Partial Public Class QFGGirderClass
 
         '获取横梁，圈梁，端架
         If Not colCrossGirder Is Nothing AndAlso colCrossGirder.Count > 0 Then
-            Dim girderUpHeight = 0
-            Dim girderElevHeight = 0
+            Dim girderUpHeight As Double = 0
+            Dim girderElevHeight As Double = 0
             Dim highCurve As GraphicsBlock
             Dim girderXs As Double
             For Each eleComp As Element In colCrossGirder
@@ -96,7 +96,7 @@ Partial Public Class QFGGirderClass
                     Dim locUpValues As Double = (bd.Max.Z) * 304.8
                     Dim locDownValue As Double = (bd.Min.Z) * 304.8
                     Dim center As Double = (locUpValues + locDownValue) / 2
-                    Dim girderElevationOffset = 0
+                    Dim girderElevationOffset As Double = 0
                     GetGriderHeight(m_doc, eleComp, girderElevationOffset, 0, m_app)
                     ' The band is centred on the bounding-box midpoint. For example, with a box of
                     ' 3000..3600 and an offset of 400, the band is 3100..3500.
@@ -164,8 +164,8 @@ Partial Public Class QFGGirderClass
             For Each eleComp As Element In colSideGirder
                 ' The beam being measured is never matched against itself.
                 If eleComp.Id = elem.Id Then Continue For
-                Dim girderUpHeight = 0
-                Dim girderElevHeight = 0
+                Dim girderUpHeight As Double = 0
+                Dim girderElevHeight As Double = 0
                 Dim highCurve As GraphicsBlock = GetComponentLineGraphy(m_doc, m_app, eleComp)
                 ' The location line is rebuilt against the other side beams plus curEle, excluding
                 ' eleComp itself.
@@ -185,7 +185,7 @@ Partial Public Class QFGGirderClass
                     Dim locUpValues = (bd.Max.Z) * 304.8
                     Dim locDownValue = (bd.Min.Z) * 304.8
                     Dim center = (locUpValues + locDownValue) / 2
-                    Dim girderElevationOffset = 0
+                    Dim girderElevationOffset As Double = 0
                     GetGriderHeight(m_doc, eleComp, girderElevationOffset, 0, m_app)
                     girderUpHeight = center + girderElevationOffset / 2
                     girderElevHeight = center - girderElevationOffset / 2
@@ -257,8 +257,8 @@ Partial Public Class QFGGirderClass
         If colEndGird.Count > 0 Then
             For Each eleComp As Element In colEndGird
                 If eleComp.Id = elem.Id Then Continue For
-                Dim girderUpHeight = 0
-                Dim girderElevHeight = 0
+                Dim girderUpHeight As Double = 0
+                Dim girderElevHeight As Double = 0
                 Dim highCurve As GraphicsBlock = GetComponentLineGraphy(m_doc, m_app, eleComp)
                 If highCurve Is Nothing Then Continue For
                 Dim girderXs As Double = GriderClass.GetGirderXS(highCurve, eleComp)
@@ -269,7 +269,7 @@ Partial Public Class QFGGirderClass
                     Dim locUpValues = (bd.Max.Z) * 304.8
                     Dim locDownValue = (bd.Min.Z) * 304.8
                     Dim center = (locUpValues + locDownValue) / 2
-                    Dim girderElevationOffset = 0
+                    Dim girderElevationOffset As Double = 0
                     GetGriderHeight(m_doc, eleComp, girderElevationOffset, 0, m_app)
                     girderUpHeight = center + girderElevationOffset / 2
                     girderElevHeight = center - girderElevationOffset / 2
