@@ -86,7 +86,7 @@ Partial Public Class QFGGirderClass
             Dim downPoint2 As Integer = CInt(tempUID)
             Dim len As Double = 0
             ' Each end adds the reach of at most one beam to len.
-            If colEndGirder0.Count > 0 Then
+            If Not colEndGirder0 Is Nothing AndAlso colEndGirder0.Count > 0 Then
 
                 ' A single beam counts only if it is not parallel to the girder and its second
                 ' height output is strictly greater than downPoint2. An equal height adds
@@ -222,7 +222,7 @@ Partial Public Class QFGGirderClass
             End If
             ' End 1 follows the same rules as end 0, with the same reference height and the
             ' same cross areas.
-            If colEndGirder1.Count > 0 Then
+            If Not colEndGirder1 Is Nothing AndAlso colEndGirder1.Count > 0 Then
 
                 If colEndGirder1.Count = 1 Then '如果主从构件的个数为1
                     Dim subBelong As Element = colEndGirder1.Item(1)
