@@ -19,7 +19,7 @@ Partial Public Class QFGGirderClass
         ' returned.
         If lineGraphy Is Nothing OrElse ((colCrossGirder Is Nothing OrElse colCrossGirder.Count = 0) AndAlso (colCrossCT Is Nothing OrElse colCrossCT.Count = 0) AndAlso (colCrossQFGGirder Is Nothing OrElse colCrossQFGGirder.Count = 0) AndAlso _
             (colSideGirder Is Nothing OrElse colSideGirder.Count = 0) AndAlso (poleWallGirderAreaParam Is Nothing OrElse poleWallGirderAreaParam.Count = 0) AndAlso _
-            (colCrossBoard Is Nothing OrElse colCrossBoard.Count = 0) AndAlso (colCrossQWall Is Nothing OrElse colCrossQWall.Count = 0) AndAlso (colCrossTWall Is Nothing OrElse colCrossTWall.Count = 0)) Then Return elems
+            (colCrossBoard Is Nothing OrElse colCrossBoard.Count = 0) AndAlso (colCrossQWall Is Nothing OrElse colCrossQWall.Count = 0) AndAlso (colCrossTWall Is Nothing OrElse colCrossTWall.Count = 0) AndAlso (colCrossMCD Is Nothing OrElse colCrossMCD.Count = 0)) Then Return elems
         Dim bottomAbs As Double = 0.0
         Dim topAbs As Double = 0.0
         ' The out parameters are bottom then top here. GetMCDRealUDHeight and
