@@ -153,7 +153,7 @@ Partial Public Class QFGGirderClass
            Dim twallArr As Collection = Nothing
            Dim intersectArr As Collection = Nothing ''多个元素的交集
            Dim totalPoleLen As Double = 0
-           GetPoleLength(totalPoleArr, poleArr, tempDedectionArrs, True)
+           totalPoleLen = GetPoleLength(totalPoleArr, poleArr, tempDedectionArrs, True)
            Dim totalTwallLen As Double = 0
            ' This must run after GetPoleLength because it takes the poleArr that call produced.
            ' Both calls append to the same tempDedectionArrs.
@@ -202,7 +202,7 @@ Partial Public Class QFGGirderClass
            SubEndGirder(curEle, totalNum1Arr, totalNum2Arr, totalPoleArr, totalGirderArr, endPoleLen, endPoleArea, tempDedectionArrs)
            ' length and width are in mm, so dividing by 1e6 below gives m². For example, 6000*400
            ' gives 2.4 m².
-           Dim topArea As Double = length * width - intersectVolume
+           Dim topArea As Double = length * width
            Dim outDTArea As Double = 0
 
            If needCalcDTArea Then
@@ -218,15 +218,15 @@ Partial Public Class QFGGirderClass
 
            If curIsOut Then
                calcResult.formula = "(槽型梁长度=" + CTDbl(length / 1000) + "-" + CTDbl(totalPoleLen / 1000) +
-                                                 "-" + CTDbl(endPoleLen / 1000) + "+" + CTDbl(endPoleArea / 1000) + "-" + CTDbl(totalTwallLen / 1000) + ")*槽型梁高度=" + CTDbl(height / 1000) + "*=" + CTDbl(mcdArea / 1000 / 1000) + ")+" + CTDbl(topArea / 1000 / 1000) + strOther + "-" + CTDbl(outDTArea / 1000 / 1000)
+                                                 "-" + CTDbl(endPoleLen / 1000) + "-" + CTDbl(endPoleArea / 1000) + "-" + CTDbl(totalTwallLen / 1000) + ")*槽型梁高度=" + CTDbl(height / 1000) + "*=" + CTDbl(mcdArea / 1000 / 1000) + ")+" + CTDbl(topArea / 1000 / 1000) + strOther + "-" + CTDbl(outDTArea / 1000 / 1000)
                ' Two webs of the given height run along the deducted length, plus the top. For
                ' example, length 6000, height 500 and width 400 with no deductions give
                ' 6000*1000/1e6 = 6 m² plus 2.4 m², which is 8.4 m².
-               calcResult.result = ((length - totalPoleLen - totalTwallLen) * (height * 2) / 1000 / 1000) + topArea / 1000 / 1000 + CDbl(CTDbl(mcdArea / 1000 / 1000)) - (twallVolume + intersectVolume) / 1000 / 1000 + outDTArea / 1000 / 1000
+               calcResult.result = ((length - totalPoleLen - endPoleLen - endPoleArea - totalTwallLen) * (height * 2) / 1000 / 1000) + topArea / 1000 / 1000 + CDbl(CTDbl(mcdArea / 1000 / 1000)) - (twallVolume + intersectVolume) / 1000 / 1000 + outDTArea / 1000 / 1000
            Else
                calcResult.formula = "(槽型梁长度=" + CTDbl(length / 1000) + "-" + CTDbl(totalPoleLen / 1000) +
-                                                  "-" + CTDbl(endPoleLen / 1000) + "+" + CTDbl(endPoleArea / 1000) + "-" + CTDbl(totalTwallLen / 1000) + ")*槽型梁腹板高度=" + CTDbl(height / 1000) + "*槽型梁开洞面积=" + CTDbl(mcdArea / 1000 / 1000) + ")+" + CTDbl(topArea / 1000 / 1000) + strOther + "-" + CTDbl(outDTArea / 1000 / 1000)
-               calcResult.result = ((length - totalPoleLen - totalTwallLen) * (height * 2) / 1000 / 1000) + topArea / 1000 / 1000 + CDbl(CTDbl(mcdArea / 1000 / 1000)) - (twallVolume + intersectVolume) / 1000 / 1000 + outDTArea / 1000 / 1000
+                                                  "-" + CTDbl(endPoleLen / 1000) + "-" + CTDbl(endPoleArea / 1000) + "-" + CTDbl(totalTwallLen / 1000) + ")*槽型梁腹板高度=" + CTDbl(height / 1000) + "*槽型梁开洞面积=" + CTDbl(mcdArea / 1000 / 1000) + ")+" + CTDbl(topArea / 1000 / 1000) + strOther + "-" + CTDbl(outDTArea / 1000 / 1000)
+               calcResult.result = ((length - totalPoleLen - endPoleLen - endPoleArea - totalTwallLen) * (height * 2) / 1000 / 1000) + topArea / 1000 / 1000 + CDbl(CTDbl(mcdArea / 1000 / 1000)) - (twallVolume + intersectVolume) / 1000 / 1000 + outDTArea / 1000 / 1000
            End If
 
 
