@@ -206,8 +206,8 @@ Partial Public Class QFGGirderClass
 		ClassifyGirder(colInterCT, girder1, girder2, girder3)
 		interGirderVol = 0
 		interCrossGirderVol = GetCrossGirderVolume(curEle, colInterQFG1, Nothing, Nothing, Nothing, Nothing, pcColInterQFG2, intergirdercross1, intergirdercross2, interGirderVol, 0, colInter)
-		interCrossGirderVol = GetCrossGirderVolume(curEle, Nothing, Nothing, colInterMCD, Nothing, Nothing, Nothing, Nothing, pcColCrossPole, Nothing, Nothing, 0, 0, pcInterCrossGirderVol, 0, colInter)
-		interCrossGirderVol = GetCrossGirderVolume(curEle, Nothing, Nothing, Nothing, Nothing, girder3, pcColInterQFG2, pcintergirdercross1, pcintergirdercross2, 0, 0, colInter)
+		interCrossGirderVol += GetCrossGirderVolume(curEle, Nothing, Nothing, colInterMCD, Nothing, Nothing, Nothing, Nothing, pcColCrossPole, Nothing, Nothing, 0, 0, pcInterCrossGirderVol, 0, colInter)
+		interCrossGirderVol += GetCrossGirderVolume(curEle, Nothing, Nothing, Nothing, Nothing, girder3, pcColInterQFG2, pcintergirdercross1, pcintergirdercross2, 0, 0, colInter)
 		pcInterGirderFormula = FilterFormula1(pcintergirdercross1, pcintergirdercross2)
 		pcIngerCrossGirderFormula = FilterFormula(intergirdercross1, intergirdercross2)
 
@@ -215,7 +215,7 @@ Partial Public Class QFGGirderClass
 		Dim pcEndGirderLMCD As Double = 0
 		Dim pcendgirderLen As Double = 0
 		SubEndGirder(curEle, Nothing, Nothing, colInterCrossgirder1, colInterQFG1, pcendgirderLen, pcEndGirderLMCD, colInter)
-		SubEndGirder(curEle, girder1, girder2, Nothing, Nothing, interEndGirderLMCD, 0, colInter)
+		SubEndGirder(curEle, girder1, girder2, Nothing, Nothing, 0, interEndGirderLMCD, colInter)
 		' The text formula is for display and scales each term by hand, so keep it matched
 		' with result.
 		calcResult.formula = "主墙体积=" & CTDbl(length / 1000) & "-" & CTDbl(interEndGirderLMCD / 1000) & "-" & CTDbl(pcendgirderLen / 1000) & "-" & CTDbl(pcEndGirderLMCD / 1000) &
@@ -225,7 +225,7 @@ Partial Public Class QFGGirderClass
 		' Each dimension is divided by 1000 once, so a product of three takes /1000 three
 		' times. For example, length 1200, width 240 and height 60 give 17,280,000 / 1e9 =
 		' 0.01728. interCrossGirderVol is subtracted without this scaling.
-		calcResult.result = length * (windowsillWidth * windowsillHeight) / 1000 / 1000 / 1000 - pcgirderLen / 1000 / 1000 / 1000 - interCrossGirderVol - interGirderVol / 1000 / 1000 / 1000 - pctwallLen / 1000 / 1000 / 1000 - pcInterCrossGirderVol / 1000 / 1000 / 1000
+		calcResult.result = (length - interEndGirderLMCD - pcendgirderLen - pcEndGirderLMCD) * (windowsillWidth * windowsillHeight) / 1000 / 1000 / 1000 - pcgirderLen / 1000 / 1000 / 1000 - interCrossGirderVol - interGirderVol / 1000 / 1000 / 1000 - pctwallLen / 1000 / 1000 / 1000 - pcInterCrossGirderVol / 1000 / 1000 / 1000
 
 		' This runs after every deduction helper so that colInter is complete.
 		GetDedectionsCheckContent(curEle, colInter, ElevationLib.MemoryProperDataClass.CurType, countItem, calcResult)
@@ -313,7 +313,7 @@ Partial Public Class QFGGirderClass
 		Dim pcColTwall As Collection = Nothing
 		Dim colInterQFG2 As Collection = Nothing
 		Dim pcPolelen As Double = 0
-		GetPoleLength(colInterPole, pcColPole, dedcolInter, True)
+		pcPolelen = GetPoleLength(colInterPole, pcColPole, dedcolInter, True)
 		Dim pcTwalllen As Double = 0
 		Dim pcTwallSub As Double = 0
 		GetTwallLength(colInterTWall, pcColPole, pcColTwall, dedcolInter)
@@ -343,7 +343,7 @@ Partial Public Class QFGGirderClass
 ")+" & CTDbl(interPole / 1000 / 1000) & intertwallAreaSub1Formula & "+" & CTDbl(hdareaSub2 / 1000 / 1000)
 		' The side area counts both faces, hence the factor 2. For example, height 60 and
 		' length 1200 give 60 * 2 * 1200 = 144,000 / 1e6 = 0.144 before the deductions.
-		calcResult.result = windowsillHeight * 2 * (length - pcPolelen - pcTwalllen) / 1000 / 1000 - areaSub1 / 1000 / 1000 - areaSub2 / 1000 / 1000 + hdareaSub2 / 1000 / 1000 + interPole / 1000 / 1000
+		calcResult.result = windowsillHeight * 2 * (length - pcPolelen - pcTwalllen) / 1000 / 1000 - areaSub1 / 1000 / 1000 + hdareaSub2 / 1000 / 1000 + interPole / 1000 / 1000
 
 		' Only template faces that are not in dtFaces are passed on for recording the
 		' deductions. When dtFaces is Nothing or empty, every template face is kept.
