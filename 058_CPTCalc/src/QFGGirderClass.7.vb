@@ -177,10 +177,10 @@ Partial Public Class QFGGirderClass
         ' calcResult keeps what the caller passed in, and the face check below still runs.
         If windowsillWidth - wallWidth > 0 Then
             calcResult.formula = enumGCT.Modify(0) & CTDbl(length / 1000) & enumGCT.Modify(1) & CTDbl(reduceStartWidth / 1000) & enumGCT.Modify(2) & CTDbl(reduceEndWidth / 1000) & enumGCT.Modify(3) & CTDbl(windowsillWidth / 1000) & enumGCT.Modify(4) & CTDbl(windowsillHeight / 1000) & enumGCT.Modify(5) & strWindowsillDwgName & strCTDwgName & enumGCT.Modify(6) & CTDbl(DTInnerAreaByEntity / 1000 / 1000)
-            ' All lengths are in mm. Example: length 1200, sill width 300 and sill height 100
+            ' All lengths are in mm. Example: length 1200 with no trimmed ends, sill width 300 and sill height 100
             ' give 1200 × (300 + 100) × 2 / 1e6 = 0.96 m². The crossing totals are subtracted
             ' and the DT area is added back, both converted from mm².
-            calcResult.result = (length * (windowsillWidth + windowsillHeight) * 2 / 1000) / 1000 - (interPoleModule + interGirderModule + interCTModule) / 1000 / 1000 + DTInnerAreaByEntity / 1000 / 1000
+            calcResult.result = ((length - reduceStartWidth - reduceEndWidth) * (windowsillWidth + windowsillHeight) * 2 / 1000) / 1000 - (interPoleModule + interGirderModule + interCTModule) / 1000 / 1000 + DTInnerAreaByEntity / 1000 / 1000
         End If
 
         '把已经绘制的面去除
