@@ -55,9 +55,9 @@ Partial Public Class QFGGirderClass
             AddTwoCollection(colQFG3, colGL, _interInfo.colInterQFG1)
             If arrRule.Contains("33#沉降缝") Then _interInfo.colInterCT = Me.colCT
             If arrRule.Contains("80#门窗洞") Then _interInfo.colInterMCD = Me.colMCD
-            ' colInterYD1 is set whenever any rule is given, even without "57#雨蓬". With no rules
+            ' colInterYD1 is set only under "57#雨蓬". With no rules
             ' it stays unset.
-            _interInfo.colInterYD1 = Me.colYD2
+            If arrRule.Contains("57#雨蓬") Then _interInfo.colInterYD1 = Me.colYD2
         End If
 
         ';获取雨篷来长工程量
@@ -275,7 +275,7 @@ Partial Public Class QFGGirderClass
         Dim colTmp2 As Collection = Nothing
         Dim colInter As Collection = Nothing
         Dim pLen As Double = 0
-        GetPoleLength(colGpole1, colTmp, colTotal, blGpl)
+        pLen = GetPoleLength(colGpole1, colTmp, colTotal, blGpl)
         Dim tVol As Double = 0
         GetTwallVol(colBrickWall, colTmp, colTmp2, colTotal)
         AddTwoCollection(colTmp, colTmp2, colInter)            '相交构件
@@ -285,6 +285,9 @@ Partial Public Class QFGGirderClass
         Dim colCrossTmp As Collection = Nothing
         Dim strCrossTmp As String = ""
         GetCrossGirderModule(Me.curEle, 1, False, False, False, colGirder, Nothing, colBoard, colQWall, colMCD, Nothing, Nothing, colYD, colInter, colCrossTmp, ycMjTmp, ycnMjTmp, crossFormula, colTotal, strCrossTmp)
+
+        Dim colCantilever As Collection = Nothing
+        ClassifyGirder(colQFG3, colGirderType1, colGirderType2, colCantilever)
 
         Dim sideSubLen As Integer = 0
         Dim endGirderSubLen As Integer = 0
