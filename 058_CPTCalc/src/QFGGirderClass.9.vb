@@ -158,7 +158,7 @@ Partial Public Class QFGGirderClass
         Dim interPoleModule As Double = 0
         ' bIsOtherType is passed here to choose how column lengths are measured. It is True only
         ' when J11_1 or GB06_2338 is in the rule list.
-        Call GetPoleLength(colInterToCutGPole, colCutGPole, colGuidingLine, bIsOtherType)
+        interPoleModule = GetPoleLength(colInterToCutGPole, colCutGPole, colGuidingLine, bIsOtherType)
         '内墙/砌体扣除模数
         Dim twallWidth As Double = 0
         Call GetTwallVol(interTWwall, colCutGPole, colIntTwallToCutCT, colGuidingLine)
@@ -466,7 +466,8 @@ Partial Public Class QFGGirderClass
 
             If arrRule.Contains(YDB1082) Then
                 '砖挑檐
-                YDInterElemData.colInterYD1 = colYD2
+                YDInterElemData.colInterYD1 = colYD1
+                YDInterElemData.colInterYD2 = colYD2
             End If
         End If
         ' The deductions are computed before the branch below, so they apply to both the
