@@ -55,6 +55,7 @@ Partial Public Class QFGGirderClass
 
         Dim qfg2Inter As New List(Of SolidInfo)
         Dim qfg2Diff As New List(Of SolidInfo)
+        Dim qfg2Solids As New List(Of SolidInfo)
         GetInterAndDiffSolid(calcSolid, interElem.colInterQFG2, qfg2Inter, qfg2Diff, colError, False)
 
         Dim ctInter As New List(Of SolidInfo)
@@ -236,6 +237,7 @@ Partial Public Class QFGGirderClass
                         boardSolids = GetInterSolid(interElem.colInterBoard, calcSolid, colError, False)
                         qWallSolids = GetInterSolid(interElem.colInterQWall, calcSolid, colError, False)
                         qfg1Solids = GetInterSolid(interElem.colInterQFG1, calcSolid, colError, False)
+                        qfg2Solids = GetInterSolid(interElem.colInterQFG2, calcSolid, colError, False)
                         ctSolids = GetInterSolid(interElem.colInterCT, calcSolid, colError, False)
                         yd1Solids = GetInterSolid(interElem.colInterYD1, calcSolid, colError, False)
                         yd2Solids = GetInterSolid(interElem.colInterYD2, calcSolid, colError, False)
@@ -249,10 +251,11 @@ Partial Public Class QFGGirderClass
                     moduleInfo.interBoardModule += GetNeedSubArea(curFace, boardSolids, True)
                     moduleInfo.interQWallModule += GetNeedSubArea(curFace, qWallSolids, True)
                     moduleInfo.interQFGModule += GetNeedSubArea(curFace, qfg1Solids, True)
+                    moduleInfo.interQFGModule += GetNeedSubArea(curFace, qfg2Solids, True)
                     moduleInfo.interCTModule += GetNeedSubArea(curFace, ctSolids, True)
                     moduleInfo.interYDModule += GetNeedSubArea(curFace, yd1Solids, True)
-                    ' YD1 and YD2 both go into interYDModule, matching the planar path. QFG2 has
-                    ' no curved-face deduction here.
+                    ' YD1 and YD2 both go into interYDModule, matching the planar path. QFG1 and
+                    ' QFG2 likewise both go into interQFGModule.
                     moduleInfo.interYDModule += GetNeedSubArea(curFace, yd2Solids, True)
                     moduleInfo.interMCDModule += GetNeedSubArea(curFace, mcdSolids, True)
                 End If
