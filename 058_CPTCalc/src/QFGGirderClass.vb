@@ -224,7 +224,7 @@ Partial Public Class QFGGirderClass
         SubEndGirder(curEle, colIndexGirder, colBeamDataGirder, colPoleK, _
                      colAllGirder, startGirderLen, endGirderLen, colAll)
         ' The formula string shows each term converted to metres.
-        calcResult.formula = "0.1*(" & CTDbl(width / 1000) & "*" & CTDbl(height / 1000) & "*(" _
+        calcResult.formula = CTDbl(width / 1000) & "*" & CTDbl(height / 1000) & "*(" _
         & CTDbl(length / 1000) & "-" _
         & CTDbl(endGirderLen / 1000) _
         & "-" & CTDbl(startGirderLen / 1000) & ")-" _
@@ -325,7 +325,7 @@ Partial Public Class QFGGirderClass
         Dim physicalPoleLen As Double = 0
         ' Fills colPoleCheck for the following wall call and merge; the same order is needed as in
         ' the volume path.
-        GetPoleLength(colPoleK, colPoleCheck, colAll, True)
+        physicalPoleLen = GetPoleLength(colPoleK, colPoleCheck, colAll, True)
         GetTwallLength(colT1, colPoleCheck, colGL2, colAll)
         AddTwoCollection(colPoleCheck, colGL2, colInterGirderK)
         Dim girderArea As Double = 0
@@ -369,11 +369,11 @@ Partial Public Class QFGGirderClass
             triMCDArea = GetGirderDTAreaByEntity(curEle, 1, wallSideBlocks, colAllGirder, colGL, Nothing, colMCD, Nothing, colQWall, colInterGirderK, colDTLines, colAll, colT1)
         End If
 
-        calcResult.formula = "0.2*" & CTDbl(height / 1000) _
+        calcResult.formula = CTDbl(height / 1000) _
         & "*(" & CTDbl(length / 1000) & "-" _
         & CTDbl(endGirderLen / 1000) & "-" _
         & CTDbl(startGirderLen / 1000) _
-        & "-" & CTDbl(physicalPoleLen / 1000) & ")*2-" _
+        & "-" & CTDbl(physicalPoleLen / 1000) & ")*2+" _
         & CTDbl(bottomArea / 1000 / 1000) & errorInfo & "+" _
         & CTDbl(triMCDArea / 1000 / 1000) _
         & "+" & CTDbl(xigang / 1000 / 1000)
