@@ -234,7 +234,7 @@ Partial Public Class QFGGirderClass
         Dim colTWallFootprint As Collection = Nothing
         Dim colPW_TW As Collection = Nothing
         Dim qtwallLength As Double = 0
-        GetPoleLength(colPole, colPoleFootprint, dictNullInfor, isGPole)
+        qtwallLength = GetPoleLength(colPole, colPoleFootprint, dictNullInfor, isGPole)
         Dim ltwallLength As Double = 0
         GetTwallLength(colTWalls, colPoleFootprint, colTWallFootprint, dictNullInfor)
         AddTwoCollection(colPoleFootprint, colTWallFootprint, colPW_TW)
@@ -281,7 +281,7 @@ Partial Public Class QFGGirderClass
         End If
 
         calcResult.formula = "(" & CTDbl(length / 1000) & "-" & CTDbl(ltwallLength / 1000) & "-" & CTDbl(subLeftLen / 1000) &
-            "-" & CTDbl(subRightLen / 1000) & "-" & CTDbl(qtwallLength / 1000) & ")×" & CTDbl(height / 1000) & "×2-" &
+            "-" & CTDbl(subRightLen / 1000) & "-" & CTDbl(qtwallLength / 1000) & ")×" & CTDbl(height / 1000) & "×2+" &
             CTDbl(surplusLen / 1000 / 1000) & yjFormula & "+" & CTDbl(girderDTArea / 1000 / 1000) & "+" & CTDbl(mcdVol / 1000 / 1000)
 
         ' Both side faces of the beam get formwork, hence ×2. E.g. 6000×600×2 = 7,200,000 mm²,
@@ -392,7 +392,7 @@ Partial Public Class QFGGirderClass
         ' A rectangular beam placed as a family instance along a curve uses its nominal section
         ' times length. Any other beam uses the solid's own volume.
         If isRect AndAlso TypeOf curEle Is FamilyInstance AndAlso (Not curEle.Location Is Nothing) AndAlso TypeOf (curEle.Location) Is LocationCurve Then
-            calcResult.formula = "(" & CTDbl(width / 1000) & "×" & CTDbl(height / 1000) & "×" & CTDbl(lenght / 1000)
+            calcResult.formula = "(" & CTDbl(width / 1000) & "×" & CTDbl(height / 1000) & "×" & CTDbl(lenght / 1000) & ")"
             ' CDbl on width makes the product Double. The three Integer fields multiplied as
             ' Integer would overflow past 2,147,483,647, e.g. 1000×1000×6000 = 6,000,000,000. For
             ' 400×600×6000 the result is 1.44 m³.
