@@ -527,7 +527,7 @@ Public Class RGZClass
         Next
 
         Dim maxSolid As Solid = solids(solids.GetUpperBound(0))
-        Dim index As Integer = 0
+        Dim index As Integer = -1
         For i As Integer = 1 To solids.Length - 1
             index = index + 1
             ' The tolerance of 0.00001 is in cubic feet, since both volumes are Revit internal
