@@ -277,7 +277,7 @@ Public Class RampwayClass
                                 ' again, in either the quota or the bill list, reuses the earlier
                                 ' result instead of being computed again.
                                 If colCalced.Contains(CStr(colDEKey.Item(i))) Then
-                                    calcItemResult = CType(colCalced.Item(colDEKey.Item(i)), CptLib.CalcResult)
+                                    calcItemResult = CType(colCalced.Item(colDEKey.Item(i)), CptLib.CalcResult).Copy()
                                     colDEValue.Add(calcItemResult.Copy(), CStr(colDEKey.Item(i + 1)))
                                 Else
                                     Dim addValue As Double = CDbl(colDEKey.Item(i))
@@ -299,7 +299,7 @@ Public Class RampwayClass
                         If colQDKey.Count > 0 Then
                             For i As Integer = 1 To colQDKey.Count Step 2
                                 If colCalced.Contains(CStr(colQDKey.Item(i))) Then
-                                    calcResult = CType(colCalced.Item(colQDKey.Item(i)), CptLib.CalcResult)
+                                    calcResult = CType(colCalced.Item(colQDKey.Item(i)), CptLib.CalcResult).Copy()
                                     colQDValue.Add(calcResult.Copy(), CStr(colQDKey.Item(i + 1)))
                                 Else
                                     Dim addValue As Double = CDbl(colQDKey.Item(i))
@@ -368,7 +368,7 @@ Public Class RampwayClass
                         If colDEKey.Count > 0 Then
                             For i As Integer = 1 To colDEKey.Count Step 2
                                 If colCalced.Contains(CStr(colDEKey.Item(i))) Then
-                                    calcItemResult = CType(colCalced.Item(colDEKey.Item(i)), CptLib.CalcResult)
+                                    calcItemResult = CType(colCalced.Item(colDEKey.Item(i)), CptLib.CalcResult).Copy()
                                     colDEValue.Add(calcItemResult.Copy(), CStr(colDEKey.Item(i + 1)))
                                 Else
                                     Dim addValue As Double = CDbl(colDEKey.Item(i))
@@ -386,7 +386,7 @@ Public Class RampwayClass
                         If colQDKey.Count > 0 Then
                             For i As Integer = 1 To colQDKey.Count Step 2
                                 If colCalced.Contains(CStr(colQDKey.Item(i))) Then
-                                    calcResult = CType(colCalced.Item(colQDKey.Item(i)), CptLib.CalcResult)
+                                    calcResult = CType(colCalced.Item(colQDKey.Item(i)), CptLib.CalcResult).Copy()
                                     colQDValue.Add(calcResult.Copy(), CStr(colQDKey.Item(i + 1)))
                                 Else
                                     Dim addValue As Double = CDbl(colQDKey.Item(i))
@@ -926,7 +926,7 @@ Public Class RampwayClass
         ' Each line has the form "name-value". The name is the text before the first '-', the
         ' value is the next piece, and "=" and "等于" are removed from both. Lines without a '-' are
         ' skipped, and a repeated name makes Dictionary.Add throw.
-        Dim listFormula() As String = strCharacteristicOfProperty.Split(vbCrLf)
+        Dim listFormula() As String = strCharacteristicOfProperty.Split(New String() {vbCrLf}, StringSplitOptions.None)
         For Each formulaOndic As String In listFormula
             Dim arrOnDic() As String = formulaOndic.Split("-")
             If arrOnDic(0) = formulaOndic Then
