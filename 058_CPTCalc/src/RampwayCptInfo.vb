@@ -19,12 +19,12 @@ Public Class RampwayCptInfo
             '厚度
             _upHeight = Me.Box.Max.Z
             _downHeight = Me.Box.Min.Z
-            ' Ply is the bounding-box height, so on a sloped ramp it includes the rise as well
-            ' as the slab depth.
-            Ply = _upHeight - _downHeight
+            ' Ply is the distance between the bottom and top faces, so on a sloped ramp it
+            ' excludes the rise.
             BottomFace = CalcGeometry3D.GetSolidBottomFace(_solid, True)
             Dim rampTop As CptFace = CalcGeometry3D.GetSolidTopFace(_solid, True)
             Dim l = CalcGeometry3D.CalcFaceToFaceDistance(BottomFace, rampTop)
+            Ply = l
         End If
 
         If BottomFace IsNot Nothing Then
