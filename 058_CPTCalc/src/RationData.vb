@@ -84,11 +84,14 @@ Public Class RationDataClass
         ' methods simply produce empty dictionaries.
         If ds IsNot Nothing AndAlso ds.Tables.Count > 0 Then
             For Each dr As DataRow In ds.Tables(0).Rows
-                Dim id As Integer = dr("id")
-                Dim catalogName As String = dr("CatalogName")
-                Dim parentId As Integer = dr("ParentId")
                 Dim range As String = ""
-                If Not IsDBNull(id) AndAlso Not IsDBNull(catalogName) Then
+                If Not IsDBNull(dr("id")) AndAlso Not IsDBNull(dr("CatalogName")) Then
+                    Dim id As Integer = dr("id")
+                    Dim catalogName As String = dr("CatalogName")
+                    Dim parentId As Integer = 0
+                    If Not IsDBNull(dr("ParentId")) Then
+                        parentId = dr("ParentId")
+                    End If
                     ' A null Range is stored as an empty string.
                     If Not IsDBNull(dr("Range")) Then
                         range = dr("Range")
