@@ -72,7 +72,7 @@ Public Class ResultComparisonFrm
 
         ' With no rows nothing is added, not even the root node.
         If ds Is Nothing OrElse ds.Tables(0).Rows.Count = 0 Then
-            ds.Dispose()
+            If ds IsNot Nothing Then ds.Dispose()
             ds = Nothing
             Return
         End If
@@ -134,7 +134,7 @@ Public Class ResultComparisonFrm
             opf.InitialDirectory = My.Application.Info.DirectoryPath
             opf.Filter = "S3DB files(*.S3DB)|*.S3DB"
 
-            If opf.ShowDialog Then
+            If opf.ShowDialog = System.Windows.Forms.DialogResult.OK Then
 
                 Me.pathDbBefore = opf.FileName
                 If (pathDbBefore.Length > 0) Then
@@ -313,6 +313,13 @@ Public Class ResultComparisonFrm
         End If
     End Sub
 
+    Private Function CellToDouble(value As Object) As Double
+        If value Is Nothing OrElse value.ToString().Length = 0 Then
+            Return 0
+        End If
+        Return CDbl(value)
+    End Function
+
     '选择过滤的结果
     Private Sub cboxSelect_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cboxSelect.SelectedIndexChanged
         ' Filters act only on rows already in the grid; with no rows, the combo choice does
@@ -355,7 +362,7 @@ Public Class ResultComparisonFrm
                                 Next
                                 If Not isFind Then
                                     grdJG.Rows(r).Visible = False
-                                ElseIf Not (CDbl(grdJG.Rows(r).Cells(5).Value) < 0) Then
+                                ElseIf Not (CellToDouble(grdJG.Rows(r).Cells(5).Value) < 0) Then
                                     grdJG.Rows(r).Visible = False
                                 End If
                             Next
@@ -363,7 +370,7 @@ Public Class ResultComparisonFrm
                     Else
                         Dim r As Integer
                         For r = 0 To grdJG.Rows.Count - 1
-                            If Not (CDbl(grdJG.Rows(r).Cells(5).Value) < 0) Then
+                            If Not (CellToDouble(grdJG.Rows(r).Cells(5).Value) < 0) Then
                                 grdJG.Rows(r).Visible = False
                             End If
                         Next
@@ -384,7 +391,7 @@ Public Class ResultComparisonFrm
                                 Next
                                 If Not isFind Then
                                     grdJG.Rows(r).Visible = False
-                                ElseIf CDbl(grdJG.Rows(r).Cells(5).Value) <> 0 Then
+                                ElseIf CellToDouble(grdJG.Rows(r).Cells(5).Value) <> 0 Then
                                     grdJG.Rows(r).Visible = False
                                 End If
                             Next
@@ -392,7 +399,7 @@ Public Class ResultComparisonFrm
                     Else
                         Dim r As Integer
                         For r = 0 To grdJG.Rows.Count - 1
-                            If CDbl(grdJG.Rows(r).Cells(5).Value) <> 0 Then
+                            If CellToDouble(grdJG.Rows(r).Cells(5).Value) <> 0 Then
                                 grdJG.Rows(r).Visible = False
                             End If
                         Next
@@ -412,7 +419,7 @@ Public Class ResultComparisonFrm
                                 Next
                                 If Not isFind Then
                                     grdJG.Rows(r).Visible = False
-                                ElseIf CDbl(grdJG.Rows(r).Cells(5).Value) > 0 AndAlso CDbl(grdJG.Rows(r).Cells(7).Value) = 0 Then
+                                ElseIf CellToDouble(grdJG.Rows(r).Cells(5).Value) > 0 AndAlso CellToDouble(grdJG.Rows(r).Cells(7).Value) = 0 Then
                                     grdJG.Rows(r).Visible = True
                                 Else
                                     grdJG.Rows(r).Visible = False
@@ -422,7 +429,7 @@ Public Class ResultComparisonFrm
                     Else
                         Dim r As Integer
                         For r = 0 To grdJG.Rows.Count - 1
-                            If CDbl(grdJG.Rows(r).Cells(5).Value) > 0 AndAlso CDbl(grdJG.Rows(r).Cells(7).Value) = 0 Then
+                            If CellToDouble(grdJG.Rows(r).Cells(5).Value) > 0 AndAlso CellToDouble(grdJG.Rows(r).Cells(7).Value) = 0 Then
                                 grdJG.Rows(r).Visible = True
                             Else
                                 grdJG.Rows(r).Visible = False
@@ -444,9 +451,9 @@ Public Class ResultComparisonFrm
                                 Next
                                 If Not isFind Then
                                     grdJG.Rows(r).Visible = False
-                                ElseIf CDbl(grdJG.Rows(r).Cells(7).Value) = 0 OrElse CDbl(grdJG.Rows(r).Cells(5).Value) = 0 Then
+                                ElseIf CellToDouble(grdJG.Rows(r).Cells(7).Value) = 0 OrElse CellToDouble(grdJG.Rows(r).Cells(5).Value) = 0 Then
                                     grdJG.Rows(r).Visible = False
-                                ElseIf CDbl(grdJG.Rows(r).Cells(5).Value) - CDbl(grdJG.Rows(r).Cells(7).Value) = 0 Then
+                                ElseIf CellToDouble(grdJG.Rows(r).Cells(5).Value) - CellToDouble(grdJG.Rows(r).Cells(7).Value) = 0 Then
                                     grdJG.Rows(r).Visible = False
                                 Else
                                     grdJG.Rows(r).Visible = True
@@ -456,9 +463,9 @@ Public Class ResultComparisonFrm
                     Else
                         Dim r As Integer
                         For r = 0 To grdJG.Rows.Count - 1
-                            If CDbl(grdJG.Rows(r).Cells(7).Value) = 0 OrElse CDbl(grdJG.Rows(r).Cells(5).Value) = 0 Then
+                            If CellToDouble(grdJG.Rows(r).Cells(7).Value) = 0 OrElse CellToDouble(grdJG.Rows(r).Cells(5).Value) = 0 Then
                                 grdJG.Rows(r).Visible = False
-                            ElseIf CDbl(grdJG.Rows(r).Cells(5).Value) - CDbl(grdJG.Rows(r).Cells(7).Value) = 0 Then
+                            ElseIf CellToDouble(grdJG.Rows(r).Cells(5).Value) - CellToDouble(grdJG.Rows(r).Cells(7).Value) = 0 Then
                                 grdJG.Rows(r).Visible = False
                             Else
                                 grdJG.Rows(r).Visible = True
@@ -480,9 +487,9 @@ Public Class ResultComparisonFrm
                                 Next
                                 If Not isFind Then
                                     grdJG.Rows(r).Visible = False
-                                ElseIf CDbl(grdJG.Rows(r).Cells(5).Value) > 0 AndAlso CDbl(grdJG.Rows(r).Cells(7).Value) = 0 Then
+                                ElseIf CellToDouble(grdJG.Rows(r).Cells(5).Value) > 0 AndAlso CellToDouble(grdJG.Rows(r).Cells(7).Value) = 0 Then
                                     grdJG.Rows(r).Visible = True
-                                ElseIf CDbl(grdJG.Rows(r).Cells(5).Value) - CDbl(grdJG.Rows(r).Cells(7).Value) = 0 Then
+                                ElseIf CellToDouble(grdJG.Rows(r).Cells(5).Value) - CellToDouble(grdJG.Rows(r).Cells(7).Value) = 0 Then
                                     grdJG.Rows(r).Visible = False
                                 Else
                                     grdJG.Rows(r).Visible = False
@@ -492,9 +499,9 @@ Public Class ResultComparisonFrm
                     Else
                         Dim r As Integer
                         For r = 0 To grdJG.Rows.Count - 1
-                            If CDbl(grdJG.Rows(r).Cells(5).Value) > 0 AndAlso CDbl(grdJG.Rows(r).Cells(7).Value) = 0 Then
+                            If CellToDouble(grdJG.Rows(r).Cells(5).Value) > 0 AndAlso CellToDouble(grdJG.Rows(r).Cells(7).Value) = 0 Then
                                 grdJG.Rows(r).Visible = True
-                            ElseIf CDbl(grdJG.Rows(r).Cells(5).Value) - CDbl(grdJG.Rows(r).Cells(7).Value) = 0 Then
+                            ElseIf CellToDouble(grdJG.Rows(r).Cells(5).Value) - CellToDouble(grdJG.Rows(r).Cells(7).Value) = 0 Then
                                 grdJG.Rows(r).Visible = False
                             Else
                                 grdJG.Rows(r).Visible = False
@@ -604,11 +611,13 @@ Public Class ResultComparisonFrm
 
         If pathDbBefore Is Nothing OrElse pathDbBefore.Length = 0 OrElse pathDBAfter Is Nothing OrElse pathDBAfter.Length = 0 Then
             MsgBox("请选择要对比的文件", vbInformation + vbOKOnly, "提示")
+            Exit Sub
         End If
 
         ProgressBar1.Visible = True
         ProgressBar1.Enabled = True
         ProgressBar1.Value = 0
+        RemoveHandler Timer1.Tick, New EventHandler(AddressOf Timer1_Tick)
         AddHandler Timer1.Tick, New EventHandler(AddressOf Timer1_Tick)
 
         Dim dValue = CDbl(num)
@@ -620,6 +629,7 @@ Public Class ResultComparisonFrm
             ' Max Database Size is in megabytes; 2500 lifts the SQL Server Compact size cap so
             ' large result files can be opened.
             Dim use_sqlconn As New SqlCeConnection("Data Source=" & pathDbBefore & ";Max Database Size=2500;")
+            Try
             use_sqlconn.Open()
             Dim MyCmd As SqlCeDataAdapter
             Dim strSql As String = ""
@@ -684,6 +694,12 @@ Public Class ResultComparisonFrm
             use_sqlconn.Close()
             MyCmd.Dispose()
             tempdata.Dispose()
+            Catch ex As Exception
+                use_sqlconn.Close()
+                ProgressBar1.Visible = False
+                MsgBox("读取文件数据错误！", vbInformation + vbOKOnly, "提示")
+                Exit Sub
+            End Try
         End If
         '准备第二次的计算结果数据
 
@@ -692,6 +708,7 @@ Public Class ResultComparisonFrm
             ' There is no Open call here because Fill opens a closed connection itself and closes
             ' it again when done.
             Dim use_sqlconn As New SqlCeConnection("Data Source=" & pathDBAfter & ";Max Database Size=2500;")
+            Try
 
             Dim MyCmd As SqlCeDataAdapter
             Dim strSql As String
@@ -741,11 +758,16 @@ Public Class ResultComparisonFrm
             use_sqlconn.Close()
             MyCmd.Dispose()
             tempdata.Dispose()
+            Catch ex As Exception
+                use_sqlconn.Close()
+                ProgressBar1.Visible = False
+                MsgBox("读取文件数据错误！", vbInformation + vbOKOnly, "提示")
+                Exit Sub
+            End Try
         End If
 
-        ' Only the current file decides this exit: if it yields no rows, the comparison stops even
-        ' when the earlier file had data.
-        If colDataAfter.Count = 0 Then
+        ' The comparison stops only when neither file yields rows.
+        If colDataAfter.Count = 0 AndAlso colDataBefore.Count = 0 Then
             ProgressBar1.Value = ProgressBar1.Maximum
             ProgressBar1.Visible = False
             MsgBox("两个文件的计算结果数据都空", vbInformation + vbOKOnly, "提示")
@@ -758,7 +780,7 @@ Public Class ResultComparisonFrm
         '2个文件【非空集合】的keys在另一个文件中存不存在，如果不存在，则可以确定是增加或者减少(即新增和删除)
         If colDataBefore.Count = 0 AndAlso colDataAfter.Count > 0 Then
             ' When nothing was read from the earlier file, every nonzero current row is added with
-            ' the label "删除" and no earlier values.
+            ' the label "增量" and no earlier values.
             ProgressBar1.Maximum = colDataAfter.Count
             Dim strValue As Double = 1.0
             For Each items As Collection In colDataAfter
@@ -772,7 +794,7 @@ Public Class ResultComparisonFrm
 
                 '应该再加以不计入的扣量是0的
                 If CDbl(rwsform_index) <> 0 Then
-                    grdJG.Rows.Add(rwsRowNo, rwsSortName, rwsObjectName, rwslx, rwswork_index, rwsform_index, "", "", "删除")
+                    grdJG.Rows.Add(rwsRowNo, rwsSortName, rwsObjectName, rwslx, rwswork_index, rwsform_index, "", "", "增量")
                     If ProgressBar1.Value + strValue <= ProgressBar1.Maximum Then
                         ProgressBar1.Value += strValue
                     Else
@@ -878,7 +900,7 @@ Public Class ResultComparisonFrm
                 ' and the earlier values in cells 6 and 7.
                 If (colDataAfter.Contains(rwsRowNo + rwsform_info) = False) Then
 
-                    grdJG.Rows.Add(rwsRowNo, rwsSortName, rwsObjectName, rwslx, "", "", rwswork_index, rwsform_index, "无变化")
+                    grdJG.Rows.Add(rwsRowNo, rwsSortName, rwsObjectName, rwslx, "", "", rwswork_index, rwsform_index, "删除")
                     If ProgressBar1.Value + strValue <= ProgressBar1.Maximum Then
                         ProgressBar1.Value += strValue
                     Else
@@ -978,8 +1000,14 @@ Public Class ResultComparisonFrm
             ' Padding is 5 internal units (feet) on each axis, so a box from (0,0,0) to (10,10,3)
             ' is zoomed as (-5,-5,-5) to (15,15,8).
             Dim increment As New Autodesk.Revit.DB.XYZ(5, 5, 5)
-            ' The first open view is zoomed, which is not necessarily the active one.
+            ' The open view that shows the active view is zoomed.
             Dim uiView As UIView = uiDoc.GetOpenUIViews()(0)
+            For Each openView As UIView In uiViews
+                If openView.ViewId.Equals(doc.ActiveView.Id) Then
+                    uiView = openView
+                    Exit For
+                End If
+            Next
             Dim unionBoundingBox As New Autodesk.Revit.DB.BoundingBoxXYZ
 
             ' The sentinels start outside any expected coordinate, so the first bounding box found
@@ -994,6 +1022,9 @@ Public Class ResultComparisonFrm
             Dim element As Autodesk.Revit.DB.Element = Nothing
             Dim boundingBox As Autodesk.Revit.DB.BoundingBoxXYZ = Nothing
             For Each strId As String In strIds
+                If strId Is Nothing OrElse strId.Length = 0 Then
+                    Continue For
+                End If
                 element = doc.GetElement(New Autodesk.Revit.DB.ElementId(CInt(strId)))
                 If element Is Nothing OrElse element.Id.IntegerValue = -1 Then
                     Continue For
