@@ -147,7 +147,7 @@ Public Class ResultComparisonFrm_V1
 			pathFD.InitialDirectory = "C:\"
 			pathFD.Filter = "(*.sdf)|*.sdf|所有文件(*.*)|*.*"
 
-			If pathFD.ShowDialog() Then
+			If pathFD.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
 				pathDbBefore = pathFD.FileName
 
 				If pathDbBefore.Length > 0 Then
@@ -207,7 +207,7 @@ Public Class ResultComparisonFrm_V1
 		savefiledialog.ShowDialog()
 		path = savefiledialog.FileName
 
-		If (path.IndexOf("//CPTCalc") < 0) Then
+		If String.IsNullOrEmpty(path) Then
 			Return
 		End If
 
@@ -362,7 +362,7 @@ Public Class ResultComparisonFrm_V1
 						For i As Integer = 0 To Me.dgvData.Rows.Count - 1
 							Me.dgvData.Rows(i).Visible = True
 						Next
-						Return
+						Exit Select
 
 					Else
 						For i As Integer = 0 To Me.dgvData.Rows.Count - 1
@@ -443,7 +443,7 @@ Public Class ResultComparisonFrm_V1
                         For i As Integer = 0 To Me.dgvData.Rows.Count - 1
                             Me.dgvData.Rows(i).Visible = True
                         Next
-                        Return
+                        Exit Select
 
                     Else
                         For i As Integer = 0 To Me.dgvData.Rows.Count - 1
@@ -493,7 +493,7 @@ Public Class ResultComparisonFrm_V1
                         For i As Integer = 0 To Me.dgvData.Rows.Count - 1
                             Me.dgvData.Rows(i).Visible = True
                         Next
-                        Return
+                        Exit Select
 
                     Else
                         For i As Integer = 0 To Me.dgvData.Rows.Count - 1
@@ -539,6 +539,7 @@ Public Class ResultComparisonFrm_V1
 
 		If pathDbBefore Is Nothing OrElse pathDbBefore.Length = 0 OrElse pathDBAfter Is Nothing OrElse pathDBAfter.Length = 0 Then
 			MsgBox("请先设置数据库文件路径", vbInformation, "提示")
+			Return
 		End If
 
 		ProgressBar1.Visible = True
@@ -549,6 +550,7 @@ Public Class ResultComparisonFrm_V1
 		If pathDbBefore IsNot Nothing AndAlso pathDbBefore.Length > 0 Then
 			Dim sqlConnectionOld = New SqlCeConnection("Data Source=" + pathDbBefore + ";")
 			sqlConnectionOld.Open()
+			Try
 
 			Dim sql As String = ""
 			Dim sqlDataAdapterOld As SqlCeDataAdapter
@@ -596,9 +598,11 @@ Public Class ResultComparisonFrm_V1
 				Next
 			End If
 
-			sqlConnectionOld.Close()
 			sqlDataAdapterOld.Dispose()
 			dataTableOld.Dispose()
+			Finally
+				sqlConnectionOld.Close()
+			End Try
 		End If
 
 		Dim colResult3 As New Collection     '不支持覆盖
@@ -655,6 +659,9 @@ Public Class ResultComparisonFrm_V1
 		End If
 
 		Dim table As New DataTable
+		For c As Integer = 1 To 9
+			table.Columns.Add()
+		Next
 
 		If colResult3.Count = 0 Then
 			ProgressBar1.Value = ProgressBar1.Maximum
@@ -824,7 +831,7 @@ Public Class ResultComparisonFrm_V1
 					Dim value As String = colData(txt)
 
 					If value.Length Then
-						Dim strIds() As String = value.Split(";"c)
+						Dim strIds() As String = value.Split(New Char() {";"c}, StringSplitOptions.RemoveEmptyEntries)
 
 						Dim colElemID As New List(Of ElementId)
 						Dim element As Element = Nothing
@@ -885,6 +892,12 @@ Public Class ResultComparisonFrm_V1
 			Dim ofs As XYZ = New XYZ(5, 5, 5)
 
 			Dim currView As UIView = uiDoc.GetOpenUIViews()(0)
+			For Each openView As UIView In lstViewView
+				If openView.ViewId.Equals(doc.ActiveView.Id) Then
+					currView = openView
+					Exit For
+				End If
+			Next
 			Dim bbload As BoundingBoxXYZ = New BoundingBoxXYZ()
 
 			Dim maxX As Double = Double.MinValue
@@ -1048,6 +1061,10 @@ Public Class ResultComparisonFrm_V1
 		ProgressBar1.Visible = False
 		ProgressBar1.Enabled = True
 		ProgressBar1.Value = 0
+
+		m_colResult1.Clear()
+		m_colID.Clear()
+		m_colStanderResult.Clear()
 
 		If pathDB IsNot Nothing AndAlso pathDB.Length > 0 Then
 			Dim sqlConnection2 = New SqlCeConnection("Data Source=" + pathDB + ";")
@@ -1235,7 +1252,7 @@ Public Class ResultComparisonFrm_V1
 			Else
 
 				If resultValue <> jinResult Then
-					note = "无变化"
+					note = "修改工程量"
 				Else
 					note = "无变化"
 				End If
@@ -1357,10 +1374,10 @@ Public Class ResultComparisonFrm_V1
 
 		Select Case type
 			Case "update"
-				sql = String.Format(Result2Const.SQL_UPDATE_STANDERED_RESULT, formula, result, fid, countItem)
+				sql = String.Format(Result2Const.SQL_UPDATE_STANDERED_RESULT, SqlText(formula), SqlText(result), fid, countItem)
 
 			Case "insert"
-				sql = String.Format(Result2Const.SQL_INSERT_STANDERED_RESULT, fid, countItem, formula, result)
+				sql = String.Format(Result2Const.SQL_INSERT_STANDERED_RESULT, fid, countItem, SqlText(formula), SqlText(result))
 
 		End Select
 
@@ -1368,6 +1385,11 @@ Public Class ResultComparisonFrm_V1
 		g_db.ExecSQLPara(sql, True, "", CommandType.Text)
 
 	End Sub
+
+	Private Function SqlText(ByVal s As String) As String
+		If s Is Nothing Then Return s
+		Return s.Replace("'", "''")
+	End Function
 
 	Private Sub KeyDownEvent(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
 		If e.Control AndAlso e.KeyCode = Keys.C Then
@@ -1418,6 +1440,7 @@ Public Class ResultComparisonFrm_V1
 		isSingleLineChange = False
 
 		If Me.dgvData.RowCount <= 0 Then
+			isSingleLineChange = True
 			Return
 		End If
 
@@ -1475,6 +1498,8 @@ Public Class ResultComparisonFrm_V1
 			g_db.ExecSQLPara(sql, True, "", CommandType.Text)
 
 		Next
+
+		isSingleLineChange = True
 	End Sub
 
 	''' <summary>
@@ -1504,8 +1529,10 @@ Public Class ResultComparisonFrm_V1
 		If sFilePath = String.Empty Then Return
 
 		Try
-			Dim fs = New FileStream(sFilePath, FileMode.Open)
-			Dim workbook = New HSSFWorkbook(fs)
+			Dim workbook As HSSFWorkbook
+			Using fs = New FileStream(sFilePath, FileMode.Open)
+				workbook = New HSSFWorkbook(fs)
+			End Using
 			Dim hssheet = CType(workbook.GetSheetAt(0), HSSFSheet)
 			Dim hsrow As HSSFRow = Nothing
 
@@ -1595,7 +1622,7 @@ Public Class ResultComparisonFrm_V1
 
 	Private Sub dgvData_CellContentClick(sender As Object, e As DataGridViewCellEventArgs) Handles dgvData.CellContentClick
 
-		Dim fid As Integer = DirectCast(dgvData.DataSource, DataTable).Rows(e.RowIndex)("构件")
+		Dim fid As Integer = dgvData.Rows(e.RowIndex).Cells(0).Value
 		RevitVersionClass.SetSelectElemId(uiDoc, New ElementId(fid))
 
 	End Sub
