@@ -454,6 +454,7 @@ Public Class RoomCalc
         '组合线段
         Dim newCurves As New CurveArray
         Dim newPeds As New List(Of Integer)
+        Dim curveIndex As Integer = 0
         ' Each curve runs from the previous point to the current one, wrapping for index 0,
         ' for example points p0..p3 give p3→p0, p0→p1, p1→p2, p2→p3.
         For index As Integer = 0 To pts.Count - 1
@@ -467,7 +468,8 @@ Public Class RoomCalc
                     linkPoint = pts(index - 1)
                 End If
                 '添加曲线
-                Dim baseCurve As Curve = sCurves(newCurves.Size)
+                Dim baseCurve As Curve = sCurves(curveIndex)
+                curveIndex += 1
                 If TypeOf baseCurve Is Line Then
                     curve = ComponentLib.GeometryClass.CreateLine(linkPoint, basePoint)
                 ElseIf TypeOf baseCurve Is Arc Then
