@@ -95,8 +95,9 @@ Partial Public Class RoomComputeResultForm
                     sNode.Tag = dataConfig.Tables(0).Rows(i)(2)
                     Dim isNew As Boolean = False
                     For Each cptClass As String In typDic(dataConfig.Tables(0).Rows(i)(2))
-                        For Each sTreeNode In sNode.Nodes
-                            If sTreeNode.Cpt_Class = cptClass Then
+                        isNew = False
+                        For Each sTreeNode As TreeNode In sNode.Nodes
+                            If CStr(sTreeNode.Tag) = cptClass Then
                                 isNew = True
                                 Exit For
                             End If
