@@ -265,6 +265,7 @@ Partial Public Class RoomComputeResultForm
             sdsd.Save()
 
         End If
+        BatchExportObj.Dispose()
     End Sub
     ''' <summary>
     ''' Adds eight columns in a fixed order. Columns 1 to 6 get widths of 45, 180, 200, 60, 5 and
