@@ -75,7 +75,7 @@ Public Class RoomDataExport
                 Dim node As TreeListNode = tl.Nodes.Item(i)
                 Dim lvti As TreeListViewItem = Nothing
                 Dim tmpStr As String = ""
-                If node.Item(0) Is Nothing Then
+                If node.Item(0) Is Nothing OrElse IsDBNull(node.Item(0)) Then
                     tmpStr = ""
                 Else
                     tmpStr = node.Item(0)
@@ -109,7 +109,7 @@ Public Class RoomDataExport
     ''' </summary>
     Private Sub TransformTreeListNode(ByVal node As TreeListNode, ByRef tlvItem As TreeListViewItem)
         Dim tmpStr As String = ""
-        If node.Item(0) Is Nothing Then
+        If node.Item(0) Is Nothing OrElse IsDBNull(node.Item(0)) Then
             tmpStr = ""
         Else
             tmpStr = node.Item(0)
@@ -118,7 +118,7 @@ Public Class RoomDataExport
         If node.TreeList.Columns.Count > 1 Then
             For j As Integer = 1 To node.TreeList.Columns.Count - 1 Step 1
                 If node.TreeList.Columns.Item(j).Visible Then
-                    If node.Item(j) Is Nothing Then
+                    If node.Item(j) Is Nothing OrElse IsDBNull(node.Item(j)) Then
                         lvty.SubItems.Add("")
                     Else
                         lvty.SubItems.Add(node.Item(j))
