@@ -29,11 +29,12 @@ Partial Public Class RoomDecorateClass
         Dim solids() As Solid = Nothing
         Dim roomSolidBoundaryLoops As New List(Of CurveLoop)
         Dim curveArrArr As List(Of CurveArray) = GetRoomBoundaryCurves(CType(curEle, Architecture.Room))
-        ' solids is filled only when the room has a closed shell, and the loop below needs it
-        ' filled.
+        ' solids is filled only when the room has a closed shell; otherwise the loop below gets
+        ' an empty array.
         If g IsNot Nothing Then
             CalcGeometry3D.GetSolidsFromGeometryObject(g, solids, False)
         End If
+        If solids Is Nothing Then solids = New Solid() {}
         Dim roomTopFace As Face = Nothing
         For Each sld As Solid In solids
             For Each fc As Face In sld.Faces
@@ -46,7 +47,7 @@ Partial Public Class RoomDecorateClass
         Next
 
         Dim roomSolidBoundaryCurveLoops As List(Of CurveLoop)
-        roomSolidBoundaryCurveLoops = roomTopFace.GetEdgesAsCurveLoops
+        If roomTopFace IsNot Nothing Then roomSolidBoundaryCurveLoops = roomTopFace.GetEdgesAsCurveLoops
         Dim roomTopFaceCxCurveArr As New CurveArray
         Dim roomTopFaceCxCurveLoop As New CurveArray
         roomAreaObj = CalcTransform.TransformCurveArrayToAreaGraphy(curveArrArr)
@@ -120,6 +121,7 @@ Partial Public Class RoomDecorateClass
             Dim pt1 As XYZ = rvtCurve.GetEndPoint(0)
             Dim pt2 As XYZ = rvtCurve.GetEndPoint(1)
             Dim newCx As Curve = Nothing
+            If startOrgPt Is Nothing Then Exit For
 
             If pt1.DistanceTo(startOrgPt) < 0.0032808398950131233 Then
                 startOrgPt = pt2
@@ -129,7 +131,7 @@ Partial Public Class RoomDecorateClass
                 startOrgPt = pt1
 
             End If
-            roomTopFaceCxCurveLoop.Append(newCx)
+            If newCx IsNot Nothing Then roomTopFaceCxCurveLoop.Append(newCx)
         Next
 
 
@@ -431,12 +433,12 @@ Partial Public Class RoomDecorateClass
                 Dim lqjRvtCol2 As New Collection
                 Dim lqjSubCol1 As New Collection
                 Dim lqjSubCol2 As New Collection
-                If Math.Abs(qjCondDE - qjCondQD) <> 0 AndAlso Math.Abs(DedMcmPRECISION - DedMcmPRECISIONQD) <> 0 Then
+                If Math.Abs(qjCondDE - qjCondQD) = 0 AndAlso Math.Abs(DedMcmPRECISION - DedMcmPRECISIONQD) = 0 Then
                     lqjCols1 = GetLDMLQJParam(PubModule.m_doc, curEle, isHJM, RoomCurEle, dictWall0, colPole, qjCondDE * 1000, DedMcmPRECISION, lqjRvtCol1, lqjSubCol1)
                     lqjCols2 = lqjCols1
                 Else
                     lqjCols1 = GetLDMLQJParam(PubModule.m_doc, curEle, isHJM, RoomCurEle, dictWall0, colPole, qjCondDE * 1000, DedMcmPRECISION, lqjRvtCol1, lqjSubCol1)
-                    lqjCols2 = GetLDMLQJParam(PubModule.m_doc, curEle, isHJM, RoomCurEle, dictWall0, colPole, qjCondQD * 1000, DedMcmPRECISIONQD, lqjRvtCol2, lqjSubCol2)
+                    lqjCols2 = GetLDMLQJParam(PubModule.m_doc, curEle, isHJM, RoomCurEle, dictWall1, colPole, qjCondQD * 1000, DedMcmPRECISIONQD, lqjRvtCol2, lqjSubCol2)
                 End If
                 ' When fsHeight exceeds qjCondDE * 1000 (80 > 50 for a condition of 0.05),
                 ' qjCondDE is set to 0. This must stay after the GetLDMLQJParam calls, which take
@@ -445,7 +447,7 @@ Partial Public Class RoomDecorateClass
                 If fsHeight > qjCondDE * 1000 Then
                     qjCondDE = 0
                 End If
-                If Math.Abs(qjCondDE - qjCondQD) <> 0 AndAlso Math.Abs(DedMcmPRECISION - DedMcmPRECISIONQD) <> 0 Then
+                If Math.Abs(qjCondDE - qjCondQD) = 0 AndAlso Math.Abs(DedMcmPRECISION - DedMcmPRECISIONQD) = 0 Then
                     ' qjCols1 and qjCols2 stay Nothing unless fsHeight exceeds a condition times
                     ' 1000. In that case the items that use them receive Nothing.
                     If fsHeight > qjCondQD * 1000 Then
@@ -457,7 +459,7 @@ Partial Public Class RoomDecorateClass
                         qjCols1 = GetLDMQJParam(PubModule.m_doc, curEle, isHJM, RoomCurEle, dictWall0, colPole, 0, DedMcmPRECISION, qjRvtCol1, qjSubCol1)
                     End If
                     If fsHeight > qjCondQD * 1000 Then
-                        qjCols2 = GetLDMQJParam(PubModule.m_doc, curEle, isHJM, RoomCurEle, dictWall0, colPole, 0, DedMcmPRECISIONQD, qjRvtCol2, qjSubCol2)
+                        qjCols2 = GetLDMQJParam(PubModule.m_doc, curEle, isHJM, RoomCurEle, dictWall1, colPole, 0, DedMcmPRECISIONQD, qjRvtCol2, qjSubCol2)
                     End If
                 End If
                 If Math.Abs(ldmCondDE - ldmCondQD) < PRECISION Then
@@ -1169,7 +1171,7 @@ Partial Public Class RoomDecorateClass
                     GetTJXParam(CurGraphy, dictWall0, tjxCol, tjxCheckId, tjxSubCol, tjxHeight + lineDecoDownHeight, lineDecoDownHeight)
                     GetTJXParam(CurGraphy, dictWall1, tjxColDC, tjxCheckIdDC, tjxSubColDC, tjxHeight + lineDecoDownHeight, lineDecoDownHeight)
                     tjxSideLen = CalcColumeSideLen(dictWall0, DedMcmPRECISION, colPole, colRoom, colWall, colLineDecorate, tjxCheckId, tjxHeight + lineDecoDownHeight, lineDecoDownHeight)
-                    tjxSideLenDC = CalcColumeSideLen(dictWall0, DedMcmPRECISIONQD, colPole, colRoom, colWall, colLineDecorate, tjxCheckIdDC, tjxHeight + lineDecoDownHeight, lineDecoDownHeight)
+                    tjxSideLenDC = CalcColumeSideLen(dictWall1, DedMcmPRECISIONQD, colPole, colRoom, colWall, colLineDecorate, tjxCheckIdDC, tjxHeight + lineDecoDownHeight, lineDecoDownHeight)
                 End If
                 tjxCount = 0
                 tjxNum = 0
@@ -1216,7 +1218,7 @@ Partial Public Class RoomDecorateClass
                                 calResListQD.Add(calResDE, vItem)
                             Else
                                 CalcTjxLen(tjxLen, True, userFormula, tjxCount, tjxSideLen, tjxCheckId, calResDE, vItem)
-                                CalcTjxLen(tjxLen, True, userFormulaDC, tjxCountDC, tjxSideLenDC, tjxCheckId, calResQD, vItem)
+                                CalcTjxLen(tjxLen, True, userFormulaDC, tjxCountDC, tjxSideLenDC, tjxCheckIdDC, calResQD, vItem)
                                 calResListDE.Add(calResDE, vItem)
                                 calResListQD.Add(calResQD, vItem)
                             End If
@@ -1277,6 +1279,7 @@ Partial Public Class RoomDecorateClass
             Dim qqCheckId As New QM3DCheckIdClass
             Dim qqCheckId1 As New QM3DCheckIdClass
             Dim qqSideLen As Double = 0
+            Dim qqSideLen1 As Double = 0
             Dim qqCondDE As Double = 0
             Dim qqCondQD As Double = 0
             GetConditionValue("", qqCondDE, qqCondQD)
@@ -1285,6 +1288,11 @@ Partial Public Class RoomDecorateClass
             qqCondDE *= 1000000.0
             qqCondQD *= 1000000.0
             qqSideLen = CalcColumeSideLen(dictWall0, DedMcmPRECISION, colPole, colRoom, colWall, colLineDecorate, qqCheckId, qqHeight, lineDecoDownHeight)
+            If DedMcmPRECISION = DedMcmPRECISIONQD Then
+                qqSideLen1 = qqSideLen
+            Else
+                qqSideLen1 = CalcColumeSideLen(dictWall1, DedMcmPRECISIONQD, colPole, colRoom, colWall, colLineDecorate, qqCheckId1, qqHeight, lineDecoDownHeight)
+            End If
             For Each vItem As String In clsList
                 Dim calResCol As New Collection '内容集合
                 Dim calResDE As New CalcResult With {.characteristic = characteristic, .remark = GetRemark(curEle, curValue.cptClass, vItem)}
@@ -1304,7 +1312,7 @@ Partial Public Class RoomDecorateClass
                                 calResListQD.Add(calResDE, vItem)
                             Else
                                 CalcQqArea(dictWall0, qqLen, qqSideLen, userFormula, subTJXCol, DedMcmPRECISION, qqCondDE, calResDE, vItem, True)
-                                CalcQqArea(dictWall1, qqLen, qqSideLen, userFormulaDC, subTJXCol, DedMcmPRECISIONQD, qqCondQD, calResQD, vItem, False)
+                                CalcQqArea(dictWall1, qqLen, qqSideLen1, userFormulaDC, subTJXCol, DedMcmPRECISIONQD, qqCondQD, calResQD, vItem, False)
                                 calResListDE.Add(calResDE, vItem)
                                 calResListQD.Add(calResQD, vItem)
                             End If
@@ -1337,6 +1345,7 @@ Partial Public Class RoomDecorateClass
                 Dim nqmValueDC As Double = 0
                 Dim appliedItems As Collection = GetAppliedCountItem()
                 Dim nqmSideLen As Double = 0
+                Dim nqmSideLenDC As Double = 0
                 Dim roomLen As Integer = 0
                 Dim subQQCol As Collection = Nothing
                 Dim subTJXCol As Collection = Nothing
@@ -1356,6 +1365,7 @@ Partial Public Class RoomDecorateClass
                 Dim qmValueDC As Double = 0
                 Dim appliedItems1 As Collection = GetAppliedCountItem()
                 Dim qmSideLen As Double = 0
+                Dim qmSideLenDC As Double = 0
                 Dim bayWindowsLen2 As Double = 0
                 Dim bayWindowsString2 As String = ""
                 Dim hjUnit As String = ""
@@ -1372,6 +1382,7 @@ Partial Public Class RoomDecorateClass
                 Dim hjValueDC As Double = 0
                 Dim appliedItems2 As Collection = GetAppliedCountItem()
                 Dim hjSideLen As Double = 0
+                Dim hjSideLenDC As Double = 0
                 Dim nqmNum As Double
                 Dim nqmNumDC As Double
                 Dim nqmCount As Double
@@ -1413,6 +1424,11 @@ Partial Public Class RoomDecorateClass
                     ' The side length is taken as a magnitude before each record's length is added
                     ' to it.
                     hjSideLen = Math.Abs(CalcColumeSideLen(dictWallHJM0, DedMcmPRECISION, colPole, colRoom, colWall, colLineDecorate, hjCheckId, nqmHeight, lineDecoDownHeight))
+                    If DedMcmPRECISION = DedMcmPRECISIONQD And linearDecoHoleConditionQD = linearDecoHoleCondition Then
+                        hjSideLenDC = hjSideLen
+                    Else
+                        hjSideLenDC = Math.Abs(CalcColumeSideLen(dictWallHJM1, DedMcmPRECISIONQD, colPole, colRoom, colWall, colLineDecorate, hjCheckIdDC, nqmHeight, lineDecoDownHeight))
+                    End If
                     SubBayWindowsHole(dictWallHJM0, colBayWindow, bayWindowsLen2, bayWindowsString2)
                     ' Records here are 17 entries long and are read at offsets 1, 3, 4 and 12; the
                     ' second record starts at 18. Side length, count and area are summed, and
@@ -1422,6 +1438,12 @@ Partial Public Class RoomDecorateClass
                         hjNum = CInt(hjCol(i + 3))
                         hjCount += CInt(hjCol(i + 4))
                         hjArea += CDbl(hjCol(i + 12))
+                    Next
+                    For i As Integer = 1 To hjColDC.Count Step 17
+                        hjSideLenDC += CDbl(hjColDC(i + 1))
+                        hjNumDC = CInt(hjColDC(i + 3))
+                        hjCountDC += CInt(hjColDC(i + 4))
+                        hjAreaDC += CDbl(hjColDC(i + 12))
                     Next
                 End If
                 If dictWallDC0 IsNot Nothing AndAlso dictWallDC0.Count > 0 Then
@@ -1436,12 +1458,23 @@ Partial Public Class RoomDecorateClass
                         GetNQMParam(dictWallDC1, qmColDC, qmUnitDC, qmStringDC, qmValue, qmDspDC, qmCheckIdDC, False)
                     End If
                     qmSideLen = Math.Abs(CalcColumeSideLen(dictWallDC0, DedMcmPRECISION, colPole, colRoom, colWall, colLineDecorate, qmCheckId, nqmHeight, lineDecoDownHeight))
+                    If DedMcmPRECISION = DedMcmPRECISIONQD And linearDecoHoleConditionQD = linearDecoHoleCondition Then
+                        qmSideLenDC = qmSideLen
+                    Else
+                        qmSideLenDC = Math.Abs(CalcColumeSideLen(dictWallDC1, DedMcmPRECISIONQD, colPole, colRoom, colWall, colLineDecorate, qmCheckIdDC, nqmHeight, lineDecoDownHeight))
+                    End If
                     SubBayWindowsHole(dictWallDC0, colBayWindow, bayWindowsLen1, bayWindowsString1)
                     For i As Integer = 1 To qmCol.Count Step 17
                         qmSideLen += CDbl(qmCol(i + 1))
                         qmNum = CInt(qmCol(i + 3))
                         qmCount += CInt(qmCol(i + 4))
                         qmArea += CDbl(qmCol(i + 12))
+                    Next
+                    For i As Integer = 1 To qmColDC.Count Step 17
+                        qmSideLenDC += CDbl(qmColDC(i + 1))
+                        qmNumDC = CInt(qmColDC(i + 3))
+                        qmCountDC += CInt(qmColDC(i + 4))
+                        qmAreaDC += CDbl(qmColDC(i + 12))
                     Next
                 End If
                 If DedMcmPRECISION = DedMcmPRECISIONQD And linearDecoHoleConditionQD = linearDecoHoleCondition Then
@@ -1455,12 +1488,23 @@ Partial Public Class RoomDecorateClass
                     GetNQMParam(dictWall1, nqmColDC, nqmUnitDC, nqmStringDC, nqmVal, nqmDspDC, nqmCheckIdDC, False)
                 End If
                 nqmSideLen = Math.Abs(CalcColumeSideLen(dictWall0, DedMcmPRECISION, colPole, colRoom, colWall, colLineDecorate, nqmCheckId, nqmHeight, lineDecoDownHeight))
+                If DedMcmPRECISION = DedMcmPRECISIONQD And linearDecoHoleConditionQD = linearDecoHoleCondition Then
+                    nqmSideLenDC = nqmSideLen
+                Else
+                    nqmSideLenDC = Math.Abs(CalcColumeSideLen(dictWall1, DedMcmPRECISIONQD, colPole, colRoom, colWall, colLineDecorate, nqmCheckIdDC, nqmHeight, lineDecoDownHeight))
+                End If
                 SubBayWindowsHole(dictWall0, colBayWindow, bayWindowsLen, bayWindowsString)
                 For i As Integer = 1 To nqmCol.Count Step 17
                     nqmSideLen += CDbl(nqmCol(i + 1))
                     nqmNum = CInt(nqmCol(i + 3))
                     nqmCount += CInt(nqmCol(i + 4))
                     nqmArea += CDbl(nqmCol(i + 12))
+                Next
+                For i As Integer = 1 To nqmColDC.Count Step 17
+                    nqmSideLenDC += CDbl(nqmColDC(i + 1))
+                    nqmNumDC = CInt(nqmColDC(i + 3))
+                    nqmCountDC += CInt(nqmColDC(i + 4))
+                    nqmAreaDC += CDbl(nqmColDC(i + 12))
                 Next
 
                 For Each vItem As String In clsList
@@ -1494,7 +1538,7 @@ Partial Public Class RoomDecorateClass
                                     Else
                                         CalcNqmToBoardBottomArea(nqmCol, dictWall0, roomLen, nqmHeight, userFormula, subQQCol, subTJXCol, nqmSideLen, nqmNum, nqmArea, _
                                                                  nqmDsp, nqmCount, nqmUnit, bayWindowsLen, bayWindowsString, nqmCheckId, calResDE, vItem, True)
-                                        CalcNqmToBoardBottomArea(nqmColDC, dictWall1, roomLen, nqmHeight, userFormulaDC, subQQCol, subTJXCol, nqmSideLen, nqmNumDC, nqmAreaDC, _
+                                        CalcNqmToBoardBottomArea(nqmColDC, dictWall1, roomLen, nqmHeight, userFormulaDC, subQQCol, subTJXCol, nqmSideLenDC, nqmNumDC, nqmAreaDC, _
                                                                  nqmDspDC, nqmCountDC, nqmUnitDC, bayWindowsLen, bayWindowsString, nqmCheckIdDC, calResQD, vItem, True)
                                         calResListDE.Add(calResDE, vItem)
                                         calResListQD.Add(calResQD, vItem)
@@ -1523,7 +1567,7 @@ Partial Public Class RoomDecorateClass
                                     Else
                                         CalcNqmToBoardBottomArea(hjCol, dictWallHJM0, roomLen, nqmHeight, userFormula, subQQCol, subTJXCol, hjSideLen, hjNum, hjArea, _
                                                                  hjDsp, hjCount, hjUnit, bayWindowsLen2, bayWindowsString2, hjCheckId, calResDE, vItem, False)
-                                        CalcNqmToBoardBottomArea(hjColDC, dictWallHJM1, roomLen, nqmHeight, userFormulaDC, subQQCol, subTJXCol, hjSideLen, hjNumDC, hjAreaDC, _
+                                        CalcNqmToBoardBottomArea(hjColDC, dictWallHJM1, roomLen, nqmHeight, userFormulaDC, subQQCol, subTJXCol, hjSideLenDC, hjNumDC, hjAreaDC, _
                                                                  hjDspDC, hjCountDC, hjUnitDC, bayWindowsLen2, bayWindowsString2, hjCheckIdDC, calResQD, vItem, False)
                                         calResListDE.Add(calResDE, vItem)
                                         calResListQD.Add(calResQD, vItem)
@@ -1552,7 +1596,7 @@ Partial Public Class RoomDecorateClass
                                     Else
                                         CalcNqmToBoardBottomArea(qmCol, dictWallDC0, roomLen, nqmHeight, userFormula, subQQCol, subTJXCol, qmSideLen, qmNum, qmArea, _
                                                                  qmDsp, qmCount, qmUnit, bayWindowsLen1, bayWindowsString1, qmCheckId, calResDE, vItem, True)
-                                        CalcNqmToBoardBottomArea(qmColDC, dictWallDC1, roomLen, nqmHeight, userFormulaDC, subQQCol, subTJXCol, qmSideLen, qmNumDC, qmAreaDC, _
+                                        CalcNqmToBoardBottomArea(qmColDC, dictWallDC1, roomLen, nqmHeight, userFormulaDC, subQQCol, subTJXCol, qmSideLenDC, qmNumDC, qmAreaDC, _
                                                                  qmDspDC, qmCountDC, qmUnitDC, bayWindowsLen1, bayWindowsString1, qmCheckIdDC, calResQD, vItem, True)
                                         calResListDE.Add(calResDE, vItem)
                                         calResListQD.Add(calResQD, vItem)
