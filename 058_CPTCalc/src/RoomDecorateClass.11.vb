@@ -308,7 +308,7 @@ Partial Public Class RoomDecorateClass : Inherits BaoWenDecorateBase
                             colMCD3DCheckId = New Collection
 
                             For Each c As CADLib.GraphicsBlock In tmparr
-                                QJ += crossWallKeysEnumerator(curIndex).CalcLen
+                                If c Is wallGraphy Then QJ += crossWallKeysEnumerator(curIndex).CalcLen Else QJ += c.CalcLen
                                 columnSideLen += GetLDMColumnSideLen(col, ldm, CurGraphy, c, colPole3DCheckId)
 
                                 GetSubMCDArea(ldm, RoomCurEle, IsCalcLDM, m_doc, m_app, tmpMaxQj, FSHeightCondition, mcdLen, DedMcmPRECISION, onecolumnSideLen, mcdArea, mcdFormula, mcdSideArea, mcdSideFormula, colMCD3DCheckId, c, crossWallValuesEnumerator(curIndex)(lencounter))
@@ -354,6 +354,7 @@ Partial Public Class RoomDecorateClass : Inherits BaoWenDecorateBase
                             onecolumnSideLen += QJ2
                             mcdLen += CType(ColDownParam(innerCounter), LDMQJParam).mcdLen
                             mcdArea += CType(ColDownParam(innerCounter), LDMQJParam).mcdArea
+                            mcdSideArea += CType(ColDownParam(innerCounter), LDMQJParam).mcdSideArea
                             columnSideLen += CType(ColDownParam(innerCounter), LDMQJParam).columnSideLen
                             mcdSideFormula += CType(ColDownParam(innerCounter), LDMQJParam).mcdSideFormula
                             ' Zeroing these marks the entry as used, so neither the outer loop
