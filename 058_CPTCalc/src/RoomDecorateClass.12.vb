@@ -98,9 +98,9 @@ Partial Public Class RoomDecorateClass
                     Dim colPole3DCheckId As New Collection
                     Dim colMCD3DCheckId As New Collection
                     For Each MCDGraph As CADLib.GraphicsBlock In retAreaBK
-                        ' The key's full length is added once per overlap piece, e.g. two pieces
-                        ' on a 5000 key give 10000.
-                        totalLen = totalLen + colKeys2(index1).CalcLen()
+                        ' Each overlap piece adds its own length; the stand-in location graphic
+                        ' adds the key's length.
+                        If MCDGraph Is curGraph Then totalLen = totalLen + colKeys2(index1).CalcLen() Else totalLen = totalLen + MCDGraph.CalcLen()
                         totalColSideLen = totalColSideLen + GetLDMColumnSideLen(colCrossElem, ldm, CurGraphy, MCDGraph, colPole3DCheckId)
                         GetSubMCDAreaL(ldm, RoomCurEle, IsCalcLDM, PubModule.m_doc, PubModule.m_app, fsSearchheight, FSHeightCondition, ComponentAboveHeight, DedMcmPRECISION, SumBoardsectionArea, ComponentTotalArea, FormulaStr, FormulaAreaResult, FsId, colMCD3DCheckId, MCDGraph, colValues2(index1).Item(index2))
                     Next
@@ -153,12 +153,14 @@ loop_index1:
                         l2 = l2 + l2J
                         mcdLen += CType(colRet.Item(j), LDMQJParam).mcdLen
                         mcdArea += CType(colRet.Item(j), LDMQJParam).mcdArea
+                        mcdSideArea += CType(colRet.Item(j), LDMQJParam).mcdSideArea
                         columnSideLen += CType(colRet.Item(j), LDMQJParam).columnSideLen
                         ' Formula ids are joined with no separator.
                         mcdSideFormula += CType(colRet.Item(j), LDMQJParam).mcdSideFormula
-                        ' Only mcdLen and mcdArea are reset on the absorbed entry. Its height and
-                        ' len stay, so when the outer loop reaches it, it still yields its own
-                        ' row.
+                        ' The absorbed entry's height, len, mcdLen and mcdArea are reset, so
+                        ' when the outer loop reaches it, it yields no row of its own.
+                        colRet.Item(j).height = 0
+                        colRet.Item(j).len = 0
                         colRet.Item(j).mcdLen = 0
                         colRet.Item(j).mcdArea = 0
                         For Each iCheckId As Integer In CType(colRet.Item(j), LDMQJParam).colPole3DCheckId
@@ -182,7 +184,6 @@ loop_index1:
                 qjParam.columnSideLen = columnSideLen
                 qjParam.mcdLen = mcdLen
                 qjParam.mcdArea = mcdArea
-                ' Side area comes from entry i alone and is not summed over the merged entries.
                 qjParam.mcdSideArea = mcdSideArea
                 qjParam.mcdSideFormula = "" & mcdSideFormula
                 qjParam.colMCD3DCheckId = col2
