@@ -286,7 +286,7 @@ Partial Public Class RoomDecorateClass
                                 Dim arrGraphy As CadLib.GraphicsBlock() = Nothing
                                 ' Reveal area is measured only when qjElem is located by a
                                 ' straight line. An arc gives no reveal term.
-                                If TypeOf DirectCast(qjElem.Location, LocationCurve).Curve Is Line Then
+                                If TypeOf DirectCast(qjElem.Location, LocationCurve).Curve Is Line AndAlso openCurveArray.Size > 0 Then
                                     ' Only the first loop is measured. Any further loops add
                                     ' nothing.
                                     Dim openCurve As CurveArray = openCurveArray.Item(0)
@@ -488,9 +488,9 @@ Partial Public Class RoomDecorateClass
                                                         If LowHigh + mcdUpHeight > qjHeight Then
 
                                                             ' The deducted height runs from the element's bottom
-                                                            ' up to the deduction line plus fsHeight.
-                                                            windownArea = windownArea + lenCount * (lineUpHeight + fsHeight - LowHigh)
-                                                            formula += CTDbl(lenCount / 1000) & Chr14 & CTDbl((lineUpHeight + fsHeight - LowHigh) / 1000) & Chr21
+                                                            ' up to the finish top.
+                                                            windownArea = windownArea + lenCount * (realDocHeight + fsHeight - LowHigh)
+                                                            formula += CTDbl(lenCount / 1000) & Chr14 & CTDbl((realDocHeight + fsHeight - LowHigh) / 1000) & Chr21
                                                             If Not col3DCheckId.Contains(mcdEle.Id.IntegerValue.ToString) Then col3DCheckId.Add(mcdEle.Id.IntegerValue, mcdEle.Id.IntegerValue.ToString)
                                                         Else
                                                             windownArea = windownArea + lenCount * mcdUpHeight
@@ -502,7 +502,7 @@ Partial Public Class RoomDecorateClass
                                                             mcdLen = mcdLen + lenCount '连门窗过梁带基层
                                                             If Not col3DCheckId.Contains(mcdEle.Id.IntegerValue.ToString) Then col3DCheckId.Add(mcdEle.Id.IntegerValue, mcdEle.Id.IntegerValue.ToString)
                                                         Else
-                                                            windownArea = windownArea + lenCount * (UpHigh - uplevel) '连门窗过梁乘上标高
+                                                            windownArea = windownArea + lenCount * UpHigh '连门窗过梁乘上标高
                                                             formula += CTDbl(lenCount / 1000) & Chr14 & CTDbl(UpHigh / 1000) & Chr21
                                                             If Not col3DCheckId.Contains(mcdEle.Id.IntegerValue.ToString) Then col3DCheckId.Add(mcdEle.Id.IntegerValue, mcdEle.Id.IntegerValue.ToString)
                                                         End If
