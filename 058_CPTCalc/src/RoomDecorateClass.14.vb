@@ -261,7 +261,7 @@ Partial Public Class RoomDecorateClass
                                     ' Reveal area is worked out only when qjElem's location curve
                                     ' is a Line. For a curved wall, mcdSideArea and qjSelfQh get
                                     ' nothing from this element.
-                                    If TypeOf CType(qjElem.Location, LocationCurve).Curve Is Line Then
+                                    If TypeOf CType(qjElem.Location, LocationCurve).Curve Is Line AndAlso Not WindbDataCurtain.IsEmpty Then
 
                                         ' Only the first loop is used, and its first curve's start
                                         ' point sets how far the loop lies from the face.
@@ -446,8 +446,8 @@ Partial Public Class RoomDecorateClass
                                                             End If
                                                         ElseIf mcdSubLow > qjLowH Then
                                                             If mcdSubLow + width3 > qjHeight Then  '高于地板高度,可计算为防护栏杆  
-                                                                windownArea = windownArea + crossMcdLine.CalcLen * (qjLowH + FSZCHeight - mcdSubLow)
-                                                                formula = formula & CTDbl(crossMcdLine.CalcLen / 1000) & FORMULA_MULITI & CTDbl((qjLowH + FSZCHeight - mcdSubLow) / 1000) & FORMULA_PLUS
+                                                                windownArea = windownArea + crossMcdLine.CalcLen * (roomLowH + FSZCHeight - mcdSubLow)
+                                                                formula = formula & CTDbl(crossMcdLine.CalcLen / 1000) & FORMULA_MULITI & CTDbl((roomLowH + FSZCHeight - mcdSubLow) / 1000) & FORMULA_PLUS
                                                                 If Not col3DCheckId.Contains(ele.Id.IntegerValue.ToString) Then
                                                                     col3DCheckId.Add(ele.Id.IntegerValue, ele.Id.IntegerValue.ToString)
                                                                 End If
@@ -465,7 +465,7 @@ Partial Public Class RoomDecorateClass
                                                                     col3DCheckId.Add(ele.Id.IntegerValue, ele.Id.IntegerValue.ToString)
                                                                 End If
                                                             Else
-                                                                windownArea = windownArea + crossMcdLine.CalcLen * (mcdSubUp - width1)
+                                                                windownArea = windownArea + crossMcdLine.CalcLen * mcdSubUp
                                                                 formula = formula & CTDbl(crossMcdLine.CalcLen / 1000) & FORMULA_MULITI & CTDbl(mcdSubUp / 1000) & FORMULA_PLUS
                                                                 If Not col3DCheckId.Contains(ele.Id.IntegerValue.ToString) Then
                                                                     col3DCheckId.Add(ele.Id.IntegerValue, ele.Id.IntegerValue.ToString)
