@@ -253,10 +253,13 @@ Partial Public Class RoomDecorateClass
         If battenGraphy IsNot Nothing Then
             areaObj = battenGraphy
         End If
-        ' wlist must hold at least one element and its first item must be a Wall, because this
-        ' cast runs outside the guard above. Feet become whole millimetres, e.g. 0.656 ft ×
+        ' With an empty or absent wlist the width stays 0. Otherwise its first item must be a
+        ' Wall. Feet become whole millimetres, e.g. 0.656 ft ×
         ' 304.8 = 199.95, which CInt rounds to 200.
-        Dim width As Double = CInt(DirectCast(wlist(1), Wall).Width * 304.8)
+        Dim width As Double = 0
+        If wlist IsNot Nothing AndAlso wlist.Count > 0 Then
+            width = CInt(DirectCast(wlist(1), Wall).Width * 304.8)
+        End If
 
         If colCrossFloor IsNot Nothing AndAlso colCrossFloor.Count > 0 Then
             For Each Ele As Element In colCrossFloor
