@@ -102,6 +102,8 @@ Partial Public Class RoomDecorateClass
                     If PolyNqmWall Is Nothing Then Continue For
                 End If
 
+                If PolyNqmWall Is Nothing Then Continue For
+
                 walltLine = GetDecorateMoveToWallLocationLine(wall, KeyGraph(blockindex)) '画窗台水平线
                 walllLine = GraphicsMathLib.LayerObjectClass.GetCrossPartObj(wallLineParalLine, walltLine)
                 ' Revit lengths are in feet, and 304.8 converts them to millimetres. Half the
