@@ -310,7 +310,9 @@ Partial Public Class RoomDecorateClass
             Next
             ' Duplicate points and the moved line's endpoints are dropped, which leaves only the
             ' cabinet's outer corners.
-            DeleteSamePs(tmpPs, cutAreaObjBPt, cutAreaObjEPt, ctPs)
+            If Not tmpPs Is Nothing Then
+                DeleteSamePs(tmpPs, cutAreaObjBPt, cutAreaObjEPt, ctPs)
+            End If
         End If
         Dim wallCenterPT As PointDouble = NormalLineInterSect(curGraphyPt, wallBPT, wallEPT)
         Dim windowAngle As Double = GetLineAngle(curGraphyPt, wallCenterPT)
