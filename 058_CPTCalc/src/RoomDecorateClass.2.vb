@@ -247,7 +247,7 @@ Partial Public Class RoomDecorateClass
 
         ' Example: gross 30,000,000 mm², holes 3,000,000 mm², every other term 0, xs 1 gives 27
         ' m².
-        calcResult.result = (area - calcHoleArea - calcRoomArea - calcPoleArea - tqAreaCalc - jsjAreaCalc + doorAreaCalc - sbjcAreaCalc - trechAreaCalc - jbqAreaCalc) * xs / 1000 / 1000
+        calcResult.result += (area - calcHoleArea - calcRoomArea - calcPoleArea - tqAreaCalc - jsjAreaCalc + doorAreaCalc - sbjcAreaCalc - trechAreaCalc - jbqAreaCalc) * xs / 1000 / 1000
         ' The deduplicated element ids are passed on here so the result lists which elements were
         ' deducted.
         GetDedectionsCheckContent(Me.curEle, Dedections3DCheckId, CurType, countItem, calcResult)
