@@ -76,7 +76,7 @@ Partial Public Class RoomDecorateClass
             Dim girderUP As Integer = girderTop
             Dim girderDown As Integer = girderBottom
             '梁宽没用到
-            If IsCross(wallBottom, wallTop, girderDown, girderUP) Then
+            If IsCross(wallBottom, wallTop, girderUP, girderDown) Then
                 Dim girderAreaObj As GraphicsBlock = ConstructGirderAreaObj(ele)
                 If IsOverGraphy(CurWallGraphy, girderAreaObj) Then
                     Dim girderLineGraphy As GraphicsBlock = MemoryProperDataClass.GetComponentLineGraphy(m_doc, m_app, ele)
