@@ -174,6 +174,7 @@ Partial Public Class RoomDecorateClass
             '强面的通头洞算量算在梁下底面上
             Return 0
         Else
+            If mlcSideAreaFormula.Length > 0 Then mlcSideAreaFormula = mlcSideAreaFormula & DBStringConver.ocjiafa
             Dim calcFace As Face = CalcGeometry3D.GetWallSideFace(tjxQQ)
 
             Dim p1 As Line = Nothing, p2 As Line = Nothing
@@ -281,6 +282,7 @@ Partial Public Class RoomDecorateClass
                         ' walls project every loop.
                         If TypeOf CType(tjxQQ.Location, LocationCurve).Curve Is Line Then
                             '首先获取洞与图元的顶边，得到顶边垂直于面的距离
+                            If curveArrArr.IsEmpty Then Continue For
                             Dim topCurveArr As CurveArray = curveArrArr.Item(0)
                             ' The loop is moved by its distance to the face along the face normal,
                             ' once each way. The copy that lands on the face (within PRECISION) is
