@@ -80,7 +80,7 @@ Partial Public Class RoomDecorateClass
                 Next
             Next
 
-            For j = 0 To walls(m).Count - 1
+            For j = 0 To 0
                 If tmpWall IsNot Nothing Then
                     ' Inside this block closestCADLine and tmpWall come from the nearest-line
                     ' search above, because tmpWall is only set when a side line was chosen.
@@ -246,6 +246,8 @@ Partial Public Class RoomDecorateClass
                     If closestCADLine Is Nothing Then
                         Continue For
                     End If
+                Else
+                    Continue For
                 End If
 
                 Dim crossPartObj As GraphicsBlock = Nothing
