@@ -161,7 +161,9 @@ Partial Public Class RoomDecorateClass
                         Dim mcdGraphy() As GraphicsBlock = Nothing
 
                         Dim tjxLine As Curve = CType(tjxQQ.Location, LocationCurve).Curve
-                        If TypeOf tjxLine Is Line Then
+                        If TypeOf tjxLine Is Line AndAlso curArrarr.IsEmpty Then
+                            ' A straight frame with no closed curves adds no area.
+                        ElseIf TypeOf tjxLine Is Line Then
 
                             ' For a straight frame, only the first curve array is projected and
                             ' overlapped.
