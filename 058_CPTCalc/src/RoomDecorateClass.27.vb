@@ -305,6 +305,7 @@ Partial Public Class RoomDecorateClass
             Dim mcdType As String = GetComponentClassName(mcd, m_doc, "归属类别")
             If mcdType = "窗" OrElse mcdType = "窗扇" Then
 
+                windowHeight = 0
                 Dim winHeightStr As String = GetProperValue(mcd.Document.GetElement(mcd.GetTypeId()), mcd.Document, "高度")
                 If winHeightStr IsNot Nothing AndAlso IsNumeric(winHeightStr) Then
                     windowHeight = CInt(winHeightStr)
