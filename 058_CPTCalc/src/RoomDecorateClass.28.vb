@@ -240,7 +240,7 @@ Partial Public Class RoomDecorateClass
 				Dim listroom As List(Of CurveLoop) = New List(Of CurveLoop)()
 				' An exception ends the subtraction, and the solid with the openings removed
 				' so far is returned.
-				For index As Integer = 1 To room.Count
+				For index As Integer = 1 To room.Count - 1
 					Dim roomheight2 As Double = room(index)(0).GetEndPoint(0).Z
 					trans = Transform.CreateTranslation(XYZ.BasisZ * (topheight / 304.8 - roomheight2))
 
