@@ -53,6 +53,7 @@ Partial Public Class RoomDecorateClass
         Dim ExpWallMiObjs() As GraphicsBlock = Nothing '墙中线延长线
         If colCrossWall Is Nothing OrElse colCrossWall.Count = 0 Then
             blCross = False
+            If colCrossWall Is Nothing Then colCrossWall = New Collection
         End If
         Dim girderHeight As Integer = 0, girderTopGH As Integer = 0
         MemoryProperDataClass.GetQFAbsoluteUDHeight(m_doc, m_app, girderElem, girderTopGH, girderHeight)
@@ -166,6 +167,7 @@ Partial Public Class RoomDecorateClass
         Dim ExpWallMiObjs() As GraphicsBlock = Nothing '墙中线延长线
         If colCrossWall Is Nothing OrElse colCrossWall.Count = 0 Then
             blCross = False
+            If colCrossWall Is Nothing Then colCrossWall = New Collection
         End If
         Dim girderHeight As Integer = 0, girderTopGH As Integer = 0
         MemoryProperDataClass.GetQFAbsoluteUDHeight(m_doc, m_app, girderElem, girderTopGH, girderHeight)
@@ -274,6 +276,7 @@ Partial Public Class RoomDecorateClass
                             LayerObjectClass.GetBegEndPtAngle(stPts(i), stPts(i + 1), griderCalcObj, bgPosAng, edPosAng)
                             reCalcObjs(reCalcObjs.Length - 1) = LayerObjectClass.ConstructGraphy(orignPall, rad, bgPosAng, edPosAng)
                         End If
+                        Exit For
                     End If
                 Next
             Next
