@@ -340,6 +340,8 @@ Partial Public Class RoomDecorateClass
         Dim reCalcSubWalls() As GraphicsBlock = Nothing
         If colCrossWall Is Nothing OrElse colCrossWall.Count = 0 Then
             havewall = False
+            reCalcObjs = New GraphicsBlock() {griderCalcObj}
+            Return False
 
         End If
         Dim girderAbsoHeight As Integer = 0
