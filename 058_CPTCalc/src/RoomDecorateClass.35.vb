@@ -185,9 +185,8 @@ Partial Public Class RoomDecorateClass
 
     End Sub
     ''' <summary>
-    ''' Differs from the other overload in four ways: it passes girderSideLineGraphys to
-    ''' CalcGriderSubParam, builds the offset copy leftB, stores upHeight and downHeight, and tests
-    ''' the remaining length with Math.Abs.
+    ''' Differs from the other overload in three ways: it passes girderSideLineGraphys to
+    ''' CalcGriderSubParam, builds the offset copy leftB, and stores upHeight and downHeight.
     ''' </summary>
     Private Sub GetGriderParam(colCrossPole As Collection, colCrossGirder As Collection, boardElem As Element, girderSideLineGraphys() As GraphicsBlock,
                          girderElem As Element, calcAreaObj As GraphicsBlock,
@@ -294,7 +293,7 @@ Partial Public Class RoomDecorateClass
 
 
         ''厚度(片数)+长度（米）+超压拼接根数+间数+高度(公分)
-        If Math.Abs(griderLen - poleLen - relater - bigger) >= 10 AndAlso griderHeight >= 0 Then
+        If griderLen - poleLen - relater - bigger >= 10 AndAlso griderHeight >= 0 Then
             param1.len = griderLen  '梁的长度
             param1.poleLen = poleLen
             param1.bigger = 0 '超压拼接
