@@ -362,10 +362,10 @@ Partial Public Class RoomDecorateClass
                             Next
 
                             ' A hole is dropped when the area it shares with any one blocker is at
-                            ' least its own area, i.e. it lies fully under another element's
-                            ' bottom face. Example: hole area 4 with overlap 4 is dropped; with
-                            ' overlap 3 it is kept.
-                            If blockerAreaA - holeGraphy.CalcArea <= 0 Then isDown = True
+                            ' least its own area, less 1 mm² for rounding, i.e. it lies fully under
+                            ' another element's bottom face. Example: hole area 40000 with overlap
+                            ' 40000 is dropped; with overlap 30000 it is kept.
+                            If blockerAreaA - holeGraphy.CalcArea > -1 Then isDown = True
                         End If
                     Next
                     If isDown = True Then
