@@ -59,12 +59,11 @@ Partial Public Class RoomDecorateClass
                 Continue For
             End If
             For Each hole As GraphicsBlock In holeList
-                ' When any object in colJSJobj overlaps the floor outline, every board hole is
-                ' skipped, because this test never looks at hole itself.
+                ' A board hole that overlaps any object in colJSJobj is skipped.
                 If colJSJobj IsNot Nothing AndAlso colJSJobj.Count <> 0 Then
                     Dim bFlag As Boolean = False
                     For Each jsjHole As GraphicsBlock In colJSJobj
-                        If OverlayClass.IsOverGraphy1(ldmAreaGraphy.areaObj, jsjHole) Then
+                        If OverlayClass.IsOverGraphy1(jsjHole, hole) Then
                             bFlag = True
                             Exit For
                         End If
