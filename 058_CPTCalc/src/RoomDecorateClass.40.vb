@@ -134,9 +134,8 @@ Partial Public Class RoomDecorateClass
                     Dim floorElem = TryCast(ent, Floor)
                     If floorElem Is Nothing Then Continue For
                     colYP.Add(ent)
-                ' This one literal contains a comma, so it matches only that whole text, not
-                ' either name on its own.
-                Case "幕墙(12保温砂浆底刮腻子喷涂料),幕墙(13无保温砂浆底刮腻子喷涂料)"
+                ' Either curtain-wall name on its own goes into colZM.
+                Case "幕墙(12保温砂浆底刮腻子喷涂料)", "幕墙(13无保温砂浆底刮腻子喷涂料)"
                     colZM.Add(ent)
             End Select
         Next
