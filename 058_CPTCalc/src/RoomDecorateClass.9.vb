@@ -128,9 +128,12 @@ m_next:
                         Else
                             If (m_preEx.Curve.GetType Is GetType(Autodesk.Revit.DB.Arc)) Then
                                 m_figureX.Curve = Autodesk.Revit.DB.Arc.Create(m_preEx.Curve.GetEndPoint(0),
-                                                       m_preEx.Curve.GetEndPoint(1),
-                                                       m_curexX.Curve.GetEndPoint(1))
+                                                       m_curexX.Curve.GetEndPoint(1),
+                                                       m_preEx.Curve.GetEndPoint(1))
                                 m_figureX.Element = m_preEx.Element
+                            Else
+                                m_curveExList.Add(m_preEx)
+                                m_figureX = m_curexX
                             End If
                         End If
                         m_curveExList.Add(m_figureX)
