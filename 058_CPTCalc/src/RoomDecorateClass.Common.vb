@@ -34,9 +34,9 @@ Partial Public Class RoomDecorateClass
                 curSolid = CalcGeometry3D.GetSolid(curWElem, ViewDetailLevel.Medium)
             End If
             If RevitDBOClass.GetProperValue(curWElem, curEle.Document, MTJClass.ASS_PROPERTYNAME_CW) = ASS_ANNOTATION Then
-                ' An annotated wall ends the whole loop here, so entries after it in wlist are not
-                ' measured. The stair routine skips only that wall.
-                Exit For
+                ' An annotated wall is skipped here, as in the stair routine; entries after it in
+                ' wlist are still measured.
+                Continue For
             End If
             ' Only the first side face is measured; other faces of the element add nothing.
             Dim curFace = CalcGeometry3D.GetWallSideFaces1(curWElem)(0)
@@ -290,8 +290,8 @@ Partial Public Class RoomDecorateClass
                 ' isHor stays False, so the band is always handled as a vertical face.
                 Dim isHor = False
                 If Not CalcGeometry3D.GetRelativeCoordinate(curFace, ori, secondaryOri, orignPt, vtX, vtY, zOffset) Then
-                    ' Leaves the function with 0 even if earlier walls already added area.
-                    Return 0
+                    ' Skips this wall and keeps the area already added by earlier walls.
+                    Continue For
                 End If
                 Dim outOneDirection = CType(curEle.Location, LocationCurve).Curve
                 ' Dividing by 304.8 turns millimetres into Revit's internal feet, e.g. 3000
@@ -325,15 +325,15 @@ Partial Public Class RoomDecorateClass
 
                 Dim areaGraphy As New GraphicsWithHole()
                 areaGraphy.areaObj = CalcGeometry3D.Transform3DTo2DGraphy(crvArr, ori, secondaryOri, orignPt, vtX, vtY, zOffset)
-                If areaGraphy Is Nothing Then
-                    Return 0
+                If areaGraphy.areaObj Is Nothing Then
+                    Continue For
                 End If
 
                 Dim lstAreaObj As List(Of BasicOverObjClass1) = Nothing
                 ' Priority 1 here only marks stair pieces against the band at priority 0.
                 GetAreaGraphyParam(areaGraphy, curFace, isHor, seventhDiffSolids, SeventhSolids, axisThroughFace, 1, lstAreaObj)
                 If lstAreaObj Is Nothing OrElse lstAreaObj.Count = 0 Then
-                    Return 0
+                    Continue For
                 End If
 
                 Dim onecptOverObjClass = New BasicOverObjClass1()
@@ -343,7 +343,7 @@ Partial Public Class RoomDecorateClass
                 GetModuleOverObj(onecptOverObjClass, lstAreaObj, lstFetchOverObj)
 
                 If lstFetchOverObj Is Nothing OrElse lstFetchOverObj.Count = 0 Then
-                    Return 0
+                    Continue For
                 End If
                 For Each overObj In lstFetchOverObj
                     ' Sums the raw CalcArea without the /1000/1000 used in GetDECSubArea.
@@ -370,6 +370,8 @@ Partial Public Class RoomDecorateClass
         If Not elem Is Nothing AndAlso elem.Count > 0 Then
             Dim keyList = elem.Keys
             For i = 0 To keyList.Count - 1
+                lstLen = Nothing
+                lstWidth = Nothing
                 For Each bayWinElem As Element In colCorssBayWindows
                     Dim len As Double = 0
                     Dim width As Double = 0
@@ -413,8 +415,8 @@ Partial Public Class RoomDecorateClass
                             ReDim Preserve lstLen(lstLen.Length)
                             ReDim Preserve lstWidth(lstWidth.Length)
                         End If
-                        ' lstLen and lstWidth are not cleared between keys, so they carry every
-                        ' piece found so far.
+                        ' lstLen and lstWidth are cleared for each key, so they carry only this
+                        ' key's pieces.
                         lstLen(lstLen.Length - 1) = len1
                         lstWidth(lstWidth.Length - 1) = interH
                     Next
