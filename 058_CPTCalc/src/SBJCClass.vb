@@ -82,9 +82,12 @@ Public Class SBJCClass : Inherits BasicClass
 
         If arrRule IsNot Nothing AndAlso arrRule.Count > 0 Then
             If arrRule.Contains(INTERSECTPICKMTJ) Then
-                ' colInterBorder is the same Collection object as Me.colMtj, not a copy, so
-                ' anything added to colInterBorder also shows up in Me.colMtj.
-                colInterBorder = Me.colMtj
+                ' colInterBorder is a new Collection holding the entries of Me.colMtj, so
+                ' anything added to colInterBorder does not show up in Me.colMtj.
+                colInterBorder = New Collection
+                For Each item In Me.colMtj
+                    colInterBorder.Add(item)
+                Next
                 '楼板边也算模数分隔条
                 AddTwoCollection(Nothing, Me.colSlabEdge, colInterBorder)
             End If
@@ -128,7 +131,10 @@ Public Class SBJCClass : Inherits BasicClass
 
         If arrRule IsNot Nothing AndAlso arrRule.Count > 0 Then
             If arrRule.Contains(INTERSECTPICKMTJ) Then
-                colInterBorder = Me.colMtj
+                colInterBorder = New Collection
+                For Each item In Me.colMtj
+                    colInterBorder.Add(item)
+                Next
                 '楼板边也算模数分隔条
                 AddTwoCollection(Nothing, Me.colSlabEdge, colInterBorder)
             End If
@@ -193,7 +199,7 @@ Public Class SBJCClass : Inherits BasicClass
         stander = IsStander(Me.CurEle, topArea, lowestAreaGraphy, topAreaGraphy)
 
         ' GetSBJCSolid returns Nothing when the element yields no solid, and the face lookups
-        ' below read Faces from it without a check.
+        ' below then return empty face arrays.
         Dim componentSolid As Solid = GetSBJCSolid(Me.CurEle)
 
         Dim height As Double
@@ -515,6 +521,7 @@ Public Class SBJCClass : Inherits BasicClass
     '获取模块的所有面
     Private Function GetSBJCModuleFaces(ByVal sbjcSolid As Solid) As FaceArray
         Dim componentModuleFaces As New FaceArray
+        If sbjcSolid Is Nothing Then Return componentModuleFaces
         For Each face As Face In sbjcSolid.Faces
             ' Curved faces are always kept; among planar faces only those facing straight up or
             ' down are dropped.
@@ -532,6 +539,7 @@ Public Class SBJCClass : Inherits BasicClass
     '获取刷子的所有面
     Private Function GetSBJCBrushFaces(ByVal sbjcSolid As Solid) As FaceArray
         Dim componentModuleFaces As New FaceArray
+        If sbjcSolid Is Nothing Then Return componentModuleFaces
         For Each face As Face In sbjcSolid.Faces
             If Not TypeOf face Is PlanarFace Then
                 componentModuleFaces.Append(face)    '柱
