@@ -55,7 +55,7 @@ Public Class SBJCCptInfo
         End If
         ' The test is one-sided: IsStander is set when the top area does not exceed the bottom
         ' area by PRECISION or more. A top of 3.0 over a bottom of 4.0 also passes.
-        If TopestAreaGraphics.CalcArea - LowestAreaGraphics.CalcArea < PRECISION Then
+        If TopestAreaGraphics IsNot Nothing AndAlso LowestAreaGraphics IsNot Nothing AndAlso TopestAreaGraphics.CalcArea - LowestAreaGraphics.CalcArea < PRECISION Then
             IsStander = True
         End If
     End Sub
