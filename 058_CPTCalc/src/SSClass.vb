@@ -234,10 +234,10 @@ Public Class SSClass
         ' give 4000 x 1200 x 50 / 1e9 = 0.24 without a wall and 4000 x 1100 x 50 / 1e9 = 0.22 with
         ' one.
         If isNotHaveWall Then            '宽加垫的宽度
-            calcResult.formula = "(" + CTDbl(Length / 1000.0) + "+" + CTDbl(ssWidth / 1000.0) + "+" + CTDbl(dcwk / 1000.0) + "-" + CTDbl(deductArea / 1000 / 1000) + "-" & CTDbl(deductItemArea / 1000.0 / 1000.0) + ")" + "x" + CTDbl(dcPly / 1000.0)
+            calcResult.formula = "(" + CTDbl(Length / 1000.0) + "x(" + CTDbl(ssWidth / 1000.0) + "+" + CTDbl(dcwk / 1000.0) + "x2)" + "-" + CTDbl(deductArea / 1000 / 1000) + "-" & CTDbl(deductItemArea / 1000.0 / 1000.0) + ")" + "x" + CTDbl(dcPly / 1000.0)
             calcResult.result = ((Length * (ssWidth + dcwk * 2) - deductArea - deductItemArea) * dcPly) / 1000.0 / 1000.0 / 1000.0
         Else                            '宽加垫的宽度
-            calcResult.formula = "(" + CTDbl(Length / 1000.0) + "+" + CTDbl(ssWidth / 1000.0) + "+" + CTDbl(dcwk / 1000.0) + "-" + CTDbl(deductArea / 1000 / 1000) + "-" & CTDbl(deductItemArea / 1000.0 / 1000.0) + ")" + "x" + CTDbl(dcPly / 1000.0)
+            calcResult.formula = "(" + CTDbl(Length / 1000.0) + "x(" + CTDbl(ssWidth / 1000.0) + "+" + CTDbl(dcwk / 1000.0) + ")" + "-" + CTDbl(deductArea / 1000 / 1000) + "-" & CTDbl(deductItemArea / 1000.0 / 1000.0) + ")" + "x" + CTDbl(dcPly / 1000.0)
             calcResult.result = ((Length * (ssWidth + dcwk) - deductArea - deductItemArea) * dcPly) / 1000.0 / 1000.0 / 1000.0
         End If
         ' Deductions that reach or pass the gross area give no negative volume. The item is saved
