@@ -55,7 +55,7 @@ Public Class SingleCalcResult
             End If
 
         Catch ex As Exception
-
+            System.Diagnostics.Trace.TraceError(ex.ToString())
         End Try
     End Sub
 
