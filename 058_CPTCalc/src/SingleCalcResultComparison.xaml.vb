@@ -447,10 +447,9 @@ Partial Public Class SingleCalcResultComparison
         Dim countContent As String = ""
         Dim result As String = ""
         Dim bSuccess As Boolean = False
-        ' Column 9 is StanderResult, given the column order built in InitComponent. grdJG is
-        ' tested before grdJG1 and sender is not consulted, so the first grid whose current cell
-        ' sits in column 9 supplies the row.
-        If grdJG.CurrentCell Is Nothing = False AndAlso grdJG.CurrentCell.ColumnIndex = 9 Then
+        ' Column 9 is StanderResult, given the column order built in InitComponent. The grid that
+        ' raised the event supplies the row when its current cell sits in column 9.
+        If sender Is grdJG AndAlso grdJG.CurrentCell Is Nothing = False AndAlso grdJG.CurrentCell.ColumnIndex = 9 Then
             Dim row As DataGridViewRow = grdJG.Rows(grdJG.CurrentCell.RowIndex)
             ' Cells(0) is the hidden id column, Cells(2) the 项目 column and Cells(8) the standard
             ' formula column; these values key and fill the jsgscsb row.
@@ -459,7 +458,7 @@ Partial Public Class SingleCalcResultComparison
             countContent = row.Cells(8).Value
             result = grdJG.CurrentCell.Value
             bSuccess = True
-        ElseIf grdJG1.CurrentCell Is Nothing = False AndAlso grdJG1.CurrentCell.ColumnIndex = 9 Then
+        ElseIf sender Is grdJG1 AndAlso grdJG1.CurrentCell Is Nothing = False AndAlso grdJG1.CurrentCell.ColumnIndex = 9 Then
             Dim row As DataGridViewRow = grdJG1.Rows(grdJG1.CurrentCell.RowIndex)
             jsbh = row.Cells(0).Value
             countitem = row.Cells(2).Value
@@ -507,7 +506,9 @@ Partial Public Class SingleCalcResultComparison
                     g_db.SqlParameters.Add(countContent, Nothing, Nothing, Nothing)
                     g_db.SqlParameters.Add(result, Nothing, Nothing, Nothing)
             End Select
-            g_db.ExecSQLPara(sql, True, "", CommandType.Text)
+            If sql.Length > 0 Then
+                g_db.ExecSQLPara(sql, True, "", CommandType.Text)
+            End If
 
         End If
     End Sub
@@ -584,7 +585,7 @@ Partial Public Class SingleCalcResultComparison
         tempStr = tempStr.Replace("Sqrt", "parDbSqrt")
         tempStr = tempStr.Replace("Sin", "parDbSin")
         '===================20200529添加 cot=========================
-        tempStr = tempStr.Replace("Cot", "1/parDbTan")
+        tempStr = tempStr.Replace("Cot", "1/Tan")
         '===================20200529修改，余切和正切计算中增加弧度制=========================
         tempStr = tempStr.Replace("Tan", "parDbTan")
         ' Lower-casing runs after the mapping, so the mapped names also reach CountStr in lower
@@ -658,7 +659,7 @@ Partial Public Class SingleCalcResultComparison
         tempStr = tempStr.Replace("Sqrt", "parDbSqrt")
         tempStr = tempStr.Replace("Sin", "parDbSin")
         '===================20200529添加 cot=========================
-        tempStr = tempStr.Replace("Cot", "1/parDbTan")
+        tempStr = tempStr.Replace("Cot", "1/Tan")
         '===================20200529修改，余切和正切计算中增加弧度制=========================
         tempStr = tempStr.Replace("Tan", "parDbTan")
         tempStr = tempStr.ToLower
@@ -738,7 +739,7 @@ Partial Public Class SingleCalcResultComparison
                                     ' The Substring keeps the text before the marker minus the two
                                     ' characters ahead of it, so the marker must be at index 2 or
                                     ' later. Index 1 is routed to the other branch.
-                                    grdJG.CurrentRow.Cells(6).Value = CType(grdJG.CurrentRow.Cells(6).Value, String).Substring(0, CType(grdJG.CurrentRow.Cells(6).Value, String).IndexOf("计算结果") - 2) & "+" & singleQDDECalcCtrl.RichTxtbds.Text.Substring(1)
+                                    grdJG.CurrentRow.Cells(6).Value = CType(grdJG.CurrentRow.Cells(6).Value, String).Substring(0, CType(grdJG.CurrentRow.Cells(6).Value, String).IndexOf("计算结果") - 2) & singleQDDECalcCtrl.RichTxtbds.Text
                                     grdJG.CurrentRow.Cells(7).Value = CType(fcoefficientvalue + CType(singleQDDECalcCtrl.RichTxtjg.Text, Double), String)
                                 Else
                                     grdJG.CurrentRow.Cells(6).Value = CType(grdJG.CurrentRow.Cells(6).Value, String).Substring(0, CType(grdJG.CurrentRow.Cells(6).Value, String).IndexOf("计算结果") - 2) & "+" & singleQDDECalcCtrl.RichTxtbds.Text
@@ -756,8 +757,8 @@ Partial Public Class SingleCalcResultComparison
                     End If
                 ElseIf singleQDDECalcCtrl.RichTxtbds.Text Is Nothing = False AndAlso singleQDDECalcCtrl.RichTxtbds.Text.Length > 0 Then
                     If singleQDDECalcCtrl.RichTxtbds.Text.Substring(0, 1) = "-" Then
-                        ' Without the marker, the new expression is appended after a "+".
-                        grdJG.CurrentRow.Cells(6).Value = grdJG.CurrentRow.Cells(6).Value + "+" + singleQDDECalcCtrl.RichTxtbds.Text.Substring(1)
+                        ' Without the marker, the new expression is appended with its own leading minus.
+                        grdJG.CurrentRow.Cells(6).Value = grdJG.CurrentRow.Cells(6).Value + singleQDDECalcCtrl.RichTxtbds.Text
                         grdJG.CurrentRow.Cells(7).Value = CType(fcoefficientvalue + CType(singleQDDECalcCtrl.RichTxtjg.Text, Double), String)
                     Else
                         grdJG.CurrentRow.Cells(6).Value = grdJG.CurrentRow.Cells(6).Value + "+" + singleQDDECalcCtrl.RichTxtbds.Text
@@ -886,7 +887,7 @@ Partial Public Class SingleCalcResultComparison
                         If CType(grdJG1.CurrentRow.Cells(6).Value, String).IndexOf("计算结果") <> 1 Then
                             If singleZDYCalcCtrl.RichTxtbds.Text Is Nothing = False AndAlso singleZDYCalcCtrl.RichTxtbds.Text.Length > 0 Then
                                 If singleZDYCalcCtrl.RichTxtbds.Text.Substring(0, 1) = "-" Then
-                                    grdJG1.CurrentRow.Cells(6).Value = CType(grdJG1.CurrentRow.Cells(6).Value, String).Substring(0, CType(grdJG1.CurrentRow.Cells(6).Value, String).IndexOf("计算结果") - 2) & "+" & singleZDYCalcCtrl.RichTxtbds.Text.Substring(1)
+                                    grdJG1.CurrentRow.Cells(6).Value = CType(grdJG1.CurrentRow.Cells(6).Value, String).Substring(0, CType(grdJG1.CurrentRow.Cells(6).Value, String).IndexOf("计算结果") - 2) & singleZDYCalcCtrl.RichTxtbds.Text
                                     grdJG1.CurrentRow.Cells(7).Value = CType(fcoefficientvalue + CType(singleZDYCalcCtrl.RichTxtjg.Text, Double), String)
                                 Else
                                     grdJG1.CurrentRow.Cells(6).Value = CType(grdJG1.CurrentRow.Cells(6).Value, String).Substring(0, CType(grdJG1.CurrentRow.Cells(6).Value, String).IndexOf("计算结果") - 2) & "+" & singleZDYCalcCtrl.RichTxtbds.Text
@@ -904,7 +905,7 @@ Partial Public Class SingleCalcResultComparison
                     End If
                 ElseIf singleZDYCalcCtrl.RichTxtbds.Text Is Nothing = False AndAlso singleZDYCalcCtrl.RichTxtbds.Text.Length > 0 Then
                     If singleZDYCalcCtrl.RichTxtbds.Text.Substring(0, 1) = "-" Then
-                        grdJG1.CurrentRow.Cells(6).Value = grdJG1.CurrentRow.Cells(6).Value + "+" + singleZDYCalcCtrl.RichTxtbds.Text.Substring(1)
+                        grdJG1.CurrentRow.Cells(6).Value = grdJG1.CurrentRow.Cells(6).Value + singleZDYCalcCtrl.RichTxtbds.Text
                         grdJG1.CurrentRow.Cells(7).Value = CType(fcoefficientvalue + CType(singleZDYCalcCtrl.RichTxtjg.Text, Double), String)
                     Else
                         grdJG1.CurrentRow.Cells(6).Value = grdJG1.CurrentRow.Cells(6).Value + "+" + singleZDYCalcCtrl.RichTxtbds.Text
