@@ -127,6 +127,9 @@ Public Class SolidClass
             Return 0
         End If
         Dim totalSolid As Solid = Intersect.GetUnionSolid(solids)
+        If totalSolid Is Nothing Then
+            Return 0
+        End If
         ' Cubic feet times 304.8³ gives mm³.
         Return totalSolid.Volume * 304.8 * 304.8 * 304.8
     End Function
