@@ -65,8 +65,8 @@ Public Class SomeCalcErrorReport
             fs.Close()
         Catch ex As Exception
             Dim str_path As String = Assembly.GetExecutingAssembly().Location()
-            str_path = str_path.Substring(0, str_path.LastIndexOf("\")) & "\temp.dll"
-            File.Create(str_path).Close()
+            str_path = str_path.Substring(0, str_path.LastIndexOf("\")) & "\temp.dat"
+            If Not File.Exists(str_path) Then File.Create(str_path).Close()
         End Try
         ' With no listed element the header is cleared too, leaving an empty list.
         If error_entrance > 0 Then
