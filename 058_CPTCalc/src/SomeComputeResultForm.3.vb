@@ -392,7 +392,7 @@ Partial Public Class SomeComputeResultForm
             End If
             ' On tab 0 the first custom-group node and the first component node are both selected,
             ' which runs their loads in that order.
-            If Me.TabQDItem.SelectedIndex = 0 AndAlso Me.TreeGouJian.Nodes.Count > 0 Then
+            If Me.TabQDItem.SelectedIndex = 0 AndAlso Me.TreeGouJian.Nodes.Count > 0 AndAlso Me.Treezdy.Nodes.Count > 0 Then
                 Me.Selectzdy(Treezdy.Nodes(0))
                 Treezdy.SelectedNode = Treezdy.Nodes(0)
             End If
