@@ -214,7 +214,7 @@ Partial Public Class SomeComputeResultForm
                     Select Case child.Tag
                         Case 0 '构件清单定额
                             '构件清单定额
-                            If Me.TreeGouJian.Nodes.Count = 0 Then Exit Sub
+                            If Me.TreeGouJian.Nodes.Count = 0 Then Exit Select
                             Dim clsname() As String = Nothing
                             AddClassName(TreeGouJian.Nodes(0), clsname)
                             AddDetailTreeListColumn(treeList)
@@ -254,7 +254,7 @@ Partial Public Class SomeComputeResultForm
                             End Try
 
                         Case 2 '自定义清单定额
-                            If Me.Treezdy.Nodes.Count = 0 Then Exit Sub
+                            If Me.Treezdy.Nodes.Count = 0 Then Exit Select
                             Dim clsname() As String = Nothing
                             AddClassName(Treezdy.Nodes(0), clsname)
                             AddDetailTreeListColumn(treeList)
@@ -502,7 +502,7 @@ Partial Public Class SomeComputeResultForm
         countCol.OptionsColumn.AllowSort = False
         countCol.OptionsColumn.ReadOnly = True
         countCol.Visible = True
-        countCol.VisibleIndex = 4
+        countCol.VisibleIndex = 5
         ' The formula column is 527 wide and has no FixedWidth, so it is the one column that can
         ' be resized. The other fixed widths add up to 60 + 150 × 3 + 50 = 560 pixels.
         countCol.Width = 527
