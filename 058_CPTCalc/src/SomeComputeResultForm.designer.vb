@@ -391,7 +391,7 @@ Partial Class SomeComputeResultForm
         Me.TreeListColumn11.AppearanceHeader.Options.UseTextOptions = True
         Me.TreeListColumn11.AppearanceHeader.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
         Me.TreeListColumn11.Caption = "公式及说明"
-        Me.TreeListColumn11.FieldName = "数值"
+        Me.TreeListColumn11.FieldName = "公式及说明"
         Me.TreeListColumn11.Name = "TreeListColumn11"
         Me.TreeListColumn11.OptionsColumn.AllowEdit = False
         Me.TreeListColumn11.OptionsColumn.AllowSort = False
