@@ -48,7 +48,7 @@ Public Class SomeDataExport
                 MsgBox("请先点击““计算””,再点击““报表生成””。", MsgBoxStyle.Information, "提示")
                 Exit Sub
             End If
-            If treeReport.Init(TreeGJFormula, defPrintDocument, 5, "管井基本计算公式", TreezdyFormula.Columns, False, False, -1, DetailModeReport.ReportMode.report_new) = True Then
+            If treeReport.Init(TreeGJFormula, defPrintDocument, 5, "管井基本计算公式", TreeGJFormula.Columns, False, False, -1, DetailModeReport.ReportMode.report_new) = True Then
                 treeReport.PreviewPrint()
             End If
         End If
