@@ -189,7 +189,7 @@ Public Class StageCalcCmd
     ''' <returns></returns>
     ''' <remarks></remarks>
     Private Function GetStage(ByVal doc As Document) As List(Of Element)
-        Dim listFloor As List(Of Element) = (New FilteredElementCollector(doc)).OfClass(GetType(Ceiling)).WhereElementIsNotElementType.ToElements.ToList
+        Dim listFloor As List(Of Element) = (New FilteredElementCollector(doc)).OfClass(GetType(Floor)).WhereElementIsNotElementType.ToElements.ToList
         If listFloor Is Nothing OrElse listFloor.Count = 0 Then
             Return Nothing
         End If
