@@ -67,7 +67,7 @@ Partial Public Class StageComputeResultFrm
 
     Private Sub tsStatusReplace_Click(sender As Object, e As EventArgs) Handles tsStatusReplace.Click
         '替换
-        If tlRation.Selection Is Nothing Then Return '不用判断考察个数，只管触发时，单选状态下能左边选择一个节点
+        If tlRation.Selection Is Nothing OrElse tlRation.Selection.Count = 0 Then Return '只管触发时，单选状态下能左边选择一个节点
 
         Dim frmReplace As New RationReplacementFrm
         frmReplace.m_dicCLLB1 = m_dicCLLB1
@@ -134,6 +134,7 @@ Partial Public Class StageComputeResultFrm
 
         tlRationData.Nodes.Clear()
         AddTreelistNodeFromTreelist(temptlList, True, tlRationData)
+        temptlList.Dispose()
         ReOrderNumber(tlRationData)
     End Sub
 
