@@ -104,8 +104,8 @@ Public Class StageOrder : Implements IComparer
     End Sub
 
     ''' <summary>
-    ''' Elements whose type has a blank CSLC value compare as equal to everything, so they keep no
-    ''' fixed place. CInt throws if CSLC holds non-numeric text.
+    ''' Elements whose type has a blank CSLC value sort after all numbered layers. CInt throws if
+    ''' CSLC holds non-numeric text.
     ''' </summary>
     Public Function Compare(x As Object, y As Object) As Integer Implements IComparer.Compare
         Dim result As Integer
@@ -123,6 +123,10 @@ Public Class StageOrder : Implements IComparer
             Else
                 result = -1
             End If
+        ElseIf (Not String.IsNullOrWhiteSpace(a_stage)) Then
+            result = -1
+        ElseIf (Not String.IsNullOrWhiteSpace(b_stage)) Then
+            result = 1
         End If
 
         Return result
