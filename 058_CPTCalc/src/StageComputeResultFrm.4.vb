@@ -346,6 +346,9 @@ Partial Public Class StageComputeResultFrm
 
             '获取该阶段名称下的所有阶段设置下的不重复的阶段类型
             For Each walEle As Autodesk.Revit.DB.Element In listStage
+                If String.Compare(walEle.Name, CStr(checkItem.Value), True) <> 0 Then
+                    Continue For
+                End If
                 Dim arrayType As String() = GetStageTypeArray(walEle)
                 If arrayType Is Nothing OrElse arrayType.Length = 0 Then
                     Continue For
