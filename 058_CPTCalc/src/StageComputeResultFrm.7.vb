@@ -173,11 +173,9 @@ Partial Public Class StageComputeResultFrm
                 Dim index As Integer = 0
                 For Each col As Collection In dicTemp.Values
                     If col Is Nothing OrElse col.Count = 0 Then Continue For
-                    ' The number is assigned before the zero-sum check, so materials dropped below
-                    ' still use up a number.
-                    index = index + 1
+                    ' The number is assigned after the zero-sum check below, so materials dropped
+                    ' there use up no number.
                     Dim sTemp(4) As String
-                    sTemp(0) = index
                     sTemp(1) = CType(col.Item(1), StageRationData).rationName
                     sTemp(2) = CType(col.Item(1), StageRationData).rationStander
                     sTemp(3) = CType(col.Item(1), StageRationData).rationUnit
@@ -221,6 +219,8 @@ Partial Public Class StageComputeResultFrm
                     Next
                     ' Materials whose filtered total is exactly zero get no row.
                     If rationhl <> 0 Then
+                        index = index + 1
+                        sTemp(0) = index
                         sTemp(4) = rationhl
                         tlData.Nodes.Add(sTemp)
                     End If
@@ -417,7 +417,27 @@ Partial Public Class StageComputeResultFrm
                 End If
             Next
         Next
+
+        Dim pairs As New List(Of KeyValuePair(Of String, Collection))
+        For Each pair As KeyValuePair(Of String, Collection) In dicDataKeyIsRationName
+            Dim pos As Integer = pairs.Count
+            While pos > 0 AndAlso GetCollectionCategoryIndex(pairs(pos - 1).Value) > GetCollectionCategoryIndex(pair.Value)
+                pos -= 1
+            End While
+            pairs.Insert(pos, pair)
+        Next
+        dicDataKeyIsRationName.Clear()
+        For Each pair As KeyValuePair(Of String, Collection) In pairs
+            dicDataKeyIsRationName.Add(pair.Key, pair.Value)
+        Next
     End Sub
+
+    Private Function GetCollectionCategoryIndex(ByVal col As Collection) As Integer
+        If col Is Nothing OrElse col.Count = 0 Then Return 0
+        Dim rationData As StageRationData = col.Item(1)
+        If m_dicCLBKeyIsID.ContainsKey(rationData.rationID) Then Return GetMaterialCategroyIndex(m_dicCLBKeyIsID(rationData.rationID).CLLB)
+        Return 0
+    End Function
 
     ''' <summary>
     ''' Unknown categories return 0, the same rank as MaterialCXTJZCPT, so they sort together with
