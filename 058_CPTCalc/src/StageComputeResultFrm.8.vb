@@ -73,11 +73,10 @@ Partial Public Class StageComputeResultFrm
         isCSDeFirst = True
         IsswlDORLETORFirst = True
         isswlGJFirst = True
-        ' The custom-quantity view is dropped only while tab 0 is active. On other tabs the cached
-        ' zdyviewObj keeps its earlier data.
-        If TabQDItem.SelectedIndex = 0 Then
-            zdyviewObj = Nothing
-        End If
+        ' Both cached views are dropped, so each is built again with the new options when its tab
+        ' next loads.
+        zdyviewObj = Nothing
+        gjviewObj = Nothing
     End Sub
 
     Public Sub InitSwlData()
