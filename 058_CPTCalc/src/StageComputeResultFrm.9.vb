@@ -204,7 +204,7 @@ Partial Public Class StageComputeResultFrm
             End If
         End If
 
-        If isAddBz = True Then tlRation.Nodes.Add(FirstData).Tag = clb
+        If isAddBz = True Then tempTlRation.Nodes.Add(FirstData).Tag = clb
 
     End Sub
 
@@ -245,6 +245,7 @@ Partial Public Class StageComputeResultFrm
 			userTitleData(0) = nodeData.rationID
 			userTitleData(1) = nodeData.rationID
 			userTitleData(2) = nodeData.rationNo
+			index = index + 1
 			userTitleData(3) = index
 			userTitleData(4) = nodeData.rationName
 			userTitleData(5) = nodeData.rationStander
