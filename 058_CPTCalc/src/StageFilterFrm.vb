@@ -429,6 +429,7 @@ Public Class StageFilterFrm
             '第二步：改变选中节点的颜色
             Dim node_sel As TreeNode = e.Node
             node_sel.BackColor = System.Drawing.Color.SkyBlue '加蓝
+            tvFloor.SelectedNode = e.Node
             BindElementName(e.Node.Text)
         End If
     End Sub
@@ -447,7 +448,7 @@ Public Class StageFilterFrm
                 masterNode.Tag = pair.Key
                 Dim dicElemName = pair.Value
 
-                For Each subPair As KeyValuePair(Of String, Boolean) In dicElemName
+                For Each subPair As KeyValuePair(Of String, Boolean) In New List(Of KeyValuePair(Of String, Boolean))(dicElemName)
                     Dim childNode As TreeNode = masterNode.Nodes.Add(subPair.Key)
                     childNode.Tag = subPair.Key
                     ' Setting Checked raises AfterCheck, which writes the same value back, so
