@@ -11,19 +11,25 @@ Public Class StageNameOrder
         Dim res As Integer
         Dim str1 As String = RevitDBOClass.GetProperValue(m_doc.GetElement(firstElement.GetTypeId), m_doc, "Type Comments")
         Dim str2 As String = RevitDBOClass.GetProperValue(m_doc.GetElement(secondElement.GetTypeId), m_doc, "Type Comments")
-        ' If either comment is blank, res stays 0, so the pair ties even when only one side has a
-        ' stage number.
-        If Not String.IsNullOrWhiteSpace(str1) AndAlso Not String.IsNullOrWhiteSpace(str2) Then
-            ' CInt throws on comments that are not numeric.
-            If CInt(str1) = CInt(str2) Then
+        ' Comments without a stage number tie with each other and sort before those that have one.
+        Dim n1, n2 As Integer
+        Dim has1 As Boolean = Integer.TryParse(str1, n1)
+        Dim has2 As Boolean = Integer.TryParse(str2, n2)
+        If has1 AndAlso has2 Then
+            ' Both comments hold stage numbers, so compare them numerically.
+            If n1 = n2 Then
                 res = 0
             Else
-                If CInt(str1) > CInt(str2) Then
+                If n1 > n2 Then
                     res = 1
                 Else
                     res = -1
                 End If
             End If
+        ElseIf has1 Then
+            res = 1
+        ElseIf has2 Then
+            res = -1
         End If
         Return res
     End Function
