@@ -341,7 +341,7 @@ Partial Public Class StairClass
                 End If
 
                 Dim secondStairsRun As StairsRun = CType(m_doc.GetElement(lstStairsRuns(1)), StairsRun)
-                Dim secondToStair As Double = CInt(RevitLib.RevitVersionClass.GetElemParameter(firstStairsRun, STAIRS_ELEVATION).AsDouble() * 304.8) / 2.0
+                Dim secondToStair As Double = CInt(RevitLib.RevitVersionClass.GetElemParameter(secondStairsRun, STAIRS_ELEVATION).AsDouble() * 304.8) / 2.0
 
                 ''楼梯路径
                 Dim secondStairPath As CurveLoop = secondStairsRun.GetStairsPath()
@@ -444,7 +444,7 @@ Partial Public Class StairClass
 
                         Dim oStairsRuns As List(Of ElementId) = CType(ostair, Stairs).GetStairsRuns
                         Dim oStairRun As StairsRun = CType(m_doc.GetElement(oStairsRuns(0)), StairsRun)
-                        Dim secondToStair As Double = CInt(RevitLib.RevitVersionClass.GetElemParameter(firstStairsRun, STAIRS_ELEVATION).AsDouble() * 304.8) / 2.0
+                        Dim secondToStair As Double = CInt(RevitLib.RevitVersionClass.GetElemParameter(oStairRun, STAIRS_ELEVATION).AsDouble() * 304.8) / 2.0
 
                         ''楼梯路径
                         Dim sStairPath As CurveLoop = oStairRun.GetStairsPath()
