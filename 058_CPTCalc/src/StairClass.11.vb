@@ -116,11 +116,11 @@ Partial Public Class StairClass
                                                     If arrWObj Is Nothing = False Then
                                                         For Each lon As GraphicsBlock In arrWObj
                                                             ' Each landing edge parallel to the wall's sketch
-                                                            ' line adds its full length once for every overlap
+                                                            ' line adds the length of every overlap
                                                             ' piece returned.
                                                             If GraphicsMathLib.LayerObjectClass.IsParallelObj(sketchObj, pObj) = True Then
                                                                 '判断是否平行于墙中线
-                                                                ptOverWallLen = ptOverWallLen + pObj.CalcLen
+                                                                ptOverWallLen = ptOverWallLen + lon.CalcLen
                                                             End If
                                                         Next
                                                     End If
@@ -512,6 +512,7 @@ Partial Public Class StairClass
 
                 Dim startPoint As New PointDouble
                 Dim endPoint As New PointDouble
+                If run1Line IsNot Nothing Then Call run1Line.GetBegEndPoint(startPoint, endPoint)
                 Dim ele As Autodesk.Revit.DB.Level = Elevation.GetElemenetElevation(stair)
                 ' colStair must be filled before this call; when it is empty, tjWidth and
                 ' maxRunLength both stay 0.
