@@ -284,18 +284,20 @@ Partial Public Class StairClass
 
             ' 2^31 - 1 serves as a start value above any real length, so dblLen1 ends as the
             ' shortest of the four cross edges. For lengths 1.2, 1.1, 1.3 and 1.2 it gives 1.1.
-            dblLen1 = 2 ^ 31 - 1
-            If dblLen1 > co1_1.CalcLen Then
-                dblLen1 = co1_1.CalcLen
-            End If
-            If dblLen1 > co1_2.CalcLen Then
-                dblLen1 = co1_2.CalcLen
-            End If
-            If dblLen1 > co2_1.CalcLen Then
-                dblLen1 = co2_1.CalcLen
-            End If
-            If dblLen1 > co2_2.CalcLen Then
-                dblLen1 = co2_2.CalcLen
+            If IsNothing(co1_1) = False AndAlso IsNothing(co1_2) = False AndAlso IsNothing(co2_1) = False AndAlso IsNothing(co2_2) = False Then
+                dblLen1 = 2 ^ 31 - 1
+                If dblLen1 > co1_1.CalcLen Then
+                    dblLen1 = co1_1.CalcLen
+                End If
+                If dblLen1 > co1_2.CalcLen Then
+                    dblLen1 = co1_2.CalcLen
+                End If
+                If dblLen1 > co2_1.CalcLen Then
+                    dblLen1 = co2_1.CalcLen
+                End If
+                If dblLen1 > co2_2.CalcLen Then
+                    dblLen1 = co2_2.CalcLen
+                End If
             End If
         End If
 
@@ -326,9 +328,8 @@ Partial Public Class StairClass
         ' then gets 2 added.
         If lngIndex2D_4 > 1 AndAlso lngIndex2D_2 > 1 Then
             Dim dblStairLen As Double = 0
-            ' The strict comparison leaves dblStairLen at 0 when the following profile is the last
-            ' one, so no later profile can match.
-            If (lngIndex2D_2 + 1) < col2DCurve.Count Then
+            ' dblStairLen stays 0 only when no profile follows the second four-edge profile.
+            If (lngIndex2D_2 + 1) <= col2DCurve.Count Then
                 dblStairLen = (CType(col2DCurve.Item(lngIndex2D_2 + 1), CurveArray)).Item(0).Length * 304.8
             End If
             For i As Integer = 1 To col2DCurve.Count
