@@ -173,18 +173,18 @@ Partial Public Class StairClass
 
                 Case "对角线水平距离"
                     If PubModule.IsUserDefineRule = True Then
-                        calcResult.formula = "=SQRT(" & CTDbl(cLen / 1000) & "^2+" & CTDbl(b90Len / 1000) & "*" & CTDbl(b90Len / 1000)
+                        calcResult.formula = "=SQRT(" & CTDbl(cLen / 1000) & "^2+" & CTDbl(b90Len / 1000) & "*" & CTDbl(b90Len / 1000) & ")"
                         ' The result is the diagonal over C and B-90: for example, C = 3000 and
                         ' B-90 = 1200 give sqrt(9 + 1.44) ≈ 3.231.
                         calcResult.result = Math.Sqrt(cLen / 1000 * cLen / 1000 + b90Len / 1000 * b90Len / 1000)
                     Else
                         Select Case xzType
                             Case "3D"
-                                calcResult.formula = "=SQRT(" & CTDbl(cLen / 1000) & "^2+" & CTDbl(b90Len / 1000) & "*" & CTDbl(b90Len / 1000)
+                                calcResult.formula = "=SQRT(" & CTDbl(cLen / 1000) & "^2+" & CTDbl(b90Len / 1000) & "*" & CTDbl(b90Len / 1000) & ")"
                                 calcResult.result = Math.Sqrt(cLen / 1000 * cLen / 1000 + b90Len / 1000 * b90Len / 1000)
 
                             Case "NoShow"
-                                calcResult.formula = "=SQRT(" & CTDbl(cLen / 1000) & "^2+" & CTDbl(b90Len / 1000) & "*" & CTDbl(b90Len / 1000)
+                                calcResult.formula = "=SQRT(" & CTDbl(cLen / 1000) & "^2+" & CTDbl(b90Len / 1000) & "*" & CTDbl(b90Len / 1000) & ")"
                                 calcResult.result = Math.Sqrt(cLen / 1000 * cLen / 1000 + b90Len / 1000 * b90Len / 1000)
 
                         End Select
