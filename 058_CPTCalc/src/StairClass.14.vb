@@ -120,7 +120,7 @@ Partial Public Class StairClass
                         Dim heightDown As Integer = tmpHeight1
                         heightDown = heightDown + 5
                         Dim flag3 As Integer = 0
-                        If IsCross(upHeight, downHeight, heightDown + 5, heightUp, flag3) Then
+                        If IsCross(upHeight, downHeight, heightDown, heightUp, flag3) Then
                             Dim elemGraphy = BaseGraphy.GetWallGraphy(elemCrossTWall)
                             Dim middleWallCurveArray = BaseGraphy.GetWallMidlineObj(elemCrossTWall)
                             Dim dWallPly = ElevationLib.MemoryProperDataClass.GetWallPlyByType(m_doc, elemCrossTWall)
