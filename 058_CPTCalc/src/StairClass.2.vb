@@ -141,7 +141,7 @@ Partial Public Class StairClass
                         calcResult.formula &= "0+" & CTDbl(ptLength / 1000) + "*" + CTDbl(ptArea / 1000) & "|"
                         calcResult.result += ptVolum / 1000 / 1000
                     Else
-                        calcResult.formula &= "1-" & CTDbl(ptVolum / 1000 / 1000)
+                        calcResult.formula &= "0+" & CTDbl(ptVolum / 1000 / 1000) & "|"
                         calcResult.result += ptVolum / 1000 / 1000
                     End If
                     GetProjectionSubArea(curEle, blockPT, colWkColumn, _ColParallelogram, colWkWall, _ColParallelogramKeLin, colWkFloor, WkFloorArea, WkKPiraArea, WkShearWArea, WkBeamArea, wkFloorScreedArea, colDetail)
@@ -278,7 +278,7 @@ Partial Public Class StairClass
                     ' For example, 3 runs with tjWidth 300 and maxRunLength 1500 give 0.3*1.5*2 =
                     ' 0.9 m². With one run or none, a single strip is counted.
                     If stairsRunCount - 1 > 0 Then
-                        calcResult.formula &= "57723+" + CTDbl(tjWidth / 1000) + "*" + CTDbl(maxRunLength / 1000) + "*" + CTDbl(stairsRunCount - 1)
+                        calcResult.formula &= "57723+" + CTDbl(tjWidth / 1000) + "*" + CTDbl(maxRunLength / 1000) + "*" + CTDbl(stairsRunCount - 1) + "|"
                         calcResult.result += tjWidth / 1000 * maxRunLength / 1000 * (stairsRunCount - 1)
                     Else
                         calcResult.formula &= "57723+" + CTDbl(tjWidth / 1000) + "*" + CTDbl(maxRunLength / 1000) + "|"
@@ -345,7 +345,7 @@ Partial Public Class StairClass
             If IsCalc = True Then
                 If needAddTiaoji Then
                     If stairsRunCount - 1 > 0 Then
-                        calcResult.formula &= "57723+" + CTDbl(tjWidth / 1000) + "*" + CTDbl(maxRunLength / 1000) + "*" + CTDbl(stairsRunCount - 1)
+                        calcResult.formula &= "57723+" + CTDbl(tjWidth / 1000) + "*" + CTDbl(maxRunLength / 1000) + "*" + CTDbl(stairsRunCount - 1) + "|"
                         calcResult.result += tjWidth / 1000 * maxRunLength / 1000 * (stairsRunCount - 1)
                     Else
                         calcResult.formula &= "57723+" + CTDbl(tjWidth / 1000) + "*" + CTDbl(maxRunLength / 1000) + "|"
