@@ -130,13 +130,13 @@ Partial Public Class StairClass
                         ' by 1200 with 3 runs gives 0.3 x 1.2 x 2 = 0.72. With one run or none it
                         ' is still added once.
                         If stairsRunCount - 1 > 0 Then
-                            calcResult.formula &= ComMult &
+                            calcResult.formula &= ComPlus &
                                             (CTDbl(tjWidth / 1000) & ComMult &
                                              CTDbl(maxRunLength / 1000) & ComMult &
-                                             CTDbl(stairsRunCount - 1))
+                                             CTDbl(stairsRunCount - 1) & ComRightBracket)
                             calcResult.result += tjWidth / 1000 * maxRunLength / 1000 * (stairsRunCount - 1)
                         Else
-                            calcResult.formula &= ComMult &
+                            calcResult.formula &= ComPlus &
                                             (CTDbl(tjWidth / 1000) & ComMult &
                                              CTDbl(maxRunLength / 1000) & ComRightBracket)
                             calcResult.result += tjWidth / 1000 * maxRunLength / 1000
@@ -182,7 +182,7 @@ Partial Public Class StairClass
                                      Changedlchar(wkWidth / 1000) & ComRightBracket)
             ' With zero wkLenght or wkWidth the result is unchanged, but the formula still shows a
             ' 0 x 0 term.
-            calcResult.result += wkLenght * wkWidth / 1000 / 1000
+            calcResult.result -= wkLenght * wkWidth / 1000 / 1000
             GetStairDedectionsCheckContent(curEle, checkcontent, MemoryProperDataClass.CurType, countItem, calcResult)
         Else
             If Not stairsParam Is Nothing AndAlso stairsParam.Count > 0 Then
@@ -220,18 +220,18 @@ Partial Public Class StairClass
                     areawidth = stairsParam(2)
                     ' A positive tjCondition is the length threshold. Otherwise the threshold is
                     ' 500 mm. The test is strictly less than, so a length equal to the threshold
-                    ' adds nothing.
+                    ' deducts nothing.
                     If tjCondition > 0 Then
                         If arealengh < tjCondition Then
                             calcResult.formula &= (ComMinus & CTDbl(arealengh / 1000) & ComMult &
                                                     CTDbl(areawidth / 1000) & ComRightBracket)
-                            calcResult.result += arealengh / 1000 * areawidth / 1000
+                            calcResult.result -= arealengh / 1000 * areawidth / 1000
                         End If
                     Else
                         If arealengh < 500 Then
                             calcResult.formula &= (ComMinus & CTDbl(arealengh / 1000) & ComMult &
                                                     CTDbl(areawidth / 1000) & ComRightBracket)
-                            calcResult.result += arealengh / 1000 * areawidth / 1000
+                            calcResult.result -= arealengh / 1000 * areawidth / 1000
                         End If
                     End If
                 End If
