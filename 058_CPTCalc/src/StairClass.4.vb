@@ -63,7 +63,7 @@ Partial Public Class StairClass
             If arrRule.Contains("地圈梁") Then
                 CopyCollection(colDLL, colKKpz)
             End If
-            If arrRule.Contains("构造柱") Then
+            If arrRule.Contains("连梁") Then
                 CopyCollection(colLL, colKKpz)
             End If
             If arrRule.Contains("附加面") Then
@@ -142,7 +142,7 @@ Partial Public Class StairClass
                             ' One landing is counted per gap between runs. With one run or none, a
                             ' single landing is still added.
                             If stairsRunCount - 1 > 0 Then
-                                calcResult.formula += "米平台" + CTDbl(tjWidth / 1000) + "*" + CTDbl(maxRunLength / 1000) + "*" + CTDbl(stairsRunCount - 1)
+                                calcResult.formula += "米平台" + CTDbl(tjWidth / 1000) + "*" + CTDbl(maxRunLength / 1000) + "*" + CTDbl(stairsRunCount - 1) + ";"
                                 calcResult.result += tjWidth / 1000 * maxRunLength / 1000 * (stairsRunCount - 1)
                             Else
                                 calcResult.formula += "米平台" + CTDbl(tjWidth / 1000) + "*" + CTDbl(maxRunLength / 1000) + ";"
@@ -160,7 +160,7 @@ Partial Public Class StairClass
                             '19.10.12
                             Exit Sub
                         Else
-                            calcResult.formula = "梯跑踏步"
+                            calcResult.formula += "梯跑踏步"
                             ' collStairsRun holds groups of four values. The count must be a
                             ' multiple of 4, or the i+3 lookup runs past the end.
                             For i As Integer = 1 To collStairsRun.Count Step 4
@@ -173,7 +173,7 @@ Partial Public Class StairClass
                                     calcResult.formula += ft2mx(collStairsRun(i + 3) / 1000 / 1000) + "*" + CTDbl(btbk) + ";"
                                     calcResult.result += collStairsRun(i + 3) * btbk / 1000 / 1000
                                 Else
-                                    calcResult.formula += "踏步" & ft2mx(collStairsRun(i) / 1000) & "*" & ft2mx(collStairsRun(i) / 1000) & ";" & ft2mx(collStairsRun(i + 2) / 1000) & "*" & ft2mx(collStairsRun(i + 2) / 1000) & "+" & ft2mx(collStairsRun(i + 1) / 1000) & ";"
+                                    calcResult.formula += "踏步" & "Sqrt(" & ft2mx(collStairsRun(i) / 1000) & "*" & ft2mx(collStairsRun(i) / 1000) & "+" & ft2mx(collStairsRun(i + 2) / 1000) & "*" & ft2mx(collStairsRun(i + 2) / 1000) & ")*" & ft2mx(collStairsRun(i + 1) / 1000) & ";"
                                     ' Sloped length sqrt(a²+c²) times the second value, converted
                                     ' from mm² to m².
                                     calcResult.result += (Sqrt(collStairsRun(i) * collStairsRun(i) + collStairsRun(i + 2) * collStairsRun(i + 2)) * collStairsRun(i + 1)) / 1000 / 1000
