@@ -142,6 +142,7 @@ Partial Public Class StairClass
                 If Not flatBlocks Is Nothing AndAlso flatBlocks.Count > 0 Then
                     For Each blk As CadLib.GraphicsBlock In flatBlocks
                         calcResult.formula += CTDbl(blk.CalcLen() / 1000) + GetMathMatchName(My.Resources.FUHAO_JIA)
+                        calcResult.result += blk.CalcLen() / 1000
                     Next
                     ' The trailing plus is stripped so the formula ends on a term.
                     If calcResult.formula.EndsWith(GetMathMatchName(My.Resources.FUHAO_JIA)) Then
