@@ -41,7 +41,7 @@ Partial Public Class StairClass
                             ' Step 2 reads items i and i+1, so an odd count fails on the last
                             ' pair.
                             For i As Integer = 1 To collStairsPich.Count Step 2
-                                calcResult.formula += "S展开=(2.4+" + CTDbl(CType(collStairsPich.Item(i), CadLib.GraphicsBlock).CalcLen / 1000) + "*" + CTDbl(CType(collStairsPich.Item(i), CadLib.GraphicsBlock).CalcLen / 1000) + "+" + Me.CalcHalfRootOfL12PlusL22(collStairsPich.Item(i + 1) / 1000) + "*" + Me.CalcHalfRootOfL12PlusL22(collStairsPich.Item(i + 1) / 1000) + ")*" + CTDbl(tjxheight / 1000) + "+"
+                                calcResult.formula += "S展开=Sqrt(" + CTDbl(CType(collStairsPich.Item(i), CadLib.GraphicsBlock).CalcLen / 1000) + "*" + CTDbl(CType(collStairsPich.Item(i), CadLib.GraphicsBlock).CalcLen / 1000) + "+" + Me.CalcHalfRootOfL12PlusL22(collStairsPich.Item(i + 1) / 1000) + "*" + Me.CalcHalfRootOfL12PlusL22(collStairsPich.Item(i + 1) / 1000) + ")*" + CTDbl(tjxheight / 1000) + "+"
                                 ' Example: lengths 3000 and 4000 with height 1500 give
                                 ' sqrt(9+16)*1.5 = 7.5.
                                 calcResult.result += Math.Sqrt(CType(collStairsPich.Item(i), CadLib.GraphicsBlock).CalcLen / 1000 * CType(collStairsPich.Item(i), CadLib.GraphicsBlock).CalcLen / 1000 + collStairsPich.Item(i + 1) / 1000 * collStairsPich.Item(i + 1) / 1000) * tjxheight / 1000
