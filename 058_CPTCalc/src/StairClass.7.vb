@@ -640,10 +640,10 @@ Partial Public Class StairClass
                             areaResult1.Add(itemRemark1, it)
                             areaResult2.Add(itemRemark1, it)
                         Else
-                            ' This Exit For leaves the loop over class names. This class stores
-                            ' nothing and no later class is calculated, but the result step after
+                            ' This Continue For moves to the next class name. This class stores
+                            ' nothing, later classes are still calculated, and the result step after
                             ' the loop still runs.
-                            If runParams Is Nothing OrElse runParams.Count = 0 Then Exit For
+                            If runParams Is Nothing OrElse runParams.Count = 0 Then Continue For
                             If qdksType Is Nothing AndAlso qdksValues Is Nothing AndAlso qdksAreaResult Is Nothing Then
                                 For l As Integer = 1 To runParams.Count Step 13
                                     If Not runParams(l + 11) = 0 Then
@@ -965,6 +965,7 @@ Partial Public Class StairClass
                                         If f_kb_collect1 IsNot Nothing AndAlso f_kb_collect1.Count > 0 Then
                                             For Each kb As CadLib.GraphicsBlock In f_kb_collect1
                                                 itemRemark1.formula += CTDbl(kb.CalcLen() / 1000) + Lang(2731)
+                                                itemRemark1.result += kb.CalcLen() / 1000
                                             Next
                                             If itemRemark1.formula.EndsWith(Lang(2731)) Then
                                                 itemRemark1.formula = itemRemark1.formula.Substring(0, itemRemark1.formula.Length - 1)
@@ -1039,9 +1040,9 @@ Partial Public Class StairClass
                                                 ' 1200 is recorded as 0.6.
                                                 If kValue = 1 Then
                                                     If areaRunEqual Then
-                                                        stairwellWidth /= 2
-                                                        itemRemark1.formula = itemRemark1.formula + Lang(6434) + CTDbl(stairwellWidth / 1000) + Lang(2731)
-                                                        itemRemark1.result = itemRemark1.result + stairwellWidth / 1000
+                                                        Dim halfWidth As Double = stairwellWidth / 2
+                                                        itemRemark1.formula = itemRemark1.formula + Lang(6434) + CTDbl(halfWidth / 1000) + Lang(2731)
+                                                        itemRemark1.result = itemRemark1.result + halfWidth / 1000
                                                     Else
                                                         itemRemark1.formula = itemRemark1.formula + Lang(6434) + CTDbl(stairwellWidth / 1000) + Lang(2731)
                                                         itemRemark1.result = itemRemark1.result + stairwellWidth / 1000
@@ -1101,6 +1102,7 @@ Partial Public Class StairClass
                                         If f_kb_collect1 IsNot Nothing AndAlso f_kb_collect1.Count > 0 Then
                                             For Each kb As CadLib.GraphicsBlock In f_kb_collect1
                                                 itemRemark2.formula += CTDbl(kb.CalcLen() / 1000) + Lang(2731)
+                                                itemRemark2.result += kb.CalcLen() / 1000
                                             Next
                                             If itemRemark2.formula.EndsWith(Lang(2731)) Then
                                                 itemRemark2.formula = itemRemark2.formula.Substring(0, itemRemark2.formula.Length - 1)
@@ -1155,9 +1157,9 @@ Partial Public Class StairClass
                                                 End If
                                                 If kValue2 = 1 Then
                                                     If areaRunEqual Then
-                                                        stairwellWidth /= 2
-                                                        itemRemark2.formula = itemRemark2.formula + Lang(6434) + CTDbl(stairwellWidth / 1000) + Lang(2731)
-                                                        itemRemark2.result = itemRemark2.result + stairwellWidth / 1000
+                                                        Dim halfWidth As Double = stairwellWidth / 2
+                                                        itemRemark2.formula = itemRemark2.formula + Lang(6434) + CTDbl(halfWidth / 1000) + Lang(2731)
+                                                        itemRemark2.result = itemRemark2.result + halfWidth / 1000
                                                     Else
                                                         itemRemark2.formula = itemRemark2.formula + Lang(6434) + CTDbl(stairwellWidth / 1000) + Lang(2731)
                                                         itemRemark2.result = itemRemark2.result + stairwellWidth / 1000
@@ -1241,6 +1243,7 @@ Partial Public Class StairClass
                                         If f_kb_collect1 IsNot Nothing AndAlso f_kb_collect1.Count > 0 Then
                                             For Each kb As CadLib.GraphicsBlock In f_kb_collect1
                                                 itemRemark1.formula += CTDbl(kb.CalcLen() / 1000) + Lang(2731)
+                                                itemRemark1.result += kb.CalcLen() / 1000
                                             Next
                                             If itemRemark1.formula.EndsWith(Lang(2731)) Then
                                                 itemRemark1.formula = itemRemark1.formula.Substring(0, itemRemark1.formula.Length - 1)
@@ -1391,6 +1394,7 @@ Partial Public Class StairClass
                                         If f_kb_collect1 IsNot Nothing AndAlso f_kb_collect1.Count > 0 Then
                                             For Each kb As CadLib.GraphicsBlock In f_kb_collect1
                                                 itemRemark2.formula += CTDbl(kb.CalcLen() / 1000) + Lang(2731)
+                                                itemRemark2.result += kb.CalcLen() / 1000
                                             Next
                                             If itemRemark2.formula.EndsWith(Lang(2731)) Then
                                                 itemRemark2.formula = itemRemark2.formula.Substring(0, itemRemark2.formula.Length - 1)
