@@ -451,7 +451,7 @@ Partial Public Class PoleClass
                                         ' is a Copy, so later runs that reuse calcResultQD do not
                                         ' change earlier entries.
                                         If colSsgclResult.Contains(colSsgcl(i)) Then
-                                            calcResultQD = colSsgclResult(colSsgcl(i))
+                                            calcResultQD = CType(colSsgclResult(colSsgcl(i)), CptLib.CalcResult).Copy
                                             ' A VB Collection raises an error when Add is given a
                                             ' key it already holds, so the even-position keys in
                                             ' each list must be unique.
@@ -472,7 +472,7 @@ Partial Public Class PoleClass
                                         ' height already computed for the main ledger is reused
                                         ' instead of recomputed.
                                         If colSsgclResult.Contains(colSsgcIt(i)) Then
-                                            calcResult = colSsgclResult(colSsgcIt(i))
+                                            calcResult = CType(colSsgclResult(colSsgcIt(i)), CptLib.CalcResult).Copy
                                             colResult.Add(calcResult.Copy, colSsgcIt(i + 1))
                                         Else
                                             Dim cgValue As Double = colSsgcIt(i) * 1000
@@ -498,7 +498,7 @@ Partial Public Class PoleClass
                                 If colSsgcl.Count > 0 Then
                                     For i As Integer = 1 To colSsgcl.Count Step 2
                                         If colSsgclResult.Contains(colSsgcl(i)) Then
-                                            calcResultQD = colSsgclResult(colSsgcl(i))
+                                            calcResultQD = CType(colSsgclResult(colSsgcl(i)), CptLib.CalcResult).Copy
                                             colResultQD.Add(calcResultQD.Copy, colSsgcl(i + 1))
                                         Else
                                             Dim cgValue As Double = colSsgcl(i) * 1000
@@ -516,7 +516,7 @@ Partial Public Class PoleClass
                                 If colSsgcIt.Count > 0 Then
                                     For i As Integer = 1 To colSsgcIt.Count Step 2
                                         If colSsgclResult2.Contains(colSsgcIt(i)) Then
-                                            calcResult = colSsgclResult2(colSsgcIt(i))
+                                            calcResult = CType(colSsgclResult2(colSsgcIt(i)), CptLib.CalcResult).Copy
                                             colResult.Add(calcResult.Copy, colSsgcIt(i + 1))
                                         Else
                                             Dim cgValue As Double = colSsgcIt(i) * 1000
@@ -611,7 +611,7 @@ Partial Public Class PoleClass
                             If preLJYAddValueQD.Count > 0 Then
                                 For i As Integer = 1 To preLJYAddValueQD.Count Step 2
                                     If tempqdResult.Contains(preLJYAddValueQD(i)) Then
-                                        calcResult = tempqdResult(preLJYAddValueQD(i))
+                                        calcResult = CType(tempqdResult(preLJYAddValueQD(i)), CptLib.CalcResult).Copy
                                         colResult.Add(calcResult.Copy, preLJYAddValueQD(i + 1))
                                     Else
                                         preLJYAddValue = preLJYAddValueQD(i) * 1000
@@ -681,7 +681,7 @@ Partial Public Class PoleClass
                                 If colSsgcl.Count > 0 Then
                                     For i As Integer = 1 To colSsgcl.Count Step 2
                                         If colSsgclResult.Contains(colSsgcl(i)) Then
-                                            calcResultQD = colSsgclResult(colSsgcl(i))
+                                            calcResultQD = CType(colSsgclResult(colSsgcl(i)), CptLib.CalcResult).Copy
                                             colResultQD.Add(calcResultQD.Copy, colSsgcl(i + 1))
                                         Else
                                             Dim cgValue As Double = colSsgcl(i) * 1000
@@ -695,7 +695,7 @@ Partial Public Class PoleClass
                                 If colSsgcIt.Count > 0 Then
                                     For i As Integer = 1 To colSsgcIt.Count Step 2
                                         If colSsgclResult.Contains(colSsgcIt(i)) Then
-                                            calcResult = colSsgclResult(colSsgcIt(i))
+                                            calcResult = CType(colSsgclResult(colSsgcIt(i)), CptLib.CalcResult).Copy
                                             colResult.Add(calcResult.Copy, colSsgcIt(i + 1))
                                         Else
                                             Dim cgValue As Double = colSsgcIt(i) * 1000
@@ -717,7 +717,7 @@ Partial Public Class PoleClass
                                 If colSsgcl.Count > 0 Then
                                     For i As Integer = 1 To colSsgcl.Count Step 2
                                         If colSsgclResult.Contains(colSsgcl(i)) Then
-                                            calcResultQD = colSsgclResult(colSsgcl(i))
+                                            calcResultQD = CType(colSsgclResult(colSsgcl(i)), CptLib.CalcResult).Copy
                                             colResultQD.Add(calcResultQD.Copy, colSsgcl(i + 1))
                                         Else
                                             Dim cgValue As Double = colSsgcl(i) * 1000
@@ -732,7 +732,7 @@ Partial Public Class PoleClass
                                 If colSsgcIt.Count > 0 Then
                                     For i As Integer = 1 To colSsgcIt.Count Step 2
                                         If colSsgclResult2.Contains(colSsgcIt(i)) Then
-                                            calcResult = colSsgclResult2(colSsgcIt(i))
+                                            calcResult = CType(colSsgclResult2(colSsgcIt(i)), CptLib.CalcResult).Copy
                                             colResult.Add(calcResult.Copy, colSsgcIt(i + 1))
                                         Else
                                             Dim cgValue As Double = colSsgcIt(i) * 1000
@@ -815,7 +815,7 @@ Partial Public Class PoleClass
                             If preLJYAddValueQD.Count > 0 Then
                                 For i As Integer = 1 To preLJYAddValueQD.Count Step 2
                                     If tempqdResult.Contains(preLJYAddValueQD(i)) Then
-                                        calcResult = tempqdResult(preLJYAddValueQD(i))
+                                        calcResult = CType(tempqdResult(preLJYAddValueQD(i)), CptLib.CalcResult).Copy
                                         colResult.Add(calcResult.Copy, preLJYAddValueQD(i + 1))
                                     Else
                                         preLJYAddValue = preLJYAddValueQD(i) * 1000

@@ -364,7 +364,7 @@ Partial Public Class PoleClass
                                     ' entry added is a Copy, so later reuse of curQDValue does
                                     ' not change entries already stored.
                                     If itemColAdd.Contains(classDic(i)) Then
-                                        curQDValue = itemColAdd.Item(classDic(i))
+                                        curQDValue = CType(itemColAdd.Item(classDic(i)), CalcResult).Copy
                                         colCGQDResult.Add(curQDValue.Copy, classDic(i + 1))
                                     Else
                                         Dim curForValue As Double = classDic(i) * 1000
@@ -382,7 +382,7 @@ Partial Public Class PoleClass
                             If classDicQD.Count > 0 Then
                                 For i As Integer = 1 To classDicQD.Count Step 2
                                     If itemColAdd.Contains(classDicQD(i)) Then
-                                        curDEValue = itemColAdd.Item(classDicQD(i))
+                                        curDEValue = CType(itemColAdd.Item(classDicQD(i)), CalcResult).Copy
                                         colCGResult.Add(curDEValue.Copy, classDicQD(i + 1))
                                     Else
                                         Dim curForValue As Double = classDicQD(i) * 1000
@@ -412,7 +412,7 @@ Partial Public Class PoleClass
                         If classDicQD2.Count > 0 Then
                             For i As Integer = 1 To classDicQD2.Count Step 2
                                 If itemColAddQD.Contains(classDicQD2(i)) Then
-                                    curQDValue = itemColAddQD.Item(classDicQD2(i))
+                                    curQDValue = CType(itemColAddQD.Item(classDicQD2(i)), CalcResult).Copy
                                     colCGQDResult.Add(curQDValue.Copy, classDicQD2(i + 1))
                                 Else
                                     Dim curForValue As Double = classDicQD2(i) * 1000
@@ -427,7 +427,7 @@ Partial Public Class PoleClass
                         If classDicQD3.Count > 0 Then
                             For i As Integer = 1 To classDicQD3.Count Step 2
                                 If itemColAddQD2.Contains(classDicQD3(i)) Then
-                                    curDEValue = itemColAddQD2.Item(classDicQD3(i))
+                                    curDEValue = CType(itemColAddQD2.Item(classDicQD3(i)), CalcResult).Copy
                                     colCGResult.Add(curDEValue.Copy, classDicQD3(i + 1))
                                 Else
                                     Dim curForValue As Double = classDicQD3(i) * 1000
@@ -504,7 +504,7 @@ Partial Public Class PoleClass
                     If colForValue.Count > 0 Then
                         For i As Integer = 1 To colForValue.Count Step 2
                             If itemColAddDD.Contains(colForValue(i)) Then
-                                curDEValue = itemColAddDD.Item(colForValue(i))
+                                curDEValue = CType(itemColAddDD.Item(colForValue(i)), CalcResult).Copy
                                 colCGResult.Add(curDEValue.Copy, colForValue(i + 1))
                             Else
                                 ' Thresholds are stored in metres and converted to
@@ -558,7 +558,7 @@ Partial Public Class PoleClass
                             If classDic.Count > 0 Then
                                 For i As Integer = 1 To classDic.Count Step 2
                                     If itemColAdd.Contains(classDic(i)) Then
-                                        curQDValue = itemColAdd.Item(classDic(i))
+                                        curQDValue = CType(itemColAdd.Item(classDic(i)), CalcResult).Copy
                                         colCGQDResult.Add(curQDValue.Copy, classDic(i + 1))
                                     Else
                                         Dim curForValue As Double = classDic(i) * 1000
@@ -572,7 +572,7 @@ Partial Public Class PoleClass
                             If classDicQD.Count > 0 Then
                                 For i As Integer = 1 To classDicQD.Count Step 2
                                     If itemColAdd.Contains(classDicQD(i)) Then
-                                        curDEValue = itemColAdd.Item(classDicQD(i))
+                                        curDEValue = CType(itemColAdd.Item(classDicQD(i)), CalcResult).Copy
                                         colCGResult.Add(curDEValue.Copy, classDicQD(i + 1))
                                     Else
                                         Dim curForValue As Double = classDicQD(i) * 1000
@@ -593,7 +593,7 @@ Partial Public Class PoleClass
                         If classDicQD2.Count > 0 Then
                             For i As Integer = 1 To classDicQD2.Count Step 2
                                 If itemColAddQD.Contains(classDicQD2(i)) Then
-                                    curQDValue = itemColAddQD.Item(classDicQD2(i))
+                                    curQDValue = CType(itemColAddQD.Item(classDicQD2(i)), CalcResult).Copy
                                     colCGQDResult.Add(curQDValue.Copy, classDicQD2(i + 1))
                                 Else
                                     Dim curForValue As Double = classDicQD2(i) * 1000
@@ -608,7 +608,7 @@ Partial Public Class PoleClass
                         If classDicQD3.Count > 0 Then
                             For i As Integer = 1 To classDicQD3.Count Step 2
                                 If itemColAddQD2.Contains(classDicQD3(i)) Then
-                                    curDEValue = itemColAddQD2.Item(classDicQD3(i))
+                                    curDEValue = CType(itemColAddQD2.Item(classDicQD3(i)), CalcResult).Copy
                                     colCGResult.Add(curDEValue.Copy, classDicQD3(i + 1))
                                 Else
                                     Dim curForValue As Double = classDicQD3(i) * 1000
@@ -676,7 +676,7 @@ Partial Public Class PoleClass
                     If colForValue.Count > 0 Then
                         For i As Integer = 1 To colForValue.Count Step 2
                             If itemColAddDD.Contains(colForValue(i)) Then
-                                curDEValue = itemColAddDD.Item(colForValue(i))
+                                curDEValue = CType(itemColAddDD.Item(colForValue(i)), CalcResult).Copy
                                 colCGResult.Add(curDEValue.Copy, colForValue(i + 1))
                             Else
                                 ' Unlike ItemCGYSArea, every entry here is gated on

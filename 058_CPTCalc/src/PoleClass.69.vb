@@ -350,7 +350,7 @@ Partial Public Class PoleClass
                                     ' not recalculated. Each list entry gets its own copy of the
                                     ' result.
                                     If t1ss.Contains(ss1(i)) Then
-                                        newValueQD = t1ss.Item(ss1(i))
+                                        newValueQD = CType(t1ss.Item(ss1(i)), CalcResult).Copy
                                         bzmdQD.Add(newValueQD.Copy, ss1(i + 1))
                                     Else
                                         ' The threshold is converted from metres to mm to match
@@ -370,7 +370,7 @@ Partial Public Class PoleClass
                                     ' sides, so thresholds already worked out for the quota side
                                     ' are reused from t1ss for the bill side.
                                     If t1ss.Contains(ss2(i)) Then
-                                        newValue = t1ss.Item(ss2(i))
+                                        newValue = CType(t1ss.Item(ss2(i)), CalcResult).Copy
                                         bzmd.Add(newValue.Copy, ss2(i + 1))
                                     Else
                                         Dim values As Double = ss2(i) * 1000
@@ -395,7 +395,7 @@ Partial Public Class PoleClass
                             If ss1.Count > 0 Then
                                 For i As Integer = 1 To ss1.Count Step 2
                                     If t1ss.Contains(ss1(i)) Then
-                                        newValueQD = t1ss.Item(ss1(i))
+                                        newValueQD = CType(t1ss.Item(ss1(i)), CalcResult).Copy
                                         bzmdQD.Add(newValueQD.Copy, ss1(i + 1))
                                     Else
                                         Dim values As Double = ss1(i) * 1000
@@ -413,7 +413,7 @@ Partial Public Class PoleClass
                             If ss2.Count > 0 Then
                                 For i As Integer = 1 To ss2.Count Step 2
                                     If t2ss.Contains(ss2(i)) Then
-                                        newValue = t2ss.Item(ss2(i))
+                                        newValue = CType(t2ss.Item(ss2(i)), CalcResult).Copy
                                         bzmd.Add(newValue.Copy, ss2(i + 1))
                                     Else
                                         Dim values As Double = ss2(i) * 1000
@@ -492,7 +492,7 @@ Partial Public Class PoleClass
                             Dim j = s.Count
                             For i As Integer = 1 To j Step 2
                                 If newcolCalResult.Contains(s(i)) Then
-                                    newValue = newcolCalResult.Item(s(i))
+                                    newValue = CType(newcolCalResult.Item(s(i)), CalcResult).Copy
                                     bzmd.Add(newValue.Copy, s(i + 1))
                                 Else
                                     interval = s(i) * 1000
@@ -555,7 +555,7 @@ Partial Public Class PoleClass
                             If ss1.Count > 0 Then
                                 For i As Integer = 1 To ss1.Count Step 2
                                     If t1ss.Contains(ss1(i)) Then
-                                        newValueQD = t1ss.Item(ss1(i))
+                                        newValueQD = CType(t1ss.Item(ss1(i)), CalcResult).Copy
                                         bzmdQD.Add(newValueQD.Copy, ss1(i + 1))
                                     Else
                                         Dim values As Double = ss1(i) * 1000
@@ -570,7 +570,7 @@ Partial Public Class PoleClass
                             If ss2.Count > 0 Then
                                 For i As Integer = 1 To ss2.Count Step 2
                                     If t1ss.Contains(ss2(i)) Then
-                                        newValue = t1ss.Item(ss2(i))
+                                        newValue = CType(t1ss.Item(ss2(i)), CalcResult).Copy
                                         bzmd.Add(newValue.Copy, ss2(i + 1))
                                     Else
                                         Dim values As Double = ss2(i) * 1000
@@ -593,7 +593,7 @@ Partial Public Class PoleClass
                             If ss1.Count > 0 Then
                                 For i As Integer = 1 To ss1.Count Step 2
                                     If t1ss.Contains(ss1(i)) Then
-                                        newValueQD = t1ss.Item(ss1(i))
+                                        newValueQD = CType(t1ss.Item(ss1(i)), CalcResult).Copy
                                         bzmdQD.Add(newValueQD.Copy, ss1(i + 1))
                                     Else
                                         Dim values As Double = ss1(i) * 1000
@@ -609,7 +609,7 @@ Partial Public Class PoleClass
                             If ss2.Count > 0 Then
                                 For i As Integer = 1 To ss2.Count Step 2
                                     If t2ss.Contains(ss2(i)) Then
-                                        newValue = t2ss.Item(ss2(i))
+                                        newValue = CType(t2ss.Item(ss2(i)), CalcResult).Copy
                                         bzmd.Add(newValue.Copy, ss2(i + 1))
                                     Else
                                         Dim values As Double = ss2(i) * 1000
@@ -682,7 +682,7 @@ Partial Public Class PoleClass
                             Dim j = s.Count
                             For i As Integer = 1 To j Step 2
                                 If newcolCalResult.Contains(s(i)) Then
-                                    newValue = newcolCalResult.Item(s(i))
+                                    newValue = CType(newcolCalResult.Item(s(i)), CalcResult).Copy
                                     bzmd.Add(newValue.Copy, s(i + 1))
                                 Else
                                     interval = s(i) * 1000

@@ -541,7 +541,7 @@ Public Class TrenchClass
                                     ' with the same depth reuses the earlier result even if its
                                     ' workface width differs, and bill entries reuse norm-rate
                                     ' results.
-                                    CalcResult2 = CType(colCalced(colDeDepth(i)), CalcResult)
+                                    CalcResult2 = CType(colCalced(colDeDepth(i)), CalcResult).Copy
                                     ' Copy is stored because CalcResult2 is reused on every pass.
                                     ' Adding it directly would leave every entry pointing at the
                                     ' last result.
@@ -569,7 +569,7 @@ Public Class TrenchClass
                         If colQdDepth.Count > 0 Then
                             For i As Integer = 1 To colQdDepth.Count Step 2
                                 If colCalced.Contains(CStr(colQdDepth(i))) Then
-                                    CalcResult1 = CType(colCalced(colQdDepth(i)), CalcResult)
+                                    CalcResult1 = CType(colCalced(colQdDepth(i)), CalcResult).Copy
                                     colQdResult.Add(CalcResult1.Copy, CStr(colQdDepth(i + 1)))
                                 Else
                                     Dim addDepth As Double = CDbl(colQdDepth(i))
@@ -644,7 +644,7 @@ Public Class TrenchClass
                         If colDeDepth.Count > 0 Then
                             For i As Integer = 1 To colDeDepth.Count Step 2
                                 If colCalced.Contains(CStr(colDeDepth(i))) Then
-                                    CalcResult2 = CType(colCalced(colDeDepth(i)), CalcResult)
+                                    CalcResult2 = CType(colCalced(colDeDepth(i)), CalcResult).Copy
                                     colDeResult.Add(CalcResult2.Copy, CStr(colDeDepth(i + 1)))
                                 Else
                                     Dim addDepth As Double = CDbl(colDeDepth(i))
@@ -667,7 +667,7 @@ Public Class TrenchClass
                         If colQdDepth.Count > 0 Then
                             For i As Integer = 1 To colQdDepth.Count Step 2
                                 If colCalced.Contains(CStr(colQdDepth(i))) Then
-                                    CalcResult1 = CType(colCalced(colQdDepth(i)), CalcResult)
+                                    CalcResult1 = CType(colCalced(colQdDepth(i)), CalcResult).Copy
                                     colQdResult.Add(CalcResult1.Copy, CStr(colQdDepth(i + 1)))
                                 Else
                                     Dim addDepth As Double = CDbl(colQdDepth(i))
@@ -746,7 +746,7 @@ Public Class TrenchClass
                         If colDeDepth.Count > 0 Then
                             For i As Integer = 1 To colDeDepth.Count Step 2
                                 If colCalced.Contains(CStr(colDeDepth(i))) Then
-                                    CalcResult2 = CType(colCalced(colDeDepth(i)), CalcResult)
+                                    CalcResult2 = CType(colCalced(colDeDepth(i)), CalcResult).Copy
                                     colDeResult.Add(CalcResult2.Copy, CStr(colDeDepth(i + 1)))
                                 Else
                                     Dim addDepth As Double = CDbl(colDeDepth(i))
@@ -765,7 +765,7 @@ Public Class TrenchClass
                         If colQdDepth.Count > 0 Then
                             For i As Integer = 1 To colQdDepth.Count Step 2
                                 If colCalced.Contains(CStr(colQdDepth(i))) Then
-                                    CalcResult1 = CType(colCalced(colQdDepth(i)), CalcResult)
+                                    CalcResult1 = CType(colCalced(colQdDepth(i)), CalcResult).Copy
                                     colQdResult.Add(CalcResult1.Copy, CStr(colQdDepth(i + 1)))
                                 Else
                                     Dim addDepth As Double = CDbl(colQdDepth(i))
