@@ -210,7 +210,7 @@ Partial Public Class PoleClass
 
             '规则柱子工程量不计算板内墙  升降不减去大样
             calcResult.result = (solidFloorVol / 1000 / 1000 / 1000) - (innerInter.InterYZZVol + innerInter.InterYZLVol + innerInter.InterYZQVol + innerInter.InterYZNEQVol + innerInter.InterYZBVol +
-                innerInter.InterYZYTBVol + innerInter.InterYZKTBVol + innerInter.InterYZLTVol + innerInter.InterMTJVol + innerInter.InterDLJCVol + innerInter.InterZDVol +
+                innerInter.InterYZYTBVol + innerInter.InterYZKTBVol + innerInter.InterYZLTVol + innerInter.InterXGVol + innerInter.InterMTJVol + innerInter.InterDLJCVol + innerInter.InterZDVol +
                 innerInter.InterJSJVol + innerInter.InterJCLVol + innerInter.InterTXJCVol + innerInter.InterSBJCVol + innerInter.InterZMVol + innerInter.InterPoleVol +
                 innerInter.InterTWallVol + innerInter.InterGirderVol + innerInter.InterBoardVol + innerInter.InterMCDVol + innerInter.InterRFQGirderVol + innerInter.InterQLVol) / 1000 / 1000 / 1000
         Else
@@ -234,7 +234,7 @@ Partial Public Class PoleClass
                 ' Area in mm² times height in mm gives mm³. For example, 160000 mm² * 3000 mm =
                 ' 480,000,000 mm³, which is 0.48 m³.
                 calcResult.result = ((area * Me.height) / 1000 / 1000 / 1000) - (innerInter.InterYZZVol + innerInter.InterYZLVol + innerInter.InterYZQVol + innerInter.InterYZNEQVol + innerInter.InterYZBVol +
-                    innerInter.InterYZYTBVol + innerInter.InterYZKTBVol + innerInter.InterYZLTVol + innerInter.InterMTJVol + innerInter.InterDLJCVol + innerInter.InterZDVol +
+                    innerInter.InterYZYTBVol + innerInter.InterYZKTBVol + innerInter.InterYZLTVol + innerInter.InterXGVol + innerInter.InterMTJVol + innerInter.InterDLJCVol + innerInter.InterZDVol +
                     innerInter.InterJSJVol + innerInter.InterJCLVol + innerInter.InterTXJCVol + innerInter.InterSBJCVol + innerInter.InterZMVol + innerInter.InterPoleVol +
                     innerInter.InterTWallVol + innerInter.InterGirderVol + innerInter.InterBoardVol + innerInter.InterMCDVol + innerInter.InterRFQGirderVol + innerInter.InterQLVol) / 1000 / 1000 / 1000
             Else
