@@ -123,7 +123,7 @@ Partial Public Class QFGGirderClass
         ' colL is the one list passed through every following step and finally to
         ' GetDedectionsCheckContent. Any step that should contribute to it must run before that
         ' call.
-        GetPoleLength(colInterPoleAll, colInterPoleLen, colL, True)
+        poleLenTmp = GetPoleLength(colInterPoleAll, colInterPoleLen, colL, True)
         ' This takes colInterPoleLen as input, so it has to run after GetPoleLength.
         GetTwallLength(colTwallTemp, colInterPoleLen, colInterPoleLenTmp2, colL)
         AddTwoCollection(colInterPoleLen, colInterPoleLenTmp2, colTwallIntersection)
@@ -304,7 +304,7 @@ Partial Public Class QFGGirderClass
         Dim colTwallIntersection As Collection = Nothing
         Dim colIntersectionIns As Collection = Nothing
         Dim poleLenTmp As Double = 0
-        GetPoleLength(colInterPoleAll, colInterPoleLen, colL, True)
+        poleLenTmp = GetPoleLength(colInterPoleAll, colInterPoleLen, colL, True)
         GetTwallLength(colTwallTemp, colInterPoleLen, colTwallIntersection, colL)
         AddTwoCollection(colInterPoleLen, colTwallIntersection, colIntersectionIns)
 
