@@ -250,9 +250,9 @@ Partial Public Class BasicClass
 				If item.Volume > maxsolidvol Then maxsolidvol = item.Volume '不同层 实体的体积定都是相同的
 
 			Next
-			Dim index As Integer = 0
+			Dim index As Integer = -1
 			' This keeps the last sorted solid if its volume is within 0.00001 ft³ of the largest.
-			' Otherwise it walks from solids(1) upward and stops at the first solid that matches.
+			' Otherwise it walks from solids(0) upward and stops at the first solid that matches.
 			For i As Integer = 1 To solids.Length - 1
 				index = index + 1
 				If Math.Abs(max.Volume - maxsolidvol) < 0.00001 Then Exit For '比较 最上面的体积 减去最大的体积小于0.0001， 那么就说明就是对的
