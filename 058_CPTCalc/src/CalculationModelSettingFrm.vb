@@ -243,6 +243,9 @@ Public Class CalculationModelSettingFrm
                     Dim list As New List(Of Autodesk.Revit.DB.ElementId)()
                     Dim element As Autodesk.Revit.DB.Element = Nothing
                     For Each idStr In collectionIds
+                        If idStr Is Nothing OrElse idStr.Length = 0 Then
+                            Continue For
+                        End If
                         element = doc.GetElement(New Autodesk.Revit.DB.ElementId(CInt(idStr)))
                         If (Not element Is Nothing AndAlso element.Id.IntegerValue <> -1) Then
                             list.Add(element.Id)
@@ -283,9 +286,14 @@ Public Class CalculationModelSettingFrm
             If uiViews Is Nothing OrElse uiViews.Count = 0 Then Exit Sub
             'the move distance when set hightlight element at center
             Dim movePtDist As New Autodesk.Revit.DB.XYZ(5, 5, 5) '表视图中中心点向内偏移5英尺可保证更美观
-            ' Zooms the first open view in the list; the bounding boxes above come from the
-            ' document's active view.
+            ' The open view that shows the active view is zoomed.
             Dim uiView As Autodesk.Revit.UI.UIView = uiDoc.GetOpenUIViews()(0)
+            For Each openView As Autodesk.Revit.UI.UIView In uiViews
+                If openView.ViewId.Equals(doc.ActiveView.Id) Then
+                    uiView = openView
+                    Exit For
+                End If
+            Next
             Dim boundingBox As New Autodesk.Revit.DB.BoundingBoxXYZ()
             ' These start at the opposite extremes so the first element box replaces them.
             Dim maxXGroup As Double = System.Double.MinValue
@@ -297,6 +305,9 @@ Public Class CalculationModelSettingFrm
             Dim element As Autodesk.Revit.DB.Element = Nothing
             Dim elementBoundingBox As Autodesk.Revit.DB.BoundingBoxXYZ = Nothing
             For Each strId In strIds
+                If strId Is Nothing OrElse strId.Length = 0 Then
+                    Continue For
+                End If
                 element = doc.GetElement(New Autodesk.Revit.DB.ElementId(CInt(strId)))
                 If (Not element Is Nothing AndAlso element.Id.IntegerValue <> -1) Then
                     ' The box is taken in the active view; elements with no box there add nothing
