@@ -143,6 +143,7 @@ Partial Public Class DecorateClass
                                 lastTotalQJLen1 += lastQJLen2
                                 lastTotalmcdLen += CType(result(j), LDMQJParam).mcdLen
                                 lastTotalmcdArea += CType(result(j), LDMQJParam).mcdArea
+                                lastTotalmcdSideArea += CType(result(j), LDMQJParam).mcdSideArea
                                 lastTotalColumnSidePeri += CType(result(j), LDMQJParam).columnSideLen
                                 lastTotalmcdSideFormula += CType(result(j), LDMQJParam).mcdSideFormula
 
