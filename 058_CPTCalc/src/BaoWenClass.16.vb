@@ -634,7 +634,9 @@ Partial Public Class BaoWenClass
 
             Next
 
-            Call DeleteSamePs(sidePtArr, moveObjBpt, moveObjEpt, sidePt)
+            If Not sidePtArr Is Nothing Then
+                Call DeleteSamePs(sidePtArr, moveObjBpt, moveObjEpt, sidePt)
+            End If
 
         End If
 

@@ -465,7 +465,9 @@ Partial Public Class DecorateClass
 
             ' Repeated vertices and the ends of the moved face line are dropped, leaving only the
             ' outline points away from the wall line.
-            DeleteSamePs(gps, CTPt1, CTPt2, ctObjPs)
+            If Not gps Is Nothing Then
+                DeleteSamePs(gps, CTPt1, CTPt2, ctObjPs)
+            End If
 
         End If
 
