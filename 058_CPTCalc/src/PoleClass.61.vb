@@ -319,15 +319,13 @@ Partial Public Class PoleClass
                 ' Angles at or below the first bound leave the remark empty.
                 For i As Integer = 0 To coefID.Length - 2
                     Dim coef1 As String = coefID(i)
-                    For j As Integer = i + 1 To i + 1
-                        Dim coef2 As String = coefID(j)
-                        If ang > CDbl(coef1) AndAlso ang <= CDbl(coef2) Then
+                    Dim coef2 As String = coefID(i + 1)
+                    If ang > CDbl(coef1) AndAlso ang <= CDbl(coef2) Then
 
-                            rule &= coef1 & "<角度<=" & coef2
-                            flgFind = True
-                            Exit For
-                        End If
-                    Next
+                        rule &= coef1 & "<角度<=" & coef2
+                        flgFind = True
+                        Exit For
+                    End If
                     If flgFind Then Exit For
                 Next
             End If

@@ -105,8 +105,6 @@ Partial Public Class PoleClass
         AddCharacteristic("结构材质", centerMaterial, strChar)
         AddCharacteristic("设计标高", "全部", strChar)
 
-        ' This uses 3.14 for pi. A radius of 300 gives 300 × 3.14 × 2 / 1000 = 1.884.
-        Dim circlePeri As Double = r * 3.14 * 2 / 1000
         AddCharacteristic("柱半径", CTDbl(r / 1000), strChar)
         ' zcHeight is divided by 1000 here, so 3000 is shown as 3.
         AddCharacteristic("设计高度", CTDbl(zcHeight / 1000), strChar)

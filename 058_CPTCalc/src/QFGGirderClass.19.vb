@@ -223,17 +223,12 @@ Partial Public Class QFGGirderClass
                                     Dim d1BMt = llObj
                                     Dim d1EMt = lowObj
 
-                                    crossHeight = 0
                                     BaseGraphy.IsCross(d1BMt, d1EMt, GBMt, GeMt, crossHeight)
                                     ' lineheight becomes crossHeight except when there is no
                                     ' crossing and crossHeight is 0. In that case it is zeroed.
                                     If Not BaseGraphy.IsCross(d1BMt, d1EMt, GBMt, GeMt, 0) Then
                                         If crossHeight = 0 Then
-                                            If GeMt = d1BMt Then
-                                                lineheight = 0
-                                            Else
-                                                lineheight = 0
-                                            End If
+                                            lineheight = 0
                                         Else
                                             lineheight = crossHeight
                                         End If

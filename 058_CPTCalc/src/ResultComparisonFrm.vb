@@ -617,8 +617,6 @@ Public Class ResultComparisonFrm
         ProgressBar1.Visible = True
         ProgressBar1.Enabled = True
         ProgressBar1.Value = 0
-        RemoveHandler Timer1.Tick, New EventHandler(AddressOf Timer1_Tick)
-        AddHandler Timer1.Tick, New EventHandler(AddressOf Timer1_Tick)
 
         Dim dValue = CDbl(num)
 

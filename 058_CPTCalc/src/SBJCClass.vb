@@ -84,12 +84,8 @@ Public Class SBJCClass : Inherits BasicClass
             If arrRule.Contains(INTERSECTPICKMTJ) Then
                 ' colInterBorder is a new Collection holding the entries of Me.colMtj, so
                 ' anything added to colInterBorder does not show up in Me.colMtj.
-                colInterBorder = New Collection
-                For Each item In Me.colMtj
-                    colInterBorder.Add(item)
-                Next
                 '楼板边也算模数分隔条
-                AddTwoCollection(Nothing, Me.colSlabEdge, colInterBorder)
+                AddTwoCollection(Me.colMtj, Me.colSlabEdge, colInterBorder)
             End If
             If arrRule.Contains(INTERSECTPICKZJ) Then
                 colInterZJ = Me.colZJ
@@ -131,12 +127,8 @@ Public Class SBJCClass : Inherits BasicClass
 
         If arrRule IsNot Nothing AndAlso arrRule.Count > 0 Then
             If arrRule.Contains(INTERSECTPICKMTJ) Then
-                colInterBorder = New Collection
-                For Each item In Me.colMtj
-                    colInterBorder.Add(item)
-                Next
                 '楼板边也算模数分隔条
-                AddTwoCollection(Nothing, Me.colSlabEdge, colInterBorder)
+                AddTwoCollection(Me.colMtj, Me.colSlabEdge, colInterBorder)
             End If
             If arrRule.Contains(INTERSECTPICKZJ) Then
                 colInterZJ = Me.colZJ

@@ -384,40 +384,6 @@ Partial Public Class StageComputeResultFrm
     ''' 按照材料类别排序
     ''' </summary>
     Private Sub OrderByMaterialCategory(ByRef dicDataKeyIsRationName As Dictionary(Of String, Collection))
-        For Each col As Collection In dicDataKeyIsRationName.Values
-            If col Is Nothing OrElse col.Count = 0 Then Continue For
-
-            Dim rationData1 As StageRationData = col.Item(1)
-            Dim curIndex As Integer = 0
-            If m_dicCLBKeyIsID.ContainsKey(rationData1.rationID) Then
-                Dim curTypeInstance As CLB = m_dicCLBKeyIsID(rationData1.rationID)
-                curIndex = GetMaterialCategroyIndex(curTypeInstance.CLLB)
-            End If
-
-            For Each col2 As Collection In dicDataKeyIsRationName.Values
-                If col2 Is Nothing OrElse col2.Count = 0 Then Continue For
-                Dim rationData2 As StageRationData = col2.Item(1)
-                Dim compareIndex As Integer = 0
-                If m_dicCLBKeyIsID.ContainsKey(rationData2.rationID) Then
-                    Dim compareTypeInstance As CLB = m_dicCLBKeyIsID(rationData2.rationID)
-                    compareIndex = GetMaterialCategroyIndex(compareTypeInstance.CLLB)
-                End If
-
-                If curIndex < compareIndex Then
-                    Dim t2NewCol As New Collection
-                    For Each rationData As StageRationData In col2
-                        t2NewCol.Add(rationData)
-                    Next
-                    Dim newCol As New Collection
-                    For Each rationData As StageRationData In col
-                        newCol.Add(rationData)
-                    Next
-                    col = t2NewCol
-                    col2 = newCol
-                End If
-            Next
-        Next
-
         Dim pairs As New List(Of KeyValuePair(Of String, Collection))
         For Each pair As KeyValuePair(Of String, Collection) In dicDataKeyIsRationName
             Dim pos As Integer = pairs.Count
