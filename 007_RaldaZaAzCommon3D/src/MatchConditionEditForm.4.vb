@@ -357,12 +357,10 @@ Partial Public Class MatchConditionEditForm
                         ' The grid row handle of each matching item in QuotaConditionItem is found
                         ' from the item itself, so the grid's sorting and grouping do not matter.
                         Dim lstRowHandle = New List(Of Integer)
-                        Dim rowHandle = 0
                         For Each br In Me.billQuotaManagerView.QuotaConditionItem
                             If br.SerialNum.Equals(serialNumValue) Then
                                 lstRowHandle.Add(bvwQuotaCondition.FindRow(br))
                             End If
-                            rowHandle += 1
                         Next
                         For Each item In lstRowHandle
                             Dim quotaMatchView1 As BillQuotaMatchView
@@ -396,12 +394,10 @@ Partial Public Class MatchConditionEditForm
                 Else
                     Dim serialNumValue = bvwQuotaCondition.GetRowCellValue(bvwQuotaCondition.FocusedRowHandle, gdcQuotaSerialNum)
                     Dim lstRowHandle = New List(Of Integer)
-                    Dim rowHandle = 0
                     For Each br In Me.billQuotaManagerView.QuotaConditionItem
                         If br.SerialNum.Equals(serialNumValue) Then
                             lstRowHandle.Add(bvwQuotaCondition.FindRow(br))
                         End If
-                        rowHandle += 1
                     Next
                     Dim isExist As Boolean = False
                     ' Otherwise the first row of the same group with no ItemName is filled; if

@@ -15,13 +15,11 @@ Namespace AzData
 
         Private ReadOnly dicBillCodeCounter As New Dictionary(Of String, Integer)
         Private ReadOnly _item As New List(Of BillQuotaQuantityData)
-        Private ReadOnly _kindProjData As KindProjectBase
 
 #End Region
 
         Public Sub New(kindProjData As KindProjectBase)
             MyBase.New(kindProjData)
-            _kindProjData = kindProjData
         End Sub
 
         ''' <summary>
@@ -263,7 +261,7 @@ Namespace AzData
 
 
                     '增加可以更新所有定额的算法
-                    If isfullChanged = False AndAlso _kindProjData.SingleProject.ProjectDocument.IsExistQuotaPrice(quantityData.ItemCode) Then
+                    If isfullChanged = False AndAlso KindProjData.SingleProject.ProjectDocument.IsExistQuotaPrice(quantityData.ItemCode) Then
                         Continue For
                     End If
 
@@ -346,7 +344,7 @@ Namespace AzData
                 ' The attribute string is converted with the current culture. An empty or
                 ' non-numeric DJ throws and stops the loop, so later prices are not added.
                 Dim deDJ As Double = deNode.GetAttribute("DJ")
-                _kindProjData.SingleProject.ProjectDocument.AddQuotaItemPrice(deBH, deDJ)
+                KindProjData.SingleProject.ProjectDocument.AddQuotaItemPrice(deBH, deDJ)
             Next
 
             Dim filePath As String = String.Format("{0}\LORVEVIAQuotaItemPrice.xml", Application.StartupPath)

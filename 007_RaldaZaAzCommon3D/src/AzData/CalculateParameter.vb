@@ -813,13 +813,7 @@ Namespace AzData
                 Case Else
                     Return Nothing
             End Select
-            ' An exception thrown during parsing is rethrown here, so it reaches the caller just
-            ' as it does in the Read functions without this Try.
-            Try
-                retManager.ReadXmlNode(nodeData)
-            Catch ex As Exception
-                Throw
-            End Try
+            retManager.ReadXmlNode(nodeData)
             ' On this path the result is never Nothing.
             Return retManager
         End Function
@@ -869,11 +863,7 @@ Namespace AzData
                     Return Nothing
             End Select
 
-            Try
-                retManager.ReadXmlNode(nodeData)
-            Catch ex As Exception
-                Throw
-            End Try
+            retManager.ReadXmlNode(nodeData)
             Return retManager
         End Function
 
@@ -993,11 +983,7 @@ Namespace AzData
                     Return Nothing
             End Select
 
-            Try
-                retManager.ReadXmlNode(nodeData)
-            Catch ex As Exception
-                Throw
-            End Try
+            retManager.ReadXmlNode(nodeData)
 
             Return retManager
         End Function

@@ -734,8 +734,8 @@ Namespace AzData
         ''' <returns></returns>
         ''' <remarks></remarks>
         Public Function GetComponentBillWorkCharacter(propertyId As Integer) As String
-            Dim componentData As AzComponent = Nothing
-            If dicComponent.TryGetValue(propertyId, componentData) = False OrElse componentData Is Nothing Then Return Nothing
+            Dim componentData As AzComponent = GetComponentById(propertyId)
+            If componentData Is Nothing Then Return Nothing
 
             Dim cptConfig = BaseConfig.GetComponentConfig(componentData.ComponentType)
             If cptConfig.BillFeatureNames Is Nothing Then Return Nothing
