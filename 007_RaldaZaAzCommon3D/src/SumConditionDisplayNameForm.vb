@@ -190,24 +190,9 @@ Public Class SumConditionDisplayNameForm
                 sumConditions.Add(item.LeftOperand)
             Next
             For Each sumCondition As String In sumConditions
-                Dim chinese As String = sumCondition
-                Dim reg As System.Text.RegularExpressions.Regex
-                ' Each run of ASCII letters that maps to a property name is replaced by that name.
-                ' Runs with no mapping stay as written.
-                reg = New Regex("[a-zA-Z]+")
-                Dim mc As MatchCollection
-                mc = reg.Matches(sumCondition)
-                For i As Integer = 0 To mc.Count - 1
-                    Dim abbreviation As String = mc(i).Value
-                    Dim propertyName As String = BaseConfig.GetPropertyNameByAbbreviation(mc(i).Value)
-                    If propertyName <> "" Then
-                        ' IndexOf searches the partly rewritten text, so the first remaining
-                        ' occurrence of the run is the one replaced.
-                        Dim index = chinese.IndexOf(mc(i).ToString())
-                        chinese = chinese.Remove(index, mc(i).Length)
-                        chinese = chinese.Insert(index, propertyName)
-                    End If
-                Next
+                ' Each run of ASCII letters that maps to a property name is replaced by that name,
+                ' at its own position. Runs with no mapping stay as written.
+                Dim chinese As String = String.Format(New AzFormat.AbbreviationPropertyNameFormat(), "{0}", sumCondition)
 
                 Dim [proPerty] As New SumComditionProPerty()
                 [proPerty].SumComditionProPerty = chinese

@@ -422,28 +422,9 @@ Public Class SumConditionEditor
         If ConditonData IsNot Nothing Then
 
             For Each Item In ConditonData.Item
-                Dim PropertyValueString = Item.LeftOperand
-
-
                 ' Runs of ASCII letters are taken as abbreviations. Only runs that map to a
                 ' non-empty name are replaced, each at its own position.
-                Dim r = New Regex("[a-zA-Z]+")
-
-                Dim ms = r.Matches(Item.LeftOperand)
-                Dim offset As Integer = 0
-                For i = 0 To ms.Count - 1 Step +1
-                    Dim Key = ms(i).Value
-                    Dim value = BaseData.BaseConfig.GetPropertyNameByAbbreviation(ms(i).Value)
-
-                    If value <> "" Then
-                        Dim ind = ms(i).Index + offset
-                        PropertyValueString = PropertyValueString.Remove(ind, ms(i).Length)
-                        PropertyValueString = PropertyValueString.Insert(ind, value)
-                        offset += value.Length - ms(i).Length
-                    End If
-
-
-                Next
+                Dim PropertyValueString = String.Format(New AzFormat.AbbreviationPropertyNameFormat(), "{0}", Item.LeftOperand)
 
                 ComponentPropertyHashSet.Add(PropertyValueString)
             Next
@@ -622,25 +603,7 @@ Public Class SumConditionEditor
         Public Property IsExpressionData As Boolean
         Public Property ComponentProperty As String
             Get
-                Dim value = _componentProperty
-                Dim r = New Regex("[a-zA-Z]+")
-
-                Dim ms = r.Matches(_componentProperty)
-                Dim offset As Integer = 0
-                For i = 0 To ms.Count - 1 Step +1
-                    Dim key = ms(i).Value
-                    Dim value2 = BaseData.BaseConfig.GetPropertyNameByAbbreviation(ms(i).Value)
-
-                    If (value2 <> "") Then
-                        Dim ind = ms(i).Index + offset
-                        value = value.Remove(ind, ms(i).Length)
-                        value = value.Insert(ind, value2)
-                        offset += value2.Length - ms(i).Length
-                    End If
-
-
-                Next
-                Return value
+                Return String.Format(New AzFormat.AbbreviationPropertyNameFormat(), "{0}", _componentProperty)
             End Get
             Set(value As String)
 
