@@ -1222,7 +1222,7 @@ Namespace AzData
             Next
             For i = 0 To maxSpanRow - 1
                 Dim rowDatas2 As DevExpress.Spreadsheet.Row = workSheet.Rows(rowIndex + i)
-                If rowDatas2.Height <= 107 Then rowDatas2.Height = 100
+                If rowDatas2.Height <= 99 Then rowDatas2.Height = 100
             Next
             ' rowIndex is passed by reference, so after the recursive calls the caller continues
             ' below this row and all its descendants.
