@@ -444,15 +444,9 @@ Public Class TransformCx2DAnd3D
         If eAng < 0 Then
             eAng = eAng + 360
         End If
-        ' Mirroring reverses the order of the two angles, so one of the two tests is true whenever
-        ' the angles differ. The rate is -7 when the start angle is the larger, else 7.
+        ' The rate is -7 when the start angle is the larger, else 7.
         If sAng > eAng Then
             tempRate = -7
-        End If
-        sAng = 360 - sAng
-        eAng = 360 - eAng
-        If sAng > eAng Then '默认按顺时针，全负数
-            tempRate = 7
         End If
         ' The offset in degrees is 650 / r × 7. For example, r = 1300 gives 3.5, and r = 0 gives
         ' an infinite value.

@@ -143,7 +143,6 @@ Public Class RuleSetFrm
             GroupBox1.Size = New System.Drawing.Size(155, 360)
             lb.Visible = True
         End If
-        If xmlDoc Is Nothing Then Exit Sub
         Dim elementCurrentNames As New List(Of String)
 
         ShapeNode2 = xmlDoc.SelectSingleNode("root")
