@@ -509,18 +509,21 @@ Partial Public Class ApplyBillRuleFrm
     End Function
 
     Private Sub GetSys_qdkReCord(ByVal qdid As Integer, ByRef ds As DataSet)
-        If IsJz Then
-            ' When IsJz is True the lookup reads sys_qdk_jz, and TableNameKey is set back to empty
-            ' at the end of the method.
-            TableNameKey = "_jz"
-        End If
         ' Only rows with islock = 1 are cached, so other codes are queried again on every call.
         If jmqdkCol.TryGetValue(qdid, ds) Then
             Exit Sub
         End If
         ds = Nothing
         Dim strsql As String = Nothing
+        If IsJz Then
+            ' When IsJz is True the lookup reads sys_qdk_jz, and TableNameKey is set back to empty
+            ' as soon as the query text is built.
+            TableNameKey = "_jz"
+        End If
         strsql = "select * from sys_qdk" & TableNameKey & " where qd_id=?"
+        If IsJz Then
+            TableNameKey = ""
+        End If
         Me.g_db.SqlParameters.Clear()
         Me.g_db.SqlParameters.Add(qdid)
         g_db.QueryInterfacePara(strsql, ds)
@@ -539,9 +542,6 @@ Partial Public Class ApplyBillRuleFrm
             End If
         Else
             Exit Sub
-        End If
-        If IsJz Then
-            TableNameKey = ""
         End If
     End Sub
 

@@ -23,18 +23,22 @@ Partial Public Class ApplyBillRuleFrm
         If qd_no.Length = 12 Then
             qd_no = qd_no.Substring(0, 9)
         End If
-        If IsJz Then
-            TableNameKey = "_jz"
-        End If
         ' Only records found as exactly one row with islock = 1 are cached. Unlocked records are
         ' queried again on every call.
         If jmqdkColByqd_no.TryGetValue(qd_no, ds) Then
-            If IsJz Then TableNameKey = ""
             Return
         End If
         ds = Nothing
         Dim sql As String = Nothing
+        ' The "_jz" suffix is in force only while the query text is built, so no way out of this
+        ' method leaves it behind.
+        If IsJz Then
+            TableNameKey = "_jz"
+        End If
         sql = "select * from sys_qdk" & TableNameKey & " where qd_no=?"
+        If IsJz Then
+            TableNameKey = ""
+        End If
         g_db.SqlParameters.Clear()
         g_db.SqlParameters.Add(qd_no)
         g_db.QueryInterfacePara(sql, ds)
@@ -53,11 +57,7 @@ Partial Public Class ApplyBillRuleFrm
                 jmqdkColByqd_no.Add(qd_no, ds)
             End If
         Else
-            If IsJz Then TableNameKey = ""
             Return
-        End If
-        If IsJz Then
-            TableNameKey = ""
         End If
     End Sub
 
