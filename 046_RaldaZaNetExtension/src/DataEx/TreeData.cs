@@ -264,8 +264,7 @@ namespace RaldaZa.NetExtension.DataEx
                 throw new System.Exception("不能将自身添加到自身的子级数据列表中！");
 
             // 删除原层级对应的数据
-            bool sameManager = childData.DataManager != null && this.DataManager != null && childData.DataManager.Equals(this.DataManager);
-            if (sameManager)
+            if (childData.DataManager != null && this.DataManager != null && childData.DataManager.Equals(this.DataManager))
             {
                 // Moving inside the same manager only unlinks the node from its old parent, so its
                 // id and its dictionary entry survive the move.
@@ -284,10 +283,7 @@ namespace RaldaZa.NetExtension.DataEx
             childData._parent = this;
             
             // 添加子级数据到数据管理器
-            // A node already registered in this manager keeps its id and entry; one that only
-            // carries the manager (set by its constructor) is registered here.
-            if (!sameManager || !childData.Equals(this._dataManager.GetDataByID(childData.ID)))
-                this._dataManager?.AddData(childData);
+            this._dataManager?.AddData(childData);
             
             // 索引值小于0或者大于最大索引则添加数据到末尾
             if (index < 0 || index > lisChildData.Count - 1)
@@ -715,6 +711,10 @@ namespace RaldaZa.NetExtension.DataEx
         /// </summary>
         internal void AddData(TreeData data)
         {
+            // A node already registered in this manager keeps its id and entry; one that only
+            // carries the manager (set by its constructor) is registered here.
+            if (data.DataManager == this && data.Equals(GetDataByID(data.ID)))
+                return;
             data.SetDataManager(this);
             if (dicData.ContainsKey(data.ID))
             {
