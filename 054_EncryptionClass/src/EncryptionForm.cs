@@ -154,7 +154,6 @@ namespace EncryptionClass
                                     m_Handle.passWord = textBox1.Text;
                                     m_Handle.isSelect = false;
                                     m_Handle.isLocal = true;
-                                    m_Handle.savePath = path;
                                     m_Handle.localPaths.Add(path);
                                     if (radioButton1.Checked)//加密
                                     {

@@ -114,8 +114,9 @@ namespace RaldaZa.AzBase3D.Component
                 // The material prefix is removed before the core count is searched for, so that
                 // digits inside the material do not match. The material is then put back in front.
                 // For example, BV3*2.5 with 4 cores becomes BV4*2.5.
-                if (Regex.IsMatch(base.Name.ReplaceFirstMatch(_material, ""), @"\d+[^\d.]\d+"))
-                    base.Name = _material + base.Name.ReplaceFirstMatch(_material, "").ReplaceFirstMatch(_coreNum.ToString(), value.ToString());
+                string nameWithoutMaterial = base.Name.ReplaceFirstMatch(_material, "");
+                if (Regex.IsMatch(nameWithoutMaterial, @"\d+[^\d.]\d+"))
+                    base.Name = _material + nameWithoutMaterial.ReplaceFirstMatch(_coreNum.ToString(), value.ToString());
                 _coreNum = value;
             }
         }

@@ -144,11 +144,11 @@ namespace RaldaZa.AzBase3D.Document
             if (lisCondition.Contains(condition)) throw new Exception("当前列表中已存在该条件！");
             // The letter runs in the left operand are property abbreviations or operator words. An
             // operand with no letters is a constant and cannot be a condition.
-            MatchCollection matches = rgxSymbol.Matches(condition.LeftOperand);
-            if (matches.Count == 0) throw new Exception("方法参数“condition.LeftOperand”属性为常数表达式，无法充当条件运算左操作数！");
+            List<string> propertySymbols = GetPropertySymbols(condition.LeftOperand);
+            if (propertySymbols.Count == 0) throw new Exception("方法参数“condition.LeftOperand”属性为常数表达式，无法充当条件运算左操作数！");
             string formula = condition.LeftOperand;
             var dicProperty = ComponentMethod.CreateComponent(_componentType).GetComponentProperty();
-            foreach (string propertySymbol in GetPropertySymbols(condition.LeftOperand))
+            foreach (string propertySymbol in propertySymbols)
             {
                 // Letter runs that are math operators stay in the formula and are not looked up as
                 // properties.
