@@ -1015,6 +1015,8 @@ namespace RaldaZa.AzBase3D.Document
 
             String tableName = isBill ? "Az_Bill_Condition" : "Az_Quota_Condition";
             Dictionary<AzComponentType, List<BillQuotaMatch>> dicCondition = isBill ? dicBillCondition : dicQuotaCondition;
+            Int32 provinceId = Convert.ToInt32(isBill ? _billProvince : _quotaProvince);
+            UInt16 year = isBill ? _billYear : _quotaYear;
 
             // 收集所有匹配条件并排序
             List<BillQuotaMatch> allCondition = new List<BillQuotaMatch>(100);
@@ -1028,11 +1030,11 @@ namespace RaldaZa.AzBase3D.Document
 
             // 清空数据
             sqlDB.ExecuteNonQuerySQL(String.Format("Delete From {0} Where ProvinceId={1} And Year={2}",
-                tableName, Convert.ToInt32(isBill ? _billProvince : _quotaProvince), isBill ? _billYear : _quotaYear), false);
+                tableName, provinceId, year), false);
 
             // 写新数据
             String strTextInsertSQL = String.Format("Insert Into {0}(ProvinceId,Year,Type,Keyword,Condition,ItemId,OrderId) Values({1},{2}",
-                tableName, Convert.ToInt32(isBill ? _billProvince : _quotaProvince), isBill ? BillYear : QuotaYear);
+                tableName, provinceId, year);
             for (Int32 i = 0; i < allCondition.Count; i++)
             {
                 BillQuotaMatch match = allCondition[i];
@@ -1084,13 +1086,15 @@ namespace RaldaZa.AzBase3D.Document
             }
 
             String tableName = isBill ? "Az_Bill_Mapping" : "Az_Quota_Mapping";
+            Int32 provinceId = Convert.ToInt32(isBill ? _billProvince : _quotaProvince);
+            UInt16 year = isBill ? _billYear : _quotaYear;
 
             // 清空数据
             sqlDB.ExecuteNonQuerySQL(String.Format("Delete From {0} Where ProvinceId={1} And Year={2}",
-                tableName, Convert.ToInt32(_billProvince), _billYear), false);
+                tableName, provinceId, year), false);
 
             String strTextInsertSql = String.Format("Insert Into {0}(ProvinceId,Year,PropertyId,ItemId) Values({1},{2}",
-                tableName, Convert.ToInt32(_billProvince), BillYear);
+                tableName, provinceId, year);
 
             foreach (var item in dic)
             {
