@@ -381,7 +381,6 @@ Partial Public Class GriderClass
             Try
                 Dim interSolid As Solid = Intersect.GetIntersectSolidNotTry(diffSolid, unionSolid)
                 If interSolid Is Nothing Then
-                    unionSolid.Dispose()
                     Continue For
                 Else
                     ' The difference is taken before the volume is added. If it throws, nothing is
@@ -398,13 +397,15 @@ Partial Public Class GriderClass
                     ' Ids are keyed by their string form. The Contains check avoids adding a
                     ' duplicate key to the Collection, which would throw. An element already
                     ' listed still has its volume counted.
-                    If Not col3DCheckId.Contains(CStr(oEle.Id.IntegerValue)) Then col3DCheckId.Add(oEle.Id.IntegerValue, oEle.Id.IntegerValue.ToString)
+                    If col3DCheckId.Contains(CStr(oEle.Id.IntegerValue)) Then Continue For
+                    col3DCheckId.Add(oEle.Id.IntegerValue, oEle.Id.IntegerValue.ToString)
                 End If
             Catch ex As Exception
                 CalcLogClass.CptSubErrorlog(oEle, colErrorCpt)
                 isError = True
+            Finally
+                unionSolid?.Dispose()
             End Try
-            unionSolid.Dispose()
         Next
         Return interTotalVol
     End Function

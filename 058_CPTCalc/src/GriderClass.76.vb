@@ -72,7 +72,7 @@ Partial Public Class GriderClass
                 CalcLogClass.CptSubErrorlog(interElem, colErrorCpt)
                 isError = True
             Finally
-                interElemSolidList.Dispose()
+                interElemSolidList?.Dispose()
             End Try
         Next
         Return vol
