@@ -287,7 +287,7 @@ Public Class CalculationModelSettingFrm
             'the move distance when set hightlight element at center
             Dim movePtDist As New Autodesk.Revit.DB.XYZ(5, 5, 5) '表视图中中心点向内偏移5英尺可保证更美观
             ' The open view that shows the active view is zoomed.
-            Dim uiView As Autodesk.Revit.UI.UIView = uiDoc.GetOpenUIViews()(0)
+            Dim uiView As Autodesk.Revit.UI.UIView = uiViews(0)
             For Each openView As Autodesk.Revit.UI.UIView In uiViews
                 If openView.ViewId.Equals(doc.ActiveView.Id) Then
                     uiView = openView

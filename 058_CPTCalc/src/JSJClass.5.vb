@@ -113,18 +113,14 @@ Partial Public Class JSJClass
         If jsjSolid Is Nothing Then Return
         colHole = New Collection()
         Dim topFaceCurveArrArray As EdgeArrayArray = Nothing
-        Dim bFoundLoops As Boolean = False
         ' This uses the first face with at least two edge loops, an outer boundary plus one or
         ' more openings. Its loops are read as the top face and its holes. Without such a face,
         ' the highest upward-facing planar face is used.
         For Each fa As Face In jsjSolid.Faces
             topFaceCurveArrArray = fa.EdgeLoops
-            If topFaceCurveArrArray IsNot Nothing AndAlso topFaceCurveArrArray.Size >= 2 Then
-                bFoundLoops = True
-                Exit For
-            End If
+            If topFaceCurveArrArray IsNot Nothing AndAlso topFaceCurveArrArray.Size >= 2 Then Exit For
         Next
-        If Not bFoundLoops Then
+        If topFaceCurveArrArray Is Nothing OrElse topFaceCurveArrArray.Size < 2 Then
             topFaceCurveArrArray = Nothing
             Dim topZ As Double = Double.MinValue
             For Each fa As Face In jsjSolid.Faces

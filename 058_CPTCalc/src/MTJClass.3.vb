@@ -64,12 +64,13 @@ Partial Public Class MTJClass
 
             ' Only pours hosted by this raft add volume.
             If Host IsNot Nothing AndAlso Host.Id.IntegerValue = mtj.Id.IntegerValue Then
-                vol += MTJVolBeforeDic / 1000 / 1000 / 1000 - mtjiVol - txjcVol - dljcVol - jclVol - zdVol - jsjVol
+                Dim pourVol As Double = MTJVolBeforeDic / 1000 / 1000 / 1000 - mtjiVol - txjcVol - dljcVol - jclVol - zdVol - jsjVol
+                vol += pourVol
 
                 If formula <> "" Then
                     formula += "、"
                 End If
-                formula += CTDbl(MTJVolBeforeDic / 1000 / 1000 / 1000 - mtjiVol - txjcVol - dljcVol - jclVol - zdVol - jsjVol)
+                formula += CTDbl(pourVol)
             End If
 
         Next

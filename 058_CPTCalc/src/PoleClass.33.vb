@@ -339,14 +339,6 @@ Partial Public Class PoleClass
                 colMYC = Nothing
                 subInterMCDArea = 0
                 subInterLJYArea = 0
-                ' These totals are zeroed once before the boundaries, so each boundary adds to them
-                ' in the girder-and-board call.
-                subInterFLoorArea_QWall = 0
-                subInterGirderArea_QWall = 0
-                subInterZDArea = 0
-                subInterTWallArea = 0
-                subInterJCLArea = 0
-                subInterZMArea = 0
                 ' Every item in colGZZMYCParam must be a LevelAreaGraphy, or the loop throws an
                 ' InvalidCastException. A Nothing collection throws before any boundary is read.
                 For Each yMYC As LevelAreaGraphy In colGZZMYCParam

@@ -313,7 +313,6 @@ Partial Public Class PoleClass
                     Exit Function
                 End If
             Else
-                Dim flgFind As Boolean = False
                 ' With three or more bounds, only neighbouring bounds are paired,
                 ' and the first match wins. Example: "10;20;30" with ang 25 gives "20<角度<=30".
                 ' Angles at or below the first bound leave the remark empty.
@@ -323,10 +322,8 @@ Partial Public Class PoleClass
                     If ang > CDbl(coef1) AndAlso ang <= CDbl(coef2) Then
 
                         rule &= coef1 & "<角度<=" & coef2
-                        flgFind = True
                         Exit For
                     End If
-                    If flgFind Then Exit For
                 Next
             End If
         End If

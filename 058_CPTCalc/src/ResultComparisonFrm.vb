@@ -999,7 +999,7 @@ Public Class ResultComparisonFrm
             ' is zoomed as (-5,-5,-5) to (15,15,8).
             Dim increment As New Autodesk.Revit.DB.XYZ(5, 5, 5)
             ' The open view that shows the active view is zoomed.
-            Dim uiView As UIView = uiDoc.GetOpenUIViews()(0)
+            Dim uiView As UIView = uiViews(0)
             For Each openView As UIView In uiViews
                 If openView.ViewId.Equals(doc.ActiveView.Id) Then
                     uiView = openView

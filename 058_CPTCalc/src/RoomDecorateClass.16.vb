@@ -99,7 +99,6 @@ Partial Public Class RoomDecorateClass
                     WallboardLine = GraphicsMathLib.LayerObjectClass.GetMoveObj(KeyGraph(blockindex), minlen, ptb)
 
                     PolyNqmWall = GraphicsMathLib.LayerObjectClass.GetCrossPartObj(WallboardTotalLine, WallboardLine)
-                    If PolyNqmWall Is Nothing Then Continue For
                 End If
 
                 If PolyNqmWall Is Nothing Then Continue For
