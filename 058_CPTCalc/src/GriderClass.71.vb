@@ -882,6 +882,14 @@ Partial Public Class GriderClass
                                 Dim interColStairsLanding As Collection = girderInterElem.colInterStairsLanding
                                 Dim isErrStairsLanding As Boolean = False
                                 interStairsLanding = GetInterSolid(interColStairsLanding, st, col3DAllInterId, isErrStairsLanding)
+                                If isErrYZZ OrElse isErrYZL OrElse isErrYZQ OrElse isErrYZB OrElse isErrYZYTB OrElse isErrYZKTB OrElse
+                                    isErrYZLT OrElse isErrMTJ OrElse isErrDLJC OrElse isErrJSJ OrElse isErrJCL OrElse isErrTXJC OrElse
+                                    isErrSBJC OrElse isErrZM OrElse isErrPole OrElse isErrHJD OrElse isErrTWall OrElse isErrGirder1 OrElse
+                                    isErrGirder2 OrElse isErrBoard OrElse isErrTYTG OrElse isErrYX OrElse isErrYP OrElse isErrLJY OrElse
+                                    isErrStairs OrElse isErrStairsLanding Then
+                                    isError = True
+                                    Return Nothing
+                                End If
                                 isFirst = False
                             End If
 

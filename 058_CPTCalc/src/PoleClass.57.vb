@@ -95,7 +95,7 @@ Partial Public Class PoleClass
                             Dim filletCx As Double = 0
                             Dim filletCy As Double = 0
                             Call CalcArea(CurGraphy, filletCx, filletCy)
-                            str2 = "矩面积扣除面积=【" & CTDbl(filletCx / 1000) & "+" & CTDbl(filletCy / 1000) & "】*" & CTDbl(parkDH / 1000)
+                            str2 = "矩面积扣除面积=【" & CTDbl(filletCx / 1000) & "+" & CTDbl(filletCy / 1000) & "】*2*" & CTDbl(parkDH / 1000)
                             surArea = (filletCx + filletCy) * 2 * parkDH / 1000 / 1000 / 1000
                         Case "圆"
                             ' The radius is recovered from the section area, r = √(A/π). For
@@ -154,7 +154,7 @@ Partial Public Class PoleClass
                             Dim filletCx As Double = 0
                             Dim filletCy As Double = 0
                             Call CalcArea(CurGraphy, filletCx, filletCy)
-                            str2 = "矩面积扣除面积=【" & CTDbl(filletCx / 1000) & "+" & CTDbl(filletCy / 1000) & "】*" & CTDbl(parkDH / 1000)
+                            str2 = "矩面积扣除面积=【" & CTDbl(filletCx / 1000) & "+" & CTDbl(filletCy / 1000) & "】*2*" & CTDbl(parkDH / 1000)
                             surArea = (filletCx + filletCy) * 2 * parkDH / 1000 / 1000 / 1000
                         Case "圆"
                             Dim cirCx As Double = System.Math.Abs(System.Math.Sqrt(CurGraphy.CalcArea / PI))

@@ -891,7 +891,7 @@ Public Class ResultComparisonFrm_V1
 
 			Dim ofs As XYZ = New XYZ(5, 5, 5)
 
-			Dim currView As UIView = uiDoc.GetOpenUIViews()(0)
+			Dim currView As UIView = lstViewView(0)
 			For Each openView As UIView In lstViewView
 				If openView.ViewId.Equals(doc.ActiveView.Id) Then
 					currView = openView
@@ -1487,10 +1487,10 @@ Public Class ResultComparisonFrm_V1
 
 			Select Case type
 				Case "update"
-					sql = String.Format(Result2Const.SQL_UPDATE_STANDERED_RESULT, formula2, result2, fid, countItem)
+					sql = String.Format(Result2Const.SQL_UPDATE_STANDERED_RESULT, SqlText(formula2), SqlText(result2), fid, countItem)
 
 				Case "insert"
-					sql = String.Format(Result2Const.SQL_INSERT_STANDERED_RESULT, fid, countItem, formula2, result2)
+					sql = String.Format(Result2Const.SQL_INSERT_STANDERED_RESULT, fid, countItem, SqlText(formula2), SqlText(result2))
 
 			End Select
 
