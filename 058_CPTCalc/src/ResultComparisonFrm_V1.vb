@@ -1381,8 +1381,10 @@ Public Class ResultComparisonFrm_V1
 
 		End Select
 
-		g_db.SqlParameters.Clear()
-		g_db.ExecSQLPara(sql, True, "", CommandType.Text)
+		If sql.Length > 0 Then
+			g_db.SqlParameters.Clear()
+			g_db.ExecSQLPara(sql, True, "", CommandType.Text)
+		End If
 
 	End Sub
 
@@ -1494,8 +1496,10 @@ Public Class ResultComparisonFrm_V1
 
 			End Select
 
-			g_db.SqlParameters.Clear()
-			g_db.ExecSQLPara(sql, True, "", CommandType.Text)
+			If sql.Length > 0 Then
+				g_db.SqlParameters.Clear()
+				g_db.ExecSQLPara(sql, True, "", CommandType.Text)
+			End If
 
 		Next
 

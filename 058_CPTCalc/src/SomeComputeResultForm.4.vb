@@ -307,6 +307,7 @@ Partial Public Class SomeComputeResultForm
             Next
             distributeExport.Save()
         End If
+        BEF.Dispose()
     End Sub
     ''' <summary>
     ''' Builds the seven columns of the detail report. FieldName must match the field names the view
