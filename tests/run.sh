@@ -3,8 +3,8 @@
 # one summed line 'N passed, N failed, N skipped'. Exit 1 if the build or any test fails.
 # Each test class runs in a Mono process of its own (state and windows of one class can't reach the next). Mono's
 # WinForms on X11 now and then hangs or crashes inside its own window code; a class whose process times out or
-# crashes is run once more, and fails if that happens again. Each run takes the next display number: xvfb-run does not
-# wait for the server it kills, and a server still dying on the same number can take the next one's socket with it.
+# crashes is run once more, and fails if that happens again. So is one whose process, now and then, finds no display at
+# its first window.
 # Usage: bash tests/run.sh [name part]   (only the test classes whose name holds that part)
 set -uo pipefail
 cd "$(dirname "$0")/.."
@@ -15,10 +15,10 @@ export MONO_REGISTRY_PATH=$(mktemp -d)
 trap 'rm -rf "$MONO_REGISTRY_PATH"' EXIT
 # Mono's file dialogs (the reports' save dialogs) start in the user's Desktop folder and fail where it is absent
 mkdir -p "$HOME/Desktop"
-P=0; F=0; S=0; D=0
+P=0; F=0; S=0
 run_class() {  # exe dir, exe, class: prints the output, leaves the exit code in $r and the output in $out
-  local log; log=$(mktemp); D=$(( (D + 1) % 100 ))
-  (cd "$1" && timeout 600 xvfb-run -n $((100 + D)) -a -s "-screen 0 1280x1024x24" mono "$2" "$3") > "$log" 2>&1
+  local log; log=$(mktemp)
+  (cd "$1" && timeout 600 xvfb-run -a -s "-screen 0 1280x1024x24" mono "$2" "$3") > "$log" 2>&1
   r=$?; out=$(cat "$log"); rm -f "$log"
 }
 for exe in tests/VbTests/bin/Debug/net48/VbTests.exe tests/CsTests/bin/Debug/net48/CsTests.exe; do
