@@ -166,7 +166,7 @@ Public Class SteelPlateClass
                 Case GF("解码_8440")
                     Dim colQDItemValue As New Microsoft.VisualBasic.Collection
                     Dim colItemValue As New Microsoft.VisualBasic.Collection
-                    Dim volume = ExtraSolid.Volume * 0.3048 * 0.3048 * 0.3048 '获取体积
+                    Dim volume = If(ExtraSolid IsNot Nothing, ExtraSolid.Volume * 0.3048 * 0.3048 * 0.3048, 0.0) '获取体积
 
                     ' A zero volume adds nothing for this item. Otherwise, per-layer
                     ' collections are stored in place of a single result.
@@ -315,7 +315,7 @@ Public Class SteelPlateClass
             Next
 
             ' True only when there is a single bottom face and it is planar.
-            If listBottomFace.Count <= 1 AndAlso TypeOf listBottomFace(0) Is PlanarFace Then
+            If listBottomFace.Count = 1 AndAlso TypeOf listBottomFace(0) Is PlanarFace Then
                 Return True
             Else
                 Return False
