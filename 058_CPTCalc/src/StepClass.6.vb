@@ -73,8 +73,8 @@ Partial Public Class StepClass
                 If itemText(0) = itemProper Then Continue For
                 Dim hight = GetValue(itemText(1).Replace("mm", "").Replace("(", ""))
                 Dim name = itemText(0).Replace("mm", "").Replace("(", "")
-                ' A repeated name makes Dictionary.Add throw.
-                xsDic.Add(name, hight)
+                ' A repeated name keeps the last height given.
+                xsDic(name) = hight
             Next
 
             Dim col As New Collection
@@ -89,7 +89,7 @@ Partial Public Class StepClass
                         ' A zero result adds no entry.
                         If value = 0 Then Continue For
                         calcResult.remark = "展开：" & value & "（mm）"
-                        calcResult.characteristic = characteristic & "---{计算面积" & ChrW(&H201D) & value & ChrW(&H201C) & "(mm)}"
+                        calcResult.characteristic = characteristic & "---{计算面积" & ChrW(&H201C) & value & ChrW(&H201D) & "(mm)}"
                         colItemValue.Add(calcResult.Copy, colA(a + 1), Nothing, Nothing)
                     End If
                 Next
@@ -101,7 +101,7 @@ Partial Public Class StepClass
                         Dim value = ((xsDic(colAY(b)) - CDbl(colBY(b))) / CDbl(colCY(b))).ToString
                         If value = 0 Then Continue For
                         calcItemResult.remark = "展开：" & value & "（mm）"
-                        calcItemResult.characteristic = characteristic & "---{计算面积" & ChrW(&H201D) & value & ChrW(&H201C) & "(mm)}"
+                        calcItemResult.characteristic = characteristic & "---{计算面积" & ChrW(&H201C) & value & ChrW(&H201D) & "(mm)}"
                         colQDValue.Add(calcItemResult.Copy, colAY(b + 1), Nothing, Nothing)
                     End If
                 Next
