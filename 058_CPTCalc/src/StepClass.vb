@@ -278,7 +278,7 @@ Partial Public Class StepClass
                                  & "-扣减" & CTDbl(twoAreaValue) & "-" & CTDbl(intersectValue)
                 ' twoAreaValue and intersectValue are subtracted with no unit scaling, so the
                 ' method treats them as already in m².
-                calcResult.result = (stepWidth + stepHeight) * stepCount * len / 1000 / 1000 - (twoAreaValue + intersectValue)
+                calcResult.result = (stepWidth + stepHeight) * stepCount * stepLen / 1000 / 1000 - (twoAreaValue + intersectValue)
             Else
                 calcResult.formula = "面积" & CTDbl(area / 1000 / 1000)
                 calcResult.result = area / 1000 / 1000
