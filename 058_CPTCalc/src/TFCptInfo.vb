@@ -52,7 +52,7 @@ Public Class TFCptInfo
         If porject IsNot Nothing AndAlso porject.Length > 0 Then
             ' XS is parsed from the text after the first ";" of the project value, e.g. "A;0.5"
             ' gives 0.5. With no ";", IndexOf returns -1 and the whole string is parsed.
-            Me.XS = CSng(porject.Substring(porject.Trim().IndexOf(";") + 1, porject.Trim().Length - (porject.Trim().IndexOf(";") + 1)))
+            Me.XS = CSng(porject.Trim().Substring(porject.Trim().IndexOf(";") + 1, porject.Trim().Length - (porject.Trim().IndexOf(";") + 1)))
         End If
 
         If pubmodule.povale.ContainsKey(pubmodule.pubitem(elem.dataKey.classId.ToString() + elem.dataKey.objectId.ToString()) + AttNameData__ElevationBase) Then
