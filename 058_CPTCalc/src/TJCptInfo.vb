@@ -658,7 +658,7 @@ Public Class FaceCptInfo
         ' bottom included.
         If Me.FacadeArea = 0 Then
             Dim tmplist As List(Of CxFace) = Me.GetCxFaces(elem)
-            For Each tmpFace As CxFace In tmplist
+            For Each tmpFace As CxFace In If(tmplist, New List(Of CxFace))
                 If TypeOf tmpFace Is CxPlanarFace Then
                     Me.FacadeArea += tmpFace.Area
                 End If
