@@ -219,7 +219,7 @@ Partial Public Class TTJClass
         ' mm² × 300 mm gives 0.6 m³. When zmHeight is 0 the gross term is 0 and only the
         ' deductions remain.
         calcResult.result = zmArea * zmHeight / 1000 / 1000 / 1000 -
-                            (moduleVol.interMtjVol + moduleVol.interDlctVol + moduleVol.interZDVol + moduleVol.interJsjVol + moduleVol.interJCLVol + moduleVol.interTXJCVol + moduleVol.interDcVol)
+                            (moduleVol.interMtjVol + moduleVol.interDlctVol + moduleVol.interZDVol + moduleVol.interJsjVol + moduleVol.interJCLVol + moduleVol.interTXJCVol + moduleVol.interDcVol + moduleVol.interZMVol)
 
         ' The checks are recorded against the solid, because this result is a volume.
         GetDedectionsCheckContent(zmSolid, colAllDetection, ElevationLib.MemoryProperDataClass.CurType, countItem, calcResult)
