@@ -474,14 +474,16 @@ Partial Public Class TTJClass
                         End If
                         ' jcFaces is the same FaceArray object as jcxGjmFaces, so the bottom
                         ' face appended here stays in it. Any later key in this loop that
-                        ' reads jcxGjmFaces (BTFMJ, BZM) will see the extra face. This path
-                        ' also needs both jcxGjmFaces and jcxzmBottom to be non-null; the
+                        ' reads jcxGjmFaces (BTFMJ, BZM) will see the extra face. The bottom
+                        ' face is only added when both jcxGjmFaces and jcxzmBottom exist; the
                         ' side-face loop above accepts an empty array.
-                        jcFaces.Append(jcxzmBottom)
-                        ' The column bottom face is added to the side-face total, so this key
-                        ' measures sides plus bottom, e.g. 8 m² of sides + 1.5 m² of bottom =
-                        ' 9.5 m².
-                        cutArea += jcxzmBottom.Area * 0.3048 * 0.3048
+                        If Not jcFaces Is Nothing AndAlso Not jcxzmBottom Is Nothing Then
+                            jcFaces.Append(jcxzmBottom)
+                            ' The column bottom face is added to the side-face total, so this key
+                            ' measures sides plus bottom, e.g. 8 m² of sides + 1.5 m² of bottom =
+                            ' 9.5 m².
+                            cutArea += jcxzmBottom.Area * 0.3048 * 0.3048
+                        End If
                         '柱基础
                         If isQDDERule Then
                             Dim ruleAreaUserDefin As ArrayList = Nothing
@@ -1107,10 +1109,10 @@ Partial Public Class TTJClass
                                 ' k + 1 fails on the last pass.
                                 For k As Integer = 1 To addItemNum Step 2 '循环添加
                                     If calcResultMoveColl.Contains(lenMoveColl(k)) Then
-                                        ' ruleresult1 is replaced by the cached result, so
+                                        ' ruleresult1 is replaced by a copy of the cached result, so
                                         ' from here on it no longer refers to the result
                                         ' created for this key at the top of the iteration.
-                                        ruleresult1 = CType(calcResultMoveColl(lenMoveColl(k)), CalcResult) '累加
+                                        ruleresult1 = CType(calcResultMoveColl(lenMoveColl(k)), CalcResult).Copy '累加
                                         httMoveItems.Add(ruleresult1.Copy, lenMoveColl(k + 1))  '添加可能的数据。
                                     Else
 
@@ -1132,11 +1134,11 @@ Partial Public Class TTJClass
                                 ' the main values.
                                 For k As Integer = 1 To lenAddColl.Count Step 2
                                     If calcResultaddColl.Contains(lenAddColl(k)) Then
-                                        ' ruleresult now points at the cached result. What
+                                        ' ruleresult now points at a copy of the cached result. What
                                         ' AddResult receives afterwards comes from
                                         ' httMoveItems and httAddItems, not from the
                                         ' ruleresult built at the top of the loop.
-                                        ruleresult = CType(calcResultaddColl(lenAddColl(k)), CalcResult) '累加
+                                        ruleresult = CType(calcResultaddColl(lenAddColl(k)), CalcResult).Copy '累加
                                         httAddItems.Add(ruleresult.Copy, lenAddColl(k + 1))  '添加可能的数据。
                                     Else
 
@@ -1196,7 +1198,7 @@ Partial Public Class TTJClass
                             If lenMoveColl.Count > 0 Then
                                 For k As Integer = 1 To lenMoveColl.Count Step 2 '循环添加
                                     If calcResultMoveColl.Contains(lenMoveColl(k)) Then
-                                        ruleresult1 = CType(calcResultMoveColl(lenMoveColl(k)), CalcResult) '累加
+                                        ruleresult1 = CType(calcResultMoveColl(lenMoveColl(k)), CalcResult).Copy '累加
                                         httMoveItems.Add(ruleresult1.Copy, lenMoveColl(k + 1))  '添加可能的数据。
                                     Else
 
@@ -1217,7 +1219,7 @@ Partial Public Class TTJClass
                             If lenAddColl.Count > 0 Then
                                 For k As Integer = 1 To lenAddColl.Count Step 2
                                     If calcResultaddColl.Contains(lenAddColl(k)) Then
-                                        ruleresult = CType(calcResultaddColl(lenAddColl(k)), CalcResult) '累加
+                                        ruleresult = CType(calcResultaddColl(lenAddColl(k)), CalcResult).Copy '累加
                                         httAddItems.Add(ruleresult.Copy, lenAddColl(k + 1))  '添加可能的数据。
                                     Else
 
