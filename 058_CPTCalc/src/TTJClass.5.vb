@@ -307,7 +307,7 @@ Partial Public Class TTJClass
                 ' reused for every later one.
                 If bGetAllInter Then
                     calcColInterFGSWTQCol = GetInterSolid(txjcInterElem.colInterZJ, hitemSolid, colErrFacePt, False)
-                    calcColZJCol = GetInterSolid(txjcInterElem.colInterMtj, hitemSolid, colErrFacePt, False)
+                    calcColZJCol = GetInterSolid(colInterMtj, hitemSolid, colErrFacePt, False)
                     calcColInterMtjCol = GetInterSolid(txjcInterElem.colInterDLJC, hitemSolid, colErrFacePt, False)
                     calcColInterDLJCCol = GetInterSolid(txjcInterElem.colInterZD, hitemSolid, colErrFacePt, False)
                     calcColInterZDCol = GetInterSolid(txjcInterElem.colInterJSJ, hitemSolid, colErrFacePt, False)
