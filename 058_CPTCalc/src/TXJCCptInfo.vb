@@ -75,9 +75,9 @@ Public Class TXJCCptInfo
             Dim Simplegraphs As GraphicsWithHole = CalcTransform.TransformFaceToAreaGraphy(BottomFace)
             If Not Simplegraphs Is Nothing Then _areaGraphics = Simplegraphs.areaObj
         End If
-        ' Expects at least two end faces. The second end face's area is taken as the
-        ' cross-section.
-        CutFaceArea = DtFaces(1).Area
+        ' With fewer than two end faces the cross-section stays zero. The second end face's area
+        ' is taken as the cross-section.
+        If DtFaces.Count > 1 Then CutFaceArea = DtFaces(1).Area
     End Sub
 
     ''' <summary>
