@@ -86,7 +86,7 @@ Public Class TestCalc
                 Next
                 ' Saves beside the model, e.g. C:\p\a.rvt becomes C:\p\a连廊体积.xls. FileMode.Create
                 ' replaces an existing file.
-                Dim filename As String = m_doc.PathName.Replace(".rvt", "连廊体积.xls")
+                Dim filename As String = IO.Path.ChangeExtension(m_doc.PathName, Nothing) & "连廊体积.xls"
                 Using stream As New IO.FileStream(filename, IO.FileMode.Create, IO.FileAccess.Write)
                     workbook.Write(stream)
 
