@@ -824,12 +824,14 @@ NextStep:
         ' Every loop is mapped with the frame built from the first loop, so all loops share one
         ' set of 2D coordinates.
         Dim transf3D As Transform3DTo2D = CreateTransform3D(curveArrArr(0))
+        If transf3D Is Nothing Then Return Nothing
         Return transf3D.Transform3DTo2DGraphy(curveArrArr)
     End Function
 
     Shared Function Transform3DTo2DGraphy1(ByVal face As Face) As GraphicsBlock
         ' The frame and the mapping are both built from the same face.
         Dim transf3D As Transform3DTo2D = CreateTransform3D(face)
+        If transf3D Is Nothing Then Return Nothing
         Return transf3D.Transform3DTo2DGraphy(face)
     End Function
 
