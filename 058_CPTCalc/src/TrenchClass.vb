@@ -1033,7 +1033,7 @@ Public Class TrenchClass
                     bGetInter = False
                 End If
                 volumeModule.interTXJCModule += GetNeedSubArea(oFace, listInteTXJCModule, True)
-                volumeModule.interDlctModule += GetNeedSubArea(oFace, listInteDGModule, True)
+                volumeModule.interDGModule += GetNeedSubArea(oFace, listInteDGModule, True)
             End If
         Next
         Me.AddErrorInfo(curEle, colCheckElemIds, CalcItem)
@@ -1163,7 +1163,7 @@ Public Class TrenchClass
                 For z As Integer = indexZ + 1 To indexZ + faceLineArry.Size - 1
                     Dim checkLine As Line = TryCast(faceLineArry(z Mod faceLineArry.Size), Line)
                     If checkLine IsNot Nothing AndAlso checkLine.Direction.Z <> 0 Then
-                        zDireToStart = CInt(checkLine.Direction.Z)
+                        zDireToStart = Math.Sign(checkLine.Direction.Z)
                         Exit For
                     End If
                 Next
@@ -1203,9 +1203,9 @@ Public Class TrenchClass
                         If TypeOf (faceLineArry(z Mod faceLineArry.Size)) Is Line Then
                             Dim oLine As Line = faceLineArry(z Mod faceLineArry.Size)
                             If oLine.Direction.Z = 0 Then
-                                Dim oLine1 As Line = faceLineArry(((z - 1) Mod faceLineArry.Size))
-                                Dim oLine2 As Line = faceLineArry(((z + 1) Mod faceLineArry.Size))
-                                If oLine1.Direction.Z < 0 AndAlso oLine2.Direction.Z > 0 Then
+                                Dim oLine1 As Line = TryCast(faceLineArry(((z - 1) Mod faceLineArry.Size)), Line)
+                                Dim oLine2 As Line = TryCast(faceLineArry(((z + 1) Mod faceLineArry.Size)), Line)
+                                If oLine1 IsNot Nothing AndAlso oLine2 IsNot Nothing AndAlso oLine1.Direction.Z < 0 AndAlso oLine2.Direction.Z > 0 Then
                                     listSide.Add(oLine)
                                     listSide.Add(oLine1)
                                     findListCurve.Add(oLine1)
@@ -1259,6 +1259,7 @@ Public Class TrenchClass
                                 End Try
 
                                 Dim oResFace As Face = CalcGeometry3D.GetSolidFace(oSolid, oFace.ComputeNormal(New UV(0.5, 0.5)))
+                                If oResFace Is Nothing Then Continue For
                                 If findInSide Then
                                     listBurshFace.Add(oResFace)
                                     burshArea += (oResFace.Area * 0.3048 * 0.3048)
