@@ -51,12 +51,11 @@ Public Class UnJoinElems
             If listElemInst IsNot Nothing AndAlso listElemInst.Count > 0 Then
                 If listElemInst Is Nothing Then Exit Sub
 
-                Dim joinClassname As String = String.Empty
                 For Each elem As Element In listElemInst
                     '获取构件的类别分类
                     Classname = RevitDBOClass.GetProperValue(elem, doc, g_StructColPart)
 
-                    If joinClassname IsNot Nothing AndAlso Classname.Length > 0 Then
+                    If Classname IsNot Nothing AndAlso Classname.Length > 0 Then
                         listUnjoinElemIds.Add(elem.Id)
                     End If
 
@@ -383,7 +382,11 @@ Public Class UnJoinElems
         Dim listFloorLevels As List(Of Level)
         listFloorLevels = RevitFloorClass.GetFloorLevels(doc)
         ' Returning here skips the unjoin step and leaves IsModelChecked as it was.
-        If listFloorLevels Is Nothing OrElse listFloorLevels.Count = 0 Then Exit Sub
+        If listFloorLevels Is Nothing OrElse listFloorLevels.Count = 0 Then
+            singleProgressForm.Close()
+            singleProgressForm.Dispose()
+            Exit Sub
+        End If
         singleProgressForm.Show()
         singleProgressForm.pSngBar.Maximum = 1000
 
@@ -440,6 +443,7 @@ Public Class UnJoinElems
                 For ii As Integer = 0 To listClassname.Count - 1
                     Dim classnameStr As String = CStr(listClassname.Item(ii))
 
+                    listElems = Nothing
                     Try
                         listElems = GetRevitElementClass.GetElementByClassName(doc, classnameStr, mFbaseDownLevel)
                     Catch ex As Exception
@@ -555,8 +559,8 @@ Public Class UnJoinElems
         Dim t2 As Transaction = New Transaction(doc, "解构造柱关联关系")
         t2.Start()
 
-        ' One Try wraps the whole loop. The first exception ends the loop, but t2 is still
-        ' committed with the changes made to earlier elements.
+        ' Each element is handled in its own Try, so an exception skips the rest of that element
+        ' and the loop goes on. t2 is committed with the changes made.
         Try
             If listElems Is Nothing OrElse listElems.Count = 0 Then
                 singleProgressForm.pSngBar.Value = singleProgressForm.pSngBar.Maximum
@@ -566,6 +570,7 @@ Public Class UnJoinElems
 
                     Dim showElem As Element = doc.GetElement(elemId)
                     If showElem IsNot Nothing Then
+                        Try
 
                         Dim elemIds As List(Of ElementId) = Nothing
                         Try
@@ -621,6 +626,8 @@ Public Class UnJoinElems
                                 End If
                             Next
                         End If
+                        Catch ex As Exception
+                        End Try
                         ' Progress only advances for ids that still resolve to an element.
                         If singleProgressForm.pSngBar.Value < singleProgressForm.pSngBar.Maximum Then
                             singleProgressForm.pSngBar.Value += 1
@@ -1041,7 +1048,11 @@ Public Class UnJoinElems
         Else
             intBar = 100000 / listElems.Count
             For Each elem As Element In listElems
-                Dim allIds As List(Of ElementId) = JoinGeometryUtils.GetJoinedElements(doc, elem)
+                Dim allIds As List(Of ElementId) = Nothing
+                Try
+                    allIds = JoinGeometryUtils.GetJoinedElements(doc, elem)
+                Catch ex As Exception
+                End Try
                 If allIds Is Nothing OrElse allIds.Count = 0 Then
                     If (singleProgressForm.pSngBar.Value + intBar) <= 100000 Then
                         singleProgressForm.pSngBar.Value += intBar
