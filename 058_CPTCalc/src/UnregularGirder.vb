@@ -166,7 +166,7 @@ Public Class UnregularGirder
         End Try
     End Function
     ''' <summary>
-    ''' Builds a CadLib block from the first solid face whose normal X equals +1 and returns that
+    ''' Builds a CadLib block from the first solid face whose normal X is +1 (within PRECISION) and returns that
     ''' face through rightPf. Returns Nothing if no face matches.
     ''' </summary>
     Public Shared Function GetGirderRightObj(ByVal doc As Document, ByVal elm As Element, ByRef rightPf As PlanarFace) As CadLib.GraphicsBlock
@@ -205,10 +205,11 @@ Public Class UnregularGirder
                     Dim ite As FaceArrayIterator = geomSolid.Faces.ForwardIterator()
                     While ite.MoveNext
                         planeFace = TryCast(ite.Current, PlanarFace)
+                        If planeFace Is Nothing Then Continue While
                         Dim v As Autodesk.Revit.DB.XYZ = planeFace.ComputeNormal(New Autodesk.Revit.DB.UV(0.5, 0.5))
-                        ' This is an exact comparison with no PRECISION tolerance, unlike
+                        ' This comparison uses the PRECISION tolerance, like
                         ' GetGirderRightFace.
-                        If v.X = 1 Then
+                        If Math.Abs(v.X - 1) < PRECISION Then
                             rightPf = planeFace
                             ' The outline is built from the triangulated face's mesh vertices, in
                             ' mesh order.
@@ -240,8 +241,9 @@ Public Class UnregularGirder
                         Dim ite As FaceArrayIterator = geomSolid.Faces.ForwardIterator()
                         While ite.MoveNext
                             planeFace = TryCast(ite.Current, PlanarFace)
+                            If planeFace Is Nothing Then Continue While
                             Dim v As Autodesk.Revit.DB.XYZ = planeFace.ComputeNormal(New Autodesk.Revit.DB.UV(0.5, 0.5))
-                            If v.X = 1 Then
+                            If Math.Abs(v.X - 1) < PRECISION Then
                                 rightPf = planeFace
                                 stPtList = planeFace.Triangulate.Vertices
                                 Dim pointArr(stPtList.Count) As CadLib.PointDouble
@@ -261,7 +263,7 @@ Public Class UnregularGirder
         Return Nothing
     End Function
     ''' <summary>
-    ''' Mirror of GetGirderRightObj for the face whose normal X equals -1, returned through leftPf.
+    ''' Mirror of GetGirderRightObj for the face whose normal X is -1 (within PRECISION), returned through leftPf.
     ''' </summary>
     Public Shared Function GetGirderLeftObj(ByVal doc As Document, ByVal elm As Element, ByRef leftPf As PlanarFace) As CadLib.GraphicsBlock
         Dim coll As New Collection
@@ -296,8 +298,9 @@ Public Class UnregularGirder
                     Dim ite As FaceArrayIterator = geomSolid.Faces.ForwardIterator()
                     While ite.MoveNext
                         planeFace = TryCast(ite.Current, PlanarFace)
+                        If planeFace Is Nothing Then Continue While
                         Dim v As Autodesk.Revit.DB.XYZ = planeFace.ComputeNormal(New Autodesk.Revit.DB.UV(0.5, 0.5))
-                        If v.X = -1 Then
+                        If Math.Abs(v.X + 1) < PRECISION Then
                             leftPf = planeFace
                             stPtList = planeFace.Triangulate.Vertices
                             Dim pointArr(stPtList.Count) As CadLib.PointDouble
@@ -322,8 +325,9 @@ Public Class UnregularGirder
                         Dim ite As FaceArrayIterator = geomSolid.Faces.ForwardIterator()
                         While ite.MoveNext
                             planeFace = TryCast(ite.Current, PlanarFace)
+                            If planeFace Is Nothing Then Continue While
                             Dim v As Autodesk.Revit.DB.XYZ = planeFace.ComputeNormal(New Autodesk.Revit.DB.UV(0.5, 0.5))
-                            If v.X = -1 Then
+                            If Math.Abs(v.X + 1) < PRECISION Then
                                 leftPf = planeFace
                                 stPtList = planeFace.Triangulate.Vertices
                                 Dim pointArr(stPtList.Count) As CadLib.PointDouble
