@@ -172,6 +172,7 @@ Public Class UpdateCalcResult
                         ' A record whose pid has no COMPONENTS row is skipped and never
                         ' reaches the grid.
                         If DS.Tables(0).Rows.Count = 0 Then Continue For
+                        sngCount = New SingleGJZDYCount
                         sngCount.fid = countrec.fid
                         If Not DS.Tables(0).Rows(0)("Id") Is Nothing AndAlso Not IsDBNull(DS.Tables(0).Rows(0)("Id")) Then
                             sngCount.id = DS.Tables(0).Rows(0)("Id")
@@ -292,6 +293,7 @@ Public Class UpdateCalcResult
                     g_db.SqlParameters.Add(countrec.pid)
                     If g_db.QueryInterfacePara(STR, DS, "") Then
                         If DS.Tables(0).Rows.Count = 0 Then Continue For
+                        sngCount = New SingleGJZDYCount
                         sngCount.fid = countrec.fid
                         If Not DS.Tables(0).Rows(0)("Id") Is Nothing AndAlso Not IsDBNull(DS.Tables(0).Rows(0)("Id")) Then
                             sngCount.id = DS.Tables(0).Rows(0)("Id")
@@ -522,6 +524,7 @@ Public Class UpdateCalcResult
                         g_db.SqlParameters.Clear()
                         g_db.SqlParameters.Add(countrec.pid)
                         If g_db.QueryInterfacePara(STR, DS, "") AndAlso DS.Tables(0).Rows.Count <> 0 Then
+                            sngCount = New SingleGJCount
                             sngCount.fid = countrec.fid
                             sngCount.id = DS.Tables(0).Rows(0)("Id")
                             sngCount.parentId = DS.Tables(0).Rows(0)("ParentId")
@@ -573,8 +576,10 @@ Public Class UpdateCalcResult
                         Dim DS As DataSet = Nothing
                         Dim STR As String = "SELECT * FROM Components WHERE FID = @FID AND ID = @ID"
                         g_db.SqlParameters.Clear()
+                        g_db.SqlParameters.Add(countrec.fid)
                         g_db.SqlParameters.Add(countrec.pid)
                         If g_db.QueryInterfacePara(STR, DS, "") AndAlso DS.Tables(0).Rows.Count <> 0 Then
+                            sngCount = New SingleGJCount
                             sngCount.fid = countrec.fid
                             sngCount.id = DS.Tables(0).Rows(0)("Id")
                             sngCount.parentId = DS.Tables(0).Rows(0)("ParentId")
