@@ -169,6 +169,7 @@ Public Class UpdateCalcResultComparison
                             If CalRe.Tables(0).Rows.Count = 0 Then
 
                             Else
+                                sigleZDYCount = New SingleGJZDYCount
                                 sigleZDYCount.fid = countRec.fid
                                 If Not CalRe.Tables(0).Rows(0)(GetString(2728)) Is Nothing AndAlso Not IsDBNull(CalRe.Tables(0).Rows(0)(GetString(2728))) Then
                                     sigleZDYCount.id = CType(CalRe.Tables(0).Rows(0)(GetString(2728)), String)
@@ -452,6 +453,8 @@ Public Class UpdateCalcResultComparison
                                             If IsResultMorethanZero(sigleData) Then
                                                 Fid = CType(arrResult(j), SingleGJCount).fid.ToString
                                                 jsItem = CType(arrResult(j), SingleGJCount).countitem
+                                                formula = ""
+                                                jg = ""
                                                 If Me.m_colStanderResult.Contains(Fid & jsItem) Then
                                                     formula = CType(Me.m_colStanderResult(Fid & jsItem), CalcResultData).formula
                                                     jg = CType(Me.m_colStanderResult(Fid & jsItem), CalcResultData).result
