@@ -93,19 +93,23 @@ Public Class ViewControlHandler
                                 ' / 0.3048 ≈ 0.328 ft).
                                 Dim num As Double = 0.32808398950131235
                                 Dim off As New XYZ(num, num, num)
-                                box.Max = New XYZ(XMax, YMax, ZMax) + off
-                                box.Min = New XYZ(XMin, YMin, ZMin) - off
-                                DirectCast(dbDoc.ActiveView, View3D).SetSectionBox(box)
+                                If XMin <= XMax Then
+                                    box.Max = New XYZ(XMax, YMax, ZMax) + off
+                                    box.Min = New XYZ(XMin, YMin, ZMin) - off
+                                    DirectCast(dbDoc.ActiveView, View3D).SetSectionBox(box)
+                                End If
                             End If
                         ElseIf m_range = 1 Then
                             If m_elem IsNot Nothing Then
                                 Dim bounding As BoundingBoxXYZ = m_elem.BoundingBox(dbDoc.ActiveView)
-                                Dim box As New BoundingBoxXYZ
-                                Dim num As Double = 0.32808398950131235
-                                Dim off As New XYZ(num, num, num)
-                                box.Min = New XYZ(bounding.Min.X + bounding.Transform.Origin.X, bounding.Min.Y + bounding.Transform.Origin.Y, bounding.Min.Z) - off
-                                box.Max = New XYZ(bounding.Max.X + bounding.Transform.Origin.X, bounding.Max.Y + bounding.Transform.Origin.Y, bounding.Max.Z) + off
-                                DirectCast(dbDoc.ActiveView, View3D).SetSectionBox(box)
+                                If bounding IsNot Nothing Then
+                                    Dim box As New BoundingBoxXYZ
+                                    Dim num As Double = 0.32808398950131235
+                                    Dim off As New XYZ(num, num, num)
+                                    box.Min = New XYZ(bounding.Min.X + bounding.Transform.Origin.X, bounding.Min.Y + bounding.Transform.Origin.Y, bounding.Min.Z) - off
+                                    box.Max = New XYZ(bounding.Max.X + bounding.Transform.Origin.X, bounding.Max.Y + bounding.Transform.Origin.Y, bounding.Max.Z) + off
+                                    DirectCast(dbDoc.ActiveView, View3D).SetSectionBox(box)
+                                End If
                             End If
                         End If
                     End If
