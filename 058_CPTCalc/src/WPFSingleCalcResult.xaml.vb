@@ -456,6 +456,7 @@ Public Class WPFSingleCalcResult
     ''' the clipboard unchanged.
     ''' </summary>
     Private Sub QDDEContextMenuStripClick()
+        If grdJG.SelectedCells.Count = 0 Then Return
         Dim name As String = grdJG.SelectedCells.Item(0).Value
         If name IsNot Nothing AndAlso name.Length > 0 Then
             My.Computer.Clipboard.SetText(name)
@@ -464,6 +465,7 @@ Public Class WPFSingleCalcResult
         End If
     End Sub
     Private Sub ZDYContextMenuStripClick()
+        If grdJG1.SelectedCells.Count = 0 Then Return
         Dim name As String = grdJG1.SelectedCells.Item(0).Value
         If name IsNot Nothing AndAlso name.Length > 0 Then
             My.Computer.Clipboard.SetText(name)
@@ -472,6 +474,7 @@ Public Class WPFSingleCalcResult
         End If
     End Sub
     Private Sub ZDYQDContextMenuStripClick()
+        If grdJG1QD.SelectedCells.Count = 0 Then Return
         Dim name As String = grdJG1QD.SelectedCells.Item(0).Value
         If name IsNot Nothing AndAlso name.Length > 0 Then
             My.Computer.Clipboard.SetText(name)
@@ -734,9 +737,9 @@ Public Class WPFSingleCalcResult
         If grdJG.CurrentRow.Cells(6).Value IsNot Nothing AndAlso CType(grdJG.CurrentRow.Cells(6).Value, String).Length > 0 Then
             If CType(grdJG.CurrentRow.Cells(6).Value, String).Contains("结果") Then
                 If singleQDDECalcCtrl.RichTxtjg.Text.Length > 0 Then
-                    ' When 结果 is not at index 1, the text from two characters before 结果 to the end
+                    ' When 结果 is after index 2, the text from two characters before 结果 to the end
                     ' is dropped and the new formula is appended in its place.
-                    If CType(grdJG.CurrentRow.Cells(6).Value, String).IndexOf("结果") <> 1 Then
+                    If CType(grdJG.CurrentRow.Cells(6).Value, String).IndexOf("结果") > 2 Then
                         If singleQDDECalcCtrl.RichTxtbds.Text IsNot Nothing AndAlso singleQDDECalcCtrl.RichTxtbds.Text.Length > 0 Then
                             ' A leading = is stripped and the rest is joined with +. Without it
                             ' the formula is joined as +( followed by the formula.
@@ -873,7 +876,7 @@ Public Class WPFSingleCalcResult
         If grdJG1.CurrentRow.Cells(6).Value IsNot Nothing AndAlso CType(grdJG1.CurrentRow.Cells(6).Value, String).Length > 0 Then
             If CType(grdJG1.CurrentRow.Cells(6).Value, String).Contains("结果") Then
                 If singleZDYCalcCtrl.RichTxtjg.Text.Length > 0 Then
-                    If CType(grdJG1.CurrentRow.Cells(6).Value, String).IndexOf("结果") <> 1 Then
+                    If CType(grdJG1.CurrentRow.Cells(6).Value, String).IndexOf("结果") > 2 Then
                         If singleZDYCalcCtrl.RichTxtbds.Text IsNot Nothing AndAlso singleZDYCalcCtrl.RichTxtbds.Text.Length > 0 Then
                             If singleZDYCalcCtrl.RichTxtbds.Text.Substring(0, 1) = "=" Then
                                 grdJG1.CurrentRow.Cells(6).Value = CType(grdJG1.CurrentRow.Cells(6).Value, String).Substring(0, CType(grdJG1.CurrentRow.Cells(6).Value, String).IndexOf("结果") - 2) & "+" & singleZDYCalcCtrl.RichTxtbds.Text.Substring(1)
@@ -948,7 +951,7 @@ Public Class WPFSingleCalcResult
         If grdJG1QD.CurrentRow.Cells(6).Value IsNot Nothing AndAlso CType(grdJG1QD.CurrentRow.Cells(6).Value, String).Length > 0 Then
             If CType(grdJG1QD.CurrentRow.Cells(6).Value, String).Contains("结果") Then
                 If singleZDYQDCalcCtrl.RichTxtjg.Text.Length > 0 Then
-                    If CType(grdJG1QD.CurrentRow.Cells(6).Value, String).IndexOf("结果") <> 1 Then
+                    If CType(grdJG1QD.CurrentRow.Cells(6).Value, String).IndexOf("结果") > 2 Then
                         If singleZDYQDCalcCtrl.RichTxtbds.Text IsNot Nothing AndAlso singleZDYQDCalcCtrl.RichTxtbds.Text.Length > 0 Then
                             If singleZDYQDCalcCtrl.RichTxtbds.Text.Substring(0, 1) = "=" Then
                                 grdJG1QD.CurrentRow.Cells(6).Value = CType(grdJG1QD.CurrentRow.Cells(6).Value, String).Substring(0, CType(grdJG1QD.CurrentRow.Cells(6).Value, String).IndexOf("结果") - 2) & "+" & singleZDYQDCalcCtrl.RichTxtbds.Text.Substring(1)
@@ -1654,7 +1657,7 @@ Public Class WPFSingleCalcResult
                                             OriginalCheckHostId = ListCheckHostId(0)
                                         End If
 
-                                        Dim intElemText As Integer = rvtEWDraw.DrawText(element1.Parameter(BuiltInParameter.ELEM_CATEGORY_PARAM_MT).AsValueString & "：" & element1.Name.ToString, locationPtOfElement.X, locationPtOfElement.Y, locationPtOfElement.Z)
+                                        Dim intElemText As Integer = rvtEWDraw.DrawText(element1.Parameter(BuiltInParameter.ELEM_CATEGORY_PARAM_MT).AsValueString & "：" & element1.Name.ToString, locationPtOfElement.X * 304.8, locationPtOfElement.Y * 304.8, locationPtOfElement.Z * 304.8)
 
                                         rvtEWDraw.SetEntityColor(intElemText, 230)
 
@@ -1806,7 +1809,7 @@ Public Class WPFSingleCalcResult
                                                             rvtEWDraw.SetEntityTransparency(dedElemId, 0.8)
 
 
-                                                            Dim elemDedId As Integer = rvtEWDraw.DrawText(elem.Parameter(BuiltInParameter.ELEM_CATEGORY_PARAM_MT).AsValueString & "：" & elem.Name.ToString, locationCenterDed.X, locationCenterDed.Y, locationCenterDed.Z)
+                                                            Dim elemDedId As Integer = rvtEWDraw.DrawText(elem.Parameter(BuiltInParameter.ELEM_CATEGORY_PARAM_MT).AsValueString & "：" & elem.Name.ToString, locationCenterDed.X * 304.8, locationCenterDed.Y * 304.8, locationCenterDed.Z * 304.8)
                                                             rvtEWDraw.SetEntityColor(elemDedId, 230)
                                                         Next
                                                     End If
