@@ -387,9 +387,9 @@ Public Class WallBase
             ElevationLib.MemoryProperDataClass.GetWallAbsoluteUDHeight(doc, eachObj, eachObjBottomHeight, eachObjTopHeight)
             '相交的墙与当前墙的标高范围有重叠
             If BaseGraphy.IsCross(lowerHeight, upperHeight, eachObjBottomHeight, eachObjTopHeight) = True Then
-                Dim eachObjPlyWidth As Integer = CType(wall, Wall).Width * 304.8
+                Dim eachObjPlyWidth As Integer = CType(eachObj, Wall).Width * 304.8
                 '厚度相同（按照墙边样式一面墙显示的）
-                If (Not Math.Abs(plyWidth - eachObjPlyWidth)) = 0 Then
+                If Math.Abs(plyWidth - eachObjPlyWidth) = 0 Then
                     Dim eachObjMidLineObj As CADLib.GraphicsBlock = ElevationLib.MemoryProperDataClass.GetComponentLineGraphy(doc, app, eachObj)
                     Dim eachObjP1 As New CADLib.PointDouble
                     Dim eachObjP2 As New CADLib.PointDouble
@@ -489,25 +489,32 @@ Public Class WallBase
                 Dim locationArcP2_x As Double = locationCurve.GetEndPoint(1).X
                 Dim locationArcP2_y As Double = locationCurve.GetEndPoint(1).Y
                 Dim locationArcP2_z As Double = locationCurve.GetEndPoint(1).Z
-                ' Tessellation point 2 is the through point for Arc.Create, so it must lie
+                ' The arc's midpoint is the through point for Arc.Create, so it lies
                 ' strictly between the two ends.
-                Dim locationArcP3_x As Double = locationCurve.Tessellate(2).X
-                Dim locationArcP3_y As Double = locationCurve.Tessellate(2).Y
-                Dim locationArcP3_z As Double = locationCurve.Tessellate(2).Z
+                Dim locationArcP3_x As Double = locationCurve.Evaluate(0.5, True).X
+                Dim locationArcP3_y As Double = locationCurve.Evaluate(0.5, True).Y
+                Dim locationArcP3_z As Double = locationCurve.Evaluate(0.5, True).Z
+                ' Each point moves along its own radial direction, pointing the same way as the
+                ' wall's Orientation at the midpoint, so the offset arc stays concentric.
+                Dim arcCenter As Autodesk.Revit.DB.XYZ = CType(locationCurve, Autodesk.Revit.DB.Arc).Center
+                Dim radialSign As Double = If(vecNormalLine.DotProduct(New Autodesk.Revit.DB.XYZ(locationArcP3_x - arcCenter.X, locationArcP3_y - arcCenter.Y, 0)) < 0, -1.0, 1.0)
+                Dim vecN1 As Autodesk.Revit.DB.XYZ = (New Autodesk.Revit.DB.XYZ(locationArcP1_x - arcCenter.X, locationArcP1_y - arcCenter.Y, 0)).Normalize() * radialSign
+                Dim vecN2 As Autodesk.Revit.DB.XYZ = (New Autodesk.Revit.DB.XYZ(locationArcP2_x - arcCenter.X, locationArcP2_y - arcCenter.Y, 0)).Normalize() * radialSign
+                Dim vecN3 As Autodesk.Revit.DB.XYZ = (New Autodesk.Revit.DB.XYZ(locationArcP3_x - arcCenter.X, locationArcP3_y - arcCenter.Y, 0)).Normalize() * radialSign
 
                 If ddHeight1 > 0 Then
-                    Dim wallOffsetP1 As New Autodesk.Revit.DB.XYZ(locationArcP1_x - plyNum * vecNormalLine.X, locationArcP1_y - plyNum * vecNormalLine.Y, locationArcP1_z - plyNum * vecNormalLine.Z)
-                    Dim wallOffsetP2 As New Autodesk.Revit.DB.XYZ(locationArcP2_x - plyNum * vecNormalLine.X, locationArcP2_y - plyNum * vecNormalLine.Y, locationArcP2_z - plyNum * vecNormalLine.Z)
-                    Dim wallOffsetP3 As New Autodesk.Revit.DB.XYZ(locationArcP3_x - plyNum * vecNormalLine.X, locationArcP3_y - plyNum * vecNormalLine.Y, locationArcP3_z - plyNum * vecNormalLine.Z)
+                    Dim wallOffsetP1 As New Autodesk.Revit.DB.XYZ(locationArcP1_x - plyNum * vecN1.X, locationArcP1_y - plyNum * vecN1.Y, locationArcP1_z - plyNum * vecN1.Z)
+                    Dim wallOffsetP2 As New Autodesk.Revit.DB.XYZ(locationArcP2_x - plyNum * vecN2.X, locationArcP2_y - plyNum * vecN2.Y, locationArcP2_z - plyNum * vecN2.Z)
+                    Dim wallOffsetP3 As New Autodesk.Revit.DB.XYZ(locationArcP3_x - plyNum * vecN3.X, locationArcP3_y - plyNum * vecN3.Y, locationArcP3_z - plyNum * vecN3.Z)
 
                     '生成偏移后的弧形
                     Dim arcOffsetWall As Autodesk.Revit.DB.Arc = Autodesk.Revit.DB.Arc.Create(wallOffsetP1, wallOffsetP2, wallOffsetP3)
                     col.Add(arcOffsetWall)
 
                 Else
-                    Dim wallOffsetP1 As New Autodesk.Revit.DB.XYZ(locationArcP1_x + plyNum * vecNormalLine.X, locationArcP1_y + plyNum * vecNormalLine.Y, locationArcP1_z + plyNum * vecNormalLine.Z)
-                    Dim wallOffsetP2 As New Autodesk.Revit.DB.XYZ(locationArcP2_x + plyNum * vecNormalLine.X, locationArcP2_y + plyNum * vecNormalLine.Y, locationArcP2_z + plyNum * vecNormalLine.Z)
-                    Dim wallOffsetP3 As New Autodesk.Revit.DB.XYZ(locationArcP3_x + plyNum * vecNormalLine.X, locationArcP3_y + plyNum * vecNormalLine.Y, locationArcP3_z + plyNum * vecNormalLine.Z)
+                    Dim wallOffsetP1 As New Autodesk.Revit.DB.XYZ(locationArcP1_x + plyNum * vecN1.X, locationArcP1_y + plyNum * vecN1.Y, locationArcP1_z + plyNum * vecN1.Z)
+                    Dim wallOffsetP2 As New Autodesk.Revit.DB.XYZ(locationArcP2_x + plyNum * vecN2.X, locationArcP2_y + plyNum * vecN2.Y, locationArcP2_z + plyNum * vecN2.Z)
+                    Dim wallOffsetP3 As New Autodesk.Revit.DB.XYZ(locationArcP3_x + plyNum * vecN3.X, locationArcP3_y + plyNum * vecN3.Y, locationArcP3_z + plyNum * vecN3.Z)
 
                     '生成偏移后的弧形
                     Dim arcOffsetWall As Autodesk.Revit.DB.Arc = Autodesk.Revit.DB.Arc.Create(wallOffsetP1, wallOffsetP2, wallOffsetP3)
@@ -589,7 +596,6 @@ Public Class WallBase
         ' cylindrical face (arc wall). The loop whose tallest edge equals the wall height goes to
         ' index 0. Notches along that loop's top edges are then closed into extra loops appended
         ' after it.
-        Dim xAxis As New XYZ(1, 0, 0)
         Dim edgeArrArr As New EdgeArrayArray '墙侧面形成的环
 
         Dim looparr As New CurveArrArray  '墙侧面形成的闭合环  (顶部标高在最前)
@@ -705,11 +711,11 @@ Public Class WallBase
                 Dim KP As Integer = k + 1
                 If KP = idxArr.Count Then
                     KP = 0
-                    ' In the wrap case p only counts to the end of the loop, so edges before the
-                    ' first index are never copied. Example: 8 edges with matches at 1 and 5: the
+                    ' In the wrap case p counts on past the end of the loop to the first index,
+                    ' and copying wraps round. Example: 8 edges with matches at 1 and 5: the
                     ' pair (1,5) gives p = 4 and copies edges 2–4. The pair (5,1) gives p = 8 - 5
-                    ' = 3 and copies edges 6 and 7.
-                    p = looparr.Item(0).Size - idxArr.Item(k)
+                    ' + 1 = 4 and copies edges 6, 7 and 0.
+                    p = looparr.Item(0).Size - idxArr.Item(k) + idxArr.Item(0)
                 Else
                     p = idxArr.Item(KP) - idxArr.Item(k)
                 End If
@@ -725,7 +731,7 @@ Public Class WallBase
                     If Limit2 <= P1.DistanceTo(P4) Then
                         Dim looparr1 As New CurveArray
                         For JJ As Integer = idxArr.Item(k) + 1 To idxArr.Item(k) + p - 1
-                            looparr1.Append(looparr.Item(0).Item(JJ))
+                            looparr1.Append(looparr.Item(0).Item(JJ Mod looparr.Item(0).Size))
                         Next
 
                         ' The copied edges run from p3a to p2a. The closing curve goes from p2a
@@ -742,15 +748,15 @@ Public Class WallBase
                             Dim vec As New XYZ(locationArc.Center.X, locationArc.Center.Y, p2a.Z)
                             Dim dVec As XYZ = p2a - vec
                             Dim AVec As XYZ = p3a - vec
-                            ' AngleTo gives 0 to π, so an angle with negative Y is mirrored to
-                            ' cover 0 to 2π.
-                            Dim aStartAng As Double = xAxis.AngleTo(dVec)
-                            If dVec.Y < 0 Then
+                            ' AngleTo gives 0 to π from the arc's XDirection, so an angle on the
+                            ' negative side of Z × XDirection is mirrored to cover 0 to 2π.
+                            Dim aStartAng As Double = locationArc.XDirection.AngleTo(dVec)
+                            If dVec.DotProduct(XYZ.BasisZ.CrossProduct(locationArc.XDirection)) < 0 Then
                                 aStartAng = 2 * Math.PI - aStartAng
                             End If
 
-                            Dim aEndAng As Double = xAxis.AngleTo(AVec)
-                            If AVec.Y < 0 Then
+                            Dim aEndAng As Double = locationArc.XDirection.AngleTo(AVec)
+                            If AVec.DotProduct(XYZ.BasisZ.CrossProduct(locationArc.XDirection)) < 0 Then
                                 aEndAng = 2 * Math.PI - aEndAng
                             End If
                             ' The Z of XDirection × YDirection is negative for a clockwise arc
@@ -773,7 +779,7 @@ Public Class WallBase
                                 aStartAng = aEndAng
                                 aEndAng = temp
                             End If
-                            Dim arc1 As Arc = Arc.Create(vec, locationArc.Radius, aStartAng, aEndAng, locationArc.XDirection, locationArc.YDirection)
+                            Dim arc1 As Arc = Arc.Create(vec, dVec.GetLength(), aStartAng, aEndAng, locationArc.XDirection, locationArc.YDirection)
                             looparr1.Append(CType(arc1, Curve))
                         End If
                         ' The closed notch is added as a new loop; loop 0 is left as it was.
@@ -790,7 +796,6 @@ Public Class WallBase
     ''' level plus its offset instead of the top.
     ''' </summary>
     Public Shared Function GetWallSideEdgeArray(doc As Autodesk.Revit.DB.Document, app As Autodesk.Revit.ApplicationServices.Application, wall As Autodesk.Revit.DB.Wall, ByRef offset As XYZ) As CurveArrArray
-        Dim xAxis As New XYZ(1, 0, 0)
         Dim edgeArrArr As New EdgeArrayArray '墙侧面形成的环
 
         Dim looparr As New CurveArrArray  '墙侧面形成的闭合环  (顶部标高在最前)
@@ -889,14 +894,14 @@ Public Class WallBase
             End If
             ' For each pair of neighbouring edges at EndPtZ, wrapping from the last to the first,
             ' p counts the index steps between them. With 8 edges and matches at 1 and 5, p is 4
-            ' and then 8 - 5 = 3. The wrap never reaches edges before the first index.
+            ' and then 8 - 5 + 1 = 4. The wrap continues to the edges before the first index.
             For k As Integer = 0 To idxArr.Count - 1
                 '取得k到k+1的弧长(当k+1超过范围时,自动到第一个,之间包含几个点?)
                 Dim p As Integer
                 Dim KP As Integer = k + 1
                 If KP = idxArr.Count Then
                     KP = 0
-                    p = looparr.Item(0).Size - idxArr.Item(k)
+                    p = looparr.Item(0).Size - idxArr.Item(k) + idxArr.Item(0)
                 Else
                     p = idxArr.Item(KP) - idxArr.Item(k)
                 End If
@@ -910,7 +915,7 @@ Public Class WallBase
                     If Limit2 <= P1.DistanceTo(P4) Then
                         Dim looparr1 As New CurveArray
                         For JJ As Integer = idxArr.Item(k) + 1 To idxArr.Item(k) + p - 1
-                            looparr1.Append(looparr.Item(0).Item(JJ))
+                            looparr1.Append(looparr.Item(0).Item(JJ Mod looparr.Item(0).Size))
                         Next
 
                         Dim p2a As XYZ = looparr1.Item(looparr1.Size - 1).GetEndPoint(1)
@@ -925,13 +930,13 @@ Public Class WallBase
                             Dim vec As New XYZ(locationArc.Center.X, locationArc.Center.Y, p2a.Z)
                             Dim dVec As XYZ = p2a - vec
                             Dim AVec As XYZ = p3a - vec
-                            Dim aStartAng As Double = xAxis.AngleTo(dVec)
-                            If dVec.Y < 0 Then
+                            Dim aStartAng As Double = locationArc.XDirection.AngleTo(dVec)
+                            If dVec.DotProduct(XYZ.BasisZ.CrossProduct(locationArc.XDirection)) < 0 Then
                                 aStartAng = 2 * Math.PI - aStartAng
                             End If
 
-                            Dim aEndAng As Double = xAxis.AngleTo(AVec)
-                            If AVec.Y < 0 Then
+                            Dim aEndAng As Double = locationArc.XDirection.AngleTo(AVec)
+                            If AVec.DotProduct(XYZ.BasisZ.CrossProduct(locationArc.XDirection)) < 0 Then
                                 aEndAng = 2 * Math.PI - aEndAng
                             End If
                             Dim flag As Double = locationArc.XDirection.CrossProduct(locationArc.YDirection).Z
@@ -952,7 +957,7 @@ Public Class WallBase
                                 aStartAng = aEndAng
                                 aEndAng = temp
                             End If
-                            Dim arc1 As Arc = Arc.Create(vec, locationArc.Radius, aStartAng, aEndAng, locationArc.XDirection, locationArc.YDirection)
+                            Dim arc1 As Arc = Arc.Create(vec, dVec.GetLength(), aStartAng, aEndAng, locationArc.XDirection, locationArc.YDirection)
                             looparr1.Append(CType(arc1, Curve))
                         End If
                         looparr.Append(looparr1)
