@@ -119,10 +119,10 @@ Partial Public Class WallClass
             lenHJD = CalcHJDLen(colHJD_, curEle, leadParams, Nothing, lstAllCheckId1)
             subLen1 = CalcSubLen1(colTWall_, CurGraphy, False, leadParams, Nothing, Nothing, lstAllCheckId1)
 
-            calcResult.formula = "(" & CTDbl(oldWallLen / 1000) & "-" & CTDbl(subLen1 / 1000) & "-" & CTDbl(lenPole / 1000) & "-" & CTDbl(lenTwall / 1000) & "X" & CTDbl(ply / 1000)
+            calcResult.formula = "(" & CTDbl(oldWallLen / 1000) & "-" & CTDbl(subLen1 / 1000) & "-" & CTDbl(lenPole / 1000) & "-" & CTDbl(lenHJD / 1000) & "-" & CTDbl(lenTwall / 1000) & ")X" & CTDbl(ply / 1000)
             ' oldWallLen, the subtracted lengths and ply are all in millimetres, so dividing by
             ' 1000 twice gives square metres. For example, (6000-200-400-300)*100/1000000 = 0.51.
-            calcResult.result = (oldWallLen - subLen1 - lenPole - lenTwall) * ply / 1000 / 1000
+            calcResult.result = (oldWallLen - subLen1 - lenPole - lenHJD - lenTwall) * ply / 1000 / 1000
         End If
 
         ' This records which element ids were deducted for this item on both paths.
@@ -238,7 +238,7 @@ Partial Public Class WallClass
             ''此处梁和板与墙相交时  需要判断
             If bGirder AndAlso bFloor Then
                 subDTHgH = girderHeight
-                strSubDTH = "(" & CTDbl(onlyGirderHeight / 1000) & "+" & CTDbl((girderHeight - onlyGirderHeight) / 1000)
+                strSubDTH = "-(" & CTDbl(onlyGirderHeight / 1000) & "+" & CTDbl((girderHeight - onlyGirderHeight) / 1000) & ")"
                 For Each pID As Integer In colGirderBoard3DCheckId
                     ' Collection.Contains looks up by key, and the key is the id text, so each id
                     ' is added once; adding a duplicate key would throw.
@@ -249,7 +249,7 @@ Partial Public Class WallClass
                 isHaveGirder = True
             ElseIf bGirder Then
                 subDTHgH = onlyGirderHeight
-                strSubDTH = "(" & CTDbl(onlyGirderHeight / 1000)
+                strSubDTH = "-" & CTDbl(onlyGirderHeight / 1000)
                 For Each pID As Integer In colGirder3DCheckId
                     If Not lstWholeCheckId.Contains(pID) Then
                         lstWholeCheckId.Add(pID, pID.ToString)
@@ -260,7 +260,7 @@ Partial Public Class WallClass
                 ' With slabs alone, the subtracted height is the wall's average slab thickness.
                 subDTHgH = GetWallAverGirderBoardPlyByEntity(curEle, False, 1.0, False, Nothing, Nothing, 0.0, colFloor, Nothing, lstWholeCheckId, 0.0, Nothing)
 
-                strSubDTH = "+" & CTDbl(subDTHgH / 1000)
+                strSubDTH = "-" & CTDbl(subDTHgH / 1000)
                 isHaveGirder = False
             End If
 
@@ -308,7 +308,7 @@ Partial Public Class WallClass
             calcResult.formula = ""
             calcResult.result = 0.0
         Else
-            calcResult.formula = "(" & CTDbl(subDTBoardContainedVol / 1000) & "X" & CTDbl(interSectVol2 / 1000) & "-" & CTDbl(floorHeight / 1000) & strSubDTH & "-" & CTDbl(PubModule.CGCondition / 1000) & ")X" & CTDbl(assistArea / 1000 / 1000) & _
+            calcResult.formula = "(" & CTDbl(subDTBoardContainedVol / 1000) & "-" & CTDbl(interSectVol2 / 1000) & ")X(" & CTDbl(floorHeight / 1000) & strSubDTH & "-" & CTDbl(PubModule.CGCondition / 1000) & ")-" & CTDbl(assistArea / 1000 / 1000) & _
                 "-" & CTDbl(moduleInfo.interZDModule) & "-" & CTDbl(moduleInfo.interMTJModule) & "-" & CTDbl(moduleInfo.interDLJCModule) & "-" & CTDbl(moduleInfo.interJSJModule) & "-" & CTDbl(moduleInfo.interJCLModule) & "-" & CTDbl(moduleInfo.interTXJCModule) & "-" & CTDbl(moduleInfo.interSBJCModule)
             ' Lengths and heights are in millimetres, so the result is in square metres. With 5000
             ' and 200 mm lengths, a 3000 mm floor height, 600 mm subtracted height and a 100 mm
