@@ -99,9 +99,8 @@ Partial Public Class WallClass
                 '墙端头柱相交部分
                 GetAreaGraphyParam(curGraphy, curFace, isVerticalFar, listInterSBJCSolid, listInterModuleSBJCSolid, axisY1000, 7, listPriorityObj)
 
-                ' An empty result for one outline returns at once, keeping totals from earlier
-                ' outlines and skipping later ones.
-                If listPriorityObj Is Nothing OrElse listPriorityObj.Count = 0 Then Return wallModuleInfo
+                ' An outline with no overlaps is skipped; later outlines still count.
+                If listPriorityObj Is Nothing OrElse listPriorityObj.Count = 0 Then Continue For
 
 
                 '此时去除被相交构件的ID 与放线外扩中ID相同的外扩构件
@@ -113,7 +112,7 @@ Partial Public Class WallClass
                 Dim listModuleOverObj As List(Of BasicOverObjClass) = Nothing
                 GetModuleOverObj(priorityObj, listPriorityObj, listModuleOverObj)
 
-                If listModuleOverObj Is Nothing OrElse listModuleOverObj.Count = 0 Then Return wallModuleInfo
+                If listModuleOverObj Is Nothing OrElse listModuleOverObj.Count = 0 Then Continue For
                 '更新当前面相交模数墙的数据
                 For Each curModuleObj As CptLib.BasicOverObjClass In listModuleOverObj
 
@@ -221,7 +220,7 @@ Partial Public Class WallClass
 
         If wallSolid Is Nothing Then wallSolid = Intersect.GetUnionSolid(CalcGeometry3D.GetSolids(elem, False, ViewDetailLevel.Fine))
         If wallSolid Is Nothing Then wallSolid = CalcGeometry3D.GetSolid(elem, ViewDetailLevel.Medium)
-        If TypeOf (elem) Is Wall = False Then Return wallSolid '不是墙不用处理
+        If wallSolid Is Nothing OrElse TypeOf (elem) Is Wall = False Then Return wallSolid '不是墙不用处理
 
         Dim h As Double = wallSolid.GetBoundingBox.Max.Z + wallSolid.GetBoundingBox.Transform.Origin.Z
         Dim l As Double = wallSolid.GetBoundingBox.Min.Z + wallSolid.GetBoundingBox.Transform.Origin.Z
@@ -312,7 +311,7 @@ Partial Public Class WallClass
             ' IIf evaluates both arguments, so CTDbl runs even when the part is empty.
             Return IIf(arrayStr(0) = "", zPly, CTDbl(arrayStr(0)))
         Else
-            Return IIf(arrayStr(1) = "", zPly, CTDbl(arrayStr(1)))
+            Return If(arrayStr.Length < 2 OrElse arrayStr(1) = "", zPly, CTDbl(arrayStr(1)))
         End If
     End Function
     ''' <summary>
@@ -333,7 +332,7 @@ Partial Public Class WallClass
         Dim arrayStr() As String = wallPly.Split("|"c)
         zPlyQD = IIf(arrayStr(0) = "", zPlyModule, CTDbl(arrayStr(0)))
 
-        zPly = IIf(arrayStr(1) = "", zPlyModule, CTDbl(arrayStr(1)))
+        zPly = If(arrayStr.Length < 2 OrElse arrayStr(1) = "", zPlyModule, CTDbl(arrayStr(1)))
 
     End Sub
     ''' <summary>
