@@ -101,6 +101,36 @@ Partial Public Class WallClass
     End Sub
 
 
+    Private Sub AddTWallModuleInfo(ByRef total As TWallModuleInfo, part As TWallModuleInfo)
+        total.interPoleModule += part.interPoleModule
+        total.interBoardModule += part.interBoardModule
+        total.interMCDModule += part.interMCDModule
+        total.interGirderModule += part.interGirderModule
+        total.interYZZModule += part.interYZZModule
+        total.interYZLModule += part.interYZLModule
+        total.interYZQModule += part.interYZQModule
+        total.interYZNEQModule += part.interYZNEQModule
+        total.interYZBModule += part.interYZBModule
+        total.interHJDModule += part.interHJDModule
+        total.interLBModule += part.interLBModule
+        total.interTWallModule += part.interTWallModule
+        total.interDLJCModule += part.interDLJCModule
+        total.interMTJModule += part.interMTJModule
+        total.interSBJCModule += part.interSBJCModule
+        total.interTXJCModule += part.interTXJCModule
+        total.interZDModule += part.interZDModule
+        total.interStairsModule += part.interStairsModule
+        total.interStairsLandingModule += part.interStairsLandingModule
+        total.interLJYModule += part.interLJYModule
+        total.interYXModule += part.interYXModule
+        total.interJCLModule += part.interJCLModule
+        total.interJSJModule += part.interJSJModule
+        total.interZMModule += part.interZMModule
+        total.interYZKTBModule += part.interYZKTBModule
+        total.interYZYTBModule += part.interYZYTBModule
+        total.interYZLTModule += part.interYZLTModule
+    End Sub
+
     ''' <summary>
     ''' Gathers the intersecting elements that the rules in arrRule select, then computes the area
     ''' and records the formula in calcRes.
@@ -332,11 +362,11 @@ Partial Public Class WallClass
             Dim insertPieceModuleInfo As New TWallModuleInfo
 
             tempCol.Add(curEle)
-            Dim listSolidInfoDtjb As New List(Of SolidInfo)
-            Dim dtjbSolid As Solid = Nothing
-            ' TWallDtjbArea and insertPieceModuleInfo are overwritten on each pass. With several
-            ' elements in colDTJB, the formula and result reflect the last one.
+            ' TWallDtjbArea and insertPieceModuleInfo are summed over every element in colDTJB,
+            ' so the formula and result cover all of them.
             For Each colEle As Element In colDTJB
+                Dim listSolidInfoDtjb As New List(Of SolidInfo)
+                Dim dtjbSolid As Solid = Nothing
                 newListWall = GetRelationWall1(m_doc, tempCol, colEle, CurGraphy, DedMcmPRECISION)
                 Dim wallInerFace As Face = Nothing
                 Dim shiShuoJianSolid As Solid = Nothing
@@ -361,10 +391,11 @@ Partial Public Class WallClass
 
                 ' Converts square feet to square metres (0.3048 squared). For example, 100 ft²
                 ' becomes 9.29 m².
-                TWallDtjbArea = newColFace.Sum(Function(cl) cl.Area) * 0.3048 * 0.3048
+                TWallDtjbArea += newColFace.Sum(Function(cl) cl.Area) * 0.3048 * 0.3048
                 ' dtjbSolid is the solid of the last entry in listSolidInfoDtjb, or Nothing if
                 ' that list is empty.
-                insertPieceModuleInfo = GetWQMSubArea1(colEle, dtjbSolid, wallInerFace, CurGraphy, hasHole, hasGirderSide, interObjs, listInserPieceModule, countItem, 0.0, 0.0)
+                Dim partModuleInfo As TWallModuleInfo = GetWQMSubArea1(colEle, dtjbSolid, wallInerFace, CurGraphy, hasHole, hasGirderSide, interObjs, listInserPieceModule, countItem, 0.0, 0.0)
+                AddTWallModuleInfo(insertPieceModuleInfo, partModuleInfo)
             Next
 
 
