@@ -229,9 +229,9 @@ Partial Public Class WallClass
             Dim totalArea As Double = 0
             Dim moduleInfo As New TWallModuleInfo
             colCur.Add(curEle)
-            Dim interSolids As New List(Of CptLib.SolidInfo)
-            Dim interSolid As Solid = Nothing
             For Each dtjbEle As Element In colDTJB
+                Dim interSolids As New List(Of CptLib.SolidInfo)
+                Dim interSolid As Solid = Nothing
                 relationWalls = GetRelationWall1(PubModule.m_doc, colCur, dtjbEle, CurGraphy, DedMcmPRECISION)
                 Dim sideFace As Face = Nothing
                 Dim sideSolid As Solid = Nothing
@@ -243,8 +243,7 @@ Partial Public Class WallClass
                 ' which is the part above the cut height.
                 sideSolid = BooleanOperationsUtils.CutWithHalfSpace(sideSolid, cutPlane)
                 Dim faces As New List(Of Face)
-                ' interSolids is not cleared between loop passes, so solids from earlier elements
-                ' stay in it.
+                ' interSolids is new on each pass, so it holds only this element's solid.
                 GetInterAndDiffSolid(sideSolid, colCur, interSolids, Nothing, Nothing, False)
                 For Each info As CptLib.SolidInfo In interSolids
                     interSolid = info.solid
@@ -256,12 +255,12 @@ Partial Public Class WallClass
                     Next
                 Next
                 ' Converts square feet to square metres. For example, 10 sq ft × 0.3048 × 0.3048 =
-                ' 0.929 m². The value is reassigned on each pass, so after the loop it holds the
-                ' area for the last colDTJB element.
-                totalArea = faces.Sum(Function(fc) fc.Area) * 0.3048 * 0.3048
-                ' Also reassigned on each pass, so the formula and result below use the deductions
-                ' of the last element.
-                moduleInfo = GetWQMSubArea1(dtjbEle, interSolid, sideFace, CurGraphy, extraFlag, girderFlag2, interElem, dedCol, countItem, 0, 0)
+                ' 0.929 m². The value is added on each pass, so after the loop it holds the
+                ' area for all colDTJB elements.
+                totalArea += faces.Sum(Function(fc) fc.Area) * 0.3048 * 0.3048
+                ' Also added on each pass, so the formula and result below use the deductions
+                ' of all elements.
+                AddTWallModuleInfo(moduleInfo, GetWQMSubArea1(dtjbEle, interSolid, sideFace, CurGraphy, extraFlag, girderFlag2, interElem, dedCol, countItem, 0, 0))
             Next
             ' Lists the same terms in the same order as the subtraction below. Edit the two
             ' together so that the recorded formula matches the result.
