@@ -241,10 +241,9 @@ Partial Public Class WallClass
                 GetAreaGraphyParam(areaGraphy, curFace, m_Purlin, tmpDiffLBSolid, mTJAxis, 20, graphyParamInfoList)
 
 
-                ' An empty result for any area piece ends the whole method. Totals from pieces
-                ' already handled are returned, and later pieces are not looked at.
+                ' An area piece with no result adds nothing, and the next piece is looked at.
                 If graphyParamInfoList Is Nothing OrElse graphyParamInfoList.Count = 0 Then
-                    Return retValue
+                    Continue For
                 End If
                 ' The face piece itself goes in with priority 0, as the base that the tagged
                 ' pieces are laid over.
@@ -254,7 +253,7 @@ Partial Public Class WallClass
                 Dim outInfoList As List(Of BasicOverObjClass) = Nothing
                 GetModuleOverObj(curbbi1, graphyParamInfoList, outInfoList)
                 If outInfoList Is Nothing OrElse outInfoList.Count = 0 Then
-                    Return retValue
+                    Continue For
                 End If
                 For Each out As BasicOverObjClass In outInfoList
                     ' The area is divided by one million, so 2,500,000 becomes 2.5.
@@ -401,7 +400,7 @@ Partial Public Class WallClass
         ' This looks for the vertical face that contains midPt, which is the face left by the
         ' cut. If none is found, Nothing is returned while decSolid still holds the cut solid.
         For Each tmpFace As Face In decSolid.Faces
-            If Math.Abs(tmpFace.ComputeNormal(New UV(0.5, 0.5)).Z) < PRECISION AndAlso
+            If TypeOf tmpFace Is PlanarFace AndAlso Math.Abs(tmpFace.ComputeNormal(New UV(0.5, 0.5)).Z) < PRECISION AndAlso
                 Math.Abs(CalcGeometry3D.CalcPointToFaceDistance(CType(tmpFace, PlanarFace), midPt)) < PRECISION Then
                 sideFace = tmpFace
                 Exit For
