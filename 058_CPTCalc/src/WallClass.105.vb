@@ -276,6 +276,9 @@ Partial Public Class WallClass
         ' each element.
         For Each testElem As Element In colInterElem
             Dim unionSolid = BaseGraphy.GetMCDSolid(testElem)
+            If unionSolid Is Nothing Then
+                Continue For
+            End If
             Dim interSolid As Solid = Nothing
             Try
                 interSolid = BooleanOperationsUtils.CutWithHalfSpace(unionSolid, plane1)
