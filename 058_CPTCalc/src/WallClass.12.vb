@@ -33,6 +33,9 @@ Partial Public Class WallClass
         ' This is shared by every band and passed to the check at the end, so it gathers
         ' intersections from all bands.
         Dim deplayInters As New Collection
+        ' Every band clips the faces passed in, not the result of an earlier band.
+        Dim srcColFace As List(Of Face) = colFace
+        Dim srcColDtFace As List(Of Face) = colDtFace
         ' Nothing is computed unless the adjusted wall height exceeds the height limit.
         If zcHeight > CGCondition Then
             ' If ZJCCondition is not positive, GZCHeight stays 0 and the loop below does not run.
@@ -63,23 +66,21 @@ Partial Public Class WallClass
 
                 Dim newColFace As New List(Of Face)
 
-                For Each tFace As Face In colFace
-                    ' The total is reset for each source face, so after the loop it holds only the
-                    ' last face's area. The two-face branch below doubles that value. Multiplying
+                For Each tFace As Face In srcColFace
+                    ' The total sums the pieces of every source face. Multiplying
                     ' by 0.3048 squared converts ft² to m².
-                    InterMCDArea = 0
                     For Each newFace As Face In GetNeedDedctionFace1(tFace, CutSolid)
                         InterMCDArea += newFace.Area * 0.3048 * 0.3048
                         newColFace.Add(newFace)
                     Next
                 Next
-                ' colFace is replaced by the faces clipped to this band, so the next band clips
-                ' this result rather than the faces passed in.
+                ' colFace is replaced by the faces clipped to this band. The next band clips
+                ' the faces passed in again.
                 colFace = newColFace
 
                 Dim newcolDtFace As New List(Of Face)
 
-                For Each tFace As Face In colDtFace
+                For Each tFace As Face In srcColDtFace
                     For Each newFace As Face In GetNeedDedctionFace1(tFace, CutSolid)
                         newcolDtFace.Add(newFace)
                     Next
@@ -95,24 +96,23 @@ Partial Public Class WallClass
                     Dim interModule As TWallModuleInfo = GetTQIntersectArea(CutSolid, isDedParallel1, isDedParallel2, isDedParallel3, isDedUnparallel, colFace,
                                                     isAddEnd, colDtFace, isDedWallEndGirder, wallInterElem, deplayInters, countItem)
                     '窗洞下口面积
+                    Dim sideSingleArea As Double = 0
                     If isAddWindowSide Then
-                        GetTWallMCDSideArea(curSolid, colMCD)
+                        sideSingleArea = GetTWallMCDSideArea(CutSolid, colMCD)
                     End If
                     ' IIf evaluates both arguments, so the sum over colDtFace runs even when
                     ' isAddEnd is False.
                     Dim interEndArea As Double = IIf(isAddEnd, colDtFace.Sum(Function(p) p.Area) * 0.3048 * 0.3048, 0)
                     ' The end area drops to zero when it is not positive. The sealing-board
-                    ' overlap is taken off only when there is some end area.
-                    If interEndArea > 0 Then
-                        interEndArea -= interModule.interMCDModule
-                    Else
+                    ' overlap is taken off once, in the total below.
+                    If interEndArea <= 0 Then
                         interEndArea = 0
                     End If
                     Dim MCDEssay As String
                     Dim MCDEssayArea As Double
                     If colFace.Count = 2 Then
                         MCDEssay = "两面扣除墙面展开面积" & CTDbl(InterMCDArea) & "+门垛" & CTDbl(interEndArea)
-                        MCDEssayArea = InterMCDArea * 2 + interEndArea
+                        MCDEssayArea = InterMCDArea + interEndArea
                     Else
                         Dim InterMCDArea1 As Double = colFace.Sum(Function(p) p.Area) * 0.3048 * 0.3048
                         MCDEssay = "两面扣除墙面展开面积" & CTDbl(InterMCDArea1) & "+门垛" & CTDbl(interEndArea)
@@ -152,8 +152,8 @@ Partial Public Class WallClass
                                     interModule.interPoleModule + interModule.InterRFQPoleModule +
                                     interModule.interHJDModule + interModule.interTWallModule + interModule.interGirderModule +
                                     interModule.InterRFQGirderModule + interModule.interBoardModule + interModule.interStairsModule + interModule.interStairsLandingModule + interModule.interMCDModule + interModule.interYXModule + interModule.interLJYModule + interModule.interLBModule)
-                    formula = MCDEssay
-                    cgArea = MCDEssayArea
+                    formula = MCDEssay & "+墙身扣内侧扣除" & CTDbl(sideSingleArea)
+                    cgArea = MCDEssayArea + sideSingleArea
                 Else
                     Dim dtFaces As List(Of Face) = colDtFace
                     Dim dtInterArea As Double = 0
@@ -187,7 +187,7 @@ Partial Public Class WallClass
                     ' Each end face adds one wall thickness to the developed length. Two end faces
                     ' with ply 100 add 200 mm.
                     Dim Iplywallarea As Integer = (dtFaces.Count) * ply
-                    formula = "面积输出（分项相交线部分）上侧面长" & CTDbl(upLen / 1000) & "+下侧面长" & CTDbl(downLen / 1000) & "+冲坎面积" & CTDbl(Iplywallarea / 1000) & "*墙身高" & CTDbl(height / 1000) & "-与超高面积" & CTDbl(AreaCGCondition / 1000) & "+墙身扣内侧扣除" & CTDbl(sideSingleArea) & "-与左面踢线相交" & CTDbl(interModule.interYZZModule) &
+                    formula = "面积输出（分项相交线部分）上侧面长" & CTDbl(upLen / 1000) & "+下侧面长" & CTDbl(downLen / 1000) & "+冲坎面积" & CTDbl(Iplywallarea / 1000) & "*墙身高" & CTDbl(cgHeight / 1000) & "+墙身扣内侧扣除" & CTDbl(sideSingleArea) & "-与左面踢线相交" & CTDbl(interModule.interYZZModule) &
                         "-与左面扣槽线相交" & CTDbl(interModule.interYZLModule) &
                         "-与左面乳胶漆腰线相交" & CTDbl(interModule.interYZQModule) &
                         "-与左面乳胶漆其它线相交" & CTDbl(interModule.interYZNEQModule) &
@@ -213,10 +213,10 @@ Partial Public Class WallClass
                         "-与楼梯相交" & CTDbl(interModule.interStairsModule) & "-与楼梯平台板相交" & CTDbl(interModule.interStairsLandingModule) & "-与门窗密封板相交" & CTDbl(interModule.interMCDModule) &
                         "-与柚线相交" & CTDbl(interModule.interYXModule) & "-与冷包相交" & CTDbl(interModule.interLBModule) & "-与冷架檐相交" & CTDbl(interModule.interLJYModule)
                     ' Lengths and height are in mm, so dividing by 1000 twice gives m². This uses
-                    ' the whole wall height less AreaCGCondition, not the band height. For
-                    ' example, (4000 + 4000 + 200) × (3000 − 0) / 10^6 = 24.6 m² before
+                    ' the height of this band. For
+                    ' example, (4000 + 4000 + 200) × 1000 / 10^6 = 8.2 m² before
                     ' deductions.
-                    cgArea = (upLen + downLen + Iplywallarea) * (height - AreaCGCondition) / 1000 / 1000 -
+                    cgArea = (upLen + downLen + Iplywallarea) * cgHeight / 1000 / 1000 -
                         (interModule.interYZZModule + interModule.interYZLModule + interModule.interYZQModule + interModule.interJSJModule + interModule.interJCLModule + interModule.interSBJCModule + interModule.interDLJCModule + interModule.interMTJModule + interModule.interTXJCModule + interModule.interYZNEQModule + interModule.interYZBModule + interModule.interYZYTBModule + interModule.interYZKTBModule + interModule.interYZLTModule + interModule.interZDModule + interModule.interZMModule + interModule.interPoleModule + interModule.InterRFQPoleModule + interModule.interHJDModule + interModule.interTWallModule + interModule.interGirderModule + interModule.InterRFQGirderModule + interModule.interBoardModule + interModule.interStairsModule + interModule.interStairsLandingModule + interModule.interMCDModule + interModule.interYXModule + interModule.interLJYModule + interModule.interLBModule) + sideSingleArea
 
                 End If
