@@ -452,6 +452,7 @@ Partial Public Class WallClass
              btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(33368) & CTDbl(wallInterElemVolInfo.interYZKTBVol / 1000 / 1000 / 1000) & _
              btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(33392) & CTDbl(wallInterElemVolInfo.interYZLTVol / 1000 / 1000 / 1000) & _
              btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(33414) & CTDbl(wallInterElemVolInfo.interZDVol / 1000 / 1000 / 1000) & _
+             btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(14112) & CTDbl(wallInterElemVolInfo.interZMVol / 1000 / 1000 / 1000) & _
                btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(13984) & CTDbl(wallInterElemVolInfo.interMTJVol / 1000 / 1000 / 1000) & _
                btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(14028) & CTDbl(wallInterElemVolInfo.interJSJVol / 1000 / 1000 / 1000) & _
                btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(14048) & CTDbl(wallInterElemVolInfo.interJCLVol / 1000 / 1000 / 1000) & _
@@ -474,7 +475,7 @@ Partial Public Class WallClass
             ' This sum has the same terms as the box path but starts from the solid's volume, so
             ' non-rectangular shapes are measured from their actual geometry.
             calcResult.result = wallVol - (wallInterElemVolInfo.interYZZVol + wallInterElemVolInfo.interYZLVol + wallInterElemVolInfo.interYZQVol + wallInterElemVolInfo.interYZNEQVol + wallInterElemVolInfo.interYZBVol + _
-              wallInterElemVolInfo.interYZYTBVol + wallInterElemVolInfo.interYZKTBVol + wallInterElemVolInfo.interYZLTVol + wallInterElemVolInfo.interZDVol + wallInterElemVolInfo.interPoleVol + wallInterElemVolInfo.InterRFQPoleVol + wallInterElemVolInfo.interTWallVol + wallInterElemVolInfo.interGirderVol + _
+              wallInterElemVolInfo.interYZYTBVol + wallInterElemVolInfo.interYZKTBVol + wallInterElemVolInfo.interYZLTVol + wallInterElemVolInfo.interZDVol + wallInterElemVolInfo.interZMVol + wallInterElemVolInfo.interPoleVol + wallInterElemVolInfo.InterRFQPoleVol + wallInterElemVolInfo.interTWallVol + wallInterElemVolInfo.interGirderVol + _
                wallInterElemVolInfo.InterRFQGirderVol + wallInterElemVolInfo.interMTJVol + wallInterElemVolInfo.interJSJVol + wallInterElemVolInfo.interJCLVol + wallInterElemVolInfo.interSBJCVol + wallInterElemVolInfo.interTXJCVol + wallInterElemVolInfo.interBoardVol + wallInterElemVolInfo.interQFGCVol + wallInterElemVolInfo.interMCDVol + wallInterElemVolInfo.interDLJCVol + _
                wallInterElemVolInfo.interQWallVol + wallInterElemVolInfo.interBJYVol + wallInterElemVolInfo.interYXVol + wallInterElemVolInfo.interStairsLanding + wallInterElemVolInfo.interLJYVol) / 1000 / 1000 / 1000
         End If
