@@ -370,7 +370,7 @@ Partial Public Class WallClass
             If arrRule.Contains(ElementManager.GetString("wallQType")) Then
                 colInterQWall = colQwall
             End If
-            Call AddTwoCollection(colInterTWall, colQwall, colInterWall)
+            Call AddTwoCollection(colInterTWall, colInterQWall, colInterWall)
             '2013/9/26 与构件相交的梁集合（包括矩形梁，三角过梁）
             If arrRule.Contains(ElementManager.GetString("wallLType")) Then
                 colInterGirder = colGirder
@@ -493,7 +493,7 @@ Partial Public Class WallClass
             If arrRule.Contains(ElementManager.GetString("wallQType")) Then
                 colInterQWall = colQwall
             End If
-            Call AddTwoCollection(colInterTWall, colQwall, colInterWall)
+            Call AddTwoCollection(colInterTWall, colInterQWall, colInterWall)
             '2013/9/26 与构件相交的梁集合（包括矩形梁，三角过梁）
             If arrRule.Contains(ElementManager.GetString("wallLType")) Then
                 colInterGirder = colGirder
