@@ -273,7 +273,7 @@ Partial Public Class WallClass
                     "墙高-" & doorWidthFormula & "砌体洞面积)*" & doorHoleFormula & holeFormula & doorThicknessFormula & doorHeightFormula & ")*(" & _
                     CTDbl(zPly / 1000) & "墙厚)-" & CTDbl(subZZmyc / 1000 / 1000 / 1000) & _
                     "构造柱体积-" & CTDbl(stairsLandingSubVol / 1000 / 1000 / 1000) & "停车场坡道体积-" & CTDbl(subTwallVol / 1000 / 1000 / 1000) & "砼填充墙体积-" & CTDbl(jbqTotalVol / 1000 / 1000 / 1000) & "砼加板墙体积-" & CTDbl(tqVol1 / 1000 / 1000 / 1000) & _
-                    "砼圈梁体积-" & CTDbl(tqVol2 / 1000 / 1000 / 1000) & "砼过梁体积-" & CTDbl(tqVol4 / 1000 / 1000 / 1000) & "砌体-" & CTDbl(stairsLandingVol / 1000 / 1000 / 1000)
+                    "砼圈梁体积-" & CTDbl(tqVol2 / 1000 / 1000 / 1000) & "砼过梁体积-" & CTDbl(tqVol3 / 1000 / 1000 / 1000) & "-" & CTDbl(tqVol4 / 1000 / 1000 / 1000) & "砌体-" & CTDbl(stairsLandingVol / 1000 / 1000 / 1000)
 
                 ' Length and height are rounded to whole numbers with CLng before multiplying. The
                 ' area minus openings is then multiplied by thickness, and dividing by 1000³ turns
@@ -286,6 +286,7 @@ Partial Public Class WallClass
                     jbqTotalVol / 1000 / 1000 / 1000 - _
                     tqVol1 / 1000 / 1000 / 1000 - _
                     tqVol2 / 1000 / 1000 / 1000 - _
+                    tqVol3 / 1000 / 1000 / 1000 - _
                     stairsLandingVol / 1000 / 1000 / 1000 - _
                     tqVol4 / 1000 / 1000 / 1000
 
