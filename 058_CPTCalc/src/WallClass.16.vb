@@ -244,7 +244,7 @@ Partial Public Class WallClass
             calcResult.formula = calcResult.formula & "(" & CTDbl(wallLen / 1000) & "*" & CTDbl(height / 1000) &
                         pendQfgctFormula & "-" & cDoor & "-" & cMlc & "-" & CTDbl(otherArea / 1000 / 1000) &
                         "-" & CTDbl(girderAreaFloorArea / 1000 / 1000) & "-" & cHole & "-" & cWindows & ")"
-            calcResult.result = calcResult.result + (wallLen / 1000 * CLng(height / 1000 - intWallHeight / 1000) -
+            calcResult.result = calcResult.result + (wallLen / 1000 * (height / 1000 - intWallHeight / 1000) -
                                                      subAreaValue / 1000 / 1000 - girderAreaFloorArea / 1000 / 1000 - otherArea / 1000 / 1000)
 
             ' Every block below must change the formula text and the numeric result together, or
@@ -348,7 +348,7 @@ Partial Public Class WallClass
                                   & "-" & CTDbl(sumFlFloarArea / 1000 / 1000) _
                                   & "-" & CTDbl(sumGlFloarArea / 1000 / 1000) _
                                   & "-" & CTDbl(sumFloarLoarArea / 1000 / 1000)
-            calcResult.result = calcResult.result - (thinckness - sumDoorPoleArea - sumTwallArea - sumQwallArea - sumColumnArea - sumQlFloarArea - sumFlFloarArea - sumGlFloarArea - sumFloarLoarArea) / 1000 / 1000
+            calcResult.result = calcResult.result - (thinckness + sumDoorPoleArea + sumTwallArea + sumQwallArea + sumColumnArea + sumQlFloarArea + sumFlFloarArea + sumGlFloarArea + sumFloarLoarArea) / 1000 / 1000
         End If
         ' This runs after both branches, so the check record holds whatever deducted items the
         ' helpers above added to ruleAreaWenKongJian.
