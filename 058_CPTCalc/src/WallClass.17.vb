@@ -96,7 +96,7 @@ Partial Public Class WallClass
             ' 2.5.
             calcResult.formula = strZjcMJ & CTDbl(vol / 1000 / 1000 / 1000) & strZYGTYBZJC & CTDbl(interVertVol / 1000 / 1000 / 1000) _
                                  & strZyghpdTYBZJC & CTDbl(objInterVolCal.interDLJCVol / 1000 / 1000 / 1000)
-            calcResult.result = (vol - interVertVol - objInterVolCal.interDLJCVol / 1000 / 1000 / 1000) / 1000 / 1000 / 1000
+            calcResult.result = (vol - interVertVol - objInterVolCal.interDLJCVol) / 1000 / 1000 / 1000
 
         Else
             ' Arc and polyline shapes are billed as section area times baseLen; e.g. a volume
@@ -132,7 +132,7 @@ Partial Public Class WallClass
                 calcResult.formula = strTnp & CTDbl(tmpArea / 1000 / 1000) & "×(" & strBaseLen & CTDbl(baseLen / 1000)
                 calcResult.formula = calcResult.formula & strZYGTYBZJC & CTDbl(interVertVol / 1000 / 1000 / 1000) _
                                      & strZyghpdTYBZJC & CTDbl(objInterVolCal.interDLJCVol / 1000 / 1000 / 1000)
-                calcResult.result = (tmpArea * baseLen - interVertVol - objInterVolCal.interDLJCVol / 1000 / 1000 / 1000) / 1000 / 1000 / 1000
+                calcResult.result = (tmpArea * baseLen - interVertVol - objInterVolCal.interDLJCVol) / 1000 / 1000 / 1000
             End If
         End If
 
