@@ -378,9 +378,10 @@ Partial Public Class WallClass
                 GetCrossGirderModule1(curEle, 1, True, colRuleGirder, colRuleLB1, colRuleFloor, colRuleQwall, colRuleMCHole, Nothing, Nothing, colTwallQLFL, colHole_QL1, Nothing, 0, dWqlb, Nothing, colCeiling, "")
 
                 ' The text wraps the one-side expression and multiplies it by 2 for both
-                ' sides. It then adds length×ply once, not doubled, plus the dWqlb figure.
-                calcResult.formula = "（" & calcResult.formula & "+" & CTDbl(girderArea / 1000 / 1000) & "-" & CTDbl(twanArea / 1000 / 1000) & "-" & CTDbl(wallGpoleArea / 1000 / 1000) & "-" & _
-                                        CTDbl(wallQlArea / 1000 / 1000) & "+" & CTDbl(qwanArea / 1000 / 1000) & "）" & "×2" & "+" & CTDbl(thisLen / 1000) & "×" & CTDbl(ply / 1000) & "+" & CTDbl(dWqlb / 1000 / 1000)
+                ' sides. It then adds length×ply once, not doubled, and subtracts the girder,
+                ' wall, column, ring-beam and dWqlb areas once each.
+                calcResult.formula = "（" & calcResult.formula & "）" & "×2" & "+" & CTDbl(thisLen / 1000) & "×" & CTDbl(ply / 1000) & "-" & CTDbl(girderArea / 1000 / 1000) & "-" & CTDbl(twanArea / 1000 / 1000) & "-" & CTDbl(wallGpoleArea / 1000 / 1000) & "-" & _
+                                        CTDbl(wallQlArea / 1000 / 1000) & "-" & CTDbl(qwanArea / 1000 / 1000) & "-" & CTDbl(dWqlb / 1000 / 1000)
                 ' The one-side result is doubled before the end term is added and the girder,
                 ' wall, column, ring-beam and dWqlb areas are subtracted. Each of those is
                 ' taken once, not per side.
@@ -419,7 +420,7 @@ Partial Public Class WallClass
 
             ' The text lists the same terms, in the same order, as the numeric result on the
             ' next line.
-            calcResult.formula = "（" & CTDbl(lbArea / 1000 / 1000) & "+" & CTDbl(dDTdz / 1000 / 1000) & "-" & CTDbl(twanArea / 1000 / 1000) & "-" & CTDbl(girderArea / 1000 / 1000) & "-" & CTDbl(glArea / 1000 / 1000) & "-" & CTDbl(ctArea / 1000 / 1000) & "-" & CTDbl(flArea / 1000 / 1000) & "-" & CTDbl(gpoleArea / 1000 / 1000) & "-" & CTDbl(qlArea / 1000 / 1000)
+            calcResult.formula = "（" & CTDbl(lbArea / 1000 / 1000) & "+" & CTDbl(dDTdz / 1000 / 1000) & "-" & CTDbl(twanArea / 1000 / 1000) & "-" & CTDbl(girderArea / 1000 / 1000) & "-" & CTDbl(glArea / 1000 / 1000) & "-" & CTDbl(ctArea / 1000 / 1000) & "-" & CTDbl(flArea / 1000 / 1000) & "-" & CTDbl(gpoleArea / 1000 / 1000) & "-" & CTDbl(qlArea / 1000 / 1000) & "）"
             ' Everything is in mm² until this point. The single division by 1000×1000 gives
             ' m². Example: 12,000,000 minus 2,000,000 gives 10 m².
             calcResult.result = (lbArea + dDTdz - twanArea - girderArea - glArea - ctArea - flArea - gpoleArea - qlArea) / 1000 / 1000
