@@ -128,7 +128,7 @@ Partial Public Class WallClass
                 listLBDT = colMC
                 flagSpecial = True   '新加一个True与False的参数，为了与功能两头计算的标准要求一致
             End If
-            If arrRule.Contains("墙上窗") OrElse arrRule.Contains("门") Then
+            If arrRule.Contains("墙上窗") Then
                 listTemplete = colHole
                 flagK = True
             End If
@@ -189,7 +189,7 @@ Partial Public Class WallClass
             '2.1将所有破的墙的端面投影到所破的构件，求中点
             cutFace = CalcGeometry3D.GetCuttingFace(curEle)
             Dim newCurves As CurveArray = Nothing  '生成的CurveArray
-            If TypeOf curEle Is Autodesk.Revit.DB.FamilyInstance AndAlso TypeOf curEle.Location Is LocationCurve Then '' 族实例有可能圆柱等被链接的
+            If cutFace IsNot Nothing AndAlso TypeOf curEle Is Autodesk.Revit.DB.FamilyInstance AndAlso TypeOf curEle.Location Is LocationCurve Then '' 族实例有可能圆柱等被链接的
                 ' The instance outline is moved so its first end point lands on the cutting face.
                 ' Every curve gets the same shift, so the shape is kept. cvArray must hold at
                 ' least one curve. If the projection returns Nothing, the curves are used where
@@ -267,7 +267,7 @@ Partial Public Class WallClass
             ' This formula text is only for display and is built apart from the number on the next
             ' line. A term changed in one must also be changed in the other, or the printed
             ' formula and the quantity will disagree.
-            calcRes.formula = "墙长度" + CTDbl(thisLen / 1000) + "-（梁算量1和梁算量2 " + CTDbl(totalWingWall / 1000 / 2) + "）" + "*墙高度 " + CTDbl(height / 1000) + uniformGW + "-（高度H11" + CTDbl(HBase / 1000) + "-" + "高度Hbase " + CTDbl(HFloor / 1000) + "）" +
+            calcRes.formula = "墙长度" + CTDbl(thisLen / 1000) + "-（梁算量1和梁算量2 " + CTDbl(totalWingWall / 1000 / 2) + "）" + "*墙高度 " + CTDbl(height / 1000) + uniformGW + "-（高度H11" + CTDbl(HBase / 1000) + "+" + "高度Hbase " + CTDbl(HFloor / 1000) + "）" +
                                 uniform + door + hole + bay + "+" + CTDbl(totalArea / 1000 / 1000) + "+" + CTDbl(allLBDTLen / 1000 / 1000) + "+" + CTDbl(SumLB1Len / 1000 / 1000) + "+" + CTDbl(SumLBLen / 1000 / 1000) + "+墙长度 " + CTDbl(thisLen / 1000) + "*墙宽度 " + CTDbl(ply / 1000) + "+" + CTDbl(MCHLPNum / 1000 / 1000)
             ' Lengths are in millimetres, so each /1000/1000 turns mm² into m². The wall face term
             ' counts both sides (*2), and so do door and window openings. For example, thisLen
