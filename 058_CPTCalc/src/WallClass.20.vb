@@ -152,7 +152,7 @@ Partial Public Class WallClass
         ol99ukmDA(34968), True, lL)
 
                 '根据型钢构件和原墙的关系调整型钢位置，仅支持一类，型钢一个短边在墙上
-                Dim re As IntersectionResult = mfl.Project(pkLTbGeome(0).GetEndPoint(0))
+                Dim re As IntersectionResult = If(mfl Is Nothing, Nothing, mfl.Project(pkLTbGeome(0).GetEndPoint(0)))
                 Dim vTmp As XYZ
                 If Not re Is Nothing Then
                     vTmp = re.XYZPoint - pkLTbGeome(0).GetEndPoint(0)
