@@ -246,6 +246,7 @@ Partial Public Class WallClass
         Dim retCaltemp As Double = 0
         '得到围网的宽度的那一边
         Dim glObjLine As GraphicsBlock = GetComponentLineGraphy(m_doc, m_app, glElem)
+        Dim glObjLineBase As GraphicsBlock = glObjLine
         Dim sideColl As Collection = GetWallSideObj(glElem, False)
         Dim sideObj1 As GraphicsBlock = Nothing '短边1
         Dim sideObj2 As GraphicsBlock = Nothing '短边2
@@ -265,9 +266,9 @@ Partial Public Class WallClass
                OrElse mcName = gcKNewton1 Then      '洞口
                 Dim mcdParent As Wall = Nothing
                 If TypeOf ele Is FamilyInstance Then
-                    mcdParent = CType(ele, FamilyInstance).Host
+                    mcdParent = TryCast(CType(ele, FamilyInstance).Host, Wall)
                 ElseIf TypeOf ele Is Opening Then
-                    mcdParent = CType(ele, Opening).Host
+                    mcdParent = TryCast(CType(ele, Opening).Host, Wall)
                 End If
                 ' This also skips elements that have no host.
                 If Not TypeOf mcdParent Is Wall Then '只有附着在墙上的屏蔽网相交才可以计算
@@ -285,6 +286,7 @@ Partial Public Class WallClass
                 ' inside the band takes its place. If neither short side is, the element is
                 ' skipped. flg marks that the opening lies on a short side, and that halves the
                 ' area at 372.
+                glObjLine = glObjLineBase
                 If Not OverlayClass.IsLineOverAreaGraphy(glObjLine, mcdAreaObj) Then
                     If OverlayClass.IsLineOverAreaGraphy(sideObj1, mcdAreaObj) Then
                         flg = True
@@ -430,7 +432,7 @@ Partial Public Class WallClass
                                         End If
                                         ' Unlike toparea, waiArea is added to on every pass, so it
                                         ' also builds on whatever value the caller passed in.
-                                        waiArea += retDoorLen * sideInterObj2Area
+                                        waiArea += SideGraphy1Area * sideInterObj2Area
                                         ' A VB Collection throws on a duplicate key, so the id
                                         ' string is checked before it is added. col3DCheckId must
                                         ' not be Nothing.
@@ -477,7 +479,7 @@ Partial Public Class WallClass
                                     If crossHeight - (qfHeight - qfbottom) < -0.01 Then
                                         toparea = retDoorLen * sideInterObj2Area
                                     End If
-                                    waiArea += retDoorLen * sideInterObj2Area
+                                    waiArea += SideGraphy1Area * sideInterObj2Area
                                     If Not col3DCheckId.Contains(ele.Id.IntegerValue.ToString) Then
                                         col3DCheckId.Add(ele.Id.IntegerValue, ele.Id.IntegerValue.ToString)
                                     End If
