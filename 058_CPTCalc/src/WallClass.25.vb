@@ -659,7 +659,7 @@ Partial Public Class WallClass
                             Else
                                 Dim sumlen As Double = colMidLine.Sum(Function(c) c.Length * 0.3048)
                                 planZCSideResult.formula = 项目名称.总面积 & "(m²):" & CTDbl(sumlen)
-                                planZCSideResult.result = sumlen / 1000
+                                planZCSideResult.result = sumlen
                             End If
 
                             GetDedectionsCheckContent(curEle, dictForTotal, MemoryProperDataClass.CurType, cs, planZCSideResult)
@@ -978,7 +978,7 @@ Partial Public Class WallClass
                                     colMemoryQD.Add(planZCSideResult, cs)
                                 Else
                                     Call CalcTWallCGArea(colWallfaces, TWallSideFacesList, moduleSolid, colObj, doorwallMax, zcHeight, zcUpHeight, zcDownHeight, colChangeUp, colTWallFloorInter, colTWallInters2, colLineBoard, colVecBoard, colLineRFBoard, colVecRFBoard, colYXParam, colLJYParam, sideBanArea, colKBbanLen, sidekbBanArea, colKBbanVol, isZC, doorwallTheoryMaxHeigth, sidedwHoleArea, gd, SubDjHoleArea, sidecdHoleArea, zd, colArrEmbededDoorLayerCount, Cj_Colldoorwin8m_6, hTable, hTableVal, calcmethod_tb, calcmethod_hj, calcmethod_yj, planZCSideResult, cs, wallZC)
-                                    Call CalcTWallCGArea(colWallfaces, TWallSideFacesList, moduleSolid, colObj, doorwallMax, zcHeightQD, zcUpHeightQD, zcDownHeight, colChangeDown, colTWallFloorInter, colTWallInters2, colLineBoard, colVecBoard, colLineRFBoard, colVecRFBoard, colYXParam, colLJYParam, sideBanArea, colKBbanLen, sidekbBanArea, colKBbanVol, isZC, doorwallTheoryMaxHeigth, zcSidedwHoleArea, gdQD, SubDjHoleArea, zcSidecdHoleArea, zdQD, colArrEmbededDoorLayerCount, Cj_Colldoorwin8m_6, hTableTZ, hTableValTZ, calcmethod_tbQD, calcmethod_hjQD, calcmethod_yjQD, planZXTBSideResult, cs, wallZC)
+                                    Call CalcTWallCGArea(colWallfaces, TWallSideFacesList, moduleSolid, colObj, doorwallMax, zcHeightQD, zcUpHeightQD, zcDownHeight, colChangeDown, colTWallFloorInter, colTWallInters2, colLineBoard, colVecBoard, colLineRFBoard, colVecRFBoard, colYXParam, colLJYParam, sideBanArea, colKBbanLen, sidekbBanArea, colKBbanVol, isZC, doorwallTheoryMaxHeigth, zcSidedwHoleArea, gdQD, SubDjHoleArea, zcSidecdHoleArea, zdQD, colArrEmbededDoorLayerCount, Cj_ZCColldoorwin8m_6, hTableTZ, hTableValTZ, calcmethod_tbQD, calcmethod_hjQD, calcmethod_yjQD, planZXTBSideResult, cs, wallZC)
 
                                     colMemory.Add(planZCSideResult, cs)
                                     colMemoryQD.Add(planZXTBSideResult, cs)
@@ -1348,7 +1348,7 @@ Partial Public Class WallClass
                                         Call CalcTWallCGVol(zxlen, wallSolid, cengao, zcHeightQD, colChangeDown,
                                             colTWallInters, colLineBoard, colVecBoard, colLineRFBoard, colVecRFBoard,
                                              sideBanArea, colKBbanLen, sidekbBanArea, colKBbanVol, doorwallTheoryMaxHeigth,
-                                             isZC, sideHoleVol, gdQD, s1, s7, s2, s8, colArrEmbededDoorLayerCount, Cj_Colldoorwin8m_6,
+                                             isZC, zcSideHoleVol, gdQD, s1, s7, s2, s8, colArrEmbededDoorLayerCount, Cj_ZCColldoorwin8m_6,
                                              hTableQDTZ, hTableValQDTZ, doorwinmax8mQD, calcmethod_yyQD, calcmethod_hjQD, calcmethod_yjQD, planZXTBSideResult, cs, wallZC)
 
 
