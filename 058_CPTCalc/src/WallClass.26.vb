@@ -188,7 +188,7 @@ Partial Public Class WallClass
         ' 0 when no bottom face is found.
         If yzqGraphy IsNot Nothing Then
             boundaryCurs = CType(yzqGraphy, CadLib.UnionBlock).data
-            For i As Integer = 1 To boundaryCurs.Count - 1
+            For i As Integer = 1 To boundaryCurs.Count
                 Dim cur As CadLib.GraphicsBlock = boundaryCurs.Item(i)
                 If cur.CalcLen > diameter Then
                     diameter = cur.CalcLen
