@@ -180,6 +180,7 @@ Partial Public Class WallClass
                                         If Not IsNothing(resGraphysBay) Then
                                             Dim iWidthBay As Double
                                             Dim resGraphysBay0 As GraphicsBlock()
+                                            Dim winStart As Integer = If(IsNothing(winWidths), 0, winWidths.Length)
                                             For Each resGraphy0 In resGraphysBay
                                                 iWidthBay = resGraphy0.CalcLen()
                                                 ' winWidths and BayWinWidths are declared outside
@@ -201,6 +202,7 @@ Partial Public Class WallClass
                                                 resGraphysBay0 = Nothing
                                                 GetOverObj1Graphy(CadObj, CurGraphy, crossBay1, resGraphysBay0)
                                                 If Not IsNothing(resGraphysBay0) Then
+                                                    Dim bayStart As Integer = If(IsNothing(BayWinWidths), 0, BayWinWidths.Length)
                                                     For Each res0 In resGraphysBay0
                                                         Dim iWidthWindow = res0.CalcLen()
                                                         If IsNothing(BayWinWidths) Then
@@ -219,7 +221,7 @@ Partial Public Class WallClass
                                                     If Not IsNothing(winHeigths) AndAlso Not IsNothing(winWidths) Then
                                                         Dim bayformula As String = ReturnFormula(winWidths, winHeigths)
                                                         '利用上面获取的宽高数据进行计算
-                                                        For k = 0 To winWidths.Length - 1
+                                                        For k = winStart To winWidths.Length - 1
                                                             Area += winWidths(k) * winHeigths(k)
                                                         Next
                                                         If Not IsNothing(bayformula) AndAlso bayformula.Length > 0 Then
@@ -234,7 +236,7 @@ Partial Public Class WallClass
                                                     If Not IsNothing(BayWinHeights) AndAlso Not IsNothing(BayWinWidths) Then
                                                         Dim bayformula As String = ReturnFormula(BayWinWidths, BayWinHeights)
                                                         '利用上面获取的宽高数据进行计算
-                                                        For k = 0 To BayWinWidths.Length - 1
+                                                        For k = bayStart To BayWinWidths.Length - 1
                                                             Area += BayWinWidths(k) * BayWinHeights(k)
                                                         Next
                                                         If Not IsNothing(bayformula) AndAlso bayformula.Length > 0 Then
