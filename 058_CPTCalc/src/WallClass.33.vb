@@ -172,6 +172,7 @@ Partial Public Class WallClass
             Dim colHoleInfo As New Collection
             Dim dblDoorArea_I_K As Double
             Call CalcDoorWidthHeight(colMCD, curEle, holeWidth, holeHeight, holeBottomHeight, holeArea, SameDoorLen, FaceArea, dblDoorArea_I_K, strDoorArea, blnCrossAll, CrossHoleLen, CrossBoardLen, colHoleInfo, Nothing, Nothing, Nothing, dblOtherArea, dblGZArea, strDoorLength)
+            Dim dblBaseDoorArea_I_K As Double = dblDoorArea_I_K
 
             Dim dblDeductArea As Double = 0.0
             Dim dblLastDeductArea As Double = 0.0
@@ -205,7 +206,7 @@ Partial Public Class WallClass
                         ' FaceArea must have at least as many entries as SameDoorLen, because it
                         ' is read with the same index.
                         If SameDoorLen(index) * FaceArea(index) <= dblDeductArea * 1000 * 1000 Then
-                            dblDoorArea_I_K = 0
+                            Continue For
                         Else
                             dblDoorArea_I_K += SameDoorLen(index) * FaceArea(index)
                         End If
@@ -234,14 +235,14 @@ Partial Public Class WallClass
 
             ' The user-defined total is worked out with dblLastDeductArea. It only gets its own
             ' result when the two thresholds differ or no user rule applies.
-            Dim dblLastDoorArea_I_K As Double = dblDoorArea_I_K
+            Dim dblLastDoorArea_I_K As Double = dblBaseDoorArea_I_K
 
             '和梁板重叠处的门洞面积的长度乘高度
             If SameDoorLen IsNot Nothing OrElse CrossBoardLen IsNot Nothing Then
                 If SameDoorLen IsNot Nothing Then
                     For index As Integer = 0 To SameDoorLen.Length - 1
                         If SameDoorLen(index) * FaceArea(index) <= dblLastDeductArea * 1000 * 1000 Then
-                            dblLastDoorArea_I_K = 0
+                            Continue For
                         Else
                             dblLastDoorArea_I_K += SameDoorLen(index) * FaceArea(index)
                         End If
