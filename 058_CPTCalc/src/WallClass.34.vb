@@ -25,13 +25,13 @@ Partial Public Class WallClass
         '根据标高筛选通过视图视觉精细度为“精细”可以获取到顶面
         Dim unionSld As Solid = Intersect.GetUnionSolid(CalcGeometry3D.GetSolids(curEle, False, ViewDetailLevel.Fine))           '获取构建几何体
         ' If the fine-detail solids give no union, the medium-detail solid is tried instead.
-        ' The volume line below reads unionSld directly.
+        ' The volume line below gives 0 when no solid is found.
         If unionSld Is Nothing Then
             '根据标高筛选通过视图视觉精细度为“中等”可以获取到顶面
             unionSld = CalcGeometry3D.GetSolid(curEle, ViewDetailLevel.Medium)
         End If
         '三维体积总量
-        Dim sldvolume As Double = unionSld.Volume * 304.8 * 304.8 * 304.8  '三维体积
+        Dim sldvolume As Double = If(unionSld Is Nothing, 0.0, unionSld.Volume * 304.8 * 304.8 * 304.8)  '三维体积
         '计算侧面面面积
         Dim wallVolume As Double = 0.0
         ' wallVolume is read as an area in mm² throughout. Every formula that uses it divides
@@ -576,8 +576,8 @@ Partial Public Class WallClass
                             ' For example, twHeight 4800 gives (4800 - 3600) / 4800 = 0.25 of
                             ' the net side area.
                             Dim tmpPercent As Double = (twHeight - 3600) / twHeight
-                            twCal.formula = "墙侧面面积-梁-板-墙体模板：" & CTDbl(wallVolume / 1000 / 1000) & "   " & CTDbl(colArea / 1000 / 1000) & "   " & CTDbl(twArea / 1000 / 1000) & "   " & CTDbl(girderArea / 1000 / 1000) & "   " & CTDbl(floorArea / 1000 / 1000) & "   " & CTDbl(tmpPercent)
-                            twCal.result = (wallVolume - colArea - twArea - girderArea - floorArea) / 1000 / 1000 * tmpPercent
+                            twCal.formula = "墙侧面面积-梁-板-墙体模板：" & CTDbl(wallVolume / 1000 / 1000) & "   " & CTDbl(_colArea / 1000 / 1000) & "   " & CTDbl(_wallArea / 1000 / 1000) & "   " & CTDbl(_gridArea / 1000 / 1000) & "   " & CTDbl(_floorArea / 1000 / 1000) & "   " & CTDbl(tmpPercent)
+                            twCal.result = (wallVolume - _colArea - _wallArea - _gridArea - _floorArea) / 1000 / 1000 * tmpPercent
                         End If
                     End If
                     '3.添加项目特征
@@ -632,8 +632,8 @@ Partial Public Class WallClass
                             End If
                         End If
 
-                        If twHeight > PubModule.CGCondition Then
-                            Dim tmpPercent As Double = (twHeight - PubModule.CGCondition) / twHeight
+                        If twHeight > PubModule.QTCGCondition Then
+                            Dim tmpPercent As Double = (twHeight - PubModule.QTCGCondition) / twHeight
                             twCal.formula = "三维体积×成本核算量×比例：" & CTDbl(sldvolume / 1000 / 1000 / 1000) & "   " & CTDbl(_colArea / 1000 / 1000 / 1000) & "   " & CTDbl(_wallArea / 1000 / 1000 / 1000) & "   " & CTDbl(_gridArea / 1000 / 1000 / 1000) & "   " & CTDbl(_floorArea / 1000 / 1000 / 1000) & "   " & CTDbl(tmpPercent)
                             twCal.result = (sldvolume - _colArea - _wallArea - _gridArea - _floorArea) / 1000 / 1000 / 1000 * tmpPercent
                         End If
@@ -696,14 +696,14 @@ Partial Public Class WallClass
                             twCal.formula = ""
                             twCal.result = 0
                             twCal.formula = "三维体积×成本核算量：" & CTDbl(sldvolume / 1000 / 1000 / 1000) & "   " & CTDbl(colvolume / 1000 / 1000 / 1000) & "   " & CTDbl(twvolume / 1000 / 1000 / 1000)
-                            twCal.result = (sldvolume - colvolume) / 1000 / 1000 / 1000
+                            twCal.result = (sldvolume - colvolume - twvolume) / 1000 / 1000 / 1000
                         End If
                     ElseIf dedectionType = "DEDECTION_TYPE_2" Then
                         If bjcqStart Is Nothing AndAlso bjcqEnd Is Nothing AndAlso bjcqWall Is Nothing Then
                             twCal.formula = ""
                             twCal.result = 0
                             twCal.formula = "三维体积×成本核算量：" & CTDbl(sldvolume / 1000 / 1000 / 1000) & "   " & CTDbl(colvolume / 1000 / 1000 / 1000) & "   " & CTDbl(twvolume / 1000 / 1000 / 1000)
-                            twCal.result = (sldvolume - colvolume) / 1000 / 1000 / 1000
+                            twCal.result = (sldvolume - colvolume - twvolume) / 1000 / 1000 / 1000
                         End If
                     End If
                     '3.添加项目特征
