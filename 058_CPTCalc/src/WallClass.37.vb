@@ -287,13 +287,19 @@ Partial Public Class WallClass
                                 If dupHeight > h + iDiameter Then
                                     Dim colData As New LevelAreaGraphy
                                     colData.areaGraphy = AreaGraphy
-                                    colData.upheight = h
-                                    colData.downheight = h + iDiameter
+                                    colData.downheight = h
+                                    colData.upheight = h + iDiameter
                                     colData.elem = elem
                                     colGZZMYCParam.Add(colData)
 
                                     h += iDiameter
                                 Else
+                                    Dim colData1 As New LevelAreaGraphy
+                                    colData1.areaGraphy = AreaGraphy
+                                    colData1.downheight = h
+                                    colData1.upheight = dupHeight
+                                    colData1.elem = elem
+                                    colGZZMYCParam.Add(colData1)
                                     Exit Do
                                 End If
 
@@ -301,13 +307,19 @@ Partial Public Class WallClass
                                 If dupHeight > h + dFlangeThickness Then
                                     Dim colData As New LevelAreaGraphy
                                     colData.areaGraphy = pAreaGraphy
-                                    colData.upheight = h
-                                    colData.downheight = h + dFlangeThickness
+                                    colData.downheight = h
+                                    colData.upheight = h + dFlangeThickness
                                     colData.elem = elem
                                     colGZZMYCParam.Add(colData)
 
                                     h += dFlangeThickness
                                 Else
+                                    Dim colData1 As New LevelAreaGraphy
+                                    colData1.areaGraphy = pAreaGraphy
+                                    colData1.downheight = h
+                                    colData1.upheight = dupHeight
+                                    colData1.elem = elem
+                                    colGZZMYCParam.Add(colData1)
                                     Exit Do
                                 End If
 
