@@ -389,7 +389,7 @@ Partial Public Class WallClass
                 Dim dtjbPoleType As Integer
                 ' This is the same rule test as for isHaveMCD: the door and window area comes
                 ' off the hanger strip only when openings are deducted.
-                If arrRule.Contains(GlobalResource.GetWordById(33188)) OrElse arrRule.Contains(GlobalResource.GetWordById(4690)) Then
+                If arrRule IsNot Nothing AndAlso (arrRule.Contains(GlobalResource.GetWordById(33188)) OrElse arrRule.Contains(GlobalResource.GetWordById(4690))) Then
                     totalDTJBDoorArea2 = dtjbDoorWindowArea
                 End If
                 If isHaveDTJB Then
@@ -512,7 +512,7 @@ Partial Public Class WallClass
                         CTDbl(dtMC1 / 1000) & "+" & CTDbl(wallReulLen1 / 1000) & "-" & CTDbl(dtLen2 / 1000) & "-" &
                         CTDbl(dtMC2 / 1000) & "+" & CTDbl(pDtLen / 1000) & "-" & CTDbl(rfqFaceArea / 1000) &
                         "-" & CTDbl(wallLen2 / 1000) & "*2)*" & CTDbl(height / 1000) & "-" & doorFormulaStr &
-                        "+" & CTDbl(doorWindowHoleAreaHole / 1000 / 1000 * 2) & "+" & CTDbl(wallPlyGirderArea / 1000 / 1000) & "-" & CTDbl(totalDTJBDoorArea1) &
+                        "-" & CTDbl(doorWindowHoleAreaHole / 1000 / 1000 * 2) & "+" & CTDbl(wallPlyGirderArea / 1000 / 1000) & "-" & CTDbl(totalDTJBDoorArea1) &
                         "-" & CTDbl(tqZM / 1000 / 1000) & "-" & CTDbl(tqGirderArea / 1000 / 1000) & "-" & CTDbl(mDtjbDt / 1000 / 1000) &
                         "-" & CTDbl(mDtjbPoleSj / 1000 / 1000) & "-" & CTDbl(mDtjbPole / 1000 / 1000) & "-" & CTDbl(dtZongLen / 1000 / 1000) &
                         "-" & CTDbl(girderInterRfq / 1000 / 1000) & "-" & CTDbl(gbInterRfq / 1000 / 1000) & "-" & CTDbl(tqGirderLen / 1000 / 1000) &
@@ -527,7 +527,7 @@ Partial Public Class WallClass
                         CTDbl(dtMC1 / 1000) & "+" & CTDbl(wallReulLen1 / 1000) & "-" & CTDbl(dtLen2 / 1000) & "-" &
                         CTDbl(dtMC2 / 1000) & "+" & CTDbl(pDtLen / 1000) & "-" & CTDbl(rfqFaceArea / 1000) &
                         "-" & CTDbl(wallLen2 / 1000) & "*2)*" & CTDbl(height / 1000) & "-" & doorFormulaStr &
-                        "+" & CTDbl(doorWindowHoleAreaHole / 1000 / 1000 * 2) & "+" & CTDbl(wallPlyGirderArea / 1000 / 1000) & "-" & CTDbl(totalDTJBDoorArea1) &
+                        "-" & CTDbl(doorWindowHoleAreaHole / 1000 / 1000 * 2) & "+" & CTDbl(wallPlyGirderArea / 1000 / 1000) & "-" & CTDbl(totalDTJBDoorArea1) &
                         "-" & CTDbl(tqZM / 1000 / 1000) & "-" & CTDbl(tqGirderArea / 1000 / 1000) & "-" & CTDbl(mDtjbDt / 1000 / 1000) &
                         "-" & CTDbl(mDtjbPoleSj / 1000 / 1000) & "-" & CTDbl(mDtjbPole / 1000 / 1000) & "-" & CTDbl(dtZongLen / 1000 / 1000) &
                         "-" & CTDbl(girderInterRfq / 1000 / 1000) & "-" & CTDbl(gbInterRfq / 1000 / 1000) & "-" & CTDbl(tqGirderLen / 1000 / 1000) &
@@ -565,7 +565,8 @@ Partial Public Class WallClass
                     - hdArea / 1000 / 1000 _
                     - tqSt / 1000 / 1000 _
                     - tqStl / 1000 / 1000 _
-                    - tqGB / 1000 / 1000
+                    - tqGB / 1000 / 1000 _
+                    - moduleInfo.interTWallModule
 
             Else
                 Dim moduleinfo1 As TWallModuleInfo
@@ -675,7 +676,7 @@ Partial Public Class WallClass
                                   moduleinfo1.interTYTGModule +
                                   moduleinfo1.interLBModule + moduleinfo1.interLJYModule + moduleinfo1.interMTJModule + moduleinfo1.interDLJCModule + moduleinfo1.interJSJModule + moduleinfo1.interJCLModule +
                                   moduleinfo1.interTXJCModule +
-                                  moduleinfo1.interSBJCModule + mcdArea)
+                                  moduleinfo1.interSBJCModule) + mcdArea
 
         End If
         ' This runs for every path and receives the final exclude list.
