@@ -113,7 +113,7 @@ Partial Public Class WallClass
                                 ' top. Example: bottom 0, top 2500, mullion 800, underpanel
                                 ' 200 gives glass 0–800, post 800–1000, glass 1000–1800, post
                                 ' 1800–2000, glass 2000–2500.
-                                Do While True
+                                Do While QKMullionParamVal > 0 OrElse QKunderpanelParamVal > 0
                                     Dim downlayer As LevelAreaGraphy
                                     If element_upHeight > begainheight Then
                                         If element_upHeight > begainheight + QKMullionParamVal Then
@@ -198,12 +198,12 @@ Partial Public Class WallClass
                                 Dim GZZMYCgraphy As GraphicsBlock = ConstructGZZMYCAreaObj(m_doc, element, heightParamVal, lowParamVal, llParamVal, gzzmycFlag)
                                 Dim PoleGraphy As GraphicsBlock = ConstructPoleAreaObj(element, heightParamVal, lowParamVal)
                                 Dim begainheight As Double = element_downHeight
-                                Do While True
-                                    If element_upHeight > begainheight AndAlso element_upHeight < begainheight + QKMullionParamVal Then
+                                Do While QKMullionParamVal > 0 OrElse QKunderpanelParamVal > 0
+                                    If element_upHeight > begainheight Then
                                         Dim uplayer As New LevelAreaGraphy
                                         uplayer.areaGraphy = (GZZMYCgraphy)
-                                        uplayer.upheight = begainheight
-                                        uplayer.downheight = begainheight + QKMullionParamVal
+                                        uplayer.downheight = begainheight
+                                        uplayer.upheight = System.Math.Min(begainheight + QKMullionParamVal, element_upHeight)
                                         uplayer.elem = element
                                         colGZZMYCParam.Add(uplayer)
                                         begainheight = begainheight + QKMullionParamVal
@@ -211,11 +211,11 @@ Partial Public Class WallClass
                                         Exit Do
                                     End If
                                     '窗口下盘高
-                                    If element_upHeight > begainheight AndAlso element_upHeight < begainheight + QKunderpanelParamVal Then
+                                    If element_upHeight > begainheight Then
                                         Dim uplayer As New LevelAreaGraphy
                                         uplayer.areaGraphy = (PoleGraphy)
-                                        uplayer.upheight = begainheight
-                                        uplayer.downheight = begainheight + QKunderpanelParamVal
+                                        uplayer.downheight = begainheight
+                                        uplayer.upheight = System.Math.Min(begainheight + QKunderpanelParamVal, element_upHeight)
                                         uplayer.elem = element
                                         colGZZMYCParam.Add(uplayer)
                                         begainheight = begainheight + QKunderpanelParamVal
