@@ -440,7 +440,7 @@ Partial Public Class WallClass
                                         Else
                                             Dim len0 As Double
                                             len0 = lists.Sum(Function(x) x.Length)
-                                            curRuleResult.formula = "中线长度:" & Me.CTDbl(len0)
+                                            curRuleResult.formula = "中线长度:" & Me.CTDbl(len0 / 1000)
                                             curRuleResult.result = (len0 / 1000)
                                         End If
                                         Me.GetDedectionsCheckContent(Me.curEle, dvm, MemoryProperDataClass.CurType, p, curRuleResult)
@@ -602,7 +602,7 @@ Partial Public Class WallClass
                                                     For index As Integer = 1 To colValueMY.Count Step 2
                                                         Dim name As String = colValueMY(index)
                                                         If colTemp.Contains(name) Then
-                                                            curRuleResult = colTemp.Item(colValueMY(index))
+                                                            curRuleResult = CType(colTemp.Item(colValueMY(index)), CalcResult).Copy()
                                                             colresultJS.Add(curRuleResult.Copy(), colValueMY(index + 1))
                                                         Else
                                                             ' The entry is converted implicitly to Double, so it
@@ -621,7 +621,7 @@ Partial Public Class WallClass
                                                     For index As Integer = 1 To colValueJS.Count Step 2
                                                         Dim name As String = colValueJS(index)
                                                         If colTemp.Contains(name) Then
-                                                            curRuleResult = colTemp.Item(colValueJS(index))
+                                                            curRuleResult = CType(colTemp.Item(colValueJS(index)), CalcResult).Copy()
                                                             colresultMY.Add(curRuleResult.Copy(), colValueJS(index + 1))
                                                         Else
                                                             Dim value As Double = colValueJS(index)
@@ -656,7 +656,7 @@ Partial Public Class WallClass
                                                 For index As Integer = 1 To colValueMY.Count Step 2
                                                     Dim name As String = colValueMY(index)
                                                     If colCKQPL.Contains(name) Then
-                                                        curRuleResultQD = colCKQPL.Item(colValueMY(index))
+                                                        curRuleResultQD = CType(colCKQPL.Item(colValueMY(index)), CalcResult).Copy()
                                                         colresultJS.Add(curRuleResultQD.Copy(), colValueMY(index + 1))
                                                     Else
                                                         Dim value As Double = colValueMY(index)
@@ -685,7 +685,7 @@ Partial Public Class WallClass
                                                 For index As Integer = 1 To colValueJS.Count Step 2
                                                     Dim name As String = colValueJS(index)
                                                     If colCKQDQPL.Contains(name) Then
-                                                        curRuleResult = colCKQDQPL.Item(colValueJS(index))
+                                                        curRuleResult = CType(colCKQDQPL.Item(colValueJS(index)), CalcResult).Copy()
                                                         colresultMY.Add(curRuleResult.Copy(), colValueJS(index + 1))
                                                     Else
                                                         Dim value As Double = colValueJS(index)
@@ -757,9 +757,8 @@ Partial Public Class WallClass
                                             Dim qtmj1 As String = "0"
                                             Dim qtmjqd1 As Double = 0
 
-                                            ' The bill-of-quantities pair below receives the six
-                                            ' accumulators exactly as the quota pair left them.
-                                            ' They are not reset in between.
+                                            ' CalcQWallGSW1 sets its six ByRef accumulators to "0"/0 on
+                                            ' entry, so the bill-of-quantities pair below starts from zero.
                                             CalcQWallGSW1(listFaces, ruleList1, False, curRuleResult, sdcbmjqd1, sdcbmj1, qtmjqd1, qtmj1, cgbfmjqd1, cgbfmj1, p)
                                             CalcQWallGSWLen(sdcbmjqd1, sdcbmj1, qtmjqd1, qtmj1, cgbfmjqd1, cgbfmj1, curRuleResult)
 
@@ -816,7 +815,7 @@ Partial Public Class WallClass
                                                     For index As Integer = 1 To colValueMY.Count Step 2
                                                         Dim name As String = colValueMY(index)
                                                         If colTemp.Contains(name) Then
-                                                            curRuleResult = colTemp.Item(colValueMY(index))
+                                                            curRuleResult = CType(colTemp.Item(colValueMY(index)), CalcResult).Copy()
                                                             colresultJS.Add(curRuleResult.Copy(), colValueMY(index + 1))
                                                         Else
                                                             Dim value As Double = colValueMY(index)
@@ -832,7 +831,7 @@ Partial Public Class WallClass
                                                     For index As Integer = 1 To colValueJS.Count Step 2
                                                         Dim name As String = colValueJS(index)
                                                         If colTemp.Contains(name) Then
-                                                            curRuleResult = colTemp.Item(colValueJS(index))
+                                                            curRuleResult = CType(colTemp.Item(colValueJS(index)), CalcResult).Copy()
                                                             colresultMY.Add(curRuleResult.Copy(), colValueJS(index + 1))
                                                         Else
                                                             Dim value As Double = colValueJS(index)
@@ -864,7 +863,7 @@ Partial Public Class WallClass
                                                 For index As Integer = 1 To colValueMY.Count Step 2
                                                     Dim name As String = colValueMY(index)
                                                     If colCKQPL.Contains(name) Then
-                                                        curRuleResultQD = colCKQPL.Item(colValueMY(index))
+                                                        curRuleResultQD = CType(colCKQPL.Item(colValueMY(index)), CalcResult).Copy()
                                                         colresultJS.Add(curRuleResultQD.Copy(), colValueMY(index + 1))
                                                     Else
                                                         Dim value As Double = colValueMY(index)
@@ -892,7 +891,7 @@ Partial Public Class WallClass
                                                 For index As Integer = 1 To colValueJS.Count Step 2
                                                     Dim name As String = colValueJS(index)
                                                     If colCKQDQPL.Contains(name) Then
-                                                        curRuleResult = colCKQDQPL.Item(colValueJS(index))
+                                                        curRuleResult = CType(colCKQDQPL.Item(colValueJS(index)), CalcResult).Copy()
                                                         colresultMY.Add(curRuleResult.Copy(), colValueJS(index + 1))
                                                     Else
                                                         Dim value As Double = colValueJS(index)
@@ -955,7 +954,7 @@ Partial Public Class WallClass
                                                     For index As Integer = 1 To colValueMY.Count Step 2
                                                         Dim name As String = colValueMY(index)
                                                         If colTemp.Contains(name) Then
-                                                            curRuleResult = colTemp.Item(colValueMY(index))
+                                                            curRuleResult = CType(colTemp.Item(colValueMY(index)), CalcResult).Copy()
                                                             colJS.Add(curRuleResult.Copy(), colValueMY(index + 1))
                                                         Else
                                                             Dim value As Double = colValueMY(index)
@@ -971,7 +970,7 @@ Partial Public Class WallClass
                                                     For index As Integer = 1 To colValueJS.Count Step 2
                                                         Dim name As String = colValueJS(index)
                                                         If colTemp.Contains(name) Then
-                                                            curRuleResult = colTemp.Item(colValueJS(index))
+                                                            curRuleResult = CType(colTemp.Item(colValueJS(index)), CalcResult).Copy()
                                                             colMY.Add(curRuleResult.Copy(), colValueJS(index + 1))
                                                         Else
                                                             Dim value As Double = colValueJS(index)
@@ -1003,7 +1002,7 @@ Partial Public Class WallClass
                                                 For index As Integer = 1 To colValueMY.Count Step 2
                                                     Dim name As String = colValueMY(index)
                                                     If colCKQPL.Contains(name) Then
-                                                        curRuleResultQD = colCKQPL.Item(colValueMY(index))
+                                                        curRuleResultQD = CType(colCKQPL.Item(colValueMY(index)), CalcResult).Copy()
                                                         colJS.Add(curRuleResultQD.Copy(), colValueMY(index + 1))
                                                     Else
                                                         Dim value As Double = colValueMY(index)
@@ -1029,7 +1028,7 @@ Partial Public Class WallClass
                                                 For index As Integer = 1 To colValueJS.Count Step 2
                                                     Dim name As String = colValueJS(index)
                                                     If colCKQDQPL.Contains(name) Then
-                                                        curRuleResult = colCKQDQPL.Item(colValueJS(index))
+                                                        curRuleResult = CType(colCKQDQPL.Item(colValueJS(index)), CalcResult).Copy()
                                                         colMY.Add(curRuleResult.Copy(), colValueJS(index + 1))
                                                     Else
                                                         Dim value As Double = colValueJS(index)
@@ -1105,7 +1104,7 @@ Partial Public Class WallClass
 
                                             End If
                                             CalcQWallTopArea(solid, curValue, len, topHole, ruleList1, False, curRuleResult, p)
-                                            CalcQWallTopArea(solid, curValue, len, bottomhole, ruleList2, True, curRuleResultQD, p)
+                                            CalcQWallTopArea(solid1, curValueQD, len, bottomhole, ruleList2, True, curRuleResultQD, p)
                                             lbmy.Add(curRuleResult, p)
                                             lbjs.Add(curRuleResultQD, p)
                                             Continue For
