@@ -322,9 +322,8 @@ Partial Public Class WallClass
                     ' deducts nothing.
                     If len - oablen > 0 Then
                         len = len - oablen
-                        ' subbegpt and subendpt come from the wall body BzWallGraphy, not from gs.
-                        ' They are the same for every segment and every cross wall.
-                        BzWallGraphy.GetBegEndPoint(subbegpt, subendpt)
+                        ' subbegpt and subendpt are the end points of the cross wall's line CutWallGraphy.
+                        CutWallGraphy.GetBegEndPoint(subbegpt, subendpt)
                         '将每段扣减的坐标传给上层
                         Dim BegNew = New PointDouble
                         Dim EndNew = New PointDouble
@@ -332,6 +331,7 @@ Partial Public Class WallClass
                         subobj = New OverObjClass
                         subobj.obj = CrossWallGraphy  '使用扣减的完整实体进行记录
                         subobj.id = crosswall.Id.IntegerValue
+                        ' GetWallAbsoluteUDHeight above fills CrossWallStyleDownHeight with the top.
                         subobj.upHeight = CrossWallStyleDownHeight
                         subobj.downHeight = CrossWallStyleMaxHeight
                         '计算S挂墙，若为连续墙扣减构件T墙，如果各段的坐标的扣减范围，包括端点与T墙中线相交，则按中线到冲突边来进行计算
@@ -343,8 +343,8 @@ Partial Public Class WallClass
                             If compclass.IsSameTypeWall(PubModule.m_doc, curEle, crosswall) Then
                                 '如果被扣减墙高于扣减墙，扣减
                                 If CrossWallHeight > CurWallHeight Then
-                                    ' This is reached only when the wall body shares an end point
-                                    ' with cutObj. For the same wall type, only a taller cross
+                                    ' This is reached only when the cross wall's line shares an end
+                                    ' point with cutObj. For the same wall type, only a taller cross
                                     ' wall deducts here; otherwise the segment falls through to
                                     ' the rules below.
                                     sublen += len
@@ -446,8 +446,8 @@ Partial Public Class WallClass
                                     '交点是否在同一直线上
                                     If GraphicsMathLib.LayerObjectClass.IsParallelObj(cutObj, CutWallGraphy) = False Then
                                         ' For walls meeting at an angle, the segment is deducted
-                                        ' outright unless the wall body holds one of its end
-                                        ' points; in that case IsBigger decides.
+                                        ' outright unless the wall body holds an end of the cross
+                                        ' wall's line; in that case IsBigger decides.
                                         If GraphicsMathLib.LayerObjectClass.IsVisible(BzWallGraphy, subbegpt) OrElse GraphicsMathLib.LayerObjectClass.IsVisible(BzWallGraphy, subendpt) Then
                                             If IsBigger(curEle, crosswall) Then
                                                 '顶部相等的不扣减
@@ -542,7 +542,7 @@ Partial Public Class WallClass
                                                 col3DCheckId.Add(crosswall.Id.IntegerValue, crosswall.Id.IntegerValue.ToString)
                                             End If
                                         End If
-
+                                        Continue For
                                     End If
 
                                     '各种不同情况的直观显示
