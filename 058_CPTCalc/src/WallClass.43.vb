@@ -318,8 +318,7 @@ Partial Public Class WallClass
                                                 col3DCheckId.Add(ele.Id.IntegerValue, ele.Id.IntegerValue.ToString)
                                             End If
                                         End If
-                                    End If
-                                    If doorJudge.IsSameTypeWall(m_doc, curEle, ele) = False AndAlso IsTWall(curEle) = False AndAlso IsTWall(ele) = True Then
+                                    ElseIf doorJudge.IsSameTypeWall(m_doc, curEle, ele) = False AndAlso IsTWall(curEle) = False AndAlso IsTWall(ele) = True Then
                                         ' 不同墙
                                         sum += lengthByCutObj '算出墙面积
                                         colWallAreaObj.Add(op)
