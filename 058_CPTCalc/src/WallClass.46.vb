@@ -303,16 +303,20 @@ Partial Public Class WallClass
                                             ' stretch being subtracted twice.
                                             Dim CountColWallAreaObj As Integer = colWallAreaObj.Count
                                             For i = 1 To CountColWallAreaObj
+                                                Dim keptRes As New System.Collections.Generic.List(Of GraphicsBlock)
                                                 For Each ploletmp As GraphicsBlock In overCenRes
                                                     Dim overCenResEx() As GraphicsBlock = Nothing
                                                     overlay.FGLineObj1Graphy(GraphicsMathLib.PubModule.CadObj, ploletmp, CType(colWallAreaObj(i).obj, GraphicsBlock), overCenResEx, _
                                                                                            overObjs)
                                                     If Not overObjs Is Nothing Then
-                                                        overCenRes = overObjs
-                                                    Else
-                                                        isOverArea = True
+                                                        keptRes.AddRange(overObjs)
                                                     End If
                                                 Next
+                                                If keptRes.Count > 0 Then
+                                                    overCenRes = keptRes.ToArray()
+                                                Else
+                                                    isOverArea = True
+                                                End If
                                             Next
                                         End If
 
@@ -486,12 +490,12 @@ Partial Public Class WallClass
                                                 ' at most one joined wall.
                                                 If TempHeight < curheight Then
                                                     reVol += tempSarea * TempHeight
-                                                    colSubVolPole.Add(curObj.Id.IntegerValue, curObj.Id.IntegerValue)
+                                                    If Not colSubVolPole.Contains(curObj.Id.IntegerValue) Then colSubVolPole.Add(curObj.Id.IntegerValue, curObj.Id.IntegerValue)
                                                 ElseIf isparallel Then
                                                     SubLen += LineLen
                                                 ElseIf Not isBegPInCrvPath AndAlso isEndPartInCurVisible Then
                                                     reVol += tempSarea * TempHeight
-                                                    colSubVolPole.Add(curObj.Id.IntegerValue, curObj.Id.IntegerValue)
+                                                    If Not colSubVolPole.Contains(curObj.Id.IntegerValue) Then colSubVolPole.Add(curObj.Id.IntegerValue, curObj.Id.IntegerValue)
                                                 Else
                                                     If issetObj Then
                                                         ' col and col1 were filled by the first pass. A
@@ -500,10 +504,10 @@ Partial Public Class WallClass
                                                         ' there instead of as length.
                                                         If isBegMidP AndAlso col.Count > 1 Then '起点在墙中线上
                                                             reVol += tempSarea * TempHeight
-                                                            colSubVolPole.Add(curObj.Id.IntegerValue, curObj.Id.IntegerValue)
+                                                            If Not colSubVolPole.Contains(curObj.Id.IntegerValue) Then colSubVolPole.Add(curObj.Id.IntegerValue, curObj.Id.IntegerValue)
                                                         ElseIf isEndMidP AndAlso col1.Count > 1 Then
                                                             reVol += tempSarea * TempHeight
-                                                            colSubVolPole.Add(curObj.Id.IntegerValue, curObj.Id.IntegerValue)
+                                                            If Not colSubVolPole.Contains(curObj.Id.IntegerValue) Then colSubVolPole.Add(curObj.Id.IntegerValue, curObj.Id.IntegerValue)
                                                         Else
                                                             SubLen += LineLen
                                                             ' Setting isparallel here also makes the recorded
