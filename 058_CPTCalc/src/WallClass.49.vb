@@ -185,12 +185,12 @@ Partial Public Class WallClass
                                             'T型墙暂时不打断
                                             If CurHeight = plyNum Then
                                                 ' A full-height overlap adds length, while a partial
-                                                ' one sets wallVol to length times overlap height,
+                                                ' one adds length times overlap height to wallVol,
                                                 ' for example 240 × 2000 = 480000. A T wall joined
                                                 ' at an end is not recorded in colWallAreaObj.
                                                 Len = Len + CrossLen
                                             Else
-                                                wallVol = CrossLen * CurHeight
+                                                wallVol += CrossLen * CurHeight
                                             End If
                                             Continue For
                                         End If
@@ -212,7 +212,7 @@ Partial Public Class WallClass
                                         If CurHeight = plyNum Then
                                             Len = Len + CrossLen
                                         Else
-                                            wallVol = CrossLen * CurHeight
+                                            wallVol += CrossLen * CurHeight
                                         End If
                                         colWallAreaObj.Add(coverobj)
                                         If Poleobjs Is Nothing Then
@@ -242,7 +242,7 @@ Partial Public Class WallClass
                                                     If CurHeight = plyNum Then
                                                         Len = Len + CrossLen
                                                     Else
-                                                        wallVol = CrossLen * CurHeight
+                                                        wallVol += CrossLen * CurHeight
                                                     End If
                                                     colWallAreaObj.Add(coverobj)
                                                     Continue For
@@ -256,7 +256,7 @@ Partial Public Class WallClass
                                                     If CurHeight = plyNum Then
                                                         Len = Len + CrossLen
                                                     Else
-                                                        wallVol = CrossLen * CurHeight
+                                                        wallVol += CrossLen * CurHeight
                                                     End If
                                                     colWallAreaObj.Add(coverobj)
                                                     Continue For
@@ -282,7 +282,7 @@ Partial Public Class WallClass
                                                     If CurHeight = plyNum Then
                                                         Len = Len + CrossLen
                                                     Else
-                                                        wallVol = CrossLen * CurHeight
+                                                        wallVol += CrossLen * CurHeight
                                                     End If
                                                     colWallAreaObj.Add(coverobj)
                                                 Else
@@ -294,7 +294,7 @@ Partial Public Class WallClass
                                                             If CurHeight = plyNum Then
                                                                 Len = Len + CrossLen
                                                             Else
-                                                                wallVol = CrossLen * CurHeight
+                                                                wallVol += CrossLen * CurHeight
                                                             End If
                                                             colWallAreaObj.Add(coverobj)
                                                         Else
@@ -308,7 +308,7 @@ Partial Public Class WallClass
                                                                     If CurHeight = plyNum Then
                                                                         Len = Len + CrossLen
                                                                     Else
-                                                                        wallVol = CrossLen * CurHeight
+                                                                        wallVol += CrossLen * CurHeight
                                                                     End If
                                                                     colWallAreaObj.Add(coverobj)
                                                                 End If
@@ -318,7 +318,7 @@ Partial Public Class WallClass
                                                         If CurHeight = plyNum Then
                                                             Len = Len + CrossLen
                                                         Else
-                                                            wallVol = CrossLen * CurHeight
+                                                            wallVol += CrossLen * CurHeight
                                                         End If
                                                         colWallAreaObj.Add(coverobj)
                                                     End If
@@ -342,7 +342,7 @@ Partial Public Class WallClass
                                                         If CurHeight = plyNum Then
                                                             Len = Len + CrossLen
                                                         Else
-                                                            wallVol = CrossLen * CurHeight
+                                                            wallVol += CrossLen * CurHeight
                                                         End If
                                                         colWallAreaObj.Add(coverobj)
                                                     Else
@@ -355,7 +355,7 @@ Partial Public Class WallClass
                                                                 If CurHeight = plyNum Then
                                                                     Len = Len + CrossLen
                                                                 Else
-                                                                    wallVol = CrossLen * CurHeight
+                                                                    wallVol += CrossLen * CurHeight
                                                                 End If
                                                                 colWallAreaObj.Add(coverobj)
                                                                 Continue For
@@ -364,7 +364,7 @@ Partial Public Class WallClass
                                                                     If CurHeight = plyNum Then
                                                                         Len = Len + CrossLen
                                                                     Else
-                                                                        wallVol = CrossLen * CurHeight
+                                                                        wallVol += CrossLen * CurHeight
                                                                     End If
                                                                     colWallAreaObj.Add(coverobj)
                                                                 End If
@@ -375,7 +375,7 @@ Partial Public Class WallClass
                                                     If CurHeight = plyNum Then
                                                         Len = Len + CrossLen
                                                     Else
-                                                        wallVol = CrossLen * CurHeight
+                                                        wallVol += CrossLen * CurHeight
                                                     End If
                                                     colWallAreaObj.Add(coverobj)
 
@@ -395,14 +395,14 @@ Partial Public Class WallClass
                                             If CurHeight = plyNum Then
                                                 Len = Len + CrossLen
                                             Else
-                                                wallVol = CrossLen * CurHeight
+                                                wallVol += CrossLen * CurHeight
                                             End If
                                             colWallAreaObj.Add(coverobj)
                                         Else
                                             If CurHeight = plyNum Then
                                                 Len = Len + CrossLen
                                             Else
-                                                wallVol = CrossLen * CurHeight
+                                                wallVol += CrossLen * CurHeight
                                             End If
                                             colWallAreaObj.Add(coverobj)
                                         End If
@@ -429,7 +429,7 @@ Partial Public Class WallClass
                                         For i = 0 To Poleobjs.Length - 1
                                             If IsFullContain(Poleobjs(i), overGraphy) = True Then Exit For
                                             Dim CurColl1() As GraphicsBlock = Nothing
-                                            GetOverGraphy(CadObj, oCheckGraphy, WallGraphy, CurColl1)
+                                            GetOverGraphy(CadObj, Poleobjs(i), overGraphy, CurColl1)
                                             If CurColl1 IsNot Nothing Then
                                                 For j As Integer = 0 To CurColl1.Length - 1
                                                     PoleAreaTemp += CurColl1(j).CalcArea
