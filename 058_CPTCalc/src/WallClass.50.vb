@@ -46,7 +46,7 @@ Partial Public Class WallClass
                             End If
                             qlHeights(qlHeights.Length - 1) = upHeight
                             If qlHeights IsNot Nothing Then
-                                For i As Integer = 0 To qlHeights.Length - 1
+                                For i As Integer = qlHeights.Length - 1 To qlHeights.Length - 1
                                     qlHeight += qlHeights(i)
                                 Next
                             End If
@@ -62,7 +62,7 @@ Partial Public Class WallClass
                             End If
                             flHeights(flHeights.Length - 1) = upHeight
                             If flHeights IsNot Nothing Then
-                                For i As Integer = 0 To flHeights.Length - 1
+                                For i As Integer = flHeights.Length - 1 To flHeights.Length - 1
                                     flHeight += flHeights(i)
                                 Next
                             End If
@@ -114,9 +114,9 @@ Partial Public Class WallClass
 
             ' The lower bound passed to IsCross is raised by CGCondition, so crossHeight
             ' counts height above that level.
-            wallDownHeight += CGCondition
+            Dim crossDownHeight As Double = wallDownHeight + CGCondition
             Dim crossHeight As Integer = 0
-            If BaseGraphy.IsCross(wallUpHeight, wallDownHeight, mcdUpHeight, mcdDownHeight, crossHeight) = False Then Continue For
+            If BaseGraphy.IsCross(wallUpHeight, crossDownHeight, mcdUpHeight, mcdDownHeight, crossHeight) = False Then Continue For
             ' 如果不在Z向相交, 则不计算
             Dim hostEle As Element = Nothing
             If TypeOf colCrossMCD(i) Is FamilyInstance Then
