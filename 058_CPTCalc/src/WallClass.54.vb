@@ -73,7 +73,7 @@ Partial Public Class WallClass
         Dim valueStr As String = GetPropertyValue(curEle, "底板标高离室内地坪高差(m)", m_doc)
 
         If IsNumeric(valueStr) Then
-            luBoardHeigh = valueStr
+            luBoardHeigh = CDbl(valueStr) * 1000
         Else
             luBoardHeigh = 0
         End If
