@@ -115,16 +115,16 @@ Partial Public Class WallClass
                             ComponentMath.GetArcTowPs(cen, rad - CType(width / 2, Integer), angB - angA, angB + angA, ps)
                             p3 = ps(0)
                             p4 = ps(1)
-                            Dim divGirderRad = ComponentMath.GetRadiusByMbr(outObj.DblMbr)
-                            Dim divGirderRad2 = ComponentMath.GetRadiusByMbr(inObj.DblMbr)
-                            ' An edge counts when its radius minus a wall-side radius is at most 1
-                            ' unit.
-                            If ((rad + CType(width / 2, Integer) - divGirderRad <= 1) Or _
-                                (rad + CType(width / 2, Integer) - divGirderRad2 <= 1)) Then
+                            Dim divGirderRad = If(outObj Is Nothing, Double.NaN, ComponentMath.GetRadiusByMbr(outObj.DblMbr))
+                            Dim divGirderRad2 = If(inObj Is Nothing, Double.NaN, ComponentMath.GetRadiusByMbr(inObj.DblMbr))
+                            ' An edge counts when its radius differs from a wall-side radius by at
+                            ' most 1 unit. A missing side gives NaN, which matches no edge.
+                            If ((Math.Abs(rad + CType(width / 2, Integer) - divGirderRad) <= 1) Or _
+                                (Math.Abs(rad + CType(width / 2, Integer) - divGirderRad2) <= 1)) Then
                                 num1 += 1
                             End If
-                            If ((rad - CType(width / 2, Integer) - divGirderRad <= 1) _
-                                 Or (rad - CType(width / 2, Integer) - divGirderRad2 <= 1)) Then
+                            If ((Math.Abs(rad - CType(width / 2, Integer) - divGirderRad) <= 1) _
+                                 Or (Math.Abs(rad - CType(width / 2, Integer) - divGirderRad2) <= 1)) Then
                                 num1 += 1
                             End If
                             If (num1 = 0) Then
