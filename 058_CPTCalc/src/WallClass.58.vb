@@ -56,9 +56,9 @@ Partial Public Class WallClass
 					wi.orgin = (p1 + p2) / 2
 					wi.direction = p1 - p2
 					If TypeOf crv Is Line Then
-						wi.isArc = True
-					Else
 						wi.isArc = False
+					Else
+						wi.isArc = True
 					End If
 					colGWallInfo.Add(wi)
 				End If
@@ -100,6 +100,7 @@ Partial Public Class WallClass
 					Else
 						If isaddtop Then
 							reVal.Add(f)
+							templeteArea += f.Area * 304.8 * 304.8
 						End If
 					End If
 				ElseIf Abs(pz.Z + 1) < PRECISION Then
@@ -135,10 +136,10 @@ Partial Public Class WallClass
 					' A normal perpendicular to the segment marks a long side, which always
 					' counts. A normal parallel to it, at 0 or π, marks an end face, which is kept
 					' only when isNeedDt is set.
-					If Abs(pz.AngleTo(nearWallInfo.direction) - Math.PI / 2) < PRECISION Then
+					If nearWallInfo IsNot Nothing AndAlso Abs(pz.AngleTo(nearWallInfo.direction) - Math.PI / 2) < PRECISION Then
 						reVal.Add(f)
 						templeteArea += f.Area * 304.8 * 304.8
-					ElseIf (Abs(pz.AngleTo(nearWallInfo.direction)) < PRECISION) OrElse Abs(pz.AngleTo(nearWallInfo.direction) - Math.PI) < PRECISION Then
+					ElseIf nearWallInfo IsNot Nothing AndAlso ((Abs(pz.AngleTo(nearWallInfo.direction)) < PRECISION) OrElse Abs(pz.AngleTo(nearWallInfo.direction) - Math.PI) < PRECISION) Then
 						If isNeedDt Then
 							reVal.Add(f)
 							dtFaces.Add(f)
