@@ -112,7 +112,6 @@ Partial Public Class WallClass
             Dim WallSolidMatchFace As Solid = Nothing
             Dim relWall As List(Of Wall) = GetRelationWall(PubModule.m_doc, colWall, curEle, CurGraphy, DedMcmPRECISION)
             faceResults = GetSideFace(relWall, WallSolidMatchFace)
-            cola = New Collection
             Dim mdlResult As TWallModuleInfo = GetWQMSubArea(curEle, WallSolidMatchFace, faceResults, interElem, cola, countItem)
             Dim points As GraphicsBlock() = Nothing
 
@@ -127,8 +126,8 @@ Partial Public Class WallClass
                 calcResult.result = 0
             Else
                 ' This string is display text only. The value comes from the expression below it.
-                calcResult.formula = "墙踢脚板(m²)=" & CTDbl(jbLen / 1000) & "（单面）" & "×(" & CTDbl(deductLen / 1000) _
-                    & "-" & CTDbl(Me.height / 1000) & girderDesc & ")" & " -" & CTDbl(dtjbDoorArea / 1000 / 1000) _
+                calcResult.formula = "墙踢脚板(m²)=(" & CTDbl(jbLen / 1000) & "（单面）" & "-" & CTDbl(deductLen / 1000) _
+                    & ")×(" & CTDbl(Me.height / 1000) & girderDesc & ")" & " -" & CTDbl(dtjbDoorArea / 1000 / 1000) _
                     & "-" & CTDbl(mdlResult.interZDModule / 1000 / 1000) & "-" & CTDbl(mdlResult.interMTJModule / 1000 / 1000) & "-" & CTDbl(mdlResult.interDLJCModule / 1000 / 1000) & "-" & CTDbl(mdlResult.interJSJModule / 1000 / 1000) & "-" & CTDbl(mdlResult.interJCLModule / 1000 / 1000) _
                     & "-" & CTDbl(mdlResult.interTXJCModule / 1000 / 1000) _
                     & "-" & CTDbl(mdlResult.interSBJCModule / 1000 / 1000)
