@@ -316,7 +316,7 @@ Partial Public Class WallClass
                     Return Me.upheight
                 End If
 
-                Dim maxHeight As Double = 0
+                Dim maxHeight As Double = Double.MinValue
                 Dim bPlyRoomWallArea As CadLib.GraphicsBlock = Nothing
                 Dim roomIndex As Integer = 0
 
@@ -342,8 +342,8 @@ Partial Public Class WallClass
                         height = (downHeight + upHeight) / 2 + boardPly / XS / 2
                     End If
 
-                    ' maxHeight starts at 0, so a qualifying board whose height is not above 0
-                    ' leaves the result at 0.
+                    ' maxHeight starts below any real height, so the first qualifying board
+                    ' always replaces it.
                     If height > maxHeight Then
                         maxHeight = height
                     End If
