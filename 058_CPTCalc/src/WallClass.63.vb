@@ -664,8 +664,8 @@ Partial Public Class WallClass
                                         bpos = (quudh + quddh) / 2 - boardPly / boardByType / 2
                                     End If
                                     ' zval starts at 0, so only boards with a positive thickness
-                                    ' can be chosen. If no board overlaps, value stays 0 and the
-                                    ' result is 0, not upheight.
+                                    ' can be chosen. If no board is chosen, the result falls back
+                                    ' to upheight.
                                     If boardPly > zval Then
                                         value = bpos
                                         zval = boardPly
@@ -674,7 +674,11 @@ Partial Public Class WallClass
                             End If
                         End If
                     Next
-                    qdValue = value
+                    If zval > 0 Then
+                        qdValue = value
+                    Else
+                        qdValue = upheight
+                    End If
                 End If
         End Select
 
