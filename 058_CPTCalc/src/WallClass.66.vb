@@ -189,7 +189,7 @@ Partial Public Class WallClass
 								If GraphicsMathLib.OverlayClass.IsOverGraphy1(areaGraphy, areaLayerObj) Then
 									Dim obj2 As OverObjClass = New OverObjClass
 									obj2.obj = areaLayerObj : obj2.upHeight = upHeight : obj2.downHeight = downHeight : obj2.id = boardElement.Id.IntegerValue
-									OverObj.priority = 4
+									obj2.priority = 4
 									colFloorHoleLevelGraphy.Add(obj2)
 								End If
 							Next
