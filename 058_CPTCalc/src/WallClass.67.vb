@@ -268,7 +268,7 @@ RQFDedLoop:
                                         oneItem2.upHeight = nUp
                                         oneItem2.downHeight = dDown
                                         oneItem2.id = floor.Id.IntegerValue
-                                        objFloorArea1.priority = 4
+                                        oneItem2.priority = 4
                                         colFloorHoleLevelGraphy.Add(oneItem2)
                                     End If
                                 Next
