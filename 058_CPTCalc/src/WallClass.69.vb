@@ -25,6 +25,8 @@ Partial Public Class WallClass
                                      ByRef GirderBoardAreaParam As Collection) As Collection
         Dim colLevelGraphy As New Collection
         GirderBoardAreaParam = New Collection
+        Dim priorParamCount As Integer = 0
+        If poleWallGirderAreaParam IsNot Nothing Then priorParamCount = poleWallGirderAreaParam.Count
         ' The method returns early only when both girders and floors are empty. In that case
         ' colFloorHoleLevelGraphy keeps whatever the caller passed in.
         If colCrossFloor Is Nothing OrElse colCrossFloor.Count = 0 Then
@@ -192,11 +194,12 @@ Partial Public Class WallClass
                 End If
             Next
         End If
-        ' Every entry of poleWallGirderAreaParam goes back into colLevelGraphy, with the
-        ' element looked up by id. That includes entries the loops above added during this
-        ' call.
-        If poleWallGirderAreaParam IsNot Nothing AndAlso poleWallGirderAreaParam.Count > 0 Then
-            For Each areaparam As OverObjClass In poleWallGirderAreaParam
+        ' Each entry of poleWallGirderAreaParam goes back into colLevelGraphy, with the
+        ' element looked up by id. Only entries present before this call are taken, since
+        ' the loops above already added their own.
+        If poleWallGirderAreaParam IsNot Nothing AndAlso priorParamCount > 0 Then
+            For paramIndex As Integer = 1 To priorParamCount
+                Dim areaparam As OverObjClass = CType(poleWallGirderAreaParam(paramIndex), OverObjClass)
                 Dim lags As New LevelAreaGraphy
                 lags.areaGraphy = areaparam.obj
                 lags.upheight = areaparam.upHeight
