@@ -491,7 +491,7 @@ Partial Public Class WallClass
                     End If
                     ' The door deduction for the top-board strip applies only under the cap rule.
                     Dim calDtjbDoorDecution As Double = 0
-                    If arrRule.Contains("与柱帽凸台相交") OrElse arrRule.Contains("与柱帽凸相交") Then
+                    If Not arrRule Is Nothing AndAlso (arrRule.Contains("与柱帽凸台相交") OrElse arrRule.Contains("与柱帽凸相交")) Then
                         calDtjbDoorDecution = dtjbDoorWindowArea
                     End If
                     ''存在顶部板
@@ -616,11 +616,9 @@ Partial Public Class WallClass
                         ' isJCLookTable is False, and colDtFace must not be Nothing here. The
                         ' Object that IIf returns is converted back to Double.
                         Dim interDTJBArea As Double = IIf(isJCLookTable, colDtFace.Sum(Function(x) x.Area) * 0.3048 * 0.3048, 0)
-                        ' The cap deduction is applied only when the top-face area is positive.
-                        ' The subtraction itself can still bring the value below zero.
-                        If interDTJBArea > 0 Then
-                            interDTJBArea -= intactArea.interMCDModule
-                        Else
+                        ' A top-face area that is not positive is taken as zero. The cap
+                        ' deduction is taken once, in the deduction sum below.
+                        If Not interDTJBArea > 0 Then
                             interDTJBArea = 0
                         End If
                         If cgAreaMethod.mode = "方式五" Then
@@ -673,6 +671,7 @@ Partial Public Class WallClass
                             ' Exactly two faces are treated as two equal sides, so dtjbArea2 is
                             ' doubled. Any other face count sums all faces instead.
                             If colFace.Count = 2 Then
+                                If cgAreaMethod.mode <> "方式四" Then dtjbArea2 = colFace(1).Area * 0.3048 * 0.3048
                                 calcResult.formula = wallSideFlag & "=" & CTDbl(dtjbArea2) & "*2+" & CTDbl(interDTJBArea)
                                 calcResult.result = dtjbArea2 * 2 + interDTJBArea
                             Else
