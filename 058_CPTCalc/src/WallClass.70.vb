@@ -291,7 +291,7 @@ Partial Public Class WallClass
     Private Sub GetDTPoleLineGraphyParam(ByVal wall As Autodesk.Revit.DB.Element, ByVal dtLine As GraphicsBlock, ByVal colCrossPole As Collection, ByVal colCrossWallParam As Collection, ByRef overLineLevelGraphy As Collection)
         ' The results are appended to overLineLevelGraphy, so entries the caller already placed
         ' there are kept.
-        If Not colCrossPole Is Nothing AndAlso colCrossPole.Count <> 0 OrElse Not colCrossWallParam Is Nothing AndAlso colCrossWallParam.Count <> 0 OrElse dtLine Is Nothing Then
+        If (Not colCrossPole Is Nothing AndAlso colCrossPole.Count <> 0 OrElse Not colCrossWallParam Is Nothing AndAlso colCrossWallParam.Count <> 0) AndAlso Not dtLine Is Nothing Then
 
             If overLineLevelGraphy Is Nothing Then
                 overLineLevelGraphy = New Collection
@@ -311,6 +311,7 @@ Partial Public Class WallClass
 
             '获取柱图元
 
+            If Not colCrossPole Is Nothing Then
             For Each item As Autodesk.Revit.DB.Element In colCrossPole
                 '获得柱高度
                 MemoryProperDataClass.GetPoleAbsoluteUDHeight(m_doc, item, poleUpHeight, poleDownHeight)
@@ -344,9 +345,11 @@ Partial Public Class WallClass
                     End If
                 End If
             Next
+            End If
 
             ' Every item in colCrossWallParam must be a LevelLineGraphy. The line is taken as it
             ' stands, with no height test against the wall.
+            If Not colCrossWallParam Is Nothing Then
             For Each param As LevelLineGraphy In colCrossWallParam
                 Dim objperamTem As New OverObjClass
                 objperamTem.obj = param.lineGraphy
@@ -356,6 +359,7 @@ Partial Public Class WallClass
                 objperamTem.priority = 1
                 overLineLevelGraphy.Add(objperamTem)
             Next
+            End If
 
         End If
 
