@@ -153,7 +153,7 @@ Partial Public Class WallClass
                             ElseIf classname = btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(11732) OrElse classname = btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(11744) Then
                                 yzqarea = yzqarea + orderObjParam.obj.CalcLen * ply
                             ElseIf classname = btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(11688) Then
-                                yzqarea = yzqarea + orderObjParam.obj.CalcLen * ply
+                                yzbArea = yzbArea + orderObjParam.obj.CalcLen * ply
                             ElseIf classname = btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(11756) Then
                                 yzneqArea = yzneqArea + orderObjParam.obj.CalcLen * ply
                             ElseIf classname = btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(11712) Then
