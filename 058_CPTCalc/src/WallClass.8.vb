@@ -322,7 +322,7 @@ Partial Public Class WallClass
             If TypeOf tqGraph2 Is CadLib.PolyLineBlock AndAlso TypeOf curEle Is Wall Then
                 tqGraph2 = GetIntOutWallObj1(curEle, tqGraph2)
             End If
-            CurrLen2 = CInt(tqGraph2.CalcLen())
+            CurrLen2 = CTDbl(tqGraph2.CalcLen())
             GetWallModuleGirderBoardAreaByEntity(curEle, bCalcDtGirder, bCalcWallZG, bCalcTop, bCalcDtFace, bIsCalcArea, CGCondition, tqGraph2, 1, colTwall, curInterElements.colInterYZL, curInterElements.colInterPole, curInterElements.colInterMCD, curInterElements.listInterRFQPole,
            curInterElements.colInterHJD, colGirder, curInterElements.listInterRFQGirder, Nothing, Nothing, Nothing, Nothing, listTQSide, SubValue8, SubValue2, SubValue11, SubValue14, SubValue6, SubValue16, SubValue21, SubValue17, SubValue22, 0, 0, 0, 0, New Collection, colDeductions, SubValue3, curInterElements.colInterYZQ, SubValue5, curInterElements.colInterYZB, SubValue4, SubValue1, curInterElements.colInterYZZ)
 
@@ -455,7 +455,7 @@ Partial Public Class WallClass
                         calcResult.result = polygonWallArea * 2 + SubValue65
                     Else
                         Dim agv1 = cfaces.Sum(Function(a121) a121.Area) * 0.3048 * 0.3048
-                        calcResult.formula = "2×" & CTDbl(agv1) & "+" & CTDbl(SubValue65)
+                        calcResult.formula = CTDbl(agv1) & "+" & CTDbl(SubValue65)
                         calcResult.result = agv1 + SubValue65
                     End If
                     '***********************计算面积-其他实体面积****************************************************
@@ -469,14 +469,13 @@ Partial Public Class WallClass
                                          LitpmodelArea11.interGirderModule + LitpmodelArea11.InterRFQGirderModule + LitpmodelArea11.interBoardModule + LitpmodelArea11.interStairsModule + LitpmodelArea11.interStairsLandingModule + LitpmodelArea11.interYXModule + LitpmodelArea11.interLJYModule + LitpmodelArea11.interLBModule + SubValue64)
                 Else
 
-                    ' With exactly two faces, the single summed area is doubled for both
-                    ' sides.
+                    ' With exactly two faces, the area summed over both is used.
                     If colFace.Count = 2 Then
-                        calcResult.formula = "2×" & CTDbl(SubValue63) & "+" & CTDbl(SubValue65)
-                        calcResult.result = SubValue63 * 2 + SubValue65
+                        calcResult.formula = CTDbl(SubValue63) & "+" & CTDbl(SubValue65)
+                        calcResult.result = SubValue63 + SubValue65
                     Else
                         Dim tripleArea = cfaces.Sum(Function(a121) a121.Area) * 0.3048 * 0.3048
-                        calcResult.formula = "2×" & CTDbl(tripleArea) & "+" & CTDbl(SubValue65)
+                        calcResult.formula = CTDbl(tripleArea) & "+" & CTDbl(SubValue65)
                         calcResult.result = tripleArea + SubValue65
                     End If
 
