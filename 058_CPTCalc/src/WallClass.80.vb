@@ -268,12 +268,12 @@ Partial Public Class WallClass
                 subBounding = ConstructGirderAreaObj(subEle, eleCurve1, True)
                 '如果梁没有底部截面则用上部截面来求面积
                 If subBounding Is Nothing Then
-                    subBounding = GetBoardBottomAreaObj(curEle)
+                    subBounding = GetBoardBottomAreaObj(subEle)
                 End If
 
 
             End If
-            If colPoleWallOverObj IsNot Nothing AndAlso colPoleWallOverObj.Count > 0 Then
+            If subBounding IsNot Nothing AndAlso colPoleWallOverObj IsNot Nothing AndAlso colPoleWallOverObj.Count > 0 Then
 
                 ' count restarts for every member, so it is the column's 1-based position in
                 ' colPoleWallOverObj. Keying on it stores each column once even when several
