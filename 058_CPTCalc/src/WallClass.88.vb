@@ -46,13 +46,13 @@ Partial Class WallClass
         ' the wall at pt. The result is never Nothing; it is empty when nothing qualifies.
         Dim result As New Collection
 
-        ' The early exit needs floors, beams, columns and crossing walls all to be empty.
-        ' Openings alone do not prevent it, so a wall whose only contacts are doors or windows
-        ' gets an empty result.
+        ' The early exit needs floors, beams, columns, crossing walls and openings all to be
+        ' empty.
         If colCrossFloor Is Nothing OrElse colCrossFloor.Count = 0 Then
             If colCrossGirder Is Nothing OrElse colCrossGirder.Count = 0 Then
                 If colCrossQWall Is Nothing OrElse colCrossQWall.Count = 0 Then
-                    If colCrossTWall Is Nothing OrElse colCrossTWall.Count = 0 Then
+                    If (colCrossTWall Is Nothing OrElse colCrossTWall.Count = 0) AndAlso _
+                        (colCrossMCD Is Nothing OrElse colCrossMCD.Count = 0) Then
                         Return result
                     End If
                 End If
@@ -291,7 +291,8 @@ Partial Class WallClass
                     ' Only floors whose factor is not 1 have their heights recomputed from
                     ' faces at pt. Floors with a factor of 1 keep the values from
                     ' GetBoardAbsoluteUDHeight.
-                    If Math.Abs(boardCopyXs - 1) > 0.0000001 Then
+                    If Math.Abs(boardCopyXs - 1) > 0.0000001 AndAlso boardTopFace IsNot Nothing AndAlso _
+                        boardBottomFace IsNot Nothing Then
                         '1.获取构件和墙交点处的底标高与顶标高
                         Dim px As Double = pt.X / 304.8
                         Dim py As Double = pt.Y / 304.8
