@@ -457,7 +457,7 @@ Partial Public Class WallClass
             If TypeOf condCurveSideObj2 Is CadLib.PolyLineBlock AndAlso TypeOf curEle Is Wall Then
                 condCurveSideObj2 = GetIntOutWallObj1(CType(curEle, Wall), condCurveSideObj2)
             End If
-            Volume2 = CInt(condCurveSideObj2.CalcLen())
+            Volume2 = CDbl(CTDbl(condCurveSideObj2.CalcLen()))
             GetWallModuleGirderBoardAreaByEntity(curEle, isCalcGirder, isCalcColGirder, isCalcSolidGirder, _hashole, isCondition, CGCondition, cgHeight, condCurveSideObj2, 1, colTWallObj, tInterElem.colInterYZL, tInterElem.colInterPole, tInterElem.colInterMCD, tInterElem.listInterRFQPole, tInterElem.colInterHJD, colgirderGirder1, tInterElem.listInterRFQGirder, length16, length20, Nothing, Nothing, Nothing, Nothing, coll2SideHoleObj, length9, length2, length7, length8, length4total, length13, length19, 0, 0, 0, 0, retMainBoardColl, length_yfj, tInterElem.colInterYZQ, length4, tInterElem.colInterYZB, length2total, length1, tInterElem.colInterYZZ)
 
             GetWallModuleGirderBoardAreaByEntity(curEle, isCalcGirder, isCalcColGirder, isCalcSolidGirder, True, isCondition, CGCondition, cgHeight, condCurveSideObj2, 1, colTWallObj, tInterElem.colInterYZL, tInterElem.colInterPole, tInterElem.colInterMCD, tInterElem.listInterRFQPole, tInterElem.colInterHJD, colgirderGirder1, tInterElem.listInterRFQGirder, 0, 0, colBoard1, tInterElem.colInterStairsLanding, colYxParam1, colLJYParam1, coll2SideHoleObj, 0, 0, 0, 0, 0, 0, 0, length12, length3, length5, length17, retMainBoardColl, 0, tInterElem.colInterYZQ, 0, tInterElem.colInterYZB, 0, 0, tInterElem.colInterYZZ)
@@ -574,9 +574,9 @@ Partial Public Class WallClass
                 If _hasholegc Then
                     wallMcdSideArea = GetTWallMCDSideArea(cutSolid, colMCD)
                 End If
-                Dim moduleInfo As WallClass.TWallModuleInfo = GetTQIntersectArea(cutSolid, isCalcGirder, isCalcColGirder, isCalcSolidGirder, _hashole, sideFaces, _hasholeyb, colDtFace, _hasholevolume, tInterElem, retMainBoardColl, calcItem)
+                Dim moduleInfo As WallClass.TWallModuleInfo = GetTQIntersectArea(cutSolid, isCalcGirder, isCalcColGirder, isCalcSolidGirder, _hashole, sideFaces, _hasholeyb, dtFaces, _hasholevolume, tInterElem, retMainBoardColl, calcItem)
                 If CGAreamode = "" Then
-                    Dim dtArea As Double = CDbl(IIf(_hasholeyb, colDtFace.Sum(Function(fa) fa.Area) * 0.3048 * 0.3048, 0))
+                    Dim dtArea As Double = CDbl(IIf(_hasholeyb, dtFaces.Sum(Function(fa) fa.Area) * 0.3048 * 0.3048, 0))
                     ' When polygonWallArea is positive, it stands for one side and is counted
                     ' twice in place of the clipped face sum.
                     If polygonWallArea > 0 Then
@@ -600,11 +600,11 @@ Partial Public Class WallClass
                     Else
                         dtArea = 0
                     End If
-                    ' With exactly two side faces, sideArea is doubled; otherwise the clipped face
+                    ' With exactly two side faces, sideArea is used; otherwise the clipped face
                     ' areas are summed.
                     If colFace.Count = 2 Then
                         calcResult.formula = "" & CTDbl(sideArea) & "" & CTDbl(dtArea)
-                        calcResult.result = sideArea * 2 + dtArea
+                        calcResult.result = sideArea + dtArea
                     Else
                         Dim faceArea As Double = sideFaces.Sum(Function(fa) fa.Area) * 0.3048 * 0.3048
                         calcResult.formula = "" & CTDbl(faceArea) & "" & CTDbl(dtArea)
