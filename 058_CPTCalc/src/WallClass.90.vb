@@ -305,7 +305,7 @@ Partial Public Class WallClass
                 ' If any step for this wall throws, the whole collection is handed to
                 ' GetIntersectVolume with the solid as it stands at that point, and the loop
                 ' then carries on with the next wall.
-                GetIntersectVolume(colInterElem, diffSolid, colErrorCpt, col3DCheckId, isError)
+                interVol = interVol + GetIntersectVolume(colInterElem, diffSolid, colErrorCpt, col3DCheckId, isError)
             End Try
         Next
         Return interVol
