@@ -176,8 +176,8 @@ Partial Public Class WallClass
                 End If
             Catch ex As Exception
                 ' On any failure, the whole collection is handed to GetIntersectVolume along
-                ' with the shared error list. Its return value is not added to totalVol.
-                GetIntersectVolume(colInterElem, diffSolid, colErrorCpt, col3DCheckId, isError)
+                ' with the shared error list. Its return value is added to totalVol.
+                totalVol += GetIntersectVolume(colInterElem, diffSolid, colErrorCpt, col3DCheckId, isError)
             End Try
         Next
 
@@ -239,9 +239,9 @@ Partial Public Class WallClass
                         End If
                     End If
                 Catch ex As Exception
-                    ' As in GetIntersectVolumeTWall, failures fall back to the generic routine
-                    ' for the whole collection, and its result is not added to totalVol.
-                    GetIntersectVolume(colInterElem, diffSolid, colErrorCpt, col3DCheckId, isError)
+                    ' A failure falls back to the generic routine for this wall alone; walls
+                    ' with a midline are deducted by length in the caller and stay out.
+                    totalVol += GetIntersectVolume(curElem, diffSolid, colErrorCpt, col3DCheckId, isError)
                 End Try
             End If
         Next
