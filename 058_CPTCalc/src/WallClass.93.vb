@@ -152,11 +152,10 @@ Partial Public Class WallClass
                             GetAreaGraphyParam(itemGra, curFaceMod, IsTopOrBottomFace, noInterQWallSolidListArr, colInterQWallSolidListArr, struAxisInfo, 6, boardOverGraphyList)
                             GetAreaGraphyParam(itemGra, curFaceMod, IsTopOrBottomFace, noInterLJYSolidListArr, colInterLJYSolidListArr, struAxisInfo, 7, boardOverGraphyList)
                             GetAreaGraphyParam(itemGra, curFaceMod, IsTopOrBottomFace, noInterBJYSolidListArr, colInterBJYSolidListArr, struAxisInfo, 8, boardOverGraphyList)
-                            ' Exit Sub ends the whole method, not just this graphic. Remaining
-                            ' graphics are skipped and AddErrorInfo at the end is not reached,
-                            ' but areas already added to the outputs stay.
+                            ' A graphic with no overlapping parts is skipped; later graphics and
+                            ' AddErrorInfo still run.
                             If boardOverGraphyList Is Nothing OrElse boardOverGraphyList.Count = 0 Then
-                                Exit Sub
+                                Continue For
                             End If
 
                             Dim graphicModel As BasicOverObjClass1 = New BasicOverObjClass1
@@ -167,10 +166,9 @@ Partial Public Class WallClass
                             Dim allOvercurvesOut As List(Of BasicOverObjClass) = Nothing
                             GetModuleOverObj(graphicModel, boardOverGraphyList, allOvercurvesOut)   '得到面与各个板洞口的OverObject
 
-                            ' No overlap for this graphic also ends the whole method, skipping
-                            ' later graphics and AddErrorInfo.
+                            ' A graphic with no overlap is skipped as well.
                             If allOvercurvesOut Is Nothing OrElse allOvercurvesOut.Count = 0 Then
-                                Exit Sub
+                                Continue For
                             Else
                                 For Each overcurve As BasicOverObjClass In allOvercurvesOut
                                     Dim curArea As Double = overcurve.obj.CalcArea
@@ -329,11 +327,9 @@ Partial Public Class WallClass
             Dim struAxisInfo As MTJClass.AxisInformation = New MTJClass.AxisInformation
             Dim allInSelFaceCircle As Boolean = True
 
-            ' The branch is chosen by the type of faces.Item(1), the second entry of this
-            ' zero-based list. So faces must hold at least two entries, or the indexer throws
-            ' before any area is computed. The non-planar branch below then works on
-            ' faces.Item(0).
-            If TypeOf faces.Item(1) Is PlanarFace Then
+            ' The branch is chosen by the type of faces.Item(0), the first entry of this
+            ' zero-based list. The non-planar branch below also works on faces.Item(0).
+            If TypeOf faces.Item(0) Is PlanarFace Then
                 ' Declared outside the face loop, so it collects overlap objects from all
                 ' faces and all nine categories before the single overlap pass below.
                 Dim areaGraphyWithHoleList As List(Of BasicOverObjClass1) = Nothing
@@ -392,9 +388,8 @@ Partial Public Class WallClass
                 If areaGraphyWithHoleList Is Nothing OrElse areaGraphyWithHoleList.Count = 0 OrElse arrGraphyWithHole Is Nothing Then
                     Exit Sub
                 End If
-                ' arrGraphyWithHole is reset for each face, so here it holds only the graphics
-                ' of the last face in faces. The overlap objects in areaGraphyWithHoleList
-                ' were gathered from every face.
+                ' All faces are projected into the first face's frame, so the overlap objects
+                ' gathered from every face are resolved once, against the last face's graphics.
                 For Each itemGra As GraphicsWithHole In arrGraphyWithHole
                     Dim graphicModel As BasicOverObjClass1 = New BasicOverObjClass1
                     graphicModel.priority = 0  '保证每个TrussWallGraphy只有一个OVERlAP
@@ -402,7 +397,7 @@ Partial Public Class WallClass
                     Dim allOvercurvesOut As List(Of BasicOverObjClass) = Nothing
                     GetModuleOverObj(graphicModel, areaGraphyWithHoleList, allOvercurvesOut)   '得到面与各个板洞口的OverObject
                     If allOvercurvesOut Is Nothing OrElse allOvercurvesOut.Count = 0 Then
-                        Exit Sub
+                        Continue For
                     Else
                         For Each overcurve As BasicOverObjClass In allOvercurvesOut
                             Dim curArea As Double = overcurve.obj.CalcArea
