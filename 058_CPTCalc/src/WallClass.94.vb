@@ -87,10 +87,10 @@ Partial Public Class WallClass
                     GetAreaGraphyParam(ptInfo, wallSideFace, flag, listDiffBoard, listInterBoard, axisInfo, 4, allOverObjs)
                     GetAreaGraphyParam(ptInfo, wallSideFace, flag, listDiffSlopeGirder, listInterSlopeGirder, axisInfo, 5, allOverObjs)
                     GetAreaGraphyParam(ptInfo, wallSideFace, flag, listDiffSlopeBoard, listInterSlopeBoard, axisInfo, 6, allOverObjs)
-                    ' Return leaves the whole method, so later outlines and AddErrorInfo are also
-                    ' skipped.
+                    ' An outline with no overlaps is skipped; later outlines and AddErrorInfo still
+                    ' run.
                     If allOverObjs Is Nothing OrElse allOverObjs.Count = 0 Then
-                        Return
+                        Continue For
                     End If
                     Dim curBase As New BasicOverObjClass1
                     ' Priority 0 marks the wall outline itself as the base that the overlaps are
@@ -100,7 +100,7 @@ Partial Public Class WallClass
                     Dim allObjs As List(Of BasicOverObjClass) = Nothing
                     GetModuleOverObj(curBase, allOverObjs, allObjs)
                     If allObjs Is Nothing OrElse allObjs.Count = 0 Then
-                        Return
+                        Continue For
                     End If
                     For Each curOverObj As BasicOverObjClass In allObjs
                         Dim curArea As Double = curOverObj.obj.CalcArea()
