@@ -303,11 +303,11 @@ Partial Public Class WallClass
                             GetAreaGraphyParam(curAreaGraphy, curFace, isVertical, listDiffSolidStairsLanding, axisInfo, 18, resListOverObj)
                             GetAreaGraphyParam(curAreaGraphy, curFace, isVertical, listDiffSolidStairs, axisInfo, 19, resListOverObj) '楼梯板将之归于楼板类
                             GetAreaGraphyParam(curAreaGraphy, curFace, isVertical, listDiffSolidYX, axisInfo, 20, resListOverObj)
-                            ' TYTG and LJY both pass 21, so their pieces arrive in one Case branch
-                            ' and cannot be told apart there.
+                            ' TYTG, LJY and LB pass 21, 22 and 23, matching their Case branches
+                            ' below.
                             GetAreaGraphyParam(curAreaGraphy, curFace, isVertical, listDiffSolidTYTG, axisInfo, 21, resListOverObj)
-                            GetAreaGraphyParam(curAreaGraphy, curFace, isVertical, listDiffSolidLJY, axisInfo, 21, resListOverObj)
-                            GetAreaGraphyParam(curAreaGraphy, curFace, isVertical, listDiffSolidLB, axisInfo, 22, resListOverObj)
+                            GetAreaGraphyParam(curAreaGraphy, curFace, isVertical, listDiffSolidLJY, axisInfo, 22, resListOverObj)
+                            GetAreaGraphyParam(curAreaGraphy, curFace, isVertical, listDiffSolidLB, axisInfo, 23, resListOverObj)
 
                             ' Only outline pieces touched by at least one family go on to overlap
                             ' resolution.
@@ -562,10 +562,10 @@ Partial Public Class WallClass
                                 GetAreaGraphyParam(curAreaGraphy, curFace, isVertical, listDiffSolidStairs, axisInfo, 19, resListOverObj)
                                 GetAreaGraphyParam(curAreaGraphy, curFace, isVertical, listDiffSolidYX, axisInfo, 20, resListOverObj)
                                 GetAreaGraphyParam(curAreaGraphy, curFace, isVertical, listDiffSolidTYTG, axisInfo, 21, resListOverObj)
-                                GetAreaGraphyParam(curAreaGraphy, curFace, isVertical, listDiffSolidLJY, axisInfo, 21, resListOverObj)
+                                GetAreaGraphyParam(curAreaGraphy, curFace, isVertical, listDiffSolidLJY, axisInfo, 22, resListOverObj)
                                 ' On end faces LB is offered with both its diff and its
                                 ' intersection lists.
-                                GetAreaGraphyParam(curAreaGraphy, curFace, isVertical, listDiffSolidLB, listInterSolidLB, axisInfo, 22, resListOverObj)
+                                GetAreaGraphyParam(curAreaGraphy, curFace, isVertical, listDiffSolidLB, listInterSolidLB, axisInfo, 23, resListOverObj)
 
                                 ' End faces go through the same base-outline, priority-0
                                 ' resolution as wall faces.
@@ -655,9 +655,9 @@ Partial Public Class WallClass
                                                 Case 20
                                                     result.interYXModule += curArea
                                                 Case 21
-                                                    result.interLJYModule += curArea
-                                                Case 22
                                                     result.interTYTGModule += curArea
+                                                Case 22
+                                                    result.interLJYModule += curArea
                                                 Case 23
                                                     result.interLBModule += curArea
                                             End Select
@@ -710,9 +710,8 @@ Partial Public Class WallClass
                         listMergeSolidLB = GetInterSolid(twallInterElem.colInterLB, curWallSolid, col3DCheckIdTemp, False)
                         isNewPor = False
                     End If
-                    ' Same per-category direct measurement as for curved wall faces; the
-                    ' isDedWallEndGirder switch is not checked here, so girder solids still count
-                    ' on curved end faces.
+                    ' Same per-category direct measurement as for curved wall faces; girder
+                    ' solids count on curved end faces only when isDedWallEndGirder is set.
                     result.interYZZModule += GetNeedSubArea(curFace, listMergeSolidYZZ, True)
                     result.interYZLModule += GetNeedSubArea(curFace, listMergeSolidYZL, True)
                     result.interYZQModule += GetNeedSubArea(curFace, listMergeSolidYZQ, True)
@@ -733,8 +732,10 @@ Partial Public Class WallClass
                     result.interHJDModule += GetNeedSubArea(curFace, listMergeSolidHJD, True)
                     result.interTWallModule += GetNeedSubArea(curFace, listMergeSolidTWall1, True)
                     result.interTWallModule += GetNeedSubArea(curFace, listMergeSolidTWall2, True)
-                    result.interGirderModule += GetNeedSubArea(curFace, listMergeSolidGirder, True) '框架梁嵌入墙 2018.06.25
-                    result.InterRFQGirderModule += GetNeedSubArea(curFace, listMergeSolidRFQGirder, True)
+                    If isDedWallEndGirder Then
+                        result.interGirderModule += GetNeedSubArea(curFace, listMergeSolidGirder, True) '框架梁嵌入墙 2018.06.25
+                        result.InterRFQGirderModule += GetNeedSubArea(curFace, listMergeSolidRFQGirder, True)
+                    End If
                     result.interBoardModule += GetNeedSubArea(curFace, listMergeSolidBoard, True)
                     result.interMCDModule += GetNeedSubArea(curFace, listMergeSolidMCD, True)
                     result.interStairsModule += GetNeedSubArea(curFace, listMergeSolidStairs, True)
