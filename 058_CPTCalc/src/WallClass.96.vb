@@ -1055,8 +1055,10 @@ Partial Public Class WallClass
                     ' Both wall lists add into the single interTWallModule total, the same as
                     ' on side faces.
                     twallInfo.interTWallModule += GetNeedSubArea(curFace, listCylInterWall2, True)
-                    twallInfo.interGirderModule += GetNeedSubArea(curFace, listCylInterGirder, True)
-                    twallInfo.InterRFQGirderModule += GetNeedSubArea(curFace, listCylInterGirderRFQ, True)
+                    If isDedWallEndGirder Then
+                        twallInfo.interGirderModule += GetNeedSubArea(curFace, listCylInterGirder, True)
+                        twallInfo.InterRFQGirderModule += GetNeedSubArea(curFace, listCylInterGirderRFQ, True)
+                    End If
                     twallInfo.interBoardModule += GetNeedSubArea(curFace, listCylInterBoard, True)
                     twallInfo.interMCDModule += GetNeedSubArea(curFace, listCylInterMCD, True)
                     twallInfo.interStairsModule += GetNeedSubArea(curFace, listCylInterStairs, True)
