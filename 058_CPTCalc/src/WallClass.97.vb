@@ -156,7 +156,7 @@ Partial Public Class WallClass
                 Else
                     CalcTransform.TransformFaceToAreaGraphy(curFace, axisinfo1, graphyAndhole1)    '根据面 传出cpt面
                 End If
-                If graphyAndhole1 Is Nothing Then Return
+                If graphyAndhole1 Is Nothing Then Continue For
 
                 For Each area In graphyAndhole1
 
@@ -177,7 +177,7 @@ Partial Public Class WallClass
                     GetAreaGraphyParam(area, curFace, isZParallel, colDiffSolidSlopeBoard, colInterSolidSlopeBoard, axisinfo1, 7, allColIntersolidBoard) '206    “坡屋面板”和“坡屋面梁”合并后，“挑檐、雨蓬、压顶、线角项目”内除其以内的截面积
 
 
-                    If allColIntersolidBoard Is Nothing OrElse allColIntersolidBoard.Count = 0 Then Return
+                    If allColIntersolidBoard Is Nothing OrElse allColIntersolidBoard.Count = 0 Then Continue For
 
                     Dim newtarImageArea As New CptLib.BasicOverObjClass1
                     ' Priority 0 is below every deduction tag (1 to 7), so the face area itself is
@@ -188,7 +188,7 @@ Partial Public Class WallClass
                     Dim baseModuleOverlayResults1 As List(Of CptLib.BasicOverObjClass) = Nothing
 
                     GetModuleOverObj(newtarImageArea, allColIntersolidBoard, baseModuleOverlayResults1) '求图元与扣减图元的交集
-                    If baseModuleOverlayResults1 Is Nothing OrElse baseModuleOverlayResults1.Count = 0 Then Return
+                    If baseModuleOverlayResults1 Is Nothing OrElse baseModuleOverlayResults1.Count = 0 Then Continue For
 
                     For Each currentImage In baseModuleOverlayResults1
 
