@@ -240,8 +240,8 @@ Partial Public Class WallClass
             For Each Elewall As Element In wallInterElem.colInterTWall1
                 Dim wallColUpHeight As Integer = 0 ' ----相交定位墙的上高
                 Dim wallColDownHeight As Integer = 0 ' ---相交定位墙的下高
-                ' Filled in the same order as the call for the wall itself, so
-                ' wallColDownHeight receives the bottom and wallColUpHeight the top.
+                ' GetWallAbsoluteUDHeight fills (upHeight, downHeight), so despite their
+                ' names wallColDownHeight receives the top and wallColUpHeight the bottom.
                 MemoryProperDataClass.GetWallAbsoluteUDHeight(m_doc, Elewall, wallColDownHeight, wallColUpHeight)
 
                 Dim angResult As Integer = 0
@@ -389,7 +389,7 @@ Partial Public Class WallClass
                                             overHeight = MemoryProperDataClass.GetBoardPlyByType(m_doc, m_doc.GetElement(New ElementId(onePar.id)))
                                         End If
                                         reWallModuleInfo.interBoardModule += onePar.obj.CalcLen * overHeight / 1000 / 1000
-                                    ElseIf onePar.priority = 3 Then ' ---如果是方变
+                                    ElseIf onePar.priority = 2 Then ' ---如果是方变
                                         reWallModuleInfo.InterRFQPoleModule += onePar.obj.CalcLen * overHeight / 1000 / 1000
                                     End If
                                     ' Collection.Add throws on a duplicate key, so the id
