@@ -65,10 +65,9 @@ Partial Public Class WallClass
 
         Dim axisInfo As New MTJClass.AxisInformation
         Dim bCalFace As Boolean = True
-        ' The choice of method rests on colFace(1) alone, so all faces are assumed to share its
+        ' The choice of method rests on colFace(0) alone, so all faces are assumed to share its
         ' type.
-        If TypeOf (colFace(1)) Is PlanarFace Then
-            Dim areaGraphyObjs As List(Of BasicOverObjClass1) = Nothing
+        If TypeOf (colFace(0)) Is PlanarFace Then
             Dim areaGraphyHatchs() As GraphicsWithHole = Nothing
             '遍历所有表面，求所有表面的面域
             For Each facei In colFace
@@ -91,8 +90,7 @@ Partial Public Class WallClass
                     axisInfo.xRef = xRef
                     axisInfo.xyzRef = xyzRef
 
-                    ' Reset per face, so after the loop this holds the regions of the last face
-                    ' that converted, or Nothing.
+                    ' Reset per face; each region of this face is measured in the loop below.
                     areaGraphyHatchs = Nothing
 
                     If bFaceRevert Then
@@ -103,6 +101,9 @@ Partial Public Class WallClass
 
                     If areaGraphyHatchs IsNot Nothing Then
                         For Each areaGraphyHatchi In areaGraphyHatchs
+                            ' Pieces are gathered per region, so pieces in another face's frame
+                            ' are not laid over this region.
+                            Dim areaGraphyObjs As List(Of BasicOverObjClass1) = Nothing
 
                             '4. 判断碰撞体是否与表面相交来计算面积
                             GetAreaGraphyParam(areaGraphyHatchi, facei, bFaceRevert, listInterPoleTrunk, listInterPole,
@@ -119,60 +120,54 @@ Partial Public Class WallClass
 
                             GetAreaGraphyParam(areaGraphyHatchi, facei, bFaceRevert, listInterBoardTrunk,
                                 axisInfo, 4, areaGraphyObjs)
+
+                            '5.   所有模数的面域统计
+                            If areaGraphyObjs Is Nothing OrElse areaGraphyObjs.Count = 0 Then
+                                Continue For
+                            End If
+
+                            Dim basicOverObjClass1 As New BasicOverObjClass1
+                            basicOverObjClass1.priority = 0
+                            basicOverObjClass1.obj = areaGraphyHatchi
+
+                            Dim overlayerGraphyHatchObjs As List(Of BasicOverObjClass) = Nothing
+
+                            '7. 返回与该面域相交、重叠的面域
+                            GetModuleOverObj(basicOverObjClass1, areaGraphyObjs, overlayerGraphyHatchObjs)
+
+                            If overlayerGraphyHatchObjs Is Nothing OrElse overlayerGraphyHatchObjs.Count = 0 Then
+                                Continue For
+                            End If
+                            For Each basicOverObjClassj As BasicOverObjClass In overlayerGraphyHatchObjs
+                                ' Divides by 1,000,000, e.g. 2,500,000 becomes 2.5.
+                                Dim area As Double = basicOverObjClassj.obj.CalcArea() / 1000 / 1000
+                                Select Case basicOverObjClassj.priority
+                                    Case 1
+                                        wallModuleInfo.interPoleModule += area
+                                    Case 2
+                                        wallModuleInfo.InterRFQPoleModule += area
+                                    Case 3
+                                        wallModuleInfo.interTWallModule += area
+
+                                    Case 4
+                                        wallModuleInfo.interBoardModule += area
+
+                                End Select
+
+                                ' The Collection throws on a duplicate key. One element can overlap several
+                                ' regions, so the id is added only once.
+                                If Not col3DCheckId.Contains(basicOverObjClassj.id.ToString) Then
+                                    col3DCheckId.Add(basicOverObjClassj.id, Key:=basicOverObjClassj.id.ToString())
+                                End If
+                            Next basicOverObjClassj
                         Next
                     End If
 
                 End If
             Next facei
 
-            '5.   所有模数的面域统计
-            If areaGraphyObjs Is Nothing OrElse areaGraphyObjs.Count = 0 Then
-                Return wallModuleInfo
-            End If
-
-            If areaGraphyHatchs Is Nothing Then
-                Return wallModuleInfo
-            End If
-
-            For Each areaGraphyHatchi In areaGraphyHatchs
-                Dim basicOverObjClass1 As New BasicOverObjClass1
-                basicOverObjClass1.priority = 0
-                basicOverObjClass1.obj = areaGraphyHatchi
-
-                Dim overlayerGraphyHatchObjs As List(Of BasicOverObjClass) = Nothing
-
-                '7. 返回与该面域相交、重叠的面域
-                GetModuleOverObj(basicOverObjClass1, areaGraphyObjs, overlayerGraphyHatchObjs)
-
-                If overlayerGraphyHatchObjs Is Nothing OrElse overlayerGraphyHatchObjs.Count = 0 Then
-                    Return wallModuleInfo
-                End If
-                For Each basicOverObjClassj As BasicOverObjClass In overlayerGraphyHatchObjs
-                    ' Divides by 1,000,000, e.g. 2,500,000 becomes 2.5.
-                    Dim area As Double = basicOverObjClassj.obj.CalcArea() / 1000 / 1000
-                    Select Case basicOverObjClassj.priority
-                        Case 1
-                            wallModuleInfo.interPoleModule += area
-                        Case 2
-                            wallModuleInfo.InterRFQPoleModule += area
-                        Case 3
-                            wallModuleInfo.interTWallModule += area
-
-                        Case 4
-                            wallModuleInfo.interBoardModule += area
-
-                    End Select
-
-                    ' The Collection throws on a duplicate key. One element can overlap several
-                    ' regions, so the id is added only once.
-                    If Not col3DCheckId.Contains(basicOverObjClassj.id.ToString) Then
-                        col3DCheckId.Add(basicOverObjClassj.id, Key:=basicOverObjClassj.id.ToString())
-                    End If
-                Next basicOverObjClassj
-            Next areaGraphyHatchi
-
         Else
-            Dim planarFace As Face = colFace(1)
+            Dim planarFace As Face = colFace(0)
 
             '3. 三维方法计算
             If bCalFace Then
@@ -206,7 +201,7 @@ Partial Public Class WallClass
             End If
 
             ' A union left as Nothing means that category had no intersecting solids. Only
-            ' colFace(1) is measured in this branch.
+            ' colFace(0) is measured in this branch.
             wallModuleInfo.interPoleModule += GetNeedSubArea(planarFace, interPolesUnion, True)
             wallModuleInfo.InterRFQPoleModule += GetNeedSubArea(planarFace, interRFQPolesUnion, True)
             wallModuleInfo.interTWallModule += GetNeedSubArea(planarFace, interTWallsUnion1, True)
