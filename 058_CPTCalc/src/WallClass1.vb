@@ -176,6 +176,7 @@ Partial Public Class WallClass
                     else
                         if isaddtop then
                             resultFaces.Add(f)
+                            templeteArea += f.Area * 304.8 * 304.8
                             End if
                     End If
 
@@ -293,9 +294,9 @@ Partial Public Class WallClass
             winfo.direction = pt1 - pt2
 
             If TypeOf wallCrv Is Line Then
-                winfo.isArc = True
-            Else
                 winfo.isArc = False
+            Else
+                winfo.isArc = True
             End If
             lstWalls.Add(winfo)
         Next
@@ -331,6 +332,7 @@ Partial Public Class WallClass
                     else
                         if isaddtop then
                             resultFaces.Add(f)
+                            templeteArea += f.Area * 304.8 * 304.8
                         End if
                     End If
 
@@ -476,6 +478,7 @@ Partial Public Class WallClass
                     else
                         If isaddtop then
                         resultFaces.Add(f)
+                        templeteArea += f.Area * 304.8 * 304.8
                         End if
                     End If
 
