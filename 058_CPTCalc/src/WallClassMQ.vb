@@ -447,7 +447,7 @@ Partial Public Class WallClass
                                     For ic As Integer = 1 To alcz.Count Step 2
                                         If CalcResColl.Contains(CStr(alcz(ic))) Then
                                             '已经计算过了 
-                                            itemCalcresultQD = CType(CalcResColl.Item(CStr(alcz(ic))), CalcResult)
+                                            itemCalcresultQD = CType(CalcResColl.Item(CStr(alcz(ic))), CalcResult).Copy
                                             arrDingE.Add(itemCalcresultQD.Copy, CStr(alcz(ic + 1)))
                                             Continue For
                                         End If
@@ -464,7 +464,7 @@ Partial Public Class WallClass
                                     For ic As Integer = 1 To jsjcz.Count Step 2
                                         If CalcResColl.Contains(CStr(jsjcz(ic))) Then
                                             '已经计算过了 
-                                            itemCalcresult = CType(CalcResColl.Item(CStr(jsjcz(ic))), CalcResult)
+                                            itemCalcresult = CType(CalcResColl.Item(CStr(jsjcz(ic))), CalcResult).Copy
                                             arrQDRules.Add(itemCalcresult.Copy, CStr(jsjcz(ic + 1)))
                                             Continue For
                                         End If
@@ -483,7 +483,7 @@ Partial Public Class WallClass
                                     For ic As Integer = 1 To alcz.Count Step 2
                                         If CalcResColl.Contains(CStr(alcz(ic))) Then
                                             '已经计算过了 
-                                            itemCalcresultQD = CType(CalcResColl.Item(CStr(alcz(ic))), CalcResult)
+                                            itemCalcresultQD = CType(CalcResColl.Item(CStr(alcz(ic))), CalcResult).Copy
                                             arrDingE.Add(itemCalcresultQD.Copy, CStr(alcz(ic + 1)))
                                             Continue For
                                         End If
@@ -502,7 +502,7 @@ Partial Public Class WallClass
                                     For ic As Integer = 1 To jsjcz.Count Step 2
                                         If CalcResColl1.Contains(CStr(jsjcz(ic))) Then
                                             '已经计算过了 
-                                            itemCalcresult = CType(CalcResColl1.Item(CStr(jsjcz(ic))), CalcResult)
+                                            itemCalcresult = CType(CalcResColl1.Item(CStr(jsjcz(ic))), CalcResult).Copy
                                             arrQDRules.Add(itemCalcresult.Copy, CStr(jsjcz(ic + 1)))
                                             Continue For
                                         End If
