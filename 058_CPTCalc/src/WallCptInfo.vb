@@ -197,7 +197,7 @@ Public MustInherit Class WallCptInfo
             Dim solidTop = CalcGeometry3D.GetSolidTopFace(solidx, True)
             If solidTop IsNot Nothing Then Me.TopFace = New CptFace(solidTop)
 
-            ' Needs Curve to be set. Both lists are replaced with new ones on every call.
+            ' Both lists are left empty when Curve is not set. Both lists are replaced with new ones on every call.
             GetWallFaces(Me.SideFaces, Me.DTFaces)
 
             Me.refHeight = Me.DownHeight
@@ -223,6 +223,7 @@ Public MustInherit Class WallCptInfo
         sideFaceList = New List(Of CptFace)
         DTFaces = New List(Of CptFace)
 
+        If Curve Is Nothing Then Return
         If Curve.IsLine Then
             Dim line As CXSolidClass.CxLine = Curve.Curve
             Dim dir = (line.Direction.CrossProduct(CXSolidClass.CxXYZ.BasisZ)).Normalize
