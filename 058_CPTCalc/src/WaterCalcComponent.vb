@@ -389,6 +389,8 @@ Public Class WaterCalcComponent
                 Next
             End With
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "提示", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Return False
         Finally
             '20100929添加
             objInit.ClearMemoryProper()
@@ -750,6 +752,7 @@ Public Class WaterCalcComponent
                 pNode.Nodes.Add(tNode)
             Next
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "提示", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
         End Try
 
@@ -788,7 +791,7 @@ Public Class WaterCalcComponent
             If listErrElem.SelectedItem.ToString.Length = 0 Then Return
             Dim pst As String = listErrElem.SelectedItem.ToString
             If pst.Length = 0 Then Return
-            Dim strId As String = pst.Substring(pst.LastIndexOf("Mid:") + 1)
+            Dim strId As String = If(pst.Contains("Mid:"), pst.Substring(pst.LastIndexOf("Mid:") + "Mid:".Length), pst)
             If strId.Length = 0 OrElse Not IsNumeric(strId) Then
                 Return
             Else
