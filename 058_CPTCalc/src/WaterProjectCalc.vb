@@ -166,15 +166,21 @@ Public Class WaterProjectCalc
                     ' is unloaded first. DefaultLoad makes the unload save modified links.
                     linkType.Unload(New DefaultLoad)
 
-                    Dim linkDoc = app.OpenDocumentFile(path)
+                    Try
 
-                    CheckModel(linkDoc)
+                        Dim linkDoc = app.OpenDocumentFile(path)
 
-                    ' Closing with False discards the edits CheckModel made to the opened link
-                    ' file. The link is then reloaded.
-                    linkDoc.Close(False)
+                        CheckModel(linkDoc)
 
-                    RevitVersionClass.RevitLinkTypeLoad(linkType)
+                        ' Closing with False discards the edits CheckModel made to the opened link
+                        ' file. The link is then reloaded.
+                        linkDoc.Close(False)
+
+                    Finally
+
+                        RevitVersionClass.RevitLinkTypeLoad(linkType)
+
+                    End Try
 
                 Catch ex As Exception
 
@@ -218,14 +224,12 @@ Public Class WaterProjectCalc
 
                 If eleList Is Nothing Then Return
 
-                Dim desc As String = String.Empty
-
                 For Each ele In eleList
 
                     desc1 = RevitDBOClass.GetProperValue(ele, doc, "材质")
 
                     ' Elements with a non-empty "材质" value are collected for UnjoinAllGeometry.
-                    If desc IsNot Nothing AndAlso desc1.Length > 0 Then
+                    If desc1 IsNot Nothing AndAlso desc1.Length > 0 Then
 
                         elemIds.Add(ele.Id)
 
@@ -409,10 +413,11 @@ Public Class WaterProjectCalc
         ' Changing a view parameter needs an open transaction.
         Dim trans As New Transaction(doc, "Set_DetailLV")
 
-        trans.Start()
-        V3D.Parameter(Autodesk.Revit.DB.BuiltInParameter.VIEWER_DETAIL_LEVEL).Set(1)
-        trans.Commit()
         If V3D IsNot Nothing Then
+
+            trans.Start()
+            V3D.Parameter(Autodesk.Revit.DB.BuiltInParameter.VIEWER_DETAIL_LEVEL).Set(1)
+            trans.Commit()
 
             vBox = V3D.GetSectionBox()
 
