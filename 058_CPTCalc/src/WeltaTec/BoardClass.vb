@@ -145,7 +145,7 @@ Partial Public Class BoardClass
                                         Dim lahag As New LevelAreaGraphy
                                         If Not IsNothing(arrHoleObjs) AndAlso arrHoleObjs.Length > 0 Then
                                             For Each obj As GraphicsBlock In arrHoleObjs
-                                                If GraphicsMathLib.LayerObjectClass.IsFullContain(obj, areaBoardGbc) Then
+                                                If GraphicsMathLib.LayerObjectClass.IsFullContain(obj, gb) Then
                                                     isCrossHole = True
                                                 End If
                                             Next
@@ -154,7 +154,7 @@ Partial Public Class BoardClass
                                             isCrossHole = False
                                             Continue For
                                         End If
-                                        lahag.areaGraphy = areaBoardGbc
+                                        lahag.areaGraphy = gb
                                         lahag.upheight = floorUpHeight
                                         lahag.downheight = floorDownHeight
                                         lahag.elem = floorElem
