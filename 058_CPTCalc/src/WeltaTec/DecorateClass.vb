@@ -208,7 +208,8 @@ Partial Public Class DecorateClass
             calcResult.formula = Common.Name.Length.Chang + CTDbl(len / 1000) + Common.Name.Mul + Common.Name.Length.ChangAnKouJianQuChang + CTDbl(PoleOverLen / 1000) + Common.Name.Mul + _
                                  Common.Name.Length.KuanAnKouJianQuChangDuShaoChangJia + CTDbl(girderSubLen / 1000) + Common.Name.Mul + _
                                  Common.Name.Length.Gao + CStr(girderHeight / 1000) + Common.Name.Mul + Common.Name.Length.ChangAnKouJianQuJiaQiTaQuChang + CTDbl(len / 1000) + Common.Name.Mul + Common.Name.Length.ChangAnKouJianQuChang + CTDbl(PoleOverLen / 1000) + Common.Name.Mul + _
-                                 Common.Name.Length.KuanAnKouJianQuChangDuShaoChangJia + CTDbl(qfArea / 1000) + Common.Name.Mul + Common.Name.Length.Kuan + CTDbl(girderWidth / 1000) + Common.Name.Mul + Common.Name.Coefficient + CTDbl(xs) + Common.Name.Minus + _
+                                Common.Name.Length.KuanAnKouJianQuChang + CTDbl(wallOverLen / 1000) + Common.Name.Mul + _
+                                 Common.Name.Length.KuanAnKouJianQuChangDuShaoChangJia + CTDbl(qfArea / 1000) + Common.Name.Mul + Common.Name.Length.Kuan + CTDbl(girderWidth * 2 / 1000) + Common.Name.Mul + Common.Name.Coefficient + CTDbl(xs) + Common.Name.Minus + _
                                  Common.Name.Minus + Common.Name.Mianji + CTDbl(stairAreaCoe / 1000 / 1000)
             ' Unlike CalcLcTopArea1, the width term counts twice (top and bottom) and also takes
             ' off wallOverLen. Example: len 6000, PoleOverLen 400, wallOverLen 200, girderSubLen
@@ -362,7 +363,7 @@ Partial Public Class DecorateClass
         'GIRDER
         Dim arrGriderGraphy() As GraphicsBlock = Nothing
         PoleOverLen = CalcOverLenByPole(colColumnLen, girderElem, iGirderTopELe, iGirderBottomELe, arrGriderGraphy, arrColumnOverLenSP) '与调用入口（构件网格）线相交的计算过的立柱集合
-        Dim wallOverLen As Integer = 0
+        Dim wallOverLen As Double = 0
         CalcLcWallLen(colWallLen, girderElem, wallOverLen, arrGriderGraphy, arrColumnOverLenSP)
         Dim girderSubHeight As Double = 0
         Dim lGirderW As Double = 0
