@@ -357,7 +357,7 @@ Partial Public Class WallClass
         Next
         calcResult.formula = "墙面积=" & CTDbl(wallArea) & "；柱=" & CTDbl(gzArea) _
         & "；墙=" & CTDbl(girArea) & "；梁=" & CTDbl(boardArea) _
-        & "；板=" & CTDbl(rfqArea) & "；扶手=" & CTDbl(accessArea) _
+        & "；板=" & CTDbl(accessArea) & "；扶手=" & CTDbl(rfqArea) _
         & "；门窗=" & CTDbl(mcdArea)
         ' Net area is the wall area minus all six groups. For example, 12.0 − 0.5 − 2.1 = 9.4. It
         ' is not clamped at zero.
