@@ -230,6 +230,7 @@ Partial Public Class WallClass
             ' girder list marks the wall as having intersecting elements.
             If Not interElem.listInterRFQPole Is Nothing AndAlso interElem.listInterRFQPole.Count > 0 OrElse
                Not interElem.listInterRFQGirder Is Nothing AndAlso interElem.listInterRFQGirder.Count > 0 Then isHaveElem = True
+            haveGirder = isSubGirder OrElse onlyGirderRfqHave OrElse onlyGirderRfqHave2
             If haveGirder AndAlso haveFloor <> False Then
                 subBoardPly = girderHeight
             ElseIf haveGirder Then
