@@ -38,11 +38,13 @@ Public Class XGClass
         If solids Is Nothing Then solids = CalcGeometry3D.GetSolids(curEle, False, ViewDetailLevel.Medium)
         Dim solidtemp As Solid = Intersect.GetUnionSolid(solids)
         Dim SurArea As Double = 0
-        For Each solidFace As Face In solidtemp.Faces
-            ' Revit face areas are in square feet. For example, 10 ft² × 0.3048² ≈ 0.929 m². All
-            ' faces of the merged solid are summed.
-            SurArea += (solidFace.Area * 0.3048 * 0.3048)
-        Next
+        If Not solidtemp Is Nothing Then
+            For Each solidFace As Face In solidtemp.Faces
+                ' Revit face areas are in square feet. For example, 10 ft² × 0.3048² ≈ 0.929 m². All
+                ' faces of the merged solid are summed.
+                SurArea += (solidFace.Area * 0.3048 * 0.3048)
+            Next
+        End If
         ' xgValue is not reset between count items; later items read the length stored here.
         Dim xgValue As Double = 0
         For Each item As String In colCountItem
