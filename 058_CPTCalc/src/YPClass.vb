@@ -237,6 +237,7 @@ Public Class YPClass
 
     Private Function GetKTBWCXLength(ByVal ktb As Element) As Double
         ' With no touching elements, the whole edge length is returned.
+        If CurGraphy Is Nothing Then Return 0
         If colWall Is Nothing OrElse colWall.Count = 0 Then
             Return CurGraphy.CalcLen()
         Else
@@ -307,8 +308,8 @@ Public Class YPClass
             Dim facearr As FaceArray = CalcGeometry3D.GetAllTopBottomPlanarFaces(curEle)
 
             If facearr IsNot Nothing AndAlso facearr.Size > 0 Then
-                Dim faceBottom = facearr(1)
-                Dim faceop As Face = facearr(1)
+                Dim faceBottom = facearr(0)
+                Dim faceop As Face = facearr(0)
                 Dim maxCor As Double = faceop.Evaluate(New UV(0.5, 0.5)).Z
                 Dim minCor As Double = faceBottom.Evaluate(New UV(0.5, 0.5)).Z
                 For Each face As Face In facearr
