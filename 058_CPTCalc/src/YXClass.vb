@@ -370,9 +370,9 @@ Public Class YXClass
         ' no dtFaces, so no side-face area is added back.
         GetIntersectBrushNotTangent(yxSolidRVT, colFace, True, Nothing, True, Nothing, colPole, colWall, colGirder, colSubYX, _
                                     totalYXVolume, yxGirderVolume, yxTWallVolume, yxTJWVolume, bItemValues, countItem)
-        ' The formula text embeds the string from GetArea(colFace), while the result is based
-        ' on the area argument passed in by the caller.
-        calcResult.formula = "垂直于外墙面的多边形编号" + totalarea + "组成的外墙门窗洞口体积" + CTDbl(yxGirderVolume / 1000 / 1000) + YXMinusB + CTDbl(totalYXVolume / 1000 / 1000) + YXMinuscong + CTDbl(yxTWallVolume / 1000 / 1000) + YXMinusdong + CTDbl(yxTJWVolume / 1000 / 1000)
+        ' The formula text names the faces with the string from GetArea(colFace) and starts from
+        ' the area argument passed in by the caller, as the result does.
+        calcResult.formula = "垂直于外墙面的多边形编号" + totalarea + "组成的外墙门窗洞口体积" + CTDbl(area / 1000 / 1000) + YXMinusB + CTDbl(totalYXVolume / 1000 / 1000) + YXMinuszaiG + CTDbl(yxGirderVolume / 1000 / 1000) + YXMinuscong + CTDbl(yxTWallVolume / 1000 / 1000) + YXMinusdong + CTDbl(yxTJWVolume / 1000 / 1000)
         calcResult.result = (area - totalYXVolume - yxGirderVolume - yxTWallVolume - yxTJWVolume) / 1000 / 1000
 
         Dim remianFaces As New FaceArray
