@@ -305,7 +305,7 @@ Partial Public Class BaseGraphy
                 If l1.Direction.Z <> 0 Then
                     ' The first sloped edge after the lowest horizontal edge sets the reference
                     ' direction. A vertical edge gives +1 or -1.
-                    zDirection = CInt(l1.Direction.Z)
+                    zDirection = Math.Sign(l1.Direction.Z)
                     Exit For
                 End If
             Next

@@ -737,15 +737,14 @@ Public Class CableClass : Inherits BaseGraphy
                     Dim listCurve2 As New List(Of Curve)
 
                     If isExistLine Then
-                        ' count is the rounded Z direction of the first non-horizontal line after
-                        ' the bottom edge, so it is -1, 0 or 1. A Z of 0.7 gives 1 and a Z of 0.4
-                        ' gives 0; with 0, none of the sign tests below match.
+                        ' count is the sign of the Z direction of the first non-horizontal line
+                        ' after the bottom edge, so it is -1 or 1.
                         Dim count As Integer = 1
                         For c1 As Integer = iOldCount + 1 To iOldCount + (listCrv1.Size - 1)
                             Dim curveLine As Line = TryCast(listCrv1.Item(c1 Mod listCrv1.Size), Line)
                             If curveLine IsNot Nothing Then
                                 If curveLine.Direction.Z <> 0.0 Then
-                                    count = CInt(curveLine.Direction.Z)
+                                    count = Math.Sign(curveLine.Direction.Z)
                                     Exit For
                                 End If
                             End If
@@ -784,16 +783,16 @@ Public Class CableClass : Inherits BaseGraphy
                         ' Profiles with more than seven edges are searched for a horizontal edge
                         ' whose previous edge descends and whose next edge ascends. The first
                         ' match goes to listCurve2 together with both neighbours, and the
-                        ' neighbours also join listCurve. Both neighbours must be Line edges,
-                        ' since they are cast directly.
+                        ' neighbours also join listCurve. An edge with a neighbour that is not a
+                        ' Line is passed over.
                         If listCrv1.Size > 7 Then
                             For c3 As Integer = iOldCount + 2 To iOldCount - 1 + listCrv1.Size
                                 If TypeOf listCrv1.Item(c3 Mod listCrv1.Size) Is Line Then
                                     Dim curveLine As Line = DirectCast(listCrv1.Item(c3 Mod listCrv1.Size), Line)
                                     If curveLine.Direction.Z = 0 Then
-                                        Dim curveLine1 As Line = DirectCast(listCrv1.Item((c3 - 1) Mod listCrv1.Size), Line)
-                                        Dim curveLine2 As Line = DirectCast(listCrv1.Item((c3 + 1) Mod listCrv1.Size), Line)
-                                        If curveLine1.Direction.Z >= 0 OrElse curveLine2.Direction.Z <= 0 Then Continue For
+                                        Dim curveLine1 As Line = TryCast(listCrv1.Item((c3 - 1) Mod listCrv1.Size), Line)
+                                        Dim curveLine2 As Line = TryCast(listCrv1.Item((c3 + 1) Mod listCrv1.Size), Line)
+                                        If curveLine1 Is Nothing OrElse curveLine2 Is Nothing OrElse curveLine1.Direction.Z >= 0 OrElse curveLine2.Direction.Z <= 0 Then Continue For
                                         listCurve2.Add(curveLine)
                                         listCurve2.Add(curveLine1)
                                         listCurve.Add(curveLine1)
@@ -853,6 +852,7 @@ L2:
 
                                         End Try
                                         Dim cFace As Face = CalcGeometry3D.GetSolidFace(extrudeSolid, bodyFace.ComputeNormal(New UV(0.5, 0.5)))
+                                        If cFace Is Nothing Then Continue While
                                         If DGBooleanVal Then
                                             listBurshFace.Add(cFace)
                                             burshArea += cFace.Area * 0.3048 * 0.3048
