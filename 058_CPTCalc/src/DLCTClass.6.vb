@@ -333,9 +333,7 @@ Partial Public Class DLCTClass
                     '-------构件和立面求交求扣减-------
                     '1 求交
                     list1 = GetInterSolid(dljcInterElem.colInterZj, tempSolid, colErrorRst, False)
-                    ' Only colInterMtj is used for non-planar faces; the slab-edge elements merged
-                    ' into the planar path are not included here.
-                    list2 = GetInterSolid(dljcInterElem.colInterMtj, tempSolid, colErrorRst, False)
+                    list2 = GetInterSolid(cocolInterMtjSubSlabEdge, tempSolid, colErrorRst, False)
                     list3 = GetInterSolid(dljcInterElem.colInterDLJC1, tempSolid, colErrorRst, False)
                     list4 = GetInterSolid(dljcInterElem.colInterDLJC2, tempSolid, colErrorRst, False)
                     list5 = GetInterSolid(dljcInterElem.colInterZD, tempSolid, colErrorRst, False)

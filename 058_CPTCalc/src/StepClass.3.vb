@@ -979,9 +979,9 @@ Partial Public Class StepClass
                                            sidt & CTDbl(dHoleArea)
 
                             ' Rectangle case: each step contributes tread plus riser across
-                            ' the width nx. Example: (300 + 150)·10·1200 / 10⁶ = 5.4 m², then
+                            ' the step length geoLen. Example: (300 + 150)·10·1200 / 10⁶ = 5.4 m², then
                             ' the m² deductions are subtracted.
-                            res1.result = (stepsDepth + riserHeight) * riserCount * nx / 1000 / 1000 - (areaFloor + dHoleArea)
+                            res1.result = (stepsDepth + riserHeight) * riserCount * geoLen / 1000 / 1000 - (areaFloor + dHoleArea)
                         Else
                             res1.formula = BaseCalcClass.fsh &
                                            CTDbl(nH / 1000 / 1000)

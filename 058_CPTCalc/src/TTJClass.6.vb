@@ -281,9 +281,7 @@ Partial Public Class TTJClass
                 ' to subCol again.
                 If canAdd Then
                     interZJIntersectSolid1 = GetInterSolid(txjcInterElem.colInterZJ, ybSolid, subCol)    '相交的柱墩
-                    ' Only colInterMtj is used here, so the slab edges merged into colIntersect
-                    ' above count only on planar faces.
-                    interMtjIntersectSolid1 = GetInterSolid(txjcInterElem.colInterMtj, ybSolid, subCol)    '相交的基础侧模
+                    interMtjIntersectSolid1 = GetInterSolid(colIntersect, ybSolid, subCol)    '相交的基础侧模
                     interDlctIntersectSolid1 = GetInterSolid(txjcInterElem.colInterDLJC, ybSolid, subCol)       '相交的垫层
                     interZDIntersectSolid1 = GetInterSolid(txjcInterElem.colInterZD, ybSolid, subCol)        '相交的柱帽
                     interJsjIntersectSolid1 = GetInterSolid(txjcInterElem.colInterJSJ, ybSolid, subCol)        '相交的斜坡
@@ -411,7 +409,7 @@ Partial Public Class TTJClass
                 Else
                     If canAdd Then
                         interZJIntersectSolid1 = GetInterSolid(txjcInterElem.colInterZJ, ybSolid, subCol)    '相交的柱墩
-                        interMtjIntersectSolid1 = GetInterSolid(txjcInterElem.colInterMtj, ybSolid, subCol)    '相交的基础侧模
+                        interMtjIntersectSolid1 = GetInterSolid(colIntersect, ybSolid, subCol)    '相交的基础侧模
                         interDlctIntersectSolid1 = GetInterSolid(txjcInterElem.colInterDLJC, ybSolid, subCol)       '相交的垫层
                         interZDIntersectSolid1 = GetInterSolid(txjcInterElem.colInterZD, ybSolid, subCol)        '相交的柱帽
                         interJsjIntersectSolid1 = GetInterSolid(txjcInterElem.colInterJSJ, ybSolid, subCol)        '相交的斜坡

@@ -432,7 +432,8 @@ Public Class ZDClass
                             + zmHoleSubModuleInfo.interJsjVol _
                             + zmHoleSubModuleInfo.interJCLVol _
                             + zmHoleSubModuleInfo.interTXJCVol _
-                            + zmHoleSubModuleInfo.interDcVol)
+                            + zmHoleSubModuleInfo.interDcVol _
+                            + zmHoleSubModuleInfo.interZMVol)
 
         GetDedectionsCheckContent(zmUnionSolid, col3DCheckId, _
                                   ElevationLib.MemoryProperDataClass.CurType, _
