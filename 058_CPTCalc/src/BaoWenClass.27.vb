@@ -161,11 +161,8 @@ Partial Public Class BaoWenClass
                                    listInterRampwaySolid, axisInfo, 16, listOverObj) '坡道
                 GetAreaGraphyParam(curGraphyHole, curFace, is3DFace, listQWallDiffSolid,
                                    axisInfo, 17, listOverObj) '幕墙
-                ' An empty overlap list for any one graphic ends the whole method. Areas already
-                ' summed from earlier graphics in tmpfaceHole are returned, and later graphics are
-                ' not measured.
                 If listOverObj Is Nothing OrElse listOverObj.Count = 0 Then
-                    Return res
+                    Continue For
                 End If
                 ' The face graphic itself goes in at priority 0 as the base that the categorized
                 ' objects are overlaid on.
@@ -175,10 +172,8 @@ Partial Public Class BaoWenClass
                 Dim listPolyClass As List(Of BasicOverObjClass) = Nothing
                 GetModuleOverObj(polyClass, listOverObj, listPolyClass)
 
-                ' As above, an empty overlay result for one graphic stops the loop and returns
-                ' what has been summed so far.
                 If listPolyClass Is Nothing OrElse listPolyClass.Count = 0 Then
-                    Return res
+                    Continue For
                 End If
                 For Each pol As BasicOverObjClass In listPolyClass
                     ' CalcArea is in mm², and dividing by 1000 twice gives m². For example,

@@ -191,10 +191,8 @@ Partial Public Class BasicClass
                 GetAreaGraphyParam(graphyWithhole, curFace, isBaseFace, colSolidInfoDCDiff, colSolidInfoDC, yAxis, 15, basicArtObj)       '获取开洞穿孔构件与地面的砂浆层中砂浆的重叠面
                 GetAreaGraphyParam(graphyWithhole, curFace, isBaseFace, colSolidInfoZMDiff, colSolidInfoZM, yAxis, 16, basicArtObj)       '获取开洞穿孔构件与地面的砂浆层中砂浆的重叠面
                 GetAreaGraphyParam(graphyWithhole, curFace, isBaseFace, colSolidInfoFS, yAxis, 17, basicArtObj)           '获取地面附近未被其他构件占有的面积
-                ' Returning here ends the whole method, so areas from regions after the first
-                ' region without overlap objects are not added.
                 If basicArtObj Is Nothing OrElse basicArtObj.Count = 0 Then
-                    Return volumeModule
+                    Continue For
                 End If
                 Dim basicOverObjClass1 As New BasicOverObjClass1
                 ' Priority 0 matches no Case below, so the region itself adds no area if it is
@@ -205,10 +203,8 @@ Partial Public Class BasicClass
                 Dim artObjParam1 As List(Of BasicOverObjClass) = Nothing
                 GetModuleOverObj(basicOverObjClass1, basicArtObj, artObjParam1)     '将地面从大到小排序
 
-                ' With no overlap objects after GetModuleOverObj there is nothing to sum, so the
-                ' module is returned as is.
                 If artObjParam1 Is Nothing OrElse artObjParam1.Count = 0 Then
-                    Return volumeModule
+                    Continue For
                 End If
                 '求交之后地面中的各个构件
                 For Each basicOverObj As BasicOverObjClass In artObjParam1

@@ -542,8 +542,7 @@ Public Class DBFSClass
             GetAreaGraphyParam(basicGraph, curFace, isUpDown, tqDiffeSolidList, tqSolidList, axis, 11, colOverSolid)
             GetAreaGraphyParam(basicGraph, curFace, isUpDown, xjbDiffeSolidList, xjbSolidList, axis, 12, colOverSolid)
             GetAreaGraphyParam(basicGraph, curFace, isUpDown, dcDiffeSolidList, axis, 13, colOverSolid)
-            ' Returns at once with the totals so far, without reaching AddErrorInfo.
-            If colOverSolid Is Nothing OrElse colOverSolid.Count = 0 Then Return volumeInfo
+            If colOverSolid Is Nothing OrElse colOverSolid.Count = 0 Then Continue For
             '处理它们之间的关系,得到剩余面域
             Dim basicGraphy1 As New CptLib.BasicOverObjClass1
             ' The base graphic gets priority 0, below every component priority used above.
@@ -551,7 +550,7 @@ Public Class DBFSClass
             basicGraphy1.obj = basicGraph
             Dim colModule As List(Of CptLib.BasicOverObjClass) = Nothing
             GetModuleOverObj(basicGraphy1, colOverSolid, colModule)
-            If colModule Is Nothing OrElse colModule.Count = 0 Then Return volumeInfo
+            If colModule Is Nothing OrElse colModule.Count = 0 Then Continue For
             For Each curBasicGraph As CptLib.BasicOverObjClass In colModule
                 ' Area in mm² becomes m², e.g. 250000 gives 0.25.
                 Dim interVolume As Double = curBasicGraph.obj.CalcArea() / 1000 / 1000

@@ -215,10 +215,8 @@ Partial Public Class DecorateClass
                 GetAreaGraphyParam(curGraphy, curFace, isZFace, col_DiffSolid_Rampway, col_InterSolid_Rampway, axisInf, 15, col_InterParamInfo1)
                 GetAreaGraphyParam(curGraphy, curFace, isZFace, col_DiffSolid_YD, col_InterSolid_YD, axisInf, 16, col_InterParamInfo1)
 
-                ' Return leaves the whole method, not just this region, so regions later in
-                ' listGraphy are not measured.
                 If col_InterParamInfo1 Is Nothing OrElse col_InterParamInfo1.Count = 0 Then
-                    Return decSubAreaInfo
+                    Continue For
                 End If
                 ' The region goes in as the priority-0 base. Each piece that comes back carries
                 ' the code of the category that took it.
@@ -228,7 +226,7 @@ Partial Public Class DecorateClass
                 Dim listOverObjs As List(Of BasicOverObjClass) = Nothing
                 GetModuleOverObj(ageObj1, col_InterParamInfo1, listOverObjs)
                 If listOverObjs Is Nothing OrElse listOverObjs.Count = 0 Then
-                    Return decSubAreaInfo
+                    Continue For
                 End If
                 For Each overObj1 As BasicOverObjClass In listOverObjs
                     ' CalcArea is divided by 10^6; for example 3,500,000 becomes 3.5.

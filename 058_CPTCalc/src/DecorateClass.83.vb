@@ -153,9 +153,7 @@ Partial Public Class DecorateClass
                 GetAreaGraphyParam(onceArea, curFace, isDZM, ZDDiffSolid, ZDInterSolid, ConstructionAxisInfo, 14, outLiList)
                 GetAreaGraphyParam(onceArea, curFace, isDZM, KCDiffSolid, KCInterSolid, ConstructionAxisInfo, 15, outLiList)
 
-                ' This Return leaves the whole function. Totals already added from earlier regions
-                ' are returned as they stand, and later regions are not processed.
-                If outLiList Is Nothing OrElse outLiList.Count = 0 Then Return subAreaInfo
+                If outLiList Is Nothing OrElse outLiList.Count = 0 Then Continue For
                 '计算面积作业分类
                 Dim onceBasicOverObjClass As New BasicOverObjClass1
                 onceBasicOverObjClass.priority = 0
@@ -164,7 +162,7 @@ Partial Public Class DecorateClass
 
                 GetModuleOverObj(onceBasicOverObjClass, _
                                 outLiList, moduleOverObj)
-                If moduleOverObj Is Nothing OrElse moduleOverObj.Count = 0 Then Return subAreaInfo
+                If moduleOverObj Is Nothing OrElse moduleOverObj.Count = 0 Then Continue For
 
                 For Each onceCountBasicOverObjClass As BasicOverObjClass In moduleOverObj
                     ' CalcArea is in square millimetres, and dividing twice by 1000 gives square
