@@ -129,7 +129,7 @@ Partial Public Class DecorateClass
             ' The face taken is the vertical one lying on the cut plane, found by sampling its
             ' normal at UV (0.5, 0.5). If none matches, Nothing is returned, but decSolid is
             ' still set.
-            If Abs(faceItem.ComputeNormal(ele).Z) < PRECISION AndAlso Abs(CalcGeometry3D.CalcPointToFaceDistance(faceItem, lineWall)) < PRECISION Then
+            If TypeOf faceItem Is PlanarFace AndAlso Abs(faceItem.ComputeNormal(ele).Z) < PRECISION AndAlso Abs(CalcGeometry3D.CalcPointToFaceDistance(faceItem, lineWall)) < PRECISION Then
                 sideFace = faceItem
                 Exit For
             End If
