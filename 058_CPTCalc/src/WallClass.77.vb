@@ -143,6 +143,8 @@ Partial Public Class WallClass
     End Function
     Private Overloads Function GetLevelAreaGraphy(ByVal wall As Element, ByVal curPly As Double, ByVal areaGraphy As GraphicsBlock, ByVal poleWallGirderAreaParam As Collection, ByVal GirderBoardAreaParam As Collection, ByVal colCrossStairsLanding As Collection, ByVal colCrossMCD As Collection, ByVal colGZZMYCParam As Collection) As Collection
         Dim ColTotalAreaGraphy As New Collection
+        Dim priorParamCount As Integer = 0
+        If poleWallGirderAreaParam IsNot Nothing Then priorParamCount = poleWallGirderAreaParam.Count
         ' An empty result comes back only when there are neither landings nor small-masonry
         ' pieces. Doors, windows and the girder/board inputs alone are then ignored.
         If colCrossStairsLanding Is Nothing OrElse colCrossStairsLanding.Count = 0 Then
@@ -316,11 +318,11 @@ Partial Public Class WallClass
                 ColTotalAreaGraphy.Add(aao)
             Next
         End If
-        ' This collection is appended to above and is not cleared. Every entry in it is converted
-        ' back here, including those added earlier in this call and any left by earlier calls that
-        ' shared it.
-        If Not poleWallGirderAreaParam Is Nothing AndAlso poleWallGirderAreaParam.Count > 0 Then
-            For Each aao As OverObjClass In poleWallGirderAreaParam
+        ' This collection is appended to above and is not cleared. Only the entries present
+        ' before this call are converted back here, since the loops above already added their own.
+        If Not poleWallGirderAreaParam Is Nothing AndAlso priorParamCount > 0 Then
+            For paramIndex As Integer = 1 To priorParamCount
+                Dim aao As OverObjClass = CType(poleWallGirderAreaParam(paramIndex), OverObjClass)
                 Dim AAO1 As New LevelAreaGraphy
                 AAO1.areaGraphy = aao.obj
                 AAO1.upheight = aao.upHeight
