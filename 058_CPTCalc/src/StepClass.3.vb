@@ -993,7 +993,7 @@ Partial Public Class StepClass
                                 res1.formula += "+" & CTDbl(riserHeight / 1000) &
                                                 sidt & CTDbl(riserCount) &
                                                 sidt & CTDbl(geoLen / 1000)
-                                res1.result += riserHeight * riserHeight * geoLen
+                                res1.result += riserHeight * riserCount * geoLen / 1000 / 1000
                             Else
                                 Dim tempObj As Element = curEle
                                 Dim colRiser As Collection = Nothing
