@@ -45,11 +45,7 @@ Partial Public Class WallClass
                                 ReDim Preserve qlHeights(qlHeights.Length)
                             End If
                             qlHeights(qlHeights.Length - 1) = upHeight
-                            If qlHeights IsNot Nothing Then
-                                For i As Integer = qlHeights.Length - 1 To qlHeights.Length - 1
-                                    qlHeight += qlHeights(i)
-                                Next
-                            End If
+                            qlHeight += upHeight
                         End If
                     ElseIf className = ComponentClassString.ThinCutPole Then
                         Dim flGraphy As CadLib.GraphicsBlock = MemoryProperDataClass.GetComponentLineGraphy(PubModule.m_doc, PubModule.m_app, ele)
@@ -61,11 +57,7 @@ Partial Public Class WallClass
                                 ReDim Preserve flHeights(flHeights.Length)
                             End If
                             flHeights(flHeights.Length - 1) = upHeight
-                            If flHeights IsNot Nothing Then
-                                For i As Integer = flHeights.Length - 1 To flHeights.Length - 1
-                                    flHeight += flHeights(i)
-                                Next
-                            End If
+                            flHeight += upHeight
                         End If
 
                     End If

@@ -671,7 +671,7 @@ Partial Public Class WallClass
                             ' Exactly two faces are treated as two equal sides, so dtjbArea2 is
                             ' doubled. Any other face count sums all faces instead.
                             If colFace.Count = 2 Then
-                                If cgAreaMethod.mode <> "方式四" Then dtjbArea2 = colFace(1).Area * 0.3048 * 0.3048
+                                dtjbArea2 = colFace(1).Area * 0.3048 * 0.3048
                                 calcResult.formula = wallSideFlag & "=" & CTDbl(dtjbArea2) & "*2+" & CTDbl(interDTJBArea)
                                 calcResult.result = dtjbArea2 * 2 + interDTJBArea
                             Else
