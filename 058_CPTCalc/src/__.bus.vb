@@ -149,8 +149,8 @@ Partial Public Class BaoWenClass
         End If
 
         '包问上沿和墙上沿的距离，获取实际的包问
-        Dim lineLen() As Double = New Double(wallList.Count) {}
-        Dim lineStr() As String = New String(wallList.Count) {}
+        Dim lineLen() As Double = New Double(If(wallList Is Nothing, 0, wallList.Count)) {}
+        Dim lineStr() As String = New String(If(wallList Is Nothing, 0, wallList.Count)) {}
         If Not wallList Is Nothing AndAlso wallList.Count > 0 Then
             For i As Integer = 0 To wallList.Count - 1
 
