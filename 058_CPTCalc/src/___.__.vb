@@ -435,7 +435,7 @@ Partial Class WallClass
                         ' 3000, interY 120, VolCGCondition 60 and holeArea 2,000,000 give (5500 ×
                         ' 2820 − 2,000,000) × ZPly 240 = 3,242,400,000 mm³, or 3.2424 m³ before
                         ' the volume deductions.
-                        calcResult.result += (((wallLen - intLenArea - subLen) * (tempHeight - interY - VolCGCondition) - holeArea) * ZPly - interVarYZZ - interVarYZL - interVarYZQ - interVarYZNEQ - interVarYZB - interVarPole - guoMSVol - interGirderQYVar - interBoardQYVar - interLJYQYVar - interVarStairLanding - interQFGQYVar) / 1000 / 1000 / 1000
+                        calcResult.result += (((wallLen - intLenArea - subLen) * (tempHeight - interY - VolCGCondition) - holeArea) * ZPly - interVarYZZ - interVarYZL - interVarYZQ - interVarYZNEQ - interVarYZB - interVarPole - otherPolyCurveVol - guoMSVol - interGirderQYVar - interBoardQYVar - interLJYQYVar - interVarStairLanding - interQFGQYVar) / 1000 / 1000 / 1000
                         ' isHaveLTJ is True unless CalcSubLTJ1 changed it. When it is False, the
                         ' four split volumes are replaced by the single interQFGCVol from a solid
                         ' intersection.
