@@ -12,12 +12,12 @@ Public Class rename
             Return
         End If
         ' Collection.Contains tests keys, so col must be keyed by name. The check uses the trimmed
-        ' text, but reName receives the untrimmed text.
+        ' text, and reName receives the same trimmed text.
         If col.Contains(Trim(TextBox1.Text)) Then
             MsgBox("该名称已存在，请重新输入！", MsgBoxStyle.OkOnly, "")
             Return
         End If
-        FCopy.reName = TextBox1.Text
+        FCopy.reName = Trim(TextBox1.Text)
         FCopy.isChangle = True
         Me.Close()
     End Sub
