@@ -168,9 +168,9 @@ Partial Public Class WallClass
                 If colCrossFloor Is Nothing OrElse colCrossFloor.Count = 0 Then
                     Return upheight
                 End If
-                ' The running maximum starts at 0, so once any board qualifies the result is
-                ' never below 0.
-                Dim maxUDHeight As Double = 0
+                ' The running maximum starts at Integer.MinValue, so the first qualifying board
+                ' always replaces it.
+                Dim maxUDHeight As Double = Integer.MinValue
                 Dim grBD As GraphicsBlock = Nothing
                 Dim hasBoard As Boolean = True
                 For Each elem1 As Element In colCrossFloor
@@ -331,7 +331,7 @@ Partial Public Class WallClass
                 If colCrossFloor Is Nothing OrElse colCrossFloor.Count = 0 Then
                     Return upheight
                 End If
-                Dim maxUDHeight As Double = 0
+                Dim maxUDHeight As Double = Integer.MinValue
                 Dim grBD As GraphicsBlock = Nothing
                 Dim hasBoard As Boolean = True
                 For Each elem1 As Element In colCrossFloor
