@@ -536,7 +536,7 @@ Public Class Transform3DTo2D
                 closeClass.GetMaxCloseArea(maxCloseColl, outsideMaxClose)
                 '这个面里面有多个闭合区域的情况不予处理
                 If maxCloseColl Is Nothing Then
-                    Return Nothing
+                    Continue For
                 End If
                 Dim unionObj As UnionBlock = Nothing
                 ' Only the first closed area becomes a union block. Other areas in the same array
@@ -647,7 +647,7 @@ Public Class Transform3DTo2D
                 closeClass.GetMaxCloseArea(maxCloseColl, outsideMaxClose)
                 '这个面里面有多个闭合区域的情况不予处理
                 If maxCloseColl Is Nothing Then
-                    Return Nothing
+                    Continue For
                 End If
                 Dim unionObj As UnionBlock = Nothing
                 closeClass.UnionPsToUnion(maxCloseColl(0), unionObj)
@@ -1049,7 +1049,7 @@ Public Class Transform3DTo2D
                 closeClass.GetMaxCloseArea(maxCloseColl, outsideMaxClose)
                 '这个面里面有多个闭合区域的情况不予处理
                 If maxCloseColl Is Nothing Then
-                    Return Nothing
+                    Continue For
                 End If
                 Dim unionObj As UnionBlock = Nothing
                 closeClass.UnionPsToUnion(maxCloseColl(0), unionObj)
@@ -1159,7 +1159,7 @@ Public Class Transform3DTo2D
                 closeClass.GetMaxCloseArea(maxCloseColl, outsideMaxClose)
                 '这个面里面有多个闭合区域的情况不予处理
                 If maxCloseColl Is Nothing Then
-                    Return Nothing
+                    Continue For
                 End If
                 Dim unionObj As UnionBlock = Nothing
                 closeClass.UnionPsToUnion(maxCloseColl(0), unionObj)
