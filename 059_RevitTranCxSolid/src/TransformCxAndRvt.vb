@@ -337,7 +337,7 @@ Public Class TransformCxAndRvt
             cxSolid = CxSolid.CreateByFaceAndDirect(uFace, direct)
 
             '如果拉伸后的solid与原solid体积不等，改为直接合并面
-            Dim volume As Double = rvtSolid.Volume * 304.8
+            Dim volume As Double = rvtSolid.Volume * 304.8 * 304.8 * 304.8
             If Math.Abs(cxSolid.Volume - volume) > 0.1 Then
                 Dim listAll As New List(Of CxFace)
                 For iface As Integer = 0 To rvtSolid.Faces.Size - 1
