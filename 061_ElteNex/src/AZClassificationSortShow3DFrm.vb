@@ -149,6 +149,7 @@ Public Class AZClassificationSortShow3DFrm
 
         ' Focus moves to the row above the first one that was selected, e.g. rows 4 and 7 give row
         ' 3, since the edited rows may have left the view.
+        If indexArray.Count = 0 Then Exit Sub
         Dim lastIndex As Integer = indexArray.Min
         If Me.GridView1.RowCount > 0 Then
             lastIndex -= 1
@@ -254,7 +255,7 @@ Public Class AZClassificationSortShow3DFrm
                     End If
                     addParamType = dicData.CptTypeModel.ParamTypeList.FirstOrDefault(Function(x) x.Name = cpt.TypeName)
                     If addParamType Is Nothing Then '族类型库中没有此类型
-                        errStr = errStr + String.Format("族类型库中’{0}’此类型不存在", cpt.TypeName, vbCr)
+                        errStr = errStr + String.Format("族类型库中’{0}’此类型不存在{1}", cpt.TypeName, vbCr)
                     Else
                         ' Sets only the first 专业 entry, so the properties added below carry this
                         ' row's speciality.
@@ -303,6 +304,9 @@ Public Class AZClassificationSortShow3DFrm
         Next
 
         Me.GridView1.RefreshData()
+        If errStr <> "" Then
+            MessageBox.Show(errStr)
+        End If
     End Sub
 
     ''' <summary>
@@ -448,6 +452,7 @@ Public Class AZClassificationSortShow3DFrm
             Me.mPreFamily.DeleteView()
             Me.mPreFamily = Nothing
         End If
+        mExEvent.Dispose()
     End Sub
 
     Private Sub btnSkills_Click(sender As Object, e As EventArgs) Handles btnSkills.Click
