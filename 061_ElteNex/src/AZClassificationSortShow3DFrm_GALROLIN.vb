@@ -218,6 +218,7 @@ Public Class AZClassificationSortShow3DFrm_GALROLIN
         Dim indexRow As Integer
         ' The row before the first selected one gets focus. For example, if rows 5 and 6 were
         ' selected, row 4 gets focus.
+        If selectRows.Count = 0 Then Return
         indexRow = selectRows.Min
         If GridView1.RowCount > 0 Then
             indexRow = indexRow - 1
@@ -360,6 +361,7 @@ Public Class AZClassificationSortShow3DFrm_GALROLIN
                         ' Class names missing from CptTypeModel are gathered here, one per line,
                         ' separated by Chr(13).
                         strMstr += String.Format("{0}这个分类分类名称在配置文件中不存在，请移动到其它构件分类中。{1}", cpt.TypeName, Chr(13))
+                        cpt.AlreadyClass = ""
                     Else
                         '修改了专业分类时同步
                         For Each pp As RaldaZa.Az3D.Base.ParamProperty In paramType.ParamPropertyList
@@ -411,6 +413,7 @@ Public Class AZClassificationSortShow3DFrm_GALROLIN
 
         ' AlreadyClass was changed on the row objects, so the grid must repaint.
         GridView1.RefreshData()
+        If Not String.IsNullOrEmpty(strMstr) Then MessageBox.Show(strMstr)
 
     End Sub
 
@@ -496,7 +499,8 @@ Public Class AZClassificationSortShow3DFrm_GALROLIN
             Dim listEleId As List(Of ElementId) = dicEleID(eleTypeId)
             If listEleId.Count > 0 AndAlso chkShow3D.Checked Then
                 Try
-                    Dim revitEle As Element = mDoc.GetElement(listEleId(0))
+                    ' The preview view lies in the host document, so a linked row's element can't be shown in it.
+                    Dim revitEle As Element = If(GetRevitLineDoc(pathName).IsLinkType, Nothing, mDoc.GetElement(listEleId(0)))
 
                     ElementHost1.Child = mPreFamily.PreviewElemShow(revitEle)
                 Catch ex As Exception
@@ -545,6 +549,7 @@ Public Class AZClassificationSortShow3DFrm_GALROLIN
         If pre IsNot Nothing Then pre.Dispose()
         mPreFamily.DeleteView()
         mPreFamily = Nothing
+        mExEvent.Dispose()
     End Sub
 
     Private Sub btnSkills_Click(sender As Object, e As EventArgs) Handles btnSkills.Click
