@@ -60,7 +60,7 @@ Public Class ExecuteShowHideHandler
         Dim m_doc As Document = app.ActiveUIDocument.Document
         Dim view As View = m_doc.ActiveView
         ' All hide and unhide calls share one transaction. Any exception rolls back both
-        ' passes, and the error is swallowed without a message.
+        ' passes, clears the pending requests and shows the error message.
         Using tran As New Transaction(m_doc, "wang111")
             Try
                 tran.Start()
@@ -135,6 +135,9 @@ Public Class ExecuteShowHideHandler
                 tran.Commit()
             Catch ex As Exception
                 tran.RollBack()
+                IsChangeUnClassifiedElelist = False
+                ElemIdList.Clear()
+                TaskDialog.Show(GetName(), ex.Message)
             End Try
 
 
@@ -244,6 +247,8 @@ Public Class AZFilterClass
             FName = elem.LookupParameter("类型名称").AsValueString()
             If elem.LookupParameter("风管管件尺寸标注") IsNot Nothing Then
                 sizeStr = elem.LookupParameter("风管管件尺寸标注").AsString().Replace("DN", "").Trim()
+            Else
+                sizeStr = ""
             End If
             ElemId = elem.GetTypeId()
             FamilyM = mListFamilyTypeM.FirstOrDefault(Function(x) x.ElemId.IntegerValue = ElemId.IntegerValue And x.SizeStr = sizeStr)

@@ -52,4 +52,34 @@ Public Class ElteNexFilterTests
         Assert.That(rows.Select(Function(r) CStr(ElteNexWindows.Prop(r, "TypeName"))).Distinct(), [Is].EqualTo({"镀锌钢管"}))
         CommInit.ProjecDBDispose(doc)
     End Sub
+
+    <Test>
+    Public Sub AnElementWithoutASizeIsNotListedUnderThePreviousOnesSize()
+        AzProjects.UseShippedFiles()
+        Dim bare = Pipe(11, 1000, "")
+        bare.<Param>.Single(Function(p) p.@name = "风管管件尺寸标注").Remove()
+        Dim doc = AzProjects.OpenModel(<Model version="2019">
+                                           <Level id="2" name="F1" elevation="0"/>
+                                           <%= Pipe(10, 0, "DN100") %>
+                                           <%= bare %>
+                                       </Model>, "FilterBare")
+        Dim data As New ExternalCommandData(New UIApplication(doc.Application))
+        data.Application.ActiveUIDocument.Selection.SetElementIds({New ElementId(10), New ElementId(11)})
+
+        Dim rows As List(Of Object) = Nothing
+        Dim answer = ElteNexWindows.Answer(Of ElteNex.filterFrm)(
+            Sub(frm)
+                rows = CType(CType(frm.Controls.Find("treeListType", True).Single(), DevExpress.XtraTreeList.TreeList).DataSource, IEnumerable).Cast(Of Object)().ToList()
+                frm.Close()
+            End Sub)
+        Using box As New MessageBoxWatcher()
+            Assert.That(New ElteNex.AZFilterClass().Execute(data, "", Nothing), [Is].EqualTo(Result.Succeeded))
+        End Using
+        answer.Dispose()
+
+        Assert.That(rows, [Is].Not.Null, "the filter window did not open")
+        Assert.That(rows.Select(Function(r) CStr(ElteNexWindows.Prop(r, "SizeStr"))), [Is].EqualTo({"100", ""}))
+        Assert.That(rows.Select(Function(r) CType(ElteNexWindows.Prop(r, "ChildrenList"), IList).Count), [Is].EqualTo({1, 1}))
+        CommInit.ProjecDBDispose(doc)
+    End Sub
 End Class
