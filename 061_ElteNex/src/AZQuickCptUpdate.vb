@@ -22,9 +22,10 @@ Public Class AZQuickCptUpdate
             Return Result.Succeeded
         End If
         ' Only the first selected element is used; the rest are ignored.
-        Dim frm As New ClassUpdateToolFrm(doc, SelRevitElems(0))
-        ' Modal: the command stays active until the window closes.
-        frm.ShowDialog()
+        Using frm As New ClassUpdateToolFrm(doc, SelRevitElems(0))
+            ' Modal: the command stays active until the window closes.
+            frm.ShowDialog()
+        End Using
 
         Return Result.Succeeded
     End Function
