@@ -88,8 +88,8 @@ Public Class AZSingleElemCalcFrm
             SingleCalculateGridControl_De.DataSource = tempDe
         Else
             Dim tempDatas As New List(Of SingleCalculateVModel)
-            SingleCalculateGridControl_Qd.DataSource = list
-            SingleCalculateGridControl_De.DataSource = list
+            SingleCalculateGridControl_Qd.DataSource = tempDatas
+            SingleCalculateGridControl_De.DataSource = tempDatas
         End If
     End Sub
 #End Region
@@ -120,6 +120,7 @@ Public Class AZSingleElemCalcFrm
     Private Sub IdlingYun(sender As Object, e As IdlingEventArgs)
 
         Dim uiapp As UIApplication = CType(sender, UIApplication)
+        If uiapp.ActiveUIDocument Is Nothing Then Return
         Dim uidoc As Document = uiapp.ActiveUIDocument.Document
 
         Dim _mdgId As New DockablePaneId(PeltaTia.RevitDockablePaneId.GetRevitDockablePaneId(RevitDockablePaneEnum.单构件查量))
@@ -170,7 +171,7 @@ Public Class AZSingleElemCalcFrm
     End Sub
 
     ''' <summary>
-    ''' Errors are swallowed, which leaves the grids showing whatever they held before.
+    ''' Errors are swallowed, and the grids are then cleared.
     ''' </summary>
     Private Sub LoadData(ByVal elem As Element)
         Try
@@ -191,7 +192,9 @@ Public Class AZSingleElemCalcFrm
 
 
         Catch ex As Exception
-
+            Dim mEmptyData As New List(Of SingleCalculateVModel)
+            SingleCalculateGridControl_Qd.DataSource = mEmptyData
+            SingleCalculateGridControl_De.DataSource = mEmptyData
         End Try
     End Sub
 End Class
