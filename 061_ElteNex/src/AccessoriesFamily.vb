@@ -134,10 +134,11 @@ Friend Class AccessoriesFamily
             If baseCurve IsNot Nothing Then
                 Dim extensionline = GeometryCommon.ExtendCurve1(baseCurve, 600, 2)
                 Dim surfaceList = GeometryCommon.GetInstanceGeometry_Face(CurrElement)
+                If cp Is Nothing Then cp = Endpoints(0)
                 For Each surface In surfaceList
                     Dim p = extensionline.IntersectionFaceSinlgePt(surface)
-                    ' cp stays Nothing when no connected end lies within 0.0001 ft of
-                    ' Endpoints(0). The farthest face hit is kept in feet and converted to
+                    ' cp falls back to Endpoints(0) when no connected end lies within 0.0001 ft
+                    ' of it. The farthest face hit is kept in feet and converted to
                     ' millimetres once, after the loop.
                     If p IsNot Nothing AndAlso cp.DistanceTo(p) > _Length Then
                         _Length = cp.DistanceTo(p)
@@ -496,7 +497,7 @@ Friend Class AccessoriesFamily
             Dim thickgeparame = elem.LookupParameter(bm_设计壁厚)
             If dilamPareme IsNot Nothing AndAlso thickgeparame IsNot Nothing Then
                 result = PipeElemCommonClass.CosArcLength(dilamPareme.AsDouble / 2, thickgeparame.AsDouble)
-            ElseIf dilamPareme IsNot Nothing Then
+            ElseIf dilamPareme IsNot Nothing AndAlso dline IsNot Nothing Then
                 result = PipeElemCommonClass.CosArcLength(dilamPareme.AsDouble / 2, dline.Length / 2)
             End If
             Len = result
