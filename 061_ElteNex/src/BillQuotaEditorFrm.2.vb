@@ -70,7 +70,7 @@ Partial Public Class BillQuotaEditorFrm
             ' The rule dialog reads BasisDwg.xml from the folder of the running assembly.
             frm.XmlDocPath = Path.GetDirectoryName([Assembly].GetExecutingAssembly.Location) & "\BasisDwg.xml"
             Dim cpt As ParamType = _azXmlConfig3DObj.CptTypeModel.ParamTypeList.FirstOrDefault(Function(x) x.Id = row.PID)
-            frm.ClassName = cpt.Name
+            If cpt IsNot Nothing Then frm.ClassName = cpt.Name
             frm.SpecialtyName = row.SpecialtyName
             If frm.ShowDialog = DialogResult.OK Then
                 _projDB.EditProj_Calc_Template(row.ID, row.Name, frm.ResultString, row.orderId)
@@ -92,11 +92,13 @@ Partial Public Class BillQuotaEditorFrm
         Dim curPid = 0
         Dim orderId = 1
         Dim row As Proj_Calc_Template
-        Dim fs As New FileStream(ofile.FileName, FileMode.Open, FileAccess.Read)
-        ' An empty file exits here, before NPOI tries to parse it.
-        If fs.Length = 0 Then Exit Sub
-        Dim ph As New POIFSFileSystem(fs)
-        Dim workBook As New HSSFWorkbook(ph)
+        Dim workBook As HSSFWorkbook
+        Using fs As New FileStream(ofile.FileName, FileMode.Open, FileAccess.Read)
+            ' An empty file exits here, before NPOI tries to parse it.
+            If fs.Length = 0 Then Exit Sub
+            Dim ph As New POIFSFileSystem(fs)
+            workBook = New HSSFWorkbook(ph)
+        End Using
         If workBook.NumberOfSheets > 0 Then
             For sheetNum As Integer = 0 To workBook.NumberOfSheets - 1
                 Dim sheet As HSSFSheet = workBook.GetSheetAt(sheetNum)
@@ -132,10 +134,13 @@ Partial Public Class BillQuotaEditorFrm
                             curPid = _azXmlConfig3DObj.GetCPTId(classname.Trim)
                         End If
                     End If
-                    ' Column 2 text is converted to an integer. When the cell is absent, the
-                    ' previous row's order is reused.
+                    ' Column 2 text is converted to an integer. When the cell is absent or not
+                    ' numeric, the previous row's order is reused.
                     If (sheet.GetRow(rowNum).GetCell(2) IsNot Nothing) Then
-                        orderId = sheet.GetRow(rowNum).GetCell(2).ToString
+                        Dim orderVal As Double
+                        If Double.TryParse(sheet.GetRow(rowNum).GetCell(2).ToString, orderVal) Then
+                            orderId = CInt(orderVal)
+                        End If
                     End If
                     Dim specialtyName = ""
                     If (sheet.GetRow(rowNum).GetCell(3) IsNot Nothing) Then
@@ -201,10 +206,12 @@ Partial Public Class BillQuotaEditorFrm
         Dim curPid = 0
         Dim orderId = 1
         Dim row As Proj_Calc_QD_CalcDescription
-        Dim fs As New FileStream(ofile.FileName, FileMode.Open, FileAccess.Read)
-        If fs.Length = 0 Then Exit Sub
-        Dim ph As New POIFSFileSystem(fs)
-        Dim workBook As New HSSFWorkbook(ph)
+        Dim workBook As HSSFWorkbook
+        Using fs As New FileStream(ofile.FileName, FileMode.Open, FileAccess.Read)
+            If fs.Length = 0 Then Exit Sub
+            Dim ph As New POIFSFileSystem(fs)
+            workBook = New HSSFWorkbook(ph)
+        End Using
         If workBook.NumberOfSheets > 0 Then
             For sheetNum As Integer = 0 To workBook.NumberOfSheets - 1
                 Dim sheet As HSSFSheet = workBook.GetSheetAt(sheetNum)
