@@ -73,6 +73,8 @@ Public Class BillQuotaXMTZFrm
                         ' are read.
                         If dataSource.BillItemData.WrokTraits.Count > i Then
                             qdXmTz.tz_Nr = dataSource.BillItemData.WrokTraits(i)
+                        Else
+                            qdXmTz.tz_Nr = ""
                         End If
                         qdXmTz.orderId = order
 
