@@ -201,7 +201,7 @@ Partial Class BulkEditingElecFrm
         '
         Me.txtWiringCount2.Location = New System.Drawing.Point(94, 82)
         Me.txtWiringCount2.Name = "txtWiringCount2"
-        Me.txtWiringCount2.Properties.Mask.EditMask = "N0"
+        Me.txtWiringCount2.Properties.Mask.EditMask = "\d+"
         Me.txtWiringCount2.Properties.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.RegEx
         Me.txtWiringCount2.Properties.Mask.UseMaskAsDisplayFormat = True
         Me.txtWiringCount2.Properties.MaxLength = 2
@@ -219,7 +219,7 @@ Partial Class BulkEditingElecFrm
         '
         Me.txtWiringCount1.Location = New System.Drawing.Point(94, 26)
         Me.txtWiringCount1.Name = "txtWiringCount1"
-        Me.txtWiringCount1.Properties.Mask.EditMask = "N0"
+        Me.txtWiringCount1.Properties.Mask.EditMask = "\d+"
         Me.txtWiringCount1.Properties.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.RegEx
         Me.txtWiringCount1.Properties.Mask.UseMaskAsDisplayFormat = True
         Me.txtWiringCount1.Properties.MaxLength = 2
