@@ -78,7 +78,7 @@ Partial Class BulkEditingHvacFrm
         '
         Me.txtHangerDiameter.Location = New System.Drawing.Point(93, 111)
         Me.txtHangerDiameter.Name = "txtHangerDiameter"
-        Me.txtHangerDiameter.Properties.Mask.EditMask = "D"
+        Me.txtHangerDiameter.Properties.Mask.EditMask = "\d+"
         Me.txtHangerDiameter.Properties.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.RegEx
         Me.txtHangerDiameter.Properties.Mask.UseMaskAsDisplayFormat = True
         Me.txtHangerDiameter.Size = New System.Drawing.Size(114, 20)
