@@ -14,7 +14,13 @@ Public Class BulkEditingHvacFrm
         End If
         ' Hanger size is optional; HangerDiameter is left unset when blank.
         If String.IsNullOrEmpty(txtHangerDiameter.Text) = False Then
-            m.HangerDiameter = txtHangerDiameter.Text
+            Dim hangerSize As UInt16
+            If UInt16.TryParse(txtHangerDiameter.Text, hangerSize) = False Then
+                MsgBox("吊架尺寸必须为0到65535之间的整数！", , "提示")
+                txtHangerDiameter.Focus()
+                Exit Sub
+            End If
+            m.HangerDiameter = hangerSize
         End If
         m.SpecialityType = CType(Me.cmboxSpecialityType.SelectedItem, AzBase3D.AzSpecialityType)
         m.SystemType = CType(Me.cmboxSystemType.SelectedItem, AzBase3D.AzSystemType)
