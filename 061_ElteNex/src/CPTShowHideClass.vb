@@ -32,6 +32,8 @@ Public Class CPTShowHideClass
 			' Shown modeless, so Execute returns while the window stays open.
 			newfrm.Show(New PeltaTia.WindowsHandler)
 			newfrm.BringToFront()
+		Else
+			newfrm.Dispose()
 		End If
 
 		Return Autodesk.Revit.UI.Result.Succeeded
