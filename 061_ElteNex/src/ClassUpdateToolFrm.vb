@@ -75,7 +75,7 @@ Public Class ClassUpdateToolFrm
             Next
             Dim ts As TransactionStatus = trans.Commit()
             If ts <> TransactionStatus.Committed Then
-                trans.RollBack()
+                MessageBox.Show("分类类型修改失败!", "温馨提示")
             Else
                 MessageBox.Show("分类类型修改成功!", "温馨提示")
             End If
