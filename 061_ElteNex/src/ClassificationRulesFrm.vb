@@ -29,7 +29,7 @@ Public Class ClassificationRulesFrm
                     ' saved list until one is entered.
                     findOne = New ClassificationKey With {.Speciality = item.Name, .GroupName = cpt.GroupName, .Name = cpt.Name, .OrderId = 0, .KeyWord = String.Empty}
                 End If
-                lstNew.Add(findOne)
+                lstNew.Add(JsonConvert.DeserializeObject(Of ClassificationKey)(JsonConvert.SerializeObject(findOne)))
             Next
         Next
 
@@ -119,8 +119,16 @@ Public Class ClassificationRulesFrm
             Dim m_FileName As String = m_openFileDialog.FileName.ToString
             Dim m_TMP As String = File.ReadAllText(m_FileName)
             Dim m_EncryptData As String = m_TMP
-            Dim m_DeSerializeData As String = PeltaTia.DEncrypt.Decrypt(m_EncryptData)
-            Dim m_CptMatchList As List(Of ClassificationKey) = JsonConvert.DeserializeObject(Of List(Of ClassificationKey))(m_DeSerializeData)
+            Dim m_CptMatchList As List(Of ClassificationKey) = Nothing
+            Try
+                Dim m_DeSerializeData As String = PeltaTia.DEncrypt.Decrypt(m_EncryptData)
+                m_CptMatchList = JsonConvert.DeserializeObject(Of List(Of ClassificationKey))(m_DeSerializeData)
+            Catch ex As Exception
+            End Try
+            If m_CptMatchList Is Nothing Then
+                MessageBox.Show("导入的文件不是有效的规则文件。", "提示")
+                Return
+            End If
 
             ' The imported list replaces the grid rows entirely, so categories missing from the
             ' file disappear. Nothing reaches the configuration until the OK button is used.

@@ -71,4 +71,38 @@ Public Class ElteNexClassifyTests
             {"吊装风机", "暖通/风机"}, {"风机", "/非安装专业"}}))
         CommInit.ProjecDBDispose(doc)
     End Sub
+
+    ''' <summary>The classification rules window (分类规则, ClassificationRulesFrm): a keyword edited there and then
+    ''' cancelled leaves the configuration's keywords as they were.</summary>
+    <Test>
+    Public Sub AKeywordEditedInTheRulesWindowIsDroppedOnCancel()
+        ElteNexWindows.NoUpdateCheck()
+        AzProjects.UseShippedFiles()
+        Dim config = ElteNexWindows.Config()
+        config.<ClassificationKeyConvert>.Single().Add(<Key Name="管道" KeyWord="GD" OrderId="1" Speciality="给排水"/>)
+        AzProjects.WriteConfig(config)
+        Dim doc = AzProjects.OpenModel(<Model version="2019"><Level id="2" name="F1" elevation="0"/></Model>, "RulesCancel")
+        Assert.That(CommInit.InitIncludeFuncAndProperty(New ExternalCommandData(New UIApplication(doc.Application)), "", "", Nothing, Nothing), [Is].True)
+
+        Dim edited As String = Nothing
+        Using frm As New ElteNex.ClassificationRulesFrm(), box As New MessageBoxWatcher()
+            frm.Show()
+            Dim grid = CType(frm.Controls.Find("gcCpt", True).Single(), DevExpress.XtraGrid.GridControl)
+            Dim view = CType(grid.MainView, DevExpress.XtraGrid.Views.Grid.GridView)
+            view.FocusedRowHandle = 0
+            Dim answer = ElteNexWindows.Answer(Of ElteNex.KeyWordFrm)(
+                Sub(dlg)
+                    dlg.Controls.Find("rtxtKeyWord", True).Single().Text = "GD;钢"
+                    CType(dlg.Controls.Find("btnSave", True).Single(), Button).PerformClick()
+                End Sub)
+            grid.GetType().GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {EventArgs.Empty})
+            answer.Dispose()
+            edited = CStr(ElteNexWindows.Prop(view.GetRow(0), "KeyWord"))
+            CType(frm.Controls.Find("btnUnOK", True).Single(), Button).PerformClick()
+        End Using
+
+        Assert.That(edited, [Is].EqualTo("GD;钢"))
+        Assert.That(CommInit.AzXmlConfig3D.CptTypeMatchKeyList.Select(Function(k) k.KeyWord), [Is].EqualTo({"GD"}))
+        CommInit.ProjecDBDispose(doc)
+    End Sub
 End Class
