@@ -177,8 +177,8 @@ Public Class ClearZeroClass
 
         ClearKZH(str)
 
-        ' By this point ClearKZH has dropped every "0" character and turned full-width brackets
-        ' into ASCII ones.
+        ' By this point ClearKZH has dropped every "0" that is not part of a larger number and
+        ' turned full-width brackets into ASCII ones.
         ClearL(str)
 
         ' Runs at most once. IshaveKH replaces every curly quote it finds, so its next call
@@ -262,7 +262,7 @@ Public Class ClearZeroClass
                 third = doubleKuohaoInfo(i) 'third是第二个括号的第一个位置
                 fourth = doubleKuohaoInfo(i + 2) 'fourth 是第二个括号的第二个位置
 
-                If fourth - third = 1 Then '再判断是否相邻
+                If third - fourth = 1 Then '再判断是否相邻
                     doubleKuohao.Add(third, third)
                     doubleKuohao.Add(first, first)
                 Else
@@ -304,10 +304,11 @@ Public Class ClearZeroClass
         Dim restr As String = ""
         Dim substr As String = ""
 
-        ' Builds a copy without any "0" character and with full-width brackets mapped to ASCII.
+        ' Builds a copy without any "0" that stands alone (not beside a digit or decimal point)
+        ' and with full-width brackets mapped to ASCII.
         For i As Integer = 0 To str.Length - 1
             substr = str.Substring(i, 1)
-            If substr = "0" Then '是零 不添加
+            If substr = "0" AndAlso Not IsNumberPart(str, i - 1) AndAlso Not IsNumberPart(str, i + 1) Then '是零 不添加
                 Continue For
             Else
                 If substr = "）" Then '是大于0数后面的右括号
@@ -321,6 +322,10 @@ Public Class ClearZeroClass
 
         str = restr
     End Sub
+
+    Private Function IsNumberPart(ByVal str As String, ByVal idx As Integer) As Boolean
+        Return idx >= 0 AndAlso idx < str.Length AndAlso (Char.IsDigit(str(idx)) OrElse str(idx) = "."c)
+    End Function
 
     '清理无效的计算内容（数值）
     '去掉公式中多余的连接符+
@@ -347,7 +352,7 @@ Public Class ClearZeroClass
         For i As Integer = 0 To str.Length - 1
             substr = str.Substring(i, 1)
             If substr = "+" Then
-                tempstr = str.Substring(i + 1, 1)
+                tempstr = If(i < str.Length - 1, str.Substring(i + 1, 1), "")
                 If tempstr = "-" Then
                     Continue For
                 Else
@@ -540,7 +545,7 @@ Public Class ClearZeroClass
                 Else
                     If i < inputstr.Length - 1 Then
                         Dim JudgeString0 As String = inputstr.Substring(i + 1, 1)
-                        Dim JudgeString1 As String = restr.Substring(restr.Length - 1, 1)
+                        Dim JudgeString1 As String = If(restr.Length > 0, restr.Substring(restr.Length - 1, 1), "")
                         ' A middle "+" is kept when a digit, "（" or "(" precedes it, or a digit or
                         ' "（" follows it. Otherwise the text term before it is trimmed from restr
                         ' and the "+" is dropped: "ab+cd" gives "cd".
@@ -562,7 +567,7 @@ Public Class ClearZeroClass
                         ' A trailing "+" is kept after a digit or "（". Otherwise it goes along
                         ' with the term before it: "3+ab+" gives "3".
                         If i = inputstr.Length - 1 Then '是最后一个
-                            JudgeString = restr.Substring(restr.Length - 1, 1)
+                            JudgeString = If(restr.Length > 0, restr.Substring(restr.Length - 1, 1), "")
                             If (Not IsNumeric(JudgeString)) AndAlso (Not JudgeString = "（") Then
                                 JudgeString = restr & "+"
                                 presubstr = GetPresubStr(JudgeString)
@@ -793,7 +798,7 @@ Public Class ClearZeroClass
 
     End Function
     ''' <summary>
-    ''' Both curly quote marks become "(", and the change reaches the caller through ByRef. Returns
+    ''' The opening curly quote becomes "(" and the closing one ")", and the change reaches the caller through ByRef. Returns
     ''' True only when at least one quote was found.
     ''' </summary>
     Private Function IshaveKH(ByRef restr As String) As Boolean
@@ -810,7 +815,7 @@ Public Class ClearZeroClass
         End If
 
         restr = restr.Replace(ChrW(&H201C), "(")
-        restr = restr.Replace(ChrW(&H201D), "(")
+        restr = restr.Replace(ChrW(&H201D), ")")
         Return True
     End Function
 
