@@ -448,7 +448,7 @@ Public Class ComputingComponent
             Next
 
             ''定额计算项目设置
-            Dim quotaOutList = _proDocument.CalcuRulesParametersData.BillCalculationProjectOutputData.
+            Dim quotaOutList = _proDocument.CalcuRulesParametersData.QuotaCalculationProjectOutputData.
                 Where(Function(w) w.SpecialtyData.Name = baseFamily.ProfessionalTypes AndAlso w.CptName = baseFamily.CtpType).ToList
 
             ''定额计算结果
