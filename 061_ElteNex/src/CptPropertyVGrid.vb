@@ -295,7 +295,7 @@ Public Class CptPropertyVGrid
                     End If
                     addRow = NewEditorRowText(pp, val)
                 Case "扣除面积"
-                    NewEditorRowText(pp.Name, pp.OldName, val, False, True, False)
+                    addRow = NewEditorRowText(pp.Name, pp.OldName, val, False, True, False)
                 Case Else
                     If Not String.IsNullOrEmpty(pp.ListStr) Then
                         addRow = NewEditorRowCmbBox(pp, val)
@@ -369,11 +369,12 @@ Public Class CptPropertyVGrid
         treeSelectModel = editValue.EditValue
         vGridControl1.CloseEditor()
         If Not treeSelectModel Is Nothing AndAlso treeSelectModel.IsBaseType = False Then
-            GridRowChangeValueByName("所属系统类型", [Enum].GetName(GetType(AzSystemType), treeSelectModel.SystemType))
-            GridRowChangeValueByName("所属系统", treeSelectModel.ID)
+            GridRowChangeValueByName("Row_row_所属系统类型", [Enum].GetName(GetType(AzSystemType), treeSelectModel.SystemType))
+            GridRowChangeValueByName("Row_row_所属系统ID", treeSelectModel.ID)
         Else
-            GridRowChangeValueByName("所属系统类型", " ")
-            GridRowChangeValueByName("所属系统", "")
+            GridRowChangeValueByName("Row_row_所属系统类型", " ")
+            GridRowChangeValueByName("Row_row_所属系统", "")
+            GridRowChangeValueByName("Row_row_所属系统ID", "")
         End If
     End Sub
     Private Sub riTreeList_EditValueChanging(sender As Object, e As ChangingEventArgs) Handles riTreeList.EditValueChanging
@@ -402,7 +403,7 @@ Public Class CptPropertyVGrid
         ' This runs before the new row is added to the grid, so it only shows or hides rows that
         ' already exist.
         EditJMXZ(val)
-        row.Name = "Row_row_" & param.Name
+        row.Name = "Row_row_" & param.OldName
         Return row
     End Function
 
@@ -418,24 +419,24 @@ Public Class CptPropertyVGrid
     ''' </summary>
     Private Sub EditJMXZ(ByVal val As String)
 
-        GridRowShowHideByName("按管道尺寸_duizhong", False)
-        GridRowShowHideByName("按管道直径_duizhong", False)
-        GridRowShowHideByName("按自定义尺寸_duizhong", False)
+        GridRowShowHideByName("Row_row_按管道尺寸_duizhong", False)
+        GridRowShowHideByName("Row_row_按管道直径_duizhong", False)
+        GridRowShowHideByName("Row_row_按自定义尺寸_duizhong", False)
 
-        GridRowEnabledByName("按管道尺寸_duizhong", False)
-        GridRowEnabledByName("按管道直径_duizhong", False)
-        GridRowEnabledByName("按自定义尺寸_duizhong", False)
+        GridRowEnabledByName("Row_row_按管道尺寸_duizhong", False)
+        GridRowEnabledByName("Row_row_按管道直径_duizhong", False)
+        GridRowEnabledByName("Row_row_按自定义尺寸_duizhong", False)
 
         If val = "按管道尺寸" Then
 
-            GridRowShowHideByName("按管道尺寸_duizhong", True)
-            GridRowShowHideByName("按管道直径_duizhong", True)
+            GridRowShowHideByName("Row_row_按管道尺寸_duizhong", True)
+            GridRowShowHideByName("Row_row_按管道直径_duizhong", True)
 
-            GridRowEnabledByName("按管道尺寸_duizhong", True)
-            GridRowEnabledByName("按管道直径_duizhong", True)
+            GridRowEnabledByName("Row_row_按管道尺寸_duizhong", True)
+            GridRowEnabledByName("Row_row_按管道直径_duizhong", True)
         Else
-            GridRowShowHideByName("按自定义尺寸_duizhong", True)
-            GridRowEnabledByName("按自定义尺寸_duizhong", True)
+            GridRowShowHideByName("Row_row_按自定义尺寸_duizhong", True)
+            GridRowEnabledByName("Row_row_按自定义尺寸_duizhong", True)
         End If
     End Sub
 
@@ -490,10 +491,10 @@ Public Class CptPropertyVGrid
     ''' <param name="rowName"></param>
     ''' <param name="rowValue"></param>
     Private Sub UpdateGridProjectValue(ByVal rowName As String, ByVal rowValue As String)
-        ' Every row with this exact name is set, not just the first. Only the grid changes; the
+        ' Every row of this property name is set, not just the first. Only the grid changes; the
         ' dictionary picks the value up on the next PropertyDic read.
         For Each row As BaseRow In vGridControl1.Rows
-            If row.Name = rowName Then
+            If row.Name = "Row_row_" & rowName Then
                 row.Properties.Value = rowValue
             End If
         Next
@@ -805,14 +806,14 @@ Public Class CptPropertyVGrid
                     Dim selectMode = treeSelectModel
                     GridRowChangeValueByName("所属系统类型", [Enum].GetName(GetType(AzSystemType), selectMode.SystemType))
                 End If
-            Case "开口形状"
+            Case "Row_row_开口形状"
                 EditJMXZ(e.Value)
                 LinkageUpdateProperty("开口形状")
-            Case "按管道直径_duizhong", "按管道尺寸_duizhong"
+            Case "Row_row_按管道直径_duizhong", "Row_row_按管道尺寸_duizhong"
                 LinkageUpdateProperty("百叶长") '面积体积
-            Case "按自定义尺寸_duizhong"
+            Case "Row_row_按自定义尺寸_duizhong"
                 LinkageUpdateProperty("风管高度") '面积体积
-            Case "所属系统"
+            Case "Row_row_所属系统"
                 ' The grid value is replaced with the system object picked in the tree, not the
                 ' typed text.
                 e.Value = treeSelectModel
@@ -830,7 +831,7 @@ Public Class CptPropertyVGrid
     ''' </summary>
     Private Sub vGridControl1_CustomDrawRowValueCell(ByVal sender As System.Object, e As CustomDrawRowValueCellEventArgs) Handles vGridControl1.CustomDrawRowValueCell
         Dim rowName As String = e.Row.Name
-        If rowName <> "所属系统" Then Return
+        If rowName <> "Row_row_所属系统" Then Return
         If TypeOf e.CellValue Is ElectricProjectSystem OrElse TypeOf e.CellValue Is PlumbingProjectSystem OrElse TypeOf e.CellValue Is HvacProjectSystem Then
             Dim sysModel As AzSystemBase = e.CellValue
             e.CellText = sysModel.Name
