@@ -32,6 +32,8 @@ Public Class CptRules
 		If Not IsFromOpen(newfrm) Then
 			newfrm.Show()
 			newfrm.BringToFront()
+		Else
+			newfrm.Dispose()
 		End If
 		Return Autodesk.Revit.UI.Result.Succeeded
 	End Function
