@@ -145,7 +145,10 @@ Partial Public Class CustomComponentCalculation
         If TypeOf (elem) Is Wall Then
             ' Uses the first exterior side face that resolves to geometry, converted from ft² to
             ' mm².
-            projFacedeArea = GetWallExteriorSideFace(elem).Area() * MILLiMETER * MILLiMETER
+            Dim sideFace As Face = GetWallExteriorSideFace(elem)
+            If sideFace IsNot Nothing Then
+                projFacedeArea = sideFace.Area() * MILLiMETER * MILLiMETER
+            End If
         ElseIf elem.Location IsNot Nothing AndAlso TypeOf (elem.Location) Is LocationCurve Then  '基于曲线的族，如曲线幕墙，一般都是垂直立面
             Dim dtp As GraphicsBlock = Nothing
             Dim crv As Curve = CType(elem.Location, LocationCurve).Curve
@@ -196,7 +199,9 @@ Partial Public Class CustomComponentCalculation
                         End If
                     Next
                 Next
-                projFacedeArea += faceTemp.Area * MILLiMETER * MILLiMETER
+                If faceTemp IsNot Nothing Then
+                    projFacedeArea += faceTemp.Area * MILLiMETER * MILLiMETER
+                End If
             End If
         Else '坡顶/参照线的族/
             Dim listDTPoint As New List(Of Curve)
@@ -261,7 +266,7 @@ Partial Public Class CustomComponentCalculation
                             ' Curved faces are converted from ft² to mm² so they can be compared
                             ' with the 2D areas.
                             Dim faceArea As Double = f.Area() * MILLiMETER * MILLiMETER
-                            If maxFace Is Nothing OrElse projFacedeArea < faceArea Then
+                            If projFacedeArea < faceArea Then
                                 projFacedeArea = faceArea
                             End If
                         End If
@@ -299,7 +304,7 @@ Partial Public Class CustomComponentCalculation
                             End If
                         Else
                             Dim faceArea As Double = f.Area() * MILLiMETER * MILLiMETER
-                            If faceTemp Is Nothing OrElse projFacedeArea < faceArea Then
+                            If projFacedeArea < faceArea Then
                                 projFacedeArea = faceArea
                             End If
                         End If
