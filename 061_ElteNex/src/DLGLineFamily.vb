@@ -147,8 +147,8 @@ Friend Class DLGLineFamily
                     ' here.
                     clcPList = pList.Where(Function(x) x.SpecialtyData.Name = dic("弱电强电") AndAlso
                                        x.CptName = dic("短槽")).ToList
+                    str = String.Empty
                     If clcPList.Count > 0 Then
-                        str = String.Empty
 
                         Dim cap As Double = item.OtherAccessoriesCalculationParameters(OtherAccessoriesList, clcPList)
 
