@@ -252,9 +252,10 @@ Public Class ElecSystemEditor
             MsgBox("请选择列", MsgBoxStyle.OkOnly, "提示")
             Exit Sub
         End If
-        Dim frm As New BulkEditingElecFrm
-        AddHandler frm.ConfirmEvent, AddressOf ConfirmEvent
-        frm.ShowDialog(New PeltaTia.WindowsHandler)
+        Using frm As New BulkEditingElecFrm
+            AddHandler frm.ConfirmEvent, AddressOf ConfirmEvent
+            frm.ShowDialog(New PeltaTia.WindowsHandler)
+        End Using
     End Sub
 
     Private Sub ConfirmEvent(model As ElecModel)
