@@ -18,17 +18,20 @@ Public Class ExecuteEventClassificationOfChange_GALROLIN
             If link.IsLinkType Then
                 Dim linkType As RevitLinkType = TryCast(doc.GetElement(link.linkTypeId), RevitLinkType)
                 Dim linkPath As String = link.PathName
+                Dim linkDb As Document = Nothing
+                Dim trans As Transaction = Nothing
                 Try
                     ' The link is unloaded first so its file can be opened, edited and saved as a
                     ' separate document.
                     linkType.Unload(New DefaultLoad())
-                    Dim linkDb As Document = app.Application.OpenDocumentFile(linkPath)
-                    Dim trans As New Transaction(linkDb, "Dotn")
+                    linkDb = app.Application.OpenDocumentFile(linkPath)
+                    trans = New Transaction(linkDb, "Dotn")
                     trans.Start()
                     ClassFrm.SaveCptTypeRevit(linkDb)
                     Dim tranStatus As Boolean = (trans.Commit = TransactionStatus.Committed)
                     linkDb.Save()
                     linkDb.Close(False)
+                    linkDb = Nothing
                     ' The link is reloaded so the host shows the saved values. The catch block
                     ' reloads it too, so a failure does not leave it unloaded.
                     RevitVersionClass.RevitLinkTypeLoad(linkType)
@@ -46,6 +49,12 @@ Public Class ExecuteEventClassificationOfChange_GALROLIN
 
                 Catch ex As Exception
                     MsgBox(ex.Message)
+                    If linkDb IsNot Nothing Then
+                        If trans IsNot Nothing AndAlso trans.GetStatus() = TransactionStatus.Started Then
+                            trans.RollBack()
+                        End If
+                        linkDb.Close(False)
+                    End If
                     RevitVersionClass.RevitLinkTypeLoad(linkType)
                 End Try
             Else
