@@ -95,6 +95,7 @@ Public Class ExecuteEventDrawSystemLoop
                 MsgBox("风管系统组下不存在该系统名称" & vbCrLf & "请先添加风管系统名称后再进行设置", vbOKOnly)
             End If
         Catch ex As Exception
+            MsgBox(ex.Message, vbOKOnly)
         End Try
     End Sub
 
