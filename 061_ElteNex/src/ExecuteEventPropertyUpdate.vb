@@ -20,11 +20,10 @@ Public Class ExecuteEventPropertyUpdate
                 For Each elem As Element In ElemList
                     AZCommInit.CommInit.PropertyOperate.SetPropertyValue(elem, ProName, ProValue)
                 Next
-            Catch ex As Exception
-            Finally
-                ' Runs even after an exception, so values written before the failing element are
-                ' kept and later elements stay unchanged.
                 trans.Commit()
+            Catch ex As Exception
+                trans.RollBack()
+                TaskDialog.Show("属性批量修改", ex.Message)
             End Try
         End Using
     End Sub
