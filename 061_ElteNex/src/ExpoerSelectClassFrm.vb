@@ -110,7 +110,7 @@ Public Class ExpoerSelectClassFrm
     Private Sub btnConfirm_Click(sender As Object, e As EventArgs) Handles btnConfirm.Click
         Dim resultList As New List(Of Integer)
         '选中的所有实体
-        Me.GetCheckAllTreeNode(tvwClass.Nodes(0), True, resultList)
+        If tvwClass.Nodes.Count > 0 Then Me.GetCheckAllTreeNode(tvwClass.Nodes(0), True, resultList)
         Dim resultCptList As New List(Of HandComputation_Single)
         ' An item is added once for each model holding a checked HashID. Within one model, only
         ' the first item with that HashID is taken.
