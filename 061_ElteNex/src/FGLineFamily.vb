@@ -315,7 +315,7 @@ Friend Class FGLineFamily
                             ' times height.
                             lengthResult = String.Format("pi*{2}*{1}*{0}", height, width, result.Quantity)
                         Else
-                            lengthResult = String.Format("{4}*2*(({0}/2+{1})*{2}+({0}/2+{3})*{2})", Math.Round(Math.PI, 3), diameter, result.Quantity)
+                            lengthResult = String.Format("{4}*2*(({0}/2+{1})*{2}+({0}/2+{3})*{2})", Math.Round(Math.PI, 3), diameter, result.Quantity, width, height)
                         End If
                         result = New SingleRealityModel(CurrElement.Id.IntegerValue, FloorNumber, SystemId, PropertyHashCode, CalcuItemEnum.ComputePipeSteelMass, PropertyDic)
                         result.Formula = lengthResult
@@ -448,7 +448,7 @@ Friend Class FGLineFamily
                     If shapeText = "矩形" Then
                         lengthResult = String.Format("pi*{2}*{1}*{0}", height, width, result.FormulaValue)
                     Else
-                        lengthResult = String.Format("{4}*2*(({0}/2+{1})*{2}+({0}/2+{3})*{2})", Math.Round(Math.PI, 3), diameter, result.FormulaValue)
+                        lengthResult = String.Format("{4}*2*(({0}/2+{1})*{2}+({0}/2+{3})*{2})", Math.Round(Math.PI, 3), diameter, result.FormulaValue, width, height)
                     End If
                     allResult.Add(New Model.CalcuRulesFormula With {.ItemName = CalcuItemEnum.ComputePipeSteelMass, .FormulaString = lengthResult, .FormulaValue = Math.Round(ReplaceAndCompute(lengthResult), 3)})
             End Select
@@ -570,7 +570,7 @@ Friend Class FGLineFamily
                     If shapeText = "矩形" Then
                         lengthResult = String.Format("pi*{2}*{1}*{0}", height, width, result.Quantity)
                     Else
-                        lengthResult = String.Format("{4}*2*(({0}/2+{1})*{2}+({0}/2+{3})*{2})", Math.Round(Math.PI, 3), diameter, result.Quantity)
+                        lengthResult = String.Format("{4}*2*(({0}/2+{1})*{2}+({0}/2+{3})*{2})", Math.Round(Math.PI, 3), diameter, result.Quantity, width, height)
                     End If
                     result = New SingleRealityModel(CurrElementId, FloorNumber, SystemId, PropertyHashCode, CalcuItemEnum.ComputePipeSteelMass, PropertyDic, IsIncorporeity)
                     result.Formula = lengthResult
