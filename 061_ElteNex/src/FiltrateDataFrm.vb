@@ -268,8 +268,8 @@ Public Class FiltrateDataFrm
         Dim str = TextEdit1.Text
         If Not String.IsNullOrEmpty(str) Then
             Dim layerArray() As String = New String() {str}
-            If str.IndexOf("、") <> 0 Then
-                layerArray = str.Split(",")
+            If str.IndexOf("、") >= 0 OrElse str.IndexOf(",") >= 0 Then
+                layerArray = str.Split(New Char() {","c, "、"c})
             End If
             Dim strValue = String.Empty
 
