@@ -48,7 +48,7 @@ Friend Class GCLineFamily
 
         ' A missing parameter leaves the length at 0.
         If lengthPara IsNot Nothing Then
-            currLength = CDbl(lengthPara.AsValueString())
+            currLength = lengthPara.AsDouble() * 304.8
         End If
         CumsumReturnsFormula(CtpName, currLength)
         ' Divides by 1000 and rounds to DecimalPlace. For example, 2500 gives 2.5.
