@@ -145,13 +145,16 @@ Public Class GJXYFrm
                         nodeclassfy.Checked = True
 
                         If nodeclassfy.Checked Then
-                            ' The parent is set to Indeterminate once any child is checked, even
-                            ' when every child ends up checked.
+                            ' The parent is set to Indeterminate once any child is checked; it
+                            ' becomes Checked below when every child ends up checked.
                             nodeSpeiclty.CheckState = CheckState.Indeterminate
                         End If
                     End If
 
                 Next
+                If nodeSpeiclty.CheckState = CheckState.Indeterminate AndAlso specialty.ClassificationItemList.All(Function(c) specialtyList.Any(Function(x) x.IsShow AndAlso x.SpecialtyName = specialty.Name AndAlso x.CPTName = c.Name)) Then
+                    nodeSpeiclty.CheckState = CheckState.Checked
+                End If
             Next
 
 
