@@ -465,13 +465,14 @@ Public Class HandCalculationFrm
                 ElseIf String.IsNullOrEmpty(proDic(HeightName)) Then
                     msg = modelHeightNull
                 Else
-                    result = True
+                    result = ValidationEnum.成功
                 End If
             Case Else
         End Select
 
 
         If Not String.IsNullOrEmpty(msg) Then
+            result = ValidationEnum.失败
             MsgBox(msg, MsgBoxStyle.OkOnly, hjkjfxbcz)
         End If
         Return result
@@ -789,7 +790,7 @@ Public Class HandCalculationFrm
         If selectItem IsNot Nothing Then
             Dim orderIndex As Integer = 1
             If mCurrPCTNodeHand.SingleCPT.Count > 0 Then
-                orderIndex = mCurrPCTNodeHand.SingleCPT.Max(Function(x) x.OrderID)
+                orderIndex = mCurrPCTNodeHand.SingleCPT.Max(Function(x) x.OrderID) + 1
             End If
             singleCptMaxId += 1
             Dim item = New HandComputation_Single
@@ -805,6 +806,10 @@ Public Class HandCalculationFrm
             item.TypeName = selectItem.TypeName
             item.ParentId = selectItem.ParentId
             item.OrderID = orderIndex
+            For Each kvp In selectItem.PropertyDic
+                item.PropertyDic.Add(kvp.Key, kvp.Value)
+            Next
+            mCurrPCTNodeHand.SingleCPT.Add(item)
             dataSource.Add(item)
 
             GridControl1.DataSource = dataSource.Where(Function(x) Not x.IsDele).OrderBy(Function(x) x.OrderID).ToList
@@ -932,7 +937,7 @@ Public Class HandCalculationFrm
                 err = String.Format("{0}添加错误: {1}", "三维构件属性信息", ControlChars.Cr, err)
             End If
             If Not dbOper.AddAz_New_Node_HandComputation_Single(newList) Then
-                err = String.Format("{0}添加错误: {1}", "三维构件基本信息", ControlChars.Cr, err)
+                err = String.Format("{0}添加错误: {1}{2}", "三维构件基本信息", ControlChars.Cr, err)
             End If
             If String.IsNullOrEmpty(err) Then
                 err = "保存数据成功"
