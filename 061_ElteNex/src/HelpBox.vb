@@ -30,11 +30,11 @@ Partial Public NotInheritable Class HelpBox
         ' Expects a flat one-line object: "Version":"1.2" splits into "Version" and "1.2", and
         ' quotes are trimmed. Only the part before the next colon is kept, so a value containing
         ' ":" or "," is cut short.
-        Dim dispose As String() = softVersion.Trim("{"c).Split(","c)
+        Dim dispose As String() = softVersion.Trim().Trim("{"c, "}"c).Split(","c)
         For Each item In dispose
             Dim temp As String() = item.Split(":"c)
-            If temp(0).Trim(Chr(34)) = strName Then
-                result = temp(1).Trim(Chr(34))
+            If temp(0).Trim().Trim(Chr(34)) = strName Then
+                result = temp(1).Trim().Trim(Chr(34))
                 Exit For
             End If
         Next
@@ -51,15 +51,16 @@ Partial Public NotInheritable Class HelpBox
             myReq.AllowWriteStreamBuffering = False
             ' Connects directly and ignores the system proxy settings.
             myReq.Proxy = Nothing
-            Dim responseObj As System.Net.WebResponse = myReq.GetResponse
-            Dim stream As IO.Stream = responseObj.GetResponseStream()
-            Dim sr As New System.IO.StreamReader(stream, System.Text.Encoding.UTF8)
-            Dim strResp As String = sr.ReadToEnd()
-            sr.Close()
-            stream.Close()
-            responseObj.Close()
-            myReq.Abort() : myReq = Nothing
-            Return strResp
+            Using responseObj As System.Net.WebResponse = myReq.GetResponse
+                Dim stream As IO.Stream = responseObj.GetResponseStream()
+                Dim sr As New System.IO.StreamReader(stream, System.Text.Encoding.UTF8)
+                Dim strResp As String = sr.ReadToEnd()
+                sr.Close()
+                stream.Close()
+                responseObj.Close()
+                myReq.Abort() : myReq = Nothing
+                Return strResp
+            End Using
         Catch ex As Exception
             MsgBox("网络连接异常", MsgBoxStyle.OkOnly, "关于")
             Return "获取失败"
