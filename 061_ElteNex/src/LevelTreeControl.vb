@@ -100,7 +100,7 @@ Public Class LevelTreeControl
         Dim newNode As String = nodeText.Substring(0, nodeText.IndexOf("层") + 1)
         For Each item As DevExpress.XtraTreeList.Nodes.TreeListNode In treeListLevel.Nodes(0).Nodes
             If Not item.Level = 1 Then Continue For
-            If Not item(0).ToString().Contains(newNode) Then Continue For
+            If Not item(0).ToString().StartsWith(newNode) Then Continue For
             If nodeText = item(0).ToString() Then Continue For
             nodeList.Add(item)
         Next
@@ -135,7 +135,7 @@ Public Class LevelTreeControl
         Dim nodeText As String = node(0)
         Dim newNode As String = nodeText.Substring(0, nodeText.IndexOf("层") + 1)
         For Each item As DevExpress.XtraTreeList.Nodes.TreeListNode In treeListLevel.Nodes(0).Nodes
-            If item.Level = 1 AndAlso item(0).ToString().Contains(newNode) Then
+            If item.Level = 1 AndAlso item(0).ToString().StartsWith(newNode) Then
                 nodeList.Add(item)
             End If
         Next
@@ -169,6 +169,7 @@ Public Class LevelTreeControl
     Private Sub dgvFloor_EditingControlShowing(sender As Object, e As DataGridViewEditingControlShowingEventArgs) Handles dgvFloor.EditingControlShowing
         ' Column 2 is storey height in mm and the only editable text column. The digit filter is
         ' attached to the grid's editing TextBox only there.
+        If txtControl IsNot Nothing Then RemoveHandler txtControl.KeyPress, AddressOf Me.Txt_KeyPress
         If dgvFloor.CurrentCell.ColumnIndex = 2 Then
             txtControl = New TextBox
             txtControl = e.Control
@@ -208,7 +209,7 @@ Public Class LevelTreeControl
         If e.RowIndex < 0 Then Return
         If e.ColumnIndex <> 2 Then Return
         Dim value = dgvFloor.Rows(e.RowIndex).Cells(e.ColumnIndex).EditedFormattedValue
-        If CDbl(value) = 0 Then Return
+        If String.IsNullOrWhiteSpace(Convert.ToString(value)) OrElse CDbl(value) = 0 Then Return
         Dim levelHeight As Double = CDbl(dgvFloor.Rows(e.RowIndex).Cells(2).Value)
         Dim bottomElevation As Double = dgvFloor.Rows(e.RowIndex).Cells(3).Value
 
@@ -281,7 +282,7 @@ Public Class LevelTreeControl
             nodeText = node(0).ToString()
             nodeItem = treeNodeList.FirstOrDefault(Function(x) x.TreeNodeText = nodeText)
             If node.Level = 1 And nodeItem IsNot Nothing Then
-                Dim newNode As String = nodeText.Substring(nodeText.IndexOf("层") + 1)
+                Dim newNode As String = nodeText.Substring(nodeText.IndexOf("层"))
                 node(0) = String.Format("{0:0.000}{1}", nodeItem.BottomElevation, newNode)
             End If
         Next
@@ -301,7 +302,7 @@ Public Class LevelTreeControl
                 Dim match As Match = New Regex("(\+|\-)?\d*\.?\d+").Match(newNode)
                 item.Checked = True
                 '去除 同一标高有多个
-                Dim nodeChec As String = String.Format("{0}m", match.ToString)
+                Dim nodeChec As String = String.Format("{0}层", match.ToString)
                 If IsEleation(nodeChec, nodeText) Then
                     If listName.Any(Function(x) x.Equals(nodeChec)) Then
                         item.Checked = False
