@@ -176,6 +176,7 @@ Friend Class LineBaseFamily
         ' This is the length the fitting contributes, measured against pipeElem. pipeElem is the
         ' pipe at the top call and the parent fitting in nested calls.
         lenAndLevel = acceFamilyModel.CalceAccessoriesLength(pipeElem)
+        Dim ownLen As Double = lenAndLevel
 
         acceFamilyModel.CumsumReturnsFormula(acceFamilyModel.CtpName, lenAndLevel)
 
@@ -188,10 +189,9 @@ Friend Class LineBaseFamily
                 acceFamilyModel_t = New AccessoriesFamily(eles, PropModel)
                 ' Pipe segments are not followed, so the walk stays within the chain of fittings.
                 If acceFamilyModel_t.AccessType = AccessoriesType.管道类 Then Continue For
-                ' acceType is not reset between neighbours. Each neighbour is tested against the
-                ' Or of this fitting's type and the types of every earlier non-pipe neighbour, so
-                ' the order of ConnectingElements can change which neighbours match.
-                acceType = acceType Or acceFamilyModel_t.AccessType
+                ' Each neighbour is tested against the Or of this fitting's type and that
+                ' neighbour's type only.
+                acceType = acceFamilyModel.AccessType Or acceFamilyModel_t.AccessType
                 ' The list passed down keeps only strict supersets of the combined type and drops
                 ' that type itself. Recursion happens only when acceType is in the current list,
                 ' so each level works on a strictly shorter list and the depth is bounded by the
@@ -199,13 +199,14 @@ Friend Class LineBaseFamily
                 filAcceTypeList = FiltrateExcludeAccessType(acceType, typeList)
                 If IsExistAccessType(acceType, typeList) Then
                     If acceFamilyModel.IsTransitionConnectOther(acceType) Then '大小头或变径时，指定类型相连接的计算方式是全部长度
-                        acceFamilyModel.ReplaceJSReturnsFormula(ReturnsSingleFormula(acceFamilyModel.CtpName, lenAndLevel, True),
+                        acceFamilyModel.ReplaceJSReturnsFormula(ReturnsSingleFormula(acceFamilyModel.CtpName, ownLen, True),
                                                                 ReturnsSingleFormula(acceFamilyModel.CtpName,
                                                                                      acceFamilyModel.Length, True))
-                        ' The result equals acceFamilyModel.Length. For a reducer or transition
-                        ' joined to another listed type, the partial length is swapped for the
-                        ' full fitting length, matching the formula term replaced just above.
-                        lenAndLevel = lenAndLevel - lenAndLevel + acceFamilyModel.Length
+                        ' For a reducer or transition joined to another listed type, the partial
+                        ' length is swapped for the full fitting length, matching the formula
+                        ' term replaced just above; nested lengths already added are kept.
+                        lenAndLevel = lenAndLevel - ownLen + acceFamilyModel.Length
+                        ownLen = acceFamilyModel.Length
                     End If
                     l = ConnectingAccessType(acceFamilyModel, acceFamilyModel_t, filAcceTypeList)
 
@@ -920,23 +921,22 @@ Friend Class LineBaseFamily
                                                                       pList As List(Of CalculationParametersModel)) As Double
         Dim result As Double = 0
         For Each acce As AccessoriesFamily In list
-            ' result is assigned, not added, so when several parameters or accessories match, only
-            ' the last match counts. No match gives 0.
+            ' Every matching parameter and accessory adds its value to result. No match gives 0.
             For Each param As CalculationParametersModel In pList.Where(Function(x) x.RulesClassificationName = acce.CtpType)
                 If String.IsNullOrEmpty(param.AttributeName) AndAlso String.IsNullOrEmpty(param.RulesAttributeName) Then
-                    result = ReservedValueCompare(Me, acce, param.ChangeValue)
+                    result += ReservedValueCompare(Me, acce, param.ChangeValue)
                 ElseIf String.IsNullOrEmpty(param.AttributeName) Then
                     If String.IsNullOrEmpty(param.RulesAttributeName) Then
-                        result = ReservedValueCompare(Me, acce, param.ChangeValue)
+                        result += ReservedValueCompare(Me, acce, param.ChangeValue)
                     ElseIf PropertyValueCompare(acce, param.RulesAttributeName, param.RulesAttributeValue) Then
-                        result = ReservedValueCompare(Me, acce, param.ChangeValue)
+                        result += ReservedValueCompare(Me, acce, param.ChangeValue)
                     End If
                 Else
                     If PropertyValueCompare(Me, param.AttributeName, param.AttributeValue) Then
                         If String.IsNullOrEmpty(param.RulesAttributeName) Then
-                            result = ReservedValueCompare(Me, acce, param.ChangeValue)
+                            result += ReservedValueCompare(Me, acce, param.ChangeValue)
                         ElseIf PropertyValueCompare(acce, param.RulesAttributeName, param.RulesAttributeValue) Then
-                            result = ReservedValueCompare(Me, acce, param.ChangeValue)
+                            result += ReservedValueCompare(Me, acce, param.ChangeValue)
                         End If
                     End If
                 End If
@@ -1008,7 +1008,7 @@ Friend Class LineBaseFamily
                 result = Compute(resValue)
             End If
         ElseIf selfRegex.IsMatch(resValue) Then
-            Dim acce As AccessoriesFamily = DirectCast(m, AccessoriesFamily)
+            Dim acce As AccessoriesFamily = TryCast(m, AccessoriesFamily)
             If acce IsNot Nothing Then
             End If
         End If
