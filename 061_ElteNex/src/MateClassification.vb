@@ -61,7 +61,7 @@ Public Class MateClassification
             End If
             ' Only model categories that are not analytical pass. Annotation and analytical
             ' elements never reach the type map.
-            If ele.Category IsNot Nothing AndAlso ele.Category.CategoryType <> CategoryType.Model OrElse ele.Category.CategoryType = CategoryType.AnalyticalModel Then
+            If ele.Category Is Nothing OrElse ele.Category.CategoryType <> CategoryType.Model OrElse ele.Category.CategoryType = CategoryType.AnalyticalModel Then
                 Continue For
             End If
             ' An element whose ClassName property already has a value counts as classified and is
@@ -94,7 +94,9 @@ Public Class MateClassification
 
             If typeDic.ContainsKey(typeId) Then
                 Dim typeEleList = typeDic.Item(typeId)
-                typeEleList.Add(ele)
+                If Not typeEleList.Exists(Function(x) x.Id = ele.Id) Then
+                    typeEleList.Add(ele)
+                End If
             Else
                 Dim typeEleList = New List(Of Element)
                 typeEleList.Add(ele)
@@ -116,7 +118,7 @@ Public Class MateClassification
             If typeId Is Nothing OrElse typeId = New ElementId(-1) Then
                 Continue For
             End If
-            If ele.Category IsNot Nothing AndAlso ele.Category.CategoryType <> CategoryType.Model OrElse ele.Category.CategoryType = CategoryType.AnalyticalModel Then
+            If ele.Category Is Nothing OrElse ele.Category.CategoryType <> CategoryType.Model OrElse ele.Category.CategoryType = CategoryType.AnalyticalModel Then
                 Continue For
             End If
             Dim pValue = RevitDBOClass.GetProperValue(ele, ele.Document, ProjectHeler.ClassName)
@@ -145,7 +147,7 @@ Public Class MateClassification
 
             If typeDic.ContainsKey(typeId) Then
                 Dim typeEleList = typeDic.Item(typeId)
-                typeEleList.Add(ele.Id)
+                If Not typeEleList.Contains(ele.Id) Then typeEleList.Add(ele.Id)
             Else
                 Dim typeEleList = New List(Of ElementId)
                 typeEleList.Add(ele.Id)
@@ -179,8 +181,8 @@ Public Class MateClassification
         Dim typeIdLis = New List(Of ElementId)
         Dim negativeFilteredTypeIds = New List(Of ElementId)()
         ' Restricting the collector to actualIds limits the result to types that have instances.
-        ' The Revit API rejects an empty id collection here, so the caller must pass at least one
-        ' id.
+        ' The Revit API rejects an empty id collection here, so none gives an empty list.
+        If actualIds.Count = 0 Then Return typeIdLis
         typeIdLis.AddRange(New FilteredElementCollector(mDoc, actualIds) _
        .OfClass(GetType(Plumbing.PipeType)) _
        .WhereElementIsElementType() _
@@ -593,7 +595,6 @@ Public Class MateClassification
             Dim keyName = String.Format("{0},{1}", eleInfo.FamilyName, eleInfo.ElemName)
             Dim classKey As ClassificationKey = ElemMateKey(keyName, clKeyList)
             If classKey IsNot Nothing Then
-                classKey = clKeyList.First
                 eleInfo.TypeName = classKey.Name
                 eleInfo.GroupName = classKey.GroupName
                 eleInfo.SpecialityName = classKey.Speciality
@@ -615,7 +616,6 @@ Public Class MateClassification
             Dim keyName = String.Format("{0},{1}", eleInfo.FamilyName, eleInfo.ElemName)
             Dim classKey As ClassificationKey = ElemMateKey(keyName, clKeyList)
             If classKey IsNot Nothing Then
-                classKey = clKeyList.First
                 eleInfo.TypeName = classKey.Name
                 eleInfo.GroupName = classKey.GroupName
                 eleInfo.SpecialityName = classKey.Speciality

@@ -105,4 +105,33 @@ Public Class ElteNexClassifyTests
         Assert.That(CommInit.AzXmlConfig3D.CptTypeMatchKeyList.Select(Function(k) k.KeyWord), [Is].EqualTo({"GD"}))
         CommInit.ProjecDBDispose(doc)
     End Sub
+
+    <Test>
+    Public Sub ATypeOfAKnownClassTakesTheDisciplineOfTheRuleItsNameMatches()
+        ElteNexWindows.NoUpdateCheck()
+        AzProjects.UseShippedFiles()
+        Dim config = ElteNexWindows.Config()
+        config.<ClassificationKeyConvert>.Single().Add(
+            <Key Name="喷头" GroupName="风口" KeyWord="FK" OrderId="1" Speciality="暖通"/>,
+            <Key Name="喷头" GroupName="喷淋" KeyWord="ZSTX" OrderId="2" Speciality="给排水"/>)
+        AzProjects.WriteConfig(config)
+        Dim doc = AzProjects.OpenModel(<Model version="2019">
+                                           <Level id="2" name="F1" elevation="0"/>
+                                           <Family id="20" name="喷头" category="OST_Sprinklers"><Symbol id="21" name="ZSTX-68"/></Family>
+                                       </Model>, "KnownClass")
+        Assert.That(CommInit.InitIncludeFuncAndProperty(New ExternalCommandData(New UIApplication(doc.Application)), "", "", Nothing, Nothing), [Is].True)
+        ' the type is stored as of the class 喷头, its discipline not yet
+        Using t As New Transaction(doc, "classify")
+            t.Start()
+            Dim sprinkler = doc.GetElement(New ElementId(21))
+            Assert.That(CommInit.PropertyOperate.AddProperty(sprinkler, "管道"), [Is].True)
+            CommInit.PropertyOperate.SetPropertyValue(sprinkler, "构件类型", "喷头")
+            CommInit.PropertyOperate.SetPropertyValue(sprinkler, "专业", "")
+            t.Commit()
+        End Using
+
+        Dim row = New ElteNex.MateClassification(doc, CommInit.AzXmlConfig3D.CptTypeMatchKeyList).GetElemInfoById(New ElementId(21))
+        Assert.That(row.SpecialityName & "/" & row.GroupName & "/" & row.TypeName, [Is].EqualTo("给排水/喷淋/喷头"))
+        CommInit.ProjecDBDispose(doc)
+    End Sub
 End Class
