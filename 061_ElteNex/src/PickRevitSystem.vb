@@ -57,7 +57,7 @@ Public Class PickRevitSystem
         For Each elem In collection
             ' The system's type element supplies the name, abbreviation (SystemCategory) and
             ' classification for the row.
-            Dim elemLevelId = elem.Parameter(BuiltInParameter.RBS_SYSTEM_NAME_PARAM).AsElementId
+            Dim elemLevelId = elem.GetTypeId()
             Dim levelEle = mDoc.GetElement(elemLevelId)
             Dim levelName = levelEle.Name
             Dim systemCategory = levelEle.Parameter(BuiltInParameter.RBS_DUCT_PIPE_SYSTEM_ABBREVIATION_PARAM).AsString
@@ -68,9 +68,9 @@ Public Class PickRevitSystem
         Next
 
         For Each elem In collection2
-                ' The classification value may list several names, e.g. "A,B"; only "A" is matched
+                ' The system name value may list several names, e.g. "A,B"; only "A" is matched
                 ' against system names. Elements whose name matches no listed system are dropped.
-                Dim pp = elem.Parameter(BuiltInParameter.RBS_SYSTEM_CLASSIFICATION_PARAM)
+                Dim pp = elem.Parameter(BuiltInParameter.RBS_SYSTEM_NAME_PARAM)
             If Not IsNothing(pp) Then
                 If (pp.HasValue) AndAlso (Not String.IsNullOrEmpty(pp.AsString)) Then
                     Dim tempName = pp.AsString
@@ -249,5 +249,6 @@ Public Class PickRevitSystem
             GridView1.RefreshData()
 
         End If
+        updateFrm.Dispose()
     End Sub
 End Class
