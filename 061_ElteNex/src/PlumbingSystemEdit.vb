@@ -253,6 +253,7 @@ Public Class PlumbingSystemEdit
 
       Me.gvSystem.RefreshData()
     End If
+    updateSystemAttrFrm.Dispose()
 
   End Sub
 
@@ -260,6 +261,7 @@ Public Class PlumbingSystemEdit
     Dim f = New BulkEditingPlumbingFrm
     AddHandler f.ConfirmEvent, AddressOf ConfirmEvent
     f.ShowDialog(New WindowsHandler)
+    f.Dispose()
   End Sub
   ''' <summary>
   ''' 编辑管道模型的属性
