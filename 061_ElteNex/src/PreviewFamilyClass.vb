@@ -46,16 +46,18 @@ Public Class PreviewFamilyClass
             End If
 
         Catch ex As Exception
+            If (t.GetStatus() = TransactionStatus.Started) Then t.RollBack()
+            If (new3DView IsNot Nothing AndAlso Not new3DView.IsValidObject) Then new3DView = Nothing
             TaskDialog.Show("错误提示", ex.Message)
         Finally
-            t.Commit()
+            If (t.GetStatus() = TransactionStatus.Started) Then t.Commit()
 
 
 
         End Try
         ' Built only after the view exists; a new control is made on each call because the old one
         ' was disposed above.
-        If (mPreviewControl Is Nothing) Then mPreviewControl = New PreviewControl(mDoc, new3DView.Id)
+        If (mPreviewControl Is Nothing AndAlso new3DView IsNot Nothing) Then mPreviewControl = New PreviewControl(mDoc, new3DView.Id)
 
         Return mPreviewControl
     End Function
@@ -76,7 +78,7 @@ Public Class PreviewFamilyClass
 
 
         Finally
-            t.Commit()
+            If (t.GetStatus() = TransactionStatus.Started) Then t.Commit()
 
 
         End Try
