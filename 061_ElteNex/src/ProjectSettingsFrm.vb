@@ -295,7 +295,7 @@ Public Class ProjectSettingsFrm
                     ' 3.6 and "2F". A node without a bar gives an empty match, and CDbl throws.
                     Dim elevText As String = ti.Text.Substring(0, ti.Text.IndexOf("|") + 1)
                     Dim textName As String = ti.Text.Substring(ti.Text.IndexOf("|") + 1)
-                    Dim m As Match = Regex.Match(elevText, "\d+(\.\d+)?")
+                    Dim m As Match = Regex.Match(elevText, "-?\d+(\.\d+)?")
                     nRes = CDbl(m.ToString())
 
                     Dim curLevel As Level
@@ -310,10 +310,9 @@ Public Class ProjectSettingsFrm
                     Else
                         Dim levelId As New ElementId(CInt(ti.Tag.ToString))
                         curLevel = m_doc.GetElement(levelId)
-                        ' SetValueString reads the text in the document's display units. The
-                        ' millimetre figure (3.6 m → "3600") therefore lands correctly only when
-                        ' lengths are displayed in millimetres.
-                        curLevel.Parameter(BuiltInParameter.LEVEL_ELEV).SetValueString(nRes * 1000)
+                        ' The elevation is set in feet, with the same conversion as for new
+                        ' levels.
+                        curLevel.Elevation = nRes * 1000 / 304.8
                         curLevel.Name = textName
                     End If
 
@@ -658,7 +657,7 @@ Public Class ProjectSettingsFrm
         ' An empty entry is always appended, so the quota can be left blank and SavaProjectSet
         ' then stores "".
         cmbQuotae.Items.Add("")
-        If cmbBill.Items.Count > 0 Then
+        If cmbQuotae.Items.Count > 0 Then
             cmbQuotae.SelectedIndex = 0
         End If
     End Sub
@@ -746,7 +745,7 @@ Public Class ProjectSettingsFrm
             If ni.Checked Then
                 Dim elevText As String = ni.Text.Substring(0, ni.Text.IndexOf("|") + 1)
                 Dim textName As String = ni.Text.Substring(ni.Text.IndexOf("|") + 1)
-                m = Regex.Match(elevText, "\d+(\.\d+)?")
+                m = Regex.Match(elevText, "-?\d+(\.\d+)?")
                 Dim nRes As Double = CDbl(m.ToString())
                 levelList.Add(nRes)
             End If
@@ -813,7 +812,7 @@ Public Class ProjectSettingsFrm
 
             Dim elevText As String = ni.Text.Substring(0, ni.Text.IndexOf("|") + 1)
             Dim textName As String = ni.Text.Substring(ni.Text.IndexOf("|") + 1)
-            Dim m As Match = Regex.Match(elevText, "\d+(\.\d+)?")
+            Dim m As Match = Regex.Match(elevText, "-?\d+(\.\d+)?")
             Dim nRes As Double = CDbl(m.ToString())
             Debug.WriteLine(textName)
 
@@ -827,7 +826,7 @@ Public Class ProjectSettingsFrm
             Else
                 levelId = New ElementId(CInt(ni.Tag.ToString))
                 curLevel = m_doc.GetElement(levelId)
-                curLevel.Parameter(BuiltInParameter.LEVEL_ELEV).SetValueString(nRes * 1000)
+                curLevel.Elevation = nRes * 1000 / 304.8
                 curLevel.Name = textName
             End If
 
@@ -945,13 +944,6 @@ Public Class ProjectSettingsFrm
     ''' project document from the snapshot in mXmlDoc. Closing is never cancelled.
     ''' </summary>
     Private Sub ProjectSettingsFrm_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        Try
-            ' The level sort dictionary is rebuilt on every close, whether or not anything was
-            ' saved.
-            AZCommInit.CommInit.BaseProperty.AnewInitAllLevelSortDic()
-        Catch ex As Exception
-            MessageBox.Show("初始化标高字典失败", "提示")
-        End Try
         If isClose = False Then
             If MessageBox.Show("确定要关闭吗？关闭前保存设置吗?", "提示", MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.Yes Then
                 ' Set before the save so that the Close inside btnSave_Click does not bring this
@@ -962,25 +954,32 @@ Public Class ProjectSettingsFrm
                 AZCommInit.CommInit.AnewInitProjectDocment3D(mXmlDoc, False)
             End If
         End If
+        Try
+            ' The level sort dictionary is rebuilt on every close, whether or not anything was
+            ' saved.
+            AZCommInit.CommInit.BaseProperty.AnewInitAllLevelSortDic()
+        Catch ex As Exception
+            MessageBox.Show("初始化标高字典失败", "提示")
+        End Try
         mXmlDoc = Nothing
         
     End Sub
 
     Private OldValue As String = ""
 
-    Private Sub gzmkd_Click(sender As Object, e As EventArgs) Handles gzmkd.Click
-        ' OldValue is shared by both width boxes and is captured only on a mouse click.
+    Private Sub gzmkd_Click(sender As Object, e As EventArgs) Handles gzmkd.Click, gzmkd.Enter
+        ' OldValue is shared by both width boxes and is captured when a box is entered or clicked.
         OldValue = gzmkd.Text
     End Sub
 
-    Private Sub kwgd_Click(sender As Object, e As EventArgs) Handles kwgd.Click
+    Private Sub kwgd_Click(sender As Object, e As EventArgs) Handles kwgd.Click, kwgd.Enter
         OldValue = kwgd.Text
     End Sub
 
     Private Sub gzmkd_Leave(sender As Object, e As EventArgs) Handles gzmkd.Leave
         ' Accepts a positive integer with an optional leading "+" and no leading zero: "120" and
         ' "+5" pass, while "0", "012", "1.5" and an empty box fail. On failure the text captured
-        ' at the last click is restored.
+        ' when the box was last entered or clicked is restored.
         Dim m As Match = Regex.Match(gzmkd.Text, "^(^\+?[1-9][0-9]*$)")
         If m.Success = False Then
             MsgBox("输入格式不对，请输入正整数", MsgBoxStyle.OkOnly, "提示")
