@@ -54,6 +54,7 @@ Public Class PropertyEditFrm
 
     Private Sub IdlingYun(sender As Object, e As Autodesk.Revit.UI.Events.IdlingEventArgs)
         Dim app As UIApplication = sender
+        If app.ActiveUIDocument Is Nothing Then Return
         mDoc = app.ActiveUIDocument.Document
         Dim elems As New List(Of ElementId)
         ' A failure reading the selection is treated as an empty selection, and the grid is left
@@ -137,6 +138,7 @@ Public Class PropertyEditFrm
             End Try
             If elemList.Count = 0 Then
                 MsgBox("区域内没有构件被选择", MsgBoxStyle.OkOnly, "提示")
+                Me.Show()
                 Return
             End If
         ElseIf rbtnZLX.Checked Then
@@ -154,6 +156,7 @@ Public Class PropertyEditFrm
             End Try
             If elemList.Count = 0 Then
                 MsgBox("区域内没有构件被选择", MsgBoxStyle.OkOnly, "提示")
+                Me.Show()
                 Return
             End If
         ElseIf rbtnSYGJ.Checked Then
@@ -168,7 +171,7 @@ Public Class PropertyEditFrm
                 Next
             Next
         End If
-        Dim item = mChangeValeuList.FirstOrDefault(Function(x) x.Name = EnumPropertyInfoName.SysId.ToString)
+        Dim item = mChangeValeuList.FirstOrDefault(Function(x) x.Name = "Column_" & EnumPropertyInfoName.SysId.ToString)
         ' A picked system also overwrites the specialty and system type entries, so all three go
         ' out together.
         If item IsNot Nothing AndAlso Not String.IsNullOrEmpty(ctlSysId.EditValue) Then
@@ -208,6 +211,7 @@ Public Class PropertyEditFrm
         ' changed, it is discarded and the event is not raised.
         If temlist.Count = 0 Then
             MsgBox("没有修改任何值", MsgBoxStyle.OkOnly, "提示")
+            Me.Show()
             Return
         End If
         ' The payload must be set on the shared handler before Raise, because the handler reads it
@@ -572,19 +576,20 @@ Public Class PropertyEditFrm
         If obj IsNot Nothing Then
             If rowName.Contains("Column") Then
                 Dim itmname As String = $"{CommonClass.ToExtractIntStr(rowName)}"
-                Dim colName As String = "Column_" & itmname
-                ' The emptiness check reads the row's current value, not the incoming e.Value.
-                Dim colValue As String = GetGridProjectValue(colName)
+                ' The emptiness check reads the incoming e.Value.
+                Dim colValue As String = Convert.ToString(e.Value)
                 If String.IsNullOrEmpty(colValue) Then
                     mErrorTxt = itmname & "属性值不能为空"
+                    e.Valid = False
+                ElseIf obj.NumTag = True.ToString AndAlso Not IsNumeric(e.Value) Then
+                    mErrorTxt = "数据类型不是数字类型"
                     e.Valid = False
                 Else
                     obj.IsChange = True
                     obj.Value = e.Value
                 End If
             Else
-                ' Numeric checking applies only to entries whose name lacks "Column" and whose
-                ' NumTag is "True".
+                ' Numeric checking applies to entries whose NumTag is "True".
                 If obj.NumTag = True.ToString Then
                     If Not IsNumeric(e.Value) Then
                         mErrorTxt = "数据类型不是数字类型"
@@ -631,6 +636,7 @@ Public Class PropertyEditFrm
     End Sub
 
     Private Sub PropertyEditFrm_Closing(sender As Object, e As ComponentModel.CancelEventArgs) Handles Me.Closing
+        If mUiDoc IsNot Nothing Then RemoveHandler mUiDoc.Application.Idling, AddressOf IdlingYun
     End Sub
 
 
