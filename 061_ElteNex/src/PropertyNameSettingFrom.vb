@@ -19,6 +19,10 @@ Public Class PropertyNameSettingFrom
     ''' Edits made in this dialog, keyed by component type name and applied on OK.
     ''' </summary>
     Private _dicChangeData As New Dictionary(Of String, String) 'key 为构件类型 value为当前属性格式字符串
+    ''' <summary>
+    ''' Component type names whose stored setting is removed on OK.
+    ''' </summary>
+    Private _lisRemoveData As New List(Of String)
     Private ReadOnly _prodoc As ProjectDocument3D
     Private Class PropertyTableData
         Public Property PropertyName As String
@@ -74,6 +78,7 @@ Public Class PropertyNameSettingFrom
         End If
         Dim cptinfo As ParamType = CommInit.AzXmlConfig3D.GetCPTType(currentTree.Name)
         Dim propertyData As New List(Of PropertyTableData)()
+        If cptinfo IsNot Nothing Then
         For Each temp As ParamProperty In cptinfo.ParamPropertyList
             ' Only properties whose IsShow is exactly the string "True" are offered for insertion.
             If temp.IsShow = "True" Then
@@ -81,16 +86,17 @@ Public Class PropertyNameSettingFrom
                 propertyData.Add(PropertyData_Temp)
             End If
         Next
+        End If
         gcPropertyName.DataSource = propertyData
 
 
-        ' Precedence when showing a format: the setting stored in the project document, then an
-        ' edit made in this dialog, then the configured default, else "无属性格式".
-        If _prodoc.PropertyNameSetting.ContainsKey(currentTree.Name) Then
-            rtbDisplayValue.Text = _prodoc.PropertyNameSetting(currentTree.Name)
+        ' Precedence when showing a format: an edit made in this dialog, then the setting stored in
+        ' the project document, then the configured default, else "无属性格式".
+        If _dicChangeData.ContainsKey(currentTree.Name) Then
+            rtbDisplayValue.Text = _dicChangeData(currentTree.Name)
         Else
-            If _dicChangeData.ContainsKey(currentTree.Name) Then
-                rtbDisplayValue.Text = _dicChangeData(currentTree.Name)
+            If _prodoc.PropertyNameSetting.ContainsKey(currentTree.Name) AndAlso Not _lisRemoveData.Contains(currentTree.Name) Then
+                rtbDisplayValue.Text = _prodoc.PropertyNameSetting(currentTree.Name)
             Else
                 If _dicComponentFormat.ContainsKey(currentTree.Name) Then
                     rtbDisplayValue.Text = _dicComponentFormat(currentTree.Name)
@@ -159,9 +165,9 @@ Public Class PropertyNameSettingFrom
                             Continue For
                         Else
                             If _prodoc.PropertyNameSetting.ContainsKey(classificationItemTemp.Name) Then
-                                ' A discipline reset removes stored settings from the project
-                                ' document at once, so Cancel does not bring them back.
-                                _prodoc.PropertyNameSetting.Remove(classificationItemTemp.Name)
+                                ' A discipline reset marks stored settings for removal, which
+                                ' takes effect only when OK is pressed.
+                                _lisRemoveData.Add(classificationItemTemp.Name)
                             End If
                             If _dicChangeData.ContainsKey(classificationItemTemp.Name) Then
                                 _dicChangeData.Remove(classificationItemTemp.Name)
@@ -174,9 +180,9 @@ Public Class PropertyNameSettingFrom
         Else
             Dim cptinfo As ParamType = CommInit.AzXmlConfig3D.GetCPTType(selectTreeNode.Name)
             If _prodoc.PropertyNameSetting.ContainsKey(selectTreeNode.Name) Then
-                ' The stored setting is removed at once, not when OK is pressed, and the
+                ' The stored setting is removed when OK is pressed, and the
                 ' configured default is shown again.
-                _prodoc.PropertyNameSetting.Remove(selectTreeNode.Name)
+                _lisRemoveData.Add(selectTreeNode.Name)
             End If
             If _dicChangeData.ContainsKey(selectTreeNode.Name) Then
                 _dicChangeData.Remove(selectTreeNode.Name)
@@ -196,9 +202,9 @@ Public Class PropertyNameSettingFrom
             Dim tempTreeNode As TreeNode = tvwComponentType.Nodes.Add(temp.Name, temp.Name)
             For Each itemTemp As ClassificationItem In temp.ClassificationItemList
                 If _prodoc.PropertyNameSetting.ContainsKey(itemTemp.Name) Then
-                    ' Every listed type loses its stored setting in the project document at once,
+                    ' Every listed type loses its stored setting in the project document on OK,
                     ' and pending edits are cleared below.
-                    _prodoc.PropertyNameSetting.Remove(itemTemp.Name)
+                    _lisRemoveData.Add(itemTemp.Name)
                 End If
                 tempTreeNode.Nodes.Add(itemTemp.Name, itemTemp.Name)
                 Dim cptinfo As ParamType = CommInit.AzXmlConfig3D.GetCPTType(itemTemp.Name)
@@ -217,6 +223,11 @@ Public Class PropertyNameSettingFrom
     End Sub
     '保存按钮事件
     Private Sub btnOk_Click(sender As System.Object, e As System.EventArgs) Handles btnOk.Click
+        For Each removeName As String In _lisRemoveData
+            If _prodoc.PropertyNameSetting.ContainsKey(removeName) Then
+                _prodoc.PropertyNameSetting.Remove(removeName)
+            End If
+        Next
         ' Pending edits overwrite any setting already stored for the same type.
         For Each keyvalue As KeyValuePair(Of String, String) In _dicChangeData
             If _prodoc.PropertyNameSetting.ContainsKey(keyvalue.Key) Then
@@ -242,6 +253,9 @@ Public Class PropertyNameSettingFrom
         End If
         Dim TypeName As String = CurrentTreeNode.Name
         Dim forMat As String = rtbDisplayValue.Text
+        If forMat = "无属性格式" Then
+            Exit Sub
+        End If
 
         If _dicChangeData.ContainsKey(TypeName) Then
             _dicChangeData.Remove(TypeName)

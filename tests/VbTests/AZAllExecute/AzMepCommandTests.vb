@@ -130,6 +130,25 @@ Public Class AzMepCommandTests
     End Sub
 
     <Test>
+    Public Sub PropertyNameResetIsUndoneByCancel()
+        ' 工程量参数: 重置 on 管道, then 取消, leaves the format stored in the project document as it was
+        Dim doc = AzProjects.OpenModel(<Model version="2019"><Level id="2" name="F1" elevation="0"/></Model>, "NamesReset")
+        Dim data As New ExternalCommandData(New UIApplication(doc.Application))
+        Assert.That(CommInit.InitIncludeFuncAndProperty(data, New ElteNex.Init()), [Is].True)
+        CommInit.ProjectDocment3DManager.PropertyNameSetting("管道") = "[构件类型]"
+        Dim timer = ElteNexWindows.Answer(Of ElteNex.PropertyNameSettingFrom)(
+            Sub(frm)
+                CType(frm.Controls.Find("btnReSetCur", True).Single(), Button).PerformClick()
+                CType(frm.Controls.Find("btnCannel", True).Single(), Button).PerformClick()
+            End Sub)
+        Dim result = New AZAllExecuteCommand.PropertyNameSetting().Execute(data, "", Nothing)
+        timer.Dispose()
+        Assert.That(result, [Is].EqualTo(Result.Succeeded))
+        Assert.That(CommInit.ProjectDocment3DManager.PropertyNameSetting("管道"), [Is].EqualTo("[构件类型]"))
+        CommInit.ProjecDBDispose(doc)
+    End Sub
+
+    <Test>
     Public Sub BillQuotaEditorAddsNumberedRulesToTheChosenClass()
         ' 清单定额规则: the window lists the configuration's 给排水 / 管道; 新建 adds rules to the project database
         Dim doc = AzProjects.OpenModel(<Model version="2019"><Level id="2" name="F1" elevation="0"/></Model>, "Rules")
