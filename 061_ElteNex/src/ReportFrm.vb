@@ -105,6 +105,9 @@ Public Class ReportFrm
         ' collection.
         Dim graphicIdItem As List(Of Int32) = e.GraphicIdItem.Select(Function(x) x).ToList
         mProjectDocumentManager.RemoveCptCalcSingle(graphicIdItem)
+        For Each calcSingleId As Int32 In mTempCptCalcSingleDic.Where(Function(x) graphicIdItem.Exists(Function(y) y = x.Value.ElemId)).Select(Function(x) x.Key).ToList()
+            mTempCptCalcSingleDic.Remove(calcSingleId)
+        Next
 
         If mDeletElemGrap.IsExe = True Then
             ' The list is assigned before Raise because the handler reads it when Revit runs the
@@ -1075,15 +1078,15 @@ Public Class ReportFrm
                         CptPropertyDic.Add(primityHash, mProjectDocumentManager.CptPropertyDic.Item(primityHash))
                     End If
 
-                    ' Only the first calc entry with this hash is copied. After filtering,
-                    ' LoadProject sees at most one part per property set.
-                    Dim calcSingle As KeyValuePair(Of Int32, RaldaZa.Az3D.Base.Model.Cpt_CalcSingle) = mProjectDocumentManager.CptCalcSingleDic.FirstOrDefault(Function(x) x.Value.HashID = primityHash)
+                    ' Every calc entry with this hash is copied, so LoadProject keeps all parts
+                    ' of each property set.
+                    For Each calcSingle As KeyValuePair(Of Int32, RaldaZa.Az3D.Base.Model.Cpt_CalcSingle) In mProjectDocumentManager.CptCalcSingleDic.Where(Function(x) x.Value.HashID = primityHash)
 
-                    ' FirstOrDefault on no match returns a pair whose Value is Nothing, and that
-                    ' pair is skipped.
-                    If Not calcSingle.Value Is Nothing Then
-                        CptCalcSingleDic.Add(calcSingle.Key, calcSingle.Value)
-                    End If
+                        ' Entries whose Value is Nothing are skipped.
+                        If Not calcSingle.Value Is Nothing Then
+                            CptCalcSingleDic.Add(calcSingle.Key, calcSingle.Value)
+                        End If
+                    Next
                 Next
             End If
 
