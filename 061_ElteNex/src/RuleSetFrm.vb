@@ -186,6 +186,12 @@ Public Class RuleSetFrm
                     Dim bi As ComboBox = kj
                     bi.Items.AddRange("=,<,>,<=,>=,<>".Split(","))
                 End If
+                ' Every value box gets the Enter and Leave checks, whether or not its row
+                ' receives a stored rule.
+                If kj.Name.Contains("Value") Then
+                    AddHandler kj.Enter, AddressOf CmbValue6_Enter
+                    AddHandler kj.Leave, AddressOf CmbValue6_Leave
+                End If
                 Me.ControDic(kj.Tag.ToString).Add(kj)
             End If
         Next
@@ -233,11 +239,6 @@ Public Class RuleSetFrm
                     End If
                     If io1.Value(i).Name.Contains("Value") Then
                         io1.Value(i).Text = vcontet3
-                        ' Only value boxes in rows that received a segment get the Enter and Leave
-                        ' checks. An empty RuleValue still splits into one segment, so the first
-                        ' row gets them.
-                        AddHandler io1.Value(i).Enter, AddressOf CmbValue6_Enter
-                        AddHandler io1.Value(i).Leave, AddressOf CmbValue6_Leave
                     End If
                 Next
                 io += 1
