@@ -28,6 +28,7 @@ Public Class SpecialtySystemClear
         m_app = commandData.Application.Application
         m_doc = commandData.Application.ActiveUIDocument.Document
 
+        RemoveHandler m_app.DocumentChanged, AddressOf DocumentChangedFun
         AddHandler m_app.DocumentChanged, AddressOf DocumentChangedFun
 
         ' A failed initialisation still returns Succeeded, so Revit reports no error and
@@ -52,7 +53,7 @@ Public Class SpecialtySystemClear
         Return Result.Succeeded
     End Function
 
-    Private Sub DocumentChangedFun(ByVal sender As Object, ByVal e As Autodesk.Revit.DB.Events.DocumentChangedEventArgs)
+    Private Shared Sub DocumentChangedFun(ByVal sender As Object, ByVal e As Autodesk.Revit.DB.Events.DocumentChangedEventArgs)
         Dim doc As Document = e.GetDocument()
         If e.GetAddedElementIds().Count <> 0 Then
         End If
