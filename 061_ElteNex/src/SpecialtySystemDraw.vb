@@ -27,6 +27,7 @@ Public Class SpecialtySystemDraw
         m_app = commandData.Application.Application
         m_doc = commandData.Application.ActiveUIDocument.Document
 
+        RemoveHandler m_app.DocumentChanged, AddressOf DocumentChangedFun
         AddHandler m_app.DocumentChanged, AddressOf DocumentChangedFun
 
         ' On failed initialisation the command still returns Succeeded, so Revit shows no
@@ -53,7 +54,7 @@ Public Class SpecialtySystemDraw
         Return Result.Succeeded
     End Function
 
-    Private Sub DocumentChangedFun(ByVal sender As Object, ByVal e As Autodesk.Revit.DB.Events.DocumentChangedEventArgs)
+    Private Shared Sub DocumentChangedFun(ByVal sender As Object, ByVal e As Autodesk.Revit.DB.Events.DocumentChangedEventArgs)
         Dim doc As Document = e.GetDocument()
         If e.GetAddedElementIds().Count <> 0 Then
         End If
