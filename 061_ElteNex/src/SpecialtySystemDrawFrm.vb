@@ -196,6 +196,7 @@ Public Class SpecialtySystemDrawFrm
 
         For Each tp As TabPage In tcSystemLoop.TabPages
             imgKey = tp.ImageKey
+            tmpStr = ""
             ' A "①" at index 0 is not treated as a suffix, because the test is greater than zero.
             If imgKey.LastIndexOf("①") > 0 Then
                 imgKey = imgKey.Substring(0, imgKey.LastIndexOf("①"))
