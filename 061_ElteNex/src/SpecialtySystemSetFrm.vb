@@ -402,9 +402,10 @@ Public Class SpecialtySystemSetFrm
         Dim postImageKey As String = ""
         For Each tabPg As TabPage In Me.tcSystemLoop.TabPages
             localImageKey = tabPg.ImageKey
+            postImageKey = ""
             If localImageKey.LastIndexOf("_") > 0 Then
                 localImageKey = localImageKey.Substring(0, localImageKey.LastIndexOf("_"))
-                postImageKey = tabPg.ImageKey.Substring(tabPg.ImageKey.LastIndexOf("_"))
+                postImageKey = tabPg.ImageKey.Substring(tabPg.ImageKey.LastIndexOf("_")).Replace("_Sel", "")
             End If
             If tabPg.ImageKey = selectImgKey Then
                 tabPg.ImageKey = String.Concat(localImageKey, "_Sel", postImageKey)
@@ -793,6 +794,7 @@ Public Class SpecialtySystemSetFrm
             Me.chkAuto.Checked = False
             Me.chkExcludeSysLoop.Checked = False
             Me.chkQuarantineShowProje.Checked = False
+            checkPage.Checked = True
         End If
     End Sub
 
