@@ -103,7 +103,6 @@ Public Class TreeNodeData
 		parentNode.AddChildren(Me)
 		_id = nodeManage.GetNextById '得到最大id，作为本节点id。
 		_nodeManage = nodeManage
-		_indexOfSiblings = GetNextByIndexOfSiblingsId()   '得到未来的兄弟节点顺序，作为本节点顺序。
 		nodeManage.AddData(Me)
 	End Sub
 
@@ -157,6 +156,11 @@ Public Class TreeNodeData
 						_parent.AddChildren(tempData)
 					Next
 					_childrenList.Clear()
+				Else
+					For Each tempData As TreeNodeData In _childrenList
+						tempData._parent = Nothing
+					Next
+					_childrenList.Clear()
 				End If
 			End If
 		End If
@@ -186,10 +190,17 @@ Public Class TreeNodeData
 
 	'添加父节点
 	Public Overridable Function AddParent(nodeName As String) As TreeNodeData
-		' The new node is registered as a root, and this node becomes its last child.
+		' The new node takes this node's place under its old parent, if any, and this node becomes its last child.
 		Dim tempNode = New TreeNodeData(_nodeManage, nodeName)
+		Dim oldParent As TreeNodeData = _parent
+		If oldParent IsNot Nothing Then
+			oldParent._childrenList.Remove(Me)
+		End If
 		tempNode.AddChildren(Me)
 		_parent = tempNode
+		If oldParent IsNot Nothing Then
+			oldParent.AddChildren(tempNode)
+		End If
 		Return tempNode
 	End Function
 
