@@ -128,6 +128,7 @@ Public Class TreeTabControlRulesParametersvb
             Case "计算设置"
                 ' Rules are keyed on the parent as specialty and the node as component, so a
                 ' level-1 node is expected.
+                If selectNode.Parent Is Nothing Then Exit Sub
                 Dim templist = RulesDataSource.Where(Function(x) x.SpecialtyData.Name = selectNode.Parent.Text AndAlso x.CptName = selectNode.Text).ToList
                 For i = 0 To templist.Count - 1
                     Dim templistobje = templist(i)
@@ -298,7 +299,7 @@ Public Class TreeTabControlRulesParametersvb
                     intersList.Add(intval)
                 Next
                 If intersList.Count = 0 Then
-                    proCodestrmin = proCodestr & "PC"
+                    proCodestrmin = proCodestr & 1
                 Else
                     ' Example: existing PC1 and PC4 give PC5.
                     proCodestrmin = proCodestr & (intersList.Max + 1)
@@ -359,9 +360,10 @@ Public Class TreeTabControlRulesParametersvb
 
     Private Sub sbtnReplace_Click(sender As Object, e As EventArgs) Handles tabContRulesParameters.ProjectOutputReplaceEvent
         Dim treeNodeList = SameItemNode()
-        Dim frm = New frmReplaceItem(treeNodeList, ProjectOutputDataSource)
+        Using frm = New frmReplaceItem(treeNodeList, ProjectOutputDataSource)
         If frm.ShowDialog() = DialogResult.OK Then
             Dim selectNode = treeCpt_QD.SelectedNode
+            If selectNode Is Nothing OrElse selectNode.Parent Is Nothing Then Exit Sub
             If selectNode IsNot Nothing Then
                 ' All current outputs of this component are dropped before the dialog's selection
                 ' is added, so the result replaces rather than merges.
@@ -384,6 +386,7 @@ Public Class TreeTabControlRulesParametersvb
             Next
             SelectTreeNode(selectNode)
         End If
+        End Using
     End Sub
 
     Private Function SameItemNode() As List(Of TreeNode)

@@ -47,9 +47,9 @@ Public Class ElteNexRulesTests
         End Try
 
         Dim outputs = CommInit.ProjectDocment3DManager.CalcuRulesParametersData.BillCalculationProjectOutputData
-        Assert.That(outputs.Select(Function(o) o.CptName & " " & o.ProjectCode), [Is].EqualTo({"管道 PCPC"}))
+        Assert.That(outputs.Select(Function(o) o.CptName & " " & o.ProjectCode), [Is].EqualTo({"管道 PC1"}))
         Assert.That(rules.BillCalculationProjectOutputData, [Is].Empty)
-        Assert.That(AzProjects.Scalar(file, "select count(*) from Proj_CalculationProjectOutput_Bill where CptName = '管道' and ProjectCode = 'PCPC' and SpecialtyName = '给排水'"), [Is].EqualTo(1))
+        Assert.That(AzProjects.Scalar(file, "select count(*) from Proj_CalculationProjectOutput_Bill where CptName = '管道' and ProjectCode = 'PC1' and SpecialtyName = '给排水'"), [Is].EqualTo(1))
         CommInit.ProjecDBDispose(doc)
     End Sub
 
