@@ -18,6 +18,7 @@ Public Class UpdateConnectFrm
         Me.cmbEditName.SelectedIndex = 0
 
         ' This initial list must match the one built for 表面起点 in cmbEditName_SelectedIndexChanged.
+        Me.cmbEditUpdate.Properties.Items.Clear()
         Me.cmbEditUpdate.Properties.Items.Add("表面终点")
         Me.cmbEditUpdate.Properties.Items.Add("中心终点")
 
@@ -40,7 +41,7 @@ Public Class UpdateConnectFrm
     End Sub
 
     Private Sub cmbEditName_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbEditName.SelectedIndexChanged
-        If Me.cmbEditName.SelectedText = "表面起点" Then
+        If Me.cmbEditName.Text = "表面起点" Then
             Me.cmbEditUpdate.Properties.Items.Clear()
             Me.cmbEditUpdate.Properties.Items.Add("表面终点")
             Me.cmbEditUpdate.Properties.Items.Add("中心终点")
@@ -53,7 +54,7 @@ Public Class UpdateConnectFrm
             Me.cmbEditUpdate.Properties.Items.Add("终点偏移")
 
             Me.cmbEditUpdate.SelectedIndex = 0
-        ElseIf Me.cmbEditName.SelectedText = "中心起点" Then
+        ElseIf Me.cmbEditName.Text = "中心起点" Then
             Me.cmbEditUpdate.Properties.Items.Clear()
             Me.cmbEditUpdate.Properties.Items.Add("切换至DA")
             Me.cmbEditUpdate.Properties.Items.Add("切换至DA-FLEX-CU")
