@@ -24,7 +24,9 @@ Public Class frmReplaceItem
 
 
     Private Sub btnCollapse_Click(sender As Object, e As EventArgs) Handles btnCollapse.Click
-        tvSameItem.SelectedNode.BackColor = Color.White
+        If tvSameItem.SelectedNode IsNot Nothing Then
+            tvSameItem.SelectedNode.BackColor = Color.White
+        End If
         tvSameItem.CollapseAll()
         If tvSameItem.Nodes.Count > 0 Then
             If tvSameItem.Nodes(0).Nodes.Count > 0 Then
