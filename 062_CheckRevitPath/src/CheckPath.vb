@@ -22,6 +22,9 @@ Public Class CheckPath
 
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
         Dim path As String = GetRevitPath(cmbbb.Text)
+        If String.IsNullOrEmpty(path) Then
+            Return
+        End If
         path += "\Revit.exe"
         Shell(path, AppWinStyle.MinimizedFocus, False)
     End Sub

@@ -29,4 +29,13 @@ Public Class CheckRevitPathTests
     Public Sub FindShowsNothingWhereRevitIsNotInstalled()
         Assert.That(ClickFind("Revit2019"), [Is].EqualTo({""}))
     End Sub
+
+    <Test>
+    Public Sub LaunchDoesNothingWhereRevitIsNotInstalled()
+        Using form As New CheckRevitPath.CheckPath()
+            form.Show()
+            form.cmbbb.Text = "Revit2019"
+            Assert.DoesNotThrow(Sub() form.Button2.PerformClick())
+        End Using
+    End Sub
 End Class
