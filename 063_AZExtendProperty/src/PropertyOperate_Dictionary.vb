@@ -400,7 +400,7 @@ Public Class PropertyOperate_Dictionary
                     ClearProperty(tempElemTempFiTy)
                 Next
 
-                DelectSchema(tempGuid)
+                DelectSchema(newGuid)
 
             End If
             '赋值
@@ -1006,6 +1006,7 @@ Public Class PropertyOperate_Dictionary
         Next
 
 
+        If listElemId.Count = 0 Then Return New List(Of Element)
         Dim tempElemsTemp As IList(Of Element) = New FilteredElementCollector(m_Doc, listElemId).WhereElementIsNotElementType.WherePasses(tempElemFilTemp).ToElements()
 
         Return tempElemsTemp
@@ -1128,6 +1129,7 @@ Public Class PropertyOperate_Dictionary
             listElemId.AddRange(fecNew.WherePasses(lfcNew).ToElementIds())
         Next
 
+        If listElemId.Count = 0 Then Return New List(Of Element)
         Dim Elems1 As IList(Of Element) = New FilteredElementCollector(m_Doc, listElemId).WhereElementIsNotElementType.WherePasses(tempElemFilTemp).ToElements()
         Dim tempElemsTemp As New List(Of Element)
 
