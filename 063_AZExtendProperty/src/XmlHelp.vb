@@ -99,7 +99,7 @@ Friend Class XmlHelp
             Return
         End If
 
-        Using sw As StringWriter = New StringWriter()
+        Using sw As StringWriter = New Utf8StringWriter()
             Dim xsn As XmlSerializerNamespaces = New XmlSerializerNamespaces()
             ' An empty prefix and namespace keep the xsi and xsd declarations off the root
             ' element.
@@ -114,4 +114,14 @@ Friend Class XmlHelp
             fs.Close()
         End Using
     End Sub
+
+    Private Class Utf8StringWriter
+        Inherits StringWriter
+
+        Public Overrides ReadOnly Property Encoding As System.Text.Encoding
+            Get
+                Return System.Text.Encoding.UTF8
+            End Get
+        End Property
+    End Class
 End Class
