@@ -44,9 +44,10 @@ Public Class DescribeData
 
         If node.HasChildNodes Then
 
-            ' The typed loop variable casts each child, so a comment or text child throws
-            ' InvalidCastException.
-            For Each chilenode As XmlElement In node.ChildNodes
+            ' Children that are not elements, such as comments or text, are skipped.
+            For Each childNode As XmlNode In node.ChildNodes
+                Dim chilenode As XmlElement = TryCast(childNode, XmlElement)
+                If chilenode Is Nothing Then Continue For
 
                 ' Parsing stops at the first child with another name, and any later DescribeItem
                 ' children are skipped.
