@@ -22,8 +22,8 @@ Public Class MxCadService
         ' Only the saved file is needed from here on; the service reopens the drawing from disk.
         Runtime.InteropServices.Marshal.ReleaseComObject(db)
         Dim ret As Boolean = cadService.Open(filePath)
-        ' mxDB is assigned only here. OpenFile does not reassign it, and every Draw method adds to
-        ' this database's current space.
+        ' mxDB is assigned here and again by OpenFile, and every Draw method adds to this
+        ' database's current space.
         mxDB = cadService.GetDatabase
     End Sub
 
@@ -31,6 +31,7 @@ Public Class MxCadService
         ' The current drawing is closed first so the service holds one drawing at a time.
         cadService.Close()
         Dim ret As Boolean = cadService.Open(filePath)
+        mxDB = cadService.GetDatabase
         ' The path is recorded even when Open returns False.
         _dwgFilePath = filePath
         Return ret
