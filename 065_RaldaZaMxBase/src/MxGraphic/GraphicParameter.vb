@@ -301,7 +301,9 @@ Public Class GraphicParameter
         End If
 
         Using stream As New MemoryStream(bytBitmap)
-            Return New Bitmap(stream)
+            Using tmpImage As New Bitmap(stream)
+                Return New Bitmap(tmpImage)
+            End Using
         End Using
     End Function
 
@@ -610,13 +612,13 @@ Public Class GraphicParameter
         Dim ptArr As MxDrawPoint() = GetTextBoundPts(textObj)
         Dim textAngle As Double = RadianToAngle(textObj.Rotation)
         Dim result As Double
-        ' The rotation is converted to degrees to match GetLineAngle. The 0-2 distance is used
-        ' when that direction matches the text angle within 1 degree; otherwise the 1-3 distance
+        ' The rotation is converted to degrees to match GetLineAngle. The 0-1 distance is used
+        ' when that direction matches the text angle within 1 degree; otherwise the 1-2 distance
         ' is used.
-        If IsSameOrInverseAngle(GetLineAngle(ptArr(0), ptArr(2)), textAngle, 1) Then
-            result = ptArr(0).DistanceTo(ptArr(2))
+        If IsSameOrInverseAngle(GetLineAngle(ptArr(0), ptArr(1)), textAngle, 1) Then
+            result = ptArr(0).DistanceTo(ptArr(1))
         Else
-            result = ptArr(1).DistanceTo(ptArr(3))
+            result = ptArr(1).DistanceTo(ptArr(2))
         End If
         Return result
     End Function
