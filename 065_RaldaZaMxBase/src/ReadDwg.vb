@@ -71,20 +71,21 @@ Public Class ReadDwg
             mbText.Text = mbText.Text.Replace("\A;", "")
             mbText.Text = mbText.Text.Replace("\W1", "")
             mbText.Text = mbText.Text.Replace("\W", "")
-            ' pLayer is set from the first text only and then kept, so every text from one entity
-            ' is filed under that first text's layer.
-            If pLayer Is Nothing Then
-                pLayer = text.Layer
+            ' Each text is filed under pLayer when one is given, otherwise under its own layer.
+            Dim textLayer As String = pLayer
+            If textLayer Is Nothing Then
+                textLayer = text.Layer
             End If
+            mbText.Layer = textLayer
 
             Dim listMBText As List(Of MBText) = Nothing
             ' There is one list per layer, created when that layer's first text arrives.
-            If dicListText.TryGetValue(pLayer, listMBText) Then
+            If dicListText.TryGetValue(textLayer, listMBText) Then
                 listMBText.Add(mbText)
             Else
                 listMBText = New List(Of MBText)()
                 listMBText.Add(mbText)
-                dicListText.Add(pLayer, listMBText)
+                dicListText.Add(textLayer, listMBText)
             End If
         Next
     End Sub
@@ -132,14 +133,11 @@ Public Class ReadDwg
                     Dim pBlockReference As MxDrawBlockReference = pEnt
                     ' The block is exploded and each part is searched recursively, so nested
                     ' blocks are covered as well.
-                    Dim resbuf As MxDrawResbuf = pBlockReference.Explode
+                    Dim resbuf As MxDrawResbuf = pBlockReference.GetProp("ExplodeEx")
                     For i As Integer = 0 To resbuf.Count - 1
                         Dim ent As MxDrawEntity = resbuf.AtObject(i)
                         Call GetText(ent, Nothing, dicListText)
                     Next
-                    ' The block reference is erased from its database, so collecting text changes
-                    ' the drawing being read.
-                    pBlockReference.Erase
                     Exit Select
                 Case "MTEXT"
                     Dim listEnt As MxDrawEntity() = GraphicParameter.ExplodeEntity(pEnt, False)
