@@ -16,5 +16,6 @@ Public Class ShowGraphyTest
         Dim f As New ShowGraphyForm()
         f.mIList = ilist
         f.ShowDialog()
+        f.Dispose()
     End Sub
 End Class
