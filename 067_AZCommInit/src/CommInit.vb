@@ -89,7 +89,7 @@ Public Class CommInit
                 End If
             Next
             If mListCommShared.Count > 0 Then
-                mListCommShared = mListCommShared
+                If mCurrCommShared Is Nothing OrElse Not mListCommShared.Contains(mCurrCommShared) Then mCurrCommShared = mListCommShared(0)
             Else
                 ' With no models left, the current context is cleared so IsExistShared reports
                 ' False.
@@ -184,6 +184,7 @@ Public Class CommInit
         ' As.
         If String.IsNullOrEmpty(path.Trim) Then
             comData.Application.ActiveUIDocument.SaveAs()
+            path = doc.PathName
             If String.IsNullOrEmpty(path.Trim) Then Return False
         End If
 
@@ -222,6 +223,7 @@ Public Class CommInit
         If IsRteType(path) Then Return False
         If String.IsNullOrEmpty(path.Trim) Then
             uiApp.ActiveUIDocument.SaveAs()
+            path = doc.PathName
             If String.IsNullOrEmpty(path.Trim) Then Return False
         End If
 
@@ -346,7 +348,7 @@ Public Class CommInit
             If mIsShowDBPrompt Then
                 Dim docName As String = GetDocName(path)
                 ' {1} is a carriage return, used as a line break in the message box.
-                MsgBox(String.Format("项目{1}{0}.rvt{1}需要删除/同文件夹下的同名.azdb文件才可同步系统设置修改的内容，" & "请先备份.azdb文件，要不然会导致属性信息丢失，并重新打开项目文件！", docName, Chr(13)), MsgBoxStyle.OkOnly, "AZ消息")
+                MsgBox(String.Format("项目{1}{0}{1}需要删除/同文件夹下的同名.azdb文件才可同步系统设置修改的内容，" & "请先备份.azdb文件，要不然会导致属性信息丢失，并重新打开项目文件！", docName, Chr(13)), MsgBoxStyle.OkOnly, "AZ消息")
 
                 mIsShowDBPrompt = False
             End If

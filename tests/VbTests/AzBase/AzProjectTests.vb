@@ -68,6 +68,20 @@ Public Class AzProjectTests
     End Sub
 
     <Test>
+    Public Sub ClosingTheCurrentModelLeavesAnotherOpenModelCurrent()
+        AzProjects.UseShippedFiles()
+        Dim first = AzProjects.OpenModel(SmallModel(), "Left")
+        Dim second = AzProjects.OpenModel(SmallModel(), "Right")
+        CommInit.InitProperty(first)
+        CommInit.InitProperty(second)
+        ' the closed model's entry and its database are gone; the context is one of a model still open
+        CommInit.ProjecDBDispose(second)
+        Assert.That(CommInit.IsExistShared, [Is].True)
+        Assert.That(CommInit.CurrDocument, [Is].Not.SameAs(second))
+        CommInit.ProjecDBDispose(first)
+    End Sub
+
+    <Test>
     Public Sub AFailedUpgradeStepStopsTheChainAtTheLastVersionReached()
         ' a 1.0.0.0 database lacks the single-calculation table that step 1.0.0.1 alters
         Dim file As String = Path.Combine(Path.GetTempPath(), "az-db-" & Guid.NewGuid().ToString("N") & ".sdf")
