@@ -20,7 +20,7 @@ Public Class AxisDimensionventHandler
         End If
         Dim type As DimensionType = PublicClass.DimensionTypeSet(doc)
         ' The dimension type changes and all new dimensions share this one transaction.
-        Dim tran As New Transaction(Me.doc, "axis")
+        Using tran As New Transaction(Me.doc, "axis")
         tran.Start()
 
         type.GetParameters("文字字体")(0).[Set]("Microsoft Sans Serif")
@@ -36,6 +36,7 @@ Public Class AxisDimensionventHandler
 
         AxisDimensionTag(gridIds, doc, doc.ActiveView, type, frm.CheckEditUp.Checked, frm.CheckEditDown.Checked, frm.CheckEditLeft.Checked, frm.CheckEditRight.Checked, frm)
         tran.Commit()
+        End Using
     End Sub
 
     Private Sub AxisDimensionTag(listGrids As IEnumerable(Of ElementId), doc As Document, activeView As View, dimensionType As DimensionType, up As Boolean, down As Boolean, left As Boolean, right As Boolean, frm As AxisDimension)
@@ -192,13 +193,10 @@ Public Class AxisDimensionventHandler
         Dim verLower As Grid = Nothing
         GetTheEdgeGrider(listRefenceEdgeHigher, verHigher, verLower, doc)
         Dim ver As Line = Nothing
-        If verHigher Is Nothing OrElse verLower Is Nothing Then
+        ' Both extremes being one grid means a single crossing grid, so this edge is skipped
+        ' and the lower edge is still handled.
+        If verHigher Is Nothing OrElse verLower Is Nothing OrElse verHigher.Id.ToString() = verLower.Id.ToString() Then
         Else
-            ' Both extremes being one grid means a single crossing grid. This Return also skips
-            ' the lower edge.
-            If verHigher.Id.ToString() = verLower.Id.ToString() Then
-                Return
-            End If
             Dim verList As New List(Of Grid)() From {
                     verHigher,
                     verLower
@@ -382,6 +380,7 @@ Public Class AxisDimensionventHandler
             End If
             DrawTagLine(direc, activeView, refArryGridYup, dimensionType, doc)
         Catch ex As Exception
+            MsgBox(ex.Message & vbCrLf & ex.StackTrace)
         End Try
     End Sub
 
@@ -434,13 +433,18 @@ Public Class AxisDimensionventHandler
         End If
         Dim workLine As Line = Line.CreateBound(firstTagPlace, secondTagPlace)
 
+        Dim secondYBiger As Dimension = Nothing
         Try
-            Dim secondYBiger As Dimension = doc.Create.NewDimension(newview, workLine, refArryGrid, dimensionTypeGrid)
+            secondYBiger = doc.Create.NewDimension(newview, workLine, refArryGrid, dimensionTypeGrid)
             RevitLib.RevitDBOClass.AddProperty(secondYBiger, RevitLib.RevitDBOClass.GetEntity("尺寸标记", doc))
             secondYBiger.GetParameters("引线")(0).[Set](0)
             RevitLib.RevitDBOClass.SetPropertyValue(secondYBiger, "描述", direc, doc)
             RevitLib.RevitDBOClass.SetPropertyValue(secondYBiger, "所属功能", "轴网标注", doc)
         Catch ex As Exception
+            If secondYBiger IsNot Nothing Then
+                doc.Delete(secondYBiger.Id)
+            End If
+            Throw
         End Try
 
     End Sub
