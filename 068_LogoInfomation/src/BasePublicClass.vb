@@ -31,6 +31,7 @@ Public Class BasePublicClass
         ' The letter counter is reset so that the angle labels reuse the same letters: listNum
         ' index i names the segment with letter word+i.
         word = 65
+        Dim angleCount As Integer = 0
         For i = 0 To listNum.Count - 2
             Dim cur1 = reCurveList(listNum(i))
             Dim cur2 = reCurveList(listNum(i + 1))
@@ -42,9 +43,10 @@ Public Class BasePublicClass
                 ' decimals, so a right-angle bend prints as 90.
                 liAngle = Math.Round((liAngle * 180 / Math.PI), 3, MidpointRounding.AwayFromZero)
                 Dim str As String = System.Text.Encoding.ASCII.GetString(New Byte() {word + i}) & System.Text.Encoding.ASCII.GetString(New Byte() {word + i + 1}) & "=" & liAngle.ToString
-                ' Each angle goes right after its first segment. After i insertions the list reads
-                ' A, AB, B, BC, C…, so position i*2+1 always follows that segment's length entry.
-                listText.Insert(i * 2 + 1, str & "°" & ";")
+                ' Each angle goes right after its first segment. Position i+1 plus the number of
+                ' angles already inserted always follows that segment's length entry.
+                listText.Insert(i + 1 + angleCount, str & "°" & ";")
+                angleCount = angleCount + 1
             End If
         Next
         For j = 0 To listText.Count - 1
@@ -997,7 +999,6 @@ Public Class BasePublicClass
                     Dim li2 = ListMore(i + 1)
                     If li2.isMere Then
                         ListMore(i - 1).length = ListMore(i - 1).length + li2.length
-                        ListMore(i + 2).length = ListMore(i + 2).length + li2.length
                         ListMore(i + 2).length = ListMore(i + 2).length + li.length
                     Else
                         ListMore(i + 1).length = ListMore(i + 1).length + li.length
@@ -1340,7 +1341,7 @@ Public Class BasePublicClass
                 Dim secondLineEndPoint As XYZ = Nothing
 
                 If listline.Count = 1 Then
-                    secondLineEndPoint = CType(listline.ToList()(numup).Location, LocationCurve).Curve.GetEndPoint(numup)
+                    secondLineEndPoint = CType(listline.ToList()(0).Location, LocationCurve).Curve.GetEndPoint(numup)
                 End If
                 If listline.Count > 1 Then
                     secondLineEndPoint = CType(listline.ToList()(listline.Count - 2).Location, LocationCurve).Curve.GetEndPoint(numup)
