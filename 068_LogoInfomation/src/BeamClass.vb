@@ -77,8 +77,8 @@ Public Class BeamClass
                         NewCategoryList.Add(BuiltInCategory.OST_GenericModel)
                 End Select
             Next
-            ' Only family instances are gathered as supports.
-            Dim allwalls = New FilteredElementCollector(doc).OfClass(GetType(FamilyInstance)).ToElements
+            ' Only family instances and walls are gathered as supports.
+            Dim allwalls = New FilteredElementCollector(doc).WherePasses(New ElementMulticlassFilter(New List(Of Type) From {GetType(FamilyInstance), GetType(Wall)})).ToElements
             For Each ele As Element In allwalls
                 For Each buildin As BuiltInCategory In NewCategoryList
                     ' Built-in category ids equal the enum values, so the integer comparison
@@ -124,7 +124,7 @@ Public Class BeamClass
             ' When the beam is seen end-on, a substitute line built from the view axes is used
             ' instead of the beam axis.
             If BasePublicClass.IsParallelLine(MLine, Line.CreateBound(doc.ActiveView.ViewDirection, doc.ActiveView.ViewDirection * -1)) Then
-                MLine = Line.CreateBound(doc.ActiveView.RightDirection * -1000, doc.ActiveView.ViewDirection * 1000)
+                MLine = Line.CreateBound(doc.ActiveView.RightDirection * -1000, doc.ActiveView.RightDirection * 1000)
             End If
         Else
             MArc = CType(CType(ele.Location, LocationCurve).Curve, Arc) '获取梁弧线
@@ -213,6 +213,7 @@ Public Class BeamClass
             RebarNewClassList.Add(RebarDataDic(RebarData.Value(i)).ClassName)
         Next
         Do While CurvesList.Count > 0
+            VMRebarLine.Clear()
             Dim RJoinCurvsList As New List(Of List(Of Curve))
             Dim RJoinRebarClassList As New List(Of String)
             For Each linless As Curve In CurvesList.First
@@ -232,6 +233,7 @@ Public Class BeamClass
             ' index still to be visited.
             For p1 = CurvesList.Count - 1 To 0 Step -1
                 Dim RNum As Integer = 0
+                Error1 = False
                 For p2 = 0 To CurvesList(p1).Count - 1
 
                     ' Math.Round works on a distance in feet and rounds half to even, so any
@@ -797,9 +799,12 @@ Public Class BeamClass
         LastLine = CType(ElementList.Last.Location, LocationCurve).Curve
         LastLine.MakeUnbound()
         SLPM = LastLine.Project(SCP).XYZPoint
-        ' For an arc beam the view arc itself becomes the base curve, so its centre matches
-        ' the beam arc centre.
-        If MArc IsNot Nothing Then RebarBJLine = VMArc
+        ' For an arc beam a bound copy of the view arc becomes the base curve, so its centre
+        ' matches the beam arc centre.
+        If MArc IsNot Nothing Then
+            Dim HostArc As Arc = CType(CType(doc.GetElement(HostId).Location, LocationCurve).Curve, Arc)
+            RebarBJLine = Arc.Create(HostArc.Center, HostArc.Radius, HostArc.GetEndParameter(0), HostArc.GetEndParameter(1), doc.ActiveView.UpDirection, doc.ActiveView.RightDirection)
+        End If
 
 
         t.Start()

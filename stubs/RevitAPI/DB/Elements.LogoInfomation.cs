@@ -532,6 +532,14 @@ namespace Autodesk.Revit.DB
         internal override bool Passes(Element element) => _type.IsInstanceOfType(element) != Inverted;
     }
 
+    /// <summary>Elements of any of the classes given (or of a class derived from one).</summary>
+    public partial class ElementMulticlassFilter : ElementQuickFilter
+    {
+        private readonly List<Type> _types;
+        public ElementMulticlassFilter(IList<Type> typeList) { _types = typeList.ToList(); }
+        internal override bool Passes(Element element) => _types.Any(t => t.IsInstanceOfType(element));
+    }
+
     public partial class ExclusionFilter : ElementQuickFilter
     {
         private readonly HashSet<int> _ids;
