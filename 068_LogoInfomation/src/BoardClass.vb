@@ -223,6 +223,7 @@ Public Class BoardClass
                 tr.Commit()
             Catch ex As Exception
                 If tr.GetStatus() = TransactionStatus.Started Then tr.RollBack()
+                MsgBox(ex.Message, 0, "提示")
             End Try
 
         Next
