@@ -46,6 +46,7 @@ Public Class LogoRebarInfomationPClass1
             frmm.Show(Control.FromHandle(ptr))
             BaseControlLib.Progress.MarqueeProgress.close()
         Catch ex As Exception
+            BaseControlLib.Progress.MarqueeProgress.close()
             MsgBox("打开下料表出错" & vbCrLf & ex.Source, , "提示")
         End Try
         Return Result.Succeeded
@@ -177,7 +178,7 @@ Public Class LogoRebarInfomationSelectClass
         ' parameter, then the first "标高" parameter. The first one that yields a level is used.
         If doc.GetElement(elem1.LevelId) IsNot Nothing Then
             getLevelName = doc.GetElement(elem1.LevelId).Name
-        ElseIf elem1.GetParameters("参照标高").Count <> 0 Then
+        ElseIf elem1.GetParameters("参照标高").Count <> 0 AndAlso doc.GetElement(elem1.GetParameters("参照标高").Item(0).AsElementId()) IsNot Nothing Then
             getLevelName = doc.GetElement(elem1.GetParameters("参照标高").Item(0).AsElementId()).Name
         ElseIf elem1.GetParameters("标高").Count <> 0 Then
             getLevelName = doc.GetElement(elem1.GetParameters("标高").Item(0).AsElementId()).Name
@@ -395,6 +396,7 @@ Public Class TagFloorClass
         If selectedObjects Is Nothing OrElse selectedObjects.Count = 0 Then
             Return Result.Succeeded
         End If
+        Dim doc As Document = commandData.Application.ActiveUIDocument.Document
         PublicClass.GetViewConfigure(commandData.Application.ActiveUIDocument.Document, "板", viewName, defaultEl)
         ' If the configuration gives an empty view name, the command ends without creating tags.
         If viewName = "" Then
@@ -450,6 +452,7 @@ Public Class TagotherClass
         If selectedObjects Is Nothing OrElse selectedObjects.Count = 0 Then
             Return Result.Succeeded
         End If
+        Dim doc As Document = commandData.Application.ActiveUIDocument.Document
         PublicClass.GetViewConfigure(commandData.Application.ActiveUIDocument.Document, "其它", viewName, defaultEl)
         If viewName = "" Then
             Return Result.Succeeded
