@@ -186,6 +186,7 @@ Public Class ColumnClass
 		Dim str = "N" & RebarData.Key & "-" & RebarData.Value.Count & "-" & IDstyle & Trim(rebarnubmer.Replace("m", " ")) & "-" & Math.Round(Lenght) & "mm -" & RebarType
 		L.Start()
 
+		EleLine = DirectCast(DirectCast(Ele.Location, LocationCurve).Curve, DBB.Line)
 		meddilePoint = EleLine.Evaluate(0.5, True)
 		EleLine.MakeUnbound()
 		Dim linetest0 = DBB.Line.CreateBound(UpLine.Origin - UpLine.Direction * heightValue, UpLine.Origin + UpLine.Direction * heightValue)
