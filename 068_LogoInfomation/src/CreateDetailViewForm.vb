@@ -114,6 +114,7 @@ Public Class CreateDetailViewForm
                 traction.Commit()
             End Using
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "提示")
 
         End Try
     End Sub
