@@ -183,16 +183,17 @@ Public Class CreateRebarTagClass
                     Dim potres = sols(0).IntersectWithCurve(Line.CreateBound(tagstart, tagend), New SolidCurveIntersectionOptions())
                     Dim maxlenght As Double = Double.MinValue
                     If potres.SegmentCount > 0 Then
+                        Dim leaderend As XYZ = tagstart
                         For curSeg As Integer = 0 To potres.SegmentCount - 1
                             Dim pot As XYZ = potres.GetCurveSegment(curSeg).GetEndPoint(0)
-                            If tagstart.DistanceTo(pot) > maxlenght Then
+                            If leaderend.DistanceTo(pot) > maxlenght Then
+                                maxlenght = leaderend.DistanceTo(pot)
                                 tagstart = pot
-                                maxlenght = tagstart.DistanceTo(pot)
                             End If
                             pot = potres.GetCurveSegment(curSeg).GetEndPoint(1)
-                            If tagstart.DistanceTo(pot) > maxlenght Then
+                            If leaderend.DistanceTo(pot) > maxlenght Then
+                                maxlenght = leaderend.DistanceTo(pot)
                                 tagstart = pot
-                                maxlenght = tagstart.DistanceTo(pot)
                             End If
                         Next
 
@@ -221,6 +222,7 @@ Public Class CreateRebarTagClass
             Catch ex As Exception
                 t.RollBack()
             End Try
+            t.Dispose()
 
 
         Loop
