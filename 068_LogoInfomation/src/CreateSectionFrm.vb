@@ -53,9 +53,9 @@ Public Class CreateSectionFrm
 
         If IsNumeric(cmbDown.Text.ToString) = True Then
             If IsNumeric(CmbUp.Text.ToString) = True Then
-                ' This compares the typed text, and only when both sides are numbers, so an
+                ' This compares the numeric values, and only when both sides are numbers, so an
                 ' automatic entry on either side skips it.
-                If cmbDown.Text.ToString = CmbUp.Text.ToString Then
+                If CDbl(cmbDown.Text.ToString) = CDbl(CmbUp.Text.ToString) Then
                     MsgBox("顶高度和底高度的值不能一样", 0 + 0 + 0, "提示")
                     Exit Sub
                 End If

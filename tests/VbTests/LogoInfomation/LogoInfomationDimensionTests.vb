@@ -195,6 +195,31 @@ Public Class LogoInfomationDimensionTests
         End Try
     End Sub
 
+    ''' <summary>剖面: top and bottom heights that are one number written two ways are refused as equal, as the same
+    ''' text is, and no section is armed.</summary>
+    <Test>
+    Public Sub ViewSectionRefusesTheSameHeightWrittenTwoWays()
+        Dim doc As Document = Open(Model)
+        Dim ui As New UIApplication(doc.Application)
+        Assert.That(New CreateViewSectionClass().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
+        Dim frm = OpenFormsNow().OfType(Of CreateSectionFrm)().Single()
+        Try
+            Using watcher As New MessageBoxWatcher()
+                Find(Of TextBox)(frm, "TextBox1").Text = "800"
+                Find(Of ComboBox)(frm, "CmbUp").Text = "3000"
+                Find(Of ComboBox)(frm, "cmbDown").Text = "3000.0"
+                Find(Of Button)(frm, "BtnOk").PerformClick()
+                Assert.That(watcher.Texts, [Is].EqualTo({"顶高度和底高度的值不能一样"}))
+            End Using
+            Assert.That(ui.PostedCommands, [Is].Empty)
+        Finally
+            ViewSectionUpdater.IsOpen = False
+            ViewSectionUpdater.length = 500
+            ViewSectionUpdater.upValue = ""
+            ViewSectionUpdater.downValue = ""
+        End Try
+    End Sub
+
     ''' <summary>构件大样 (PartDetailViewExecute): each round's picked members get a callout of the plan over their box
     ''' (3 feet wider each way) at 1:10, which hides the other members there but shows the picked members' rebar, and
     ''' is named in the rename dialog; the rounds end when the user picks nothing (Esc).</summary>
