@@ -138,6 +138,7 @@ Public Class CreateViewBLL
         Dim unhideEle = New List(Of ElementId)()
         For Each ele In listElems
             Dim box = ele.BoundingBox(detailView)
+            If box Is Nothing Then Continue For
             Dim outline = New Outline(box.Min, box.Max)
             Dim filter = New BoundingBoxIntersectsFilter(outline)
 
@@ -196,6 +197,7 @@ Public Class CreateViewBLL
         Next
 
         Try
+            If xmin > xmax Then Return Nothing
             Return New Outline(New XYZ(xmin - extend, ymin - extend, zmin - extend), New XYZ(xmax + extend, ymax + extend, zmax + extend))
         Catch ex As Exception
             Return Nothing
