@@ -128,6 +128,7 @@ Public Class DesinDrawing
 
         Catch ex As Exception
             tf.RollBack()
+            Throw
         End Try
 
 
@@ -174,10 +175,10 @@ Public Class DesinDrawing
 
                         view.ChangeTypeId(ty)
                     End If
-                    ' Two viewports per row: the row advances only after an odd index.
-                    If a Mod 2 = 1 Then '每一列为2张图
-                        i += 1
-                    End If
+                End If
+                ' Two viewports per row: the row advances only after an odd index.
+                If a Mod 2 = 1 Then '每一列为2张图
+                    i += 1
                 End If
             Next
 
@@ -268,6 +269,7 @@ Public Class DesinDrawing
             tf.Commit()
         Catch ex As Exception
             tf.RollBack()
+            Throw
         End Try
 
         Return viewShea

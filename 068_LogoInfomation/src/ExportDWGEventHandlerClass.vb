@@ -197,10 +197,10 @@ Public Class ExportDWGEventHandlerClass
             Catch ex As Exception
                 MsgBox(ex.Message.ToString)
             End Try
+            Progress.MarqueeProgress.close()
             Dim views As View = DesinDrawing.CreateDraw(doc, listNewId)
 
 
-            Progress.MarqueeProgress.close()
             If isNull Then
                 MsgBox("当前表格无数据！", , "提示")
                 Exit Sub
@@ -336,10 +336,10 @@ Public Class ExportDWGEventHandlerClass
             Catch ex As Exception
                 MsgBox(ex.Message.ToString)
             End Try
+            Progress.MarqueeProgress.close()
             Dim views As View = DesinDrawing.CreateDraw(doc, listNewId)
 
 
-            Progress.MarqueeProgress.close()
             If isNull Then
                 MsgBox("当前表格无数据！", , "提示")
                 Exit Sub
