@@ -53,8 +53,7 @@ Public Class DetailViewExecute
         Else
             ' Revit's main window is made the owner so the modeless form stays above it.
             Dim hwnd = Process.GetCurrentProcess.MainWindowHandle
-            Dim owner As IWin32Window = System.Windows.Forms.Control.FromHandle(hwnd)
-            detailViewForm.Show(owner)
+            detailViewForm.Show(If(hwnd = IntPtr.Zero, Nothing, New HideShowClass.OwnerWindow(hwnd)))
         End If
     End Sub
 
