@@ -60,11 +60,12 @@ Public Class DetailViewUpdater
 
                 ' Only the first boundary loop is passed to view creation.
                 Dim norCurveLoop As CurveLoop = region.GetBoundaries().Item(0)
-                ' View creation errors are swallowed, so the region is still deleted below.
+                ' If view creation fails, the message is shown; the region is still deleted below.
                 Try
                     Dim viewCreator As New CreateViewBLL(doc, DetailViewSetting)
                     viewCreator.CreateDetailView(norCurveLoop)
                 Catch ex As Exception
+                    Autodesk.Revit.UI.TaskDialog.Show(GetUpdaterName(), ex.Message)
                 End Try
 
             End If
