@@ -424,7 +424,12 @@ Public Class DragLogoClass
         ' 钢筋尺寸标注
         If isHoop Then
             ' hoop is the host curve shifted, so it is a Line only for a straight host.
-            Dim dimensionObj As Dimension = doc.Create.NewDimension(doc.ActiveView, CType(hoop, Line), dimensionArray, DimensionTypeEle)
+            Dim dimLine As Line = TryCast(hoop, Line)
+            If dimLine Is Nothing Then
+                ' An arc host is dimensioned along the chord of the shifted curve.
+                dimLine = Line.CreateBound(hoop.GetEndPoint(0), hoop.GetEndPoint(1))
+            End If
+            Dim dimensionObj As Dimension = doc.Create.NewDimension(doc.ActiveView, dimLine, dimensionArray, DimensionTypeEle)
             Dim dimensionEle1_type As Element = doc.GetElement(dimensionObj.GetTypeId())
         End If
 
