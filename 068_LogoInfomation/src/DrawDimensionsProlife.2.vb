@@ -27,7 +27,7 @@ Partial Public Class DrawDimensionsProlife
             If ele.Category IsNot Nothing Then
                 ' Views are skipped unless their type is named "楼层平面". Elements with no category
                 ' skip this check.
-                If doc.GetElement(ele.GetTypeId()).Name <> "楼层平面" Then
+                If doc.GetElement(ele.GetTypeId()) Is Nothing OrElse doc.GetElement(ele.GetTypeId()).Name <> "楼层平面" Then
                     If ele.Category.Name = "视图" Then
                         Continue For
                     End If
@@ -105,7 +105,7 @@ Partial Public Class DrawDimensionsProlife
                         ' with bounds 0 and 0.5, an end at 0.50005 is dropped and one at 0.6 is
                         ' kept.
                         Dim doorhostPl As List(Of Edge) = doorhostEdl.Where(Function(dhel)
-                                                                                If Not CType(dhel.AsCurve, Line).Direction.Normalize.IsAlmostEqualTo(XYZ.BasisZ) Then
+                                                                                If Not TypeOf dhel.AsCurve Is Line OrElse Not CType(dhel.AsCurve, Line).Direction.Normalize.IsAlmostEqualTo(XYZ.BasisZ) Then
                                                                                     Return False
                                                                                 End If
 
