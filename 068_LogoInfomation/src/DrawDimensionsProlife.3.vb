@@ -201,7 +201,7 @@ Partial Public Class DrawDimensionsProlife
             Dim flag As Boolean = False
             ' The sides are filtered by checkbox only when there are exactly four groups and
             ' groups 0/1 and 2/3 are nearly perpendicular; otherwise every side is dimensioned.
-            If edgeGroups.Count = 4 AndAlso edgeGroups.Values.ToList(0)(0).Direction.DotProduct(edgeGroups.Values.ToList(1)(0).Direction) < 0.008 AndAlso edgeGroups.Values.ToList(2)(0).Direction.DotProduct(edgeGroups.Values.ToList(3)(0).Direction) < 0.008 Then
+            If edgeGroups.Count = 4 AndAlso Math.Abs(edgeGroups.Values.ToList(0)(0).Direction.DotProduct(edgeGroups.Values.ToList(1)(0).Direction)) < 0.008 AndAlso Math.Abs(edgeGroups.Values.ToList(2)(0).Direction.DotProduct(edgeGroups.Values.ToList(3)(0).Direction)) < 0.008 Then
                 flag = True
             End If
             For i = 0 To edgeGroups.Count - 1
