@@ -92,7 +92,7 @@ Partial Public Class DrawDimensionsProlife
                 Dim newvDir = ((fEdeVdir - intersectionxyz).Normalize + (sameEdeVdir - intersectionxyz).Normalize).Normalize
                 Dim pp = (InsideMaskant / Math.Sin(newvDir.AngleTo((SameEde.Evaluate(0) - SameEde.Evaluate(1)))))
 
-                maskLine = Line.CreateBound(sameEdeVdir + newvDir * pp, sameEdeVdir + newvDir * pp + Dir / 304.8)
+                maskLine = Line.CreateBound(intersectionxyz + newvDir * pp, intersectionxyz + newvDir * pp + Dir / 304.8)
             End If
         End If
         Dim baohuceng As DetailCurve = Nothing
