@@ -67,9 +67,10 @@ Partial Public Class DrawDimensionsProlife
             Dim DoorList As List(Of Element) = New FilteredElementCollector(doc, doc.ActiveView.Id).OfCategory(BuiltInCategory.OST_Dimensions).ToList
             If Not DoorList Is Nothing AndAlso DoorList.Count > 0 Then
                 ' Keeps dimensions whose location point lies within 0.1 ft of the element's first
-                ' location-curve endpoint. This is checked vertically (dot with Z) and
-                ' horizontally (length of the cross with Z).
-                DoorList = DoorList.Where(Function(x) Math.Abs((CType(x.Location, LocationPoint).Point - CType(el.Location, LocationCurve).Curve.GetEndPoint(0)).DotProduct(Autodesk.Revit.DB.XYZ.BasisZ)) <= 0.1 AndAlso Math.Abs((CType(x.Location, LocationPoint).Point - CType(el.Location, LocationCurve).Curve.GetEndPoint(0)).CrossProduct(Autodesk.Revit.DB.XYZ.BasisZ).GetLength) <= 0.1).ToList
+                ' location-curve endpoint, or of its location point. This is checked vertically
+                ' (dot with Z) and horizontally (length of the cross with Z).
+                Dim elPt As Autodesk.Revit.DB.XYZ = If(TypeOf el.Location Is LocationPoint, CType(el.Location, LocationPoint).Point, CType(el.Location, LocationCurve).Curve.GetEndPoint(0))
+                DoorList = DoorList.Where(Function(x) Math.Abs((CType(x.Location, LocationPoint).Point - elPt).DotProduct(Autodesk.Revit.DB.XYZ.BasisZ)) <= 0.1 AndAlso Math.Abs((CType(x.Location, LocationPoint).Point - elPt).CrossProduct(Autodesk.Revit.DB.XYZ.BasisZ).GetLength) <= 0.1).ToList
             End If
 
             Dim Fangda As Boolean = False
@@ -110,7 +111,7 @@ Partial Public Class DrawDimensionsProlife
                             Ptct.BasisY = uidoc.ActiveView.ViewDirection.CrossProduct(CurLine.Direction)
                             Dim MinX As Double = PtList.Select(Function(x) Ptct.Inverse.OfPoint(x).X).Min
                             Dim MaxX As Double = PtList.Select(Function(x) Ptct.Inverse.OfPoint(x).X).Max
-                            Dim hoste1LineList2 As List(Of Edge) = Hoste1LineList.Where(Function(x) Ptct.Inverse.OfVector(x.Evaluate(0) - x.Evaluate(1)).IsAlmostEqualTo(Autodesk.Revit.DB.XYZ.BasisX)).ToList
+                            Dim hoste1LineList2 As List(Of Edge) = Hoste1LineList.Where(Function(x) Ptct.Inverse.OfVector(x.Evaluate(1) - x.Evaluate(0)).Normalize().IsAlmostEqualTo(Autodesk.Revit.DB.XYZ.BasisX)).ToList
                             ' Element edges are replaced only when some host edge qualifies.
                             ' Otherwise the element's own edges stay and Fangda remains False.
                             If hoste1LineList2.Count > 0 Then
