@@ -202,17 +202,17 @@ Partial Public Class DrawDimensionsProlife
             Next
             ' The edge loop wraps around, so a last run parallel to the first run is merged into
             ' it and the first key is dropped.
-            If dic.Count > 1 AndAlso dic.Last.Value(0).Direction.AngleTo(dic.First.Value(0).Direction) < 0.017453292519943295 OrElse dic.Last.Value(0).Direction.AngleTo(dic.First.Value(0).Direction.Negate) < 0.017453292519943295 Then
+            If dic.Count > 1 AndAlso (dic.Last.Value(0).Direction.AngleTo(dic.First.Value(0).Direction) < 0.017453292519943295 OrElse dic.Last.Value(0).Direction.AngleTo(dic.First.Value(0).Direction.Negate) < 0.017453292519943295) Then
                 dic.Last.Value.AddRange(dic.First.Value)
                 dic.Remove(dic.First.Key)
             End If
             '接下来不一定是四个边 也可能是六个边 八个边
             Dim isR As Boolean = False
             ' isR holds only for exactly four runs whose first pair and second pair are nearly
-            ' perpendicular (dot product below 0.008). Only then do the side checkboxes filter
+            ' perpendicular (absolute dot product below 0.008). Only then do the side checkboxes filter
             ' which sides are dimensioned.
-            If dic.Count = 4 AndAlso dic.Values.ToList(0)(0).Direction.DotProduct(dic.Values.ToList(1)(0).Direction) < 0.008 Then
-                If dic.Values.ToList(2)(0).Direction.DotProduct(dic.Values.ToList(3)(0).Direction) < 0.008 Then
+            If dic.Count = 4 AndAlso Math.Abs(dic.Values.ToList(0)(0).Direction.DotProduct(dic.Values.ToList(1)(0).Direction)) < 0.008 Then
+                If Math.Abs(dic.Values.ToList(2)(0).Direction.DotProduct(dic.Values.ToList(3)(0).Direction)) < 0.008 Then
                     isR = True
                 End If
             End If
@@ -253,7 +253,7 @@ Partial Public Class DrawDimensionsProlife
                 Dim picMin1Face As PlanarFace = Nothing
                 Dim picMin2Face As PlanarFace = Nothing
                 '平面立面都有g  判断准则 面片的法方向与水平面方向的夹角
-                For i = 0 To dic.Count - 1
+                For i = 0 To pFace.EdgeLoops(0).Size - 1
                     ' For inner or outer cover, vertical edges are checked. The adjacent face not
                     ' facing the viewer is taken. The largest such face whose XVector runs along
                     ' the axis gives picMin1, and the largest against the axis gives picMin2.
