@@ -184,6 +184,7 @@ Partial Public Class DrawDimensionsProlife
         Catch ex As Exception
             ts.RollBack()
             MsgBox(ex.Message & ex.StackTrace)
+            Return Nothing
         End Try
 
         If dimType0.Name = "对角线_1.4mm_RomanD" Then
@@ -326,7 +327,7 @@ Partial Public Class DrawDimensionsProlife
     '判断两点是否相等
     Public Shared Function IsSameXyz(pt1 As XYZ, pt2 As XYZ, Optional per As Double = 0.001) As Boolean
         ' Each axis is compared separately, so this is a box test, not a distance test.
-        If Abs(pt1.X - pt2.X) < 0.001 AndAlso Abs(pt1.Y - pt2.Y) < 0.001 AndAlso Abs(pt1.Z - pt2.Z) < 0.001 Then
+        If Abs(pt1.X - pt2.X) < per AndAlso Abs(pt1.Y - pt2.Y) < per AndAlso Abs(pt1.Z - pt2.Z) < per Then
             Return True
         Else
             Return False
