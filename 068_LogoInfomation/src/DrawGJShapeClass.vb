@@ -38,6 +38,7 @@ Public Class DrawGJShapeClass
         Dim strEndBend As HookClass = Nothing
         ' Collection is 1-based, so col(1) is its first item.
         DrawRebarBmp.DrawCurvesShape1(RebarShap, coordinate, col(1), view, textType, strStartBend, strEndBend, listLen, 3200, 650) '绘制样式
+        bmp.Dispose()
     End Sub
     ''' <summary>
     ''' 绘制表格钢筋几何图形
@@ -473,7 +474,6 @@ Public Class DrawGJShapeClass
         Dim ptx1 As PointF
         ptx1.X = x_Pt0 + len
         ptx1.Y = height / 2
-        bmp = New Bitmap(width, height)
         Dim gr As Graphics = Graphics.FromImage(bmp)
         gr.DrawLine(Pens.White, Ptx0, ptx1)
         Dim elng As Integer = 0
@@ -588,7 +588,7 @@ Public Class DrawGJShapeClass
         Dim Otherstartpt = ((STBegin + pt1) / 2)
         Dim elng As String = listLen(0).ToString
         Dim endpt As XYZ = ((pt1 + pt2) / 2)
-        Dim Str As String = (listLen(1) + listLen(1)).ToString
+        Dim Str As String = (listLen(1) + listLen(2)).ToString
         Dim endpoint1 As XYZ = ((pt2 + pt3) / 2)
         Dim Str1 As String = (listLen(3) + listLen(4)).ToString
         CreateDetailElement.NewTextNote(doc, view, textType, endpt, Math.PI, elng.Length * 0.007, TextAlignFlags.TEF_ALIGN_RIGHT, elng)
