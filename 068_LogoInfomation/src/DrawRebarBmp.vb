@@ -21,8 +21,9 @@ Public Class DrawRebarBmp
         ' The shape is centred on the middle of its bounding rectangle.
         Dim origPt As New PointDouble((mbr.XMax + mbr.XMin) / 2, (mbr.YMax + mbr.YMin) / 2)
         Dim bmp As New Bitmap(mLength, mWidth)
-        Dim g As Graphics = Graphics.FromImage(bmp)
-        DrawLineAndArc(g, objs, rate, origPt, mLength, mWidth, rebarStyle, shook, ehook, listLen)
+        Using g As Graphics = Graphics.FromImage(bmp)
+            DrawLineAndArc(g, objs, rate, origPt, mLength, mWidth, rebarStyle, shook, ehook, listLen)
+        End Using
         Return bmp
     End Function
 
@@ -94,7 +95,9 @@ Public Class DrawRebarBmp
                     End If
                 End If
                 Dim str As PointF = ComponentMath.PointDblToPointF(basPt)
-                g.DrawString(System.Text.Encoding.ASCII.GetString(New Byte() {num}), New Font("宋体", 10), Brushes.Black, str)
+                Using lblFont As New Font("宋体", 10)
+                    g.DrawString(System.Text.Encoding.ASCII.GetString(New Byte() {num}), lblFont, Brushes.Black, str)
+                End Using
                 num = num + 1
                 index = index + 1
                 g.DrawLine(Pens.Black, ComponentMath.PointDblToPointF(spt), ComponentMath.PointDblToPointF(ept))
