@@ -88,9 +88,7 @@ Public Class DrawTagFrm
 
         If RadioButton1.Checked Then
             eles = New FilteredElementCollector(doc, doc.ActiveView.Id).OfClass(GetType(FamilyInstance)).OfCategory(BuiltInCategory.OST_Columns).ToElements
-            ' Structural columns come from the whole document, not only the active view. The same
-            ' holds for the extra categories at 350 and 351.
-            eles.AddRange(New FilteredElementCollector(doc).OfClass(GetType(FamilyInstance)).OfCategory(BuiltInCategory.OST_StructuralColumns).ToElements)
+            eles.AddRange(New FilteredElementCollector(doc, doc.ActiveView.Id).OfClass(GetType(FamilyInstance)).OfCategory(BuiltInCategory.OST_StructuralColumns).ToElements)
 
             tagTypeId = tagTypeIdColumn
         End If
@@ -108,18 +106,19 @@ Public Class DrawTagFrm
         End If
         If RadioButton5.Checked Then
             eles = New FilteredElementCollector(doc, doc.ActiveView.Id).OfClass(GetType(Floor)).OfCategory(CType(-2009030, BuiltInCategory)).ToElements
-            eles.AddRange(New FilteredElementCollector(doc).OfClass(GetType(FamilyInstance)).OfCategory(BuiltInCategory.OST_GenericModel).ToElements)
-            eles.AddRange(New FilteredElementCollector(doc).OfClass(GetType(FamilyInstance)).OfCategory(BuiltInCategory.OST_StructuralFoundation).ToElements)
+            eles.AddRange(New FilteredElementCollector(doc, doc.ActiveView.Id).OfClass(GetType(FamilyInstance)).OfCategory(BuiltInCategory.OST_GenericModel).ToElements)
+            eles.AddRange(New FilteredElementCollector(doc, doc.ActiveView.Id).OfClass(GetType(FamilyInstance)).OfCategory(BuiltInCategory.OST_StructuralFoundation).ToElements)
             tagTypeId = tagTypeIdQt
         End If
         Try
             tran.Start()
             CreatIndependentTagyx(doc, eles, doc.ActiveView, floorTagDic, tagTypeId, CheckBox5.Checked, yxcd)
             tran.Commit()
+            MsgBox("标记生成成功！", , "提示")
         Catch ex As Exception
             tran.RollBack()
+            MsgBox("标记生成失败：" & ex.Message, , "提示")
         End Try
-        MsgBox("标记生成成功！", , "提示")
         Me.Close()
     End Sub
     ''' <summary>
@@ -169,7 +168,7 @@ Public Class DrawTagFrm
 
                 ElementTransformUtils.MoveElement(doc, idt.Id, ajustP)
             Else
-                If InsEle.Location IsNot Nothing AndAlso TypeOf InsEle.Location Is LocationCurve Then
+                If InsEle.Location IsNot Nothing AndAlso TypeOf InsEle.Location Is LocationCurve AndAlso TypeOf CType(InsEle.Location, LocationCurve).Curve Is Line Then
                     Dim l As Line = CType(CType(InsEle.Location, LocationCurve).Curve, Line)
                     Dim normal As XYZ = (l.GetEndPoint(0) - l.GetEndPoint(1)).Normalize
                     Dim livertical = logoViewClass.liverticalne(doc, l)
@@ -185,8 +184,8 @@ Public Class DrawTagFrm
                 Else
                     midx = (bbx.Min.X + bbx.Max.X) / 2
 
-                    ' Elements without a location line get their tag head above the top edge of
-                    ' the box, offset in +Y by the same converted length.
+                    ' Elements without a straight location line get their tag head above the top
+                    ' edge of the box, offset in +Y by the same converted length.
                     midy = bbx.Max.Y
 
                     centerP = New XYZ(midx, midy, 0)

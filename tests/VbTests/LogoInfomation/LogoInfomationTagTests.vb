@@ -72,6 +72,35 @@ Public Class LogoInfomationTagTests
         Assert.That(Tags(doc).Count, [Is].EqualTo(1))
     End Sub
 
+    ''' <summary>平法绘图 with leaders (墙): a curved wall that has a mark is tagged too, its head above the wall's box, as
+    ''' for a wall without a straight location line.</summary>
+    <Test>
+    Public Sub LogoDrawWithLeadersTagsACurvedWall()
+        Dim doc As Document = Open(
+            <Model version="2019">
+                <Level id="2" name="F1" elevation="0"/>
+                <ViewPlan id="22" name="一层结构平面" level="2"/>
+                <WallType id="4" name="墙200" width="200"/>
+                <Wall id="5" type="4" baseLevel="2" baseOffset="0" height="3000"><Param name="标记" type="Text" value="Q1"/><Arc from="0,0,0" to="6000,0,0" through="3000,1500,0"/></Wall>
+            </Model>)
+        RevitModels.ShippedPropertyClasses(doc)
+        Dim frm As New DrawTagFrm With {.doc = doc}
+        Using driver As New ModalFormDriver(Of DrawTagFrm)(Sub(f)
+                                                                 Find(Of RadioButton)(f, "RadioButton3").Checked = True
+                                                                 Find(Of CheckBox)(f, "CheckBox5").Checked = True
+                                                                 Find(Of Control)(f, "TextBoxNum1").Text = "0"
+                                                                 Find(Of Button)(f, "BtnOk").PerformClick()
+                                                             End Sub),
+              watcher As New MessageBoxWatcher()
+            frm.ShowDialog()
+            If driver.Failure IsNot Nothing Then Throw driver.Failure
+            Assert.That(watcher.Texts, [Is].EqualTo({"标记生成成功！"}))
+        End Using
+        Dim made = Tags(doc)
+        Assert.That(made.Select(Function(t) RevitLibIxreVik.RevitVersionClass.TaggedLoaclElementid(t).IntegerValue), [Is].EqualTo({5}))
+        Assert.That(made(0).TagHeadPosition.Y / Mm, [Is].GreaterThan(1500))
+    End Sub
+
     ''' <summary>导出DWG (ExportDwgClass → ExportDwgFrm): the window lists the model's sheets; the checked one goes to a
     ''' DWG named after its number and name where the user saves, with the lines of its view; the unchecked one stays
     ''' behind, and with nothing checked nothing is asked or written.</summary>
