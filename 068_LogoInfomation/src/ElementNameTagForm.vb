@@ -40,6 +40,7 @@ Public Class ElementNameTagForm
     ''' The tree is rebuilt so it lists the newly active view's elements.
     ''' </summary>
     Private Sub ViewActived(sender As Object, e As Autodesk.Revit.UI.Events.ViewActivatedEventArgs)
+        If Not e.Document.Equals(Me.doc) Then Return
         Me.targetView = e.CurrentActiveView
         InitTreeData()
     End Sub
@@ -65,6 +66,10 @@ Public Class ElementNameTagForm
         cbxDistance.SelectedItem = 5
         InitTreeData()
         AddHandler RevitDevHelper.RevitData.Revit.UIApp.ViewActivated, AddressOf ViewActived
+    End Sub
+
+    Private Sub ElementNameTagForm_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+        RemoveHandler RevitDevHelper.RevitData.Revit.UIApp.ViewActivated, AddressOf ViewActived
     End Sub
 
 
@@ -180,7 +185,7 @@ Public Class ElementNameTagForm
         ' An empty selection, such as a category node with no leaves, changes nothing in the
         ' model.
         If listTargetIds.Count = 0 Then Return
-        CreateElementTag(listTargetIds, e.Node.Checked)
+        CreateElementTag(New List(Of ElementId)(listTargetIds), e.Node.Checked)
     End Sub
 
     ''' <summary>
@@ -213,7 +218,8 @@ Public Class ElementNameTagForm
                                         ' the node was checked.
                                         Dim ArrowType As Integer = cbxArrow.SelectedValue
                                         Dim SetLeader As Boolean = chbLeader.Checked
-                                        Dim tagDistance As Integer = cbxDistance.Text
+                                        Dim tagDistance As Integer
+                                        If Not Integer.TryParse(cbxDistance.Text, tagDistance) Then Return Nothing
                                         ' This converts a paper distance in mm to model feet at
                                         ' the view scale. At a scale of 100 and a distance of 5,
                                         ' it gives 100 * 5 / 304.8 ≈ 1.64 ft.
@@ -221,7 +227,7 @@ Public Class ElementNameTagForm
                                         Dim nameTagSize As String = cbxSize.SelectedItem.ToString()
                                         Dim fSymbol As FamilySymbol = Nothing
                                         Dim listLeaderChangeIds As List(Of ElementId) = New List(Of ElementId)
-                                        For Each elemId As ElementId In Me.listTargetIds
+                                        For Each elemId As ElementId In listIds
                                             Dim elem As Element = Me.doc.GetElement(elemId)
                                             If elem Is Nothing OrElse Not elem.IsValidObject Then Continue For
                                             ' The tag type is chosen once, from the first valid
