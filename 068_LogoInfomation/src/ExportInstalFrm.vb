@@ -28,7 +28,7 @@ Public Class ExportInstalFrm
         '导入相应的族
         Dim tr As New Transaction(doc, "EvenThing")
         ' All four title block families load in one transaction. If any load fails, all four are
-        ' rolled back and the form still opens.
+        ' rolled back, the error is shown and the form still opens.
         Try
             tr.Start()
             RevitLib.CreateDetailElement.GetFamily(doc, "A0 公制")
@@ -38,6 +38,7 @@ Public Class ExportInstalFrm
             tr.Commit()
         Catch ex As Exception
             tr.RollBack()
+            MsgBox(ex.Message)
         End Try
 
         '设置datagrid
@@ -120,7 +121,7 @@ Public Class ExportInstalFrm
             ElseIf dr("PrjName").ToString = "钢筋标注样式" Then
                 Select Case dr("prjvalue").ToString
                     Case 0
-                        RadioButton5.Select()
+                        RadioButton7.Select()
                     Case 1
                         RadioButton7.Select()
                     Case 2
@@ -134,7 +135,7 @@ Public Class ExportInstalFrm
                     Case 6
                         RadioButton12.Select()
                     Case Else
-                        RadioButton6.Select()
+                        RadioButton7.Select()
                 End Select
             End If
 
@@ -158,11 +159,14 @@ Public Class ExportInstalFrm
                 For Each te As Element In textlist
                     If te.Name = "晨曦出图设置" Then doc.Delete(te.Id)
                 Next
-                typeEle = CType(textlist(0), TextNoteType).Duplicate("晨曦出图设置")
+                typeEle = CType(textlist.First(Function(t) t.IsValidObject), TextNoteType).Duplicate("晨曦出图设置")
                 RevitDBOClass.AddProperty(typeEle, RevitDBOClass.GetEntity("出图设置", doc))
                 tr.Commit()
             Catch ex As Exception
                 tr.RollBack()
+                MsgBox(ex.Message)
+                Me.Close()
+                Exit Sub
             End Try
 
         End If
@@ -176,7 +180,7 @@ Public Class ExportInstalFrm
         CmbCad.Text = cadb
         ' Stored lists may use the short name 墙. The tree node is 结构墙, e.g. "结构柱,墙" becomes
         ' "结构柱,结构墙".
-        strs = strs.Replace(",墙", ",结构墙")
+        strs = ("," & strs).Replace(",墙", ",结构墙").Substring(1)
         Dim fms As String = RevitDBOClass.GetPropertyValue(typeEle, "图纸框大小", doc)
 
         '将读取到的数据进行设置
@@ -357,7 +361,7 @@ Public Class ExportInstalFrm
 
     Private Sub TabControl1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles 集合.SelectedIndexChanged
         Label4.Text = ""
-        If 集合.SelectedTab.Tag Is Nothing AndAlso 集合.SelectedTab.Tag.ToString = "" Then Exit Sub
+        If 集合.SelectedTab.Tag Is Nothing OrElse 集合.SelectedTab.Tag.ToString = "" Then Exit Sub
         Dim st As String = 集合.SelectedTab.Tag.ToString
         ' The tab note is split on "/" into paragraphs, each followed by a blank line. For
         ' example, "1.a/2.b" shows as "1.a", blank, "2.b". Empty pieces are skipped.

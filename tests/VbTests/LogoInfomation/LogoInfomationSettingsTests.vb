@@ -35,6 +35,8 @@ Public Class LogoInfomationSettingsTests
                 <Family id="30" name="A1 公制" category="OST_TitleBlocks"><Symbol id="31" name="A1 公制"/></Family>
             </Model>)
         Try
+            ' the program's property classes, as the add-in reads them at start: the window files its settings under 出图设置
+            RevitModels.ShippedPropertyClasses(doc)
             Assert.That(db.ExecSQLPara("create table ins_cpt_item_rebar_proportion (id int, name nvarchar(50), value nvarchar(50), classify int)", True, ""), [Is].True)
             Assert.That(db.ExecSQLPara("create table Prj_TagInformation (PrjName nvarchar(50), prjvalue nvarchar(50))", True, ""), [Is].True)
             Call New SqlDbOperating.InitClass().Init(db)
