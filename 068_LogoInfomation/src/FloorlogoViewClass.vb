@@ -67,6 +67,7 @@ Imports LockClass
                     Continue For
                 End If
 
+                floorReflist = New List(Of Reference)
                 For Each item As Element In levelElementList(levelIdItem).ToList()
                     floorReflist.Add(New Reference(item))
                 Next
