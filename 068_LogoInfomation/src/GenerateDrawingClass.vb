@@ -30,6 +30,7 @@ Public Class GenerateDrawingClass
         tran.Commit()
       Catch ex As Exception
         tran.RollBack()
+        Autodesk.Revit.UI.TaskDialog.Show("GenerateDrawing", ex.Message)
       End Try
 
       GrawingBathFrm.doc = doc
