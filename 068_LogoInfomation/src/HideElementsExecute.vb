@@ -40,12 +40,14 @@ Public Class HideElementsExecute
                         End If
                     Next
 
-                    uiDoc.ActiveView.HideElements(eleIds)
+                    If eleIds.Count > 0 Then
+                        uiDoc.ActiveView.HideElements(eleIds)
+                    End If
                 End If
 
                 tran.Commit()
             End Using
-        Catch ex As Exception
+        Catch ex As Autodesk.Revit.Exceptions.OperationCanceledException
             Return
         End Try
 
