@@ -25,9 +25,22 @@ Public Class HideShowClass
             theForm.Close()
             HasThisForm.Activate()
         Else
-            theForm.Show(System.Windows.Forms.Control.FromHandle(ptr))
+            theForm.Show(If(ptr = IntPtr.Zero, Nothing, New OwnerWindow(ptr)))
         End If
         Return Result.Succeeded
 
     End Function
+
+    Friend Class OwnerWindow
+        Implements System.Windows.Forms.IWin32Window
+        Private ReadOnly _handle As IntPtr
+        Public Sub New(handle As IntPtr)
+            _handle = handle
+        End Sub
+        Public ReadOnly Property Handle As IntPtr Implements System.Windows.Forms.IWin32Window.Handle
+            Get
+                Return _handle
+            End Get
+        End Property
+    End Class
 End Class
