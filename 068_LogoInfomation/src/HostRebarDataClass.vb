@@ -231,6 +231,7 @@ Public Class HostRebarDataClass
         Catch ex As Exception
             MsgBox(ex.StackTrace, MsgBoxStyle.OkOnly, "提示")
             trans.RollBack()
+            returnline.Clear()
         End Try
         Return returnline
     End Function
@@ -254,6 +255,7 @@ Public Class HostRebarDataClass
         ' DrawRebarLineStyle commits its own transaction, so this method must be called with no
         ' transaction open. The rotation and the move below use two further transactions.
         Dim createlines = DrawRebarLineStyle(lines, remarks)
+        If createlines.Count = 0 Then Return createlines
         Dim linecfsElementidList = createlines.Select(Function(e) e.Id).ToList
         Dim trans = New Transaction(doc, "Eventhing")
         trans.Start()
@@ -547,13 +549,11 @@ Public Class HostRebarDataClass
         For Each kv As KeyValuePair(Of String, List(Of ElementId)) In ReabrNumberDic
             Dim ReOrecset2 = New OverrideGraphicSettings()
             Dim IsLeft As Boolean = False
-            ' The line colour is set before TextColor is reassigned, so the bars' projection lines
-            ' take the previous group's colour. Group 0 gets (255,128,64) and group k gets
-            ' ColorList((k - 1) Mod 10), while the fill uses ColorList(k Mod 10).
-            ReOrecset2.SetProjectionLineColor(TextColor)
             ' Colours repeat every ten groups, so group 10 reuses group 0's fill.
             TextColor = ColorList(RefColorNum Mod 10)
             LineColor = ColorList(RefColorNum Mod 10)
+            ' The bars' projection lines take the same colour as their fill.
+            ReOrecset2.SetProjectionLineColor(TextColor)
             RevitVersionClass.SetProjectionFillColor(ReOrecset2, TextColor)
             RevitVersionClass.SetProjectionFillPatternId(ReOrecset2, solidFill)
             Dim ReOrecset = New OverrideGraphicSettings()
