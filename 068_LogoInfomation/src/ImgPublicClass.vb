@@ -30,6 +30,7 @@ Public Class ImgPublicClass
         Dim g As Graphics = Graphics.FromImage(bmp)
         DrawgjGraphy(g, LineObj, ArcObj, rate, orgPt, bmp)
         Drawgjccline(g, LineObj1, ArcObj1, rate, orgPt, bmp)
+        g.Dispose()
     End Sub
     ''' <summary>
     ''' Tag holds "caption~index". TextKeyDown uses the index to move focus, and TextLeave uses the
@@ -138,9 +139,10 @@ Public Class ImgPublicClass
         textValue = CType(sender, TextBox).Text
         CType(sender, TextBox).BackColor = Color.FromKnownColor(KnownColor.Highlight)
         CType(sender, TextBox).ForeColor = Color.Black
-        ' Placeholders are fully selected. Valid numbers become the restore value for TextLeave.
+        ' Placeholders are fully selected. The text on entry becomes the restore value for TextLeave.
         If System.Text.RegularExpressions.Regex.IsMatch(textValue, "^(([1-9]\d*\.\d*|0\.\d*[1-9]\d*)|([1-9]\d*|0))$") = False Then
             CType(sender, TextBox).Select(0, CType(sender, TextBox).Text.Length)
+            preValue = CType(sender, TextBox).Text
         Else
             preValue = CType(sender, TextBox).Text
         End If
@@ -297,8 +299,8 @@ Public Class ImgPublicClass
                 rect.Y = CSng(pt.Y - radius)
                 rect.Width = CSng(radius * 2)
                 rect.Height = CSng(radius * 2)
-                ' A near-zero radius leaves the whole sub, so arcs after it are not drawn.
-                If radius < 0.001 Then Exit Sub
+                ' A near-zero radius skips this arc and its ticks.
+                If radius < 0.001 Then Continue For
                 ' The angles are mirrored as 360 minus angle and the sweep is negated because the
                 ' bitmap Y axis points down.
                 g.DrawArc(Pens.Green, rect, 360 - CSng(arcObjs(i).StartAngle), -CSng(arcObjs(i).EndAngle - arcObjs(i).StartAngle))
@@ -532,7 +534,7 @@ Public Class ImgPublicClass
                 rect.Y = CSng(pt.Y - radius)
                 rect.Width = CSng(radius * 2)
                 rect.Height = CSng(radius * 2)
-                If radius < 0.001 Then Exit Sub
+                If radius < 0.001 Then Continue For
                 g.DrawArc(Pens.Black, rect, 360 - CSng(arcObjs(i).StartAngle), -CSng(arcObjs(i).EndAngle - arcObjs(i).StartAngle))
 
             Next
@@ -551,17 +553,18 @@ Public Class ImgPublicClass
         Getpub_cpt_ZDYgjccline(id, isEdit, lineObjs1, arcObjs1)
 
 
-        ' When neither part has lines, mbr stays as freshly created and Rate keeps the caller's
-        ' value, even if arcs were read.
-        If lineObjs1 Is Nothing AndAlso lineObjs Is Nothing Then Exit Sub
+        ' When neither part has shapes, mbr stays as freshly created and Rate keeps the caller's
+        ' value.
+        If lineObjs1 Is Nothing AndAlso lineObjs Is Nothing AndAlso arcObjs1 Is Nothing AndAlso arcObjs Is Nothing Then Exit Sub
         Dim mbr_gybf As New MBRVar
         Dim mbr_ccbf As New MBRVar
         '获取中心线两部分的最大范围
         GetRectArea(lineObjs, arcObjs, mbr_gybf)
         GetRectArea(lineObjs1, arcObjs1, mbr_ccbf)
-        ' GetRectArea leaves an empty part's frame untouched, so the second frame copies the first
-        ' to keep the merge below from mixing in default bounds.
+        ' GetRectArea leaves an empty part's frame untouched, so an empty part's frame copies the
+        ' other to keep the merge below from mixing in default bounds.
         If lineObjs1 Is Nothing AndAlso arcObjs1 Is Nothing Then mbr_ccbf = mbr_gybf
+        If lineObjs Is Nothing AndAlso arcObjs Is Nothing Then mbr_gybf = mbr_ccbf
         If mbr_gybf.XMax > mbr_ccbf.XMax Then
             mbr.XMax = mbr_gybf.XMax
         Else
@@ -635,6 +638,7 @@ Public Class ImgPublicClass
 
         DrawgjGraphy(g, LineObj, ArcObj, rate, orgPt, bmp)
         Drawgjccline(g, LineObj1, ArcObj1, rate, orgPt, bmp)
+        g.Dispose()
 
 
         '返回值重定义
@@ -690,8 +694,9 @@ Public Class ImgPublicClass
 
                 Next i
             End If
-
+            g.Dispose()
         End If
+        font.Dispose()
     End Sub
     ' 在图片中绘制换算单位后的数值标注（thNumber 构件名编码  imgqz 记录的值的单位  imglengDw 图片中的单位  lengchange 转换比例）
     Public Shared Sub DrawBitMapValuetran(ByVal thNumber As String, ByVal tableId As String, ByRef bmp As Bitmap, ByVal imgqz As String, ByVal imglengDw As String, ByVal lengchange As String)
@@ -735,8 +740,9 @@ Public Class ImgPublicClass
 
                 Next i
             End If
-
+            g.Dispose()
         End If
+        font.Dispose()
     End Sub
 
 End Class
