@@ -278,7 +278,10 @@ Public Class LogoRebarInfomationClass
                     Dim rebarEle = doc.GetElement(id)
                     isHoop = PublicClass.GetIsHoop(rebarEle)
                     ' Hoops are excluded here, so only non-hoop bars reach JudgeBeam.
-                    If isHoop = True Then Continue For
+                    If isHoop = True Then
+                        hostelelistTemp.Add(id)
+                        Continue For
+                    End If
 
                     Dim rebarbox = rebarEle.get_BoundingBox(doc.ActiveView)
 
@@ -346,7 +349,7 @@ Public Class LogoRebarInfomationClass
                 JudgeBeam(hostList, option2, hostele, doc, hostid, texttype, getInfo1, spling, dimType)
 
                 ' The second pass reads geometry in the active view instead.
-                option2 = New Options With {
+                Dim option3 As New Options With {
                 .ComputeReferences = True,
                 .View = doc.ActiveView}
 
@@ -415,7 +418,7 @@ Public Class LogoRebarInfomationClass
 
                 Dim line_Color = New Color(0, 255, 0)
 
-                DrawGuOrLa(doc, hostid, heiGJList, option2, texttype, spling, dimType, True)
+                DrawGuOrLa(doc, hostid, heiGJList, option3, texttype, spling, dimType, True)
 
                 spling += 1
 
@@ -439,7 +442,7 @@ Public Class LogoRebarInfomationClass
 
                 Next
 
-                DrawGuOrLa(doc, hostid, heiLaList, option2, texttype, spling, dimType, False)
+                DrawGuOrLa(doc, hostid, heiLaList, option3, texttype, spling, dimType, False)
 
                 spling += 1
 
