@@ -21,6 +21,9 @@ Public Class NewImgSet
     ''' 加载自定义图形
     ''' </summary>
     Private Sub LoadZdyTx()
+        For i = pnlImg.Controls.Count - 1 To 0 Step -1
+            pnlImg.Controls(i).Dispose()
+        Next
         pnlImg.Controls.Clear()
         Dim pts As PointDouble() = Nothing
         Dim Data1 As Double = 0
@@ -31,6 +34,7 @@ Public Class NewImgSet
         ' An empty or "0" shape number means no shape, so bmp stays Nothing and Paint shows the
         ' prompt instead.
         If objData.ThNumber <> "" AndAlso objData.ThNumber <> "0" Then
+            If bmp IsNot Nothing Then bmp.Dispose()
             bmp = New Bitmap(pnlImg.Width, pnlImg.Height)
             ImgPublicClass.DrawBitMap(objData.ThNumber, bmp, False, pts, Data1, Data2, Data3, Data4)
         End If
@@ -119,7 +123,9 @@ Public Class NewImgSet
         If bmp Is Nothing Then '加载不出来图形则显示文字
             pnlImg.Controls.Clear()
             pnlImg.BackColor = Color.White
-            e.Graphics.DrawString("请选择图片！", New Font("宋体", 15), Brushes.Black, New PointF(pnlImg.Width / 2 - 30, pnlImg.Height / 2))
+            Using f As New Font("宋体", 15)
+                e.Graphics.DrawString("请选择图片！", f, Brushes.Black, New PointF(pnlImg.Width / 2 - 30, pnlImg.Height / 2))
+            End Using
             Return
         End If
         e.Graphics.DrawImage(bmp, 0, 0, 520, 180)
@@ -147,7 +153,7 @@ Public Class NewImgSet
     ''' <param name="e"></param>
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
 
-        Dim frm As New NewRebar
+        Using frm As New NewRebar
         If frm.ShowDialog = Windows.Forms.DialogResult.OK Then
             Dim sql As String = "delete from gj_dg_item_param where pid=?" '删除
             ' The selected library cell's Tag must convert to an integer.
@@ -195,6 +201,7 @@ Public Class NewImgSet
             ImgPublicClass.DrawBitMapValue(str, objData.TableId, objData.Tx)
             LoadZdyTx()
         End If
+        End Using
     End Sub
 
     ''' <summary>
