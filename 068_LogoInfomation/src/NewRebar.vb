@@ -27,7 +27,7 @@ Partial Public Class NewRebar
     ''' </summary>
     Private Sub dgvgjtx_CellValueNeeded(ByVal sender As Object, ByVal e As _
 System.Windows.Forms.DataGridViewCellValueEventArgs) Handles dgvgjtx.CellValueNeeded
-        Dim Bitmap1 As New Bitmap(285, 90)
+        Dim Bitmap1 As Bitmap = Nothing
         ' False for the blank right-hand cell when the table has an odd number of shapes.
         If table.Rows.Count > (e.RowIndex * 2 + e.ColumnIndex) Then
             Dim pFont As New System.Drawing.Font("宋体", 12)
@@ -53,6 +53,8 @@ System.Windows.Forms.DataGridViewCellValueEventArgs) Handles dgvgjtx.CellValueNe
                     g.DrawString(strText(i), pFont, Brushes.Black, rectF)
                 Next
             End If
+            g.Dispose()
+            pFont.Dispose()
             e.Value = Bitmap1
             ' The Tag keeps the shape id for the preview; dgvgjtx_CurrentCellChanged skips cells
             ' without one.
@@ -94,7 +96,9 @@ System.Windows.Forms.DataGridViewCellValueEventArgs) Handles dgvgjtx.CellValueNe
         Dim ds1 = New DataSet
         Dim sql = ""
         Dim k As Integer = 1
-        sql = "SELECT * FROM pub_cpt_zdygjname where name='" & id & "'"
+        sql = "SELECT * FROM pub_cpt_zdygjname where id=?"
+        g_db.SqlParameters.Clear()
+        g_db.SqlParameters.Add(id)
         g_db.QueryInterfacePara(sql, ds1, "查询数据失败")
         ' With no matching row the result is Nothing, and pnlImg_Paint then leaves the panel blank
         ' white.
