@@ -66,7 +66,10 @@ Public Class PartDetailViewExecute
 
                 tran.Commit()
             End Using
+        Catch ex As Autodesk.Revit.Exceptions.OperationCanceledException
+            Return
         Catch ex As Exception
+            TaskDialog.Show("PartDetailView", ex.Message)
             Return
         End Try
 
