@@ -70,7 +70,7 @@ Partial Public Class PublicClass
         Dim bmpBytes As Byte() = Nothing
         Dim m As New MemoryStream()
         bmp.Save(m, ImageFormat.Png)
-        bmpBytes = m.GetBuffer()
+        bmpBytes = m.ToArray()
         Return bmpBytes
     End Function
     Public Shared Function GetRebarClassName(doc As Document, rebarEle As Element, isHoop As Boolean, getName As String) As String
@@ -288,6 +288,9 @@ Partial Public Class PublicClass
                         Dim beamLists As List(Of Element) = GetBeamList(rebarEle, doc)
                         For Each beam As Element In beamLists
                             Dim pos As LocationCurve
+                            If TypeOf beam.Location Is LocationPoint = True Then
+                                Continue For
+                            End If
                             pos = CType(beam.Location, LocationCurve)
                             Dim beamCurve = pos.Curve
                             Dim downFaceBeam = RevitGeometryLib.GeometryGraphy.GetBottomFaceFromInstance(doc, doc.Application, beam)(0)
