@@ -70,6 +70,7 @@ Partial Public Class PublicClass
         If nameFrm.ShowDialog() = DialogResult.OK Then
             viewName = nameFrm.TextBox1.Text.ToString
         End If
+        nameFrm.Dispose()
 
     End Sub
     Private Shared Function CreateRebarTag(doc As Document, hostRebarDic As Dictionary(Of ElementId, List(Of ElementId)), selectId As ElementId, ByVal IndependtagList As List(Of ElementId)) As List(Of Element)
@@ -156,12 +157,10 @@ Partial Public Class PublicClass
             '这个是主体填充颜色
             Dim overideGraph = New OverrideGraphicSettings()
             IsHorZizhu = False
-            overideGraph.SetProjectionLineColor(LinColor)
-            ' The line colour was set just above, before this reassignment, so each group's rebar
-            ' lines take the previous group's colour (the first group gets 255,128,64) while its
-            ' fill and its tag take the current one. With ten colours, the eleventh group (index
-            ' 10) cycles back to the first.
+            ' Each group's rebar lines, fill and tag take the same colour from the list. With ten
+            ' colours, the eleventh group (index 10) cycles back to the first.
             LinColor = colorlist(index Mod colorlist.Count)
+            overideGraph.SetProjectionLineColor(LinColor)
             viewColor = colorlist(index Mod colorlist.Count)
             Call RevitVersionClass.SetProjectionFillColor(overideGraph, LinColor)
             Call RevitVersionClass.SetProjectionFillPatternId(overideGraph, filledID)
