@@ -202,7 +202,7 @@ Partial Public Class PublicClass
 
                 For i = 0 To catego4.Count - 1
                     Dim boxxyzlist As List(Of Element) = RevitIntersectClass.GetElementByBoxAndCategory(doc, catego4(i), box)
-                    If catego4(i).ToString = "BuiltInCategory.OST_Walls" Then
+                    If catego4(i) = BuiltInCategory.OST_Walls Then
                         For m = boxxyzlist.Count - 1 To 0 Step -1
                             For Each param As Parameter In boxxyzlist.Item(m).Parameters
                                 If param.Definition.Name = "结构" Then
@@ -217,6 +217,7 @@ Partial Public Class PublicClass
                 Next
             End If
         Next
+        allRebarids.AddRange(hostRebarids)
         Try
             transGroup.Start()
             For Each item In allRebarids
