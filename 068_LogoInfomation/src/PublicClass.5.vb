@@ -202,7 +202,10 @@ Partial Public Class PublicClass
             Call viewIdList.Add(doc.ActiveView.Id)
             trans.Commit()
         Catch ex As Exception
+            MsgBox(ex.StackTrace, vbOKOnly, "提示")
+
             trans.RollBack()
+            Return
         End Try
 
         If isdrawing Then
@@ -231,8 +234,10 @@ Partial Public Class PublicClass
             Call Element.ChangeTypeId(doc, newIdList, rebarTagTypeId)
             newtrans.Commit()
         Catch ex As Exception
-            newtrans.RollBack()
+            MsgBox(ex.StackTrace, vbOKOnly, "提示")
 
+            newtrans.RollBack()
+            taglist.Clear()
         End Try
 
         Return taglist

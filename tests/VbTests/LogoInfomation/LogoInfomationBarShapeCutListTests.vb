@@ -43,6 +43,15 @@ Public Class LogoInfomationBarShapeCutListTests
             <Rebar id="52" type="40" shape="44" host="10" at="-200,0,-200" count="8" spacing="50"><Param name="钢筋编号" type="Text" value="1"/></Rebar>
         </Model>
 
+    ''' <summary>The tables the tags and cut lists keep their settings, numbers and sketches in.</summary>
+    Friend Shared ReadOnly CutListTables As String() = {"Prj_TagInformation (prjname nvarchar(50), prjvalue nvarchar(50))",
+        "pub_Rebar_Info (id int, rebarId nvarchar(50), th nvarchar(50), tableid nvarchar(50), bz nvarchar(255))",
+        "pub_cpt_zdygjname (id int, name nvarchar(255), bz nvarchar(255))",
+        "pub_cpt_ZDYgjgraphy (pid int, isLine int, x1 int, y1 int, x2 int, y2 int, x3 int, y3 int)",
+        "pub_cpt_ZDYgjccline (pid int, isLine int, x1 int, y1 int, x2 int, y2 int, x3 int, y3 int)",
+        "gj_dg_item_param (id int, pid int, name nvarchar(255), value nvarchar(255))",
+        "RebarTableStteing (visibleColumn nvarchar(255), lengchange nvarchar(50), Imglengdw nvarchar(50), imgqz nvarchar(50), xlLengdw nvarchar(50), xlqz nvarchar(50))"}
+
     Private _folder As String
     Private _db As SqlDB.DbClass
 
@@ -61,13 +70,7 @@ Public Class LogoInfomationBarShapeCutListTests
         End Using
         _db = New SqlDB.DbClass()
         _db.DbLogin(dbFile, "")
-        For Each table In {"Prj_TagInformation (prjname nvarchar(50), prjvalue nvarchar(50))",
-                           "pub_Rebar_Info (id int, rebarId nvarchar(50), th nvarchar(50), tableid nvarchar(50), bz nvarchar(255))",
-                           "pub_cpt_zdygjname (id int, name nvarchar(255), bz nvarchar(255))",
-                           "pub_cpt_ZDYgjgraphy (pid int, isLine int, x1 int, y1 int, x2 int, y2 int, x3 int, y3 int)",
-                           "pub_cpt_ZDYgjccline (pid int, isLine int, x1 int, y1 int, x2 int, y2 int, x3 int, y3 int)",
-                           "gj_dg_item_param (id int, pid int, name nvarchar(255), value nvarchar(255))",
-                           "RebarTableStteing (visibleColumn nvarchar(255), lengchange nvarchar(50), Imglengdw nvarchar(50), imgqz nvarchar(50), xlLengdw nvarchar(50), xlqz nvarchar(50))"}
+        For Each table In CutListTables
             Assert.That(_db.ExecSQLPara("create table " & table, True, ""), [Is].True, table)
         Next
         Call New SqlDbOperating.InitClass().Init(_db)

@@ -31,25 +31,38 @@ Public Class LogoInfomationTagBatchTests
                 <Symbol id="9" name="500x500"><Param name="b" type="Length" value="500"/><Param name="h" type="Length" value="500"/></Symbol>
             </Family>
             <Column id="10" symbol="9" at="8000,0,0" rotation="0" baseLevel="2" baseOffset="0" topLevel="3" topOffset="0"/>
+            <!-- four bars along the wall's foot and four up the column, each of its shape -->
+            <RebarBarType id="40" name="16 HRB400" diameter="16"/>
+            <RebarShape id="43" name="直"><Line from="0,0,0" to="6000,0,0"/></RebarShape>
+            <RebarShape id="44" name="竖"><Line from="0,0,0" to="0,3000,0"/></RebarShape>
+            <Rebar id="50" type="40" shape="43" host="5" at="0,0,100" count="4" spacing="100"/>
+            <Rebar id="51" type="40" shape="44" host="10" at="-200,0,0" count="4" spacing="100"/>
         </Model>
 
     Private _folder As String
     Private _db As SqlDB.DbClass
 
-    ''' <summary>The project database with the tag settings' table, handed on as the add-in does (InitClass), and the
-    ''' add-in's shared document (its start sets it to the active one, AddInStartTests).</summary>
+    ''' <summary>The project database with the tables the tags and their cut list keep their settings, numbers and
+    ''' sketches in, handed on as the add-in does (InitClass), the rebar standard in its system folder with the rebar
+    ''' engine started on it, and the add-in's shared document (its start sets it to the active one, AddInStartTests).</summary>
     Private Function OpenProject() As Document
         Dim doc As Document = Open(Model)
-        _folder = Path.Combine(Path.GetTempPath(), "logo-tagb-" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(_folder)
+        _folder = Path.Combine(Path.GetTempPath(), "logo-tagb-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(Path.Combine(_folder, "GjConfig"))
+        File.WriteAllText(Path.Combine(_folder, "GjConfig", "钢筋比重.xml"),
+            <root><criterion><Params Classify="1" Caption="普通钢筋"><Param Name="16" default="1.578"/></Params></criterion></root>.ToString())
         Dim dbFile = Path.Combine(_folder, "MainDB.sdf")
         Using engine As New SqlCeEngine("Data Source=" & dbFile)
             engine.CreateDatabase()
         End Using
         _db = New SqlDB.DbClass()
         _db.DbLogin(dbFile, "")
-        Assert.That(_db.ExecSQLPara("create table Prj_TagInformation (prjname nvarchar(50), prjvalue nvarchar(50))", True, ""), [Is].True)
+        For Each table In LogoInfomationBarShapeCutListTests.CutListTables
+            Assert.That(_db.ExecSQLPara("create table " & table, True, ""), [Is].True, table)
+        Next
         Call New SqlDbOperating.InitClass().Init(_db)
+        RebarEngine.InitRebarEngine(New RebarSettingsTests.ProjectDocument(RebarEngine.ProjectFileInfo.Create(_folder, Path.Combine(_folder, "工程1.rvt"))))
+        PublicClass.RebarTableStteingDic = New Dictionary(Of String, String)
         FuncIxreVik.PubModule.doc = doc
         Return doc
     End Function
@@ -63,18 +76,6 @@ Public Class LogoInfomationTagBatchTests
         If _folder IsNot Nothing Then Directory.Delete(_folder, True)
         _folder = Nothing
     End Sub
-
-    ''' <summary>Four bars along the host's foot (inside a transaction).</summary>
-    Private Shared Function Bars(doc As Document, hostId As Integer, from As XYZ, [to] As XYZ) As Rebar
-        Dim bar As Rebar = Nothing
-        Change(doc, Sub()
-                        bar = Rebar.CreateFromCurves(doc, RebarStyle.Standard, RebarBarType.Create(doc), Nothing, Nothing,
-                            doc.GetElement(New ElementId(hostId)), XYZ.BasisZ, New List(Of Curve) From {Line.CreateBound(from, [to])},
-                            RebarHookOrientation.Left, RebarHookOrientation.Left, True, False)
-                        bar.SetLayoutAsNumberWithSpacing(4, 100 * Mm, True, True, True)
-                    End Sub)
-        Return bar
-    End Function
 
     Private Shared Function Find(Of T As Control)(owner As Control, name As String) As T
         Return CType(owner.Controls.Find(name, True).Single(), T)
@@ -98,7 +99,7 @@ Public Class LogoInfomationTagBatchTests
     <Test>
     Public Sub BatchTagMakesAViewOfEachChosenLevelsMembersAndTheirBars()
         Dim doc = OpenProject()
-        Dim bar = Bars(doc, 5, New XYZ(0, 0, 100 * Mm), New XYZ(6000 * Mm, 0, 100 * Mm))
+        Dim bar = CType(doc.GetElement(New ElementId(50)), Rebar)
         _db.SqlParameters.Clear()
         _db.SqlParameters.Add("其它")
         _db.SqlParameters.Add("墙筋标注")
@@ -134,7 +135,7 @@ Public Class LogoInfomationTagBatchTests
     <Test>
     Public Sub TagOfPickedMembersMakesAViewOfThemAndTheirBars()
         Dim doc = OpenProject()
-        Dim bar = Bars(doc, 10, New XYZ(8000 * Mm, 0, 0), New XYZ(8000 * Mm, 0, 3000 * Mm))
+        Dim bar = CType(doc.GetElement(New ElementId(51)), Rebar)
         Dim uiDoc = New UIApplication(doc.Application).ActiveUIDocument
         Dim isEditTag As Boolean = False
         Dim typeName As String = ""
