@@ -58,7 +58,7 @@ Partial Public Class PublicClass
                         If viewCollction.Item(ii).Id = doc.ActiveView.Id Then
                             For Each item As View In viewCollction.
                                  Where(Function(n) TypeOf n Is View).ToList
-                                If item.CropBox Is Nothing Then Continue For
+                                If item.CropBox Is Nothing OrElse item.Id = doc.ActiveView.Id Then Continue For
                                 uidoc.ActiveView = item
                                 Exit For
                             Next
@@ -95,6 +95,7 @@ Partial Public Class PublicClass
                 CreateIntag(doc, uidoc, markList, el.Name & LogoFrm.TxtViewName.Text.ToString, AsDimension, LogoFrm.CmbTk.Text, JKNum)
             End If
         Next
+        LogoFrm.Dispose()
 
     End Sub
 #End Region
