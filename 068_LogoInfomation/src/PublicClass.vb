@@ -11,7 +11,7 @@ Partial Public Class PublicClass
     Public Shared Function GetIsHoop(ByVal Host As Element) As Boolean
         Dim IsHoop As Boolean = False
         Dim stylePara As Parameter = Host.LookupParameter("样式")
-        If stylePara.AsValueString = "镫筋/箍筋" Then
+        If stylePara IsNot Nothing AndAlso stylePara.AsValueString = "镫筋/箍筋" Then
             IsHoop = True
         Else
             ' Falls back to the custom "构件类型" property when the style is not the stirrup style.
@@ -271,7 +271,13 @@ Partial Public Class PublicClass
                 ' If the tag family for this class was not found, no marks are written for it.
                 If tagTypeId Is Nothing Then
                 Else
-                    CreateLogo(doc, classita, levelFloorDic, notFloorIdList, floorTagDic, tagTypeId, item.Key, levelClassView)
+                    Try
+                        CreateLogo(doc, classita, levelFloorDic, notFloorIdList, floorTagDic, tagTypeId, item.Key, levelClassView)
+                    Catch ex As Exception
+                        step1.EndProgress()
+                        MsgBox(ex.Message.ToString, , "错误提示")
+                        Exit Sub
+                    End Try
                 End If
             Next
 
@@ -399,6 +405,7 @@ Partial Public Class PublicClass
             tran.Commit()
         Catch ex As Exception
             tran.RollBack()
+            Throw
         End Try
 
     End Sub
