@@ -236,6 +236,10 @@ Public Class RebarTable
         ' AllSelect.
         rowhandles = AllSelect
 
+        If Me.GridView2.RowCount = 0 Then
+            MsgBox("当前表格无数据！", , "提示")
+            Exit Sub
+        End If
         If rowhandles.Count = 0 Then
             rowhandles.Add(0)
         End If
@@ -303,7 +307,7 @@ Public Class RebarTable
 
     End Sub
     ''' <summary>
-    ''' Zooms the first open view to the element's bounding box in the active view, widened by Range
+    ''' Zooms the active view to the element's bounding box in the active view, widened by Range
     ''' on every side in Revit internal units (feet). E.g. Range 5 turns a 2 × 2 × 3 box into 12 ×
     ''' 12 × 13. Nothing happens when no view is open or the element has no box in the active view.
     ''' </summary>
@@ -317,7 +321,8 @@ Public Class RebarTable
         Dim uiView As UIView = Nothing
         Dim bb As BoundingBoxXYZ = Nothing
         For Each uv2 As UIView In allViews
-            uiView = uiDoc.GetOpenUIViews()(0)
+            If Not uv2.ViewId.Equals(doc.ActiveView.Id) Then Continue For
+            uiView = uv2
             bb = elem.get_BoundingBox(doc.ActiveView)
             If bb IsNot Nothing Then
                 Exit For
@@ -755,17 +760,17 @@ Public Class RebarTable
         ' clicked one, and a plain click starts a new selection. E.g. last added 2, Shift-click on
         ' 6 adds 2 to 6; rows already present are not added twice.
         If CtrlButton Then
-            If Not AllSelect.Contains(Me.GridView2.GetFocusedDataSourceRowIndex) Then
-                AllSelect.Add(Me.GridView2.GetFocusedDataSourceRowIndex)
+            If Not AllSelect.Contains(Me.GridView2.FocusedRowHandle) Then
+                AllSelect.Add(Me.GridView2.FocusedRowHandle)
             Else
-                AllSelect.Remove(Me.GridView2.GetFocusedDataSourceRowIndex)
+                AllSelect.Remove(Me.GridView2.FocusedRowHandle)
             End If
         ElseIf Not CtrlButton And ShiftButton Then
             If AllSelect.Count = 0 Then
-                AllSelect.Add(Me.GridView2.GetFocusedDataSourceRowIndex)
+                AllSelect.Add(Me.GridView2.FocusedRowHandle)
             Else
                 Dim topRowHandle As Integer = AllSelect.Last()
-                Dim bottomRowHandle As Integer = Me.GridView2.GetFocusedDataSourceRowIndex
+                Dim bottomRowHandle As Integer = Me.GridView2.FocusedRowHandle
                 Dim startHandle As Integer = Math.Min(topRowHandle, bottomRowHandle)
                 Dim endHandle As Integer = Math.Max(topRowHandle, bottomRowHandle)
                 For ii = startHandle To endHandle
@@ -776,7 +781,7 @@ Public Class RebarTable
             End If
         ElseIf Not CtrlButton And Not ShiftButton Then
             AllSelect.Clear()
-            AllSelect.Add(Me.GridView2.GetFocusedDataSourceRowIndex)
+            AllSelect.Add(Me.GridView2.FocusedRowHandle)
         End If
         ' Repaints so GridView2_RowCellStyle shows the new selection.
         GridControl2.RefreshDataSource()

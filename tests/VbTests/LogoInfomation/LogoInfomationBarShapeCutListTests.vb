@@ -145,6 +145,21 @@ Public Class LogoInfomationBarShapeCutListTests
         Assert.That(frm.listDataForExcel.Select(Function(r) r.REbarID & ":" & r.NumberL), [Is].EquivalentTo({"1:4", "2:2"}))
     End Sub
 
+    ''' <summary>下料表's 批量修改 on a kind with no bars on the level (梁 here): the empty table says so and opens no
+    ''' restyle window.</summary>
+    <Test>
+    Public Sub CutListBatchModifyOfAnEmptyTableSaysItIsEmpty()
+        Dim doc = OpenProject()
+        Dim frm As New RebarTable With {.doc = doc, .uidoc = New UIApplication(doc.Application).ActiveUIDocument}
+        Using watcher As New MessageBoxWatcher()
+            frm.Show()
+            frm.ComboBoxClass.SelectedItem = "梁"
+            Assert.That(frm.GridView2.RowCount, [Is].EqualTo(0))
+            Find(Of Button)(frm, "ModifyStyle").PerformClick()
+            Assert.That(watcher.Texts, [Is].EqualTo({"当前表格无数据！"}))
+        End Using
+    End Sub
+
     ''' <summary>区域下料表 (LogoRebarInfomationSelectClass → RebarTable of the selection): only the selected wall's bars
     ''' are listed, under 墙 (the selection's kind) and its level.</summary>
     <Test>
