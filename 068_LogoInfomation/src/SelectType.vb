@@ -87,11 +87,10 @@ Public Class SelectType
 
                 Dim FloorNode As String = Floor1.Number & "F"
                 If AllFloor.Nodes(0).Nodes.ContainsKey(FloorNode) = False Then
-                    AllFloor.Nodes(0).Nodes.Add(FloorNode)
+                    AllFloor.Nodes(0).Nodes.Add(FloorNode, FloorNode)
+                    ' Only the first floor with a given node text is kept.
+                    NewFloorId.Add(FloorNode, Floor1.mElementId)
                 End If
-
-                ' Dictionary.Add throws if two floors give the same node text.
-                NewFloorId.Add(FloorNode, Floor1.mElementId)
             End If
         Next
         FloorId = NewFloorId
