@@ -52,11 +52,11 @@ Public Class ShowRebarClass
         End While
 
         ' This collects bars from the whole document, not only from the active view.
-        Dim allrebarsids As List(Of ElementId) = (New FilteredElementCollector(doc)).OfClass(GetType(Autodesk.Revit.DB.Structure.Rebar)).ToElementIds()
+        Dim allrebarsids As List(Of ElementId) = (New FilteredElementCollector(doc)).WherePasses(New ElementMulticlassFilter(New List(Of Type) From {GetType(Autodesk.Revit.DB.Structure.Rebar), GetType(Autodesk.Revit.DB.Structure.RebarInSystem)})).ToElementIds()
         For Each ind As ElementId In allrebarsids
             Dim potrebar As Element = doc.GetElement(ind)
-            Dim potrebar1 As Autodesk.Revit.DB.Structure.Rebar = doc.GetElement(ind)
-            Dim hostid As ElementId = potrebar1.GetHostId()
+            Dim potrebar1 As Autodesk.Revit.DB.Structure.Rebar = TryCast(potrebar, Autodesk.Revit.DB.Structure.Rebar)
+            Dim hostid As ElementId = If(potrebar1 IsNot Nothing, potrebar1.GetHostId(), DirectCast(potrebar, Autodesk.Revit.DB.Structure.RebarInSystem).GetHostId())
             ' Only bars hosted by a selected element are added. All other bars are hidden by the
             ' isolation below.
             If eleids.Contains(hostid) = False Then Continue For
@@ -87,6 +87,8 @@ Public Class ShowRebarClass
             t.Commit()
         Catch ex As Exception
             t.RollBack()
+            message = ex.Message
+            Return Result.Failed
         End Try
 
         ' The new view must be active, because the steps below act on doc.ActiveView.
@@ -118,6 +120,8 @@ Public Class ShowRebarClass
             t.Commit()
         Catch ex As Exception
             t.RollBack()
+            message = ex.Message
+            Return Result.Failed
         End Try
         Return Result.Succeeded
     End Function
