@@ -23,6 +23,7 @@ Public Class TagBathCompoundClass
         compoundTag.ShowDialog()
         Dim typeIdList As List(Of Integer) = New List(Of Integer)
         typeIdList = compoundTag.typeIdList
+        compoundTag.Dispose()
         ' Labels the chosen type ids using the "其它" view configuration.
         PublicClass.BathLogo(commandData.Application.ActiveUIDocument.Document, commandData.Application.ActiveUIDocument, typeIdList, "其它")
         Return Autodesk.Revit.UI.Result.Succeeded
