@@ -97,7 +97,7 @@ Public Class TagCompoundClass1
             ' elements.
             Dim rebarItem As Rebar = ab
             Dim eleid As ElementId = rebarItem.GetHostId
-            If eleid = el.Id Then
+            If eleIds.Contains(eleid) Then
                 hidden.Add(rebarItem.Id)
             End If
         Next
