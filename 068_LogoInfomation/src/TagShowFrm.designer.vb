@@ -105,11 +105,11 @@ Partial Class TagShowFrm
         Me.TreeList1.Appearance.FocusedCell.BackColor = System.Drawing.SystemColors.Highlight
         Me.TreeList1.Appearance.FocusedCell.Options.UseBackColor = True
         Me.TreeList1.Appearance.FocusedRow.BackColor = System.Drawing.SystemColors.Highlight
-        Me.TreeList1.Appearance.FocusedRow.ForeColor = System.Drawing.SystemColors.Highlight
+        Me.TreeList1.Appearance.FocusedRow.ForeColor = System.Drawing.SystemColors.HighlightText
         Me.TreeList1.Appearance.FocusedRow.Options.UseBackColor = True
         Me.TreeList1.Appearance.FocusedRow.Options.UseForeColor = True
         Me.TreeList1.Appearance.SelectedRow.BackColor = System.Drawing.SystemColors.Highlight
-        Me.TreeList1.Appearance.SelectedRow.ForeColor = System.Drawing.SystemColors.Highlight
+        Me.TreeList1.Appearance.SelectedRow.ForeColor = System.Drawing.SystemColors.HighlightText
         Me.TreeList1.Appearance.SelectedRow.Options.UseBackColor = True
         Me.TreeList1.Appearance.SelectedRow.Options.UseForeColor = True
         Me.TreeList1.Columns.AddRange(New DevExpress.XtraTreeList.Columns.TreeListColumn() {Me.TreeListColumn1})
