@@ -196,6 +196,7 @@ Public Class TypeClass
         Dim RebarNameStr As String = "N" & RebarData.Key & "-" & RebarData.Value.Count & "-" & BarNumber & Trim(Diameter.Replace("m", " ")) & "-" & Math.Round(Lenghtvalue) & "mm " & "-" & RebarType
         trans.Start()
 
+        recLine = DirectCast(DirectCast(ChooseElement.Location, LocationCurve).Curve, Line)
         OriginPoint = recLine.Evaluate(0.5, True)
         recLine.MakeUnbound()
         Dim testLine2 As Line = Line.CreateBound(UpLine.Origin - UpLine.Direction * heightValue, UpLine.Origin + UpLine.Direction * heightValue)
