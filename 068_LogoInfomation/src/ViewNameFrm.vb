@@ -74,9 +74,10 @@ Public Class ViewNameFrm
         If ds.Tables(0).Rows.Count < 1 And ComponentType <> "" Then
             Dim ModTagSet As New List(Of TagStteingClass)()
             str = "Select *from Prj_TagInformation"
+            Dim dsAll As DataSet = Nothing
             g_db.SqlParameters.Clear()
-            g_db.QueryInterfacePara(str, ds, Nothing)
-            If ds.Tables(0).Rows.Count = 0 Then
+            g_db.QueryInterfacePara(str, dsAll, Nothing)
+            If dsAll.Tables(0).Rows.Count = 0 Then
                 str = "insert into Prj_TagInformation values('柱','结构柱标注图')"
                 g_db.ExecSQLPara(str, True, "", CommandType.Text)
                 str = "insert into Prj_TagInformation values('墙','结构墙标注图')"
