@@ -162,6 +162,7 @@ Public Class ViewSectionUpdater
             hasvalue = False
         End If
         If hasvalue = False Then minz = minHeight
+        If minz >= maxz Then Return
         Dim CurveList As New List(Of Curve)
         For Each loopCurve As Curve In curveLoops.Item(0)
             Dim p1 As XYZ = loopCurve.GetEndPoint(0)
@@ -187,7 +188,7 @@ Public Class ViewSectionUpdater
         Dim newLoop As CurveLoop = New CurveLoop()
         newLoop = Autodesk.Revit.DB.CurveLoop.Create(CurveList)
 
-        cropManager.IsCropRegionShapeValid(newLoop)
+        If Not cropManager.IsCropRegionShapeValid(newLoop) Then Return
 
         cropManager.SetCropShape(newLoop)
     End Sub
