@@ -57,7 +57,7 @@ Public Class ctrlishide
             For Each item In listrebar
                 Dim rebarItem As Rebar = CType(item, Rebar)
                 Dim templist As List(Of Autodesk.Revit.DB.Parameter) = rebarItem.GetParameters("钢筋编号")
-                If templist(0).AsString = e.Node.Tag.ToString Then
+                If templist.Count > 0 AndAlso templist(0).AsString = e.Node.Tag.ToString Then
                     If item.CanBeHidden(uidoc.ActiveView) And host.Contains(rebarItem.GetHostId) Then
                         tempid.Add(item.Id)
                     End If
@@ -71,7 +71,7 @@ Public Class ctrlishide
             For Each item In listrebar
                 Dim rebarItem As Rebar = CType(item, Rebar)
                 Dim templist As List(Of Autodesk.Revit.DB.Parameter) = rebarItem.GetParameters("钢筋编号")
-                If templist(0).AsString = e.Node.Tag.ToString Then
+                If templist.Count > 0 AndAlso templist(0).AsString = e.Node.Tag.ToString Then
                     If item.CanBeHidden(uidoc.ActiveView) And host.Contains(rebarItem.GetHostId) Then
                         tempid.Add(item.Id)
                     End If
@@ -94,7 +94,7 @@ Public Class ctrlishide
             For Each item In listrebar
                 Dim rebarItem As Rebar = CType(item, Rebar)
                 Dim templist As List(Of Autodesk.Revit.DB.Parameter) = rebarItem.GetParameters("钢筋编号")
-                If templist(0).AsString = node.Tag.ToString Then
+                If templist.Count > 0 AndAlso templist(0).AsString = node.Tag.ToString Then
                     If item.CanBeHidden(uidoc.ActiveView) And host.Contains(rebarItem.GetHostId) Then
                         elementlist.Add(item.Id)
                     End If
@@ -109,7 +109,7 @@ Public Class ctrlishide
             For Each item In listrebar
                 Dim rebarItem As Rebar = CType(item, Rebar)
                 Dim templist As List(Of Autodesk.Revit.DB.Parameter) = rebarItem.GetParameters("钢筋编号")
-                If templist(0).AsString = node.Tag.ToString Then
+                If templist.Count > 0 AndAlso templist(0).AsString = node.Tag.ToString Then
                     If item.CanBeHidden(uidoc.ActiveView) And host.Contains(rebarItem.GetHostId) Then
                         elementlist.Add(item.Id)
                     End If
