@@ -45,6 +45,7 @@ Public Class logoViewClass
         '获取所有非钢筋元素id
         Dim checkView As View = Nothing
         CreateView(doc, uiDoc, key, viewName, scale, levelid, checkView)
+        If checkView Is Nothing Then Return
         uiDoc.ActiveView = checkView
         Dim elem = New FilteredElementCollector(doc, checkView.Id).WhereElementIsNotElementType()
 
@@ -188,7 +189,7 @@ Public Class logoViewClass
 
     ''' <summary>
     ''' With several hosts, returns False only if the user cancels the warning listing hosts without
-    ''' bars. With one host, returns True only if it, or its first spliced part, has bars. An empty
+    ''' bars. With one host, returns True only if it, or any of its spliced parts, has bars. An empty
     ''' list returns False, the function's default value.
     ''' </summary>
     Public Shared Function PDisHaveRaber(doc As Document, listOfHosthaverebar As List(Of ElementId), listOfHost As List(Of Reference), Optional count As Int32 = 0, Optional ByRef bool As Boolean = True) As Boolean
@@ -265,11 +266,11 @@ Public Class logoViewClass
                 val = val.TrimEnd(",")
                 Dim sp = val.Split(",").ToList()
                 For i As Int32 = 0 To sp.Count - 1
-                    ' Both branches return, so only the first listed id decides the result.
+                    ' Any listed id with bars returns True. The prompt and False come only after the last id.
                     If listOfHosthaverebar.Contains(New ElementId(CInt(sp(i)))) Then
 
                         Return True
-                    Else
+                    ElseIf i = sp.Count - 1 Then
                         If count > 0 And bool = False Then
                             Dim tip = New Tips()
                             tip.Label1.Text = "选择的构件不存在钢筋实体，请先进行钢筋实体布置!"
@@ -280,6 +281,7 @@ Public Class logoViewClass
                             End If
 
                             tip.ShowDialog()
+                            bool = tip.CheckBox1.Checked
                         ElseIf bool = True Then
                             MsgBox("选择的构件不存在钢筋实体，请先进行钢筋实体布置!", , "提示")
 
@@ -483,7 +485,9 @@ Public Class logoViewClass
 
             End If
         Catch ex As Exception
-            m_Tran.RollBack()
+            If m_Tran.GetStatus() = TransactionStatus.Started Then m_Tran.RollBack()
+            newview = Nothing
+            MsgBox(ex.Message, , "提示")
         End Try
 
     End Sub
@@ -556,6 +560,7 @@ Public Class logoViewClass
                     End If
                     fff = fff + 1
                     lbpos(doc, fff, fnum, curve, ys, flagzd, key, listLineId, pypos, pypos2, posline)
+                    Return
 
                 End If
             ElseIf key = "板" Then
@@ -575,7 +580,7 @@ Public Class logoViewClass
             End If
         Next
 
-        ' The curve is recorded in layer fff. After recursion, fff is the deepest layer reached.
+        ' No curve in layer fff clashes with this one, so it is recorded there.
         If Not posline(fff).Contains(curve) Then posline(fff).Add(curve)
 
 
