@@ -239,6 +239,10 @@ Public Class rebartablej
         Newmodel.getTypeName = getTypeName
         Dim listTable As New List(Of RebarDataClass)
         Dim node As List(Of Integer) = AllSelect
+        If GridView2.RowCount = 0 Then
+            MsgBox("当前表格无数据！", , "提示")
+            Return
+        End If
         ' node is the same list as AllSelect, not a copy. This empty-selection fallback to row 0
         ' also puts 0 into AllSelect.
         If node.Count = 0 Then
@@ -480,7 +484,8 @@ Public Class rebartablej
         Dim uiv As UIView = Nothing
         Dim boundbox As BoundingBoxXYZ = Nothing
         For Each item As UIView In uiViews
-            uiv = uiDoc.GetOpenUIViews()(0)
+            If Not item.ViewId.Equals(doc1.ActiveView.Id) Then Continue For
+            uiv = item
             boundbox = elem.BoundingBox(doc1.ActiveView)
             If Not boundbox Is Nothing Then Exit For
         Next
@@ -635,7 +640,7 @@ Public Class rebartablej
                     Dim Str As String = ""
 
                     Dim isHoop As Boolean = False
-                    If elem1t.GetParameters("钢筋编号") IsNot Nothing Then
+                    If elem1t.GetParameters("钢筋编号").Count > 0 Then
                         Str = elem1t.GetParameters("钢筋编号")(0).AsString & "," & hostId
 
 
@@ -748,15 +753,15 @@ Public Class rebartablej
     ''' </summary>
     Private Sub GridView2_Click(sender As Object, e As EventArgs) Handles GridView2.Click
         If CtrlButton Then
-            If Not AllSelect.Contains(GridView2.GetFocusedDataSourceRowIndex) Then
-                AllSelect.Add(GridView2.GetFocusedDataSourceRowIndex)
+            If Not AllSelect.Contains(GridView2.FocusedRowHandle) Then
+                AllSelect.Add(GridView2.FocusedRowHandle)
             End If
         ElseIf Not CtrlButton And ShiftButton Then
             If AllSelect.Count = 0 Then
-                AllSelect.Add(GridView2.GetFocusedDataSourceRowIndex)
+                AllSelect.Add(GridView2.FocusedRowHandle)
             Else
                 Dim firstIndex As Integer = AllSelect.Last
-                Dim ValueSelect As Integer = GridView2.GetFocusedDataSourceRowIndex
+                Dim ValueSelect As Integer = GridView2.FocusedRowHandle
                 Dim minValue As Integer = Math.Min(firstIndex, ValueSelect)
                 Dim maxValue As Integer = Math.Max(firstIndex, ValueSelect)
                 For i As Integer = minValue To maxValue
@@ -767,7 +772,7 @@ Public Class rebartablej
             End If
         ElseIf Not CtrlButton And Not ShiftButton Then
             AllSelect.Clear()
-            AllSelect.Add(GridView2.GetFocusedDataSourceRowIndex)
+            AllSelect.Add(GridView2.FocusedRowHandle)
         End If
         ' Forces a repaint so that RowCellStyle recolours rows from the updated AllSelect.
         GridControl2.RefreshDataSource()
