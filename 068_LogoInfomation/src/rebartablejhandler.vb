@@ -41,6 +41,7 @@ Public Class rebartablejhandler
         Dim ts As New Transaction(doc, "Eventhingq")
         Dim count As Integer = 0
         If enumDwg = 0 Then
+            Dim matchedBh As New HashSet(Of String)
             For j As Integer = 0 To getBhList.Count - 1
                 ' Keys are copied to a list first, because the loop removes and re-adds keys on
                 ' the same dictionary.
@@ -55,16 +56,24 @@ Public Class rebartablejhandler
                                 Dim el As Rebar = doc.GetElement(elementlist(c))
                                 ' Each element gets its own transaction, so elements already set
                                 ' stay committed if a later one fails.
-                                ts.Start()
-                                If el.GetParameters("注释") IsNot Nothing Then
-                                    el.GetParameters("注释")(0).Set(setnewStyle)
-                                End If
-                                ts.Commit()
+                                Try
+                                    ts.Start()
+                                    If el.GetParameters("注释").Count > 0 Then
+                                        el.GetParameters("注释")(0).Set(setnewStyle)
+                                    End If
+                                    ts.Commit()
+                                Catch
+                                    If ts.GetStatus() = TransactionStatus.Started Then
+                                        ts.RollBack()
+                                    End If
+                                    Throw
+                                End Try
                             Next
                             ' The group is re-keyed so that its style field matches the value just
                             ' written.
                             getBhList(j).Remove(gtoList(n))
-                            Dim newTest As String = gtoList(n).Replace(getList(2), setnewStyle)
+                            getList(2) = setnewStyle
+                            Dim newTest As String = String.Join(",", getList)
                             ' If a group with the new key already exists, the ids are merged into
                             ' it rather than added under a duplicate key.
                             If getBhList(j).ContainsKey(newTest) Then
@@ -73,12 +82,14 @@ Public Class rebartablejhandler
                                 getBhList(j).Add(newTest, elementlist)
                             End If
                             count += 1
+                            matchedBh.Add(getBh)
                         End If
                     Next
                 Next
                 ' Checked after each dictionary. Once the match count reaches the number of
-                ' requested numbers, later dictionaries are skipped.
-                If count = listOfBh.Count Then
+                ' requested numbers and every requested number has been matched, later
+                ' dictionaries are skipped.
+                If count = listOfBh.Count AndAlso matchedBh.SetEquals(listOfBh) Then
                     Exit For
                 End If
             Next
@@ -102,12 +113,13 @@ Public Class rebartablejhandler
                             Dim elementlist As List(Of ElementId) = getBhList(j).Item(gtoList(n))
                             For c As Integer = 0 To elementlist.Count - 1
                                 Dim el As Rebar = doc.GetElement(elementlist(c))
-                                If el.GetParameters("注释") IsNot Nothing Then
+                                If el.GetParameters("注释").Count > 0 Then
                                     el.GetParameters("注释")(0).Set(styleName)
                                 End If
                             Next
                             getBhList(j).Remove(gtoList(n))
-                            Dim newTest As String = gtoList(n).Replace(getList(2), styleName)
+                            getList(2) = styleName
+                            Dim newTest As String = String.Join(",", getList)
                             If getBhList(j).ContainsKey(newTest) Then
                                 getBhList(j).Item(newTest).AddRange(elementlist)
                             Else
@@ -123,10 +135,11 @@ Public Class rebartablejhandler
                     End If
                 Next
                 ts.Commit()
+                MsgBox("修改成功", vbOKOnly, "提示")
             Catch ex As Exception
                 ts.RollBack()
+                MsgBox(ex.Message, vbOKOnly, "提示")
             End Try
-            MsgBox("修改成功", vbOKOnly, "提示")
         ElseIf enumDwg = 4 Then
 
             ' No transaction is started here. GetDataByFloorAndTypej opens and commits its own
