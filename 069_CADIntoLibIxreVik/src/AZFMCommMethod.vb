@@ -102,7 +102,7 @@ Public Class AZFMCommMethod
                     If GeometryCalculation.CurveOnCurve(curve1, baseCurve, False) Then
                         Dim conns = GetConnectors(otherCurve)
                         m_doc.Delete(otherCurve.Id)
-                        existList.RemoveAt(i)
+                        existList.Remove(otherCurve)
                         For Each conn In conns
                             If Not conn.IsValidObject Then
                                 Continue For
@@ -304,7 +304,7 @@ Public Class AZFMCommMethod
         If OS2 > width1 AndAlso OS2 > width2 Then
             Return Nothing
         End If
-        Dim OS3 = Math.Abs(OS + curve2.GetEndPoint(0).Z) / 2 * 304.8
+        Dim OS3 = Math.Abs(OS + curve2.GetEndPoint(0).Z) / 2
         Dim p11 = New PointDouble(pt11.X * 304.8, pt11.Y * 304.8)
         Dim p12 = New PointDouble(pt12.X * 304.8, pt12.Y * 304.8)
         Dim geometry1 = ConstructGraphy(p11, p12)
@@ -456,7 +456,7 @@ Public Class AZFMCommMethod
         If (OverBlock Is Nothing OrElse OverBlock.Count = 0) AndAlso
             Not OverlayClass.IsMbrOver(mbr1, mbr2) AndAlso
             Not LayerObjectClass.IsFullContain(polyLine1, polyLine2) AndAlso
-            Not LayerObjectClass.IsFullContain(polyLine1, polyLine2) Then
+            Not LayerObjectClass.IsFullContain(polyLine2, polyLine1) Then
             Return 0
         End If
         Dim length1 = Math.Abs(bound1.Max.X - bound1.Min.X)
