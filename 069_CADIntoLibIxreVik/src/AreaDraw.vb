@@ -80,7 +80,9 @@ Public Class AreaDraw : Implements BaseFormInterFace, IModelChangeUpdata
         If PatternParm Is Nothing Then
             PatternParm = regionType.LookupParameter("前景填充样式")
         End If
-        PatternParm.Set(PatternId.Id)
+        If PatternParm IsNot Nothing Then
+            PatternParm.Set(PatternId.Id)
+        End If
         Dim ParmList = regionType.GetParameters("背景")
         If ParmList.Count > 0 Then
             ParmList(0).Set(1)
