@@ -63,6 +63,7 @@ Public Class AreaMerge
         End If
 
         Progress.MarqueeProgress.Start()
+        Try
         Progress.MarqueeProgress.SetTipInfo("正在合并区域")
 
         ' The key is the type name, not the type id. Types that share a name are merged into one
@@ -82,7 +83,9 @@ Public Class AreaMerge
             AreaMerging(item.Value)
         Next
 
+        Finally
         Progress.MarqueeProgress.close()
+        End Try
 
 
     End Sub
