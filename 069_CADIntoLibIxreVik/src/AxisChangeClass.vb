@@ -663,7 +663,8 @@ Public Class AxisChangeClass
     ' 修改reneme ，当出现相同轴线编号的时候，
     Protected Sub ReName(ByVal grid As Grid, ByVal OldName As String, Optional ByVal NewName As String = Nothing)
         ' Assigning a grid name can throw, for example on a name already used. Each retry builds
-        ' OldName_<counter>, replaces characters in it, and recurses until a name is accepted.
+        ' OldName_<counter>, replaces characters in it, and recurses until a name is accepted or
+        ' the cleaned name is itself not a valid name, in which case the grid keeps its own name.
         Try
             If NewName Is Nothing Then
                 grid.Name = OldName
@@ -685,6 +686,9 @@ Public Class AxisChangeClass
         Catch ex As Exception
             ' The counter grows on every failed attempt, including repeated failures for the same
             ' grid.
+            If NewName IsNot Nothing AndAlso Not NamingUtils.IsValidName(NewName) Then
+                Return
+            End If
             m_ReNameId += 1
             NewName = OldName & "_" & CStr(m_ReNameId)
             ReName(grid, OldName, NewName)

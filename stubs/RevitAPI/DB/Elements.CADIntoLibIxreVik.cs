@@ -172,6 +172,12 @@ namespace Autodesk.Revit.DB
             yield return solid;
         }
     }
+
+    /// <summary>Whether a string can name an object: not empty, and none of the characters that names may not hold.</summary>
+    public static class NamingUtils
+    {
+        public static bool IsValidName(string name) => !string.IsNullOrEmpty(name) && name.IndexOfAny("\\:{}[]|;<>?`~".ToCharArray()) < 0;
+    }
 }
 
 namespace Autodesk.Revit.DB.Plumbing
