@@ -489,8 +489,8 @@ Public Class AxisFrom : Implements BaseFormInterFace
         End If
         Progress.MarqueeProgress.Start()
         Progress.MarqueeProgress.SetTipInfo("正在进行轴网转化")
-        ' Any failure while gathering elements is ignored, so conversion runs on whatever was
-        ' collected before the failure.
+        ' A failure while gathering elements is shown and conversion is not run on a partial
+        ' set.
         Try
             zfsigncol.Clear()
             zfLinecol.Clear()
@@ -502,7 +502,10 @@ Public Class AxisFrom : Implements BaseFormInterFace
             GetZFGraps(True)
             GetZLGraps(True)
         Catch ex As Exception
-
+            Progress.MarqueeProgress.close()
+            Me.Focus()
+            TaskDialog.Show("提示", ex.Message.ToString + ex.StackTrace)
+            Return False
         End Try
         Try
             ' If conversion throws, iCount stays 0 and the stack trace is shown. The source-line
@@ -586,7 +589,10 @@ Public Class AxisFrom : Implements BaseFormInterFace
             GetZFGraps(False)
             GetZLGraps(False)
         Catch ex As Exception
-
+            Progress.MarqueeProgress.close()
+            Me.Focus()
+            TaskDialog.Show("提示", ex.Message.ToString + ex.StackTrace)
+            Return
         End Try
 
         Try
