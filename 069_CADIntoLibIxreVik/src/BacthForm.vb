@@ -3,7 +3,7 @@ Imports System.Windows.Controls
 Imports System.Windows.Forms
 Imports RebarChange.InputTextDecideClass
 Public Class BacthForm
-    Dim offsetValue As Double
+    Dim offsetText As String
     Public systemType, pipeType, newOffsetValue As String
     Public Sub Init(systemDic As Dictionary(Of String, ElementId), pipeDic As Dictionary(Of String, ElementId), offsetValue As String, systemtypeValue As String, pipetypeValue As String)
         Dim Sysbs As New BindingSource
@@ -33,13 +33,12 @@ Public Class BacthForm
         CboGTType.SelectedIndex = index
 
         If offsetValue <> "不进行替换" Then
-            ' Shown rounded to an integer, e.g. "12.6" shows 13, while the full double is kept for
-            ' reverting.
-            TxbOffset.Text = CInt(CDbl(offsetValue)).ToString
-            Me.offsetValue = CDbl(offsetValue)
+            ' Shown with its full value, e.g. "12.6" shows 12.6.
+            TxbOffset.Text = CDbl(offsetValue).ToString
         Else
             TxbOffset.Text = offsetValue
         End If
+        Me.offsetText = TxbOffset.Text
 
     End Sub
 
@@ -68,9 +67,8 @@ Public Class BacthForm
             Return
         End If
         If Not NumberMatch(TxbOffset.Text, 4, True, True) Then
-            ' Invalid text reverts to the last offset from Init; after the "不进行替换" case that is
-            ' still 0.
-            TxbOffset.Text = CInt(offsetValue).ToString
+            ' Invalid text reverts to the text shown by Init, including the "不进行替换" case.
+            TxbOffset.Text = offsetText
             TxbOffset.Focus()
         Else
         End If
