@@ -64,9 +64,9 @@ Public Class BatchModifideFrm
             For Each a As String In famToDic.Keys
                 ComboBoxEdit2.Properties.Items.Add(a)
             Next
-            ' First throws when the category has no family types; choosing "不修改" leaves the
+            ' The type box is left blank when the category has no family types; choosing "不修改" leaves the
             ' current list untouched.
-            ComboBoxEdit2.Text = famToDic.Keys.First
+            ComboBoxEdit2.Text = famToDic.Keys.FirstOrDefault
         ElseIf ComboBoxEdit1.Text = "窗" Then
             ComboBoxEdit2.Properties.Items.Clear()
             ComboBoxEdit2.Properties.Items.Add("不修改")
@@ -74,7 +74,7 @@ Public Class BatchModifideFrm
             For Each a As String In famToDic.Keys
                 ComboBoxEdit2.Properties.Items.Add(a)
             Next
-            ComboBoxEdit2.Text = famToDic.Keys.First
+            ComboBoxEdit2.Text = famToDic.Keys.FirstOrDefault
         End If
     End Sub
 
