@@ -458,9 +458,7 @@ Public Class BaseTransform3DTo2D
                 Dim cArr() As Collection = Nothing
                 objClose.SetData(objDC.Tkeylist, objDC.BlockInfoDic)
                 objClose.GetMaxCloseArea(ColletionArr, cArr)
-                ' When a list yields no closed area, the whole call returns Nothing, dropping the
-                ' results already collected.
-                If ColletionArr Is Nothing Then Return Nothing
+                If ColletionArr Is Nothing Then Continue For
 
                 Dim unionPts As UnionBlock = Nothing
                 objClose.UnionPsToUnion(ColletionArr(0), unionPts)
