@@ -414,7 +414,7 @@ NextStep:
                 graphyData.DelSameObj()
                 closeClass.SetData(graphyData.Tkeylist, graphyData.BlockInfoDic)
                 closeClass.GetMaxCloseArea(listCollection, bdLine)
-                If listCollection Is Nothing Then Return Nothing
+                If listCollection Is Nothing Then Continue For
                 Dim unionGraphyObj As UnionBlock = Nothing
                 closeClass.UnionPsToUnion(listCollection(0), unionGraphyObj)
                 ' An outline whose CalcArea is below 10 is not added. The coordinates here are
@@ -506,7 +506,7 @@ NextStep:
                 graphyData.DelSameObj()
                 closeClass.SetData(graphyData.Tkeylist, graphyData.BlockInfoDic)
                 closeClass.GetMaxCloseArea(listCollection, bdLine)
-                If listCollection Is Nothing Then Return Nothing
+                If listCollection Is Nothing Then Continue For
                 Dim unionGraphyObj As UnionBlock = Nothing
                 closeClass.UnionPsToUnion(listCollection(0), unionGraphyObj)
                 If unionGraphyObj IsNot Nothing AndAlso unionGraphyObj.CalcArea >= 10 Then
@@ -805,7 +805,7 @@ NextStep:
                 graphyData.DelSameObj()
                 closeClass.SetData(graphyData.Tkeylist, graphyData.BlockInfoDic)
                 closeClass.GetMaxCloseArea(listCollection, bdLine)
-                If listCollection Is Nothing Then Return Nothing
+                If listCollection Is Nothing Then Continue For
                 Dim unionGraphyObj As UnionBlock = Nothing
                 closeClass.UnionPsToUnion(listCollection(0), unionGraphyObj)
                 If unionGraphyObj IsNot Nothing AndAlso unionGraphyObj.CalcArea >= 10 Then
