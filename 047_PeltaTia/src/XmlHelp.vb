@@ -161,7 +161,7 @@ Public Class XmlHelp
         ' An empty path is ignored silently and nothing is written.
         If String.IsNullOrEmpty(filePath) Then Return
 
-        Using sw As StringWriter = New StringWriter()
+        Using sw As StringWriter = New Utf8StringWriter()
             Dim xsn As XmlSerializerNamespaces = New XmlSerializerNamespaces()
 
             ' Mapping the empty prefix to the empty namespace keeps the xsi and xsd declarations
@@ -218,4 +218,13 @@ Public Class XmlHelp
         Return newdoc
     End Function
 
+    Private Class Utf8StringWriter
+        Inherits StringWriter
+
+        Public Overrides ReadOnly Property Encoding As System.Text.Encoding
+            Get
+                Return System.Text.Encoding.UTF8
+            End Get
+        End Property
+    End Class
 End Class
