@@ -554,9 +554,8 @@ Public Class AxisDimentagventHandler1
         Dim startpose As Double = 0
         Dim order As Integer = 0
         Dim vertical As Line = Nothing
-        If edgeHigher1 IsNot Nothing AndAlso edgeLower1 IsNot Nothing Then
-            ' A single grid is not dimensioned. This Exit Sub also skips the lower side below.
-            If edgeHigher1.Id.ToString = edgeLower1.Id.ToString Then Exit Sub
+        If edgeHigher1 IsNot Nothing AndAlso edgeLower1 IsNot Nothing AndAlso edgeHigher1.Id.ToString <> edgeLower1.Id.ToString Then
+            ' A single grid is not dimensioned; the lower side below still runs.
             Dim gr1 As New List(Of Grid) From {edgeHigher1, edgeLower1}
             If edgeHigher IsNot Nothing Then
                 vertical = CType(edgeHigher.Curve, Line)
