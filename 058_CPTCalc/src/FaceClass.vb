@@ -203,7 +203,8 @@ Public Class FaceClass
         If solids Is Nothing Then Return 0
         Dim bottomArea As Double = 0 '单位：平米
         If TypeOf elem Is Wall Then
-            bottomArea += CalcGeometry3D.GetWallExteriorSideFace(elem).Area * 304.8 * 304.8
+            Dim sideFace As Face = CalcGeometry3D.GetWallExteriorSideFace(elem)
+            If sideFace IsNot Nothing Then bottomArea += sideFace.Area * 304.8 * 304.8
         Else
             If (Not (elem.Location Is Nothing)) AndAlso (TypeOf elem.Location Is LocationCurve) Then
                 Dim curve As Curve = CType(curEle.Location, LocationCurve).Curve
@@ -250,7 +251,7 @@ Public Class FaceClass
                             Next
                         End If
                     Next
-                    bottomArea += cursolidface.Area * 304.8 * 304.8
+                    If cursolidface IsNot Nothing Then bottomArea += cursolidface.Area * 304.8 * 304.8
                 End If
             Else
                 Dim midline As New List(Of Curve)
@@ -311,11 +312,10 @@ Public Class FaceClass
                                     End If
 
                                 Else
-                                    ' Non-planar faces do not set cursolidface. Until a planar
-                                    ' face is chosen, each one overwrites the value; after that,
-                                    ' only a larger one replaces it.
+                                    ' Non-planar faces do not set cursolidface; only a larger
+                                    ' one replaces the value.
                                     Dim tmpArea = face.Area * 304.8 * 304.8
-                                    If cursolidface Is Nothing OrElse bottomArea < tmpArea Then
+                                    If bottomArea < tmpArea Then
                                         bottomArea = tmpArea
                                     End If
                                 End If
@@ -353,7 +353,7 @@ Public Class FaceClass
                                     End If
                                 Else
                                     Dim tmpArea = face.Area * 304.8 * 304.8
-                                    If cursolidface Is Nothing OrElse bottomArea < tmpArea Then
+                                    If bottomArea < tmpArea Then
                                         bottomArea = tmpArea
                                     End If
                                 End If
