@@ -944,6 +944,7 @@ Public Class ZDClass
         Dim dcButtonArea As Double = 0
         If Not IsNothing(colDc) AndAlso colDc.Count > 0 Then
             ' ColDcInterDc is filled here for CalcZdDcVol.
+            ColDcInterDc = Nothing
             GetIntersectDc(colDc, ColDcInterDc)
             dcButtonArea = GetDcArea(colDc)
         End If
@@ -2484,7 +2485,9 @@ Public Class ZDClass
                                 interSolid, colAlreadyToBottom, False)
                     DLCTOtherModuleInterElemSolid = GetInterSolid(zdInterElem.ColInterDLJC, _
                                 interSolid, colAlreadyToBottom, False)
-                    ZDOtherModuleInterElemSolid = GetInterSolid(zdInterElem.ColInterZD, _
+                    Dim colInterZDAll As Collection = Nothing
+                    AddTwoCollection(zdInterElem.ColInterZD1, zdInterElem.ColInterZD2, colInterZDAll)
+                    ZDOtherModuleInterElemSolid = GetInterSolid(colInterZDAll, _
                                 interSolid, colAlreadyToBottom, False)
 
                     otherJclModuleInterElemSolid = GetInterSolid(zdInterElem.ColInterJCL, _
