@@ -336,12 +336,14 @@ Public Class HvacSystemEdit
             End Select
             gvSystem.RefreshData()
         End If
+        updateFrm.Dispose()
     End Sub
     Private Sub sbtnBulkEditing_Click(sender As Object, e As EventArgs) Handles sbtnBulkEditing.Click
         Dim batchFrm As New BulkEditingHvacFrm()
         ' The bulk values are applied to the rows selected when the form confirms.
         AddHandler batchFrm.ConfirmEvent, AddressOf Me.ConfirmEvent
         batchFrm.ShowDialog(New PeltaTia.WindowsHandler)
+        batchFrm.Dispose()
     End Sub
     Private Sub ConfirmEvent(ByVal m As HvacModel)
         ' A Nothing model leaves all rows unchanged.
