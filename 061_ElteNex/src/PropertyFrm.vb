@@ -94,6 +94,7 @@ Public Class PropertyFrm
 
     Private Sub IdlingYun(sender As Object, e As Autodesk.Revit.UI.Events.IdlingEventArgs)
         Dim uiApp = CType(sender, Autodesk.Revit.UI.UIApplication)
+        If uiApp.ActiveUIDocument Is Nothing Then Return
         mDoc = uiApp.ActiveUIDocument.Document
         Dim id As New DockablePaneId(RevitDockablePaneId.GetRevitDockablePaneId(RevitDockablePaneEnum.PropertiesPane))
         mDockPane = uiApp.GetDockablePane(id)
