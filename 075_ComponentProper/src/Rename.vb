@@ -14,7 +14,7 @@ Public Class rename
             MsgBox("该名称已经存在，请重新输入！", , "")
             Exit Sub
         End If
-        FCopy.reName = TextBox1.Text
+        FCopy.reName = Trim(TextBox1.Text)
         FCopy.isChangle = True
         Me.Close()
     End Sub
