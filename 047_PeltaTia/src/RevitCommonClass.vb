@@ -111,8 +111,7 @@ Public Class RevitCommonClass
         uiDoc.Selection.SetElementIds(elemIds)
 
         Dim doc As Document = uiDoc.Document
-        ' The first open UI view is zoomed, which is not necessarily the active one.
-        Dim activeView As UIView = uiDoc.GetOpenUIViews()(0)
+        Dim activeView As UIView = uiDoc.GetOpenUIViews().First(Function(v) v.ViewId.Equals(doc.ActiveView.Id))
         ' Range is added in Revit internal length units with no conversion, equally on all three
         ' axes.
         Dim offset As New XYZ(Range, Range, Range)
@@ -135,7 +134,7 @@ Public Class RevitCommonClass
     ''' <param name="Range">偏移量 默认单位米</param>
     Public Shared Sub CenterInView(ByVal uiDoc As UIDocument, ByVal pt As XYZ, Optional ByVal Range As Double = 5)
         Dim doc As Document = uiDoc.Document
-        Dim activeView As UIView = uiDoc.GetOpenUIViews()(0)
+        Dim activeView As UIView = uiDoc.GetOpenUIViews().First(Function(v) v.ViewId.Equals(doc.ActiveView.Id))
         Dim offset As New XYZ(Range, Range, Range)
         Dim box As New BoundingBoxXYZ
 

@@ -138,7 +138,7 @@ Public Class ResultPreview
     End Sub
 
     ''' <summary>
-    ''' Zooms the first open UI view to the element's box in the active view, and returns quietly
+    ''' Zooms the active UI view to the element's box in the active view, and returns quietly
     ''' when no view is open or the element has no box.
     ''' </summary>
     Public Shared Sub CenterInView(ByVal uiDoc As Autodesk.Revit.UI.UIDocument, ByVal elem As Autodesk.Revit.DB.Element)
@@ -150,7 +150,8 @@ Public Class ResultPreview
         Dim activeView As Autodesk.Revit.UI.UIView = Nothing
         Dim elemBndBox As BoundingBoxXYZ = Nothing
         For Each uiView As Autodesk.Revit.UI.UIView In activeViews
-            activeView = uiDoc.GetOpenUIViews()(0)
+            If Not uiView.ViewId.Equals(doc.ActiveView.Id) Then Continue For
+            activeView = uiView
             elemBndBox = elem.BoundingBox(doc.ActiveView)
             If elemBndBox IsNot Nothing Then
                 Exit For

@@ -68,7 +68,8 @@ Partial Public Class GeometryClass
         Dim bws As UIView = Nothing
         Dim box As BoundingBoxXYZ = Nothing
         For Each v In views
-            bws = uiDoc.GetOpenUIViews()(0)
+            If Not v.ViewId.Equals(doc.ActiveView.Id) Then Continue For
+            bws = v
             ' The box is taken in the active view, so an element with no extent there ends the
             ' call without zooming.
             box = elem.BoundingBox(doc.ActiveView)
@@ -93,11 +94,11 @@ Partial Public Class GeometryClass
     Public Shared Sub CenterInView(ByVal uiDoc As UIDocument, ByVal pt As XYZ, Optional ByVal Range As Double = 5)
 
         Dim doc = uiDoc.Document
-        Dim bws As UIView = uiDoc.GetOpenUIViews()(0)
+        Dim bws As UIView = uiDoc.GetOpenUIViews().First(Function(v) v.ViewId.Equals(doc.ActiveView.Id))
         Dim pOff As New XYZ(Range, Range, Range)
 
         ' The box is a cube of side 2*Range centred on pt; Range 5 gives a 10 by 10 by 10 box.
-        ' It is shown in the first open UI view.
+        ' It is shown in the active UI view.
         Dim box As BoundingBoxXYZ = New BoundingBoxXYZ
         box.Min = pt - pOff
         box.Max = pt + pOff
