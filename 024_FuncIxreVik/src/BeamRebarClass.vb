@@ -40,13 +40,13 @@ Public Class BeamRebarClass
             Dim className As String = ""
             ' An explicit "钢筋归类" value takes precedence. When it is empty, the element's "构件类型"
             ' property is used.
-            If rebarEle.GetParameters("钢筋归类") Is Nothing Or rebarEle.GetParameters("钢筋归类")(0).AsString = "" Then
+            If rebarEle.GetParameters("钢筋归类").Count = 0 OrElse rebarEle.GetParameters("钢筋归类")(0).AsString = "" Then
                 className = RevitDBOClass.GetPropertyValue(rebarEle, "构件类型", doc)
             Else
                 className = rebarEle.GetParameters("钢筋归类")(0).AsString
             End If
 
-            If rebarEle.GetParameters("钢筋编号") IsNot Nothing Then
+            If rebarEle.GetParameters("钢筋编号").Count > 0 Then
                 rebarNumStr = rebarEle.GetParameters("钢筋编号")(0).AsString
             End If
 
@@ -71,16 +71,16 @@ Public Class BeamRebarClass
         For Each rebarEle As Rebar In HostRebarList
             If beamRebarDic.ContainsKey(rebarEle.Id) Then Continue For
             Dim rebarNumStr As String = ""
-            If rebarEle.GetParameters("钢筋编号") IsNot Nothing Then
+            If rebarEle.GetParameters("钢筋编号").Count > 0 Then
                 rebarNumStr = rebarEle.GetParameters("钢筋编号")(0).AsString
             End If
 
             Dim className As String = ""
             ' A nonempty "注释" always overrides automatic classification. Otherwise the default is
             ' "侧面筋" until the style or geometry says otherwise.
-            If rebarEle.GetParameters("注释") Is Nothing OrElse rebarEle.GetParameters("注释")(0).AsString = "" Then
+            If rebarEle.GetParameters("注释").Count = 0 OrElse rebarEle.GetParameters("注释")(0).AsString = "" Then
                 className = "侧面筋"
-                If rebarEle.GetParameters("样式") IsNot Nothing AndAlso rebarEle.GetParameters("样式")(0).AsValueString = "镫筋/箍筋" Then
+                If rebarEle.GetParameters("样式").Count > 0 AndAlso rebarEle.GetParameters("样式")(0).AsValueString = "镫筋/箍筋" Then
                     Dim lst As New List(Of Double)
                     For Each par As Parameter In rebarEle.Parameters
                         If Not par.IsShared Then Continue For
@@ -124,18 +124,18 @@ Public Class BeamRebarClass
         For Each rebarEle As Rebar In HostRebarList
             If ColumnRebarDic.ContainsKey(rebarEle.Id) Then Continue For
             Dim rebarNumStr As String = ""
-            If rebarEle.GetParameters("钢筋编号") IsNot Nothing Then
+            If rebarEle.GetParameters("钢筋编号").Count > 0 Then
                 rebarNumStr = rebarEle.GetParameters("钢筋编号")(0).AsString
             End If
 
             Dim className As String = ""
             Dim lst = RevitVersionClass.GetCenterlineCurves(rebarEle, False, False, False, MultiplanarOption.IncludeAllMultiplanarCurves, 0).ToList
 
-            If rebarEle.GetParameters("注释") Is Nothing Or rebarEle.GetParameters("注释")(0).AsString = "" Then
+            If rebarEle.GetParameters("注释").Count = 0 OrElse rebarEle.GetParameters("注释")(0).AsString = "" Then
                 className = "纵筋"
                 ' AndAlso binds tighter than OrElse here. A bar is "箍筋" if its style is the
                 ' stirrup style, or if its centreline has more than 5 curves, whatever the style.
-                If rebarEle.GetParameters("样式") IsNot Nothing AndAlso rebarEle.GetParameters("样式")(0).AsValueString = "镫筋/箍筋" OrElse lst.Count > 5 Then
+                If rebarEle.GetParameters("样式").Count > 0 AndAlso rebarEle.GetParameters("样式")(0).AsValueString = "镫筋/箍筋" OrElse lst.Count > 5 Then
                     className = "箍筋"
                 End If
             Else

@@ -80,7 +80,7 @@ Partial Public Class PublicClass
                             ' resolve to a bar are skipped.
                             gjs += CType(itemRebar, Element).GetParameters("数量")(0).AsInteger
                             If itemRebar Is Nothing Then Exit For
-                            If CType(itemRebar, Element).GetParameters("注释") IsNot Nothing Then
+                            If CType(itemRebar, Element).GetParameters("注释").Count > 0 Then
                                 ' Setting a parameter changes the model, so the caller must have a
                                 ' transaction open.
                                 CType(itemRebar, Element).GetParameters("注释")(0).Set(ys)
@@ -314,9 +314,10 @@ Partial Public Class PublicClass
                     Dim ys = ""
                     Dim gjs = 0
                     Dim bHoop = False '是否为螺旋筋
-                    If mzRebar.GetParameters("钢筋编号") IsNot Nothing Then
-                        ys = mzRebar.GetParameters("钢筋编号")(0).AsString & "," & rebarHostId
+                    If mzRebar.GetParameters("钢筋编号").Count > 0 Then
+                        ys = mzRebar.GetParameters("钢筋编号")(0).AsString
                     End If
+                    ys &= "," & rebarHostId
                     bHoop = GetIsHoop(mzRebar)
 
                     Dim rebarIdList As New List(Of ElementId)
