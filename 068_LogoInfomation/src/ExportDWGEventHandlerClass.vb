@@ -45,7 +45,7 @@ Public Class ExportDWGEventHandlerClass
         Dim tans As New Transaction(doc, "Eventhingq")
         Dim IsRes As Integer = 0
         If enumDwg = 0 Then
-
+            Dim matchedBh As New HashSet(Of String)
             For i = 0 To getBhList.Count - 1
                 Dim dic = getBhList(i)
                 Dim listOfKey As List(Of String) = dic.Keys.ToList
@@ -60,17 +60,25 @@ Public Class ExportDWGEventHandlerClass
                                 Dim rbe As Rebar = doc.GetElement(listOfElementId(l))
                                 ' Each element gets its own transaction, so a failure midway
                                 ' leaves earlier elements already changed.
-                                tans.Start()
-                                If rbe.GetParameters("注释") IsNot Nothing Then
-                                    rbe.GetParameters("注释")(0).Set(setnewStyle)
-                                End If
-                                tans.Commit()
+                                Try
+                                    tans.Start()
+                                    If rbe.GetParameters("注释").Count > 0 Then
+                                        rbe.GetParameters("注释")(0).Set(setnewStyle)
+                                    End If
+                                    tans.Commit()
+                                Catch
+                                    If tans.GetStatus() = TransactionStatus.Started Then
+                                        tans.RollBack()
+                                    End If
+                                    Throw
+                                End Try
                             Next
                             ' listOfKey is a snapshot, so removing and adding keys does not
                             ' disturb the loop. A renamed key is not revisited in this pass.
                             dic.Remove(listOfKey(j))
                             ' Example: key "3,a,OLD" with setnewStyle "NEW" becomes "3,a,NEW".
-                            Dim newKey As String = listOfKey(j).Replace(strList(2), setnewStyle)
+                            strList(2) = setnewStyle
+                            Dim newKey As String = String.Join(",", strList)
                             ' If the new key already exists, the two groups merge into one id
                             ' list.
                             If dic.ContainsKey(newKey) Then
@@ -79,12 +87,13 @@ Public Class ExportDWGEventHandlerClass
                                 dic.Add(newKey, listOfElementId)
                             End If
                             IsRes = IsRes + 1
+                            matchedBh.Add(bh)
                         End If
                     Next
                 Next
                 ' IsRes counts relabelled groups across all dictionaries. Scanning stops once it
-                ' equals the number of requested numbers.
-                If IsRes = listOfBh.Count Then
+                ' equals the number of requested numbers and every requested number has been matched.
+                If IsRes = listOfBh.Count AndAlso matchedBh.SetEquals(listOfBh) Then
                     Exit For
                 End If
             Next
@@ -111,12 +120,13 @@ Public Class ExportDWGEventHandlerClass
                             Dim listOfElementId As List(Of ElementId) = dic(listOfKey(j))
                             For l = 0 To listOfElementId.Count - 1
                                 Dim rbe As Rebar = doc.GetElement(listOfElementId(l))
-                                If rbe.GetParameters("注释") IsNot Nothing Then
+                                If rbe.GetParameters("注释").Count > 0 Then
                                     rbe.GetParameters("注释")(0).Set(nnnStyle)
                                 End If
                             Next
                             dic.Remove(listOfKey(j))
-                            Dim newKey As String = listOfKey(j).Replace(strList(2), nnnStyle)
+                            strList(2) = nnnStyle
+                            Dim newKey As String = String.Join(",", strList)
                             If dic.ContainsKey(newKey) Then
                                 dic(newKey).AddRange(listOfElementId)
                             Else
@@ -131,11 +141,11 @@ Public Class ExportDWGEventHandlerClass
                     End If
                 Next
                 ts.Commit()
+                MsgBox("修改成功", , "提示")
             Catch ex As Exception
                 ts.RollBack()
+                MsgBox(ex.Message, , "提示")
             End Try
-
-            MsgBox("修改成功", , "提示")
         ElseIf enumDwg = 2 Then
 
             Dim newFloorName As String = ""
