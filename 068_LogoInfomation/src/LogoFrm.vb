@@ -35,8 +35,8 @@ Public Class LogoFrm
         Dim LabelGarphDs As DataSet = Nothing
         g_db.SqlParameters.Clear()
         g_db.QueryInterfacePara(sql, LabelGarphDs, Nothing)
-        ' If no settings row is found, the default rows are seeded and the whole table is read
-        ' back without the name filter.
+        ' If no settings row is found, the default rows are seeded and this type's row is read
+        ' back.
         If LabelGarphDs.Tables(0).Rows.Count < 1 Then
             sql = "insert into Prj_TagInformation values('柱','结构柱标注图')"
             g_db.ExecSQLPara(sql, True, "", System.Data.CommandType.Text)
@@ -60,7 +60,7 @@ Public Class LogoFrm
             g_db.ExecSQLPara(sql, True, "", System.Data.CommandType.Text)
             sql = "insert into Prj_TagInformation values('钢筋标注样式','1')"
             g_db.ExecSQLPara(sql, True, "", System.Data.CommandType.Text)
-            sql = "Select *from Prj_TagInformation"
+            sql = "select *from Prj_TagInformation where prjname=N'" & Replace(ComponentType, "'", "''") & "'"
             LabelGarphDs = Nothing
             g_db.SqlParameters.Clear()
             g_db.QueryInterfacePara(sql, LabelGarphDs, Nothing)
