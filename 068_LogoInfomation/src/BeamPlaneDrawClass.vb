@@ -23,6 +23,7 @@ Public Class BeamPlaneDrawClass
         frm.DrawingType = DrawingViewType.梁图
         frm.DrawingName = "梁平面图"
         frm.ShowDialog()
+        frm.Dispose()
 
         Return Result.Succeeded
     End Function

@@ -15,6 +15,7 @@ Imports Autodesk.Revit.Attributes
       Dim ExportFrm As New ExportInstalFrm
       ExportFrm.doc = doc
       ExportFrm.ShowDialog()
+      ExportFrm.Dispose()
       Return Result.Succeeded
     End Function
   End Class

@@ -24,6 +24,7 @@ Imports LockClass
       frm.DrawingType = DrawingViewType.柱墙图
       frm.DrawingName = "柱墙平面图"
       frm.ShowDialog()
+      frm.Dispose()
 
       Return Result.Succeeded
     End Function
