@@ -495,12 +495,11 @@ lp:     Loop
             FilledRegionTypeList.Add(FilledRegionType)
         End If
 
-        ' One of the two parameter names must exist, or the Set below raises.
         Dim patternParam As Parameter = FilledRegionType.LookupParameter("填充样式")
         If patternParam Is Nothing Then
             patternParam = FilledRegionType.LookupParameter("前景填充样式")
         End If
-        patternParam.Set(FillPatternElement.Id)
+        If patternParam IsNot Nothing Then patternParam.Set(FillPatternElement.Id)
         If FilledRegionType.GetParameters("背景").Count > 0 Then
             FilledRegionType.GetParameters("背景")(0).Set(1)
         End If

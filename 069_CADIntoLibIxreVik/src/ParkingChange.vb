@@ -261,13 +261,12 @@ Public Class ParkingChange
                     parkingRegionType = FilledRegionTypeList(0).Duplicate("车位")
                     FilledRegionTypeList.Add(parkingRegionType)
                 End If
-                ' Falls back to 前景填充样式 when no 填充样式 parameter exists. If neither exists, Set
-                ' throws and the Catch rolls back only this region.
+                ' Falls back to 前景填充样式 when no 填充样式 parameter exists.
                 Dim fillParameter As Parameter = parkingRegionType.LookupParameter("填充样式")
                 If (fillParameter Is Nothing) Then
                     fillParameter = parkingRegionType.LookupParameter("前景填充样式")
                 End If
-                fillParameter.[Set](solidFill.Id)
+                If fillParameter IsNot Nothing Then fillParameter.[Set](solidFill.Id)
 
                 If (parkingRegionType.GetParameters("背景").Count > 0) Then
                     parkingRegionType.GetParameters("背景")(0).[Set](1)
@@ -546,7 +545,7 @@ Public Class ParkingChange
                 If (fillParameter Is Nothing) Then
                     fillParameter = parkingRegionType.LookupParameter("前景填充样式")
                 End If
-                fillParameter.[Set](solidFill.Id)
+                If fillParameter IsNot Nothing Then fillParameter.[Set](solidFill.Id)
 
                 If (parkingRegionType.GetParameters("背景").Count > 0) Then
                     parkingRegionType.GetParameters("背景")(0).[Set](1)
