@@ -4,7 +4,7 @@ Imports RebarChange.InputTextDecideClass
 Public Class CableTrayBacthForm
     '字典
     Dim LineDic As New Dictionary(Of String, ElementId)
-    Dim offsetValue As Double
+    Dim offsetText As String
     Public lineType As String
     Public newOffsetValue As String
 
@@ -29,13 +29,13 @@ Public Class CableTrayBacthForm
         Me.CboGTType.SelectedIndex = sindex
 
         ' "不进行替换" means keep the offset. Otherwise the text must parse. For example, "150.6" is
-        ' shown as 151 but kept as 150.6.
+        ' shown as 151.
         If offsetValue <> "不进行替换" Then
             TxbOffset.Text = CInt(CDbl(offsetValue)).ToString
-            Me.offsetValue = CDbl(offsetValue)
         Else
             TxbOffset.Text = "不进行替换"
         End If
+        Me.offsetText = TxbOffset.Text
 
 
     End Sub
@@ -67,7 +67,7 @@ Public Class CableTrayBacthForm
     End Sub
 
     Private Sub TxbOffset_Leave(sender As Object, e As EventArgs) Handles TxbOffset.Leave
-        ' Text that fails the number check reverts to the Init offset, or 0 if Init got "不进行替换",
+        ' Text that fails the number check reverts to the text shown by Init, "不进行替换" included,
         ' and focus returns to the box.
         If Not String.IsNullOrEmpty(TxbOffset.Text) AndAlso TxbOffset.Text = "不进行替换" Then
             Return
@@ -75,7 +75,7 @@ Public Class CableTrayBacthForm
 
         Dim check As Boolean = NumberMatch(TxbOffset.Text, 4, True, True)
         If Not check Then
-            TxbOffset.Text = CInt(offsetValue).ToString
+            TxbOffset.Text = offsetText
             TxbOffset.Focus()
         End If
     End Sub

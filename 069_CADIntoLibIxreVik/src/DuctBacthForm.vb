@@ -7,7 +7,7 @@ Public Class DuctBacthForm
     '风管类型
     Dim LineDic As New Dictionary(Of String, ElementId)
     '底部偏移值
-    Dim offsetValue As Double
+    Dim offsetText As String
 
     '返回值
     Public systemType As String
@@ -48,12 +48,12 @@ Public Class DuctBacthForm
 
 
         If offsetValue <> "不进行替换" Then
-            ' CInt rounds half to even, so "12.5" shows as 12, while offsetValue keeps 12.5.
+            ' CInt rounds half to even, so "12.5" shows as 12.
             Me.TxbOffset.Text = CInt(CDbl(offsetValue)).ToString
-            Me.offsetValue = CDbl(offsetValue)
         Else
             Me.TxbOffset.Text = "不进行替换"
         End If
+        Me.offsetText = TxbOffset.Text
 
     End Sub
 
@@ -88,9 +88,9 @@ Public Class DuctBacthForm
             Return
         End If
 
-        ' Invalid text reverts to the last offsetValue. If Init got the marker, that is 0.
+        ' Invalid text reverts to the text shown by Init, including the "不进行替换" case.
         If InputTextDecideClass.NumberMatch(TxbOffset.Text, 4, True, True) = False Then
-            TxbOffset.Text = CInt(offsetValue).ToString
+            TxbOffset.Text = offsetText
             TxbOffset.Focus()
             Return
         End If
