@@ -91,4 +91,8 @@ Public Class SpecialtySystemClearFrm
         mEveClear.ElecId = sys.ID
         mExEvent.Raise()
     End Sub
+
+    Private Sub SpecialtySystemClearFrm_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+        mExEvent.Dispose()
+    End Sub
 End Class
