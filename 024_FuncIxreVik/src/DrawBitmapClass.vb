@@ -146,7 +146,7 @@ Public Class DrawBitmapClass
     Dim stream As MemoryStream = New MemoryStream()
     ' The image is encoded as PNG before its bytes are taken.
     bmp.Save(stream, ImageFormat.Png)
-    bytes = stream.GetBuffer()
+    bytes = stream.ToArray()
 
     Return bytes
   End Function

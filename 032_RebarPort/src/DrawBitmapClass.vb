@@ -22,7 +22,7 @@ Public Class DrawBitmapClass
         Dim ms As New IO.MemoryStream()
         bmp.Save(ms, System.Drawing.Imaging.ImageFormat.Png)
 
-        result = ms.GetBuffer()
+        result = ms.ToArray()
         Return result
     End Function
 
