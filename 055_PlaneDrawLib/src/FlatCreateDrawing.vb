@@ -32,7 +32,7 @@ Public Class FlatCreateDrawing
         If pbList.Count = 0 Then
 
             ' All four loads share one transaction. A failure in any load rolls back those already
-            ' done, and the exception is swallowed so the sheet window still opens.
+            ' done, and the exception is shown; the sheet window still opens.
             Dim ts As New Transaction(doc, "EvenThing")
             Try
                 ts.Start()
@@ -44,6 +44,7 @@ Public Class FlatCreateDrawing
                 ts.Commit()
             Catch ex As Exception
                 ts.RollBack()
+                MsgBox(ex.Message)
             End Try
 
         End If
