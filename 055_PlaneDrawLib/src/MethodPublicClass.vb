@@ -963,11 +963,11 @@ Public Class MethodPublicClass
     End Sub
 
     ''' <summary>
-    ''' Each axis is compared separately against 0.001 feet, so the matching region is a cube, not a
-    ''' sphere.
+    ''' Each axis is compared separately against per (0.001 feet by default), so the matching region is
+    ''' a cube, not a sphere.
     ''' </summary>
     Public Shared Function IsSameXyz(ByVal pt1 As XYZ, ByVal pt2 As XYZ, Optional per As Double = 0.001) As Boolean
-        If Math.Abs(pt1.X - pt2.X) < 0.001 AndAlso Math.Abs(pt1.Y - pt2.Y) < 0.001 AndAlso Math.Abs(pt1.Z - pt2.Z) < 0.001 Then
+        If Math.Abs(pt1.X - pt2.X) < per AndAlso Math.Abs(pt1.Y - pt2.Y) < per AndAlso Math.Abs(pt1.Z - pt2.Z) < per Then
             Return True
         Else
             Return False
