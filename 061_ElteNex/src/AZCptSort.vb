@@ -32,6 +32,8 @@ Public Class AZCptSort
             CptSortFrm.InitFrm(rvtApp, True)
             ' Modeless, so Execute returns while the window stays open.
             CptSortFrm.Show()
+        Else
+            CptSortFrm.Dispose()
         End If
 
         Return Result.Succeeded
