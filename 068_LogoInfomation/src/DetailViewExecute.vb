@@ -52,8 +52,7 @@ Public Class DetailViewExecute
             oForm.Activate()
         Else
             ' Revit's main window is made the owner so the modeless form stays above it.
-            Dim hwnd = Process.GetCurrentProcess.MainWindowHandle
-            detailViewForm.Show(If(hwnd = IntPtr.Zero, Nothing, New HideShowClass.OwnerWindow(hwnd)))
+            detailViewForm.Show(New PeltaTia.WindowsHandler)
         End If
     End Sub
 

@@ -12,7 +12,6 @@ Public Class HideShowClass
         If ElemetHideFrm.IsOpen Then Return Result.Succeeded
 
         Dim doc = commandData.Application.ActiveUIDocument.Document
-        Dim ptr = System.Diagnostics.Process.GetCurrentProcess().MainWindowHandle
         Dim theForm As New ElemetHideFrm
         theForm.doc = doc
 
@@ -25,22 +24,9 @@ Public Class HideShowClass
             theForm.Close()
             HasThisForm.Activate()
         Else
-            theForm.Show(If(ptr = IntPtr.Zero, Nothing, New OwnerWindow(ptr)))
+            theForm.Show(New PeltaTia.WindowsHandler)
         End If
         Return Result.Succeeded
 
     End Function
-
-    Friend Class OwnerWindow
-        Implements System.Windows.Forms.IWin32Window
-        Private ReadOnly _handle As IntPtr
-        Public Sub New(handle As IntPtr)
-            _handle = handle
-        End Sub
-        Public ReadOnly Property Handle As IntPtr Implements System.Windows.Forms.IWin32Window.Handle
-            Get
-                Return _handle
-            End Get
-        End Property
-    End Class
 End Class
