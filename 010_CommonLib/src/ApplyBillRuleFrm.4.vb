@@ -515,15 +515,8 @@ Partial Public Class ApplyBillRuleFrm
         End If
         ds = Nothing
         Dim strsql As String = Nothing
-        If IsJz Then
-            ' When IsJz is True the lookup reads sys_qdk_jz, and TableNameKey is set back to empty
-            ' as soon as the query text is built.
-            TableNameKey = "_jz"
-        End If
-        strsql = "select * from sys_qdk" & TableNameKey & " where qd_id=?"
-        If IsJz Then
-            TableNameKey = ""
-        End If
+        ' With IsJz the lookup reads sys_qdk_jz: TableNameKey_JZ is "_jz" then (ApplyBillRuleFrm_Load).
+        strsql = "select * from sys_qdk" & TableNameKey & TableNameKey_JZ & " where qd_id=?"
         Me.g_db.SqlParameters.Clear()
         Me.g_db.SqlParameters.Add(qdid)
         g_db.QueryInterfacePara(strsql, ds)

@@ -30,15 +30,8 @@ Partial Public Class ApplyBillRuleFrm
         End If
         ds = Nothing
         Dim sql As String = Nothing
-        ' The "_jz" suffix is in force only while the query text is built, so no way out of this
-        ' method leaves it behind.
-        If IsJz Then
-            TableNameKey = "_jz"
-        End If
-        sql = "select * from sys_qdk" & TableNameKey & " where qd_no=?"
-        If IsJz Then
-            TableNameKey = ""
-        End If
+        ' With IsJz the lookup reads sys_qdk_jz: TableNameKey_JZ is "_jz" then (ApplyBillRuleFrm_Load).
+        sql = "select * from sys_qdk" & TableNameKey & TableNameKey_JZ & " where qd_no=?"
         g_db.SqlParameters.Clear()
         g_db.SqlParameters.Add(qd_no)
         g_db.QueryInterfacePara(sql, ds)
