@@ -147,16 +147,9 @@ Public Class ResultPreview
         Dim activeViews As IList(Of Autodesk.Revit.UI.UIView) = uiDoc.GetOpenUIViews()
         If activeViews Is Nothing OrElse activeViews.Count = 0 Then Return
         Dim shift As New XYZ(0, 0, 0)
-        Dim activeView As Autodesk.Revit.UI.UIView = Nothing
-        Dim elemBndBox As BoundingBoxXYZ = Nothing
-        For Each uiView As Autodesk.Revit.UI.UIView In activeViews
-            If Not uiView.ViewId.Equals(doc.ActiveView.Id) Then Continue For
-            activeView = uiView
-            elemBndBox = elem.BoundingBox(doc.ActiveView)
-            If elemBndBox IsNot Nothing Then
-                Exit For
-            End If
-        Next
+        Dim activeView As Autodesk.Revit.UI.UIView = activeViews.FirstOrDefault(Function(v) v.ViewId.Equals(doc.ActiveView.Id))
+        If activeView Is Nothing Then Return
+        Dim elemBndBox As BoundingBoxXYZ = elem.BoundingBox(doc.ActiveView)
         If elemBndBox Is Nothing Then Return
         elemBndBox.Min -= shift
         elemBndBox.Max += shift

@@ -65,18 +65,13 @@ Partial Public Class GeometryClass
             Exit Sub
         End If
         Dim pOff As New XYZ(Range, Range, Range)
-        Dim bws As UIView = Nothing
-        Dim box As BoundingBoxXYZ = Nothing
-        For Each v In views
-            If Not v.ViewId.Equals(doc.ActiveView.Id) Then Continue For
-            bws = v
-            ' The box is taken in the active view, so an element with no extent there ends the
-            ' call without zooming.
-            box = elem.BoundingBox(doc.ActiveView)
-            If Not box Is Nothing Then
-                Exit For
-            End If
-        Next
+        Dim bws As UIView = views.FirstOrDefault(Function(v) v.ViewId.Equals(doc.ActiveView.Id))
+        If bws Is Nothing Then
+            Exit Sub
+        End If
+        ' The box is taken in the active view, so an element with no extent there ends the
+        ' call without zooming.
+        Dim box As BoundingBoxXYZ = elem.BoundingBox(doc.ActiveView)
         If box Is Nothing Then
             Exit Sub
         End If
