@@ -51,6 +51,8 @@ Public Class MateClassification
     ''' </summary>
     Public Function GetAllElement() As Dictionary(Of ElementId, List(Of Element))
         Dim typeDic As New Dictionary(Of ElementId, List(Of Element))
+        ' The first pass's ids: a wire that it already took is not added again below.
+        Dim firstPassIds As New HashSet(Of Integer)
         Dim collector2 As New FilteredElementCollector(mDoc)
         collector2.WherePasses(New ElementIsElementTypeFilter(True))
         Dim eleList As IList(Of Element) = collector2.ToElements()
@@ -70,6 +72,7 @@ Public Class MateClassification
             If Not String.IsNullOrEmpty(pValue) Then
                 Continue For
             End If
+            firstPassIds.Add(ele.Id.IntegerValue)
             Dim typeEleList As List(Of Element)
             If typeDic.ContainsKey(typeId) Then
                 typeEleList = typeDic.Item(typeId)
@@ -94,7 +97,7 @@ Public Class MateClassification
 
             If typeDic.ContainsKey(typeId) Then
                 Dim typeEleList = typeDic.Item(typeId)
-                If Not typeEleList.Exists(Function(x) x.Id = ele.Id) Then
+                If Not firstPassIds.Contains(ele.Id.IntegerValue) Then
                     typeEleList.Add(ele)
                 End If
             Else
@@ -110,6 +113,7 @@ Public Class MateClassification
     ''' </summary>
     Function GetAllElementId() As Dictionary(Of ElementId, List(Of ElementId))
         Dim typeDic As New Dictionary(Of ElementId, List(Of ElementId))
+        Dim firstPassIds As New HashSet(Of Integer)
         Dim collector2 As New FilteredElementCollector(mDoc)
         collector2.WherePasses(New ElementIsElementTypeFilter(True))
         Dim eleList As IList(Of Element) = collector2.ToElements()
@@ -125,6 +129,7 @@ Public Class MateClassification
             If Not String.IsNullOrEmpty(pValue) Then
                 Continue For
             End If
+            firstPassIds.Add(ele.Id.IntegerValue)
             Dim typeEleList As List(Of ElementId)
             If typeDic.ContainsKey(typeId) Then
                 typeEleList = typeDic.Item(typeId)
@@ -147,7 +152,7 @@ Public Class MateClassification
 
             If typeDic.ContainsKey(typeId) Then
                 Dim typeEleList = typeDic.Item(typeId)
-                If Not typeEleList.Contains(ele.Id) Then typeEleList.Add(ele.Id)
+                If Not firstPassIds.Contains(ele.Id.IntegerValue) Then typeEleList.Add(ele.Id)
             Else
                 Dim typeEleList = New List(Of ElementId)
                 typeEleList.Add(ele.Id)
