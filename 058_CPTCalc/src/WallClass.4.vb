@@ -387,9 +387,9 @@ Partial Public Class WallClass
                 Dim jbTotalLen As Double = 0
                 Dim totalDTJBDoorArea2 As Double = 0
                 Dim dtjbPoleType As Integer
-                ' This is the same rule test as for isHaveMCD: the door and window area comes
-                ' off the hanger strip only when openings are deducted.
-                If arrRule IsNot Nothing AndAlso (arrRule.Contains(GlobalResource.GetWordById(33188)) OrElse arrRule.Contains(GlobalResource.GetWordById(4690))) Then
+                ' The door and window area comes off the hanger strip only when openings are
+                ' deducted (the isHaveMCD rule).
+                If isHaveMCD Then
                     totalDTJBDoorArea2 = dtjbDoorWindowArea
                 End If
                 If isHaveDTJB Then

@@ -491,7 +491,7 @@ Partial Public Class WallClass
                     End If
                     ' The door deduction for the top-board strip applies only under the cap rule.
                     Dim calDtjbDoorDecution As Double = 0
-                    If Not arrRule Is Nothing AndAlso (arrRule.Contains("与柱帽凸台相交") OrElse arrRule.Contains("与柱帽凸相交")) Then
+                    If isMCD Then
                         calDtjbDoorDecution = dtjbDoorWindowArea
                     End If
                     ''存在顶部板
@@ -564,11 +564,9 @@ Partial Public Class WallClass
                     '' 异形墙，重新获取其计算面积，因为传入的参数为原面的交集，而搜索的构造面是原面的封闭
                     If isRectWall = False Then
                         Dim heightSolid As Solid = curSolid
-                        Dim dtjbArea2 As Double = 0
                         '' 新方式需要修改面集合，将有交集的地方剪掉，然后再扣减面积
                         '' 扣减交集之后计算墙面积
                         If cgAreaMethod.mode = "方式四" Then
-                            dtjbArea2 = 0
                             ' The normal points up, and the plane passes through zcDownHeight +
                             ' CGCondition, converted from millimetres to feet by dividing by
                             ' 304.8. CutWithHalfSpace keeps the part of the solid on the side the
@@ -578,14 +576,7 @@ Partial Public Class WallClass
                             heightSolid = BooleanOperationsUtils.CutWithHalfSpace(heightSolid, plane2)
                             Dim tempFace As New List(Of Face)
                             For Each curFaceTemp1 As Face In colFace
-                                ' dtjbArea2 is reset for every source face, so after the loop it
-                                ' holds only the area of the last face's pieces.
-                                dtjbArea2 = 0
                                 For Each facelet As Face In GetNeedDedctionFace1(curFaceTemp1, heightSolid)
-                                    ' Revit face areas are in square feet, and multiplying by
-                                    ' 0.3048 squared gives square metres. For example, 10 ft² is
-                                    ' 0.929 m².
-                                    dtjbArea2 += facelet.Area * 0.3048 * 0.3048
                                     tempFace.Add(facelet)
                                 Next
                             Next
@@ -671,7 +662,7 @@ Partial Public Class WallClass
                             ' Exactly two faces are treated as two equal sides, so dtjbArea2 is
                             ' doubled. Any other face count sums all faces instead.
                             If colFace.Count = 2 Then
-                                dtjbArea2 = colFace(1).Area * 0.3048 * 0.3048
+                                Dim dtjbArea2 As Double = colFace(1).Area * 0.3048 * 0.3048
                                 calcResult.formula = wallSideFlag & "=" & CTDbl(dtjbArea2) & "*2+" & CTDbl(interDTJBArea)
                                 calcResult.result = dtjbArea2 * 2 + interDTJBArea
                             Else
@@ -728,7 +719,6 @@ Partial Public Class WallClass
                         dtjbArea1 = dtjbArea6
                         '' 扣减交集之后计算墙面积
                         If cgAreaMethod.mode = "方式四" Then
-                            dtjbArea2 = 0
                             Dim plane2 As Plane = NewPlane(New XYZ(0, 0, 1), New XYZ(0, 0, (zcDownHeight + PubModule.CGCondition) / 304.8))
                             heightSolid = BooleanOperationsUtils.CutWithHalfSpace(heightSolid, plane2)
 

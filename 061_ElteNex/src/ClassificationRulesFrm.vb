@@ -28,8 +28,11 @@ Public Class ClassificationRulesFrm
                     ' A category without a rule gets an empty keyword, which keeps it out of the
                     ' saved list until one is entered.
                     findOne = New ClassificationKey With {.Speciality = item.Name, .GroupName = cpt.GroupName, .Name = cpt.Name, .OrderId = 0, .KeyWord = String.Empty}
+                Else
+                    ' A copy, so the grid's edits reach the configuration only through OK.
+                    findOne = PeltaTia.CommonClass.DeepCopy(findOne)
                 End If
-                lstNew.Add(JsonConvert.DeserializeObject(Of ClassificationKey)(JsonConvert.SerializeObject(findOne)))
+                lstNew.Add(findOne)
             Next
         Next
 

@@ -93,35 +93,7 @@ Friend Class XmlHelp
     End Function
 
     Public Shared Sub WirteXml(Of T)(ByVal filePath As String, ByVal tm As T)
-
-        ' A null or empty path writes nothing.
-        If String.IsNullOrEmpty(filePath) Then
-            Return
-        End If
-
-        Using sw As StringWriter = New Utf8StringWriter()
-            Dim xsn As XmlSerializerNamespaces = New XmlSerializerNamespaces()
-            ' An empty prefix and namespace keep the xsi and xsd declarations off the root
-            ' element.
-            xsn.Add("", "")
-            Dim serializer As XmlSerializer = New XmlSerializer(GetType(T))
-            serializer.Serialize(sw, tm, xsn)
-            ' FileMode.Create replaces any existing file.
-            Dim fs As FileStream = New FileStream(filePath, FileMode.Create, FileAccess.Write)
-            Dim bys As Byte() = Encoding.UTF8.GetBytes(sw.ToString())
-            fs.Write(bys, 0, bys.Length)
-            fs.Flush()
-            fs.Close()
-        End Using
+        ' The same writer as PeltaTia's: a null or empty path writes nothing; UTF-8 declared and written.
+        PeltaTia.XmlHelp.WirteXml(filePath, tm)
     End Sub
-
-    Private Class Utf8StringWriter
-        Inherits StringWriter
-
-        Public Overrides ReadOnly Property Encoding As System.Text.Encoding
-            Get
-                Return System.Text.Encoding.UTF8
-            End Get
-        End Property
-    End Class
 End Class
