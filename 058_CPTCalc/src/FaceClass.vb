@@ -272,7 +272,6 @@ Public Class FaceClass
                         lineinfoColrec.Add(lineinfo)
                     Next
 
-                    Dim cursolidface As Face = Nothing
                     For Each solid As Solid In solids
                         If solid.Faces.Size > 0 Then
                             For Each face As Face In solid.Faces
@@ -306,14 +305,12 @@ Public Class FaceClass
                                             Dim tmparea = tmpgra.CalcArea()
                                             If bottomArea < tmparea Then
                                                 bottomArea = tmparea
-                                                cursolidface = face
                                             End If
                                         End If
                                     End If
 
                                 Else
-                                    ' Non-planar faces do not set cursolidface; only a larger
-                                    ' one replaces the value.
+                                    ' A non-planar face replaces the value only when it is larger.
                                     Dim tmpArea = face.Area * 304.8 * 304.8
                                     If bottomArea < tmpArea Then
                                         bottomArea = tmpArea
@@ -327,7 +324,6 @@ Public Class FaceClass
 
                     ' With no midline, the same exact vertical-face filter as GetFacedeArea is
                     ' used, but only the largest face is kept.
-                    Dim cursolidface As Face = Nothing
                     For Each solid As Solid In solids
                         If solid.Faces.Size > 0 Then
                             For Each face As Face In solid.Faces
@@ -348,7 +344,6 @@ Public Class FaceClass
                                         Dim tmparea = tmpgra.CalcArea()
                                         If bottomArea < tmparea Then
                                             bottomArea = tmparea
-                                            cursolidface = face
                                         End If
                                     End If
                                 Else

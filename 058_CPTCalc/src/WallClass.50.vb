@@ -21,8 +21,6 @@ Partial Public Class WallClass
     ''' flHeight. The sums are added onto the incoming values, which are not reset here.
     ''' </summary>
     Private Sub CalcSubLHeight(ByVal colCrossQF As Collection, ByVal cutObj As CadLib.GraphicsBlock, ByRef qlHeight As Double, ByRef flHeight As Double)
-        Dim qlHeights() As Double = Nothing
-        Dim flHeights() As Double = Nothing
         If colCrossQF IsNot Nothing AndAlso colCrossQF.Count <> 0 Then
             For Each ele As Element In colCrossQF
                 ' Walls can appear among the crossing elements but never count as poles.
@@ -37,26 +35,12 @@ Partial Public Class WallClass
                         ' Poles without a line graphic are left out of the sums.
                         If qlGraphy IsNot Nothing Then
                             GetQFGPoleLen(qlGraphy)
-                            If qlHeights Is Nothing Then
-                                ' The array grows by one slot per pole, and the new height
-                                ' goes in the last slot.
-                                ReDim qlHeights(0)
-                            Else
-                                ReDim Preserve qlHeights(qlHeights.Length)
-                            End If
-                            qlHeights(qlHeights.Length - 1) = upHeight
                             qlHeight += upHeight
                         End If
                     ElseIf className = ComponentClassString.ThinCutPole Then
                         Dim flGraphy As CadLib.GraphicsBlock = MemoryProperDataClass.GetComponentLineGraphy(PubModule.m_doc, PubModule.m_app, ele)
                         If flGraphy IsNot Nothing Then
                             GetQFGPoleLen(flGraphy)
-                            If flHeights Is Nothing Then
-                                ReDim flHeights(0)
-                            Else
-                                ReDim Preserve flHeights(flHeights.Length)
-                            End If
-                            flHeights(flHeights.Length - 1) = upHeight
                             flHeight += upHeight
                         End If
 

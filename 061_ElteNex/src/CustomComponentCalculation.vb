@@ -222,7 +222,6 @@ Partial Public Class CustomComponentCalculation
                     info.direction = sp - ep
                     colPt.Add(info)
                 Next
-                Dim maxFace As Face = Nothing
                 For Each s As Solid In solids
                     If s.Faces.Size <= 0 Then
                         Continue For
@@ -258,7 +257,6 @@ Partial Public Class CustomComponentCalculation
                                     Dim faceArea As Double = obj.CalcArea
                                     If projFacedeArea < faceArea Then
                                         projFacedeArea = faceArea
-                                        maxFace = f
                                     End If
                                 End If
                             End If
@@ -273,7 +271,6 @@ Partial Public Class CustomComponentCalculation
                     Next
                 Next
             Else
-                Dim faceTemp As Face = Nothing
                 For Each s As Solid In solids
                     If s.Faces.Size <= 0 Then
                         Continue For
@@ -299,7 +296,6 @@ Partial Public Class CustomComponentCalculation
                                 Dim faceArea As Double = obj.CalcArea()
                                 If projFacedeArea < faceArea Then
                                     projFacedeArea = faceArea
-                                    faceTemp = f
                                 End If
                             End If
                         Else

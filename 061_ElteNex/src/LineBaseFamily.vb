@@ -171,7 +171,6 @@ Friend Class LineBaseFamily
         ' FiltrateExcludeAccessType.
         Dim lenAndLevel As Double = 0
         Dim filAcceTypeList As List(Of AccessoriesType)
-        Dim acceType As AccessoriesType = acceFamilyModel.AccessType
 
         ' This is the length the fitting contributes, measured against pipeElem. pipeElem is the
         ' pipe at the top call and the parent fitting in nested calls.
@@ -191,7 +190,7 @@ Friend Class LineBaseFamily
                 If acceFamilyModel_t.AccessType = AccessoriesType.管道类 Then Continue For
                 ' Each neighbour is tested against the Or of this fitting's type and that
                 ' neighbour's type only.
-                acceType = acceFamilyModel.AccessType Or acceFamilyModel_t.AccessType
+                Dim acceType As AccessoriesType = acceFamilyModel.AccessType Or acceFamilyModel_t.AccessType
                 ' The list passed down keeps only strict supersets of the combined type and drops
                 ' that type itself. Recursion happens only when acceType is in the current list,
                 ' so each level works on a strictly shorter list and the depth is bounded by the

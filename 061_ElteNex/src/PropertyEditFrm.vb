@@ -553,22 +553,6 @@ Public Class PropertyEditFrm
         Return row
     End Function
 
-    ''' <summary>
-    ''' 获取实际的项目值
-    ''' </summary>
-    Private Function GetGridProjectValue(rowName As String) As String
-        Dim val As String = String.Empty
-        For Each row As BaseRow In vGridControl1.Rows
-            If row.Name = rowName Then
-                val = row.Properties.Value
-            Else
-
-            End If
-        Next
-
-        Return val
-
-    End Function
     Private Sub vGridControl1_ValidatingEditor(ByVal sender As Object, ByVal e As DevExpress.XtraEditors.Controls.BaseContainerValidateEditorEventArgs) Handles vGridControl1.ValidatingEditor
 
         Dim rowName As String = vGridControl1.FocusedRow.Name

@@ -21,7 +21,6 @@ Public Class DrawGJShapeClass
     Public Sub GetDrawbmp(rebar As Autodesk.Revit.DB.Structure.Rebar, coordinate As XYZ, doc As Document, view As Autodesk.Revit.DB.View, imgqz As String, imglengDw As String, lengchange As String, jtcc As String,
                           textType As TextNoteType, Coef As Integer)
         Dim curves As List(Of Curve) = RevitLib.RevitVersionClass.GetCenterlineCurves(rebar, False, False, False, MultiplanarOption.IncludeAllMultiplanarCurves, 0) '施工层钢筋中心线
-        Dim bmp As New Bitmap(370, 130) '初始化一个位图对象框的大小（长，宽）
         Dim listPt As List(Of PointDouble) = Nothing
         Dim listLen As List(Of Double) = Nothing
         BasePublicClass.GetRebarLength(rebar, imgqz, imglengDw, lengchange, jtcc, listLen) '钢筋各段的长度
@@ -38,7 +37,6 @@ Public Class DrawGJShapeClass
         Dim strEndBend As HookClass = Nothing
         ' Collection is 1-based, so col(1) is its first item.
         DrawRebarBmp.DrawCurvesShape1(RebarShap, coordinate, col(1), view, textType, strStartBend, strEndBend, listLen, 3200, 650) '绘制样式
-        bmp.Dispose()
     End Sub
     ''' <summary>
     ''' 绘制表格钢筋几何图形

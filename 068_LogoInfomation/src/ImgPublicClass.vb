@@ -142,10 +142,8 @@ Public Class ImgPublicClass
         ' Placeholders are fully selected. The text on entry becomes the restore value for TextLeave.
         If System.Text.RegularExpressions.Regex.IsMatch(textValue, "^(([1-9]\d*\.\d*|0\.\d*[1-9]\d*)|([1-9]\d*|0))$") = False Then
             CType(sender, TextBox).Select(0, CType(sender, TextBox).Text.Length)
-            preValue = CType(sender, TextBox).Text
-        Else
-            preValue = CType(sender, TextBox).Text
         End If
+        preValue = CType(sender, TextBox).Text
     End Sub
     ''' <summary>
     ''' Enter or Tab moves focus to the parent's control at tag index + 1 and wraps to the first.
