@@ -109,8 +109,8 @@ Public Class BlackChange
 
             Dim level As Level = RevitCPUClass.GetFloorLevel(m_doc, m_doc.ActiveView.GenLevel)
             ' Returning here still runs Finally, so the started transaction is committed before
-            ' the method exits with Nothing.
-            If level Is Nothing Then Return Nothing
+            ' the method exits with the empty list.
+            If level Is Nothing Then Return instanceList
             Dim level1 As Level = RevitCPUClass.GetNextFloorLevel(m_doc, level)
             '获取视图高度
             Dim viewHeight As Double
@@ -266,7 +266,8 @@ Public Class BlackChange
                             Dim levelId1 = obj1.LevelId
                             Dim level2 = (TryCast(m_doc.GetElement(levelId1), Level)).Elevation
                             Dim baseOffset As Double = obj1.Parameter(BuiltInParameter.FLOOR_HEIGHTABOVELEVEL_PARAM).AsDouble
-                            Dim level1 As Double = obj1.Parameter(BuiltInParameter.ROOF_LEVEL_OFFSET_PARAM).AsDouble
+                            Dim level1 As Double = 0
+                            If obj1.Parameter(BuiltInParameter.ROOF_LEVEL_OFFSET_PARAM) IsNot Nothing Then level1 = obj1.Parameter(BuiltInParameter.ROOF_LEVEL_OFFSET_PARAM).AsDouble
                             If con4 IsNot Nothing AndAlso con4.AsValueString <> "" AndAlso con6 IsNot Nothing Then
                                 ' The offset is minus the floor's height above its level, in
                                 ' millimetres. For example, 0.5 ft gives "-152.4".
@@ -333,14 +334,14 @@ Public Class BlackChange
                 If obj IsNot Nothing Then
                     Dim point As XYZ = (TryCast(Instance.Location, LocationPoint)).Point
                     ' The size string must contain an 'x'. Height is the text before the first
-                    ' 'x'. Width is exactly the three characters after it, with non-digits
-                    ' stripped. For example, "400x250" gives Height "400" and Width "250". This
+                    ' 'x'. Width is the first run of digits after it. For example, "400x250"
+                    ' gives Height "400" and Width "250". This
                     ' runs outside any Try, so a string without 'x' throws out of the method.
                     Dim PresetSize As String = Instance.LookupParameter("尺寸").AsString
                     Dim DuctTypeId = CType(obj, Mechanical.Duct).DuctType.Id
                     Dim systemTypeId = CType(obj, MEPCurve).MEPSystem.GetTypeId()
                     Dim Height As String = PresetSize.Substring(0, PresetSize.IndexOf("x"c))
-                    Dim Width As String = PresetSize.Substring(PresetSize.IndexOf("x"c) + 1, 3)
+                    Dim Width As String = Regex.Match(PresetSize.Substring(PresetSize.IndexOf("x"c) + 1), "[0-9]+").Value
                     Width = Regex.Replace(Width, "[^0-9]+", "")
                     Height = Regex.Replace(Height, "[^0-9]+", "")
                     Dim pointC As New XYZ(point.X, point.Y, point.Z)
@@ -399,13 +400,14 @@ Public Class BlackChange
                     obj = collectorList(i)
                     '获取顶标高
                     Dim topOffset As Double = obj.Parameter(BuiltInParameter.RBS_OFFSET_PARAM).AsDouble * 304.8
-                    ' Only ducts whose offset in millimetres equals OffsetValue exactly go on. Any
+                    ' Only ducts whose offset in millimetres, rounded to three decimals, equals
+                    ' OffsetValue go on. Any
                     ' other offset skips the duct, so the value typed in must match the duct
                     ' offset to the unit. For example, an offset of 2.5 ft is 762 mm and matches
                     ' "762".
-                    If topOffset < CDbl(OffsetValue) Then
+                    If Math.Round(topOffset, 3) < Math.Round(CDbl(OffsetValue), 3) Then
                         Continue For
-                    ElseIf topOffset = CDbl(OffsetValue) Then
+                    ElseIf Math.Round(topOffset, 3) = Math.Round(CDbl(OffsetValue), 3) Then
                     Else
                         Continue For
                     End If
@@ -466,7 +468,7 @@ Public Class BlackChange
                             ButtonOffset = obj.LookupParameter("顶部高程").AsDouble
                         Else
                             TOp = obj.LookupParameter("上端底部高程").AsDouble
-                            ButtonOffset = obj.LookupParameter("上端顶部标高").AsDouble
+                            ButtonOffset = obj.LookupParameter("上端顶部高程").AsDouble
                         End If
                         ' Depth is the duct's vertical size, taken as the gap between its two
                         ' elevations.
@@ -497,10 +499,10 @@ Public Class BlackChange
                             End If
                             maxZ = line.Evaluate(0.5, True).Z
                             Dim tempPoint = indersect.XYZPoint
-                            ' For example, a projected Z of 9.0 ft and a depth of 1.0 ft give
-                            ' topNum 10.0 ft, which is passed as "3048" at the top-mounted
-                            ' placement.
-                            topNum = tempPoint.Z + Depth
+                            ' For example, on a level at 0 ft, a projected Z of 9.0 ft and a
+                            ' depth of 1.0 ft give topNum 9.5 ft, which is passed as "2895.6" at
+                            ' the top-mounted placement.
+                            topNum = tempPoint.Z + Depth / 2 - level.Elevation
                             Duct = obj
                         End If
                     End If
@@ -592,9 +594,9 @@ Public Class BlackChange
                                 End If
                                 Dim xyz As XYZ = indersect.XYZPoint
 
-                                ' origt is overwritten inside the loop, so any later duct is
-                                ' tested and projected from the already-moved point.
-                                Dim pointD As New XYZ(origt.X, origt.Y, xyz.Z)
+                                ' origt is overwritten inside the loop; the plan position for
+                                ' each duct is still taken from the block origin.
+                                Dim pointD As New XYZ(BoundingBoxClass.Origt.X, BoundingBoxClass.Origt.Y, xyz.Z)
                                 origt = pointD
                                 Dim point11 As New CadLib.PointDouble(origt.X * 304.8, origt.Y * 304.8)
                                 Dim indeses = GraphicsMathLib.ComponentMath.NormalLineInterSect(point11, point1, point2)
@@ -721,10 +723,11 @@ Public Class BlackChange
                     ' ceiling outline.
                     If GraphicsMathLib.OverlayClass.IsPointInGraphy(boardGy, New CadLib.PointDouble(origt.X * 304.8, origt.Y * 304.8)) Then
                         Dim FaceList = GeometryGraphy.GetBottomFaceFromInstance(m_doc, m_app, flo1)
-                        Dim ProjectPoint = FaceList(0).Project(origt).XYZPoint
-                        ' Among the candidates, the highest bottom face wins. If a projection
-                        ' fails, the exception is caught below and the method returns whatever was
-                        ' placed so far.
+                        Dim ProjectResult = FaceList(0).Project(origt)
+                        If ProjectResult Is Nothing Then Continue For
+                        Dim ProjectPoint = ProjectResult.XYZPoint
+                        ' Among the candidates, the highest bottom face wins. A candidate whose
+                        ' face the origin does not project onto is skipped.
                         If MaxZ < ProjectPoint.Z Then
                             MaxZ = ProjectPoint.Z
                             topPlanner = FaceList(0)
@@ -748,7 +751,9 @@ Public Class BlackChange
                     Graphics2DLib.Graphics2D.GetBoardGraphy(m_doc, m_app, flo1, boardGy)
                     If GraphicsMathLib.OverlayClass.IsPointInGraphy(boardGy, New CadLib.PointDouble(origt.X * 304.8, origt.Y * 304.8)) Then
                         Dim FaceList = GeometryGraphy.GetTopFaceFromInstance(m_doc, m_app, flo1)
-                        Dim ProjectPoint = FaceList(0).Project(origt).XYZPoint
+                        Dim ProjectResult = FaceList(0).Project(origt)
+                        If ProjectResult Is Nothing Then Continue For
+                        Dim ProjectPoint = ProjectResult.XYZPoint
                         ' For top attachment, the lowest top face wins instead.
                         If MinZ > ProjectPoint.Z Then
                             MinZ = ProjectPoint.Z
@@ -866,8 +871,9 @@ Public Class BlackChange
                     Else
                         If Face IsNot Nothing Then
                             If Face IsNot Nothing Then
-                                ' Face placement uses a zero reference direction.
-                                Instance = docCreator.NewFamilyInstance(Face, xyz, New XYZ(0, 0, 0), Symbol)
+                                ' Face placement uses the face's first parametric direction as the
+                                ' reference direction.
+                                Instance = docCreator.NewFamilyInstance(Face, xyz, Face.ComputeDerivatives(New UV(0.5, 0.5)).BasisX.Normalize(), Symbol)
                             End If
                         Else
                             Instance = docCreator.NewFamilyInstance(xyz, Symbol, hostElem, [Structure].StructuralType.NonStructural)

@@ -1,8 +1,9 @@
 // Stand-in for the Revit API (RevitAPI.dll), written from the calls this program makes; not the maker's code.
 // What 069 CADIntoLibIxreVik calls: a face's triangulation, whether a connector's run is still in the document, the
 // transaction's modal-failure flag, the routing preferences (fitting rules) of a run type, pipe segments, a new pipe,
-// a face's parameter box, the parameter bindings and shared-parameter file name it reads and sets, a host's bottom
-// faces, an instance's type geometry and a filled region's geometry (069's area cut and merge read its face).
+// a face's parameter box and derivatives, the parameter bindings and shared-parameter file name it reads and sets, a
+// host's bottom faces, an instance's type geometry and a filled region's geometry (069's area cut and merge read its
+// face).
 using System.Collections.Generic;
 using System.Linq;
 
@@ -24,6 +25,19 @@ namespace Autodesk.Revit.DB
 
         /// <summary>How the curve meets the face (Overlap when it crosses it).</summary>
         public SetComparisonResult Intersect(Curve curve) => Intersect(curve, out _);
+
+        /// <summary>The face at the point: Origin on it, BasisX and BasisY its tangents along U and V (central
+        /// differences of Evaluate), BasisZ its normal; none normalized.</summary>
+        public Transform ComputeDerivatives(UV point)
+        {
+            const double h = 1e-6;
+            var t = Transform.Identity;
+            t.Origin = Evaluate(point);
+            t.BasisX = (Evaluate(new UV(point.U + h, point.V)) - Evaluate(new UV(point.U - h, point.V))) / (2 * h);
+            t.BasisY = (Evaluate(new UV(point.U, point.V + h)) - Evaluate(new UV(point.U, point.V - h))) / (2 * h);
+            t.BasisZ = ComputeNormal(point);
+            return t;
+        }
     }
 
     public partial class Connector
@@ -126,6 +140,14 @@ namespace Autodesk.Revit.DB
         {
             if (key == null || item == null || Items.Any(i => i.Key == key)) return false;
             Items.Add(new KeyValuePair<Definition, Binding>(key, item));
+            return true;
+        }
+        /// <summary>Binds the definition anew with the item (false when it is not bound: Insert binds it).</summary>
+        public bool ReInsert(Definition key, Binding item, BuiltInParameterGroup parameterGroup)
+        {
+            int i = Items.FindIndex(p => p.Key == key);
+            if (item == null || i < 0) return false;
+            Items[i] = new KeyValuePair<Definition, Binding>(key, item);
             return true;
         }
     }

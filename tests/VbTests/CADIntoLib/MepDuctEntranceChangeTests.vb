@@ -45,5 +45,26 @@ Namespace CADIntoLibTests
             Assert.That({Math.Round(at0.X * 304.8), Math.Round(at0.Y * 304.8), Math.Round(at0.Z * 304.8)}, [Is].EqualTo({2000, 100, 2800}))
             Assert.That(blocks.Single().Origt.Y * 304.8, [Is].EqualTo(5000).Within(0.001))
         End Sub
+
+        ''' <summary>A duct at 2000 (kept in feet, 1999.9999... back in mm) still takes the terminal typed in at "2000".</summary>
+        <Test>
+        Public Sub ATerminalGoesOnADuctWhoseOffsetRoundsToTheValueTypedIn()
+            Dim drawing As New MepDrawing(
+                {<Family id="30" name="散流器" category="OST_DuctTerminal"><Param name="尺寸" type="Text" value="400x250"/><Symbol id="31" name="400x250"/></Family>})
+            Using t As New Transaction(drawing.Doc, "风管")
+                t.Start()
+                Dim run = Duct.Create(drawing.Doc, drawing.Doc.Add(New MechanicalSystemType()).Id, drawing.Doc.Add(New DuctType()).Id, New ElementId(2), New XYZ(0, 0, 2000) / 304.8, New XYZ(6000, 0, 2000) / 304.8)
+                run.Width = 1600 / 304.8
+                run.Height = 320 / 304.8
+                t.Commit()
+            End Using
+            Dim outline = GraphicsMathLib.LayerObjectClass.ConstructGraphy(New CadLib.PointDouble(1500, -500), New CadLib.PointDouble(2500, 500))
+            Dim blocks As New List(Of RebarChange.BoundingBoxClass) From {
+                New RebarChange.BoundingBoxClass With {.Origt = New XYZ(2000 / 304.8, 0, 0), .Union = outline, .Mbr = outline.DblMbr, .LayerName = "FK"}}
+            Dim change As New CADIntoLibIxreVik.BlackChange()
+            change.Init("风口转化", "连接风管底", "2000", CType(drawing.Doc.GetElement(New ElementId(31)), FamilySymbol), blocks)
+
+            Assert.That(change.BlockLayerChange().Count, [Is].EqualTo(1))
+        End Sub
     End Class
 End Namespace
