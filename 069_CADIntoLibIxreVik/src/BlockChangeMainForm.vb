@@ -144,6 +144,7 @@ Public Class BlockChangeMainForm
             End If
             Dim MarqueeClass As MarqueeProgressClass = New MarqueeProgressClass()
             MarqueeClass.StartProgress("正在转化，请稍等。")
+            Try
             Dim starttime As DateTime = Date.Now
             Dim areaCount As Integer = BoundingBoxClassList.Count
             Dim FamilySy As Autodesk.Revit.DB.FamilySymbol
@@ -188,6 +189,10 @@ Public Class BlockChangeMainForm
             Else
                 MessageBox.Show("转化成功,共生成" & ElementList.Count.ToString & "个图块实例" & vbCrLf & "时间：" & span.Hours & "时" & span.Minutes & "分" & span.Seconds & "秒" & vbCrLf & "转化失败" & areaCount - ElementList.Count & "个图块实例，" & lostText, "提示")
             End If
+            Catch ex As Exception
+                MarqueeClass.EndProgress()
+                Throw
+            End Try
         End If
     End Sub
 
@@ -762,7 +767,7 @@ Public Class BlockChangeMainForm
         CacheData.TryGetValue(FormName, cache)
 
         If cache IsNot Nothing AndAlso cache.Count > 4 Then
-            familyTree.SelectedNode = familyTree.Nodes(cache.Item(0))
+            familyTree.SelectedNode = If(String.IsNullOrEmpty(cache.Item(0)), Nothing, familyTree.Nodes.Find(cache.Item(0), True).FirstOrDefault())
             cbtFamily.Text = cache.Item(1)
             cmbType.Text = cache.Item(2)
             cmbDependOn.Text = cache.Item(3)
@@ -861,8 +866,10 @@ Public Class BlockChangeMainForm
                 Dim FamilyName As String = DirectCast(elem, FamilySymbol).FamilyName
                 Dim fatherNode As New TreeNode
                 fatherNode.Text = Category.Name
+                fatherNode.Name = Category.Name
                 Dim childNode As New TreeNode
                 childNode.Text = FamilyName
+                childNode.Name = Category.Name & "/" & FamilyName
                 fatherNode.Nodes.Add(childNode)
                 Dim isExitFather As Boolean = False
                 For Each originChildNode As TreeNode In familyTree.Nodes
@@ -1018,7 +1025,7 @@ Public Class BlockChangeMainForm
 
         If cache IsNot Nothing AndAlso cache.Count > 0 Then
             If familyTree.Nodes Is Nothing OrElse familyTree.Nodes.Count = 0 Then Exit Sub
-            cache.Item(0) = familyTree.Nodes(0).Index.ToString
+            cache.Item(0) = If(familyTree.SelectedNode Is Nothing, familyTree.Nodes(0).Name, familyTree.SelectedNode.Name)
             cache.Item(1) = cbtFamily.Text
             cache.Item(2) = cmbType.Text
             cache.Item(3) = cmbDependOn.Text
@@ -1029,7 +1036,7 @@ Public Class BlockChangeMainForm
             End If
         Else
             If familyTree.Nodes Is Nothing OrElse familyTree.Nodes.Count = 0 Then Exit Sub
-            cache.Add(familyTree.Nodes(0).Index.ToString)
+            cache.Add(If(familyTree.SelectedNode Is Nothing, familyTree.Nodes(0).Name, familyTree.SelectedNode.Name))
             cache.Add(cbtFamily.Text)
             cache.Add(cmbType.Text)
             cache.Add(cmbDependOn.Text)
@@ -1189,12 +1196,13 @@ Public Class BlockChangeMainForm
     ''' session conversions fill that column.
     ''' </summary>
     Private Sub CreateModelLine(ByVal RowIndex As Integer)
-        Dim idcolect As String = dgvHistory.Rows(RowIndex).Cells.Item("id").Value.ToString
+        Dim idcolect As String = Convert.ToString(dgvHistory.Rows(RowIndex).Cells.Item("id").Value)
         Dim splitIds As List(Of String) = idcolect.Split(",").ToList()
         Dim tx As New Autodesk.Revit.DB.Transaction(m_doc, "create box")
         Dim collector As FilteredElementCollector = New FilteredElementCollector(m_doc)
         Call DeleteModelCurve()
         ModelCurveList.Clear()
+        If String.IsNullOrEmpty(idcolect) Then Exit Sub
         For Each idStr As String In splitIds
             Dim elem As Autodesk.Revit.DB.Element = m_doc.GetElement(New ElementId(CInt(idStr)))
             If elem Is Nothing Then Continue For
