@@ -175,6 +175,7 @@ Public MustInherit Class CADChangeBase
         Dim pickBoxMbr As MBRDoubleVar = linemModel.DblMbr
         Me.pickBoxMbr = pickBoxMbr
 
+        If ZFCol IsNot Nothing Then
         For i As Integer = 1 To ZFCol.Count
             Dim key As String = ZFCol(i)
             If AllLayerCol.Contains(key) Then
@@ -192,7 +193,9 @@ Public MustInherit Class CADChangeBase
                 Next
             End If
         Next
+        End If
 
+        If ZLCol IsNot Nothing Then
         For i As Integer = 1 To ZLCol.Count
             Dim key As String = ZLCol(i)
             If AllLayerCol.Contains(key) Then
@@ -208,6 +211,7 @@ Public MustInherit Class CADChangeBase
                 Next
             End If
         Next
+        End If
 
         ' A missing rebar layer list ends the scan after columns and beams.
         If GJCol Is Nothing Then Return
@@ -317,6 +321,9 @@ Public MustInherit Class CADChangeBase
                 ' Only the first occurrence of the name is checked.
                 Dim nameIndex As Integer = tmpName2.IndexOf(tmpName)
                 Dim lastIndex As Integer = nameIndex + tmpName.Length
+                If nameIndex > 0 AndAlso regularNumberLetter.IsMatch(tmpName2(nameIndex - 1).ToString()) Then
+                    Continue For
+                End If
                 If tmpName2.Length = lastIndex Then
                     resIds.Add(symbolT.Id.IntegerValue)
                 Else
