@@ -999,6 +999,9 @@ L5:         Continue While
             ' Second pass: collinear extendable trays with a gap of at most MaxLen become one tray
             ' spanning their two farthest end points.
             For i = 0 To CadList.Count - 1
+                If i > CadList.Count - 1 Then
+                    Exit For
+                End If
                 If Not CadList(i).isExtend Then
                     Continue For
                 End If
@@ -1960,6 +1963,12 @@ L5:         Continue For
                         Dim lenEnd = ComponentMath.CalcDistance(ipT, ptEnd)
                         If lenStart <= 600 OrElse lenEnd <= 600 Then
                             If ComponentMath.IsSameAngle(ang1, text.Angle) Then
+                                text.TextStr = text.TextStr.Replace("*", "x")
+                                text.TextStr = text.TextStr.Replace("X", "x")
+                                text.TextStr = text.TextStr.Replace("×", "x")
+                                If Not text.TextStr.Contains("x") Then
+                                    Continue For
+                                End If
                                 Dim ind = text.TextStr.IndexOf("x")
                                 Dim WStr As String
                                 If ind - 5 > 0 Then
