@@ -127,10 +127,11 @@ Public Class CableTrayChangeForm
 
         Try
             If Not IsContinuous Then
-                ' DefaultWidth is cleared so that label widths from an earlier run are not mixed
-                ' into this one. maxLen and Widths are not reset, so maxLen only ever grows. When
-                ' no label matches, Widths keeps the previous run's list.
+                ' DefaultWidth, Widths and maxLen are cleared so that label widths from an earlier
+                ' run are not mixed into this one.
                 DefaultWidth = Nothing
+                Widths = Nothing
+                maxLen = Double.MinValue
                 ColClear()
                 GetBZ(bn)
                 GetBzWideAndHegith()
@@ -489,10 +490,12 @@ Public Class CableTrayChangeForm
     ''' </summary>
     Private Sub CreatTextBlock(ByRef textobj As CadLib.TextObjectBlock)
         Dim tSize As New SizeF
-        Dim gp As New Drawing2D.GraphicsPath
-        Replaced(textobj.TextStr)
-        gp.AddString(textobj.TextStr, New FontFamily("arial"), CInt(2), 200, New PointF(0, 0), StringFormat.GenericDefault)
-        Dim rect As RectangleF = gp.GetBounds()
+        Dim rect As RectangleF
+        Using gp As New Drawing2D.GraphicsPath, ff As New FontFamily("arial")
+            Replaced(textobj.TextStr)
+            gp.AddString(textobj.TextStr, ff, CInt(2), 200, New PointF(0, 0), StringFormat.GenericDefault)
+            rect = gp.GetBounds()
+        End Using
         Dim pt1 As CadLib.PointDouble = New CadLib.PointDouble(textobj.X, textobj.Y)
         Dim pt2 As CadLib.PointDouble = ComponentMath.GetExtendPt(pt1, textobj.Angle, rect.Width)
         Dim centerPt = CADComponentMath.GetCenterPtByLine(pt1, pt2)
@@ -732,7 +735,11 @@ Public Class CableTrayChangeForm
         cmbAligning.Items.Add("顶部对齐")
         cmbAligning.Items.Add("中心对齐")
         cmbAligning.SelectedIndex = 0
-        InitializeData()
+        If DataSaveClass Is Nothing Then
+            CableTrayRuleSettingClass = New CableTrayRuleSetting
+        Else
+            InitializeData()
+        End If
         isChange = False
         PubModule.m_Handler.SetingClick(Me, SplitZong)
 
@@ -855,14 +862,18 @@ Public Class CableTrayChangeForm
                 Exit Sub
             End If
             DefaultWidth = Nothing
+            Widths = Nothing
+            maxLen = Double.MinValue
             Dim IsFirst = True
             Dim IsChangeShow = False
             ' Keeps asking for boxes until picking throws. The collections are cleared only before
             ' the first box, so later boxes add to the same results. An empty box or an empty
             ' layer list just asks again.
             Do
+                Dim isPicked As Boolean = False
                 Try
                     Dim pickbox = RevitDwgClass.PickBox()
+                    isPicked = True
                     If pickbox IsNot Nothing Then
                         If BaseComponet.CalcDistance(pickbox.Max, pickbox.Min) < 1 Then
                             Continue Do
@@ -897,7 +908,9 @@ Public Class CableTrayChangeForm
                         IsChangeShow = True
                     End If
                 Catch ex As Exception
-                    Exit Do
+                    If Not isPicked Then Exit Do
+                    Reminder(ex.Message.ToString() & ex.StackTrace())
+                    Exit Sub
                 End Try
             Loop
             ' The whole accumulated selection is converted once, after picking ends.
