@@ -417,8 +417,24 @@ Public Class ChangleMCDForm
                 textCol.Remove(i)
                 Continue While
             End If
+            Dim oldStr As String = obj.TextStr
+            Dim oldX As Double = obj.X
+            Dim oldY As Double = obj.Y
+            Dim oldSigns As New List(Of Object)
+            For Each item As Object In signCol
+                oldSigns.Add(item)
+            Next
             Dim tempObj As TextObjectBlock = GetZuheText(signCol, obj)
             If tempObj Is Nothing OrElse tempObj.TextStr.Length > 10 Then
+                If tempObj IsNot Nothing Then
+                    obj.TextStr = oldStr
+                    obj.X = oldX
+                    obj.Y = oldY
+                    signCol.Clear()
+                    For Each item As Object In oldSigns
+                        signCol.Add(item)
+                    Next
+                End If
                 i += 1
                 Continue While
             End If
@@ -914,7 +930,7 @@ Public Class ChangleMCDForm
         Me.Init(RevitDwgClass.ZFCol, RevitDwgClass.ZLCol, RevitDwgClass.AllLayerCol)
 
         Me.Visible = True
-        PublicMethod.LayerVisibleAndTagCreate(2, cbShow.Checked, False, New List(Of String) From {"门", "窗"}, ComPoleChangeClass.succeedElemList)
+        PublicMethod.LayerVisibleAndTagCreate(2, cbShow.Checked, False, New List(Of String) From {"门", "窗"}, MCDChangleClass.succeedElemList)
 
         FuncIxreVik.PubModule.m_Handler.m_FormType = FormType.MCD
         FuncIxreVik.PubModule.m_Handler.m_Form = Me

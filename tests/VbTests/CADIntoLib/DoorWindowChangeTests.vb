@@ -130,5 +130,13 @@ Namespace CADIntoLibTests
                                MepDrawing.DxfText("MCD_NAME", 3800, 250, "C1215"))
             Assert.That(made, [Is].EqualTo({"Windows C1215 40 (4100,0,800) 1200x1500"}))
         End Sub
+
+        ''' <summary>A label that a text beside it would lengthen past ten characters keeps its own text.</summary>
+        <Test>
+        Public Sub ALabelThatATextBesideItWouldLengthenPastTenCharactersKeepsItsOwnText()
+            Dim doors = Convert("成功识别1个门窗洞", Nothing, MepDrawing.DxfLine("MCD", 2000, 0, 2000, 1000), DxfArc("MCD", 2000, 0, 1000, 0, 90),
+                                MepDrawing.DxfText("MCD_NAME", 1000, 250, "乙级防火门甲"), MepDrawing.DxfText("MCD_NAME", 2200, 250, "M1021"))
+            Assert.That(doors, [Is].EqualTo({"Doors M1021 40 (2500,0,0) 1000x2100"}))
+        End Sub
     End Class
 End Namespace
