@@ -96,8 +96,12 @@ Partial Public Class CloudLineInspectForm
         If args IsNot Nothing Then
             ' The element is deleted before the row is removed because its id is read from this
             ' row index.
-            DeleElement(New ElementId(CType(dvgInspect.Rows(args.RowIndex).Cells("id").Value, Integer)))
-            dvgInspect.Rows.RemoveAt(args.RowIndex)
+            Try
+                DeleElement(New ElementId(CType(dvgInspect.Rows(args.RowIndex).Cells("id").Value, Integer)))
+                dvgInspect.Rows.RemoveAt(args.RowIndex)
+            Catch ex As Exception
+                TaskDialog.Show("delete", ex.Message)
+            End Try
         Else
             '倒序删除
             For index = dvgInspect.RowCount - 1 To 0 Step -1
@@ -105,8 +109,12 @@ Partial Public Class CloudLineInspectForm
                 ' every index not yet visited valid.
                 If dvgInspect.Rows(index).Selected Then
                     dvgInspect.Rows(index).Selected = False
-                    DeleElement(New ElementId(CType(dvgInspect.Rows(index).Cells("id").Value, Integer)))
-                    dvgInspect.Rows.RemoveAt(index)
+                    Try
+                        DeleElement(New ElementId(CType(dvgInspect.Rows(index).Cells("id").Value, Integer)))
+                        dvgInspect.Rows.RemoveAt(index)
+                    Catch ex As Exception
+                        TaskDialog.Show("delete", ex.Message)
+                    End Try
                 End If
             Next
         End If
@@ -114,16 +122,16 @@ Partial Public Class CloudLineInspectForm
     End Sub
 
     Private Sub DeleElement(id As ElementId)
-        ' Each element gets its own transaction. An exception from Delete is caught, and the
-        ' caller still removes the row.
+        ' Each element gets its own transaction. An exception from Delete rolls the transaction
+        ' back and is passed to the caller, which keeps the row, unless the element is already gone.
         Dim tr As New Transaction(PubModule.m_doc, "delete")
         Try
             tr.Start()
             PubModule.m_doc.Delete(id)
-        Catch ex As Exception
-
-        Finally
             tr.Commit()
+        Catch ex As Exception
+            If tr.HasStarted() Then tr.RollBack()
+            If PubModule.m_doc.GetElement(id) IsNot Nothing Then Throw
         End Try
     End Sub
 
