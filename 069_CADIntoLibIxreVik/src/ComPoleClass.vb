@@ -124,7 +124,7 @@ Public Class ComPoleClass
 					''确定占图块面积占最大百分比的点距集合, 去除杂音
 					ployArea = unionObj.CalcArea
 					'求周长
-					If unionObj.data.Count > 2 Then
+					If unionObj.data.Count > 0 Then
 						For Each item As GraphicsBlock In unionObj.data
 							ployPeri += item.CalcLen
 						Next
