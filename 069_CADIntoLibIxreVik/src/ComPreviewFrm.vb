@@ -146,6 +146,7 @@ Public Class ComPreviewFrm
                     If BatchModifideFrm.ComboBoxEdit2.Text <> "不修改" Then data.ElmenType = BatchModifideFrm.ComboBoxEdit2.Text
                 Next
             End If
+            BatchModifideFrm.Dispose()
         Else
             BatchModifideFrm.Activate()
             BatchModifideFrm.WindowState = FormWindowState.Normal
@@ -189,6 +190,10 @@ Public Class ComPreviewFrm
                 End If
             Next
         End If
+    End Sub
+
+    Private Sub GridView1_CellValueChanged(sender As System.Object, e As DevExpress.XtraGrid.Views.Base.CellValueChangedEventArgs) Handles GridView1.CellValueChanged
+        If e.RowHandle = GridView1.FocusedRowHandle Then GridView1_FocusedRowChanged(sender, Nothing)
     End Sub
 
 End Class
