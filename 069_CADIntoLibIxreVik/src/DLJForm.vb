@@ -293,7 +293,7 @@ Public Class DLJForm
     '设置标高和偏移
     Private Sub SetOffset()
         If rbSetHeight.Checked = True Then
-            Offest = tLevelOffset.Text
+            Offest = If(String.IsNullOrEmpty(tLevelOffset.Text), 0, CDbl(tLevelOffset.Text))
             ' Index 0 of cbLevel is "顶" (top), and index 1 is "底" (bottom).
             IsTopOffset = IIf(cbLevel.SelectedIndex = 0, True, False)
         ElseIf Me.rbSetByDB.Checked = True Then
@@ -319,7 +319,8 @@ Public Class DLJForm
                     Else
                         Dim solids As List(Of Solid) = GeometryClass.GetSolidFromInstance(doc, tempelem)
                         For Each tempSolid In solids
-                            Dim tempMaxOffest = tempSolid.GetBoundingBox.Max.Z
+                            Dim bb As BoundingBoxXYZ = tempSolid.GetBoundingBox
+                            Dim tempMaxOffest = Math.Max(bb.Transform.OfPoint(bb.Min).Z, bb.Transform.OfPoint(bb.Max).Z) * 304.8 / 1000
                             If tempMaxOffest < maxOffest Then
                                 maxOffest = tempMaxOffest
                             End If
@@ -587,7 +588,7 @@ Public Class DLJForm
         Dim sortInfo As Dictionary(Of String, String()) = GetDJSortInfo()
 
         Dim changeclass As New ComPoleChangeClass
-        changeclass.InitData(mReFailList, Nothing, Nothing, BtnIsNeedChangle.Checked, tNameBefore.Text, "独立基础(桩承台)", "独立基础转化", tDJHeight.Text, tLevelOffset.Text, tbName.Text, IsTopOffset, rbSetByDB.Checked, 100, Nothing)
+        changeclass.InitData(mReFailList, Nothing, Nothing, BtnIsNeedChangle.Checked, tNameBefore.Text, "独立基础(桩承台)", "独立基础转化", tDJHeight.Text, Offest, tbName.Text, IsTopOffset, rbSetByDB.Checked, 100, Nothing)
         changeclass.ChanglePole(lastPolesCol)
         PoleFineList = changeclass.PoleFine
         Dim SuccessNum As Integer = changeclass.GetComponentNum
@@ -707,10 +708,10 @@ Public Class DLJForm
     End Sub
 
     Private Sub txtMinArea_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtMinArea.KeyPress
-        Call InputTextDecideClass.InputTextlimited(e, InputTextDecideClass.InputType.OnlyNumAndBs)
+        Call InputTextDecideClass.InputTextlimited(e, InputTextDecideClass.InputType.NumberDecimal)
     End Sub
     Private Sub txtMaxArea_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtMaxArea.KeyPress
-        Call InputTextDecideClass.InputTextlimited(e, InputTextDecideClass.InputType.OnlyNumAndBs)
+        Call InputTextDecideClass.InputTextlimited(e, InputTextDecideClass.InputType.NumberDecimal)
     End Sub
 
     '限制名称前缀的输入
