@@ -36,7 +36,9 @@ Public Class DrawingsCatalogueTable
             If pickedBox IsNot Nothing Then
                 PickBoxChange(m_doc, pickedBox)
             End If
+        Catch ex As Autodesk.Revit.Exceptions.OperationCanceledException
         Catch ex As Exception
+            Autodesk.Revit.UI.TaskDialog.Show("提示", ex.Message)
         End Try
     End Sub
     Public Sub PickBoxChange(m_doc As Autodesk.Revit.DB.Document, ByVal pickBox As Autodesk.Revit.UI.Selection.PickedBox)
@@ -308,6 +310,7 @@ Public Class DrawingsCatalogueTable
                     ColGJ.Add(CType(CType(ann.Location, Autodesk.Revit.DB.LocationCurve).Curve, Autodesk.Revit.DB.Line), Nothing, Nothing, Nothing)
                 End If
             Next
+            tmpDoc.Close(False)
         Else
             Dim TotAnno As New List(Of Autodesk.Revit.DB.Element)
             TotAnno.AddRange(New Autodesk.Revit.DB.FilteredElementCollector(m_doc, m_doc.ActiveView.Id).OfClass(GetType(Autodesk.Revit.DB.FamilyInstance)).OfCategory(Autodesk.Revit.DB.BuiltInCategory.OST_DetailComponents).ToList)
