@@ -798,12 +798,16 @@ StartCheck:
     ''' </summary>
     Private Sub CreatTextBlock(ByRef textobj As TextObjectBlock)
         Dim si As New SizeF
-        Dim path1 As New System.Drawing.Drawing2D.GraphicsPath
-        ' The rewritten string is written back to TextStr before it is measured.
-        Replaced(textobj.TextStr)
-        path1.AddString(textobj.TextStr, New System.Drawing.FontFamily("arial"), 2, 200,
-                    New PointF(0, 0), StringFormat.GenericDefault)
-        Dim rect As RectangleF = path1.GetBounds()
+        Dim rect As RectangleF
+        Using path1 As New System.Drawing.Drawing2D.GraphicsPath
+            ' The rewritten string is written back to TextStr before it is measured.
+            Replaced(textobj.TextStr)
+            Using family As New System.Drawing.FontFamily("arial")
+                path1.AddString(textobj.TextStr, family, 2, 200,
+                        New PointF(0, 0), StringFormat.GenericDefault)
+            End Using
+            rect = path1.GetBounds()
+        End Using
         Dim pt1 As New PointDouble(textobj.X, textobj.Y)
         Dim pt2 As PointDouble = ComponentMath.GetExtendPt(pt1, textobj.Angle, rect.Width)
         Dim originPt As PointDouble = CADComponentMath.GetCenterPtByLine(pt1, pt2)
@@ -994,7 +998,11 @@ StartCheck:
         cmbAligning.Items.Add("顶部对齐")
         cmbAligning.Items.Add("中心对齐")
         cmbAligning.SelectedIndex = 0
-        InitializeData()
+        If DataSaveClass Is Nothing Then
+            DuctRuleSettingClass = New DuctRuleSetting
+        Else
+            InitializeData()
+        End If
         FuncIxreVik.PubModule.m_Handler.SetingClick(Me, SplitZong)
     End Sub
     ''' <summary>
@@ -1110,10 +1118,12 @@ StartCheck:
             Dim Tag As Boolean = False
             DefaultWidth = txtDefaultWidth.Text
             ' Boxes are picked until PickBox throws, for example when the user cancels. Any
-            ' exception ends the loop.
+            ' other exception is reported and nothing is converted.
             While True
+                Dim isPicked As Boolean = False
                 Try
                     Dim pickBox = RevitDwgClass.PickBox("")
+                    isPicked = True
                     If Not pickBox Is Nothing Then
                         ' Boxes with a diagonal shorter than 1 are ignored, and picking goes on.
                         If BaseComponet.CalcDistance(pickBox.Max, pickBox.Min) < 1 Then Continue While
@@ -1157,7 +1167,9 @@ StartCheck:
                         End If
                     End If
                 Catch ex As Exception
-                    Exit While
+                    If Not isPicked Then Exit While
+                    Reminder(ex.Message.ToString() & ex.StackTrace())
+                    Exit Sub
                 End Try
             End While
             If Tag Then
