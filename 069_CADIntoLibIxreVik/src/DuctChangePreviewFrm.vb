@@ -153,11 +153,11 @@ Public Class DuctChangePreviewFrm
         AddHandler dgvChange.CellValueChanged, AddressOf dgvChange_CellValueChanged
     End Sub
     Public Sub SetTableData(ByVal isAdd As Boolean)
-        '取消监视更改事件
-        RemoveHandler dgvChange.CellValueChanged, AddressOf dgvChange_CellValueChanged
         If DuctLineList.Count = 0 Then
             Exit Sub
         End If
+        '取消监视更改事件
+        RemoveHandler dgvChange.CellValueChanged, AddressOf dgvChange_CellValueChanged
         Dim index As Integer = 0
         ' Init has already turned item 0 into the first row. Only a call with isAdd True walks the
         ' list from item 0.
@@ -256,9 +256,11 @@ Public Class DuctChangePreviewFrm
             Dim datagridViewRow2 As DataGridViewRow = CType(y, DataGridViewRow)
             '图层颜色
             If CType(datagridViewRow1.Cells("layercolor").Tag, Autodesk.Revit.DB.Color).Blue = CType(datagridViewRow2.Cells("layercolor").Tag, Autodesk.Revit.DB.Color).Blue AndAlso CType(datagridViewRow1.Cells("layercolor").Tag, Autodesk.Revit.DB.Color).Green = CType(datagridViewRow2.Cells("layercolor").Tag, Autodesk.Revit.DB.Color).Green AndAlso CType(datagridViewRow1.Cells("layercolor").Tag, Autodesk.Revit.DB.Color).Red = CType(datagridViewRow2.Cells("layercolor").Tag, Autodesk.Revit.DB.Color).Red Then
-                Return 1
+                Return 0
             Else
-                Return -1
+                Dim c1 As Autodesk.Revit.DB.Color = CType(datagridViewRow1.Cells("layercolor").Tag, Autodesk.Revit.DB.Color)
+                Dim c2 As Autodesk.Revit.DB.Color = CType(datagridViewRow2.Cells("layercolor").Tag, Autodesk.Revit.DB.Color)
+                Return (CInt(c1.Red) * 65536 + CInt(c1.Green) * 256 + CInt(c1.Blue)).CompareTo(CInt(c2.Red) * 65536 + CInt(c2.Green) * 256 + CInt(c2.Blue))
             End If
         End Function
     End Class
@@ -269,9 +271,9 @@ Public Class DuctChangePreviewFrm
             Dim datagridViewRow2 As DataGridViewRow = CType(y, DataGridViewRow)
             '图层名称
             If datagridViewRow1.Cells("layername").Value.ToString = datagridViewRow2.Cells("layername").Value.ToString Then
-                Return 1
+                Return 0
             Else
-                Return -1
+                Return String.CompareOrdinal(datagridViewRow1.Cells("layername").Value.ToString, datagridViewRow2.Cells("layername").Value.ToString)
             End If
         End Function
     End Class
@@ -459,6 +461,9 @@ Public Class DuctChangePreviewFrm
             e.Graphics.FillRectangle(gridBrush, e.CellBounds)
             e.Graphics.DrawLine(gridPen, e.CellBounds.Left, e.CellBounds.Bottom - 1, e.CellBounds.Right - 1, e.CellBounds.Bottom - 1)
             e.Graphics.DrawLine(gridPen, e.CellBounds.Right - 1, e.CellBounds.Top, e.CellBounds.Right - 1, e.CellBounds.Bottom)
+            gridPen.Dispose()
+            colorBrush.Dispose()
+            gridBrush.Dispose()
             e.Handled = True
         End If
     End Sub
@@ -477,8 +482,9 @@ Public Class DuctChangePreviewFrm
         Dim pgrs As New MarqueeProgressClass
         pgrs.StartProgress("正在生成构件，请稍等。")
         Dim time_0 As DateTime = DateTime.Now
-        ' One Transaction object is started and committed several times. Each block commits in
-        ' Finally even after an exception, so work done before a failure is kept.
+        ' One Transaction object is started and committed several times. If loading the families
+        ' or creating the ducts throws, that block is rolled back and the run stops; the other
+        ' blocks commit in Finally even after an exception, so work done before a failure is kept.
         Dim okTrans As New Transaction(PubModule.m_doc, "Recognition Duct")
         Try
             okTrans.Start()
@@ -487,8 +493,15 @@ Public Class DuctChangePreviewFrm
             ' RecognitionDuct.
             RevitCPUClass.LoadFamily(prjFamilys, AZFMCommMethod.loadDuctFamily, "风管配件")
         Catch ex As Exception
+            okTrans.RollBack()
+            pgrs.EndProgress()
+            AnalogButton.AnalogButton.SetOk()
+            MessageBox.Show("转化失败：" & ex.Message, "提示")
+            Exit Sub
         Finally
-            okTrans.Commit()
+            If okTrans.GetStatus() = TransactionStatus.Started Then
+                okTrans.Commit()
+            End If
         End Try
         '族参数
         Try
@@ -499,7 +512,11 @@ Public Class DuctChangePreviewFrm
             okTrans.Commit()
         End Try
         Dim currentLavel As Level = RevitCPUClass.GetFloorLevel(PubModule.m_doc, PubModule.m_doc.ActiveView.GenLevel)
-        If currentLavel Is Nothing Then Exit Sub
+        If currentLavel Is Nothing Then
+            pgrs.EndProgress()
+            AnalogButton.AnalogButton.SetOk()
+            Exit Sub
+        End If
         Dim cloudH As Double = Double.MinValue
         For i As Integer = 0 To Me.dgvChange.RowCount - 1
             ' Cells(9) is ductid. Every Id in the row gets the row's system type, duct type and
@@ -562,9 +579,15 @@ Public Class DuctChangePreviewFrm
             okTrans.Start()
             DuctList = RecognitionDuct(DuctLineList)
         Catch ex As Exception
-
+            okTrans.RollBack()
+            pgrs.EndProgress()
+            AnalogButton.AnalogButton.SetOk()
+            MessageBox.Show("转化失败：" & ex.Message, "提示")
+            Exit Sub
         Finally
-            okTrans.Commit()
+            If okTrans.GetStatus() = TransactionStatus.Started Then
+                okTrans.Commit()
+            End If
         End Try
         If DuctList.Count > 0 Then
             Dim v3d As Autodesk.Revit.DB.View3D = RevitClass.Create3DView(PubModule.m_doc, "临时三维视图")
@@ -574,10 +597,10 @@ Public Class DuctChangePreviewFrm
                     ' 0.164042 ft is 50 mm. The temporary 3D view is only needed for this call and
                     ' is deleted in the same transaction.
                     RevitCPUClass.DeleteAZInstanceByIntersects(PubModule.m_doc, DuctList, v3d, 0.164042)
-                    PubModule.m_doc.Delete(v3d.Id)
                 Catch ex As Exception
 
                 Finally
+                    PubModule.m_doc.Delete(v3d.Id)
                     okTrans.Commit()
                 End Try
             End If
@@ -586,6 +609,10 @@ Public Class DuctChangePreviewFrm
             Try
                 AZFMRevit.FMPublicBLL.ConnectPipesByClassify(PubModule.m_doc, DuctList)
             Catch ex As Exception
+                pgrs.EndProgress()
+                AnalogButton.AnalogButton.SetOk()
+                MessageBox.Show(ex.Message, "提示")
+                Exit Sub
             Finally
 
             End Try
