@@ -18,12 +18,16 @@ Public Class EquipmentChangePreviewFrm
             t.Start()
             AddSharedParameter()
         Catch ex As Exception
-
+            If t.GetStatus() = Autodesk.Revit.DB.TransactionStatus.Started Then t.RollBack()
+            progress.EndProgress()
+            MessageBox.Show("添加共享参数失败：" & ex.Message, "提示")
+            Exit Sub
         Finally
-            t.Commit()
+            If t.GetStatus() = Autodesk.Revit.DB.TransactionStatus.Started Then t.Commit()
         End Try
 
 
+        Try
         For i As Integer = 0 To dgvChange.Rows.Count - 1
             Dim arry As List(Of String) = dgvChange.Rows(i).Cells("id").Value.ToString.Split(",").ToList
             For j As Integer = 0 To BoundingBoxClassList.Count - 1
@@ -52,6 +56,10 @@ Public Class EquipmentChangePreviewFrm
         If fiList.Count > 0 Then
             form.SaveData(fiList)
         End If
+        Catch ex As Exception
+            progress.EndProgress()
+            Throw
+        End Try
         progress.EndProgress()
         Dim dtimeEnd As DateTime = DateTime.Now
         Dim ts As TimeSpan = dtimeEnd.Subtract(dtimeStart)
@@ -212,6 +220,7 @@ Public Class EquipmentChangePreviewFrm
             If Not CType(binding, Autodesk.Revit.DB.InstanceBinding).Categories.Contains(cat) Then
                 Dim instancebinding = TryCast(binding, Autodesk.Revit.DB.InstanceBinding)
                 instancebinding.Categories.Insert(cat)
+                paramMap.ReInsert(definition, instancebinding, Autodesk.Revit.DB.BuiltInParameterGroup.PG_DATA)
             End If
         Else
             'Creating a new instance binding then add it to the parameter binding map
