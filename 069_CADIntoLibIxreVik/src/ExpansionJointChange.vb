@@ -107,6 +107,7 @@ Public Class ExpansionJointChange
             Dim typeColor As Color = cuhgir.color
             Dim slabShapeDatas As List(Of SlabShapeDataClass) = cuhgir.slabShapeDatas
             For Each daa As SlabShapeDataClass In slabShapeDatas
+                Dim insEle As DB.Element = Nothing
                 Try
                     Dim isZero As Boolean = False
                     Dim objCurLine As CadLib.GraphicsBlock = daa.obj
@@ -122,7 +123,7 @@ Public Class ExpansionJointChange
                         mReFailList.Add(inpClash)
                         Continue For
                     End If
-                    Dim insEle As DB.Element = m_doc.GetElement(insIdss)
+                    insEle = m_doc.GetElement(insIdss)
 
                     ' Endpoints are converted back to CAD points so they can be matched against
                     ' the keys of ptDataDic.
@@ -172,6 +173,9 @@ Public Class ExpansionJointChange
 
                     reLi.Add(insEle)
                 Catch ex As Exception
+                    If insEle IsNot Nothing Then
+                        reLi.Add(insEle)
+                    End If
                     Continue For
                 End Try
             Next
