@@ -27,7 +27,7 @@ Public Class ExpansionJointChangeCmd
         ' Only the ZFCol and layer collections are passed here.
         m_Form.Init(RevitDwgClass.ZFCol, RevitDwgClass.AllLayerCol)
         Dim P = Process.GetCurrentProcess().MainWindowHandle
-        m_Form.Show(Forms.Control.FromHandle(P))
+        m_Form.Show(New PeltaTia.WindowsHandler)
         FuncIxreVik.PubModule.m_Handler.m_Form = m_Form
         Return Result.Succeeded
     End Function
