@@ -69,6 +69,13 @@ Public Class ExpansionJointChangeFrm
         ElseIf CInt(obj) = ExternalEventManager.enumEventType.LOADFAMILY Then
             ' The four default joint families are loaded only when no type matches the current
             ' keywords.
+            If keyStrs.Count = 0 Then
+                If String.IsNullOrEmpty(Me.TextEdit1.Text) = False Then
+                    keyStrs = Me.TextEdit1.Text.Split(","c, "、"c, "，"c).ToList()
+                Else
+                    keyStrs.Add("缝")
+                End If
+            End If
             Dim types = FilteredClass(Of Element).GetGirderTypeNames(keyStrs)
             If types Is Nothing OrElse types.Count = 0 Then
                 Dim trans = New Transaction(m_doc, "load family")
@@ -120,6 +127,7 @@ Public Class ExpansionJointChangeFrm
         Catch ex As Exception
             t.RollBack()
             MsgBox(ex.StackTrace & ex.Message)
+            Exit Sub
         End Try
 
 
@@ -147,7 +155,7 @@ Public Class ExpansionJointChangeFrm
 
         ' An empty layer list also resets layerDatas and the shared RevitDwgClass layer
         ' collection.
-        If ZFCol.Count = 0 Then
+        If ZFCol Is Nothing OrElse ZFCol.Count = 0 Then
             layerDatas.Clear()
             RevitDwgClass.AllLayerCol.Clear()
         End If
@@ -219,6 +227,7 @@ Public Class ExpansionJointChangeFrm
             Try
                 succeedElemList = ComRecognition(bn, keyStrs)
             Catch ex As Exception
+                Me.Visible = True
                 Me.Focus()
                 TaskDialog.Show("提示", ex.Message.ToString & ex.StackTrace)
             End Try
@@ -251,7 +260,7 @@ Public Class ExpansionJointChangeFrm
 
         Dim mainHandle As IntPtr = System.Diagnostics.Process.GetCurrentProcess().MainWindowHandle
         ' The preview is shown modeless and owned by the Revit main window.
-        reFrm.Show(Control.FromHandle(mainHandle))
+        reFrm.Show(New PeltaTia.WindowsHandler)
 
         AnalogButton.AnalogButton.SetOk()
         Return Nothing
@@ -315,6 +324,6 @@ Public Class ExpansionJointChangeFrm
         End If
         reFrm.Init(keyStrs)
         Dim mainHandle As IntPtr = System.Diagnostics.Process.GetCurrentProcess().MainWindowHandle
-        reFrm.Show(Control.FromHandle(mainHandle))
+        reFrm.Show(New PeltaTia.WindowsHandler)
     End Sub
 End Class
