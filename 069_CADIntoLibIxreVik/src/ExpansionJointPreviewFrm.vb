@@ -99,10 +99,11 @@ Public Class ExpansionJointPreviewFrm
             '返回数据
 
             Try
-                ' If recognition throws, expansionJointDatas keeps its previous value and
-                ' conversion still runs on it.
+                ' If recognition throws, expansionJointDatas is emptied, so conversion does not
+                ' run on data from an earlier run.
                 expansionJointDatas = ExpansionJointRecognition.ExpansionJointChangeMain
             Catch ex As Exception
+                expansionJointDatas = New List(Of ExpansionJointDataClass)
                 TaskDialog.Show("提示", ex.Message.ToString + ex.StackTrace)
             End Try
             Dim tran As Transaction
@@ -189,7 +190,7 @@ Public Class ExpansionJointPreviewFrm
                             FuncIxreVik.PubModule.m_RevitHandler.mIObj = form
                             Dim hw As IntPtr = Process.GetCurrentProcess.MainWindowHandle
                             ' Revit's main window is the owner, so the form stays above it.
-                            form.Show(System.Windows.Forms.Control.FromHandle(hw))
+                            form.Show(New PeltaTia.WindowsHandler)
                         End If
                     Else
                         InspectForm_form.Activate()
@@ -274,6 +275,10 @@ Public Class ExpansionJointPreviewFrm
         '先将datastorage中之前的分隔缝信息进行删除
         Dim DataStorageDic As Dictionary(Of String, String) = m_data.GetPropertyDic()
         Dim keys = DataStorageDic.Keys.ToArray
+        Dim tran As New Transaction(m_doc, "保存数据集")
+        Try
+
+            tran.Start()
         For j As Integer = 0 To DataStorageDic.Count - 1
 
             If DataStorageDic.Keys(j).Contains("分隔缝颜色") = False Then
@@ -288,10 +293,6 @@ Public Class ExpansionJointPreviewFrm
 
             End If
         Next
-        Dim tran As New Transaction(m_doc, "保存数据集")
-        Try
-
-            tran.Start()
             For i As Integer = 0 To m_layerDatas.Count - 1
                 Dim layDatas = m_layerDatas(i)
                 Dim expansionjointName = layDatas.ExpansionJointName
@@ -536,10 +537,14 @@ Public Class ExpansionJointPreviewFrm
                 End If
 
             Else
-                Dim lind As New LayerDataClass(selLayerData.LayerName, selLayerData.ExpansionJointName)
+                Dim newColor As System.Drawing.Color = System.Drawing.Color.FromArgb(color.Red, color.Green, color.Blue)
+                Dim lind As LayerDataClass = m_layerDatas.Find(Function(x) x.LayerName = layername AndAlso x.LayerColor = newColor)
+                If lind Is Nothing Then
+                    lind = New LayerDataClass(selLayerData.LayerName, selLayerData.ExpansionJointName)
+                    lind.LayerColor = newColor
+                    m_layerDatas.Add(lind)
+                End If
                 lind.objs.Add(obj)
-                lind.LayerColor = System.Drawing.Color.FromArgb(color.Red, color.Green, color.Blue)
-                m_layerDatas.Add(lind)
             End If
         End If
 
