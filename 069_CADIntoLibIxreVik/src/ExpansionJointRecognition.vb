@@ -153,10 +153,10 @@ Public Class ExpansionJointRecognition
                         slabShapeObjs.Add(lineObj)
                         Dim slabShapeData As New SlabShapeDataClass
                         slabShapeData.obj = lineObj
-                        ' Heights are crease endpoint Z values in millimetres. Slabs without shape
-                        ' editing record 0 at every edge point.
-                        slabShapeData.ptDataDic.Add(startP, start.Z * 304.8)
-                        slabShapeData.ptDataDic.Add(endP, ends.Z * 304.8)
+                        ' Heights are crease endpoint Z values in millimetres above the level. Slabs
+                        ' without shape editing record their top edge endpoints the same way.
+                        slabShapeData.ptDataDic.Add(startP, (start.Z - level.Elevation) * 304.8)
+                        slabShapeData.ptDataDic.Add(endP, (ends.Z - level.Elevation) * 304.8)
                         Dam.slabShapeDatas.Add(slabShapeData)
                     Next
                 Else
@@ -174,8 +174,8 @@ Public Class ExpansionJointRecognition
                         slabShapeObjs.Add(lineObj)
                         Dim slabShapeData As New SlabShapeDataClass
                         slabShapeData.obj = lineObj
-                        slabShapeData.ptDataDic.Add(startP, 0)
-                        slabShapeData.ptDataDic.Add(endP, 0)
+                        slabShapeData.ptDataDic.Add(startP, (start.Z - level.Elevation) * 304.8)
+                        slabShapeData.ptDataDic.Add(endP, (ends.Z - level.Elevation) * 304.8)
                         Dam.slabShapeDatas.Add(slabShapeData)
                     Next
                 End If
@@ -270,7 +270,13 @@ Public Class ExpansionJointRecognition
             ' kept.
             Dim deleteIds As List(Of Integer) = (From x In heightDic Where x.Value < highestpt Select x.Key).ToList
             For Each deleteId In deleteIds
-                elemIds.Remove(deleteId)
+                Dim deleteIndex As Integer = elemIds.IndexOf(deleteId)
+                If deleteIndex >= 0 Then
+                    elemIds.RemoveAt(deleteIndex)
+                    If deleteIndex < i Then
+                        i = i - 1
+                    End If
+                End If
                 elemIdsDic.Remove(deleteId)
             Next
             ' If another slab is higher than the current one, the current slab is removed and i is

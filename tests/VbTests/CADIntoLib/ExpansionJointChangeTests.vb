@@ -20,12 +20,21 @@ Namespace CADIntoLibTests
         ''' in mm.
         ''' </summary>
         Private Shared Function Convert(expected As String, heights As Double(), ParamArray entities As String()) As List(Of String)
+            Return ConvertOn(expected, heights, Nothing, entities)
+        End Function
+
+        ''' <summary>The same, with a second flat slab on the first's outline at the offset given (mm), when one is.</summary>
+        Private Shared Function ConvertOn(expected As String, heights As Double(), secondOffset As Double?, ParamArray entities As String()) As List(Of String)
             Dim drawing As New MepDrawing({<Family id="9" name="道路胀缝" category="OST_StructuralFraming"><Symbol id="10" name="道路胀缝"/></Family>,
                                            <FloorType id="7" name="道面" thickness="400"/>,
                                            <Floor id="8" type="7" level="2" offset="0">
                                                <Line from="0,0,0" to="10000,0,0"/><Line from="10000,0,0" to="10000,5000,0"/>
                                                <Line from="10000,5000,0" to="0,5000,0"/><Line from="0,5000,0" to="0,0,0"/>
-                                           </Floor>})
+                                           </Floor>}.Concat(If(secondOffset.HasValue,
+                                           {<Floor id="11" type="7" level="2" offset=<%= secondOffset.Value %>>
+                                                <Line from="0,0,0" to="10000,0,0"/><Line from="10000,0,0" to="10000,5000,0"/>
+                                                <Line from="10000,5000,0" to="0,5000,0"/><Line from="0,5000,0" to="0,0,0"/>
+                                            </Floor>}, New XElement() {})))
             If heights IsNot Nothing Then
                 Using t As New Transaction(drawing.Doc, "修改子图元")
                     t.Start()
@@ -84,6 +93,13 @@ Namespace CADIntoLibTests
             Dim joints = Convert("成功识别1个分隔缝", {100, 300, 700, 500},
                                  MepDrawing.DxfLine("JOINT", 5000, -1000, 5000, 6000))
             Assert.That(joints, [Is].EqualTo({"道路胀缝 (5000,0),(5000,5000) 200/600"}))
+        End Sub
+
+        ''' <summary>Of two flat slabs on one outline, the higher is kept: the joint takes its height.</summary>
+        <Test>
+        Public Sub OfTwoOverlappingFlatSlabsTheJointTakesTheHigher()
+            Dim joints = ConvertOn("成功识别", Nothing, 300, MepDrawing.DxfLine("JOINT", 5000, -1000, 5000, 6000))
+            Assert.That(joints, [Is].EqualTo({"道路胀缝 (5000,0),(5000,5000) 300/300"}))
         End Sub
     End Class
 End Namespace
