@@ -327,7 +327,7 @@ Public Class GirderChangleForm
         End Try
         If succeedElemList.Count > 0 Then
             ' Post-processing runs only when at least one beam was created. Errors in this block
-            ' are swallowed and the transaction still commits.
+            ' are reported, the temporary view is removed and the transaction still commits.
             Dim V3D As Autodesk.Revit.DB.View3D = RevitLibIxreVik.RevitClass.Create3DView(m_doc, "临时三维视图")
             Try
                 tx.Start()
@@ -340,7 +340,10 @@ Public Class GirderChangleForm
                 RevitCPUClass.UnjoinAllGeometry(m_doc, succeedElemList, V3D)
                 m_doc.Delete(V3D.Id)
             Catch ex As Exception
-
+                Autodesk.Revit.UI.TaskDialog.Show("提示", ex.Message.ToString + ex.StackTrace)
+                If V3D IsNot Nothing AndAlso V3D.IsValidObject Then
+                    m_doc.Delete(V3D.Id)
+                End If
             Finally
                 tx.Commit()
             End Try
@@ -663,7 +666,7 @@ Public Class GirderChangleForm
         ' the form to them.
         Cache.SetCacheData("梁")
         Init(RevitDwgClass.ZFCol, RevitDwgClass.ZLCol, RevitDwgClass.AllLayerCol)
-        LayerVisibleAndTagCreate(2, cbShow.Checked, False, New List(Of String) From {"梁"}, ComPoleChangeClass.succeedElemList)
+        LayerVisibleAndTagCreate(2, cbShow.Checked, False, New List(Of String) From {"梁"}, succeedElemList)
 
         Visible = True
 
