@@ -275,6 +275,7 @@ Public Class GirderNameChangeForm
     Private Sub ColClear()
         LbzLineCol.Clear()
         lbzTextCol.Clear()
+        LbzNameCol.Clear()
         CUbzcol.Clear()
         lines.Clear()
         arcs.Clear()
@@ -707,6 +708,8 @@ Public Class GirderNameChangeForm
             If lbz1.widths Is Nothing OrElse lbz1.widths.Length = 0 Then
                 i = i + 1
             Else
+                lbz1.width = lbz1.widths(0)
+                lbz1.higth = lbz1.higths(0)
                 lbzTextCol.Add(lbz1)
                 LbzNameCol.Remove(i)
             End If
@@ -728,6 +731,7 @@ Public Class GirderNameChangeForm
             '一条梁名
             flag = False
             lbz1 = LbzNameCol(i)
+            GPath.Reset()
             GPath.AddString(lbz1.comtext.str, (New FontFamily("arial")), 2, lbz1.comtext.textObj.TextSize, New System.Drawing.Point(0, 0), StringFormat.GenericDefault)
             Dim rec As RectangleF = GPath.GetBounds()
             j = 1

@@ -77,5 +77,32 @@ Namespace CADIntoLibTests
                 Select(Function(s) s.Name & " " & Math.Round(s.LookupParameter("b").AsDouble() * 304.8) & "x" & Math.Round(s.LookupParameter("h").AsDouble() * 304.8)).OrderBy(Function(s) s).ToList()
             Assert.That(types, [Is].EqualTo({"KL1(2)(300x600) 300x600", "L2(1)(200x400) 200x400", "矩形梁 250x500"}))
         End Sub
+
+        ''' <summary>A name written without its size takes the size the component library holds for that name.</summary>
+        <Test>
+        Public Sub ANameWithoutItsSizeTakesTheSizeOfTheLibrary()
+            For Each stmt In {"insert into pub_cpt_class values (1, '次梁')", "insert into pub_cpt_item values (1, 1, 'L3')",
+                              "insert into pub_cpt_item_param values (1, 1, 250)", "insert into pub_cpt_item_param values (2, 1, 500)"}
+                _db.SqlParameters.Clear()
+                Assert.That(_db.ExecSQLPara(stmt, True, ""), [Is].True)
+            Next
+            Dim drawing As New MepDrawing({<Family id="9" name="CX矩形梁" category="OST_StructuralFraming">
+                                               <Symbol id="10" name="矩形梁"><Param name="b" type="Length" value="250"/><Param name="h" type="Length" value="500"/></Symbol>
+                                           </Family>})
+            drawing.Link(MepDrawing.DxfText("BEAM_TEXT", 0, 0, "L3(1)"))
+            FuncIxreVik.RevitDwgClass.m_commandData = CADIntoLibIxreVik.PubModule.commandData
+            Using form As New CADIntoLibIxreVik.GirderNameChangeForm(), boxes As New MessageBoxWatcher()
+                form.Init(New Collection From {drawing.Layer("BEAM_TEXT")}, New Collection, drawing.Layers)
+                FuncIxreVik.PubModule.m_Handler.m_FormType = FuncIxreVik.FormType.GirderForm
+                FuncIxreVik.PubModule.m_Handler.m_Form = form
+                form.Show()
+                Button(form, "BtnSB").PerformClick()
+                Button(form, "BtnSure").PerformClick()
+                form.Close()
+            End Using
+            Dim types = New FilteredElementCollector(drawing.Doc).OfClass(GetType(FamilySymbol)).Cast(Of FamilySymbol)().
+                Select(Function(s) s.Name & " " & Math.Round(s.LookupParameter("b").AsDouble() * 304.8) & "x" & Math.Round(s.LookupParameter("h").AsDouble() * 304.8)).OrderBy(Function(s) s).ToList()
+            Assert.That(types, [Is].EqualTo({"L3(1)(250x500) 250x500", "矩形梁 250x500"}))
+        End Sub
     End Class
 End Namespace
