@@ -227,8 +227,9 @@ Partial Public Class InspectForm
 
         Dim jsonStr As String = ""
 
-        ' The list file sits in the folder of the open document. If the document has never been
-        ' saved, PathName gives no usable folder.
+        ' The list file sits in the folder of the open document. A document never saved has no
+        ' folder and so no list.
+        If String.IsNullOrEmpty(FuncIxreVik.PubModule.doc.PathName) Then Return
         Dim listPath As String = IO.Path.GetDirectoryName(FuncIxreVik.PubModule.doc.PathName) & "/核查列表.txt"
 
         If IO.File.Exists(listPath) Then
@@ -244,7 +245,7 @@ Partial Public Class InspectForm
             listFilter = JsonConvert.DeserializeObject(Of List(Of InspectRowClass))(jsonStr)
             ' rowList is ByRef, so the caller's variable receives this new filtered list instead
             ' of the cleared one.
-            rowList = listFilter.Where(Function(c) c.Type <> Kind).ToList
+            rowList = listFilter.Where(Function(c) c.Type = Kind).ToList
 
         End If
 
