@@ -72,9 +72,13 @@ Partial Public Class InspectForm
                         Graphics2D.GetPoleWidthHeight(m_doc, m_app, eleFamily, Nothing, Nothing, jmangle)
                         row.Size = ElevationLib.MemoryProperDataClass.GetPoleRadius(eleFamily, jmangle)
                     End If
-                Else
+                ElseIf RevitVersionClass.GetElemParameter(eleFamily, "半径") IsNot Nothing Then
                     Dim borad = RevitVersionClass.GetElemParameter(eleFamily, "半径").AsDouble * 304.8
                     row.Size = borad.ToString
+                Else
+                    Dim jmangle As Double = 0
+                    Graphics2D.GetPoleWidthHeight(m_doc, m_app, eleFamily, Nothing, Nothing, jmangle)
+                    row.Size = ElevationLib.MemoryProperDataClass.GetPoleRadius(eleFamily, jmangle)
                 End If
             Else
                 ' Any section that GetJMType reports as neither 矩形 nor 圆形 shows this label instead
@@ -97,8 +101,10 @@ Partial Public Class InspectForm
                 ' used when the instance has no 桩长度.
                 If RevitVersionClass.GetElemParameter(ele, "桩长度") IsNot Nothing Then
                     d = CInt(RevitVersionClass.GetElemParameter(ele, "桩长度").AsDouble * 304.8).ToString
-                Else
+                ElseIf RevitVersionClass.GetElemParameter(eleFamily, "厚度") IsNot Nothing Then
                     d = CInt(RevitVersionClass.GetElemParameter(eleFamily, "厚度").AsDouble * 304.8).ToString
+                Else
+                    d = "表转化生成，不支持修改"
                 End If
 
                 row.Ply = d
@@ -142,8 +148,13 @@ Partial Public Class InspectForm
                 Dim jmsize = Widths & "x" & Heights
                 row.Size = jmsize
             Else
-                Widths = CInt(RevitVersionClass.GetElemParameter(eleFamily, "b").AsDouble * 304.8)
-                Heights = CInt(RevitVersionClass.GetElemParameter(eleFamily, "h").AsDouble * 304.8)
+                If RevitVersionClass.GetElemParameter(eleFamily, "b") IsNot Nothing AndAlso RevitVersionClass.GetElemParameter(eleFamily, "h") IsNot Nothing Then
+                    Widths = CInt(RevitVersionClass.GetElemParameter(eleFamily, "b").AsDouble * 304.8)
+                    Heights = CInt(RevitVersionClass.GetElemParameter(eleFamily, "h").AsDouble * 304.8)
+                Else
+                    Dim jmangle As Double = 0
+                    Graphics2D.GetPoleWidthHeight(m_doc, m_app, eleFamily, Heights, Widths, jmangle)
+                End If
                 If inspects.ErrList.Contains(IssueEnum.HeightErr) Then Heights = 10
                 Dim jmsize = Widths & "x" & Heights
                 row.Size = jmsize
