@@ -123,7 +123,11 @@ Partial Public Class InspectForm
                     Dim ele As Element = m_doc.GetElement(New ElementId(CInt(eleids)))
                     Dim OverrideGraphic As New OverrideGraphicSettings
                     If OverrideGraphicDic.TryGetValue(ele.Id.IntegerValue, OverrideGraphic) Then
-                        m_doc.ActiveView.SetElementOverrides(ele.Id, OverrideGraphic)
+                        Using otran As New Transaction(m_doc, "updata")
+                            otran.Start()
+                            m_doc.ActiveView.SetElementOverrides(ele.Id, OverrideGraphic)
+                            otran.Commit()
+                        End Using
                     End If
                 End If
                 ' The row ID is recorded so that the recolouring pass skips this row.
@@ -173,7 +177,11 @@ Partial Public Class InspectForm
                 If chbResColor.Checked Then
                     Dim OverrideGraphic As New OverrideGraphicSettings
                     If OverrideGraphicDic.TryGetValue(ele.Id.IntegerValue, OverrideGraphic) Then
-                        m_doc.ActiveView.SetElementOverrides(ele.Id, OverrideGraphic)
+                        Using otran As New Transaction(m_doc, "updata")
+                            otran.Start()
+                            m_doc.ActiveView.SetElementOverrides(ele.Id, OverrideGraphic)
+                            otran.Commit()
+                        End Using
                     End If
                 Else
                     If restoreList.Contains(inspectRow.ID) Then Continue For
@@ -193,6 +201,7 @@ Partial Public Class InspectForm
             Dim curRow As InspectRowClass = GridView1.GetRow(selectRows(0))
             Dim tran As New Transaction(m_doc, "mergeroom")
             tran.Start()
+            Try
             For Each selrow In selectRows
                 curRow = GridView1.GetRow(selrow)
                 If curRow.Elem.ToString.Contains("List") Then
@@ -219,7 +228,9 @@ Partial Public Class InspectForm
                     curRow.Issue = "无问题，正确布置房间"
                 End If
             Next
-            tran.Commit()
+            Finally
+                tran.Commit()
+            End Try
             GridView1.RefreshData()
         ElseIf TypeOf obj Is Integer AndAlso CInt(obj) = 7 Then
             ' A posted command runs only after control returns to Revit. The main Revit window is
@@ -331,7 +342,7 @@ Partial Public Class InspectForm
                         End If
                         allltarr(allltarr.Length - 1) = LayerObjectClass.ConstructGraphy(startpt, endpt)
                     ElseIf llt.Contains("Arc") Then
-                        Dim sArr As List(Of String) = elem.ToString().Split(",").ToList()
+                        Dim sArr As List(Of String) = llt.Split(",").ToList()
                         Dim startpt As String() = sArr(0).Split("/")
                         Dim pt As New PointDouble(regexNumber.Match(startpt(0)).Value, regexNumber.Match(startpt(1)).Value)
                         startpt = sArr(1).Split("/")
@@ -345,7 +356,7 @@ Partial Public Class InspectForm
                         End If
                         allltarr(allltarr.Length - 1) = LayerObjectClass.ConstructGraphy(pt, totalangle, radius, endAngle)
                     ElseIf llt.Contains("Ellipse") Then
-                        Dim sArr As List(Of String) = elem.ToString().Split(",").ToList()
+                        Dim sArr As List(Of String) = llt.Split(",").ToList()
                         Dim startpt As String() = sArr(0).Split("/")
                         Dim pt As New PointDouble(regexNumber.Match(startpt(0)).Value, regexNumber.Match(startpt(1)).Value)
                         startpt = sArr(1).Split("/")
