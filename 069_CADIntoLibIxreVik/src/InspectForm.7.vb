@@ -51,6 +51,7 @@ Partial Public Class InspectForm
 
         Dim json As String = JsonConvert.SerializeObject(datas)
         '写到文本中
+        If String.IsNullOrEmpty(FuncIxreVik.PubModule.doc.PathName) Then Return
         File.WriteAllText(Path.GetDirectoryName(FuncIxreVik.PubModule.doc.PathName) & "/核查列表.txt", json)
     End Sub
 
@@ -209,8 +210,8 @@ Partial Public Class InspectForm
     End Sub
 
     ''' <summary>
-    ''' All rows are applied in one transaction. Commit runs in Finally, so edits made before any
-    ''' exception are still committed.
+    ''' All rows are applied in one transaction. Any exception rolls back every edit and shows the
+    ''' error message.
     ''' </summary>
     Private Sub UpdataElem()
         '应用修改。
@@ -475,10 +476,10 @@ Partial Public Class InspectForm
             Next
 
         Catch ex As Exception
-
+            If t.GetStatus() = TransactionStatus.Started Then t.RollBack()
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         Finally
-
-            t.Commit()
+            If t.GetStatus() = TransactionStatus.Started Then t.Commit()
         End Try
 
         ' Reapplies the no-name filter after the commit so the grid shows the edited issues. The
