@@ -159,11 +159,7 @@ Partial Public Class InspectForm
 
         Public Function CompareTo(ByVal obj As Object) As Integer Implements IComparable.CompareTo
             Dim selectBarInfo As InspectRowClass = obj
-            If Issue = selectBarInfo.Issue Then
-                Return 1
-            Else
-                Return -1
-            End If
+            Return String.Compare(Issue, selectBarInfo.Issue, StringComparison.Ordinal)
         End Function
 
     End Class
@@ -448,7 +444,7 @@ Partial Public Class InspectForm
         ' always show white bold text on dark blue.
         GridView1.Appearance.SelectedRow.BackColor = System.Drawing.Color.DarkBlue
         GridView1.Appearance.FocusedRow.BackColor = System.Drawing.Color.DarkBlue
-        GridView1.Appearance.FocusedRow.Font = New Font("Tahoma", 9, FontStyle.Bold)
+        If Not GridView1.Appearance.FocusedRow.GetFont().Bold Then GridView1.Appearance.FocusedRow.Font = New Font("Tahoma", 9, FontStyle.Bold)
         GridView1.Appearance.FocusedRow.ForeColor = System.Drawing.Color.White
         GridView1.Appearance.SelectedRow.ForeColor = System.Drawing.Color.White
     End Sub

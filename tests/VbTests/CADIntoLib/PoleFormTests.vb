@@ -104,7 +104,7 @@ Namespace CADIntoLibTests
             Assert.That(columns.Select(Function(c) c.Substring(0, c.IndexOf(":"))).Distinct().Single(), Does.StartWith("KZ1("))
             Assert.That(columns.Select(Function(c) c.Substring(c.IndexOf(":") + 2)), [Is].EqualTo({"400x600 at (200,300) F1-F2", "400x600 at (3200,300) F1-F2"}))
             Assert.That(message, Does.StartWith("成功识别2个柱"))
-            Assert.That(problems, [Is].EqualTo({"QL1|未使用名称", "柱边线1|小于可生成周长"}))
+            Assert.That(problems, [Is].EqualTo({"柱边线1|小于可生成周长", "QL1|未使用名称"}))
         End Sub
 
         ''' <summary>一键转化 as the user starts it: the button goes through the conversion handler (the window registered as
