@@ -40,9 +40,8 @@ Public Class JCLChangeCmd
 
         Dim process As System.Diagnostics.Process = System.Diagnostics.Process.GetCurrentProcess()
         Dim MainWindowHandle As IntPtr = process.MainWindowHandle
-        ' Modeless, so Execute returns while the form stays open, owned only if FromHandle finds a
-        ' control.
-        JCLForm.Show(Control.FromHandle(MainWindowHandle))
+        ' Modeless, so Execute returns while the form stays open, owned by the main window.
+        JCLForm.Show(New PeltaTia.WindowsHandler)
 
         m_Handler.m_FormType = FormType.JCLCForm
         m_Handler.m_Form = JCLForm
@@ -55,16 +54,17 @@ Public Class JCLChangeCmd
     Sub CreatDataSaveClass(Form As JCLForm)
         ' Built inside a transaction because the constructor receives the document and may change
         ' it. Manual mode means Revit opens none.
-        Dim t As New Transaction(m_doc, "生成数据集")
+        Using t As New Transaction(m_doc, "生成数据集")
         Try
             t.Start()
             Form.DataSaveClass = New DataSaveInDataStorage(m_doc)
             t.Commit()
         Catch ex As Exception
             ' Undoes anything the constructor did. DataSaveClass is then left unassigned.
-            t.RollBack()
+            If t.GetStatus() = TransactionStatus.Started Then t.RollBack()
             MsgBox(ex.StackTrace + ex.Message)
         End Try
+        End Using
 
     End Sub
 
