@@ -295,10 +295,11 @@ Public Class JCLForm
                 BeamToColumn(view3d, succeedElemList)
                 RevitCPUClass.UnjoinAllGeometry(PubModule.m_doc, succeedElemList, view3d)
                 SaveSupportInfo(view3d)
-                PubModule.m_doc.Delete(view3d.Id)
             Catch ex As Exception
-
+                Me.Focus()
+                Autodesk.Revit.UI.TaskDialog.Show("提示", ex.Message.ToString() + ex.StackTrace)
             Finally
+                If view3d IsNot Nothing Then PubModule.m_doc.Delete(view3d.Id)
                 m_Trans.Commit()
             End Try
         End If
