@@ -12,6 +12,7 @@ Public Class KindInspectFrm
         Me.data = data
     End Sub
     Private InspectClassList As New List(Of InspectClass)
+    Private matchesRemoved As Boolean = False
     Private Sub KindInspectFrm_Load(sender As Object, e As EventArgs) Handles Me.Load
         Dim nodeAll As New TreeNode
         nodeAll.Text = "全部"
@@ -45,7 +46,7 @@ Public Class KindInspectFrm
             Dim names As String() = Me.data(key)
             For Each name As String In names
                 ' Each name in data is a key into CPTProCol. Names with no entry are skipped.
-                If CPTProCol.Contains(name) = False Then Continue For
+                If matchesRemoved OrElse CPTProCol.Contains(name) = False Then Continue For
                 Dim CPTCol As Collection = CPTProCol(name)
                 Dim cptColCount As Integer = CPTCol.Count
                 ' The collection is 1-based and walked from the end, so Remove(a) cannot shift an
@@ -66,6 +67,7 @@ Public Class KindInspectFrm
                 Next
             Next
         Next
+        matchesRemoved = True
         InspectClassList = New List(Of InspectClass)
         For i As Integer = 0 To floorlist.Count - 2
             Dim floor As RevitLibIxreVik.FloorDefinition = floorlist.Item(i)
@@ -105,7 +107,7 @@ Public Class KindInspectFrm
             For Each key As String In Me.data.Keys
                 Dim names As String() = Me.data(key)
                 For Each name As String In names
-                    If CPTProCol.Contains(name) = False Then Continue For
+                    If matchesRemoved OrElse CPTProCol.Contains(name) = False Then Continue For
                     Dim CPTCol As Collection = CPTProCol(name)
                     Dim cptColCount As Integer = CPTCol.Count
                     For a As Integer = cptColCount To 1 Step -1
