@@ -83,6 +83,7 @@ Public Class LaneChange : Implements BaseFormInterFace, IModelChangeUpdata
         Next
         Dim GrapList As New Collection
         Progress.MarqueeProgress.Start()
+        Try
         Progress.MarqueeProgress.SetTipInfo("正在生成车道")
         For Each modelLine As LineShape In lines
             '如果长度小于一定值不进行生成
@@ -95,7 +96,9 @@ Public Class LaneChange : Implements BaseFormInterFace, IModelChangeUpdata
         Next
 
         CreatArea(GrapList)
+        Finally
         Progress.MarqueeProgress.close()
+        End Try
     End Function
 
     Public Shared Sub CreatArea(GrapList As Collection, Optional TypeId As ElementId = Nothing, Optional IsLane As Boolean = True)
@@ -224,8 +227,8 @@ lp:     Loop
             bmListList.Add(curves)
         Next
         ' A single Transaction object is restarted for each contour, so each region commits on its
-        ' own. The inner Catch discards creation errors, so the Commit still runs for a contour
-        ' that produced nothing.
+        ' own. The inner Catch passes creation errors on, so that contour is rolled back and
+        ' reported.
         Dim tr As New Transaction(PubModule.m_doc)
         Dim ParkingChangeList As New List(Of Element)
         ' This is read before any region is created below, so the regions made in this call are
@@ -244,7 +247,7 @@ lp:     Loop
                         Dim areaEle As FilledRegion = FilledRegion.Create(PubModule.m_doc, TypeId, PubModule.m_doc.ActiveView.Id, bmList)
                     End If
                 Catch ex As Exception
-
+                    Throw
                 End Try
                 tr.Commit()
             Catch ex1 As Exception
@@ -531,6 +534,7 @@ lp:     Loop
             Dim grap As CadLib.GraphicsBlock = CADConvertClass.GetGraphyByElem(detailLineCurve)
             GraphicsAdd(grap, lines, arcs)
         Next
+        Dim failedIds As New List(Of ElementId)
         For i = 0 To addList.Count - 1
             Dim detailLineCurve As Curve = CType(PubModule.m_doc.GetElement(addList(i)), DetailCurve).GeometryCurve
             Dim GrapList As New Collection
@@ -538,9 +542,11 @@ lp:     Loop
             Dim lines1 As New List(Of LineShape)
             Dim arcs1 As New List(Of ArcShape)
             Dim grap As CadLib.GraphicsBlock = CADConvertClass.GetGraphyByElem(detailLineCurve)
-            ' This leaves the whole method, so the remaining curves and the DelElements
-            ' registration are skipped.
-            If grap Is Nothing Then Return
+            ' This skips only this curve, which is then kept rather than registered.
+            If grap Is Nothing Then
+                failedIds.Add(addList(i))
+                Continue For
+            End If
             If detailLineCurve.IsCyclic Then
                 GraphicsAdd(grap, lines1, arcs1)
                 LaneArcCutting(arcs1(0), GrapList)
@@ -554,29 +560,29 @@ lp:     Loop
                     Dim thiscl As CurveLoop = PublicMethod.TurnCurveloop(areas, 0)
                     cl.Add(thiscl)
                 Catch ex As Exception
-
+                    failedIds.Add(addList(i))
                 End Try
             Next
             '3、生成车道
             For Each areas As CurveLoop In cl
                 Try
-                    CreateLane(New List(Of CurveLoop) From {areas})
+                    If CreateLane(New List(Of CurveLoop) From {areas}) Is Nothing Then failedIds.Add(addList(i))
                 Catch ex As Exception
-
+                    failedIds.Add(addList(i))
                 End Try
             Next
         Next
-        LaneUpdate.DelElements.AddRange(addList)
+        LaneUpdate.DelElements.AddRange(addList.Except(failedIds))
     End Sub
     ''' <summary>
-    ''' The first added element must be a Dimension. Its 总长度 value text is copied into the width box
-    ''' as formatted by the project units. The dimension is then deleted and measuring mode ends.
+    ''' The first added element must be a Dimension. Its 总长度 value is copied into the width box
+    ''' in whole millimetres. The dimension is then deleted and measuring mode ends.
     ''' </summary>
     Public Sub DimWidth(addList As List(Of ElementId))
         Dim dim1 As Dimension = CType(PubModule.m_doc.GetElement(addList.First()), Dimension)
         '3、判断是否具有宽度标记，如果有的话，更新标记中的信息到属性界面上。
         If dim1.GetParameters("总长度").Count > 0 Then
-            txtLaneWidth.Text = dim1.GetParameters("总长度")(0).AsValueString
+            txtLaneWidth.Text = CInt(Math.Round(dim1.GetParameters("总长度")(0).AsDouble() * 304.8)).ToString()
         End If
         PubModule.m_doc.Delete(dim1.Id)
         LaneUpdate.IsDemens = False
