@@ -202,10 +202,13 @@ Public Class LaneCut
         MarqueeProgress.SetTipInfo("正在分割区域")
         ' ComboBoxEdit1 is the length, used as the Y step, and ComboBoxEdit2 is the width, used as
         ' the X step. Both are read as plain numbers without unit conversion.
-        cutLong = CInt(ComboBoxEdit1.Text)
-        cutWidth = CInt(ComboBoxEdit2.Text)
-        LaneCutting(filledlist, cutLong, cutWidth)
-        MarqueeProgress.close()
+        Try
+            cutLong = CInt(ComboBoxEdit1.Text)
+            cutWidth = CInt(ComboBoxEdit2.Text)
+            LaneCutting(filledlist, cutLong, cutWidth)
+        Finally
+            MarqueeProgress.close()
+        End Try
         If IsMessage Then
             MsgBox("存在长宽小于输入数值的区域。", MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "提示")
             IsMessage = False
@@ -281,6 +284,7 @@ Public Class LaneCut
             ' cut lines run along its left and bottom edges.
             Dim lst As List(Of GraphicsBlock) = CutArea(Max, cadGrlist, New PointDouble(Max.DblMbr.XMin, Max.DblMbr.YMin), lon, wid)
 
+            Dim allCreated As Boolean = True
             Dim clst As New List(Of CurveLoop)
             For Each Gra In lst
                 Try
@@ -291,7 +295,7 @@ Public Class LaneCut
                     End If
                     clst.Add(cvl)
                 Catch ex As Exception
-
+                    allCreated = False
                 End Try
             Next
             Try
@@ -306,21 +310,29 @@ Public Class LaneCut
                         ' view.
                         Dim fill As FilledRegion = FilledRegion.Create(m_doc, fdle.GetTypeId, m_doc.ActiveView.Id, {oneClst}.ToList)
                     Catch ex As Exception
+                        allCreated = False
                     End Try
 
                 Next
 
-                myTrans.Commit()
+                If allCreated AndAlso clst.Count > 0 Then
+                    If myTrans.Commit() <> TransactionStatus.Committed Then allCreated = False
+                Else
+                    myTrans.RollBack()
+                End If
             Catch ex As Exception
+                allCreated = False
                 myTrans.RollBack()
             End Try
-            Try
-                myTrans.Start("删除原始区域")
-                m_doc.Delete(fdle.Id)
-                myTrans.Commit()
-            Catch ex As Exception
-                myTrans.RollBack()
-            End Try
+            If allCreated AndAlso clst.Count > 0 Then
+                Try
+                    myTrans.Start("删除原始区域")
+                    m_doc.Delete(fdle.Id)
+                    myTrans.Commit()
+                Catch ex As Exception
+                    myTrans.RollBack()
+                End Try
+            End If
         Next
 
     End Sub
@@ -924,6 +936,11 @@ Public Class LaneCut
         If str = "人字" Then
             angle = angle + 45
         End If
+        For Each holeList As List(Of GraphicsBlock) In tempDic.Values
+            For hIdx As Integer = 0 To holeList.Count - 1
+                holeList(hIdx) = RotateGrap(holeList(hIdx), angle, pt0)
+            Next
+        Next
         Dim shrinkList As New List(Of GraphicsBlock)
         Dim idx As Integer = 0
         While idx <= lst.Count - 1
@@ -931,7 +948,8 @@ Public Class LaneCut
                 '***********************************与扣减保护相交的情况
                 Dim tempGraphys As List(Of GraphicsBlock) = ShrinkProfile(lst(idx), crackX, crackY)
                 If tempGraphys Is Nothing OrElse tempGraphys.Count = 0 Then
-                    lst.RemoveAt(idx)
+                    lst(idx) = Nothing
+                    idx += 1
                     Continue While
                 End If
                 tempGraphys = tempGraphys.OrderByDescending(Function(x) x.CalcArea).ToList
@@ -940,12 +958,13 @@ Public Class LaneCut
                     If ix = 0 Then
                         lst(idx) = RotateGrap(TmpGra, angle, pt0)
                     Else
-                        shrinkList.Add(TmpGra)
+                        shrinkList.Add(RotateGrap(TmpGra, angle, pt0))
                     End If
                 Next
                 idx += 1
             Catch ex As Exception
-
+                lst(idx) = Nothing
+                idx += 1
             End Try
 
         End While
@@ -954,6 +973,7 @@ Public Class LaneCut
         Dim returnDic As New Dictionary(Of GraphicsBlock, List(Of GraphicsBlock))
 
         For ix As Integer = 0 To lst.Count - 1
+            If lst(ix) Is Nothing Then Continue For
             If tempDic.ContainsKey(ix) Then
                 returnDic.Add(lst(ix), tempDic(ix))
             Else
@@ -1069,7 +1089,7 @@ Public Class LaneCut
                 For Each t In bokList
                     If t.ContainsKey(li(0)) AndAlso t.ContainsKey(li(1)) Then
                         Dim idx As Integer = 0
-                        While idx < t.Count - 1
+                        While idx < t.Count
                             Dim tPair As KeyValuePair(Of Integer, List(Of PointDouble)) = t.ToList(idx)
                             If tPair.Key = li(0) OrElse tPair.Key = li(1) Then
                                 tDic2.Add(tPair.Key, tPair.Value)
