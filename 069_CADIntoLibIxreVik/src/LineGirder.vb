@@ -63,11 +63,11 @@ Public Class GirderChangleClass
             DrawtoArcGirder(NosizeArcCol, False)
         End If
         If Not isJCL Then
-            RevitCPUClass.SetViewPlanAndDepthPlane(4, viewPlanValue, viewPlanValue, 0)
+            RevitCPUClass.SetViewPlanAndDepthPlane(4, Me.viewPlanValue, Me.viewPlanValue, 0)
         Else
             ' The 2100 mm and -3000 mm view range values are converted to feet like every other
             ' length here.
-            RevitCPUClass.SetViewPlanAndDepthPlane(4, viewPlanValue, 2100 / 304.8, -3000 / 304.8)
+            RevitCPUClass.SetViewPlanAndDepthPlane(4, Me.viewPlanValue, 2100 / 304.8, -3000 / 304.8)
         End If
         Return succeedElemList
     End Function
@@ -213,7 +213,7 @@ Public Class GirderChangleClass
                 i += 1
                 Continue While
             End If
-            ' An exception for one girder is dropped, and the loop moves on to the next girder.
+            ' An exception for one girder is recorded as NotChangeErr, and the loop moves on to the next girder.
             Try
                 Dim girderid As ElementId = DrawGirderInRevit(GirderPsCol, newNameStr, width, height, girder.lbz.offsetValue, firstElemnt)
                 If girderid IsNot Nothing Then
@@ -246,7 +246,9 @@ Public Class GirderChangleClass
                     mReFailList.Add(notChangle)
                 End If
             Catch ex As Exception
-
+                Dim notChangle As New InspectClass
+                notChangle.ErrList.Add(IssueEnum.NotChangeErr)
+                mReFailList.Add(notChangle)
             End Try
             i += 1
         End While
@@ -391,6 +393,7 @@ Public Class GirderChangleClass
             End If
             Dim width As Integer = girder.lbz.width '获得梁宽度
             Dim height As Integer = girder.lbz.higth '获得梁高度
+            If height = 1 Then height = 10
             Dim arcPs As New Func.ArcShape
             arcPs.EndAngle = girder.endAng
             arcPs.StartAngle = girder.startang
@@ -484,7 +487,7 @@ Public Class GirderChangleClass
 
             If girderElementid IsNot Nothing Then
                 succeedElemList.Add(PubModule.m_doc.GetElement(girderElementid))
-                offsetLevel = SetBeamOffset(offsetValue, UsedLevel, crv, girderElementid)
+                offsetLevel = SetBeamOffset(offsetValue, If(isJCL, UsedLevel, RevitCPUClass.GetNextFloorLevel(PubModule.m_doc, UsedLevel)), crv, girderElementid)
                 mConponentSucNum += 1
                 ' viewPlanValue only grows. It ends at the highest beam level seen, including any
                 ' offset.

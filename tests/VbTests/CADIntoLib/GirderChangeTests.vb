@@ -95,5 +95,16 @@ Namespace CADIntoLibTests
             Assert.That(beams.Select(AddressOf Describe), [Is].EqualTo({"JL1(1)(400x800) 400x800 (200,0),(5800,0) F1"}))
             Assert.That(beams.Single().Symbol.Family.Name, [Is].EqualTo("CX基础梁"))
         End Sub
+
+        ''' <summary>A top elevation written by the label (梁顶标高, in m) is measured from the level above, which hosts the
+        ''' beam: 3.550 on F2 (3600) gives an offset of -50.</summary>
+        <Test>
+        Public Sub ATopElevationByTheLabelIsMeasuredFromTheLevelThatHostsTheBeam()
+            Dim message As String = Nothing
+            Dim beams = Convert(New CADIntoLibIxreVik.GirderChangleForm(), message, MepDrawing.DxfLine("BEAM", 200, -150, 5800, -150), MepDrawing.DxfLine("BEAM", 200, 150, 5800, 150),
+                                MepDrawing.DxfText("BEAM_TEXT", 2000, 300, "KL1(1) 300x600"), MepDrawing.DxfText("BEAM_TEXT", 2000, 700, "梁顶标高 3.550"))
+            Assert.That(message, Does.StartWith("成功识别1个梁"))
+            Assert.That(Math.Round(beams.Single().LookupParameter("起点标高偏移").AsDouble() * 304.8), [Is].EqualTo(-50))
+        End Sub
     End Class
 End Namespace
