@@ -17,13 +17,16 @@ Public Class LoadTipForm
             Dim commandId As RevitCommandId = RevitCommandId.LookupPostableCommandId(PostableCommand.LoadFamily)
             If commandData.Application.CanPostCommand(commandId) = False Then
                 TaskDialog.Show("错误：", "无法进行这项操作！")
+                Exit Sub
             End If
             Try
                 tran1.Start()
                 commandData.Application.PostCommand(commandId)
             Catch ex As Exception
+                If tran1.GetStatus() = TransactionStatus.Started Then tran1.RollBack()
+                TaskDialog.Show("错误：", ex.Message)
             Finally
-                tran1.Commit()
+                If tran1.GetStatus() = TransactionStatus.Started Then tran1.Commit()
             End Try
         ElseIf CInt(obj) = 2 Then
             '2.在线族库
