@@ -171,6 +171,11 @@ Public Class MCDChangleClass
                 For Each ptdc In PreviewTypeDatas
                     Dim elemCol = ptdc.CadElems
                     Dim rebarSize = ptdc.ChangeType
+                    If rebarSize = "门" Then
+                        rebarSize = "M"
+                    ElseIf rebarSize = "窗" Then
+                        rebarSize = "C"
+                    End If
                     For Each elem In elemCol
                         Dim z = 0
                         If rebarSize = "C" Then
@@ -186,7 +191,7 @@ Public Class MCDChangleClass
                         Try
                             DrawMCDInRevit(CType(elem, CadMCD), rebarSize, ptdc.ElmenType, z)
                         Catch ex As Exception
-
+                            mReFailList.Add(InspectClass.AddNotChangeData(CType(elem, CadMCD).Obj))
                         End Try
                     Next elem
                 Next ptdc
@@ -292,12 +297,13 @@ Public Class MCDChangleClass
             PreviewTypeDatas.Add(ptdc)
         Next
 
-        Dim previewFrm As New ComPreviewFrm
-        Dim currentHandle As IntPtr = System.Diagnostics.Process.GetCurrentProcess.MainWindowHandle
-        previewFrm.Init(PreviewChangeType.DoorOrWinDow, PreviewTypeDatas)
-        If previewFrm.ShowDialog(System.Windows.Forms.Control.FromHandle(currentHandle)) = System.Windows.Forms.DialogResult.OK Then
-            Return True
-        End If
+        Using previewFrm As New ComPreviewFrm
+            Dim currentHandle As IntPtr = System.Diagnostics.Process.GetCurrentProcess.MainWindowHandle
+            previewFrm.Init(PreviewChangeType.DoorOrWinDow, PreviewTypeDatas)
+            If previewFrm.ShowDialog(System.Windows.Forms.Control.FromHandle(currentHandle)) = System.Windows.Forms.DialogResult.OK Then
+                Return True
+            End If
+        End Using
         Return False
     End Function
 
@@ -335,9 +341,11 @@ Public Class MCDChangleClass
     ''' mcdLineCol, so a label can match the merged line.
     ''' </summary>
     Private Sub ZHmlcCenterLine()
-        For i = 1 To mcdLineCol.Count - 1
+        For i = 1 To mcdLineCol.Count
+            If i > mcdLineCol.Count Then Exit For
             Dim shortlinetype As RebarChange.LineType = CType(mcdLineCol(i), RebarChange.LineType)
-            For j = 1 To mcdLineCol.Count - 1
+            For j = 1 To mcdLineCol.Count
+                If j > mcdLineCol.Count Then Exit For
                 Dim longlinetype As RebarChange.LineType = CType(mcdLineCol(j), RebarChange.LineType)
                 If ComponentMath.IsParallel(shortlinetype.Pt1, shortlinetype.Pt2, _
                                             longlinetype.Pt1, longlinetype.Pt2) Then
@@ -353,7 +361,9 @@ Public Class MCDChangleClass
                     Dim tmpArr() As CadLib.PointDouble = {shortlinetype.Pt1, shortlinetype.Pt2, longlinetype.Pt1, longlinetype.Pt2}
                     OrderClass.PtOrder(tmpArr, 2)
                     shortlinetype.Pt1 = tmpArr(0)
-                    shortlinetype.Pt1 = tmpArr(1)
+                    shortlinetype.Pt2 = tmpArr(3)
+                    mcdLineCol.Add(shortlinetype, , i)
+                    mcdLineCol.Remove(i + 1)
                     mcdLineCol.Remove(j)
                     Continue For
                 End If
@@ -600,11 +610,12 @@ Public Class MCDChangleClass
     Private Function TextSelectLine(textobj As CadLib.TextObjectBlock, func As Compare) As RebarChange.LineType
         Dim mindistance As Double = 2000
         Dim sizef As New System.Drawing.SizeF
-        Dim fontsizepath As New System.Drawing.Drawing2D.GraphicsPath()
-        fontsizepath.AddString(textobj.TextStr, New System.Drawing.FontFamily("arial"), _
-                               CInt(2), CSng(textobj.TextSize), _
-                               New System.Drawing.PointF(0, 0), System.Drawing.StringFormat.GenericDefault)
-        Dim rect = fontsizepath.GetBounds()
+        Using fontsizepath As New System.Drawing.Drawing2D.GraphicsPath(), fontFam As New System.Drawing.FontFamily("arial")
+            fontsizepath.AddString(textobj.TextStr, fontFam, _
+                                   CInt(2), CSng(textobj.TextSize), _
+                                   New System.Drawing.PointF(0, 0), System.Drawing.StringFormat.GenericDefault)
+            Dim rect = fontsizepath.GetBounds()
+        End Using
         Dim selectDistance As Double = 3000
         Dim SelectedLineType As New RebarChange.LineType
 
