@@ -213,9 +213,10 @@ Public Class MCDLogicServe
             Dim grph As GraphicsBlock = GraphicsMathLib.LayerObjectClass.ConstructGraphy(New GraphicsBlock() {startLine, endLine})
             If grph Is Nothing Then
                 findLineCol.Remove(i)
+            Else
+                mMcdObjCol.Add(grph)
+                i += 1
             End If
-            mMcdObjCol.Add(grph)
-            i += 1
         End While
         ' Every index in the kept groups is queued, so those lines leave mcdCol in the
         ' constructor.
@@ -275,7 +276,7 @@ Public Class MCDLogicServe
             Dim line1 As LineShape = mcdZxcol(i)
             For j = i + 1 To mcdZxcol.Count
                 Dim line2 As LineShape = mcdZxcol(j)
-                If ComponentMath.IsSameAngle(ComponentMath.GetLineAngle(line1.Pt1, line2.pt2), ComponentMath.GetLineAngle(line1.Pt1, line2.pt2)) Then
+                If ComponentMath.IsSameAngle(ComponentMath.GetLineAngle(line1.Pt1, line1.pt2), ComponentMath.GetLineAngle(line2.Pt1, line2.pt2)) Then
                     If ComponentMath.IsSamePoint(line1.Pt1, line2.pt2) = True Or ComponentMath.IsSamePoint(line1.Pt1, line2.Pt1) = True Or ComponentMath.IsSamePoint(line1.pt2, line2.pt2) = True Or ComponentMath.IsSamePoint(line1.pt2, line2.Pt1) = True Then
                         Dim pts = CADCommGraphyClass.GetMaxLen2PointByPs(New PointDouble() {line1.Pt1, line1.pt2, line2.Pt1, line2.pt2})
                         line1.Pt1 = pts(0)
@@ -873,8 +874,9 @@ Public Class MCDLogicServe
                 Else
                     If mReFailList IsNot Nothing Then
                         '只有两根窗户线未被添加进去
-                        For Each sec As ArrayList In pCol
-                            Dim line1 As LineType = CType(sec(0), LineType)
+                        For k = 0 To pCol.Count - 1
+                            If tempList.Contains(k) = True Then Continue For
+                            Dim line1 As LineType = CType(pCol(k), ArrayList)(0)
                             Dim tempgraphy As GraphicsBlock = LayerObjectClass.ConstructGraphy(line1.Pt1, line1.Pt2)
                             mReFailList.Add(InspectClass.AddNonData(tempgraphy))
                         Next
@@ -1134,7 +1136,7 @@ Public Class MCDLogicServe
             Dim tempCol As ArrayList = New ArrayList
             Dim j As Integer = i + 1
             While j <= mArcCol.Count
-                Dim jarc As RebarChange.ArcType = mArcCol(i)
+                Dim jarc As RebarChange.ArcType = mArcCol(j)
                 If ComponentMath.IsSamePoint(pArc.OriginPt, jarc.OriginPt) Then
                     If tempCol.Count = 0 Then
                         tempCol.Add(pArc)
@@ -1143,6 +1145,8 @@ Public Class MCDLogicServe
                         tempCol.Add(jarc)
                     End If
                     mArcCol.Remove(j)
+                Else
+                    j += 1
                 End If
             End While
             If tempCol.Count = 0 Then
