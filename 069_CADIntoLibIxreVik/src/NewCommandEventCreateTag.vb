@@ -67,28 +67,33 @@ Public Class NewCommandEventCreateTag
         Dim verTypeName$ = ""
         verTypeName = GetVerTypeName()
         Dim horTagType As FamilySymbol = Nothing
-        ' An empty name means that direction was not requested, so no type is looked up.
-        If Not String.IsNullOrEmpty(horTypeName) Then
-            horTagType = GetTagType(BuiltInCategory.OST_PipeTags, horTypeName)
-        End If
         Dim verTagType As FamilySymbol = Nothing
-        If Not String.IsNullOrEmpty(verTypeName) Then
-            verTagType = GetTagType(BuiltInCategory.OST_PipeTags, verTypeName)
-        End If
         Dim trans As New Transaction(m_doc, "create tag")
 
 
         Try
             trans.Start()
+            ' An empty name means that direction was not requested, so no type is looked up.
+            If Not String.IsNullOrEmpty(horTypeName) Then
+                horTagType = GetTagType(BuiltInCategory.OST_PipeTags, horTypeName)
+            End If
+            If Not String.IsNullOrEmpty(verTypeName) Then
+                verTagType = GetTagType(BuiltInCategory.OST_PipeTags, verTypeName)
+            End If
             If horTagType IsNot Nothing OrElse verTagType IsNot Nothing Then
 
                 CreataTag(pipes, horTagType, verTagType)
             End If
 
         Catch ex As Exception
-
+            If trans.GetStatus() = TransactionStatus.Started Then
+                trans.RollBack()
+            End If
+            TaskDialog.Show("CreateTag", ex.Message)
         Finally
-            trans.Commit()
+            If trans.GetStatus() = TransactionStatus.Started Then
+                trans.Commit()
+            End If
 
         End Try
     End Sub
@@ -142,8 +147,8 @@ Public Class NewCommandEventCreateTag
             ' Passing Nothing works as an empty FileName because VB string comparison treats
             ' Nothing as "". If no type is found, the family file named after the type is loaded.
             Dim fam As Family = GetFamily(Nothing, tagName)
-            If fam IsNot Nothing Then
-                Dim tmpre As FamilySymbol = m_doc.GetElement(fam.GetTypeId())
+            If fam IsNot Nothing AndAlso fam.GetFamilySymbolIds().Count > 0 Then
+                Dim tmpre As FamilySymbol = m_doc.GetElement(fam.GetFamilySymbolIds().First())
                 Return tmpre
             Else
                 Return re
