@@ -80,7 +80,7 @@ Public Class ParkingChange
     End Sub
 
     Private Sub BtnParkFamiClear_Click(sender As Object, e As EventArgs) Handles BtnParkFamiClear.Click
-        If (ListParkFamily.SelectedIndex < 0) Then
+        If (ListParkFamily.Items.Count = 0) Then
             Return
         End If
         ListParkFamily.Items.Clear()
@@ -245,10 +245,12 @@ Public Class ParkingChange
                 Dim FilledRegionTypeList As List(Of FilledRegionType) = New FilteredElementCollector(m_doc).OfClass(GetType(FilledRegionType)).Select(Function(x) DirectCast(x, FilledRegionType)).ToList()
                 Dim solidFill As Element = New FilteredElementCollector(m_doc).OfClass(GetType(FillPatternElement)).FirstOrDefault(Function(x) x.Name.Contains("实体填充"))
                 If (FilledRegionTypeList.Count = 0) Then
+                    Tr.RollBack()
                     Progress.MarqueeProgress.close()
                     Return
                 End If
                 If (solidFill Is Nothing) Then
+                    Tr.RollBack()
                     Progress.MarqueeProgress.close()
                     Return
                 End If
@@ -529,10 +531,12 @@ Public Class ParkingChange
                 Dim FilledRegionTypeList As List(Of FilledRegionType) = New FilteredElementCollector(m_doc).OfClass(GetType(FilledRegionType)).Select(Function(x) DirectCast(x, FilledRegionType)).ToList()
                 Dim solidFill As Element = New FilteredElementCollector(m_doc).OfClass(GetType(FillPatternElement)).FirstOrDefault(Function(x) x.Name.Contains("实体填充"))
                 If (FilledRegionTypeList.Count = 0) Then
+                    Tr.RollBack()
                     Progress.MarqueeProgress.close()
                     Return True
                 End If
                 If (solidFill Is Nothing) Then
+                    Tr.RollBack()
                     Progress.MarqueeProgress.close()
                     Return True
                 End If
