@@ -115,14 +115,18 @@ Public Class PavementChange
                 End If
                 RevitCPUClass.SetCptTypeProperty(newFloor, "现浇板")
                 Dim IsHas As Boolean = False
-                ' A Nothing entry means a spot has no elevation text. The floor is still kept, but
-                ' it is reported with HeightErr against its Id.
+                ' A Nothing entry means a spot has no elevation text, and a non-numeric text counts
+                ' the same. The floor is still kept, but it is reported with HeightErr against its Id.
                 For Each p In pointHeightDic.Values
                     If p Is Nothing Then
                         IsHas = True
                     Else
-                        Dim height = CDbl(p.TextObj.TextStr)
-                        If height >= MaxHeight Then MaxHeight = height
+                        Dim height As Double
+                        If Not Double.TryParse(p.TextObj.TextStr, height) Then
+                            IsHas = True
+                        ElseIf height >= MaxHeight Then
+                            MaxHeight = height
+                        End If
                     End If
                 Next
                 If IsHas = True Then
@@ -163,10 +167,10 @@ Public Class PavementChange
                 For Each pair In pointHeightDic
                     Dim cadPt = pair.Key
                     Dim pmodel = pair.Value
-                    If pmodel Is Nothing Then
+                    Dim mdHeight As Double
+                    If pmodel Is Nothing OrElse Not Double.TryParse(pmodel.TextObj.TextStr, mdHeight) Then
 
                     Else
-                        Dim mdHeight = CDbl(pmodel.TextObj.TextStr)
                         ' Metres are converted to mm for the point transform. For example, 0.45
                         ' becomes 450.
                         Dim revitPt = RevitTransCadGraphy.PointTransXYZ(cadPt, mdHeight * 1000)
@@ -174,6 +178,10 @@ Public Class PavementChange
                     End If
                 Next
             Catch ex As Exception
+                Dim issueShape = New InspectClass()
+                issueShape.InsId = New ElementId(paveMent.Id)
+                issueShape.ErrList.Add(IssueEnum.HeightErr)
+                mReFailList.Add(issueShape)
             End Try
         Next
     End Sub
