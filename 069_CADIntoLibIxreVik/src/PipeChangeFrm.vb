@@ -46,7 +46,11 @@ Public Class PipeChangeFrm
         ' DataSaveClass stays unset.
         CreatDatabase()
         FormReLoad()
-        InitializeData()
+        If DataSaveClass Is Nothing Then
+            PipeRuleSettingClass = New PipeRuleSetting
+        Else
+            InitializeData()
+        End If
         m_Handler.SetingClick(Me, SplitZong)
     End Sub
     Public Sub FormReLoad() Implements BaseFormInterFace.FormReLoad
@@ -107,6 +111,7 @@ Public Class PipeChangeFrm
             ' saved.
             ComRecognition(bn)
         Catch ex As Exception
+            Me.Visible = True
             Reminder(ex.Message.ToString & ex.StackTrace)
         End Try
 
