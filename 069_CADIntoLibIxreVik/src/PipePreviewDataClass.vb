@@ -143,10 +143,6 @@ Public Class SortPipeCompare
     Public Function Compare(ByVal x As PipePreviewDataClass, ByVal y As PipePreviewDataClass) As Integer Implements IComparer(Of PipePreviewDataClass).Compare
         Dim xData As PipePreviewDataClass = x
         Dim yData As PipePreviewDataClass = y
-        If xData.LayerName = yData.LayerName Then
-            Return 1
-        Else
-            Return -1
-        End If
+        Return String.CompareOrdinal(xData.LayerName, yData.LayerName)
     End Function
 End Class
