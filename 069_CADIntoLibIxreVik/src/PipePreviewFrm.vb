@@ -448,8 +448,9 @@ Public Class PipePreviewFrm
         MarqueeProgress.SetTipInfo("正在生成构件，请稍等。")
         '获取开始时间
         Dim BegTime As DateTime = DateTime.Now
-        ' One transaction object is started and committed four times. Every Finally commits, so
-        ' whatever a step finished before an exception is kept and the next step still runs.
+        ' One transaction object is started four times. If loading the families or creating the
+        ' pipes throws, that step is rolled back and the run stops; the other steps commit in
+        ' Finally, so whatever they finished before an exception is kept and the next step still runs.
         Dim tran As New Transaction(PubModule.m_doc, "Recognition Pipe")
         Try
             tran.Start()
@@ -457,9 +458,12 @@ Public Class PipePreviewFrm
             Dim nameList = RevitCPUClass.GetPojectFamily()
             RevitCPUClass.LoadFamily(nameList, AZFMCommMethod.loadFamily, "管道配件")
         Catch ex As Exception
-
+            If tran.GetStatus() = TransactionStatus.Started Then tran.RollBack()
+            MarqueeProgress.close()
+            MessageBox.Show(ex.Message, "提示")
+            Return
         Finally
-            tran.Commit()
+            If tran.GetStatus() = TransactionStatus.Started Then tran.Commit()
         End Try
         Try
             tran.Start()
@@ -480,12 +484,16 @@ Public Class PipePreviewFrm
         Dim newPipeList = New List(Of Autodesk.Revit.DB.MEPCurve)
         Try
             tran.Start()
-            ' If RecognitionPipe throws, this assignment is skipped and newPipeList stays empty,
-            ' yet pipes drawn before the exception are committed by Finally.
+            ' If RecognitionPipe throws, pipes drawn before the exception are rolled back and the
+            ' run stops.
             newPipeList = RecognitionPipe(previewDataList)
         Catch ex As Exception
+            If tran.GetStatus() = TransactionStatus.Started Then tran.RollBack()
+            MarqueeProgress.close()
+            MessageBox.Show(ex.Message, "提示")
+            Return
         Finally
-            tran.Commit()
+            If tran.GetStatus() = TransactionStatus.Started Then tran.Commit()
         End Try
         Dim pipes = (New Autodesk.Revit.DB.FilteredElementCollector(PubModule.m_doc)).OfClass(GetType(Plumbing.Pipe)).OfCategory(BuiltInCategory.OST_PipeCurves)
         Dim vaPipes As New List(Of Element)
@@ -537,6 +545,8 @@ Public Class PipePreviewFrm
                 modifyList = FMPublicBLL.ConnectPipesByClassify(PubModule.m_doc, toDelePipes)
             Catch ex As Exception
                 MarqueeProgress.close()
+                MessageBox.Show(ex.Message, "提示")
+                Return
             End Try
             If Me.frm.cbRed.Checked Then
                 Dim allPipeList = New List(Of MEPCurve)
