@@ -501,10 +501,9 @@ Public Class PublicMethod
     ''' <param name="obj">绘制依据的cad图元</param>
     ''' <returns>成功返回详图线集合，否则返回nothing</returns>
     Public Shared Function DrawDetailCurve(obj As GraphicsBlock) As DetailCurveArray
-        ' A CurveLoop collects the curves, and its Append requires each curve to start where
-        ' the previous one ended. Union pieces must therefore come in end-to-start order, and
-        ' only polylines and arcs in a union are used.
-        Dim curveary As New CurveLoop
+        ' A CurveArray collects the curves, so union pieces need not be connected or in
+        ' end-to-start order. Only polylines and arcs in a union are used.
+        Dim curveary As New CurveArray
         Dim dcryary As New DetailCurveArray
 
         If TypeOf obj Is UnionBlock Then
@@ -737,9 +736,9 @@ Public Class PublicMethod
 
             Dim radX As Double = radiu / 304.8
             Dim radY As Double = radiu / 304.8
-            ' The circle is built at Z 0 whatever Z is passed, unlike the line and arc
+            ' The circle is built at the given Z, like the line and arc
             ' branches.
-            Dim norXyz As XYZ = New XYZ(center.X / 304.8, center.Y / 304.8, 0)
+            Dim norXyz As XYZ = New XYZ(center.X / 304.8, center.Y / 304.8, Z)
             Dim xaxis As XYZ = New XYZ(1, 0, 0)
             Dim yaxis As XYZ = New XYZ(0, 1, 0)
             Dim majorXYZ As XYZ = New XYZ(radX, 0, 0)
