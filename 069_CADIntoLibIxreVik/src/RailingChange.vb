@@ -446,9 +446,8 @@ Public Class RailingChange
                     ' After a deletion hh is not advanced, because RemoveAt has shifted the next
                     ' railing into slot hh.
                     If bm = True Then GoTo Kk1
-
-                    hh += 1
                 Next
+                hh += 1
 Kk1:        Loop
         Next
     End Sub
@@ -518,7 +517,7 @@ Kk1:        Loop
             SortArc(Al)
             OverArcGraphy(Al)
             GetRailingByMergeParallelLinArc(Al, railingLineList)
-        Else
+        ElseIf RailingCol.Count = 1 Then
             railingLineList.Add(CType(RailingCol(1), RailingArcShape))
         End If
     End Sub
@@ -539,12 +538,18 @@ Kk1:        Loop
             If dx < 151 Then
                 Dim pt1 As New PointDouble
                 Dim pt2 As New PointDouble
-                ' Endpoints are averaged index by index, so both lines must run the same way.
+                ' The second line is taken in the first line's direction, and ends are averaged in that order.
                 ' Example: (0,0)-(1000,0) and (0,100)-(1000,100) give (0,50)-(1000,50).
-                pt1.X = (lineObj02.ps(0).X + lineObj01.ps(0).X) / 2
-                pt1.Y = (lineObj02.ps(0).Y + lineObj01.ps(0).Y) / 2
-                pt2.X = (lineObj02.ps(1).X + lineObj01.ps(1).X) / 2
-                pt2.Y = (lineObj02.ps(1).Y + lineObj01.ps(1).Y) / 2
+                Dim q0 As CadLib.PointDouble = lineObj02.ps(0)
+                Dim q1 As CadLib.PointDouble = lineObj02.ps(1)
+                If (q1.X - q0.X) * (lineObj01.ps(1).X - lineObj01.ps(0).X) + (q1.Y - q0.Y) * (lineObj01.ps(1).Y - lineObj01.ps(0).Y) < 0 Then
+                    q0 = lineObj02.ps(1)
+                    q1 = lineObj02.ps(0)
+                End If
+                pt1.X = (q0.X + lineObj01.ps(0).X) / 2
+                pt1.Y = (q0.Y + lineObj01.ps(0).Y) / 2
+                pt2.X = (q1.X + lineObj01.ps(1).X) / 2
+                pt2.Y = (q1.Y + lineObj01.ps(1).Y) / 2
                 Dim lineObj As GraphicsBlock = LayerObjectClass.ConstructGraphy(pt1, pt2)
                 Dim lineShape As New RailingLineShape()
                 lineShape.pt1 = pt1
@@ -593,10 +598,16 @@ Kk1:        Loop
             If dx < 151 Then
                 Dim pt1 As New PointDouble
                 Dim pt2 As New PointDouble
-                pt1.X = (lineObj02.ps(0).X + lineObj1.ps(0).X) / 2
-                pt1.Y = (lineObj02.ps(0).Y + lineObj1.ps(0).Y) / 2
-                pt2.X = (lineObj02.ps(1).X + lineObj1.ps(1).X) / 2
-                pt2.Y = (lineObj02.ps(1).Y + lineObj1.ps(1).Y) / 2
+                Dim q0 As CadLib.PointDouble = lineObj02.ps(0)
+                Dim q1 As CadLib.PointDouble = lineObj02.ps(1)
+                If (q1.X - q0.X) * (lineObj1.ps(1).X - lineObj1.ps(0).X) + (q1.Y - q0.Y) * (lineObj1.ps(1).Y - lineObj1.ps(0).Y) < 0 Then
+                    q0 = lineObj02.ps(1)
+                    q1 = lineObj02.ps(0)
+                End If
+                pt1.X = (q0.X + lineObj1.ps(0).X) / 2
+                pt1.Y = (q0.Y + lineObj1.ps(0).Y) / 2
+                pt2.X = (q1.X + lineObj1.ps(1).X) / 2
+                pt2.Y = (q1.Y + lineObj1.ps(1).Y) / 2
                 Dim lineObj As GraphicsBlock = LayerObjectClass.ConstructGraphy(pt1, pt2)
                 Dim lineShape As New RailingLineShape()
                 lineShape.pt1 = pt1
@@ -622,14 +633,12 @@ Kk1:        Loop
             Dim arcObj02 As CadLib.ArcBlock = arcObjshape02.arcObj
             Dim radius02 As Double = ComponentMath.GetRadiusByMbr(arcObj02.DblMbr)
             Dim d As Double = Math.Abs(radius01 - radius02)
-            ' Arcs pair when their radii differ by less than 151 mm. ArcProjectionArc adds an arc
-            ' only when both share a centre and their spans overlap.
-            If d < 151 Then
-                Dim arcShape As RailingArcShape = Nothing
-                ArcProjectionArc(arcObjshape01, arcObjshape02, arcShape)
-                If arcShape IsNot Nothing Then
-                    railingLineList.Add(arcShape)
-                End If
+            ' Arcs pair when their radii differ by less than 151 mm and ArcProjectionArc builds
+            ' a merged arc, which needs a shared centre and overlapping spans.
+            Dim arcShape As RailingArcShape = Nothing
+            If d < 151 Then ArcProjectionArc(arcObjshape01, arcObjshape02, arcShape)
+            If arcShape IsNot Nothing Then
+                railingLineList.Add(arcShape)
                 If Al.Count > 0 Then
                     Al = GetRailingByMergeParallelLinArc2(arcObjshape02, Al, railingLineList)
                 End If
@@ -659,17 +668,15 @@ Kk1:        Loop
         Dim Al As New ArrayList
         Dim arcObj01 As ArcBlock = ArcShape1.arcObj
         Dim radius01 As Double = ComponentMath.GetRadiusByMbr(arcObj01.DblMbr)
-        For i = grapList.Count - 1 To 1 Step -1
+        For i = grapList.Count - 1 To 0 Step -1
             Dim arcObjshape02 As RailingArcShape = grapList(i)
             Dim arcObj02 As CadLib.ArcBlock = arcObjshape02.arcObj
             Dim radius02 As Double = ComponentMath.GetRadiusByMbr(arcObj02.DblMbr)
             Dim d As Double = Math.Abs(radius01 - radius02)
-            If d < 151 Then
-                Dim arcShape As RailingArcShape = Nothing
-                ArcProjectionArc(ArcShape1, arcObjshape02, arcShape)
-                If arcShape IsNot Nothing Then
-                    railingLineList.Add(arcShape)
-                End If
+            Dim arcShape As RailingArcShape = Nothing
+            If d < 151 Then ArcProjectionArc(ArcShape1, arcObjshape02, arcShape)
+            If arcShape IsNot Nothing Then
+                railingLineList.Add(arcShape)
                 Exit For
             Else
                 Al.Add(arcObjshape02)
@@ -731,6 +738,7 @@ Kk1:        Loop
                     Dim p As Object = Graphicslist(i)
                     Graphicslist(i) = Graphicslist(j)
                     Graphicslist(j) = p
+                    Radius01 = Radius02
                 End If
             Next
         Next
