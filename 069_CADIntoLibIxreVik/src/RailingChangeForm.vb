@@ -101,7 +101,7 @@ Public Class RailingChangeForm
                         If BaseComponet.CalcDistance(box.Max, box.Min) < 1 Then
                             Continue Do
                         End If
-                        ' Groups are cleared only before the first accepted box of this run.
+                        ' Groups are cleared before the first accepted box after each conversion.
                         If isFirst Then
                             ColClear()
                             isFirst = False
@@ -116,6 +116,8 @@ Public Class RailingChangeForm
                 End Try
                 If bChangeSucess Then
                     Change(True, True)
+                    bChangeSucess = False
+                    isFirst = True
                 End If
             Loop
         ElseIf CInt(obj) = 2 Then
