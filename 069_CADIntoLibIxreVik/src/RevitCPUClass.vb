@@ -39,6 +39,7 @@ Public Class RevitCPUClass
         ' parameters, or this fails.
         RevitVersionClass.GetElemParameter(fs, "起点标高偏移").Set(0)
         RevitVersionClass.GetElemParameter(fs, "终点标高偏移").Set(0)
+        Return True
     End Function
 
     ''' <summary>
@@ -536,7 +537,12 @@ Public Class RevitCPUClass
             Dim pVal As Object
             Try
                 pName = para.Definition.Name
-                pVal = RevitVersionClass.GetElemParameter(ele, pName).AsString
+                Dim p As Parameter = RevitVersionClass.GetElemParameter(ele, pName)
+                If p.StorageType = StorageType.String Then
+                    pVal = p.AsString
+                Else
+                    pVal = p.AsValueString
+                End If
             Catch ex As Exception
                 pName = para.Definition.Name
                 pVal = ex.Message.ToString()
@@ -623,8 +629,8 @@ Public Class RevitCPUClass
     ''' <param name="para">目标字符</param>
     Public Shared Sub FilterContainStr(ByRef retext As String, para As String)
         ' Each character of para is put into a regex character class and removed from retext.
-        ' The backslash is doubled so it stays literal inside the class.
-        para = para.Replace("\", "\\")
+        ' The backslash, closing bracket, caret and dash are escaped so they stay literal inside the class.
+        para = para.Replace("\", "\\").Replace("]", "\]").Replace("^", "\^").Replace("-", "\-")
         Dim r As New System.Text.RegularExpressions.Regex("[" & para & "]")
         retext = r.Replace(retext, "")
     End Sub
@@ -647,8 +653,8 @@ Public Class RevitCPUClass
             Try
                 Dim filePathName As String = _saveFileDialog.FileName
 
-                ' A ".rvt" extension is added when the chosen name does not end with it.
-                If Not filePathName.EndsWith(".rvt") Then
+                ' A ".rvt" extension is added when the chosen name ends with neither ".rvt" nor ".rte".
+                If Not filePathName.EndsWith(".rvt") AndAlso Not filePathName.EndsWith(".rte") Then
                     filePathName = filePathName & ".rvt"
                 End If
 
@@ -1858,7 +1864,7 @@ Public Class RevitCPUClass
         Dim backData As Parameter = Nothing
         If elem.Category.Id.IntegerValue = -2000032 OrElse elem.Category.Id.IntegerValue = -2001300 Then
             backData = elem.Parameter(BuiltInParameter.FLOOR_ATTR_THICKNESS_PARAM)
-        ElseIf elem.Category.Id.IntegerValue = -2000035 Then
+        ElseIf elem.Category.Id.IntegerValue = CInt(BuiltInCategory.OST_Walls) Then
 
             backData = elem.Parameter(BuiltInParameter.WALL_ATTR_WIDTH_PARAM)
         End If
@@ -2339,18 +2345,18 @@ Public Class RevitCPUClass
                         ' stop the loop.
                         If curElem.LevelId.ToString = ele.LevelId.ToString Then
                             m_doc.Delete(ele.Id)
-                        End If
                         For indexj As Integer = conneList.Count - 1 To 0 Step -1
                             Dim con As Connector = conneList(indexj)
                             If Not con.IsValidObject Then
                                 Continue For
                             End If
-                            ' Fittings owning a connector are deleted even when the level
-                            ' check above skipped deleting the curve itself.
+                            ' Fittings owning a connector are deleted together with the
+                            ' curve itself.
                             If TypeOf con.Owner Is FamilyInstance Then
                                 m_doc.Delete(con.Owner.Id)
                             End If
                         Next
+                        End If
                     Catch ex As Exception
 
                     End Try
