@@ -455,7 +455,7 @@ Public Class RevitTransCadGraphy
         floor_ACAField = GeometryGraphy.GetBoardEdgeArrayArray(m_doc, app, elem)
         ' A single loop needs no containment test. It is returned as the outline with an empty,
         ' non-Nothing hole array.
-        If floor_ACAField.Size = 1 Then
+        If floor_ACAField IsNot Nothing AndAlso floor_ACAField.Size = 1 Then
             Dim newFltr As New FloorHoleEdgeArray
             newFltr.floor = floor_ACAField.Item(0)
             Dim newHole As New Autodesk.Revit.DB.EdgeArrayArray
