@@ -130,7 +130,7 @@ Public Class RoomChange
             Dim values As List(Of String) = strs.Split("/"c).ToList
 
             txtRoomName.Text = values.Item(0)
-            Dim flag As Integer = values.Item(2)
+            Dim flag As Integer = values.Item(1)
             If flag = 0 Then
                 cb_ChangeNoNameRoom.Checked = False
             Else
@@ -229,6 +229,7 @@ Public Class RoomChange
         ' and ignored.
         If BaseComponet.CalcDistance(pickBox.Max, pickBox.Min) < 1 Then Return
         Progress.MarqueeProgress.Start()
+        Try
         Progress.MarqueeProgress.SetTipInfo("正在进行房间转化")
         ' The diagonal line from Min to Max is used only for its bounding box, which gives the
         ' picked box in CAD coordinates.
@@ -310,7 +311,9 @@ Public Class RoomChange
                     Dim roomLocation As LocationPoint = TryCast(location, LocationPoint)
                     Dim roomPoint As XYZ = roomLocation.Point
                     Dim roomUV = New UV(roomPoint.X, roomPoint.Y)
+                    transaction.Start()
                     Dim roomtag = FuncIxreVik.PubModule.doc.Create.NewRoomTag(roomID, roomUV, PubModule.m_doc.ActiveView.Id)
+                    transaction.Commit()
                 End If
                 CreateRomes.Add(room)
                 DelList.RemoveAt(t)
@@ -478,7 +481,9 @@ Public Class RoomChange
             transaction.RollBack()
         End Try
 
-        Progress.MarqueeProgress.close()
+        Finally
+            Progress.MarqueeProgress.close()
+        End Try
 
         ' Nothing to review ends here, so SetOk below is reached only when there are review items.
         ' Only one InspectForm is kept open; an open one is brought forward instead of being
