@@ -223,10 +223,9 @@ CONTINUENEXT:
 
                                     CType(CType(RoomPair.Key, SpatialElement).Location, LocationPoint).Point = ll
                                     Dim mTag As Element = RoomList.Find(Function(x) CType(x, RoomTag).Room.Id.IntegerValue = CType(RoomPair.Key, SpatialElement).Id.IntegerValue)
-                                    If mTag Is Nothing Then
-                                        Continue For
+                                    If mTag IsNot Nothing Then
+                                        mTag.ChangeTypeId(mFamilySymbols(0).Id)
                                     End If
-                                    mTag.ChangeTypeId(mFamilySymbols(0).Id)
 
                                     If mTag IsNot Nothing Then
                                         CType(mTag.Location, LocationPoint).Point = New XYZ((RoomPair.Value(i).DblMbr.XMax + RoomPair.Value(i).DblMbr.XMin) / 2 / 304.8, (RoomPair.Value(i).DblMbr.YMax + RoomPair.Value(i).DblMbr.YMin) / 2 / 304.8, CType(CType(RoomPair.Key, SpatialElement).Location, LocationPoint).Point.Z)
@@ -303,17 +302,29 @@ CONTINUENEXT:
                 End If
                 RoomChange.sectioning(m_doc, m_doc.ActiveView, 2100, 0, False)
 
+                ' Showing the room categories is no part of the conversion; its failure undoes nothing.
+                Try
                 RevitVersionClass.SetCategoryHidden(m_doc.ActiveView, m_doc.Settings.Categories(BuiltInCategory.OST_Rooms), False)
                 RevitVersionClass.SetCategoryHidden(m_doc.ActiveView, m_doc.Settings.Categories(CType(-2000551, BuiltInCategory)), False)
                 RevitVersionClass.SetCategoryHidden(m_doc.ActiveView, m_doc.Settings.Categories(CType(-2000161, BuiltInCategory)), False)
                 RevitVersionClass.SetCategoryHidden(m_doc.ActiveView, m_doc.Settings.Categories(CType(-2000162, BuiltInCategory)), False)
+                Catch ex As Exception
+                End Try
             Catch ex As Exception
+                If trans.GetStatus() = TransactionStatus.Started Then
+                    trans.RollBack()
+                End If
+                ' Nothing of this step stays, so nothing of it is reported.
+                mReFailList.Clear()
+                RoomList2.Clear()
                 Me.Focus()
                 TaskDialog.Show("提示", ex.Message.ToString() & ex.StackTrace)
             Finally
-                ' The commit runs even after an error, so everything changed before the failure
-                ' stays in the model.
-                trans.Commit()
+                ' The commit runs only when no error occurred. After an error the changes are
+                ' rolled back.
+                If trans.GetStatus() = TransactionStatus.Started Then
+                    trans.Commit()
+                End If
             End Try
             ' Tags are collected again because the split step created new ones.
             Dim DelEleColl2 As IList(Of Element) = (New FilteredElementCollector(m_doc)).OfCategory(BuiltInCategory.OST_RoomTags).WhereElementIsNotElementType().ToElements()
@@ -414,6 +425,7 @@ CONTINUENEXT:
     Public Sub ChangeModel(obj As Object) Implements FuncIxreVik.IModelChangeUpdata.ChangeModel
         If TypeOf obj Is RoomName Then
             Dim newObj As RoomName = obj
+            If newObj.Text Is Nothing Then Exit Sub
             Dim trans As New Transaction(m_doc, "Create")
             Dim mRec As RevisionCloud = Nothing
             Try
@@ -421,8 +433,11 @@ CONTINUENEXT:
                 mRec = PublicMethod.DrawRevisionCloud(CADCommGraphyClass.GetUnionGraphyByMbr(newObj.Text.DblMbr), newObj.Id, 500)
             Catch ex As Exception
                 trans.RollBack()
+                mRec = Nothing
             Finally
-                trans.Commit()
+                If trans.GetStatus() = TransactionStatus.Started Then
+                    trans.Commit()
+                End If
             End Try
 
             If mRec IsNot Nothing Then
@@ -507,8 +522,10 @@ CONTINUENEXT:
                 If String.IsNullOrEmpty((CType(selectedRow, RoomConfirmation.RoomName).PName)) Then
                 Else
                     Dim value = (CType(selectedRow, RoomConfirmation.RoomName).PName)
-                    ' Ticked names are added even if they are already configured.
-                    RoomNameStrList.Add((CType(selectedRow, RoomConfirmation.RoomName).PName))
+                    ' Ticked names are added only if they are not already configured.
+                    If Not RoomNameStrList.Contains(value) Then
+                        RoomNameStrList.Add(value)
+                    End If
                 End If
             Next
             If RoomNameStrList.Count > 0 Then
@@ -564,7 +581,12 @@ CONTINUENEXT:
     Private Sub btnAdd_Click(sender As Object, e As EventArgs) Handles btnAdd.Click
 
         ' The name is cleared straight away. A row left blank is skipped when names are merged.
-        Dim v = New RoomName((RoomNamelist.Count + 1).ToString, "100", Nothing)
+        Dim maxId As Integer = 0
+        For Each r In RoomNamelist
+            Dim n As Integer
+            If Integer.TryParse(r.Id, n) AndAlso n > maxId Then maxId = n
+        Next
+        Dim v = New RoomName((maxId + 1).ToString, "100", Nothing)
         v.PName = ""
         RoomNamelist.Add(v)
         GridControl1.DataSource = RoomNamelist
@@ -599,7 +621,7 @@ CONTINUENEXT:
             Exit Sub
         End If
         ' The match is on the caption text, so renaming the column disables locating.
-        If hitInfo.Column.Caption = "序号" Then
+        If hitInfo.Column IsNot Nothing AndAlso hitInfo.Column.Caption = "序号" Then
             Dim selectedRow As Object = GridView1.GetRow(hitInfo.RowHandle)
             m_RevitHandler.mIObj = Me
             m_RevitHandler.EventRaise(selectedRow)
