@@ -227,8 +227,8 @@ lab1:
                             ' so the point stays on its level.
                             CType(selRoom.Location, LocationPoint).Point = New XYZ(((newTextList(l).DblMbr.XMax + newTextList(l).DblMbr.XMin) / 2) / 304.8, ((newTextList(l).DblMbr.YMax + newTextList(l).DblMbr.YMin) / 2) / 304.8, CType(selRoom.Location, LocationPoint).Point.Z)
                             Dim RoomTag_ As Element = RoomEleList.Find(Function(x) CType(x, RoomTag).Room.Id.IntegerValue = selRoom.Id.IntegerValue)
-                            RoomTag_.ChangeTypeId(RoomSymbolList(0).Id)
                             If RoomTag_ IsNot Nothing Then
+                                RoomTag_.ChangeTypeId(RoomSymbolList(0).Id)
                                 CType(RoomTag_.Location, LocationPoint).Point = New XYZ(((newTextList(l).DblMbr.XMax + newTextList(l).DblMbr.XMin) / 2) / 304.8, ((newTextList(l).DblMbr.YMax + newTextList(l).DblMbr.YMin) / 2) / 304.8, CType(selRoom.Location, LocationPoint).Point.Z)
                             End If
                             selRoom.Name = newTextList(l).TextStr.Trim(" ")
@@ -311,6 +311,7 @@ lab1:
             Return
         End If
         Progress.MarqueeProgress.Start()
+        Try
         Progress.MarqueeProgress.SetTipInfo("正在进行房间转化")
         ' The box diagonal is turned into a line so that the box's bounding rectangle is available
         ' as mbr.
@@ -373,7 +374,9 @@ lab1:
                     Dim locationPlace As LocationPoint = TryCast(locationRoom, LocationPoint)
                     Dim placeactive As XYZ = locationPlace.Point
                     Dim UV As UV = New UV(placeactive.X, placeactive.Y)
+                    tran.Start()
                     Dim createRoomTag As RoomTag = FuncIxreVik.PubModule.doc.Create.NewRoomTag(B, UV, PubModule.m_doc.ActiveView.Id)
+                    tran.Commit()
                 End If
                 Revitroomlist.Add(DelRoomTag)
                 ' i is not advanced after RemoveAt, because the next id moves into slot i.
@@ -550,7 +553,9 @@ lab1:
             tran.RollBack()
         End Try
 
-        Progress.MarqueeProgress.close()
+        Finally
+            Progress.MarqueeProgress.close()
+        End Try
 
         If mReFailList Is Nothing OrElse mReFailList.Count = 0 Then
             Return
