@@ -24,6 +24,10 @@ Public Class SprayBacthForm
     Dim offsetUValue As Double
     Dim offsetDValue As Double
     ''' <summary>
+    ''' True when an offset started as "不进行替换", so a bad entry reverts to that marker.
+    ''' </summary>
+    Dim upOffsetKeep, downOffsetKeep, offsetKeep As Boolean
+    ''' <summary>
     ''' 上喷头类型
     ''' </summary>
     Public upType As String
@@ -120,6 +124,7 @@ Public Class SprayBacthForm
                 txtDownOffset.Text = CInt(CDbl(offsetDValue)).ToString
             Else
                 txtDownOffset.Text = "不进行替换"
+                downOffsetKeep = True
             End If
             cmbUpType.Enabled = False
             txtUpOffset.Enabled = False
@@ -144,6 +149,7 @@ Public Class SprayBacthForm
                 txtUpOffset.Text = CInt(CDbl(offsetUValue)).ToString
             Else
                 txtUpOffset.Text = "不进行替换"
+                upOffsetKeep = True
             End If
             cmbDownType.Enabled = False
             txtDownOffset.Enabled = False
@@ -169,6 +175,7 @@ Public Class SprayBacthForm
                 txtDownOffset.Text = CInt(CDbl(offsetDValue)).ToString
             Else
                 txtDownOffset.Text = "不进行替换"
+                downOffsetKeep = True
             End If
             If uptype.Count > 0 Then
                 If Not uptype.ContainsKey(uplevelValue) Then
@@ -190,6 +197,7 @@ Public Class SprayBacthForm
                 txtUpOffset.Text = CInt(CDbl(offsetUValue)).ToString
             Else
                 txtUpOffset.Text = "不进行替换"
+                upOffsetKeep = True
             End If
         End If
         If offsetValue <> "不进行替换" Then
@@ -197,6 +205,7 @@ Public Class SprayBacthForm
             TxbOffset.Text = CInt(CDbl(offsetValue)).ToString
         Else
             TxbOffset.Text = "不进行替换"
+            offsetKeep = True
         End If
 
     End Sub
@@ -250,7 +259,7 @@ Public Class SprayBacthForm
         ' An empty box is not caught by the sentinel check above, so it falls through to this
         ' match.
         If Not RebarChange.InputTextDecideClass.NumberMatch(txtUpOffset.Text, 4, True, True) Then
-            txtUpOffset.Text = CInt(offsetUValue).ToString
+            txtUpOffset.Text = If(upOffsetKeep, "不进行替换", CInt(offsetUValue).ToString)
             txtUpOffset.Focus()
             Exit Sub
         End If
@@ -259,7 +268,7 @@ Public Class SprayBacthForm
             ' keeps its current offset.
             If CInt(txtUpOffset.Text) <= CInt(TxbOffset.Text) Then
                 MsgBox("上喷头偏移值要大于管道偏移值，设置为默认值", vbInformation, "错误信息")
-                txtUpOffset.Text = CInt(offsetUValue).ToString
+                txtUpOffset.Text = If(upOffsetKeep, "不进行替换", CInt(offsetUValue).ToString)
                 txtUpOffset.Focus()
                 Exit Sub
             End If
@@ -279,7 +288,7 @@ Public Class SprayBacthForm
             End If
         End If
         If Not RebarChange.InputTextDecideClass.NumberMatch(TxbOffset.Text, 4, True, True) Then
-            TxbOffset.Text = CInt(offsetValue).ToString
+            TxbOffset.Text = If(offsetKeep, "不进行替换", CInt(offsetValue).ToString)
             TxbOffset.Focus()
             Exit Sub
         End If
@@ -287,7 +296,7 @@ Public Class SprayBacthForm
             If txtUpOffset.Text <> "不进行替换" Then
                 If CInt(txtUpOffset.Text) <= CInt(TxbOffset.Text) Then
                     MsgBox("管道偏移值要小于上喷头偏移值，设置为默认值", vbInformation, "错误信息")
-                    TxbOffset.Text = CInt(offsetValue).ToString
+                    TxbOffset.Text = If(offsetKeep, "不进行替换", CInt(offsetValue).ToString)
                     TxbOffset.Focus()
                     Exit Sub
                 End If
@@ -299,7 +308,7 @@ Public Class SprayBacthForm
                 ' the pipe.
                 If CInt(txtDownOffset.Text) >= CInt(TxbOffset.Text) Then
                     MsgBox("管道偏移值要大于下喷头偏移值，设置为默认值", vbInformation, "错误信息")
-                    TxbOffset.Text = CInt(offsetValue).ToString
+                    TxbOffset.Text = If(offsetKeep, "不进行替换", CInt(offsetValue).ToString)
                     TxbOffset.Focus()
                     Exit Sub
                 End If
@@ -317,14 +326,14 @@ Public Class SprayBacthForm
             End If
         End If
         If Not RebarChange.InputTextDecideClass.NumberMatch(txtDownOffset.Text, 4, True, True) Then
-            txtDownOffset.Text = CInt(offsetDValue).ToString
+            txtDownOffset.Text = If(downOffsetKeep, "不进行替换", CInt(offsetDValue).ToString)
             txtDownOffset.Focus()
             Exit Sub
         End If
         If TxbOffset.Text <> "不进行替换" Then
             If CInt(txtDownOffset.Text) >= CInt(TxbOffset.Text) Then
                 MsgBox("下喷头偏移值要小于管道偏移值，设置为默认值", vbInformation, "错误信息")
-                txtDownOffset.Text = CInt(offsetDValue).ToString
+                txtDownOffset.Text = If(downOffsetKeep, "不进行替换", CInt(offsetDValue).ToString)
                 txtDownOffset.Focus()
                 Exit Sub
             End If
