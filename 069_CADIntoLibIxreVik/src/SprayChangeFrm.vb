@@ -228,9 +228,13 @@ Public Class SprayChangeFrm
             Exit Sub
         End If
         Dim point As XYZ = PickPoint
-        ' The name is numbered from the current list count, so after a deletion a new name can
-        ' equal an existing one. The ContainsKey check below then keeps the earlier entry.
-        Dim starName As String = "系统起始点" & (ListPoint.Items.Count + 1).ToString
+        ' The name is numbered from the current list count. After a deletion, numbers already in
+        ' the list are skipped, so the new name never equals an existing one.
+        Dim starIndex As Integer = ListPoint.Items.Count + 1
+        Do While ListPoint.Items.Contains("系统起始点" & starIndex.ToString) OrElse systemStarPointDic.ContainsKey("系统起始点" & starIndex.ToString)
+            starIndex += 1
+        Loop
+        Dim starName As String = "系统起始点" & starIndex.ToString
         ListPoint.Items.Add(starName)
 
         CreateDimentions(point, starName)
@@ -260,7 +264,7 @@ Public Class SprayChangeFrm
         '设置填充的属性与填充颜色
         Dim ogs As New Autodesk.Revit.DB.OverrideGraphicSettings
         Dim FDType1 As FilledRegionType = Nothing
-        For Each FDType As FilledRegionType In FilterFilledRegionTypeElement
+        For Each FDType As FilledRegionType In ilteredElementCollector
             ' A type already named after this point is reused rather than duplicated again.
             If FDType.Name = starName Then
                 FDType1 = FDType
@@ -331,7 +335,13 @@ Public Class SprayChangeFrm
             End If
             trans.Commit()
         Catch ex As Exception
-
+            If trans.GetStatus() = TransactionStatus.Started Then
+                trans.RollBack()
+            End If
+            If systemStarPointDic.ContainsKey(starName) = False Then
+                ListPoint.Items.Remove(starName)
+            End If
+            MsgBox(ex.StackTrace + ex.Message)
         End Try
     End Sub
     Private Function CreatGroup(Elements As List(Of Element), starName As String) As Group
@@ -385,6 +395,7 @@ Public Class SprayChangeFrm
         Try
             ComRecognition(bn)
         Catch ex As Exception
+            Me.Visible = True
             AZFMCommMethod.Reminder(ex.Message.ToString & ex.StackTrace)
         End Try
 

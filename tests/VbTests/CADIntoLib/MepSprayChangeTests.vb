@@ -107,5 +107,29 @@ Namespace CADIntoLibTests
                 Close(form)
             End Try
         End Sub
+
+        ''' <summary>标记 after 删除: a start point picked after one was deleted gets a name of its own.</summary>
+        <Test>
+        Public Sub AStartPointPickedAfterADeletionGetsANewName()
+            Dim drawing = Model()
+            drawing.Link(MepDrawing.DxfLine("FP-PIPE", 0, 0, 9000, 0), MepDrawing.DxfCircle("FP-SPR", 3000, 0, 50))
+            Dim form As New CADIntoLibIxreVik.SprayChangeFrm()
+            Try
+                form.Init(New Collection, New Collection From {drawing.Layer("FP-PIPE")},
+                          New Collection From {drawing.Layer("FP-SPR")}, drawing.Layers, New Collection)
+                form.Show()
+                CType(form.Controls.Find("cbDerivation", True)(0), System.Windows.Forms.CheckBox).Checked = True
+                form.PickPointChange(New XYZ(0, 0, 0))
+                form.PickPointChange(New XYZ(10, 0, 0))
+                ' 删除 the first one, through the handler that SprayChangeCmd hands the form to
+                FuncIxreVik.PubModule.m_Handler.m_Form = form
+                CType(form.Controls.Find("ListPoint", True)(0), System.Windows.Forms.ListBox).SelectedIndex = 0
+                CType(form.Controls.Find("BtnDelPoint", True)(0), System.Windows.Forms.Button).PerformClick()
+                form.PickPointChange(New XYZ(20, 0, 0))
+                Assert.That(form.systemStarPointDic.Keys, [Is].EquivalentTo({"系统起始点2", "系统起始点3"}))
+            Finally
+                Close(form)
+            End Try
+        End Sub
     End Class
 End Namespace
