@@ -306,9 +306,9 @@ Public Class SortSprayCompare
         Dim xx As SprayPreviewDataClass = x
         Dim yy As SprayPreviewDataClass = y
         If xx.LayerName = yy.LayerName Then
-            Return 1
+            Return 0
         Else
-            Return -1
+            Return If(xx.LayerName < yy.LayerName, -1, 1)
         End If
     End Function
 End Class
