@@ -46,8 +46,7 @@ Partial Public Class SprayPreviewFrm
     Dim derivation As Boolean
     Dim isRedCloud As Boolean
     ''' <summary>
-    ''' These are defaults only until ChangePipe runs. Double.TryParse writes 0 when the text does
-    ''' not parse, so they do not survive bad input.
+    ''' These are defaults until ChangePipe runs. They are kept when the text does not parse.
     ''' </summary>
     Dim maxLen As Double = 1000
     Dim verDiameter As Double = 100
@@ -82,9 +81,12 @@ Partial Public Class SprayPreviewFrm
             trans1.Start()
             Dim projectFamily As List(Of String) = RevitCPUClass.GetPojectFamily()
             RevitCPUClass.LoadFamily(projectFamily, AZFMCommMethod.loadPTFamily, "喷淋头")
-        Catch ex As Exception
-        Finally
             trans1.Commit()
+        Catch ex As Exception
+            If trans1.HasStarted() Then
+                trans1.RollBack()
+            End If
+            Throw
         End Try
 
         Dim ls As List(Of RebarChange.DangerousLevel) = Nothing
@@ -95,13 +97,13 @@ Partial Public Class SprayPreviewFrm
         End If
 
         Dim list As List(Of RebarChange.SystemStarPointClass) = frm.systemStarPointDic.Values.ToList()
-        ' A failed parse sets the target to 0, not to its initial value.
-        Double.TryParse(frm.txtMaxLen.Text, maxLen)
-        Double.TryParse(frm.txtDiameter.Text, verDiameter)
+        ' A failed parse keeps the initial value.
+        If Not Double.TryParse(frm.txtMaxLen.Text, maxLen) Then maxLen = 1000
+        If Not Double.TryParse(frm.txtDiameter.Text, verDiameter) Then verDiameter = 100
         Dim pipeDiameter As Double = 100
-        Double.TryParse(frm.txtpipeDiam.Text, pipeDiameter)
+        If Not Double.TryParse(frm.txtpipeDiam.Text, pipeDiameter) Then pipeDiameter = 100
         Dim nozzleDiameter As Double = 100
-        Double.TryParse(frm.txtNozzleDiameter.Text, nozzleDiameter)
+        If Not Double.TryParse(frm.txtNozzleDiameter.Text, nozzleDiameter) Then nozzleDiameter = 100
         derivation = frm.cbDerivation.Checked
         isRedCloud = frm.cbRed.Checked
         sprayDirection = frm.cmbSprayerType.Text
@@ -285,6 +287,7 @@ Partial Public Class SprayPreviewFrm
         Dim startTime As DateTime = DateTime.Now
         Dim curLevel As Level = RevitCPUClass.GetFloorLevel(m_doc, m_doc.ActiveView.GenLevel)
         If curLevel Is Nothing Then
+            BaseControlLib.Progress.MarqueeProgress.close()
             Exit Sub
         End If
         Dim trans3 As Transaction = New Transaction(m_doc, "Recognition Spray")
@@ -342,9 +345,14 @@ Partial Public Class SprayPreviewFrm
             trans3.Start()
             pipeList = RecognitionPipe(sparyPreviewDatas, maxOffset)
             RecognitionSprayAndVerPipe(nozzleDatasDic, SprayerList, verticaPipeList)
-        Catch ex As Exception
-        Finally
             trans3.Commit()
+        Catch ex As Exception
+            If trans3.HasStarted() Then
+                trans3.RollBack()
+            End If
+            BaseControlLib.Progress.MarqueeProgress.close()
+            MessageBox.Show(ex.Message, "提示")
+            Exit Sub
         End Try
         If SprayerList.Count > 0 Then
             Try
