@@ -32,7 +32,7 @@ Public Class StatusBarClass
     Shared Sub New()
         Dim autocadWnd As IntPtr = System.Diagnostics.Process.GetCurrentProcess().MainWindowHandle
         If (autocadWnd <> IntPtr.Zero) Then
-            m_statusBar = FindWindowEx(autocadWnd, IntPtr.Zero, "msctls_statusbar32", "")
+            m_statusBar = FindWindowEx(autocadWnd, IntPtr.Zero, "msctls_statusbar32", Nothing)
 
         End If
     End Sub
