@@ -143,33 +143,35 @@ Public Class StripFootingChange
             Dim llId As Integer = -1
             Dim lrId As Integer = -1
             ' Note the crossing: a line at the left side's end becomes lrId, one at the right
-            ' side's end becomes llId. Only the candidate's first endpoint is compared, within 1,
+            ' side's end becomes llId. Either endpoint of the candidate is compared, within 1,
             ' and the last match wins.
             For Each id As Integer In graphyList
                 Dim tempLine As GraphicsBlock = RebarChange.UnionGraphyClass.graphyQuadTree.GetGraphyById(id)
                 Dim tLPoint1 As PointDouble, tLPoint2 As PointDouble
                 tempLine.GetBegEndPoint(tLPoint1, tLPoint2)
-                If CADComponentMath.IsSamePoint(lPoint1, tLPoint1, 1) AndAlso GraphicsMathLib.LayerObjectClass.IsVirticalObj(lineL, tempLine) Then
+                If (CADComponentMath.IsSamePoint(lPoint1, tLPoint1, 1) OrElse CADComponentMath.IsSamePoint(lPoint1, tLPoint2, 1)) AndAlso GraphicsMathLib.LayerObjectClass.IsVirticalObj(lineL, tempLine) Then
                     lrId = id
                     Continue For
                 End If
-                If CADComponentMath.IsSamePoint(rPoint1, tLPoint1, 1) AndAlso GraphicsMathLib.LayerObjectClass.IsVirticalObj(lineR, tempLine) Then
+                If (CADComponentMath.IsSamePoint(rPoint1, tLPoint1, 1) OrElse CADComponentMath.IsSamePoint(rPoint1, tLPoint2, 1)) AndAlso GraphicsMathLib.LayerObjectClass.IsVirticalObj(lineR, tempLine) Then
                     llId = id
                     Continue For
                 End If
             Next
-            ' The other ends are tried if either side is still missing; a side found above can be
-            ' overwritten here.
+            ' The other ends are tried if either side is still missing; a side found above is
+            ' discarded here so both sides come from the same end.
             If llId = -1 OrElse lrId = -1 Then
+                llId = -1
+                lrId = -1
                 For Each id As Integer In graphyList
                     Dim tempLine As GraphicsBlock = RebarChange.UnionGraphyClass.graphyQuadTree.GetGraphyById(id)
                     Dim tLPoint1 As PointDouble, tLPoint2 As PointDouble
                     tempLine.GetBegEndPoint(tLPoint1, tLPoint2)
-                    If CADComponentMath.IsSamePoint(lPoint2, tLPoint1, 1) AndAlso GraphicsMathLib.LayerObjectClass.IsVirticalObj(lineL, tempLine) Then
+                    If (CADComponentMath.IsSamePoint(lPoint2, tLPoint1, 1) OrElse CADComponentMath.IsSamePoint(lPoint2, tLPoint2, 1)) AndAlso GraphicsMathLib.LayerObjectClass.IsVirticalObj(lineL, tempLine) Then
                         lrId = id
                         Continue For
                     End If
-                    If CADComponentMath.IsSamePoint(rPoint2, tLPoint1, 1) AndAlso GraphicsMathLib.LayerObjectClass.IsVirticalObj(lineR, tempLine) Then
+                    If (CADComponentMath.IsSamePoint(rPoint2, tLPoint1, 1) OrElse CADComponentMath.IsSamePoint(rPoint2, tLPoint2, 1)) AndAlso GraphicsMathLib.LayerObjectClass.IsVirticalObj(lineR, tempLine) Then
                         llId = id
                         Continue For
                     End If
