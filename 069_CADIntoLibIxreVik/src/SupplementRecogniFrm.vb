@@ -65,6 +65,7 @@ Public Class SupplementRecogniFrm
         ' 画线更新器
         If m_commandBinding IsNot Nothing Then
             RemoveHandler m_commandBinding.BeforeExecuted, AddressOf DrawDetailLine
+            commandData.Application.RemoveAddInCommandBinding(m_commandId)
         End If
         Dim updater As New DrawLineIUpdater(m_app.ActiveAddInId)
         UpdaterRegistry.RemoveAllTriggers(updater.GetUpdaterId())
@@ -92,8 +93,10 @@ Public Class SupplementRecogniFrm
             End If
 
 
-            m_commandBinding = commandData.Application.CreateAddInCommandBinding(m_commandId)
-            AddHandler m_commandBinding.BeforeExecuted, AddressOf DrawDetailLine
+            If m_commandBinding Is Nothing Then
+                m_commandBinding = commandData.Application.CreateAddInCommandBinding(m_commandId)
+                AddHandler m_commandBinding.BeforeExecuted, AddressOf DrawDetailLine
+            End If
 
 
             ' Post the id to run the command
@@ -114,10 +117,12 @@ Public Class SupplementRecogniFrm
         End If
         ' 画线的执行更新
         Dim updater As New DrawLineIUpdater(m_app.ActiveAddInId)
-        UpdaterRegistry.RegisterUpdater(updater)
-        Dim detailTrigger = New ElementCategoryFilter(BuiltInCategory.OST_Lines)
-        ' Fires on any added element in the Lines category.
-        UpdaterRegistry.AddTrigger(updater.GetUpdaterId(), detailTrigger, Element.GetChangeTypeElementAddition())
+        If Not UpdaterRegistry.IsUpdaterRegistered(updater.GetUpdaterId()) Then
+            UpdaterRegistry.RegisterUpdater(updater)
+            Dim detailTrigger = New ElementCategoryFilter(BuiltInCategory.OST_Lines)
+            ' Fires on any added element in the Lines category of the working document.
+            UpdaterRegistry.AddTrigger(updater.GetUpdaterId(), m_doc, detailTrigger, Element.GetChangeTypeElementAddition())
+        End If
     End Sub
 
 
@@ -186,7 +191,9 @@ Public Class SupplementRecogniFrm
         Finally
             t.Commit()
         End Try
-        TaskDialog.Show("提示", "成功识别" + res.Count.ToString() + "个伸缩缝")
+        If res IsNot Nothing Then
+            TaskDialog.Show("提示", "成功识别" + res.Count.ToString() + "个伸缩缝")
+        End If
     End Sub
 
     Public Sub SelectLineSupplement()
@@ -257,6 +264,9 @@ Public Class SupplementRecogniFrm
 
             TaskDialog.Show("提示", ex.Message.ToString + ex.StackTrace)
         End Try
+        If result Is Nothing Then
+            Return
+        End If
         Dim res As List(Of Element) = Nothing
         Dim t As New Transaction(m_doc, "Recognition")
         Try
@@ -277,7 +287,9 @@ Public Class SupplementRecogniFrm
         Finally
             t.Commit()
         End Try
-        TaskDialog.Show("提示", "成功识别" + res.Count.ToString() + "个伸缩缝")
+        If res IsNot Nothing Then
+            TaskDialog.Show("提示", "成功识别" + res.Count.ToString() + "个伸缩缝")
+        End If
     End Sub
     Private Function GetPoLineData(polyLineData As Autodesk.Revit.DB.PolyLine) As List(Of Autodesk.Revit.DB.Curve)
         Dim pointArray As New List(Of Curve)
@@ -402,7 +414,7 @@ Public Class SupplementRecogniFrm
 
 
             Catch ex As Exception
-
+                TaskDialog.Show("提示", ex.Message.ToString + ex.StackTrace)
             Finally
                 t.Commit()
             End Try

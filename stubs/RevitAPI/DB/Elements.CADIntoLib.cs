@@ -1,7 +1,8 @@
 // Stand-in for the Revit API (RevitAPI.dll), written from the calls this program makes; not the maker's code.
 // What 069 CADIntoLibIxreVik calls besides Elements.CADIntoLibIxreVik.cs: a list of detail curves (PublicMethod) and
-// a new filled region (LaneChange, ParkingChange). For the example host (stubs/RevitHost): when its session ends, the
-// updaters that the session's add-ins registered end with it, so a later session in the same process can start them again.
+// a new filled region (LaneChange, ParkingChange), an updater trigger bound to one document (SupplementRecogniFrm).
+// For the example host (stubs/RevitHost): when its session ends, the updaters that the session's add-ins registered end
+// with it, so a later session in the same process can start them again.
 using System.Collections;
 using System.Collections.Generic;
 using System.Linq;
@@ -41,6 +42,16 @@ namespace Autodesk.Revit.DB
 
     public static partial class UpdaterRegistry
     {
-        internal static void EndSession() { Updaters.Clear(); Triggers.Clear(); }
+        internal static void EndSession() { Updaters.Clear(); Triggers.Clear(); TriggerDocuments.Clear(); }
+
+        /// <summary>The document each document-bound trigger (by its filter) is limited to.</summary>
+        private static readonly Dictionary<ElementFilter, Document> TriggerDocuments = new Dictionary<ElementFilter, Document>();
+        /// <summary>A trigger that fires only for changes in the given document (SupplementRecogniFrm's line updater).</summary>
+        public static void AddTrigger(UpdaterId id, Document document, ElementFilter filter, ChangeType change)
+        {
+            if (document == null) throw new Exceptions.ArgumentNullException(nameof(document));
+            AddTrigger(id, filter, change);
+            TriggerDocuments[filter] = document;
+        }
     }
 }
