@@ -88,6 +88,17 @@ Public MustInherit Class TJTableChange
                     tj.Size = CStr(dgrow.Cells(2).Value) + "" + "*" + CStr(dgrow.Cells(3).Value) + ""
                     tj.Type = CStr(dgrow.Cells(4).Value) + ""
                     coll.Add(tj)
+                ElseIf dgrow.Cells.Count = 6 Then
+                    Dim tj As New TJPro()
+                    tj.RowIndex = dgrow.Index
+                    tj.Name = CStr(dgrow.Cells(1).Value) + ""
+                    tj.Size = CStr(dgrow.Cells(2).Value) + ""
+                    tj.buttom = CStr(dgrow.Cells(3).Value)
+                    tj.Type = CStr(dgrow.Cells(4).Value) + ""
+                    If dgrow.Cells(5).Value IsNot Nothing AndAlso dic.ContainsKey(dgrow.Cells(5).Value.ToString()) Then
+                        tj.ElemTypeId = dic(dgrow.Cells(5).Value.ToString()).Id.IntegerValue
+                    End If
+                    coll.Add(tj)
                 Else
                     Dim tj As New TJPro()
                     tj.RowIndex = dgrow.Index
@@ -295,7 +306,7 @@ Public MustInherit Class TJTableChange
         For Each row As DataGridViewRow In form.grddestData.Rows
             For i As Integer = 0 To row.Cells.Count - 1
                 Dim cell As DataGridViewCell = row.Cells(i)
-                If values(i) = cell.Value.ToString() Then
+                If values(i) = If(cell.Value Is Nothing, "", cell.Value.ToString()) Then
                     j += 1
                 End If
             Next
