@@ -408,8 +408,8 @@ Partial Public Class TableChangeFrm
             Dim fStr = newRegx.Replace(_floors, "")
             Dim fCol = fStr.Split(","c)
             For Each f In fCol
-                ' Each floor entry must convert to an integer after newRegx cleanup, or CInt
-                ' throws.
+                ' Floor entries that are not numbers after newRegx cleanup are skipped.
+                If Not IsNumeric(f) Then Continue For
                 Dim fId As Integer = CInt(f)
                 Dim floorObj As FloorDefinition = Nothing
                 For Each ff As FloorDefinition In floorlist
@@ -477,7 +477,7 @@ Partial Public Class TableChangeFrm
                     Next
                     If Not isIn Then
                         _kind = ""
-
+                        Elem = Nothing
                     End If
                     If Elem IsNot Nothing Then
                         ' Spaces are removed after the newRegx cleanup, so "1, 2,3" becomes the
@@ -523,7 +523,7 @@ Partial Public Class TableChangeFrm
             Next
             If Elem Is Nothing Then Return False
             GetElem(fList)
-            Return False
+            Return True
         End Function
         ''' <summary>
         ''' Adds one id and one property collection per floor found in floorlist, in the order of
@@ -532,6 +532,7 @@ Partial Public Class TableChangeFrm
         Public Sub GetElem(floors As List(Of String))
             If Elem Is Nothing Then Return
             For Each item In floors
+                If Not IsNumeric(item) Then Continue For
                 Dim i As Integer = CInt(item)
                 Dim floorObj As FloorDefinition = Nothing
                 For Each ff As FloorDefinition In floorlist
