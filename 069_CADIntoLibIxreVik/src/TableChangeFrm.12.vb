@@ -92,7 +92,7 @@ Partial Public Class TableChangeFrm
                         Dim bWidth As Integer = RevitVersionClass.GetElemParameter(Item, "b").AsDouble * 304.8
                         Dim bHeight As Integer = RevitVersionClass.GetElemParameter(Item, "h").AsDouble * 304.8
                         tempSize = bWidth & "x" & bHeight
-                    Else
+                    ElseIf Not RevitVersionClass.GetElemParameter(Item, "b") Is Nothing Then
                         Dim Elemvalue As Integer = RevitVersionClass.GetElemParameter(Item, "b").AsDouble * 304.8
                         tempSize = Elemvalue
                     End If
@@ -118,12 +118,12 @@ Partial Public Class TableChangeFrm
                             '如 YHB200-75 温凝土板
                             Dim sizes = Size.Split(CChar("x"))
                             '互换后 使用模型的尺寸-
-                            Size = sizes(1) & "x" & sizes(0)
+                            Dim swappedSize = If(sizes.Length > 1, sizes(1) & "x" & sizes(0), Size)
                             ' When the sizes differ, width and height are swapped and compared
                             ' again, so "600x300" still matches a type sized "300x600". A match
                             ' here is only remembered, and the loop goes on looking for one that
                             ' returns at once.
-                            If Size = tempSize Then ymd = Item
+                            If swappedSize = tempSize Then ymd = Item
                             Continue For
                         Else
                             '返回一个
@@ -146,8 +146,8 @@ Partial Public Class TableChangeFrm
                                 '如 YHB200-75 温凝土板
                                 Dim sizes = Size.Split(CChar("x"))
                                 '互换后 使用模型的尺寸-
-                                Size = sizes(1) & "x" & sizes(0)
-                                If Size = tempSize Then ymd = Item
+                                Dim swappedSize = If(sizes.Length > 1, sizes(1) & "x" & sizes(0), Size)
+                                If swappedSize = tempSize Then ymd = Item
                                 Continue For
                             Else
                                 '返回一个
@@ -381,18 +381,18 @@ Partial Public Class TableChangeFrm
                 Dim num1 = 0
                 Dim num2 = 0
                 Dim regexNumber As Regex = New Regex("\d")
-                ' Only the first character counts as the bar count, so "4C25" gives 4 and "12C25"
-                ' gives 1. An entry starting with a letter counts as 0.
+                ' The leading digits count as the bar count, so "4C25" gives 4 and "12C25"
+                ' gives 12. An entry starting with a letter counts as 0.
                 If _UpperSteel <> "" AndAlso regexNumber.IsMatch(_UpperSteel.First.ToString) Then '2022-02-15 解决一边为空就转换不了成功的问题
-                    num1 = _UpperSteel.First.ToString
+                    num1 = CInt(Regex.Match(_UpperSteel, "^\d+").Value)
                 End If
                 If _LowerSteel <> "" AndAlso regexNumber.IsMatch(_LowerSteel.First.ToString) Then
-                    num2 = _LowerSteel.First.ToString
+                    num2 = CInt(Regex.Match(_LowerSteel, "^\d+").Value)
                 End If
                 ' The type must not exceed the larger count. With top "4C25" and bottom "3C22" the
                 ' limit is 4, so "4" is kept and "5" resets to "0". With both entries empty, only
                 ' "0" passes.
-                If Regex.IsMatch(value, "\d") AndAlso CInt(value) <= Math.Max(num1, num2) Then
+                If Regex.IsMatch(value, "^\d+$") AndAlso CInt(value) <= Math.Max(num1, num2) Then
                     Me._typeSteel = value
                     '2002-12-12 解决箍筋类型发生改变后 如果第一次 f发改变 第二次又改回来的问题
                     If GjzsId = 0 Then
