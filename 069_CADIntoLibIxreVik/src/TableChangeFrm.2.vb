@@ -511,7 +511,7 @@ Partial Public Class TableChangeFrm
         If grdSrcData.ColumnCount > 0 Then
             ' Existing columns are refreshed and missing ones are added, but this branch never
             ' removes extra columns.
-            For i As Integer = 0 To ColumnCount - 1
+            For i As Integer = 0 To ColumnCount + 1
                 If i > grdSrcData.Columns.Count - 1 Then
                     AddGrdSrcColumns(columnNames)
                 Else
