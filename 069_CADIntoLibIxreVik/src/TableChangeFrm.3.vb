@@ -278,7 +278,7 @@ Partial Public Class TableChangeFrm
                 Dim cptClassName = SqlDbOperating.DBOperationClass.GetCptClassName(RevitDBOClass.GetPropertyValue(CType(GridView1.GetFocusedRow(), PoleRebarTableDataClass).Elem, "构件类型", m_doc)) '//从知识库中读取跟cpttype、modelstyle、sectionurl对应的构件名称
                 Dim secStr As String = RebarFunc.RebarPublicClass.GetSection(m_doc, CType(GridView1.GetFocusedRow(), PoleRebarTableDataClass).Elem)
                 Dim gjzs As String = focusRebar.TypeSteel
-                Dim form As MxDrawFunction.LimbChooseForm = New MxDrawFunction.LimbChooseForm()
+                Using form As MxDrawFunction.LimbChooseForm = New MxDrawFunction.LimbChooseForm()
                 form.StartPosition = FormStartPosition.CenterScreen
                 Dim ent As Element = m_doc.GetElement(CType(GridView1.GetFocusedRow(), PoleRebarTableDataClass).Elem.Id)
                 Dim curCalBase As RebarEngine.Calculate.CalBase = PublicMethod.ElemTurnCalBase(ent)
@@ -410,7 +410,7 @@ Partial Public Class TableChangeFrm
                     End If
                     If Not (allList.Count.ToString = parmdic.Item("GS")) Then
                         Dim mstr = "选择的图形与纵向受力钢筋的根数不匹配,无法设置箍筋支数"
-                        MsgBox(mstr, MsgBoxStyle.YesNo, "提示")
+                        MsgBox(mstr, MsgBoxStyle.OkOnly, "提示")
                         Exit Sub
                     End If
                 End If
@@ -427,6 +427,7 @@ Partial Public Class TableChangeFrm
                     CType(focusRebar, PoleRebarTableDataClass).UpdateGjzsValue(i, "GJZS", form.gjid.ToString(), proValues)
                 Next
                 grdSrcData.Focus()
+                End Using
             Case "梁钢筋表"
                 Dim focusRebar = CType(GridView1.GetFocusedRow(), BeamRebarTableDataClass)
                 Dim pubid = -1
@@ -456,7 +457,7 @@ Partial Public Class TableChangeFrm
                 Dim cptClassName = SqlDbOperating.DBOperationClass.GetCptClassName(RevitDBOClass.GetPropertyValue(CType(GridView1.GetFocusedRow(), BeamRebarTableDataClass).Elem, "构件类型", m_doc)) '//从知识库中读取跟cpttype、modelstyle、sectionurl对应的构件名称
                 Dim secStr As String = RebarFunc.RebarPublicClass.GetSection(m_doc, CType(GridView1.GetFocusedRow(), BeamRebarTableDataClass).Elem)
                 Dim gjzs As String = focusRebar.TypeSteel
-                Dim form As MxDrawFunction.LimbChooseForm = New MxDrawFunction.LimbChooseForm()
+                Using form As MxDrawFunction.LimbChooseForm = New MxDrawFunction.LimbChooseForm()
                 form.StartPosition = FormStartPosition.CenterScreen
 
 
@@ -485,10 +486,10 @@ Partial Public Class TableChangeFrm
                 Dim sbLoad As String = ""
                 Dim xbNum As Integer = 0
                 Dim sbNum As Integer = 0
-                If proValues.Contains("xbtcj") Then
+                If proValues.Contains("sbtcj") Then
                     sbLoad = CType(focusRebar, BeamRebarTableDataClass)._UpperSteel
                 End If
-                If proValues.Contains("sbtcj") Then
+                If proValues.Contains("xbtcj") Then
                     xbLoad = CType(focusRebar, BeamRebarTableDataClass)._LowerSteel
                 End If
 
@@ -496,19 +497,19 @@ Partial Public Class TableChangeFrm
                     proValues.Remove("gjzs")
                 End If
                 proValues.Add(form.gjid.ToString(), "gjzs", )
-                ' Only the first character of the bar text is read as a bar count, and only when
-                ' it is a digit. "4C25" gives 4, and text starting with a letter leaves 0.
-                Dim pattern As String = "\d"
+                ' The leading digits of the bar text are read as a bar count. "4C25" gives 4,
+                ' "12C25" gives 12, and text starting with a letter leaves 0.
+                Dim pattern As String = "^\d+"
                 Dim xbreg As New Regex(pattern)
                 If sbLoad <> "" Then
-                    If xbreg.IsMatch(sbLoad.First.ToString) Then
-                        sbNum = CInt(sbLoad.First.ToString)
+                    If xbreg.IsMatch(sbLoad) Then
+                        sbNum = CInt(xbreg.Match(sbLoad).Value)
                     End If
                 End If
 
                 If xbLoad <> "" Then
-                    If xbreg.IsMatch(xbLoad.First.ToString) Then
-                        xbNum = CInt(xbLoad.First.ToString)
+                    If xbreg.IsMatch(xbLoad) Then
+                        xbNum = CInt(xbreg.Match(xbLoad).Value)
                     End If
                 End If
 
@@ -526,6 +527,7 @@ Partial Public Class TableChangeFrm
                     CType(focusRebar, BeamRebarTableDataClass).UpdateGjzsValue(i, "GJZS", form.gjid.ToString(), proValues)
                 Next
                 grdSrcData.Focus()
+                End Using
 
         End Select
     End Sub
