@@ -317,6 +317,7 @@ Partial Public Class TableChangeFrm
                                             colHeader.dropDownListBox.SelectedItem = "-无-"
                                         Else
                                             For Checkedrow = 0 To AllCheckedRowsIndex.Length - 1
+                                                cellValue = ""
                                                 If grdSrcData.Rows(AllCheckedRowsIndex(Checkedrow)).Cells(headerCelValue).Value IsNot Nothing Then
                                                     cellValue = grdSrcData.Rows(AllCheckedRowsIndex(Checkedrow)).Cells(headerCelValue).Value.ToString()
                                                 End If
@@ -329,7 +330,11 @@ Partial Public Class TableChangeFrm
                                                             Dim Props As PropertyInfo() = rowType.GetProperties()
                                                             For Each Prop As PropertyInfo In Props
                                                                 If Prop.Name.ToUpper.Contains(FieldNames(i).ToUpper) Then
-                                                                    Prop.SetValue(row, cellValue)
+                                                                    Try
+                                                                        Prop.SetValue(row, cellValue)
+                                                                    Catch ex As Exception
+                                                                        hasChanged = True
+                                                                    End Try
                                                                     Exit For
                                                                 End If
                                                             Next
@@ -341,7 +346,11 @@ Partial Public Class TableChangeFrm
                                                             Dim Props As PropertyInfo() = rowType.GetProperties()
                                                             For Each Prop As PropertyInfo In Props
                                                                 If Prop.Name.ToUpper.Contains(FieldNames(i).ToUpper) Then
-                                                                    Prop.SetValue(row, cellValue)
+                                                                    Try
+                                                                        Prop.SetValue(row, cellValue)
+                                                                    Catch ex As Exception
+                                                                        hasChanged = True
+                                                                    End Try
                                                                     Exit For
                                                                 End If
                                                             Next
@@ -426,6 +435,7 @@ Partial Public Class TableChangeFrm
         PreviousComboboxText = ComboBoxLX.Text
         ' CPTProTypeCol, loaded above, supplies the names offered in the destination grid's type
         ' dropdown.
+        RepositoryItemComboBox2.Items.Clear()
         For Each CPT As FamilySymbol In CPTProTypeCol
             RepositoryItemComboBox2.Items.Add(CPT.Name)
         Next
