@@ -504,7 +504,7 @@ Partial Public Class TableChangeFrm
             Dim f = revit.MainWindowHandle
 
             ' The inspect window is owned by the Revit main window, not by this form.
-            Dim win32 As System.Windows.Forms.IWin32Window = System.Windows.Forms.Control.FromHandle(f)
+            Dim win32 As System.Windows.Forms.IWin32Window = New PeltaTia.WindowsHandler
             KindInspect.Show(win32)
         Else
             srf.Activate()
