@@ -201,18 +201,21 @@ Partial Public Class TableChangeFrm
                                         ' RSize like "D600" becomes 600 mm / 304.8 / 2 ≈ 0.984 ft,
                                         ' which is the value passed to NewColumnType_R. Text that
                                         ' is not a number after removing "D" makes Double.Parse
-                                        ' throw, and the Catch below absorbs it.
+                                        ' throw, and the Catch below rolls back and reports it.
                                         Row.Elem = CreateDetailElement.NewColumnType_R(PubModule.m_doc, "CX圆柱", type, Double.Parse(Row.RSize.Replace("D", "")) / 304.8 / 2, False)
                                         Row.Elem.Name = type
                                         Dim KindType As String = GetPoleTypes(type, CPTCol)
                                         RevitCPUClass.SetCptTypeProperty(Row.Elem, KindType)
                                     End If
                                 Catch ex As Exception
+                                    If t.GetStatus() = TransactionStatus.Started Then t.RollBack()
+                                    Row.Elem = Nothing
+                                    System.Windows.Forms.MessageBox.Show(ex.Message)
                                 Finally
-                                    ' Commit sits in Finally, so it runs even after an exception.
-                                    ' Anything created before the failure stays in the document,
-                                    ' and the exception is discarded.
-                                    t.Commit()
+                                    ' Commit runs only while the transaction is still open, so
+                                    ' nothing from a failed creation stays in the document and
+                                    ' the exception is reported.
+                                    If t.GetStatus() = TransactionStatus.Started Then t.Commit()
                                 End Try
                                 If Not Row.Elem Is Nothing Then
                                     ' Collection keys are type names. Checking first avoids a
@@ -262,8 +265,11 @@ Partial Public Class TableChangeFrm
                                             RevitCPUClass.SetCptTypeProperty(Row.Elem, KindType)
                                         End If
                                     Catch ex As Exception
+                                        If t.GetStatus() = TransactionStatus.Started Then t.RollBack()
+                                        Row.Elem = Nothing
+                                        System.Windows.Forms.MessageBox.Show(ex.Message)
                                     Finally
-                                        t.Commit()
+                                        If t.GetStatus() = TransactionStatus.Started Then t.Commit()
                                     End Try
                                     If Not Row.Elem Is Nothing Then
                                         If Not CPTProTypeCol.Contains(Row.Elem.Name) Then
@@ -349,8 +355,11 @@ Partial Public Class TableChangeFrm
                                     Dim KindType As String = GetPoleTypes(type, CPTCol)
                                     RevitCPUClass.SetCptTypeProperty(Row.Elem, KindType)
                                 Catch ex As Exception
+                                    If t.GetStatus() = TransactionStatus.Started Then t.RollBack()
+                                    Row.Elem = Nothing
+                                    System.Windows.Forms.MessageBox.Show(ex.Message)
                                 Finally
-                                    t.Commit()
+                                    If t.GetStatus() = TransactionStatus.Started Then t.Commit()
                                 End Try
                                 If Not Row.Elem Is Nothing Then
                                     If Not CPTProTypeCol.Contains(Row.Elem.Name) Then
@@ -387,8 +396,11 @@ Partial Public Class TableChangeFrm
                                         Dim KindType As String = GetPoleTypes(type, CPTCol)
                                         RevitCPUClass.SetCptTypeProperty(Row.Elem, KindType)
                                     Catch ex As Exception
+                                        If t.GetStatus() = TransactionStatus.Started Then t.RollBack()
+                                        Row.Elem = Nothing
+                                        System.Windows.Forms.MessageBox.Show(ex.Message)
                                     Finally
-                                        t.Commit()
+                                        If t.GetStatus() = TransactionStatus.Started Then t.Commit()
                                     End Try
                                     If Not Row.Elem Is Nothing Then
                                         If Not CPTProTypeCol.Contains(Row.Elem.Name) Then
@@ -517,7 +529,7 @@ Partial Public Class TableChangeFrm
 
                                 Dim rebar As New RebarTableDataClass
                                 '获取钢筋数据
-                                If Not GetPoleRebarData(e.RowIndex, TagID.ToString, rebar) Then Exit Sub
+                                If Not GetPoleRebarData(j, TagID.ToString, rebar) Then Exit Sub
                                 Dim data2 = New PoleRebarTableDataClass(PubModule.m_doc, rebar)
                                 data2.TagId = TagID.ToString
                                 ' The grid row index is used as a list index. This only lines up
@@ -538,7 +550,7 @@ Partial Public Class TableChangeFrm
 
                                 Dim rebar As New RebarTableDataClass
                                 '获取钢筋数据
-                                If Not GetPoleRebarData(e.RowIndex, TagID.ToString, rebar) Then Exit Sub
+                                If Not GetPoleRebarData(j, TagID.ToString, rebar) Then Exit Sub
                                 Dim data2 = New BeamRebarTableDataClass(PubModule.m_doc, rebar)
                                 data2.TagId = TagID.ToString
                                 TableRebarDataList.Insert(newIndex, data2)
