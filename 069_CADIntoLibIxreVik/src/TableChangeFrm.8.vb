@@ -193,7 +193,7 @@ Partial Public Class TableChangeFrm
     Private Sub txtLevelOffset_Leave(sender As Object, e As EventArgs) Handles txtLevelOffset.Leave
         ' A bad entry is reset to 50 and the method returns, so floors are not reassigned from the
         ' reset value until the box is left again.
-        If Not IsNumeric(Me.txtLevelOffset.Text) Then
+        If Not IsNumeric(Me.txtLevelOffset.Text) OrElse Math.Round(CDbl(Me.txtLevelOffset.Text)) > Integer.MaxValue OrElse Math.Round(CDbl(Me.txtLevelOffset.Text)) < Integer.MinValue Then
             MsgBox("输入的数据不是数字，设置为默认值", MsgBoxStyle.Information, "错误信息")
             Me.txtLevelOffset.Text = 50
             Return
@@ -207,7 +207,7 @@ Partial Public Class TableChangeFrm
 
         Select Case ComboBoxLX.Text
             Case "柱钢筋表"
-                For j As Integer = 0 To GridView1.RowCount - 1
+                For j As Integer = 0 To GridView1.DataRowCount - 1
                     Dim poleData As PoleRebarTableDataClass = Me.GridView1.GetRow(j)
                     If poleData Is Nothing Then Continue For
                     Dim oldFloorStr As String = poleData.LevelStr
@@ -220,7 +220,7 @@ Partial Public Class TableChangeFrm
 
                 Next
             Case "梁钢筋表"
-                For j As Integer = 0 To GridView1.RowCount - 1
+                For j As Integer = 0 To GridView1.DataRowCount - 1
                     Dim beamData As BeamRebarTableDataClass = Me.GridView1.GetRow(j)
                     If beamData Is Nothing Then Continue For
                     Dim oldFloorStr As String = beamData.LevelStr
