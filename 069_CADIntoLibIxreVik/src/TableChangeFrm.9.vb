@@ -189,8 +189,8 @@ Partial Public Class TableChangeFrm
             Dim fls As String = newRegx.Replace(_floors, "")
             Dim flsArray = fls.Split(",")
             For Each fl In flsArray
-                ' Entries that are not numbers are skipped here. GetRevitIdsByName and GetElem
-                ' convert every entry to Integer instead.
+                ' Entries that are not numbers are skipped here, as in GetElem. GetRevitIdsByName
+                ' converts every entry to Integer instead.
                 If Not IsNumeric(fl) Then Continue For
                 Dim flMod As FloorDefinition = Nothing
                 For Each _fl In floorlist
@@ -258,6 +258,7 @@ Partial Public Class TableChangeFrm
                     If had = False Then
                         ' The kind must name a type in CPTProTypeCol. Otherwise it is reset to "".
                         _kind = ""
+                        Me.Elem = Nothing
                     End If
                     If Not Me.Elem Is Nothing Then
 
@@ -328,7 +329,9 @@ Partial Public Class TableChangeFrm
         Public Sub GetElem(floors As List(Of String))
             If Elem Is Nothing Then Return
             Dim flMod As FloorDefinition = Nothing
-            For Each str As Integer In floors
+            For Each fl As String In floors
+                If Not IsNumeric(fl) Then Continue For
+                Dim str As Integer = CInt(fl)
                 flMod = Nothing
                 For Each _fl In floorlist
                     If _fl.Number <> str.ToString Then Continue For
@@ -395,7 +398,7 @@ Partial Public Class TableChangeFrm
                 Case "柱钢筋表"
                     Dim model As PoleRebarTableDataClass = GridView1.GetFocusedRow()
                     ' Storeys already assigned to the row are pre-checked in the picker.
-                    Dim fs() As String = model.Floor.Split(",")
+                    Dim fs() As String = If(model.Floor Is Nothing, Nothing, model.Floor.Split(","))
                     If Not fs Is Nothing Then
                         For Each node As TreeNode In FloorSelectFrm.trvFloor.Nodes
                             If fs.Contains(node.Tag.ToString) Then
@@ -405,7 +408,7 @@ Partial Public Class TableChangeFrm
                     End If
                 Case "梁钢筋表"
                     Dim model As BeamRebarTableDataClass = GridView1.GetFocusedRow()
-                    Dim fs() As String = model.Floor.Split(",")
+                    Dim fs() As String = If(model.Floor Is Nothing, Nothing, model.Floor.Split(","))
                     If Not fs Is Nothing Then
                         For Each node As TreeNode In FloorSelectFrm.trvFloor.Nodes
                             If fs.Contains(node.Tag.ToString) Then
@@ -418,6 +421,7 @@ Partial Public Class TableChangeFrm
             Dim hwnd As IntPtr = Process.GetCurrentProcess.MainWindowHandle
             ' The modal picker is owned by the host process's main window.
             FloorSelectFrm.ShowDialog(System.Windows.Forms.Control.FromHandle(hwnd))
+            FloorSelectFrm.Dispose()
         Else
             cstmFrm.Activate()
             cstmFrm.WindowState = FormWindowState.Normal
@@ -524,7 +528,7 @@ Partial Public Class TableChangeFrm
             Select Case ComboBoxLX.Text
                 Case "柱钢筋表"
                     Dim model As PoleRebarTableDataClass = GridView1.GetFocusedRow()
-                    Dim fs() As String = model.Floor.Split(",")
+                    Dim fs() As String = If(model.Floor Is Nothing, Nothing, model.Floor.Split(","))
                     If Not fs Is Nothing Then
                         For Each node As TreeNode In FloorSelectFrm.trvFloor.Nodes
                             If fs.Contains(node.Tag.ToString) Then
@@ -534,7 +538,7 @@ Partial Public Class TableChangeFrm
                     End If
                 Case "梁钢筋表"
                     Dim model As BeamRebarTableDataClass = GridView1.GetFocusedRow()
-                    Dim fs() As String = model.Floor.Split(",")
+                    Dim fs() As String = If(model.Floor Is Nothing, Nothing, model.Floor.Split(","))
                     If Not fs Is Nothing Then
                         For Each node As TreeNode In FloorSelectFrm.trvFloor.Nodes
                             If fs.Contains(node.Tag.ToString) Then
@@ -548,6 +552,7 @@ Partial Public Class TableChangeFrm
             AddHandler FloorSelectFrm.mainHintEvent, AddressOf floor_mainHintEvent1
             Dim hwnd As IntPtr = Process.GetCurrentProcess.MainWindowHandle
             FloorSelectFrm.ShowDialog(System.Windows.Forms.Control.FromHandle(hwnd))
+            FloorSelectFrm.Dispose()
         Else
             cstmFrm.Activate()
             cstmFrm.WindowState = FormWindowState.Normal
