@@ -368,6 +368,7 @@ Partial Public Class TableChangeFrm
             Exit Sub
         End If
         CPTProTypeCol = GetComponentTypeData(ComboBoxLX.Text)
+        RepositoryItemComboBox2.Items.Clear()
         For Each item As Autodesk.Revit.DB.FamilySymbol In CPTProTypeCol
             RepositoryItemComboBox2.Items.Add(item.Name)
         Next
