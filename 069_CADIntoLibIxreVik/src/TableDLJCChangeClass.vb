@@ -253,7 +253,7 @@ Public Class TableDLJCChangeClass
 				Next
 			Else
 				For lie As Integer = 0 To row.Cells.Count - 1
-					row.Cells(lie).Style.BackColor = dev.RowsDefaultCellStyle.ForeColor
+					row.Cells(lie).Style.BackColor = dev.RowsDefaultCellStyle.BackColor
 				Next
 				typeDate.type = strjcjx
 				typeList.Add(typeDate)
@@ -266,6 +266,9 @@ Public Class TableDLJCChangeClass
 		' suffix so each can become its own type. The first such row keeps no suffix.
 		For k As Integer = 0 To typeList.Count - 1
 			Dim typeDate = typeList(k)
+			If typeDate.bAddSuffix IsNot Nothing Then
+				Continue For
+			End If
 			Dim n = 1
 			For t As Integer = k + 1 To typeList.Count - 1
 				Dim nowtype = typeList(t)
