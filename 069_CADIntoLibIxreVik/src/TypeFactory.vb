@@ -85,7 +85,7 @@ Public Class TypeFactory
                 fam = newDoc.LoadFamily(m_doc)
             End If
             newDoc.Close(False)
-            m_doc.Close(False)
+            symbols = RevitVersionClass.GetFamilySymbols(fam)
         End If
         Dim FamSymbols As Collection = New Collection
         For Each item As FamilySymbol In symbols
@@ -143,7 +143,7 @@ Public Class TypeFactory
                 fam = newDoc.LoadFamily(m_doc)
             End If
             newDoc.Close(False)
-            m_doc.Close(False)
+            symbols = RevitVersionClass.GetFamilySymbols(fam)
         End If
         Dim FamSymbols As Collection = New Collection
         For Each item As FamilySymbol In symbols
@@ -168,6 +168,9 @@ Public Class TypeFactory
                                        ByVal TypeName As String, ByVal B As Double, ByVal H As Double, Optional bAddSuffix As Boolean = False) As FamilySymbol
         '梁尺寸只支持整数  不支持小数输入 
         Dim fam As Family = getFamily(m_doc, familyName)
+        If fam Is Nothing Then
+            Throw New System.Exception("根据'" & familyName & "'找不到对应的族类型")
+        End If
 
 
         Dim symbols As List(Of Element) = RevitVersionClass.GetFamilySymbols(fam)
@@ -185,6 +188,7 @@ Public Class TypeFactory
                 fam = newDoc.LoadFamily(m_doc)
             End If
             newDoc.Close(False)
+            symbols = RevitVersionClass.GetFamilySymbols(fam)
         End If
 
         Dim FamSymbols As Collection = New Collection
