@@ -6,6 +6,7 @@ Public Class VerticaBacthForm
     Private systemDic As New Dictionary(Of String, ElementId) ''用于保存系统类型的字典
     Private pipeDic As New Dictionary(Of String, ElementId) ''用于保存管道类型的字典
     Private initDiameterValue As Double ''保存一开始直径的数据
+    Private initDiameterUnchanged As Boolean ''一开始直径是否为不进行替换
     Public systemType As String ''导出系统类型
     Public pipeType As String ''导出管道类型
     Public newDiameterValue As String '' 导出变更后的直径值
@@ -132,6 +133,7 @@ Public Class VerticaBacthForm
             txbDiameter.Text = diameterValue.ToString()
         Else
             txbDiameter.Text = "不进行替换"
+            Me.initDiameterUnchanged = True
         End If
         AddHandler cboUpLevel.SelectedIndexChanged, AddressOf cboUpLevel_SelectedIndexChanged
         AddHandler cboBottomLevel.SelectedIndexChanged, AddressOf cboBottomLevel_SelectedIndexChanged
@@ -149,7 +151,7 @@ Public Class VerticaBacthForm
         Dim downElevation As Double = 0.0
         ' The top/bottom check runs only when both levels are real values. If either is left
         ' unchanged, the choices are returned without any comparison.
-        If selectedUpStorey <> "不进行替换" AndAlso selectedDownStorey <> "不进行替换" Then
+        If cboUpLevel.Text <> "不进行替换" AndAlso cboBottomLevel.Text <> "不进行替换" Then
             upElevation = CType(selectedUpStorey, Double)
             downElevation = CType(selectedDownStorey, Double)
             ' Elevations below 1000 are taken as metres and scaled to millimetres so they can be
@@ -211,8 +213,8 @@ Public Class VerticaBacthForm
     ''' </summary>
     Private Sub cboUpLevel_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles cboUpLevel.SelectedIndexChanged
         '上标高必须大于下标高
-        Dim selectedUpStorey As String = CType(cboUpLevel.SelectedValue.ToString(), String)
-        Dim selectedDownStorey As String = CType(cboBottomLevel.SelectedValue.ToString(), String)
+        Dim selectedUpStorey As String = CType(cboUpLevel.Text, String)
+        Dim selectedDownStorey As String = CType(cboBottomLevel.Text, String)
         If selectedUpStorey = "不进行替换" OrElse selectedDownStorey = "不进行替换" Then
             Return
         End If
@@ -236,8 +238,8 @@ Public Class VerticaBacthForm
     End Sub
 
     Private Sub cboBottomLevel_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles cboBottomLevel.SelectedIndexChanged
-        Dim selectedUpStorey As String = CType(cboUpLevel.SelectedValue.ToString(), String)
-        Dim selectedDownStorey As String = CType(cboBottomLevel.SelectedValue.ToString(), String)
+        Dim selectedUpStorey As String = CType(cboUpLevel.Text, String)
+        Dim selectedDownStorey As String = CType(cboBottomLevel.Text, String)
         If selectedUpStorey = "不进行替换" OrElse selectedDownStorey = "不进行替换" Then
             Return
         End If
@@ -282,7 +284,11 @@ Public Class VerticaBacthForm
 
         If Not RebarChange.InputTextDecideClass.NumberMatch(Me.txbDiameter.Text, 4, False, False) Then
             ' An invalid diameter is restored to its starting value, and focus returns to the box.
-            Me.txbDiameter.Text = initDiameterValue
+            If initDiameterUnchanged Then
+                Me.txbDiameter.Text = "不进行替换"
+            Else
+                Me.txbDiameter.Text = initDiameterValue
+            End If
             Me.txbDiameter.Focus()
         End If
 
@@ -302,8 +308,8 @@ Public Class VerticaBacthForm
             Me.txtUpOffset.Text = 0
             Me.txtUpOffset.Focus()
         Else
-            Dim selectedUpStorey As String = CType(cboUpLevel.SelectedValue.ToString(), String)
-            Dim selectedDownStorey As String = CType(cboBottomLevel.SelectedValue.ToString(), String)
+            Dim selectedUpStorey As String = CType(cboUpLevel.Text, String)
+            Dim selectedDownStorey As String = CType(cboBottomLevel.Text, String)
             If selectedUpStorey = "不进行替换" OrElse selectedDownStorey = "不进行替换" Then
                 Return
             End If
@@ -351,8 +357,8 @@ Public Class VerticaBacthForm
             Me.txtBottomOffset.Text = 0
             Me.txtBottomOffset.Focus()
         Else
-            Dim selectedUpStorey As String = CType(cboUpLevel.SelectedValue.ToString(), String)
-            Dim selectedDownStorey As String = CType(cboBottomLevel.SelectedValue.ToString(), String)
+            Dim selectedUpStorey As String = CType(cboUpLevel.Text, String)
+            Dim selectedDownStorey As String = CType(cboBottomLevel.Text, String)
             If selectedUpStorey = "不进行替换" OrElse selectedDownStorey = "不进行替换" Then
                 Return
             End If

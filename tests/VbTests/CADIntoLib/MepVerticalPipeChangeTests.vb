@@ -47,5 +47,24 @@ Namespace CADIntoLibTests
                 FuncIxreVik.PubModule.m_Handler.RestoreData()
             End Try
         End Sub
+
+        ''' <summary>批量修改 of rows whose levels differ: the levels stay 不进行替换 and OK closes the dialog.</summary>
+        <Test>
+        Public Sub BatchDialogTakesLevelsLeftUnchanged()
+            Dim drawing As New MepDrawing(
+                {<PipingSystemType id="40" name="给水"/>, <PipeSegment id="41" name="PVC"/>,
+                 <PipeType id="42" name="PVC-U" segment="41" minSize="0" maxSize="1000"/>})
+            Using dialog As New CADIntoLibIxreVik.VerticaBacthForm()
+                dialog.Init(New Dictionary(Of String, ElementId) From {{"给水", New ElementId(40)}}, New Dictionary(Of String, ElementId) From {{"PVC-U", New ElementId(42)}},
+                            "100", "0", "0", "给水", "PVC-U", "不进行替换", "不进行替换")
+                dialog.Show()
+                Using boxes As New MessageBoxWatcher()
+                    CType(dialog.Controls.Find("BtnOK", True)(0), System.Windows.Forms.Button).PerformClick()
+                    Assert.That(boxes.Texts, [Is].Empty)
+                End Using
+                Assert.That(dialog.DialogResult, [Is].EqualTo(System.Windows.Forms.DialogResult.OK))
+                Assert.That({dialog.uplevel, dialog.bottomlevel}, [Is].EqualTo({"不进行替换", "不进行替换"}))
+            End Using
+        End Sub
     End Class
 End Namespace
