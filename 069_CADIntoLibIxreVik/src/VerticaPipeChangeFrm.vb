@@ -188,6 +188,7 @@ Public Class VerticaPipeChangeFrm
             ' and saved below.
             ComRecognition(bn)
         Catch ex As Exception
+            Me.Visible = True
             Reminder(ex.Message.ToString & ex.StackTrace)
         End Try
         ' The controls are copied into VerticalPipeSettingClass first, so that the stored string
@@ -225,7 +226,7 @@ Public Class VerticaPipeChangeFrm
         vp.ChangePipe()
         Dim popHandle As IntPtr = Process.GetCurrentProcess.MainWindowHandle
         ' The preview window is owned by the host process's main window.
-        vp.Show(Control.FromHandle(popHandle))
+        vp.Show(New PeltaTia.WindowsHandler)
         AnalogButton.AnalogButton.SetOk()
     End Sub
 
