@@ -83,12 +83,12 @@ Public Objs As New List(Of CadLib.GraphicsBlock) '包含图元信息
             If upHeight < 1000 Then
                 upHeight *= 1000
             End If
-            upHeight += upOffset
+            If upOffset <> "" Then upHeight += upOffset
             Dim downHeight As double = VerticalPipePreviewFrm.elevationDic(downLevel)
             If downHeight < 1000 Then
                 downHeight *= 1000
             End If
-            downHeight += downOffset
+            If downOffset <> "" Then downHeight += downOffset
             ' Equal top and bottom heights are rejected too.
             If upHeight <= downHeight Then
                 Return False
@@ -167,15 +167,15 @@ Public Class SortVerPipeCompare
     Implements IComparer(Of VerticalPipePreviewDataClass)
 
     ''' <summary>
-    ''' Returns 1 when layer names match and -1 otherwise; it never returns 0.
+    ''' Returns 0 when layer names match and otherwise orders by layer name.
     ''' </summary>
     Public Function Compare(x As VerticalPipePreviewDataClass, y As VerticalPipePreviewDataClass) As Integer Implements IComparer(Of VerticalPipePreviewDataClass).Compare
         Dim t1 As VerticalPipePreviewDataClass = CType(x, VerticalPipePreviewDataClass)
         Dim t2 As VerticalPipePreviewDataClass = CType(y, VerticalPipePreviewDataClass)
         If t1.LayerName = t2.LayerName Then
-            Return 1
+            Return 0
         Else
-            Return -1
+            Return String.Compare(t1.LayerName, t2.LayerName)
         End If
     End Function
 End Class
