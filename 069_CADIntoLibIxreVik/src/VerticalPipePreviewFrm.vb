@@ -50,9 +50,9 @@ Public Class VerticalPipePreviewFrm
             AZFMCommMethod.CreateNewType(item)
         Next
         Dim diameter = 100.0
-        Double.TryParse(frm.txtDiameter.Text, diameter)
+        If Not Double.TryParse(frm.txtDiameter.Text, diameter) Then diameter = 100.0
         Dim size = 300.0
-        Double.TryParse(frm.txtSize.Text, size)
+        If Not Double.TryParse(frm.txtSize.Text, size) Then size = 300.0
         Dim devPipeClass = New VerticalPipeIdentify()
         devPipeClass.Init(pipeDatas, diameterTextList, numberTextList, bzLineList, diameter, size)
         pipeDatas = devPipeClass.ComPipeIdentify()
@@ -191,10 +191,12 @@ Public Class VerticalPipePreviewFrm
         ' With no current or next floor level, nothing is created.
         Dim floorLevel = RevitCPUClass.GetFloorLevel(m_doc, m_doc.ActiveView.GenLevel)
         If floorLevel Is Nothing Then
+            Progress.MarqueeProgress.close()
             Exit Sub
         End If
         Dim nextFloorLevel = RevitCPUClass.GetNextFloorLevel(m_doc, floorLevel)
         If nextFloorLevel Is Nothing Then
+            Progress.MarqueeProgress.close()
             Exit Sub
         End If
         ' Floor height in feet. It is passed ByRef to ChangePipe and may be raised there.
@@ -260,6 +262,7 @@ Public Class VerticalPipePreviewFrm
     ''' </summary>
     Private Function ChangePipe(PipeDatas As List(Of VerticalPipePreviewDataClass), ByRef maxOffset As Double) As List(Of MEPCurve)
         Dim resPipes As New List(Of MEPCurve)
+        Try
         For index = 0 To PipeDatas.Count - 1
             Dim currPipeData = PipeDatas(index)
             Dim objs = currPipeData.Objs
@@ -300,6 +303,9 @@ Public Class VerticalPipePreviewFrm
             Next
 
         Next
+        Catch ex As Exception
+
+        End Try
         Return resPipes
     End Function
 
