@@ -103,8 +103,13 @@ Public Class WallDisConfirmation
                                                                 isPickBox) '删除局部CAD布局中的所有临界碰撞构件
                 changle.WallToColumn(dv, wallChangleClass.succeedElemList) '将列布局到三维视图中，用以删除与（剪切）构件临界的柱
                 ' The temporary view is deleted in the same transaction that used it.
-                m_doc.Delete(dv.Id)
+                If dv IsNot Nothing Then m_doc.Delete(dv.Id)
             Catch ex As Exception
+                If trans.GetStatus() = TransactionStatus.Started Then trans.RollBack()
+                Focus()
+                TaskDialog.Show("提示", ex.Message.ToString & ex.StackTrace)
+                trans.Start()
+                If dv IsNot Nothing Then m_doc.Delete(dv.Id)
             Finally
                 trans.Commit()
             End Try
@@ -174,7 +179,8 @@ Public Class WallDisConfirmation
             Dim thickness As WallThickness = CType(obj, WallThickness)
             ' Expects at least two line shapes under this thickness and draws the first two as the
             ' preview pair.
-            If WallLineDict.ContainsKey(thickness.Thick) Then
+            Dim key As Integer
+            If Integer.TryParse(thickness.Thick, key) AndAlso WallLineDict.ContainsKey(key) Then
                 Call DrawNonLine(WallLineDict(thickness.Thick)(0).Pt1,
                                  WallLineDict(thickness.Thick)(0).pt2,
                                  WallLineDict(thickness.Thick)(1).Pt1,
@@ -209,7 +215,7 @@ Public Class WallDisConfirmation
         If changle IsNot Nothing Then
             ' Set before the event is raised, so that the handler refers to this form.
             m_Handler.m_Form = Me
-            Dim array() As String = changle.txtQH.Text.Split(",")
+            Dim array() As String = changle.txtQH.Text.Split({","c}, StringSplitOptions.RemoveEmptyEntries)
 
             Dim thickList As New List(Of String)
             For i = 0 To array.Length - 1
@@ -319,7 +325,7 @@ Public Class WallDisConfirmation
         Dim ee = TryCast(e, System.Windows.Forms.MouseEventArgs)
         If ee Is Nothing Then Return
         Dim info As DevExpress.XtraGrid.Views.Grid.ViewInfo.GridHitInfo = GridView1.CalcHitInfo(New System.Drawing.Point(ee.X, ee.Y))
-        If info.RowHandle >= 0 Then
+        If info.RowHandle >= 0 AndAlso info.Column IsNot Nothing Then
             ' Matched by caption text, so renaming the "序号" column caption disables the preview.
             Select Case info.Column.Caption
                 Case "序号"
@@ -363,15 +369,19 @@ Public Class WallDisConfirmation
             listId.Add(sm(0).Id)
             gb = LayerObjectClass.ConstructGraphy(pt3, pt4)
             sm = CreateModelLine(gb, level)
-            If sm Is Nothing Then Return
+            If sm Is Nothing Then
+                m_doc.Delete(listId(0))
+                Return
+            End If
             listId.Add(sm(0).Id)
             group = m_doc.Create.NewGroup(listId)
 
         Catch ex As Exception
             trans1.RollBack()
         Finally
-            trans1.Commit()
+            If trans1.GetStatus() = TransactionStatus.Started Then trans1.Commit()
         End Try
+        If group Is Nothing Then Return
         ' DelList ends up holding only this preview group, and the next preview or close deletes
         ' it.
         DelList.Add(group.Id)
