@@ -150,7 +150,7 @@ Public Class WallSetForm
     Private Sub CacheUIDataToSql()
         strs = txtQH.Text
         strs = strs & "/" & WallType.SelectedIndex
-        strs = strs & "/" & txtqz.Text
+        strs = strs & "/" & txtqz.Text.Replace("/", "")
         If Not String.IsNullOrEmpty(txbSBF.Text) Then
             strs = strs & "/" & txbSBF.Text
         Else
@@ -226,7 +226,7 @@ Public Class WallSetForm
         ' Identifiers are comma-separated and matched as substrings, so "Q" accepts "Q1" and any
         ' other text containing Q. An empty box falls back to "Q".
         If Not String.IsNullOrEmpty(txbSBF.Text) Then
-            sbfArr = txbSBF.Text.Split(",")
+            sbfArr = txbSBF.Text.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
         Else
             ReDim sbfArr(0)
             sbfArr(0) = "Q"
@@ -350,12 +350,14 @@ Public Class WallSetForm
     Private Sub GraphicsAdd(obj As GraphicsBlock, ByRef lines As List(Of LineShape), ByRef arcs As Collection)
 
         If TypeOf obj Is PolyLineBlock Then
-            Dim l As New LineShape
-            ' Only the first two vertices become a line. Later vertices of the polyline are not
-            ' added.
-            l.Pt1 = CType(obj, PolyLineBlock).ps(0)
-            l.pt2 = CType(obj, PolyLineBlock).ps(1)
-            lines.Add(l)
+            ' Each pair of consecutive vertices of the polyline becomes a line.
+            Dim pl As PolyLineBlock = CType(obj, PolyLineBlock)
+            For i As Integer = 0 To pl.ps.Count - 2
+                Dim l As New LineShape
+                l.Pt1 = pl.ps(i)
+                l.pt2 = pl.ps(i + 1)
+                lines.Add(l)
+            Next
         ElseIf TypeOf obj Is ArcBlock Then
             Dim c As New ArcShape
             c.OriginPt = ComponentMath.GetOriginPtByMbr(obj.DblMbr)
@@ -530,7 +532,7 @@ Public Class WallSetForm
 
             Dim graphList As New List(Of GraphicsBlock)
 
-            For Each graph As GraphicsBlock In MCDLines
+            For Each graph As GraphicsBlock In wallNameLiensCol
                 graphList.Add(graph)
             Next
 
@@ -545,7 +547,7 @@ Public Class WallSetForm
             Dim sbfArr() As String
 
             If Not String.IsNullOrEmpty(txbSBF.Text) Then
-                sbfArr = txbSBF.Text.Split(",")
+                sbfArr = txbSBF.Text.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
             Else
                 ReDim sbfArr(0)
                 sbfArr(0) = "Q"
@@ -630,9 +632,13 @@ Public Class WallSetForm
                 RevitCPUClass.DeleteInstanceByIntersects(m_doc, wallChangleClass.succeedElemList, V3D, 50 / 304.8, bn) '删重叠构建
 
                 WallToColumn(V3D, wallChangleClass.succeedElemList)
-                m_doc.Delete(V3D.Id)
+                If V3D IsNot Nothing Then m_doc.Delete(V3D.Id)
             Catch ex As Exception
-
+                If trans.GetStatus() = TransactionStatus.Started Then trans.RollBack()
+                trans.Start()
+                If V3D IsNot Nothing Then m_doc.Delete(V3D.Id)
+                Me.Focus()
+                TaskDialog.Show("提示", ex.Message.ToString & ex.StackTrace)
             Finally
                 trans.Commit()
             End Try
@@ -803,7 +809,7 @@ Public Class WallSetForm
 
             Dim graphList As New List(Of GraphicsBlock)
 
-            For Each graph As GraphicsBlock In MCDLines
+            For Each graph As GraphicsBlock In wallNameLiensCol
                 graphList.Add(graph)
             Next
 
@@ -815,7 +821,7 @@ Public Class WallSetForm
             Dim sbfArr() As String
 
             If Not String.IsNullOrEmpty(txbSBF.Text) Then
-                sbfArr = txbSBF.Text.Split(",")
+                sbfArr = txbSBF.Text.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
             Else
                 ReDim sbfArr(0)
                 sbfArr(0) = "Q"
