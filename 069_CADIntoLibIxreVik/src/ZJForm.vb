@@ -276,7 +276,7 @@ Public Class ZJForm
     Private Sub SetOffset()
         ' OffSet is in metres. In fixed-elevation mode it is taken straight from the textbox.
         If rbSetHeight.Checked Then
-            OffSet = tLevelOffset.Text
+            Double.TryParse(tLevelOffset.Text, OffSet)
         ElseIf rbSRCT.Checked Then
             ' Embed mode uses the lowest elevation found among structural foundation instances.
             ' For example, an elevation parameter of 10 ft gives 10 * 304.8 / 1000 = 3.048 m.
@@ -291,7 +291,7 @@ Public Class ZJForm
                 Dim TopLv As Double = Double.MaxValue
                 For Each eleli As ElementId In alllid
                     Dim ele As Element = FuncIxreVik.PubModule.doc.GetElement(eleli)
-                    If (ele.Parameter(BuiltInParameter.INSTANCE_ELEVATION_PARAM).HasValue) Then
+                    If (ele.Parameter(BuiltInParameter.INSTANCE_ELEVATION_PARAM) IsNot Nothing AndAlso ele.Parameter(BuiltInParameter.INSTANCE_ELEVATION_PARAM).HasValue) Then
                         Dim lvs As Double = ele.Parameter(BuiltInParameter.INSTANCE_ELEVATION_PARAM).AsDouble * 304.8 / 1000
                         If (lvs < TopLv) Then
                             TopLv = lvs
@@ -301,7 +301,8 @@ Public Class ZJForm
                         ' Z of their solids instead.
                         Dim solids As List(Of Solid) = GeometryClass.GetSolidFromInstance(FuncIxreVik.PubModule.doc, ele)
                         For Each s As Solid In solids
-                            Dim lvs As Double = s.GetBoundingBox().Min.Z
+                            Dim bb As BoundingBoxXYZ = s.GetBoundingBox()
+                            Dim lvs As Double = Math.Min(bb.Transform.OfPoint(bb.Min).Z, bb.Transform.OfPoint(bb.Max).Z) * 304.8 / 1000
                             If (lvs < TopLv) Then
                                 TopLv = lvs
                             End If
@@ -658,11 +659,11 @@ Public Class ZJForm
     End Sub
 
     Private Sub txtMinArea_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtMinArea.KeyPress
-        InputTextDecideClass.InputTextlimited(e, InputTextDecideClass.InputType.integer)
+        InputTextDecideClass.InputTextlimited(e, InputTextDecideClass.InputType.decimals)
     End Sub
 
     Private Sub txtMaxArea_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtMaxArea.KeyPress
-        InputTextDecideClass.InputTextlimited(e, InputTextDecideClass.InputType.integer)
+        InputTextDecideClass.InputTextlimited(e, InputTextDecideClass.InputType.decimals)
     End Sub
     Private Sub tNameBefore_KeyPress(sender As Object, e As KeyPressEventArgs) Handles tNameBefore.KeyPress
         InputTextDecideClass.InputTextlimited(e, InputTextDecideClass.InputType.character)
