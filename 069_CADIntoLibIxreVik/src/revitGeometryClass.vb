@@ -37,7 +37,7 @@ Public Class RevitGeometryClass
         Else
             ' Shifted copy one unit to the right; projecting the midpoint onto it gives the
             ' perpendicular offset.
-            Dim liv8 As Line = cur.CreateTransformed(Autodesk.Revit.DB.Transform.CreateTranslation(m_doc.ActiveView.RightDirection))
+            Dim liv8 As Curve = cur.CreateTransformed(Autodesk.Revit.DB.Transform.CreateTranslation(m_doc.ActiveView.RightDirection))
             directYxz = cur.Evaluate(0.5, True).Subtract(liv8.Project(cur.Evaluate(0.5, True)).XYZPoint).Normalize()
         End If
 
