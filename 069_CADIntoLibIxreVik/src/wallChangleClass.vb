@@ -488,6 +488,7 @@ Public Class wallChangleClass
         ' Labels still in the collection matched no wall and are reported as name issues. The
         ' collection belongs to the caller, and the matched labels have already been taken out of
         ' it.
+        If wallNameCol IsNot Nothing Then
         For tindex As Integer = wallNameCol.Count To 1 Step -1
             Dim tempText As CadLib.TextObjectBlock = wallNameCol(tindex)
             Dim tInspect As New InspectClass
@@ -495,6 +496,7 @@ Public Class wallChangleClass
             tInspect.ErrList.Add(IssueEnum.NameErr)
             mReFailList.Add(tInspect)
         Next
+        End If
 
 
         If TextAndLineList Is Nothing OrElse TextAndLineList.Count = 0 Then
@@ -777,7 +779,7 @@ Public Class wallChangleClass
     ''' <summary>
     ''' Derives the new type name from the template type's name. A single 2- or 3-digit number not
     ''' starting with 0 is replaced by the width, so "Wall 200mm" becomes "Wall 240mm". A name with
-    ''' no "mm" gets "-240mm" appended. The prename always goes in front.
+    ''' no "mm" gets "-240mm" appended. The prename goes in front unless the template name already starts with it.
     ''' </summary>
     Private Function ChangeWallName(width As Integer, WallType As Autodesk.Revit.DB.WallType) As String
 
@@ -807,7 +809,7 @@ Public Class wallChangleClass
             End If
         End If
 
-        If Not String.IsNullOrEmpty(prename) Then
+        If Not String.IsNullOrEmpty(prename) AndAlso Not WallType.Name.StartsWith(prename) Then
             NewName = NewName & prename & WallTypeName
         Else
             NewName += WallTypeName
@@ -824,7 +826,11 @@ Public Class wallChangleClass
     Public Sub DrawWall(pwall As CadWall, type As String, wallType As Autodesk.Revit.DB.WallType)
         '墙类型的命名
         Dim nameKeyValue As String = ""
-        nameKeyValue = ChangeWallName(pwall.Width, wallType)
+        If wallType Is Nothing Then
+            nameKeyValue = GetWallName(pwall.Name.TextStr, pwall.Width)
+        Else
+            nameKeyValue = ChangeWallName(pwall.Width, wallType)
+        End If
 
         If wallType Is Nothing Then
             wallType = RevitLibIxreVik.CreateDetailElement.NewWallType(m_doc, nameKeyValue, pwall.Width / 304.8, False)
@@ -1283,9 +1289,9 @@ Public Class wallChangleClass
                         Dim isAngleSame As Boolean = False
                         For Each jlAng As Double In windowsDict(iWin)
                             ' windowsDict holds each direction only once, in the range 0 to 360. A
-                            ' wall drawn the other way round is caught by subtracting 180. For
+                            ' direction drawn the other way round is caught by subtracting 180 from the larger angle. For
                             ' example, a wall at 300 matches an opening direction of 120.
-                            If Abs(jlAng - pAng) < 1 OrElse Abs(pAng - 180 - jlAng) < 1 Then
+                            If Abs(jlAng - pAng) < 1 OrElse Abs(pAng - 180 - jlAng) < 1 OrElse Abs(jlAng - 180 - pAng) < 1 Then
                                 isAngleSame = True
                                 Exit For
                             End If
@@ -1480,7 +1486,7 @@ Public Class wallChangleClass
                         '判断角度相等
                         Dim isAngleSame As Boolean = False
                         For Each jlAng As Double In windowsDict(iWin)
-                            If Abs(jlAng - pAng) < 1 OrElse Abs(pAng - 180 - jlAng) < 1 Then
+                            If Abs(jlAng - pAng) < 1 OrElse Abs(pAng - 180 - jlAng) < 1 OrElse Abs(jlAng - 180 - pAng) < 1 Then
                                 isAngleSame = True
                                 Exit For
                             End If
@@ -1977,8 +1983,9 @@ Public Class wallChangleClass
                     maxLen = maxTemLen
                 End If
                 LineList.RemoveAt(i)
+            Else
+                i += 1
             End If
-            i += 1
         End While
 
         If maxBlock Is Nothing Then
@@ -2129,6 +2136,7 @@ Public Class wallChangleClass
         Dim tempPoly As New Collection
         Dim outputcol As New Collection
         Dim templinescol As New List(Of LineShape)
+        If lines Is Nothing Then Exit Sub
         Dim Count = lines.Count
         ' Each pass removes lines(0), and i stays 0. The loop runs until lines is empty, and that
         ' includes tails that GetNewLine adds back to lines.
@@ -2831,8 +2839,8 @@ NexLine:
         Dim lecolCount = lecol.Count
         i = 1
         While i <= lecolCount
-            Dim CpointD As CadLib.PointDouble = CType(lecol(1), LineShape).Pt1
-            Dim IGD As CadLib.GraphicsBlock = GraphicsMathLib.LayerObjectClass.ConstructGraphy(CpointD, CType(lecol(1), LineShape).pt2)
+            Dim CpointD As CadLib.PointDouble = CType(lecol(i), LineShape).Pt1
+            Dim IGD As CadLib.GraphicsBlock = GraphicsMathLib.LayerObjectClass.ConstructGraphy(CpointD, CType(lecol(i), LineShape).pt2)
             NoUseLines.Add(IGD)
             i += 1
         End While

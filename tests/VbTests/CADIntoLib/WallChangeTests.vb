@@ -16,6 +16,11 @@ Namespace CADIntoLibTests
         ''' WALL_NAME) and the form opened on those layers as the command opens it, converting (一键转化) and going on in
         ''' the preview (转化); gives each wall as "type width (end 0),(end 1)" in mm.</summary>
         Private Shared Function Convert(expected As String, ParamArray entities As String()) As List(Of String)
+            Return ConvertWithPrefix(expected, "", entities)
+        End Function
+
+        ''' <summary>The same, with the name prefix (前缀) given in the form.</summary>
+        Private Shared Function ConvertWithPrefix(expected As String, prefix As String, ParamArray entities As String()) As List(Of String)
             Dim drawing As New MepDrawing({<WallType id="30" name="常规 - 200mm" width="200"/>})
             ' the plan's detail level and discipline, which a Revit plan has and the conversion sets
             drawing.Doc.ActiveView.AddBuiltIn(BuiltInParameter.VIEW_DETAIL_LEVEL, StorageType.Integer, ParameterType.Integer, 1)
@@ -31,6 +36,7 @@ Namespace CADIntoLibTests
             End Using
             Try
                 form.Show()
+                form.txtqz.Text = prefix
                 Using preview As New ModalFormDriver(Of CADIntoLibIxreVik.ComPreviewFrm)(Sub(f) f.btn_Change.PerformClick()),
                       boxes As New MessageBoxWatcher()
                     Assert.That(form.ChangZD(), [Is].True)
@@ -61,6 +67,22 @@ Namespace CADIntoLibTests
             Dim walls = Convert("成功识别1个墙", MepDrawing.DxfLine("WALL", 0, 0, 6000, 0), MepDrawing.DxfLine("WALL", 0, 200, 6000, 200),
                                 MepDrawing.DxfLine("WALL", 0, 3000, 6000, 3000), MepDrawing.DxfLine("WALL", 0, 3250, 6000, 3250))
             Assert.That(walls, [Is].EqualTo({"常规 - 200mm 200 (0,100),(6000,100)"}))
+        End Sub
+
+        ''' <summary>The prefix goes once in front of the label's type name.</summary>
+        <Test>
+        Public Sub WallsOfALabelTakeTheNamePrefixOnce()
+            Dim walls = ConvertWithPrefix("成功识别1个墙", "JG", MepDrawing.DxfLine("WALL", 0, 0, 6000, 0), MepDrawing.DxfLine("WALL", 0, 200, 6000, 200),
+                                          MepDrawing.DxfText("WALL_NAME", 2800, 350, "Q1"))
+            Assert.That(walls, [Is].EqualTo({"JGQ1-200mm 200 (0,100),(6000,100)"}))
+        End Sub
+
+        ''' <summary>A label far from its wall names the wall its leader line (on the label layer) reaches.</summary>
+        <Test>
+        Public Sub WallsAreNamedByTheLabelTheirLeaderLineComesFrom()
+            Dim walls = Convert("成功识别1个墙", MepDrawing.DxfLine("WALL", 0, 0, 6000, 0), MepDrawing.DxfLine("WALL", 0, 200, 6000, 200),
+                                MepDrawing.DxfLine("WALL_NAME", 3000, 100, 3000, 2400), MepDrawing.DxfText("WALL_NAME", 2800, 2500, "Q1"))
+            Assert.That(walls, [Is].EqualTo({"Q1-200mm 200 (0,100),(6000,100)"}))
         End Sub
     End Class
 End Namespace
