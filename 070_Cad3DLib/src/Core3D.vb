@@ -43,6 +43,7 @@ Public Class Core3D
         RemoveHandler pnlMain.MouseDown, AddressOf MouseDown
         RemoveHandler pnlMain.MouseMove, AddressOf MouseMove
         RemoveHandler pnlMain.MouseClick, AddressOf MouseClick
+        RemoveHandler pnlMain.MouseDoubleClick, AddressOf MouseDoubleClick
         RemoveHandler pnlMain.MouseUp, AddressOf MouseUp
         RemoveHandler pnlMain.MouseWheel, AddressOf MouseWheel
         RemoveHandler pnlMain.KeyPress, AddressOf KeyPress
@@ -407,10 +408,6 @@ Public Class Core3D
     End Sub
 
     Private Sub MouseClick(sender As Object, e As MouseEventArgs)
-        If e.Button = MouseButtons.Left Then
-            Dim ret As Boolean
-            RaiseEvent ComponentLeftDoubleClick(e.X, e.Y, ret)
-        End If
         If e.Button = MouseButtons.Right Then
             Dim ret As Boolean
             RaiseEvent ComponentRightClick(e.X, e.Y, ret)
