@@ -104,6 +104,7 @@ Public Class DXFAttrib : Inherits DXFEntity
         End If
         Dim color As System.Drawing.Pen
         color = New System.Drawing.Pen(System.Drawing.Color.White)
+        color.Dispose()
         Dim cadPen As Integer = 1
         If SetSrcGraphPen(cad, fno, R, G, B, objWidth, cadPen) = False Then Return
         Dim cadinfo As New CadLib.GraphyRec()
@@ -152,6 +153,7 @@ Public Class DXFAttrib : Inherits DXFEntity
         End If
         Dim color As System.Drawing.Pen
         color = New System.Drawing.Pen(System.Drawing.Color.White)
+        color.Dispose()
         Dim cadPen As Integer = 1
         If SetSrcGraphPen(cad, fno, R, G, B, objWidth, cadPen) = False Then Return Nothing
 
