@@ -33,8 +33,8 @@ Public Class DXFInsert
             If TypeOf entity Is DXFInsert Then
                 Dim ent As DXFInsert = entity
                 ' The nested insert is copied field by field so the stored block entity is not
-                ' moved. Here the copy keeps its own position and scale; the overload that takes a
-                ' parent insert combines them with this insert's.
+                ' moved. Its position and scale are then combined with this insert's, as the overload
+                ' that takes a parent insert also does.
                 Dim insert1 As New DXFInsert
                 insert1.x = ent.x
                 insert1.y = ent.y
@@ -56,6 +56,10 @@ Public Class DXFInsert
                 insert1.width = ent.width
                 insert1.xScaline = ent.xScaline
                 insert1.yScaline = ent.yScaline
+                insert1.xScaline *= xScaline
+                insert1.yScaline *= yScaline
+                insert1.x += x
+                insert1.y += y
                 insert1.draw(cad, dx, dy, Scaling)
                 Dim ch As String = ""
             Else
@@ -659,6 +663,8 @@ Public Class DXFInsert
                         End If
                     Next
                     Dim entityObj As New UnionBlock
+                    entityObj.data = data1
+                    data1 = New Collection
                     Dim cadGraphy1 As New GraphyRec
                     LoadCADClass.cadfid += 1
                     cadGraphy1.fid = LoadCADClass.cadfid
@@ -787,7 +793,7 @@ Public Class DXFInsert
                                 cadText.fid = LoadCADClass.cadfid
                                 cadText.caption = CType(en, TextObjectBlock).TextStr
                                 cadText.status = DxfInto.BlocksCol.Item(BlockName).id
-                                entity.ObjCode = &H11
+                                en.ObjCode = &H11
                                 cad.AppendObject(objcode1, en, cadText)
                             Else
                                 data1.Add(en)
