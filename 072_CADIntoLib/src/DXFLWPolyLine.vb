@@ -148,10 +148,13 @@ Public Class DXFLWPolyLine
 
 
                 If Func.ComponentMath.IsSamePoint(ps(i), ps(i + 1)) Then Continue For
-                HightlwpolylineToArc(ps(i), ps(i + 1), tds(ids.Item(CStr(i))), dpt, sag)
+                ' A mirrored insert (one negative scale) reverses the turning direction.
+                Dim bulge As Double = tds(ids.Item(CStr(i)))
+                If (insert.xScaline < 0) Xor (insert.yScaline < 0) Then bulge = -bulge
+                HightlwpolylineToArc(ps(i), ps(i + 1), bulge, dpt, sag)
                 angle1 = Func.ComponentMath.GetLineAngle(ps(i), dpt)
                 angle2 = Func.ComponentMath.GetLineAngle(ps(i + 1), dpt)
-                If tds(ids.Item(CStr(i))) < 0 Then
+                If bulge < 0 Then
                     d = angle1
                     angle1 = angle2
                     angle2 = d
