@@ -48,9 +48,9 @@ Public Class DXFMText
         rec.fid = cadfid
         ' Assigning to an Integer rounds half to even, so a scaled height of 2.5 becomes 2.
         h = hight * Scaling
-        ' This limit tests the unscaled height, so text under one unit tall is dropped whatever
-        ' Scaling is.
-        If hight < 1 Then Exit Sub
+        ' This limit tests the scaled height, so text under one unit tall after Scaling is
+        ' dropped.
+        If h < 1 Then Exit Sub
         AddText(cad, fno, rec, pt1, pencode, txt, h)
     End Sub
     Public Overrides Sub draw(ByVal cad As CadCore, ByVal insert As DXFInsert, ByVal dx As Double, ByVal dy As Double, ByVal Scaling As Double)
@@ -72,7 +72,7 @@ Public Class DXFMText
         ' Shifts from the block base to the insert position, then into drawing space. Base X 10,
         ' turned X 15, insert X 100, zls 1, Scaling 2 and dx 0 give 210.
         pt11.X = (pt1.X - CType(BlocksCol(insert.BlockName), BlockClass).x + insert.x * insert.zls) * Scaling + dx
-        pt11.Y = (pt1.Y - CType(BlocksCol(insert.BlockName), BlockClass).y + insert.y * insert.yScaline) * Scaling + dy
+        pt11.Y = (pt1.Y - CType(BlocksCol(insert.BlockName), BlockClass).y + insert.y) * Scaling + dy
 
         Dim fno = 0
         If fnos.Contains(insert.layerName) Then
@@ -122,12 +122,15 @@ Public Class DXFMText
             TextObj.Angle = 360 - f
             Dim newPt As New PointDouble
             Dim gpth As New GraphicsPath
+            Dim ff As New FontFamily("arial")
             ' Style 2 is italic Arial at an em size equal to the text height. Only the bound width
             ' is used, for horizontal alignment.
-            gpth.AddString(strArr(j), New FontFamily("arial"), 2, TextObj.TextSize, New Point(0, 0), StringFormat.GenericDefault)
+            gpth.AddString(strArr(j), ff, 2, TextObj.TextSize, New Point(0, 0), StringFormat.GenericDefault)
 
             Dim rctText As New RectangleF
             rctText = gpth.GetBounds()
+            ff.Dispose()
+            gpth.Dispose()
             ' 1-3 anchor the top line, 4-6 the middle and 7-9 the bottom, each as left, centre and
             ' right. Any other value leaves newPt at (0, 0), unrotated.
             Select Case Me.position
@@ -223,8 +226,8 @@ Public Class DXFMText
     End Function
 
     Public Function GetMTextContents(ByVal str As String) As String
-        ' Only upper-case \P starts a new line; a literal & in the text also splits there.
-        Dim StrLines() As String = str.Replace("\P", "&").Split("&"), i As Integer
+        ' Only upper-case \P starts a new line.
+        Dim StrLines() As String = str.Split(New String() {"\P"}, StringSplitOptions.None), i As Integer
         For i = 0 To StrLines.Length - 1
             ' Drops unescaped braces, the bare switches \O \L \P \~, and \C \F \H \T \Q \W \A up
             ' to their semicolon. "{\fArial|b0;AB}" becomes "AB".
@@ -240,7 +243,7 @@ Public Class DXFMText
     Public Function GetMTextUnformatString(ByVal MTextString As String) As String
 
         Dim result As String = MTextString
-        Const pstr1 As String = "\\"
+        Const pstr1 As String = "\\\\"
         Const pstr2 As String = "\\S(.[^;]*)(\^|#|\\)(.[^;]*);"
         Const pstr3 As String = "(\\F|\\C|\\H|\\T|\\Q|\\W|\\A)(.[^;]*);"
         Const pstr4 As String = "(\\L|\\O)"

@@ -53,7 +53,7 @@ Namespace CADIntoLibTests
         ''' A drawing 6000 x 4000: an axis line on AXIS (red), a closed wall outline on WALL (green) and a line on
         ''' OFF, a layer switched off (negative colour).
         ''' </summary>
-        Private Function WriteDxf(Optional cutAfter As String = Nothing) As String
+        Private Function WriteDxf(Optional cutAfter As String = Nothing, Optional extra As String() = Nothing) As String
             Dim pairs As String() = {
                 "0", "SECTION", "2", "HEADER",
                 "9", "$EXTMIN", "10", "0", "20", "0", "30", "0",
@@ -77,6 +77,8 @@ Namespace CADIntoLibTests
                 "0", "LINE", "8", "OFF", "10", "0", "20", "4000", "11", "6000", "21", "4000",
                 "0", "ENDSEC", "0", "EOF"}
             If cutAfter IsNot Nothing Then pairs = pairs.Take(Array.LastIndexOf(pairs, cutAfter) + 1).ToArray()
+            ' further entities go at the end of the ENTITIES section
+            If extra IsNot Nothing Then pairs = pairs.Take(pairs.Length - 4).Concat(extra).Concat(pairs.Skip(pairs.Length - 4)).ToArray()
             Dim file As String = _folder & "plan.dxf"
             IO.File.WriteAllText(file, String.Join(vbCrLf, pairs) & vbCrLf)
             Return file
@@ -128,6 +130,24 @@ Namespace CADIntoLibTests
                 Assert.That(watcher.Texts, [Is].EqualTo({"加载数据出错"}))
                 Assert.That(Rows("select fno from prj_layer_in_cad").Count, [Is].EqualTo(2))
                 Assert.That(d.Cad.IsLayerEmpty(1) OrElse d.Cad.IsLayerEmpty(2), [Is].False)
+            End Using
+        End Sub
+
+        <Test>
+        Public Sub AnAmpersandInAMultiLineTextStaysInItsLine()
+            Dim dxf As String = WriteDxf(extra:={"0", "MTEXT", "8", "AXIS", "10", "1000", "20", "1000", "40", "250", "71", "1", "1", "R&D\P2F"})
+            Using d As New CadLibTests.Drawing(), watcher As New MessageBoxWatcher()
+                Call New CADIntoLib.LoadCADClass().LoadCAD(d.Cad, d.Folder, dxf, New TreeView(), True)
+
+                ' beside the axis line, one text per line of the multi-line text (\P), the ampersand kept
+                Dim fids() As Integer = Nothing
+                d.Cad.GetAllObjs(1, fids)
+                Dim texts As New List(Of String)
+                For Each fid As Integer In fids
+                    Dim rec As New GraphyRec
+                    If TypeOf d.Cad.GetObjValue(1, fid, rec) Is TextObjectBlock Then texts.Add(rec.caption)
+                Next
+                Assert.That(texts, [Is].EqualTo({"R&D", "2F"}))
             End Using
         End Sub
 
