@@ -19,7 +19,7 @@ Public Class DXFText
         Dim pt11, pt1, pt21, pt2 As PointDouble
         If higth = 0 Then Exit Sub
         ' 0 draws as stored, 2 negates X and 4 negates Y before Scaling and the offset. With 2,
-        ' x10 5, Scaling 2 and dx 100 give 90. Any other value, 6 included, leaves pt1 at (0, 0).
+        ' x10 5, Scaling 2 and dx 100 give 90. 6 negates both. Any other value leaves pt1 at (0, 0).
         If textfx = 0 Then
             pt1.X = x10 * Scaling + dx
             pt1.Y = y20 * Scaling + dy
@@ -37,6 +37,12 @@ Public Class DXFText
             pt1.Y = -1 * y20 * Scaling + dy
 
             pt2.X = x11 * Scaling + dx
+            pt2.Y = -1 * y21 * Scaling + dy
+        ElseIf textfx = 6 Then
+            pt1.X = -1 * x10 * Scaling + dx
+            pt1.Y = -1 * y20 * Scaling + dy
+
+            pt2.X = -1 * x11 * Scaling + dx
             pt2.Y = -1 * y21 * Scaling + dy
         End If
         Dim fno As Integer = 0
@@ -75,12 +81,12 @@ Public Class DXFText
         ' drawing space.
         RoatScalPt(pt1, insert.Angle, insert.xScaline * insert.zls, insert.yScaline, New PointDouble(CType(BlocksCol(insert.BlockName), BlockClass).x, CType(BlocksCol(insert.BlockName), BlockClass).y))
         pt11.X = (pt1.X - CType(BlocksCol(insert.BlockName), BlockClass).x + insert.x * insert.zls) * Scaling + dx
-        pt11.Y = (pt1.Y - CType(BlocksCol(insert.BlockName), BlockClass).y + insert.y * insert.yScaline) * Scaling + dy
+        pt11.Y = (pt1.Y - CType(BlocksCol(insert.BlockName), BlockClass).y + insert.y) * Scaling + dy
         pt2.X = x11
         pt2.Y = y21
         RoatScalPt(pt2, insert.Angle, insert.xScaline * insert.zls, insert.yScaline, New PointDouble(CType(BlocksCol(insert.BlockName), BlockClass).x, CType(BlocksCol(insert.BlockName), BlockClass).y))
         pt21.X = (pt2.X - CType(BlocksCol(insert.BlockName), BlockClass).x + insert.x * insert.zls) * Scaling + dx
-        pt21.Y = (pt2.Y - CType(BlocksCol(insert.BlockName), BlockClass).y + insert.y * insert.yScaline) * Scaling + dy
+        pt21.Y = (pt2.Y - CType(BlocksCol(insert.BlockName), BlockClass).y + insert.y) * Scaling + dy
 
         Dim fno As Integer = 0
         If fnos.Contains(insert.layerName) Then
