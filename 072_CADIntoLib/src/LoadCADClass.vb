@@ -41,6 +41,7 @@ Public Class LoadCADClass
                 Return
             End If
             dxffile = dxf
+            PubModule.DXFFile = dxffile
         End If
 
         Dim prg As MarqueeProgressClass = New MarqueeProgressClass()
@@ -67,6 +68,7 @@ Public Class LoadCADClass
                 Catch ex As Exception
                     prg.StopProgress()
                     MsgBox(ex.Message)
+                    Return
                 End Try
             End SyncLock
             '初始化          
@@ -98,6 +100,7 @@ Public Class LoadCADClass
                 Return
             End If
             dxffile = dxf
+            PubModule.DXFFile = dxffile
         End If
 
 
@@ -118,6 +121,7 @@ Public Class LoadCADClass
                 Catch ex As Exception
                     prg.StopProgress()
                     MsgBox(ex.Message)
+                    Return
                 End Try
             End SyncLock
             '初始化          
