@@ -860,6 +860,7 @@ Public Class AZFMCommMethod
             If Not CType(ibind, InstanceBinding).Categories.Contains(cat) Then
                 Dim inBind1 As InstanceBinding = TryCast(ibind, InstanceBinding)
                 inBind1.Categories.Insert(cat)
+                m_doc.ParameterBindings.ReInsert(definition1, inBind1, BuiltInParameterGroup.PG_IDENTITY_DATA)
             End If
         Else
             Dim catset As CategorySet = New CategorySet()
