@@ -207,13 +207,20 @@ Public Class CableTrayChangPreviewFrm
                 trayList.Add(tray)
             Next
         Catch ex As Exception
+            okTrans.RollBack()
+            AnalogButton.AnalogButton.SetOk()
+            MessageBox.Show("转化失败：" & ex.Message, "提示")
+            Exit Sub
         Finally
-            okTrans.Commit()
+            If okTrans.GetStatus() = TransactionStatus.Started Then okTrans.Commit()
         End Try
         If trayList.Count > 0 Then
             Try
                 AZFMRevit.FMPublicBLL.ConnectPipesByClassify(PubModule.m_doc, trayList)
             Catch ex As Exception
+                AnalogButton.AnalogButton.SetOk()
+                MessageBox.Show(ex.Message, "提示")
+                Exit Sub
             End Try
             If isRedCloud Then AZFMCommMethod.CreateRedCloud(trayList, maxLength, "2")
         End If
