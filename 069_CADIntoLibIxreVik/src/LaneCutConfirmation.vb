@@ -25,8 +25,11 @@ Public Class LaneCutConfirmation : Implements IModelChangeUpdata
         If Button2.Text = "区域分割" Then
             BaseControlLib.Progress.MarqueeProgress.Start()
             BaseControlLib.Progress.MarqueeProgress.SetTipInfo("正在分割区域")
-            form.LaneCutting(obj, form.ComboBoxEdit1.Text, form.ComboBoxEdit2.Text)
-            BaseControlLib.Progress.MarqueeProgress.close()
+            Try
+                form.LaneCutting(obj, form.ComboBoxEdit1.Text, form.ComboBoxEdit2.Text)
+            Finally
+                BaseControlLib.Progress.MarqueeProgress.close()
+            End Try
             ' IsMessage is shared, so it is reset after the notice to keep the next split from
             ' showing it again.
             If LaneCut.IsMessage = True Then
