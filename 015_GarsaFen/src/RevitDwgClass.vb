@@ -671,13 +671,11 @@ Public Class RevitDwgClass
 
     ''' <summary>
     ''' Removes multiline text formatting and returns the first non-empty paragraph. For example,
-    ''' "{\fArial;AB}\PCD" gives "AB". Paragraphs are split on "&amp;" after \P is replaced, so a
-    ''' literal "&amp;" also splits. Only when all paragraphs are empty is the CRLF-joined text
-    ''' returned.
+    ''' "{\fArial;AB}\PCD" gives "AB". Paragraphs are split on \P. Only when all paragraphs are
+    ''' empty is the CRLF-joined text returned.
     ''' </summary>
     Private Shared Function GetMTextContents(ByVal str As String) As String
-        Dim valueStr11 As String = str.Replace("\P", "&")
-        Dim strArr() As String = valueStr11.Split(New String() {"&"}, StringSplitOptions.None)
+        Dim strArr() As String = str.Split(New String() {"\P"}, StringSplitOptions.None)
         Dim i As Integer = 0
         For i = 0 To strArr.Length - 1
 

@@ -1787,13 +1787,12 @@ Public Class RevitDwgClass
     End Sub
 
     ''' <summary>
-    ''' Returns only the first non-empty paragraph of an MText string. "\P" and any literal "&amp;"
-    ''' both split paragraphs. Example: "{\fArial;AB}\PCD" gives "AB", because the font code and
+    ''' Returns only the first non-empty paragraph of an MText string. "\P" splits paragraphs.
+    ''' Example: "{\fArial;AB}\PCD" gives "AB", because the font code and
     ''' braces are removed and "CD" is dropped. A stacked "\S1/2;" becomes "(1/2)".
     ''' </summary>
     Private Shared Function GetMTextContents(str As String) As String
-        Dim s As String = str.Replace("\P", "&")
-        Dim pArr() As String = s.Split(New String() {"&"}, StringSplitOptions.None)
+        Dim pArr() As String = str.Split(New String() {"\P"}, StringSplitOptions.None)
         Dim i As Integer
         For i = 0 To pArr.Length - 1
             pArr(i) = System.Text.RegularExpressions.Regex.Replace(pArr(i), "(?<!\\)[{}]|\\[OLP\~]|\\[CFHTQWA][^;]*;", "",
