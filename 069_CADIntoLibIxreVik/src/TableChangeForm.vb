@@ -540,7 +540,7 @@ Public Class TableChangeForm
         ' drop-down lists are refilled with the new header names, and missing columns are
         ' appended.
         If Me.grdSrcData.ColumnCount > 0 Then
-            For i As Integer = 0 To ColumnCount - 1
+            For i As Integer = 0 To ColumnCount + 1
                 If i > grdSrcData.Columns.Count - 1 Then
                     AddGrdSrcColumns(columnNames)
                     Continue For

@@ -108,5 +108,45 @@ Namespace CADIntoLibTests
             Assert.That(Types(drawing, "CX窗", "宽度", "高度", "默认窗台高度"), [Is].EqualTo({"C1515(1500x1500): 1500x1500x900"}))
             Assert.That(messages.Last(), [Is].EqualTo("成功识别2个门窗洞类型"))
         End Sub
+
+        <Test>
+        Public Sub AWiderTableBoxedAfterANarrowerOneKeepsAllItsColumns()
+            ' two tables in one drawing, the second 10 m below the first and one column wider
+            Dim tables As String()()() = {New String()() {({"柱号", "截面尺寸"}), ({"KZ1", "400x600"})},
+                                          New String()() {({"柱号", "截面尺寸", "备注"}), ({"KZ2", "500x500", "角柱"})}}
+            Dim drawing As New MepDrawing({})
+            Dim entities As New List(Of String)
+            For t As Integer = 0 To 1
+                Dim top As Double = -10000 * t, columns As Integer = tables(t)(0).Length
+                For r As Integer = 0 To 2
+                    entities.Add(MepDrawing.DxfLine("TABLE", 0, top - 1000 * r, 3000 * columns, top - 1000 * r))
+                Next
+                For c As Integer = 0 To columns
+                    entities.Add(MepDrawing.DxfLine("TABLE", 3000 * c, top, 3000 * c, top - 2000))
+                Next
+                For r As Integer = 0 To 1
+                    For c As Integer = 0 To columns - 1
+                        entities.Add(MepDrawing.DxfText("TABLE", 3000 * c + 300, top - 1000 * r - 650, tables(t)(r)(c)))
+                    Next
+                Next
+            Next
+            drawing.Link(entities.ToArray())
+            Using boxes As New MessageBoxWatcher()
+                GetType(CADIntoLibIxreVik.PoleTableChangeCmd).GetMethod("InitTableForm", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(New CADIntoLibIxreVik.PoleTableChangeCmd(), Nothing)
+                Dim form = CType(FuncIxreVik.PubModule.m_Handler.m_Form, CADIntoLibIxreVik.TableChangeForm)
+                Try
+                    For t As Integer = 0 To 1
+                        form.PickBoxChange(New Autodesk.Revit.UI.Selection.PickedBox With {
+                                           .Min = New XYZ(-500 / 304.8, (-10000 * t - 2500) / 304.8, 0), .Max = New XYZ(9500 / 304.8, (-10000 * t + 500) / 304.8, 0)})
+                    Next
+                    ' the rows of both boxes are in the upper grid, the second one's third column too
+                    Dim values = form.grdSrcData.Rows.Cast(Of DataGridViewRow)().SelectMany(Function(row) row.Cells.Cast(Of DataGridViewCell)()).Select(Function(cell) CStr(cell.Value))
+                    Assert.That(values, Has.Member("KZ1").And.Member("KZ2").And.Member("角柱"))
+                Finally
+                    FuncIxreVik.PubModule.m_Handler.RestoreData()
+                    form.Dispose()
+                End Try
+            End Using
+        End Sub
     End Class
 End Namespace
