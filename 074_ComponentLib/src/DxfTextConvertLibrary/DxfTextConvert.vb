@@ -49,7 +49,7 @@ Public Class DxfTextConvert
             If (num3 = -1) OrElse (num3 >= (text3.Length - ((2 + num2) - 1))) Then
                 ' The remaining tail is kept only if some escape was already converted. Otherwise
                 ' text2 stays empty and the original is returned.
-                If (num3 = -1) AndAlso flag3 Then
+                If flag3 Then
                     text2 = (text2 & text3)
                 End If
                 Exit Do
