@@ -27,7 +27,7 @@ Public Class DuctChangeCmd
         Dim P = Process.GetCurrentProcess().MainWindowHandle
         ' The form is modeless, so Execute returns while it stays open. The handler reference
         ' below blocks the other commands.
-        m_Form.Show(Forms.Control.FromHandle(P))
+        m_Form.Show(New PeltaTia.WindowsHandler)
         FuncIxreVik.PubModule.m_Handler.m_Form = m_Form
         Return Result.Succeeded
     End Function

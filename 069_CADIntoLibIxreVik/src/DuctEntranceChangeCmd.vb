@@ -25,7 +25,7 @@ Public Class DuctEntranceChangeCmd
         Cache.SetCacheData("风口")
         m_Form.Init("风口转化", RevitDwgClass.ZFCol, RevitDwgClass.ZLCol, RevitDwgClass.AllLayerCol)
         Dim P = Process.GetCurrentProcess().MainWindowHandle
-        m_Form.Show(Forms.Control.FromHandle(P))
+        m_Form.Show(New PeltaTia.WindowsHandler)
         ' While this reference is set, every later command's Init call returns False.
         FuncIxreVik.PubModule.m_Handler.m_Form = m_Form
         Return Result.Succeeded
