@@ -69,13 +69,7 @@ Public Class ExpansionJointChangeFrm
         ElseIf CInt(obj) = ExternalEventManager.enumEventType.LOADFAMILY Then
             ' The four default joint families are loaded only when no type matches the current
             ' keywords.
-            If keyStrs.Count = 0 Then
-                If String.IsNullOrEmpty(Me.TextEdit1.Text) = False Then
-                    keyStrs = Me.TextEdit1.Text.Split(","c, "、"c, "，"c).ToList()
-                Else
-                    keyStrs.Add("缝")
-                End If
-            End If
+            If keyStrs.Count = 0 Then keyStrs = KeyWords()
             Dim types = FilteredClass(Of Element).GetGirderTypeNames(keyStrs)
             If types Is Nothing OrElse types.Count = 0 Then
                 Dim trans = New Transaction(m_doc, "load family")
@@ -206,15 +200,16 @@ Public Class ExpansionJointChangeFrm
         Change(False)
         Return True
     End Function
+    ''' <summary>
+    ''' Keywords split on ",", "、" or "，". For example, "a,b、c" gives three keys. An empty box
+    ''' falls back to "缝".
+    ''' </summary>
+    Private Function KeyWords() As List(Of String)
+        If String.IsNullOrEmpty(Me.TextEdit1.Text) = False Then Return Me.TextEdit1.Text.Split(","c, "、"c, "，"c).ToList()
+        Return New List(Of String) From {"缝"}
+    End Function
     Public Overloads Sub Change(bn As Boolean)
-        ' Keywords split on ",", "、" or "，". For example, "a,b、c" gives three keys. An empty box
-        ' falls back to "缝".
-        keyStrs = New List(Of String)
-        If String.IsNullOrEmpty(Me.TextEdit1.Text) = False Then
-            keyStrs = Me.TextEdit1.Text.Split(","c, "、"c, "，"c).ToList()
-        Else
-            keyStrs.Add("缝")
-        End If
+        keyStrs = KeyWords()
 
         ' Conversion stops when the model has no family type matching any keyword.
         Dim types = FilteredClass(Of Element).GetGirderTypes(keyStrs)
@@ -316,13 +311,7 @@ Public Class ExpansionJointChangeFrm
         reFrm.m_data = Me.m_data
         ' This exits if a supplement window is already open.
         If PublicMethod.IsFromOpen(reFrm) Then Exit Sub
-        Dim keyStrs As New List(Of String)
-        If String.IsNullOrEmpty(Me.TextEdit1.Text) = False Then
-            keyStrs = Me.TextEdit1.Text.Split(","c, "、"c, "，"c).ToList()
-        Else
-            keyStrs.Add("缝")
-        End If
-        reFrm.Init(keyStrs)
+        reFrm.Init(KeyWords())
         Dim mainHandle As IntPtr = System.Diagnostics.Process.GetCurrentProcess().MainWindowHandle
         reFrm.Show(New PeltaTia.WindowsHandler)
     End Sub

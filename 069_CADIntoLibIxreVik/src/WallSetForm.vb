@@ -506,7 +506,6 @@ Public Class WallSetForm
         Dim wallWideCol As New Collection
         Dim wallNames As New Collection
         Dim wallNameLiensCol As New Collection
-        Dim MCDLines As New Collection
 
         mReFailList = New List(Of InspectClass)
 
@@ -785,7 +784,6 @@ Public Class WallSetForm
         Dim wallWideCol As New Collection
         Dim wallNames As New Collection
         Dim wallNameLiensCol As New Collection
-        Dim MCDLines As New Collection
 
         mReFailList = New List(Of InspectClass)
         Dim Count As Integer = 0
