@@ -106,10 +106,13 @@ Public Class TCH_OPENING
             txtsize = higth * bili * Scaling
             Dim txtobj As New TextObjectBlock
             Dim ts As New Drawing2D.GraphicsPath
+            Dim ff As New FontFamily("arial")
             ' The path is used only to measure the string. Style 2 is FontStyle.Italic. The text
             ' object receives only the size and string, not this font.
-            ts.AddString(mstr, New FontFamily("arial"), 2, CSng(txtsize), New Point(0, 0), StringFormat.GenericDefault)
+            ts.AddString(mstr, ff, 2, CSng(txtsize), New Point(0, 0), StringFormat.GenericDefault)
             Dim tsbound As RectangleF = ts.GetBounds
+            ts.Dispose()
+            ff.Dispose()
 
             '添加文字
             Dim txPt As PointDouble
@@ -563,8 +566,11 @@ Public Class TCH_OPENING
             txtsize = higth * bili * Scaling
             Dim txtobj As New TextObjectBlock
             Dim ts As New Drawing2D.GraphicsPath
-            ts.AddString(mstr, New FontFamily("arial"), 2, CSng(txtsize), New Point(0, 0), StringFormat.GenericDefault)
+            Dim ff As New FontFamily("arial")
+            ts.AddString(mstr, ff, 2, CSng(txtsize), New Point(0, 0), StringFormat.GenericDefault)
             Dim tsbound As RectangleF = ts.GetBounds
+            ts.Dispose()
+            ff.Dispose()
 
             '添加文字
             Dim txPt As PointDouble
@@ -669,8 +675,11 @@ Public Class TCH_OPENING
             txtsize = higth * bili * Scaling
             Dim txtobj As New TextObjectBlock
             Dim ts As New Drawing2D.GraphicsPath
-            ts.AddString(mstr, New FontFamily("arial"), 2, CSng(txtsize), New Point(0, 0), StringFormat.GenericDefault)
+            Dim ff As New FontFamily("arial")
+            ts.AddString(mstr, ff, 2, CSng(txtsize), New Point(0, 0), StringFormat.GenericDefault)
             Dim tsbound As RectangleF = ts.GetBounds
+            ts.Dispose()
+            ff.Dispose()
 
             '添加文字
             Dim txPt As PointDouble
@@ -693,9 +702,8 @@ Public Class TCH_OPENING
             txtobj.TextStr = trec.caption
             txtobj.X = txPt.X
             txtobj.Y = txPt.Y
-            ' Only this opening's angle sets the label rotation. insert.Angle moves the label's
-            ' position but does not turn it.
-            txtobj.Angle = 360 - angle
+            ' The label turns with the opening and with the insert.
+            txtobj.Angle = 360 - (angle + insert.Angle)
             cad.AppendObject(fileno, txtobj, trec)
         End If
 
@@ -769,8 +777,11 @@ Public Class TCH_OPENING
             txtsize = higth * bili * Scaling
             Dim txtobj As New TextObjectBlock
             Dim ts As New Drawing2D.GraphicsPath
-            ts.AddString(mstr, New FontFamily("arial"), 2, CSng(txtsize), New Point(0, 0), StringFormat.GenericDefault)
+            Dim ff As New FontFamily("arial")
+            ts.AddString(mstr, ff, 2, CSng(txtsize), New Point(0, 0), StringFormat.GenericDefault)
             Dim tsbound As RectangleF = ts.GetBounds
+            ts.Dispose()
+            ff.Dispose()
 
             '添加文字
             Dim txPt As PointDouble
@@ -799,7 +810,7 @@ Public Class TCH_OPENING
             txtobj.TextStr = trec.caption
             txtobj.X = txPt.X
             txtobj.Y = txPt.Y
-            txtobj.Angle = 360 - angle
+            txtobj.Angle = 360 - (angle + insert.Angle)
             cad.AppendObject(fileno, txtobj, trec)
         End If
 
@@ -807,7 +818,7 @@ Public Class TCH_OPENING
         Dim tgrec As New GraphyRec
         LoadCADClass.cadfid += 1
         tgrec.fid = LoadCADClass.cadfid
-        tgrec.status = 0
+        tgrec.status = CType(DxfInto.BlocksCol.Item(insert.BlockName), BlockClass).id
 
         Dim lineobjs() As PolyLineBlock = Nothing
         Dim arcobjs() As ArcBlock = Nothing
@@ -883,8 +894,8 @@ Public Class TCH_OPENING
         Else
             ReDim Preserve arcobjs(arcobjs.Length)
         End If
-        ' The radius is taken from mWidth directly, not from the transformed points.
-        arcobjs(arcobjs.Length - 1) = GraphyClass.ArcObj(pt2, mcd.mWidth, startAngle, endAngle)
+        ' The radius is taken from the transformed hinge and leaf end points.
+        arcobjs(arcobjs.Length - 1) = GraphyClass.ArcObj(pt2, Math.Sqrt((pt4.X - pt2.X) ^ 2 + (pt4.Y - pt2.Y) ^ 2), startAngle, endAngle)
 
     End Sub
 
@@ -1063,7 +1074,7 @@ Public Class TCH_OPENING
         Else
             ReDim Preserve arcobjs(arcobjs.Length)
         End If
-        arcobjs(arcobjs.Length - 1) = GraphyClass.ArcObj(p3, mcd.mlcMWidth, startAngle, endAngle)
+        arcobjs(arcobjs.Length - 1) = GraphyClass.ArcObj(p3, Math.Sqrt((p4.X - p3.X) ^ 2 + (p4.Y - p3.Y) ^ 2), startAngle, endAngle)
 
     End Sub
 
