@@ -87,8 +87,8 @@ Public Class TCH_TEXT : Inherits DXFEntity
         ' status carries the block id. Top-level text uses 0.
         cadinfo.status = DirectCast(BlocksCol(insert.BlockName), BlockClass).id
         cadinfo.caption = mstr
-        GetTextPt(bstr, angle, position, mstr, textSize)
-        AddEntityFont1(fno, cadinfo, cad, bstr, angle, textSize, cadPen)
+        GetTextPt(bstr, angle + insert.Angle, position, mstr, textSize)
+        AddEntityFont1(fno, cadinfo, cad, bstr, angle + insert.Angle, textSize, cadPen)
     End Sub
 
 End Class
