@@ -47,10 +47,10 @@ Public Class TCH_WALL : Inherits DXFEntity
             Dim leftPts(1), rightPts(1) As CadLib.PointDouble
             ' The left width is offset at +90 degrees and the right width at -90, both
             ' perpendicular to the wall line.
-            leftPts(0) = GetExtendPt(wallBegin, Tangle + 90, leftWidth)
-            leftPts(1) = GetExtendPt(wallEnd, Tangle + 90, leftWidth)
-            rightPts(0) = GetExtendPt(wallBegin, Tangle - 90, rightWidth)
-            rightPts(1) = GetExtendPt(wallEnd, Tangle - 90, rightWidth)
+            leftPts(0) = GetExtendPt(wallBegin, Tangle + 90, leftWidth * Scaling)
+            leftPts(1) = GetExtendPt(wallEnd, Tangle + 90, leftWidth * Scaling)
+            rightPts(0) = GetExtendPt(wallBegin, Tangle - 90, rightWidth * Scaling)
+            rightPts(1) = GetExtendPt(wallEnd, Tangle - 90, rightWidth * Scaling)
             ' This order closes the outline: left edge, end cap, right edge walked back, then
             ' start cap.
             lineObjs(0) = LineObj(leftPts(0), leftPts(1))
@@ -77,14 +77,14 @@ Public Class TCH_WALL : Inherits DXFEntity
             Dim arcObjs(1) As CadLib.ArcBlock
             ' The left width widens the radius and the right width narrows it, so the band keeps
             ' the same sides as the straight form.
-            arcObjs(0) = ArcObj(CenterPoint, radius + leftWidth, startAngle, endAngle)
-            arcObjs(1) = ArcObj(CenterPoint, radius - rightWidth, startAngle, endAngle)
+            arcObjs(0) = ArcObj(CenterPoint, radius + leftWidth * Scaling, startAngle, endAngle)
+            arcObjs(1) = ArcObj(CenterPoint, radius - rightWidth * Scaling, startAngle, endAngle)
 
             Dim lineObjs(1) As CadLib.PolyLineBlock
             Dim leftArcPts(1), rightArcPts(1) As CadLib.PointDouble
             ' The end caps join the matching ends of the outer and inner arcs.
-            GetArcTowPs(CenterPoint, radius + leftWidth, startAngle, endAngle, leftArcPts)
-            GetArcTowPs(CenterPoint, radius - rightWidth, startAngle, endAngle, rightArcPts)
+            GetArcTowPs(CenterPoint, radius + leftWidth * Scaling, startAngle, endAngle, leftArcPts)
+            GetArcTowPs(CenterPoint, radius - rightWidth * Scaling, startAngle, endAngle, rightArcPts)
             lineObjs(0) = LineObj(leftArcPts(0), rightArcPts(0))
             lineObjs(1) = LineObj(leftArcPts(1), rightArcPts(1))
 
