@@ -501,7 +501,7 @@ Public NotInheritable Class ArcBlock
     Public Function IsBetweenAngle(ByVal x As Integer, ByVal y As Integer) As Boolean
         Dim n As Integer = MathClass.GetLineAngle(x, y, (DblMbr.XMin + DblMbr.XMax) / 2, (DblMbr.YMin + DblMbr.YMax) / 2)
         If Me.StartAng < Me.EndAng Then
-            If n >= Me.StartAng AndAlso n <= Me.EndAng Then
+            If (n >= Me.StartAng AndAlso n <= Me.EndAng) OrElse (n - 360 >= Me.StartAng AndAlso n - 360 <= Me.EndAng) Then
                 Return True
             End If
         Else
