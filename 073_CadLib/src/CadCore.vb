@@ -702,11 +702,12 @@ Public Class CadCore
         End If
         '偏移位置
         If Not offsetXText Is Nothing Then
-            If Trim(offsetXText.Text) <> "" Then
-                CoreObj.offsetX = CDbl(offsetXText.Text)
+            Dim offVal As Double
+            If Trim(offsetXText.Text) <> "" AndAlso Double.TryParse(offsetXText.Text, offVal) Then
+                CoreObj.offsetX = offVal
             End If
-            If Trim(offsetYText.Text) <> "" Then
-                CoreObj.offsetY = CDbl(offsetYText.Text)
+            If Trim(offsetYText.Text) <> "" AndAlso Double.TryParse(offsetYText.Text, offVal) Then
+                CoreObj.offsetY = offVal
             End If
         End If
 
@@ -848,7 +849,10 @@ Public Class CadCore
                 e.Cancel = True
                 Exit Sub
             ElseIf mr = MsgBoxResult.Yes Then
-                Save()
+                If Save() = False Then
+                    e.Cancel = True
+                    Exit Sub
+                End If
             End If
         End If
         CoreObj = Nothing
@@ -919,6 +923,17 @@ Public Class CadCore
         TipTool.TextValue.Visible = False
     End Sub
 
+    Private cursorCache As New System.Collections.Generic.Dictionary(Of String, Cursor)
+
+    Private Function LoadCursor(ByVal name As String) As Cursor
+        Dim cur As Cursor = Nothing
+        If Not cursorCache.TryGetValue(name, cur) Then
+            cur = New Cursor(Me.GetType(), name)
+            cursorCache.Add(name, cur)
+        End If
+        Return cur
+    End Function
+
     Private Sub SetFormCursor()
         ' Tool 1 always gets the hand cursor, whatever thisCursor holds.
         If CoreObj.Tool = 1 Then
@@ -926,13 +941,13 @@ Public Class CadCore
         ElseIf thisCursor = CursorType.DefCursor Then
             ' Cursors come from resources embedded beside this type, so the names must match the
             ' embedded files.
-            PanelDraw.Cursor = New Cursor(Me.GetType(), "DefCursor.cur")
+            PanelDraw.Cursor = LoadCursor("DefCursor.cur")
         ElseIf thisCursor = CursorType.CrossCursor Then
-            PanelDraw.Cursor = New Cursor(Me.GetType(), "CrossCursor.cur")
+            PanelDraw.Cursor = LoadCursor("CrossCursor.cur")
         ElseIf thisCursor = CursorType.RectCursor Then
-            PanelDraw.Cursor = New Cursor(Me.GetType(), "RectCursor.cur")
+            PanelDraw.Cursor = LoadCursor("RectCursor.cur")
         ElseIf thisCursor = CursorType.RotateCursor Then
-            PanelDraw.Cursor = New Cursor(Me.GetType(), "RotateCursor.cur")
+            PanelDraw.Cursor = LoadCursor("RotateCursor.cur")
         End If
     End Sub
 
@@ -941,13 +956,13 @@ Public Class CadCore
         ' it was.
         thisCursor = curCursor
         If curCursor = CursorType.DefCursor Then
-            PanelDraw.Cursor = New Cursor(Me.GetType(), "DefCursor.cur")
+            PanelDraw.Cursor = LoadCursor("DefCursor.cur")
         ElseIf curCursor = CursorType.CrossCursor Then
-            PanelDraw.Cursor = New Cursor(Me.GetType(), "CrossCursor.cur")
+            PanelDraw.Cursor = LoadCursor("CrossCursor.cur")
         ElseIf curCursor = CursorType.RectCursor Then
-            PanelDraw.Cursor = New Cursor(Me.GetType(), "RectCursor.cur")
+            PanelDraw.Cursor = LoadCursor("RectCursor.cur")
         ElseIf curCursor = CursorType.RotateCursor Then
-            PanelDraw.Cursor = New Cursor(Me.GetType(), "RotateCursor.cur")
+            PanelDraw.Cursor = LoadCursor("RotateCursor.cur")
         End If
     End Sub
 
@@ -1252,6 +1267,7 @@ Public Class CadCore
             End If
             CoreObj.AddObj(obj.ObjCode, fno, rec.fid, rec.caption, rec.type, rec.status, obj.PenCode, obj.PatternCode, s)
             RaiseEvent ComponentGJChange(fno, rec.fid)
+            Return True
         End SyncLock
     End Function
 
@@ -1306,6 +1322,7 @@ Public Class CadCore
                 ' ReShowObjectIn3D and EditObjectOther.
                 RaiseEvent ComponentGJDelete(fno, fid)
                 RaiseEvent ComponentGJChange(fno, fid)
+                Return True
             Catch ex As Exception
                 MsgBox(ex.Message)
             End Try
@@ -1323,6 +1340,7 @@ Public Class CadCore
             CoreObj.EditObj(obj.ObjCode, fno, rec.fid, 3, rec.caption, rec.type, rec.status, s, obj.PenCode, obj.PatternCode)
             RaiseEvent ComponentGJDelete(fno, fid)
             RaiseEvent ComponentGJChange(fno, fid)
+            Return True
         End SyncLock
     End Function
 
