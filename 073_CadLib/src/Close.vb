@@ -255,6 +255,9 @@ Public Class CloseArea
         For i As Integer = 1 To AllPS.Count
             Dim cl As CloseLine = AllPS(i)
             For Each CurPoint As ClosePoint In cl.value
+                If CurPoint.ToPoint = cl.key Then
+                    Continue For
+                End If
                 Dim tempOnePoint As ClosePoint = CurPoint
                 TempPoints.Clear() : TempPoints.Add(cl.key, cl.key.X & "_" & cl.key.Y) : TempPoints.Add(CurPoint.ToPoint, CurPoint.ToPoint.X & "_" & CurPoint.ToPoint.Y)
                 Me.GetOneArea(AllPS, AllCloseArea, TempPoints, CurPoint, True)
@@ -288,10 +291,11 @@ Public Class CloseArea
                 If TypeOf (tempObj) Is PolyLineBlock Then
                     Dim tempPolyLine As PolyLineBlock = tempObj
                     Dim tempPt As New Point(pt.X, Integer.MaxValue), ptResult As Point
-                    MathClass.LineCross(pt, tempPt, tempPolyLine.ps(0).GetPoint, tempPolyLine.ps(1).GetPoint, ptResult, True)
-                    If ptResult.Y < dblMinY Then
-                        CurFNO = FNOs(i) : CurFID = intLayers(j) : dblMinY = ptResult.Y
-                    End If
+                    For k As Integer = 0 To tempPolyLine.ps.Length - 2
+                        If MathClass.LineCross(pt, tempPt, tempPolyLine.ps(k).GetPoint, tempPolyLine.ps(k + 1).GetPoint, ptResult, True) AndAlso ptResult.Y < dblMinY Then
+                            CurFNO = FNOs(i) : CurFID = intLayers(j) : dblMinY = ptResult.Y
+                        End If
+                    Next
                 ElseIf TypeOf (tempObj) Is ArcBlock Then
                     Dim ar As ArcBlock = tempObj
                     Dim tempColl As New Collection
@@ -321,6 +325,7 @@ Public Class CloseArea
             pa.AddPolygon(resultPoly.ToSingle)
             If pa.IsVisible(pt) Then
                 CloseGraphy = New GraphicsBlock() {resultPoly}
+                pa.Dispose()
                 Exit Sub
             End If
         End If
@@ -331,6 +336,7 @@ Public Class CloseArea
             pa.AddPolygon(resultPoly.ToSingle)
             If pa.IsVisible(pt) Then
                 CloseGraphy = New GraphicsBlock() {resultPoly}
+                pa.Dispose()
                 Exit Sub
             End If
         End If
@@ -345,6 +351,9 @@ Public Class CloseArea
         Dim Cl As CloseLine = AllPs.Item(tempKey)
         tempKey = pt2.X & "_" & pt2.Y
         Dim pt As ClosePoint = Cl.value.Item(tempKey)
+        If pt.ToPoint = Cl.key Then
+            Exit Sub
+        End If
         If LeftHand AndAlso pt.LeftHand Then
             Exit Sub
         End If

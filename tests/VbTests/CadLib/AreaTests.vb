@@ -55,6 +55,38 @@ Namespace CadLibTests
         End Sub
 
         <Test>
+        Public Sub ThePointPicksTheRoomBehindTheNearestSegmentOfALongerPolyline()
+            Using d As New Drawing()
+                ' the two rooms, with the top wall and the wall between them drawn as polylines of three points
+                ' whose first segments the upward ray from the point misses
+                d.AddLine(1, 0, 0, 1000, 0)
+                d.AddLine(2, 1000, 0, 1000, 1000)
+                d.AddLine(3, 1000, 1000, 1000, 2000)
+                d.Cad.AppendObject(Drawing.Fno, New PolyLineBlock With {.ps = {New PointDouble(1000, 2000), New PointDouble(800, 2000), New PointDouble(0, 2000)}}, New GraphyRec With {.fid = 4})
+                d.AddLine(5, 0, 2000, 0, 1000)
+                d.AddLine(6, 0, 1000, 0, 0)
+                d.Cad.AppendObject(Drawing.Fno, New PolyLineBlock With {.ps = {New PointDouble(0, 1000), New PointDouble(200, 1000), New PointDouble(1000, 1000)}}, New GraphyRec With {.fid = 7})
+                Dim room() As GraphicsBlock = Nothing
+                d.Cad.GetCloseAreaByPoint({Drawing.Fno}, New Point(400, 600), room)
+                Assert.That(Areas(room), [Is].EqualTo({1000000.0}))
+                Dim ps() As PointDouble = CType(room(0), PolyLineBlock).ps
+                Assert.That({ps.Min(Function(p) p.Y), ps.Max(Function(p) p.Y)}, [Is].EqualTo({0, 1000}))
+            End Using
+        End Sub
+
+        <Test>
+        Public Sub AClosedPolylineInTheLayerLeavesTheRoomsFound()
+            Using d As New Drawing()
+                DrawWall(d)
+                ' a column outline drawn as one polyline that ends where it began
+                d.Cad.AppendObject(Drawing.Fno, New PolyLineBlock With {.ps = {New PointDouble(4000, 0), New PointDouble(4500, 0), New PointDouble(4500, 500), New PointDouble(4000, 500), New PointDouble(4000, 0)}}, New GraphyRec With {.fid = 9})
+                Dim inner() As GraphicsBlock = Nothing
+                d.Cad.GetInnerArea({Drawing.Fno}, inner)
+                Assert.That(Areas(inner), [Is].EqualTo({4000000.0}))
+            End Using
+        End Sub
+
+        <Test>
         Public Sub TheInnerAreaIsTheRoomAndTheOuterAreaTheWallsOutline()
             Using d As New Drawing()
                 DrawWall(d)
