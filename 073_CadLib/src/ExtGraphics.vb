@@ -172,11 +172,25 @@ Public Class ExtGraphics
     End Sub
     Sub DrawString(ByVal s As String, ByVal font As System.Drawing.Font, ByVal brush As System.Drawing.Brush, ByVal x As Single, ByVal y As Single, ByVal format As System.Drawing.StringFormat)
         g.DrawString(s, font, brush, x, y, format)
-        ' Measures with GenericDefault, not format, so the recorded box always extends right and
-        ' down from x, y.
+        ' Measures with GenericDefault, not format, then shifts the recorded box by the format's
+        ' alignment so it covers text placed left of or above x, y.
         Dim sz As SizeF = g.MeasureString(s, font, New PointF(0, 0), StringFormat.GenericDefault)
-        AddXY(x, y)
-        AddXY(x + sz.Width, y + sz.Height)
+        Dim left As Single = x
+        Dim top As Single = y
+        If format IsNot Nothing Then
+            If format.Alignment = StringAlignment.Far Then
+                left = x - sz.Width
+            ElseIf format.Alignment = StringAlignment.Center Then
+                left = x - sz.Width / 2
+            End If
+            If format.LineAlignment = StringAlignment.Far Then
+                top = y - sz.Height
+            ElseIf format.LineAlignment = StringAlignment.Center Then
+                top = y - sz.Height / 2
+            End If
+        End If
+        AddXY(left, top)
+        AddXY(left + sz.Width, top + sz.Height)
     End Sub
     Sub DrawString(ByVal s As String, ByVal font As System.Drawing.Font, ByVal brush As System.Drawing.Brush, ByVal pt As System.Drawing.PointF)
         g.DrawString(s, font, brush, pt)
@@ -185,10 +199,7 @@ Public Class ExtGraphics
         AddXY(pt.X + sz.Width, pt.Y + sz.Height)
     End Sub
     Sub DrawString(ByVal s As String, ByVal font As System.Drawing.Font, ByVal brush As System.Drawing.Brush, ByVal pt As System.Drawing.PointF, ByVal format As System.Drawing.StringFormat)
-        g.DrawString(s, font, brush, pt, format)
-        Dim sz As SizeF = g.MeasureString(s, font, New PointF(0, 0), StringFormat.GenericDefault)
-        AddXY(pt.X, pt.Y)
-        AddXY(pt.X + sz.Width, pt.Y + sz.Height)
+        DrawString(s, font, brush, pt.X, pt.Y, format)
     End Sub
     Sub DrawString(ByVal s As String, ByVal font As System.Drawing.Font, ByVal brush As System.Drawing.Brush, ByVal layoutRectangle As System.Drawing.RectangleF)
         g.DrawString(s, font, brush, layoutRectangle)
