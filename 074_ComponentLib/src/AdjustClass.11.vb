@@ -94,7 +94,7 @@ Partial Public Class AdjustClass
                                 ' above gets no such adjustment.
                                 IntArcs(i).EndAngle += 360
                             End If
-                            AddArc(fno1, gRecNew, CadObj, IntArcs(i).OriginPt, IntArcs(i).Radius, IntArcs(i).StartAngle, IntArcs(i).EndAngle, pencode1)
+                            AddArc(fno1, gRecNew, CadObj, IntArcs(i).OriginPt, IntArcs(i).Radius, IntArcs(i).StartAngle, IntArcs(i).EndAngle, pencode2)
                             arcPt1 = ComponentMath.GetExtendPt(OutArcs(i).OriginPt, OutArcs(i).StartAngle, OutArcs(i).Radius)
                             arcPt2 = ComponentMath.GetExtendPt(OutArcs(i).OriginPt, OutArcs(i).EndAngle, OutArcs(i).Radius)
                             If ComponentMath.IsSamePoint(arcPt1, arcPt2) Then
@@ -102,7 +102,7 @@ Partial Public Class AdjustClass
                             ElseIf OutArcs(i).EndAngle < OutArcs(i).StartAngle Then
                                 OutArcs(i).EndAngle += 360
                             End If
-                            AddArc(fno2, gRecNew, CadObj, OutArcs(i).OriginPt, OutArcs(i).Radius, OutArcs(i).StartAngle, OutArcs(i).EndAngle, pencode2)
+                            AddArc(fno2, gRecNew, CadObj, OutArcs(i).OriginPt, OutArcs(i).Radius, OutArcs(i).StartAngle, OutArcs(i).EndAngle, pencode3)
                             k = DBOperationClass.GetWallPlyByType(gRecNew.type)
                             ' The label follows the centre arc and carries the wall thickness k.
                             AddArcFont(fno3, gRecNew, CadObj, MidArcs(i).OriginPt, MidArcs(i).Radius, MidArcs(i).StartAngle, MidArcs(i).EndAngle, k, pencode4)
@@ -216,7 +216,7 @@ Partial Public Class AdjustClass
                             ElseIf IntArcs(i).EndAngle < IntArcs(i).StartAngle Then
                                 IntArcs(i).EndAngle += 360
                             End If
-                            AddArc(fno1, gRecNew, CadObj, IntArcs(i).OriginPt, IntArcs(i).Radius, IntArcs(i).StartAngle, IntArcs(i).EndAngle, pencode1)
+                            AddArc(fno1, gRecNew, CadObj, IntArcs(i).OriginPt, IntArcs(i).Radius, IntArcs(i).StartAngle, IntArcs(i).EndAngle, pencode2)
                             arcPt1 = ComponentMath.GetExtendPt(OutArcs(i).OriginPt, OutArcs(i).StartAngle, OutArcs(i).Radius)
                             arcPt2 = ComponentMath.GetExtendPt(OutArcs(i).OriginPt, OutArcs(i).EndAngle, OutArcs(i).Radius)
                             If ComponentMath.IsSamePoint(arcPt1, arcPt2) Then
@@ -224,7 +224,7 @@ Partial Public Class AdjustClass
                             ElseIf OutArcs(i).EndAngle < OutArcs(i).StartAngle Then
                                 OutArcs(i).EndAngle += 360
                             End If
-                            AddArc(fno2, gRecNew, CadObj, OutArcs(i).OriginPt, OutArcs(i).Radius, OutArcs(i).StartAngle, OutArcs(i).EndAngle, pencode2)
+                            AddArc(fno2, gRecNew, CadObj, OutArcs(i).OriginPt, OutArcs(i).Radius, OutArcs(i).StartAngle, OutArcs(i).EndAngle, pencode3)
                             k = DBOperationClass.GetWallPlyByType(gRecNew.type)
                             AddArcFont(fno3, gRecNew, CadObj, MidArcs(i).OriginPt, MidArcs(i).Radius, MidArcs(i).StartAngle, MidArcs(i).EndAngle, k, pencode4)
                         ElseIf ArcSelectFids(i) > 0 Then
@@ -492,7 +492,7 @@ Partial Public Class AdjustClass
             ' The thickness is the first value plus twice the second, e.g. 240 and 60 give 360. A
             ' failed query or no rows gives 0.
             ply += CInt(ds.Tables(0).Rows(0).Item("value"))
-            ply += 2 * CInt(ds.Tables(0).Rows(1).Item("value"))
+            If ds.Tables(0).Rows.Count > 1 Then ply += 2 * CInt(ds.Tables(0).Rows(1).Item("value"))
             Return ply
         End If
         Return GraphySizeClass.GetWallWidth(cptType)
