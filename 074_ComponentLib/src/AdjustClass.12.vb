@@ -241,7 +241,7 @@ Partial Public Class AdjustClass
                 Exit Sub
             End If
 
-            EditArcObj(fid, opt, pskta, EndAngle)
+            EditArcObj(fid, opt, EndAngle, pskta)
             Exit Sub
 
         ElseIf IsSamePoint(pt1, ert) Then
@@ -687,17 +687,17 @@ Partial Public Class AdjustClass
 
         lay.status = fag
 
-        Me.EditArc(fno, lay, CadObj, GetOriginPtByMbr(ArcObj.DblMbr), GetRadiusByMbr(ArcObj.DblMbr), 360 - ArcObj.EndAng, 360 - ArcObj.StartAng)
+        Me.EditArc(fno, lay, CadObj, GetOriginPtByMbr(ArcObj.DblMbr), GetRadiusByMbr(ArcObj.DblMbr), StartAngle, EndAngle)
         ' Inner outline at radius - typ, outer at radius + typ. For example, radius 3000 with
         ' thickness 240 gives 2880 and 3120.
-        Me.EditArc(fno1, lay, CadObj, GetOriginPtByMbr(ArcObj.DblMbr), GetRadiusByMbr(ArcObj.DblMbr) - typ, 360 - ArcObj.EndAng, 360 - ArcObj.StartAng)
-        Me.EditArc(fno2, lay, CadObj, GetOriginPtByMbr(ArcObj.DblMbr), GetRadiusByMbr(ArcObj.DblMbr) + typ, 360 - ArcObj.EndAng, 360 - ArcObj.StartAng)
+        Me.EditArc(fno1, lay, CadObj, GetOriginPtByMbr(ArcObj.DblMbr), GetRadiusByMbr(ArcObj.DblMbr) - typ, StartAngle, EndAngle)
+        Me.EditArc(fno2, lay, CadObj, GetOriginPtByMbr(ArcObj.DblMbr), GetRadiusByMbr(ArcObj.DblMbr) + typ, StartAngle, EndAngle)
         Dim txt As New TextObjectBlock
 
         txt.TextSize = 160
         txt.TextStr = DBOperationClass.GetNameByType(lay.type)
         ' The label is placed typ + 200 from the centreline arc.
-        CalcArcLabPos(txt, GetOriginPtByMbr(ArcObj.DblMbr), GetRadiusByMbr(ArcObj.DblMbr), pskta, peeda, 120, typ + 200)
+        CalcArcLabPos(txt, GetOriginPtByMbr(ArcObj.DblMbr), GetRadiusByMbr(ArcObj.DblMbr), StartAngle, EndAngle, 120, typ + 200)
         relation = CadObj
         Dim tmp As GraphicsBlock = txt
         relation.EditObject(fno3, lay.fid, tmp, lay)
@@ -767,7 +767,7 @@ Partial Public Class AdjustClass
     ''' used; otherwise CalHeight interpolates, and arcs also pass their centre. CInt throws on a
     ''' height string that is not numeric.
     ''' </summary>
-    Private Function GetParam(ByVal fno As Integer, ByVal fid As Integer, ByVal pt1 As PointDouble, ByRef upheight1 As String, ByVal pt2 As PointDouble, ByVal upheight2 As String, ByRef downheight As String, ByRef zcdheight As String) As Boolean
+    Private Function GetParam(ByVal fno As Integer, ByVal fid As Integer, ByVal pt1 As PointDouble, ByRef upheight1 As String, ByVal pt2 As PointDouble, ByRef upheight2 As String, ByRef downheight As String, ByRef zcdheight As String) As Boolean
 
         Dim Entlab As GraphicsBlock = Nothing
         Dim rec As New GraphyRec
@@ -785,7 +785,7 @@ Partial Public Class AdjustClass
         If flag = False Then Return False
 
         If (IsSamePoint(pt1, pt1_1) Or IsSamePoint(pt1, pt1_2)) Then
-            upheight1 = upheight11
+            upheight1 = If(IsSamePoint(pt1, pt1_1), upheight11, upheight12)
             If TypeOf (Entlab) Is PolyLineBlock Then
                 upheight2 = CalHeight(pt1_1, CInt(upheight11), pt1_2, CInt(upheight12), pt2)
             Else

@@ -140,6 +140,27 @@ Namespace DalvonoTests
             End Using
         End Sub
 
+        <Test>
+        Public Sub AnArcWallDrawnOverPartOfAnotherOnItsCircleLeavesNoOverlap()
+            Using p As New DalvonoProject(), watcher As New MessageBoxWatcher()
+                Dim walls As Integer = p.PaperLayer(3, 201)
+                p.Main.ComboPaperType.SelectedIndex = 3
+                ' 绘制弧形墙（三点）: the upper half of the circle round (4000, 14000), radius 3000
+                p.Main.绘制弧形墙三点ToolStripMenuItem.PerformClick()
+                Click(p.Cad, New PointDouble(1000, 14000))
+                Click(p.Cad, New PointDouble(4000, 17000))
+                Click(p.Cad, New PointDouble(7000, 14000))
+                ' the same wall again over the half's right quarter, from (7000, 14000) up to (4000, 17000): the half
+                ' gives that quarter up, and the two, of one kind and on one circle, join again into the half
+                p.Main.绘制弧形墙三点ToolStripMenuItem.PerformClick()
+                Click(p.Cad, New PointDouble(7000, 14000))
+                Click(p.Cad, New PointDouble(5800, 16400))
+                Click(p.Cad, New PointDouble(4000, 17000))
+                AssertArcWall(p.Objects(walls).Values.ToList(), "1000,11000,7000,17000", 14000)
+                Assert.That(watcher.Texts, [Is].Empty)
+            End Using
+        End Sub
+
         ''' <summary>The new arc wall: one arc whose box is its circle's, ending on the horizontal through the centre at x 1000 and 7000.</summary>
         Private Shared Sub AssertArcWall(added As List(Of KeyValuePair(Of GraphicsBlock, GraphyRec)), circle As String, y As Double)
             Assert.That(added.Count, [Is].EqualTo(1))
