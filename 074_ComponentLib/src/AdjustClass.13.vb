@@ -7,7 +7,7 @@ Partial Public Class AdjustClass
     Inherits BaseComponet
 
 #Region "获取元素属性项"
-    Private Function GetParam(ByVal obj As GraphicsBlock, ByVal id As Integer, ByVal pt1 As PointDouble, ByRef upheight1 As String, ByVal pt2 As PointDouble, ByVal upheight2 As String, ByRef downheight As String) As Boolean
+    Private Function GetParam(ByVal obj As GraphicsBlock, ByVal id As Integer, ByVal pt1 As PointDouble, ByRef upheight1 As String, ByVal pt2 As PointDouble, ByRef upheight2 As String, ByRef downheight As String) As Boolean
         Dim id1 As Integer = 0
         Dim id2 As Integer = 0
         id1 = id
