@@ -155,9 +155,8 @@ Partial Public Class AdjustClass
         ReDim OutArcs(0)
         ReDim ArcSelectFids(0)
         ReDim ArcSelectTypes(0)
-        ' This is the only difference from ArcBreak(): the new arc is recorded under fid instead
-        ' of -1. No fid is skipped in the loop below, so an arc already on the layer under this
-        ' fid is also collected as a neighbour.
+        ' Unlike ArcBreak(), the new arc is recorded under fid instead of -1, and the loop below
+        ' skips an arc already on the layer under this fid so it is not split against itself.
         ArcSelectFids(0) = fid
         ArcSelectTypes(0) = type
         MidArcs(0).OriginPt = rArcs.OriginPt
@@ -188,6 +187,7 @@ Partial Public Class AdjustClass
         Erase Me.MidArcs
         Erase Me.ArcSelectFids
         For i = 0 To LayerObjFids.Length - 1 Step 1
+            If LayerObjFids(i) = fid Then Continue For
             CadTempValues = CadObj.GetObjValue(fno, LayerObjFids(i))
             If CadTempValues Is Nothing Then Continue For
             If TypeOf CadTempValues Is CadLib.PolyLineBlock Then
@@ -490,10 +490,10 @@ Partial Public Class AdjustClass
                             SaveOldArcInfo(i, BreakPt(k))
                             SaveCrossPSAndFid(BreakPt(k), ArcSelectFids(i))
                         Case Else
-                            ' This marks the arc by negating its fid once per crossing. If an arc
-                            ' has two crossings that both land here, its fid is flipped back to
-                            ' positive. A fid of 0 stays 0.
-                            ArcSelectFids(i) = -ArcSelectFids(i)
+                            ' This marks the arc by making its fid negative. If an arc has two
+                            ' crossings that both land here, its fid stays negative. A fid of 0
+                            ' stays 0.
+                            ArcSelectFids(i) = -Math.Abs(ArcSelectFids(i))
                     End Select
                 End If
             Next
