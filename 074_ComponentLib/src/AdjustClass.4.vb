@@ -156,6 +156,8 @@ Partial Public Class AdjustClass
         LinePt1 = New PointDouble
         Call GetArcArcIntOutPt(MidArcs(k1).OriginPt, MidArcs(k1).Radius, MidArcs(k1).StartAngle, MidArcs(k1).EndAngle, cw1, MidArcs(k2).OriginPt, MidArcs(k2).Radius, MidArcs(k2).StartAngle, MidArcs(k2).EndAngle, cw2, CPt, LinePt1)
 
+        If IsPtDblNothing(LinePt1) Then Exit Sub
+
         Call UpdateArcPt(k1, CPt, LinePt1)
         Call UpdateArcPt(k2, CPt, LinePt1)
     End Sub
@@ -438,6 +440,8 @@ Partial Public Class AdjustClass
             fpt = GetExtendPt(outs.OriginPt, outs.StartAngle, outs.Radius)
         End If
 
+        If FillObjStr Is Nothing Then Exit Sub
+
         For j = 0 To FillObjStr.Length - 1
             Dim Entity As GraphicsBlock
             Dim psi, pej As PointDouble
@@ -522,10 +526,22 @@ Partial Public Class AdjustClass
             End If
         End If
 
-        If IsSamePoint(pi, InnerPs(k * 2)) Then
-            InnerPs(k * 2 + 1) = rp
+        If IsSamePoint(pi, ipt) Then
+            If IsSamePoint(ipt, GetExtendPt(ints.OriginPt, ints.EndAngle, ints.Radius)) Then
+                IntArcs(k).EndAngle = GetLineAngle(rp, IntArcs(k).OriginPt)
+                If IntArcs(k).EndAngle < IntArcs(k).StartAngle Then IntArcs(k).EndAngle += 360
+            Else
+                IntArcs(k).StartAngle = GetLineAngle(rp, IntArcs(k).OriginPt)
+                If IntArcs(k).EndAngle - IntArcs(k).StartAngle > 360 Then IntArcs(k).StartAngle += 360
+            End If
         Else
-            OuterPs(k * 2 + 1) = rp
+            If IsSamePoint(fpt, GetExtendPt(outs.OriginPt, outs.EndAngle, outs.Radius)) Then
+                OutArcs(k).EndAngle = GetLineAngle(rp, OutArcs(k).OriginPt)
+                If OutArcs(k).EndAngle < OutArcs(k).StartAngle Then OutArcs(k).EndAngle += 360
+            Else
+                OutArcs(k).StartAngle = GetLineAngle(rp, OutArcs(k).OriginPt)
+                If OutArcs(k).EndAngle - OutArcs(k).StartAngle > 360 Then OutArcs(k).StartAngle += 360
+            End If
         End If
     End Sub
 
