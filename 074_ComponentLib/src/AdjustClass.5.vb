@@ -59,7 +59,7 @@ Partial Public Class AdjustClass
                         ply = DBOperationClass.GetWallPlyByType(ArcSelectTypes(tkkss))
                     End If
                     '对称边
-                    St = TPs.Angle / 100
+                    St = TPs.Angle \ 100
 
                     '先计算前线
                     k = tpa.Angle Mod 100      '上一条边
@@ -108,10 +108,10 @@ Partial Public Class AdjustClass
                                 ang1 = GetLineAngle(MidPt, CrossPt) '上一条中线与中心线的交点
                                 ' When the foot already lies in the current wall's direction, the
                                 ' ends meet and no closing line is needed.
-                                If ComponentMath.IsSameAngle1(ang1, CInt(TPs.Angle / 100)) Then '相同
+                                If ComponentMath.IsSameAngle1(ang1, CInt(TPs.Angle \ 100)) Then '相同
                                 Else
                                     '不相同,垂线与第二条线的交点处做线
-                                    ang2 = CInt(tpa.Angle / 100)
+                                    ang2 = CInt(tpa.Angle \ 100)
                                     ' The previous wall is offset at +90 and the next wall at -90,
                                     ' so both land on the same side of the corner.
                                     rpt = GetExtendPt(Fspt, ang2 + 90, tkkss1 / 2) '上一条中线的中点
@@ -165,10 +165,10 @@ Partial Public Class AdjustClass
                                 MidPt = NormalLineInterSect(CrossPt1, MediPs(tkkss * 2), MediPs(tkkss * 2 + 1))
                                 '垂线的交点
                                 ang1 = GetLineAngle(MidPt, CrossPt) '下一条中线与中心线的交点
-                                If ComponentMath.IsSameAngle1(ang1, CInt(TPs.Angle / 100)) Then '相同
+                                If ComponentMath.IsSameAngle1(ang1, CInt(TPs.Angle \ 100)) Then '相同
                                 Else
                                     '不相同,垂线与第二条线的交点处做线
-                                    ang2 = CInt(tpa1.Angle / 100)
+                                    ang2 = CInt(tpa1.Angle \ 100)
                                     rpt = GetExtendPt(Fspt, ang2 - 90, tkkss1 / 2) '下一条中线的中点
                                     MidPt = New PointDouble
                                     If IsCrossToCloseLine(CrossPt, St, ply / 2, Fspt1, rpt, MidPt) = True Then  '相交
