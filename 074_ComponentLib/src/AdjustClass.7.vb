@@ -557,16 +557,16 @@ Partial Public Class AdjustClass
 
         ' k1 indexes InnerPs and OuterPs at 2*k1 and 2*k1+1, and k2 indexes IntArcs and OutArcs,
         ' so each must be in range for its own arrays.
-        ipt0 = GetTowLineIntersecPt(OutPt, cpt, Me.InnerPs(k1 * 2), Me.InnerPs(k1 * 2 + 1))
-        ipt1 = GetTowLineIntersecPt(OutPt, cpt, Me.OuterPs(k1 * 2), Me.OuterPs(k1 * 2 + 1))
+        ipt2 = GetTowLineIntersecPt(OutPt, cpt, Me.InnerPs(k1 * 2), Me.InnerPs(k1 * 2 + 1))
+        ipt3 = GetTowLineIntersecPt(OutPt, cpt, Me.OuterPs(k1 * 2), Me.OuterPs(k1 * 2 + 1))
 
-        ipt2 = GetArcLineIntersectPt(OutPt, cpt, Me.IntArcs(k2).OriginPt, Me.IntArcs(k2).Radius, Me.IntArcs(k2).StartAngle, Me.IntArcs(k2).EndAngle)
-        ipt3 = GetArcLineIntersectPt(OutPt, cpt, Me.OutArcs(k2).OriginPt, Me.OutArcs(k2).Radius, Me.OutArcs(k2).StartAngle, Me.OutArcs(k2).EndAngle)
+        ipt0 = GetArcLineIntersectPt(OutPt, cpt, Me.IntArcs(k2).OriginPt, Me.IntArcs(k2).Radius, Me.IntArcs(k2).StartAngle, Me.IntArcs(k2).EndAngle)
+        ipt1 = GetArcLineIntersectPt(OutPt, cpt, Me.OutArcs(k2).OriginPt, Me.OutArcs(k2).Radius, Me.OutArcs(k2).StartAngle, Me.OutArcs(k2).EndAngle)
 
        
-        ' The two crossings with k1's edges are always candidates, and ipt0 seeds the search. ipt2
-        ' and ipt3 join only when IsBreakLine accepts them. On equal distance the earlier
-        ' candidate wins.
+        ' The two crossings with k2's arcs are always candidates, and ipt0 seeds the search. ipt2
+        ' and ipt3 join only when IsBreakLine accepts them for k1's edges. On equal distance the
+        ' earlier candidate wins.
         imd = CalcDistance(OutPt, ipt0)
         ndis = imd
         ps3 = ipt0
@@ -576,14 +576,14 @@ Partial Public Class AdjustClass
             ps3 = ipt1
         End If
 
-        If IsBreakLine(Me.InnerPs(k2 * 2), Me.InnerPs(k2 * 2 + 1), ipt2) Then
+        If IsBreakLine(Me.InnerPs(k1 * 2), Me.InnerPs(k1 * 2 + 1), ipt2) Then
             Dim imd1 As Double = CalcDistance(OutPt, ipt2)
             If ndis > imd1 Then
                 ndis = imd1
                 ps3 = ipt2
             End If
         End If
-        If IsBreakLine(Me.OuterPs(k2 * 2), Me.OuterPs(k2 * 2 + 1), ipt3) Then
+        If IsBreakLine(Me.OuterPs(k1 * 2), Me.OuterPs(k1 * 2 + 1), ipt3) Then
             Dim omd1 As Double = CalcDistance(OutPt, ipt3)
             If ndis > omd1 Then
                 ndis = omd1
