@@ -353,7 +353,7 @@ Partial Public Class AdjustClass
         Next
         ' With indexes below 100, equal keys can pair only a line and an arc that share an index
         ' and a whole-degree angle. An arc that comes first and starts at the junction moves
-        ' behind the line. A line that comes first moves behind the arc unless its IssPt is set.
+        ' behind the line. A line that comes first moves behind the arc unless the arc's IssPt is set.
         For k = 0 To array.Count - 2
             If (CType(array(k), LineArc).Angle = CType(array(k + 1), LineArc).Angle) Then
                 If (CType(array(k), LineArc).Type = 2) Then
@@ -363,7 +363,7 @@ Partial Public Class AdjustClass
                         array(k) = LineArc
                     End If
                 ElseIf (CType(array(k + 1), LineArc).Type = 2) Then
-                    If (CType(array(k), LineArc).IssPt = True) Then
+                    If (CType(array(k + 1), LineArc).IssPt = True) Then
                         Continue For
                     Else
                         LineArc = CType(array(k + 1), LineArc)
@@ -535,7 +535,7 @@ Partial Public Class AdjustClass
         ' QDAngle is Cpt's direction from the arc centre. Within 1 degree of StartAngle, the
         ' junction is taken as the arc's start; otherwise it is taken as the arc's end.
         Dim QDAngle As Double = GetLineAngle(Cpt, MidArcs(k2).OriginPt)
-        If (Math.Abs(QDAngle - MidArcs(k2).StartAngle) < 1) Then
+        If (Math.Abs(Math.IEEERemainder(QDAngle - MidArcs(k2).StartAngle, 360)) < 1) Then
             ' At the start, the closing line ends on the outer radius; at the end, on the inner
             ' radius. Either way only IntArcs is trimmed.
             LastPt2 = GetExtendPt(MidArcs(k2).OriginPt, MidArcs(k2).StartAngle, OutArcs(k2).Radius)
@@ -579,7 +579,7 @@ Partial Public Class AdjustClass
         End If
 
         Dim QDAngle As Double = GetLineAngle(Cpt, MidArcs(k1).OriginPt)
-        If (Math.Abs(QDAngle - MidArcs(k1).StartAngle) < 1) Then
+        If (Math.Abs(Math.IEEERemainder(QDAngle - MidArcs(k1).StartAngle, 360)) < 1) Then
             LastPt2 = GetExtendPt(MidArcs(k1).OriginPt, MidArcs(k1).StartAngle, IntArcs(k1).Radius)
             OutArcs(k1).StartAngle = GetLineAngle(LastPt2, MidArcs(k1).OriginPt)
         Else
