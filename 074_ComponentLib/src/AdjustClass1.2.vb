@@ -387,7 +387,7 @@ Partial Public Class AdjustClass1
                             SaveCrossPSAndFid(nowps(j), ArcSelectFids(i))
 
                         Case Else
-                            ArcSelectFids(i) = -ArcSelectFids(i)
+                            ArcSelectFids(i) = -Math.Abs(ArcSelectFids(i))
                     End Select
 
 
@@ -466,7 +466,7 @@ Partial Public Class AdjustClass1
                             p.X = ((CType(ablk, CadLib.GraphicsBlock).DblMbr.XMax + CType(ablk, CadLib.GraphicsBlock).DblMbr.XMin) / 2.0)
                             p.Y = ((CType(ablk, CadLib.GraphicsBlock).DblMbr.YMax + CType(ablk, CadLib.GraphicsBlock).DblMbr.YMin) / 2.0)
                             Dim radius As Double = (CType(ablk, CadLib.GraphicsBlock).DblMbr.XMax - CType(ablk, CadLib.GraphicsBlock).DblMbr.XMin) / 2.0
-                            If ComponentMath.IsVisibeInArc(p, radius, ablk.StartAng, ablk.EndAng, dig1, newps(0)) Then
+                            If ComponentMath.IsVisibeInArc(p, radius, 360 - ablk.EndAng, 360 - ablk.StartAng, dig1, newps(0)) Then
                                 FidIsNeedBreak = False
                                 Exit For
                             End If
@@ -503,7 +503,7 @@ Partial Public Class AdjustClass1
                             p.X = ((CType(ablk, CadLib.GraphicsBlock).DblMbr.XMax + CType(ablk, CadLib.GraphicsBlock).DblMbr.XMin) / 2.0)
                             p.Y = ((CType(ablk, CadLib.GraphicsBlock).DblMbr.YMax + CType(ablk, CadLib.GraphicsBlock).DblMbr.YMin) / 2.0)
                             Dim radius As Double = (CType(ablk, CadLib.GraphicsBlock).DblMbr.XMax - CType(ablk, CadLib.GraphicsBlock).DblMbr.XMin) / 2.0
-                            If ComponentMath.IsVisibeInArc(p, radius, ablk.StartAng, ablk.EndAng, dig1, newps(newps.Length - 1)) Then
+                            If ComponentMath.IsVisibeInArc(p, radius, 360 - ablk.EndAng, 360 - ablk.StartAng, dig1, newps(newps.Length - 1)) Then
                                 PointIsNeedBreak = False
                                 Exit For
                             End If
@@ -598,6 +598,7 @@ Partial Public Class AdjustClass1
                 ' overwritten with the crossing's coordinates instead.
                 If ComponentMath.IsSamePoint(CrossPS(k), rPS(0)) Then
                     rPS(0) = CrossPS(k)
+                    ps(0) = rPS(0)
 
                 ElseIf ComponentMath.IsSamePoint(CrossPS(k), rPS(1)) Then
                     rPS(1) = CrossPS(k)
