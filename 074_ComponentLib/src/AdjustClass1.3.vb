@@ -239,8 +239,8 @@ Partial Public Class AdjustClass1
                                 Else
                                     Me.SelectFids(tmpPlyIdx2) = -Me.SelectFids(tmpPlyIdx2)
                                 End If
-                                ' The first segment is stretched to the second one's start
-                                ' point, so the first must end where the second begins.
+                                ' FindCrossPtLine leaves both segments ending at the crossing, so
+                                ' the first is stretched to the second one's far point (2k).
                                 Me.MediPs(tmpPlyIdx1 * 2 + 1) = Me.MediPs(tmpPlyIdx2 * 2)
                                 Dim NearPt(1) As PointDouble
                                 NearPt(0) = Me.OuterPs(tmpPlyIdx1 * 2)
@@ -280,12 +280,12 @@ Partial Public Class AdjustClass1
                                 ' arc's end; a match means the second arc comes before the
                                 ' first.
                                 If Func.ComponentMath.IsSamePoint(tmpPt1, tmpPt2) Then
-                                    Me.MidArcs(tmpPlyIdx1).StartAngle = Me.MidArcs(tmpPlyIdx2).StartAngle
                                     Me.MidArcs(tmpPlyIdx1).EndAngle = Me.MidArcs(tmpPlyIdx2).EndAngle + MidArcs(tmpPlyIdx1).EndAngle - MidArcs(tmpPlyIdx1).StartAngle
+                                    Me.MidArcs(tmpPlyIdx1).StartAngle = Me.MidArcs(tmpPlyIdx2).StartAngle
                                     Me.IntArcs(tmpPlyIdx1).StartAngle = Me.MidArcs(tmpPlyIdx2).StartAngle
-                                    Me.IntArcs(tmpPlyIdx1).EndAngle = Me.MidArcs(tmpPlyIdx2).EndAngle
+                                    Me.IntArcs(tmpPlyIdx1).EndAngle = Me.MidArcs(tmpPlyIdx1).EndAngle
                                     Me.OutArcs(tmpPlyIdx1).StartAngle = Me.MidArcs(tmpPlyIdx2).StartAngle
-                                    Me.OutArcs(tmpPlyIdx1).EndAngle = Me.MidArcs(tmpPlyIdx2).EndAngle
+                                    Me.OutArcs(tmpPlyIdx1).EndAngle = Me.MidArcs(tmpPlyIdx1).EndAngle
                                 Else
                                     Me.MidArcs(tmpPlyIdx1).StartAngle = Me.MidArcs(tmpPlyIdx1).StartAngle
                                     ' The first arc keeps its start and grows by the second
@@ -407,9 +407,8 @@ Partial Public Class AdjustClass1
         If ply1 > ply2 Then
             Dim tmp1 As Double = GetLineAngle(Cpt, MidArcs(k2).OriginPt)
             ' Cpt counts as the arc's start when its angle to the centre is within 1 degree of
-            ' StartAngle, otherwise as its end. The test does not wrap at 0/360, so 359.6
-            ' against 0.2 counts as the end.
-            If Abs(tmp1 - MidArcs(k2).StartAngle) < 1 Then
+            ' StartAngle, taken round the full turn, otherwise as its end.
+            If Abs(Math.IEEERemainder(tmp1 - MidArcs(k2).StartAngle, 360)) < 1 Then
                 arcEndPt = GetExtendPt(MidArcs(k2).OriginPt, MidArcs(k2).StartAngle, OutArcs(k2).Radius)
                 OutArcs(k2).StartAngle = GetLineAngle(arcEndPt, MidArcs(k2).OriginPt)
             Else
@@ -418,7 +417,7 @@ Partial Public Class AdjustClass1
             End If
         Else
             Dim tmp As Double = GetLineAngle(Cpt, MidArcs(k2).OriginPt)
-            If Abs(tmp - MidArcs(k2).StartAngle) < 1 Then
+            If Abs(Math.IEEERemainder(tmp - MidArcs(k2).StartAngle, 360)) < 1 Then
                 arcEndPt = GetExtendPt(MidArcs(k2).OriginPt, MidArcs(k2).StartAngle, IntArcs(k2).Radius)
                 IntArcs(k2).StartAngle = GetLineAngle(arcEndPt, MidArcs(k2).OriginPt)
             Else
@@ -457,7 +456,7 @@ Partial Public Class AdjustClass1
         ' outer edge.
         If ply1 > ply2 Then
             Dim tmp1 As Double = GetLineAngle(Cpt, MidArcs(k1).OriginPt)
-            If Abs(tmp1 - MidArcs(k1).StartAngle) < 1 Then
+            If Abs(Math.IEEERemainder(tmp1 - MidArcs(k1).StartAngle, 360)) < 1 Then
                 arcEndPt = GetExtendPt(MidArcs(k1).OriginPt, MidArcs(k1).StartAngle, IntArcs(k1).Radius)
                 IntArcs(k1).StartAngle = GetLineAngle(arcEndPt, MidArcs(k1).OriginPt)
             Else
@@ -466,7 +465,7 @@ Partial Public Class AdjustClass1
             End If
         Else
             Dim tmp As Double = GetLineAngle(Cpt, MidArcs(k1).OriginPt)
-            If Abs(tmp - MidArcs(k1).StartAngle) < 1 Then
+            If Abs(Math.IEEERemainder(tmp - MidArcs(k1).StartAngle, 360)) < 1 Then
                 arcEndPt = GetExtendPt(MidArcs(k1).OriginPt, MidArcs(k1).StartAngle, OutArcs(k1).Radius)
                 OutArcs(k1).StartAngle = GetLineAngle(arcEndPt, MidArcs(k1).OriginPt)
             Else
