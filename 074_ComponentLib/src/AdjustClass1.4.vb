@@ -145,6 +145,7 @@ Partial Public Class AdjustClass1
 
         GetArcArcIntOutPt(MidArcs(k1).OriginPt, MidArcs(k1).Radius, MidArcs(k1).StartAngle, MidArcs(k1).EndAngle,
                           Ply1, MidArcs(k2).OriginPt, MidArcs(k2).Radius, MidArcs(k2).StartAngle, MidArcs(k2).EndAngle, Ply2, CPt, RstPt)
+        If IsPtDblNothing(RstPt) Then Exit Sub
         UpdateArcArcPt(k1, k2, CPt, RstPt)
     End Sub
     '计算调整后的交点位置
