@@ -533,6 +533,7 @@ lb1:
             If endky.type = -1 Then
                 Dim aBasePoly As New PolyLineBlock
                 CadObj.GetObjValue(DirectCast(aBasePoly, GraphicsBlock), fno1, Sfid(k))
+                If aBasePoly.ps Is Nothing Then Continue For
                 If ComponentMath.IsSamePoint(MedPt2, Cpt) = True Then
                     If Not ComponentMath.IsSamePoint(IntPt2, aBasePoly.ps(0)) Then
                         If ComponentMath.IsSamePoint(IntPt2, aBasePoly.ps(1)) Then GoTo lb
