@@ -191,7 +191,7 @@ Partial Public Class AdjustClass1 : Inherits BaseComponet
                                             temp(1) = OuterPs(flg1 * 2)
                                             If ComponentMath.IsSameSideToLine(MediPs(flg * 2), MediPs(flg * 2 + 1), temp) Then
                                                 InnerPs(flg * 2 + 1) = OuterPs(flg1 * 2)
-                                                OuterPs(flg * 2 + 1) = OuterPs(flg1 * 2)
+                                                OuterPs(flg * 2 + 1) = InnerPs(flg1 * 2)
                                             Else
                                                 InnerPs(flg * 2 + 1) = InnerPs(flg1 * 2)
                                                 OuterPs(flg * 2 + 1) = OuterPs(flg1 * 2)
@@ -208,7 +208,7 @@ Partial Public Class AdjustClass1 : Inherits BaseComponet
                                         Else
                                             OuterPs(flg * 2) = OuterPs(flg1 * 2)
                                             OuterPs(flg * 2 + 1) = OuterPs(flg1 * 2 + 1)
-                                            InnerPs(flg * 2) = InnerPs(flg1 * 2)
+                                            If InnerPs(flg1 * 2).X <> 0 Or InnerPs(flg1 * 2).Y <> 0 Then InnerPs(flg * 2) = InnerPs(flg1 * 2)
                                             InnerPs(flg * 2 + 1) = InnerPs(flg1 * 2 + 1)
                                         End If
                                         Continue For
@@ -255,7 +255,7 @@ Partial Public Class AdjustClass1 : Inherits BaseComponet
                                         ' Unlike the line case, here the first piece is the one
                                         ' marked by negating its fid, and the second keeps the
                                         ' merged span on all three arcs.
-                                        ArcSelectFids(flg) = 0 - ArcSelectFids(flg)
+                                        ArcSelectFids(flg) = -Math.Abs(ArcSelectFids(flg))
                                         MidArcs(flg1).StartAngle = 360 - arccad1.EndAng
                                         MidArcs(flg1).EndAngle = 360 - arccad.StartAng
                                         IntArcs(flg1).StartAngle = 360 - arccad1.EndAng
@@ -265,7 +265,7 @@ Partial Public Class AdjustClass1 : Inherits BaseComponet
                                     Else
                                         ' Otherwise the arcs are taken to meet the other way
                                         ' round, first then second, with no further angle check.
-                                        ArcSelectFids(flg) = 0 - ArcSelectFids(flg)
+                                        ArcSelectFids(flg) = -Math.Abs(ArcSelectFids(flg))
                                         MidArcs(flg1).StartAngle = 360 - arccad.EndAng
                                         MidArcs(flg1).EndAngle = 360 - arccad1.StartAng
                                         IntArcs(flg1).StartAngle = 360 - arccad.EndAng
@@ -449,10 +449,10 @@ Partial Public Class AdjustClass1 : Inherits BaseComponet
         Dim tempval As Integer = 0
 
         ' For this class the width is the first value plus twice the second, e.g. 400 + 2 × 100 =
-        ' 900, so at least two rows are required.
+        ' 900; with one row only, the first value.
         If oldClassName = "条形基础(桩承台)" Then
             tempval += CInt(SsSet.Tables(0).Rows(0).Item("value"))
-            tempval += CInt(SsSet.Tables(0).Rows(1).Item("value")) * 2
+            If SsSet.Tables(0).Rows.Count > 1 Then tempval += CInt(SsSet.Tables(0).Rows(1).Item("value")) * 2
             Return tempval
         Else
             tempval = SsSet.Tables(0).Rows(0).Item("value")
