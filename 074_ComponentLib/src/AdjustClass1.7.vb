@@ -408,7 +408,7 @@ Partial Public Class AdjustClass1
             ElseIf Math.Abs(EndAngle - mStartAngle) < 0.5 Then
                 DeleteObj(fid)
             Else
-                EditArcObj(fid, spt1, mStartAngle, EndAngle)
+                EditArcObj(fid, spt1, EndAngle, mStartAngle)
             End If
         ElseIf ComponentMath.IsSamePoint(cpt1, spt2) Then
             Exit Sub
@@ -430,15 +430,22 @@ Partial Public Class AdjustClass1
     Private Sub DeleteObj(ByVal fid As Integer)
         Dim mpps As New PolyLineBlock
         Dim OtPt1, OtPt2, NtPt1, NtPt2, TempPt1, TempPt2 As PointDouble
-        CadObj.GetObjValue(mpps, fno1, fid)
-        OtPt1 = mpps.ps(0)
-        OtPt2 = mpps.ps(1)
-        CadObj.GetObjValue(mpps, fno2, fid)
-        NtPt1 = mpps.ps(0)
-        NtPt2 = mpps.ps(1)
-        CadObj.GetObjValue(mpps, fno, fid)
-        TempPt1 = mpps.ps(0)
-        TempPt2 = mpps.ps(1)
+        Dim objval As CadLib.GraphicsBlock = CadObj.GetObjValue(fno, fid)
+        If TypeOf objval Is ArcBlock Then
+            ComponentMath.GetBegEndPt(CType(CadObj.GetObjValue(fno1, fid), ArcBlock), OtPt1, OtPt2)
+            ComponentMath.GetBegEndPt(CType(CadObj.GetObjValue(fno2, fid), ArcBlock), NtPt1, NtPt2)
+            ComponentMath.GetBegEndPt(CType(objval, ArcBlock), TempPt1, TempPt2)
+        Else
+            CadObj.GetObjValue(mpps, fno1, fid)
+            OtPt1 = mpps.ps(0)
+            OtPt2 = mpps.ps(1)
+            CadObj.GetObjValue(mpps, fno2, fid)
+            NtPt1 = mpps.ps(0)
+            NtPt2 = mpps.ps(1)
+            CadObj.GetObjValue(mpps, fno, fid)
+            TempPt1 = mpps.ps(0)
+            TempPt2 = mpps.ps(1)
+        End If
         ' The edge lines at both ends are handled while the coordinates read above are still
         ' valid, and only then is the record removed from all four layers.
         DeleteCloseLine(TempPt1, TempPt2, OtPt1, OtPt2, NtPt1, NtPt2, TempPt1)
