@@ -38,12 +38,6 @@ Partial Public Class AdjustClass1
         ' read before any arc is redrawn.
         Call DeleteArcCloseLine(pt8, pt9, pt4, pt5, pt6, pt7, cpt)
 
-        ' Both angles are mirrored as 360 minus the stored value, and the mirrored end angle is
-        ' passed first to EditArc. An arc stored from 30 to 90 degrees is redrawn with 270 then
-        ' 330.
-        Dim EndAngle1 As Double = 360 - arc.EndAng
-        Dim StartAngle1 As Double = 360 - arc.StartAng
-
         Dim r As New GraphyRec
 
         CadObj.GetRecByfid(fno, fid, r)
@@ -87,9 +81,9 @@ Partial Public Class AdjustClass1
         ' so each edit stores a fresh copy of the heights.
         r.status = gid
 
-        EditArc(fno, r, CadObj, GetOriginPtByMbr(arc.DblMbr), GetRadiusByMbr(arc.DblMbr), EndAngle1, StartAngle1)
-        EditArc(fno1, r, CadObj, GetOriginPtByMbr(arc.DblMbr), GetRadiusByMbr(arc.DblMbr) - pl, EndAngle1, StartAngle1)
-        EditArc(fno2, r, CadObj, GetOriginPtByMbr(arc.DblMbr), GetRadiusByMbr(arc.DblMbr) + pl, EndAngle1, StartAngle1)
+        EditArc(fno, r, CadObj, GetOriginPtByMbr(arc.DblMbr), GetRadiusByMbr(arc.DblMbr), StartAngle, EndAngle)
+        EditArc(fno1, r, CadObj, GetOriginPtByMbr(arc.DblMbr), GetRadiusByMbr(arc.DblMbr) - pl, StartAngle, EndAngle)
+        EditArc(fno2, r, CadObj, GetOriginPtByMbr(arc.DblMbr), GetRadiusByMbr(arc.DblMbr) + pl, StartAngle, EndAngle)
 
         Dim Txtobj As TextObjectBlock
 
@@ -97,7 +91,7 @@ Partial Public Class AdjustClass1
         Txtobj.TextSize = 120
         Txtobj.TextStr = GetNameByType(r.type)
         ' The label sits 200 beyond the outer face, with text height 120.
-        Call CalcArcLabPos(Txtobj, GetOriginPtByMbr(arc.DblMbr), GetRadiusByMbr(arc.DblMbr), EndAngle1, StartAngle1, 120, pl + 200)
+        Call CalcArcLabPos(Txtobj, GetOriginPtByMbr(arc.DblMbr), GetRadiusByMbr(arc.DblMbr), StartAngle, EndAngle, 120, pl + 200)
 
         CadObj.EditObject(fno3, r.fid, Txtobj, r)
     End Sub
@@ -168,10 +162,10 @@ Partial Public Class AdjustClass1
             Return False
         End If
 
-        ' A match at either stored end point returns the stored start height, and only in that
-        ' case is pt2's height computed. Or evaluates both tests.
+        ' A match at either stored end point returns the stored height at that point, and only in
+        ' that case is pt2's height computed. Or evaluates both tests.
         If IsSamePoint(pt1, StartPoint) Or IsSamePoint(pt1, EndPoint) Then
-            upheight1 = upheight
+            upheight1 = If(IsSamePoint(pt1, EndPoint), upheight_, upheight)
 
             ' Polylines interpolate between the stored points. Arcs use their own end points, plus
             ' their centre taken from the bounding rectangle.
