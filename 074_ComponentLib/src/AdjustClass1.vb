@@ -409,7 +409,7 @@ Partial Public Class AdjustClass1
                        LinePt.X = (CType(TempObj, GraphicsBlock).DblMbr.XMax + CType(TempObj, GraphicsBlock).DblMbr.XMin) / 2
                        LinePt.Y = (CType(TempObj, GraphicsBlock).DblMbr.YMax + CType(TempObj, GraphicsBlock).DblMbr.YMin) / 2
                        Dim minR As Double = (CType(TempObj, GraphicsBlock).DblMbr.XMax - CType(TempObj, GraphicsBlock).DblMbr.XMin) / 2
-                       If Func.ComponentMath.IsVisibeInArc(LinePt, minR, TempObj.StartAng, TempObj.EndAng, Ply, TempPs(0)) Then
+                       If Func.ComponentMath.IsVisibeInArc(LinePt, minR, 360 - TempObj.EndAng, 360 - TempObj.StartAng, Ply, TempPs(0)) Then
                            IsNeedMediPS = False
                            Exit For
                        End If
@@ -443,7 +443,7 @@ Partial Public Class AdjustClass1
                        LinePt.X = (CType(TempObj, GraphicsBlock).DblMbr.XMax + CType(TempObj, GraphicsBlock).DblMbr.XMin) / 2
                        LinePt.Y = (CType(TempObj, GraphicsBlock).DblMbr.YMax + CType(TempObj, GraphicsBlock).DblMbr.YMin) / 2
                        Dim minR As Double = (CType(TempObj, GraphicsBlock).DblMbr.XMax - CType(TempObj, GraphicsBlock).DblMbr.XMin) / 2
-                       If Func.ComponentMath.IsVisibeInArc(LinePt, minR, TempObj.StartAng, TempObj.EndAng, Ply, TempPs(TempPs.Length - 1)) Then
+                       If Func.ComponentMath.IsVisibeInArc(LinePt, minR, 360 - TempObj.EndAng, 360 - TempObj.StartAng, Ply, TempPs(TempPs.Length - 1)) Then
                            IsNeedMediPE = False
                            Exit For
                        End If
