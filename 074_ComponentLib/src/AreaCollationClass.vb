@@ -765,10 +765,9 @@ Public Class AreaCollationClass
 				Case AssistanCPTClass.ACNO, SizeLenClass.SizeFno, SizeLenClass.sizeFFno
 					Continue For
 				Case Else
-					' Any unlisted layer ends grouping at once. fnofids keeps only what was
-					' filed before it and is still returned, and the status tip below is not
-					' shown.
-					Return
+					' Any unlisted layer is skipped, and grouping goes on with the items
+					' after it.
+					Continue For
 			End Select
 		Next
 		' Reached only when every filtered item was either filed or skipped.
