@@ -47,12 +47,13 @@ Public Class AreaCopyClass
         ' ignored.
         If Not stepCount = 2 Then Return
         If Not IsNumeric(Value1) Then Return
+        If CadObj.TraceReal.Length < 2 Then Return
         CadObj.NewStep()
 
         If fidfnos Is Nothing Then Return
         Dim fnos() As Integer = Nothing
         Dim Obj As CadLib.GraphicsBlock = Nothing
-        Dim Movedist As Double = CInt(Value1)
+        Dim Movedist As Double = CDbl(Value1)
         ' The direction comes from trace points 0 and 1, in the same target-then-base order as the
         ' click path.
         Dim angle As Double = ComponentMath.GetLineAngle(CadObj.TraceReal(1), CadObj.TraceReal(0))
