@@ -129,7 +129,7 @@ Public Class AssistanCPTClass
         CadObj.SetCursor(CadLib.CursorType.DrawCursor)
         CadObj.ResetTracePS()
         CadObj.SetStatusTip("按'c'或'C'直径画圆")
-        ReDim CNOArry(1)
+        ReDim CNOArry(0)
         CNOArry(0) = Me.RealACNO
         SetLayerVisible(CadObj, CNOArry, True)
     End Sub
