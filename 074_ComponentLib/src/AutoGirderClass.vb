@@ -207,6 +207,7 @@ Public Class AutoGirderClass
                 ' Needs the instance row from the step above and returns its id; it returns -1
                 ' when the current paper has no instance of this type.
                 Dim newtype As Integer = GetNewType(PraINstype)
+                If newtype = -1 Then Continue For
 
                 ''''''单边搁置长度
                 Dim len As Integer = 0
@@ -217,10 +218,11 @@ Public Class AutoGirderClass
 
                 If TypeOf temgraphy Is CadLib.PolyLineBlock Then
 
-                    Dim wallfid As Integer
+                    Dim wallfid As Integer = -1
                     Dim wallno As Integer
                     '''''''''查找门包含墙的ID
                     Call GetDoortoWallFid(temMcdFids(i).dfid, wallno, wallfid)
+                    If wallfid = -1 Then Continue For
 
                     ''获取墙的厚度
                     Dim ply As Integer = GetWallPlyByFid(wallno, wallfid)
@@ -251,10 +253,11 @@ Public Class AutoGirderClass
                     Dim graphy As New CadLib.ArcBlock
 
                     Call CadObj.GetObjValue(graphy, Me.GetRealCNO(DoorClass.MCNO), temMcdFids(i).dfid)
-                    Dim wallfid As Integer
+                    Dim wallfid As Integer = -1
                     Dim wallno As Integer
                     '''''''''查找门包含墙的ID
                     Call GetDoortoWallFid(temMcdFids(i).dfid, wallno, wallfid)
+                    If wallfid = -1 Then Continue For
 
                     ''获取墙的厚度
                     Dim ply As Integer = GetWallPlyByFid(wallno, wallfid)
