@@ -98,9 +98,11 @@ Public Class AutoGriderForm
         If DataGridView1.RowCount = 0 Then
             AGClass.KeyPress(0)
             Me.Close()
+            Exit Sub
         End If
         Dim szSQL As String
         Dim j As Integer
+        Dim pending As New ArrayList
         For i As Integer = 0 To DataGridView1.RowCount - 1
             If (i = 0) Then ' 第一行
                 ' " " marks an open bound, so the order check runs only when both bounds are
@@ -156,7 +158,10 @@ Public Class AutoGriderForm
             Next
             ' When no entry matches, the loop leaves j at Count + 1 and the row is not handed to
             ' the placement routine.
-            If j <= CType(values(i), XLKValues).Grider.Count Then AGClass.values.Add(buf)
+            If j <= CType(values(i), XLKValues).Grider.Count Then pending.Add(buf)
+        Next
+        For Each b As Collection In pending
+            AGClass.values.Add(b)
         Next
         ' The table is emptied and refilled from the grid. Validation runs before this, so a
         ' rejected grid leaves the stored rows as they were.
