@@ -27,7 +27,7 @@ Public Class AutoPoleClass
     '自动布置柱的主程序
     Public Sub MainAutoPole()
         InitLayer("柱")
-        Dim wautoPole As New ComponentLib.AutoPole
+        Using wautoPole As New ComponentLib.AutoPole
         wautoPole.ShowDialog()
         ' flag is set only when the dialog closes with OK.
         If wautoPole.flag = False Then Exit Sub
@@ -92,6 +92,7 @@ Public Class AutoPoleClass
             End If
         Next
         CadObj.Repaint(1)
+        End Using
     End Sub
     '1、//通过本楼层的墙的类型，得到本楼层布置的所有柱的公共实例ID
     ' 输入：无
@@ -184,7 +185,7 @@ Public Class AutoPoleClass
                             ' already a node, the slot is dropped again. Otherwise the loop ends
                             ' with j = Length, and the new slot is filled below.
                             If wPoly.ps(k).Equals(poleP(j).cenPointDouble) = True Then '如果有，这个坐标点不重复添加柱
-                                ReDim Preserve poleP(poleP.Length - 1)
+                                ReDim Preserve poleP(poleP.Length - 2)
                                 Exit For
                             End If
                         Next
@@ -221,7 +222,7 @@ Public Class AutoPoleClass
                         Dim k As Integer = 0
                         For k = 0 To poleP.Length - 1
                             If wArcPoleP(j).Equals(poleP(k).cenPointDouble) = True Then '如果有，这个坐标点不重复添加柱
-                                ReDim Preserve poleP(poleP.Length - 1)
+                                ReDim Preserve poleP(poleP.Length - 2)
                                 Exit For
                             End If
                         Next
@@ -901,6 +902,7 @@ Public Class AutoPoleClass
         wHeightPS = Nothing
         '通过柱长度和宽度判断，如果全部相等，则确定目前布置的柱的类型是已有布置的柱的类型
         Call GetPolePalm(wLenPS, wHeightPS)
+        If wLenPS Is Nothing Then ReDim wLenPS(-1)
         ' A column type is reused only when both length and height match an existing type exactly.
         For ii = 0 To wLenPS.Length - 1 '得到相同的值
             If len = wLenPS(ii) And hight = wHeightPS(ii) Then
@@ -964,7 +966,13 @@ Public Class AutoPoleClass
             g_db.SqlParameters.Clear()
             g_db.SqlParameters.Add(cid, Nothing, Nothing, Nothing)
             If g_db.QueryInterfacePara(wSQL, wRec1, "查询构件类型表不成功！") = False Then Continue For
-            If wRec1.Tables(0).Rows.Count = 0 Then Continue For
+            If wRec1.Tables(0).Rows.Count = 0 Then
+                ReDim Preserve poleLen(If(poleLen Is Nothing, 0, poleLen.Length))
+                ReDim Preserve poleHight(If(poleHight Is Nothing, 0, poleHight.Length))
+                poleLen(poleLen.Length - 1) = Integer.MinValue
+                poleHight(poleHight.Length - 1) = Integer.MinValue
+                Continue For
+            End If
             If poleLen Is Nothing Then
                 ReDim Preserve poleLen(0)
             Else
@@ -1048,7 +1056,7 @@ Public Class AutoPoleClass
         wPubID = curPoleId
         wPaper = CadObj.CurPaper
         wInsID = Func.DBOperationClass.GetNextins_cpt_item()
-        wOrder = GetNextins_cpt_itemOrderid(CadObj.CurPaper, GetPubCptMaxId())
+        wOrder = GetNextins_cpt_itemOrderid(CadObj.CurPaper, wPubID)
         g_db.SqlParameters.Add(wInsID, Nothing, Nothing, Nothing)
         g_db.SqlParameters.Add(wPaper, Nothing, Nothing, Nothing)
         g_db.SqlParameters.Add(wPubID, Nothing, Nothing, Nothing) '填入构件类型
@@ -1394,7 +1402,7 @@ Public Class AutoPoleClass
         wcpr = New GraphyRec
         CadObj.GetRecByfid(GetRealCNO(wPaperId, WallClass.QCNO), fid, wcpr)
         recs = Nothing
-        Dim str As String = "Select a.value from pub_cpt_item_param a, ins_cpt_item b where b.id=? and b.pub_id=a.pid"
+        Dim str As String = "Select a.value from pub_cpt_item_param a, ins_cpt_item b where b.id=? and b.pub_id=a.pid order by a.id"
         g_db.SqlParameters.Clear()
         g_db.SqlParameters.Add(wcpr.type, Nothing, Nothing, Nothing)
         ' The thickness is the first param value of the wall's type. wcpr.type is used as the

@@ -83,6 +83,35 @@ Namespace DalvonoTests
         End Sub
 
         <Test>
+        Public Sub ConstructionColumnsAreSetAtTheCornerOfTwoWallsAndAtTheirFreeEnds()
+            Using p As New DalvonoProject(), watcher As New MessageBoxWatcher()
+                ' two walls of QTWQ1 that meet in a corner at (16000, 2000) (墙 → 绘制墙, each two clicks and a right click)
+                p.Main.ComboPaperType.SelectedIndex = 3
+                For Each wall In {({10000.0, 2000.0, 16000.0, 2000.0}), ({16000.0, 2000.0, 16000.0, 8000.0})}
+                    p.Main.绘制墙ToolStripMenuItem.PerformClick()
+                    Click(p.Cad, New PointDouble(wall(0), wall(1)))
+                    Click(p.Cad, New PointDouble(wall(2), wall(3)))
+                    RightClick(p.Cad)
+                Next
+                Assert.That(p.Objects(p.PaperLayer(3, 201)).Count, [Is].EqualTo(2))
+
+                ' 自动布置构造柱 answered 确定: one 构造柱 on each of the three wall nodes, the shared corner once
+                Dim columns As Integer = p.PaperLayer(1, 101)
+                Dim before As New List(Of Integer) From {p.PlaceColumn(4000, 8000)}
+                Using t = DalvonoProject.Answer(Of AutoPole)(Sub(f) f.ButtonOk.PerformClick())
+                    p.Main.自动布置构造柱ToolStripMenuItem.PerformClick()
+                End Using
+                Dim nodes = Added(p, columns, before)
+                Assert.That(nodes.Count, [Is].EqualTo(3), String.Join(" ", nodes.Select(Function(c) Box(c.Key))))
+                For Each node In {New PointDouble(10000, 2000), New PointDouble(16000, 2000), New PointDouble(16000, 8000)}
+                    Assert.That(nodes.Where(Function(c) c.Key.DblMbr.XMin <= node.X AndAlso node.X <= c.Key.DblMbr.XMax AndAlso
+                                                        c.Key.DblMbr.YMin <= node.Y AndAlso node.Y <= c.Key.DblMbr.YMax).Count(), [Is].EqualTo(1))
+                Next
+                Assert.That(watcher.Texts, [Is].Empty)
+            End Using
+        End Sub
+
+        <Test>
         Public Sub WallsAreGeneratedOnTheAxesDrawnAsArcsAndDrawnStraight()
             Using p As New DalvonoProject(settings:=AddressOf DalvonoProject.FillNewProject), watcher As New MessageBoxWatcher()
                 p.DrawAxes()
