@@ -77,6 +77,7 @@ Public Class AxesClass
         SetAxesLay(RealOFNO, True)
         SetAxesLay(RealOFFNO, True)
         SetAxesLay(RealFNO5, True)
+        Try
         Dim Rec As New GraphyRec, Pts(1) As PointDouble, GEO As New PolyLineBlock, mbr As MBRVar
 
         CadObj.GetObjValue(GEO, fno, Selectfid, Rec)
@@ -232,9 +233,11 @@ Public Class AxesClass
         Else
             Exit Sub
         End If
+        Finally
         SetAxesLay(RealOFNO, False)
         SetAxesLay(RealOFFNO, False)
         SetAxesLay(RealFNO5, False)
+        End Try
     End Sub
     ''' <summary>
     ''' Keeps in fids only the ids whose record type, ignoring sign, equals Axestype, in their
@@ -271,6 +274,7 @@ Public Class AxesClass
         GetMbrValue(InLine, InDir, MbrPt)
         SetAxesLay(RealOFNO, True)
         SetAxesLay(RealOFFNO, True)
+        Try
         Dim ArrTmp() As Integer = Nothing
         CadObj.GetLayerObj(RealOFNO, MbrPt.XMin, MbrPt.YMin, MbrPt.XMax, MbrPt.YMax, ArrTmp, True)
         If ArrTmp Is Nothing Then Exit Sub
@@ -348,8 +352,10 @@ Public Class AxesClass
                 Exit For
             End If
         Next
+        Finally
         SetAxesLay(RealOFNO, False)
         SetAxesLay(RealOFFNO, False)
+        End Try
     End Sub
     ''' <summary>
     ''' Returns two copies of pt1–pt2 shifted by Width in opposite directions. Their joint bounding
@@ -551,7 +557,7 @@ Public Class AxesClass
         CircleOri = GetExtendPt(CircleOri, OffAngle, Length)
         AxesCircle(RealFNO2, Rec.fid, Rec.type, CadObj, CircleOri, 500)
         AxesFont(RealFFNO1, Rec.fid, Rec.type, CadObj, CircleOri, CircleOri, NewAxesNum)
-        EditAddLabLine(ptss(0), ptss(1), -AxesType)
+        EditAddLabLine(ptss(0), ptss(1), AxesType)
     End Sub
     ''' <summary>
     ''' Adds a radial axis in a curved grid by rotating about the arc centre. Length is an angle in
@@ -743,7 +749,7 @@ Public Class AxesClass
         g_db.SqlParameters.Clear()
         g_db.SqlParameters.Add(mPaperId)
         g_db.QueryInterfacePara(sql, Rs, "")
-        If Rs Is Nothing = False OrElse Rs.Tables(0).Rows.Count > 0 Then
+        If Rs Is Nothing = False AndAlso Rs.Tables(0).Rows.Count > 0 Then
             For i = 0 To Rs.Tables(0).Rows.Count - 1
                 ' prj_axes_line.pid holds a prj_axes id. Line rows are therefore deleted per axes
                 ' id, before the axes rows of the paper.
