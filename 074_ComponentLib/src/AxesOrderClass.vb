@@ -203,7 +203,7 @@ Public Class AxesOrderClass
             Me.AxesRight.Add(LRPreValue & LRInitValue)
             Me.FxAxesRight.Clear()
             Me.FxAxesRight.Add(LRPreValue & LRInitValue)
-            Me.PubCount = Asc(LRInitValue)
+            Me.PubCount = If(IsNumeric(LRInitValue), Asc("0") + CInt(LRInitValue), Asc(LRInitValue))
         End If
         ' Distances and row indices restart at zero. The per-side counts are reset only when a row
         ' ends.
@@ -238,7 +238,7 @@ Public Class AxesOrderClass
             Me.Up.Add(UDPreValue & UDInitValue)
             Me.FxUp.Clear()
             Me.FxUp.Add(UDPreValue & UDInitValue)
-            Me.PubCount = Asc(UDInitValue)
+            Me.PubCount = If(IsNumeric(UDInitValue), Asc("0") + CInt(UDInitValue), Asc(UDInitValue))
         End If
         Me.DownRow = 0
         Me.UpRow = 0
@@ -277,6 +277,12 @@ Public Class AxesOrderClass
                     Call LeftRowEnd(grdLeft, grdRight)
                 End If
             End While
+            If Me.LeftRow <= grdLeft.RowCount - 2 AndAlso Me.LeftCount >= CInt(grdLeft.Rows(Me.LeftRow).Cells(2).Value) Then
+                Call LeftCurRowEnd()
+            End If
+            If Me.RightRow <= grdRight.RowCount - 2 AndAlso Me.RightCount >= CInt(grdRight.Rows(Me.RightRow).Cells(2).Value) Then
+                Call RightCurRowEnd()
+            End If
         End While
         Return True
     End Function
@@ -304,6 +310,12 @@ Public Class AxesOrderClass
                     Call Me.DownRowEnd(grdDown, grdUp)
                 End If
             End While
+            If Me.DownRow <= grdDown.RowCount - 2 AndAlso Me.DownCount >= CInt(grdDown.Rows(Me.DownRow).Cells(2).Value) Then
+                Call DownCurRowEnd()
+            End If
+            If Me.UpRow <= grdUp.RowCount - 2 AndAlso Me.UpCount >= CInt(grdUp.Rows(Me.UpRow).Cells(2).Value) Then
+                Call UpCurRowEnd()
+            End If
         End While
         Return True
     End Function
@@ -397,8 +409,8 @@ Public Class AxesOrderClass
                 fxvalue = "-" & "a" & pubcount - 97
             End If
         Else    '纯数字
-            ' For a numeric start, pubcount begins at the code of the first digit, because Asc
-            ' reads one character only. With a start of "1", the first generated code 50 gives "2"
+            ' For a numeric start, pubcount begins at the code of "0" plus the start value.
+            ' With a start of "1", the first generated code 50 gives "2"
             ' and "-1".
             value = pubcount - 57 + 9
             fxvalue = "-" & pubcount - 57 + 8
@@ -899,9 +911,13 @@ Public Class AxesOrderClass
             End If
             grd.Rows(J).Cells(0).Value = J + 1
             For k As Integer = 1 To CInt(grd.Rows(J).Cells(2).Value) - 1
-                ' The start suffix must convert with CInt. It is summed with k before
-                ' concatenation, so suffix "2" with k = 1 appends Value & "3".
-                Me.AxesAngle.Add(Value & CInt(FxValue) + k)
+                ' A numeric start suffix is summed with k before concatenation, so suffix "2"
+                ' with k = 1 appends Value & "3". A letter suffix steps by character code.
+                If IsNumeric(FxValue) Then
+                    Me.AxesAngle.Add(Value & CInt(FxValue) + k)
+                Else
+                    Me.AxesAngle.Add(Value & Chr(Asc(FxValue) + k))
+                End If
             Next
             Me.AxesAngle.Add(CStr(grd.Rows(J).Cells(4).Value))
         Next
