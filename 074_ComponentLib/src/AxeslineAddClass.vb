@@ -85,13 +85,13 @@ Public Class AxeslineAddClass
                 Exit Sub
             End If
             CadObj.NewStep()
-            ' Which selection field is set picks the shape; the arc branch runs whenever neither
-            ' line array is set.
+            ' Which selection field is set picks the shape; the arc branch runs when neither
+            ' line array is set and a reference has been picked.
             If SelectLine IsNot Nothing Then
                 AddAxesLine(SelectLine(0), SelectLine(1), SelectFids(0), Length, AxesType, NewAxesNum)
             ElseIf SelectOriLine IsNot Nothing Then
                 AddOriLine(SelectOriLine(0), SelectOriLine(1), Length, SelectFid, AxesType, NewAxesNum)
-            Else
+            ElseIf SelectFids IsNot Nothing Then
                 AddAxesArc(SelectArc.OriginPt, SelectArc.Radius, SelectArc.StartAngle, SelectArc.EndAngle, Length, SelectFid, AxesType, NewAxesNum)
             End If
             SetInitState()
