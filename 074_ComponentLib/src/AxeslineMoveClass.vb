@@ -31,6 +31,7 @@ Public Class AxesLineMoveClass
     End Sub
 
     Public Overrides Sub TextEnter(Value1 As String, Value2 As String)
+        If SelectFids Is Nothing OrElse Not IsNumeric(Value1) Then Exit Sub
         ' The offset is rounded by CInt, so "12.5" gives 12.
         Length = CInt(Value1)
         ' The number of the first selected line is reused for every copy, so moved lines keep
@@ -62,6 +63,7 @@ Public Class AxesLineMoveClass
         SelectLine = Nothing
         SelectArc = Nothing
         SelectOriLine = Nothing
+        SelectFids = Nothing
         ' Selection is cleared but the tool and CNOArry stay set, so the next click picks another
         ' line.
         CadObj.ClearSelected(True)
