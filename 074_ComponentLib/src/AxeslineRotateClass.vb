@@ -38,11 +38,14 @@ Public Class AxeslineRotateClass
     End Sub
 
     Public Overrides Sub TextEnter(Value1 As String, Value2 As String)
+        If MouseMoveFlag = False Then Exit Sub
+        Dim typedAngle As Single
+        If Not Single.TryParse(Value1, typedAngle) Then Exit Sub
         CadObj.NewStep()
 
         ' A typed angle becomes a point 1000 units from BasePt along that angle, so RotateAxesLine
         ' reads the same angle back from BasePt to EndPt.
-        EndPt = Func.ComponentMath.GetExtendPt(BasePt, CSng(Value1), 1000)
+        EndPt = Func.ComponentMath.GetExtendPt(BasePt, typedAngle, 1000)
         RotateAxesLine()
 
         MouseMoveFlag = False
@@ -55,6 +58,7 @@ Public Class AxeslineRotateClass
     End Sub
 
     Public Overrides Sub KeyPress(ByVal key As Integer)
+        MouseMoveFlag = False
         ResetState()
     End Sub
 
