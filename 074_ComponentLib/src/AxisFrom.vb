@@ -50,6 +50,10 @@ Public Class AxisFrom
     Private visiableFno As New Collection '//Store the please visiable fno.
     Public closedBn As Boolean = False
     ''' <summary>
+    ''' Set by AxisChanglehs: True when the axes were drawn on the last run.
+    ''' </summary>
+    Private axisDrawn As Boolean = False
+    ''' <summary>
     ''' Init the cad class.
     ''' </summary>
     ''' <param name="cad"></param>
@@ -636,7 +640,7 @@ Public Class AxisFrom
             mg.EndProgress()
         End Try
 
-        MsgBox("转化轴网完成", MsgBoxStyle.Information, "转化完成")
+        If axisDrawn Then MsgBox("转化轴网完成", MsgBoxStyle.Information, "转化完成")
         CadObj.PanelDraw.Focus()
     End Sub
     ''' <summary>
@@ -644,6 +648,7 @@ Public Class AxisFrom
     ''' </summary>
     ''' <remarks>good.</remarks>
     Private Sub AxisChanglehs()
+        axisDrawn = False
         Dim floor As Integer = PaperClass.Getlayerfrom(CadObj.CurPaper)
         Dim paperid As Integer = PaperClass.GetPaperId("轴网", floor)
         ' A paper id of 0 means the floor has no axis plan. Nothing is drawn in that case.
@@ -662,6 +667,7 @@ Public Class AxisFrom
         Change.DrawAxes()
         CadObj.ClearSelected(True)
         CadObj.Repaint(1)
+        axisDrawn = True
 
     End Sub
     ''' <summary>
@@ -686,6 +692,7 @@ Public Class AxisFrom
         selectFid = CadObj.SelectFid
         Dim mg As New MarqueeProgressClass()
         Try
+            mg.StartProgress("正在进行轴网转化")
             zfsigncol.Clear()
             zfLinecol.Clear()
             zfArcCol.Clear()
@@ -699,7 +706,7 @@ Public Class AxisFrom
             mg.EndProgress()
         End Try
 
-        MsgBox("转化轴网完成", MsgBoxStyle.Information, "转化完成")
+        If axisDrawn Then MsgBox("转化轴网完成", MsgBoxStyle.Information, "转化完成")
     End Sub
     ''' <summary>
     ''' Set the Draw state by Tiqu.
