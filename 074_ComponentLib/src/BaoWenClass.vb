@@ -307,7 +307,7 @@ Public Class BaoWenClass
         IntWallLabPs(0) = midPs
         IntWallLabPs(1).X = midPs.X - 60
         IntWallLabPs(1).Y = midPs.Y + 120 * Math.Cos(Math.PI / 6.0)
-        IntWallLabPs(2).X = midPs.X + 100
+        IntWallLabPs(2).X = midPs.X + 60
         IntWallLabPs(2).Y = midPs.Y + 120 * Math.Cos(Math.PI / 6.0)
         IntWallLabPs(3) = IntWallLabPs(0)
 
@@ -577,7 +577,7 @@ Public Class BaoWenClass
             End If
         End If
         Dim pt1 As PointDouble = LayerObjectClass.GetNeedLQPt(CadObj, wallGraphy, fno, newPs, True)
-        wallGraphy = CadObj.GetObjValue(fno, fid)
+        wallGraphy = CadObj.GetObjValue(fno, refid)
         wallGraphy.GetBegEndPoint(wallps, wallps2)
         If (IsSamePoint(wallps, pt1) Or IsSamePoint(wallps2, pt1)) Then
             refid = refid
