@@ -81,7 +81,7 @@ Public Class BaseCheck
         If (DBOperationClass.GetClassName(Type) = "栏杆") Then Return 0
 
         Dim ds As DataSet = Nothing
-        Dim sqlstr As String = "Select a.value from pub_cpt_item_param a, ins_cpt_item b where b.id=? and b.pub_id=a.pid"
+        Dim sqlstr As String = "Select a.value from pub_cpt_item_param a, ins_cpt_item b where b.id=? and b.pub_id=a.pid order by a.id"
         g_db.SqlParameters.Clear()
         g_db.SqlParameters.Add(Type)
 
