@@ -728,8 +728,11 @@ Public MustInherit Class BaseComponet
         cursize = New SizeF
         ' The width comes from the outline of the string in italic Arial at TextSize. No Graphics
         ' is involved, so screen scale plays no part.
-        path.AddString(obj.TextStr, New FontFamily("arial"), CInt(FontStyle.Italic), obj.TextSize, New Point(0, 0), StringFormat.GenericDefault)
+        Using family As New FontFamily("arial")
+            path.AddString(obj.TextStr, family, CInt(FontStyle.Italic), obj.TextSize, New Point(0, 0), StringFormat.GenericDefault)
+        End Using
         bounds = path.GetBounds()
+        path.Dispose()
         cursize.Width = bounds.Width
         cursize.Height = bounds.Height
         TextWidth = cursize.Width
@@ -856,6 +859,7 @@ Public MustInherit Class BaseComponet
         Dim TextHight As Double
         Dim cursize As New SizeF
         cursize = CadObj.g.g.MeasureString(obj.TextStr, font)
+        font.Dispose()
         TextWidth = cursize.Width
         TextHight = cursize.Height / 2 + Hight
         Dim MidPoint As PointDouble
@@ -1280,9 +1284,9 @@ Public MustInherit Class BaseComponet
         Return type
     End Function
     Public Function GetInsIdBypubidPaperid(ByVal pubid As Integer, ByVal paperid As Integer) As Integer
-        Dim type As Integer = g_ProperParam.IsRepeatIns_cpt_item(pubid, CadObj.CurPaper)
+        Dim type As Integer = g_ProperParam.IsRepeatIns_cpt_item(pubid, paperid)
         If type = -1 Then
-            type = g_ProperParam.InsertIns_cpt_item(pubid, CadObj.CurPaper)
+            type = g_ProperParam.InsertIns_cpt_item(pubid, paperid)
             g_ProperParam.InsertIns_cpt_item_property(type)
         End If
         Return type
@@ -1704,9 +1708,10 @@ Public MustInherit Class BaseComponet
         i = g_ProperParam.gridComponent.CurrentRow.Index
         ReSetpub_cpt_class(g_ProperParam.ComboClass.Text)
         ' i is the row index from before the class list was refilled. If the grid now has fewer
-        ' rows, the row just before it is selected.
+        ' rows, the last row is selected, if there is one.
         If g_ProperParam.gridComponent.Rows.Count - 1 < i Then
-            g_ProperParam.gridComponent.CurrentCell = g_ProperParam.gridComponent.Rows(i - 1).Cells(CInt(GridColumn.Name))
+            i = g_ProperParam.gridComponent.Rows.Count - 1
+            If i >= 0 Then g_ProperParam.gridComponent.CurrentCell = g_ProperParam.gridComponent.Rows(i).Cells(CInt(GridColumn.Name))
         Else
             g_ProperParam.gridComponent.CurrentCell = g_ProperParam.gridComponent.Rows(i).Cells(CInt(GridColumn.Name))
         End If
@@ -1725,7 +1730,8 @@ Public MustInherit Class BaseComponet
         End If
         i = g_ProperParam.gridComponent.CurrentRow.Index
         ReSetpub_cpt_class(g_ProperParam.ComboClass.Text)
-        g_ProperParam.gridComponent.CurrentCell = g_ProperParam.gridComponent.Rows(i).Cells(CInt(GridColumn.Name))
+        If g_ProperParam.gridComponent.Rows.Count - 1 < i Then i = g_ProperParam.gridComponent.Rows.Count - 1
+        If i >= 0 Then g_ProperParam.gridComponent.CurrentCell = g_ProperParam.gridComponent.Rows(i).Cells(CInt(GridColumn.Name))
         CadObj.SetStatusTip("")
         SetCurFloorLayerVisible()
     End Sub
