@@ -31,10 +31,10 @@ Public Class BaseOffGirder
     ''' <param name="Value2">第二个值</param>
     ''' <remarks></remarks>
     Public Overrides Sub TextEnter(ByVal Value1 As String, ByVal Value2 As String)
-        ' A typed distance is taken only once. CDbl raises an error on text that is not a number.
+        ' A typed distance is taken only once. Text that is not a number is ignored.
         If DirecFlag = False Then
+            If Not Double.TryParse(Value1, Me.OffLength) Then Exit Sub
             DirecFlag = True
-            Me.OffLength = CDbl(Value1)
             Call CadObj.SetTipInfo(CadLib.TipType.EnterTip, "请选择方向", "")
             Call CadObj.SetTool(CadLib.ToolInfo.SingleSelect, Nothing, True)
             Call CadObj.Repaint(1)
