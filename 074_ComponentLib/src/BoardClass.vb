@@ -608,8 +608,8 @@ Public Class BoardClass : Inherits BaseComponet
                     Dim tPs() As CadLib.PointDouble = Nothing
                     Func.LayerObjectClass.GetPs(obj1, length1, obj2, length2, tPs)
                     ReDim ps(1)
-                    ps(0) = tPs(1)
-                    ps(1) = tPs(0)
+                    ps(0) = tPs(0)
+                    ps(1) = tPs(1)
                     LinePs = ps
                     spt = ps(1)
                     Dim st, eT As Double
