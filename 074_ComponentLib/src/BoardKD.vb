@@ -12,10 +12,10 @@ Public Class BoardKD
     Private Sub BoardKD_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         ' Rectangle is preselected, so a shape is always chosen when the dialog opens.
         Me.Rectangle.Checked = True
-        ' The position is measured from the primary monitor's size. On a 1920x1080 screen the form
-        ' opens at 1620, 980.
+        ' The left edge is measured from the primary monitor's width and the top edge from its working
+        ' area, so the whole form sits above the bottom of the screen. On a 1920x1080 screen the form opens at x 1620.
         Me.Left = SystemInformation.PrimaryMonitorSize.Width - 300
-        Me.Top = SystemInformation.PrimaryMonitorSize.Height - 100
+        Me.Top = Screen.PrimaryScreen.WorkingArea.Bottom - Me.Height
     End Sub
 
     Private Sub Circle_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Circle.CheckedChanged
