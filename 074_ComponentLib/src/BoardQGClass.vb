@@ -156,7 +156,7 @@ Public Class BoardQGClass
                     ReDim Preserve ps(2)
                     ps(2) = Me.CadObj.TraceReal(Me.CadObj.TraceReal.Length - 1)
                     ' Arc mode ends before the circle check, so a failed fit still returns to line
-                    ' mode. ps is cleared only after a successful fit.
+                    ' mode. ps is cleared after every fit, whether it succeeds or fails.
                     state = 0
                     MouseMoveArc = False
                     Dim radius, startangle, endangle As Double
@@ -164,7 +164,7 @@ Public Class BoardQGClass
                     radius = 0
                     startangle = 0
                     endangle = 0
-                    If Not Func.ComponentMath.ThreeEnsureCircle(ps(0), ps(1), ps(2), origin, radius, startangle, endangle) Then Exit Sub
+                    If Not Func.ComponentMath.ThreeEnsureCircle(ps(0), ps(1), ps(2), origin, radius, startangle, endangle) Then ps = Nothing : Exit Sub
                     If ArcObjs Is Nothing Then
                         ReDim ArcObjs(0)
                     Else
@@ -318,10 +318,21 @@ Public Class BoardQGClass
                 If Me.CadObj.TraceReal.Length > 2 Then '去掉最后一个点
                     Dim pts() As CadLib.PointDouble
                     pts = Me.CadObj.TraceReal
+                    ' After a mouse move the trace ends with the cursor point, so the last click and
+                    ' the cursor point are dropped, with the segment that ended at that click.
                     ReDim Me.CadObj.TraceReal(pts.Length - 3)
-                    For i As Integer = 0 To pts.Length - 4
+                    For i As Integer = 0 To pts.Length - 3
                         Me.CadObj.TraceReal(i) = pts(i)
                     Next
+                    If Not lineObjs Is Nothing Then
+                        If Func.ComponentMath.IsSamePoint(lineObjs(lineObjs.Length - 1).pt2, pts(pts.Length - 2)) OrElse Func.ComponentMath.IsSamePoint(lineObjs(lineObjs.Length - 1).pt2, pts(pts.Length - 1)) Then
+                            If lineObjs.Length = 1 Then
+                                lineObjs = Nothing
+                            Else
+                                ReDim Preserve lineObjs(lineObjs.Length - 2)
+                            End If
+                        End If
+                    End If
                 End If
             End If
         Else
