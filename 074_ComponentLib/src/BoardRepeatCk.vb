@@ -227,9 +227,9 @@ Public Class BoardRepeatCk
         If upheight1 < upheight2 Then
             If upheight1 > downHeight2 Then
                 If downHeight1 > downHeight2 Then
-                    CrossHeight = upheight2 - downHeight1
+                    CrossHeight = upheight1 - downHeight1
                 Else
-                    CrossHeight = upheight2 - downHeight2
+                    CrossHeight = upheight1 - downHeight2
                 End If
                 Return True
             Else
