@@ -43,10 +43,11 @@ Public Class BoardWDClass
     End Sub
 
     ''' <summary>
-    ''' No value is assigned, so callers always get False.
+    ''' Deletes the object and reports True once the deletion call has run.
     ''' </summary>
     Public Overrides Function Delete(ByVal fno As Integer, ByVal fid As Integer) As Boolean
         Call CadObj.DeleteObject(fno, fid)
+        Return True
     End Function
 
     Public Overrides Sub TextEnter(ByVal Value1 As String, ByVal Value2 As String)
