@@ -353,6 +353,7 @@ Public Class BreakGirderClass
             If Not Func.LayParamClass.GetLayParam(CadObj, fno, fid, Direction, WaiDing2, WaiDing3) Then Exit Sub
             If lines IsNot Nothing Then
                 For j As Integer = 0 To lines.Length - 1
+                    If Func.ComponentMath.IsSamePoint(lines(j).Pt1, lines(j).pt2) Then Continue For
                     Dim ps1() As CadLib.PointDouble = Nothing
                     Dim ps2() As CadLib.PointDouble = Nothing
                     Dim width As Integer = Func.GraphySizeClass.GetGirderWidth(Func.DBOperationClass.GetPubId(newrec.type), Func.DBOperationClass.GetGraphytype(Func.DBOperationClass.GetPubId(newrec.type)))
@@ -408,6 +409,7 @@ Public Class BreakGirderClass
             If lines IsNot Nothing Then
 
                 For j As Integer = 0 To lines.Length - 1
+                    If Func.ComponentMath.IsSamePoint(lines(j).Pt1, lines(j).pt2) Then Continue For
                     Dim ps1() As CadLib.PointDouble = Nothing
                     Dim ps2() As CadLib.PointDouble = Nothing
                     Dim width As Integer = Func.GraphySizeClass.GetGirderWidth(Func.DBOperationClass.GetPubId(newrec.type), Func.DBOperationClass.GetGraphytype(Func.DBOperationClass.GetPubId(newrec.type)))
@@ -418,10 +420,11 @@ Public Class BreakGirderClass
                     linepts = lines(j).Pt1
                     linepte = lines(j).pt2
 
-                    ' The settings are looked up from this segment's own end points. A segment
-                    ' whose lookup fails is not drawn.
+                    ' The settings are looked up from this segment's own end points. Whether the
+                    ' lookup fails depends on the beam alone, so it fails on the first segment,
+                    ' before anything is drawn, and the original beam is kept.
                     If Not Func.LayParamClass.GetLayParam(CadObj, fno, fid, linepts, Direction1, linepte, WaiDing21, WaiDing31, WaiDing41) Then
-                        Continue For
+                        Exit Sub
                     End If
                     Dim status As Integer = Func.LayParamClass.ApendLayParam(Direction1, linepts, WaiDing21, linepte, WaiDing31, WaiDing41, 0)
                     newrec.fid = ProjFid.NextVal()
@@ -442,7 +445,7 @@ Public Class BreakGirderClass
                     pt1 = Func.ComponentMath.GetExtendPt(Arcs(i).OriginPt, Arcs(i).StartAngle, Arcs(i).Radius)
                     pt2 = Func.ComponentMath.GetExtendPt(Arcs(i).OriginPt, Arcs(i).EndAngle, Arcs(i).Radius)
                     If Not Func.LayParamClass.GetLayParam(CadObj, fno, fid, pt1, Direction1, pt2, WaiDing21, WaiDing31, WaiDing41) Then
-                        Continue For
+                        Exit Sub
                     End If
                     Dim status As Integer = Func.LayParamClass.ApendLayParam(Direction1, pt1, WaiDing21, pt2, WaiDing31, WaiDing41, 0)
                     newrec.fid = ProjFid.NextVal()
