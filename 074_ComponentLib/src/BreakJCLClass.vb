@@ -414,10 +414,11 @@ Public Class BreakJCLClass
                     Dim p1 = lineobjs(i).Pt1
                     Dim p2 = lineobjs(i).pt2
 
-                    ' Segments whose settings cannot be read are skipped, but the original is
-                    ' still deleted below.
+                    ' Whether the settings can be read depends on the beam alone, so a failure
+                    ' comes on the first segment, before anything is drawn, and the original is
+                    ' kept.
                     If Not LayParamClass.GetLayParam(CadObj, fno, fid, p1, blay, p2, elay, pave, Nothing) Then
-                        Continue For
+                        Exit Sub
                     End If
 
                     Dim k = LayParamClass.ApendLayParam(blay, p1, elay, p2, pave, Nothing, 0)
@@ -439,7 +440,7 @@ Public Class BreakJCLClass
                     Dim p2 = ComponentMath.GetExtendPt(arcobjs(i).OriginPt, arcobjs(i).EndAngle, arcobjs(i).Radius)
 
                     If Not LayParamClass.GetLayParam(CadObj, fno, fid, p1, blay, p2, elay, pave, Nothing) Then
-                        Continue For
+                        Exit Sub
                     End If
 
                     Dim k = LayParamClass.ApendLayParam(blay, p1, elay, p2, pave, Nothing, 0)
