@@ -12,7 +12,7 @@ Public Class CAD3DRotateClass
     Public Overrides Sub KeyPress(ByVal key As Integer)
         If key = 27 Or key = 0 Then
             '按下ESC键的响应
-            Cad3D.ExitCAD3DRotate()
+            If Cad3D IsNot Nothing Then Cad3D.ExitCAD3DRotate()
             ResetState()
         End If
     End Sub
