@@ -6,10 +6,13 @@ Partial Public Class CADComponentMath
    Public Shared Function GetTextToTextLen(ByVal text As ComText, ByVal text1 As ComText) As Double
         Dim len As Double
         Dim gp As New System.Drawing.Drawing2D.GraphicsPath()
+        Dim ff As New System.Drawing.FontFamily("arial")
         ' The width is measured from the Arial outline (style 2, italic) at the text's size, not
         ' read from the drawing.
-        gp.AddString(text.str, New System.Drawing.FontFamily("arial"), 2, text.textObj.TextSize, New System.Drawing.Point(0, 0), System.Drawing.StringFormat.GenericDefault)
+        gp.AddString(text.str, ff, 2, text.textObj.TextSize, New System.Drawing.Point(0, 0), System.Drawing.StringFormat.GenericDefault)
         Dim r As System.Drawing.RectangleF = gp.GetBounds()
+        gp.Dispose()
+        ff.Dispose()
         Dim textminpt As PointDouble = ComponentMath.GetExtendPt(text.pt, text.angle, r.Width)
         ' Distance from text1's insertion point to the baseline segment of text, which runs from
         ' text.pt along text.angle for the measured width.
@@ -21,8 +24,11 @@ Partial Public Class CADComponentMath
     '文字要旋转到平行于线条，所以以线条为基准
     Public Shared Function GetPtToTextMinlen(ByVal comtext As ComText, ByVal linept1 As PointDouble, ByVal linept2 As PointDouble) As Double
         Dim gp As New System.Drawing.Drawing2D.GraphicsPath()
-        gp.AddString(comtext.str, New System.Drawing.FontFamily("arial"), 2, comtext.textObj.TextSize, New System.Drawing.Point(0, 0), System.Drawing.StringFormat.GenericDefault)
+        Dim ff As New System.Drawing.FontFamily("arial")
+        gp.AddString(comtext.str, ff, 2, comtext.textObj.TextSize, New System.Drawing.Point(0, 0), System.Drawing.StringFormat.GenericDefault)
         Dim r As System.Drawing.RectangleF = gp.GetBounds()
+        gp.Dispose()
+        ff.Dispose()
         ' Five points, the last repeating the first, so the list returns to its start and covers
         ' all four sides of the text box.
         Dim pts(4) As PointDouble
