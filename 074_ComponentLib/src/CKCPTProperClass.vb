@@ -38,6 +38,7 @@ Public Class CKCPTProperClass
         ' when the pick selects nothing.
         If CadObj.PanelDraw.Controls.Contains(ctrl) Then
             CadObj.PanelDraw.Controls.Remove(ctrl)
+            ctrl.Dispose()
         End If
         CadObj.GetSelectedObj()
         If CadObj.SelectFno Is Nothing Then Exit Sub
@@ -360,11 +361,11 @@ Public Class CKCPTProperClass
 
         Dim aa As Double = (Height - addFloorHeight) / 1000
         Dim num As Integer = 0
-        If Not CStr(aa).Contains(".") Then
+        If aa = Math.Floor(aa) Then
 
-            num += 1
+            num = CInt(aa)
         Else
-            num = CInt(CStr(aa).Substring(0, CStr(aa).IndexOf("."c))) + 1
+            num = CInt(Math.Floor(aa)) + 1
         End If
 
         Return num
