@@ -30,12 +30,12 @@ Public Class CPTFindDlg
         Dim s As String
         Dim i As Integer
         Dim ins_id As Integer
-        '隐藏当前窗口
-        Me.Hide()
         '判断命名记录是否为零,是则返回
         If TreeCPTName.Items.Count = 0 Then
             Exit Sub
         End If
+        '隐藏当前窗口
+        Me.Hide()
 
         'sql语句
         s = " select b.name,c.typename,b.descript " & _
