@@ -63,10 +63,8 @@ Public Class CPTRotateClass
         End If
         Dim fnos() As Integer = Nothing
         Dim Graphy As CadLib.GraphicsBlock = Nothing
-        ' CInt rounds the typed angle to a whole number before it becomes a Double, so "12.6"
-        ' rotates by 13 and "12.5" by 12 (CInt rounds halves to even). A numeric text outside the
-        ' Integer range passes IsNumeric but makes CInt throw.
-        Dim rotate As Double = CInt(Value1)
+        ' The typed angle is converted straight to a Double, so fractional angles are kept.
+        Dim rotate As Double = CDbl(Value1)
         CadObj.NewStep()
         ' keys and fidfnos run in parallel: each fid in keys maps, under CStr(fid), to the array
         ' of layer numbers holding that component's parts.
