@@ -67,6 +67,9 @@ Partial Public Class CTLayClass
         CadObj.Repaint(1)
     End Sub
     Public Overrides Sub TextEnter(ByVal Value1 As String, ByVal Value2 As String)
+        If Not IsNumeric(Value1) Then
+            Exit Sub
+        End If
         ' The first entry is the bearing length at the first end and only draws a preview at the
         ' other end. The second entry rebuilds the sill.
         If CTGZFlag = False Then
@@ -477,9 +480,9 @@ Partial Public Class CTLayClass
         lines(0) = LineObj(ArcCTPs(2), ArcCTPs(4))
         lines(1) = LineObj(ArcCTPs(3), ArcCTPs(5))
         EditUnion(fno + 1, rec, CadObj, lines, arcs)
-        EditArc(fno, rec, CadObj, origin, GetRadiusByMbr(CType(BaseRec, ArcBlock).DblMbr), newstartangle, newstartangle + newangle)
         nradius = CalcDistance(origin, ArcCTPs(0))
-        EditArcFont(fno + 2, rec, CadObj, origin, GetRadiusByMbr(CType(BaseRec, ArcBlock).DblMbr), newstartangle, newstartangle + newangle)
+        EditArc(fno, rec, CadObj, origin, nradius, newstartangle, newstartangle + newangle)
+        EditArcFont(fno + 2, rec, CadObj, origin, nradius, newstartangle, newstartangle + newangle)
     End Sub
 
 End Class
