@@ -133,7 +133,7 @@ Public Class ChangleMCDForm
 
     Private Sub BtnGetZL_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnGetZL.Click
         index = 1
-        Tiqu(ListZL, zffnocol)
+        Tiqu(ListZL, zlfnocol)
     End Sub
 
     ''' <summary>
@@ -301,6 +301,7 @@ Public Class ChangleMCDForm
             GetMCDSign(False)
             MCDChangle()
         Finally
+            Me.ClearData()
             pro.EndProgress()
         End Try
         MsgBox("转化门窗洞完成", MsgBoxStyle.Information, "转化完成")
