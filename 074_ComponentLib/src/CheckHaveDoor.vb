@@ -110,6 +110,7 @@ Public Class CheckHaveDoor
             LayerObjectClass.GetMbrValue(PLine2, mbr)
             '扩大边界
             LineMBR(mbr)
+            LayerObjectClass.GetGraphyByMBR(CadObj, mbr, Mfno, Mgraphys)
             If Mgraphys Is Nothing Then
                 Return False
             Else
