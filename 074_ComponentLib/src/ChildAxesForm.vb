@@ -63,7 +63,7 @@ Public Class ChildAxesForm
             FillGrd(af.grdRight, ReAf.grdRight)
         Else
             ReAf.RadioAcr.Checked = True
-            ReAf.ArcAutoOrder.Checked = af.LineAutoOrder.Checked
+            ReAf.ArcAutoOrder.Checked = af.ArcAutoOrder.Checked
             ReAf.CheckBoxAngle.Checked = af.CheckBoxAngle.Checked
             ReAf.CheckBoxLength.Checked = af.CheckBoxLength.Checked
             ReAf.RadioStar.Checked = af.RadioStar.Checked
@@ -132,11 +132,19 @@ Public Class ChildAxesForm
         Getprj_axes_line(TreeView1.SelectedNode.Name)
 
         ' The bitmap matches the panel size because the Paint handler draws it unscaled at 0,0.
+        If bmp IsNot Nothing Then
+            bmp.Dispose()
+        End If
         bmp = New Bitmap(Pnlshow.Width, Pnlshow.Height)
         Dim gtp As Graphics = Graphics.FromImage(bmp)
         gtp.Clear(Color.Black)
+        gtp.Dispose()
         AxesOrder = New AxesOrderClass()
         AxesOrder.Af = af
+        If af.grdLeft.Rows.Count = 0 OrElse af.grdDown.Rows.Count = 0 Then
+            Pnlshow.Refresh()
+            Exit Sub
+        End If
         ' The start label of the first left row and of the first down row seed the label
         ' sequences. Row 0 exists only when Getprj_axes_line found line rows, since the appended
         ' blank row comes with them.
@@ -230,7 +238,7 @@ Public Class ChildAxesForm
                 af.ArcAutoOrder.Checked = ZXStr.Substring(1, 1)
             End If
         End If
-        af.ArcRadioZx.Checked = dr("axesorder")
+        af.ArcRadioZx.Checked = af.RadioZX.Checked
         af.txtAngle.Text = dr("angle")
         af.txtEddy.Text = dr("eddy")
         af.txtRadius.Text = dr("radius")
@@ -362,6 +370,7 @@ Public Class ChildAxesForm
         If Rate = 0 Then
             gtp.Clear(Color.Black)
             Pnlshow.Refresh()
+            gtp.Dispose()
             Exit Sub
         End If
         Dim martix As New Matrix '创建一个矩阵对象，该矩阵用来定义旋转使用  
@@ -593,7 +602,7 @@ Public Class ChildAxesForm
             g.DrawLine(Pens.LightGreen, (XSpace / 2) - 5, (Pnlshow.Height - YSpace), (XSpace / 2) + 5, (Pnlshow.Height - YSpace))
             g.DrawLine(Pens.LightGreen, CSng((XSpace / 2) + OffsetRate * y2 - 5), (y1), CSng((XSpace / 2) + OffsetRate * y2 + 5), (y1))
             StringFmt.Alignment = StringAlignment.Center
-            g.DrawString(GetMax(af.grdLeft), f, Brushes.LightGreen, ((XSpace / 2) + OffsetRate * y2 / 2), (YSpace + GetMax(af.grdLeft) / Rate / 2), StringFmt)
+            g.DrawString(GetMax(af.grdLeft), f, Brushes.LightGreen, ((XSpace / 2) + OffsetRate * y2 / 2), (Pnlshow.Height - YSpace - GetMax(af.grdLeft) / Rate / 2), StringFmt)
         End If
 
         StringFmt.Dispose()
@@ -675,6 +684,7 @@ Public Class ChildAxesForm
         If Rate = 0 Then
             gtp.Clear(Color.Black)
             Pnlshow.Refresh()
+            gtp.Dispose()
             Exit Sub
         End If
         matrixL = New Matrix '创建一个矩阵对象，该矩阵用来定义旋转使用 
@@ -700,6 +710,8 @@ Public Class ChildAxesForm
             If Not IsNumeric(af.txtAngleArc.Text) Then
                 MsgBox("输入不符合规则，请输入数字！")
                 af.txtAngleArc.Text = "0"
+                matrixL.Dispose()
+                gtp.Dispose()
                 Exit Sub
             End If
             ' A free angle rotates counter-clockwise by that many degrees.
@@ -763,7 +775,7 @@ Public Class ChildAxesForm
                                             gtp.DrawString(CStr(TempValue), f, Brushes.Yellow, x + all * Math.Cos(maxAngle * Math.PI / 180), y - all * Math.Sin(maxAngle * Math.PI / 180), Stringfmt)
                                         End If
                                     Else
-                                        If af.RadioZX.Checked Then
+                                        If af.RadioStar.Checked Then
                                             Stringfmt.Alignment = StringAlignment.Center
                                             Stringfmt.LineAlignment = StringAlignment.Near
                                             gtp.DrawString(-TempValue + 1, f, Brushes.Yellow, x + all, y, Stringfmt)
@@ -840,6 +852,9 @@ Public Class ChildAxesForm
             End If
         End If
         Pnlshow.Refresh()
+        f.Dispose()
+        Stringfmt.Dispose()
+        matrixL.Dispose()
         gtp.Dispose()
     End Sub
     ''' <summary>
