@@ -41,7 +41,7 @@ Public Class ComChangeNameClass
                     Exit Sub
                 End If
             End If
-            Dim dlg As New ChangeNameDlg
+            Using dlg As New ChangeNameDlg
             dlg.type = grec.type
             dlg.paperid = CadObj.CurPaper
             If dlg.ShowDialog() <> Windows.Forms.DialogResult.OK Then
@@ -80,6 +80,7 @@ Public Class ComChangeNameClass
                 CadObj.ClearSelected()
                 CadObj.Repaint()
             End If
+            End Using
         Else
             KeyPress(0)
         End If
