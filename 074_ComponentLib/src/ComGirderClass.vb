@@ -187,7 +187,7 @@ Public Class ComGirderClass
                             If dis < lbz.distanceLen Then vlinelen = dis : nodeID = v : ischangedis = True
                         End If
                     Else
-                        If dis < lbz.distanceLen Then vlinelen = dis : nodeID = v : ischangedis = True
+                        If dis < lbz.distanceLen AndAlso (ischangedis = False OrElse dis < vlinelen) Then vlinelen = dis : nodeID = v : ischangedis = True
                     End If
 
                 End If
@@ -788,7 +788,7 @@ Public Class ComGirderClass
         Dim getbn As Boolean, basepoint As PointDouble, id As Integer, index As Integer = 1, pt As PointDouble
         Dim girder As Girder
         While index <= textcol.Count()
-            lbz = textcol(index) : minect = 1 : lineisdo = False : getbn = False
+            lbz = textcol(index) : minect = 1 : lineisdo = False : getbn = False : basepoint = lbz.comtext.pt
             While minect <= lineShapes.Count()
                 shapecol = lineShapes(minect)
                 If shapecol.Count = 0 Then lineShapes.Remove(minect) : Continue While
@@ -1100,7 +1100,7 @@ Public Class ComGirderClass
                 girder.llist0 = New ArrayList : girder.llist1 = New ArrayList
                 '追加构件,
                 girder.llist0.Add(col(i)) : girder.llist1.Add(col(index))
-                If i < index Then col.Remove(index) : col.Remove(i) Else col.Remove(i) : col.Remove(index)
+                If i < index Then col.Remove(index) : col.Remove(i) Else col.Remove(i) : col.Remove(index) : i = i - 1
                 ' GetGirderLine lowers i for every segment it removes before it. So when a girder
                 ' is formed, i is not advanced and slot i holds the next unprocessed line.
                 GetGirderLine(girder.llist0(0), girder.llist1(0), girder.llist0, girder.llist1, i, col)
