@@ -55,6 +55,9 @@ Public Class ComHeightDlg
             If IsCheck Then
                 CheckVal(grdComHeight.CurrentRow.Index, grdComHeight.CurrentCell.ColumnIndex, grdComHeight.CurrentRow.Cells(1).Value, False)
             End If
+            If IsRight = False Then
+                Return
+            End If
             Dim i As Integer
 
             upheight1 = Nothing
@@ -78,14 +81,19 @@ Public Class ComHeightDlg
                     basebottom = grdComHeight.Rows(i).Cells(1).Value
                 End If
             Next
+            CadObj.NewStep()
             ' Istzjddbg means a bottom edit derived the top. For each element, the top is
             ' recomputed as foundation bottom plus that element's own height: a bottom of -1500
             ' with height 600 gives -900.
             If Istzjddbg Then
                 Dim basebottom1 As String = basebottom
                 Dim propertyname As String = "基础底绝对标高(mm)"
+                Dim gridup1 As String = upheight1
+                Dim gridup2 As String = upheight2
 
                 For irow = 0 To fids.Length - 1
+                    upheight1 = gridup1
+                    upheight2 = gridup2
                     Dim objrec As New CadLib.GraphyRec
                     CadObj.GetRecByfid(fno, fids(irow), objrec)
 
@@ -237,7 +245,7 @@ Public Class ComHeightDlg
             Dim sql As String = "select a.name,a.value from pub_cpt_property a ,pub_cpt_item b where b.id=? and b.pid=a.pid and  (a.name='楼层 顶标高(mm)' or a.name='楼层 底标高(mm)' or a.name='基础顶绝对标高(mm)' or a.name='支撑点底标高(mm)')"
             g_db.SqlParameters.Clear()
             g_db.SqlParameters.Add(Math.Abs(type))
-            g_db.QueryInterfacePara(sql, lay_cpt_item, "")
+            If g_db.QueryInterfacePara(sql, lay_cpt_item, "") = False Then Exit Sub
             If lay_cpt_item.Tables(0).Rows.Count = 0 Then
                 Exit Sub
             End If
@@ -281,7 +289,7 @@ Public Class ComHeightDlg
         If CheckBoxHeight.Checked Then
             Return
         End If
-        If grdComHeight.CurrentCell.ColumnIndex <> 1 Then
+        If grdComHeight.CurrentCell Is Nothing OrElse grdComHeight.CurrentCell.ColumnIndex <> 1 Then
             Return
         End If
         ' SetItemsVal reads the current row and ignores its row and column arguments.
@@ -367,7 +375,7 @@ Public Class ComHeightDlg
         '添加下拉选择项
 
         Dim att As Integer = 0
-        If type < 0 Then
+        If type <= 0 Then
 
             att = Getpub_cpt_item_propertytypedictid(grdComHeight.CurrentRow.Cells(0).Value)
             If att = 0 Then
