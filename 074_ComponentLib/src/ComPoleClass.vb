@@ -698,6 +698,11 @@ haveObj:
             Next
 
             If Not isComPole Then '大样引出的标注找不到最近的指引线
+                If i > zbzlinecol.Count Then
+                    zbzlinecol.Add(lines(0))
+                Else
+                    zbzlinecol.Add(lines(0), Before:=i)
+                End If
                 i = i + 1
                 Continue While
             Else
