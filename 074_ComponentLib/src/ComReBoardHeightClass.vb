@@ -167,10 +167,10 @@ Public Class ComReBoardHeightClass
                                 If reObjFids.Length = 1 Then
                                     WallAdjustHeight(tempFno, bfids(i), objs(j), QBfno, reObjFids(0))
                                 Else
-                                    ' Unlike the girder branch, the best height starts at 0 and is
-                                    ' compared as Integer. If no slab reports more than 0, maxFid
-                                    ' stays 0 and that id is passed on.
-                                    Dim maxHeight As Integer = 0
+                                    ' The best height starts at Integer.MinValue and is compared as
+                                    ' Integer, so any slab can win, even one whose height is zero
+                                    ' or negative.
+                                    Dim maxHeight As Integer = Integer.MinValue
                                     Dim maxFid As Integer = 0
                                     For k As Integer = 0 To reObjFids.Length - 1
                                         ' Each slab's height is asked for at floor level of the
@@ -1099,13 +1099,13 @@ Public Class ComReBoardHeightClass
             Dim Tarc(1) As PolyLineBlock
             Dim QARCS1() As PointDouble = Nothing
             Dim QARCS2() As PointDouble = Nothing
-            ComponentMath.GetArcTowPs(Originpt, Cr - Gwidth, bAngTemp1, eAngTemp1, QARCS1)
-            ComponentMath.GetArcTowPs(Originpt, Cr + Gwidth, bAngTemp1, eAngTemp1, QARCS2)
+            ComponentMath.GetArcTowPs(Originpt, Cr - CInt(Gwidth / 2), bAngTemp1, eAngTemp1, QARCS1)
+            ComponentMath.GetArcTowPs(Originpt, Cr + CInt(Gwidth / 2), bAngTemp1, eAngTemp1, QARCS2)
             Tarc(0) = LineObj(QARCS1(0), QARCS2(0))
             Tarc(1) = LineObj(QARCS1(1), QARCS2(1))
             Dim TARCGs(1) As ArcBlock
-            TARCGs(0) = ArcObj(Originpt, Cr - Gwidth, bAngTemp1, eAngTemp1)
-            TARCGs(1) = ArcObj(Originpt, Cr + Gwidth, bAngTemp1, eAngTemp1)
+            TARCGs(0) = ArcObj(Originpt, Cr - CInt(Gwidth / 2), bAngTemp1, eAngTemp1)
+            TARCGs(1) = ArcObj(Originpt, Cr + CInt(Gwidth / 2), bAngTemp1, eAngTemp1)
             AddUnion(gfno + 1, subObjRec, CadObj, Tarc, TARCGs, Girderobj1Pat, Girderobj1PenCode)
             AddArcFont(gfno + 2, subObjRec, CadObj, Originpt, Cr, bAngTemp1, eAngTemp1, Gwidth, Girderobj2Pat)
             subObjRec.caption = Func.DBOperationClass.GetdescriptByType(subObjRec.type)
@@ -1230,13 +1230,13 @@ Public Class ComReBoardHeightClass
             Dim Tarc(1) As PolyLineBlock
             Dim QARCS1() As PointDouble = Nothing
             Dim QARCS2() As PointDouble = Nothing
-            ComponentMath.GetArcTowPs(Originpt, Cr - Gwidth, bAngTemp1, eAngTemp1, QARCS1)
-            ComponentMath.GetArcTowPs(Originpt, Cr + Gwidth, bAngTemp1, eAngTemp1, QARCS2)
+            ComponentMath.GetArcTowPs(Originpt, Cr - CInt(Gwidth / 2), bAngTemp1, eAngTemp1, QARCS1)
+            ComponentMath.GetArcTowPs(Originpt, Cr + CInt(Gwidth / 2), bAngTemp1, eAngTemp1, QARCS2)
             Tarc(0) = LineObj(QARCS1(0), QARCS2(0))
             Tarc(1) = LineObj(QARCS1(1), QARCS2(1))
             Dim TARCGs(1) As ArcBlock
-            TARCGs(0) = ArcObj(Originpt, Cr - Gwidth, bAngTemp1, eAngTemp1)
-            TARCGs(1) = ArcObj(Originpt, Cr + Gwidth, bAngTemp1, eAngTemp1)
+            TARCGs(0) = ArcObj(Originpt, Cr - CInt(Gwidth / 2), bAngTemp1, eAngTemp1)
+            TARCGs(1) = ArcObj(Originpt, Cr + CInt(Gwidth / 2), bAngTemp1, eAngTemp1)
             AddUnion(gfno + 1, subObjRec, CadObj, Tarc, TARCGs, Girderobj1Pat, Girderobj1PenCode)
             AddArcFont(gfno + 2, subObjRec, CadObj, Originpt, Cr, bAngTemp1, eAngTemp1, Gwidth, Girderobj2Pat)
         End If
@@ -1461,6 +1461,12 @@ Public Class ComReBoardHeightClass
             Dim tempang1 As Double = GetLineAngle(cPs(i - 1), EenterPt)
             Dim tempang2 As Double = GetLineAngle(cPs(i), EenterPt)
             Dim tempang3 As Double = (tempang2 + tempang1) / 2
+            Dim tempsw1 As Double = GetTowLinesAngle(bPt, cPs(i - 1), EenterPt)
+            Dim tempsw2 As Double = GetTowLinesAngle(bPt, cPs(i), EenterPt)
+            If IsSamePoint(bPt, cPs(i - 1)) Then tempsw1 = 0
+            If IsSamePoint(bPt, cPs(i)) Then tempsw2 = 0
+            If tempsw1 < tempsw2 AndAlso tempang1 > tempang2 Then tempang3 = tempang3 + 180
+            If tempsw2 < tempsw1 AndAlso tempang2 > tempang1 Then tempang3 = tempang3 + 180
             Dim tempCpt As PointDouble = ComponentMath.GetExtendPt(EenterPt, tempang3, Cr)
 
             ' Only the arc midpoint of the piece is tested against the slab. A piece that touches
