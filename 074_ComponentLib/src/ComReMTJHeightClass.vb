@@ -11,6 +11,7 @@ Partial Public Class ComReMTJHeightClass
     ''' <remarks></remarks>
     Private CptFnos() As Int32
     Private CptFids() As Int32
+    Private CptRedrawn As Boolean
 #End Region
 
 #Region "与具体构件相关的函数一"
@@ -63,6 +64,7 @@ Partial Public Class ComReMTJHeightClass
                     End If
                     Dim LineObjes(0) As CadLib.GraphicsBlock
                     LineObjes(0) = CptLineObj
+                    CptRedrawn = False
                     If LineObjes Is Nothing Then
                         Continue For
                     End If
@@ -122,10 +124,12 @@ Partial Public Class ComReMTJHeightClass
                     ' because the adjust routines read pen and pattern codes from these old
                     ' objects. The redrawn pieces carry fresh fids, so deleting by the old fid
                     ' leaves them in place.
-                    Call Me.CadObj.DeleteObject(CptFNO, cpfids(m))
-                    Call Me.CadObj.DeleteObject(CptFNO + 1, cpfids(m))
-                    Call Me.CadObj.DeleteObject(CptFNO + 2, cpfids(m))
-                    Call Me.CadObj.DeleteObject(CptFNO + 3, cpfids(m))
+                    If CptRedrawn Then
+                        Call Me.CadObj.DeleteObject(CptFNO, cpfids(m))
+                        Call Me.CadObj.DeleteObject(CptFNO + 1, cpfids(m))
+                        Call Me.CadObj.DeleteObject(CptFNO + 2, cpfids(m))
+                        Call Me.CadObj.DeleteObject(CptFNO + 3, cpfids(m))
+                    End If
                 ElseIf fno = DJCTClass.CTCNO Or fno = DJCTClass.CTFCNO Then
                     ' Both cap class numbers are mapped onto the CTCNO numbering.
                     Dim CptFNO As Integer = Func.LayerObjectClass.Swalefno(cpfnos(m), DJCTClass.CTCNO)
@@ -693,6 +697,7 @@ Partial Public Class ComReMTJHeightClass
             '-------------边框基础底标高，支撑点底标高
             rec.caption = Func.DBOperationClass.GetdescriptByType(rec.type)
             AddLineFont(gfno + 3, rec, Me.CadObj, PtDelete(0), PtDelete(1), gyerderw - GirderClass.FontSize, gireder_penCode)
+            CptRedrawn = True
         Next
     End Sub
     ''' <summary>
@@ -803,6 +808,7 @@ Partial Public Class ComReMTJHeightClass
             AddArcFont(gfno + 2, rec, Me.CadObj, oldObjPt, oldradius, angle1, angle2, gyerderw, Digaireder_penCode + 1) '添加横梁三
             rec.caption = Func.DBOperationClass.GetdescriptByType(rec.type)
             AddArcFont(gfno + 3, rec, Me.CadObj, oldObjPt, oldradius, angle1, angle2, gyerderw - GirderClass.FontSize, Digaireder_penCode + 1) '添加横梁三
+            CptRedrawn = True
 
         Next
 
@@ -937,15 +943,15 @@ Partial Public Class ComReMTJHeightClass
             Dim Mypoints1() As PointDouble = Nothing
             Dim Mypoints2() As PointDouble = Nothing
             '获取扩展的线条
-            Call Func.ComponentMath.GetArcTowPs(oldObjPt, oldradius - gyerderw, angle1, EndAngle, Mypoints1)
+            Call Func.ComponentMath.GetArcTowPs(oldObjPt, oldradius - CInt(gyerderw / 2), angle1, EndAngle, Mypoints1)
             '获取扩展的线条
-            Call Func.ComponentMath.GetArcTowPs(oldObjPt, oldradius + gyerderw, angle1, EndAngle, Mypoints2)
+            Call Func.ComponentMath.GetArcTowPs(oldObjPt, oldradius + CInt(gyerderw / 2), angle1, EndAngle, Mypoints2)
             LineGireders(0) = Me.LineObj(Mypoints1(0), Mypoints2(0))
             LineGireders(1) = Me.LineObj(Mypoints1(1), Mypoints2(1))
 
             Dim ArcUion(1) As ArcBlock
-            ArcUion(0) = Me.ArcObj(oldObjPt, oldradius - gyerderw, angle1, EndAngle)
-            ArcUion(1) = Me.ArcObj(oldObjPt, oldradius + gyerderw, angle1, EndAngle)
+            ArcUion(0) = Me.ArcObj(oldObjPt, oldradius - CInt(gyerderw / 2), angle1, EndAngle)
+            ArcUion(1) = Me.ArcObj(oldObjPt, oldradius + CInt(gyerderw / 2), angle1, EndAngle)
             AddUnion(gfno + 1, rec, Me.CadObj, LineGireders, ArcUion, gireder_penCode, gireder_PatternCode)
             '******
 
@@ -953,6 +959,7 @@ Partial Public Class ComReMTJHeightClass
             rec.caption = Func.DBOperationClass.GetdescriptByType(rec.type)
             AddArcFont(gfno + 3, rec, Me.CadObj, oldObjPt, oldradius, angle1, EndAngle, gyerderw - GirderClass.FontSize, gireder_Penchangdu) '添加横梁三
         End If
+        CptRedrawn = True
     End Sub
     ''' <summary>
     '''满堂布基移动
