@@ -109,11 +109,13 @@ Public Class ComSizeChangeClass
                 ' Non-numeric text keeps the length but still rebuilds the component.
                 Dim Dist As Double = CadObj.GetObjValue(curFno, curFid).CalcLen '调整长度
                 If IsNumeric(Value1) Then Dist += Value1
-                ' If EditCptFun throws, the error is dropped and OneChink stays True, so the
-                ' tool keeps waiting for an end.
+                ' If EditCptFun throws, the error is shown and the tool goes back to picking.
                 EditCptFun(Dist, False)
                 OneChink = False
             Catch ex As Exception
+                MsgBox(ex.Message)
+                OneChink = False
+                SetInitState()
             End Try
         End If
     End Sub
@@ -718,9 +720,9 @@ Public Class ComSizeChangeClass
                     CadObj.AppendSelected(GetRealCNO(paperid, LBQHJDClass.HJDFCNO), CadObj.SelectFid(i), False)
                     curFno = LayerObjectClass.Swalefno(fnos(i), LBQHJDClass.HJDCNO) : curFid = CadObj.SelectFid(i)
                 Case dbhjdClass.HJDCNO, dbhjdClass.HJDCNO1, dbhjdClass.HJDFCNO  '底板后浇带
-                    CadObj.AppendSelected(GetRealCNO(paperid, LBQHJDClass.HJDCNO), CadObj.SelectFid(i), False)
-                    CadObj.AppendSelected(GetRealCNO(paperid, LBQHJDClass.HJDCNO1), CadObj.SelectFid(i), False)
-                    CadObj.AppendSelected(GetRealCNO(paperid, LBQHJDClass.HJDFCNO), CadObj.SelectFid(i), False)
+                    CadObj.AppendSelected(GetRealCNO(paperid, dbhjdClass.HJDCNO), CadObj.SelectFid(i), False)
+                    CadObj.AppendSelected(GetRealCNO(paperid, dbhjdClass.HJDCNO1), CadObj.SelectFid(i), False)
+                    CadObj.AppendSelected(GetRealCNO(paperid, dbhjdClass.HJDFCNO), CadObj.SelectFid(i), False)
                     curFno = LayerObjectClass.Swalefno(fnos(i), dbhjdClass.HJDCNO) : curFid = CadObj.SelectFid(i)
                 Case BaseClass.TJCNO, BaseClass.TJCNO1, BaseClass.TJCNO2, BaseClass.TJFCNO  '条形基础(桩承台)
                     CadObj.AppendSelected(GetRealCNO(paperid, BaseClass.TJCNO), CadObj.SelectFid(i), False)
