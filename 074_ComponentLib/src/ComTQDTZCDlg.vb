@@ -90,7 +90,7 @@ Public Class ComTQDTZCDlg
             strSQL = "select a.name,a.value from pub_cpt_property a ,pub_cpt_item b where b.id=? and b.pid=a.pid and (name='砼强度' or name='备注')"
             g_db.SqlParameters.Clear()
             g_db.SqlParameters.Add(Math.Abs(Me.type))
-            g_db.QueryInterfacePara(strSQL, rsCom, "")
+            If g_db.QueryInterfacePara(strSQL, rsCom, "") = False Then Exit Sub
             If rsCom.Tables(0).Rows.Count = 0 Then Exit Sub
             For i = 0 To rsCom.Tables(0).Rows.Count - 1
                 Me.grdComHeight.Rows.Add(rsCom.Tables(0).Rows(i).Item("name"), 1, rsCom.Tables(0).Rows(i).Item("value"))
@@ -101,7 +101,7 @@ Public Class ComTQDTZCDlg
     Private Sub grdComHeight_CellDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles grdComHeight.CellDoubleClick
         ' Only a double-click in the flag column refreshes the allowed-value list, and it uses the
         ' current row's name.
-        If Me.grdComHeight.CurrentCell.ColumnIndex <> 1 Then Exit Sub
+        If Me.grdComHeight.CurrentCell Is Nothing OrElse Me.grdComHeight.CurrentCell.ColumnIndex <> 1 Then Exit Sub
         SetItemsVal(0, 1)
     End Sub
     Private Function GetProid(ByVal name As String) As Integer
