@@ -129,9 +129,9 @@ Public Class ConnerSetClass
                 If key = 2 Then ''圆的处理，堵对角
                     Dim refObj() As Integer = Nothing
                     DBOperationClass.GetMapInfoById(DBOperationClass.GetPubId(layertype), refObj)
-                    ' A missing size ends the whole loop, so later columns in the selection keep
-                    ' their old angle.
-                    If refObj Is Nothing Then Exit Sub
+                    ' A missing size skips only this column; later columns in the selection are
+                    ' still rotated.
+                    If refObj Is Nothing Then Continue For
                     MyBase.EditEllips(Me.RealZCNO, gb, CadObj, New PointDouble(x, y), refObj(0) / 2)
                     Dim pt As New PointDouble(x + refObj(0) / 2, _
                         y + refObj(0) / 2)
