@@ -179,10 +179,12 @@ Public Class CopyAreaFloorClass
         dlg.PaperType = PaperType
         dlg.OriFloor = OriFloor
         If dlg.ShowDialog <> Windows.Forms.DialogResult.OK Then
+            dlg.Dispose()
             KeyPress(0)
             Exit Sub
         End If
         If dlg.FloorNums Is Nothing Then
+            dlg.Dispose()
             KeyPress(0)
             Exit Sub
         End If
@@ -203,6 +205,7 @@ Public Class CopyAreaFloorClass
                 AreaCopy(CadObj, Fnos, keys(objct), mPaperId, str)
             Next
         Next
+        dlg.Dispose()
         MsgBox("复制完成！", MsgBoxStyle.Information, "三维算量")
         CadObj.Repaint(1)
         SetInitState()
