@@ -13,6 +13,7 @@ Public Class CopyFloorClass
         dlg.Papertypetext = txtPaperType
         dlg.ComboOriFloor.Text = txtfloor
         dlg.ShowDialog()
+        dlg.Dispose()
     End Sub
 
 End Class
