@@ -163,8 +163,12 @@ Partial Public Class CreateAxesForm
                 Me.grdDown.CurrentRow.Cells(1).Value = ComboDefValue.Text
             End If
 
-            ' GetPreValue is not called on this path. Ordering uses whatever UDPreValue and
-            ' UDInitValue the last handler left, including values cleared by CellEndEdit.
+            ' As with Enter, the shared prefix and start value are read again from the first
+            ' labels before ordering, and a failed parse exits with no reorder.
+            If GetPreValue(Me.grdDown.Rows(0).Cells(3).Value, AxesOrder.UDPreValue, AxesOrder.UDInitValue) = False Then Exit Sub
+            If AxesOrder.UDInitValue = "" Then
+                If GetPreValue(Me.grdUp.Rows(0).Cells(3).Value, AxesOrder.UDPreValue, AxesOrder.UDInitValue) = False Then Exit Sub
+            End If
             If AxesOrder.UD_AxesOrder(Me.grdDown, Me.grdUp) = True Then
                 Call GeneralPic()
                 IsOK = True
@@ -181,6 +185,11 @@ Partial Public Class CreateAxesForm
                 Me.grdUp.CurrentRow.Cells(1).Value = ""
             Else
                 Me.grdUp.CurrentRow.Cells(1).Value = ComboDefValue.Text
+            End If
+
+            If GetPreValue(Me.grdUp.Rows(0).Cells(3).Value, AxesOrder.UDPreValue, AxesOrder.UDInitValue) = False Then Exit Sub
+            If AxesOrder.UDInitValue = "" Then
+                If GetPreValue(Me.grdDown.Rows(0).Cells(3).Value, AxesOrder.UDPreValue, AxesOrder.UDInitValue) = False Then Exit Sub
             End If
 
             If AxesOrder.UD_AxesOrder(Me.grdDown, Me.grdUp) = True Then
@@ -201,6 +210,11 @@ Partial Public Class CreateAxesForm
                 Me.grdLeft.CurrentRow.Cells(1).Value = ComboDefValue.Text
             End If
 
+            If GetPreValue(Me.grdLeft.Rows(0).Cells(3).Value, AxesOrder.LRPreValue, AxesOrder.LRInitValue) = False Then Exit Sub
+            If AxesOrder.LRInitValue = "" Then
+                If GetPreValue(Me.grdRight.Rows(0).Cells(3).Value, AxesOrder.LRPreValue, AxesOrder.LRInitValue) = False Then Exit Sub
+            End If
+
             If AxesOrder.LR_AxesOrder(Me.grdLeft, Me.grdRight) = True Then
                 Call GeneralPic()
                 IsOK = True
@@ -217,6 +231,11 @@ Partial Public Class CreateAxesForm
                 Me.grdRight.CurrentRow.Cells(1).Value = ""
             Else
                 Me.grdRight.CurrentRow.Cells(1).Value = ComboDefValue.Text
+            End If
+
+            If GetPreValue(Me.grdRight.Rows(0).Cells(3).Value, AxesOrder.LRPreValue, AxesOrder.LRInitValue) = False Then Exit Sub
+            If AxesOrder.LRInitValue = "" Then
+                If GetPreValue(Me.grdLeft.Rows(0).Cells(3).Value, AxesOrder.LRPreValue, AxesOrder.LRInitValue) = False Then Exit Sub
             End If
 
             If AxesOrder.LR_AxesOrder(Me.grdLeft, Me.grdRight) = True Then
@@ -236,6 +255,8 @@ Partial Public Class CreateAxesForm
             Else
                 Me.grdLength.CurrentRow.Cells(1).Value = ComboDefValue.Text
             End If
+
+            If GetPreValue(Me.grdLength.Rows(0).Cells(3).Value, AxesOrder.LenPreValue, AxesOrder.LenInitValue) = False Then Exit Sub
 
             If AxesOrder.LengthAxesOrder(Me.grdLength) = True Then
                 Call GeneralPicAcr()
@@ -258,6 +279,7 @@ Partial Public Class CreateAxesForm
             Me.grdAngle.CurrentRow.Cells(1).Value = ComboDefValue1.Text
         End If
 
+        If GetPreValue(Me.grdAngle.Rows(0).Cells(3).Value, AxesOrder.AngPreValue, AxesOrder.AngInitValue) = False Then Exit Sub
 
         If AxesOrder.AngleAxesOrder(Me.grdAngle) = True Then
             Call GeneralPicAcr()
