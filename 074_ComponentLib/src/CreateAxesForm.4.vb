@@ -551,7 +551,7 @@ Partial Public Class CreateAxesForm
 
             fm.Alignment = StringAlignment.Center
             str = CStr(GetMax(grdLeft))
-            g.DrawString(str, fontstring, LRBrush, CSng(XSpace / 2) + CSng(OffsetRate * LeftValue / 2), YSpace + CSng(GetMax(grdLeft) / Rate / 2), fm)
+            g.DrawString(str, fontstring, LRBrush, CSng(XSpace / 2) + CSng(OffsetRate * LeftValue / 2), pnlShow.Height - YSpace - CSng(GetMax(grdLeft) / Rate / 2), fm)
         End If
 
         fm.Dispose()
