@@ -56,7 +56,8 @@ Partial Public Class CreateAxesForm
         If (Rate = 0) Then
             ' Rate divides every later coordinate, so a zero would give non-finite positions.
             ghic.Clear(Color.Black)
-            pnlShow.Refresh()
+            pnlShowArc.Refresh()
+            ghic.Dispose()
             Exit Sub
         End If
 
@@ -135,6 +136,7 @@ Partial Public Class CreateAxesForm
                     ' grows ring by ring below.
                     Start = MaxLength / Rate
                     BiasAngle = BiasAngle + CSng(grdAngle.Rows(tempeddy).Cells(1).Value)
+                    tempAngle = BiasAngle * Math.PI / 180
                     ' A negative sweep draws counter-clockwise on screen from the positive x-axis,
                     ' matching the y-subtracted label positions.
                     ghic.DrawArc(LRpen, CenterX - Start, CenterY - Start, Start * 2, Start * 2, 0, -BiasAngle)
@@ -170,7 +172,7 @@ Partial Public Class CreateAxesForm
                                             ghic.DrawString(eddy, ft, UDBrush, CenterX + (Start * Math.Cos(AcrMaxLength * Math.PI / 180)), CenterY - (Start * Math.Sin(AcrMaxLength * Math.PI / 180)), format)
 
                                         End If
-                                    ElseIf RadioZX.Checked Then
+                                    ElseIf RadioStar.Checked = True Then
                                         format.Alignment = StringAlignment.Center
                                         format.LineAlignment = StringAlignment.Near
                                         ghic.DrawString(-eddy + 1, ft, UDBrush, CenterX + (Start), CenterY, format)
@@ -251,6 +253,7 @@ Partial Public Class CreateAxesForm
                 ghic.DrawLine(LRpen, CenterX + Start - 5, CenterY, CenterX + Start + 5, CenterY)
                 ghic.DrawLine(LRpen, CSng(CenterX + ((Start - 5) * Math.Cos(tempAngle))), CSng(CenterY - ((Start - 5) * Math.Sin(tempAngle))), CSng(CenterX + ((Start + 5) * Math.Cos(tempAngle))), CSng(CenterY - ((Start + 5) * Math.Sin(tempAngle))))
             End If
+            ft.Dispose()
         End If
 
         DrawInsertArcLab(ghic, CenterX, CenterY, MaxLength / Rate, MaxAngle)
@@ -355,6 +358,7 @@ Partial Public Class CreateAxesForm
         ' they stay fixed while the grid turns.
         e.Graphics.DrawLine(tempPen, CSng(pnlShowArc.Width / 2), CSng(pnlShowArc.Height / 2), pnlShowArc.Width - 10, CSng(pnlShowArc.Height / 2))
         e.Graphics.DrawLine(tempPen, CSng(pnlShowArc.Width / 2), CSng(pnlShowArc.Height / 2), CSng(pnlShowArc.Width / 2), 10)
+        tempPen.Dispose()
     End Sub
 
 
@@ -544,6 +548,7 @@ Partial Public Class CreateAxesForm
         If CAF.ShowDialog = DialogResult.OK Then
             ' A fresh bitmap and AxesOrderClass replace the old ones, so the child grid's
             ' numbering starts over.
+            If bmp IsNot Nothing Then bmp.Dispose()
             bmp = New Bitmap(pnlShow.Width, pnlShow.Height)
             Dim ghic As Graphics = Graphics.FromImage(bmp)
             Try
@@ -599,7 +604,7 @@ Partial Public Class CreateAxesForm
     ''' <remarks></remarks>
     Private Sub BtnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim sfg As New SaveFileDialog
-        sfg.Filter = "轴网文件(*.axis)|(*.axis)"
+        sfg.Filter = "轴网文件(*.axis)|*.axis"
         sfg.ShowDialog()
     End Sub
 
