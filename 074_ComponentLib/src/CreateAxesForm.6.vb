@@ -18,7 +18,7 @@ Partial Public Class CreateAxesForm
 
                 ' The last row is the grid's empty new-row placeholder, so it cannot be removed.
                 ' Every loop below stops at Count - 2 for the same reason.
-                If grdDown.CurrentRow.Index = grdDown.Rows.Count - 1 Then Exit Sub
+                If grdDown.CurrentRow Is Nothing OrElse grdDown.CurrentRow.Index = grdDown.Rows.Count - 1 Then Exit Sub
                 grdDown.Rows.RemoveAt(grdDown.CurrentRow.Index)
                 For i = 0 To grdDown.Rows.Count - 2
                     grdDown.Rows(i).Cells(0).Value = i + 1
@@ -32,7 +32,7 @@ Partial Public Class CreateAxesForm
 
             Case "TabPageLeft"
 
-                If grdLeft.CurrentRow.Index = grdLeft.Rows.Count - 1 Then Exit Sub
+                If grdLeft.CurrentRow Is Nothing OrElse grdLeft.CurrentRow.Index = grdLeft.Rows.Count - 1 Then Exit Sub
                 grdLeft.Rows.RemoveAt(grdLeft.CurrentRow.Index)
                 For j = 0 To grdLeft.Rows.Count - 2
                     grdLeft.Rows(j).Cells(0).Value = j + 1
@@ -44,7 +44,7 @@ Partial Public Class CreateAxesForm
 
             Case "TabPageUp"
 
-                If grdUp.CurrentRow.Index = grdUp.Rows.Count - 1 Then Exit Sub
+                If grdUp.CurrentRow Is Nothing OrElse grdUp.CurrentRow.Index = grdUp.Rows.Count - 1 Then Exit Sub
                 grdUp.Rows.RemoveAt(grdUp.CurrentRow.Index)
                 For k = 0 To grdUp.Rows.Count - 2
                     grdUp.Rows(k).Cells(0).Value = k + 1
@@ -56,7 +56,7 @@ Partial Public Class CreateAxesForm
 
             Case "TabPageRight"
 
-                If grdRight.CurrentRow.Index = grdRight.Rows.Count - 1 Then Exit Sub
+                If grdRight.CurrentRow Is Nothing OrElse grdRight.CurrentRow.Index = grdRight.Rows.Count - 1 Then Exit Sub
                 grdRight.Rows.RemoveAt(grdRight.CurrentRow.Index)
                 For m = 0 To grdRight.Rows.Count - 2
                     grdRight.Rows(m).Cells(0).Value = m + 1
