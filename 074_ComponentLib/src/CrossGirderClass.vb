@@ -417,6 +417,7 @@ Public Class CrossGirderClass
         CadObj.DeleteObject(fno, fid)
         CadObj.DeleteObject(fno + 1, fid)
         CadObj.DeleteObject(fno + 2, fid)
+        Return True
     End Function
 
     Public Overrides Sub Leave()
