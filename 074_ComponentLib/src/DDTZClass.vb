@@ -164,6 +164,12 @@ Public Class DDTZClass
                     Exit For
                 End If
             Next
+            If i >= Paramids.Length Then
+                ReDim Preserve Paramids(i + 2)
+                Paramids(i) = CStr(Isproepr)
+                Paramids(i + 1) = "吊顶高度(mm)"
+                Paramids(i + 2) = DDGD
+            End If
         End If
         Call Func.LayParamClass.Insertlay_Param(lay_ParamNextId, Paramids)
         Call Func.LayParamClass.Insertlay_cpt_item(lay_cpt_ItemNextId, tmplay_cpt_itemIds(0), tmplay_cpt_itemIds(1), tmplay_cpt_itemIds(2), lay_ParamNextId)
