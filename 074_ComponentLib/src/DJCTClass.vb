@@ -392,7 +392,7 @@ Public Class DJCTClass
                 ChangeNameDJCT(RealCTCNO, fids(i), tempPt, rotate, tempObj, type, JxRot)
             Else
                 Dim Ctps() As PointDouble = Nothing
-                GetDJCTPs(type, tempPt, rotate, Ctps, JxRot)
+                If GetDJCTPs(type, tempPt, rotate, Ctps, JxRot) = False Then Continue For
                 ChangeNameDJCT(RealCTCNO, fids(i), tempPt, rotate, Ctps, type, JxRot)
             End If
 
@@ -443,6 +443,8 @@ Public Class DJCTClass
                     ' its old pen.
                     If lineObj.PenCode <> CAD_Pencode Then
                         PenCode = srcObj.PenCode
+                    Else
+                        PenCode = DBOperationClass.GetLayPenCode(types(i))
                     End If
                     If lineObj.PenCode = CAD_Pencode Then
                         LabPenCode = PenCode
@@ -451,11 +453,11 @@ Public Class DJCTClass
                     End If
                     ' The rebuilt outline and label reuse the old fid, unlike ChangeNameCPT, which
                     ' issues a new one.
-                    CadObj.DeleteObject(realFno, GrphRec.fid)
-                    CadObj.DeleteObject(realFno + 1, GrphRec.fid)
                     If ZDYAreaClass.IsZDYArea(graphytype) Then
                         Dim tempObj As UnionBlock = Nothing
                         ZDYAreaClass.GetZDYgraphy(centerPt, DBOperationClass.GetPubId(types(i)), graphytype, rotate, tempObj, jxAng)
+                        CadObj.DeleteObject(realFno, GrphRec.fid)
+                        CadObj.DeleteObject(realFno + 1, GrphRec.fid)
                         tempObj.PenCode = PenCode
                         AddGraphy(tempObj, realFno, GrphRec)
                         AddFont(realFno + 1, GrphRec, CadObj, GetLabPt(tempObj), GetLabPt(tempObj), LabPenCode)
@@ -463,6 +465,8 @@ Public Class DJCTClass
                         Dim Ctps() As PointDouble = Nothing
                         GetDJCTPs(types(i), centerPt, rotate, Ctps, jxAng)
                         If Ctps Is Nothing Then Continue For
+                        CadObj.DeleteObject(realFno, GrphRec.fid)
+                        CadObj.DeleteObject(realFno + 1, GrphRec.fid)
                         AddLines(realFno, GrphRec, CadObj, Ctps, PenCode, 0)
                         AddFont(realFno + 1, GrphRec, CadObj, GetLabPt(Ctps), GetLabPt(Ctps), LabPenCode)
                     End If
