@@ -58,7 +58,8 @@ Public Class DJCTEddyClass : Inherits DJCTClass
             Return
         End If
         ' CInt rounds to whole degrees using banker's rounding, so "30.6" gives 31 and "12.5"
-        ' gives 12. Non-numeric text throws an exception.
+        ' gives 12. Non-numeric text is ignored.
+        If Not IsNumeric(Value1) Then Return
         EddyAngle = CInt(Value1)
         Dim fids() As Integer = Nothing
         FilterFid(CadObj.SelectFid, fids)
