@@ -168,8 +168,8 @@ Public Class DJCTOffClass : Inherits DJCTClass
                 DrawFourPtOff(fourPs, angle, ps, fid)
                 ' The loop stops once a second axis that differs by more than 0.1 degree has been
                 ' marked too.
-                If fids.Length > 1 Then
-                    graphy = CadObj.GetObjValue(axesFno1, fids(1))
+                For k As Integer = j + 1 To fids.Length - 1
+                    graphy = CadObj.GetObjValue(axesFno1, fids(k))
                     If graphy Is Nothing Then Continue For
                     If TypeOf graphy Is PolyLineBlock Then
                         ps = CType(graphy, PolyLineBlock).ps
@@ -180,7 +180,8 @@ Public Class DJCTOffClass : Inherits DJCTClass
                             Exit For
                         End If
                     End If
-                End If
+                Next
+                Exit For
             End If
         Next
 
