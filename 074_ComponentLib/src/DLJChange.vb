@@ -82,9 +82,11 @@ Public Class DLJChange
                             If ComponentMath.IsParallel(ps(0), ps(1), ps(2), ps(3)) And _
                          ComponentMath.IsParallel(ps(0), ps(3), ps(1), ps(2)) And ComponentMath.IsLineChLine(ps(0), ps(1), ps(1), ps(2)) Then
                                 ' A five-point outline that fails the IsParallel and
-                                ' IsLineChLine checks is not placed at all. Only other point
-                                ' counts go to DrawOtherPole.
+                                ' IsLineChLine checks goes to DrawOtherPole, as other point
+                                ' counts do.
                                 drawJuXPole(polescol(j), ps)
+                            Else
+                                DrawOtherPole(polescol(j))
                             End If
 
 
@@ -469,7 +471,7 @@ Public Class DLJChange
         ptFrom = ComponentMath.GetExtendPt(arcObj.OriginPt, arcObj.StartAngle, arcObj.Radius)
         ' The middle point sits at the average of the start and end angles. Example: 240 and
         ' 330 put it at 285 degrees.
-        ptMid = ComponentMath.GetExtendPt(arcObj.OriginPt, (arcObj.StartAngle + arcObj.EndAngle) / 2, arcObj.Radius)
+        ptMid = ComponentMath.GetExtendPt(arcObj.OriginPt, (arcObj.StartAngle + arcObj.EndAngle + If(arcObj.StartAngle > arcObj.EndAngle, 360, 0)) / 2, arcObj.Radius)
         ptTo = ComponentMath.GetExtendPt(arcObj.OriginPt, arcObj.EndAngle, arcObj.Radius)
         ComponentMath.ThreeEnsureCircle(ptFrom, ptMid, ptTo, Cpt, K1, K2, R)
         ' When ThreeEnsureCircle gives K1 at or below 0.1, the arc is saved as a straight
@@ -978,16 +980,18 @@ Public Class DLJChange
         If TypeOf obj Is EllipseBlock Then  ''''判断是否圆做的
 
             tempvalue = ComponentMath.GetRadiusByMbr(obj.DblMbr)
-            ' A circle definition matches only as a single type 3 row whose radius sits under
+            ' A circle definition matches through its type 3 row, whose radius sits under
             ' parameter id 1. Radii within 1 unit count as equal, and a circle always matches
             ' at angle 0.
-            If ds.Tables(0).Rows.Count = 1 AndAlso CInt(ds.Tables(0).Rows(0)("isline")) = 3 Then  '''是圆
-                Dim tempX As Single = LineCol(CStr(1))
-                If Math.Abs(tempvalue - tempX) < 1 Then
-                    angle = 0
-                    Return True
+            For Each row As DataRow In ds.Tables(0).Rows
+                If CInt(row("isline")) = 3 Then  '''是圆
+                    Dim tempX As Single = LineCol(CStr(1))
+                    If Math.Abs(tempvalue - tempX) < 1 Then
+                        angle = 0
+                        Return True
+                    End If
                 End If
-            End If
+            Next
 
             Return False
         End If
@@ -1623,6 +1627,8 @@ Public Class DLJChange
                             If ComponentMath.IsParallel(ps(0), ps(1), ps(2), ps(3)) And _
                          ComponentMath.IsParallel(ps(0), ps(3), ps(1), ps(2)) And ComponentMath.IsLineChLine(ps(0), ps(1), ps(1), ps(2)) Then
                                 drawNoNameJuXPole(poleItem.zlineObj, ps)
+                            Else
+                                DrawNonameOtherPole(poleItem.zlineObj)
                             End If
 
                         Case Else
