@@ -36,12 +36,14 @@ Public Class DTJBCopyClass : Inherits WallClass
             Dim i As Integer
             Dim mpaperid As Integer
             sourcepaperid = CadObj.CurPaper
+            Dim DTJBObjs() As CadLib.GraphicsBlock = Nothing
+            GetDTJBObjs(DTJBObjs)
             ' Only checked floors are processed. Each item's text is turned into a layer and given
             ' a paper id.
             For i = 0 To TreeViewFloor.Items.Count - 1
                 If TreeViewFloor.GetItemChecked(i) = True Then
                     mpaperid = Func.PaperClass.AllotPaperId(3, Func.PaperClass.Getlayerfrom(TreeViewFloor.GetItemText(TreeViewFloor.Items(i))))
-
+                    CopyDTJB(mpaperid, DTJBObjs)
                 End If
             Next
             mprogress.EndProgress()
