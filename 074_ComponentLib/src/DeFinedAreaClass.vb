@@ -34,7 +34,7 @@ Public Class DeFinedAreaClass
         ElseIf defindType = 2 Then
             Dim Dlg As New DefindAreaDlg
             ' On cancel, Init returns without sending Esc, so the tool stays active.
-            If Dlg.ShowDialog <> Windows.Forms.DialogResult.OK Then Return
+            If Dlg.ShowDialog <> Windows.Forms.DialogResult.OK Then Dlg.Dispose() : Return
             Dlg.Close()
             Dlg.Dispose()
             '如果编号改变之后，重新定义
@@ -448,6 +448,7 @@ Public Class DeFinedAreaClass
         Dim isDvJC As Boolean = IsDLJC(g_ProperParam.PubID)
         If isDvJC Then
             Dim fxpbfront As New Font("arial", 10)
+            fxpbfront.Dispose()
             Dim InsertId As Integer = GetNextIdbyPid(MapId)
             DBOperationClass.Insertpub_cpt_graphy_param(MapId, InsertId, 200)
             DBOperationClass.Insertpub_cpt_ZDYgraphy_param(MapId, 2, InsertId, InsertId, 0, 0, 0, 0)
@@ -524,7 +525,7 @@ Public Class DeFinedAreaClass
             p2 = 0
         End If
 
-        Yrate = ComponentMath.GetExtendPt(arcObj.OriginPt, (arcObj.StartAngle + arcObj.EndAngle) / 2, arcObj.Radius)
+        Yrate = ComponentMath.GetExtendPt(arcObj.OriginPt, (arcObj.StartAngle + arcObj.EndAngle + If(arcObj.StartAngle > arcObj.EndAngle, 360, 0)) / 2, arcObj.Radius)
         yi = TransPoint(Yrate, origPt, Rate)
 
         p3 = Nothing
