@@ -411,6 +411,7 @@ Partial Public Class DecorateClass
         Else
             r = False
         End If
+        path2.Dispose()
 
         Return r
     End Function
@@ -444,6 +445,7 @@ Partial Public Class DecorateClass
         Dim fids() As Integer = Nothing
         ComponentMath.Getfids(qfids, sfids, fids)
         If fids Is Nothing Then
+            path.Dispose()
             Return
         End If
         Dim sp As New CadLib.PointDouble
@@ -532,6 +534,7 @@ Partial Public Class DecorateClass
                     Next
 
                 ElseIf yfqt = "栏板" Then
+                    village = GetRoomPoperty(type, "内墙面", yfqt, "", "")
                     If village = 0 Then
                         Continue For
                     End If
@@ -557,6 +560,7 @@ Partial Public Class DecorateClass
 
         Next
 
+        path.Dispose()
     End Sub
 
 
