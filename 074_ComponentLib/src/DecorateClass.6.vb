@@ -68,7 +68,7 @@ Partial Public Class DecorateClass
         IntWallLabPs(0) = pt4
         IntWallLabPs(1).X = pt4.X - 60
         IntWallLabPs(1).Y = CInt(pt4.Y + 120 * System.Math.Cos(Math.PI / 6))
-        IntWallLabPs(2).X = pt4.X + 100
+        IntWallLabPs(2).X = pt4.X + 60
         IntWallLabPs(2).Y = CInt(pt4.Y + 120 * System.Math.Cos(Math.PI / 6))
         IntWallLabPs(3) = IntWallLabPs(0)
 
