@@ -617,6 +617,7 @@ Partial Public Class DecorateClass
         LayerObjectClass.PsTransToUnion(CadObj, midps, un)
         Dim QCNO As Integer = CadObj.GetRealFno(WallClass.QCNO)
         Dim path As New System.Drawing.Drawing2D.GraphicsPath
+        Try
 
         LayerObjectClass.PsTransPath(CadObj, midps, path)
         Dim retGraphy As GraphicsBlock = Nothing
@@ -755,5 +756,8 @@ Partial Public Class DecorateClass
         Next
         ' When no edge reaches a usable wall, the result is also True.
         Return True
+        Finally
+            path.Dispose()
+        End Try
     End Function
 End Class
