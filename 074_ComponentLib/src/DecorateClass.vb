@@ -70,6 +70,7 @@ Partial Public Class DecorateClass : Inherits BaseComponet
             CadObj.DeleteObject(fno + 2, fid)
         End If
 
+        Return True
     End Function
     Private Sub DelRoomCpt(ByVal fno As Integer, ByVal rfid As Integer)
         Dim RoomCptFids() As Integer = Nothing
@@ -313,7 +314,7 @@ Partial Public Class DecorateClass : Inherits BaseComponet
                                     End If
                                 ElseIf yfqt = "栏板" Then
                                     If wallType = "栏板" Then
-                                        CreateRoomLabWall(wjfnos(c), wjfids(c), CType(dCol(k), GraphicsBlock), -decopubtype, rec1.fid, DecoPubids(i))
+                                        CreateRoomLabWall(wjfnos(c), wjfids(c), CType(dCol(k), GraphicsBlock), -decopubtype, fids(j), DecoPubids(i))
                                     End If
                                 End If
                             Next
