@@ -246,6 +246,9 @@ Public Class DefindAreaDlg
         strsql = "delete  from prj_layer_set  where paperid=1 and layername='临时图层' "
         g_db.SqlParameters.Clear()
         g_db.ExecSQLPara(strsql, True, "", CommandType.Text)
+        strsql = "delete  from prj_layer3D_set  where paperid=1 and layername='临时图层' "
+        g_db.SqlParameters.Clear()
+        g_db.ExecSQLPara(strsql, True, "", CommandType.Text)
     End Sub
 
     Private Sub InitLayer1(ByVal CadObj As CadLib.CadCore, ByVal LayerName As String, ByVal ProjectPath As String)
@@ -884,11 +887,13 @@ Public Class DefindAreaDlg
         End If
 
         '保存中点
-        temppt = GetExtendPt(arcObj.OriginPt, (arcObj.StartAngle + arcObj.EndAngle) / 2, arcObj.Radius)
+        Dim midAngle As Double = (arcObj.StartAngle + arcObj.EndAngle) / 2
+        If arcObj.StartAngle > arcObj.EndAngle Then midAngle = midAngle + 180
+        temppt = GetExtendPt(arcObj.OriginPt, midAngle, arcObj.Radius)
         scrPT = TransPoint(temppt, origPt, Rate)
 
-        ' The middle point lies at the plain mean of StartAngle and EndAngle without wrapping: 270
-        ' and 330 give 300, but 300 and 30 give 165.
+        ' The middle point lies at the mean of StartAngle and EndAngle: 270 and 330 give 300.
+        ' When the arc passes through zero, 180 is added: 300 and 30 give 345.
         value = CSng(temppt.Y - InsertPt.Y)
         Middleyendpos = 0
         If Math.Abs(value - 0) > 0.1 Then
