@@ -15,7 +15,7 @@ Partial Public Class DoorClass
             Dim vals() As Integer = Nothing
             DBOperationClass.GetMapInfoById(DBOperationClass.GetPubId(type), vals)
             If vals Is Nothing Then Exit Sub
-            Dim wall_width As Integer
+            Dim wall_width As Integer = -1
             GetMDWallWidth(fno, fid, wall_width)
             If wall_width = -1 Then Exit Sub
             Dim h1 As Integer = vals(1)
@@ -67,7 +67,7 @@ Partial Public Class DoorClass
             Dim vals() As Integer = Nothing
             DBOperationClass.GetMapInfoById(DBOperationClass.GetPubId(type), vals)
             If vals Is Nothing Then Exit Sub
-            Dim wall_width As Integer
+            Dim wall_width As Integer = -1
             GetMDWallWidth(fno, fid, wall_width)
             If wall_width = -1 Then Exit Sub
             Dim h1 As Integer = vals(1)
