@@ -55,6 +55,7 @@ Partial Public Class DoorClass
         ' Placement and rotation pivot on the point returned here, not on the raw midpoint of
         ' the two input points.
         Dim insertPointwall = EnsurCritical(insertpoint1, wallP1, wallp2)
+        insertpoint1 = insertPointwall
 
 
         Dim width As Integer = wallinfo(0) / 2
@@ -231,6 +232,7 @@ Partial Public Class DoorClass
         wallp2 = ps1(1)
 
         Dim insertPointwall = EnsurCritical(insertpoint1, wallP1, wallp2)
+        insertpoint1 = insertPointwall
 
 
         Dim width As Integer = wallinfo(0) / 2
@@ -376,7 +378,7 @@ Partial Public Class DoorClass
         Dim midAngle As Double '角平
         ' The result is rounded to an Integer after halving, so an odd thickness loses half a
         ' unit to banker's rounding.
-        Dim wallply As Integer = GetWallPlyByFid(wallfno, wallfid) / 2
+        Dim wallply As Integer = GetWallPlyByFid(wallfno, wallfid)
 
         Dim width As Integer = GetMCDWidth(type)
         Dim deltawidth As Double
@@ -392,6 +394,7 @@ Partial Public Class DoorClass
 
         ' This check is made before ReDim, so a failed thickness lookup leaves ps unchanged.
         If wallply = -1 Then Exit Sub
+        wallply = wallply / 2
         '四个点
         ReDim ps(7)
         ' wallply is already half the wall thickness, so these rings lie a quarter and a half
@@ -424,10 +427,10 @@ Partial Public Class DoorClass
         Call GetMapInfoById(GetPubId(type), wallinfo)
         If wallinfo Is Nothing Then Exit Sub
 
-        wallply = GetWallPlyByFid(wallfno, wallfid) / 2
-        ' This check runs after the halving, so it compares the halved, rounded thickness with
-        ' -1.
+        wallply = GetWallPlyByFid(wallfno, wallfid)
+        ' This check runs before the halving, so it compares the raw thickness with -1.
         If wallply = -1 Then Exit Sub
+        wallply = wallply / 2
 
 
         Dim hw As Integer = wallinfo(0)
@@ -519,8 +522,9 @@ Partial Public Class DoorClass
         Call GetMapInfoById(GetPubId(type), wallinfo)
         If wallinfo Is Nothing Then Exit Sub
 
-        wallply = GetWallPlyByFid(wallfno, wallfid) / 2
+        wallply = GetWallPlyByFid(wallfno, wallfid)
         If wallply = -1 Then Exit Sub
+        wallply = wallply / 2
 
 
         Dim hw As Integer = wallinfo(0)
@@ -601,8 +605,9 @@ Partial Public Class DoorClass
         Call GetMapInfoById(GetPubId(type), wallinfo)
         If wallinfo Is Nothing Then Exit Sub
 
-        wallply = GetWallPlyByFid(wallfno, wallfid) / 2
+        wallply = GetWallPlyByFid(wallfno, wallfid)
         If wallply = -1 Then Exit Sub
+        wallply = wallply / 2
 
         Dim hw As Integer = wallinfo(0)
 
@@ -683,8 +688,9 @@ Partial Public Class DoorClass
         Call GetMapInfoById(GetPubId(type), wallinfo)
         If wallinfo Is Nothing Then Exit Sub
 
-        wallply = GetWallPlyByFid(wallfno, wallfid) / 2
+        wallply = GetWallPlyByFid(wallfno, wallfid)
         If wallply = -1 Then Exit Sub
+        wallply = wallply / 2
 
 
         Dim hw As Integer = wallinfo(0)
@@ -765,8 +771,9 @@ Partial Public Class DoorClass
         Call GetMapInfoById(GetPubId(type), wallinfo)
         If wallinfo Is Nothing Then Exit Sub
 
-        wallply = GetWallPlyByFid(wallfno, wallfid) / 2
+        wallply = GetWallPlyByFid(wallfno, wallfid)
         If wallply = -1 Then Exit Sub
+        wallply = wallply / 2
 
         Dim h1 As Integer = wallinfo(1)
         ' zoff1 and zoff2 can be negative when wallinfo(1) is larger. In that case the outer
@@ -852,8 +859,9 @@ Partial Public Class DoorClass
         Call GetMapInfoById(GetPubId(type), wallinfo)
         If wallinfo Is Nothing Then Exit Sub
 
-        wallply = GetWallPlyByFid(wallfno, wallfid) / 2
+        wallply = GetWallPlyByFid(wallfno, wallfid)
         If wallply = -1 Then Exit Sub
+        wallply = wallply / 2
 
 
         Dim h1 As Integer = wallinfo(1)
