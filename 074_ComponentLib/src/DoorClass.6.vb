@@ -517,6 +517,7 @@ Partial Public Class DoorClass
         pt.X = (LabPs(2).X + LabPs(5).X) / 2.0
         pt.Y = (LabPs(2).Y + LabPs(5).Y) / 2.0
         CadObj.g.DrawString(length, drawFont, Brushes.White, PointDblToPoint(pt))
+        drawFont.Dispose()
     End Sub
     Public Sub DrawArcLab()
         Dim i As Integer
@@ -541,6 +542,7 @@ Partial Public Class DoorClass
         pt.X = arc.OriginPt.X + System.Math.Cos((arc.StartAngle + arc.EndAngle) / 2 / 180 * Math.PI) * arc.Radius
         pt.Y = arc.OriginPt.Y + System.Math.Sin((arc.StartAngle + arc.EndAngle) / 2 / 180 * Math.PI) * arc.Radius
         CadObj.g.DrawString(arc.EndAngle - arc.StartAngle, drawFont, Brushes.Blue, PointDblToPoint(pt))
+        drawFont.Dispose()
     End Sub
     '--------------------------------------------------------------
     '获取圆弧信息从三个点
