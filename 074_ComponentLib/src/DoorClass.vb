@@ -473,6 +473,7 @@ Partial Public Class DoorClass : Inherits BaseComponet
                 Next
             End If
 
+            If ptt Is Nothing Then Return
             ' This has the same three-vertex precondition and rounding as in ReDrawByWallfid.
             wallWidth1 = CType(Func.ComponentMath.CalcDistance(ptt(0), ptt(1)), Integer)
             wallWidth2 = CType(Func.ComponentMath.CalcDistance(ptt(1), ptt(2)), Integer)
