@@ -37,6 +37,7 @@ Public Class DrawArcWallClass
 
     Public Overrides Sub TextEnter(ByVal Value1 As String, ByVal Value2 As String)
         If Not IsNumeric(Value1) Then Return
+        If CadObj.TraceReal.Length < 2 Then Return
         ' With fewer than three traced points, the typed value is not used as a radius. It only
         ' records the second point and turns the preview on.
         If CadObj.TraceReal.Length < 3 Then
