@@ -47,8 +47,13 @@ Public Class DrawArcWallClass1
         ElseIf CadObj.TraceReal.Length = 3 Then
             Dim Origin As New PointDouble, Radius As Double = 0.0#
             Dim StartAngle As Double = 0.0#, EndAngle As Double = 0.0#
-            ' If no circle is found, this returns without drawing or resetting state.
-            If Not ComponentMath.ThreeEnsureCircle(CadObj.TraceReal(0), CadObj.TraceReal(1), CadObj.TraceReal(2), Origin, Radius, StartAngle, EndAngle) Then Return
+            ' If no circle is found, this resets state and returns without drawing.
+            If Not ComponentMath.ThreeEnsureCircle(CadObj.TraceReal(0), CadObj.TraceReal(1), CadObj.TraceReal(2), Origin, Radius, StartAngle, EndAngle) Then
+                MouseMoveFlag = False
+                CadObj.Repaint(1)
+                SetInitState()
+                Return
+            End If
             ' NewStep comes before the wall is drawn, so the arc wall is recorded in its own step.
             CadObj.NewStep()
             GetRadiusByMLR(Radius, GetCurType)
