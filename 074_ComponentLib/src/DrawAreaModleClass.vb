@@ -26,6 +26,7 @@ Public Class DrawAreaModleClass
         ArcObjs = Nothing
 
         ps = Nothing
+        state = 0
         MouseMoveFlag = False
         MouseMoveArc = False
         Msg = ""
@@ -193,7 +194,7 @@ Public Class DrawAreaModleClass
                 ' This uses the same screen-radius measure, with the point one radius left of the
                 ' center.
                 Dim ptTarget As PointDouble = New PointDouble
-                ptTarget.X = CInt(CenterPt.X - Radius)
+                ptTarget.X = CenterPt.X - Radius
                 ptTarget.Y = CenterPt.Y
                 CenterPt = CadObj.RealToSrc(CenterPt)
                 ptTarget = CadObj.RealToSrc(ptTarget)
@@ -228,7 +229,7 @@ Public Class DrawAreaModleClass
             If CadObj.TraceReal.Length > 2 Then
                 Dim oldTracerealPS() As PointDouble = CadObj.TraceReal
                 ReDim CadObj.TraceReal(oldTracerealPS.Length - 3)
-                For i As Integer = 0 To oldTracerealPS.Length - 4
+                For i As Integer = 0 To oldTracerealPS.Length - 3
                     CadObj.TraceReal(i) = oldTracerealPS(i)
                 Next
             End If
