@@ -276,7 +276,7 @@ Partial Public Class DrawAxesClass
             Dim Arcsnap As String = Me.GetArcsnap()
             ' Arc grids are saved as type 2 with angle and Eddy 0. BegPoint is the picked point,
             ' rounded by CInt, because DrawAcrAxes shifts only its own copy.
-            Call Me.InsertAxesInfo(pid, Me.CadObj.CurPaper, 2, arclabel, ArcOrder, 0, 0, CInt(Af.txtRadius.Text), Arcsnap, Af.InsertPoint, CInt(BegPoint.X), CInt(BegPoint.Y))
+            Call Me.InsertAxesInfo(pid, Me.CadObj.CurPaper, 2, arclabel, ArcOrder, 0, 0, CInt(Af.txtRadius.Text), Arcsnap, Af.InsertPointArc, CInt(BegPoint.X), CInt(BegPoint.Y))
             Call SaveArcAxes(pid)
         Else
             '直线
@@ -285,7 +285,7 @@ Partial Public Class DrawAxesClass
             Dim LineOrder As String = GetLineOrder()
             ' Line grids are saved as type 1 with radius 0 and an empty snap. Angle and Eddy are
             ' read straight from the text boxes here.
-            Call Me.InsertAxesInfo(pid, Me.CadObj.CurPaper, 1, LineLabel, LineOrder, CSng(Af.txtAngle.Text), CSng(Af.txtEddy.Text), 0, "", Af.InsertPoint, CInt(BegPoint.X), CInt(BegPoint.Y))
+            Call Me.InsertAxesInfo(pid, Me.CadObj.CurPaper, 1, LineLabel, LineOrder, If(IsNumeric(Af.txtAngle.Text), CSng(Af.txtAngle.Text), CSng(90)), If(IsNumeric(Af.txtEddy.Text), CSng(Af.txtEddy.Text), CSng(0)), 0, "", Af.InsertPoint, CInt(BegPoint.X), CInt(BegPoint.Y))
             Call SaveLineAxes(pid)
         End If
 
@@ -535,7 +535,7 @@ Partial Public Class DrawAxesClass
                 ' REALRLNgTH keeps the previous cumulative angle, so each step spans REALRLNgTH to
                 ' REALRLNgLE past the start angle.
                 REALRLNgTH = REALRLNgLE
-                REALRLNgLE = REALRLNgLE + CInt(Af.grdAngle.Rows(LayerLengthi).Cells(1).Value)
+                REALRLNgLE = REALRLNgLE + CDbl(Af.grdAngle.Rows(LayerLengthi).Cells(1).Value)
                 ' Adding txtAngleArc.Text to a Double converts the text to a number, so the angles
                 ' are summed, not concatenated.
                 RealPoint2.X = CDbl(Af.txtRadius.Text) * Math.Cos((REALRLNgLE + Af.txtAngleArc.Text) / 180 * Math.PI) + BegPoint.X
