@@ -62,6 +62,7 @@ Public Class DrawGirderClass
             '计算梁的中心准备
             Dim rePs As ArrayList = Nothing
             Call GetLinePtByMLR(Curtypes, TracePs, rePs)
+            If rePs Is Nothing Then KeyPress(0) : Exit Sub
             CadObj.NewStep()
             Dim pt1 As PointDouble = Nothing
             Dim pt2 As PointDouble = Nothing
@@ -281,14 +282,17 @@ Public Class DrawGirderClass
             ElseIf Ppath.IsVisible(PointDblToPoint(p2)) Then
                 Dim pt22 As PointDouble = GetTowLineIntersecPt(pt1, pt2, p1, p2)
                 If IsPtDblNothing(pt22) Then Continue For
-                If IsSamePoint(p1, pt22) AndAlso IsCrossHeight(fno, fids(i), type) Then
-                    Call Delete(fno, fids(i))
+                If IsSamePoint(p1, pt22) Then
+                    If IsCrossHeight(fno, fids(i), type) Then
+                        Call Delete(fno, fids(i))
+                    End If
+                Else
+                    Dim TmpPs2() As PointDouble = Nothing
+                    Dim TmpPs1() As PointDouble = Nothing
+                    Dim oldwidth As Integer = GetGirderWidth(DBOperationClass.GetPubId(Rec.Type))
+                    GetGirderPs(p1, pt22, CInt(oldwidth / 2), TmpPs2, TmpPs1)
+                    EditGirder(TmpPs2, TmpPs1, fno, fids(i), Rec.Type)
                 End If
-                Dim TmpPs2() As PointDouble = Nothing
-                Dim TmpPs1() As PointDouble = Nothing
-                Dim oldwidth As Integer = GetGirderWidth(DBOperationClass.GetPubId(Rec.Type))
-                GetGirderPs(p1, pt22, CInt(oldwidth / 2), TmpPs2, TmpPs1)
-                EditGirder(TmpPs2, TmpPs1, fno, fids(i), Rec.Type)
             End If
         Next i
     End Sub
@@ -588,7 +592,7 @@ Public Class DrawGirderClass
 
                         Call AddLineFont(fno + 2, newgirder, CadObj, TmpPs1(0), TmpPs1(1), OGrileth, PenCode2)
                         newgirder.caption = DBOperationClass.GetdescriptByType(newgirder.Type)
-                        Call AddLineFont(fno + 3, newgirder, CadObj, TmpPs1(0), TmpPs1(1), OGrileth + GirderClass.FontSize, PenCode2)
+                        Call AddLineFont(fno + 3, newgirder, CadObj, TmpPs1(0), TmpPs1(1), OGrileth + GirderClass.FontSize, PenCode1)
 
                         ' The original is deleted only after both pieces exist. Each
                         ' EditGirderParam call above reads the original record's status to
@@ -618,7 +622,7 @@ Public Class DrawGirderClass
 
                         Call AddLineFont(fno + 2, newgirder, CadObj, TmpPs1(0), TmpPs1(1), OGrileth, PenCode2)
                         newgirder.caption = DBOperationClass.GetdescriptByType(newgirder.Type)
-                        Call AddLineFont(fno + 3, newgirder, CadObj, TmpPs1(0), TmpPs1(1), OGrileth + GirderClass.FontSize, PenCode2)
+                        Call AddLineFont(fno + 3, newgirder, CadObj, TmpPs1(0), TmpPs1(1), OGrileth + GirderClass.FontSize, PenCode1)
 
                         Call GetGirderPs(line2pt2, ps1, CInt(OGrileth / 2), TmpPs1, TmpPs2)
 
@@ -629,7 +633,7 @@ Public Class DrawGirderClass
                         Call AddLine(fno, newgirder, TmpPs1(0), TmpPs1(1), PenCode1)
                         Call AddLines(fno + 1, newgirder, CadObj, TmpPs2, PenCode1, PenCode1)
 
-                        Call AddLineFont(fno + 2, newgirder, CadObj, TmpPs1(0), TmpPs1(1), OGrileth, PenCode1)
+                        Call AddLineFont(fno + 2, newgirder, CadObj, TmpPs1(0), TmpPs1(1), OGrileth, PenCode2)
                         newgirder.caption = DBOperationClass.GetdescriptByType(newgirder.Type)
                         Call AddLineFont(fno + 3, newgirder, CadObj, TmpPs1(0), TmpPs1(1), OGrileth + GirderClass.FontSize, PenCode1)
 
@@ -894,7 +898,7 @@ Public Class DrawGirderClass
                         rePs.Add(pt3a)
                     End If
                 Next i
-                Rwidth = CInt(GetWallPlyByType(types(types.Length - 1)) / 2)
+                Rwidth = CInt(GetWallPlyByType(types(ps.Length - 2)) / 2)
                 dangle = GetLineAngle(ps(ps.Length - 2), ps(ps.Length - 1)) + 90
                 rePs.Add(GetExtendPt(ps(ps.Length - 1), dangle, Rwidth))
             Case "靠左"
@@ -918,7 +922,7 @@ Public Class DrawGirderClass
                         rePs.Add(pt3a)
                     End If
                 Next i
-                Rwidth = CInt(GetWallPlyByType(types(types.Length - 1)) / 2)
+                Rwidth = CInt(GetWallPlyByType(types(ps.Length - 2)) / 2)
                 dangle = GetLineAngle(ps(ps.Length - 2), ps(ps.Length - 1)) - 90
                 rePs.Add(GetExtendPt(ps(ps.Length - 1), dangle, Rwidth))
             Case Else  '按长度
@@ -971,7 +975,7 @@ Public Class DrawGirderClass
                     End If
                 Next i
 
-                Rwidth = CInt(GetWallPlyByType(types(types.Length - 1)) / 2) - CInt(GirderAttribute.ComboLeftWidth.Text)
+                Rwidth = CInt(GetWallPlyByType(types(ps.Length - 2)) / 2) - CInt(GirderAttribute.ComboLeftWidth.Text)
                 dangle = GetLineAngle(ps(ps.Length - 2), ps(ps.Length - 1)) + 90
                 rePs.Add(GetExtendPt(ps(ps.Length - 1), dangle, Rwidth))
         End Select
