@@ -135,6 +135,7 @@ Public Class DrawJCLClass
                 CadObj.NewStep()
                 ApendArcGirder(OriginPt, radius, startangle, EndAngle, ply, GetCurType)
                 MouseMoveFlag = False
+                Me.SetInitState()
             End If
 
         End If
@@ -533,6 +534,7 @@ Public Class DrawJCLClass
 
         ' The bottom is the top minus the section height: a top of -500 with height 600 gives
         ' -1100.
+        If IsNumeric(HeightText) = False Then Return False
         uoHeight = HeightText - jclheight
         Return Func.DBOperationClass.IsCross(HeightText, uoHeight, upHeight, downheight1, 0)
     End Function
@@ -982,7 +984,7 @@ Public Class DrawJCLClass
                         rePs.Add(cp1)
                     End If
                 Next
-                Radius2 = GetGirderWidth(DBOperationClass.GetPubId(types(types.Length - 1))) / 2
+                Radius2 = GetGirderWidth(DBOperationClass.GetPubId(types(ps.Length - 2))) / 2
                 radius = ComponentMath.GetLineAngle(ps(ps.Length - 2), ps(ps.Length - 1)) + 90
                 rePs.Add(ComponentMath.GetExtendPt(ps(ps.Length - 1), radius, Radius2))
             Case "靠左"
@@ -1005,7 +1007,7 @@ Public Class DrawJCLClass
                         rePs.Add(cp1)
                     End If
                 Next
-                Radius2 = GetGirderWidth(DBOperationClass.GetPubId(types(types.Length - 1))) / 2
+                Radius2 = GetGirderWidth(DBOperationClass.GetPubId(types(ps.Length - 2))) / 2
                 radius = ComponentMath.GetLineAngle(ps(ps.Length - 2), ps(ps.Length - 1)) - 90
                 rePs.Add(ComponentMath.GetExtendPt(ps(ps.Length - 1), radius, Radius2))
             Case Else
@@ -1051,7 +1053,7 @@ Public Class DrawJCLClass
                         rePs.Add(cp2)
                     End If
                 Next
-                Radius2 = CInt(GetGirderWidth(DBOperationClass.GetPubId(types(types.Length - 1))) / 2) - CInt(JCLAttributeDlg.ComboLeftWidth.Text)
+                Radius2 = CInt(GetGirderWidth(DBOperationClass.GetPubId(types(ps.Length - 2))) / 2) - CInt(JCLAttributeDlg.ComboLeftWidth.Text)
                 radius = ComponentMath.GetLineAngle(ps(ps.Length - 2), ps(ps.Length - 1)) + 90
                 rePs.Add(ComponentMath.GetExtendPt(ps(ps.Length - 1), radius, Radius2))
         End Select
@@ -1096,7 +1098,7 @@ Public Class DrawJCLClass
                 ' CInt rounds halves to even, so 245 gives ±123.
                 ComponentMath.MoveByCross(line3pt1, line3pt2, CInt(ply / 2) + 1)
                 ComponentMath.MoveByCross(line2pt1, line2pt2, -CInt(ply / 2) - 1)
-                Dim Regpath As New System.Drawing.Drawing2D.GraphicsPath
+                Using Regpath As New System.Drawing.Drawing2D.GraphicsPath
                 Dim Ps(4) As PointDouble
                 Ps(0) = line3pt1
                 Ps(1) = line2pt1
@@ -1130,6 +1132,7 @@ Public Class DrawJCLClass
                         Exit Sub
                     End If
                 End If
+                End Using
             Else
                 Exit For
             End If
@@ -1157,7 +1160,7 @@ Public Class DrawJCLClass
         Ps(2) = line2pt2
         Ps(3) = line1pt2
         Ps(4) = line1pt1
-        Dim Regpath As New System.Drawing.Drawing2D.GraphicsPath
+        Using Regpath As New System.Drawing.Drawing2D.GraphicsPath
         Dim ps11 As Drawing.Point() = Nothing
         ComponentMath.PsDblToPs(Ps, ps11)
         Regpath.AddLines(ps11)
@@ -1209,6 +1212,7 @@ Public Class DrawJCLClass
                 Exit For
             End If
         Next
+        End Using
     End Sub
 
     ''' <summary>
@@ -1305,6 +1309,7 @@ Public Class DrawJCLClass
                 Dim Radius As Double = 0
                 If ComponentMath.ThreeEnsureCircle(CadObj.TraceReal(0), CadObj.TraceReal(1), CadObj.TraceReal(2), _
                       OriginPt, Radius, startangle, EndAngle) = False Then
+                    Me.SetInitState()
                     Exit Sub
                 End If
                 Dim ply As Integer = GetGirderWidth(DBOperationClass.GetPubId(GetCurType))
