@@ -168,7 +168,7 @@ Public Class DrawLineModleClass
             Dim ang2 As Double = 360
 
             Dim ptTarget As PointDouble = New PointDouble
-            ptTarget.X = CInt(ptCenter.X - Radius)
+            ptTarget.X = ptCenter.X - Radius
             ptTarget.Y = ptCenter.Y
             ptCenter = CadObj.RealToSrc(ptCenter)
             ptTarget = CadObj.RealToSrc(ptTarget)
@@ -212,7 +212,7 @@ Public Class DrawLineModleClass
                 Return
             Else
                 Dim ptTarget As PointDouble = New PointDouble
-                ptTarget.X = CInt(CenterPt.X - Radius)
+                ptTarget.X = CenterPt.X - Radius
                 ptTarget.Y = CenterPt.Y
                 CenterPt = CadObj.RealToSrc(CenterPt)
                 ptTarget = CadObj.RealToSrc(ptTarget)
@@ -251,7 +251,7 @@ Public Class DrawLineModleClass
             If CadObj.TraceReal.Length > 2 Then
                 Dim oldTracerealPS() As PointDouble = CadObj.TraceReal
                 ReDim CadObj.TraceReal(oldTracerealPS.Length - 3)
-                For i As Integer = 0 To oldTracerealPS.Length - 4
+                For i As Integer = 0 To oldTracerealPS.Length - 3
                     CadObj.TraceReal(i) = oldTracerealPS(i)
                 Next
             End If
