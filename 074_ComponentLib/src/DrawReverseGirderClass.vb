@@ -156,6 +156,7 @@ Public Class DrawReverseGirderClass
                 Dim radius As Double = 0.0#, startangle As Double = 0.0#, endangle As Double = 0.0#
                 ' If no circle passes through the three points, no arc is added.
                 If ThreeEnsureCircle(ps(0), ps(1), ps(2), origin, radius, startangle, endangle) = False Then
+                    ps = Nothing
                     Exit Sub
                 End If
                 If ArcObjs Is Nothing = True Then
