@@ -110,7 +110,7 @@ Public Class DrawTTJClass : Inherits BaseClass
                         rePs.Add(Newps)
                     End If
                 Next
-                a1 = GetTTJPly(types(types.Length - 1)) / 2
+                a1 = GetTTJPly(types(ps.Length - 2)) / 2
                 ang = GetLineAngle(ps(ps.Length - 2), ps(ps.Length - 1)) + 90
                 rePs.Add(GetExtendPt(ps(ps.Length - 1), ang, a1))
             Case "靠左"
@@ -134,7 +134,7 @@ Public Class DrawTTJClass : Inherits BaseClass
                         rePs.Add(Newps)
                     End If
                 Next
-                a1 = GetTTJPly(types(types.Length - 1)) / 2
+                a1 = GetTTJPly(types(ps.Length - 2)) / 2
                 ang = GetLineAngle(ps(ps.Length - 2), ps(ps.Length - 1)) - 90
                 rePs.Add(GetExtendPt(ps(ps.Length - 1), ang, a1))
             Case Else
@@ -171,7 +171,7 @@ Public Class DrawTTJClass : Inherits BaseClass
                         rePs.Add(Newps)
                     End If
                 Next
-                a1 = CInt(GetTTJPly(types(types.Length - 1)) / 2) - CInt(TTJParamDlg.ComboParam.Text)
+                a1 = CInt(GetTTJPly(types(ps.Length - 2)) / 2) - CInt(TTJParamDlg.ComboParam.Text)
                 ang = GetLineAngle(ps(ps.Length - 2), ps(ps.Length - 1)) + 90
                 rePs.Add(GetExtendPt(ps(ps.Length - 1), ang, a1))
         End Select
@@ -241,10 +241,12 @@ Public Class DrawTTJClass : Inherits BaseClass
                             If CalcDistance(pt1, Pt_1) < CalcDistance(pt2, Pt_1) Then
                                 If CurDis1 > CalcDistance(pt2, Pt) Then
                                     NewPt1 = Pt
+                                    CurDis1 = CalcDistance(pt2, Pt)
                                 End If
                             Else
                                 If CurDis2 > CalcDistance(pt1, Pt) Then
                                     NewPt2 = Pt
+                                    CurDis2 = CalcDistance(pt1, Pt)
                                 End If
                             End If
                         ElseIf IsBreakLine(pt1, pt2, Pt_2) = False Then
@@ -256,10 +258,12 @@ Public Class DrawTTJClass : Inherits BaseClass
                             If CalcDistance(pt1, Pt_2) < CalcDistance(pt2, Pt_2) Then
                                 If CurDis1 > CalcDistance(pt2, Pt) Then
                                     NewPt1 = Pt
+                                    CurDis1 = CalcDistance(pt2, Pt)
                                 End If
                             Else
                                 If CurDis2 > CalcDistance(pt1, Pt) Then
                                     NewPt2 = Pt
+                                    CurDis2 = CalcDistance(pt1, Pt)
                                 End If
                             End If
                         Else
@@ -287,11 +291,13 @@ Public Class DrawTTJClass : Inherits BaseClass
 
                                 If CurDis1 > CalcDistance(pt2, Pt) Then
                                     NewPt1 = Pt
+                                    CurDis1 = CalcDistance(pt2, Pt)
                                 End If
                             Else
 
                                 If CurDis2 > CalcDistance(pt1, Pt) Then
                                     NewPt2 = Pt
+                                    CurDis2 = CalcDistance(pt1, Pt)
                                 End If
                             End If
                         Else
@@ -302,11 +308,13 @@ Public Class DrawTTJClass : Inherits BaseClass
 
                                     If CurDis1 > CalcDistance(pt2, Pt) Then
                                         NewPt1 = Pt
+                                        CurDis1 = CalcDistance(pt2, Pt)
                                     End If
                                 Else
 
                                     If CurDis2 > CalcDistance(pt1, Pt) Then
                                         NewPt2 = Pt
+                                        CurDis2 = CalcDistance(pt1, Pt)
                                     End If
                                 End If
                             End If
