@@ -68,6 +68,10 @@ Public Class DrawWallClass
         Dim rePs As ArrayList = Nothing
         ' rePs stays Nothing if TracePs holds fewer than two points.
         Call Me.GetLinePtByMLR(Curtypes, TracePs, rePs)
+        If rePs Is Nothing Then
+            Me.KeyPress(0)
+            Exit Sub
+        End If
 
         CadObj.NewStep()
 
@@ -137,7 +141,7 @@ Public Class DrawWallClass
                     End If
                 Next
 
-                Pw2 = CInt(DBOperationClass.GetWallPlyByType(types(types.Length - 1)) / 2)
+                Pw2 = CInt(DBOperationClass.GetWallPlyByType(types(ps.Length - 2)) / 2)
                 Angle1 = ComponentMath.GetLineAngle(ps(ps.Length - 2), ps(ps.Length - 1)) + 90
                 rePs.Add(ComponentMath.GetExtendPt(ps(ps.Length - 1), Angle1, Pw2))
             Case "靠左"
@@ -162,7 +166,7 @@ Public Class DrawWallClass
                     End If
                 Next
 
-                Pw2 = CInt(DBOperationClass.GetWallPlyByType(types(types.Length - 1)) / 2)
+                Pw2 = CInt(DBOperationClass.GetWallPlyByType(types(ps.Length - 2)) / 2)
                 Angle1 = ComponentMath.GetLineAngle(ps(ps.Length - 2), ps(ps.Length - 1)) - 90
                 rePs.Add(ComponentMath.GetExtendPt(ps(ps.Length - 1), Angle1, Pw2))
             Case Else
@@ -216,7 +220,7 @@ Public Class DrawWallClass
 
                 Next
 
-                Pw2 = CInt(DBOperationClass.GetWallPlyByType(types(types.Length - 1)) / 2) - CInt(AssistanForm.ComboParam.Text)
+                Pw2 = CInt(DBOperationClass.GetWallPlyByType(types(ps.Length - 2)) / 2) - CInt(AssistanForm.ComboParam.Text)
                 Angle1 = ComponentMath.GetLineAngle(ps(ps.Length - 2), ps(ps.Length - 1)) + 90
                 rePs.Add(ComponentMath.GetExtendPt(ps(ps.Length - 1), Angle1, Pw2))
 
