@@ -298,7 +298,7 @@ Public Class FGJZMJClass
                 MouseMoveArc = False
                 Dim originPt As New PointDouble, startangle As Double = 0, endangle As Double = 0, radius As Double = 0
                 ' If no circle fits the three points, no arc is recorded.
-                If Func.ComponentMath.ThreeEnsureCircle(ps(0), ps(1), ps(2), originPt, radius, startangle, endangle) = False Then Exit Sub
+                If Func.ComponentMath.ThreeEnsureCircle(ps(0), ps(1), ps(2), originPt, radius, startangle, endangle) = False Then ps = Nothing : Exit Sub
                 If ArcObjs Is Nothing Then
                     ReDim ArcObjs(0)
                 Else
@@ -381,7 +381,7 @@ Public Class FGJZMJClass
                 Dim pt() As PointDouble = CadObj.TraceReal
                 ReDim CadObj.TraceReal(pt.Length - 3)
 
-                For i As Integer = 0 To pt.Length - 4
+                For i As Integer = 0 To pt.Length - 3
                     CadObj.TraceReal(i) = pt(i)
                 Next
 
