@@ -105,7 +105,7 @@ Public Class DXFText
         gr.fid = cadfid
         gr.status = CType(BlocksCol(insert.BlockName), BlockClass).id
         gr.caption = mstr
-        AddEntityFont(fno, gr, cad, pt11, angle, h, 0, pencode)
+        AddEntityFont(fno, gr, cad, pt11, angle + insert.Angle, h, 0, pencode)
     End Sub
     ''' <summary>
     ''' Returns one object at the transformed first point with the stored angle, or Nothing on any
