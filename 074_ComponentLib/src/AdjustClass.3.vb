@@ -54,7 +54,7 @@ Partial Public Class AdjustClass
                             ArcOriginPt.X = CInt((OutArcBlock.DblMbr.XMax + OutArcBlock.DblMbr.XMin) / 2)
                             ArcOriginPt.Y = CInt((OutArcBlock.DblMbr.YMax + OutArcBlock.DblMbr.YMin) / 2)
                             Dim ArcRadius As Double = (OutArcBlock.DblMbr.XMax - OutArcBlock.DblMbr.XMin) / 2
-                            If ComponentMath.IsVisibeInArc(ArcOriginPt, ArcRadius, OutArcBlock.StartAng, OutArcBlock.EndAng, OutWidth, Ps(0)) Then
+                            If ComponentMath.IsVisibeInArc(ArcOriginPt, ArcRadius, 360 - OutArcBlock.EndAng, 360 - OutArcBlock.StartAng, OutWidth, Ps(0)) Then
                                 b_Lis = False
                                 Exit For
                             End If
@@ -84,7 +84,7 @@ Partial Public Class AdjustClass
                             ArcOriginPt.X = CInt((OutArcBlock.DblMbr.XMax + OutArcBlock.DblMbr.XMin) / 2)
                             ArcOriginPt.Y = CInt((OutArcBlock.DblMbr.YMax + OutArcBlock.DblMbr.YMin) / 2)
                             Dim ArcRadius As Double = (OutArcBlock.DblMbr.XMax - OutArcBlock.DblMbr.XMin) / 2
-                            If ComponentMath.IsVisibeInArc(ArcOriginPt, ArcRadius, OutArcBlock.StartAng, OutArcBlock.EndAng, OutWidth, Ps(Ps.Length - 1)) Then
+                            If ComponentMath.IsVisibeInArc(ArcOriginPt, ArcRadius, 360 - OutArcBlock.EndAng, 360 - OutArcBlock.StartAng, OutWidth, Ps(Ps.Length - 1)) Then
                                 b_Lio = False
                                 Exit For
                             End If
