@@ -31,8 +31,9 @@ Partial Public Class DoorClass
         If map Is Nothing Then Exit Sub
         ' Half the wall thickness, rounded by CInt to the even neighbour on .5: a 245 wall gives
         ' 122.
-        Dim wallply As Integer = CInt(GetWallPlyByFid(wallfno, wallfid) / 2)
+        Dim wallply As Integer = GetWallPlyByFid(wallfno, wallfid)
         If wallply = -1 Then Exit Sub
+        wallply = CInt(wallply / 2)
         bayLen = map(1)
         rear_arch_len = map(2)
         sill_arch_len = map(4) + map(2)
@@ -97,8 +98,9 @@ Partial Public Class DoorClass
         Dim map() As Integer = Nothing
         DBOperationClass.GetMapInfoById(DBOperationClass.GetPubId(type), map)
         If map Is Nothing Then Exit Sub
-        Dim wallply As Integer = CInt(GetWallPlyByFid(wallfno, wallfid) / 2)
+        Dim wallply As Integer = GetWallPlyByFid(wallfno, wallfid)
         If wallply = -1 Then Exit Sub
+        wallply = CInt(wallply / 2)
         bayLen = map(1)
         rear_arch_len = map(2)
         sill_arch_len = map(2) + map(4)
