@@ -849,6 +849,7 @@ Public Class KTBClass
         p.Y = CInt((LabPs(2).Y + LabPs(5).Y) / 2)
 
         CadObj.g.DrawString(CStr(length), lfont, Brushes.White, ComponentMath.PointDblToPoint(p))
+        lfont.Dispose()
     End Sub
     Public Sub DrawArcLab()
         Dim i As Integer
@@ -874,6 +875,7 @@ Public Class KTBClass
         p.Y = CInt(arc.OriginPt.Y + Math.Sin((arc.StartAngle + arc.EndAngle) / 2 / 180 * Math.PI) * arc.Radius)
 
         CadObj.g.DrawString(CStr(arc.EndAngle - arc.StartAngle), lfont, Brushes.Blue, ComponentMath.PointDblToPoint(p))
+        lfont.Dispose()
     End Sub
     Public Sub GetArcInfoByPt(ByVal Orig As PointDouble, ByVal StartPt As PointDouble, ByVal EndPt As PointDouble, ByRef Arc As ArcShape)
         Arc.OriginPt = Orig
