@@ -145,7 +145,7 @@ Public Class GirderBWClass
                 Dim r As Double = 0
                 Dim ba As Double = 0
                 Dim ea As Double = 0
-                If Not ComponentMath.ThreeEnsureCircle(ps(0), ps(1), ps(2), cp, r, ba, ea) Then Exit Sub
+                If Not ComponentMath.ThreeEnsureCircle(ps(0), ps(1), ps(2), cp, r, ba, ea) Then ps = Nothing : Exit Sub
                 If ArcObjs Is Nothing Then
                     ReDim ArcObjs(0)
                 Else

@@ -164,6 +164,7 @@ Public Class GirderDecoClass
                     Dim startAng As Double = 0
                     Dim endAng As Double = 0
                     If ComponentMath.ThreeEnsureCircle(ps(0), ps(1), ps(2), ori, Radius, startAng, endAng) = False Then
+                        ps = Nothing
                         Return
                     End If
                     If ArcObjs Is Nothing Then

@@ -374,6 +374,7 @@ Public Class IntWallDecoClass
                     Dim sAng As Double = 0
                     Dim eAng As Double = 0
                     If Not ComponentMath.ThreeEnsureCircle(ps(0), ps(1), ps(2), originPt, r, sAng, eAng) Then
+                        ps = Nothing
                         Exit Sub
                     End If
                     If ArcObjs Is Nothing Then

@@ -183,6 +183,7 @@ Public Class JKKWQGClass
                     Radius = 0
                     ' If no circle passes through the three points, no arc is stored.
                     If Func.ComponentMath.ThreeEnsureCircle(ps(0), ps(1), ps(2), Origin, Radius, Sa, Ea) = False Then
+                        ps = Nothing
                         Exit Sub
                     End If
                     If ArcObjs Is Nothing Then

@@ -295,7 +295,7 @@ Public Class LabPoleDecoClass
                     Dim radi As Double = 0
                     Dim beg As Double = 0
                     Dim endAngle As Double = 0
-                    If Not ComponentMath.ThreeEnsureCircle(ps(0), ps(1), ps(2), ori, radi, beg, endAngle) Then Exit Sub
+                    If Not ComponentMath.ThreeEnsureCircle(ps(0), ps(1), ps(2), ori, radi, beg, endAngle) Then ps = Nothing : Exit Sub
                     If ArcObjs Is Nothing Then
                         ReDim ArcObjs(0)
                     Else

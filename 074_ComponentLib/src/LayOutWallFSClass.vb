@@ -129,7 +129,7 @@ Public Class LayOutWallFSClass
                     Dim _radius As Double = 0.0
                     Dim _startAngle As Double = 0.0
                     Dim _endAngle As Double = 0.0
-                    If ComponentMath.ThreeEnsureCircle(ps(0), ps(1), ps(2), _ori, _radius, _startAngle, _endAngle) = False Then Exit Sub
+                    If ComponentMath.ThreeEnsureCircle(ps(0), ps(1), ps(2), _ori, _radius, _startAngle, _endAngle) = False Then ps = Nothing : Exit Sub
                     If ArcObjs Is Nothing Then
                         ReDim ArcObjs(0)
                     Else

@@ -214,7 +214,7 @@ Public Class MGSSClass
                     Dim Angle2 As Double = 0
                     ' If no circle passes through the three points, no arc is stored.
                     If ComponentMath.ThreeEnsureCircle(ps(0), ps(1), ps(2), pt, radius, Angle1, Angle2) = False Then
-                        Exit Sub
+                        ps = Nothing : Exit Sub
                     End If
 
                     If ArcObjs Is Nothing Then

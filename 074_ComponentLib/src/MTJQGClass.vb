@@ -213,7 +213,7 @@ Public Class MTJQGClass
                     Dim EndAngle As Double = 0
                     ' When the three points give no circle, nothing is stored.
                     If ComponentMath.ThreeEnsureCircle(ps(0), ps(1), ps(2), OriginPt, Radius, StartAngle, EndAngle) = False Then
-                        Exit Sub
+                        ps = Nothing : Exit Sub
                     End If
                     If ArcObjs Is Nothing Then
                         ReDim ArcObjs(0)

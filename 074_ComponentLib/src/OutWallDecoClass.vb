@@ -133,7 +133,7 @@ Public Class OutWallDecoClass
                     Dim Radius As Double, Center As New PointDouble, SAngle As Double = 0, EAng As Double = 0
                     ' If no circle fits the three points, no arc is stored.
                     If Not ThreeEnsureCircle(ps(0), ps(1), ps(2), Center, Radius, SAngle, EAng) Then
-                        Exit Sub
+                        ps = Nothing : Exit Sub
                     End If
                     If ArcObjs Is Nothing Then
                         ReDim ArcObjs(0)

@@ -153,7 +153,7 @@ Public Class TBWCClass
                     Dim ori As New PointDouble()
                     Dim sAngle As Double = 0, eAngle As Double = 0, r As Double = 0
                     ' If no circle fits the three points, no arc is added.
-                    If ComponentMath.ThreeEnsureCircle(ps(0), ps(1), ps(2), ori, r, sAngle, eAngle) = False Then Exit Sub
+                    If ComponentMath.ThreeEnsureCircle(ps(0), ps(1), ps(2), ori, r, sAngle, eAngle) = False Then ps = Nothing : Exit Sub
                     If ArcObjs Is Nothing Then ReDim ArcObjs(0) Else ReDim Preserve ArcObjs(ArcObjs.Length)
                     ArcObjs(ArcObjs.Length - 1).OriginPt = ori
                     ArcObjs(ArcObjs.Length - 1).Radius = r

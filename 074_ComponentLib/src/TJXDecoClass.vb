@@ -195,7 +195,7 @@ Public Class TJXDecoClass
                     MouseMoveArc = False
                     Dim OriginPt As New CadLib.PointDouble, Radius As Double = 0, StartAngle As Double = 0, EndAngle As Double = 0
                     If Not ThreeEnsureCircle(ps(0), ps(1), ps(2), OriginPt, Radius, StartAngle, EndAngle) Then
-                        Exit Sub
+                        ps = Nothing : Exit Sub
                     End If
                     If ArcObjs Is Nothing Then
                         ReDim ArcObjs(0)

@@ -335,7 +335,7 @@ Public Class WQJSJClass
                     Dim startangle As Double = 0
                     Dim endAngle As Double = 0
                     If Not ThreeEnsureCircle(ps(0), ps(1), ps(2), origPs, radius, startangle, endAngle) Then
-                        Exit Sub
+                        ps = Nothing : Exit Sub
                     End If
                     If ArcObjs Is Nothing Then
                         ReDim ArcObjs(0)
