@@ -61,6 +61,7 @@ Public Class YXClass : Inherits BaseComponet
             If CadObj.TraceReal.Length >= 2 Then
                 Dim rePs As ArrayList = Nothing
                 GetLinePtByMLR(Me.Curtypes, Me.TracePs, rePs)
+                If rePs Is Nothing Then KeyPress(0) : Exit Sub
                 ' One NewStep is opened before the loop, so all segments of the run are appended
                 ' under it.
                 CadObj.NewStep()
@@ -433,7 +434,7 @@ Public Class YXClass : Inherits BaseComponet
                         rePs.Add(PtNowOut)
                     End If
                 Next
-                lastw = CInt(GraphySizeClass.GetGirderWidthBytype(types(types.Length - 1)) / 2)
+                lastw = CInt(GraphySizeClass.GetGirderWidthBytype(types(ps.Length - 2)) / 2)
                 Angle = ComponentMath.GetLineAngle(ps(ps.Length - 2), ps(ps.Length - 1)) + 90
                 rePs.Add(ComponentMath.GetExtendPt(ps(ps.Length - 1), Angle, lastw))
             ' Mirror of "靠右" with the shift on the -90 side. The intersection call takes the
@@ -457,7 +458,7 @@ Public Class YXClass : Inherits BaseComponet
                         rePs.Add(PtNowOut)
                     End If
                 Next
-                lastw = CInt(GraphySizeClass.GetGirderWidthBytype(types(types.Length - 1)) / 2)
+                lastw = CInt(GraphySizeClass.GetGirderWidthBytype(types(ps.Length - 2)) / 2)
                 Angle = ComponentMath.GetLineAngle(ps(ps.Length - 2), ps(ps.Length - 1)) - 90
                 rePs.Add(ComponentMath.GetExtendPt(ps(ps.Length - 1), Angle, lastw))
             ' Any other text is a numeric offset subtracted from each half width, still on the +90
@@ -502,7 +503,7 @@ Public Class YXClass : Inherits BaseComponet
                         rePs.Add(PtNowOut)
                     End If
                 Next
-                lastw = CInt(GraphySizeClass.GetGirderWidthBytype(types(types.Length - 1)) / 2) - CInt(GirderAttribute.ComboLeftWidth.Text)
+                lastw = CInt(GraphySizeClass.GetGirderWidthBytype(types(ps.Length - 2)) / 2) - CInt(GirderAttribute.ComboLeftWidth.Text)
                 Angle = ComponentMath.GetLineAngle(ps(ps.Length - 2), ps(ps.Length - 1)) + 90
                 rePs.Add(ComponentMath.GetExtendPt(ps(ps.Length - 1), Angle, lastw))
         End Select
