@@ -16,9 +16,9 @@ Public Class GirderOffClass
         ' Once the distance is set, further typed input is ignored until the next left click
         ' chooses the side.
         If DirecFlag = False Then
+            ' Text that is not a number is ignored and the tool keeps waiting for a distance.
+            If Not IsNumeric(Value1) Then Exit Sub
             DirecFlag = True
-            ' The text is converted to Double implicitly, so text that is not a number raises
-            ' InvalidCastException here.
             OffLength = Value1
             CadObj.SetTipInfo(1, "请选择方向", "")
             CadObj.SetTool(CadLib.ToolInfo.SelectV, Nothing, True)

@@ -299,8 +299,9 @@ Public Class OffMTJClass
     ''' 回车执行
     ''' </summary>
     Public Overrides Sub TextEnter(ByVal Value1 As String, ByVal Value2 As String)
-        ' A typed distance only counts in step 1, and Value1 is converted implicitly to Double.
+        ' A typed distance only counts in step 1; text that is not a number is ignored.
         If Stepcount = 1 Then
+            If Not IsNumeric(Value1) Then Exit Sub
             Stepcount = 2
             OffLength = Value1
             CadObj.SetTipInfo(TipType.BarTip, "请选择方向", "")

@@ -20,9 +20,9 @@ Public Class OffBoarddClass
     End Sub
     Public Overrides Sub TextEnter(Value1 As String, Value2 As String)
         ' A typed distance is taken only at step 1 and ends that step at once, even after one of
-        ' the two distance clicks. Value1 goes through CDbl, so it must be a number in the current
-        ' culture.
+        ' the two distance clicks. Text that is not a number is ignored.
         If Stepcount = 1 Then
+            If Not IsNumeric(Value1) Then Exit Sub
             Stepcount = 2
             OffLength = CDbl(Value1)
             CadObj.SetTipInfo(TipType.Session, "请选择方向", "")
