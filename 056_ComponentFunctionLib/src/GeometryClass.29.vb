@@ -275,8 +275,8 @@ Partial Public Class GeometryClass
                     LayerObjectClass.GetPs(obj1, length1, obj2, length2, PS1)
 
                     ReDim ps(1)
-                    ps(0) = PS1(1)
-                    ps(1) = PS1(0)
+                    ps(0) = PS1(0)
+                    ps(1) = PS1(1)
 
                     LinePs = ps
 
