@@ -231,7 +231,7 @@ Public Class AxesOrderClass
             Me.AxesRight.Add(Me.LRPreValue & Me.LRInitValue)
             Me.FxAxesRight.Clear()
             Me.FxAxesRight.Add(Me.LRPreValue & Me.LRInitValue)
-            PubCount = Asc(Me.LRInitValue)
+            PubCount = If(IsNumeric(Me.LRInitValue), Asc("0") + CInt(Me.LRInitValue), Asc(Me.LRInitValue))
         End If
         ' LeftCount and RightCount are not reset here; they return to zero only when a row is
         ' finished.
@@ -265,7 +265,7 @@ Public Class AxesOrderClass
             Me.Up.Add(Me.UDPreValue & Me.UDInitValue)
             Me.FxUp.Clear()
             Me.FxUp.Add(Me.UDPreValue & Me.UDInitValue)
-            PubCount = Asc(Me.UDInitValue)
+            PubCount = If(IsNumeric(Me.UDInitValue), Asc("0") + CInt(Me.UDInitValue), Asc(Me.UDInitValue))
         End If
         DownRow = 0
         UpRow = 0
@@ -307,6 +307,8 @@ Public Class AxesOrderClass
                     LeftRowEnd(grdLeft, grdRight)
                 End If
             End While
+            If LeftRow <= grdLeft.RowCount - 2 AndAlso LeftCount >= CInt(grdLeft.Rows(LeftRow).Cells(2).Value) Then LeftCurRowEnd()
+            If RightRow <= grdRight.RowCount - 2 AndAlso RightCount >= CInt(grdRight.Rows(RightRow).Cells(2).Value) Then RightCurRowEnd()
         End While
         Return True
     End Function
@@ -331,6 +333,8 @@ Public Class AxesOrderClass
                     DownRowEnd(grdDown, grdUp)
                 End If
             End While
+            If DownRow <= grdDown.RowCount - 2 AndAlso DownCount >= CInt(grdDown.Rows(DownRow).Cells(2).Value) Then DownCurRowEnd()
+            If UpRow <= grdUp.RowCount - 2 AndAlso UpCount >= CInt(grdUp.Rows(UpRow).Cells(2).Value) Then UpCurRowEnd()
         End While
         Return True
     End Function
@@ -429,9 +433,8 @@ Public Class AxesOrderClass
                 fxvalue = "-a" & pubcount - 97
             End If
         Else
-            ' Numeric start: PubCount began at Asc of the first digit, so for "1" it is 49, and
-            ' the next count, 50, gives 2 here and "-1" below. Only the first character is read,
-            ' so a start of "12" also begins from 49.
+            ' Numeric start: PubCount began at Asc("0") plus the start, so for "1" it is 49, and
+            ' the next count, 50, gives 2 here and "-1" below.
             value = pubcount - 57 + 9
             fxvalue = "-" & pubcount - 57 + 8
         End If
