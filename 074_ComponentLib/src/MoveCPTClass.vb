@@ -79,6 +79,7 @@ Public Class MoveCPTClass
             If Not IsNumeric(Value1) Then
                 Return
             End If
+            If CadObj.TraceReal.Length < 2 Then Return
             CadObj.NewStep()
             If fidfnos Is Nothing Then
                 Return
@@ -90,8 +91,7 @@ Public Class MoveCPTClass
             Dim Movedist As Double
 
             Dim SelectJoint As CadLib.GraphicsBlock = Nothing
-            ' CInt rounds to a whole number with ties to even, so 2.5 moves 2 and 3.5 moves 4.
-            Movedist = CInt(Value1)
+            Movedist = CDbl(Value1)
             angle = Func.ComponentMath.GetLineAngle(CadObj.TraceReal(1), CadObj.TraceReal(0))
             CadObj.NewStep()
             Dim i As Integer = 0
