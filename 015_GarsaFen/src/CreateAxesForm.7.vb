@@ -45,7 +45,8 @@ Partial Public Class CreateAxesForm
         g.Clear(Color.Black)
         If Rate = 0 Then
             g.Clear(Color.Black)
-            pnlShow.Refresh()
+            pnlShowArc.Refresh()
+            g.Dispose()
             Return
         End If
         Dim matrix As New Drawing2D.Matrix()
@@ -120,6 +121,7 @@ Partial Public Class CreateAxesForm
                     ' The angle is cumulative in degrees, so each copy adds the row's spacing to
                     ' the previous line's position.
                     hudu2 = hudu2 + CSng(grdAngle.Rows(i).Cells(1).Value)
+                    hudu = hudu2 * Math.PI / 180
                     ' A negative sweep draws counter-clockwise from the positive X axis, which
                     ' matches the radial lines placed at -angle.
                     g.DrawArc(LRpen, XCenter - InsertRadii, YCenter - InsertRadii, InsertRadii * 2, InsertRadii * 2, 0, -hudu2)
@@ -156,7 +158,7 @@ Partial Public Class CreateAxesForm
                                             g.DrawString(count, MyFont, UDBrush, XCenter + InsertRadii * Math.Cos(Angle * Math.PI / 180), YCenter - InsertRadii * Math.Sin(Angle * Math.PI / 180), fmat)
                                         End If
                                     Else
-                                        If RadioZX.Checked Then
+                                        If RadioStar.Checked Then
                                             MyUDbrush = UDBrush '添加样式
                                             fmat.Alignment = StringAlignment.Center
                                             fmat.LineAlignment = StringAlignment.Near
@@ -177,8 +179,7 @@ Partial Public Class CreateAxesForm
 
                             g.DrawArc(LRpen, XCenter - InsertRadii, YCenter - InsertRadii, InsertRadii * 2, InsertRadii * 2, 0, -hudu2)
                             ' After the loops this holds the final radial line's angle in radians,
-                            ' used for the end tick below. It stays 0 when grdLength has no data
-                            ' rows.
+                            ' used for the end tick below.
                             hudu = hudu2 * Math.PI / 180
                             g.DrawLine(UDPen, CSng(XCenter + radii / Rate * Math.Cos(hudu)), CSng(YCenter - radii / Rate * Math.Sin(hudu)), CSng(XCenter + InsertRadii * Math.Cos(hudu)), CSng(YCenter - InsertRadii * Math.Sin(hudu)))
 
@@ -529,7 +530,7 @@ Partial Public Class CreateAxesForm
 
     Private Sub BtnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim SaveAxisFile As New SaveFileDialog
-        SaveAxisFile.Filter = "轴网文件(*.axis)|(*.axis)"
+        SaveAxisFile.Filter = "轴网文件(*.axis)|*.axis"
         SaveAxisFile.ShowDialog()
     End Sub
 

@@ -300,7 +300,7 @@ Partial Public Class CreateAxesForm
                 Case "TabPageDown"
                     ' The placeholder row cannot be removed from a DataGridView, so a delete with
                     ' it selected does nothing.
-                    If grdDown.CurrentRow.Index = grdDown.Rows.Count - 1 Then
+                    If grdDown.CurrentRow Is Nothing OrElse grdDown.CurrentRow.Index = grdDown.Rows.Count - 1 Then
                         Exit Sub
                     End If
                     grdDown.Rows.RemoveAt(grdDown.CurrentRow.Index)
@@ -313,7 +313,7 @@ Partial Public Class CreateAxesForm
                     ' result returns before reordering and redrawing.
                     If Not GetPreValue(grdDown.Rows(0).Cells(3).Value, AxesOrder.UDPreValue, AxesOrder.UDInitValue) Then Exit Sub
                 Case "TabPageLeft"
-                    If grdLeft.CurrentRow.Index = grdLeft.Rows.Count - 1 Then
+                    If grdLeft.CurrentRow Is Nothing OrElse grdLeft.CurrentRow.Index = grdLeft.Rows.Count - 1 Then
                         Exit Sub
                     End If
                     grdLeft.Rows.RemoveAt(grdLeft.CurrentRow.Index)
@@ -322,7 +322,7 @@ Partial Public Class CreateAxesForm
                     Next
                     If Not GetPreValue(grdLeft.Rows(0).Cells(3).Value, AxesOrder.LRPreValue, AxesOrder.LRInitValue) Then Exit Sub
                 Case "TabPageUp"
-                    If grdUp.CurrentRow.Index = grdUp.Rows.Count - 1 Then
+                    If grdUp.CurrentRow Is Nothing OrElse grdUp.CurrentRow.Index = grdUp.Rows.Count - 1 Then
                         Exit Sub
                     End If
                     grdUp.Rows.RemoveAt(grdUp.CurrentRow.Index)
@@ -331,7 +331,7 @@ Partial Public Class CreateAxesForm
                     Next
                     If Not GetPreValue(grdUp.Rows(0).Cells(3).Value, AxesOrder.UDPreValue, AxesOrder.UDInitValue) Then Exit Sub
                 Case "TabPageRight"
-                    If grdRight.CurrentRow.Index = grdRight.Rows.Count - 1 Then
+                    If grdRight.CurrentRow Is Nothing OrElse grdRight.CurrentRow.Index = grdRight.Rows.Count - 1 Then
                         Exit Sub
                     End If
                     grdRight.Rows.RemoveAt(grdRight.CurrentRow.Index)
@@ -370,7 +370,7 @@ Partial Public Class CreateAxesForm
             Subtabname = TabCtrArc.SelectedTab.Name
             Select Case Subtabname
                 Case "TabPageAngle"
-                    If grdAngle.CurrentRow.Index = grdAngle.Rows.Count - 1 Then
+                    If grdAngle.CurrentRow Is Nothing OrElse grdAngle.CurrentRow.Index = grdAngle.Rows.Count - 1 Then
                         Exit Sub
                     End If
                     grdAngle.Rows.RemoveAt(grdAngle.CurrentRow.Index)
@@ -382,7 +382,7 @@ Partial Public Class CreateAxesForm
                     If Not GetPreValue(grdAngle.Rows(0).Cells(3).Value, AxesOrder.AngPreValue, AxesOrder.AngInitValue) Then Exit Sub
                     AxesOrder.AngleAxesOrder(grdAngle)
                 Case "TabPageLength"
-                    If grdLength.CurrentRow.Index = grdLength.Rows.Count - 1 Then
+                    If grdLength.CurrentRow Is Nothing OrElse grdLength.CurrentRow.Index = grdLength.Rows.Count - 1 Then
                         Exit Sub
                     End If
                     grdLength.Rows.RemoveAt(grdLength.CurrentRow.Index)

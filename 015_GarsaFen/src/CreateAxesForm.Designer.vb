@@ -1215,7 +1215,7 @@ Partial Class CreateAxesForm
         'OpenFileDialog
         '
         Me.OpenFileDialog.FileName = "OpenFileDialog1"
-        Me.OpenFileDialog.Filter = "轴网文件(*.axis)|(*.axis)"
+        Me.OpenFileDialog.Filter = "轴网文件(*.axis)|*.axis"
         Me.OpenFileDialog.InitialDirectory = "C:/"
         Me.OpenFileDialog.Title = "导入轴网"
         '
