@@ -630,6 +630,10 @@ Public MustInherit Class BaseComponet
         g_db.SqlParameters.Clear()
         g_db.SqlParameters.Add(papperid)
         g_db.ExecSQLPara(sqlstr, True, "", CommandType.Text)
+        sqlstr = "delete  from prj_layer3D_set where paperid=? and layername='临时图层'"
+        g_db.SqlParameters.Clear()
+        g_db.SqlParameters.Add(papperid)
+        g_db.ExecSQLPara(sqlstr, True, "", CommandType.Text)
     End Sub
     '删除临时图元---需要重新生成临时图层
     Public Sub DeleteTempDrawing()

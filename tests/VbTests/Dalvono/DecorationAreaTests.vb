@@ -152,6 +152,8 @@ Namespace DalvonoTests
                 Click(p.Cad, New PointDouble(8000, 3000))
                 Assert.That(named("WM1").Count, [Is].EqualTo(1))
                 Assert.That(Box(named("WM1")), [Is].EqualTo(room).Within(1))
+                ' Each tool rebuilds the temporary layer: its 3D settings row is replaced, not added again
+                Assert.That(p.Rows("select paperid from prj_layer3D_set where layername='临时图层' group by paperid having count(*) > 1").Count, [Is].EqualTo(0))
                 Assert.That(watcher.Texts, [Is].Empty)
             End Using
         End Sub
