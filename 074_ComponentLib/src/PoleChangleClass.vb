@@ -710,7 +710,7 @@ Public Class PoleChangleClass
         Dim origin As PointDouble
         Dim pt1, pt2, pt3 As PointDouble
         pt1 = GetExtendPt(arcObj.OriginPt, arcObj.StartAngle, arcObj.Radius)
-        pt2 = GetExtendPt(arcObj.OriginPt, (arcObj.StartAngle + arcObj.EndAngle) / 2, arcObj.Radius)
+        pt2 = GetExtendPt(arcObj.OriginPt, (arcObj.StartAngle + arcObj.EndAngle + If(arcObj.StartAngle > arcObj.EndAngle, 360, 0)) / 2, arcObj.Radius)
         pt3 = GetExtendPt(arcObj.OriginPt, arcObj.EndAngle, arcObj.Radius)
         Dim radius As Double, r As Double
         ThreeEnsureCircle(pt1, pt2, pt3, origin, radius, r, arcAngle)

@@ -880,7 +880,7 @@ Public Class ZDYAreaClass
         ix3 = 0
         iy3 = 0
         startpt = ComponentMath.GetExtendPt(arcObj.OriginPt, arcObj.StartAngle, arcObj.Radius)
-        midpt = ComponentMath.GetExtendPt(arcObj.OriginPt, (arcObj.StartAngle + arcObj.EndAngle) / 2.0, arcObj.Radius)
+        midpt = ComponentMath.GetExtendPt(arcObj.OriginPt, (arcObj.StartAngle + arcObj.EndAngle + If(arcObj.StartAngle > arcObj.EndAngle, 360, 0)) / 2.0, arcObj.Radius)
         endpt = ComponentMath.GetExtendPt(arcObj.OriginPt, arcObj.EndAngle, arcObj.Radius)
         ComponentMath.ThreeEnsureCircle(startpt, midpt, endpt, origin, rad, startangle, endangle)
         ' rad starts at 0. If ThreeEnsureCircle writes no radius, or the fitted radius is 0.1 or
