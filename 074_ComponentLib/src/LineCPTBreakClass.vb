@@ -832,9 +832,9 @@ Public Class LineCPTBreakClass
                     selectfno = Func.LayerObjectClass.Swalefno(fnos(i), LBQHJDClass.HJDCNO)
                     Selectfid = CadObj.SelectFid(i)
                 Case dbhjdClass.HJDCNO, dbhjdClass.HJDCNO1, dbhjdClass.HJDFCNO
-                    CadObj.AppendSelected(GetRealCNO(Paperid, LBQHJDClass.HJDCNO), CadObj.SelectFid(i), False)
-                    CadObj.AppendSelected(GetRealCNO(Paperid, LBQHJDClass.HJDCNO1), CadObj.SelectFid(i), False)
-                    CadObj.AppendSelected(GetRealCNO(Paperid, LBQHJDClass.HJDFCNO), CadObj.SelectFid(i), False)
+                    CadObj.AppendSelected(GetRealCNO(Paperid, dbhjdClass.HJDCNO), CadObj.SelectFid(i), False)
+                    CadObj.AppendSelected(GetRealCNO(Paperid, dbhjdClass.HJDCNO1), CadObj.SelectFid(i), False)
+                    CadObj.AppendSelected(GetRealCNO(Paperid, dbhjdClass.HJDFCNO), CadObj.SelectFid(i), False)
                     selectfno = Func.LayerObjectClass.Swalefno(fnos(i), dbhjdClass.HJDCNO)
                     Selectfid = CadObj.SelectFid(i)
                 Case BaseClass.TJCNO, BaseClass.TJCNO1, BaseClass.TJCNO2, BaseClass.TJFCNO
