@@ -905,7 +905,7 @@ Public Class GirderBreakClass1
         Dim Ply As Integer = 0
         If ClassName = "条形基础(桩承台)" Then
             Ply = Ply + CInt(tbs.Tables(0).Rows(0).Item("value"))
-            Ply = Ply + CInt(tbs.Tables(0).Rows(1).Item("value")) * 2
+            If tbs.Tables(0).Rows.Count > 1 Then Ply = Ply + CInt(tbs.Tables(0).Rows(1).Item("value")) * 2
             Return Ply
         End If
         Return CInt(tbs.Tables(0).Rows(0).Item("value"))
