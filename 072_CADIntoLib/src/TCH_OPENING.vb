@@ -895,7 +895,7 @@ Public Class TCH_OPENING
             ReDim Preserve arcobjs(arcobjs.Length)
         End If
         ' The radius is taken from the transformed hinge and leaf end points.
-        arcobjs(arcobjs.Length - 1) = GraphyClass.ArcObj(pt2, Math.Sqrt((pt4.X - pt2.X) ^ 2 + (pt4.Y - pt2.Y) ^ 2), startAngle, endAngle)
+        arcobjs(arcobjs.Length - 1) = GraphyClass.ArcObj(pt2, ComponentMath.CalcDistance(pt2, pt4), startAngle, endAngle)
 
     End Sub
 
@@ -1074,7 +1074,7 @@ Public Class TCH_OPENING
         Else
             ReDim Preserve arcobjs(arcobjs.Length)
         End If
-        arcobjs(arcobjs.Length - 1) = GraphyClass.ArcObj(p3, Math.Sqrt((p4.X - p3.X) ^ 2 + (p4.Y - p3.Y) ^ 2), startAngle, endAngle)
+        arcobjs(arcobjs.Length - 1) = GraphyClass.ArcObj(p3, ComponentMath.CalcDistance(p3, p4), startAngle, endAngle)
 
     End Sub
 
