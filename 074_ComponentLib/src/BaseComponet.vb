@@ -1713,12 +1713,8 @@ Public MustInherit Class BaseComponet
         ReSetpub_cpt_class(g_ProperParam.ComboClass.Text)
         ' i is the row index from before the class list was refilled. If the grid now has fewer
         ' rows, the last row is selected, if there is one.
-        If g_ProperParam.gridComponent.Rows.Count - 1 < i Then
-            i = g_ProperParam.gridComponent.Rows.Count - 1
-            If i >= 0 Then g_ProperParam.gridComponent.CurrentCell = g_ProperParam.gridComponent.Rows(i).Cells(CInt(GridColumn.Name))
-        Else
-            g_ProperParam.gridComponent.CurrentCell = g_ProperParam.gridComponent.Rows(i).Cells(CInt(GridColumn.Name))
-        End If
+        If g_ProperParam.gridComponent.Rows.Count - 1 < i Then i = g_ProperParam.gridComponent.Rows.Count - 1
+        If i >= 0 Then g_ProperParam.gridComponent.CurrentCell = g_ProperParam.gridComponent.Rows(i).Cells(CInt(GridColumn.Name))
 
         CadObj.SetStatusTip("")
         ReckonObj.SetComponentMode(ComponentType.None)
