@@ -10,7 +10,7 @@ Imports CadLib.CadCore
 Public Class FindSameCPTdlg
     Public CadObj As CadLib.CadCore
     ''' <summary>
-    ''' fids already put into a group as copies, keyed by CStr(fid).
+    ''' fids already put into a group as copies, keyed by SameKey(fno, fid).
     ''' </summary>
     Private refids As New Collection
     Private SameCPTfids As New Collection '本构件内对应的相同构件的构件fid集合
@@ -81,11 +81,11 @@ Public Class FindSameCPTdlg
         If grdCPtInfo.CurrentRow Is Nothing Then
             Exit Sub
         End If
-        ' Cell 0 is the base fid that the group is keyed by, and cell 5 is the combined number its
-        ' objects were found under.
+        ' Cell 0 is the base fid and cell 5 is the combined number its objects were found under;
+        ' the group is keyed by both.
         Dim fid As Integer = grdCPtInfo.CurrentRow.Cells(0).Value
         Dim fno As Integer = grdCPtInfo.CurrentRow.Cells(5).Value
-        Dim SameCPTfidList As Collection = SameCPTfids.Item(CStr(fid))
+        Dim SameCPTfidList As Collection = SameCPTfids.Item(SameKey(fno, fid))
         If SameCPTfidList Is Nothing Then
             Exit Sub
         End If
@@ -158,6 +158,9 @@ Public Class FindSameCPTdlg
             DrawObj = Nothing
         End Try
     End Sub
+    Private Function SameKey(ByVal fno As Integer, ByVal fid As Integer) As String
+        Return CStr(fno) & "_" & CStr(fid)
+    End Function
     '得到位于图纸中的构件的实际构件号
     Private Function GetRealCNO(ByVal paperId As Integer, ByVal fno As Integer) As Integer
         ' Combines a paper id and an fno into one number, e.g. paper 3 and fno 12 give 300012. fno
@@ -253,7 +256,7 @@ Public Class FindSameCPTdlg
             If fids IsNot Nothing Then
                 paperId = GetRealCNO(realFno, PoleClass.ZCNO)
                 For j As Integer = 1 To fids.Count
-                    If refids.Contains(fids(j)) Then
+                    If refids.Contains(SameKey(paperId, fids(j))) Then
                         Continue For
                     End If
                     GetSameObj(paperId, fids(j))
@@ -272,7 +275,7 @@ Public Class FindSameCPTdlg
             If fids IsNot Nothing Then
                 paperId = GetRealCNO(realFno, GirderClass.LCNO)
                 For j As Integer = 1 To fids.Count
-                    If refids.Contains(fids(j)) Then
+                    If refids.Contains(SameKey(paperId, fids(j))) Then
                         Continue For
                     End If
                     GetSameGirderObj(paperId, fids(j), girderFloorHeight)
@@ -288,7 +291,7 @@ Public Class FindSameCPTdlg
             If fids IsNot Nothing Then
                 paperId = GetRealCNO(realFno, BoardClass.PBCNO)
                 For j As Integer = 1 To fids.Count
-                    If refids.Contains(fids(j)) Then
+                    If refids.Contains(SameKey(paperId, fids(j))) Then
                         Continue For
                     End If
                     GetSameBoardObj(paperId, fids(j))
@@ -304,7 +307,7 @@ Public Class FindSameCPTdlg
             If fids IsNot Nothing Then
                 paperId = GetRealCNO(realFno, WallClass.QCNO)
                 For j As Integer = 1 To fids.Count
-                    If refids.Contains(fids(j)) Then
+                    If refids.Contains(SameKey(paperId, fids(j))) Then
                         Continue For
                     End If
                     GetSameObj(paperId, fids(j))
@@ -319,7 +322,7 @@ Public Class FindSameCPTdlg
             If fids IsNot Nothing Then
                 paperId = GetRealCNO(realFno, DoorClass.MCNO)
                 For j As Integer = 1 To fids.Count
-                    If refids.Contains(fids(j)) Then
+                    If refids.Contains(SameKey(paperId, fids(j))) Then
                         Continue For
                     End If
                     GetSameObj(paperId, fids(j))
@@ -334,7 +337,7 @@ Public Class FindSameCPTdlg
             If fids IsNot Nothing Then
                 paperId = GetRealCNO(realFno, DecorateClass.ZSCNO)
                 For j As Integer = 1 To fids.Count
-                    If refids.Contains(fids(j)) Then
+                    If refids.Contains(SameKey(paperId, fids(j))) Then
                         Continue For
                     End If
                     GetSameObj(paperId, fids(j))
@@ -349,7 +352,7 @@ Public Class FindSameCPTdlg
             If fids IsNot Nothing Then
                 paperId = GetRealCNO(realFno, BaoWenClass.BWCNO)
                 For j As Integer = 1 To fids.Count
-                    If refids.Contains(fids(j)) Then
+                    If refids.Contains(SameKey(paperId, fids(j))) Then
                         Continue For
                     End If
                     GetSameObj(paperId, fids(j))
@@ -364,7 +367,7 @@ Public Class FindSameCPTdlg
             If fids IsNot Nothing Then
                 paperId = GetRealCNO(realFno, QFGGirderClass.QFGLCNO)
                 For j As Integer = 1 To fids.Count
-                    If refids.Contains(fids(j)) Then
+                    If refids.Contains(SameKey(paperId, fids(j))) Then
                         Continue For
                     End If
                     GetSameObj(paperId, fids(j))
@@ -379,7 +382,7 @@ Public Class FindSameCPTdlg
             If fids IsNot Nothing Then
                 paperId = GetRealCNO(realFno, DJCTClass.CTCNO)
                 For j As Integer = 1 To fids.Count
-                    If refids.Contains(fids(j)) Then
+                    If refids.Contains(SameKey(paperId, fids(j))) Then
                         Continue For
                     End If
                     GetSameObj(paperId, fids(j))
@@ -394,7 +397,7 @@ Public Class FindSameCPTdlg
             If fids IsNot Nothing Then
                 paperId = GetRealCNO(realFno, DrawJCLClass.JCLCNO)
                 For j As Integer = 1 To fids.Count
-                    If refids.Contains(fids(j)) Then
+                    If refids.Contains(SameKey(paperId, fids(j))) Then
                         Continue For
                     End If
                     GetSameObj(paperId, fids(j))
@@ -409,22 +412,22 @@ Public Class FindSameCPTdlg
             If fids IsNot Nothing Then
                 paperId = GetRealCNO(realFno, LayMTJClass.MTCNO)
                 For j As Integer = 1 To fids.Count
-                    If refids.Contains(fids(j)) Then
+                    If refids.Contains(SameKey(paperId, fids(j))) Then
                         Continue For
                     End If
                     GetSameObj(paperId, fids(j))
                 Next
             End If
         End If
-        If fnofids.Contains(CStr(BaseComponet.TCNO)) Then
+        If fnofids.Contains(CStr(BaseClass.TJCNO)) Then
             Dim fids As Collection = Nothing
-            fids = fnofids.Item(CStr(BaseComponet.TCNO))
+            fids = fnofids.Item(CStr(BaseClass.TJCNO))
             Dim paperId As Integer = 0
             Dim realFno As Integer = PaperClass.GetPaperId(3, layerfrom)
             If fids IsNot Nothing Then
-                paperId = GetRealCNO(realFno, BaseComponet.TCNO)
+                paperId = GetRealCNO(realFno, BaseClass.TJCNO)
                 For j As Integer = 1 To fids.Count
-                    If refids.Contains(fids(j)) Then
+                    If refids.Contains(SameKey(paperId, fids(j))) Then
                         Continue For
                     End If
                     GetSameObj(paperId, fids(j))
@@ -439,7 +442,7 @@ Public Class FindSameCPTdlg
             If fids IsNot Nothing Then
                 paperId = GetRealCNO(realFno, SKFSClass.SKFSCNO)
                 For j As Integer = 1 To fids.Count
-                    If refids.Contains(fids(j)) Then
+                    If refids.Contains(SameKey(paperId, fids(j))) Then
                         Continue For
                     End If
                     GetSameObj(paperId, fids(j))
@@ -454,7 +457,7 @@ Public Class FindSameCPTdlg
             If fids IsNot Nothing Then
                 paperId = GetRealCNO(realFno, CBFSClass.CBFSCNO)
                 For j As Integer = 1 To fids.Count
-                    If refids.Contains(fids(j)) Then
+                    If refids.Contains(SameKey(paperId, fids(j))) Then
                         Continue For
                     End If
                     GetSameObj(paperId, fids(j))
@@ -469,7 +472,7 @@ Public Class FindSameCPTdlg
             If fids IsNot Nothing Then
                 paperId = GetRealCNO(realFno, DBFSClass.DBFSCNO)
                 For j As Integer = 1 To fids.Count
-                    If refids.Contains(fids(j)) Then
+                    If refids.Contains(SameKey(paperId, fids(j))) Then
                         Continue For
                     End If
                     GetSameObj(paperId, fids(j))
@@ -484,7 +487,7 @@ Public Class FindSameCPTdlg
             If fids IsNot Nothing Then
                 paperId = GetRealCNO(realFno, JZMJClass.JZMJCNO)
                 For j As Integer = 1 To fids.Count
-                    If refids.Contains(fids(j)) Then
+                    If refids.Contains(SameKey(paperId, fids(j))) Then
                         Continue For
                     End If
                     GetSameObj(paperId, fids(j))
@@ -499,7 +502,7 @@ Public Class FindSameCPTdlg
             If fids IsNot Nothing Then
                 paperId = GetRealCNO(realFno, WQJSJClass.JSJCNO)
                 For j As Integer = 1 To fids.Count
-                    If refids.Contains(fids(j)) Then
+                    If refids.Contains(SameKey(paperId, fids(j))) Then
                         Continue For
                     End If
                     GetSameObj(paperId, fids(j))
@@ -514,7 +517,7 @@ Public Class FindSameCPTdlg
             If fids IsNot Nothing Then
                 paperId = GetRealCNO(realFno, PZCDClass.PZCDCNO)
                 For j As Integer = 1 To fids.Count
-                    If refids.Contains(fids(j)) Then
+                    If refids.Contains(SameKey(paperId, fids(j))) Then
                         Continue For
                     End If
                     GetSameObj(paperId, fids(j))
@@ -598,7 +601,7 @@ Public Class FindSameCPTdlg
             If curfids(j) = fid Then
                 Continue For
             End If
-            If refids.Contains(curfids(j)) Then
+            If refids.Contains(SameKey(fno, curfids(j))) Then
                 Continue For
             End If
 
@@ -631,24 +634,25 @@ Public Class FindSameCPTdlg
             If Not IsCross(UpHeight, DownHeight, upHeight1, DownHeight1, iheight) Then
                 Continue For
             End If
-            ' The group is keyed by CStr(fid), and its first item is always the base fid, which
+            ' The group is keyed by SameKey(fno, fid), and its first item is always the base fid, which
             ' LoadSameGraphy shows and BtnDelete keeps. SameCPTfnos gets the number only once,
             ' when the group is created.
             Dim SameCPTfid As Collection = Nothing
-            If SameCPTfids.Contains(fid) Then
-                SameCPTfid = SameCPTfids.Item(CStr(fid))
-                SameCPTfids.Remove(CStr(fid))
+            Dim groupKey As String = SameKey(fno, fid)
+            If SameCPTfids.Contains(groupKey) Then
+                SameCPTfid = SameCPTfids.Item(groupKey)
+                SameCPTfids.Remove(groupKey)
             Else
                 SameCPTfid = New Collection
                 SameCPTfid.Add(fid)
-                SameCPTfnos.Add(fno, fid)
+                SameCPTfnos.Add(fno, groupKey)
             End If
             SameCPTfid.Add(curfids(j))
-            SameCPTfids.Add(SameCPTfid, fid)
+            SameCPTfids.Add(SameCPTfid, groupKey)
             ' Claiming the copy in refids keeps it out of every later group and stops it from
             ' becoming a base itself. The Contains check above keeps this Add from hitting a
             ' duplicate key.
-            refids.Add(curfids(j), curfids(j))
+            refids.Add(curfids(j), SameKey(fno, curfids(j)))
         Next
     End Sub
     '得到相同的梁对象
@@ -679,7 +683,7 @@ Public Class FindSameCPTdlg
             If curfids(j) = fid Then
                 Continue For
             End If
-            If refids.Contains(curfids(j)) Then
+            If refids.Contains(SameKey(fno, curfids(j))) Then
                 Continue For
             End If
             Dim sGraphy1 As New GraphyRec
@@ -701,17 +705,18 @@ Public Class FindSameCPTdlg
                 Continue For
             End If
             Dim SameCPTfid As Collection = Nothing
-            If SameCPTfids.Contains(fid) Then
-                SameCPTfid = SameCPTfids.Item(CStr(fid))
-                SameCPTfids.Remove(CStr(fid))
+            Dim groupKey As String = SameKey(fno, fid)
+            If SameCPTfids.Contains(groupKey) Then
+                SameCPTfid = SameCPTfids.Item(groupKey)
+                SameCPTfids.Remove(groupKey)
             Else
                 SameCPTfid = New Collection
                 SameCPTfid.Add(fid)
-                SameCPTfnos.Add(fno, fid)
+                SameCPTfnos.Add(fno, groupKey)
             End If
             SameCPTfid.Add(curfids(j))
-            SameCPTfids.Add(SameCPTfid, fid)
-            refids.Add(curfids(j), curfids(j))
+            SameCPTfids.Add(SameCPTfid, groupKey)
+            refids.Add(curfids(j), SameKey(fno, curfids(j)))
         Next
     End Sub
     '得到相同对象
@@ -736,7 +741,7 @@ Public Class FindSameCPTdlg
             If curfids(j) = fid Then
                 Continue For
             End If
-            If refids.Contains(curfids(j)) Then
+            If refids.Contains(SameKey(fno, curfids(j))) Then
                 Continue For
             End If
 
@@ -750,17 +755,18 @@ Public Class FindSameCPTdlg
                     Continue For
                 End If
                 Dim SameCPTfid As Collection = Nothing
-                If SameCPTfids.Contains(fid) Then
-                    SameCPTfid = SameCPTfids.Item(CStr(fid))
-                    SameCPTfids.Remove(CStr(fid))
+                Dim groupKey As String = SameKey(fno, fid)
+                If SameCPTfids.Contains(groupKey) Then
+                    SameCPTfid = SameCPTfids.Item(groupKey)
+                    SameCPTfids.Remove(groupKey)
                 Else
                     SameCPTfid = New Collection
                     SameCPTfid.Add(fid)
-                    SameCPTfnos.Add(fno, fid)
+                    SameCPTfnos.Add(fno, groupKey)
                 End If
                 SameCPTfid.Add(curfids(j))
-                SameCPTfids.Add(SameCPTfid, fid)
-                refids.Add(curfids(j), curfids(j))
+                SameCPTfids.Add(SameCPTfid, groupKey)
+                refids.Add(curfids(j), SameKey(fno, curfids(j)))
             End If
         Next
     End Sub

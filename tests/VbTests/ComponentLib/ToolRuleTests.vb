@@ -51,5 +51,26 @@ Namespace ComponentLibTests
                 Assert.That(watcher.Texts, [Is].EqualTo({"轴线图层没提取", "轴线图层没提取"}))
             End Using
         End Sub
+
+        <Test>
+        Public Sub TheDuplicateFinderListsACopiedStripFoundation()
+            Using p As New ComponentProject("建筑平面图")
+                ' two strip foundations drawn one over the other on the foundation layer (801) of paper 4 (建筑平面图)
+                Dim fno As Integer = 400801
+                p.Cad.CreateLayerFile(p.ProjectPath, CStr(fno))
+                Assert.That(p.Cad.AddLayer(p.ProjectPath & fno & ".DAM", CStr(fno), fno), [Is].True)
+                For fid As Integer = 1 To 2
+                    Dim strip As New PolyLineBlock With {.ps = {New PointDouble(1000, 2000), New PointDouble(7000, 2000)}}
+                    p.Cad.AppendObject(fno, strip, New GraphyRec With {.fid = fid})
+                Next
+                ' the duplicate finder (GraphyOver) lists the first with its one copy, under the layer it was found on
+                p.Reckon.SetComponentMode(ComponentType.GraphyOver)
+                Using dlg As FindSameCPTdlg = OpenFormsNow().OfType(Of FindSameCPTdlg)().Single()
+                    Assert.That(dlg.grdCPtInfo.Rows.Count, [Is].EqualTo(1))
+                    Dim row As DataGridViewRow = dlg.grdCPtInfo.Rows(0)
+                    Assert.That({CInt(row.Cells(0).Value), CInt(row.Cells(4).Value), CInt(row.Cells(5).Value)}, [Is].EqualTo({1, 1, fno}))
+                End Using
+            End Using
+        End Sub
     End Class
 End Namespace
