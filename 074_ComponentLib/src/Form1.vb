@@ -73,12 +73,19 @@ Public Class Form1
                 End If
 
             Next
+        Catch
+            CheckForm.Dispose()
+            Throw
         Finally
             x.EndProgress()
         End Try
         ' This runs after Finally, so the progress display is closed before the modal dialog
         ' opens. If a check throws, the dialog is not shown.
-        CheckForm.ShowDialog()
+        Try
+            CheckForm.ShowDialog()
+        Finally
+            CheckForm.Dispose()
+        End Try
     End Sub
 
     Private Sub ButtonALL_Click(sender As System.Object, e As System.EventArgs) Handles ButtonALL.Click
