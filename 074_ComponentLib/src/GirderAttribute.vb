@@ -15,8 +15,8 @@ Public Class GirderAttribute
 
         MyRect = System.Windows.Forms.SystemInformation.WorkingArea '设置Rect为桌面大小
         ' Dock the dialog to the bottom-right of the desktop working area.
-        Me.Left = MyRect.Width - Me.Size.Width
-        Me.Top = MyRect.Height - Me.Size.Height
+        Me.Left = MyRect.Right - Me.Size.Width
+        Me.Top = MyRect.Bottom - Me.Size.Height
         ComboLeftWidth.Text = Param
         ' Index 0 is 随属性, so elevation follows the attribute until a preset is picked.
         ComboDBG.SelectedIndex = 0
@@ -39,6 +39,7 @@ Public Class GirderAttribute
             ' width.
             If Not IsNumeric(ComboLeftWidth.Text) Then
                 Param = "居中"
+                ComboLeftWidth.Text = Param
                 ComboLeftWidth.Enabled = False
             Else
                 Param = ComboLeftWidth.Text
