@@ -612,29 +612,32 @@ Public Class GirderBreakClass1
             ComponentMath.GetArcLineIntersectPt(MediPs(i), MediPs(i + 1), rArcs.OriginPt, rArcs.Radius, rArcs.StartAngle, rArcs.EndAngle, Tps)
             If Tps Is Nothing Then Continue For
             If Tps.Length = 0 Then Continue For
+            Dim n0 As Integer = MediPs.Length
             For j As Integer = 0 To Tps.Length - 1
                 Dim IsSmallArc As Boolean = True
                 Dim IsLargeArc As Boolean = True
-                If ComponentMath.IsArcLineBreak(rArcs.OriginPt, rArcs.Radius, rArcs.StartAngle, rArcs.EndAngle, MediPs(i), MediPs(i + 1), Tps(j)) Then
+                Dim k As Integer = i
+                If MediPs.Length > n0 AndAlso Not ComponentMath.IsArcLineBreak(rArcs.OriginPt, rArcs.Radius, rArcs.StartAngle, rArcs.EndAngle, MediPs(i), MediPs(i + 1), Tps(j)) Then k = MediPs.Length - 2
+                If ComponentMath.IsArcLineBreak(rArcs.OriginPt, rArcs.Radius, rArcs.StartAngle, rArcs.EndAngle, MediPs(k), MediPs(k + 1), Tps(j)) Then
                     '需要打断
-                    If ComponentMath.IsSamePoint(MediPs(i), Tps(j)) Then
+                    If ComponentMath.IsSamePoint(MediPs(k), Tps(j)) Then
                         IsSmallArc = False
-                    ElseIf ComponentMath.IsSamePoint(MediPs(i + 1), Tps(j)) Then
+                    ElseIf ComponentMath.IsSamePoint(MediPs(k + 1), Tps(j)) Then
                         IsLargeArc = False
                     Else
                         IsSmallArc = True
                         IsLargeArc = True
                     End If
                     If IsLargeArc AndAlso IsSmallArc Then
-                        SaveOldLineInfo(i, Tps(j))
+                        SaveOldLineInfo(k, Tps(j))
                         SaveCrossPS(Tps(j))
                     ElseIf IsLargeArc Then
-                        MediPs(i) = MediPs(i + 1)
-                        MediPs(i + 1) = Tps(j)
+                        MediPs(k) = MediPs(k + 1)
+                        MediPs(k + 1) = Tps(j)
                         SaveCrossPS(Tps(j))
                     ElseIf IsSmallArc Then
-                        MediPs(i) = MediPs(i)
-                        MediPs(i + 1) = Tps(j)
+                        MediPs(k) = MediPs(k)
+                        MediPs(k + 1) = Tps(j)
 
 
                         SaveCrossPS(Tps(j))
@@ -656,11 +659,15 @@ Public Class GirderBreakClass1
             If Tps Is Nothing Then Continue For
             Dim aPts() As PointDouble = Nothing
             ComponentMath.GetArcTowPs(MidArcs(i).OriginPt, MidArcs(i).Radius, MidArcs(i).StartAngle, MidArcs(i).EndAngle, aPts)
+            Dim n0 As Integer = MidArcs.Length
             For j As Integer = 0 To Tps.Length - 1
-                If ComponentMath.IsArcArcBreak(rArcs.OriginPt, rArcs.Radius, rArcs.StartAngle, rArcs.EndAngle, MidArcs(i).OriginPt, MidArcs(i).Radius, MidArcs(i).StartAngle, MidArcs(i).EndAngle, Tps(j)) Then
+                Dim k As Integer = i
+                If MidArcs.Length > n0 AndAlso Not ComponentMath.IsArcArcBreak(rArcs.OriginPt, rArcs.Radius, rArcs.StartAngle, rArcs.EndAngle, MidArcs(i).OriginPt, MidArcs(i).Radius, MidArcs(i).StartAngle, MidArcs(i).EndAngle, Tps(j)) Then k = MidArcs.Length - 1
+                If ComponentMath.IsArcArcBreak(rArcs.OriginPt, rArcs.Radius, rArcs.StartAngle, rArcs.EndAngle, MidArcs(k).OriginPt, MidArcs(k).Radius, MidArcs(k).StartAngle, MidArcs(k).EndAngle, Tps(j)) Then
                     '需要打断
+                    SaveCrossPS(Tps(j))
                     If ComponentMath.IsSamePoint(aPts(0), Tps(j)) Or ComponentMath.IsSamePoint(aPts(1), Tps(j)) Then Continue For
-                    SaveOldArcInfo(i, Tps(j))
+                    SaveOldArcInfo(k, Tps(j))
 
                 End If
             Next
@@ -697,25 +704,28 @@ Public Class GirderBreakClass1
         For i As Integer = 0 To MidArcs.Length - 1
             ComponentMath.GetArcLineIntersectPt(rPS(0), rPS(1), MidArcs(i).OriginPt, MidArcs(i).Radius, MidArcs(i).StartAngle, MidArcs(i).EndAngle, Tps)
             If Tps Is Nothing Then Continue For
+            Dim n0 As Integer = MidArcs.Length
             For j As Integer = 0 To Tps.Length - 1
+                Dim k As Integer = i
+                If MidArcs.Length > n0 AndAlso Not ComponentMath.IsArcLineBreak(MidArcs(i).OriginPt, MidArcs(i).Radius, MidArcs(i).StartAngle, MidArcs(i).EndAngle, rPS(0), rPS(1), Tps(j)) Then k = MidArcs.Length - 1
                 '需要打断
-                If ComponentMath.IsArcLineBreak(MidArcs(i).OriginPt, MidArcs(i).Radius, MidArcs(i).StartAngle, MidArcs(i).EndAngle, rPS(0), rPS(1), Tps(j)) Then
+                If ComponentMath.IsArcLineBreak(MidArcs(k).OriginPt, MidArcs(k).Radius, MidArcs(k).StartAngle, MidArcs(k).EndAngle, rPS(0), rPS(1), Tps(j)) Then
                     Dim aPts(1) As PointDouble
-                    ComponentMath.GetArcTowPs(MidArcs(i).OriginPt, MidArcs(i).Radius, MidArcs(i).StartAngle, MidArcs(i).EndAngle, aPts)
+                    ComponentMath.GetArcTowPs(MidArcs(k).OriginPt, MidArcs(k).Radius, MidArcs(k).StartAngle, MidArcs(k).EndAngle, aPts)
                     ' A crossing at an end of the existing arc trims that end to the
                     ' crossing's angle instead of splitting the arc. An interior crossing
                     ' splits it.
                     If ComponentMath.IsSamePoint(aPts(1), Tps(j)) Then
                         '点更换头尾点  aPts(0)-Tps(j) 保存
-                        MidArcs(i).StartAngle = MidArcs(i).StartAngle
-                        MidArcs(i).EndAngle = ComponentMath.GetLineAngle(Tps(j), MidArcs(i).OriginPt)
+                        MidArcs(k).StartAngle = MidArcs(k).StartAngle
+                        MidArcs(k).EndAngle = ComponentMath.GetLineAngle(Tps(j), MidArcs(k).OriginPt)
                         SaveCrossPS(Tps(j))
                     ElseIf ComponentMath.IsSamePoint(aPts(0), Tps(j)) Then
-                        MidArcs(i).StartAngle = ComponentMath.GetLineAngle(Tps(j), MidArcs(i).OriginPt)
-                        MidArcs(i).EndAngle = MidArcs(i).EndAngle
+                        MidArcs(k).StartAngle = ComponentMath.GetLineAngle(Tps(j), MidArcs(k).OriginPt)
+                        MidArcs(k).EndAngle = MidArcs(k).EndAngle
                         SaveCrossPS(Tps(j))
                     Else
-                        SaveOldArcInfo(i, Tps(j))
+                        SaveOldArcInfo(k, Tps(j))
                         SaveCrossPS(Tps(j))
                     End If
                 End If
