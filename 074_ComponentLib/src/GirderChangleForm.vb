@@ -424,8 +424,8 @@ Public Class GirderChangleForm
             porc.StartProgress("正在进行梁转化")
             '得到标注的文字填到框架梁/连梁/次梁/独立梁 种
             GetCaptions(TextKL.Text, TextDL.Text, TextLL.Text, TextCL.Text, KJLs, dlls, lls, cls)
-            ' ColClear empties the line, text, size and grouping collections but leaves LbzArcCol
-            ' and LbzNameCol as they are.
+            ' ColClear empties the line, text, name, size and grouping collections but leaves
+            ' LbzArcCol as it is.
             ColClear()
 
             GetZL(True)
@@ -551,6 +551,9 @@ Public Class GirderChangleForm
     Private Sub ColClear()
         LbzLineCol.Clear()
         lbzTextCol.Clear()
+        LbzNameCol.Clear()
+        textCol.Clear()
+        textKeyCol.Clear()
         CUbzcol.Clear()
         lines.Clear()
         arcs.Clear()
@@ -1375,7 +1378,10 @@ Public Class GirderChangleForm
         While i <= LbzNameCol.Count
             flag = False
             tmplbz = LbzNameCol(i)
-            path.AddString(tmplbz.comtext.str, New FontFamily("arial"), CInt(System.Drawing.FontStyle.Italic), tmplbz.comtext.textObj.TextSize, New Point(0, 0), StringFormat.GenericDefault)
+            path.Reset()
+            Using family As New FontFamily("arial")
+                path.AddString(tmplbz.comtext.str, family, CInt(System.Drawing.FontStyle.Italic), tmplbz.comtext.textObj.TextSize, New Point(0, 0), StringFormat.GenericDefault)
+            End Using
             Dim bbox As RectangleF = path.GetBounds
 
             ' The first size label in CUbzcol that has the same text angle and lies within range
@@ -1404,6 +1410,7 @@ Public Class GirderChangleForm
                 i = i + 1
             End If
         End While
+        path.Dispose()
     End Sub
 #Region "梁选择边线"
     Private Sub GetZL(ByVal bn As Boolean)
