@@ -278,7 +278,7 @@ Public Class GirderClass
         arcs(0) = ArcObj(OriginPt, Radius - Ply, StartAngle, EndAngle)
         arcs(1) = ArcObj(OriginPt, Radius + Ply, StartAngle, EndAngle)
         AddUnion(RealLCNO1, lineRec, CadObj, pbls, arcs, pencode, pencode)
-        AddArcFont(RealLFCNO, lineRec, CadObj, OriginPt, Radius, StartAngle, EndAngle, Ply, pencode)
+        AddArcFont(RealLFCNO, lineRec, CadObj, OriginPt, Radius, StartAngle, EndAngle, Ply, pencode + 1 - IsProper)
         lineRec.caption = DBOperationClass.GetdescriptByType(type)
         AddArcFont(RealMSCNO, lineRec, CadObj, OriginPt, Radius, StartAngle, EndAngle, Ply - FontSize, pencode)
     End Sub
@@ -493,6 +493,7 @@ Public Class GirderClass
             fontObj.TextSize = FontSize
             CalcArcLabPos(fontObj, Originpt, Radius, startAngle, EndAngle, FontSize, -FontSize + 200 + Ply)
             lineRec.caption = DBOperationClass.GetdescriptByType(type)
+            fontObj.TextStr = lineRec.caption
             CadObj.AppendObject(fno + 3, fontObj, lineRec)
 
             CadObj.DeleteObject(fno, fid)
@@ -524,6 +525,7 @@ Public Class GirderClass
             fontObj.TextSize = FontSize
             CalcArcLabPos(fontObj, Originpt, Radius, startAngle, EndAngle, FontSize, -FontSize + 200 + Ply)
             lineRec.caption = DBOperationClass.GetdescriptByType(type)
+            fontObj.TextStr = lineRec.caption
             CadObj.EditObject(fno + 3, lineRec.fid, fontObj, lineRec)
         End If
     End Sub
