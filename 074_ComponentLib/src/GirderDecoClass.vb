@@ -429,7 +429,7 @@ Public Class GirderDecoClass
         angle = 0
         ' The angle is measured from the chord midpoint toward the arc origin, less 270.
         angle = ComponentMath.GetLineAngle(ptArcCenter, ComponentMath.GetOriginPtByMbr(arc.DblMbr)) - (270)
-        For i = 1 To 1
+        For i = 1 To 2
             ComponentMath.RotatePoint(IntWallLabPs(i), angle, IntWallLabPs(0))
         Next
     End Sub
