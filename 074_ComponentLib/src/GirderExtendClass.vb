@@ -41,7 +41,7 @@ Public Class GirderExtendClass
         Try
             ExtendGirder(extendValue)
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         Finally
             proc.EndProgress()
         End Try
@@ -93,7 +93,7 @@ Public Class GirderExtendClass
         Dim girderInfos() As Integer
         Dim tmpObj As GraphicsBlock
         Dim extenGraphy As CadLib.GraphicsBlock = Nothing
-        Dim extendPath As System.Drawing.Drawing2D.GraphicsPath
+        Dim extendPath As System.Drawing.Drawing2D.GraphicsPath = Nothing
 
         commonLayerNo = Func.PaperClass.Getlayerfrom(CadObj.CurPaper)
         commonPaperNo = Func.PaperClass.GetPaperId(1, commonLayerNo)
@@ -113,6 +113,7 @@ Public Class GirderExtendClass
             ' box does the coarse query.
             Func.LayerObjectClass.GetExtenGraphy(CadObj, tmpObj, extendValue, extenGraphy)
 
+            If extendPath IsNot Nothing Then extendPath.Dispose()
             extendPath = New System.Drawing.Drawing2D.GraphicsPath
             Func.LayerObjectClass.GraphyTransPath(extenGraphy, extendPath)
 
@@ -214,16 +215,12 @@ Public Class GirderExtendClass
                             Dim tmpCol As Collection = girderInfos2.Item(CStr(tmpObjLs(j)))
                             Dim maxDistance As Double = tmpCol(1)
                             If faceSetting Then
-                                If maxDistance > tmpObj1.CalcLen + 1 Then
-                                    ' Continue For here also skips the update of the second beam
-                                    ' in this pair.
-                                    Continue For
-                                Else
+                                ' A point already recorded past an end wins over an arc-to-arc point.
+                                If maxDistance <= tmpObj1.CalcLen + 1 Then
                                     tmpCol.Clear()
                                     tmpCol.Add(maxDistance)
                                     tmpCol.Add(itPt)
                                 End If
-                                Continue For
                             Else
                                 Dim originPt1 As PointDouble = GetOriginPtByMbr(tmpObj1.DblMbr)
                                 Dim r1 As Double = GetRadiusByMbr(tmpObj1.DblMbr)
@@ -234,13 +231,12 @@ Public Class GirderExtendClass
                                 ' Angles are flipped as 360 minus the stored angle, as everywhere
                                 ' in this class. A meeting angle past either end of the span gives
                                 ' the arc length from the opposite end. An angle inside the span
-                                ' means the arc already reaches the point, so the pair is skipped.
+                                ' means the arc already reaches the point, so only the second beam
+                                ' is updated.
                                 If angTmp > beg1 Then
                                     tmpDistance = GetArcLen(originPt1, r1, end1, angTmp)
                                 ElseIf angTmp < end1 Then
                                     tmpDistance = GetArcLen(originPt1, r1, angTmp, beg1)
-                                Else
-                                    Continue For
                                 End If
 
                                 If tmpDistance > maxDistance Then
@@ -248,8 +244,6 @@ Public Class GirderExtendClass
                                     tmpCol.Clear()
                                     tmpCol.Add(maxDistance)
                                     tmpCol.Add(itPt)
-                                Else
-                                    Continue For
                                 End If
                             End If
                         End If
@@ -369,12 +363,12 @@ Public Class GirderExtendClass
                     Dim end1 As Double = 360 - CType(tmpObj1, CadLib.ArcBlock).EndAng
                     Dim beg1 As Double = 360 - CType(tmpObj1, CadLib.ArcBlock).StartAng
                     Dim angTmp As Double = GetArcAngleByPt(originPt1, r1, end1, beg1, itPt)
-                    ' A point past the start angle moves the start. Any other recorded point lies
-                    ' before the end angle and moves the end.
+                    ' A point past the start angle moves the start. A point before the end angle
+                    ' moves the end; a point inside the span leaves both.
                     If angTmp > beg1 Then
                         end1 = end1
                         beg1 = angTmp
-                    Else
+                    ElseIf angTmp < end1 Then
                         end1 = angTmp
                         beg1 = beg1
                     End If
@@ -382,6 +376,7 @@ Public Class GirderExtendClass
                 End If
             Next p
         Next i
+        If extendPath IsNot Nothing Then extendPath.Dispose()
 
     End Sub
 
