@@ -87,10 +87,11 @@ Public Class GirderLayClass
     End Sub
 
     ''' <summary>
-    ''' Value1 is converted to Integer on assignment. Text that is not a number raises an exception,
-    ''' and a fractional value is rounded.
+    ''' Value1 is converted to Integer on assignment. Text that is not a number is ignored and the
+    ''' prompt keeps waiting, and a fractional value is rounded.
     ''' </summary>
     Public Overrides Sub TextEnter(ByVal Value1 As String, ByVal Value2 As String)
+        If IsNumeric(Value1) = False Then Exit Sub
         If CTGZFlag = False Then
             CTLay1 = Value1
             CTGZFlag = True
