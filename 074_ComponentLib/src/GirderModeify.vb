@@ -22,13 +22,14 @@ Public Class SetTipGirderClass
     ''' tells the two apart, and SetInitState clears it once the beam is rewritten.
     ''' </summary>
     Public Overrides Sub TextEnter(ByVal Value1 As String, ByVal Value2 As String)
+        If Not IsNumeric(Value1) Then Exit Sub
         If CTGZFlag = False Then
             Dim Height1 As Double
             Dim Height2 As Integer = 0
             ' An absolute entry is in metres. The value GetfloorLDMBG returns for the current
             ' paper's layer is subtracted and the result stored in millimetres. Example: entering
-            ' 3.0 with 2.9 returned gives CInt(3000 - 2900) = 100. CDbl throws on non-numeric
-            ' text.
+            ' 3.0 with 2.9 returned gives CInt(3000 - 2900) = 100. Text that is not a number is
+            ' ignored above.
             If HeightTypeDlg.IsxdHeight = False Then
                 Height1 = PaperClass.GetfloorLDMBG(g_db, PaperClass.Getlayerfrom(CadObj.CurPaper))
                 Height2 = CInt(CDbl(Value1) * 1000 - Height1 * 1000)
@@ -246,7 +247,7 @@ Public Class UnionGirderClass
             Call CadObj.GetSelectedObj()
             Dim pickedFids() As Integer = Nothing
             Call FilterFid(CadObj.SelectFid, pickedFids)
-            If pickedFids Is Nothing Then Exit Sub
+            If pickedFids Is Nothing OrElse pickedFids.Length = 0 Then Exit Sub
             ReDim Me.Selectfids(0)
             Me.Selectfids(0) = pickedFids(0)
             CadObj.SetTipInfo(TipType.Str, "请选择另一个梁", "")
@@ -257,7 +258,7 @@ Public Class UnionGirderClass
             Dim pickedFids() As Integer = Nothing
             Call FilterFid(CadObj.SelectFid, pickedFids)
             ' The first beam stays selected, so the newly picked beam is taken from index 1.
-            If pickedFids.Length < 2 Then Exit Sub
+            If pickedFids Is Nothing OrElse pickedFids.Length < 2 Then Exit Sub
             ReDim Preserve Me.Selectfids(1)
             Me.Selectfids(1) = pickedFids(1)
         End If

@@ -41,5 +41,27 @@ Namespace ComponentLibTests
                 Assert.That({CInt(heights(0)("isproper")), CStr(heights(0)("upheight1"))}, [Is].EqualTo({1, ""}))
             End Using
         End Sub
+
+        ''' <summary>
+        ''' 梁: 设置梁标高 (SetTipGirderClass): a beam is picked, then text that is not a number is typed at the height
+        ''' prompt; it is ignored, and the two heights typed next are kept on the beam.
+        ''' </summary>
+        <Test>
+        Public Sub TextThatIsNotANumberAtTheBeamHeightPromptIsIgnored()
+            Using p As New ComponentProject("结构平面图")
+                p.Reckon.SetComponentMode(ComponentType.DrawGirder)
+                Click(p.Reckon, New PointDouble(1000, 2000))
+                Click(p.Reckon, New PointDouble(7000, 2000))
+                RightClick(p.Cad)
+                p.Reckon.SetComponentMode(ComponentType.SetTipGirder)
+                Click(p.Reckon, New PointDouble(4000, 2000))
+                Assert.DoesNotThrow(Sub() Type(p.Cad, "a"))
+                Type(p.Cad, "500")
+                Type(p.Cad, "800")
+                Dim centre = p.Objects(300301).Values.Single()
+                Dim heights = p.Rows("select upheight1, upheight2 from lay_cpt_property where pid = (select id1 from lay_cpt_item where pid = " & centre.Value.status & ")")
+                Assert.That({CStr(heights(0)("upheight1")), CStr(heights(0)("upheight2"))}, [Is].EqualTo({"500", "800"}))
+            End Using
+        End Sub
     End Class
 End Namespace
