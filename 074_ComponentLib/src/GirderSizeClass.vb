@@ -51,8 +51,8 @@ Public Class GirderSizeClass
             Dim lvar As CadLib.GraphicsBlock
             Dim t As New CadLib.GraphyRec
             lvar = CadObj.GetObjValue(RealLCNO, SelectFid, t)
-            lgtype = GetGirderNewType(t.type, Width, height)
-            If lvar Is Nothing Then
+            If lvar IsNot Nothing Then lgtype = GetGirderNewType(t.type, Width, height)
+            If lvar Is Nothing OrElse lgtype = 0 Then
                 SetInitState()
                 CadObj.Repaint(1)
                 Exit Sub
@@ -102,10 +102,10 @@ Public Class GirderSizeClass
             CadObj.GetSelectedObj()
             If Not CadObj.SelectFid Is Nothing Then
                 Dim fids() As Integer = Nothing
-                ' The selection is reduced to beam ids. More than one beam is refused and the
-                ' tool resets.
+                ' The selection is reduced to beam ids. Anything other than exactly one beam is
+                ' refused and the tool resets.
                 FilterFid(CadObj.SelectFid, fids)
-                If fids.Length > 1 Then
+                If fids Is Nothing OrElse fids.Length <> 1 Then
                     MsgBox("请选择一根梁！", MsgBoxStyle.Information, "算量")
                     CadObj.ClearSelected(True)
                     SetInitState()
@@ -159,8 +159,8 @@ Public Class GirderSizeClass
                 Dim lvar As CadLib.GraphicsBlock
                 Dim t As New CadLib.GraphyRec
                 lvar = CadObj.GetObjValue(RealLCNO, SelectFid, t)
-                lgtype = GetGirderNewType(t.type, Width, height)
-                If lvar Is Nothing Then
+                If lvar IsNot Nothing Then lgtype = GetGirderNewType(t.type, Width, height)
+                If lvar Is Nothing OrElse lgtype = 0 Then
                     SetInitState()
                     CadObj.Repaint(1)
                     Exit Sub
@@ -310,8 +310,8 @@ Public Class GirderSizeClass
         PreString = GetPre(CStr(dset.Tables(0).Rows(0)("name")))
         name = CStr(dset.Tables(0).Rows(0)("name")).Replace(PreString, "")
         ' For a prefixed name like "KL3", the prefix is "KL" and the candidate starts at 4.
-        ' Each existing "KL" name equal to the candidate bumps it by one. The For loop leaves
-        ' i at the row count, so the Do body runs once, in the row order returned.
+        ' Each existing "KL" name equal to the candidate bumps it by one. The scan repeats
+        ' until a full pass makes no bump, so the row order returned does not matter.
         If Not IsNumeric(PreString) Then
             sql = "select name from pub_cpt_item where name like ?"
             g_db.SqlParameters.Clear()
@@ -326,14 +326,19 @@ Public Class GirderSizeClass
             End If
             Dim str As String = ""
             Dim i As Integer = 0
+            Dim bumped As Boolean = False
             Do
                 i = 0
+                bumped = False
                 For i = 0 To dset.Tables(0).Rows.Count - 1
                     str = CStr(dset.Tables(0).Rows(i)("name")).Replace(PreString, "")
                     If Not IsNumeric(str) Then Continue For
-                    If iname = CInt(str) Then iname += 1
+                    If iname = CInt(str) Then
+                        iname += 1
+                        bumped = True
+                    End If
                 Next
-            Loop While i < dset.Tables(0).Rows.Count - 1
+            Loop While bumped
             Return PreString & iname
         Else
             ' For a purely numeric name, the number is counted up until no item has that exact
