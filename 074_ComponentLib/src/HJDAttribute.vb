@@ -10,8 +10,8 @@ Public Class HJDAttribute
         Dim rect As New Drawing.Rectangle
         rect = SystemInformation.WorkingArea
         ' Places the dialog in the bottom-right corner of the working area.
-        Left = rect.Width - Me.Size.Width
-        Top = rect.Height - Me.Size.Height
+        Left = rect.Right - Me.Size.Width
+        Top = rect.Bottom - Me.Size.Height
 
         ComboLeftWidth.Text = Param
         ComboDBG.SelectedIndex = 0
