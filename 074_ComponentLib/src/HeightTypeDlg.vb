@@ -21,8 +21,13 @@ Public Partial Class HeightTypeDlg
         ' The working area leaves out the taskbar, so the dialog sits at the bottom-right corner
         ' above it.
         F = SystemInformation.WorkingArea
-        Me.Left = F.Width - Me.Size.Width
-        Me.Top = F.Height - Me.Size.Height
+        Me.Left = F.Right - Me.Size.Width
+        Me.Top = F.Bottom - Me.Size.Height
+        If HeightTypeDlg.IsxdHeight Then
+            RadioBtnXD.Checked = True
+        Else
+            RadioBtnjd.Checked = True
+        End If
     End Sub
 
     Private Sub RadioBtnXD_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioBtnXD.CheckedChanged
