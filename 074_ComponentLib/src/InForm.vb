@@ -395,6 +395,9 @@ Public Class InForm
             Call srcCad.SetTool(ToolInfo.None, Nothing, True)
             Call srcCad.SetCursor(CursorType.Normal)
             Call srcCad.SetTipInfo(TipType.None, "", "")
+            Call cadobj.SetTool(ToolInfo.None, Nothing, True)
+            Call cadobj.SetCursor(CursorType.Normal)
+            Call cadobj.SetTipInfo(TipType.None, "", "")
             Me.Visible = True
         End If
 
