@@ -601,6 +601,9 @@ Public Class IntWallDecoClass
                         GB1(0) = CadObj.GetObjValue(realWallCNO + 1, int)
                         GB1(1) = CadObj.GetObjValue(realWallCNO + 2, int)
                         For Each gr1 As GraphicsBlock In GB1
+                            If gr1 Is Nothing Then
+                                Continue For
+                            End If
                             If IsHaveBaoWen(CadObj.CurPaper, gr1) Then '获取是否有保温层
                                 step_type = GetOutWallType("砌筑墙", yfcz, "有保温")
                                 If step_type <> 0 Then
