@@ -503,7 +503,7 @@ loop1:
             AddArcFont(RealJCLMSCNO, grec, CadObj, arcBeam.originpt, arcBeam.radius, arcBeam.startang, arcBeam.endAng, width + FontSize, Cad_Pencode)
         Else
             AddArc(RealJCLCNO, grec, CadObj, arcBeam.originpt, arcBeam.radius, arcBeam.startang, arcBeam.endAng, pencode + 1)
-            AddUnion(RealJCLCNO1, grec, CadObj, linblock, arcBlocks, pencode, pencode + 1)
+            AddUnion(RealJCLCNO1, grec, CadObj, linblock, arcBlocks, pencode + 1, pencode + 1)
             AddArcFont(RealJCLFCNO, grec, CadObj, arcBeam.originpt, arcBeam.radius, arcBeam.startang, arcBeam.endAng, width, pencode + 1)
             grec.caption = DBOperationClass.GetdescriptByType(ins_id)
             AddArcFont(RealJCLMSCNO, grec, CadObj, arcBeam.originpt, arcBeam.radius, arcBeam.startang, arcBeam.endAng, width + FontSize, pencode + 1)
