@@ -47,7 +47,7 @@ Public Class JCLForm
     ''' Any text containing L or l. This is the loosest pattern, so it is tested last.
     ''' </summary>
     Dim regex4 As New Regex("^((\S|\s)*)(l|L)((\S|\s)*)$")
-    Dim regex5 As New Regex("^((\S|\s)*)(l|L)((\S|\s)*)\s+(\s*|(\s*\d+(×|X|x|\*)\d+))$") '可能会有这种形式的 如 L1 250 x600 
+    Dim regex5 As New Regex("^((\S|\s)*)(l|L)((\S|\s)*)\s+(\s*|(\s*\d+\s*(×|X|x|\*)\d+))$") '可能会有这种形式的 如 L1 250 x600 
     ''' <summary>
     ''' Like regex1, but the size has two heights split by "/", such as "350×700/500".
     ''' </summary>
@@ -306,16 +306,19 @@ Public Class JCLForm
         Finally
             mp.EndProgress()
         End Try
-        MsgBox("转化基础梁完成", MsgBoxStyle.Information, "转化完成")
+        If changleDone Then MsgBox("转化基础梁完成", MsgBoxStyle.Information, "转化完成")
     End Sub
 
+    Dim changleDone As Boolean = False
     Private Sub JclChangle()
         Dim floorfrom As Integer = PaperClass.Getlayerfrom(CadObj.CurPaper)
         Dim archpaperid As Integer = PaperClass.GetPaperId("建筑平面图", floorfrom)
+        changleDone = False
         If archpaperid = 0 Then
             MsgBox("该楼层的建筑平面图未设置", MsgBoxStyle.Information, "信息提示")
             Exit Sub
         End If
+        changleDone = True
 
         Dim zqPaperId As Integer = 0
         Dim zqFnos() As Integer = Nothing
@@ -432,6 +435,10 @@ Public Class JCLForm
 
     Private Sub ColClear()
         LbzLineCol.Clear()
+        LbzArcCol.Clear()
+        LbzNameCol.Clear()
+        textCol.Clear()
+        textKeyCol.Clear()
         lbzTextCol.Clear()
         CUbzcol.Clear()
         lines.Clear()
@@ -735,6 +742,7 @@ Public Class JCLForm
             ' Name-only text gets span count 1 and no size. It is filled later from neighbouring
             ' size text or from same-named labels.
             beamName = Trim(textItem.str)
+            beamName = beforeNameStr + beamName
             '只有名称信息的梁可能会和公共构件的梁相关联
             typeStr = "基础梁"
             num = 1
@@ -770,6 +778,7 @@ Public Class JCLForm
         ElseIf regex1.IsMatch(Trim(textItem.str)) Then
             '符合混凝土梁名称(Q级)的梁,比如"KL1(5) 350×700"
             beamName = Trim(textItem.str.Substring(0, textItem.str.IndexOf("(")))
+            beamName = beforeNameStr + beamName
             nameC = Trim(textItem.str.Substring(textItem.str.IndexOf(")") + 1)).Replace("x", "×").Replace("*", "×").Replace("X", "×")
             numStr = Trim(textItem.str.Substring(textItem.str.IndexOf("(") + 1, textItem.str.IndexOf(")") - textItem.str.IndexOf("(") - 1))
             typeStr = "基础梁"
@@ -811,6 +820,7 @@ Public Class JCLForm
             End If
         ElseIf regex5.IsMatch(Trim(textItem.str)) Then
             beamName = Trim(textItem.str).Substring(0, Trim(textItem.str).IndexOf(" "))
+            beamName = beforeNameStr + beamName
             '符合混凝土梁名称的梁,比如"KL1  350×700"
             nameC = Trim(textItem.str.Substring(textItem.str.IndexOf(" ") + 1)).Replace("x", "×").Replace("*", "×").Replace("X", "×")
             typeStr = "基础梁"
@@ -835,6 +845,7 @@ Public Class JCLForm
             col.Add(lbzItem)
         ElseIf regex6.IsMatch(Trim(textItem.str)) Then
             beamName = Trim(textItem.str.Substring(0, textItem.str.IndexOf("(")))
+            beamName = beforeNameStr + beamName
             nameC = Trim(textItem.str.Substring(textItem.str.IndexOf(")") + 1)).Replace("x", "×").Replace("*", "×").Replace("X", "×")
             numStr = Trim(textItem.str.Substring(textItem.str.IndexOf("(") + 1, textItem.str.IndexOf(")") - textItem.str.IndexOf("(") - 1))
             typeStr = "基础梁"
@@ -1052,7 +1063,10 @@ Public Class JCLForm
         While j <= LbzNameCol.Count
             bn = False
             lbzItem = CType(LbzNameCol(j), Lbz)
-            path.AddString(lbzItem.comtext.str, New FontFamily("arial"), 2, lbzItem.comtext.textObj.TextSize, New Point(0, 0), StringFormat.GenericDefault)
+            path.Reset()
+            Using ff As New FontFamily("arial")
+                path.AddString(lbzItem.comtext.str, ff, 2, lbzItem.comtext.textObj.TextSize, New Point(0, 0), StringFormat.GenericDefault)
+            End Using
             rectangF = path.GetBounds()
             For j2 = 1 To CUbzcol.Count
                 Dim lbz2 As Lbz = CType(CUbzcol(j2), Lbz)
@@ -1082,6 +1096,7 @@ Public Class JCLForm
             End If
 
         End While
+        path.Dispose()
 
     End Sub
 
