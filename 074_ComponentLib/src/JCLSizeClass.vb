@@ -48,8 +48,8 @@ Public Class JCLSizeClass
             Dim blockorig As GraphicsBlock
             Dim bor As New GraphyRec
             blockorig = CadObj.GetObjValue(RealJCLCNO, SelectFid, bor)
-            type = GetGirderNewType(bor.type, Width, height)
-            If blockorig Is Nothing Then
+            If blockorig IsNot Nothing Then type = GetGirderNewType(bor.type, Width, height)
+            If blockorig Is Nothing OrElse type = 0 Then
                 SetInitState()
                 CadObj.Repaint()
                 Exit Sub
@@ -152,8 +152,8 @@ Public Class JCLSizeClass
                 Dim blockorig As GraphicsBlock
                 Dim bor As New GraphyRec
                 blockorig = CadObj.GetObjValue(RealJCLCNO, SelectFid, bor)
-                type = GetGirderNewType(bor.type, Width, height)
-                If blockorig Is Nothing Then
+                If blockorig IsNot Nothing Then type = GetGirderNewType(bor.type, Width, height)
+                If blockorig Is Nothing OrElse type = 0 Then
                     SetInitState()
                     CadObj.Repaint()
                     Exit Sub
@@ -319,18 +319,21 @@ Public Class JCLSizeClass
             Dim tempName As String
             tempName = ""
             Dim m As Int32
+            Dim found As Boolean
             Do
+                found = False
                 m = 0
                 For m = 0 To ds.Tables(0).Rows.Count - 1
                     tempName = CType(ds.Tables(0).Rows(m)("name"), String).Replace(argname, "")
                     If IsNumeric(tempName) = True Then
                         If i = CInt(tempName) Then
                             i = i + 1
+                            found = True
                         End If
 
                     End If
                 Next
-            Loop While m < ds.Tables(0).Rows.Count - 1
+            Loop While found
             Return argname & i
 
         Else
