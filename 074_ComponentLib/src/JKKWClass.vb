@@ -274,6 +274,7 @@ Public Class JKKWClass
                 Dim CloseInfos() As Collection = Nothing
                 Dim StartPs() As Collection = Nothing
                 cls.GetMaxCloseArea(CadObj, CloseInfos, StartPs)
+                If CloseInfos Is Nothing OrElse CloseInfos.Length = 0 Then Continue For
                 Dim Closes As Collection = Nothing
                 ' Only the first closed area is widened by ExtendLen. One raft gives one pit
                 ' outline.
@@ -355,6 +356,7 @@ Public Class JKKWClass
                     For j = 0 To ps.Length - 2
                         GirderObj.DrawLine(ps(j), ps(j + 1), 0)
                     Next
+                    GirderObj.DrawLine(ps(ps.Length - 1), ps(0), 0)
 
                 ElseIf TypeOf mtjObj Is UnionBlock Then
                     For Each g As Object In CType(mtjObj, UnionBlock).data
