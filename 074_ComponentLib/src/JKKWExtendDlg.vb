@@ -7,7 +7,12 @@ Public Class JKKWExtendDlg
             Exit Sub
         End If
         ' CInt rounds halves to even, so "120.5" gives 120 and "121.5" gives 122.
-        JKKWClass.ExtendLen = CInt(Me.txtWidth.Text)
+        Try
+            JKKWClass.ExtendLen = CInt(Me.txtWidth.Text)
+        Catch ex As OverflowException
+            MsgBox("输入不合法")
+            Exit Sub
+        End Try
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Close()
     End Sub
