@@ -42,6 +42,9 @@ Public Class JKKWQGClass
         Selectfid = 0
         StepCount = 0
         MouseMoveFlag = False
+        state = 0
+        ps = Nothing
+        MouseMoveArc = False
         CadObj.Repaint(1)
     End Sub
     Public Overrides Sub TextEnter(ByVal Value1 As String, ByVal Value2 As String)
@@ -250,7 +253,7 @@ Public Class JKKWQGClass
             Dim BeginPt As PointDouble = New PointDouble
             ' This point lies one radius left of the centre. It is used only to measure the
             ' on-screen radius.
-            BeginPt.X = CInt(origin.X - Radius)
+            BeginPt.X = origin.X - Radius
             BeginPt.Y = origin.Y
             origin = CadObj.RealToSrc(origin)
             BeginPt = CadObj.RealToSrc(BeginPt)
@@ -353,7 +356,7 @@ Public Class JKKWQGClass
 
                     ReDim CadObj.TraceReal(trs.Length - 3)
                     Dim i As Integer
-                    For i = 0 To trs.Length - 4
+                    For i = 0 To trs.Length - 3
                         CadObj.TraceReal(i) = trs(i)
                     Next
                 End If
