@@ -441,6 +441,8 @@ Public Class JXClass
         End If
         fidfnos = Nothing
         keys = Nothing
+        SelFnos = Nothing
+        SelFids = Nothing
         StepCount = 0
         MouseFlag = False
         CadObj.SetTool(CadLib.ToolInfo.Arrow, fnos, True)
