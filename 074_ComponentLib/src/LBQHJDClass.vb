@@ -118,6 +118,7 @@ Public Class LBQHJDClass
                 CadObj.NewStep()
                 ApendArcHJD(OriginPt, Radius, StartAngle, EndAngle, Ply, GetCurType)
                 MouseMoveFlag = False
+                SetInitState()
             End If
          End If
     End Sub
@@ -215,9 +216,9 @@ Public Class LBQHJDClass
                         Continue For
                     End If
                     LengthShortLine1(OnePt, TwoPt)
-                    LengthShortLine2(OnePt, TwoPt, Curtypes(i / 2))
-                    YCLParallel(OnePt, TwoPt, Curtypes(i / 2))
-                    DrawGirder(OnePt, TwoPt, Curtypes(i / 2))
+                    LengthShortLine2(OnePt, TwoPt, Curtypes(i))
+                    YCLParallel(OnePt, TwoPt, Curtypes(i))
+                    DrawGirder(OnePt, TwoPt, Curtypes(i))
                 Next
                 CadObj.Repaint(1)
                 SetInitState()
@@ -624,7 +625,7 @@ Walt_Back2:
             If blob Is Nothing Then
                 Continue For
             ElseIf Not TypeOf blob Is PolyLineBlock Then
-                Exit For
+                Continue For
             End If
             Dim LinePt1 As PointDouble = DirectCast(blob, PolyLineBlock).ps(0)
             Dim LinePt2 As PointDouble = DirectCast(blob, PolyLineBlock).ps(1)
@@ -720,7 +721,7 @@ Walt_Back2:
             If blob Is Nothing Then
                 Continue For
             ElseIf Not TypeOf blob Is PolyLineBlock Then
-                Exit For
+                Continue For
             End If
             Dim linePt1 As PointDouble = DirectCast(blob, PolyLineBlock).ps(0)
             Dim linePt2 As PointDouble = DirectCast(blob, PolyLineBlock).ps(1)
@@ -929,6 +930,9 @@ Walt_Back2:
         Dim MidGirderPs() As PointDouble = Nothing
         Dim width As Integer = GetHJDWidth(GetPubId(type))
         GetGirderPs(pt1, pt2, width / 2, MidGirderPs, FillGirderPs)
+        If HJDAttribute.ComboLeftWidth.Text = "" Then
+            Return
+        End If
         ApendHJD(MidGirderPs, FillGirderPs, type)
     End Sub
     ''' <summary>
