@@ -179,7 +179,7 @@ Public Class LayConnerPCClass
 
             Dim Vector() As PointDouble = Nothing
             ' The value in column 4 of the current catalogue row picks the routine. Any value
-            ' other than 64 to 67 exits without adding anything, and SetpCount stays at 3.
+            ' other than 64 to 67 exits without adding anything and returns the tool to step 0.
             ZjCOunt = g_ProperParam.gridComponent.CurrentRow.Cells(4).Value
             If ZjCOunt = 64 Then
                 GetZJPCps(CPt, fno, LockFids(0), LockFids(1), Len1, Len2, Vector)
@@ -195,6 +195,7 @@ Public Class LayConnerPCClass
                         If ZjCOunt = 67 Then
                             GetZJDPCps(CPt, fno, LockFids(0), LockFids(1), Len1, Len2, Vector)
                         Else
+                            SetInitState()
                             Exit Sub
                         End If
 
@@ -241,6 +242,9 @@ Public Class LayConnerPCClass
                 GetZJRPCps(CPt, fno, LockFids(0), LockFids(1), Len1, Len2, vector, wallAngle, ZJflag)
             ElseIf ZjCOunt = 67 Then
                 GetZJDPCps(CPt, fno, LockFids(0), LockFids(1), Len1, Len2, vector)
+            Else
+                SetInitState()
+                Exit Sub
             End If
             ApendZJPC(GetCurType, vector, wallAngle, ZJflag)
             SetInitState()
@@ -1166,6 +1170,7 @@ Public Class LayConnerPCClass
         Dim ZJParam() As Integer = Nothing
         GetMapInfoById(GetPubId(tempType), ZJParam)
         If ZJParam Is Nothing Then Exit Sub
+        If ps Is Nothing Then Exit Sub
         Ps1 = Nothing
         ' These 16 lines are the shared outline for every type. Indices 16 and up are added per
         ' case with ReDim Preserve, which keeps these entries.
