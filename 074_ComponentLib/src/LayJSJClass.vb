@@ -82,6 +82,7 @@ Public Class LayJSJClass
 
             JXPs = Nothing
             Call GetJSJPs(GetPt, angle, JXPs, Func.DBOperationClass.GetPubId(GetCurType), type, -1)
+            If JXPs Is Nothing Then Return GetPt
             curCount = curCount Mod JXPs.Length
             If curCount = 0 Then
                 Return GetPt
@@ -189,6 +190,11 @@ Public Class LayJSJClass
                 ' gone.
                 Dim v1 As CadLib.GraphicsBlock = CadObj.GetObjValue(Fno, GraphyRec.fid)
                 Dim v2 As CadLib.GraphicsBlock = CadObj.GetObjValue(Fno + 1, GraphyRec.fid)
+                Dim Ps As CadLib.PointDouble() = Nothing
+                If Not Func.ZDYAreaClass.IsZDYArea(graphytype) Then
+                    Call GetJSJPs(CenterPt, rotate, Ps, pubid, graphytype, Vs)
+                    If Ps Is Nothing Then Continue For
+                End If
                 Call CadObj.DeleteObject(Fno, GraphyRec.fid)
                 Call CadObj.DeleteObject(Fno + 1, GraphyRec.fid)
                 If Func.ZDYAreaClass.IsZDYArea(graphytype) Then
@@ -199,9 +205,6 @@ Public Class LayJSJClass
                     Call AddFont(Fno + 1, GraphyRec, CadObj, GetLabPt(uniBlock), GetLabPt(uniBlock), 0)
                     CadObj.SetGraphyColor(Fno + 1, GraphyRec.fid, v2.PenCode)
                 Else
-                    Dim Ps As CadLib.PointDouble() = Nothing
-                    Call GetJSJPs(CenterPt, rotate, Ps, pubid, graphytype, Vs)
-                    If Ps Is Nothing Then Continue For
                     AddLines(Fno, GraphyRec, CadObj, Ps)
                     CadObj.SetGraphyColor(Fno, GraphyRec.fid, v1.PenCode)
                     Call AddFont(Fno + 1, GraphyRec, CadObj, GetLabPt(Ps), GetLabPt(Ps), 0)
@@ -392,6 +395,7 @@ Public Class LayJSJClass
 
             Dim graphyid As Integer = Func.DBOperationClass.GetGraphytypeByType(type)
             Call GetJSJPs(centerPt, rotate, Ps, Func.DBOperationClass.GetPubId(type), graphyid, jxAng)
+            If Ps Is Nothing Then Continue For
             Call ChangeNameJSJ(RealJSJCNO, fids(idx), centerPt, rotate, Ps, type, jxAng)
             ' Delete runs only after ChangeNameJSJ, which reads the old parameters and the old
             ' label pen.
