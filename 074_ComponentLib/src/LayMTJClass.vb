@@ -161,6 +161,7 @@ Public Class LayMTJClass
         '先把墙线打断融进梁体平面图
         For i As Integer = 0 To reclosePs.Length - 1
             Dim ps As Collection = reclosePs(i)
+            If ps Is Nothing Then Continue For
             Dim count As Integer = 0
             Dim g As New GraphyRec
             For j As Integer = 1 To ps.Count
@@ -327,6 +328,7 @@ Public Class LayMTJClass
         '先把墙线打断融进梁体平面图
         For i As Integer = 0 To reclosePs.Length - 1
             Dim ps As Collection = reclosePs(i)
+            If ps Is Nothing Then Continue For
             Dim count As Integer = 0
             Dim g As New GraphyRec
             For j As Integer = 1 To ps.Count
@@ -575,6 +577,11 @@ Public Class LayMTJClass
                 If extendLenDlg.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Exit Sub
                 ' Fills Unions from the closed wall areas, offset by the ExtendLen just entered.
                 DrawTempMidObj()
+                If Unions Is Nothing Then
+                    Me.CadObj.ClearSelected(True)
+                    Me.CadObj.Repaint(1)
+                    Exit Sub
+                End If
 
 
                 Me.CadObj.NewStep()
@@ -766,6 +773,7 @@ Public Class LayMTJClass
         myCloseObj.CalParam(Me.CadObj, GetRealCNO(WallClass.QCNO))
         myCloseObj.GetMaxCloseArea(Me.CadObj, MaxCloseObjs, MaxCoSEobjsPolar)
         Unions = Nothing
+        If MaxCloseObjs Is Nothing OrElse MaxCoSEobjsPolar Is Nothing Then Return False
         For i As Integer = 0 To MaxCoSEobjsPolar.Length - 1
             Dim reclosePs As Collection = Nothing
             myCloseObj.TransformIntOutClose1(Me.CadObj, MaxCloseObjs(i), MaxCoSEobjsPolar(i), reclosePs, False, ExtendLen)
