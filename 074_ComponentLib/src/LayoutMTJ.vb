@@ -202,6 +202,10 @@ Public Class MTJTipClass
             Dim sdf As Double
             Dim s As PointDouble = ComponentMath.NormalLineInterSect(SupportPs(0), SupportPs(1), SupportPs(2))
             sdf = ComponentMath.GetPtToLine(SupportPs(1), SupportPs(2), SupportPs(0))
+            If sdf = 0 Then
+                MsgBox("支撑点不能再一条直线上！")
+                Return -1
+            End If
             SupportPs(1) = s
             Return Math.Atan(a1 / sdf) * 180 / Math.PI
         End If
@@ -665,5 +669,7 @@ Public Class OffMTJClass
         CadObj.ClearSelected(True)
         Stepcount = 0
         stepCounts = 0
+        SelectObjs = Nothing
+        selectfids = Nothing
     End Sub
 End Class
