@@ -180,6 +180,7 @@ Public Class LineCPTUnionClass
 
             Else
                 MsgBox("没有相同点")
+                SetInitState()
                 Return
             End If
             ' Each angle is taken from a far end toward the shared point, so members that continue
@@ -350,7 +351,11 @@ Public Class LineCPTUnionClass
                             SetInitState()
                         End If
                     End If
+                Else
+                    SetInitState()
                 End If
+            Else
+                SetInitState()
             End If
         End If
     End Sub
