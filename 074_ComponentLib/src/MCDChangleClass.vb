@@ -208,7 +208,7 @@ Public Class MCDChangleClass
                 If fnos IsNot Nothing AndAlso fnos.Length <> 0 Then Exit For
             Next
 
-            If fnos Is Nothing Then Continue For
+            If fnos Is Nothing OrElse fnos.Length = 0 Then Continue For
 
             If TypeOf (obj) Is PolyLineBlock Then
                 Dim ag As Double = GetLineAngle(CType(obj, PolyLineBlock).ps(0), CType(obj, PolyLineBlock).ps(1))
