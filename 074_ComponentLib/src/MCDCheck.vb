@@ -67,7 +67,7 @@ Public Class MCDCheck
                     type = 0
                     GetMapType(rType, type)
                     '以起始点为开始的情况
-                    Dim QdownHight As Integer
+                    Dim QdownHight As Integer = 0
                     ' Example for types 25, 23 or 28: sizes {900, 2100} with bottom 600 give a top
                     ' of 2700.
                     If type = 25 Or type = 23 Or type = 28 Then
@@ -91,6 +91,7 @@ Public Class MCDCheck
                         QdownHight = MLengths(6) + MLengths(7) + MLengths(10) + DownHight
                     End If
 
+                    Qfid = -1
                     GetWallFid(mfids(i), MFno, QFno, Qfid)
                     Dim UpHight As String
                     UpHight = GetUpHight(Qfid, QFno)
@@ -139,14 +140,14 @@ Public Class MCDCheck
                     End If
                     ' No tolerance applies here. An opening top equal to the wall top is also
                     ' flagged.
-                    If QdownHight >= UUpHight Then
+                    If Qfid <> -1 AndAlso QdownHight >= UUpHight Then
                         flags = True
                     End If
                     If flags Then
                         Dim QGraphy As CadLib.GraphicsBlock = Nothing
                         QGraphy = CadObj.GetObjValue(MFno, mfids(i))
                         Dim Rec As New CadLib.GraphyRec
-                        CadObj.GetRecByfid(MFFno, mfids(i), Rec)
+                        CadObj.GetRecByfid(MFno, mfids(i), Rec)
                         Dim ACT As New CheckText
                         ACT.str = Axisobj.GetDoorAxesNum(QGraphy, 0) & "名称:" & GetNameByType(Rec.type) & "门窗洞超过墙或梁"
                         ACT.fid = mfids(i)
@@ -298,7 +299,7 @@ Public Class MCDCheck
         If Height = lable Then
             Return lable
         End If
-        If lable > Height Then
+        If If(IsNumeric(lable) AndAlso IsNumeric(Height), CDbl(lable) > CDbl(Height), lable > Height) Then
             Return Height
         End If
         Return lable
