@@ -146,6 +146,11 @@ Public Class MTJQGClass
             CadObj.NewStep()
             '创建满堂基
             CreateMTJ()
+            lineObjs = Nothing
+            ArcObjs = Nothing
+            ps = Nothing
+            state = 0
+            MouseMoveArc = False
             Me.SetInitState()
             CadObj.Repaint(1)
         Else
@@ -279,7 +284,7 @@ Public Class MTJQGClass
             End If
             StartPt = New PointDouble
             ' A point one radius left of the centre gives the screen radius after conversion.
-            StartPt.X = CInt(OriginPt.X - Radius)
+            StartPt.X = OriginPt.X - Radius
             StartPt.Y = OriginPt.Y
             OriginPt = CadObj.RealToSrc(OriginPt)
             StartPt = CadObj.RealToSrc(StartPt)
@@ -413,7 +418,7 @@ Public Class MTJQGClass
                     Dim pt() As PointDouble
                     pt = CadObj.TraceReal
                     ReDim CadObj.TraceReal(pt.Length - 3)
-                    For J = 0 To pt.Length - 4
+                    For J = 0 To pt.Length - 3
                         CadObj.TraceReal(J) = pt(J)
                     Next
                 End If
