@@ -34,7 +34,7 @@ Public Class ManyOffSetClass : Inherits PoleClass
     Public Overrides Sub RightClick(ByVal X As Integer, ByVal Y As Integer, ByRef ret As Boolean)
         If Not CadObj.SelectFid Is Nothing AndAlso CadObj.SelectFid.Length > 0 Then
             Dim dlg As New ManyOffSetDlg()
-            If dlg.ShowDialog <> DialogResult.OK Then Exit Sub
+            If dlg.ShowDialog <> DialogResult.OK Then dlg.Dispose() : Exit Sub
             Dim fids() As Integer = Nothing
             FilterFid(CadObj.SelectFid, fids)
             ' NewStep is called once, before the loop, so every column moved here belongs to the
@@ -43,11 +43,13 @@ Public Class ManyOffSetClass : Inherits PoleClass
             For i As Integer = 0 To fids.Length - 1
                 Dim dist1 As Double = 0, angle1 As Double = 0, dist2 As Double = 0, angle2 As Double = 0
                 If Not GetOffParam(RealZCNO, fids(i), dlg, dist1, angle1, dist2, angle2) Then Continue For
-                ' The second move reads the position left by the first, so the two offsets add
-                ' together.
+                ' The second distance is measured again from the position left by the first move.
+                ' If the moved column no longer meets both axes, the first measure stands.
                 OffSet(fids(i), dist1, angle1)
+                GetOffParam(RealZCNO, fids(i), dlg, dist1, angle1, dist2, angle2)
                 OffSet(fids(i), dist2, angle2)
             Next
+            dlg.Dispose()
             CadObj.ClearSelected(True)
             CadObj.Repaint(1)
         Else
@@ -170,8 +172,8 @@ Public Class ManyOffSetClass : Inherits PoleClass
         Return True
     End Function
     ''' <summary>
-    ''' Returns the largest distance from the line to a corner lying in the Angle direction, within
-    ''' 1 degree. Corners on the line count as 0. Dist starts at Double.MinValue, so any qualifying
+    ''' Returns the largest signed distance from the line to a corner, positive in the Angle direction
+    ''' and negative opposite it, within 1 degree. Corners on the line count as 0. Dist starts at Double.MinValue, so any qualifying
     ''' corner replaces it.
     ''' </summary>
     Private Function GetMaxDist(ByVal fourPs() As PointDouble, ByVal pt1 As PointDouble, ByVal pt2 As PointDouble, ByVal Angle As Double) As Double
@@ -186,6 +188,8 @@ Public Class ManyOffSetClass : Inherits PoleClass
             End If
             If Abs(Ca - Angle) < 1 Then
                 If Dist < Ld Then Dist = Ld
+            ElseIf Abs(Abs(Ca - Angle) - 180) < 1 Then
+                If Dist < -Ld Then Dist = -Ld
             End If
         Next
         Return Dist
