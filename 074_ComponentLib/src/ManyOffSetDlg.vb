@@ -23,13 +23,14 @@ Public Class ManyOffSetDlg
         e.Graphics.DrawLine(Pens.Green, CInt(pnlSketchMap.Width / 2), 20, CInt(pnlSketchMap.Width / 2), pnlSketchMap.Height - 20)
         ' The rectangle spans the middle half of the panel, centred on the axes.
         e.Graphics.DrawRectangle(Pens.Gray, CInt(pnlSketchMap.Width / 4), CInt(pnlSketchMap.Height / 4), CInt(pnlSketchMap.Width / 2), CInt(pnlSketchMap.Height / 2))
-        Dim font As Font = New Font("arial", 10)
+        Using font As Font = New Font("arial", 10)
         ' Labels sit at eighths of the panel. At 223x209, h1 lands at (187, 78), right of the
         ' rectangle and above the horizontal axis.
         e.Graphics.DrawString("h1", font, Brushes.Black, CInt(pnlSketchMap.Width / 8 * 6 + 20), CInt(pnlSketchMap.Height / 8 * 3))
         e.Graphics.DrawString("h2", font, Brushes.Black, CInt(pnlSketchMap.Width / 8 * 6 + 20), CInt(pnlSketchMap.Height / 8 * 5))
         e.Graphics.DrawString("b1", font, Brushes.Black, CInt(pnlSketchMap.Width / 8 * 3), CInt(pnlSketchMap.Height / 8 * 6 + 20))
         e.Graphics.DrawString("b2", font, Brushes.Black, CInt(pnlSketchMap.Width / 8 * 5), CInt(pnlSketchMap.Height / 8 * 6 + 20))
+        End Using
 
     End Sub
 
