@@ -25,6 +25,7 @@ Public Class MapForm
     ''' </summary>
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK.Click
         '查询树所选中节点图类，
+        If Me.TreeView1.SelectedNode Is Nothing Then Exit Sub
         Dim drawtype As Integer = GetGraphyType(PubId, Me.TreeView1.SelectedNode.Text)
         Dim descript As String = ""
 
@@ -136,6 +137,7 @@ Public Class MapForm
     Private Sub draw(ByVal MapId As Integer)
         ' A new blank bitmap is made on each call at the current panel size. If the query fails or
         ' returns no rows, it stays blank.
+        If bmp IsNot Nothing Then bmp.Dispose()
         bmp = New Bitmap(Me.pnlshow.Width, Me.pnlshow.Height)
         Dim dataset As DataSet = Nothing
         Dim param() As Integer = Nothing
@@ -185,7 +187,7 @@ Public Class MapForm
     Private Sub MapForm_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         ' Draws the preview only on the first form paint. Later redraws come from a new selection
         ' or from panel resizing.
-        If Isfirst Then
+        If Isfirst AndAlso Me.TreeView1.SelectedNode IsNot Nothing Then
             Dim MapId As Integer = GetGraphyType(PubId, Me.TreeView1.SelectedNode.Text)
             draw(MapId)
             Isfirst = False
