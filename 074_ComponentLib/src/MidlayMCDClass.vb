@@ -1,6 +1,6 @@
 Public Class MidLayMCDClass
     Inherits DoorClass
-    Private flag As Integer = 0
+    Private flag As Integer = 1
 
     Public Sub New()
     End Sub
@@ -424,6 +424,7 @@ Public Class MidLayMCDClass
         Dim spare() As Integer = Nothing
 
         Func.DBOperationClass.GetMapInfoById(Func.DBOperationClass.GetPubId(GetCurType()), spare)
+        If spare Is Nothing = True Then Return
         sngLen = spare(0)
         ' sngPly already holds half the thickness, so Radius+sngPly is a wall face and
         ' Radius+CInt(sngPly/2) is a quarter line.
@@ -719,6 +720,7 @@ Public Class MidLayMCDClass
         Dim spare() As Integer = Nothing
 
         Func.DBOperationClass.GetMapInfoById(Func.DBOperationClass.GetPubId(GetCurType()), spare)
+        If spare Is Nothing = True Then Return
 
         sngLen = spare(0)
         sngPly = GetWallPlyByFid(fno, fid) / 2
@@ -924,6 +926,7 @@ Public Class MidLayMCDClass
         Dim spare() As Integer = Nothing
 
         Func.DBOperationClass.GetMapInfoById(Func.DBOperationClass.GetPubId(GetCurType()), spare)
+        If spare Is Nothing = True Then Return
 
         sngLen = spare(0)
         sngPly = GetWallPlyByFid(fno, fid) / 2
