@@ -110,9 +110,10 @@ Public Class MoveCPTClass
    
     ''' <summary>
     ''' Returns True when the moved door or window graphic lies inside a wall on the wall layer of
-    ''' fno's group. Any graphic that is not a polyline is cast to ArcBlock.
+    ''' fno's group. Any graphic that is not a polyline is cast to ArcBlock. With movedFids, only
+    ''' the walls among those fids count.
     ''' </summary>
-    Private Function MCDMove(Graphy As CadLib.GraphicsBlock, ByVal fno As Integer) As Boolean
+    Private Function MCDMove(Graphy As CadLib.GraphicsBlock, ByVal fno As Integer, Optional ByVal movedFids As Integer() = Nothing) As Boolean
         Dim fids As Integer() = Nothing
         Dim Graphy1 As CadLib.GraphicsBlock
         Dim mbr1 As New CadLib.MBRVar
@@ -133,6 +134,7 @@ Public Class MoveCPTClass
         End If
         Dim i As Integer
         For i = 0 To fids.Length - 1
+            If movedFids IsNot Nothing AndAlso Array.IndexOf(movedFids, fids(i)) < 0 Then Continue For
             Graphy1 = CadObj.GetObjValue(qfno, fids(i))
             If LayerObjectClass.WallContainDoor(Graphy1, Graphy) Then
                 Return True
@@ -206,16 +208,23 @@ Public Class MoveCPTClass
                 If fnos Is Nothing Then
                     Continue For
                 End If
-                ' A door or window is moved only when its moved shape lands on a wall. Otherwise
-                ' the command stops here and stays in step 2.
+                ' A door or window is moved only when its moved shape lands on a wall, or when it
+                ' lies on a wall that moves with it. Otherwise nothing is moved and the command
+                ' stays in step 2.
                 If LayerObjectClass.GetFNO(fnos(0)) = DoorClass.MCNO Then
                     Dim g As CadLib.GraphicsBlock = CadObj.GetObjValue(fnos(0), keys(i))
                     Dim g1 As CadLib.GraphicsBlock = Nothing
                     LayerObjectClass.GetMoveObj(g, Movedist, angle, g1)
-                    If Not MCDMove(g1, fnos(0)) Then
+                    If Not MCDMove(g1, fnos(0)) AndAlso Not MCDMove(g, fnos(0), keys) Then
                         CadObj.SetStatusTip("门窗洞要选择到墙体的中线上")
                         Return
                     End If
+                End If
+            Next
+            For i = 0 To keys.Length - 1
+                fnos = fidfnos(CStr(keys(i)))
+                If fnos Is Nothing Then
+                    Continue For
                 End If
                 ' The copy reads the original by fid, so the delete must follow it.
                 AreaCopyClass.AreaCopy(CadObj, fnos, keys(i), Movedist, angle)
