@@ -19,19 +19,22 @@ Public Class myReverserClass
         If ang < 0 Then
             ang = ang + 360
         End If
-        ' Within 3 degrees of vertical, the pair is ordered by Y, otherwise by X. Ties return 1,
-        ' so this never returns 0.
+        ' Within 3 degrees of vertical, the pair is ordered by Y, otherwise by X. Ties return 0.
         If Math.Abs(ang - 90) < 3 Or Math.Abs(ang - 270) < 3 Then
             If p1.Y < p2.Y Then
                 Return -1
-            Else
+            ElseIf p1.Y > p2.Y Then
                 Return 1
+            Else
+                Return 0
             End If
         Else
             If p1.X < p2.X Then
                 Return -1
-            Else
+            ElseIf p1.X > p2.X Then
                 Return 1
+            Else
+                Return 0
             End If
         End If
     End Function
@@ -41,9 +44,12 @@ Public Class myReverserClass1
     Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements System.Collections.IComparer.Compare
         Dim compareL1 = DirectCast(x, line)
         Dim compareL2 = DirectCast(y, line)
-        ' Only a GetDirection result of -1 puts x first. Every other result returns 1, even for
-        ' identical lines.
-        If GetDirection(compareL1.linept0, compareL1.linept1, compareL2.linept0) = -1 Then
+        ' Only a GetDirection result of -1 puts x first. The same line or a result of 0 returns 0,
+        ' every other result returns 1.
+        Dim dir = GetDirection(compareL1.linept0, compareL1.linept1, compareL2.linept0)
+        If x Is y OrElse dir = 0 Then
+            Return 0
+        ElseIf dir = -1 Then
             Return -1
         Else
             Return 1
