@@ -36,6 +36,9 @@ Public Class OutWallDecoDlg
         ComboZQM.Items.Add("")
         ComboLB.Items.Add("")
         pubIdCol.Clear()
+        TQId = 0
+        ZQId = 0
+        LBId = 0
 
         '查出外墙装饰的所有公共构件实例
         Dim datasetIDName As DataSet = Nothing
