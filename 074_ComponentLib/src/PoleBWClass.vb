@@ -102,6 +102,7 @@ Public Class PoleBWClass
         CadObj.DeleteObject(fno, fid)
         CadObj.DeleteObject(fno + 1, fid)
         CadObj.DeleteObject(fno + 2, fid)
+        Return True
     End Function
 
     Public Overrides Sub Leave()
@@ -282,6 +283,7 @@ Public Class PoleBWClass
             LabPs(1) = ComponentMath.GetExtendPt(LabPs(0), Angle + 180, 50)
             LabPs(2) = ComponentMath.GetExtendPt(LabPs(0), Angle + 180, 100)
         End If
+        Path.Dispose()
     End Sub
 
     ''构件图层相关
