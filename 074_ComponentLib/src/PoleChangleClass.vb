@@ -317,10 +317,14 @@ Public Class PoleChangleClass
     ''' <summary>
     ''' Adds a wall structural column from a block. The outline goes on QGZZFno, a filled copy on
     ''' QGZZFno + 1 and the label on QGZZFno + 2, all under one fid so they form a single part. The
-    ''' label point is read from a union, so graphy must be a UnionBlock here.
+    ''' label point is read from a union; a closed polyline goes to the point-list overload.
     ''' </summary>
     Public Sub ApendWallPole(ByVal CenterPt As PointDouble, ByVal rotate As Double, ByVal graphy As GraphicsBlock, ByVal type As Integer, ByVal jxAng As Double)
         If graphy Is Nothing Then Exit Sub
+        If TypeOf graphy Is PolyLineBlock Then
+            ApendWallPole(CenterPt, rotate, CType(graphy, PolyLineBlock).ps, type, jxAng)
+            Exit Sub
+        End If
 
         ' status packs the centre, the turn and jxAng. Every caller in this class passes -1 for
         ' jxAng.
@@ -441,7 +445,7 @@ Public Class PoleChangleClass
             Dim PoleInsCol As Collection = TempPole(PoleObjName)
             For tempi As Integer = 1 To PoleInsCol.Count
                 lay_insert_cpt_id = PoleInsCol(tempi)
-                If IsSameValues(radius, lay_insert_cpt_id, ins_cptid, graphytype) Then
+                If IsSameValues(ParamValues(0), lay_insert_cpt_id, ins_cptid, graphytype) Then
                     If GjType = "墙构造柱" Then
                         ApendArcWallPole(InsertPt, 0, PoleObj, lay_insert_cpt_id, -1)
                     Else
@@ -2094,7 +2098,7 @@ Public Class PoleChangleClass
 
         End If
         If GjType = "墙构造柱" Then
-            Call ApendWallPole(InsertPt, 0, lineobj, layinsert_cpt_id, -1)
+            Call ApendArcWallPole(InsertPt, 0, lineobj, layinsert_cpt_id, -1)
         Else
             Call ApendPole(InsertPt, 0, lineobj, layinsert_cpt_id, -1, False)
         End If
@@ -2126,7 +2130,11 @@ Public Class PoleChangleClass
         If IsHaveSamePole(graphyobj) Then Exit Sub
         If IsNoNameDefinePoleSameValues(graphyobj, LayPubcpt_id, PoleProID, InsertPt, angle) Then
             If Not IsInIns_cpt(PoleProID, tempPaperid, layinsert_cpt_id) Then AddCptClass.AddInsCpt(layinsert_cpt_id, tempPaperid, PoleProID)
-            Call ApendPole(InsertPt, angle, graphyobj, layinsert_cpt_id, -1, False)
+            If GjType = "墙构造柱" Then
+                Call ApendWallPole(InsertPt, angle, graphyobj, layinsert_cpt_id, -1)
+            Else
+                Call ApendPole(InsertPt, angle, graphyobj, layinsert_cpt_id, -1, False)
+            End If
             Exit Sub
         Else '保存图元
             Dim graphytype1 As Integer
