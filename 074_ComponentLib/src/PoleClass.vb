@@ -55,6 +55,7 @@ Public Class PoleClass
             If ZDYAreaClass.IsZDYArea(cptGraphyType) Then
                 Dim graphy As UnionBlock = Nothing
                 ZDYAreaClass.GetZDYgraphy(CenterPt, GetPubId(type), cptGraphyType, rotate, graphy, jxAng)
+                If graphy Is Nothing Then Continue For
                 ChangeNamePole(RealZCNO, fid, CenterPt, rotate, graphy, type, jxAng)
             Else
                 Select Case cptGraphyType
@@ -64,11 +65,12 @@ Public Class PoleClass
                         '圆形变压器
                         Dim TrOut() As Integer = Nothing
                         GetMapInfoById(GetPubId(type), TrOut)
-                        If TrOut Is Nothing Then Exit Sub
+                        If TrOut Is Nothing Then Continue For
                         ChangeNameArcPole(RealZCNO, fid, CenterPt, TrOut(0) / 2, type, jxAng)
                     Case Else
                         Dim poleps() As PointDouble = Nothing
                         GraphySizeClass.GetPolePs(CenterPt, rotate, poleps, GetPubId(type), cptGraphyType, jxAng)
+                        If poleps Is Nothing Then Continue For
                         ChangeNamePole(RealZCNO, fid, CenterPt, rotate, poleps, type, jxAng)
                 End Select
             End If
@@ -340,8 +342,6 @@ Public Class PoleClass
                 Dim sPt As New PointDouble(x, y)
                 Dim ePt As PointDouble = ComponentMath.GetExtendPt(sPt, jxAng, 1000) '延长1米
                 For i As Integer = 0 To fourPs.Length - 1
-                    ComponentMath.RotatePoint(fourPs(i), rotate, New PointDouble(x, y))
-
                     fourPs(i) = ComponentMath.GetJXPt(sPt, ePt, fourPs(i))
                 Next
             End If
@@ -444,6 +444,8 @@ Public Class PoleClass
                 ' shape.
                 If fontgbk.PenCode <> CAD_Pencode Then
                     zcno = TrGbk.PenCode
+                Else
+                    zcno = DBOperationClass.GetLayPenCode(tempTypes(i))
                 End If
                 Dim realFontPenCode As Integer = 0
                 If fontgbk.PenCode = CAD_Pencode Then
@@ -451,13 +453,14 @@ Public Class PoleClass
                 Else
                     realFontPenCode = fontgbk1.PenCode
                 End If
-                '删除原对象
-                CadObj.DeleteObject(bnreal, newrec.fid)
-                CadObj.DeleteObject(bnreal + 1, newrec.fid)
                 '新增对象
                 If ZDYAreaClass.IsZDYArea(graphytype) Then
                     Dim graphy As UnionBlock = Nothing
                     ZDYAreaClass.GetZDYgraphy(CenterPt, GetPubId(types(i)), graphytype, rotate, graphy, jxAng)
+                    If graphy Is Nothing Then Continue For
+                    '删除原对象
+                    CadObj.DeleteObject(bnreal, newrec.fid)
+                    CadObj.DeleteObject(bnreal + 1, newrec.fid)
                     Me.AddGraphy(graphy, bnreal, newrec)
                     CadObj.SetGraphyColor(bnreal, newrec.fid, zcno)
                     ' Labels are added with pen 0 and coloured in the next step, so SetGraphyColor
@@ -469,7 +472,10 @@ Public Class PoleClass
                         Case 2, 72
                             Dim TrOut() As Integer = Nothing
                             GetMapInfoById(GetPubId(types(i)), TrOut)
-                            If TrOut Is Nothing Then Exit Sub
+                            If TrOut Is Nothing Then Continue For
+                            '删除原对象
+                            CadObj.DeleteObject(bnreal, newrec.fid)
+                            CadObj.DeleteObject(bnreal + 1, newrec.fid)
                             AddElliPs(bnreal, newrec, CadObj, CenterPt, TrOut(0) / 2, TrGbk.PenCode, 0)
                             CadObj.SetGraphyColor(bnreal, newrec.fid, zcno)
                             ' In this redraw the round label sits at centre plus radius in both
@@ -482,6 +488,9 @@ Public Class PoleClass
                             Dim poleps() As PointDouble = Nothing
                             GraphySizeClass.GetPolePs(CenterPt, rotate, poleps, pubid, graphytype, jxAng)
                             If poleps Is Nothing Then Continue For
+                            '删除原对象
+                            CadObj.DeleteObject(bnreal, newrec.fid)
+                            CadObj.DeleteObject(bnreal + 1, newrec.fid)
                             AddLines(bnreal, newrec, CadObj, poleps)
                             CadObj.SetGraphyColor(bnreal, newrec.fid, zcno)
                             AddFont(bnreal + 1, newrec, CadObj, GetLabPt(poleps), GetLabPt(poleps), 0)

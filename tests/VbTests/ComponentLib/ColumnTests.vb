@@ -51,5 +51,27 @@ Namespace ComponentLibTests
                 Assert.That(p.Objects(200101).Values.Select(Function(c) c.Value.type).Distinct(), [Is].EqualTo({entry}))
             End Using
         End Sub
+
+        ''' <summary>
+        ''' 名称更换 (ComChangeNameClass → PoleClass.ChangeNameCPT): a column changed to a library column whose sizes are
+        ''' missing keeps its old outline and label instead of being deleted with nothing drawn in its place.
+        ''' </summary>
+        <Test>
+        Public Sub AColumnChangedToAColumnWithoutSizesIsKept()
+            Using p As New ComponentProject("柱网平面图"), watcher As New MessageBoxWatcher()
+                p.Reckon.SetComponentMode(ComponentType.DrawZ)
+                Click(p.Reckon, New PointDouble(5000, 5000))
+                Dim fid As Integer = p.Objects(200101).Keys.Single()
+                ' KZ2 of the same class, entered on the paper, with no size rows
+                p.Exec("insert into pub_cpt_item values (2, 32, 'KZ2', '', 1, 2)")
+                p.Exec("insert into ins_cpt_item values (90, 2, 32, 2)")
+
+                Dim pole As New PoleClass With {.CadObj = p.Cad}
+                pole.ChangeNameCPT({fid}, 90)
+
+                Assert.That(p.Objects(200101).Keys, [Is].EqualTo({fid}))
+                Assert.That(p.Objects(200102).Keys, [Is].EqualTo({fid}))
+            End Using
+        End Sub
     End Class
 End Namespace
