@@ -498,7 +498,7 @@ Public Class PoleForm
 
         ' ASCII commas, full-width commas and "、" are all accepted as separators. For example,
         ' "KZ,LZ" yields KZ and LZ.
-        Dim strs() As String = str.Replace(",", "、").Replace("，", "、").Split("、")
+        Dim strs() As String = str.Replace(",", "、").Replace("，", "、").Split(New String() {"、"}, StringSplitOptions.RemoveEmptyEntries)
 
         For i As Integer = 1 To Me.ComTextCol.Count Step 1
             Dim cText As ComText = Me.ComTextCol.Item(i)
