@@ -834,6 +834,19 @@ Partial Public Class QFGGirderClass
                     Dim poleGb As GraphicsBlock = CadObj.GetObjValue(realno, rec.fid)
                     Dim fillGb As GraphicsBlock = CadObj.GetObjValue(realno + 1, rec.fid)
                     Dim fontGb As GraphicsBlock = CadObj.GetObjValue(realno + 2, rec.fid)
+                    Dim poleps() As PointDouble = Nothing
+                    Dim Lens() As Integer = Nothing
+                    Dim cUnion As UnionBlock = Nothing
+                    If ZDYAreaClass.IsZDYArea(graphytype) Then
+                        ZDYAreaClass.GetZDYgraphy(centerPt, GetPubId(Ls(j)), graphytype, rotate, cUnion, jxAngle)
+                        If cUnion Is Nothing Then Continue For
+                    ElseIf graphytype <> 93 Then
+                        GraphySizeClass.GetPolePs(centerPt, rotate, poleps, pubid, graphytype, jxAngle)
+                        If poleps Is Nothing Then Continue For
+                    Else
+                        GetMapInfoById(GetPubId(Ls(j)), Lens)
+                        If Lens Is Nothing Then Continue For
+                    End If
                     CadObj.DeleteObject(realno, rec.fid)
                     CadObj.DeleteObject(realno + 1, rec.fid)
                     CadObj.DeleteObject(realno + 2, rec.fid)
@@ -841,26 +854,16 @@ Partial Public Class QFGGirderClass
                     ' Custom shapes come from ZDYAreaClass. Graphytype 93 is drawn as a circle of
                     ' diameter lens(0), and every other type as a polygon from the size table.
                     If ZDYAreaClass.IsZDYArea(graphytype) Then
-                        Dim cUnion As UnionBlock = Nothing
-                        ZDYAreaClass.GetZDYgraphy(centerPt, GetPubId(Ls(j)), graphytype, rotate, cUnion, jxAngle)
                         cUnion.PenCode = poleGb.PenCode
                         AddGraphy(cUnion, realno, rec)
                         cUnion.PatternCode = fillGb.PatternCode
                         AddGraphy(cUnion, realno + 1, rec)
                         AddFont(realno + 2, rec, CadObj, GetLabPt(cUnion), GetLabPt(cUnion), fontGb.PenCode)
                     ElseIf graphytype <> 93 Then
-                        Dim poleps() As PointDouble = Nothing
-                        GraphySizeClass.GetPolePs(centerPt, rotate, poleps, pubid, graphytype, jxAngle)
-                        If poleps Is Nothing Then Continue For
                         AddLines(realno, rec, CadObj, poleps)
                         AddLines(realno + 1, rec, CadObj, poleps, poleGb.PenCode, fillGb.PatternCode)
                         AddFont(realno + 2, rec, CadObj, GetLabPt(poleps), GetLabPt(poleps), fontGb.PenCode)
                     Else
-                        Dim Lens() As Integer = Nothing
-                        GetMapInfoById(GetPubId(Ls(j)), Lens)
-                        ' This return leaves the whole redraw, so the remaining types and the
-                        ' final repaint are skipped.
-                        If Lens Is Nothing Then Return
                         AddElliPs(realno, rec, CadObj, centerPt, Lens(0) / 2, poleGb.PenCode, 0)
                         AddElliPs(realno + 1, rec, CadObj, centerPt, Lens(0) / 2, poleGb.PenCode, fillGb.PatternCode)
                         Dim txtPt As New PointDouble(centerPt.X + Lens(0) / 2, centerPt.Y + Lens(0) / 2)
@@ -1256,14 +1259,15 @@ Partial Public Class QFGGirderClass
                 If TypeOf gb Is PolyLineBlock Then
                     Dim CTps() As PointDouble = Nothing
                     GetChangNameCTps(GetRealCNO(QFGLCNO), fids(i), CTps, type)
+                    If CTps Is Nothing Then Continue For
+                    If CTps.Length = 0 Then Continue For
                     Delete(RealQFGLCNO, fids(i))
-                    If CTps Is Nothing Then Return
-                    If CTps.Length = 0 Then Return
                     ApendCT(type, CTps)
                 Else
                     Dim CTps() As PointDouble = Nothing
                     Dim gbLen As Double = gb.CalcLen
                     GetChangNameArcCTps(GetRealCNO(QFGLCNO), fids(i), CTps, type, CInt(gbLen))
+                    If CTps Is Nothing Then Continue For
                     Delete(RealQFGLCNO, fids(i))
                     ApendArcCT(type, GetOriginPtByMbr(CType(gb, ArcBlock).DblMbr), GetRadiusByMbr(CType(gb, ArcBlock).DblMbr), CTps)
 
@@ -1284,20 +1288,26 @@ Partial Public Class QFGGirderClass
                 ' angle are kept from the old column.
                 Dim graphyType As Integer = GetGraphytype(GetPubId(type))
 
+                Dim Lens() As Integer = Nothing
+                Dim poleps() As PointDouble = Nothing
+                Dim cUnion As UnionBlock = Nothing
+                If graphyType = 93 AndAlso Not ZDYAreaClass.IsZDYArea(graphyType) Then
+                    GetMapInfoById(GetPubId(type), Lens)
+                    If Lens Is Nothing Then Continue For
+                ElseIf Not ZDYAreaClass.IsZDYArea(graphyType) Then
+                    GraphySizeClass.GetPolePs(centerPt, rotate, poleps, GetPubId(type), graphyType, jxAngle)
+                    If poleps Is Nothing Then Continue For
+                Else
+                    ZDYAreaClass.GetZDYgraphy(centerPt, GetPubId(type), graphyType, rotate, cUnion, jxAngle)
+                    If cUnion Is Nothing Then Continue For
+                End If
                 Delete(RealQFGLCNO, featureid)
                 If ZDYAreaClass.IsZDYArea(graphyType) Then
-                    Dim cUnion As UnionBlock = Nothing
-                    ZDYAreaClass.GetZDYgraphy(centerPt, GetPubId(type), graphyType, rotate, cUnion, jxAngle)
                     ApendWallPole(centerPt, rotate, CType(cUnion, GraphicsBlock), type, -1)
                 ElseIf graphyType <> 93 Then
-                    Dim poleps() As PointDouble = Nothing
-                    GraphySizeClass.GetPolePs(centerPt, rotate, poleps, GetPubId(type), graphyType, jxAngle)
                     ApendWallPole(centerPt, rotate, poleps, type, jxAngle)
                 Else
                     'GET ARC R VALUE 
-                    Dim Lens() As Integer = Nothing
-                    GetMapInfoById(GetPubId(type), Lens)
-                    If Lens Is Nothing Then Return
                     ApendArcWallPole(centerPt, CInt(Lens(0) / 2), type, jxAngle)
                 End If
             Next
@@ -1319,7 +1329,7 @@ Partial Public Class QFGGirderClass
                     GraphySizeClass.GetGirderPs(linePt1, linePt2, girdWidth, ps1, ps2)
                     ApendQFGGirder(ps1, ps2, type)
                 Else
-                    ApendArcQFGGirder(GetOriginPtByMbr(CType(gb, ArcBlock).DblMbr), GetRadiusByMbr(CType(gb, ArcBlock).DblMbr), 360 - CType(gb, ArcBlock).EndAng, 360 - CType(gb, ArcBlock).StartAng, CInt(girdWidth / 2), type)
+                    ApendArcQFGGirder(GetOriginPtByMbr(CType(gb, ArcBlock).DblMbr), GetRadiusByMbr(CType(gb, ArcBlock).DblMbr), 360 - CType(gb, ArcBlock).EndAng, 360 - CType(gb, ArcBlock).StartAng, girdWidth, type)
                 End If
             Next
         End If
@@ -1362,7 +1372,7 @@ Partial Public Class QFGGirderClass
                 GraphySizeClass.GetGirderPs(linePt1, linePt2, flwidth, ps1, ps2)
                 EditL(ps1, ps2, RealQFGLCNO, fid, type)
             Else
-                EditArcL(GetOriginPtByMbr(CType(gb, ArcBlock).DblMbr), GetRadiusByMbr(CType(gb, ArcBlock).DblMbr), 360 - CType(gb, ArcBlock).EndAng, 360 - CType(gb, ArcBlock).StartAng, CInt(flwidth / 2), RealQFGLCNO, fid, type)
+                EditArcL(GetOriginPtByMbr(CType(gb, ArcBlock).DblMbr), GetRadiusByMbr(CType(gb, ArcBlock).DblMbr), 360 - CType(gb, ArcBlock).EndAng, 360 - CType(gb, ArcBlock).StartAng, flwidth, RealQFGLCNO, fid, type)
             End If
         End If
 
@@ -1458,9 +1468,9 @@ Partial Public Class QFGGirderClass
         Radius = GetRadiusByMbr(CType(Gb, ArcBlock).DblMbr)
         EdAngle = 360 - CType(Gb, ArcBlock).EndAng
         StartAngle = 360 - CType(Gb, ArcBlock).StartAng
-        ' The converted end is passed as the start, with flag 0 and the arc's own length as the
-        ' widening.
-        Return GetArcCtps(OriginPt, Radius, EdAngle, StartAngle, fno, fid, 0, ps, type, length)
+        ' The converted end is passed as the start, with flag 1 and no widening, since the stored
+        ' arc already spans the sill.
+        Return GetArcCtps(OriginPt, Radius, EdAngle, StartAngle, fno, fid, 1, ps, type, 0)
     End Function
 
 
