@@ -65,6 +65,7 @@ Public Class ReckonFormClass
         ' Focus puts the panel in line to receive key presses.
         drawPanel.Focus()
         CadObj.Repaint(1)
+        Return True
     End Function
     ''' <summary>
     ''' Subscribes the 3D double-click and right-click once. bAddHandler guards against a second
@@ -207,6 +208,7 @@ Public Class ReckonFormClass
         ElseIf tmpFno = BoardClass.PBCNO OrElse tmpFno = BoardClass.PBFCNO Then
             BoardCancelSelected(fno, fid)
         ElseIf tmpFno = DecorateClass.ZSCNO OrElse tmpFno = DecorateClass.ZSFCNO OrElse tmpFno = DecorateClass.ZSLABCNO Then
+            DecorateCancelSelected(fno, fid)
         ElseIf tmpFno = WQJSJClass.JSJCNO OrElse tmpFno = WQJSJClass.JSJFCNO Then
             JSJCancelSelected(fno, fid)
         ElseIf tmpFno = JZMJClass.JZMJCNO OrElse tmpFno = JZMJClass.JZMJFCNO Then
@@ -347,12 +349,12 @@ Public Class ReckonFormClass
         Select Case CurComponentType
             Case ComponentType.None
                 g_ProperParam.ComboType.Enabled = True
-                g_ProperParam.ComboType.Enabled = True
+                g_ProperParam.ComboClass.Enabled = True
             Case ComponentType.AxesDraw, ComponentType.AxesMove, ComponentType.AxesDelete, ComponentType.AxesCombin,
                 ComponentType.AxesLineAdd, ComponentType.AxesLineDel, ComponentType.AxesLineMove, ComponentType.AxesLineRotate,
                 ComponentType.AxesRename, ComponentType.AxesLock, ComponentType.AxesExtenLine
                 g_ProperParam.ComboType.Enabled = True
-                g_ProperParam.ComboType.Enabled = True
+                g_ProperParam.ComboClass.Enabled = True
             Case ComponentType.DJCT, ComponentType.DJCTOff, ComponentType.DJCTEddy
                 ' ComboType shows the category and is locked, and a disabled ComboClass holds the
                 ' tool to the single listed class.
@@ -520,6 +522,7 @@ Public Class ReckonFormClass
             Case ComponentType.OutWallBW
                 Call SetFunctionCPT("墙体保温", New String() {"砼墙内保温", "砖墙内保温"})
                 g_ProperParam.ComboType.Enabled = False
+                g_ProperParam.ComboClass.Enabled = True
             Case ComponentType.CreateBW
                 Call SetFunctionCPT("墙体保温", New String() {"砼墙内保温", "砖墙内保温"})
                 g_ProperParam.ComboType.Enabled = False
@@ -566,7 +569,7 @@ Public Class ReckonFormClass
                 g_ProperParam.ComboClass.Enabled = False
             Case Else
                 g_ProperParam.ComboType.Enabled = True
-                g_ProperParam.ComboType.Enabled = True
+                g_ProperParam.ComboClass.Enabled = True
         End Select
     End Sub
     ''' <summary>
