@@ -18,8 +18,8 @@ Public Class SetAngle
         Dim ret As New Rectangle()
         ret = SystemInformation.WorkingArea
         ' Places the dialog at the bottom-right of the working area.
-        Left = ret.Width - Me.Size.Width
-        Top = ret.Height - Me.Size.Height
+        Left = ret.Right - Me.Size.Width
+        Top = ret.Bottom - Me.Size.Height
 
         Me.txtSetAngle.Text = PoleAngle
     End Sub
