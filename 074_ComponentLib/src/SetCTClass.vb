@@ -188,7 +188,7 @@ Public Class SetCTClass
             unquieGree = DBOperationClass.GetPubId(GetCurType())
             For kkk As Integer = 0 To idArry.Length - 1
                 ' Openings that fail the height check are skipped without a message.
-                If IsRightCT(LockFno, idArry(kkk), PaperClass.GetFloorHeight(PaperClass.Getlayerfrom(CadObj.CurPaper))) = False Then
+                If IsRightCT(GetRealCNO(DoorClass.MCNO), idArry(kkk), PaperClass.GetFloorHeight(PaperClass.Getlayerfrom(CadObj.CurPaper))) = False Then
                     Continue For
                 End If
                 Dim dg As GraphicsBlock = CadObj.GetObjValue(GetRealCNO(DoorClass.MCNO), idArry(kkk))
@@ -397,7 +397,7 @@ Public Class SetCTClass
                                 If ComponentMath.IsBreakLine(Temppara1, Temppara2, IntPty) Then
 
                                     If ComponentMath.CalcDistance(WallDblmbr(0), IntPty) < MinDisY Then
-                                        MinDisY = ComponentMath.CalcDistance(WallDblmbr(1), IntPty)
+                                        MinDisY = ComponentMath.CalcDistance(WallDblmbr(0), IntPty)
                                         CrossPt2 = IntPty
                                     End If
                                 Else
@@ -409,7 +409,7 @@ Public Class SetCTClass
                                     Else
                                         If ComponentMath.IsBreakLine(Temppara1, Temppara2, IntPty) Then
 
-                                            If ComponentMath.CalcDistance(WallDblmbr(1), IntPty) < MinDisY Then
+                                            If ComponentMath.CalcDistance(WallDblmbr(0), IntPty) < MinDisY Then
                                                 MinDisY = ComponentMath.CalcDistance(WallDblmbr(0), IntPty)
                                                 CrossPt2 = IntPty
                                             End If
@@ -472,7 +472,7 @@ Public Class SetCTClass
             End If
 
             tempB = GraphySizeClass.GetQFGHeight(type)
-            curCThei = curCThei + tempB
+            curCThei = curDhei + tempB
         Else
             Dim tempB As Integer
             Dim tempstr As String = DBOperationClass.GetInsProperPapram(type, "楼层 顶标高(mm)")
@@ -818,7 +818,7 @@ Public Class SetCTClass
                     Dim tempps() As PointDouble = Nothing
                     Dim oldanglz1 As Double = ComponentMath.GetLineAngle(newsgarry(0), arcOri)
                     Dim oldanglz2 As Double = ComponentMath.GetLineAngle(newsgarry(1), arcOri)
-                    If GetArcCtps(arcOri, arcRadius, oldanglz1, oldanglz2, wfno, wfid, flag, tempps, type, vaule) = False Then
+                    If GetArcCtps(arcOri, arcRadius, oldanglz1, oldanglz2, wfno, wfid, 1, tempps, type, vaule) = False Then
                         Continue For
                     End If
 
