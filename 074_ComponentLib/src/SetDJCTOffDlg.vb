@@ -5,9 +5,12 @@
 Public Class SetDJCTOffDlg
 
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
+        If Not IsNumeric(Me.TextBoxSetOff.Text) Then
+            Me.TextBoxSetOff.Select()
+            Exit Sub
+        End If
         Me.DialogResult = Windows.Forms.DialogResult.OK
-        ' CInt rounds fractional text to the nearest integer and throws on non-numeric or empty
-        ' text.
+        ' CInt rounds fractional text to the nearest integer.
         DJCTOffClass.OffLength = CInt(Me.TextBoxSetOff.Text)
         Me.Close()
 
