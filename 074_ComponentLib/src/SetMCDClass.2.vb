@@ -432,7 +432,9 @@ Partial Public Class SetMCDClass
     Private Sub GetArcCPs(ByVal pt As PointDouble, ByVal Arc As ArcShape, ByVal fno As Integer, ByVal fid As Integer, ByRef ps() As PointDouble, ByVal type As Integer)
         If type = -1 Then Return
         Dim strwidth As Integer = GetMCDWidth(type)
-        Dim wallply As Integer = GetWallPlyByFid(fno, fid) / 2
+        Dim wallply As Integer = GetWallPlyByFid(fno, fid)
+        If wallply = -1 Then Return
+        wallply = wallply / 2
         ' gatewidth holds an angle from GetArcAngleByLength, not a length.
         Dim gatewidth As Double = ComponentMath.GetArcAngleByLength(Arc.Radius, strwidth)
         Dim arcsandepts(1) As PointDouble
