@@ -552,7 +552,7 @@ Partial Public Class SetMCDClass
     ''' </summary>
     Private Sub GetArcPCps(ByVal pt As CadLib.PointDouble, ByVal Arc As ArcShape, ByVal fno As Integer, ByVal fid As Integer, ByRef ps() As CadLib.PointDouble, ByVal Type As Integer)
 
-        ' On this exit ps is left as passed in.
+        ' On these exits ps is left as passed in.
         If Type = -1 Then
             Exit Sub
         End If
@@ -560,6 +560,9 @@ Partial Public Class SetMCDClass
         Dim dbMapinfo() As Integer = Nothing
         GetMapInfoById(GetPubId(Type), dbMapinfo)
 
+        If dbMapinfo Is Nothing Then
+            Exit Sub
+        End If
 
         Dim C_一半是多数, 中间方块宽, 立柱总, 内墙镜 As Double
         Dim ArcTowPs() As CadLib.PointDouble
@@ -567,6 +570,7 @@ Partial Public Class SetMCDClass
         '1
         Dim y2 As Integer = dbMapinfo(0)
         ' Half the wall thickness, rounded half to even when stored as an Integer.
+        If GetWallPlyByFid(fno, fid) = -1 Then Exit Sub
         Dim y5 As Integer = GetWallPlyByFid(fno, fid) / 2
         '2
         Dim y61 As Integer = dbMapinfo(5)
