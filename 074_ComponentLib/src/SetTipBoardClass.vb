@@ -149,12 +149,15 @@ Public Class SetTipBoardClass
 
     ''' <summary>
     ''' Absolute input has the floor elevation subtracted and the difference multiplied by 1000, so
-    ''' 3.6 on a floor at 3.0 gives 600. Relative input is taken as typed. Non-numeric text throws
-    ''' at the conversion.
+    ''' 3.6 on a floor at 3.0 gives 600. Relative input is taken as typed. Non-numeric text is
+    ''' ignored.
     ''' </summary>
     Public Overrides Sub TextEnter(ByVal Value1 As String, ByVal Value2 As String)
+        If Not IsNumeric(Value1) Then Exit Sub
         '支撑点只设置旋转方向上的边的与结构面的标高
         If style = 2 Then
+            If SupportPs Is Nothing Then Return
+            If SupportPtHeight IsNot Nothing AndAlso SupportPtHeight.Length >= SupportPs.Length Then Return
             If SupportPtHeight Is Nothing Then
                 ReDim SupportPtHeight(0)
                 Dim Height As Integer = 0
@@ -246,6 +249,8 @@ Public Class SetTipBoardClass
                         col.Add(AllPts.Length - 1)
                         ReDim Preserve Heights(Heights.Length)
                         Heights(Heights.Length - 1) = ComponentMath.GetCPTHeightByTipboard(AllPts(AllPts.Length - 1), BasePT1, BasePT2, Height1, Height2)
+                    Else
+                        col.Add(k)
                     End If
                 End If
 
@@ -382,6 +387,10 @@ Public Class SetTipBoardClass
 
             Dim PtOne As PointDouble = ComponentMath.NormalLineInterSect(SupportPs(0), SupportPs(1), SupportPs(2))
             Dim one As Double = ComponentMath.GetPtToLine(SupportPs(1), SupportPs(2), SupportPs(0))
+            If one = 0 Then
+                MsgBox("支撑点不能再一条直线上！")
+                Return -1
+            End If
             SupportPs(1) = PtOne
 
             Return Math.Atan(Distance1 / one) * 180 / Math.PI
