@@ -63,6 +63,9 @@ Public Class SetTipHomeClass
     End Sub
 
     Public Overrides Sub TextEnter(ByVal Value1 As String, ByVal Value2 As String)
+        If Not IsNumeric(Value1) Then Exit Sub
+        If SupportPs Is Nothing Then Exit Sub
+        If SupportPtHeight IsNot Nothing AndAlso SupportPtHeight.Length >= SupportPs.Length Then Exit Sub
         ' The first height creates the array and later ones append, so heights pair with SupportPs
         ' by order of entry.
         If SupportPtHeight Is Nothing Then
@@ -135,6 +138,7 @@ Public Class SetTipHomeClass
         Dim sight As Integer = SupportPtHeight(0)
         ' status becomes the new parameter pid, or 0 when the existing ids could not be read.
         Dim status As Integer = ApendTipHomePapram(RealZSCNO, fid, pt1, pt2, angle, sight)
+        If status = 0 Then Exit Sub
 
         Dim Colorec As New GraphyRec
         CadObj.GetRecByfid(RealZSCNO, fid, Colorec)
@@ -235,6 +239,10 @@ Public Class SetTipHomeClass
             Dim MirrorPt As PointDouble
             MirrorPt = ComponentMath.NormalLineInterSect(SupportPs(0), SupportPs(1), SupportPs(2))
             TDist = ComponentMath.GetPtToLine(SupportPs(1), SupportPs(2), SupportPs(0))
+            If TDist = 0 Then
+                MsgBox("支撑点不能再一条直线上！")
+                Return -1
+            End If
 
             SupportPs(1) = MirrorPt
 
