@@ -215,6 +215,7 @@ Public Class SizeLenClass
        Public Overrides Function Delete(ByVal fno As Integer, ByVal fid As Integer) As Boolean
            CadObj.DeleteObject(fno, fid)
            CadObj.DeleteObject(fno + 1, fid)
+           Return True
        End Function
 
        Private Sub DrawSizeLen(ByVal obj As GraphicsBlock)
@@ -238,6 +239,7 @@ Public Class SizeLenClass
                ' The label is the baseline length, not the length of the moved line, and CInt
                ' rounds it. Example: 4999.6 shows as 5000.
                CadObj.g.DrawString(CStr(CInt(R)), fr, Brushes.White, (lnps(2).X + lnps(1).X) / 2, (lnps(2).Y + lnps(1).Y) / 2)
+               fr.Dispose()
            Else
                Dim ArcC As PointDouble = New PointDouble()
                Dim R As Double = 0, Ang2 As Double = 0, Ang3 As Double = 0
@@ -297,6 +299,7 @@ Public Class SizeLenClass
                DrawArc(ArcC, R, Ang2, Ang3, CadObj)
                fr = New Font("arial", 10)
                CadObj.g.DrawString(CStr(leng), fr, Brushes.White, (tmp(2).X + tmp(1).X) / 2, (tmp(2).Y + tmp(1).Y) / 2)
+               fr.Dispose()
            End If
        End Sub
        Private Sub ApendSizeLen(ByVal Obj As GraphicsBlock)
