@@ -833,7 +833,11 @@ Public Class SomeCPTResultForm
         ' FileMode.Create overwrites an existing file. The .xls format holds at most 65,536 rows
         ' per sheet, and all rows go to this one sheet.
         file = New IO.FileStream(Path, IO.FileMode.Create)
-        myworkbook.Write(file)
+        Try
+            myworkbook.Write(file)
+        Finally
+            file.Close()
+        End Try
         mysheet = Nothing
         myworkbook.Dispose()
         myworkbook = Nothing
