@@ -56,13 +56,15 @@ Partial Public Class SomeCPTsCalcClass
             ' ins_compute_result.
             If (IsReCalc.ShowDialog() = Windows.Forms.DialogResult.OK) Then
                 Dim wbprog As New MarqueeProgressClass
-                ' Finally closes the progress display even when CalcSomeCPT throws. The form still
-                ' opens with whatever Result holds.
+                ' Finally closes the progress display even when CalcSomeCPT throws. An error is
+                ' reported and the form is not opened.
                 Try
                     Dim pwb As New CPTCalc.CalcClass
                     wbprog.StartProgress("正在计算")
                     Call pwb.CalcSomeCPT(CadObj, SelectFnos, SelectFids, CadObj.CurPaper, Result)
                 Catch ex As Exception
+                    MsgBox(ex.Message)
+                    Return
                 Finally
                     wbprog.EndProgress()
                 End Try
@@ -236,6 +238,7 @@ Partial Public Class SomeCPTsCalcClass
                         SelectFnos(SelectFnos.Length - 1) = fnos(i)
                         SelectFids(SelectFids.Length - 1) = fids(i)
                     Else
+                        bb = False
                         For j = 0 To SelectFnos.Length - 1
                             If fids(i) = SelectFids(j) Then
                                 bb = True
