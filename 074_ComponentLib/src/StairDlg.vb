@@ -22,8 +22,8 @@ Public Class StairDlg
     Private Sub StairDlg_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim Rect As New Rectangle
         Rect = SystemInformation.WorkingArea
-        Me.Left = Rect.Width - Me.Size.Width
-        Me.Top = Rect.Height - Me.Size.Height
+        Me.Left = Rect.Right - Me.Size.Width
+        Me.Top = Rect.Bottom - Me.Size.Height
         txtSetAngle.Text = StairAngle
     End Sub
 
