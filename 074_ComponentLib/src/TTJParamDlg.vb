@@ -10,8 +10,8 @@ Public Class TTJParamDlg
         'gc为WorkingArea（工作区），不包含任务栏 系统消息栏所在的矩形区域
         gc = System.Windows.Forms.SystemInformation.WorkingArea
         ' Puts the dialog at the bottom-right corner of the screen working area.
-        Me.Left = (gc.Width - Me.Size.Width)
-        Me.Top = (gc.Height - Me.Size.Height)
+        Me.Left = (gc.Right - Me.Size.Width)
+        Me.Top = (gc.Bottom - Me.Size.Height)
         Me.ComboParam.Text = Param
     End Sub
 
