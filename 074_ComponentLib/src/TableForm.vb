@@ -57,6 +57,8 @@ Public Class TableForm
         ReckonObj.SetCurComponet(getSign)
 
         If SetInitState("选择转化表的范围") = False Then
+            Me.Visible = True
+            ReckonObj.SetCurComponet(Nothing)
             Exit Sub
         End If
 
@@ -799,6 +801,7 @@ Public Class TableForm
                 Case "次梁" : If GetGraphyType("矩形", "次梁", gdno, cpt_id) = False Then Continue For '返回分类和图形的标示
                 Case "独立梁" : If GetGraphyType("矩形", "独立梁", gdno, cpt_id) = False Then Continue For '返回分类和图形的标示
                 Case "基础梁" : If GetGraphyType("矩形", "基础梁", gdno, cpt_id) = False Then Continue For '返回分类和图形的标示
+                Case "连梁" : If GetGraphyType("矩形", "连梁", gdno, cpt_id) = False Then Continue For '返回分类和图形的标示
             End Select
 
             Addpub_gj(cpt_id, Caption_1, EndStr, gdno, Labels) '添加构件
