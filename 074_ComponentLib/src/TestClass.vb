@@ -224,12 +224,16 @@ Public Class TestClass
         If KDGirders Is Nothing Then Exit Sub
         Dim tepfno As Integer = GetRealCNO(BaseComponet.TCNO)
         For i As Integer = 0 To KDGirders.Length - 1
+            Dim typeFids() As Integer = Nothing
+            CadObj.GetFidsByField(girderFno, typeFids, 2, KDGirders(i))
+            If typeFids Is Nothing Then Continue For
+            For Each typeFid As Integer In typeFids
             Dim frec As New GraphyRec
             frec.fid = ProjFid.NextVal
             ' Captions number the labels from 1 in result order.
             frec.caption = i + 1
             Dim grec As New GraphyRec
-            Dim gjObj As CadLib.GraphicsBlock = CadObj.GetObjValue(girderFno, KDGirders(i), grec)
+            Dim gjObj As CadLib.GraphicsBlock = CadObj.GetObjValue(girderFno, typeFid, grec)
             ' Label width follows the member's type read into grec.
             Dim lineSize As Integer = GraphySizeClass.GetGirderWidthBytype(grec.type)
             If TypeOf gjObj Is CadLib.PolyLineBlock Then
@@ -248,6 +252,7 @@ Public Class TestClass
                 Dim EndAng As Double = 360 - DirectCast(gjObj, CadLib.ArcBlock).StartAng '测试过数据发现顺时针，调整角度2010-8-3
                 AddArcFont(tepfno, frec, CadObj, originPt, radius, startAng, EndAng, lineSize, 0)
             End If
+            Next
 
         Next
         CadObj.Repaint(1)
