@@ -63,6 +63,11 @@ Public Class TipCeilingClass
     End Sub
 
     Public Overrides Sub TextEnter(ByVal Value1 As String, ByVal Value2 As String)
+        If Not IsNumeric(Value1) Then
+            Return
+        End If
+        If SupportPs Is Nothing Then Return
+        If SupportPtHeight IsNot Nothing AndAlso SupportPtHeight.Length >= SupportPs.Length Then Return
         If SupportPtHeight Is Nothing Then
             ReDim SupportPtHeight(0)
             Dim Height As Integer = 0
@@ -141,6 +146,9 @@ Public Class TipCeilingClass
         ' After sorting, index 0 holds the lowest height, so that is the height stored.
         Dim height As Integer = SupportPtHeight(0)
         Dim status As Integer = ApendTipCeilingPapram(RealZSCNO, fid, pt1, pt2, angle, height)
+        If status = -1 Then
+            Return
+        End If
         Dim NewRc As New GraphyRec
         CadObj.GetRecByfid(RealZSCNO, fid, NewRc)
         ' The element's status is replaced by the new lay_cpt_item ID, which links it to the
@@ -247,6 +255,10 @@ Public Class TipCeilingClass
             Dim pt As PointDouble = NormalLineInterSect(SupportPs(0), SupportPs(1), SupportPs(2))
 
             Dim k As Double = GetPtToLine(SupportPs(1), SupportPs(2), SupportPs(0))
+            If k = 0 Then
+                MsgBox("支撑点不能再一条直线上！")
+                Return -1
+            End If
 
             ' The foot of the perpendicular from point 0 replaces point 1 before it is stored.
             SupportPs(1) = pt
@@ -331,7 +343,7 @@ Public Class TipCeilingClass
         Dim cpthei As Integer = 0
         Dim whichSide As Integer = 0
         If Not Getlay_cpt_itemIds(status, cptType, cptWidth, cpthei, whichSide) Then
-            Return Nothing
+            Return -1
         End If
         ParamID = GetLay_cpt_itemNextId()
         tipParamID = Getlay_tipBoard_paramNextId()
