@@ -5,6 +5,8 @@
 Public Class UnionBoardClass
     Inherits BoardClass
 
+    Private boardCreated As Boolean
+
     Public Overrides Sub Init()
         InitLayer("临时图层")
         SetInitState()
@@ -129,6 +131,10 @@ Public Class UnionBoardClass
 
         ' The merged slab takes its type and source record from the first selected slab.
         CreateDrawBoard(typ, RealPBCNO, fidarry(0))
+        If Not boardCreated Then
+            SetInitState()
+            Return
+        End If
 
         ' The originals are deleted only after the merged slab has been added.
         For Each fid In fidarry
@@ -162,6 +168,7 @@ Public Class UnionBoardClass
         CadObj.GetAllObjs(fno, objs)
         Close.CalParamByfids(CadObj, fno, objs)
         Close.GetMaxCloseArea(CadObj, cloObjs, HoleObjs)
+        boardCreated = cloObjs IsNot Nothing AndAlso cloObjs.Length > 0
         If cloObjs Is Nothing OrElse cloObjs.Length = 0 Then
             CadObj.ClearSelected(True)
             Exit Sub
