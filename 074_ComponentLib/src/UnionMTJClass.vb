@@ -6,6 +6,8 @@ Imports Func
 ''' </summary>
 Public Class UnionMTJClass
     Inherits LayMTJClass
+    ' Set when the last merge created at least one raft.
+    Private unionCreated As Boolean
     Public Sub New()
         MyBase.New()
     End Sub
@@ -98,10 +100,13 @@ Public Class UnionMTJClass
 
             Next
             Me.CadObj.NewStep()
+            Me.unionCreated = False
             Me.CreateMTJ(MTJType)
-            For Each index In fids
-                Me.Delete(RealMTCNO, index)
-            Next
+            If Me.unionCreated Then
+                For Each index In fids
+                    Me.Delete(RealMTCNO, index)
+                Next
+            End If
             Me.SetInitState()
             Me.CadObj.Repaint(1)
         Else
@@ -186,6 +191,7 @@ Public Class UnionMTJClass
         rec.caption = Func.DBOperationClass.GetNameByType(rec.type)
         Dim LayerCode As Integer = Func.DBOperationClass.GetLayPenCode(rec.type)
         AddUnion(Me.RealMTCNO, rec, Me.CadObj, polylinBlk, arcBlk, LayerCode, 0)
+        Me.unionCreated = True
         Dim pt As PointDouble = GetLabLoction(polylinBlk, arcBlk)
         Me.AddMTJFont(Me.RealMTFCNO, rec, Me.CadObj, pt, pt, LayerCode)
     End Sub
