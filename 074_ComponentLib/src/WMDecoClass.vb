@@ -152,6 +152,8 @@ Public Class WMDecoClass
                     '有装饰条
 
                     If Not LayParamClass.GetLay_cpt_tipboard_param(tipIndex, pt1.X, pt1.Y, pt2.X, pt2.Y, angle, height) Then
+                        SetCreateByBoardInitState()
+                        CadObj.Repaint(1)
                         Return
                     End If
 
