@@ -150,7 +150,7 @@ NextPart:
         Dim WallIntObj As GraphicsBlock = CadObj.GetObjValue(fno + 1, fid)
         ' An object that is missing leaves its points at their defaults.
         If Not WallIntObj Is Nothing Then WallIntObj.GetBegEndPoint(IntPt1, IntPt2)
-        Dim WallOutObj As GraphicsBlock = CadObj.GetObjValue(fno, fid)
+        Dim WallOutObj As GraphicsBlock = CadObj.GetObjValue(fno + 2, fid)
         Dim OutPt3 As New PointDouble, OutPt4 As New PointDouble
         If Not WallOutObj Is Nothing Then WallOutObj.GetBegEndPoint(OutPt3, OutPt4)
         DeleteCloseLine(fno, MedPt1, MedPt2, IntPt1, IntPt2, OutPt3, OutPt4, MedPt1)
@@ -505,7 +505,7 @@ Part1:
                     Dim tPts() As PointDouble = Nothing
                     ComponentMath.GetArcLineIntersectPt(tFirstPoint, tSecondPoint, _
                        ArcBlock1, ArcBlock2, ArcBlock4, ArcBlock3, tPts)
-                    If tPts Is Nothing Then Exit For
+                    If tPts Is Nothing Then Continue For
                     For j As Integer = 0 To tPts.Length - 1
                         If ComponentMath.IsArcLineBreak(ArcBlock1, ArcBlock2, ArcBlock4, ArcBlock3, tFirstPoint, tSecondPoint, tPts(j)) Then
                             YL = True
@@ -718,14 +718,20 @@ Part1:
                 ' tareBr is the foot, on the new segment, of whichever end of the existing wall
                 ' projects inside that segment.
                 If ComponentMath.IsBreakLine(rpt1, rpt2, Pt10) Then
-                    tareBr = Pt10
+                    tareBr = Pt10 : Flag = 1
                 ElseIf ComponentMath.IsBreakLine(rpt1, rpt2, Pt11) Then
-                    tareBr = Pt11
+                    tareBr = Pt11 : Flag = 1
                 End If
                 ' The end of the new wall that projects onto the existing wall is pulled back to
                 ' tareBr. rpt1 is checked before rpt2.
                 Pt10 = ComponentMath.NormalLineInterSect(rpt1, pt1, pt2)
                 Pt11 = ComponentMath.NormalLineInterSect(rpt2, pt1, pt2)
+                If Flag = 0 Then
+                    If ComponentMath.IsBreakLine(pt1, pt2, Pt10) AndAlso ComponentMath.IsBreakLine(pt1, pt2, Pt11) Then
+                        rpt1 = Nothing : rpt2 = Nothing : Return True
+                    End If
+                    Return False
+                End If
                 If ComponentMath.IsBreakLine(pt1, pt2, Pt10) Then
                     rpt1 = tareBr : Return True
                 ElseIf ComponentMath.IsBreakLine(pt1, pt2, Pt11) Then
@@ -751,14 +757,14 @@ Part1:
         If Cfnos Is Nothing Or Cfids Is Nothing Then Exit Sub
         For i As Integer = 0 To Cfnos.Length - 1
             If Cfnos(i) = DoorClass.MCNO Then
-                Dim DoorCpt As New SetMCDClass() : fno = GetRealCNO(DoorClass.MCNO)
+                Dim DoorCpt As New SetMCDClass() : fno = LayerObjectClass.Swalefno(wfno, DoorClass.MCNO)
                 theRec = New GraphyRec()
                 CadObj.GetRecByfid(fno, Cfids(i), theRec)
                 DoorCpt.ReDrawByWallfid(CadObj, Cfids(i), theRec.type)
             ElseIf Cfnos(i) = QFGGirderClass.QFGLCNO Then
-                Dim GirderCpt As New QFGGirderClass() : fno = GetRealCNO(QFGGirderClass.QFGLCNO)
+                Dim GirderCpt As New QFGGirderClass() : fno = LayerObjectClass.Swalefno(wfno, QFGGirderClass.QFGLCNO)
                 Dim girder As New GraphyRec()
-                CadObj.GetRecByfid(GetRealCNO(QFGGirderClass.QFGLCNO), Cfids(i), girder)
+                CadObj.GetRecByfid(fno, Cfids(i), girder)
                 GirderCpt.ReDrawByWallfid(CadObj, Cfids(i), girder.type)
             End If
         Next
@@ -1203,7 +1209,7 @@ Part1:
             theRecs(theRecs.Length - 1) = fid
             theRecs1(theRecs1.Length - 1) = theWallRec.status
             CO2 = CadObj.GetObjValue(RealQCNO1, fid)
-            If CO2 Is Nothing Then Continue For
+            If CO2 Is Nothing Then CO2 = CO1
             If penvalue1 Is Nothing Then
                 ReDim Preserve penvalue1(0)
             Else
@@ -1211,7 +1217,7 @@ Part1:
             End If
             If CO2.PenCode Mod 2 = 0 Then penvalue1(penvalue1.Length - 1) = 1 Else penvalue1(penvalue1.Length - 1) = 0
             CO3 = CadObj.GetObjValue(RealQCNO2, fid)
-            If CO3 Is Nothing Then Continue For
+            If CO3 Is Nothing Then CO3 = CO1
             If penvalue2 Is Nothing Then
                 ReDim Preserve penvalue2(0)
             Else
@@ -1219,7 +1225,7 @@ Part1:
             End If
             If CO3.PenCode Mod 2 = 0 Then penvalue2(penvalue2.Length - 1) = 1 Else penvalue2(penvalue2.Length - 1) = 0
             Dim CO4 As GraphicsBlock = CadObj.GetObjValue(RealQFCNO, fid)
-            If CO4 Is Nothing Then Continue For
+            If CO4 Is Nothing Then CO4 = CO1
             If penvalue3 Is Nothing Then
                 ReDim Preserve penvalue3(0)
             Else
