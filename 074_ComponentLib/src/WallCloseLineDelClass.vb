@@ -57,6 +57,7 @@ Public Class WallCloseLineDelClass
                         If rec.type = -1 Then
                             Continue For
                         End If
+                        If blk Is Nothing Then Continue For
 
                         blk.GetBegEndPoint(pt, pt3)
                         If Func.ComponentMath.IsSamePoint(pt1, pt) Or Func.ComponentMath.IsSamePoint(pt1, pt3) Or _
@@ -74,6 +75,7 @@ Public Class WallCloseLineDelClass
             If fids2 IsNot Nothing Then
                 For j As Integer = 0 To fids2.Length - 1
                     blk = CadObj.GetObjValue(fno + 1, fids2(j))
+                    If blk Is Nothing Then Continue For
                     blk.GetBegEndPoint(pt, pt3)
                     If Func.ComponentMath.IsSamePoint(pt1, pt) Or Func.ComponentMath.IsSamePoint(pt1, pt3) Or _
                                    Func.ComponentMath.IsSamePoint(pt2, pt) Or Func.ComponentMath.IsSamePoint(pt2, pt3) Then
