@@ -43,14 +43,16 @@ Public Class WallExtendClass
                 CadObj.NewStep()
                 Dim msp As New Func.MarqueeProgressClass
                 msp.StartProgress("正在墙在柱内相交...")
-                ' An error inside ExtendWall is swallowed, and SetInitState is then skipped, so
-                ' the column selection stays.
+                ' An error inside ExtendWall is shown to the user, and the column selection is
+                ' then reset.
                 Try
                     Dim fids() As Integer = Nothing
                     FilterFid(CadObj.SelectFid, fids)
                     ExtendWall(fids, extendvalue)
                     SetInitState()
-                Catch
+                Catch ex As Exception
+                    Windows.Forms.MessageBox.Show(ex.Message)
+                    SetInitState()
                 Finally
                     msp.EndProgress()
                 End Try
@@ -70,7 +72,7 @@ Public Class WallExtendClass
     ''' <summary>
     ''' Returns the first meeting point of the two walls' center lines that lies inside path, or
     ''' Nothing. Candidates are tested in the order the intersection helpers return them. IsParallel
-    ''' is set for collinear lines and for every pair of arcs.
+    ''' is set for collinear lines and for a pair of arcs on the same circle.
     ''' </summary>
     Private Function GetTowObjPt(ByVal Obj1 As CadLib.GraphicsBlock, ByVal Obj2 As CadLib.GraphicsBlock, ByVal path As Drawing.Drawing2D.GraphicsPath, ByRef IsParallel As Boolean) As CadLib.PointDouble
         Dim pts() As CadLib.PointDouble = Nothing
@@ -134,9 +136,9 @@ Public Class WallExtendClass
                 Dim S1 As Double
                 S1 = 360 - CType(Obj2, CadLib.ArcBlock).StartAng
                 Func.ComponentMath.GetTowArcIntersectPt(oriPt1, raduis1, E1, S2, oriPt2, raduis2, E2, S1, pts)
-                ' This flag is set even when the two arcs cross, so ExtendWall always takes its
-                ' parallel branch for a pair of arcs.
-                IsParallel = True
+                ' This flag is set only when the two arcs lie on the same circle, so crossing
+                ' arcs are handled as a crossing in ExtendWall.
+                IsParallel = (Func.ComponentMath.IsSamePoint(oriPt1, oriPt2) AndAlso Abs(raduis1 - raduis2) < 1)
             End If
         End If
         If pts Is Nothing Then
