@@ -112,7 +112,11 @@ Public Class WallForm
         '选择墙的范围
         Me.Visible = False
         ReckonObj.SetCurComponet(getSign)
-        If SetInitState("选择转化墙的范围") = False Then Return
+        If SetInitState("选择转化墙的范围") = False Then
+            Me.Visible = True
+            ReckonObj.SetCurComponet(Nothing)
+            Return
+        End If
         AddHandler CadObj.ComponentRightClick, AddressOf ComponentSelectRightClick
         AddHandler CadObj.ComponentKeyPress, AddressOf ComponentSelectKeyPress
     End Sub
@@ -261,11 +265,13 @@ Public Class WallForm
 
     Private Sub GraphicsAdd(ByVal obj As GraphicsBlock, ByRef lines As Collection, ByRef arcs As Collection)
         If TypeOf obj Is PolyLineBlock Then
-            Dim line1 As LineShape = New LineShape
-            ' Only vertices 0 and 1 become a line; later vertices of the polyline are not read.
-            line1.Pt1 = DirectCast(obj, PolyLineBlock).ps(0)
-            line1.pt2 = DirectCast(obj, PolyLineBlock).ps(1)
-            lines.Add(line1)
+            ' Each pair of neighbouring vertices becomes one line.
+            For k As Integer = 0 To DirectCast(obj, PolyLineBlock).ps.Length - 2
+                Dim line1 As LineShape = New LineShape
+                line1.Pt1 = DirectCast(obj, PolyLineBlock).ps(k)
+                line1.pt2 = DirectCast(obj, PolyLineBlock).ps(k + 1)
+                lines.Add(line1)
+            Next
         ElseIf TypeOf obj Is ArcBlock Then
             Dim arc1 As ArcShape = New ArcShape
             arc1.OriginPt = ComponentMath.GetOriginPtByMbr(obj.DblMbr)
