@@ -113,6 +113,7 @@ Public Class WalllCopyClass
                 Else
                     DirecFlag = True
                     OffLength = Func.ComponentMath.CalcDistance(CadObj.TraceReal(0), CadObj.TraceReal(1))
+                    CadObj.ResetTracePS()
                     Dim str As String = "确定方向"
                     CadObj.SetStatusTip(str)
                     CadObj.SetTipInfo(CadLib.TipType.LeftInfo, str)
