@@ -131,7 +131,7 @@ Public Class YinCangXianShiDlg
                 strsql = "select a.name,a.value from pub_cpt_property a ,pub_cpt_item b where b.id=? and b.pid=a.pid and  (a.name='楼层 顶标高(mm)' or a.name='楼层 底标高(mm)' or a.name='基础顶绝对标高(mm)')"
                 g_db.SqlParameters.Clear()
                 g_db.SqlParameters.Add(Math.Abs(type), Nothing, Nothing, Nothing)
-                g_db.QueryInterfacePara(strsql, ds, "")
+                If Not g_db.QueryInterfacePara(strsql, ds, "") Then Return
                 If ds.Tables(0).Rows.Count = 0 Then
                     Return
                 ElseIf ds.Tables(0).Rows.Count = 1 Then
@@ -183,6 +183,7 @@ Public Class YinCangXianShiDlg
             Me.fnofidsObjs.Add(fnoinfo, CStr(fid))
             ycfidsCol.Add(fid)
         End If
+        If fnoinfo.Contains(CStr(fno)) Then Return
 
         Dim rec As New GraphyRec()
         Dim Obj1 = CadObj.GetObjValue(fno, fid, rec)
@@ -238,6 +239,10 @@ Public Class YinCangXianShiDlg
             ' One new fid per component, shared by all its fnos, and the original fid is not
             ' reused.
             Dim newfid As Integer = ProjFid.NextVal()
+            Me.fnosCol.Add(fnosCol, CStr(newfid))
+            For k As Integer = 0 To Me.grdCPtInfo.Rows.Count - 1
+                If CInt(Me.grdCPtInfo.Rows(k).Cells(0).Value) = fid Then Me.grdCPtInfo.Rows(k).Cells(0).Value = newfid
+            Next
             Dim j As Integer = 0
             For j = 0 To fnosCol.Length - 1
                 Dim ObjsCol As Collection = fnoObjsCol(CStr(fnosCol(j)))
