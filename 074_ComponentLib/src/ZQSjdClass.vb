@@ -451,6 +451,9 @@ Public Class ZQsjdClass
                     Else
                         Dim newstat As Integer
                         newstat = EditParam(jcfno, jcfid, sfno, fidArr(i))
+                        If newstat = 0 Then
+                            Continue For
+                        End If
                         ' The item id returned by EditParam is the link from the graphic to
                         ' its new record.
                         rec.status = newstat
@@ -481,6 +484,9 @@ Public Class ZQsjdClass
                     Else
                         Dim newstat As Integer
                         newstat = EditParam(jcfno, jcfid, sfno, fidArr(i))
+                        If newstat = 0 Then
+                            Continue For
+                        End If
                         rec.status = newstat
                         Cadobj.EditObject(sfno, rec.fid, wallagraphy, rec)
                         ' A wall has up to three companion graphics, on sfno + 1 to sfno + 3.
@@ -653,8 +659,8 @@ Public Class ZQsjdClass
         propertypt = New PointDouble
         proppertypt1 = New PointDouble
         Dim nextId As Integer
-        ' With itemID 0, the property fields stay empty and the points stay at the origin, yet
-        ' a record is still inserted.
+        ' With itemID 0, the label fields stay empty and the points stay at the origin, yet
+        ' a record is still inserted with the computed height.
         If itemID <> 0 Then
 
             If Not Getlay_cpt_property(itemID, propertypt, property1, proppertypt1, proppara, dzstr, proppara1, address) Then
@@ -670,6 +676,8 @@ Public Class ZQsjdClass
             address = 0
 
         End If
+        dzstr = CStr(dz)
+        proppara1 = dzstr
         ' New property and item rows are always appended. The existing rows are not changed,
         ' and the returned item id becomes the element's status.
         Dim nextpropid As Integer = GetLay_cpt_propertyNextId()
