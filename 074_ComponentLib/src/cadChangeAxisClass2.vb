@@ -101,6 +101,7 @@ Public Class CADChangeAxisClass2
         DeleteSameZF()
 
         zfGroupCol.Clear()
+        zfLeaveCol.Clear()
         GetGroupZF()
         GetGroupLine()
 
@@ -527,10 +528,10 @@ Public Class CADChangeAxisClass2
                         If GetPtToLine(zfgrp0.origpt, zf0.origpt, zfgexp.origpt) < zfminlen Then
                             ' A marker of an earlier run moves to the new run when its distance to
                             ' the new run's nearest marker is shorter than the distance to its
-                            ' nearest neighbour in its own run.
+                            ' nearest neighbour in its own run, and its own run keeps at least two.
                             GetListMinAngle1(zfgrp, zfgexp.origpt, minlen0)
                             GetListMinlen(CType(grplinelist.Item(j), ArrayList), k, minlen1)
-                            If minlen0 < minlen1 Then
+                            If minlen0 < minlen1 AndAlso CType(grplinelist.Item(j), ArrayList).Count > 2 Then
                                 zfgrp.Add(CType(grplinelist.Item(j), ArrayList).Item(k))
                                 CType(grplinelist.Item(j), ArrayList).RemoveAt(k)
                                 ' k is not advanced, because RemoveAt shifts the next marker into
