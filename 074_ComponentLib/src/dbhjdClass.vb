@@ -101,6 +101,7 @@ Public Class dbhjdClass
                 CadObj.NewStep()
                 ApendArcHJD(OriginPt, Radius, StartAngle, EndAngle, width, GetCurType())
                 MouseMoveFlag = False
+                SetInitState()
             End If
         End If
 
@@ -205,12 +206,11 @@ Public Class dbhjdClass
                     ' trim existing strips against the shortened segment, merge parallel
                     ' overlaps, and draw it.
                     LengthShortLine1(pt1, pt2)
-                    ' Segment i takes its type from Curtypes(i / 2). VB's "/" gives a Double,
-                    ' and the index is rounded half-to-even, so i = 1 reads entry 0 and i = 3
-                    ' reads entry 2.
-                    LengthShortLine2(pt1, pt2, Curtypes(i / 2))
-                    YCLParallel(pt1, pt2, Curtypes(i / 2))
-                    DrawGirder(pt1, pt2, Curtypes(i / 2))
+                    ' Segment i takes its type from Curtypes(i), the entry added when its end
+                    ' point was entered.
+                    LengthShortLine2(pt1, pt2, Curtypes(i))
+                    YCLParallel(pt1, pt2, Curtypes(i))
+                    DrawGirder(pt1, pt2, Curtypes(i))
                 Next
                 CadObj.Repaint(1)
                 SetInitState()
@@ -1034,6 +1034,9 @@ Public Class dbhjdClass
         Dim Ps2() As PointDouble = Nothing
         Dim dbGirderWidth As Integer = GetHJDWidth(DBOperationClass.GetPubId(type))
         GetGirderPs(pt1, pt2, dbGirderWidth / 2, Ps1, Ps2)
+        If HJDAttribute.ComboLeftWidth.Text = "" Then
+            Exit Sub
+        End If
         ApendHJD(Ps1, Ps2, type)
     End Sub
 
