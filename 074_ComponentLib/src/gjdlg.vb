@@ -524,8 +524,11 @@ Public Class gjdlg
         p = New Drawing2D.GraphicsPath
 
         ' Style 2 is FontStyle.Italic. Only the path bounds are used, for width and height.
-        p.AddString(obj.TextStr, New FontFamily("arial"), 2, obj.TextSize, New Point(0, 0), StringFormat.GenericDefault)
+        Using ff As New FontFamily("arial")
+            p.AddString(obj.TextStr, ff, 2, obj.TextSize, New Point(0, 0), StringFormat.GenericDefault)
+        End Using
         mbr = p.GetBounds()
+        p.Dispose()
 
 
         sizeObj.Width = mbr.Width
@@ -1001,8 +1004,19 @@ Public Class gjdlg
                 obj = srcCad.GetObjValue(fno, objids(i))
                 If TypeOf obj Is CadLib.PolyLineBlock Then
                     pts = CType(obj, CadLib.PolyLineBlock).ps
+                    pt1 = Nothing
+                    pt2 = Nothing
+                    obj.GetBegEndPoint(pt1, pt2)
+                    Insertpub_cpt_ZDYgjgraphy(gjid, 1, pt1.X, pt1.Y, pt2.X, pt2.Y)
                 ElseIf TypeOf obj Is CadLib.ArcBlock Then
-                    Continue For
+                    pt1 = Func.ComponentMath.GetOriginPtByMbr(obj.DblMbr)
+                    Dim arcRadius As Double = Func.ComponentMath.GetRadiusByMbr(obj.DblMbr)
+                    Dim arcStartAng As Double = 360 - CType(obj, CadLib.ArcBlock).EndAng
+                    Dim arcEndAng As Double = 360 - CType(obj, CadLib.ArcBlock).StartAng
+                    pt2 = Func.ComponentMath.GetExtendPt(pt1, arcStartAng, arcRadius)
+                    pt3 = Func.ComponentMath.GetExtendPt(pt1, arcEndAng, arcRadius)
+                    p = Func.ComponentMath.GetExtendPt(pt1, (arcStartAng + arcEndAng) / 2, arcRadius)
+                    Insertpub_cpt_ZDYgjgraphy(gjid, 0, pt2.X, pt2.Y, pt3.X, pt3.Y, p.X, p.Y)
                 ElseIf TypeOf obj Is CadLib.UnionBlock Then
                     objs = CType(obj, CadLib.UnionBlock).data
                     For j = 1 To objs.Count
@@ -1073,7 +1087,7 @@ Public Class gjdlg
                 End If
 
             Next
-
+        End If
 
             objids = Nothing
             srcCad.GetAllObjs(fno + 2, objids)
@@ -1090,8 +1104,6 @@ Public Class gjdlg
                     Insertpub_cpt_ZDYgjblname(gjid, tname, "", textpt.X, textpt.Y)
                 Next
             End If
-
-        End If
 
 
     End Sub
