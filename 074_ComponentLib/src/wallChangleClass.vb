@@ -491,7 +491,7 @@ Public Class wallChangleClass
         Dim walllinecolls As New Collection
         ' Item i is removed on every pass and i never moves on, so this runs until at most one
         ' line is left. That last line goes into no group.
-        While (i <= lines.Count - 1)
+        While (lines IsNot Nothing AndAlso i <= lines.Count - 1)
             le0 = lines(i)
             walllinecolls = New Collection
             walllinecolls.Add(le0)
@@ -618,7 +618,7 @@ Public Class wallChangleClass
                                         Exit For
                                     Else
                                         If Math.Abs(dNewLen - len) <= 5 Then '长度差都一样,取墙厚大的
-                                            If (iOldWidth > CInt(widthcol.Item(iold))) Then
+                                            If (iNewWidth > CInt(widthcol.Item(iold))) Then
                                                 Exit For
                                             Else
                                                 iNewWidth = widthcol.Item(iold)
@@ -919,7 +919,7 @@ Public Class wallChangleClass
         Dim arc0, arc1, arc2 As ArcShape
         Dim bret As Boolean = False
         Dim width As Integer
-        While (i <= arcs.Count - 1)
+        While (arcs IsNot Nothing AndAlso i <= arcs.Count - 1)
             arc0 = arcs.Item(i)
             bret = False
             j = i + 1
