@@ -103,12 +103,11 @@ Public Class AddResultForm
         selectStart = formula.CellEdit.SelectionStart
         selectLength = formula.CellEdit.SelectionLength
         Dim databuff As Integer = 0
-        ' databuff is passed by value, so it is still 0 when it is used below.
-        If Not Updatepub_cpt_formula(formula.grdQdDe.CurrentRow.Cells(0).Value, selectStart, selectLength, e.Node.Text.Length, databuff) Then
+        If formula.grdQdDe.CurrentCell.Value IsNot Nothing AndAlso CStr(formula.grdQdDe.CurrentCell.Value).Length < selectStart + selectLength Then Exit Sub
+        ' databuff receives the tail length of a reference cut by the selection.
+        If Not Updatepub_cpt_formula(formula.grdQdDe.CurrentRow.Cells(0).Value, selectStart, selectLength, e.Node.Text.Length + e.Node.Parent.Text.Length + 2, databuff) Then
             Exit Sub
         End If
-        If formula.grdQdDe.CurrentCell.Value Is Nothing Then Exit Sub
-        If CStr(formula.grdQdDe.CurrentCell.Value).Length < selectStart + selectLength + databuff Then Exit Sub
         If CStr(formula.grdQdDe.CurrentCell.Value) Is Nothing Then
             formula.grdQdDe.CurrentCell.Value = e.Node.Text & "【" & e.Node.Parent.Text & "】"
         Else
@@ -131,7 +130,7 @@ Public Class AddResultForm
     ''' Returns False only when the insertion point is inside a reference. In every other case it
     ''' shifts or deletes the references at or after start and returns True.
     ''' </summary>
-    Public Function Updatepub_cpt_formula(ByVal pid As Integer, ByVal start As Integer, ByVal selectLength As Integer, ByVal textLength As Integer, ByVal bdata As Integer) As Boolean
+    Public Function Updatepub_cpt_formula(ByVal pid As Integer, ByVal start As Integer, ByVal selectLength As Integer, ByVal textLength As Integer, ByRef bdata As Integer) As Boolean
         Dim start_index, end_index, end_select As Integer
         Dim dSet As DataSet = Nothing
         ' Rows must be ordered by start_index, because bdata builds up while walking them and only
@@ -160,9 +159,9 @@ Public Class AddResultForm
             start_index = dSet.Tables(0).Rows(i).Item(1)
             end_index = dSet.Tables(0).Rows(i).Item(2)
             If start <= start_index Then
-                If end_select < start_index Then
+                If end_select <= start_index Then
                     ' A reference lying wholly after the selection moves by the net length change.
-                    ' Example: reference 10..13, start 4, selection 2, value length 4, bdata 0
+                    ' Example: reference 10..13, start 4, selection 2, inserted length 4, bdata 0
                     ' gives data 2, so it becomes 12..15.
                     data = textLength - selectLength - bdata
                     Call Updatepub_cpt_formula_results(dSet.Tables(0).Rows(i).Item("id"), start_index + data, end_index + data)
@@ -170,7 +169,7 @@ Public Class AddResultForm
                     ' If the selection ends inside this reference, its leftover tail is added to
                     ' bdata, which reduces the shift applied to the references after it.
                     If start_index <= end_select And end_select <= end_index Then
-                        bdata += end_index - end_select
+                        bdata += end_index - end_select + 1
                     End If
                     ' A reference that begins at or after start and is reached by the selection
                     ' end is removed, since its text is being overwritten.
