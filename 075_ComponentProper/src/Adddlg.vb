@@ -29,8 +29,10 @@ Public Class Adddlg
         If (ds.Tables(0).Rows.Count = 0) Then
             Return
         End If
-        ' Only the first matching row is shown, so the grid holds at most one row.
-        gridAdd.Rows.Add(ds.Tables(0).Rows(0)("id"), ds.Tables(0).Rows(0)("name"), ds.Tables(0).Rows(0)("value"))
+        ' Every matching row is shown, one grid row per additional size.
+        For Each dr As DataRow In ds.Tables(0).Rows
+            gridAdd.Rows.Add(dr("id"), dr("name"), dr("value"))
+        Next
 
     End Sub
     Private Sub UpdateIns_cpt_item_detail_add()
