@@ -95,7 +95,7 @@ Public Class CalcRuleDlg
         txtcondition.Text = ""
         Dim dsitems As DataSet = Nothing
         Dim sql As String = Nothing
-        sql = "select b.name,a.value from pub_cpt_condition a,pub_cpt_countrule_Proper b where a.pid=? and a.flid=b.id and ( b.pid=0 or b.pid in (select b.pid from pub_cpt_count a,pub_cpt_graphy b where a.id=? and a.pid=b.id )) order by a.id"
+        sql = "select b.name,a.value from pub_cpt_condition a,pub_cpt_countrule_Proper b where a.pid=? and a.flid=b.id and ( b.pid=0 or b.pid in (select b.id from pub_cpt_count a,pub_cpt_graphy b where a.id=? and a.pid=b.id )) order by a.id"
         g_db.SqlParameters.Clear()
         g_db.SqlParameters.Add(id)
         g_db.SqlParameters.Add(id)
@@ -107,7 +107,7 @@ Public Class CalcRuleDlg
         For i = 0 To dsitems.Tables(0).Rows.Count - 1
             Dim itemName As String = dsitems.Tables(0).Rows(i).Item("name")
             ' Numeric entries are shown by their stored value instead of the placeholder name.
-            If itemName = "自定义数值(默认为1)" Then
+            If itemName = "数值(默认为1)" Then
                 txtcondition.Text += CStr(dsitems.Tables(0).Rows(i).Item("value"))
             Else
                 txtcondition.Text += itemName
