@@ -117,6 +117,7 @@ Public Class CptSizeUpdataWin
         ' before LoadGraphyParam has built Paramvalue. This guard makes those early calls do
         ' nothing.
         If Paramvalue Is Nothing Then Exit Sub
+        If Me.bmp IsNot Nothing Then Me.bmp.Dispose()
         Me.bmp = New Bitmap(Me.pnlShow.Width, Me.pnlShow.Height)
         Dim cptId As Integer = Me.gridcomponent.CurrentRow.Cells(0).Value               '实例构件的ID
         Dim pubId As Integer = DBOperationClass.GetPubId(cptId)              '公有构件的ID
@@ -125,9 +126,11 @@ Public Class CptSizeUpdataWin
         Dim value() As Integer = Nothing    '尺寸的值
         GetParamValues(cptId, value)           '得到尺寸值
         Dim textcoll As New Collection
+        Dim blankBmp As Bitmap = Me.bmp
         ' Me.index is handed to Drawgraphy here. It is read later when sizes are rebuilt for
         ' custom sections, so it must belong to the currently shown row.
         rfg.Drawgraphy(graphyid, pnlShow, Me.bmp, value, pubId, textcoll, Me.index)                 '得到实例构件公共值并给实调用构建公共图形函数
+        If blankBmp IsNot Me.bmp Then blankBmp.Dispose()
         If Not textcoll Is Nothing Then       '文本框Textcollection
             For i As Integer = 1 To textcoll.Count
                 AddHandler CType(textcoll.Item(i), TextBox).KeyDown, AddressOf TextKeyDown
@@ -395,7 +398,7 @@ Public Class CptSizeUpdataWin
             g_db.SqlParameters.Add(Math.Abs(value))
             g_db.SqlParameters.Add(Math.Abs(id))
             g_db.SqlParameters.Add(pid)
-            If g_db.ExecSQLPara(sqlstring, True, "更新公共构件图形参数出错！", CommandType.Text) = False Then Return True
+            If g_db.ExecSQLPara(sqlstring, True, "更新公共构件图形参数出错！", CommandType.Text) = False Then Return False
             Return True
         End If
     End Function
@@ -529,6 +532,7 @@ Public Class CptSizeUpdataWin
         ' the query fails.
         Dim pubnextid As Integer = GetNextPub_cpt_itemId()
         pubEndid = pubnextid
+        If pubnextid = 0 Then Return False
         Dim dataset1 As DataSet = Nothing
         Dim sqlstring$ = "select * from pub_cpt_item where id =?"
         g_db.SqlParameters.Clear()
@@ -875,7 +879,7 @@ Public Class CptSizeUpdataWin
             ' and detail copies, and the relink, all key on that new id.
             Dim pubendid As Integer
             '录入公共构件
-            InsertPub_cpt_item(curpubid, desript, pubendid)
+            If InsertPub_cpt_item(curpubid, desript, pubendid) = False Then Exit Sub
             '录入公共构件属性
             InsertPub_cpt_item_property(curpubid, pubendid)
             '录入公共构件图形属性
