@@ -11,6 +11,7 @@ Public Class DataCopyFrom
     Public OutPath As String = Nothing
 
     Dim MesgCueStr As String = Nothing
+    Dim fbCopied As Boolean = False
 
     Private Delegate Sub MyMessageEventHandler(ByVal sender As Object, ByVal e As System.EventArgs)
     Private Event MyMessage As MyMessageEventHandler
@@ -440,6 +441,12 @@ Public Class DataCopyFrom
             End If
         Next
         IntDataFile(carcl, True)
+        If Not fbCopied Then
+            MesgCueStr = "导入不成功！"
+            RaiseEvent MyMessage(Me, New System.EventArgs)
+
+            Exit Sub
+        End If
         MesgCueStr = "导入成功！"
         RaiseEvent MyMessage(Me, New System.EventArgs)
 
@@ -469,9 +476,11 @@ Public Class DataCopyFrom
     End Function
 
     Private Sub IntDataFile(ByVal TemOutCptid As ArrayList, Optional ByVal flag As Boolean = False)
+        fbCopied = False
         If TemOutCptid Is Nothing Then Exit Sub
         ' Missing categories are copied first, and the import stops if that step fails.
-        If Not Insertpub_fb() Then Exit Sub
+        fbCopied = Insertpub_fb()
+        If Not fbCopied Then Exit Sub
 
         Dim cptInduct As New Func.CPTInduct
         cptInduct.srcDb = g_dbOut
