@@ -59,6 +59,9 @@ Public Class FormulaCopy
         ProModeFlag = GetProInfoCaleMode(g_dbOut)
         If CurModeFlag <> ProModeFlag Then
             MsgBox("导入的文件跟现有工程的模式不同，请选择相同模式的文件。")
+            CheckedAimCpt.Items.Clear()
+            OutGjCol.Clear()
+            TextBox1.Text = ""
             Exit Sub
         Else
 
@@ -281,6 +284,7 @@ Public Class FormulaCopy
                     End If
                     '公共清单库插入一个记录
                     Insertpub_qdk_QD(sg.qd_no, qdno)
+                    InsertPub_dek_QD(sg.qd_no, qdno)
                     ' Reached only when IsExistNoByCol was False, so the key is new;
                     ' Collection.Add throws on a duplicate key.
                     qdChanglecol.Add(qdno, sg.qd_no)
@@ -292,6 +296,7 @@ Public Class FormulaCopy
                         Dim de As SGData
                         For i2 As Integer = 1 To decol1.Count
                             de = decol1.Item(i2)
+                            de.parent_qd_no = qdno
                             insert_pub_cpt_formula_de(de, curgjid, curfid)
                         Next
                     End If
@@ -326,7 +331,10 @@ Public Class FormulaCopy
                         insert_pub_cpt_formula_qd(sg, curgjid, curfid)
                     End If
                 Else
-                    Insertpub_qdk_QD(sg.parent_qd_no, sg.parent_qd_no)
+                    If Not IsExistNoByCol(sg.parent_qd_no) Then
+                        Insertpub_qdk_QD(sg.parent_qd_no, sg.parent_qd_no)
+                        qdChanglecol.Add(sg.parent_qd_no, sg.parent_qd_no)
+                    End If
                     InsertPub_dek_CS(sg.parent_qd_no, sg.qd_no, sg.parent_qd_no)
                     insert_pub_cpt_formula_qd(sg, curgjid, curfid)
                 End If
@@ -518,13 +526,18 @@ Public Class FormulaCopy
             g_dbOut.SqlParameters.Clear()
             g_dbOut.SqlParameters.Add(outgjid)
             If Not g_dbOut.QueryInterfacePara(sql, outrs, "读取计算项目失败！") Then Exit Sub
-            If outrs.Tables(0).Rows.Count = 0 Then Exit Sub
+            If outrs.Tables(0).Rows.Count = 0 Then Continue For
+            Dim baseid As Integer = GetNextFormalid()
+            Dim idmap As New System.Collections.Generic.Dictionary(Of String, Integer)
+            For i1 As Integer = 0 To outrs.Tables(0).Rows.Count - 1
+                idmap(Convert.ToString(outrs.Tables(0).Rows(i1).Item(0))) = baseid + i1
+            Next
             For i1 As Integer = 0 To outrs.Tables(0).Rows.Count - 1
                 sql = "insert into pub_cpt_formula values(?,?,?,?,?,?,?,?,?,?,?,?)"
                 g_db.SqlParameters.Clear()
                 ' Column positions 0 to 11 follow the source table; position 1, the source pid, is
-                ' replaced by curgjid.
-                g_db.SqlParameters.Add(outrs.Tables(0).Rows(i1).Item(0)) 'id
+                ' replaced by curgjid, and id and parent_id are given new ids in this project.
+                g_db.SqlParameters.Add(baseid + i1) 'id
                 g_db.SqlParameters.Add(curgjid) 'pid
                 g_db.SqlParameters.Add(outrs.Tables(0).Rows(i1).Item(2)) 'qd_no
                 g_db.SqlParameters.Add(outrs.Tables(0).Rows(i1).Item(3)) 'qd_name
@@ -533,7 +546,12 @@ Public Class FormulaCopy
                 g_db.SqlParameters.Add(outrs.Tables(0).Rows(i1).Item(6)) 'formula
                 g_db.SqlParameters.Add(outrs.Tables(0).Rows(i1).Item(7)) 'property
                 g_db.SqlParameters.Add(outrs.Tables(0).Rows(i1).Item(8)) 'is_cs
-                g_db.SqlParameters.Add(outrs.Tables(0).Rows(i1).Item(9)) 'parent_id
+                Dim pkey As String = Convert.ToString(outrs.Tables(0).Rows(i1).Item(9))
+                If idmap.ContainsKey(pkey) Then
+                    g_db.SqlParameters.Add(idmap(pkey)) 'parent_id
+                Else
+                    g_db.SqlParameters.Add(outrs.Tables(0).Rows(i1).Item(9)) 'parent_id
+                End If
                 g_db.SqlParameters.Add(outrs.Tables(0).Rows(i1).Item(10)) 'parent_qd_no
                 g_db.SqlParameters.Add(outrs.Tables(0).Rows(i1).Item(11)) 'orderid
                 g_db.ExecSQLPara(sql, True, "", CommandType.Text)
