@@ -309,6 +309,9 @@ Partial Public Class ListEidt
             de_id = CInt(Me.grdDE.CurrentRow.Cells(0).Value)
             de_rowid = Me.grdDE.CurrentRow.Index
         End If
+        If Not Me.isdeCut Then
+            Return
+        End If
         ' When no item row exists (only reachable when the calc mode is not 0), an item is created
         ' first and becomes row 0. de_rowid is shifted by one to match.
         If Me.grdQD.CurrentRow Is Nothing Then
@@ -353,7 +356,7 @@ Partial Public Class ListEidt
             LoadPub_qdk()
             LoadPub_dek()
             Me.grdQD.CurrentCell = grdQD.Rows(qd_rowid).Cells(2)
-            Me.grdDE.CurrentCell = grdDE.Rows(de_rowid).Cells(2)
+            Me.grdDE.CurrentCell = grdDE.Rows(Math.Max(de_rowid, 0)).Cells(2)
         End If
     End Sub
 
@@ -429,6 +432,7 @@ Partial Public Class ListEidt
             '单位
             str1 = dsTmp.Tables(0).Rows(i).Item("dw")
             cell1 = row1.CreateCell(3)
+            cell1.SetCellValue(str1)
             '项目特征
             cell1 = row1.CreateCell(4)
             cell1.SetCellValue(detail_first)

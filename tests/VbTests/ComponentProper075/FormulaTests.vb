@@ -72,6 +72,49 @@ Namespace ComponentProper075Tests
         End Sub
 
         ''' <summary>
+        ''' 公式 → 清单编辑 with three bills in the section: opens the editor, lets act work in it as the user does and
+        ''' closes it; an exception of act fails the test.
+        ''' </summary>
+        Private Shared Sub InListEditor(p As ProjectDb, act As Action(Of ListEidt))
+            Dim failure As Exception = Nothing
+            p.Exec("insert into pub_qdk values (1, 1, 0, '', '', '', '', '010101002', '挖土方', 'm3', '', 2)")
+            p.Exec("insert into pub_qdk values (1, 1, 0, '', '', '', '', '010101003', '回填方', 'm3', '', 3)")
+            Using w As New MessageBoxWatcher(),
+                  t1 = ProjectDb.Answer(Of ListEidt)(
+                Sub(f)
+                    Try
+                        act(f)
+                    Catch ex As Exception
+                        failure = ex
+                    End Try
+                    Find(Of Button)(f, "BtnClose").PerformClick()
+                End Sub),
+                  t2 = ProjectDb.Answer(Of FormulaForm)(
+                Sub(f)
+                    Find(Of Button)(f, "BtnToEidt").PerformClick()
+                    f.Close()
+                End Sub)
+                Call New FormulaClass().ShowProperDlg(p.Folder, p.Db, Nothing)
+            End Using
+            If failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw()
+        End Sub
+
+        ''' <summary>剪切 on a quota, then 粘贴 on a bill that has no quota yet: the quota goes to that bill.</summary>
+        <Test>
+        Public Sub AQuotaPastedOnABillWithoutQuotasMovesToIt()
+            Using p = NewProject(0)
+                InListEditor(p, Sub(f)
+                                    Choose(f, "grdQD", 0, 2)
+                                    Choose(f, "grdDE", 0, 2)
+                                    Find(Of Button)(f, "Btncutde").PerformClick()
+                                    Choose(f, "grdQD", 1, 2)
+                                    Find(Of Button)(f, "Btnpasede").PerformClick()
+                                End Sub)
+                Assert.That(p.Rows("select fx_no, de_no from pub_dek"), [Is].EqualTo({"010101002|1-1"}))
+            End Using
+        End Sub
+
+        ''' <summary>
         ''' In the quota mode (1) both windows hide their bill side: the formula window its bill panel and second
         ''' quota page, the editor its bill panels and bill buttons, and its template buttons speak of quotas.
         ''' </summary>
