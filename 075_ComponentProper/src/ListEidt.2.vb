@@ -205,15 +205,16 @@ Partial Public Class ListEidt
         ' Children are cleared only after rows are found, so a failed or empty lookup keeps the
         ' old children.
         zyNode.Nodes.Clear()
+        If FBTable.Tables(0).Select("fb_na IS NULL").Length > 0 Then
+            Call LoadQdk1(zyNode)
+        End If
 
         node = Nothing
         '加载单位工程中清单
         For i = 0 To FBTable.Tables(0).Rows.Count - 1
-            ' A division with no name means the trade's items go straight under the trade node.
-            ' LoadQdk1 clears zyNode's children and fills them by zy_no, once for each such row.
-            If (Convert.IsDBNull(FBTable.Tables(0).Rows(i)("fb_na"))) Then
-                Call LoadQdk1(zyNode)
-            Else
+            ' A division with no name means the trade's items go straight under the trade node;
+            ' LoadQdk1 filled those by zy_no before this loop, so such rows add no node here.
+            If Not (Convert.IsDBNull(FBTable.Tables(0).Rows(i)("fb_na"))) Then
                 node = New TreeNode(CType(FBTable.Tables(0).Rows(i)("fb_na"), String))
                 node.Name = CType(FBTable.Tables(0).Rows(i)("fb_no"), String)
                 zyNode.Nodes.Add(node)
@@ -633,7 +634,7 @@ Partial Public Class ListEidt
                 Next
             End If
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
         dkTable.Dispose()
         dkTable = Nothing
