@@ -240,6 +240,7 @@ Partial Public Class ListEidt
             ciDlg.qdid = qdid
             ciDlg.dw = qdDw
             ciDlg.ShowDialog()
+            ciDlg.Dispose()
         Else '不含拆分单位的定额
             dw = qdDw
         End If
@@ -419,6 +420,12 @@ Partial Public Class ListEidt
         Dim qdid As Integer
         Dim denos As String '定额编码
         Dim insertindex As Integer '插入项的下一行索引
+        ' In mode 1 a bill item is inserted first and made current, so the norm attaches to that
+        ' new item.
+        If CalcModeFlag = 1 Then
+            InsertDEModeQD()
+            LoadPub_dek()
+        End If
         If Me.grdDE.CurrentRow Is Nothing Then
             ' qdid holds the orderid of the current norm row (grdDE column 0) and is passed to
             ' InsertPub_dek as the insert position; 1 is used when there is none.
@@ -427,11 +434,6 @@ Partial Public Class ListEidt
         Else
             qdid = CInt(Me.grdDE.CurrentRow.Cells(0).Value)
             insertindex = Me.grdDE.CurrentRow.Index
-        End If
-        ' In mode 1 a bill item is inserted first and made current, so the norm attaches to that
-        ' new item.
-        If CalcModeFlag = 1 Then
-            InsertDEModeQD()
         End If
         If Me.grdQD.CurrentRow Is Nothing Then
             Return
@@ -468,15 +470,16 @@ Partial Public Class ListEidt
         Dim qdid As Integer
         Dim denos As String '定额编码
         Dim insertindex As Integer '插入项的下一行索引
+        If CalcModeFlag = 1 Then
+            InsertDEModeQD()
+            LoadPub_dek()
+        End If
         If Me.grdDE.CurrentRow Is Nothing Then
             qdid = 1
             insertindex = -1
         Else
             qdid = CInt(Me.grdDE.CurrentRow.Cells(0).Value)
             insertindex = Me.grdDE.CurrentRow.Index
-        End If
-        If CalcModeFlag = 1 Then
-            InsertDEModeQD()
         End If
         If Me.grdQD.CurrentRow Is Nothing Then
             Return
