@@ -506,7 +506,7 @@ Partial Public Class ListEidt
             Case 2
                 If Preqdno = currentqdno Then Return
                 Dim pid As Int32
-                ' The system record is looked up by the old code, not the typed one.
+                ' The row's own qd_id, read by the old code, gives its system record.
                 pid = GetSys_qdkid(Preqdno)
                 Select Case currentqdno.Length
                     ' For a 7- or 12-character code, the last three characters are dropped to get
@@ -567,6 +567,7 @@ Partial Public Class ListEidt
                             grdQD.CurrentRow.Cells(4).Value = dw
                         End If
                     Case Else
+                        qdtzno = currentqdno
                         parentqdno = qdtzno
                         newparentqdno = GetPub_qdkNextqdno(parentqdno)
                         grdQD.CurrentRow.Cells(2).Value = newparentqdno
