@@ -58,7 +58,7 @@ Partial Public Class ListEidt
         sSQL = "update pub_cpt_item_detail set parent_id =? where parent_id=? "
         g_db.SqlParameters.Clear()
         g_db.SqlParameters.Add(Newqdno)
-        g_db.SqlParameters.Add(qdna)
+        g_db.SqlParameters.Add(qdno)
         g_db.ExecSQLPara(sSQL, True, "更新自定义清单类型表出错！", CommandType.Text)
         DS.Dispose()
         DS = Nothing
@@ -440,7 +440,7 @@ Partial Public Class ListEidt
         Dim currow As Integer
         Dim qdid As Integer
         Dim drsys_qdk As DataSet
-        currow = grdQD.CurrentRow.Index
+        currow = If(grdQD.CurrentRow Is Nothing, -1, grdQD.CurrentRow.Index)
 
         qdid = TreeViewQD.SelectedNode.Tag
 
