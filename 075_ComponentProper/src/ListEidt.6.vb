@@ -421,10 +421,10 @@ Partial Public Class ListEidt
         For Each row In ds.Tables(0).Rows
             num = 0
             ' Replace removes every occurrence of the prefix, not just the leading one. Only
-            ' numeric three-character suffixes count, so a code like B12A or B0005 is ignored when
-            ' finding the maximum.
+            ' numeric suffixes of three or more characters count, so a code like B12A or B05 is
+            ' ignored when finding the maximum.
             suffix = CStr(row("de_no")).Replace(pre, "")
-            If IsNumeric(suffix) AndAlso suffix.Length = 3 Then
+            If IsNumeric(suffix) AndAlso suffix.Length >= 3 Then
                 num = CInt(suffix)
                 nums.Add(num)
             End If
