@@ -508,6 +508,7 @@ Partial Public Class ListEidt
         g_db.SqlParameters.Add(qdno)
 
         g_db.QueryInterfacePara(sqlstr, ds, "")
+        If ds Is Nothing Then Exit Sub
         If ds.Tables(0).Rows.Count = 0 Then Exit Sub
         Dim i As Integer
         For i = 0 To ds.Tables(0).Rows.Count - 1
