@@ -95,8 +95,8 @@ Partial Public Class ListEidt
         Dim j As Integer = 0
         If Str Is Nothing Then Return "001"
         For k As Integer = 0 To Str.Length - 1
-            If Str(k).Length > pre.Length AndAlso Str(k).Substring(0, pre.Length) = pre AndAlso IsNumeric(Str(k).Replace(pre, "")) = True AndAlso Str(k).Replace(pre, "").Length = 3 Then
-                i = CInt(Str(k).Replace(pre, ""))
+            If Str(k).Length > pre.Length AndAlso Str(k).Substring(0, pre.Length) = pre AndAlso IsNumeric(Str(k).Substring(pre.Length)) = True AndAlso Str(k).Substring(pre.Length).Length = 3 Then
+                i = CInt(Str(k).Substring(pre.Length))
                 j = Math.Max(i, j)
             End If
         Next
@@ -299,6 +299,7 @@ Partial Public Class ListEidt
         ' Assumes orderids run 1..n with no gaps, so the last one equals the row count.
         If curOrid = grdxmtz.Rows.Count Then Return
         Dim CurTzid As Integer = GetCurxmtzid(CStr(grdxmtz.Rows(grdxmtz.CurrentRow.Index + 1).Cells(0).Value), curOrid + 1)
+        If CurTzid = -1 Then Return
         Dim sSql As String
         sSql = "update sys_qd_xmtz2 set orderid=? where orderid=? and fx_no=?"
         g_db.SqlParameters.Clear()
@@ -474,7 +475,7 @@ Partial Public Class ListEidt
 
 
     ''' <summary>
-    ''' The toggle is skipped only when the sys_dek query fails.
+    ''' The toggle is skipped when the sys_dek query fails or the table holds no norms.
     ''' </summary>
     Private Sub CBSelect_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles CBSelect.CheckedChanged
         If PubdekDataIsNull() = False Then
@@ -513,10 +514,9 @@ Partial Public Class ListEidt
         Dim ds As New DataSet
         g_db.SqlParameters.Clear()
 
-        ' count(*) always returns one row, so this is True whenever the query succeeds, whatever
-        ' the count. It is False only when the query fails.
+        ' count(*) always returns one row, so the count itself tells whether sys_dek holds norms.
         If g_db.QueryInterfacePara(sSql, ds, "") = False Then Return False
-        If ds.Tables(0).Rows.Count = 0 Then
+        If ds.Tables(0).Rows.Count = 0 OrElse Convert.IsDBNull(ds.Tables(0).Rows(0)(0)) OrElse CLng(ds.Tables(0).Rows(0)(0)) = 0 Then
             Return False
         End If
         Return True
