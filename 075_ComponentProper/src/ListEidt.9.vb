@@ -124,17 +124,15 @@ Partial Public Class ListEidt
                             UPdatePub_qdkOrderiadd(Me.grdZDY.CurrentRow.Cells(0).Value, dssele.Tables(0).Rows(0).Item("is_cs"), Me.grdQD.CurrentRow.Cells(0).Value)
                             UPdatePub_qdkOrderiDel(dssele.Tables(0).Rows(0).Item("pid"), dssele.Tables(0).Rows(0).Item("is_cs"), dssele.Tables(0).Rows(0).Item("orderid"))
                             If Not UpdatePub_qdk(Me.grdZDY.CurrentRow.Cells(0).Value, Me.grdQD.CurrentRow.Cells(0).Value, Me.cutQdNo) Then Exit Sub
-                        ElseIf CInt(dssele.Tables(0).Rows(0).Item("orderid")) = CInt(Me.grdQD.CurrentRow.Cells(0).Value) Then
+                        ElseIf CInt(dssele.Tables(0).Rows(0).Item("orderid")) < CInt(Me.grdQD.CurrentRow.Cells(0).Value) Then
                             UPdatePub_qdkOrderiDel(dssele.Tables(0).Rows(0).Item("pid"), dssele.Tables(0).Rows(0).Item("is_cs"), dssele.Tables(0).Rows(0).Item("orderid"))
                             UPdatePub_qdkOrderiadd1(Me.grdZDY.CurrentRow.Cells(0).Value, dssele.Tables(0).Rows(0).Item("is_cs"), Me.grdQD.CurrentRow.Cells(0).Value)
                             If Not UpdatePub_qdk(Me.grdZDY.CurrentRow.Cells(0).Value, CInt(Me.grdQD.CurrentRow.Cells(0).Value) - 1, Me.cutQdNo) Then Exit Sub
-                            ' Returns here, so isCut stays set and the grid is not reloaded.
-                            Exit Sub
                         End If
                     End If
                 End If
-                ' An item from the same category with an orderid below the target matches neither
-                ' branch and keeps its position.
+                ' An item pasted onto its own row in the same category matches neither branch and
+                ' keeps its position.
                 Me.isCut = False
                 Me.LoadPub_qdk()
                 Me.grdQD.CurrentCell = Me.grdQD.Rows(CurrentRowIndex).Cells(2)

@@ -99,6 +99,21 @@ Namespace ComponentProper075Tests
             If failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw()
         End Sub
 
+        ''' <summary>剪切 on the first bill, 粘贴 on the third: the bill moves down to just above the third.</summary>
+        <Test>
+        Public Sub ABillCutAndPastedOnALowerRowMovesDown()
+            Using p = NewProject(0)
+                InListEditor(p, Sub(f)
+                                    Choose(f, "grdQD", 0, 2)
+                                    Find(Of Button)(f, "BtnCut").PerformClick()
+                                    Choose(f, "grdQD", 2, 2)
+                                    Find(Of Button)(f, "BtnPaste").PerformClick()
+                                End Sub)
+                Assert.That(p.Rows("select qd_no, orderid from pub_qdk order by orderid"),
+                            [Is].EqualTo({"010101002|1", "010101001|2", "010101003|3"}))
+            End Using
+        End Sub
+
         ''' <summary>剪切 on a quota, then 粘贴 on a bill that has no quota yet: the quota goes to that bill.</summary>
         <Test>
         Public Sub AQuotaPastedOnABillWithoutQuotasMovesToIt()
