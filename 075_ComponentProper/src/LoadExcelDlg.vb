@@ -92,7 +92,7 @@ Public Class LoadExcelDlg
         Me.TreeViewTable.Nodes.Clear()
         Me.Sheetclo.Clear()
         Try
-            Dim fs = New FileStream(path, FileMode.Open, FileAccess.Read)
+            Using fs = New FileStream(path, FileMode.Open, FileAccess.Read)
             If fs.Length = 0 Then Exit Sub
             Dim ps = New POIFSFileSystem(fs)
             Dim workBook = New HSSFWorkbook(ps)
@@ -105,6 +105,7 @@ Public Class LoadExcelDlg
                     Me.TreeViewTable.Nodes.Add(cursheet.SheetName)
                 Next
             End If
+            End Using
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
@@ -519,9 +520,9 @@ Public Class LoadExcelDlg
         Dim max As Integer = 0
         If Str Is Nothing Then Return "001"
         For i = 0 To Str.Length - 1
-            If Str(i).Length > pre.Length AndAlso Str(i).Substring(0, pre.Length) = pre AndAlso IsNumeric(Str(i).Replace(pre, "")) Then
-                If Str(i).Replace(pre, "").Length = 3 Then
-                    mark = Str(i).Replace(pre, "")
+            If Str(i).Length > pre.Length AndAlso Str(i).Substring(0, pre.Length) = pre AndAlso IsNumeric(Str(i).Substring(pre.Length)) Then
+                If Str(i).Substring(pre.Length).Length = 3 Then
+                    mark = Str(i).Substring(pre.Length)
                     max = System.Math.Max(mark, max)
                 Else
                     Continue For '过滤不符合格式的其他编号
