@@ -184,6 +184,7 @@ Public Class MapForm
     ''' passed in id order, matching the order of the shape's parameter rows.
     ''' </summary>
     Private Sub draw(ByVal MapId As Integer)
+        If Not bmp Is Nothing Then bmp.Dispose()
         bmp = New Bitmap(pnlshow.Width, pnlshow.Height)
         Dim pint() As Integer = Nothing
         Dim strsql As String = "select value from pub_cpt_graphy_param where pid=?  order by id"
