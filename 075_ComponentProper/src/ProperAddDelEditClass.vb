@@ -541,10 +541,10 @@ TagLoaditemLocation:        Next i
         Try
             If WELSAVIOLockClass.MyCheck = True Then
                 For i = 0 To hRs.Tables(0).Rows.Count - 1
-                    deno = CStr(hRs.Tables(0).Rows(i)("de_no"))
-                    dena = CStr(hRs.Tables(0).Rows(i)("de_na"))
+                    deno = Convert.ToString(hRs.Tables(0).Rows(i)("de_no"))
+                    dena = Convert.ToString(hRs.Tables(0).Rows(i)("de_na"))
                     deid = CInt(hRs.Tables(0).Rows(i)("de_id"))
-                    dedw = CStr(hRs.Tables(0).Rows(i)("de_dw"))
+                    dedw = Convert.ToString(hRs.Tables(0).Rows(i)("de_dw"))
                     ' Node text uses two spaces as its separator, and double spaces are stripped
                     ' from the unit before it is joined in.
                     dedw = dedw.Replace("  ", "")
@@ -570,9 +570,9 @@ TagLoaditemLocation:        Next i
             End If
 
             For i = 0 To hRs.Tables(0).Rows.Count - 1
-                deno = CStr(hRs.Tables(0).Rows(i)("de_no"))
-                dena = CStr(hRs.Tables(0).Rows(i)("de_na"))
-                dedw = CStr(hRs.Tables(0).Rows(i)("de_dw"))
+                deno = Convert.ToString(hRs.Tables(0).Rows(i)("de_no"))
+                dena = Convert.ToString(hRs.Tables(0).Rows(i)("de_na"))
+                dedw = Convert.ToString(hRs.Tables(0).Rows(i)("de_dw"))
                 dedw = dedw.Replace("  ", "")
                 mdeno = deno
 
@@ -817,6 +817,7 @@ TagLoadDekLocation:
             dlg.qdid = qdid
             dlg.dw = dw
             dlg.ShowDialog()
+            dlg.Dispose()
         Else
             ProperAddDelEditClass.dw = dw
         End If
@@ -1935,7 +1936,7 @@ TagLoadDekLocation:
 
         If Me.grdZDY.CurrentRow Is Nothing Then Return
 
-        curRowIndex = Me.grdqd.CurrentRow.Index
+        curRowIndex = If(Me.grdqd.CurrentRow Is Nothing, -1, Me.grdqd.CurrentRow.Index)
 
         qdid = CInt(TreeViewQd.SelectedNode.Tag)
         hRs = Nothing
@@ -2197,7 +2198,7 @@ TagLoadDekLocation:
     '定额编号的自动补全 根据输入的定额名字前两位自动添夹编号
     Private Function CustomNextde_no(ByVal pre As String) As String
         ' Next code for a custom norm across all of pub_dek: pre plus three digits. Only codes
-        ' whose remainder after removing pre is exactly three numeric characters count. Example:
+        ' whose remainder after removing pre is three or more numeric characters count. Example:
         ' pre B with B001 and B004 present gives B005. No match, or a failed query, gives B001.
         Dim sqlstr As String = "select de_no from pub_dek where de_no like ?"
         Dim mirrorObj As New DataSet
@@ -2212,7 +2213,7 @@ TagLoadDekLocation:
         For Each dr As DataRow In mirrorObj.Tables(0).Rows
             number = 0
             str = CStr(dr("de_no")).Replace(pre, "")
-            If IsNumeric(str) AndAlso str.Length = 3 Then
+            If IsNumeric(str) AndAlso str.Length >= 3 Then
                 number = CInt(str)
                 arraylist_num.Add(number)
             End If
@@ -2641,8 +2642,8 @@ TagLoadDekLocation:
             ' Counts only entries that start with pre and whose remainder is exactly three numeric
             ' characters; LIKE pre% also returns longer codes, and this drops them. Example: pre
             ' 010101001 with 010101001001 and 010101001003 present gives suffix 004.
-            If Str(i).Length > pre.Length AndAlso Str(i).Substring(0, pre.Length) = pre AndAlso IsNumeric(Str(i).Replace(pre, "")) AndAlso Str(i).Replace(pre, "").Length = 3 Then
-                snum = CInt(Str(i).Replace(pre, ""))
+            If Str(i).Length > pre.Length AndAlso Str(i).Substring(0, pre.Length) = pre AndAlso IsNumeric(Str(i).Substring(pre.Length)) AndAlso Str(i).Substring(pre.Length).Length = 3 Then
+                snum = CInt(Str(i).Substring(pre.Length))
                 nmax = Math.Max(snum, nmax)
             End If
         Next
@@ -2840,7 +2841,7 @@ TagLoadDekLocation:
         g_db.SqlParameters.Clear()
 
         If g_db.QueryInterfacePara(sqlstr, ds, "") = False Then Return False
-        If ds.Tables(0).Rows.Count = 0 Then Return False
+        If ds.Tables(0).Rows.Count = 0 OrElse Convert.IsDBNull(ds.Tables(0).Rows(0)(0)) OrElse CLng(ds.Tables(0).Rows(0)(0)) = 0 Then Return False
         Return True
     End Function
 
