@@ -29,6 +29,7 @@ Public Class ProperClass
         f.PubId = pubid
         ' Modal: returns only after the dialog closes, and its result is discarded.
         f.ShowDialog()
+        f.Dispose()
     End Sub
    
 End Class
