@@ -155,7 +155,7 @@ Public Class RoomDlg
                 Dim t As CptTable
                 t.id = ds.Tables(0).Rows(i).Item("id")
                 t.name = ds.Tables(0).Rows(i).Item("name")
-                t.descript = ds.Tables(0).Rows(i).Item("descript")
+                t.descript = Convert.ToString(ds.Tables(0).Rows(i).Item("descript"))
                 t.rename = ds.Tables(0).Rows(i).Item("ReName")
                 list1.Add(t)
             Next
@@ -191,7 +191,7 @@ Public Class RoomDlg
                 Dim t As CptTable
                 t.id = ds.Tables(0).Rows(i).Item("id")
                 t.name = ds.Tables(0).Rows(i).Item("name")
-                t.descript = ds.Tables(0).Rows(i).Item("descript")
+                t.descript = Convert.ToString(ds.Tables(0).Rows(i).Item("descript"))
                 list1.Add(t)
             Next
             ListBox1.Items.Clear()
@@ -234,7 +234,7 @@ Public Class RoomDlg
                 Dim t As CptTable
                 t.id = ds.Tables(0).Rows(i).Item("id")
                 t.name = ds.Tables(0).Rows(i).Item("name")
-                t.descript = ds.Tables(0).Rows(i).Item("descript")
+                t.descript = Convert.ToString(ds.Tables(0).Rows(i).Item("descript"))
                 t.rename = ds.Tables(0).Rows(i).Item("ReName")
                 list2.Add(t)
             Next
@@ -263,7 +263,7 @@ Public Class RoomDlg
                 Dim t As CptTable
                 t.id = ds.Tables(0).Rows(i).Item("id")
                 t.name = ds.Tables(0).Rows(i).Item("name")
-                t.descript = ds.Tables(0).Rows(i).Item("descript")
+                t.descript = Convert.ToString(ds.Tables(0).Rows(i).Item("descript"))
                 list2.Add(t)
             Next
             ListBox2.Items.Clear()
