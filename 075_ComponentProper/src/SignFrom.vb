@@ -240,6 +240,8 @@ Public Class SignFrom
     ''' </summary>
     Private Sub loadSign(ByVal pnl As Panel, ByVal signs As String())
         If signs Is Nothing Then Exit Sub
+        If Not g Is Nothing Then g.Dispose()
+        If Not bmp Is Nothing Then bmp.Dispose()
         bmp = New Bitmap(PnlOften.Width, PnlOften.Height)
         g = Graphics.FromImage(bmp)
 
@@ -256,7 +258,7 @@ Public Class SignFrom
             ' Twelve symbols per row. Int floors the quotient, so index 25 gives row 2 with its
             ' top at 60 for 30-pixel rows.
             i = CInt(Int(index / 12))
-            Dim rec As New Rectangle(New Point(index Mod 12 * btn.Width, i * btn.Height), New Size(btn.Width, btn.Height))
+            Dim rec As New Rectangle(New Point((index Mod 12) * btn.Width, i * btn.Height), New Size(btn.Width, btn.Height))
             g.DrawString(signs(index), f, Brushes.Black, rec, sf)
         Next
 
