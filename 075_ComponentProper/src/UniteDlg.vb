@@ -71,6 +71,8 @@ Public Class UniteDlg
             Else
                 a = dw.Split("、"c)
             End If
+        Else
+            a = New String() {dw}
         End If
 
         Me.ComboDW.Items.Clear()
