@@ -60,16 +60,16 @@ Public Class ZDYFormulaForm
                 Exit Sub
             End If
 
-            ' Returning here, or at a failed or empty query above, leaves DataGridView3 unfilled,
+            ' Returning at a failed or empty query above leaves DataGridView3 unfilled,
             ' so nothing can be picked.
-            If ds4.Tables(0).Rows.Count = 0 Then Exit Sub
-
-            DataGridView2.Rows.Clear()
-            Dim i As Integer
-            For i = 0 To ds4.Tables(0).Rows.Count - 1
-                DataGridView2.Rows.Add()
-                DataGridView2.Rows(DataGridView2.RowCount - 1).Cells(0).Value = CStr(ds4.Tables(0).Rows(i)("name"))
-            Next
+            If ds4.Tables(0).Rows.Count <> 0 Then
+                DataGridView2.Rows.Clear()
+                Dim i As Integer
+                For i = 0 To ds4.Tables(0).Rows.Count - 1
+                    DataGridView2.Rows.Add()
+                    DataGridView2.Rows(DataGridView2.RowCount - 1).Cells(0).Value = CStr(ds4.Tables(0).Rows(i)("name"))
+                Next
+            End If
         Else
             DataGridView2.Rows.Clear()
             Dim i As Integer
