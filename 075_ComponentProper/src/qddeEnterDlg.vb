@@ -31,7 +31,7 @@ Public Class qddeEnterDlg
 
     Private Sub Btnqdk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btnqdk.Click
 
-        Dim dlg As New OpenFileDialog
+        Using dlg As New OpenFileDialog
         Dim path As String
         ' The folder is created when missing so the file dialog can open inside it.
         path = Application.StartupPath & "\清单库"
@@ -53,13 +53,14 @@ Public Class qddeEnterDlg
         End If
 
         Me.txtqdk.Text = dlg.FileName
+        End Using
 
         
     End Sub
 
     Private Sub Btndek_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btndek.Click
 
-        Dim dlg As New OpenFileDialog
+        Using dlg As New OpenFileDialog
         Dim path As String
         path = Application.StartupPath & "\定额库"
         If System.IO.Directory.Exists(path) = False Then
@@ -79,6 +80,7 @@ Public Class qddeEnterDlg
         End If
 
         Me.txtdek.Text = dlg.FileName
+        End Using
 
 
     End Sub
