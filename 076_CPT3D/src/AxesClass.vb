@@ -78,11 +78,15 @@ Public Class AxesClass
                 Dim textRec As New GraphyRec
                 cadobj.GetRecByfid(fno, fid, textRec)
                 Dim textObj As TextObjectBlock = obj
+                If textRec.caption Is Nothing Then Exit Sub
                 Dim myPath As New Drawing2D.GraphicsPath
+                Dim myFamily As New FontFamily("arial")
                 ' The path only measures the rendered text height, using Arial with style 2, which
                 ' is FontStyle.Italic.
-                myPath.AddString(textRec.caption, New FontFamily("arial"), 2, textObj.TextSize, New System.Drawing.Point(0, 0), StringFormat.GenericDefault)
+                myPath.AddString(textRec.caption, myFamily, 2, textObj.TextSize, New System.Drawing.Point(0, 0), StringFormat.GenericDefault)
                 Dim re As RectangleF = myPath.GetBounds
+                myPath.Dispose()
+                myFamily.Dispose()
                 Dim left_basePoint As PointDouble
                 ' Moves the base point one text height perpendicular to the text direction. At
                 ' angle 0 the Y value drops by that height.
