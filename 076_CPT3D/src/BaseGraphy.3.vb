@@ -47,7 +47,7 @@ Partial Public Class BaseGraphy
                             Continue For
                         End If
                         For m = 0 To ffids.Length - 1
-                            CadObj.GetRecByfid(wfno, ffids(m), rec)
+                            CadObj.GetRecByfid(wfno + 2, ffids(m), rec)
                             If rec.type <> 0 Then
                                 wfid = ffids(m)
                                 wfno = wfno + 2
@@ -56,7 +56,7 @@ Partial Public Class BaseGraphy
                         Next
                     Else
                         For m = 0 To ffids.Length - 1
-                            CadObj.GetRecByfid(wfno, ffids(m), rec)
+                            CadObj.GetRecByfid(wfno + 1, ffids(m), rec)
                             If rec.type = PFType.PT_客户定制 Or rec.type = 0 Then
                                 Continue For
                             Else
@@ -68,7 +68,7 @@ Partial Public Class BaseGraphy
                         CadObj.GetLayerObj(wfno + 2, mbr.XMin, mbr.YMin, mbr.XMax, mbr.YMax, ffids)
                         If ffids Is Nothing Then Continue For
                         For m = 0 To ffids.Length - 1
-                            CadObj.GetRecByfid(wfno, ffids(m), rec)
+                            CadObj.GetRecByfid(wfno + 2, ffids(m), rec)
                             If rec.type <> 0 Then
                                 wfid = ffids(m)
                                 wfno = wfno + 2
@@ -188,9 +188,8 @@ Partial Public Class BaseGraphy
                             End If
 
                         Next
-                    Else
-                        ' A girder that is not a polyline is taken as a union, whose data
-                        ' collection is indexed from 1.
+                    ElseIf TypeOf gdata Is UnionBlock Then
+                        ' A union girder's data collection is indexed from 1.
                         For j As Integer = 1 To CType(gdata, UnionBlock).data.Count
                             Dim gdata2 As GraphicsBlock = CType(gdata, UnionBlock).data.Item(j)
                             If TypeOf gdata2 Is PolyLineBlock Then
@@ -204,6 +203,11 @@ Partial Public Class BaseGraphy
                         Next
                     End If
                 ElseIf TypeOf decodata Is ArcBlock Then
+                    If TypeOf gdata Is ArcBlock AndAlso ComponentMath.IsSamePoint(ComponentMath.GetOriginPtByMbr(gdata.DblMbr), ComponentMath.GetOriginPtByMbr(decodata.DblMbr)) Then
+                        gfid = cusDfnos(i)
+                        Return True
+                    End If
+                    If Not TypeOf gdata Is UnionBlock Then Continue For
                     For j As Integer = 1 To CType(gdata, UnionBlock).data.Count
                         Dim gdata2 As GraphicsBlock = CType(gdata, UnionBlock).data.Item(j)
                         ' Arcs match by the centre of their bounding boxes alone, and radius is
@@ -349,7 +353,7 @@ Partial Public Class BaseGraphy
             counter = counter + 1
 
         Next
-        If counter = 0 Then Exit Sub
+        If hh.Length < counter * 3 Then Exit Sub
         ' The plate is written from the first two points and point number counter. Every value is
         ' divided by div, so 2500 becomes 2.5.
         PubModule.Cad3D.AddBuildingElement("FNO=" & fno & ";ID=" & fid & ";PenCode=" & pencode & ";T=IfcPlate;H=" & (ply / div) & ";PT1=" & hh(0) / div & "," & hh(2) / div & ";Z1=" & hh(1) / div & ";PT2=" & hh(3) / div & "," & hh(5) / div & ";Z2=" & hh(4) / div & ";PT3=" & hh((counter * 3) - 3) / div & "," & hh((counter * 3) - 1) / div & ";Z3=" & hh((counter * 3) - 2) / div & ";" & unionData)
