@@ -164,7 +164,11 @@ Public Class KTBClass
             ComponentMath.RotatePoint(p, angle, EndAxes)
             SetKTBPS(p, GetCurType, ps)
             If ps Is Nothing Then Return
-            ApendKTB(GetCurType, ps)
+            If IsSameArea(LayerObjectClass.ConstructGraphy(ps), RealKTBCNO, DBOperationClass.GetLayPenCode("空调板")) Then
+                MsgBox("空调板重复")
+            Else
+                ApendKTB(GetCurType, ps)
+            End If
         Else
             Dim p As PointDouble
             Dim addAngle As Integer
@@ -536,7 +540,7 @@ Public Class KTBClass
 
         '对编辑该构件
         AddArc(RealKTBCNO, Gr, CadObj, originps, Radius, startangle, startangle + AllAngle, move)
-        AddUnion(RealKTBCNO, Gr, CadObj, lineps, allArcArr, move, 0)
+        AddUnion(RealKTBCNO1, Gr, CadObj, lineps, allArcArr, move, 0)
         AddArcFont(RealKTBFCNO, Gr, CadObj, originps, Radius, startangle, startangle + AllAngle, 0, move)
 
     End Sub
@@ -1005,8 +1009,8 @@ Public Class KTBClass
                     LockArc.EndAngle = 360 - CType(KTBgp, ArcBlock).StartAng
                     Dim pses() As PointDouble = Nothing
                     SetKTBArc(KTBfidP, type, pses)
-                    If pses Is Nothing Then Return
-                    If pses.Length < 8 Then Return
+                    If pses Is Nothing Then Continue For
+                    If pses.Length < 8 Then Continue For
                     ChangeArcKTB(RealKTBCNO, fid, LockArc.OriginPt, LockArc.Radius, type, pses)
 
                 End If
@@ -1080,8 +1084,8 @@ Public Class KTBClass
                     LockArc.EndAngle = 360 - CType(zhu, ArcBlock).StartAng
                     Dim pses() As PointDouble = Nothing
                     SetKTBArc(Ktbfidp, types(i), pses)
-                    If pses Is Nothing Then Return
-                    If pses.Length < 8 Then Return
+                    If pses Is Nothing Then Continue For
+                    If pses.Length < 8 Then Continue For
                     ApendArcKTB(LockArc.OriginPt, LockArc.Radius, types(i), pses)
 
                 End If
