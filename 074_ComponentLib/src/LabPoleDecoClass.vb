@@ -419,7 +419,9 @@ Public Class LabPoleDecoClass
                 AddUnion(RealZSLabCNO, recs, CadObj, polylines, arcs, penCode, 0)
 
                 lps(0) = LabPs(0)
-                Dim linAngle As Double = GetLineAngle(lps(0), lps(1))
+                Dim edgePs(1) As PointDouble
+                subobj.GetBegEndPoint(edgePs(0), edgePs(1))
+                Dim linAngle As Double = GetLineAngle(edgePs(0), edgePs(1))
                 lps(1) = GetExtendPt(lps(0), linAngle, 400)
                 AddPosFont(RealZSFCNO, recs, CadObj, lps(0), lps(1), GetLineAngle(LabPs(2), LabPs(1)), penCode)
             End If
