@@ -682,7 +682,7 @@ Public Class LineCPTBreakClass
                 ' parameters. They are the same values only because RightClick passes those
                 ' fields in.
                 Dim width As Integer = GetQFGLWidth(selectfno, Selectfid)
-                BreakGirder1(fno, fid, width, ps)
+                If width > 0 Then BreakGirder1(fno, fid, width, ps)
             Case "杂项"
                 Dim subClassName As String = Func.DBOperationClass.GetClassName(obj.type)
                 Dim width As Integer = 0
@@ -736,7 +736,7 @@ Public Class LineCPTBreakClass
                 Return IntSize(0)
             End If
             '墙内
-            Call GetWallfid(fno, fid, wFno, wFid)
+            If Not GetWallfid(fno, fid, wFno, wFid) Then Return 0
             Call GetWwidth(wFno, wFid, wallWidth)
             Return wallWidth
 
