@@ -593,7 +593,7 @@ Public Class MGSSClass
         qqArc(1) = ArcObj(OriginPt, Radius + Ply, StartAngle, EndAngle)
 
         AddUnion(RealMGSSCNO1, rec, CadObj, objs, qqArc, pen, pen)
-        AddArcFont(Me.MGSSFCNO, rec, CadObj, OriginPt, Radius, StartAngle, EndAngle, Ply, pen)
+        AddArcFont(Me.RealMGSSFCNO, rec, CadObj, OriginPt, Radius, StartAngle, EndAngle, Ply, pen)
     End Sub
 
     Public Overrides Sub CopyObj(ByVal CadObj As CadLib.CadCore, ByVal yPaperId As Integer, ByVal mPaperId As Integer, ByVal comptype As String)
