@@ -54,6 +54,8 @@ Public Class OffBoarddClass
                 CadObj.ResetTracePS()
                 CadObj.ClearSelected(True)
                 CadObj.Repaint(1)
+                ' If no edge part was found at the pick, the command stays in step 0.
+                If SelectObjs Is Nothing Then Return
                 CadObj.SetTipInfo(TipType.Value, "请选择偏移的距离", "0")
                 CadObj.SetTool(ToolInfo.DrawLeng, Nothing, True)
                 Stepcount = 1
