@@ -221,6 +221,8 @@ Public Class OutWallDecoClass
             type = GetCurType()
             DrawOutWall(type)
             SetDrawInitState()
+            state = 0
+            MouseMoveArc = False
             CadObj.Repaint(1)
         Else
             KeyPress(27)
