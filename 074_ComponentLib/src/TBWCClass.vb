@@ -331,8 +331,9 @@ Public Class TBWCClass
     End Function
 
     Private Sub SetDrawInitState()
-        ' Clears the buffered pieces so the next trace starts empty.
+        ' Clears the buffered pieces so the next trace starts empty and in line mode.
         lineObjs = Nothing : ArcObjs = Nothing : ps = Nothing
+        state = 0 : MouseMoveArc = False
         Msg = ""
         CadObj.SetTool(CadLib.ToolInfo.PLineTool)
         CadObj.SetTipInfo(CadLib.TipType.Clear)
