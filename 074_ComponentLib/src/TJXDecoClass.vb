@@ -424,9 +424,10 @@ go:
     End Function
 
     Private Sub SetDrawInitState()
-        ' Pending lines and arcs are cleared after each commit. The arc/line state is not reset
-        ' here.
+        ' Pending lines and arcs are cleared after each commit, and the next trace starts in
+        ' line mode.
         lineObjs = Nothing : ArcObjs = Nothing : ps = Nothing
+        state = 0 : MouseMoveArc = False
         Msg = ""
         CadObj.SetTool(CadLib.ToolInfo.DrawTool)
         CadObj.SetTipInfo(CadLib.TipType.CustomerRelaCoord)
