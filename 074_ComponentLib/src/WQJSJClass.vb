@@ -140,6 +140,7 @@ Public Class WQJSJClass
         ps = Nothing
         MouseMoveFlag = False
         MouseMoveArc = False
+        state = 0
         Msg = ""
         CadObj.SetTool(ToolInfo.POLYLINE, Nothing, True)
         CadObj.SetTipInfo(TipType.STARTPOINT, "", "")
@@ -241,7 +242,7 @@ Public Class WQJSJClass
                 If CadObj.TraceReal.Length > 2 Then
                     Dim newPs() As PointDouble = CadObj.TraceReal
                     ReDim CadObj.TraceReal(newPs.Length - 3)
-                    For i As Integer = 0 To newPs.Length - 4
+                    For i As Integer = 0 To newPs.Length - 3
                         CadObj.TraceReal(i) = newPs(i)
                     Next
                 End If
