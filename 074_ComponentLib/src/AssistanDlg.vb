@@ -20,8 +20,8 @@ Partial Public Class AssistanDlg
         rec = SystemInformation.WorkingArea
 
         '将窗体显示位置设在右下角
-        Left = rec.Width - Size.Width
-        Top = rec.Height - Size.Height
+        Left = rec.Right - Size.Width
+        Top = rec.Bottom - Size.Height
 
         txtSetAngle.Text = CStr(AssiAngle)
     End Sub

@@ -12,8 +12,8 @@ Public Class AssistanForm
         Dim oRect As New Rectangle()
         oRect = SystemInformation.WorkingArea
         ' Puts the window in the bottom-right corner of the working area.
-        Me.Left = oRect.Width - Me.Size.Width
-        Me.Top = oRect.Height - Me.Size.Height
+        Me.Left = oRect.Right - Me.Size.Width
+        Me.Top = oRect.Bottom - Me.Size.Height
         ComboParam.Text = Param
     End Sub
 

@@ -106,8 +106,8 @@ Public Class JCLAttributeDlg
 
     Private Sub JCLAttributeDlg_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         Dim rect As Rectangle = SystemInformation.WorkingArea
-        Left = rect.Width - Width
-        Top = rect.Height - Height
+        Left = rect.Right - Width
+        Top = rect.Bottom - Height
     End Sub
 End Class
 

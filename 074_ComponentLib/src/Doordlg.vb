@@ -40,8 +40,8 @@ Public Class Doordlg
         rectScreen = SystemInformation.WorkingArea
         ' Places the dialog in the working area's lower-right corner, replacing the designer's
         ' CenterParent position.
-        Me.Left = rectScreen.Width - Me.Size.Width
-        Me.Top = rectScreen.Height - Me.Size.Height
+        Me.Left = rectScreen.Right - Me.Size.Width
+        Me.Top = rectScreen.Bottom - Me.Size.Height
         If SetMCDClass.Style = 1 Then
             BtnWall.Enabled = False
             BtnPole.Enabled = True
