@@ -829,7 +829,7 @@ Public Class DLJChange
         ' first two rows are compared.
         idsValues(2) = 1
         ds = Nothing
-        cptstr = "select value from ins_cpt_item a,pub_cpt_item_param b ,pub_cpt_item c where a.pub_id= b.pid and a.id=? and a.pub_id=c.id and c.pid=? and c.graphytype=?  "
+        cptstr = "select value from ins_cpt_item a,pub_cpt_item_param b ,pub_cpt_item c where a.pub_id= b.pid and a.id=? and a.pub_id=c.id and c.pid=? and c.graphytype=?  order by b.id"
         g_db.SqlParameters.Clear()
         g_db.SqlParameters.Add(ins_id)
         g_db.SqlParameters.Add(cpt_id)

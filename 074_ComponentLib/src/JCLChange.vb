@@ -173,7 +173,7 @@ loop0:
     Private Function IsSameGirder(ByVal width As Integer, ByVal higth As Integer, ByVal ins_id As Integer, ByVal cpt_id As Integer, ByVal graphytype As Integer) As Boolean
         Dim paramstr As String
         Dim ds As DataSet = Nothing
-        paramstr = "select value from ins_cpt_item a,pub_cpt_item_param b ,pub_cpt_item c where a.pub_id= b.pid and a.id=? and a.pub_id=c.id and c.pid=? and c.graphytype=?  "
+        paramstr = "select value from ins_cpt_item a,pub_cpt_item_param b ,pub_cpt_item c where a.pub_id= b.pid and a.id=? and a.pub_id=c.id and c.pid=? and c.graphytype=?  order by b.id"
         g_db.SqlParameters.Clear()
         g_db.SqlParameters.Add(ins_id)
         g_db.SqlParameters.Add(cpt_id)
