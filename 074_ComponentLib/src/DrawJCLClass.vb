@@ -1681,6 +1681,7 @@ Public Class DrawJCLClass
             textLabel.TextSize = FontSize
             CalcArcLabPos(textLabel, Originpt, Radius, startAngle, EndAngle, FontSize, -FontSize + 200 + Ply)
             rec.caption = Func.DBOperationClass.GetdescriptByType(type)
+            textLabel.TextStr = rec.caption
             CadObj.AppendObject(fno + 3, textLabel, rec)
             '-----------------------------------
             CadObj.DeleteObject(fno, fid)
@@ -1713,6 +1714,7 @@ Public Class DrawJCLClass
             textLabel.TextSize = FontSize
             CalcArcLabPos(textLabel, Originpt, Radius, startAngle, EndAngle, FontSize, -FontSize + 200 + Ply)
             rec.caption = DBOperationClass.GetdescriptByType(type)
+            textLabel.TextStr = rec.caption
             CadObj.EditObject(fno + 3, rec.fid, textLabel, rec)
         End If
     End Sub
