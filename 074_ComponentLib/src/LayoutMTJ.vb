@@ -57,8 +57,11 @@ Public Class MTJTipClass
     ''' 回车执行
     ''' </summary>
     Public Overrides Sub TextEnter(ByVal Value1 As String, ByVal Value2 As String)
-        ' The first height creates the array and later heights append to it. Value1 is converted
-        ' implicitly, so non-numeric text raises a conversion error.
+        ' The first height creates the array and later heights append to it. Non-numeric text,
+        ' and a height with no support point waiting for it, are ignored.
+        If Not IsNumeric(Value1) Then Exit Sub
+        If SupportPs Is Nothing Then Exit Sub
+        If SupportPtHeight IsNot Nothing AndAlso SupportPtHeight.Length >= SupportPs.Length Then Exit Sub
         If SupportPtHeight Is Nothing Then
             ReDim SupportPtHeight(0)
             Dim height As Integer = 0
