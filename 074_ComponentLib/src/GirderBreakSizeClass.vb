@@ -52,22 +52,23 @@ Public Class GirderBreakSizeClass
                 Exit Sub
             End If
             Me.height = Value1
-            ' From here the order matters. The outer pieces are drawn from the original beam, its
-            ' record is read for the old type, and the middle part is added with the new type.
-            ' Only then is the original deleted and the drawing saved.
+            ' From here the order matters. The original's record is read for the old type and the
+            ' new type found, the outer pieces are drawn from the original beam, and the middle
+            ' part is added with the new type. Only then is the original deleted and the drawing
+            ' saved.
             CadObj.NewStep()
-            '更新宽和高
-            BreakGirder(RealLCNO, CadObj.SelectFid(0), Me.tWidth, GirderClass.FontSize, Me.breakps)
             Dim NewType As Integer
             Dim newRec As New GraphyRec
             Dim BaseLineObj As GraphicsBlock = CadObj.GetObjValue(RealLCNO, CadObj.SelectFid(0), newRec)
             '添加梁
-            NewType = GetGirderNewType(newRec.type, Me.Width, Me.height)
-            If BaseLineObj Is Nothing Then
+            If BaseLineObj IsNot Nothing Then NewType = GetGirderNewType(newRec.type, Me.Width, Me.height)
+            If BaseLineObj Is Nothing OrElse NewType = 0 Then
                 SetInitState()
                 CadObj.Repaint(1)
                 Exit Sub
             End If
+            '更新宽和高
+            BreakGirder(RealLCNO, CadObj.SelectFid(0), Me.tWidth, GirderClass.FontSize, Me.breakps)
             If TypeOf BaseLineObj Is PolyLineBlock Then
                 DrawGirder(Me.breakps(0), Me.breakps(1), NewType)
                 Delete(RealLCNO, CadObj.SelectFid(0))
@@ -590,18 +591,18 @@ KK1:
             ElseIf stepcount = 4 Then   '高
                 Me.height = Me.theight
                 CadObj.NewStep()
-                '更新宽和高
-                BreakGirder(RealLCNO, CadObj.SelectFid(0), Me.tWidth, GirderClass.FontSize, Me.breakps)
                 Dim NewType As Integer
                 Dim newRec As New GraphyRec
                 Dim BaseLineObj As GraphicsBlock = CadObj.GetObjValue(RealLCNO, CadObj.SelectFid(0), newRec)
                 '添加梁
-                NewType = GetGirderNewType(newRec.type, Me.Width, Me.height)
-                If BaseLineObj Is Nothing Then
+                If BaseLineObj IsNot Nothing Then NewType = GetGirderNewType(newRec.type, Me.Width, Me.height)
+                If BaseLineObj Is Nothing OrElse NewType = 0 Then
                     SetInitState()
                     CadObj.Repaint(1)
                     Exit Sub
                 End If
+                '更新宽和高
+                BreakGirder(RealLCNO, CadObj.SelectFid(0), Me.tWidth, GirderClass.FontSize, Me.breakps)
                 If TypeOf BaseLineObj Is PolyLineBlock Then
                     DrawGirder(Me.breakps(0), Me.breakps(1), NewType)
                     Delete(RealLCNO, CadObj.SelectFid(0))
