@@ -304,7 +304,7 @@ Public Class ChangleMCDForm
             Me.ClearData()
             pro.EndProgress()
         End Try
-        MsgBox("转化门窗洞完成", MsgBoxStyle.Information, "转化完成")
+        If changleDone Then MsgBox("转化门窗洞完成", MsgBoxStyle.Information, "转化完成")
         CadObj.PanelDraw.Focus()
     End Sub
 
@@ -363,15 +363,18 @@ Public Class ChangleMCDForm
     ''' 进行门窗洞转化
     ''' </summary>
     ''' <remarks></remarks>
+    Dim changleDone As Boolean = False
     Private Sub MCDChangle()
         Dim layerfrom As Integer = PaperClass.Getlayerfrom(CadObj.CurPaper)
         Dim paperid As Integer = PaperClass.GetPaperId("建筑平面图", layerfrom)
         ' A paper id of 0 means the floor has no plan paper. Returning here comes before NewStep,
         ' so no empty undo step is made.
+        changleDone = False
         If paperid = 0 Then
             MsgBox("该楼层的建筑平面图未设置", vbInformation, "信息提示")
             Return
         End If
+        changleDone = True
         Dim mcdChanggle As New MCDChangleClass
         mcdChanggle.CadObj = Me.CadObj
         mcdChanggle.ReckonObj = Me.ReckonObj

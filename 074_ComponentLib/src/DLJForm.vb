@@ -283,7 +283,7 @@ Public Class DLJForm
         Finally
             marqueeFrm.EndProgress()
         End Try
-        MsgBox("转化独立基础完成", MsgBoxStyle.Information, "转化完成")
+        If changleDone Then MsgBox("转化独立基础完成", MsgBoxStyle.Information, "转化完成")
         CadObj.PanelDraw.Focus()
     End Sub
     '窗口转化
@@ -322,6 +322,7 @@ Public Class DLJForm
         End Try
         CadObj.ClearSelected(True)
     End Sub
+    Dim changleDone As Boolean = False
     Private Sub DlJChanglehs()
         Dim paperid As Integer
         Dim layerfrom As Integer
@@ -330,10 +331,12 @@ Public Class DLJForm
         paperid = PaperClass.GetPaperId("建筑平面图", layerfrom)
         ' Created footings belong to the architectural plan of the current floor. Without it
         ' nothing is converted and the lists are left as gathered.
+        changleDone = False
         If paperid = 0 Then
             MsgBox("该楼层的建筑平面图未设置", MsgBoxStyle.Information, "信息提示")
             Exit Sub
         End If
+        changleDone = True
         Dim dljcLinkangles As ComPoleClass = New ComPoleClass
         Dim PoleCol As New Collection
         Dim UnionCol As New Collection

@@ -454,7 +454,7 @@ Public Class GirderChangleForm
             porc.EndProgress()
         End Try
 
-        MsgBox("转化梁完成", MsgBoxStyle.Information, "转化完成")
+        If changleDone Then MsgBox("转化梁完成", MsgBoxStyle.Information, "转化完成")
         CadObj.PanelDraw.Focus()
     End Sub
     Private Sub BtnPointChangle_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnPointChangle.Click
@@ -486,6 +486,7 @@ Public Class GirderChangleForm
         End Try
     End Sub
 
+    Dim changleDone As Boolean = False
     Private Sub GirderChangleHs()
         Dim ComGirder As ComGirderClass
         ' This local shadows the form's girderChangle field of type GirderConverClass. The field
@@ -494,10 +495,12 @@ Public Class GirderChangleForm
         Dim ssx As Integer = PaperClass.Getlayerfrom(CadObj.CurPaper)
         Dim jgid As Integer = PaperClass.GetPaperId("结构平面图", ssx)
         ' Without a 结构平面图 for this floor, the method stops before any object is written.
+        changleDone = False
         If jgid = 0 Then
             MsgBox("该楼层的结构平面图未设置", MsgBoxStyle.Information, "信息提示")
             Exit Sub
         End If
+        changleDone = True
         Dim zqFno, jzFno As Integer
         Dim zqFnos() As Integer = Nothing
         ' zqFnos holds the column layer of the 柱网平面图 and the wall layer of the 建筑平面图. Either plan

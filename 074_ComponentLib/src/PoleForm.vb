@@ -590,7 +590,7 @@ Public Class PoleForm
         Finally
             Progress.EndProgress()
         End Try
-        MsgBox("转化柱子完成", MsgBoxStyle.Information, "转化完成")
+        If changleDone Then MsgBox("转化柱子完成", MsgBoxStyle.Information, "转化完成")
         CadObj.PanelDraw.Focus()
     End Sub
 
@@ -726,9 +726,11 @@ Public Class PoleForm
 
     '再次添加柱子转化
     '调用的柱子转化的方法，将所有的柱子实体（柱标注实体与边线实体——存于zbzcol与zlinecol）去除转化，在此直接用
+    Dim changleDone As Boolean = False
     Private Sub PoleChanelge()
         Dim Reckon_HT As Integer = Func.PaperClass.Getlayerfrom(Me.CadObj.CurPaper)
         Dim paperid As Integer = Func.PaperClass.GetPaperId("柱网平面图", Reckon_HT)
+        changleDone = (paperid <> 0)
         If paperid = 0 Then
             MsgBox("该楼层的柱网平面图未设置", MsgBoxStyle.Information, "信息提示")
             Return
