@@ -2411,9 +2411,8 @@ Public MustInherit Class BaseComponet
         Dim pa As Double
         Dim pt1 As New PointDouble
         ' The screen radius comes from converting a point one world radius left of the centre.
-        ' CInt rounds that point's X, halves to even. If the radius shrinks to zero pixels,
-        ' nothing is drawn.
-        pt1.X = CInt(OriginPt.X - Radius)
+        ' If the radius shrinks to zero pixels, nothing is drawn.
+        pt1.X = OriginPt.X - Radius
         pt1.Y = OriginPt.Y
         OriginPt = CadObj.RealToSrc(OriginPt)
         pt1 = CadObj.RealToSrc(pt1)

@@ -222,7 +222,7 @@ Public Class DrawReverseGirderClass
             Dim originjust As New PointDouble
             ' A point one radius to the left of the centre is mapped to screen to get the preview
             ' radius in screen units.
-            originjust.X = CInt(origin.X - radius)
+            originjust.X = origin.X - radius
             originjust.Y = origin.Y
             origin = CadObj.RealToSrc(origin)
             originjust = CadObj.RealToSrc(originjust)

@@ -193,8 +193,8 @@ Public Class GirderBWClass
             If Not ComponentMath.ThreeEnsureCircle(CadObj.TraceReal(CadObj.TraceReal.Length - 3), CadObj.TraceReal(CadObj.TraceReal.Length - 2), CadObj.SrcToReal(p), cp, r, ba, ea) Then Exit Sub
             Dim pp As PointDouble = New PointDouble() : pp = Nothing
             ' A point r to the left of the centre is converted along with the centre to get the
-            ' screen radius; X is rounded to a whole unit first.
-            pp.X = CInt(cp.X - r)
+            ' screen radius.
+            pp.X = cp.X - r
             pp.Y = cp.Y
             cp = CadObj.RealToSrc(cp)
             pp = CadObj.RealToSrc(pp)

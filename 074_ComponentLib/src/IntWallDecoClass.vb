@@ -442,9 +442,8 @@ Public Class IntWallDecoClass
             End If
             Dim extpt As New CadLib.PointDouble
             ' The real radius is turned into screen pixels by mapping a point r to the left of the
-            ' centre and measuring the distance. CInt rounds X, so a centre X of 1000.6 with r 500
-            ' gives 501.
-            extpt.X = CInt(originPt.X - r)
+            ' centre and measuring the distance.
+            extpt.X = originPt.X - r
             extpt.Y = originPt.Y
             originPt = CadObj.RealToSrc(originPt)
             extpt = CadObj.RealToSrc(extpt)

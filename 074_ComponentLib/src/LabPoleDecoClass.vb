@@ -242,7 +242,7 @@ Public Class LabPoleDecoClass
             End If
             Dim OriReal As New PointDouble
             ' A point one radius left of the centre gives the screen radius after conversion.
-            OriReal.X = CInt(ori.X - radi)
+            OriReal.X = ori.X - radi
             OriReal.Y = ori.Y
             ori = CadObj.RealToSrc(ori)
             OriReal = CadObj.RealToSrc(OriReal)

@@ -301,7 +301,7 @@ Public Class LayOutWallFSClass
             ' The circle is mapped to screen by projecting its leftmost point, (ori.X - radius,
             ' ori.Y), and measuring that point's screen distance from the projected centre.
             ' Example: centre (1000,500) and radius 300 give st = (700,500).
-            st.X = CInt(ori.X - radius)
+            st.X = ori.X - radius
             st.Y = ori.Y
             ori = CadObj.RealToSrc(ori)
             st = CadObj.RealToSrc(st)

@@ -202,8 +202,7 @@ Public Class TBWCClass
             If ComponentMath.ThreeEnsureCircle(CadObj.TraceReal(CadObj.TraceReal.Length - 3), CadObj.TraceReal(CadObj.TraceReal.Length - 2), CadObj.SrcToReal(p), ori, r, sa, ea) = False Then Exit Sub
             Dim p1 As New PointDouble()
             ' A point one radius left of the center, converted to screen, gives the screen radius.
-            ' X is truncated to an integer first.
-            p1.X = CInt(ori.X - r) : p1.Y = ori.Y
+            p1.X = ori.X - r : p1.Y = ori.Y
             ori = CadObj.RealToSrc(ori) : p1 = CadObj.RealToSrc(p1)
             r = ComponentMath.CalcDistance(p1, ori)
             ComponentMath.DrawArc(ori, r, sa, ea, CadObj)

@@ -298,9 +298,8 @@ go:
                 Exit Sub
             End If
             Dim pt As New PointDouble
-            ' The radius is scaled to screen by converting a point one radius away. CInt rounds X,
-            ' so the screen radius can be off by up to half a unit.
-            pt.X = CInt(OriginPt.X - Radius) '获取起点
+            ' The radius is scaled to screen by converting a point one radius away.
+            pt.X = OriginPt.X - Radius '获取起点
             pt.Y = OriginPt.Y
             OriginPt = CadObj.RealToSrc(OriginPt) '将原点转到绘图坐标值坐标下
             pt = CadObj.RealToSrc(pt)

@@ -390,7 +390,7 @@ Public Class WQJSJClass
             ' mapped as well, and the screen radius is the distance between the two mapped points.
             ' With centre (1000, 500) and radius 300, the helper point is (700, 500).
             Dim radiusPs As New PointDouble
-            radiusPs.X = CInt(origPs.X - radius)
+            radiusPs.X = origPs.X - radius
             radiusPs.Y = origPs.Y
             origPs = Me.CadObj.RealToSrc(origPs)
             radiusPs = Me.CadObj.RealToSrc(radiusPs)

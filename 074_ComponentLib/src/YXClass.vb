@@ -310,7 +310,7 @@ Public Class YXClass : Inherits BaseComponet
             ' The screen radius is found by mapping a point Radius to the left of the centre and
             ' measuring its distance after RealToSrc, so zoom applies to the radius too. Example:
             ' centre (1000, 500) and Radius 300 map (700, 500).
-            Srcyy.X = CInt(Originpt.X - Radius)
+            Srcyy.X = Originpt.X - Radius
             Srcyy.Y = Originpt.Y
             Originpt = CadObj.RealToSrc(Originpt)
             Srcyy = CadObj.RealToSrc(Srcyy)
@@ -326,7 +326,7 @@ Public Class YXClass : Inherits BaseComponet
             Dim EndAngle As Double = 0
             CalArcInfo(Originpt, Radius, pt1, startAngle, EndAngle)
             Dim Srcyy As New CadLib.PointDouble
-            Srcyy.X = CInt(Originpt.X - Radius)
+            Srcyy.X = Originpt.X - Radius
             Srcyy.Y = Originpt.Y
             Originpt = CadObj.RealToSrc(Originpt)
             Srcyy = CadObj.RealToSrc(Srcyy)

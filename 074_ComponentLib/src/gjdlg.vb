@@ -953,7 +953,7 @@ Public Class gjdlg
         ' The radius is converted to screen units by mapping a point Radius to the left of the
         ' centre and measuring its distance from the mapped centre. When both map to the same spot
         ' the radius is 0 and nothing is drawn.
-        nP.X = CInt(OriginPt.X - Radius)
+        nP.X = OriginPt.X - Radius
         nP.Y = OriginPt.Y
 
         OriginPt = srcCad.RealToSrc(OriginPt)
