@@ -60,7 +60,7 @@ Public Class SizeLenClass
                    If CadObj.TraceReal.Length > 2 Then
                        Dim oldPs As PointDouble() = CadObj.TraceReal
                        ReDim CadObj.TraceReal(oldPs.Length - 1 - 2)
-                       For i As Integer = 0 To oldPs.Length - 1 - 3
+                       For i As Integer = 0 To oldPs.Length - 1 - 2
                            CadObj.TraceReal(i) = oldPs(i)
                        Next
                    End If
