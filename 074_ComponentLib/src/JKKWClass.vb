@@ -545,6 +545,7 @@ Public Class JKKWClass
     ''' with the label at the union's label point.
     ''' </summary>
     Private Sub ApendJKKW1(ByVal midps As Collection, ByVal type As Integer)
+        If midps Is Nothing Then Exit Sub
         Dim penCode As Integer = GetLayPenCode(type)
         Dim data As New Collection
         '保存闭合边
