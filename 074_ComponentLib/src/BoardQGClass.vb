@@ -36,6 +36,7 @@ Public Class BoardQGClass
         Selectfid = 0
         StepCount = 0
         MouseMoveFlag = False
+        state = 0 : MouseMoveArc = False
         Me.CadObj.Repaint(1)
     End Sub
     Public Overrides Sub TextEnter(ByVal Value1 As String, ByVal Value2 As String)

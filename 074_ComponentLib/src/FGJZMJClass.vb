@@ -44,6 +44,7 @@ Public Class FGJZMJClass
         ps = Nothing
         MouseMoveFlag = False
         MouseMoveArc = False
+        state = 0
         CadObj.SetTool(ToolInfo.JDSQCZJGD, Nothing, True)
         CadObj.SetTipInfo(TipType.显示跟随, "", "")
         CadObj.SetCursor(CursorType.XCursor)

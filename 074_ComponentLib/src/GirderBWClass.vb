@@ -413,6 +413,7 @@ Public Class GirderBWClass
         lineObjs = Nothing
         ArcObjs = Nothing
         ps = Nothing
+        state = 0 : MouseMoveArc = False
         Msg = ""
         CadObj.SetTool(ToolInfo.draw, Nothing, True)
         CadObj.SetTipInfo(TipType.point_input, "", "")

@@ -462,6 +462,7 @@ Public Class GirderDecoClass
         lineObjs = Nothing
         ArcObjs = Nothing
         ps = Nothing
+        state = 0 : MouseMoveArc = False
         Msg = ""
         CadObj.SetTool(ToolInfo.ti_canle, Nothing, True)
         CadObj.SetTipInfo(CadLib.TipType.tt_Length, "", "")

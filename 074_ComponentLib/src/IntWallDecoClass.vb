@@ -706,6 +706,7 @@ Public Class IntWallDecoClass
         lineObjs = Nothing
         ArcObjs = Nothing
         ps = Nothing
+        state = 0 : MouseMoveArc = False
         Msg = ""
         CadObj.SetTool(CadLib.ToolInfo.Draw, Nothing, True)
         CadObj.SetTipInfo(CadLib.TipType.Len, "", "")

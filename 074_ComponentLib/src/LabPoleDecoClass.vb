@@ -319,6 +319,7 @@ Public Class LabPoleDecoClass
         lineObjs = Nothing
         ArcObjs = Nothing
         ps = Nothing
+        state = 0 : MouseMoveArc = False
         Msg = ""
         CadObj.SetTool(ToolInfo.PolyLineTrace, Nothing, True)
         CadObj.SetTipInfo(TipType.strPoint, "", "")

@@ -559,6 +559,7 @@ Public Class LayOutWallFSClass
         lineObjs = Nothing
         ArcObjs = Nothing
         ps = Nothing
+        state = 0 : MouseMoveArc = False
         Msg = ""
         CadObj.SetTool(3, Nothing, True)
         CadObj.SetTipInfo(CadLib.TipType.tipNormal, "", "")

@@ -83,6 +83,7 @@ Public Class MGSSClass
         ps = Nothing
         MouseMoveFlag = False
         MouseMoveArc = False
+        state = 0
         Msg = ""
 
         CadObj.SetTool(CType(3, ToolInfo), Nothing, True)
