@@ -365,6 +365,7 @@ Public Class ComSizeChangeClass
                     CadObj.DeleteObject(curFno + 3, curFid)
                 Case "圈,反,过梁"
                     Dim Ps(), Ps1() As PointDouble, Ply As Integer = GetQFGLWidth(curFno, curFid)
+                    If Ply = 0 Then Exit Sub
                     GetGirderPs(cptStPoint, cptEdPoint, Ply / 2, Ps, Ps1)
                     Dim templines() As PointDouble = Nothing
                     Select Case DBOperationClass.GetClassName(rec.type)
@@ -543,6 +544,7 @@ Public Class ComSizeChangeClass
                     If Not LayParamClass.Getlay_cpt_itemIds(rec.status, item, Nothing, Nothing, qblItem) Then Exit Sub
                     If Not LayParamClass.Getlay_cpt_property(item, Nothing, Ltext, Nothing, Rtext, Nothing, qbltext, cptWidth) Then Exit Sub
                     Dim Ply As Integer = GetQFGLWidth(curFno, curFid)
+                    If Ply = 0 Then Exit Sub
                     Ply = Ply / 2
                     Dim retsuntion As Integer = LayParamClass.EditLayParam(CadObj, curFno, curFid, cptStPoint, cptEdPoint)
                     rec.fid = ProjFid.NextVal
