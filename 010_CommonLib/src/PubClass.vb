@@ -426,13 +426,13 @@ Public Class PubClass
                 Continue For
             End If
             If Str(i).Substring(0, pre.Length) = pre Then
-                If Not IsNumeric(Str(i).Replace(pre, "")) Then
+                If Not IsNumeric(Str(i).Substring(pre.Length)) Then
                     Continue For
                 Else
-                    If Not Str(i).Replace(pre, "").Length = 3 Then
+                    If Not Str(i).Substring(pre.Length).Length = 3 Then
                         Continue For
                     Else
-                        suffix = Str(i).Replace(pre, "")
+                        suffix = Str(i).Substring(pre.Length)
                     End If
                 End If
                 suffix_max = Math.Max(suffix, suffix_max)

@@ -215,11 +215,11 @@ Partial Public Class ZdytemplateFrm
             ' A code counts only if it starts with pre and the rest is numeric and exactly three
             ' characters long.
             If Str(i).Substring(0, pre.Length) = pre Then
-                If IsNumeric(Str(i).Replace(pre, "")) Then
-                    If Str(i).Replace(pre, "").Length <> 3 Then
+                If IsNumeric(Str(i).Substring(pre.Length)) Then
+                    If Str(i).Substring(pre.Length).Length <> 3 Then
                         GoTo NextI
                     End If
-                    VarInt = CInt(Str(i).Replace(pre, ""))
+                    VarInt = CInt(Str(i).Substring(pre.Length))
                 Else
                     GoTo NextI
                 End If

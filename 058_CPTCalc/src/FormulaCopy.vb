@@ -899,9 +899,9 @@ Public Class FormulaCopy
         For i As Integer = 0 To Str.Length - 1
             If Str(i).Length > pre.Length Then
                 If Str(i).Substring(0, pre.Length) = pre Then
-                    If IsNumeric(Str(i).Replace(pre, "")) Then
-                        If Str(i).Replace(pre, "").Length = 3 Then
-                            tmpSuffix = Str(i).Replace(pre, "")
+                    If IsNumeric(Str(i).Substring(pre.Length)) Then
+                        If Str(i).Substring(pre.Length).Length = 3 Then
+                            tmpSuffix = Str(i).Substring(pre.Length)
                             tmpMax = Math.Max(tmpSuffix, tmpMax)
                         End If
                     End If

@@ -2478,9 +2478,9 @@ Public Class CPTInduct
         Dim i As Integer
         For i = 0 To STr.Length - 1
             If STr(i).Length > pre.Length AndAlso STr(i).Substring(0, pre.Length) = pre _
-            AndAlso IsNumeric(STr(i).Replace(pre, "")) _
-            AndAlso STr(i).Replace(pre, "").Length = 3 Then
-                tempnum = STr(i).Replace(pre, "")
+            AndAlso IsNumeric(STr(i).Substring(pre.Length)) _
+            AndAlso STr(i).Substring(pre.Length).Length = 3 Then
+                tempnum = STr(i).Substring(pre.Length)
                 maxnum = Math.Max(tempnum, maxnum)
             End If
         Next
