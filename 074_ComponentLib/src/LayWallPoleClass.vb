@@ -110,9 +110,9 @@ Public Class LayWallPoleClass
                 Dim pts As PointDouble() = Nothing
                 If dir <> 93 Then
                     GraphySizeClass.GetPolePs(pt, angle, pts, DBOperationClass.GetPubId(GetCurType()), dir, -1)
-                    ' The cycle length is pts.Length and 0 maps to the picked point, so pts(0) is
-                    ' never used as a snap point. With 4 points, counts 1 to 3 use pts(1) to
-                    ' pts(3).
+                    ' The outline is closed: its last point repeats pts(0). The cycle length is
+                    ' pts.Length and 0 maps to the picked point, so a rectangle's 5 points give
+                    ' counts 1 to 4, pts(1) to pts(4), the last being pts(0).
                     enterCount = enterCount Mod pts.Length
                     If enterCount = 0 Then
                         Return pt
