@@ -21,10 +21,11 @@ Partial Public Class SetMCDClass
             lineangle As Double,   '插入点与圆弧的夹角 也就是弧度
             b As Integer, d As Integer, dd As Integer,   '厚度 总宽 进深宽度
             thickness As Integer  '点到圆弧所在墙体一侧的水平偏移系数
-        ' rInfo stays Nothing unless GetMapInfoById fills it, and the reads below would then
-        ' throw. This method reads indexes 0 to 5.
+        ' rInfo stays Nothing unless GetMapInfoById fills it; the method then ends with ps
+        ' unchanged, as it does when the wall's thickness can't be read. It reads indexes 0 to 5.
         Dim rInfo() As Integer = Nothing
         DBOperationClass.GetMapInfoById(DBOperationClass.GetPubId(type), rInfo)      '形参
+        If rInfo Is Nothing OrElse GetWallPlyByFid(fno, fid) = -1 Then Exit Sub
         '0-3d总宽 1-三维进深 4-3d厚度(没包柱的厚度 ) 5-2d总宽 6 2d进深 
         b = rInfo(0)
         ' CInt rounds half to even, so a wall ply of 245 gives 122 and 250 gives 125. The
@@ -134,6 +135,7 @@ Partial Public Class SetMCDClass
             thickness As Integer  '点到圆弧所在墙体一侧的水平偏移系数
         Dim rInfo() As Integer = Nothing
         DBOperationClass.GetMapInfoById(DBOperationClass.GetPubId(type), rInfo)      '形参
+        If rInfo Is Nothing OrElse GetWallPlyByFid(fno, fid) = -1 Then Exit Sub
         '0-3d总宽 1-三维进深 4-3d厚度(没包柱的厚度 ) 5-2d总宽 6 2d进深 
         b = rInfo(0)
         thickness = CInt(GetWallPlyByFid(fno, fid) / 2)
@@ -223,6 +225,7 @@ Partial Public Class SetMCDClass
             thickness As Integer  '点到圆弧所在墙体一侧的水平偏移系数
         Dim rInfo() As Integer = Nothing
         DBOperationClass.GetMapInfoById(DBOperationClass.GetPubId(type), rInfo)      '形参
+        If rInfo Is Nothing OrElse GetWallPlyByFid(fno, fid) = -1 Then Exit Sub
         '0-3d总宽 1-三维进深 4-3d厚度(没包柱的厚度 ) 5-2d总宽 6 2d进深 
         b = rInfo(0)
         thickness = CInt(GetWallPlyByFid(fno, fid) / 2)
@@ -309,6 +312,7 @@ Partial Public Class SetMCDClass
           thickness As Integer  '点到圆弧所在墙体一侧的水平偏移系数
         Dim rInfo() As Integer = Nothing
         DBOperationClass.GetMapInfoById(DBOperationClass.GetPubId(type), rInfo)      '形参
+        If rInfo Is Nothing OrElse GetWallPlyByFid(fno, fid) = -1 Then Exit Sub
         '0-3d总宽 1-三维进深 2-3d厚度(包柱的厚度 ) 3-2d总宽 4 2d进深,5-柱子厚度 
         b = rInfo(1)
         thickness = CInt(GetWallPlyByFid(fno, fid) / 2)
@@ -405,6 +409,7 @@ Partial Public Class SetMCDClass
             thickness As Integer  '点到圆弧所在墙体一侧的水平偏移系数
         Dim rInfo() As Integer = Nothing
         DBOperationClass.GetMapInfoById(DBOperationClass.GetPubId(type), rInfo)      '形参
+        If rInfo Is Nothing OrElse GetWallPlyByFid(fno, fid) = -1 Then Exit Sub
         '0-3d总宽 1-三维内墙厚度 2-三维外墙厚度,3-2d总宽 4 2d进深 5 柱子的厚度
         b = rInfo(1)
         thickness = CInt(GetWallPlyByFid(fno, fid) / 2)

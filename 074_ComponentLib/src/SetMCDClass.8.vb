@@ -24,6 +24,7 @@ Partial Public Class SetMCDClass
         ' pubInfo must hold at least indexes 0 to 4. Index 1 is both the opening width and the
         ' divisor in every angle ratio.
         DBOperationClass.GetMapInfoById(DBOperationClass.GetPubId(type), pubInfo)
+        If pubInfo Is Nothing OrElse GetWallPlyByFid(fno, fid) = -1 Then Exit Sub
         Dim HAngle As Double '水平角度
         Dim PubWid As Integer
         PubWid = pubInfo(1) '平开宽度
@@ -135,6 +136,7 @@ Partial Public Class SetMCDClass
         Dim temlineps(1) As PointDouble
         Dim pubInfo() As Integer = Nothing
         DBOperationClass.GetMapInfoById(DBOperationClass.GetPubId(type), pubInfo)
+        If pubInfo Is Nothing OrElse GetWallPlyByFid(fno, fid) = -1 Then Exit Sub
         Dim HAngle As Double '水平角度
         Dim PubWid As Integer
         PubWid = pubInfo(1) '平开宽度
