@@ -30,8 +30,9 @@ Partial Public Class SetMCDClass
         alen = arcinfo(0)
         ' This is half the wall thickness, rounded half to even. With a thickness of 240, b = 120
         ' and the four arcs lie at radius R + 60, R + 120, R - 60 and R - 120.
-        If GetWallPlyByFid(fno, fid) = -1 Then Exit Sub
-        Dim b As Integer = GetWallPlyByFid(fno, fid) / 2
+        Dim b As Integer = GetWallPlyByFid(fno, fid)
+        If b = -1 Then Exit Sub
+        b = b / 2
         ' alen, the first map entry, becomes a sweep angle on the arc's own radius, so the opening
         ' keeps its length along the curve.
         ang = ComponentMath.GetArcAngleByLength(Arc.Radius, alen)

@@ -570,8 +570,9 @@ Partial Public Class SetMCDClass
         '1
         Dim y2 As Integer = dbMapinfo(0)
         ' Half the wall thickness, rounded half to even when stored as an Integer.
-        If GetWallPlyByFid(fno, fid) = -1 Then Exit Sub
-        Dim y5 As Integer = GetWallPlyByFid(fno, fid) / 2
+        Dim y5 As Integer = GetWallPlyByFid(fno, fid)
+        If y5 = -1 Then Exit Sub
+        y5 = y5 / 2
         '2
         Dim y61 As Integer = dbMapinfo(5)
         ' y62 is measured from the outer face, so points 12 and 13 lie dbMapinfo(4) beyond points

@@ -25,13 +25,15 @@ Partial Public Class SetMCDClass
         ' unchanged, as it does when the wall's thickness can't be read. It reads indexes 0 to 5.
         Dim rInfo() As Integer = Nothing
         DBOperationClass.GetMapInfoById(DBOperationClass.GetPubId(type), rInfo)      '形参
-        If rInfo Is Nothing OrElse GetWallPlyByFid(fno, fid) = -1 Then Exit Sub
+        If rInfo Is Nothing Then Exit Sub
+        thickness = GetWallPlyByFid(fno, fid)
+        If thickness = -1 Then Exit Sub
         '0-3d总宽 1-三维进深 4-3d厚度(没包柱的厚度 ) 5-2d总宽 6 2d进深 
         b = rInfo(0)
         ' CInt rounds half to even, so a wall ply of 245 gives 122 and 250 gives 125. The
         ' radii Radius - thickness, Radius and Radius + thickness then span the wall with
         ' Arc.Radius in the middle.
-        thickness = CInt(GetWallPlyByFid(fno, fid) / 2)
+        thickness = CInt(thickness / 2)
         d = rInfo(5)
 
         dd = rInfo(5) + rInfo(4)
@@ -135,10 +137,12 @@ Partial Public Class SetMCDClass
             thickness As Integer  '点到圆弧所在墙体一侧的水平偏移系数
         Dim rInfo() As Integer = Nothing
         DBOperationClass.GetMapInfoById(DBOperationClass.GetPubId(type), rInfo)      '形参
-        If rInfo Is Nothing OrElse GetWallPlyByFid(fno, fid) = -1 Then Exit Sub
+        If rInfo Is Nothing Then Exit Sub
+        thickness = GetWallPlyByFid(fno, fid)
+        If thickness = -1 Then Exit Sub
         '0-3d总宽 1-三维进深 4-3d厚度(没包柱的厚度 ) 5-2d总宽 6 2d进深 
         b = rInfo(0)
-        thickness = CInt(GetWallPlyByFid(fno, fid) / 2)
+        thickness = CInt(thickness / 2)
         d = rInfo(1)
         dd = rInfo(1) + rInfo(2)
         offsetAngle = ComponentMath.GetArcAngleByLength(Arc.Radius, b)
@@ -225,10 +229,12 @@ Partial Public Class SetMCDClass
             thickness As Integer  '点到圆弧所在墙体一侧的水平偏移系数
         Dim rInfo() As Integer = Nothing
         DBOperationClass.GetMapInfoById(DBOperationClass.GetPubId(type), rInfo)      '形参
-        If rInfo Is Nothing OrElse GetWallPlyByFid(fno, fid) = -1 Then Exit Sub
+        If rInfo Is Nothing Then Exit Sub
+        thickness = GetWallPlyByFid(fno, fid)
+        If thickness = -1 Then Exit Sub
         '0-3d总宽 1-三维进深 4-3d厚度(没包柱的厚度 ) 5-2d总宽 6 2d进深 
         b = rInfo(0)
-        thickness = CInt(GetWallPlyByFid(fno, fid) / 2)
+        thickness = CInt(thickness / 2)
         d = rInfo(1)
         dd = rInfo(1) + rInfo(2)
         offsetAngle = ComponentMath.GetArcAngleByLength(Arc.Radius, b)
@@ -312,10 +318,12 @@ Partial Public Class SetMCDClass
           thickness As Integer  '点到圆弧所在墙体一侧的水平偏移系数
         Dim rInfo() As Integer = Nothing
         DBOperationClass.GetMapInfoById(DBOperationClass.GetPubId(type), rInfo)      '形参
-        If rInfo Is Nothing OrElse GetWallPlyByFid(fno, fid) = -1 Then Exit Sub
+        If rInfo Is Nothing Then Exit Sub
+        thickness = GetWallPlyByFid(fno, fid)
+        If thickness = -1 Then Exit Sub
         '0-3d总宽 1-三维进深 2-3d厚度(包柱的厚度 ) 3-2d总宽 4 2d进深,5-柱子厚度 
         b = rInfo(1)
-        thickness = CInt(GetWallPlyByFid(fno, fid) / 2)
+        thickness = CInt(thickness / 2)
         d = rInfo(4)
         dd = rInfo(3) + rInfo(4)
         offsetAngle = ComponentMath.GetArcAngleByLength(Arc.Radius, b)
@@ -409,10 +417,12 @@ Partial Public Class SetMCDClass
             thickness As Integer  '点到圆弧所在墙体一侧的水平偏移系数
         Dim rInfo() As Integer = Nothing
         DBOperationClass.GetMapInfoById(DBOperationClass.GetPubId(type), rInfo)      '形参
-        If rInfo Is Nothing OrElse GetWallPlyByFid(fno, fid) = -1 Then Exit Sub
+        If rInfo Is Nothing Then Exit Sub
+        thickness = GetWallPlyByFid(fno, fid)
+        If thickness = -1 Then Exit Sub
         '0-3d总宽 1-三维内墙厚度 2-三维外墙厚度,3-2d总宽 4 2d进深 5 柱子的厚度
         b = rInfo(1)
-        thickness = CInt(GetWallPlyByFid(fno, fid) / 2)
+        thickness = CInt(thickness / 2)
         d = rInfo(2)
         dd = rInfo(2) + rInfo(3)
         offsetAngle = ComponentMath.GetArcAngleByLength(Arc.Radius, b)

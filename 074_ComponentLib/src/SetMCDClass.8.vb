@@ -24,17 +24,18 @@ Partial Public Class SetMCDClass
         ' pubInfo must hold at least indexes 0 to 4. Index 1 is both the opening width and the
         ' divisor in every angle ratio.
         DBOperationClass.GetMapInfoById(DBOperationClass.GetPubId(type), pubInfo)
-        If pubInfo Is Nothing OrElse GetWallPlyByFid(fno, fid) = -1 Then Exit Sub
+        If pubInfo Is Nothing Then Exit Sub
+        Dim wallply As Integer = GetWallPlyByFid(fno, fid)
+        If wallply = -1 Then Exit Sub
         Dim HAngle As Double '水平角度
         Dim PubWid As Integer
         PubWid = pubInfo(1) '平开宽度
         Dim HT1_3d, T2_3d, T3_3d, T4_3d As Double
         Dim pwid As Integer
-        Dim wallply As Integer
         ' The division yields a Double that is rounded back to Integer with
         ' round-half-to-even, so a thickness of 25 gives 12 and 35 gives 18. Every ring radius
         ' below inherits that rounding.
-        wallply = GetWallPlyByFid(fno, fid) / 2
+        wallply = wallply / 2
         HT1_3d = pubInfo(2) '含框高度
         pwid = pubInfo(2) + pubInfo(4) '墙厚
         '计算长度对应的水平角度
@@ -136,14 +137,15 @@ Partial Public Class SetMCDClass
         Dim temlineps(1) As PointDouble
         Dim pubInfo() As Integer = Nothing
         DBOperationClass.GetMapInfoById(DBOperationClass.GetPubId(type), pubInfo)
-        If pubInfo Is Nothing OrElse GetWallPlyByFid(fno, fid) = -1 Then Exit Sub
+        If pubInfo Is Nothing Then Exit Sub
+        Dim wallply As Integer = GetWallPlyByFid(fno, fid)
+        If wallply = -1 Then Exit Sub
         Dim HAngle As Double '水平角度
         Dim PubWid As Integer
         PubWid = pubInfo(1) '平开宽度
         Dim HT1_3d, T2_3d, T3_3d, T4_3d As Double
         Dim pwid As Integer
-        Dim wallply As Integer
-        wallply = GetWallPlyByFid(fno, fid) / 2
+        wallply = wallply / 2
         HT1_3d = pubInfo(2) '含框高度
         pwid = pubInfo(2) + pubInfo(4) '墙厚
         '计算长度对应的水平角度
