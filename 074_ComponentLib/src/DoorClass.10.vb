@@ -522,7 +522,7 @@ Partial Public Class DoorClass
 
             Dim ps() As PointDouble
             Dim rtnp() As PointDouble
-            Dim W As Integer = -1
+            Dim W As Integer = 0
 
             ReDim rtnp(7)
             ReDim ps(1)

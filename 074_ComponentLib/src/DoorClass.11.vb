@@ -200,7 +200,7 @@ Partial Public Class DoorClass
             Dim xd() As Integer = Nothing
             GetMapInfoById(GetPubId(type), xd)
             If xd Is Nothing Then Exit Sub
-            Dim wallWidth% = -1
+            Dim wallWidth%
             GetMDWallWidth(fno, fid, wallWidth)
             ' A width of -1 from GetMDWallWidth ends the method before ps is resized.
             If wallWidth = -1 Then Exit Sub
@@ -268,7 +268,7 @@ Partial Public Class DoorClass
             Dim xd() As Integer = Nothing
             GetMapInfoById(GetPubId(type), xd)
             If xd Is Nothing Then Exit Sub
-            Dim wallWidth% = -1
+            Dim wallWidth%
             GetMDWallWidth(fno, fid, wallWidth)
             If wallWidth = -1 Then Exit Sub
             Dim h1% = xd(0)
@@ -323,7 +323,7 @@ Partial Public Class DoorClass
             Dim xd() As Integer = Nothing
             GetMapInfoById(GetPubId(type), xd)
             If xd Is Nothing Then Exit Sub
-            Dim wallWidth% = -1
+            Dim wallWidth%
             GetMDWallWidth(fno, fid, wallWidth)
             If wallWidth = -1 Then Exit Sub
             Dim h1% = xd(0)
@@ -380,7 +380,7 @@ Partial Public Class DoorClass
             Dim xd() As Integer = Nothing
             GetMapInfoById(GetPubId(type), xd)
             If xd Is Nothing Then Exit Sub
-            Dim wallWidth% = -1
+            Dim wallWidth%
             GetMDWallWidth(fno, fid, wallWidth)
             If wallWidth = -1 Then Exit Sub
             Dim h1% = xd(0)
@@ -437,7 +437,7 @@ Partial Public Class DoorClass
             Dim xd() As Integer = Nothing
             GetMapInfoById(GetPubId(type), xd)
             If xd Is Nothing Then Exit Sub
-            Dim wallWidth% = -1
+            Dim wallWidth%
             GetMDWallWidth(fno, fid, wallWidth)
             If wallWidth = -1 Then Exit Sub
             Dim h1% = xd(1)
@@ -496,7 +496,7 @@ Partial Public Class DoorClass
             Dim xd() As Integer = Nothing
             GetMapInfoById(GetPubId(type), xd)
             If xd Is Nothing Then Exit Sub
-            Dim wallWidth% = -1
+            Dim wallWidth%
             GetMDWallWidth(fno, fid, wallWidth)
             If wallWidth = -1 Then Exit Sub
             Dim h1% = xd(1)

@@ -15,7 +15,7 @@ Partial Public Class DoorClass
             Dim vals() As Integer = Nothing
             DBOperationClass.GetMapInfoById(DBOperationClass.GetPubId(type), vals)
             If vals Is Nothing Then Exit Sub
-            Dim wall_width As Integer = -1
+            Dim wall_width As Integer
             GetMDWallWidth(fno, fid, wall_width)
             If wall_width = -1 Then Exit Sub
             Dim h1 As Integer = vals(1)
@@ -67,7 +67,7 @@ Partial Public Class DoorClass
             Dim vals() As Integer = Nothing
             DBOperationClass.GetMapInfoById(DBOperationClass.GetPubId(type), vals)
             If vals Is Nothing Then Exit Sub
-            Dim wall_width As Integer = -1
+            Dim wall_width As Integer
             GetMDWallWidth(fno, fid, wall_width)
             If wall_width = -1 Then Exit Sub
             Dim h1 As Integer = vals(1)
@@ -106,10 +106,10 @@ Partial Public Class DoorClass
 
     ''' <summary>
     ''' Gives half the thickness of the first wall on the wall layer that contains the door, because
-    ''' callers offset both faces from the centre line. If no wall matches, WallWidth keeps the
-    ''' value it came in with.
+    ''' callers offset both faces from the centre line. If no wall matches, WallWidth is -1.
     ''' </summary>
     Private Sub GetMDWallWidth(ByVal fno As Integer, ByVal fid As Integer, ByRef WallWidth As Integer)
+        WallWidth = -1
         Dim objs() As Integer
         Dim handleObj = CadObj.GetObjValue(fno, fid)
         Dim mbr As New CadLib.MBRVar
