@@ -1291,15 +1291,15 @@ Partial Public Class QFGGirderClass
                 Dim Lens() As Integer = Nothing
                 Dim poleps() As PointDouble = Nothing
                 Dim cUnion As UnionBlock = Nothing
-                If graphyType = 93 AndAlso Not ZDYAreaClass.IsZDYArea(graphyType) Then
-                    GetMapInfoById(GetPubId(type), Lens)
-                    If Lens Is Nothing Then Continue For
-                ElseIf Not ZDYAreaClass.IsZDYArea(graphyType) Then
+                If ZDYAreaClass.IsZDYArea(graphyType) Then
+                    ZDYAreaClass.GetZDYgraphy(centerPt, GetPubId(type), graphyType, rotate, cUnion, jxAngle)
+                    If cUnion Is Nothing Then Continue For
+                ElseIf graphyType <> 93 Then
                     GraphySizeClass.GetPolePs(centerPt, rotate, poleps, GetPubId(type), graphyType, jxAngle)
                     If poleps Is Nothing Then Continue For
                 Else
-                    ZDYAreaClass.GetZDYgraphy(centerPt, GetPubId(type), graphyType, rotate, cUnion, jxAngle)
-                    If cUnion Is Nothing Then Continue For
+                    GetMapInfoById(GetPubId(type), Lens)
+                    If Lens Is Nothing Then Continue For
                 End If
                 Delete(RealQFGLCNO, featureid)
                 If ZDYAreaClass.IsZDYArea(graphyType) Then
