@@ -5,8 +5,6 @@
 Public Class UnionBoardClass
     Inherits BoardClass
 
-    Private boardCreated As Boolean
-
     Public Overrides Sub Init()
         InitLayer("临时图层")
         SetInitState()
@@ -130,8 +128,7 @@ Public Class UnionBoardClass
         CadObj.NewStep()
 
         ' The merged slab takes its type and source record from the first selected slab.
-        CreateDrawBoard(typ, RealPBCNO, fidarry(0))
-        If Not boardCreated Then
+        If Not CreateDrawBoard(typ, RealPBCNO, fidarry(0)) Then
             SetInitState()
             Return
         End If
@@ -155,9 +152,9 @@ Public Class UnionBoardClass
     End Sub
     ''' <summary>
     ''' Builds one slab for each largest closed area found on the temporary layer. If no area is
-    ''' found, only the selection is cleared.
+    ''' found, only the selection is cleared and False is returned.
     ''' </summary>
-    Private Sub CreateDrawBoard(ByVal type As Integer, ByVal selectfno As Integer, ByVal selectfid As Integer)
+    Private Function CreateDrawBoard(ByVal type As Integer, ByVal selectfno As Integer, ByVal selectfid As Integer) As Boolean
         Dim Close As New Func.CloseClass
         Dim cloObjs() As Collection = Nothing, HoleObjs As Collection() = Nothing '接收闭合区域函数的返回值
         Dim unionblock As CadLib.UnionBlock = Nothing
@@ -168,10 +165,9 @@ Public Class UnionBoardClass
         CadObj.GetAllObjs(fno, objs)
         Close.CalParamByfids(CadObj, fno, objs)
         Close.GetMaxCloseArea(CadObj, cloObjs, HoleObjs)
-        boardCreated = cloObjs IsNot Nothing AndAlso cloObjs.Length > 0
         If cloObjs Is Nothing OrElse cloObjs.Length = 0 Then
             CadObj.ClearSelected(True)
-            Exit Sub
+            Return False
         End If
         For j = 0 To cloObjs.Length - 1
             unionblock = Nothing
@@ -180,7 +176,8 @@ Public Class UnionBoardClass
             ApendBoard(unionblock, pt, type, selectfno, selectfid)
         Next
         Close = Nothing
-    End Sub
+        Return True
+    End Function
 
     Public Overrides Sub KeyPress(ByVal key As Integer)
         ResetState()
