@@ -1002,51 +1002,39 @@ Public Class gjdlg
         If objids Is Nothing = False Then
             For i = 0 To objids.Length - 1
                 obj = srcCad.GetObjValue(fno, objids(i))
-                If TypeOf obj Is CadLib.PolyLineBlock Then
-                    pts = CType(obj, CadLib.PolyLineBlock).ps
-                    pt1 = Nothing
-                    pt2 = Nothing
-                    obj.GetBegEndPoint(pt1, pt2)
-                    Insertpub_cpt_ZDYgjgraphy(gjid, 1, pt1.X, pt1.Y, pt2.X, pt2.Y)
-                ElseIf TypeOf obj Is CadLib.ArcBlock Then
-                    pt1 = Func.ComponentMath.GetOriginPtByMbr(obj.DblMbr)
-                    Dim arcRadius As Double = Func.ComponentMath.GetRadiusByMbr(obj.DblMbr)
-                    Dim arcStartAng As Double = 360 - CType(obj, CadLib.ArcBlock).EndAng
-                    Dim arcEndAng As Double = 360 - CType(obj, CadLib.ArcBlock).StartAng
-                    pt2 = Func.ComponentMath.GetExtendPt(pt1, arcStartAng, arcRadius)
-                    pt3 = Func.ComponentMath.GetExtendPt(pt1, arcEndAng, arcRadius)
-                    p = Func.ComponentMath.GetExtendPt(pt1, (arcStartAng + arcEndAng) / 2, arcRadius)
-                    Insertpub_cpt_ZDYgjgraphy(gjid, 0, pt2.X, pt2.Y, pt3.X, pt3.Y, p.X, p.Y)
-                ElseIf TypeOf obj Is CadLib.UnionBlock Then
+                If TypeOf obj Is CadLib.UnionBlock Then
                     objs = CType(obj, CadLib.UnionBlock).data
-                    For j = 1 To objs.Count
-                        objline = CType(objs(j), CadLib.GraphicsBlock)
-                        If TypeOf objline Is CadLib.PolyLineBlock Then
-                            pt1 = Nothing
-                            pt2 = Nothing
-                            objline.GetBegEndPoint(pt1, pt2)
-                            Insertpub_cpt_ZDYgjgraphy(gjid, 1, pt1.X, pt1.Y, pt2.X, pt2.Y)
-                        ElseIf TypeOf objline Is CadLib.ArcBlock Then
-                            pt1 = Func.ComponentMath.GetOriginPtByMbr(objline.DblMbr)
-                            Dim Radius As Double = Func.ComponentMath.GetRadiusByMbr(objline.DblMbr)
-                            ' This reverses the mapping in AddArc. A stored 270 to 330 comes back
-                            ' as 30 to 90, the angles the arc was drawn with.
-                            Dim startAng As Double = 360 - CType(objline, CadLib.ArcBlock).EndAng
-                            Dim endAng As Double = 360 - CType(objline, CadLib.ArcBlock).StartAng
-
-                            pt2 = Func.ComponentMath.GetExtendPt(pt1, startAng, Radius)
-                            pt3 = Func.ComponentMath.GetExtendPt(pt1, endAng, Radius)
-                            p = Func.ComponentMath.GetExtendPt(pt1, (startAng + endAng) / 2, Radius)
-                            ' Arc rows carry IsLine 0 with the start point, the end point and the
-                            ' point halfway along the arc. Line rows carry IsLine 1 and leave x3
-                            ' and y3 at 0.
-                            Insertpub_cpt_ZDYgjgraphy(gjid, 0, pt2.X, pt2.Y, pt3.X, pt3.Y, p.X, p.Y)
-
-                        End If
-
-                    Next
-
+                Else
+                    ' A lone line or arc is saved as the only member of its own list.
+                    objs = New Collection
+                    objs.Add(obj)
                 End If
+                For j = 1 To objs.Count
+                    objline = CType(objs(j), CadLib.GraphicsBlock)
+                    If TypeOf objline Is CadLib.PolyLineBlock Then
+                        pt1 = Nothing
+                        pt2 = Nothing
+                        objline.GetBegEndPoint(pt1, pt2)
+                        Insertpub_cpt_ZDYgjgraphy(gjid, 1, pt1.X, pt1.Y, pt2.X, pt2.Y)
+                    ElseIf TypeOf objline Is CadLib.ArcBlock Then
+                        pt1 = Func.ComponentMath.GetOriginPtByMbr(objline.DblMbr)
+                        Dim Radius As Double = Func.ComponentMath.GetRadiusByMbr(objline.DblMbr)
+                        ' This reverses the mapping in AddArc. A stored 270 to 330 comes back
+                        ' as 30 to 90, the angles the arc was drawn with.
+                        Dim startAng As Double = 360 - CType(objline, CadLib.ArcBlock).EndAng
+                        Dim endAng As Double = 360 - CType(objline, CadLib.ArcBlock).StartAng
+
+                        pt2 = Func.ComponentMath.GetExtendPt(pt1, startAng, Radius)
+                        pt3 = Func.ComponentMath.GetExtendPt(pt1, endAng, Radius)
+                        p = Func.ComponentMath.GetExtendPt(pt1, (startAng + endAng) / 2, Radius)
+                        ' Arc rows carry IsLine 0 with the start point, the end point and the
+                        ' point halfway along the arc. Line rows carry IsLine 1 and leave x3
+                        ' and y3 at 0.
+                        Insertpub_cpt_ZDYgjgraphy(gjid, 0, pt2.X, pt2.Y, pt3.X, pt3.Y, p.X, p.Y)
+
+                    End If
+
+                Next
 
             Next
 
