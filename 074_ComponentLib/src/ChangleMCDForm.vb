@@ -359,11 +359,11 @@ Public Class ChangleMCDForm
 
 
     End Sub
+    Dim changleDone As Boolean = False
     ''' <summary>
     ''' 进行门窗洞转化
     ''' </summary>
     ''' <remarks></remarks>
-    Dim changleDone As Boolean = False
     Private Sub MCDChangle()
         Dim layerfrom As Integer = PaperClass.Getlayerfrom(CadObj.CurPaper)
         Dim paperid As Integer = PaperClass.GetPaperId("建筑平面图", layerfrom)

@@ -724,9 +724,9 @@ Public Class PoleForm
         End If
     End Sub
 
+    Dim changleDone As Boolean = False
     '再次添加柱子转化
     '调用的柱子转化的方法，将所有的柱子实体（柱标注实体与边线实体——存于zbzcol与zlinecol）去除转化，在此直接用
-    Dim changleDone As Boolean = False
     Private Sub PoleChanelge()
         Dim Reckon_HT As Integer = Func.PaperClass.Getlayerfrom(Me.CadObj.CurPaper)
         Dim paperid As Integer = Func.PaperClass.GetPaperId("柱网平面图", Reckon_HT)
