@@ -24,7 +24,6 @@ Public Class DuctEntranceChangeCmd
         Dim m_Form = New BlockChangeMainForm()
         Cache.SetCacheData("风口")
         m_Form.Init("风口转化", RevitDwgClass.ZFCol, RevitDwgClass.ZLCol, RevitDwgClass.AllLayerCol)
-        Dim P = Process.GetCurrentProcess().MainWindowHandle
         m_Form.Show(New PeltaTia.WindowsHandler)
         ' While this reference is set, every later command's Init call returns False.
         FuncIxreVik.PubModule.m_Handler.m_Form = m_Form

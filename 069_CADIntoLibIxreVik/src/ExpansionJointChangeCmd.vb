@@ -26,7 +26,6 @@ Public Class ExpansionJointChangeCmd
         m_Form.m_doc = commandData.Application.ActiveUIDocument.Document
         ' Only the ZFCol and layer collections are passed here.
         m_Form.Init(RevitDwgClass.ZFCol, RevitDwgClass.AllLayerCol)
-        Dim P = Process.GetCurrentProcess().MainWindowHandle
         m_Form.Show(New PeltaTia.WindowsHandler)
         FuncIxreVik.PubModule.m_Handler.m_Form = m_Form
         Return Result.Succeeded

@@ -253,7 +253,6 @@ Public Class ExpansionJointChangeFrm
 
         AnalogButton.AnalogButton.SetOk()
 
-        Dim mainHandle As IntPtr = System.Diagnostics.Process.GetCurrentProcess().MainWindowHandle
         ' The preview is shown modeless and owned by the Revit main window.
         reFrm.Show(New PeltaTia.WindowsHandler)
 
@@ -312,7 +311,6 @@ Public Class ExpansionJointChangeFrm
         ' This exits if a supplement window is already open.
         If PublicMethod.IsFromOpen(reFrm) Then Exit Sub
         reFrm.Init(KeyWords())
-        Dim mainHandle As IntPtr = System.Diagnostics.Process.GetCurrentProcess().MainWindowHandle
         reFrm.Show(New PeltaTia.WindowsHandler)
     End Sub
 End Class

@@ -188,7 +188,6 @@ Public Class ExpansionJointPreviewFrm
                             ' Registering the form with the handler lets its Revit actions go
                             ' through the external event.
                             FuncIxreVik.PubModule.m_RevitHandler.mIObj = form
-                            Dim hw As IntPtr = Process.GetCurrentProcess.MainWindowHandle
                             ' Revit's main window is the owner, so the form stays above it.
                             form.Show(New PeltaTia.WindowsHandler)
                         End If

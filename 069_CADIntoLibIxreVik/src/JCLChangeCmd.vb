@@ -38,8 +38,6 @@ Public Class JCLChangeCmd
         ' the form still opens without one.
         CreatDataSaveClass(JCLForm)
 
-        Dim process As System.Diagnostics.Process = System.Diagnostics.Process.GetCurrentProcess()
-        Dim MainWindowHandle As IntPtr = process.MainWindowHandle
         ' Modeless, so Execute returns while the form stays open, owned by the main window.
         JCLForm.Show(New PeltaTia.WindowsHandler)
 

@@ -500,9 +500,6 @@ Partial Public Class TableChangeFrm
             Dim KindInspect As KindInspectFrm = New KindInspectFrm()
             KindInspect.Init(floorlist, CPTProCol, pibUij)
 
-            Dim revit As Process = Process.GetCurrentProcess()
-            Dim f = revit.MainWindowHandle
-
             ' The inspect window is owned by the Revit main window, not by this form.
             Dim win32 As System.Windows.Forms.IWin32Window = New PeltaTia.WindowsHandler
             KindInspect.Show(win32)

@@ -24,7 +24,6 @@ Public Class VerticaPipeChangeCmd
         Dim m_Form = New VerticaPipeChangeFrm()
         Cache.SetCacheData("立管")
         m_Form.Init(RevitDwgClass.ZFCol, RevitDwgClass.ZLCol, RevitDwgClass.AllLayerCol, RevitDwgClass.CADGroupCol)
-        Dim P = Process.GetCurrentProcess().MainWindowHandle
         ' The form is modeless, so Execute returns while it stays open. The handler reference
         ' below then blocks the other commands.
         m_Form.Show(New PeltaTia.WindowsHandler)

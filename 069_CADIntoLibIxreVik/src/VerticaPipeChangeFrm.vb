@@ -224,7 +224,6 @@ Public Class VerticaPipeChangeFrm
             vp.AnalyseZD()
         End If
         vp.ChangePipe()
-        Dim popHandle As IntPtr = Process.GetCurrentProcess.MainWindowHandle
         ' The preview window is owned by the host process's main window.
         vp.Show(New PeltaTia.WindowsHandler)
         AnalogButton.AnalogButton.SetOk()
