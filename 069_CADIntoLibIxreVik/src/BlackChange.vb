@@ -266,8 +266,6 @@ Public Class BlackChange
                             Dim levelId1 = obj1.LevelId
                             Dim level2 = (TryCast(m_doc.GetElement(levelId1), Level)).Elevation
                             Dim baseOffset As Double = obj1.Parameter(BuiltInParameter.FLOOR_HEIGHTABOVELEVEL_PARAM).AsDouble
-                            Dim level1 As Double = 0
-                            If obj1.Parameter(BuiltInParameter.ROOF_LEVEL_OFFSET_PARAM) IsNot Nothing Then level1 = obj1.Parameter(BuiltInParameter.ROOF_LEVEL_OFFSET_PARAM).AsDouble
                             If con4 IsNot Nothing AndAlso con4.AsValueString <> "" AndAlso con6 IsNot Nothing Then
                                 ' The offset is minus the floor's height above its level, in
                                 ' millimetres. For example, 0.5 ft gives "-152.4".
@@ -405,12 +403,7 @@ Public Class BlackChange
                     ' other offset skips the duct, so the value typed in must match the duct
                     ' offset to the unit. For example, an offset of 2.5 ft is 762 mm and matches
                     ' "762".
-                    If Math.Round(topOffset, 3) < Math.Round(CDbl(OffsetValue), 3) Then
-                        Continue For
-                    ElseIf Math.Round(topOffset, 3) = Math.Round(CDbl(OffsetValue), 3) Then
-                    Else
-                        Continue For
-                    End If
+                    If Math.Round(topOffset, 3) <> Math.Round(CDbl(OffsetValue), 3) Then Continue For
                     Dim line = TryCast(obj.Location, LocationCurve).Curve
                     If line Is Nothing Then
                         Continue For
