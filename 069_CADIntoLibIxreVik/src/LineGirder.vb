@@ -474,20 +474,18 @@ Public Class GirderChangleClass
                 type.Activate()
             End If
             Dim offsetLevel As String = Nothing
+            Dim hostLevel As Level = UsedLevel
             If Not isJCL Then
-                Dim Level2 As Level = RevitCPUClass.GetNextFloorLevel(PubModule.m_doc, UsedLevel)
+                hostLevel = RevitCPUClass.GetNextFloorLevel(PubModule.m_doc, UsedLevel)
                 ' Without a floor above there is no host level, and the curve is not drawn.
-                If Level2 Is Nothing Then Return Nothing
-                '创建梁图元
-                girderElementid = RevitLibIxreVik.CreateDetailElement.NewBeam(PubModule.m_doc, type, crv, Level2)
-            Else
-                '创建梁图元
-                girderElementid = RevitLibIxreVik.CreateDetailElement.NewBeam(PubModule.m_doc, type, crv, UsedLevel)
+                If hostLevel Is Nothing Then Return Nothing
             End If
+            '创建梁图元
+            girderElementid = RevitLibIxreVik.CreateDetailElement.NewBeam(PubModule.m_doc, type, crv, hostLevel)
 
             If girderElementid IsNot Nothing Then
                 succeedElemList.Add(PubModule.m_doc.GetElement(girderElementid))
-                offsetLevel = SetBeamOffset(offsetValue, If(isJCL, UsedLevel, RevitCPUClass.GetNextFloorLevel(PubModule.m_doc, UsedLevel)), crv, girderElementid)
+                offsetLevel = SetBeamOffset(offsetValue, hostLevel, crv, girderElementid)
                 mConponentSucNum += 1
                 ' viewPlanValue only grows. It ends at the highest beam level seen, including any
                 ' offset.
