@@ -225,9 +225,6 @@ CONTINUENEXT:
                                     Dim mTag As Element = RoomList.Find(Function(x) CType(x, RoomTag).Room.Id.IntegerValue = CType(RoomPair.Key, SpatialElement).Id.IntegerValue)
                                     If mTag IsNot Nothing Then
                                         mTag.ChangeTypeId(mFamilySymbols(0).Id)
-                                    End If
-
-                                    If mTag IsNot Nothing Then
                                         CType(mTag.Location, LocationPoint).Point = New XYZ((RoomPair.Value(i).DblMbr.XMax + RoomPair.Value(i).DblMbr.XMin) / 2 / 304.8, (RoomPair.Value(i).DblMbr.YMax + RoomPair.Value(i).DblMbr.YMin) / 2 / 304.8, CType(CType(RoomPair.Key, SpatialElement).Location, LocationPoint).Point.Z)
                                     End If
 
