@@ -255,13 +255,9 @@ Public Class DuctChangePreviewFrm
             Dim datagridViewRow1 As DataGridViewRow = CType(x, DataGridViewRow)
             Dim datagridViewRow2 As DataGridViewRow = CType(y, DataGridViewRow)
             '图层颜色
-            If CType(datagridViewRow1.Cells("layercolor").Tag, Autodesk.Revit.DB.Color).Blue = CType(datagridViewRow2.Cells("layercolor").Tag, Autodesk.Revit.DB.Color).Blue AndAlso CType(datagridViewRow1.Cells("layercolor").Tag, Autodesk.Revit.DB.Color).Green = CType(datagridViewRow2.Cells("layercolor").Tag, Autodesk.Revit.DB.Color).Green AndAlso CType(datagridViewRow1.Cells("layercolor").Tag, Autodesk.Revit.DB.Color).Red = CType(datagridViewRow2.Cells("layercolor").Tag, Autodesk.Revit.DB.Color).Red Then
-                Return 0
-            Else
-                Dim c1 As Autodesk.Revit.DB.Color = CType(datagridViewRow1.Cells("layercolor").Tag, Autodesk.Revit.DB.Color)
-                Dim c2 As Autodesk.Revit.DB.Color = CType(datagridViewRow2.Cells("layercolor").Tag, Autodesk.Revit.DB.Color)
-                Return (CInt(c1.Red) * 65536 + CInt(c1.Green) * 256 + CInt(c1.Blue)).CompareTo(CInt(c2.Red) * 65536 + CInt(c2.Green) * 256 + CInt(c2.Blue))
-            End If
+            Dim c1 As Autodesk.Revit.DB.Color = CType(datagridViewRow1.Cells("layercolor").Tag, Autodesk.Revit.DB.Color)
+            Dim c2 As Autodesk.Revit.DB.Color = CType(datagridViewRow2.Cells("layercolor").Tag, Autodesk.Revit.DB.Color)
+            Return (CInt(c1.Red) * 65536 + CInt(c1.Green) * 256 + CInt(c1.Blue)).CompareTo(CInt(c2.Red) * 65536 + CInt(c2.Green) * 256 + CInt(c2.Blue))
         End Function
     End Class
     Private Class SortDuctCompare2
@@ -270,11 +266,7 @@ Public Class DuctChangePreviewFrm
             Dim datagridViewRow1 As DataGridViewRow = CType(x, DataGridViewRow)
             Dim datagridViewRow2 As DataGridViewRow = CType(y, DataGridViewRow)
             '图层名称
-            If datagridViewRow1.Cells("layername").Value.ToString = datagridViewRow2.Cells("layername").Value.ToString Then
-                Return 0
-            Else
-                Return String.CompareOrdinal(datagridViewRow1.Cells("layername").Value.ToString, datagridViewRow2.Cells("layername").Value.ToString)
-            End If
+            Return String.CompareOrdinal(datagridViewRow1.Cells("layername").Value.ToString, datagridViewRow2.Cells("layername").Value.ToString)
         End Function
     End Class
     '批量更改
