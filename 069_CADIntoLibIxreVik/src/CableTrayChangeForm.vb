@@ -735,11 +735,7 @@ Public Class CableTrayChangeForm
         cmbAligning.Items.Add("顶部对齐")
         cmbAligning.Items.Add("中心对齐")
         cmbAligning.SelectedIndex = 0
-        If DataSaveClass Is Nothing Then
-            CableTrayRuleSettingClass = New CableTrayRuleSetting
-        Else
-            InitializeData()
-        End If
+        InitializeData()
         isChange = False
         PubModule.m_Handler.SetingClick(Me, SplitZong)
 
@@ -955,7 +951,7 @@ Public Class CableTrayChangeForm
 
     End Sub
     Private Sub InitializeData()
-        Dim str As String = DataSaveClass.GetProperValue("桥架转化设置")
+        Dim str As String = If(DataSaveClass Is Nothing, "", DataSaveClass.GetProperValue("桥架转化设置"))
         If str = "" Then
             ' With nothing stored, the text boxes keep their designer values. These class defaults
             ' last only until CacheUIData copies the controls over them.

@@ -998,11 +998,7 @@ StartCheck:
         cmbAligning.Items.Add("顶部对齐")
         cmbAligning.Items.Add("中心对齐")
         cmbAligning.SelectedIndex = 0
-        If DataSaveClass Is Nothing Then
-            DuctRuleSettingClass = New DuctRuleSetting
-        Else
-            InitializeData()
-        End If
+        InitializeData()
         FuncIxreVik.PubModule.m_Handler.SetingClick(Me, SplitZong)
     End Sub
     ''' <summary>
@@ -1227,7 +1223,7 @@ StartCheck:
         End Try
     End Sub
     Private Sub InitializeData()
-        Dim cacheStr = DataSaveClass.GetProperValue("风管转化设置")
+        Dim cacheStr = If(DataSaveClass Is Nothing, "", DataSaveClass.GetProperValue("风管转化设置"))
         ' With no stored value, default settings are used and the controls keep their designer
         ' values.
         If cacheStr = "" Then

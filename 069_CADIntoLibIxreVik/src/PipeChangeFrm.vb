@@ -46,11 +46,7 @@ Public Class PipeChangeFrm
         ' DataSaveClass stays unset.
         CreatDatabase()
         FormReLoad()
-        If DataSaveClass Is Nothing Then
-            PipeRuleSettingClass = New PipeRuleSetting
-        Else
-            InitializeData()
-        End If
+        InitializeData()
         m_Handler.SetingClick(Me, SplitZong)
     End Sub
     Public Sub FormReLoad() Implements BaseFormInterFace.FormReLoad
@@ -343,7 +339,7 @@ Public Class PipeChangeFrm
         End Try
     End Sub
     Private Sub InitializeData()
-        Dim cacheStr As String = DataSaveClass.GetProperValue("水平管转化设置")
+        Dim cacheStr As String = If(DataSaveClass Is Nothing, "", DataSaveClass.GetProperValue("水平管转化设置"))
         ' With no saved setting, the defaults apply and the text boxes keep their designer values,
         ' which match PipeRuleSetting.
         If cacheStr = "" Then
