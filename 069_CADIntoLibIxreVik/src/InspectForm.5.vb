@@ -63,18 +63,10 @@ Partial Public Class InspectForm
                 jmsize = Widths & "x" & Heights
                 row.Size = jmsize
             ElseIf GraphicsMathLib.SameGraphyClass.GetJMType(union) = "圆形" Then
-                If Kind = "柱" Then
-                    If RevitVersionClass.GetElemParameter(eleFamily, "b") IsNot Nothing Then
-                        Dim borad = RevitVersionClass.GetElemParameter(eleFamily, "b").AsDouble * 304.8
-                        row.Size = borad.ToString
-                    Else
-                        Dim jmangle As Double = 0
-                        Graphics2D.GetPoleWidthHeight(m_doc, m_app, eleFamily, Nothing, Nothing, jmangle)
-                        row.Size = ElevationLib.MemoryProperDataClass.GetPoleRadius(eleFamily, jmangle)
-                    End If
-                ElseIf RevitVersionClass.GetElemParameter(eleFamily, "半径") IsNot Nothing Then
-                    Dim borad = RevitVersionClass.GetElemParameter(eleFamily, "半径").AsDouble * 304.8
-                    row.Size = borad.ToString
+                ' A column (柱) reads "b", any other kind "半径".
+                Dim radiusParam = RevitVersionClass.GetElemParameter(eleFamily, If(Kind = "柱", "b", "半径"))
+                If radiusParam IsNot Nothing Then
+                    row.Size = (radiusParam.AsDouble * 304.8).ToString
                 Else
                     Dim jmangle As Double = 0
                     Graphics2D.GetPoleWidthHeight(m_doc, m_app, eleFamily, Nothing, Nothing, jmangle)
