@@ -180,11 +180,9 @@ Public Class WallDisConfirmation
             ' Expects at least two line shapes under this thickness and draws the first two as the
             ' preview pair.
             Dim key As Integer
-            If Integer.TryParse(thickness.Thick, key) AndAlso WallLineDict.ContainsKey(key) Then
-                Call DrawNonLine(WallLineDict(thickness.Thick)(0).Pt1,
-                                 WallLineDict(thickness.Thick)(0).pt2,
-                                 WallLineDict(thickness.Thick)(1).Pt1,
-                                 WallLineDict(thickness.Thick)(1).pt2)
+            Dim lines As List(Of LineShape) = Nothing
+            If Integer.TryParse(thickness.Thick, key) AndAlso WallLineDict.TryGetValue(key, lines) Then
+                Call DrawNonLine(lines(0).Pt1, lines(0).pt2, lines(1).Pt1, lines(1).pt2)
             End If
         ElseIf TypeOf obj Is Integer Then
             ' 1 is the value raised from the Closed handler to clear the preview group.
