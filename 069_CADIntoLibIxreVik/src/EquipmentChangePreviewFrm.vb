@@ -56,11 +56,9 @@ Public Class EquipmentChangePreviewFrm
         If fiList.Count > 0 Then
             form.SaveData(fiList)
         End If
-        Catch ex As Exception
+        Finally
             progress.EndProgress()
-            Throw
         End Try
-        progress.EndProgress()
         Dim dtimeEnd As DateTime = DateTime.Now
         Dim ts As TimeSpan = dtimeEnd.Subtract(dtimeStart)
         If fiList.Count = BoundingBoxClassList.Count Then
