@@ -298,6 +298,8 @@ Public Class LaneCut
                     allCreated = False
                 End Try
             Next
+            ' With no pieces there is nothing to replace the original with.
+            If clst.Count = 0 Then allCreated = False
             Try
 
                 ' New regions are made before the original is deleted, each step in its own
@@ -315,7 +317,7 @@ Public Class LaneCut
 
                 Next
 
-                If allCreated AndAlso clst.Count > 0 Then
+                If allCreated Then
                     If myTrans.Commit() <> TransactionStatus.Committed Then allCreated = False
                 Else
                     myTrans.RollBack()
@@ -324,7 +326,7 @@ Public Class LaneCut
                 allCreated = False
                 myTrans.RollBack()
             End Try
-            If allCreated AndAlso clst.Count > 0 Then
+            If allCreated Then
                 Try
                     myTrans.Start("删除原始区域")
                     m_doc.Delete(fdle.Id)
