@@ -145,19 +145,7 @@ Public Class ExpansionJointRecognition
                         Catch ex As Exception
                             Continue For
                         End Try
-                        Dim start = l.GetEndPoint(0)
-                        Dim ends = l.GetEndPoint(1)
-                        Dim startP = RevitTransCadGraphy.XYZTransPoint(start)
-                        Dim endP = RevitTransCadGraphy.XYZTransPoint(ends)
-                        Dim lineObj = RevitTransCadGraphy.GetLineOrArc_Curev(l)
-                        slabShapeObjs.Add(lineObj)
-                        Dim slabShapeData As New SlabShapeDataClass
-                        slabShapeData.obj = lineObj
-                        ' Heights are crease endpoint Z values in millimetres above the level. Slabs
-                        ' without shape editing record their top edge endpoints the same way.
-                        slabShapeData.ptDataDic.Add(startP, (start.Z - level.Elevation) * 304.8)
-                        slabShapeData.ptDataDic.Add(endP, (ends.Z - level.Elevation) * 304.8)
-                        Dam.slabShapeDatas.Add(slabShapeData)
+                        AddSlabEdge(l, level, slabShapeObjs, Dam)
                     Next
                 Else
                     Dim BottomEdgeArr = RevitGeometryLib.GeometryGraphy.GetTopOrBottomEdgeArrFromInstance(m_doc, m_app, floor, 1)
@@ -166,17 +154,7 @@ Public Class ExpansionJointRecognition
                             Continue For
                         End If
                         Dim l As Autodesk.Revit.DB.Curve = Line.AsCurve
-                        Dim start = l.GetEndPoint(0)
-                        Dim ends = l.GetEndPoint(1)
-                        Dim startP = RevitTransCadGraphy.XYZTransPoint(start)
-                        Dim endP = RevitTransCadGraphy.XYZTransPoint(ends)
-                        Dim lineObj = RevitTransCadGraphy.GetLineOrArc_Curev(l)
-                        slabShapeObjs.Add(lineObj)
-                        Dim slabShapeData As New SlabShapeDataClass
-                        slabShapeData.obj = lineObj
-                        slabShapeData.ptDataDic.Add(startP, (start.Z - level.Elevation) * 304.8)
-                        slabShapeData.ptDataDic.Add(endP, (ends.Z - level.Elevation) * 304.8)
-                        Dam.slabShapeDatas.Add(slabShapeData)
+                        AddSlabEdge(l, level, slabShapeObjs, Dam)
                     Next
                 End If
                 ' elemIds and elemIdsDic must stay in step. A slab already collected is not added
@@ -194,6 +172,24 @@ Public Class ExpansionJointRecognition
             ts.RollBack()
         End Try
 
+    End Sub
+
+    ''' <summary>
+    ''' Records one slab edge, a shape-editing crease or a top edge of a slab without shape editing.
+    ''' Heights are the endpoint Z values in millimetres above the level.
+    ''' </summary>
+    Private Sub AddSlabEdge(l As Curve, level As Level, slabShapeObjs As List(Of GraphicsBlock), Dam As FloorSlabShapeDataClass)
+        Dim start = l.GetEndPoint(0)
+        Dim ends = l.GetEndPoint(1)
+        Dim startP = RevitTransCadGraphy.XYZTransPoint(start)
+        Dim endP = RevitTransCadGraphy.XYZTransPoint(ends)
+        Dim lineObj = RevitTransCadGraphy.GetLineOrArc_Curev(l)
+        slabShapeObjs.Add(lineObj)
+        Dim slabShapeData As New SlabShapeDataClass
+        slabShapeData.obj = lineObj
+        slabShapeData.ptDataDic.Add(startP, (start.Z - level.Elevation) * 304.8)
+        slabShapeData.ptDataDic.Add(endP, (ends.Z - level.Elevation) * 304.8)
+        Dam.slabShapeDatas.Add(slabShapeData)
     End Sub
 
     Private Sub DeleteOverFloor(level As Level, nextLevel As Level, elemIds As List(Of Integer), elemIdsDic As Dictionary(Of Integer, FloorSlabShapeDataClass), Range As Double)
