@@ -536,26 +536,7 @@ Kk1:        Loop
             Dim lineObj02 As CadLib.PolyLineBlock = lineObjshape02.lineObj
             Dim dx As Double = ComponentMath.GetTwoObjDist(lineObj01, lineObj02)
             If dx < 151 Then
-                Dim pt1 As New PointDouble
-                Dim pt2 As New PointDouble
-                ' The second line is taken in the first line's direction, and ends are averaged in that order.
-                ' Example: (0,0)-(1000,0) and (0,100)-(1000,100) give (0,50)-(1000,50).
-                Dim q0 As CadLib.PointDouble = lineObj02.ps(0)
-                Dim q1 As CadLib.PointDouble = lineObj02.ps(1)
-                If (q1.X - q0.X) * (lineObj01.ps(1).X - lineObj01.ps(0).X) + (q1.Y - q0.Y) * (lineObj01.ps(1).Y - lineObj01.ps(0).Y) < 0 Then
-                    q0 = lineObj02.ps(1)
-                    q1 = lineObj02.ps(0)
-                End If
-                pt1.X = (q0.X + lineObj01.ps(0).X) / 2
-                pt1.Y = (q0.Y + lineObj01.ps(0).Y) / 2
-                pt2.X = (q1.X + lineObj01.ps(1).X) / 2
-                pt2.Y = (q1.Y + lineObj01.ps(1).Y) / 2
-                Dim lineObj As GraphicsBlock = LayerObjectClass.ConstructGraphy(pt1, pt2)
-                Dim lineShape As New RailingLineShape()
-                lineShape.pt1 = pt1
-                lineShape.pt2 = pt2
-                lineShape.lineObj = lineObj
-                railingLineList.Add(lineShape)
+                railingLineList.Add(MergeToCentreLine(lineObj01, lineObj02))
                 If Al.Count > 0 Then
                     Al = GetRailingByMergeParallelLine2(lineObj02, Al, railingLineList)
                 End If
@@ -596,30 +577,38 @@ Kk1:        Loop
             Dim lineObj02 As CadLib.PolyLineBlock = lineObjshape02.lineObj
             Dim dx As Double = ComponentMath.GetTwoObjDist(lineObj1, lineObj02)
             If dx < 151 Then
-                Dim pt1 As New PointDouble
-                Dim pt2 As New PointDouble
-                Dim q0 As CadLib.PointDouble = lineObj02.ps(0)
-                Dim q1 As CadLib.PointDouble = lineObj02.ps(1)
-                If (q1.X - q0.X) * (lineObj1.ps(1).X - lineObj1.ps(0).X) + (q1.Y - q0.Y) * (lineObj1.ps(1).Y - lineObj1.ps(0).Y) < 0 Then
-                    q0 = lineObj02.ps(1)
-                    q1 = lineObj02.ps(0)
-                End If
-                pt1.X = (q0.X + lineObj1.ps(0).X) / 2
-                pt1.Y = (q0.Y + lineObj1.ps(0).Y) / 2
-                pt2.X = (q1.X + lineObj1.ps(1).X) / 2
-                pt2.Y = (q1.Y + lineObj1.ps(1).Y) / 2
-                Dim lineObj As GraphicsBlock = LayerObjectClass.ConstructGraphy(pt1, pt2)
-                Dim lineShape As New RailingLineShape()
-                lineShape.pt1 = pt1
-                lineShape.pt2 = pt2
-                lineShape.lineObj = lineObj
-                railingLineList.Add(lineShape)
+                railingLineList.Add(MergeToCentreLine(lineObj1, lineObj02))
                 Exit For
             Else
                 Al.Add(lineObjshape02)
             End If
         Next
         Return Al
+    End Function
+    ''' <summary>
+    ''' The centre line of two close lines. The second line is taken in the first line's direction, and
+    ''' ends are averaged in that order.
+    ''' Example: (0,0)-(1000,0) and (0,100)-(1000,100) give (0,50)-(1000,50).
+    ''' </summary>
+    Private Function MergeToCentreLine(line1 As CadLib.PolyLineBlock, line2 As CadLib.PolyLineBlock) As RailingLineShape
+        Dim pt1 As New PointDouble
+        Dim pt2 As New PointDouble
+        Dim q0 As CadLib.PointDouble = line2.ps(0)
+        Dim q1 As CadLib.PointDouble = line2.ps(1)
+        If (q1.X - q0.X) * (line1.ps(1).X - line1.ps(0).X) + (q1.Y - q0.Y) * (line1.ps(1).Y - line1.ps(0).Y) < 0 Then
+            q0 = line2.ps(1)
+            q1 = line2.ps(0)
+        End If
+        pt1.X = (q0.X + line1.ps(0).X) / 2
+        pt1.Y = (q0.Y + line1.ps(0).Y) / 2
+        pt2.X = (q1.X + line1.ps(1).X) / 2
+        pt2.Y = (q1.Y + line1.ps(1).Y) / 2
+        Dim lineObj As GraphicsBlock = LayerObjectClass.ConstructGraphy(pt1, pt2)
+        Dim lineShape As New RailingLineShape()
+        lineShape.pt1 = pt1
+        lineShape.pt2 = pt2
+        lineShape.lineObj = lineObj
+        Return lineShape
     End Function
     Private Sub GetRailingByMergeParallelLinArc(ByVal grapList As System.Collections.ArrayList, ByRef railingLineList As List(Of RailingCurveShape))
         Dim Al As New System.Collections.ArrayList
