@@ -50,23 +50,7 @@ Public MustInherit Class TJTableChange
                 ' Rows with 5 or 6 cells carry size, bottom and type in columns 2 to 4; column 0
                 ' is never read.
                 If dgrow.Cells.Count = 5 OrElse dgrow.Cells.Count = 6 Then
-
-                    Dim tj As New TJPro()
-                    tj.RowIndex = dgrow.Index
-                    ' Appending "" turns a Nothing value into "", while buttom is left without it
-                    ' and can stay Nothing.
-                    tj.Name = CStr(dgrow.Cells(1).Value) + ""
-                    tj.Size = CStr(dgrow.Cells(2).Value) + ""
-                    tj.buttom = CStr(dgrow.Cells(3).Value)
-                    tj.Type = CStr(dgrow.Cells(4).Value) + ""
-                    If dgrow.Cells.Count = 6 AndAlso dgrow.Cells(5).Value IsNot Nothing Then
-                        ' A name in column 5 resolves only on a door/window/opening table;
-                        ' otherwise ElemTypeId stays 0.
-                        If dic.ContainsKey(dgrow.Cells(5).Value.ToString()) Then
-                            tj.ElemTypeId = dic(dgrow.Cells(5).Value.ToString()).Id.IntegerValue
-                        End If
-                    End If
-                    coll.Add(tj)
+                    coll.Add(TJFromRow(dgrow, dic))
                 Else
                     Dim tj As New TJPro()
                     tj.RowIndex = dgrow.Index
@@ -89,16 +73,7 @@ Public MustInherit Class TJTableChange
                     tj.Type = CStr(dgrow.Cells(4).Value) + ""
                     coll.Add(tj)
                 ElseIf dgrow.Cells.Count = 6 Then
-                    Dim tj As New TJPro()
-                    tj.RowIndex = dgrow.Index
-                    tj.Name = CStr(dgrow.Cells(1).Value) + ""
-                    tj.Size = CStr(dgrow.Cells(2).Value) + ""
-                    tj.buttom = CStr(dgrow.Cells(3).Value)
-                    tj.Type = CStr(dgrow.Cells(4).Value) + ""
-                    If dgrow.Cells(5).Value IsNot Nothing AndAlso dic.ContainsKey(dgrow.Cells(5).Value.ToString()) Then
-                        tj.ElemTypeId = dic(dgrow.Cells(5).Value.ToString()).Id.IntegerValue
-                    End If
-                    coll.Add(tj)
+                    coll.Add(TJFromRow(dgrow, dic))
                 Else
                     Dim tj As New TJPro()
                     tj.RowIndex = dgrow.Index
@@ -112,6 +87,28 @@ Public MustInherit Class TJTableChange
             Return coll
         End If
 
+    End Function
+    ''' <summary>
+    ''' A row of 5 or 6 cells: name, size, bottom and type in columns 1 to 4, and on a 6-cell row a
+    ''' type name in column 5 looked up in dic.
+    ''' </summary>
+    Private Function TJFromRow(dgrow As DataGridViewRow, dic As Dictionary(Of String, Element)) As TJPro
+        Dim tj As New TJPro()
+        tj.RowIndex = dgrow.Index
+        ' Appending "" turns a Nothing value into "", while buttom is left without it
+        ' and can stay Nothing.
+        tj.Name = CStr(dgrow.Cells(1).Value) + ""
+        tj.Size = CStr(dgrow.Cells(2).Value) + ""
+        tj.buttom = CStr(dgrow.Cells(3).Value)
+        tj.Type = CStr(dgrow.Cells(4).Value) + ""
+        If dgrow.Cells.Count = 6 AndAlso dgrow.Cells(5).Value IsNot Nothing Then
+            ' A name in column 5 resolves only on a door/window/opening table;
+            ' otherwise ElemTypeId stays 0.
+            If dic.ContainsKey(dgrow.Cells(5).Value.ToString()) Then
+                tj.ElemTypeId = dic(dgrow.Cells(5).Value.ToString()).Id.IntegerValue
+            End If
+        End If
+        Return tj
     End Function
     ''' <summary>
     ''' 获取项目中门窗洞类型构件数据,来自族库,共后续查询使用
