@@ -42,32 +42,36 @@ Public Class KindInspectFrm
         Next
     End Sub
     Private Sub SetData()
-        For Each key As String In Me.data.Keys
-            Dim names As String() = Me.data(key)
-            For Each name As String In names
-                ' Each name in data is a key into CPTProCol. Names with no entry are skipped.
-                If matchesRemoved OrElse CPTProCol.Contains(name) = False Then Continue For
-                Dim CPTCol As Collection = CPTProCol(name)
-                Dim cptColCount As Integer = CPTCol.Count
-                ' The collection is 1-based and walked from the end, so Remove(a) cannot shift an
-                ' item not yet visited. Only the first match found from the end is removed.
-                For a As Integer = cptColCount To 1 Step -1
-                    Dim cptFamilySymbol As Autodesk.Revit.DB.FamilySymbol = CPTCol(a)
-                    If cptFamilySymbol.Name <> key Then
-                        ' Loose match: trims, maps full-width brackets to ASCII, and maps × and *
-                        ' to x, so "300×600" matches "300*600".
-                        If cptFamilySymbol.Name.Trim.Replace("（", "(").Replace("）", ")").Replace("×", "x").Replace("*", "x") <> key.Trim.Replace("（", "(").Replace("）", ")").Replace("×", "x").Replace("*", "x") Then
-                            Continue For
+        ' The matching types are removed on the first call only; later calls just rebuild the list.
+        If Not matchesRemoved Then
+            For Each key As String In Me.data.Keys
+                Dim names As String() = Me.data(key)
+                For Each name As String In names
+                    ' Each name in data is a key into CPTProCol. Names with no entry are skipped.
+                    If CPTProCol.Contains(name) = False Then Continue For
+                    Dim CPTCol As Collection = CPTProCol(name)
+                    Dim cptColCount As Integer = CPTCol.Count
+                    ' The collection is 1-based and walked from the end, so Remove(a) cannot
+                    ' shift an item not yet visited. Only the first match found from the end is
+                    ' removed.
+                    For a As Integer = cptColCount To 1 Step -1
+                        Dim cptFamilySymbol As Autodesk.Revit.DB.FamilySymbol = CPTCol(a)
+                        If cptFamilySymbol.Name <> key Then
+                            ' Loose match: trims, maps full-width brackets to ASCII, and maps ×
+                            ' and * to x, so "300×600" matches "300*600".
+                            If cptFamilySymbol.Name.Trim.Replace("（", "(").Replace("）", ")").Replace("×", "x").Replace("*", "x") <> key.Trim.Replace("（", "(").Replace("）", ")").Replace("×", "x").Replace("*", "x") Then
+                                Continue For
+                            End If
                         End If
-                    End If
-                    ' Removes from the caller's collection, so removed types stay gone on later
-                    ' calls.
-                    CType(CPTProCol(name), Collection).Remove(a)
-                    Exit For
+                        ' Removes from the caller's collection, so removed types stay gone on later
+                        ' calls.
+                        CType(CPTProCol(name), Collection).Remove(a)
+                        Exit For
+                    Next
                 Next
             Next
-        Next
-        matchesRemoved = True
+            matchesRemoved = True
+        End If
         InspectClassList = New List(Of InspectClass)
         For i As Integer = 0 To floorlist.Count - 2
             Dim floor As RevitLibIxreVik.FloorDefinition = floorlist.Item(i)
