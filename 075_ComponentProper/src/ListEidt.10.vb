@@ -322,9 +322,6 @@ Partial Public Class ListEidt
             qd_rowid = Me.grdQD.CurrentRow.Index
         End If
 
-        If Not Me.isdeCut Then
-            Return
-        End If
         Dim dsTmp As DataSet = Nothing
         '1直接插入
         Dim sql As String = "select * from pub_dek where de_no=? "
