@@ -102,9 +102,6 @@ Public Class DXFAttrib : Inherits DXFEntity
         Else
             Return
         End If
-        Dim color As System.Drawing.Pen
-        color = New System.Drawing.Pen(System.Drawing.Color.White)
-        color.Dispose()
         Dim cadPen As Integer = 1
         If SetSrcGraphPen(cad, fno, R, G, B, objWidth, cadPen) = False Then Return
         Dim cadinfo As New CadLib.GraphyRec()
@@ -151,9 +148,6 @@ Public Class DXFAttrib : Inherits DXFEntity
         Else
             Return Nothing
         End If
-        Dim color As System.Drawing.Pen
-        color = New System.Drawing.Pen(System.Drawing.Color.White)
-        color.Dispose()
         Dim cadPen As Integer = 1
         If SetSrcGraphPen(cad, fno, R, G, B, objWidth, cadPen) = False Then Return Nothing
 
