@@ -31,37 +31,7 @@ Public Class DXFInsert
         Dim entity As DXFEntity
         For Each entity In block.entityCol
             If TypeOf entity Is DXFInsert Then
-                Dim ent As DXFInsert = entity
-                ' The nested insert is copied field by field so the stored block entity is not
-                ' moved. Its position and scale are then combined with this insert's, as the overload
-                ' that takes a parent insert also does.
-                Dim insert1 As New DXFInsert
-                insert1.x = ent.x
-                insert1.y = ent.y
-                ' Collection is a reference type, so the copy shares tyInfoCol with the block's
-                ' stored insert rather than holding its own.
-                insert1.tyInfoCol = ent.tyInfoCol
-                insert1.Value = ent.Value
-                insert1.Angle = ent.Angle
-                insert1.B = ent.B
-                insert1.BlockName = ent.BlockName
-                insert1.colorDXF = ent.colorDXF
-                insert1.colorName = ent.colorName
-                insert1.G = ent.G
-                insert1.isBlock = ent.isBlock
-                insert1.layerName = ent.layerName
-                insert1.ltypeName = ent.ltypeName
-                insert1.objWidth = ent.objWidth
-                insert1.R = ent.R
-                insert1.width = ent.width
-                insert1.xScaline = ent.xScaline
-                insert1.yScaline = ent.yScaline
-                insert1.xScaline *= xScaline
-                insert1.yScaline *= yScaline
-                insert1.x += x
-                insert1.y += y
-                insert1.draw(cad, dx, dy, Scaling)
-                Dim ch As String = ""
+                NestedInsert(CType(entity, DXFInsert)).draw(cad, dx, dy, Scaling)
             Else
                 ' In DXF, colour 256 is BYLAYER and 0 is BYBLOCK. An empty code is treated like
                 ' BYLAYER, taking the colour of this insert's layer, not the entity's own layer.
@@ -84,6 +54,36 @@ Public Class DXFInsert
             End If
         Next
     End Sub
+    ''' <summary>
+    ''' A copy of the nested insert ent placed in this insert's frame, for both draw overloads. It
+    ''' is copied field by field so the stored block entity is not moved. Collection is a
+    ''' reference type, so the copy shares tyInfoCol with the block's stored insert rather than
+    ''' holding its own. Nested scale multiplies and position adds. For example, an outer scale
+    ''' of 2 and inner 0.5 give 1, and an outer x of 100 with inner x of 5 gives 105. Angle is
+    ''' taken from the nested insert alone.
+    ''' </summary>
+    Private Function NestedInsert(ByVal ent As DXFInsert) As DXFInsert
+        Dim insert1 As New DXFInsert
+        insert1.x = ent.x + x
+        insert1.y = ent.y + y
+        insert1.tyInfoCol = ent.tyInfoCol
+        insert1.Value = ent.Value
+        insert1.Angle = ent.Angle
+        insert1.B = ent.B
+        insert1.BlockName = ent.BlockName
+        insert1.colorDXF = ent.colorDXF
+        insert1.colorName = ent.colorName
+        insert1.G = ent.G
+        insert1.isBlock = ent.isBlock
+        insert1.layerName = ent.layerName
+        insert1.ltypeName = ent.ltypeName
+        insert1.objWidth = ent.objWidth
+        insert1.R = ent.R
+        insert1.width = ent.width
+        insert1.xScaline = ent.xScaline * xScaline
+        insert1.yScaline = ent.yScaline * yScaline
+        Return insert1
+    End Function
     Public Overrides Sub draw(ByVal cad As CadLib.CadCore, ByVal insert As DXFInsert, ByVal dx As Double, ByVal dy As Double, ByVal scaling As Double)
         If DxfInto.BlocksCol.Contains(Me.BlockName) = False Then Exit Sub
         Dim block As BlockClass = DxfInto.BlocksCol.Item(Me.BlockName)
@@ -93,34 +93,7 @@ Public Class DXFInsert
         Dim entity As DXFEntity
         For Each entity In block.entityCol
             If TypeOf entity Is DXFInsert Then
-                Dim ent As DXFInsert = entity
-                Dim insert1 As New DXFInsert
-                insert1.x = ent.x
-                insert1.y = ent.y
-                insert1.tyInfoCol = ent.tyInfoCol
-                insert1.Value = ent.Value
-                insert1.Angle = ent.Angle
-                insert1.B = ent.B
-                insert1.BlockName = ent.BlockName
-                insert1.colorDXF = ent.colorDXF
-                insert1.colorName = ent.colorName
-                insert1.G = ent.G
-                insert1.isBlock = ent.isBlock
-                insert1.layerName = ent.layerName
-                insert1.ltypeName = ent.ltypeName
-                insert1.objWidth = ent.objWidth
-                insert1.R = ent.R
-                insert1.width = ent.width
-                insert1.xScaline = ent.xScaline
-                insert1.yScaline = ent.yScaline
-                ' Nested scale multiplies and position adds. For example, an outer scale of 2 and
-                ' inner 0.5 give 1, and an outer x of 100 with inner x of 5 gives 105. Angle is
-                ' taken from the nested insert alone.
-                insert1.xScaline *= xScaline
-                insert1.yScaline *= yScaline
-                insert1.x += x
-                insert1.y += y
-                insert1.draw(cad, dx, dy, scaling)
+                NestedInsert(CType(entity, DXFInsert)).draw(cad, dx, dy, scaling)
             Else
                 If entity.colorDXF = "" Or entity.colorDXF = "256" Then
                     If DxfInto.LayCol.Contains(Me.layerName) Then
