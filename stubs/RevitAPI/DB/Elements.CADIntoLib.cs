@@ -42,16 +42,14 @@ namespace Autodesk.Revit.DB
 
     public static partial class UpdaterRegistry
     {
-        internal static void EndSession() { Updaters.Clear(); Triggers.Clear(); TriggerDocuments.Clear(); }
+        internal static void EndSession() { Updaters.Clear(); Triggers.Clear(); }
 
-        /// <summary>The document each document-bound trigger (by its filter) is limited to.</summary>
-        private static readonly Dictionary<ElementFilter, Document> TriggerDocuments = new Dictionary<ElementFilter, Document>();
-        /// <summary>A trigger that fires only for changes in the given document (SupplementRecogniFrm's line updater).</summary>
+        /// <summary>A trigger bound to one document (SupplementRecogniFrm's line updater). Triggers never fire in the
+        /// stand-in, so the document's null check is what it keeps.</summary>
         public static void AddTrigger(UpdaterId id, Document document, ElementFilter filter, ChangeType change)
         {
             if (document == null) throw new Exceptions.ArgumentNullException(nameof(document));
             AddTrigger(id, filter, change);
-            TriggerDocuments[filter] = document;
         }
     }
 }
