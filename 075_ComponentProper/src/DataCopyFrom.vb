@@ -11,7 +11,6 @@ Public Class DataCopyFrom
     Public OutPath As String = Nothing
 
     Dim MesgCueStr As String = Nothing
-    Dim fbCopied As Boolean = False
 
     Private Delegate Sub MyMessageEventHandler(ByVal sender As Object, ByVal e As System.EventArgs)
     Private Event MyMessage As MyMessageEventHandler
@@ -440,8 +439,7 @@ Public Class DataCopyFrom
                 carcl.Add(OutTypeCptId(i))
             End If
         Next
-        IntDataFile(carcl, True)
-        If Not fbCopied Then
+        If Not IntDataFile(carcl, True) Then
             MesgCueStr = "导入不成功！"
             RaiseEvent MyMessage(Me, New System.EventArgs)
 
@@ -475,12 +473,14 @@ Public Class DataCopyFrom
 
     End Function
 
-    Private Sub IntDataFile(ByVal TemOutCptid As ArrayList, Optional ByVal flag As Boolean = False)
-        fbCopied = False
-        If TemOutCptid Is Nothing Then Exit Sub
+    ''' <summary>
+    ''' Returns False when there is no list or copying the missing categories fails; the
+    ''' components are then not imported.
+    ''' </summary>
+    Private Function IntDataFile(ByVal TemOutCptid As ArrayList, Optional ByVal flag As Boolean = False) As Boolean
+        If TemOutCptid Is Nothing Then Return False
         ' Missing categories are copied first, and the import stops if that step fails.
-        fbCopied = Insertpub_fb()
-        If Not fbCopied Then Exit Sub
+        If Not Insertpub_fb() Then Return False
 
         Dim cptInduct As New Func.CPTInduct
         cptInduct.srcDb = g_dbOut
@@ -491,7 +491,8 @@ Public Class DataCopyFrom
             ' lookup fails.
             cptInduct.InductPubCPT(temp.id, GetOutMode())
         Next
-    End Sub
+        Return True
+    End Function
 
     ''' <summary>
     ''' Returns the class id, or 0 when the query fails or no class matches both names.
