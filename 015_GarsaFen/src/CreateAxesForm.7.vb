@@ -121,6 +121,8 @@ Partial Public Class CreateAxesForm
                     ' The angle is cumulative in degrees, so each copy adds the row's spacing to
                     ' the previous line's position.
                     hudu2 = hudu2 + CSng(grdAngle.Rows(i).Cells(1).Value)
+                    ' The same angle in radians. After the loops it holds the final radial line's
+                    ' angle, used for the end tick below.
                     hudu = hudu2 * Math.PI / 180
                     ' A negative sweep draws counter-clockwise from the positive X axis, which
                     ' matches the radial lines placed at -angle.
@@ -178,9 +180,6 @@ Partial Public Class CreateAxesForm
                             End If
 
                             g.DrawArc(LRpen, XCenter - InsertRadii, YCenter - InsertRadii, InsertRadii * 2, InsertRadii * 2, 0, -hudu2)
-                            ' After the loops this holds the final radial line's angle in radians,
-                            ' used for the end tick below.
-                            hudu = hudu2 * Math.PI / 180
                             g.DrawLine(UDPen, CSng(XCenter + radii / Rate * Math.Cos(hudu)), CSng(YCenter - radii / Rate * Math.Sin(hudu)), CSng(XCenter + InsertRadii * Math.Cos(hudu)), CSng(YCenter - InsertRadii * Math.Sin(hudu)))
 
                         Next
