@@ -703,10 +703,10 @@ Public Class CadCore
         '偏移位置
         If Not offsetXText Is Nothing Then
             Dim offVal As Double
-            If Trim(offsetXText.Text) <> "" AndAlso Double.TryParse(offsetXText.Text, offVal) Then
+            If Double.TryParse(offsetXText.Text, offVal) Then
                 CoreObj.offsetX = offVal
             End If
-            If Trim(offsetYText.Text) <> "" AndAlso Double.TryParse(offsetYText.Text, offVal) Then
+            If Double.TryParse(offsetYText.Text, offVal) Then
                 CoreObj.offsetY = offVal
             End If
         End If
@@ -938,16 +938,8 @@ Public Class CadCore
         ' Tool 1 always gets the hand cursor, whatever thisCursor holds.
         If CoreObj.Tool = 1 Then
             PanelDraw.Cursor = Cursors.Hand
-        ElseIf thisCursor = CursorType.DefCursor Then
-            ' Cursors come from resources embedded beside this type, so the names must match the
-            ' embedded files.
-            PanelDraw.Cursor = LoadCursor("DefCursor.cur")
-        ElseIf thisCursor = CursorType.CrossCursor Then
-            PanelDraw.Cursor = LoadCursor("CrossCursor.cur")
-        ElseIf thisCursor = CursorType.RectCursor Then
-            PanelDraw.Cursor = LoadCursor("RectCursor.cur")
-        ElseIf thisCursor = CursorType.RotateCursor Then
-            PanelDraw.Cursor = LoadCursor("RotateCursor.cur")
+        Else
+            SetCursor(thisCursor)
         End If
     End Sub
 
@@ -956,6 +948,8 @@ Public Class CadCore
         ' it was.
         thisCursor = curCursor
         If curCursor = CursorType.DefCursor Then
+            ' Cursors come from resources embedded beside this type, so the names must match the
+            ' embedded files.
             PanelDraw.Cursor = LoadCursor("DefCursor.cur")
         ElseIf curCursor = CursorType.CrossCursor Then
             PanelDraw.Cursor = LoadCursor("CrossCursor.cur")
