@@ -221,7 +221,6 @@ Public Class AxesOrderClass
             Me.AxesRight.Add(Me.LRPreValue & "")
             Me.FxAxesRight.Clear()
             Me.FxAxesRight.Add(Me.LRPreValue & "")
-            PubCount = Asc(Me.LRInitValue)
         Else
             Me.AxesLeft.Clear()
             Me.AxesLeft.Add(Me.LRPreValue & Me.LRInitValue)
@@ -231,8 +230,8 @@ Public Class AxesOrderClass
             Me.AxesRight.Add(Me.LRPreValue & Me.LRInitValue)
             Me.FxAxesRight.Clear()
             Me.FxAxesRight.Add(Me.LRPreValue & Me.LRInitValue)
-            PubCount = If(IsNumeric(Me.LRInitValue), Asc("0") + CInt(Me.LRInitValue), Asc(Me.LRInitValue))
         End If
+        PubCount = If(IsNumeric(Me.LRInitValue), Asc("0") + CInt(Me.LRInitValue), Asc(Me.LRInitValue))
         ' LeftCount and RightCount are not reset here; they return to zero only when a row is
         ' finished.
         LeftRow = 0
@@ -255,7 +254,6 @@ Public Class AxesOrderClass
             Me.Up.Add(Me.UDPreValue & "")
             Me.FxUp.Clear()
             Me.FxUp.Add(Me.UDPreValue & "")
-            PubCount = Asc(Me.UDInitValue)
         Else
             Me.Down.Clear()
             Me.Down.Add(Me.UDPreValue & Me.UDInitValue)
@@ -265,8 +263,8 @@ Public Class AxesOrderClass
             Me.Up.Add(Me.UDPreValue & Me.UDInitValue)
             Me.FxUp.Clear()
             Me.FxUp.Add(Me.UDPreValue & Me.UDInitValue)
-            PubCount = If(IsNumeric(Me.UDInitValue), Asc("0") + CInt(Me.UDInitValue), Asc(Me.UDInitValue))
         End If
+        PubCount = If(IsNumeric(Me.UDInitValue), Asc("0") + CInt(Me.UDInitValue), Asc(Me.UDInitValue))
         DownRow = 0
         UpRow = 0
         TempDown = 0

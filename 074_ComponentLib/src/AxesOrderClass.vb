@@ -189,10 +189,6 @@ Public Class AxesOrderClass
             Me.AxesRight.Add(LRPreValue & "")
             Me.FxAxesRight.Clear()
             Me.FxAxesRight.Add(LRPreValue & "")
-            ' PubCount holds the character code of the start label, and generated labels begin at
-            ' code + 1. With an empty start it becomes 65, so the first generated label is "B"
-            ' while entry 0 holds only the prefix.
-            Me.PubCount = Asc(LRInitValue)
         Else
             Me.AxesLeft.Clear()
             Me.AxesLeft.Add(LRPreValue & LRInitValue)
@@ -203,8 +199,11 @@ Public Class AxesOrderClass
             Me.AxesRight.Add(LRPreValue & LRInitValue)
             Me.FxAxesRight.Clear()
             Me.FxAxesRight.Add(LRPreValue & LRInitValue)
-            Me.PubCount = If(IsNumeric(LRInitValue), Asc("0") + CInt(LRInitValue), Asc(LRInitValue))
         End If
+        ' PubCount holds the character code of the start label, and generated labels begin at
+        ' code + 1. With an empty start it becomes 65, so the first generated label is "B"
+        ' while entry 0 holds only the prefix.
+        Me.PubCount = If(IsNumeric(LRInitValue), Asc("0") + CInt(LRInitValue), Asc(LRInitValue))
         ' Distances and row indices restart at zero. The per-side counts are reset only when a row
         ' ends.
         Me.LeftRow = 0
@@ -225,9 +224,6 @@ Public Class AxesOrderClass
             Me.Up.Add(UDPreValue & "")
             Me.FxUp.Clear()
             Me.FxUp.Add(UDPreValue & "")
-            ' PubCount is shared with the left/right run, and each Init resets it from its own
-            ' start value. With an empty start, "1" gives 49, so the first generated label is "2".
-            Me.PubCount = Asc(UDInitValue)
         Else
             Me.Down.Clear()
             Me.Down.Add(UDPreValue & UDInitValue)
@@ -238,8 +234,10 @@ Public Class AxesOrderClass
             Me.Up.Add(UDPreValue & UDInitValue)
             Me.FxUp.Clear()
             Me.FxUp.Add(UDPreValue & UDInitValue)
-            Me.PubCount = If(IsNumeric(UDInitValue), Asc("0") + CInt(UDInitValue), Asc(UDInitValue))
         End If
+        ' PubCount is shared with the left/right run, and each Init resets it from its own
+        ' start value. With an empty start, "1" gives 49, so the first generated label is "2".
+        Me.PubCount = If(IsNumeric(UDInitValue), Asc("0") + CInt(UDInitValue), Asc(UDInitValue))
         Me.DownRow = 0
         Me.UpRow = 0
         Me.TempDown = 0
