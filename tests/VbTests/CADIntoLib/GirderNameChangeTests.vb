@@ -46,11 +46,22 @@ Namespace CADIntoLibTests
             Return CType(form.GetType().GetProperty(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(form), Button)
         End Function
 
+        ''' <summary>The plan with the rectangular beam family (CX矩形梁) and its one type, 矩形梁 250 x 500.</summary>
+        Private Shared Function Model() As MepDrawing
+            Return New MepDrawing({<Family id="9" name="CX矩形梁" category="OST_StructuralFraming">
+                                         <Symbol id="10" name="矩形梁"><Param name="b" type="Length" value="250"/><Param name="h" type="Length" value="500"/></Symbol>
+                                     </Family>})
+        End Function
+
+        ''' <summary>The beam types in the plan, as "name b x h (mm)", sorted.</summary>
+        Private Shared Function Types(drawing As MepDrawing) As List(Of String)
+            Return New FilteredElementCollector(drawing.Doc).OfClass(GetType(FamilySymbol)).Cast(Of FamilySymbol)().
+                Select(Function(s) s.Name & " " & Math.Round(s.LookupParameter("b").AsDouble() * 304.8) & "x" & Math.Round(s.LookupParameter("h").AsDouble() * 304.8)).OrderBy(Function(s) s).ToList()
+        End Function
+
         <Test>
         Public Sub EachBeamNameOfTheLabelsBecomesABeamTypeOfItsSize()
-            Dim drawing As New MepDrawing({<Family id="9" name="CX矩形梁" category="OST_StructuralFraming">
-                                               <Symbol id="10" name="矩形梁"><Param name="b" type="Length" value="250"/><Param name="h" type="Length" value="500"/></Symbol>
-                                           </Family>})
+            Dim drawing As MepDrawing = Model()
             ' KL1 labelled twice; L2's size written apart from its name (paired by nearness); XZ1 fits no rule
             drawing.Link(MepDrawing.DxfText("BEAM_TEXT", 0, 0, "KL1(2) 300x600"), MepDrawing.DxfText("BEAM_TEXT", 8000, 0, "KL1(2) 300x600"),
                          MepDrawing.DxfText("BEAM_TEXT", 0, 4000, "L2(1)"), MepDrawing.DxfText("BEAM_TEXT", 0, 3600, "200x400"),
@@ -73,9 +84,7 @@ Namespace CADIntoLibTests
             _db.SqlParameters.Clear()
             Assert.That(_db.QueryInterfacePara("select BJinfo from fm_bjsb_history where BJName='GirderNameChange UIData'", saved, ""), [Is].True)
             Assert.That(saved.Tables(0).Rows.Count, [Is].EqualTo(1))
-            Dim types = New FilteredElementCollector(drawing.Doc).OfClass(GetType(FamilySymbol)).Cast(Of FamilySymbol)().
-                Select(Function(s) s.Name & " " & Math.Round(s.LookupParameter("b").AsDouble() * 304.8) & "x" & Math.Round(s.LookupParameter("h").AsDouble() * 304.8)).OrderBy(Function(s) s).ToList()
-            Assert.That(types, [Is].EqualTo({"KL1(2)(300x600) 300x600", "L2(1)(200x400) 200x400", "矩形梁 250x500"}))
+            Assert.That(Types(drawing), [Is].EqualTo({"KL1(2)(300x600) 300x600", "L2(1)(200x400) 200x400", "矩形梁 250x500"}))
         End Sub
 
         ''' <summary>A name written without its size takes the size the component library holds for that name.</summary>
@@ -86,9 +95,7 @@ Namespace CADIntoLibTests
                 _db.SqlParameters.Clear()
                 Assert.That(_db.ExecSQLPara(stmt, True, ""), [Is].True)
             Next
-            Dim drawing As New MepDrawing({<Family id="9" name="CX矩形梁" category="OST_StructuralFraming">
-                                               <Symbol id="10" name="矩形梁"><Param name="b" type="Length" value="250"/><Param name="h" type="Length" value="500"/></Symbol>
-                                           </Family>})
+            Dim drawing As MepDrawing = Model()
             drawing.Link(MepDrawing.DxfText("BEAM_TEXT", 0, 0, "L3(1)"))
             FuncIxreVik.RevitDwgClass.m_commandData = CADIntoLibIxreVik.PubModule.commandData
             Using form As New CADIntoLibIxreVik.GirderNameChangeForm(), boxes As New MessageBoxWatcher()
@@ -100,9 +107,7 @@ Namespace CADIntoLibTests
                 Button(form, "BtnSure").PerformClick()
                 form.Close()
             End Using
-            Dim types = New FilteredElementCollector(drawing.Doc).OfClass(GetType(FamilySymbol)).Cast(Of FamilySymbol)().
-                Select(Function(s) s.Name & " " & Math.Round(s.LookupParameter("b").AsDouble() * 304.8) & "x" & Math.Round(s.LookupParameter("h").AsDouble() * 304.8)).OrderBy(Function(s) s).ToList()
-            Assert.That(types, [Is].EqualTo({"L3(1)(250x500) 250x500", "矩形梁 250x500"}))
+            Assert.That(Types(drawing), [Is].EqualTo({"L3(1)(250x500) 250x500", "矩形梁 250x500"}))
         End Sub
     End Class
 End Namespace

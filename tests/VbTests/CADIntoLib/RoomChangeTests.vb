@@ -13,9 +13,12 @@ Namespace CADIntoLibTests
     <TestFixture, Apartment(Threading.ApartmentState.STA)>
     Public Class RoomChangeTests
 
-        <Test>
-        Public Sub EachWalledRoomIsNamedAfterTheLabelInIt()
-            Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "room-model-" & Guid.NewGuid().ToString("N") & ".xml")
+        ''' <summary>
+        ''' The plan both tests open, with its view active and what the command's start leaves set; layers gets the
+        ''' drawing's layer of room names. The temporary model file's name begins with prefix.
+        ''' </summary>
+        Private Shared Function Plan(prefix As String, ByRef layers As Collection) As Document
+            Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), prefix & Guid.NewGuid().ToString("N") & ".xml")
             ' two rooms side by side: an 8000 x 5000 box of walls split at x = 4000
             Call <Model version="2019">
                      <Level id="2" name="F1" elevation="0"/>
@@ -47,22 +50,33 @@ Namespace CADIntoLibTests
                 texts.Add(New FuncIxreVik.CADTextData With {.Text = label.Item1, .Point = New XYZ(label.Item2 / 304.8, 2500 / 304.8, 0),
                                                             .Width = 600 / 304.8, .Height = 300 / 304.8})
             Next
-            Dim layers As New Collection
+            layers = New Collection
             layers.Add(texts, "ROOM-TEXT")
+            Return doc
+        End Function
+
+        ''' <summary>What RoomChangleCmd does after the check.</summary>
+        Private Shared Sub Open(form As CADIntoLibIxreVik.RoomChange, doc As Document, layers As Collection)
+            form.Init(New Collection From {"ROOM-TEXT"}, New Collection, New Collection, layers)
+            Using t As New Transaction(doc, "生成数据集")
+                t.Start()
+                form.DataSaveClass = New RevitLibIxreVik.DataSaveInDataStorage(doc)
+                t.Commit()
+            End Using
+            form.ViewName = doc.ActiveView.Name
+            form.Show()
+            FuncIxreVik.PubModule.m_Handler.m_FormType = FuncIxreVik.FormType.RoomSet
+            FuncIxreVik.PubModule.m_Handler.m_Form = form
+        End Sub
+
+        <Test>
+        Public Sub EachWalledRoomIsNamedAfterTheLabelInIt()
+            Dim layers As Collection = Nothing
+            Dim doc As Document = Plan("room-model-", layers)
 
             Dim form As New CADIntoLibIxreVik.RoomChange()
             Try
-                ' what RoomChangleCmd does after the check
-                form.Init(New Collection From {"ROOM-TEXT"}, New Collection, New Collection, layers)
-                Using t As New Transaction(doc, "生成数据集")
-                    t.Start()
-                    form.DataSaveClass = New RevitLibIxreVik.DataSaveInDataStorage(doc)
-                    t.Commit()
-                End Using
-                form.ViewName = doc.ActiveView.Name
-                form.Show()
-                FuncIxreVik.PubModule.m_Handler.m_FormType = FuncIxreVik.FormType.RoomSet
-                FuncIxreVik.PubModule.m_Handler.m_Form = form
+                Open(form, doc, layers)
 
                 Using boxes As New MessageBoxWatcher()
                     CType(form.Controls.Find("BtnChange", True)(0), System.Windows.Forms.Button).PerformClick()
@@ -92,48 +106,12 @@ Namespace CADIntoLibTests
         ''' </summary>
         <Test>
         Public Sub TheRoomsOfAPickedBoxAreTaggedAndNamed()
-            Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "room-box-" & Guid.NewGuid().ToString("N") & ".xml")
-            Call <Model version="2019">
-                     <Level id="2" name="F1" elevation="0"/>
-                     <Level id="3" name="F2" elevation="3000"/>
-                     <ViewFamilyType id="25" name="楼层平面" family="FloorPlan"/>
-                     <ViewPlan id="22" name="F1" level="2" type="25"/>
-                     <WallType id="4" name="200" width="200"/>
-                     <Wall id="5" type="4" baseLevel="2" height="3000"><Line from="0,0,0" to="8000,0,0"/></Wall>
-                     <Wall id="6" type="4" baseLevel="2" height="3000"><Line from="8000,0,0" to="8000,5000,0"/></Wall>
-                     <Wall id="7" type="4" baseLevel="2" height="3000"><Line from="8000,5000,0" to="0,5000,0"/></Wall>
-                     <Wall id="8" type="4" baseLevel="2" height="3000"><Line from="0,5000,0" to="0,0,0"/></Wall>
-                     <Wall id="9" type="4" baseLevel="2" height="3000"><Line from="4000,0,0" to="4000,5000,0"/></Wall>
-                 </Model>.Save(file)
-            Dim app As New Application("2019")
-            Dim ui As New UIApplication(app)
-            RevitLibIxreVik.RevitVersion.Init(app)
-            Dim doc As Document = app.OpenDocumentFile(file)
-            ui.ActiveUIDocument.ActiveView = CType(doc.GetElement(New ElementId(22)), View)
-            RevitModels.ShippedPropertyClasses(doc)
-            CADIntoLibIxreVik.PubModule.m_doc = doc
-            CADIntoLibIxreVik.PubModule.commandData = New ExternalCommandData(ui)
-            FuncIxreVik.PubModule.doc = doc
-            Dim texts As New Collection
-            For Each label In {("客厅", 1500.0), ("主卧室", 5500.0)}
-                texts.Add(New FuncIxreVik.CADTextData With {.Text = label.Item1, .Point = New XYZ(label.Item2 / 304.8, 2500 / 304.8, 0),
-                                                            .Width = 600 / 304.8, .Height = 300 / 304.8})
-            Next
-            Dim layers As New Collection
-            layers.Add(texts, "ROOM-TEXT")
+            Dim layers As Collection = Nothing
+            Dim doc As Document = Plan("room-box-", layers)
 
             Dim form As New CADIntoLibIxreVik.RoomChange()
             Try
-                form.Init(New Collection From {"ROOM-TEXT"}, New Collection, New Collection, layers)
-                Using t As New Transaction(doc, "生成数据集")
-                    t.Start()
-                    form.DataSaveClass = New RevitLibIxreVik.DataSaveInDataStorage(doc)
-                    t.Commit()
-                End Using
-                form.ViewName = doc.ActiveView.Name
-                form.Show()
-                FuncIxreVik.PubModule.m_Handler.m_FormType = FuncIxreVik.FormType.RoomSet
-                FuncIxreVik.PubModule.m_Handler.m_Form = form
+                Open(form, doc, layers)
 
                 form.PickBoxChange(New Autodesk.Revit.UI.Selection.PickedBox With {.Min = New XYZ(-500, -500, 0) / 304.8, .Max = New XYZ(8500, 5500, 0) / 304.8})
 

@@ -14,25 +14,32 @@ Namespace CADIntoLibTests
     <TestFixture, Apartment(Threading.ApartmentState.STA)>
     Public Class TableChangeFormTests
 
-        ''' <summary>The plan with the families given and a table drawn in the linked drawing (layer TABLE, mm): one row per
-        ''' entry of rows, the first the header, cells 3000 wide and 1000 high from (0,0) down. The window opened as the
-        ''' command opens it (its InitTableForm), the table boxed (PickBoxChange) and converted (ChangZD); gives the
-        ''' window's result rows and the messages shown.</summary>
-        Private Shared Function Convert(Of TCommand)(drawing As MepDrawing, rows As String()(), ByRef messages As List(Of String)) As List(Of String)
+        ''' <summary>A table as the linked drawing holds it (layer TABLE, mm): one row per entry of rows, the first the
+        ''' header, cells 3000 wide and 1000 high from (0, top) down; its grid lines, then the texts of its cells that
+        ''' are not empty.</summary>
+        Private Shared Function TableEntities(rows As String()(), Optional top As Double = 0) As List(Of String)
             Dim entities As New List(Of String)
             Dim columns As Integer = rows(0).Length
             For r As Integer = 0 To rows.Length
-                entities.Add(MepDrawing.DxfLine("TABLE", 0, -1000 * r, 3000 * columns, -1000 * r))
+                entities.Add(MepDrawing.DxfLine("TABLE", 0, top - 1000 * r, 3000 * columns, top - 1000 * r))
             Next
             For c As Integer = 0 To columns
-                entities.Add(MepDrawing.DxfLine("TABLE", 3000 * c, 0, 3000 * c, -1000 * rows.Length))
+                entities.Add(MepDrawing.DxfLine("TABLE", 3000 * c, top, 3000 * c, top - 1000 * rows.Length))
             Next
             For r As Integer = 0 To rows.Length - 1
                 For c As Integer = 0 To columns - 1
-                    If rows(r)(c) <> "" Then entities.Add(MepDrawing.DxfText("TABLE", 3000 * c + 300, -1000 * r - 650, rows(r)(c)))
+                    If rows(r)(c) <> "" Then entities.Add(MepDrawing.DxfText("TABLE", 3000 * c + 300, top - 1000 * r - 650, rows(r)(c)))
                 Next
             Next
-            drawing.Link(entities.ToArray())
+            Return entities
+        End Function
+
+        ''' <summary>The plan with the families given and a table drawn in the linked drawing (TableEntities). The window
+        ''' opened as the command opens it (its InitTableForm), the table boxed (PickBoxChange) and converted (ChangZD);
+        ''' gives the window's result rows and the messages shown.</summary>
+        Private Shared Function Convert(Of TCommand)(drawing As MepDrawing, rows As String()(), ByRef messages As List(Of String)) As List(Of String)
+            Dim columns As Integer = rows(0).Length
+            drawing.Link(TableEntities(rows).ToArray())
             Using boxes As New MessageBoxWatcher()
                 GetType(TCommand).GetMethod("InitTableForm", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Activator.CreateInstance(GetType(TCommand)), Nothing)
                 Dim form = CType(FuncIxreVik.PubModule.m_Handler.m_Form, CADIntoLibIxreVik.TableChangeForm)
@@ -115,22 +122,7 @@ Namespace CADIntoLibTests
             Dim tables As String()()() = {New String()() {({"柱号", "截面尺寸"}), ({"KZ1", "400x600"})},
                                           New String()() {({"柱号", "截面尺寸", "备注"}), ({"KZ2", "500x500", "角柱"})}}
             Dim drawing As New MepDrawing({})
-            Dim entities As New List(Of String)
-            For t As Integer = 0 To 1
-                Dim top As Double = -10000 * t, columns As Integer = tables(t)(0).Length
-                For r As Integer = 0 To 2
-                    entities.Add(MepDrawing.DxfLine("TABLE", 0, top - 1000 * r, 3000 * columns, top - 1000 * r))
-                Next
-                For c As Integer = 0 To columns
-                    entities.Add(MepDrawing.DxfLine("TABLE", 3000 * c, top, 3000 * c, top - 2000))
-                Next
-                For r As Integer = 0 To 1
-                    For c As Integer = 0 To columns - 1
-                        entities.Add(MepDrawing.DxfText("TABLE", 3000 * c + 300, top - 1000 * r - 650, tables(t)(r)(c)))
-                    Next
-                Next
-            Next
-            drawing.Link(entities.ToArray())
+            drawing.Link(TableEntities(tables(0)).Concat(TableEntities(tables(1), -10000)).ToArray())
             Using boxes As New MessageBoxWatcher()
                 GetType(CADIntoLibIxreVik.PoleTableChangeCmd).GetMethod("InitTableForm", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(New CADIntoLibIxreVik.PoleTableChangeCmd(), Nothing)
                 Dim form = CType(FuncIxreVik.PubModule.m_Handler.m_Form, CADIntoLibIxreVik.TableChangeForm)
