@@ -231,13 +231,13 @@ Partial Public Class BaseGraphy
 
                 Dim Line1 As LineHight = New LineHight()
                 Line1.pt0 = dpt0 : Line1.downhight0 = wdownhee : Line1.uphight0 = wuphee
-                Line1.pt1 = dpt1 : Line1.downhight1 = wdownhee1
+                Line1.pt1 = dpt1 : Line1.downhight1 = wdownhee1 : Line1.uphight1 = wuphee1
 
                 Dim line2 As LineHight = New LineHight()
                 line2.pt0 = dpt0 : line2.downhight0 = dh : line2.uphight0 = uph1
                 line2.pt1 = dpt1 : line2.downhight1 = dh : line2.uphight1 = uph1
                 Dim temp1 As Collection = New Collection()
-                WlineKouWline(Line1, line2, temp1)
+                WlineKouWline(Line1, line2, col)
 
         End Select
     End Sub
@@ -258,9 +258,9 @@ Partial Public Class BaseGraphy
         wid = ComponentMath.CalcDistance(wline.pt0, wline.pt1)
         Dim pt As PointDouble
         ' The opening starts at or above the wall bottom at both ends. The strip below it is added
-        ' only when both bottoms differ, so no zero-height piece is made.
+        ' unless the bottoms match at both ends, so no zero-height piece is made.
         If (tempwline.downhight0 >= wline.downhight0 And tempwline.downhight1 >= wline.downhight1) Then   '不管立墙与坐下墙,以上是大于情况
-            If (tempwline.downhight0 <> wline.downhight0 And tempwline.downhight1 <> wline.downhight1) Then
+            If (tempwline.downhight0 <> wline.downhight0 Or tempwline.downhight1 <> wline.downhight1) Then
                 '加入一段不相交的线要作闭合
                 AddLinetoCol(wline.pt0, wline.downhight0, tempwline.downhight0, wline.pt1, wline.downhight1, tempwline.downhight1, col)
             End If
@@ -276,19 +276,19 @@ Partial Public Class BaseGraphy
                 End If
                 ' Reached only when the opening's top crosses the wall's top strictly, so db and
                 ' db1 are both nonzero. f = wid * db1 / (db + db1); e.g. wid 3000, db 200, db1 100
-                ' gives scale 2 and f = 1000.
+                ' gives scale 2 and f = 1000, so the crossing lies f back from pt1.
                 db = Math.Abs(tempwline.uphight0 - wline.uphight0)
                 db1 = Math.Abs(tempwline.uphight1 - wline.uphight1)
                 scale = db / db1
                 f = wid / (1 + scale)
-                pt = ComponentMath.GetExtendPt(wline.pt0, wline.pt1, f)
+                pt = ComponentMath.GetExtendPt(wline.pt0, wline.pt1, -f)
                 Dim wpth As Double
-                GetPsBgByline(pt, wline.pt0, wline.uphight1, wline.pt1, wline.uphight1, wpth)
+                GetPsBgByline(pt, wline.pt0, wline.uphight0, wline.pt1, wline.uphight1, wpth)
                 '如果交点的高度所处的那条线的端点是小的情况
                 If tempwline.uphight0 < wline.uphight0 And tempwline.uphight1 > wline.uphight1 Then
                     AddLinetoCol(wline.pt0, tempwline.uphight0, wline.uphight0, pt, wpth, wpth, col)
                 Else
-                    AddLinetoCol(pt, db, db, wline.pt1, tempwline.uphight1, wline.uphight1, col)
+                    AddLinetoCol(pt, wpth, wpth, wline.pt1, tempwline.uphight1, wline.uphight1, col)
                 End If
             End If
         ElseIf (tempwline.downhight0 <= wline.downhight0 And tempwline.downhight1 <= wline.downhight1) Then  '实际是坐墙上的以下是小于情况
@@ -303,14 +303,14 @@ Partial Public Class BaseGraphy
                 db1 = Math.Abs(tempwline.uphight1 - wline.uphight1)
                 scale = db / db1
                 f = wid / (1 + scale)
-                pt = ComponentMath.GetExtendPt(wline.pt0, wline.pt1, f)
+                pt = ComponentMath.GetExtendPt(wline.pt0, wline.pt1, -f)
                 Dim wpth As Double
-                GetPsBgByline(pt, wline.pt0, wline.uphight1, wline.pt1, wline.uphight1, wpth)
+                GetPsBgByline(pt, wline.pt0, wline.uphight0, wline.pt1, wline.uphight1, wpth)
                 '如果交点的高度所处的那条线的端点是小的情况
                 If tempwline.uphight0 < wline.uphight0 And tempwline.uphight1 > wline.uphight1 Then
                     AddLinetoCol(wline.pt0, tempwline.uphight0, wline.uphight0, pt, wpth, wpth, col)
                 Else
-                    AddLinetoCol(pt, db, db, wline.pt1, tempwline.uphight1, wline.uphight1, col)
+                    AddLinetoCol(pt, wpth, wpth, wline.pt1, tempwline.uphight1, wline.uphight1, col)
                 End If
             End If
         Else
@@ -320,11 +320,11 @@ Partial Public Class BaseGraphy
             db1 = Math.Abs(tempwline.downhight1 - wline.downhight1)
             scale = db / db1
             f = wid / (1 + scale)
-            pt = ComponentMath.GetExtendPt(wline.pt0, wline.pt1, f)
+            pt = ComponentMath.GetExtendPt(wline.pt0, wline.pt1, -f)
             Dim wpth As Double
             GetPsBgByline(pt, wline.pt0, wline.downhight0, wline.pt1, wline.downhight1, wpth)
             If tempwline.downhight0 < wline.downhight0 And tempwline.downhight1 > wline.downhight1 Then
-                AddLinetoCol(pt, db, db, wline.pt1, wline.downhight1, tempwline.downhight1, col)
+                AddLinetoCol(pt, wpth, wpth, wline.pt1, wline.downhight1, tempwline.downhight1, col)
             Else
                 AddLinetoCol(wline.pt0, wline.downhight0, tempwline.downhight0, pt, wpth, wpth, col)
             End If
@@ -341,12 +341,12 @@ Partial Public Class BaseGraphy
                     db1 = Math.Abs(tempwline.uphight1 - wline.uphight1)
                     scale = db / db1
                     f = wid / (1 + scale)
-                    pt = ComponentMath.GetExtendPt(wline.pt0, wline.pt1, f)
-                    GetPsBgByline(pt, wline.pt0, wline.uphight1, wline.pt1, wline.uphight1, wpth)
+                    pt = ComponentMath.GetExtendPt(wline.pt0, wline.pt1, -f)
+                    GetPsBgByline(pt, wline.pt0, wline.uphight0, wline.pt1, wline.uphight1, wpth)
                     If tempwline.uphight0 < wline.uphight0 And tempwline.uphight1 > wline.uphight1 Then
                         AddLinetoCol(wline.pt0, tempwline.uphight0, wline.uphight0, pt, wpth, wpth, col)
                     Else
-                        AddLinetoCol(pt, db, db, wline.pt1, tempwline.uphight1, wline.uphight1, col)
+                        AddLinetoCol(pt, wpth, wpth, wline.pt1, tempwline.uphight1, wline.uphight1, col)
                     End If
                 End If
             End If
