@@ -143,8 +143,8 @@ Partial Public Class BaseGraphy
                             ReDim ppData1(20 * 3 + 2)
                             ppData1(0) = PL(0).X
                             ' Springing height of the arch: arc_Info(1) above the element's
-                            ' bottom, plus dheight and floorHeight.
-                            ppData1(1) = arc_bottom + dheight + arc_Info(1) + floorHeight
+                            ' bottom, plus floorHeight.
+                            ppData1(1) = arc_bottom + arc_Info(1) + floorHeight
                             ppData1(2) = PL(0).Y
                             For i = 1 To 19
                                 nLineAngle = ComponentMath.GetLineAngle(PL(1), PL(0))
@@ -158,29 +158,29 @@ Partial Public Class BaseGraphy
                                 ' 62500), about 433. It reaches 500 at i = 10.
                                 oheight = Math.Sqrt(nDivisor / 2 * nDivisor / 2 - Math.Abs((i / 20 - 0.5) * nDivisor) * Math.Abs((i / 20 - 0.5) * nDivisor))
                                 ppData1(i * 3) = pExtendPt.X
-                                ppData1(i * 3 + 1) = oheight + arc_bottom + arc_Info(1) + floorHeight + dheight
+                                ppData1(i * 3 + 1) = oheight + arc_bottom + arc_Info(1) + floorHeight
                                 ppData1(i * 3 + 2) = pExtendPt.Y
                             Next
 
                             ppData1(20 * 3) = PL(1).X
-                            ppData1(20 * 3 + 1) = arc_bottom + dheight + arc_Info(1) + floorHeight
+                            ppData1(20 * 3 + 1) = arc_bottom + arc_Info(1) + floorHeight
                             ppData1(20 * 3 + 2) = PL(1).Y
 
                             ReDim ppData2(20 * 3 + 2)
                             ppData2(0) = PR(0).X
-                            ppData2(1) = arc_bottom + dheight + arc_Info(1) + floorHeight
+                            ppData2(1) = arc_bottom + arc_Info(1) + floorHeight
                             ppData2(2) = PR(0).Y
                             For i = 1 To 19
                                 nLineAngle = ComponentMath.GetLineAngle(PR(1), PR(0))
                                 pExtendPt = ComponentMath.GetExtendPt(PR(0), nLineAngle, i / 20 * nDivisor)
                                 oheight = Math.Sqrt(nDivisor / 2 * nDivisor / 2 - Math.Abs((i / 20 - 0.5) * nDivisor) * Math.Abs((i / 20 - 0.5) * nDivisor))
                                 ppData2(i * 3) = pExtendPt.X
-                                ppData2(i * 3 + 1) = oheight + arc_bottom + arc_Info(1) + floorHeight + dheight
+                                ppData2(i * 3 + 1) = oheight + arc_bottom + arc_Info(1) + floorHeight
                                 ppData2(i * 3 + 2) = pExtendPt.Y
                             Next
 
                             ppData2(20 * 3) = PR(1).X
-                            ppData2(20 * 3 + 1) = arc_bottom + dheight + arc_Info(1) + floorHeight
+                            ppData2(20 * 3 + 1) = arc_bottom + arc_Info(1) + floorHeight
                             ppData2(20 * 3 + 2) = PR(1).Y
                             Dim f4(11) As Double
                             ' Each of the 20 segments gets four faces, forming a band 10 units
@@ -706,11 +706,11 @@ Partial Public Class BaseGraphy
                         f4(11) = ppData1(32)
                         PubModule.Cad3D.AddPolygon(f4, -1, False)
 
-                        ' Below the ring, segments with both ends under height 0 are skipped. The
+                        ' Below the ring, segments with both ends under floorHeight are skipped. The
                         ' rest are filled down to floorHeight on both wall faces.
                         For i = 10 To 20
                             ReDim f4(11)
-                            If ppData1(i * 3 + 1) < 0 And ppData1((i + 1) Mod 21 * 3 + 1) < 0 Then
+                            If ppData1(i * 3 + 1) < floorHeight And ppData1((i + 1) Mod 21 * 3 + 1) < floorHeight Then
                             Else
                                 f4(0) = ppData1(i * 3)
                                 f4(1) = 0 + floorHeight
@@ -815,7 +815,9 @@ Partial Public Class BaseGraphy
                 ' 900, the solids cover 0 to 600, 1500 to 1800 and 2700 to 3000.
                 Case 84
                     h = arc_bottom - dheight
-                    PubModule.Cad3D.AddArcSolidOnY(originpt.X, originpt.Y, radius, wply, h, drw_endang, drw_startang, floorHeight + dheight)
+                    If h > 0 Then
+                        PubModule.Cad3D.AddArcSolidOnY(originpt.X, originpt.Y, radius, wply, h, drw_endang, drw_startang, floorHeight + dheight)
+                    End If
                     If arc_Info(1) + arc_bottom < dheight + wheight Then
                         If arc_Info(2) + arc_Info(1) + arc_bottom < dheight + wheight Then
                             h = arc_Info(2)
