@@ -369,6 +369,7 @@ Partial Public Class BaseGraphy
             tmp4 = 0
         End If
 
+        Dim tmpStart As Integer = tmp4
         Dim tmpx, tmpy As Single
         tmpx = pts(tmp4).X
         tmpy = pts(tmp4).Y
@@ -406,8 +407,8 @@ Partial Public Class BaseGraphy
         ' When this is True, each piece is put in front of the result and polyline points are
         ' reversed. This builds the outline in the opposite order.
         isposi = man.IsInt2(PubModule.CadObj, coll, section)
-        tmpx = pts(tmp4).X
-        tmpy = pts(tmp4).Y
+        tmpx = pts(tmpStart).X
+        tmpy = pts(tmpStart).Y
         i = 0
         For tmp4 = 1 To section.data.Count
             If Math.Abs(pts(i).X - tmpx) + Math.Abs(pts(i).Y - tmpy) <= Math.Abs(pts(i + 1).X - tmpx) + Math.Abs(pts(i + 1).Y - tmpy) Then
