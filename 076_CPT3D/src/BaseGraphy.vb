@@ -62,8 +62,8 @@ Partial Public Class BaseGraphy
         Dim tempmbr As New MBRVar
 
         Dim obj1 As GraphicsBlock
-        For i As Integer = 1 To obj.data.Count - 1
-            obj1 = CType(obj.data.Item(i), GraphicsBlock)
+        For Each item As Object In obj.data
+            obj1 = CType(item, GraphicsBlock)
             If TypeOf (obj1) Is PolyLineBlock Then
                 Func.LayerObjectClass.GetMbrValue(obj1, tempmbr)
                 HebinMbr(mbr, tempmbr)
