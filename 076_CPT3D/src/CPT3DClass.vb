@@ -106,11 +106,13 @@ Public Class CPT3DClass
 
 #Region "普通楼栋"
     Public Function CPT3DView() As Boolean
+        Dim prevDlg As ViewComponent = dlg
         dlg = New ViewComponent
         dlg.floornum = floornum
         ' Cancelling returns False without entering 3D; an error while showing still returns True
         ' after its message.
         If dlg.ShowDialog = DialogResult.Cancel Then
+            dlg = prevDlg
             Return False
         Else
             Dim objIniProper As New Func.Init
@@ -234,7 +236,7 @@ Public Class CPT3DClass
             objIniProper.InitProperData(False)
             dlg.ReShow3D()
             objIniProper.ClearProperData()      '楼书添加变量清空
-        Else
+        ElseIf Not ObjCalc Is Nothing Then
             ObjCalc.AreaCPT3D(AreaReFnos, AreaReShowFids, floornum)
         End If
         ' The queues are emptied in both modes, so the next refresh only covers edits made after
@@ -352,6 +354,7 @@ Public Class CPT3DClass
     End Sub
     Private Function IsReDarw(ByVal Fid As Integer) As Boolean
         Dim it As Integer = 0
+        If AreaShowFids Is Nothing Then Return False
         For Each it In AreaShowFids
             If it = Fid Then
                 Return True
