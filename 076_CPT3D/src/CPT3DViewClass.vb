@@ -199,6 +199,7 @@ Public Class CPT3DViewClass
         End If
 
         curFloorNum = FloorNum
+        layerData.Clear()
         GetLayerData(FloorNum, False)
         CalcByFno(PoleClass.MFno, New PoleClass)
         CalcByFno(YXClass.MFno, New YXClass)
@@ -247,6 +248,7 @@ Public Class CPT3DViewClass
         End If
 
         curFloorNum = FloorNum
+        layerData.Clear()
         GetLayerData(FloorNum, False)
 
         Dim Arr As Integer
@@ -257,9 +259,8 @@ Public Class CPT3DViewClass
         Dim fids() As Integer
         Dim j As Integer
         For Each c In ReCnos
-            ' A layer number that is absent from layerData ends the whole redraw here, before
-            ' Render.
-            If Not layerData.Contains(CStr(c)) Then Exit Sub
+            ' A layer number that is absent from layerData is skipped.
+            If Not layerData.Contains(CStr(c)) Then Continue For
             For Each Arr In CType(layerData(CStr(c)), Collection)
                 Real_fno = CadObj.GetRealFno(Arr, c)
 
@@ -321,9 +322,11 @@ Public Class CPT3DViewClass
                         graObj = New KtbClass
                     Case YXClass.MFno
                         graObj = New YXClass
-                    ' An fno with no matching class also ends the redraw without rendering.
+                    Case BoardWDClass.MFno
+                        graObj = New BoardWDClass
+                    ' An fno with no matching class is skipped.
                     Case Else
-                        Exit Sub
+                        Continue For
                 End Select
                 graObj.floorNum = curFloorNum
                 graObj.floorHeight = GetfloorBG(curFloorNum)
@@ -573,7 +576,7 @@ Public Class CPT3DViewClass
                         fno = GriderClass.MFno
                         graObj = New GriderClass
                     Case "板,楼梯"
-                        sClassname = DBOperationClass.GetClassName(lrec.type)
+                        sClassname = If(lrec.type < 0, DBOperationClass.GetClassNameByPubid(Math.Abs(lrec.type)), DBOperationClass.GetClassName(lrec.type))
                         If sClassname = "平板" Then
                             fno = BoardClass.MFno
                             graObj = New BoardClass
@@ -592,7 +595,7 @@ Public Class CPT3DViewClass
                         fno = decorateClass.MFno
                         graObj = New decorateClass
                     Case "基础"
-                        sClassname = DBOperationClass.GetClassName(lrec.type)
+                        sClassname = If(lrec.type < 0, DBOperationClass.GetClassNameByPubid(Math.Abs(lrec.type)), DBOperationClass.GetClassName(lrec.type))
                         If sClassname = "条形基础(桩承台)" Then
                             fno = TTJClass.MFno
                             graObj = New TTJClass
@@ -628,7 +631,7 @@ Public Class CPT3DViewClass
                         fno = BaoWenClass.MFno
                         graObj = New BaoWenClass
                     Case "杂项"
-                        sClassname = DBOperationClass.GetClassName(lrec.type)
+                        sClassname = If(lrec.type < 0, DBOperationClass.GetClassNameByPubid(Math.Abs(lrec.type)), DBOperationClass.GetClassName(lrec.type))
                         If sClassname = "外墙脚手架" Then
                             fno = WQJSJClass.MFno
                             graObj = New WQJSJClass
