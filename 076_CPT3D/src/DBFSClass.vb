@@ -91,8 +91,8 @@ Public Class DBFSClass
             cadobj.GetRecByfid(Mtjno, mtFid, rec)
             Dim Mpl As Integer = MemoryProperDataClass.GetMTJPly(rec.type)
             Dim layCptPro As lay_cpt_property = MemoryProperDataClass.GetLay_cpt_property(cadobj, Mtjno, mtFid)
-            ' A mat without per-type properties sets the running value to its UpHeight1 minus
-            ' thickness without an overlap test. CDbl throws if UpHeight1 is not numeric.
+            ' A mat without per-type properties uses its UpHeight1 minus thickness when it overlaps
+            ' the element. A mat whose UpHeight1 is not numeric is skipped.
             If layCptPro.IsProper = 1 Then
                 Dim textObj As GraphicsBlock = cadobj.GetObjValue(Mtjno, mtFid)
 
@@ -110,8 +110,14 @@ Public Class DBFSClass
                     End If
                 End If
             Else
-                bPadd = True
-                dbVal = CDbl(layCptPro.UpHeight1) - Mpl
+                Dim textObj As GraphicsBlock = cadobj.GetObjValue(Mtjno, mtFid)
+                If IsNumeric(layCptPro.UpHeight1) AndAlso OverlayClass.IsOverGraphy1(obj, textObj) Then
+                    Dim upVal As Double = CDbl(layCptPro.UpHeight1) - Mpl
+                    If bPadd = False OrElse upVal < dbVal Then
+                        bPadd = True
+                        dbVal = upVal
+                    End If
+                End If
             End If
         Next
         If bPadd = True Then
