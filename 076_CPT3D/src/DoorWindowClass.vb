@@ -389,7 +389,7 @@ Public Class DoorWindowClass
             Dim op As PointDouble = GetOriginPtByMbr(arc.DblMbr)
             Dim rds As Double = GetRadiusByMbr(arc.DblMbr)
             Dim line As String = "ARC=" & op.X / div & "," & op.Y / div & "," & rds / div & "," & (360 - arc.EndAng) & "," & (360 - arc.StartAng) & ";"
-            Cad3D.AddBuildingElement(fids & "T=IfcWindow;CT=vault;" & line & heights & Zstn)
+            Cad3D.AddBuildingElement(fids & "T=IfcWindow;CT=vault;" & line & heights & Zstn & archi)
         End If
     End Sub
 
@@ -526,7 +526,7 @@ Public Class DoorWindowClass
         Dim Doorobj As GraphicsBlock = CadObj.GetObjValue(fno, fid, objRec)
         Dim dtp() As Integer = Nothing
         GetMapInfoById(DBOperationClass.GetPubId(objRec.type), dtp)
-        If dtp.Length < 10 Then Exit Sub
+        If dtp.Length < 11 Then Exit Sub
         Dim gObject As GraphicsBlock = CadObj.GetObjValue(fno, fid)
 
         Dim WallObj As GraphicsBlock = CadObj.GetObjValue(fno + 2, fid) ''获取墙体信息
@@ -609,7 +609,7 @@ Public Class DoorWindowClass
         Dim Doorobj As GraphicsBlock = CadObj.GetObjValue(fno, fid, objRec)
         Dim dtp() As Integer = Nothing
         GetMapInfoById(DBOperationClass.GetPubId(objRec.type), dtp)
-        If dtp.Length < 10 Then Exit Sub
+        If dtp.Length < 11 Then Exit Sub
         Dim gObject As GraphicsBlock = CadObj.GetObjValue(fno, fid)
 
         Dim WallObj As GraphicsBlock = CadObj.GetObjValue(fno + 2, fid) ''获取墙体信息
@@ -668,7 +668,7 @@ Public Class DoorWindowClass
         Dim Doorobj As GraphicsBlock = CadObj.GetObjValue(fno, fid, objRec)
         Dim dtp() As Integer = Nothing
         GetMapInfoById(DBOperationClass.GetPubId(objRec.type), dtp)
-        If dtp.Length < 10 Then Exit Sub
+        If dtp.Length < 11 Then Exit Sub
         Dim gObject As GraphicsBlock = CadObj.GetObjValue(fno, fid)
 
         Dim WallObj As GraphicsBlock = CadObj.GetObjValue(fno + 2, fid) ''获取墙体信息
@@ -729,7 +729,7 @@ Public Class DoorWindowClass
         Dim Doorobj As GraphicsBlock = CadObj.GetObjValue(fno, fid, objRec)
         Dim dtp() As Integer = Nothing
         GetMapInfoById(DBOperationClass.GetPubId(objRec.type), dtp)
-        If dtp.Length < 10 Then Exit Sub
+        If dtp.Length < 11 Then Exit Sub
         Dim gObject As GraphicsBlock = CadObj.GetObjValue(fno, fid)
 
         Dim WallObj As GraphicsBlock = CadObj.GetObjValue(fno + 2, fid) ''获取墙体信息
@@ -789,7 +789,7 @@ Public Class DoorWindowClass
         Dim Doorobj As GraphicsBlock = CadObj.GetObjValue(fno, fid, objRec)
         Dim dtp() As Integer = Nothing
         GetMapInfoById(DBOperationClass.GetPubId(objRec.type), dtp)
-        If dtp.Length < 9 Then Exit Sub
+        If dtp.Length < 10 Then Exit Sub
         Dim gObject As GraphicsBlock = CadObj.GetObjValue(fno, fid)
 
         Dim WallObj As GraphicsBlock
@@ -854,7 +854,7 @@ Public Class DoorWindowClass
         Dim Doorobj As GraphicsBlock = CadObj.GetObjValue(fno, fid, objRec)
         Dim dtp() As Integer = Nothing
         GetMapInfoById(DBOperationClass.GetPubId(objRec.type), dtp)
-        If dtp.Length < 10 Then Exit Sub
+        If dtp.Length < 11 Then Exit Sub
         Dim gObject As GraphicsBlock = CadObj.GetObjValue(fno, fid)
 
         Dim WallObj As GraphicsBlock
@@ -915,7 +915,7 @@ Public Class DoorWindowClass
         Dim Doorobj As GraphicsBlock = CadObj.GetObjValue(fno, fid, objRec)
         Dim dtp() As Integer = Nothing
         GetMapInfoById(DBOperationClass.GetPubId(objRec.type), dtp)
-        If dtp.Length < 10 Then Exit Sub
+        If dtp.Length < 11 Then Exit Sub
         Dim gObject As GraphicsBlock = CadObj.GetObjValue(fno, fid)
 
         Dim WallObj As GraphicsBlock
@@ -1041,7 +1041,7 @@ Public Class DoorWindowClass
         Dim Doorobj As GraphicsBlock = CadObj.GetObjValue(fno, fid, objRec)
         Dim dtp() As Integer = Nothing
         GetMapInfoById(DBOperationClass.GetPubId(objRec.type), dtp)
-        If dtp.Length < 9 Then Exit Sub
+        If dtp.Length < 10 Then Exit Sub
         Dim gObject As GraphicsBlock = CadObj.GetObjValue(fno, fid)
 
         Dim line3dno As Integer = LayerObjectClass.Swalefno(fno, WallClass.MFno)
@@ -1067,7 +1067,7 @@ Public Class DoorWindowClass
         Dim Doorobj As GraphicsBlock = CadObj.GetObjValue(fno, fid, objRec)
         Dim dtp() As Integer = Nothing
         GetMapInfoById(DBOperationClass.GetPubId(objRec.type), dtp)
-        If dtp.Length < 9 Then Exit Sub
+        If dtp.Length < 10 Then Exit Sub
         Dim gObject As GraphicsBlock = CadObj.GetObjValue(fno, fid)
 
         Dim line3dno As Integer = LayerObjectClass.Swalefno(fno, WallClass.MFno)
@@ -1089,7 +1089,7 @@ Public Class DoorWindowClass
         Dim Doorobj As GraphicsBlock = CadObj.GetObjValue(fno, fid, objRec)
         Dim dtp() As Integer = Nothing
         GetMapInfoById(DBOperationClass.GetPubId(objRec.type), dtp)
-        If dtp.Length < 9 Then Exit Sub
+        If dtp.Length < 10 Then Exit Sub
         Dim gObject As GraphicsBlock = CadObj.GetObjValue(fno, fid)
 
         Dim line3dno As Integer = LayerObjectClass.Swalefno(fno, WallClass.MFno)
@@ -1111,7 +1111,7 @@ Public Class DoorWindowClass
         Dim Doorobj As GraphicsBlock = CadObj.GetObjValue(fno, fid, objRec)
         Dim dtp() As Integer = Nothing
         GetMapInfoById(DBOperationClass.GetPubId(objRec.type), dtp)
-        If dtp.Length < 9 Then Exit Sub
+        If dtp.Length < 10 Then Exit Sub
         Dim gObject As GraphicsBlock = CadObj.GetObjValue(fno, fid)
 
         Dim line3dno As Integer = LayerObjectClass.Swalefno(fno, WallClass.MFno)
