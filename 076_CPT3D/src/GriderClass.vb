@@ -107,7 +107,7 @@ Partial Public Class GriderClass
                                 newPts(newPts.Length - 1) = PSnext(i + 1)
                             End If
                         Next i
-                        If newPts.Length <> 4 Then Exit Sub
+                        If newPts Is Nothing OrElse newPts.Length <> 4 Then Exit Sub
                         ' If newPts(0) is not on the +1 side of the axis, both pairs are swapped
                         ' together. This keeps the two crossing segments in the same relative
                         ' order before the section is laid along them.
