@@ -23,8 +23,6 @@ Partial Public Class JCLClass
         Dim ps As New PointDouble, pt As New PointDouble
         Dim Height1 As Double, Height2 As Double
         Call GetBG(fno, fid, Height1, Height2, ps, pt)
-        Dim Height As Double = GetGlHeight(rec.type)
-        Dim width As Double = GetGLWidth(rec.type)
         Dim mapinfo As Integer() = Nothing
         Call MemoryProperDataClass.GetMapInfoSize(MemoryProperDataClass.GetPubId(rec.type), mapinfo)
         ' Width and height are read from mapinfo(0) and mapinfo(1), so fewer than two entries
@@ -32,6 +30,8 @@ Partial Public Class JCLClass
         If mapinfo Is Nothing OrElse mapinfo.Length < 2 Then
             Return
         End If
+        Dim Height As Double = GetGlHeight(rec.type)
+        Dim width As Double = GetGLWidth(rec.type)
 
         Dim p0 As PolyLineBlock, str1 As String
         Dim arc As ArcBlock
