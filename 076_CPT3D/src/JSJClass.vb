@@ -135,14 +135,15 @@ Public Class JSJClass
 
 
             ' This is each slope's horizontal run beyond its margin: the depth to the bottom faces
-            ' minus the raft thickness over tan(angle). With pr(2)+pr(3)=1500, mtjPly=500 and
-            ' tan=1, d=1000. Angle pr(8+k) pairs with margin pr(4+k). Math.Tan reads the angle in
-            ' radians. An angle of 0 makes d -Infinity, or NaN when mtjPly is 0.
+            ' less the raft thickness, over tan(angle). With pr(2)+pr(3)=1500, mtjPly=500 and
+            ' tan=1, d=1000. Angle pr(8+k) pairs with margin pr(4+k). The angle is in degrees and is
+            ' turned to radians for Math.Tan. An angle of 0 makes d Infinity, or NaN when mtjPly
+            ' equals the depth.
             Dim d(3) As Double
-            d(0) = pr(2) + pr(3) - mtjPly / Math.Tan(pr(10))
-            d(1) = pr(2) + pr(3) - mtjPly / Math.Tan(pr(11))
-            d(2) = pr(2) + pr(3) - mtjPly / Math.Tan(pr(8))
-            d(3) = pr(2) + pr(3) - mtjPly / Math.Tan(pr(9))
+            d(0) = (pr(2) + pr(3) - mtjPly) / Math.Tan(pr(10) * Math.PI / 180)
+            d(1) = (pr(2) + pr(3) - mtjPly) / Math.Tan(pr(11) * Math.PI / 180)
+            d(2) = (pr(2) + pr(3) - mtjPly) / Math.Tan(pr(8) * Math.PI / 180)
+            d(3) = (pr(2) + pr(3) - mtjPly) / Math.Tan(pr(9) * Math.PI / 180)
 
             ' Same layout as psUp, pushed out by run plus margin; this is the outline at the slope
             ' top.
