@@ -19,7 +19,12 @@ Public Class MTJClass
         If obj Is Nothing Then Exit Sub
         Dim mtjPly As Integer = MemoryProperDataClass.GetMTJPly(gr.type)
         Dim gtype As Integer = MemoryProperDataClass.GetGraphyType(gr.type)
-        Dim union As UnionBlock = obj
+        Dim union As UnionBlock = Nothing
+        If TypeOf obj Is PolyLineBlock Then
+            PolyToUnion(CType(obj, PolyLineBlock), union)
+        Else
+            union = obj
+        End If
         ' A union with no data draws nothing.
         If union.data.Count = 0 Then Exit Sub
         Dim structx As String = GetunionData(union)
@@ -34,7 +39,6 @@ Public Class MTJClass
             If TypeOf obj Is UnionBlock Then
                 ADDXieMian2(fno, fid, obj.PenCode, union, structx, cptpt1, curjzb1, cptpt2, curjzb2, mtjPly, floorHeight)
             ElseIf TypeOf obj Is PolyLineBlock Then
-                PolyToUnion(CType(obj, PolyLineBlock), obj)
                 ADDXieMian2(fno, fid, obj.PenCode, union, structx, cptpt1, curjzb1, cptpt2, curjzb2, mtjPly, floorHeight)
             End If
         Else
