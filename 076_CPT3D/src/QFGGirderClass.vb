@@ -153,6 +153,7 @@ Public Class QFGGirderClass
             Dim mapsize() As Integer = Nothing
             Dim i As Integer = 0
             GetMapInfoSize(GetPubId(Lrec.type), mapsize)
+            If mapsize Is Nothing OrElse mapsize.Length = 0 Then Return 0
             Return mapsize(0)
         End If
         Dim wfno As Integer = LayerObjectClass.Swalefno(fno, WallClass.MFno)
