@@ -106,13 +106,12 @@ Public Class ViewComponent
             For i As Integer = 0 To floorNums.Length - 1
                 Dim CPT3DViewClass1 As New CPT3DViewClass
                 ' Only the first floor is passed True; later floors get False.
-                If i = 0 Then
-                    CPT3DViewClass1.View(floorNums(i), True)
-                Else
-                    CPT3DViewClass1.View(floorNums(i), False)
-                End If
-
                 Try
+                    If i = 0 Then
+                        CPT3DViewClass1.View(floorNums(i), True)
+                    Else
+                        CPT3DViewClass1.View(floorNums(i), False)
+                    End If
                 Catch ex As Exception
                     MsgBox(ex.Message + "显示出错！", MsgBoxStyle.OkOnly)
                     Return False
@@ -133,13 +132,12 @@ Public Class ViewComponent
             For i As Integer = 0 To floorNums.Length - 1
                 Dim CPT3DViewClass1 As New CPT3DViewClass
                 CPT3DViewClass1.SetReShowFids(ReCnos, ReShowFids)
-                If i = 0 Then
-                    CPT3DViewClass1.ReView(floorNums(i), True)
-                Else
-                    CPT3DViewClass1.ReView(floorNums(i), False)
-                End If
-
                 Try
+                    If i = 0 Then
+                        CPT3DViewClass1.ReView(floorNums(i), True)
+                    Else
+                        CPT3DViewClass1.ReView(floorNums(i), False)
+                    End If
                 Catch ex As Exception
                     MsgBox(ex.Message + "显示出错！", MsgBoxStyle.OkOnly)
                     Return False
