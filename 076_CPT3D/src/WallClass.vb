@@ -238,7 +238,7 @@ Partial Public Class WallClass
             uHeight2 = 0
         Else
             '坡屋面
-            o = Math.Max(uHeight1, uHeight2)
+            o = Math.Max(uHeight1, uHeight2) - dHeight
             uHeight1 = uHeight1 - dHeight
             uHeight2 = uHeight2 - dHeight
         End If
