@@ -369,7 +369,7 @@ Partial Public Class decorateClass
 
             ' An empty outline gives no plate.
             If union.data.Count = 0 Then Exit Sub
-            Dim wStr As String = GetunionData(gobj)
+            Dim wStr As String = GetunionData(union)
             Cad3D.AddBuildingElement(PtStr & "T=IfcPlate;" & hStr & zStr & wStr)
         End If
     End Sub
@@ -579,7 +579,7 @@ Partial Public Class decorateClass
                 If IsNumeric(isHeightLinehuphs1) = False Then
                 Else
                     upHeight1 = isHeightLinehuphs1
-                    upheight2 = upheight2
+                    upheight2 = isHeightLinehuphs2
 
                 End If
                 If IsNumeric(isHeightLinedowhs) = False Then
