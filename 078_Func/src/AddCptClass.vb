@@ -195,6 +195,8 @@ Public Class AddCptClass
         If values Is Nothing OrElse values.Length = 0 Then
             If ds Is Nothing OrElse ds.Tables(0).Rows.Count = 0 Then
                 Return True
+            Else
+                Return False
             End If
             '多个属性时
         Else
