@@ -402,7 +402,7 @@ Public Class AxesTableClass
         angle = txtEddy
         Dim pt1 As New cadLib.pointDouble
         Dim pt2 As New cadLib.pointDouble
-        Dim tempObj As cadLib.polyLineBlock = Nothing
+        Dim tempObj As cadLib.graphicsBlock = Nothing
         Dim nGraphyRec As New cadLib.graphyRec
         For i As Integer = 0 To fids.Length - 1
             tempObj = cadObj.GetObjValue(fno, fids(i), nGraphyRec)
@@ -875,7 +875,7 @@ Public Class AxesTableClass
         End If
         Dim retpt As cadLib.pointDouble = LayerObjectClass.GetNeedLQPt(cadObj, objLine, fno, refpt, True)
 
-        objLine = cadObj.GetObjValue(fno, id)
+        objLine = cadObj.GetObjValue(fno, refid)
         objLine.GetBegEndPoint(pt1, pt2)
         If IsSamePoint(pt1, retpt) Or IsSamePoint(pt2, retpt) Then
             refid = refid
@@ -950,8 +950,8 @@ Public Class AxesTableClass
 
             pt1.Y = mbr.YMin
             pt2.Y = mbr.YMax
-            pt1.X = (mbr.YMax + mbr.YMin) / 2
-            pt2.X = (mbr.YMax + mbr.YMin) / 2
+            pt1.X = (mbr.XMax + mbr.XMin) / 2
+            pt2.X = (mbr.XMax + mbr.XMin) / 2
             If tmplineCol.Count > 1 Then
 
                 ' Collection indexes start at 1, so item i goes to slot i - 1.
@@ -1111,7 +1111,7 @@ Public Class AxesTableClass
             AxesNum = AxesLines(0).AxesNum & "+" & sitedistance
             orderstr = 0
         Else
-            AxesNum = sAxesNumbegin
+            AxesNum = AxesLines(0).AxesNum
             orderstr = 1
             Exit Sub
         End If
@@ -1127,12 +1127,12 @@ Public Class AxesTableClass
             End If
 
             If direction * temp = -1 Then
-                AxesNum = sAxesNumbegin
+                If sAxesNumbegin IsNot Nothing Then AxesNum = sAxesNumbegin
                 orderstr = orderstr & "-" & i + 1
                 Exit Sub
             End If
             If direction * temp = 1 Then
-                Dim sitedistance As Integer = -GetPtToLine(AxesLines(i).pt1, AxesLines(i).pt2, CenPt)
+                Dim sitedistance As Integer = GetPtToLine(AxesLines(i).pt1, AxesLines(i).pt2, CenPt)
                 sAxesNumbegin = AxesLines(i).AxesNum & "+" & sitedistance
                 orderstr = i + 1
             End If
