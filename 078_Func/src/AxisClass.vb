@@ -132,6 +132,7 @@ Public NotInheritable Class AxisClass
         ' pt1 than every earlier candidate. Ties keep the earlier area. Arc axes take no part in
         ' the distance test.
         For i = 0 To AxesArea.Length - 1
+            Axes3 = ""
             Dim Axesi0 As String = ""
             Dim Axesi1, Temp As String
             Axesi1 = ""
@@ -157,9 +158,9 @@ Public NotInheritable Class AxisClass
             If Axesi0 <> "" Then Axes3 = Axes3 & Axesi0 & "×" : Axesi0 = ""
 
             AxesObj.GetArcAxesNum(AxesArea(i).Angle, ps, Axesi0, Axesi1)
-            If Axesi0 <> "" Then ReturnString = ReturnString & Axesi0 & "×" : Axesi0 = ""
+            If Axesi0 <> "" Then Axes3 = Axes3 & Axesi0 & "×" : Axesi0 = ""
             AxesObj.GetArcAxesNum(AxesArea(i).Length, ps, Axesi0, Temp)
-            If Axesi0 <> "" Then ReturnString = ReturnString & Axesi0 & "×" : Axesi0 = ""
+            If Axesi0 <> "" Then Axes3 = Axes3 & Axesi0 & "×" : Axesi0 = ""
 
             If IsMark Then
                 IsMark = False
@@ -240,6 +241,7 @@ Public NotInheritable Class AxisClass
         Dim IsMark As Boolean = False
 
         For i = 0 To AxesArea.Length - 1
+            Axes3 = ""
             Dim Axesi0 As String = ""
             Dim Axesi1, Temp As String
             Axesi1 = ""
@@ -261,9 +263,9 @@ Public NotInheritable Class AxisClass
             If Axesi0 <> "" Then Axes3 = Axes3 & Axesi0 & "×" : Axesi0 = ""
 
             AxesObj.GetArcAxesNum(AxesArea(i).Angle, ps, Axesi0, Axesi1)
-            If Axesi0 <> "" Then ReturnString = ReturnString & Axesi0 & "×" : Axesi0 = ""
+            If Axesi0 <> "" Then Axes3 = Axes3 & Axesi0 & "×" : Axesi0 = ""
             AxesObj.GetArcAxesNum(AxesArea(i).Length, ps, Axesi0, Temp)
-            If Axesi0 <> "" Then ReturnString = ReturnString & Axesi0 & "×" : Axesi0 = ""
+            If Axesi0 <> "" Then Axes3 = Axes3 & Axesi0 & "×" : Axesi0 = ""
 
             If IsMark Then
                 IsMark = False
@@ -449,6 +451,7 @@ Public NotInheritable Class AxisClass
         Dim Axes3 As String = ""
         Dim IsMark As Boolean = False
         For i = 0 To AxesArea.Length - 1
+            Axes3 = ""
             Dim Axesi0, Axesi1, Temp As String
             Axesi0 = "" : Axesi1 = "" : Temp = ""
             Dim al As New AxesLineType
@@ -470,9 +473,9 @@ Public NotInheritable Class AxisClass
             If Axesi0 <> "" Then Axes3 = Axes3 & Axesi0 & "×" : Axesi0 = ""
 
             AxesObj.GetArcAxesNum(AxesArea(i).Angle, ps, Axesi0, Axesi1)
-            If Axesi0 <> "" Then ReturnString = ReturnString & Axesi0 & "×" : Axesi0 = ""
+            If Axesi0 <> "" Then Axes3 = Axes3 & Axesi0 & "×" : Axesi0 = ""
             AxesObj.GetArcAxesNum(AxesArea(i).Length, ps, Axesi0, Temp)
-            If Axesi0 <> "" Then ReturnString = ReturnString & Axesi0 & "×" : Axesi0 = ""
+            If Axesi0 <> "" Then Axes3 = Axes3 & Axesi0 & "×" : Axesi0 = ""
 
             If IsMark Then
                 IsMark = False
@@ -550,6 +553,7 @@ Public NotInheritable Class AxisClass
         Dim Axes3 As String = ""
         Dim IsMark As Boolean = False
         For i = 0 To AxesArea.Length - 1
+            Axes3 = ""
             Dim Axesi0, Axesi1, Temp As String
             Axesi0 = "" : Axesi1 = "" : Temp = ""
             Dim al As New AxesLineType
@@ -571,9 +575,9 @@ Public NotInheritable Class AxisClass
             If Axesi0 <> "" Then Axes3 = Axes3 & Axesi0 & "×" : Axesi0 = ""
 
             AxesObj.GetArcAxesNum(AxesArea(i).Angle, ps, Axesi0, Axesi1)
-            If Axesi0 <> "" Then ReturnString = ReturnString & Axesi0 & "×" : Axesi0 = ""
+            If Axesi0 <> "" Then Axes3 = Axes3 & Axesi0 & "×" : Axesi0 = ""
             AxesObj.GetArcAxesNum(AxesArea(i).Length, ps, Axesi0, Temp)
-            If Axesi0 <> "" Then ReturnString = ReturnString & Axesi0 & "×" : Axesi0 = ""
+            If Axesi0 <> "" Then Axes3 = Axes3 & Axesi0 & "×" : Axesi0 = ""
 
             If IsMark Then
                 IsMark = False
@@ -651,6 +655,7 @@ Public NotInheritable Class AxisClass
         Dim Axes3 As String = ""
         Dim IsMark As Boolean = False
         For i = 0 To AxesArea.Length - 1
+            Axes3 = ""
             Dim Axesi0, Axesi1, Temp As String
             Axesi0 = "" : Axesi1 = "" : Temp = ""
             Dim al As New AxesLineType
@@ -672,9 +677,9 @@ Public NotInheritable Class AxisClass
             If Axesi0 <> "" Then Axes3 = Axes3 & Axesi0 & "×" : Axesi0 = ""
 
             AxesObj.GetArcAxesNum(AxesArea(i).Angle, ps, Axesi0, Axesi1)
-            If Axesi0 <> "" Then ReturnString = ReturnString & Axesi0 & "×" : Axesi0 = ""
+            If Axesi0 <> "" Then Axes3 = Axes3 & Axesi0 & "×" : Axesi0 = ""
             AxesObj.GetArcAxesNum(AxesArea(i).Length, ps, Axesi0, Temp)
-            If Axesi0 <> "" Then ReturnString = ReturnString & Axesi0 & "×" : Axesi0 = ""
+            If Axesi0 <> "" Then Axes3 = Axes3 & Axesi0 & "×" : Axesi0 = ""
 
             If IsMark Then
                 IsMark = False
@@ -749,6 +754,7 @@ Public NotInheritable Class AxisClass
         Dim Axes3 As String = ""
         Dim IsMark As Boolean = False
         For i = 0 To AxesArea.Length - 1
+            Axes3 = ""
             Dim Axesi0, Axesi1, Temp As String
             Axesi0 = "" : Axesi1 = "" : Temp = ""
             Dim al As New AxesLineType
@@ -770,9 +776,9 @@ Public NotInheritable Class AxisClass
             If Axesi0 <> "" Then Axes3 = Axes3 & Axesi0 & "×" : Axesi0 = ""
 
             AxesObj.GetArcAxesNum(AxesArea(i).Angle, ps, Axesi0, Axesi1)
-            If Axesi0 <> "" Then ReturnString = ReturnString & Axesi0 & "×" : Axesi0 = ""
+            If Axesi0 <> "" Then Axes3 = Axes3 & Axesi0 & "×" : Axesi0 = ""
             AxesObj.GetArcAxesNum(AxesArea(i).Length, ps, Axesi0, Temp)
-            If Axesi0 <> "" Then ReturnString = ReturnString & Axesi0 & "×" : Axesi0 = ""
+            If Axesi0 <> "" Then Axes3 = Axes3 & Axesi0 & "×" : Axesi0 = ""
 
             If IsMark Then
                 IsMark = False
