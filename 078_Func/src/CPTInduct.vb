@@ -202,9 +202,9 @@ Public Class CPTInduct
                 ' The existing row with this name and description stays. The new row takes the
                 ' name returned by GetCopyName.
                 srcName = DBOperationClass.GetCopyName(NewPid, srcName)
-                ' srcGraphy is stored as is in this branch. Only the branch below passes a custom
-                ' shape through CopyPub_cpt_graphy.
-                InsertPub_cpt_item(srcpid, FinalCptID, srcName, srcDes, srcGraphy)
+                ' As in the branch below, a custom shape is passed through CopyPub_cpt_graphy.
+                destgraphytype = CopyPub_cpt_graphy(srcGraphy)
+                InsertPub_cpt_item(srcpid, FinalCptID, srcName, srcDes, destgraphytype)
                 ' The item row goes in first so parameters, properties and bill rows all hang off
                 ' FinalCptID. InductQDDEByPubId takes the destination id first and the source id
                 ' second.
@@ -284,6 +284,7 @@ Public Class CPTInduct
             ' The same SQL is run on destDb for the matched row, so both lists come back ordered
             ' by id.
             destDb.QueryInterfacePara(sqlStr, ds, "")
+            If ds.Tables(0).Rows.Count < my_ds.Tables(0).Rows.Count Then Return False
             Dim i As Integer
             For i = 0 To my_ds.Tables(0).Rows.Count - 1
                 ' Values are compared after CInt, which rounds, so "1.4" and "1" compare equal.
@@ -680,11 +681,17 @@ Public Class CPTInduct
                 zy_no = ds.Tables(0).Rows(i)("zy_no")
                 zy_na = ds.Tables(0).Rows(i)("zy_na")
                 fb_no = ds.Tables(0).Rows(i)("fb_no")
-                fb_na = ds.Tables(0).Rows(i)("fb_na")
+                fb_na = ""
+                If Not Convert.IsDBNull(ds.Tables(0).Rows(i)("fb_na")) Then
+                    fb_na = ds.Tables(0).Rows(i)("fb_na")
+                End If
                 qd_no = ds.Tables(0).Rows(i)("qd_no")
                 qd_na = ds.Tables(0).Rows(i)("qd_na")
                 dw = ds.Tables(0).Rows(i)("dw")
-                qd_sx = ds.Tables(0).Rows(i)("qd_sx")
+                qd_sx = ""
+                If Not Convert.IsDBNull(ds.Tables(0).Rows(i)("qd_sx")) Then
+                    qd_sx = ds.Tables(0).Rows(i)("qd_sx")
+                End If
                 pid = ds.Tables(0).Rows(i)("orderid")
                 '结构
                 If IsExistSameFB(qd_no) = False Then
@@ -883,6 +890,7 @@ Public Class CPTInduct
 
             For k = 0 To ds.Tables(0).Rows.Count - 1
                 If CStr(ds.Tables(0).Rows(k)("name")) = countitem Then
+                    recountItem = CStr(ds.Tables(0).Rows(k)("name"))
                     Return True
                 End If
 
