@@ -60,6 +60,7 @@ Partial Public Class FuncGraphyClass
         g.DrawLine(redPen, StartPtX, StartPtY + Length / 3, StartPtX, StartPtY + Width * 2 / 3)
         g.DrawLine(redPen, StartPtX + Length * 2 / 3, StartPtY + Length / 3, StartPtX + Length * 2 / 3, StartPtY + Width * 2 / 3)
         g.DrawLine(redPen, StartPtX + Length * 2 / 3, StartPtY + Width * 2 / 3, StartPtX, StartPtY + Width * 2 / 3)
+        redPen.Dispose()
 
         ' The inner outline is inset by c/2 on every side. For example, with c = 5 the inner arc
         ' is 5 px smaller across than the outer one.
@@ -178,6 +179,7 @@ Partial Public Class FuncGraphyClass
         ' Both diameters use Length, so Width only moves the circle vertically. Its centre lands
         ' on CenterPt.Y only when Width equals Length.
         g.DrawEllipse(redPen, StartPtX, StartPtY, CInt(Length * 2 / 3), CInt(Length * 2 / 3))
+        redPen.Dispose()
 
         g.DrawEllipse(Pens.Yellow, CInt(StartPtX + c / 2), CInt(StartPtY + c / 2), CInt(Length * 2 / 3 - c), CInt(Length * 2 / 3 - c))
 
@@ -237,6 +239,7 @@ Partial Public Class FuncGraphyClass
         g.DrawLine(redPen, StartPtX, StartPtY + Length / 3, StartPtX, StartPtY + Width * 2 / 3)
         g.DrawLine(redPen, StartPtX + Length * 2 / 3, StartPtY + Length / 3, StartPtX + Length * 2 / 3, StartPtY + Width * 2 / 3)
         g.DrawLine(redPen, StartPtX + Length * 2 / 3, StartPtY + Width * 2 / 3, StartPtX, StartPtY + Width * 2 / 3)
+        redPen.Dispose()
 
         ' The inner arc and rectangle are inset by c/2, as in the three-row arched symbol.
         g.DrawArc(Pens.Yellow, StartPtX + CInt(c / 2), StartPtY + CInt(c / 2), CInt(Length * 2 / 3 - c), CInt(Length * 2 / 3 - c), 180, 180)
@@ -416,6 +419,8 @@ Partial Public Class FuncGraphyClass
 
         g.DrawLine(WhitePen, StartPtX + Length * 2 / 3, StartPtY + Width / 4, StartPtX + Length * 5 / 6, StartPtY + Width / 3)
         g.DrawLine(WhitePen, StartPtX + Length * 2 / 3, StartPtY + Width * 5 / 12, StartPtX + Length * 5 / 6, StartPtY + Width / 2)
+        WhitePen.Dispose()
+        YellowPen.Dispose()
 
         g.DrawLine(Pens.White, StartPtX, StartPtY + Width / 4, StartPtX + Length / 2, StartPtY + Width / 2)
         g.DrawLine(Pens.White, StartPtX + Length, StartPtY + Width / 4, StartPtX + Length / 2, StartPtY + Width / 2)
