@@ -10,6 +10,7 @@ Public Class ClearZeroClass
                 For Each itm In lst
                     str = itm.formula
                     str = ClearZero(str)
+                    itm.formula = str
 
                     factlist.Add(itm)
 
@@ -22,7 +23,7 @@ Public Class ClearZeroClass
 
     ''' <summary>
     ''' Each call first deletes the stored rows for this class and floor range, then inserts every
-    ''' item in resul, so a rerun replaces earlier results instead of adding to them.
+    ''' item in resul of that class, so a rerun replaces earlier results instead of adding to them.
     ''' </summary>
     Private Sub Save(ByVal resul As ArrayList, ByVal floorfrom As Integer, ByVal floorto As Integer, ByVal className As String)
         '添加计算结果集
@@ -38,6 +39,7 @@ Public Class ClearZeroClass
 
         For ii As Integer = 0 To resul.Count - 1
             Dim res As CountRecClass = CType(resul(ii), CountRecClass)
+            If res.cptclass <> className Then Continue For
 
 
             Dim tid As Integer = DBOperationClass.GetTableNextID("ins_compute_result")
