@@ -398,7 +398,7 @@ co1:
             If FindNThirdPt(FindPos, ReBackPs(ReBackPs.Count - 2), ReBackPs(ReBackPs.Count - 1), tempAngle, Pt) Then
                 If PtC.Count >= 2 Then	'只有当存在线段时才进行比较
                     If IsSamePoint(Pt.Pt, CType(PtC(PtC.Count - 2), UserPoint).Pt) Then
-                        If Pt.fid = CType(PtC(PtC.Count - 2), UserPoint).fid Then
+                        If Pt.fid = CType(PtC(PtC.Count - 1), UserPoint).fid Then
                             PtC.RemoveAt(PtC.Count - 1)
                             GoTo co1
                         End If
