@@ -325,8 +325,10 @@ Partial Public Class CloseClass
         End If
         ' Net result: IsIntClose is returned when the probe's inside state differs from IsExistSW,
         ' and Not IsIntClose when they match.
+        Dim IsInside As Boolean = closePath.IsVisible(CSng(Gath.X), CSng(Gath.Y))
+        closePath.Dispose()
         If IsExistSW Then
-            If closePath.IsVisible(CSng(Gath.X), CSng(Gath.Y)) Then
+            If IsInside Then
                 If IsIntClose Then '要求区域外面的,则不返回顺时针
                     Return False
                 Else
@@ -340,7 +342,7 @@ Partial Public Class CloseClass
                 End If
             End If
         Else
-            If closePath.IsVisible(CSng(Gath.X), CSng(Gath.Y)) Then
+            If IsInside Then
                 If IsIntClose Then '要求区域外面的, 返回逆时针
                     Return True
                 Else
@@ -538,14 +540,15 @@ Partial Public Class CloseClass
             closeps2.Add(pts2)
         Next
         If closeps2.Count > 1 Then
-            For i As Integer = 0 To closeps2.Count - 2
+            For i As Integer = 1 To closeps2.Count - 1
                 Dim tmpAngle As Double = 0.0
                 Dim pts1() As PointDouble = closeps2.Item(i)
-                For j As Integer = i + 1 To closeps2.Count - 1
+                For j As Integer = i + 1 To closeps2.Count
                     If closeps2(i) Is Nothing Then Continue For
                     Dim pts2() As PointDouble = closeps2.Item(j)
                 Next
             Next
+            reClosePs = closePs
 
         Else
             reClosePs = closePs
@@ -554,8 +557,8 @@ Partial Public Class CloseClass
     End Sub
 
     Private Sub UnionPs(ByVal ps1() As CadLib.PointDouble, ByVal ps2() As CadLib.PointDouble, ByRef Angle As Double)
-        For i As Integer = 0 To ps1.Length - 1
-            For j As Integer = 0 To ps2.Length - 1
+        For i As Integer = 0 To ps1.Length - 2
+            For j As Integer = 0 To ps2.Length - 2
                 If ComponentMath.IsSamePoint(ps1(i), ps2(j)) OrElse ComponentMath.IsSamePoint(ps1(i), ps2(j + 1)) Then
                     If ComponentMath.IsSamePoint(ps1(i + 1), ps2(j)) = False AndAlso ComponentMath.IsSamePoint(ps1(i + 1), ps2(j + 1)) Then
                         '交点为ps1(i)两侧线的交点 计算两个方向的角度
