@@ -190,7 +190,7 @@ Partial Public Class CloseClass
 
                 bAngle = 0
                 eAngle = 0
-                GetBegEndPtAngle(sbPt, ePt, obj1, bAngle, eAngle)
+                GetBegEndPtAngle(sbPt, spt, obj1, bAngle, eAngle)
 
                 Return ConstructGraphy(pt, ArcR, bAngle, eAngle)
 
@@ -209,8 +209,8 @@ Partial Public Class CloseClass
                 ArcR = CalcDistance(sbPt, pt)
 
                 bAngle = GetLineAngle(sbPt, pt)
-                eAngle = GetLineAngle(ePt, pt)
-                GetBegEndPtAngle(sbPt, ePt, obj2, bAngle, eAngle)
+                eAngle = GetLineAngle(spt, pt)
+                GetBegEndPtAngle(sbPt, spt, obj2, bAngle, eAngle)
 
                 Return ConstructGraphy(pt, ArcR, bAngle, eAngle)
 
