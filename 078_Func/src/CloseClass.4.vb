@@ -581,10 +581,9 @@ Partial Public Class CloseClass
                             End If
                         Else
                             Call CadObj.GetObjValue(borderlined1, CInt(fno + 2), fids(i))
-                            ' This retry on layer fno+2 tests the straight line ddpt–otherPt
-                            ' rather than the arc.
-                            pt2 = GetTowLineIntersecPt(ddpt, otherPt, borderlined1.ps(0), borderlined1.ps(1))
-                            If IsLineLineBreak(ddpt, otherPt, borderlined1.ps(0), borderlined1.ps(1), pt2) Then
+                            ' This retry on layer fno+2 tests the open arc, as on layer fno+1.
+                            pt2 = GetArcLinePtbyddPt(ArcOrgin, ddpt, borderlined1.ps(0), borderlined1.ps(1))
+                            If IsArcLineBreak(ARCRC, arcr, arcAng2, arcAng1, borderlined1.ps(0), borderlined1.ps(1), pt2) Then
                                 If IsSamePoint(pt2, ddpt) = True OrElse IsIntWall(CadObj, fno, fids(i), ddpt) = True Then
                                     Dim distt As Double = CalcDistance(ddpt, ptInt)
                                     If distt < dist Then
