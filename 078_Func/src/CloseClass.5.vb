@@ -61,7 +61,7 @@ Partial Public Class CloseClass
         '20140130修改
         obj2.GetBegEndPoint(pt4, pt5)
         If IsPtDblNothing(pt4) Or IsPtDblNothing(pt5) Then Return False
-        Dim path As New System.Drawing.Drawing2D.GraphicsPath
+        Using path As New System.Drawing.Drawing2D.GraphicsPath
         If TypeOf obj1 Is PolyLineBlock Then
             ' Closed outline pt2, pt3, pt1, pt5, pt4, pt0, back to pt2. It joins the wfno + 1 line
             ' to the ends of the other two lines. Point holds integers, so the hit test works on
@@ -101,6 +101,7 @@ Partial Public Class CloseClass
         ' True only when ddpt falls inside the wall outline. Object types other than polyline and
         ' arc always give False.
         Return path.IsVisible(ComponentMath.PointDblToPointF(ddpt))
+        End Using
     End Function
 
     '通过封堵线附近梁来得到梁的ＩＤ
@@ -118,6 +119,7 @@ Partial Public Class CloseClass
         baseobj = Nothing
         Dim upbpt, upept As PointDouble
         Dim downbpt, downept As PointDouble
+        Dim found As Boolean = False
         For i As Integer = 0 To wallfids.Length - 1
             If wallfids(i) = fid Then Continue For  '剔除自身
             baseobj = CadObj.GetObjValue(fno, wallfids(i))
@@ -146,14 +148,16 @@ Partial Public Class CloseClass
             If IsSamePoint(upbpt, bpt) Or IsSamePoint(upbpt, ept) Or _
                     IsSamePoint(downDowpt, bpt) Or IsSamePoint(downDowpt, ept) Then
                 otherPt = downbpt
+                found = True
             ElseIf IsSamePoint(upept, bpt) Or IsSamePoint(upept, ept) Or _
                     IsSamePoint(downDopt, bpt) Or IsSamePoint(downDopt, ept) Then
                 otherPt = downept
+                found = True
             End If
         Next
-        ' This returns True whenever any fid was found, even if no wall touched the line. In that
-        ' case otherPt keeps the value passed in.
-        Return True
+        ' This returns True only when some wall touched the line. Otherwise otherPt keeps the
+        ' value passed in.
+        Return found
     End Function
     '封堵线在同一根梁上的情况
     Private Sub Check3(ByVal CadObj As CadCore, ByVal fno As Integer, _
@@ -316,6 +320,7 @@ Partial Public Class CloseClass
                 tmp.LinePs2.Pt = ddpt
                 tmp.LinePs2.fno = fno
                 tmp.LinePs2.fid = wallfids(i)
+                If AllPsIndexOf(AllPs, resultPt) = -1 OrElse AllPsIndexOf(AllPs, ddpt) = -1 Then Return
                 DataPs.Add(tmp)
 
                 Dim AngleTmp As New Angle
@@ -324,8 +329,8 @@ Partial Public Class CloseClass
                 AngleTmp.LinePs2 = tmp.LinePs2
 
                 AngleTmp.d = GetLineAngle(AngleTmp.LinePs2.Pt, AngleTmp.LinePs1.Pt)
-                ' Unlike Check3, no point is added to AllPs here. resultPt must already be listed,
-                ' or no angle is linked.
+                ' Unlike Check3, no point is added to AllPs here. resultPt and ddpt must already be
+                ' listed, or nothing is added.
                 Dim fid1 As Integer = AllPsIndexOf(AllPs, AngleTmp.LinePs1.Pt)
                 If fid1 = -1 Then Return
                 LinkPsAngle(fid1).Add(AngleTmp)
