@@ -263,6 +263,11 @@ Partial Public Class CloseClass
                                                     BoardAngle1.LinePs1.Pt)
 
                             PIndex = AllPsIndexOf(AllPs, BoardAngle1.LinePs1.Pt)
+                            If PIndex = -1 Then
+                                PIndex = AllPs.Add(BoardAngle1.LinePs1.Pt)
+                                ReDim Preserve LinkPsAngle(PIndex)
+                                LinkPsAngle(PIndex) = New Collection
+                            End If
                             LinkPsAngle(PIndex).Add(BoardAngle1)
 
                             PIndex = AllPsIndexOf(AllPs, BoardAngle1.LinePs2.Pt)
