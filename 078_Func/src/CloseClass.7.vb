@@ -149,10 +149,12 @@ Partial Public Class CloseClass
                     End If
                 End If
             Next
-            Ps = New Microsoft.VisualBasic.Collection
-            For m As Integer = 1 To BackPs(SelectIndex).Count
-                Ps.Add(BackPs(SelectIndex).Item(m))
-            Next
+            If ij <> Integer.MaxValue Then
+                Ps = New Microsoft.VisualBasic.Collection
+                For m As Integer = 1 To BackPs(SelectIndex).Count
+                    Ps.Add(BackPs(SelectIndex).Item(m))
+                Next
+            End If
         End If
         ' This clears every link's Left and Right flags, which GetIntCloseBackPs checks before
         ' searching a side. Only the point-based searches call this.
@@ -181,16 +183,18 @@ Partial Public Class CloseClass
                     End If
                 End If
             Next
-            Ps = New Microsoft.VisualBasic.Collection
-            rePs = New Microsoft.VisualBasic.Collection
-            For m As Integer = 1 To BackPs(SelectIndex).Count
-                Ps.Add(BackPs(SelectIndex).Item(m))
-            Next
-            ' rePs is taken from the same index as Ps, which relies on BackPs and ReBackPs being
-            ' filled in step.
-            For p As Integer = 1 To ReBackPs(SelectIndex).Count
-                rePs.Add(ReBackPs(SelectIndex).Item(p))
-            Next
+            If ij <> Integer.MaxValue Then
+                Ps = New Microsoft.VisualBasic.Collection
+                rePs = New Microsoft.VisualBasic.Collection
+                For m As Integer = 1 To BackPs(SelectIndex).Count
+                    Ps.Add(BackPs(SelectIndex).Item(m))
+                Next
+                ' rePs is taken from the same index as Ps, which relies on BackPs and ReBackPs being
+                ' filled in step.
+                For p As Integer = 1 To ReBackPs(SelectIndex).Count
+                    rePs.Add(ReBackPs(SelectIndex).Item(p))
+                Next
+            End If
         End If
         Call ReSetData()
     End Sub
