@@ -23,6 +23,7 @@ Partial Public Class CloseClass
 
         Dim NewPArray() As PointDouble = Nothing
         Dim NewP As GraphicsBlock = Nothing
+        Dim FirstIs2 As Boolean = False
 
         ' Item 1 gives only a start point. Item k holds the piece that runs from point k-1 to
         ' point k. The loop stops at Count-1 because item k+1 is read, and with fewer than three
@@ -100,6 +101,7 @@ Partial Public Class CloseClass
                 End If
 
 
+                If k = 2 Then FirstIs2 = True
                 If TypeOf Obja Is PolyLineBlock Then
 
                     ' The line is rebuilt from the two picked points, not taken from the stored
@@ -146,7 +148,8 @@ Partial Public Class CloseClass
         ' tested here so that an arc split across the start point can merge.
         Obja = CadObj.GetObjValue(CType(ps.Item(ps.Count), UserPoint).fno, CType(ps.Item(ps.Count), UserPoint).fid)
         Objb = CadObj.GetObjValue(CType(ps.Item(2), UserPoint).fno, CType(ps.Item(2), UserPoint).fid)
-        If Obja IsNot Nothing AndAlso Objb IsNot Nothing Then
+        ' When the loop's last pass merged the last piece, k is past Count and that piece is already written.
+        If k <= ps.Count AndAlso Obja IsNot Nothing AndAlso Objb IsNot Nothing Then
             '该psobj为一个弧元素
             If TypeOf Obja Is ArcBlock AndAlso TypeOf Objb Is ArcBlock Then
                 Dim oPt As PointDouble = ComponentMath.GetOriginPtByMbr(Obja.DblMbr)
@@ -159,12 +162,14 @@ Partial Public Class CloseClass
                 Dim eAng1 As Double = 360 - CType(Objb, ArcBlock).EndAng
                 Dim sAng1 As Double = 360 - CType(Objb, ArcBlock).StartAng
 
-                If ComponentMath.IsSameArc(oPt, radi, 0, 90, oPt1, radi1, 0, 90) Then
+                If FirstIs2 AndAlso ComponentMath.IsSameArc(oPt, radi, 0, 90, oPt1, radi1, 0, 90) Then
 
                     '角度是首尾相连的话那么就相连并跳过判断
                     If Math.Abs(eAng - sAng1) < 0.1 OrElse Abs(Math.Abs(eAng - sAng1) - 360) < 0.1 Then
                         Union.data.Add(LayerObjectClass.ConstructGraphy(oPt, radi, eAng1, sAng),
                                        Key:=Nothing, After:=Nothing, Before:=Nothing)
+                        ' The first entry holds the piece at item 2, which the merged arc now covers.
+                        If Union.data.Count > 1 Then Union.data.Remove(1)
 
 
                         If NewPArray Is Nothing Then
@@ -172,14 +177,15 @@ Partial Public Class CloseClass
                         Else
                             ReDim Preserve NewPArray(NewPArray.Length + 1)
                         End If
-                        NewPArray(NewPArray.Length - 2) = CType(ps.Item(k - 1), UserPoint).Pt
-                        NewPArray(NewPArray.Length - 1) = CType(ps.Item(k + 1), UserPoint).Pt
+                        NewPArray(NewPArray.Length - 2) = CType(ps.Item(ps.Count - 1), UserPoint).Pt
+                        NewPArray(NewPArray.Length - 1) = CType(ps.Item(2), UserPoint).Pt
                         LayerObjectClass.SetDblMbr(NewPArray, Union.DblMbr)
                         Exit Sub
                     ElseIf Math.Abs(sAng - eAng1) < 0.1 OrElse Abs(Math.Abs(sAng - eAng1) - 360) < 0.1 Then
 
                         Union.data.Add(LayerObjectClass.ConstructGraphy(oPt, radi, eAng, sAng1),
                                        Key:=Nothing, After:=Nothing, Before:=Nothing)
+                        If Union.data.Count > 1 Then Union.data.Remove(1)
 
 
                         If NewPArray Is Nothing Then
@@ -187,8 +193,8 @@ Partial Public Class CloseClass
                         Else
                             ReDim Preserve NewPArray(NewPArray.Length + 1)
                         End If
-                        NewPArray(NewPArray.Length - 2) = CType(ps.Item(k - 1), UserPoint).Pt
-                        NewPArray(NewPArray.Length - 1) = CType(ps.Item(k + 1), UserPoint).Pt
+                        NewPArray(NewPArray.Length - 2) = CType(ps.Item(ps.Count - 1), UserPoint).Pt
+                        NewPArray(NewPArray.Length - 1) = CType(ps.Item(2), UserPoint).Pt
                         LayerObjectClass.SetDblMbr(NewPArray, Union.DblMbr)
                         Exit Sub
                     End If
