@@ -399,9 +399,9 @@ Partial Public Class CloseClass
             If Not FindSThirdPt(tIndex, tReBackPs(tReBackPs.Count - 2), tReBackPs(tReBackPs.Count - 1), AngleCentAngle, tTPt) Then Exit Do
 
             If tPs.Count >= 2 Then
-                ' Here the segment id is compared with the point before last, not with the last
-                ' kept point.
-                If ComponentMath.IsSamePoint(tTPt.Pt, CType(tPs(tPs.Count - 2), UserPoint).Pt) AndAlso tTPt.fid = CType(tPs(tPs.Count - 2), UserPoint).fid Then
+                ' Here the segment id is compared with the last kept point, and the position with
+                ' the point before last.
+                If ComponentMath.IsSamePoint(tTPt.Pt, CType(tPs(tPs.Count - 2), UserPoint).Pt) AndAlso tTPt.fid = CType(tPs(tPs.Count - 1), UserPoint).fid Then
 
                     tPs.RemoveAt(tPs.Count - 1)
 
