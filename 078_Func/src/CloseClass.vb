@@ -99,9 +99,11 @@ Partial Public Class CloseClass
 
         ' The result is whether that meeting point lies inside the path traced through ps.
         If PlPths.IsVisible(PointDblToPoint(Pt)) Then
+            PlPths.Dispose()
             Return True
         End If
 
+        PlPths.Dispose()
         Return False
 
     End Function
@@ -136,9 +138,11 @@ Partial Public Class CloseClass
 
         ' True means the probe falls inside the union outline.
         If PlPths.IsVisible(ptBKD.X, ptBKD.Y) Then
+            PlPths.Dispose()
             Return True
         End If
 
+        PlPths.Dispose()
         Return False
 
     End Function
@@ -173,7 +177,7 @@ Partial Public Class CloseClass
 
         For i As Integer = 1 To PLCol.Count
             Dim pi As PLInfo = CType(PLCol.Item(i), PLInfo)
-            MsgBox(pi.plcount.ToString)
+            System.Diagnostics.Debug.WriteLine(pi.plcount.ToString)
         Next
     End Sub
 
