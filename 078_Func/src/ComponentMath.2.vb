@@ -566,6 +566,8 @@ Partial Public Class ComponentMath
             ang = GetTowLinesAngle(P1, P2, PC)
             Dim ent As Double
             ents = Nothing
+            Dim kps() As PointDouble = Nothing
+            Dim kidx() As Integer = Nothing
             For i As Integer = 0 To Ps.Length - 1
                 ent = GetTowLinesAngle(P1, Ps(i), PC)
                 ' P2's angle from P1 equals ang exactly and would fail the strict test below, so
@@ -577,6 +579,10 @@ Partial Public Class ComponentMath
                         ReDim Preserve ents(ents.Length)
                     End If
                     ents(ents.Length - 1) = ent
+                    ReDim Preserve kps(ents.Length - 1)
+                    kps(ents.Length - 1) = Ps(i)
+                    ReDim Preserve kidx(ents.Length - 1)
+                    kidx(ents.Length - 1) = i
                     Continue For
                 End If
 
@@ -589,6 +595,10 @@ Partial Public Class ComponentMath
                         ReDim Preserve ents(ents.Length)
                     End If
                     ents(ents.Length - 1) = ent
+                    ReDim Preserve kps(ents.Length - 1)
+                    kps(ents.Length - 1) = Ps(i)
+                    ReDim Preserve kidx(ents.Length - 1)
+                    kidx(ents.Length - 1) = i
                 End If
             Next
             If ents Is Nothing Then Return
@@ -603,13 +613,16 @@ Partial Public Class ComponentMath
                         ents(j) = tent
 
                         tpt = Nothing
-                        tpt = Ps(i)
-                        Ps(i) = Ps(j)
-                        Ps(j) = tpt
+                        tpt = kps(i)
+                        kps(i) = kps(j)
+                        kps(j) = tpt
 
                     End If
 
                 Next
+            Next
+            For k As Integer = 0 To kidx.Length - 1
+                Ps(kidx(k)) = kps(k)
             Next
         End If
     End Sub
