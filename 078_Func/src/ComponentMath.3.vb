@@ -57,8 +57,8 @@ Partial Public Class ComponentMath
                         retPT.Add(CDbl(lineObj1.ps(0).X))
                         retPT.Add(CDbl(lineObj1.ps(0).Y))
                     ElseIf LayerObjectClass.IsVisible(areaObj, p2) Then
-                        retPT.Add(CDbl(lineObj1.ps(1).X))
-                        retPT.Add(CDbl(lineObj1.ps(1).Y))
+                        retPT.Add(CDbl(p2.X))
+                        retPT.Add(CDbl(p2.Y))
                     Else
                         retPT.Add(CType(retPT1.Item(1), PointDouble).X)
                         retPT.Add(CType(retPT1.Item(1), PointDouble).Y)
@@ -181,7 +181,7 @@ Partial Public Class ComponentMath
             If needTwo Then
                 Dim p1, p2 As PointDouble
                 arcObj.GetBegEndPoint(p1, p2)
-                Dim gp As New Drawing2D.GraphicsPath
+                Using gp As New Drawing2D.GraphicsPath
                 Dim pts() As Point = Nothing
                 PsDblToPs(polyObj.ps, pts)
                 ' Fewer than three points cannot form a polygon. Nothing here yields 0, while the
@@ -198,7 +198,7 @@ Partial Public Class ComponentMath
                     retPT.Add(retPT.Item(1))
                     retPT.Add(retPT.Item(2))
                 End If
-                gp.Dispose()
+                End Using
             End If
         End If
         Return n1
