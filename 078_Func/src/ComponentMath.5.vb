@@ -129,8 +129,12 @@ Partial Public Class ComponentMath
                             '记录圆弧两个端点别的端点的坐标
                             l2 = CalcDistance(PS(0), PS(1)) / 2
                             r = GetRadiusByMbr(tobj.dblMbr)
-                            l2 = Sqrt(r * r - l2 * l2)
-                            l2 = GetRadiusByMbr(tobj.dblMbr) - l2
+                            If Abs(r - l2) < 1 Then
+                                l2 = r
+                            Else
+                                l2 = Sqrt(r * r - l2 * l2)
+                                l2 = GetRadiusByMbr(tobj.dblMbr) - l2
+                            End If
                             ang = GetLineAngle(PS(0), PS(1)) + 90                        '计算角度
                             PS(2) = GetExtendPt(PS(0), ang, l2)     '延伸一定长度
                             PS(3) = GetExtendPt(PS(1), ang, l2)     '延伸一定长度
@@ -194,9 +198,11 @@ Partial Public Class ComponentMath
         Dim i As Integer
         For i = 0 To ps.Length - 1
             If p.IsVisible(PointDblToPoint(ps(i))) = False Then
+                p.Dispose()
                 Return False
             End If
         Next
+        p.Dispose()
         Return True
     End Function
 
@@ -725,7 +731,7 @@ Partial Public Class ComponentMath
                         Return False
                     End If
                 Else
-                    If ang2 > GetArcAngle(starang2, starang1) And ang1 > GetArcAngle(starang2, endang1) Then
+                    If ang2 > GetArcAngle(starang2, starang1) And ang2 > GetArcAngle(starang2, endang1) Then
                         Return True
                     Else
                         Return False
