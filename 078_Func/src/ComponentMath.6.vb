@@ -208,8 +208,9 @@ Partial Public Class ComponentMath
             EndAngle = 360 - StartAngle
             StartAngle = tempAng
             tempAng = EndAngle - StartAngle
-            Dim tPen As New Pen(Color.Red, 5)
-            cadobj.g.DrawArc(tPen, CSng(OriginPt.X - Radius), CSng(OriginPt.Y - Radius), CSng(Radius * 2), CSng(Radius * 2), CSng(StartAngle), CSng(tempAng))
+            Using tPen As New Pen(Color.Red, 5)
+                cadobj.g.DrawArc(tPen, CSng(OriginPt.X - Radius), CSng(OriginPt.Y - Radius), CSng(Radius * 2), CSng(Radius * 2), CSng(StartAngle), CSng(tempAng))
+            End Using
         End If
     End Sub
 
@@ -220,8 +221,9 @@ Partial Public Class ComponentMath
         If redPen = False Then
             CadObj.g.DrawLine(Pens.White, PointDblToPoint(pt1), PointDblToPoint(pt2))
         Else
-            Dim tPen As New Pen(Color.Red, 5)
-            CadObj.g.DrawLine(tPen, PointDblToPoint(pt1), PointDblToPoint(pt2))
+            Using tPen As New Pen(Color.Red, 5)
+                CadObj.g.DrawLine(tPen, PointDblToPoint(pt1), PointDblToPoint(pt2))
+            End Using
         End If
     End Sub
 
@@ -236,8 +238,9 @@ Partial Public Class ComponentMath
         Else
             Dim p() As Point = Nothing
             PsDblToPs(ps, p)
-            Dim tPen As New Pen(Color.Red, 5)
-            CadObj.g.DrawLines(tPen, p)
+            Using tPen As New Pen(Color.Red, 5)
+                CadObj.g.DrawLines(tPen, p)
+            End Using
         End If
     End Sub
 
@@ -421,8 +424,8 @@ Partial Public Class ComponentMath
     Public Shared Sub PickdIstinct(ByVal fids() As Integer, ByRef outfids() As Integer)
         Dim i, j As Integer
 
-        ' A Nothing input leaves outfids as the caller passed it.
-        If fids Is Nothing Then Exit Sub
+        ' A Nothing or empty input leaves outfids as the caller passed it.
+        If fids Is Nothing OrElse fids.Length = 0 Then Exit Sub
         ReDim outfids(0)
         outfids(0) = fids(0)
 
