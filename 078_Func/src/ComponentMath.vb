@@ -347,7 +347,7 @@ Partial Public Class ComponentMath
     ''' </summary>
     Public Shared Function GetHXArea(ByVal Width As Double, ByVal Height As Double) As Double
         Dim rs As Double = (Height * Height + (Width / 2) * (Width / 2)) / (Height) / 2
-        Return Math.Atan((Width / 2) / (rs - Height)) * rs * rs - Width * (rs - Height) / 2
+        Return Math.Atan2(Width / 2, rs - Height) * rs * rs - Width * (rs - Height) / 2
     End Function
 
     ''' <summary>
@@ -356,7 +356,7 @@ Partial Public Class ComponentMath
     ''' </summary>
     Public Shared Function GetHXLen(ByVal Width As Double, ByVal Height As Double) As Double
         Dim rs As Double = (Height * Height + (Width / 2) * (Width / 2)) / (Height) / 2
-        Return (Math.Atan((Width / 2) / (rs - Height)) * rs) * 2
+        Return (Math.Atan2(Width / 2, rs - Height) * rs) * 2
     End Function
 
     ''' <summary>
@@ -624,7 +624,7 @@ Partial Public Class ComponentMath
                 ptA = Nothing
                 GetTowArcIntersectPt(OriginPt1, Radius1 + sDist, OriginPt2, Radius2 + eDist, ptA)
                 If ptA Is Nothing Then
-                    rPT = (GetExtendPt(OriginPt1, StarAngle2, Radius1 + sDist))
+                    rPT = (GetExtendPt(OriginPt1, EndAngle1, Radius1 + sDist))
                 Else
                     Ea1 = GetExtendPt(OriginPt1, EndAngle1, Radius1)
                     EDist2 = 360
@@ -728,7 +728,7 @@ Partial Public Class ComponentMath
                 ArcArc = Nothing
                 GetTowArcIntersectPt(OriginPt1, Radius1 + sDist, OriginPt2, Radius2 + eDist, ArcArc)
                 If ArcArc Is Nothing Then
-                    rPT = (GetExtendPt(OriginPt1, r2, Radius1 + sDist)) : Exit Sub
+                    rPT = (GetExtendPt(OriginPt1, r1, Radius1 + sDist)) : Exit Sub
                 Else
                     Dim Pt12, Pt22 As CadLib.PointDouble
                     Pt12 = GetExtendPt(OriginPt1, EndAngle1, Radius1)
@@ -786,6 +786,7 @@ fjf:        If IsSamePoint(pti, pt) Then Return ii
         g.AddString(textstr, strfont.FontFamily, strfont.Style, strfont.Size, New Point(0, 0), StringFormat.GenericDefault)
         Dim r As RectangleF
         r = g.GetBounds
+        g.Dispose()
         width = CInt(r.Width + 30) : height = CInt(r.Height + 10)
     End Sub
 
@@ -816,12 +817,12 @@ fjf:        If IsSamePoint(pti, pt) Then Return ii
         ' Nothing is returned when the full circles do not meet.
         If ptA Is Nothing Then Return Nothing
         LA = GetLineAngle(ptA(0), OriginPt1)
-        ' For an arc past 360 degrees the crossing angle is raised by 360: an arc from 300 to 420
-        ' accepts a crossing at 30 as 390.
-        If EndAngle1 > 360 Then LA += 360
+        ' For an arc past 360 degrees a crossing angle below its start is raised by 360: an arc from
+        ' 300 to 420 accepts a crossing at 30 as 390.
+        If EndAngle1 > 360 AndAlso LA < StarAngle1 Then LA += 360
         If LA < EndAngle1 AndAlso LA > StarAngle1 Then
             LA = GetLineAngle(ptA(0), OriginPt2)
-            If EndAngle2 > 360 Then LA += 360
+            If EndAngle2 > 360 AndAlso LA < StarAngle2 Then LA += 360
             If LA < EndAngle2 AndAlso LA > StarAngle2 Then
                 Return ptA(0)
             Else

@@ -55,6 +55,17 @@ Public Class FuncGeometryTests
     End Sub
 
     <Test>
+    Public Sub ArcsMeetWhereTheArcPastThreeSixtyCrossesBeforeThreeSixty()
+        ' arc 1 runs from 300 to 420 degrees about (0, 0); the circle about (0, 1500) through its points at 350 and
+        ' 190 degrees meets it at 350, which lies on arc 1 and, at about 300.5 degrees, on arc 2 (280 to 320)
+        Dim at350 As PointDouble = Func.ComponentMath.GetExtendPt(Pt(0, 0), 350, 1000)
+        Dim r2 As Double = Func.ComponentMath.CalcDistance(Pt(0, 1500), at350)
+        Dim met As PointDouble = Func.ComponentMath.GetArcArcPt(Pt(0, 0), 1000, 300, 420, Pt(0, 1500), r2, 280, 320)
+        Assert.That(met.X, [Is].EqualTo(at350.X).Within(1))
+        Assert.That(met.Y, [Is].EqualTo(at350.Y).Within(1))
+    End Sub
+
+    <Test>
     Public Sub SectionShapesAreNamedByTheirCorners()
         Dim kind = Function(g As GraphicsBlock) Func.SameGraphyClass.GetJMType(g)
         Assert.That(kind(Outline(0, 0, 600, 0, 600, 400, 0, 400)), [Is].EqualTo("矩形"))
