@@ -299,7 +299,7 @@ Partial Public Class ComponentMath
         ' pie.
         If Radius < 0 Then Return False
 
-        Dim GraphyPath As New System.Drawing.Drawing2D.GraphicsPath
+        Using GraphyPath As New System.Drawing.Drawing2D.GraphicsPath
 
         ' GDI+ AddPie takes a start angle and a sweep measured clockwise from the X axis in screen
         ' coordinates, and all values are narrowed to Single.
@@ -307,6 +307,7 @@ Partial Public Class ComponentMath
 
         ' TestPt is rounded to integer coordinates before the test.
         Return GraphyPath.IsVisible(PointDblToPoint(TestPt))
+        End Using
     End Function
 
     ''' <summary>
@@ -338,10 +339,10 @@ Partial Public Class ComponentMath
             ' Steps back half the width along the line and out by l_Hight across it, so the text
             ' centers on the midpoint.
             obj.X = pt1.X + (pt2.X - pt1.X) / 2 - l_Width * Math.Cos(l_Angle) / 2 - l_Hight * Math.Sin(l_Angle)
-            obj.Y = pt1.Y + (pt2.Y - pt1.Y) / 2 + l_Hight * Math.Cos(l_Angle) - l_Width * Math.Sin(l_Angle)
+            obj.Y = pt1.Y + (pt2.Y - pt1.Y) / 2 + l_Hight * Math.Cos(l_Angle) - l_Width * Math.Sin(l_Angle) / 2
         Else
             obj.X = pt1.X + (pt2.X - pt1.X) / 2 + l_Hight * Math.Sin(l_Angle) - l_Width * Math.Cos(l_Angle) / 2
-            obj.Y = pt1.Y + (pt2.Y - pt1.Y) / 2 + l_Width * Math.Sin(l_Angle) + l_Hight * Math.Cos(l_Angle)
+            obj.Y = pt1.Y + (pt2.Y - pt1.Y) / 2 + l_Width * Math.Sin(l_Angle) / 2 + l_Hight * Math.Cos(l_Angle)
         End If
     End Sub
 
