@@ -303,7 +303,7 @@ Public Class DBOperationClass
         Dim rs As DataSet = Nothing
         Dim sql As String = "select max(id) from prj_axes"
         g_db.SqlParameters.Clear()
-        g_db.QueryInterfacePara(sql, rs, "得下一个id出错！")
+        If Not g_db.QueryInterfacePara(sql, rs, "得下一个id出错！") Then Return 1
         ' Rows(0) is read without a count check because a successful max() query always returns
         ' one row.
         If IsDBNull(rs.Tables(0).Rows(0)(0)) Then
@@ -395,7 +395,7 @@ Public Class DBOperationClass
         Dim sql As String = "select max(orderid) from pub_cpt_item  where pid=?"
         g_db.SqlParameters.Clear()
         g_db.SqlParameters.Add(pid)
-        g_db.QueryInterfacePara(sql, rs, "查询公共构件表出错!")
+        If Not g_db.QueryInterfacePara(sql, rs, "查询公共构件表出错!") Then Return 1
         If Convert.IsDBNull(rs.Tables(0).Rows(0)(0)) Then
             rs.Dispose()
             rs = Nothing
@@ -428,7 +428,7 @@ Public Class DBOperationClass
         g_db.SqlParameters.Clear()
         g_db.SqlParameters.Add(pid)
         g_db.SqlParameters.Add(CrystyleId)
-        g_db.QueryInterfacePara(sql, rs, "查询实例构件表出错!")
+        If Not g_db.QueryInterfacePara(sql, rs, "查询实例构件表出错!") Then Return 1
         If Convert.IsDBNull(rs.Tables(0).Rows(0)(0)) Then
             Return 1
         End If
@@ -442,7 +442,7 @@ Public Class DBOperationClass
         Dim sql As String = "select max(orderid) from " & tableName & "  where pid=?"
         g_db.SqlParameters.Clear()
         g_db.SqlParameters.Add(pid)
-        g_db.QueryInterfacePara(sql, rs, "查询公共构件表出错!")
+        If Not g_db.QueryInterfacePara(sql, rs, "查询公共构件表出错!") Then Return 1
         If Convert.IsDBNull(rs.Tables(0).Rows(0)(0)) Then
             rs.Dispose()
             rs = Nothing
@@ -462,7 +462,7 @@ Public Class DBOperationClass
         Dim rs As DataSet = Nothing
         Dim sql As String = "select max(orderid) from pub_fb "
         g_db.SqlParameters.Clear()
-        g_db.QueryInterfacePara(sql, rs, "查询自定义清单类型表不成功！")
+        If Not g_db.QueryInterfacePara(sql, rs, "查询自定义清单类型表不成功！") Then Return 1
         If Convert.IsDBNull(rs.Tables(0).Rows(0)(0)) Then
             Return 1
         End If
@@ -638,7 +638,7 @@ Public Class DBOperationClass
         g_db.SqlParameters.Clear()
         g_db.SqlParameters.Add(type)
         If Not g_db.QueryInterfacePara(sql, rs, "查询构件图形信息") Then
-            rs.Dispose()
+            If rs IsNot Nothing Then rs.Dispose()
             rs = Nothing
             Return ""
         End If
@@ -732,6 +732,7 @@ Public Class DBOperationClass
         g_db.SqlParameters.Clear()
         g_db.SqlParameters.Add(id)
         If Not g_db.QueryInterfacePara(strSql, rs, "查询楼层信息") Then Exit Sub
+        If rs.Tables(0).Rows.Count = 0 Then Exit Sub
         cpttype = rs.Tables(0).Rows(0).Item("cpttype")
         offerstuff = rs.Tables(0).Rows(0).Item("offerstuff")
         rs.Dispose()
@@ -747,6 +748,7 @@ Public Class DBOperationClass
         g_db.SqlParameters.Clear()
         g_db.SqlParameters.Add(id)
         If Not g_db.QueryInterfacePara(sql, rs, "查询楼层信息") Then Exit Sub
+        If rs.Tables(0).Rows.Count = 0 Then Exit Sub
         pid = rs.Tables(0).Rows(0)("pid")
         typename = rs.Tables(0).Rows(0)("typename")
         prename = rs.Tables(0).Rows(0)("prename")
@@ -760,6 +762,7 @@ Public Class DBOperationClass
         g_db.SqlParameters.Clear()
         g_db.SqlParameters.Add(id)
         If Not g_db.QueryInterfacePara(sql, rs, "查询楼层信息") Then Exit Sub
+        If rs.Tables(0).Rows.Count = 0 Then Exit Sub
         pid = rs.Tables(0).Rows(0)("pid")
         name = rs.Tables(0).Rows(0)("name")
         rs.Dispose()
@@ -1286,6 +1289,7 @@ Public Class DBOperationClass
             End If
             ArryStr(ArryStr.Length - 1) = rs.Tables(0).Rows(i).Item("value")
         Next
+        If ArryStr Is Nothing Then ArryStr = New Integer() {}
         sql = "select path,b.name from pub_cpt_graphy a ,pub_cpt_item b where b.id=? and b.graphytype=a.id "
         g_db.SqlParameters.Clear()
         g_db.SqlParameters.Add(pubId)
@@ -1342,6 +1346,7 @@ Public Class DBOperationClass
             End If
             ArryStr(ArryStr.Length - 1) = rs.Tables(0).Rows(i).Item("value")
         Next
+        If ArryStr Is Nothing Then ArryStr = New Integer() {}
         sql = "select path from pub_cpt_graphy a  where a.id=? "
         g_db.SqlParameters.Clear()
         g_db.SqlParameters.Add(graphyId)
@@ -1499,7 +1504,7 @@ Public Class DBOperationClass
         ' pre is srcName without its trailing digits, so "KZ12" gives "KZ". end1 is what remains
         ' after every occurrence of pre is removed, here "12", so counting starts at 13.
         pre = GetPre(srcName)
-        end1 = srcName.Replace(pre, "")
+        end1 = If(pre = "", srcName, srcName.Replace(pre, ""))
         ' A fully numeric name is its own pre (see GetPre), so it takes the second branch. For
         ' "12" it probes 13, 14, ... until no item in the class has that exact name.
         If Not IsNumeric(pre) Then
@@ -1522,7 +1527,8 @@ Public Class DBOperationClass
             ' This uses the same counting rule as GetDestring. Example: copying KZ12 while KZ13
             ' and KZ20 exist gives 13, then 14, then 21, so the result is "KZ21".
             For destringid = 0 To rs.Tables(0).Rows.Count - 1
-                descr = CStr(rs.Tables(0).Rows(destringid)("name")).Replace(pre, "")
+                descr = CStr(rs.Tables(0).Rows(destringid)("name"))
+                If pre <> "" Then descr = descr.Replace(pre, "")
                 If IsNumeric(descr) Then
                     If endid <> CInt(descr) Then
                         If endid <= CInt(descr) Then

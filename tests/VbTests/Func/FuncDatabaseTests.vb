@@ -98,4 +98,15 @@ Public Class FuncDatabaseTests
         Exec("insert into ins_cpt_item values (5, 9, 40)")
         Assert.That(Func.GraphySizeClass.GetGirderHeightBytype(9), [Is].EqualTo(0))
     End Sub
+
+    <Test>
+    Public Sub ARectangularTypeWithoutSizesHasNoSizeText()
+        ' the size text of a type comes from its shape (pub_cpt_graphy.path) and its sizes
+        Exec("alter table pub_cpt_graphy add path nvarchar(50)")
+        Exec("insert into pub_cpt_graphy values (0, 16, '矩形梁', '矩形')")
+        Assert.That(Func.DBOperationClass.GetCptDestring(30), [Is].EqualTo("250×600"))
+        ' a new rectangular type whose sizes are not entered yet
+        Exec("insert into pub_cpt_item values (1, 32, 'KL2', '框架梁', 16, 3)")
+        Assert.That(Func.DBOperationClass.GetCptDestring(32), [Is].EqualTo(""))
+    End Sub
 End Class
