@@ -9,6 +9,13 @@ Imports System.Windows.Forms
 
 Partial Public Class FuncGraphyClass
 
+    ' 移除并释放面板上的旧文本框
+    Private Sub ClearPanelBoxes(ByVal pnlshow As Panel)
+        Do While pnlshow.Controls.Count > 0
+            pnlshow.Controls(0).Dispose()
+        Loop
+    End Sub
+
 
 
     ' 功能：画一个图形,并生成该图形的文本框集
@@ -26,6 +33,7 @@ Partial Public Class FuncGraphyClass
 
         ' Clearing first leaves only this shape's boxes on the panel. textCol itself is not
         ' cleared, so boxes are appended to whatever it already holds.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear() '先清箱子
 
         '放文本框
@@ -109,6 +117,7 @@ Partial Public Class FuncGraphyClass
         L = CenterPt.X - Length / 3  '计算左上角起始坐标（缩小3倍）
         w = CenterPt.Y - Width / 3 '图形缩小3倍
 
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear() '先清箱子
 
         '放文本框
@@ -189,6 +198,7 @@ Partial Public Class FuncGraphyClass
         L = CenterPt.X - Length / 3  '计算左上角起始坐标（缩小3倍）
         w = CenterPt.Y - Width / 3 '图形缩小3倍
 
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear() '先清箱子
 
         '放文本框
@@ -257,6 +267,7 @@ Partial Public Class FuncGraphyClass
         L = CenterPt.X - Length / 2  '计算左上角起始坐标
         w = CenterPt.Y - Width / 2
 
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear() '先清箱子
         '放文本框
         Dim myrich As New TextBox
@@ -282,7 +293,9 @@ Partial Public Class FuncGraphyClass
         g.DrawArc(Pens.Yellow, L + Length / 4, w, Length * 7 / 10, Width * 2, 180, 90) '画圆弧
         ' wall is Length/20 rounded to Integer (300 gives 15) and is the font size here; a Length
         ' of 10 or less rounds it to 0, which the Font constructor rejects.
-        g.DrawString("墙厚：", New Font("宋体", wall), Brushes.White, L, w - b) '写“墙厚”
+        Using wallFont As New Font("宋体", wall)
+            g.DrawString("墙厚：", wallFont, Brushes.White, L, w - b) '写“墙厚”
+        End Using
 
         '画内部小尖（大三角形）
         Dim Lp0, Lp1, Lp2 As PointF
@@ -363,6 +376,7 @@ Partial Public Class FuncGraphyClass
         Dim wall As Integer = Length / 20 '计算墙厚度
         L = CenterPt.X - Length / 2  '计算左上角起始坐标
         w = CenterPt.Y - Width / 2
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear() '先清箱子
         '放文本框
         Dim myrich As New TextBox
@@ -385,7 +399,9 @@ Partial Public Class FuncGraphyClass
         ' down to the bottom edge at x = L + Length/4.
         g.DrawArc(Pens.Yellow, L + Length / 4 - Length * 7 / 20, w - Width, Length * 7 / 10, Width * 2, 0, 90) '画圆弧
 
-        g.DrawString("墙厚：", New Font("宋体", wall), Brushes.White, L, w - b) '写“墙厚”
+        Using wallFont As New Font("宋体", wall)
+            g.DrawString("墙厚：", wallFont, Brushes.White, L, w - b) '写“墙厚”
+        End Using
 
         ' The arc is a quarter of the ellipse centred at (L + Length/4, w) with half-axes 7/20 of
         ' Length and Width, so each course line ends on it. At depth Width/4 the arc lies
