@@ -169,20 +169,22 @@ Partial Public Class FuncGraphyClass
         ' A font size must be positive, so without this floor a sketch under 24 units long would
         ' fail when the label font is created. For example, Length 240 gives size 10.
         If size < 1 Then size = 1
-        g.DrawString("窗洞", New Font("宋体", size), Brushes.White, Sx + Length / 6 - size - 2, Sy + Width * 5 / 8 - size / 2)
-        g.DrawString("玻璃窗", New Font("宋体", size), Brushes.White, Sx + Length / 6 - size * 3 / 2 - 5, Sy + Width * 7 / 24 + 4)
+        Using labelFont As New Font("宋体", size)
+        g.DrawString("窗洞", labelFont, Brushes.White, Sx + Length / 6 - size - 2, Sy + Width * 5 / 8 - size / 2)
+        g.DrawString("玻璃窗", labelFont, Brushes.White, Sx + Length / 6 - size * 3 / 2 - 5, Sy + Width * 7 / 24 + 4)
 
-        g.DrawString("侧板", New Font("宋体", size), Brushes.White, Sx + Length * 13 / 48 - size * 2, Sy + Width / 2 - 5)
-        g.DrawString("顶板", New Font("宋体", size), Brushes.White, Sx + Length * 5 / 6 - size * 2, Sy + Width / 12 - size)
-        g.DrawString("底板", New Font("宋体", size), Brushes.White, Sx + Length * 5 / 6 - size * 2, Sy + Width * 7 / 12)
+        g.DrawString("侧板", labelFont, Brushes.White, Sx + Length * 13 / 48 - size * 2, Sy + Width / 2 - 5)
+        g.DrawString("顶板", labelFont, Brushes.White, Sx + Length * 5 / 6 - size * 2, Sy + Width / 12 - size)
+        g.DrawString("底板", labelFont, Brushes.White, Sx + Length * 5 / 6 - size * 2, Sy + Width * 7 / 12)
 
         ' The two characters are drawn separately so they stack vertically in the side strip,
         ' which is only Length/24 wide.
-        g.DrawString("窗", New Font("宋体", size), Brushes.White, Sx + Length * 23 / 24 - size / 4, Sy + Width / 6 + size - 1)
-        g.DrawString("洞", New Font("宋体", size), Brushes.White, Sx + Length * 23 / 24 - size / 4, Sy + Width / 2 - size * 2 + 1)
+        g.DrawString("窗", labelFont, Brushes.White, Sx + Length * 23 / 24 - size / 4, Sy + Width / 6 + size - 1)
+        g.DrawString("洞", labelFont, Brushes.White, Sx + Length * 23 / 24 - size / 4, Sy + Width / 2 - size * 2 + 1)
 
 
-        g.DrawString("矩形飘窗（右侧板）", New Font("宋体", size), Brushes.White, Sx - size * 3, Sy - size * 2)
+        g.DrawString("矩形飘窗（右侧板）", labelFont, Brushes.White, Sx - size * 3, Sy - size * 2)
+        End Using
 
     End Sub
 
