@@ -18,6 +18,7 @@ Partial Public Class FuncGraphyClass
         y = CenterPt.Y - Width / 2
         ' Clearing the panel first stops boxes from an earlier drawing from stacking on top of
         ' these.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         Dim pt As Point
 
@@ -206,19 +207,21 @@ Partial Public Class FuncGraphyClass
         End If
         ' The two "1" marks sit above and below the plan at the cut line. "1-1" titles the section
         ' drawn on the right.
-        g.DrawString("1", New System.Drawing.Font("宋体", 10), Brushes.Red, x + CSng(Length * 29 / 96) - 5, y + CSng(Width / 4 - b * 3 / 2))
-        g.DrawString("1", New System.Drawing.Font("宋体", 10), Brushes.Red, x + CSng(Length * 29 / 96) - 5, y + CSng(Width / 2 + b))
-        g.DrawString("1-1", New System.Drawing.Font("宋体", 10), Brushes.Red, x + CSng(Length * 13 / 18), y + CSng(Width * 7 / 12 + b))
+        Using fntMark As New System.Drawing.Font("宋体", 10), fntText As New System.Drawing.Font("宋体", li_text)
+            g.DrawString("1", fntMark, Brushes.Red, x + CSng(Length * 29 / 96) - 5, y + CSng(Width / 4 - b * 3 / 2))
+            g.DrawString("1", fntMark, Brushes.Red, x + CSng(Length * 29 / 96) - 5, y + CSng(Width / 2 + b))
+            g.DrawString("1-1", fntMark, Brushes.Red, x + CSng(Length * 13 / 18), y + CSng(Width * 7 / 12 + b))
 
-        g.DrawString("窗洞", New System.Drawing.Font("宋体", li_text), Brushes.White, x + CSng(Length / 6) - li_text - 2, y + CSng(Width * 5 / 8 - li_text / 2))
-        g.DrawString("玻璃窗", New System.Drawing.Font("宋体", li_text), Brushes.White, x + CSng(Length / 6 - (li_text * 3) / 2) - 5, y + CSng(Width * 7 / 24) + 4)
-        g.DrawString("侧板", New System.Drawing.Font("宋体", li_text), Brushes.White, x + CSng(Length / 16 - li_text), y + CSng(Width / 2) - 5)
-        g.DrawString("侧板", New System.Drawing.Font("宋体", li_text), Brushes.White, x + CSng(Length * 13 / 48 - li_text * 2), y + CSng(Width / 2) - 5)
-        g.DrawString("顶板", New System.Drawing.Font("宋体", li_text), Brushes.White, x + CSng(Length * 5 / 6 - li_text * 2), y + CSng(Width / 12) - li_text)
-        g.DrawString("底板", New System.Drawing.Font("宋体", li_text), Brushes.White, x + CSng(Length * 5 / 6 - li_text * 2), y + CSng(Width * 7 / 12))
-        g.DrawString("窗", New System.Drawing.Font("宋体", li_text), Brushes.White, x + CSng(Length * 23 / 24 - li_text / 4), y + CSng(Width / 6) + li_text - 1)
-        g.DrawString("洞", New System.Drawing.Font("宋体", li_text), Brushes.White, x + CSng(Length * 23 / 24 - li_text / 4), y + CSng(Width / 2 - li_text * 2) + 1)
+            g.DrawString("窗洞", fntText, Brushes.White, x + CSng(Length / 6) - li_text - 2, y + CSng(Width * 5 / 8 - li_text / 2))
+            g.DrawString("玻璃窗", fntText, Brushes.White, x + CSng(Length / 6 - (li_text * 3) / 2) - 5, y + CSng(Width * 7 / 24) + 4)
+            g.DrawString("侧板", fntText, Brushes.White, x + CSng(Length / 16 - li_text), y + CSng(Width / 2) - 5)
+            g.DrawString("侧板", fntText, Brushes.White, x + CSng(Length * 13 / 48 - li_text * 2), y + CSng(Width / 2) - 5)
+            g.DrawString("顶板", fntText, Brushes.White, x + CSng(Length * 5 / 6 - li_text * 2), y + CSng(Width / 12) - li_text)
+            g.DrawString("底板", fntText, Brushes.White, x + CSng(Length * 5 / 6 - li_text * 2), y + CSng(Width * 7 / 12))
+            g.DrawString("窗", fntText, Brushes.White, x + CSng(Length * 23 / 24 - li_text / 4), y + CSng(Width / 6) + li_text - 1)
+            g.DrawString("洞", fntText, Brushes.White, x + CSng(Length * 23 / 24 - li_text / 4), y + CSng(Width / 2 - li_text * 2) + 1)
 
-        g.DrawString("矩形飘窗（双侧板）", New System.Drawing.Font("宋体", li_text), Brushes.White, x - li_text * 3, y - li_text * 2)
+            g.DrawString("矩形飘窗（双侧板）", fntText, Brushes.White, x - li_text * 3, y - li_text * 2)
+        End Using
     End Sub
 End Class
