@@ -156,7 +156,9 @@ Partial Public Class FuncGraphyClass
         W1.Location = New Point(x + 4 * fontSize, y - b)
         pnlshow.Controls.Add(W1)
         textCol.Add(W1)
-        g.DrawString("墙厚：", New Font("宋体", fontSize), Brushes.White, x, y - b)
+        Using labelFont As Font = New Font("宋体", fontSize)
+            g.DrawString("墙厚：", labelFont, Brushes.White, x, y - b)
+        End Using
         Dim xoy As Integer '材料宽
 
         g.DrawRectangle(Pens.Yellow, x, y, CInt(Length), CInt(Width))
@@ -201,6 +203,7 @@ Partial Public Class FuncGraphyClass
         g.DrawEllipse(pen, x + CInt(Length * 3 / 10 + xoy * 3 / 4), y + CInt(Width / 3 + xoy * 3 / 4), xoy + 2, xoy + 2)
         g.DrawEllipse(pen, x + CInt(Length * 3 / 10 + xoy * 3 / 4), y + CInt(Width * 2 / 3 - xoy * 7 / 4) - 2, xoy + 2, xoy + 2)
         g.DrawEllipse(pen, x + CInt(Length * 3 / 10 + xoy * 3 / 4), y + CInt(Width * 2 / 3 + xoy * 3 / 4), xoy + 2, xoy + 2)
+        pen.Dispose()
     End Sub
 
 
