@@ -146,8 +146,8 @@ Partial Public Class FuncGraphyClass
             g.DrawLines(System.Drawing.Pens.Yellow, pts2)
 
             Dim point29 As New System.Drawing.PointF(x + Length / 48 + Width / 24 + 2, y + Width * 5 / 12)
-            Dim point30 As New System.Drawing.PointF(x + Length / 24 + Length / 14 + 2, y + Width * 7 / 24)
-            Dim point31 As New System.Drawing.PointF(x + Length * 7 / 24 - Length / 14 - 2, y + Width * 7 / 24)
+            Dim point30 As New System.Drawing.PointF(x + Length / 24 + Length / 14 + 2, y + Width * 7 / 24 + 2)
+            Dim point31 As New System.Drawing.PointF(x + Length * 7 / 24 - Length / 14 - 2, y + Width * 7 / 24 + 2)
             Dim point32 As New System.Drawing.PointF(x + Length * 5 / 16 - Width / 24 - 2, y + Width * 5 / 12)
             Dim pts3() As System.Drawing.PointF = {point29, point30, point31, point32}
             g.DrawLines(System.Drawing.Pens.Yellow, pts3)
@@ -218,9 +218,11 @@ Partial Public Class FuncGraphyClass
 
         ' These labels are placed relative to the same b offsets as the dimension lines they sit
         ' next to.
-        g.DrawString("1", New System.Drawing.Font("宋体", 10), System.Drawing.Brushes.Red, x + Length * 2 / 9, y + Width / 4 - b * 3 / 2)
-        g.DrawString("1", New System.Drawing.Font("宋体", 10), System.Drawing.Brushes.Red, x + Length * 2 / 9, y + Width / 2 + b * 2)
-        g.DrawString("1-1", New System.Drawing.Font("宋体", 10), System.Drawing.Brushes.Red, x + Length * 6 / 9, y + Width * 7 / 12 + b * 2)
+        Using labelFont As New System.Drawing.Font("宋体", 10)
+            g.DrawString("1", labelFont, System.Drawing.Brushes.Red, x + Length * 2 / 9, y + Width / 4 - b * 3 / 2)
+            g.DrawString("1", labelFont, System.Drawing.Brushes.Red, x + Length * 2 / 9, y + Width / 2 + b * 2)
+            g.DrawString("1-1", labelFont, System.Drawing.Brushes.Red, x + Length * 6 / 9, y + Width * 7 / 12 + b * 2)
+        End Using
     End Sub
 
 
