@@ -178,14 +178,16 @@ Partial Public Class FuncGraphyClass
         ' The floor of 1 keeps the font size positive, since Font rejects a size of zero.
         Dim sy As Integer = winLength / 28
         If sy < 1 Then sy = 1
-        g.DrawString("窗洞", New Drawing.Font("宋体", sy), Brushes.White, LeftX + CSng(winLength / 6) - sy - 2, LeftY + CSng(winWidth * 5 / 8 - sy / 2))
-        g.DrawString("玻璃窗", New Drawing.Font("宋体", sy), Brushes.White, LeftX + CSng(winLength / 6 - sy * 3 / 2) - 5, LeftY + CSng(winWidth * 7 / 24) + 4)
-        g.DrawString("侧板", New Drawing.Font("宋体", sy), Brushes.White, LeftX + CSng(winLength / 16 - sy), LeftY + CSng(winWidth / 2) - 5)
-        g.DrawString("顶板", New Drawing.Font("宋体", sy), Brushes.White, LeftX + CSng(winLength * 5 / 6 - sy * 2), LeftY + CSng(winWidth / 12) - sy)
-        g.DrawString("底板", New Drawing.Font("宋体", sy), Brushes.White, LeftX + CSng(winLength * 5 / 6 - sy * 2), LeftY + CSng(winWidth * 7 / 12))
-        g.DrawString("窗", New Drawing.Font("宋体", sy), Brushes.White, LeftX + CSng(winLength * 23 / 24 - sy / 4), LeftY + CSng(winWidth / 6) + sy - 1)
-        g.DrawString("洞", New Drawing.Font("宋体", sy), Brushes.White, LeftX + CSng(winLength * 23 / 24 - sy / 4), LeftY + CSng(winWidth / 2 - sy * 2) + 1)
-        g.DrawString("梯形飘窗（左侧板）", New Drawing.Font("宋体", sy), Brushes.White, LeftX - sy * 3, LeftY - sy * 2)
+        Using labelFont As New Drawing.Font("宋体", sy)
+            g.DrawString("窗洞", labelFont, Brushes.White, LeftX + CSng(winLength / 6) - sy - 2, LeftY + CSng(winWidth * 5 / 8 - sy / 2))
+            g.DrawString("玻璃窗", labelFont, Brushes.White, LeftX + CSng(winLength / 6 - sy * 3 / 2) - 5, LeftY + CSng(winWidth * 7 / 24) + 4)
+            g.DrawString("侧板", labelFont, Brushes.White, LeftX + CSng(winLength / 16 - sy), LeftY + CSng(winWidth / 2) - 5)
+            g.DrawString("顶板", labelFont, Brushes.White, LeftX + CSng(winLength * 5 / 6 - sy * 2), LeftY + CSng(winWidth / 12) - sy)
+            g.DrawString("底板", labelFont, Brushes.White, LeftX + CSng(winLength * 5 / 6 - sy * 2), LeftY + CSng(winWidth * 7 / 12))
+            g.DrawString("窗", labelFont, Brushes.White, LeftX + CSng(winLength * 23 / 24 - sy / 4), LeftY + CSng(winWidth / 6) + sy - 1)
+            g.DrawString("洞", labelFont, Brushes.White, LeftX + CSng(winLength * 23 / 24 - sy / 4), LeftY + CSng(winWidth / 2 - sy * 2) + 1)
+            g.DrawString("梯形飘窗（左侧板）", labelFont, Brushes.White, LeftX - sy * 3, LeftY - sy * 2)
+        End Using
     End Sub
     '止梯形玻璃窗
     Private Sub DrawLTPC(ByVal size3 As Integer, _
