@@ -192,18 +192,20 @@ Partial Public Class FuncGraphyClass
             FontLength = 1
         End If
 
-        '窗洞
-        g.DrawString("窗洞", New Font("宋体", FontLength), Brushes.White, leftx + CSng(Length / 6) - FontLength - 2, lefty + CSng(Width * 5 / 8 - FontLength / 2))
-        '玻璃窗
-        g.DrawString("玻璃窗", New Font("宋体", FontLength), Brushes.White, leftx + CSng(Length / 6 - FontLength * 3 / 2) - 5, lefty + CSng(Width * 7 / 24) + 4)
-        '测板
-        g.DrawString("侧板", New Font("宋体", FontLength), Brushes.White, leftx + CSng(Length * 13 / 48 - FontLength * 2), lefty + CSng(Width / 2) - 5)
-        '顶板
-        g.DrawString("顶板", New Font("宋体", FontLength), Brushes.White, leftx + CSng(Length * 5 / 6 - FontLength * 2), lefty + CSng(Width / 12) - FontLength)
-        g.DrawString("底板", New Font("宋体", FontLength), Brushes.White, leftx + CSng(Length * 5 / 6 - FontLength * 2), lefty + CSng(Width * 7 / 12))
-        g.DrawString("窗", New Font("宋体", FontLength), Brushes.White, leftx + CSng(Length * 23 / 24 - FontLength / 4), lefty + CSng(Width / 6) + FontLength - 1)
-        g.DrawString("洞", New Font("宋体", FontLength), Brushes.White, leftx + CSng(Length * 23 / 24 - FontLength / 4), lefty + CSng(Width / 2 - FontLength * 2) + 1)
-        g.DrawString("梯形飘窗（右侧板）", New Font("宋体", FontLength), Brushes.White, leftx - FontLength * 3, lefty - FontLength * 2)
+        Using labelFont As New Font("宋体", FontLength)
+            '窗洞
+            g.DrawString("窗洞", labelFont, Brushes.White, leftx + CSng(Length / 6) - FontLength - 2, lefty + CSng(Width * 5 / 8 - FontLength / 2))
+            '玻璃窗
+            g.DrawString("玻璃窗", labelFont, Brushes.White, leftx + CSng(Length / 6 - FontLength * 3 / 2) - 5, lefty + CSng(Width * 7 / 24) + 4)
+            '测板
+            g.DrawString("侧板", labelFont, Brushes.White, leftx + CSng(Length * 13 / 48 - FontLength * 2), lefty + CSng(Width / 2) - 5)
+            '顶板
+            g.DrawString("顶板", labelFont, Brushes.White, leftx + CSng(Length * 5 / 6 - FontLength * 2), lefty + CSng(Width / 12) - FontLength)
+            g.DrawString("底板", labelFont, Brushes.White, leftx + CSng(Length * 5 / 6 - FontLength * 2), lefty + CSng(Width * 7 / 12))
+            g.DrawString("窗", labelFont, Brushes.White, leftx + CSng(Length * 23 / 24 - FontLength / 4), lefty + CSng(Width / 6) + FontLength - 1)
+            g.DrawString("洞", labelFont, Brushes.White, leftx + CSng(Length * 23 / 24 - FontLength / 4), lefty + CSng(Width / 2 - FontLength * 2) + 1)
+            g.DrawString("梯形飘窗（右侧板）", labelFont, Brushes.White, leftx - FontLength * 3, lefty - FontLength * 2)
+        End Using
 
     End Sub
 
