@@ -183,15 +183,17 @@ Partial Public Class FuncGraphyClass
         End If
         '绘制文字
 
-        g.DrawString("窗洞", New Font("宋体", Distance), Brushes.White, OriginX + Length / 6 - Distance - 2, OriginY + Width * 5 / 8 - Distance / 2)
-        g.DrawString("玻璃窗", New Font("宋体", Distance), Brushes.White, OriginX + Length / 6 - (Distance * 3) / 2 - 5, OriginY + Width * 7 / 24 + 4)
-        g.DrawString("侧板", New Font("宋体", Distance), Brushes.White, OriginX + Length / 16 - Distance, OriginY + Width / 2 - 5)
-        g.DrawString("侧板", New Font("宋体", Distance), Brushes.White, OriginX + Length * 13 / 48 - Distance * 2, OriginY + Width / 2 - 5)
-        g.DrawString("顶板", New Font("宋体", Distance), Brushes.White, OriginX + Length * 5 / 6 - Distance * 2, OriginY + Width / 12 - Distance)
-        g.DrawString("底板", New Font("宋体", Distance), Brushes.White, OriginX + Length * 5 / 6 - Distance * 2, OriginY + Width * 7 / 12)
-        g.DrawString("窗", New Font("宋体", Distance), Brushes.White, OriginX + Length * 23 / 24 - Distance / 4, OriginY + Width / 6 + Distance - 1)
-        g.DrawString("洞", New Font("宋体", Distance), Brushes.White, OriginX + Length * 23 / 24 - Distance / 4, OriginY + Width / 2 - Distance * 2 + 1)
-        g.DrawString("梯形飘窗（双侧板）", New Font("宋体", Distance), Brushes.White, OriginX - Distance * 3, OriginY - Distance * 2)
+        Using labelFont As New Font("宋体", Distance)
+        g.DrawString("窗洞", labelFont, Brushes.White, OriginX + Length / 6 - Distance - 2, OriginY + Width * 5 / 8 - Distance / 2)
+        g.DrawString("玻璃窗", labelFont, Brushes.White, OriginX + Length / 6 - (Distance * 3) / 2 - 5, OriginY + Width * 7 / 24 + 4)
+        g.DrawString("侧板", labelFont, Brushes.White, OriginX + Length / 16 - Distance, OriginY + Width / 2 - 5)
+        g.DrawString("侧板", labelFont, Brushes.White, OriginX + Length * 13 / 48 - Distance * 2, OriginY + Width / 2 - 5)
+        g.DrawString("顶板", labelFont, Brushes.White, OriginX + Length * 5 / 6 - Distance * 2, OriginY + Width / 12 - Distance)
+        g.DrawString("底板", labelFont, Brushes.White, OriginX + Length * 5 / 6 - Distance * 2, OriginY + Width * 7 / 12)
+        g.DrawString("窗", labelFont, Brushes.White, OriginX + Length * 23 / 24 - Distance / 4, OriginY + Width / 6 + Distance - 1)
+        g.DrawString("洞", labelFont, Brushes.White, OriginX + Length * 23 / 24 - Distance / 4, OriginY + Width / 2 - Distance * 2 + 1)
+        g.DrawString("梯形飘窗（双侧板）", labelFont, Brushes.White, OriginX - Distance * 3, OriginY - Distance * 2)
+        End Using
     End Sub
 
 End Class
