@@ -122,7 +122,9 @@ Partial Public Class FuncGraphyClass
         ' For example, Length 480 gives size 20. A Length of 12 or less rounds to 0, and a Font of
         ' size 0 is rejected, so Length must be above 12.
         fontsize = CInt(Length / 24)
-        g.DrawString("0<β<180°", New Font("宋体", fontsize), Brushes.DarkGray, x + Length / 10, y + Width * 13 / 32)
+        Using angleFont As New Font("宋体", fontsize)
+            g.DrawString("0<β<180°", angleFont, Brushes.DarkGray, x + Length / 10, y + Width * 13 / 32)
+        End Using
         '画括号
         If sizes(0) Then
             g.DrawLine(Pens.White, x - c / 2, y + Width * 67 / 80, x - c / 2, y + Width * 29 / 40)
@@ -172,11 +174,13 @@ Partial Public Class FuncGraphyClass
 
         ' These are section marks with fixed 13 px stems. They do not scale with the drawing.
         g.DrawLine(Pens.Red, x + Length / 4, y + Width * 7 / 8 + 13, x + Length / 4, y + Width * 7 / 8 + 1)
-        g.DrawString("1", New Font("宋体", 10), Brushes.Red, x + Length / 4 + 3, y + Width * 7 / 8 + 2)
-        g.DrawLine(Pens.Red, x + Length / 4, y + Width / 8 - 13, x + Length / 4, y + Width / 8 - 1)
-        g.DrawString("1", New Font("宋体", 10), Brushes.Red, x + Length / 4 + 3, y + Width / 8 - 12)
-        g.DrawLine(Pens.Red, x + Length * 11 / 16, y + Width * 13 / 16 + 2 * c + 13, x + Length * 11 / 16 + 30, y + Width * 13 / 16 + 2 * c + 13)
-        g.DrawString("1-1", New Font("宋体", 10), Brushes.Red, x + Length * 11 / 16 + 1, y + Width * 13 / 16 + 2 * c + 1)
+        Using markFont As New Font("宋体", 10)
+            g.DrawString("1", markFont, Brushes.Red, x + Length / 4 + 3, y + Width * 7 / 8 + 2)
+            g.DrawLine(Pens.Red, x + Length / 4, y + Width / 8 - 13, x + Length / 4, y + Width / 8 - 1)
+            g.DrawString("1", markFont, Brushes.Red, x + Length / 4 + 3, y + Width / 8 - 12)
+            g.DrawLine(Pens.Red, x + Length * 11 / 16, y + Width * 13 / 16 + 2 * c + 13, x + Length * 11 / 16 + 30, y + Width * 13 / 16 + 2 * c + 13)
+            g.DrawString("1-1", markFont, Brushes.Red, x + Length * 11 / 16 + 1, y + Width * 13 / 16 + 2 * c + 1)
+        End Using
     End Sub
 
 End Class
