@@ -25,6 +25,7 @@ Partial Public Class FuncGraphyClass
         Dim y As Single = CenterPt.Y - Width / 2
         ' Clearing first keeps boxes from an earlier sketch from piling up on the panel. textCol
         ' is only appended to here.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         For i = 1 To 10
             Dim txex As New System.Windows.Forms.TextBox
@@ -136,14 +137,16 @@ Partial Public Class FuncGraphyClass
         ' Font requires. Length = 240 gives 10, and Length = 20 gives 1.
         Dim k As Integer = Length / 24
         If k < 1 Then k = 1
-        g.DrawString("0<β<180°", New Drawing.Font("宋体", k), Brushes.DarkGray, x + CSng(Length / 10), y + CSng(Width * 13 / 32))
-        g.DrawString("玻璃窗", New Drawing.Font("宋体", k), Brushes.DarkGray, x + CSng(Length * 3 / 40) + 5, y + CSng(Width * 19 / 80) + 2)
-        g.DrawString("顶板", New Drawing.Font("宋体", k), Brushes.DarkGray, x + CSng(Length * 25 / 32), y + CSng(Width * 2 / 32))
-        g.DrawString("底板", New Drawing.Font("宋体", k), Brushes.DarkGray, x + CSng(Length * 25 / 32), y + CSng(Width * 13 / 16) + 1)
-        g.DrawString("窗", New Drawing.Font("宋体", k), Brushes.DarkGray, x + CSng(Length * 15 / 16), y + CSng(Width * 3 / 8))
-        g.DrawString("洞", New Drawing.Font("宋体", k), Brushes.DarkGray, x + CSng(Length * 15 / 16), y + CSng(Width * 5 / 8) - k)
+        Using labelFont As New Drawing.Font("宋体", k), titleFont As New Drawing.Font("宋体", k + 1)
+        g.DrawString("0<β<180°", labelFont, Brushes.DarkGray, x + CSng(Length / 10), y + CSng(Width * 13 / 32))
+        g.DrawString("玻璃窗", labelFont, Brushes.DarkGray, x + CSng(Length * 3 / 40) + 5, y + CSng(Width * 19 / 80) + 2)
+        g.DrawString("顶板", labelFont, Brushes.DarkGray, x + CSng(Length * 25 / 32), y + CSng(Width * 2 / 32))
+        g.DrawString("底板", labelFont, Brushes.DarkGray, x + CSng(Length * 25 / 32), y + CSng(Width * 13 / 16) + 1)
+        g.DrawString("窗", labelFont, Brushes.DarkGray, x + CSng(Length * 15 / 16), y + CSng(Width * 3 / 8))
+        g.DrawString("洞", labelFont, Brushes.DarkGray, x + CSng(Length * 15 / 16), y + CSng(Width * 5 / 8) - k)
         ' The title sits b + c up and left of the box, which is 15 units when a = 50.
-        g.DrawString("转角矩形飘窗（左侧板）", New Drawing.Font("宋体", k + 1), Brushes.GreenYellow, x - CSng(b + c), y - CSng(b + c))
+        g.DrawString("转角矩形飘窗（左侧板）", titleFont, Brushes.GreenYellow, x - CSng(b + c), y - CSng(b + c))
+        End Using
         ' When sizes(2) is zero, only the first segment of the bottom chain, up to Length * 2 / 5,
         ' is drawn.
         If sizes(2) <> 0 Then
