@@ -117,15 +117,17 @@ Partial Public Class FuncGraphyClass
         ' GDI+ rejects a font size of zero or less, so t is held at 1 or more. Example: Length 480
         ' gives t = 20, while Length 12 gives CInt(0.5) = 0, which is raised to 1.
         If t < 1 Then t = 1
-        g.DrawString("0<β<180°", New System.Drawing.Font("宋体", t), Brushes.DarkGray, sx + CSng(Length / 10), sy + CSng(Width * 13 / 32)) '立面的现实字
-        g.DrawString("玻璃窗", New System.Drawing.Font("宋体", t), Brushes.DarkGray, sx + CSng(Length * 3 / 40) + 5, sy + CSng(Width * 19 / 80) + 2) '立面的现实字
-        g.DrawString("顶板", New System.Drawing.Font("宋体", t), Brushes.DarkGray, sx + CSng(Length * 25 / 32), sy + CSng(Width * 2 / 32)) '立面的现实字
-        g.DrawString("底板", New System.Drawing.Font("宋体", t), Brushes.DarkGray, sx + CSng(Length * 25 / 32), sy + CSng(Width * 13 / 16) + 1) '立面的现实字
-        g.DrawString("窗", New System.Drawing.Font("宋体", t), Brushes.DarkGray, sx + CSng(Length * 15 / 16), sy + CSng(Width * 3 / 8)) '立面的现实字
-        ' Moving up by t keeps this character clear of the one above it when Width is small.
-        g.DrawString("洞", New System.Drawing.Font("宋体", t), Brushes.DarkGray, sx + CSng(Length * 15 / 16), sy + CSng(Width * 5 / 8) - t) '立面的现实字
-        ' The title is set 1.5b above and to the left of the top-left corner.
-        g.DrawString("转角矩形飘窗（右侧板）", New System.Drawing.Font("宋体", t + 1), Brushes.GreenYellow, sx - CSng(b + c), sy - CSng(b + c)) '立面的现实字
+        Using ft As New System.Drawing.Font("宋体", t), ftTitle As New System.Drawing.Font("宋体", t + 1)
+            g.DrawString("0<β<180°", ft, Brushes.DarkGray, sx + CSng(Length / 10), sy + CSng(Width * 13 / 32)) '立面的现实字
+            g.DrawString("玻璃窗", ft, Brushes.DarkGray, sx + CSng(Length * 3 / 40) + 5, sy + CSng(Width * 19 / 80) + 2) '立面的现实字
+            g.DrawString("顶板", ft, Brushes.DarkGray, sx + CSng(Length * 25 / 32), sy + CSng(Width * 2 / 32)) '立面的现实字
+            g.DrawString("底板", ft, Brushes.DarkGray, sx + CSng(Length * 25 / 32), sy + CSng(Width * 13 / 16) + 1) '立面的现实字
+            g.DrawString("窗", ft, Brushes.DarkGray, sx + CSng(Length * 15 / 16), sy + CSng(Width * 3 / 8)) '立面的现实字
+            ' Moving up by t keeps this character clear of the one above it when Width is small.
+            g.DrawString("洞", ft, Brushes.DarkGray, sx + CSng(Length * 15 / 16), sy + CSng(Width * 5 / 8) - t) '立面的现实字
+            ' The title is set 1.5b above and to the left of the top-left corner.
+            g.DrawString("转角矩形飘窗（右侧板）", ftTitle, Brushes.GreenYellow, sx - CSng(b + c), sy - CSng(b + c)) '立面的现实字
+        End Using
         '窗边缘
         If sizes(2) <> 0 Then
             g.DrawLine(Pens.White, sx + CSng(Length * 3 / 8), sy + CSng(Width / 2 + c), sx + CSng(Length * 19 / 40), sy + CSng(Width / 2 + c))
