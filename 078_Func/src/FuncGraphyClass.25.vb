@@ -122,17 +122,19 @@ Partial Public Class FuncGraphyClass
         ' Length / 24 is rounded into an Int32. Length 320 gives 13, and Length below 12 gives 0.
         ' The floor of 1 keeps the Font constructor from throwing on size 0.
         If num < 1 Then num = 1
-        g.DrawString("0<β<180°", New Font("宋体", num), Brushes.DarkGray, startX + Length / 10, startY + Width * 13 / 32)
-        g.DrawString("玻璃窗", New Font("宋体", num), Brushes.DarkGray, startX + Length * 3 / 40 + 5, startY + Width * 19 / 80 + 2)
-        g.DrawString("顶板", New Font("宋体", num), Brushes.DarkGray, startX + Length * 25 / 32, startY + Width * 2 / 32)
-        g.DrawString("底板", New Font("宋体", num), Brushes.DarkGray, startX + Length * 25 / 32, startY + Width * 13 / 16 + 1)
-        g.DrawString("窗", New Font("宋体", num), Brushes.DarkGray, startX + Length * 15 / 16, startY + Width * 3 / 8)
+        Using labelFont As New Font("宋体", num), titleFont As New Font("宋体", num + 1)
+        g.DrawString("0<β<180°", labelFont, Brushes.DarkGray, startX + Length / 10, startY + Width * 13 / 32)
+        g.DrawString("玻璃窗", labelFont, Brushes.DarkGray, startX + Length * 3 / 40 + 5, startY + Width * 19 / 80 + 2)
+        g.DrawString("顶板", labelFont, Brushes.DarkGray, startX + Length * 25 / 32, startY + Width * 2 / 32)
+        g.DrawString("底板", labelFont, Brushes.DarkGray, startX + Length * 25 / 32, startY + Width * 13 / 16 + 1)
+        g.DrawString("窗", labelFont, Brushes.DarkGray, startX + Length * 15 / 16, startY + Width * 3 / 8)
         ' Shifted up by one font size so the two characters stack around the middle of the
         ' opening.
-        g.DrawString("洞", New Font("宋体", num), Brushes.DarkGray, startX + Length * 15 / 16, (startY + Width * 5 / 8) - num)
+        g.DrawString("洞", labelFont, Brushes.DarkGray, startX + Length * 15 / 16, (startY + Width * 5 / 8) - num)
         ' The title sits b + c above and left of the drawing box, one point larger than the
         ' labels.
-        g.DrawString("转角矩形飘窗（双侧板）", New Font("宋体", num + 1), Brushes.GreenYellow, startX - (b + c), startY - (b + c))
+        g.DrawString("转角矩形飘窗（双侧板）", titleFont, Brushes.GreenYellow, startX - (b + c), startY - (b + c))
+        End Using
 
         ' The segment from 2/5 to 19/40 of Length is drawn only when sizes(2), shown in box 3, is
         ' nonzero.
