@@ -12,6 +12,7 @@ Partial Public Class FuncGraphyClass
         Dim px As Single = CenterPt.X - Length / 2
         Dim py As Single = CenterPt.Y - Width / 2
         ' Clearing first removes earlier boxes so only this call's 18 stay on the panel.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         Dim textBox As TextBox '添加文本控件
         ' sizes needs at least 18 entries; with fewer, building the box throws
@@ -96,8 +97,11 @@ Partial Public Class FuncGraphyClass
         ' Font constructor from getting a size of zero or less, which it rejects.
         Dim lenTextSmall As Integer = Width / 16 - 2
         If lenTextSmall < 1 Then lenTextSmall = 1
-        g.DrawString("TL1", New Font("宋体", lenTextSmall), Brushes.LightBlue, px + CSng(Length / 4 - CInt(Width / 16)), py + 0) '梯形1
-        g.DrawString("TL2", New Font("宋体", lenTextSmall), Brushes.LightBlue, px + CSng(Length / 4 - CInt(Width / 16)), py + CSng(Width / 2)) '梯形2
+        Dim fontSmall As New Font("宋体", lenTextSmall)
+        Dim fontMid As New Font("宋体", lenTextSmall + 1)
+        Dim fontTitle As New Font("宋体", lenTextSmall + 2)
+        g.DrawString("TL1", fontSmall, Brushes.LightBlue, px + CSng(Length / 4 - CInt(Width / 16)), py + 0) '梯形1
+        g.DrawString("TL2", fontSmall, Brushes.LightBlue, px + CSng(Length / 4 - CInt(Width / 16)), py + CSng(Width / 2)) '梯形2
 
         ' The section steps down to the left in equal steps, Length/16 across and Width/16 down
         ' each. It runs from x = Length at y = -Width/8 to x = Length/2 at y = Width*5/16, and the
@@ -131,23 +135,24 @@ Partial Public Class FuncGraphyClass
         g.DrawPolygon(Pens.Yellow, polygonPts)
         g.DrawLine(Pens.White, px + CSng(Length * 9 / 16) + 5, py + CSng(Width * 6 / 16) + 2, px + CSng(Length * 17 / 32), py + CSng(Width * 6 / 16)) '引出指向标高
         g.DrawLine(Pens.White, px + CSng(Length * 15 / 16) + 8, py + CSng(Width / 16) + 5, px + CSng(Length * 31 / 32), py - CSng(Width / 32)) '引出指向标高
-        g.DrawString("TL1", New Font("宋体", lenTextSmall), Brushes.LightBlue, px + CSng(Length * 9 / 16) + 5, py + CSng(Width * 6 / 16) + 2) '梯形1
-        g.DrawString("TL2", New Font("宋体", lenTextSmall), Brushes.LightBlue, px + CSng(Length * 15 / 16) + 8, py + CSng(Width / 16) + 5) '梯形2
+        g.DrawString("TL1", fontSmall, Brushes.LightBlue, px + CSng(Length * 9 / 16) + 5, py + CSng(Width * 6 / 16) + 2) '梯形1
+        g.DrawString("TL2", fontSmall, Brushes.LightBlue, px + CSng(Length * 15 / 16) + 8, py + CSng(Width / 16) + 5) '梯形2
         ' Each beam section is a square of side Length/16 + Width/8.
         g.DrawRectangle(Pens.LightBlue, px + CSng(Length * 17 / 32), py + CSng(Width * 11 / 16), CSng(Length / 16 + Width / 8), CSng(Length / 16 + Width / 8)) '中部梯形1
         g.DrawRectangle(Pens.LightBlue, px + CSng(Length * 27 / 32), py + CSng(Width * 11 / 16), CSng(Length / 16 + Width / 8), CSng(Length / 16 + Width / 8)) '中部梯形2
         Dim myPen As New Pen(Color.LawnGreen, 5)
         g.DrawLine(myPen, px + CSng(Length * 17 / 32), py + CSng(Width * 17 / 16), px + CSng(Length * 19 / 32 + Width / 8), py + CSng(Width * 17 / 16)) '两梯形同一边
         g.DrawLine(myPen, px + CSng(Length * 27 / 32), py + CSng(Width * 17 / 16), px + CSng(Length * 29 / 32 + Width / 8), py + CSng(Width * 17 / 16)) '两梯形同一边
-        g.DrawString("TL1", New Font("宋体", lenTextSmall), Brushes.LightBlue, px + CSng(Length * 9 / 16 + Width / 16 - lenTextSmall * 3 / 2), py + CSng(Width * 17 / 16) + 2) '中部梯形1标注
-        g.DrawString("TL2", New Font("宋体", lenTextSmall), Brushes.LightBlue, px + CSng(Length * 14 / 16 + Width / 16 - lenTextSmall * 3 / 2), py + CSng(Width * 17 / 16) + 2) '中部梯形2标注
+        g.DrawString("TL1", fontSmall, Brushes.LightBlue, px + CSng(Length * 9 / 16 + Width / 16 - lenTextSmall * 3 / 2), py + CSng(Width * 17 / 16) + 2) '中部梯形1标注
+        g.DrawString("TL2", fontSmall, Brushes.LightBlue, px + CSng(Length * 14 / 16 + Width / 16 - lenTextSmall * 3 / 2), py + CSng(Width * 17 / 16) + 2) '中部梯形2标注
+        myPen.Dispose()
 
         '标注
-        g.DrawString("单跑直行楼梯(一边靠墙)", New Font("宋体", lenTextSmall + 2), Brushes.White, px, py - CSng(Width * 3 / 16))
-        g.DrawString("梯段阶数n1=", New Font("宋体", lenTextSmall + 1), Brushes.White, px, py + CSng(Width * 26 / 32))
-        g.DrawString("栏杆高度:", New Font("宋体", lenTextSmall + 1), Brushes.White, px, py + CSng(Width * 29 / 32))
-        g.DrawString("扶手距边:", New Font("宋体", lenTextSmall + 1), Brushes.White, px, py + CSng(Width * 32 / 32))
-        g.DrawString("踢脚高度:", New Font("宋体", lenTextSmall + 1), Brushes.White, px, py + CSng(Width * 35 / 32))
+        g.DrawString("单跑直行楼梯(一边靠墙)", fontTitle, Brushes.White, px, py - CSng(Width * 3 / 16))
+        g.DrawString("梯段阶数n1=", fontMid, Brushes.White, px, py + CSng(Width * 26 / 32))
+        g.DrawString("栏杆高度:", fontMid, Brushes.White, px, py + CSng(Width * 29 / 32))
+        g.DrawString("扶手距边:", fontMid, Brushes.White, px, py + CSng(Width * 32 / 32))
+        g.DrawString("踢脚高度:", fontMid, Brushes.White, px, py + CSng(Width * 35 / 32))
 
         ' Every dimension below is a main line plus short crossing ticks of length 2c at its ends.
         ' This one spans the plan run from Width/16 to Width/2 and is labelled by box 4.
@@ -180,14 +185,17 @@ Partial Public Class FuncGraphyClass
         g.DrawLine(Pens.White, px + CSng(Length * 9 / 16), py + CSng(Width * 7 / 16 + b), px + CSng(Length * 15 / 16), py + CSng(Width * 7 / 16 + b))
         g.DrawLine(Pens.White, px + CSng(Length * 9 / 16), py + CSng(Width * 7 / 16 + b - c), px + CSng(Length * 9 / 16), py + CSng(Width * 7 / 16 + b + c))
         g.DrawLine(Pens.White, px + CSng(Length * 15 / 16), py + CSng(Width * 7 / 16 + b - c), px + CSng(Length * 15 / 16), py + CSng(Width * 7 / 16 + b + c))
-        g.DrawString("(n1-1)*b1", New Font("宋体", lenTextSmall), Brushes.Red, px + CSng(Length * 3 / 4) - lenTextSmall * 3, py + CSng(Width * 7 / 16 + b) - lenTextSmall - 3)
+        g.DrawString("(n1-1)*b1", fontSmall, Brushes.Red, px + CSng(Length * 3 / 4) - lenTextSmall * 3, py + CSng(Width * 7 / 16 + b) - lenTextSmall - 3)
         ' One step: height h1 by box 9 and tread b1 by box 8.
         g.DrawLine(Pens.White, px + CSng(Length * 10 / 16 - c), py + CSng(Width * 3 / 16), px + CSng(Length * 10 / 16 - c), py + CSng(Width * 4 / 16))
         g.DrawLine(Pens.White, px + CSng(Length * 10 / 16), py + CSng(Width * 3 / 16), px + CSng(Length * 10 / 16 - 2 * c), py + CSng(Width * 3 / 16))
         g.DrawLine(Pens.White, px + CSng(Length * 10 / 16), py + CSng(Width * 3 / 16 - c), px + CSng(Length * 11 / 16), py + CSng(Width * 3 / 16 - c))
         g.DrawLine(Pens.White, px + CSng(Length * 10 / 16), py + CSng(Width * 3 / 16), px + CSng(Length * 10 / 16), py + CSng(Width * 3 / 16 - 2 * c))
-        g.DrawString("h1=", New Font("宋体", lenTextSmall), Brushes.White, px + CSng(Length * 10 / 16 - c - 32 - lenTextSmall * 3), py + CSng(Width * 3 / 16))
-        g.DrawString("b1=", New Font("宋体", lenTextSmall), Brushes.White, px + CSng(Length * 11 / 16 - 32 - lenTextSmall * 3), py + CSng(Width * 3 / 16 - 2 * c - 16))
+        g.DrawString("h1=", fontSmall, Brushes.White, px + CSng(Length * 10 / 16 - c - 32 - lenTextSmall * 3), py + CSng(Width * 3 / 16))
+        g.DrawString("b1=", fontSmall, Brushes.White, px + CSng(Length * 11 / 16 - 32 - lenTextSmall * 3), py + CSng(Width * 3 / 16 - 2 * c - 16))
+        fontSmall.Dispose()
+        fontMid.Dispose()
+        fontTitle.Dispose()
         ' This leader ends where box 6 sits.
         g.DrawLine(Pens.White, px + CSng(Length * 13 / 16), py + CSng(Width / 16), px + CSng(Length * 40 / 48), py + CSng(Width * 5 / 48))
         g.DrawLine(Pens.White, px + CSng(Length * 40 / 48), py + CSng(Width * 4 / 96), px + CSng(Length * 38 / 48), py + CSng(Width * 8 / 96))
