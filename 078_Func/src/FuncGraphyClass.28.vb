@@ -13,8 +13,9 @@ Partial Public Class FuncGraphyClass
         ' Width.
         beginX = CenterPt.X - Length / 2 '原点所在X轴坐标
         beginY = CenterPt.Y - Width / 2  '原点所在y轴坐标
-        ' This removes the boxes from the last draw. textCol is only appended to here and never
-        ' cleared.
+        ' This removes and disposes the boxes from the last draw. textCol is only appended to here
+        ' and never cleared.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         ' sizes must hold at least 16 values, read as sizes(0) to sizes(15). The box order fixes
         ' which drawn dimension each value belongs to.
@@ -100,8 +101,11 @@ Partial Public Class FuncGraphyClass
         ' A Font needs a size above zero, so narrow layouts are clamped to 1. For example, Width =
         ' 320 gives 18, but Width = 16 would give -1 without this.
         If i_size < 1 Then i_size = 1
-        g.DrawString("TL1", New Font("宋体", i_size), Brushes.LightBlue, beginX + Length / 4 - CInt(Width / 16), beginY)
-        g.DrawString("TL2", New Font("宋体", i_size), Brushes.LightBlue, beginX + Length / 4 - CInt(Width / 16), beginY + Width / 2)
+        Dim textFont As New Font("宋体", i_size)
+        Dim textFont1 As New Font("宋体", i_size + 1)
+        Dim textFont2 As New Font("宋体", i_size + 2)
+        g.DrawString("TL1", textFont, Brushes.LightBlue, beginX + Length / 4 - CInt(Width / 16), beginY)
+        g.DrawString("TL2", textFont, Brushes.LightBlue, beginX + Length / 4 - CInt(Width / 16), beginY + Width / 2)
 
         '第二道梯梁
         Dim TLstart1 = New PointF(beginX + Length, beginY - Width / 8)
@@ -138,8 +142,8 @@ Partial Public Class FuncGraphyClass
         ' These leaders end exactly where the following TL labels start.
         g.DrawLine(Pens.White, beginX + Length * 9 / 16 + 5, beginY + Width * 6 / 16 + 2, beginX + Length * 17 / 32, beginY + Width * 6 / 16)
         g.DrawLine(Pens.White, beginX + Length * 15 / 16 + 8, beginY + Width / 16 + 5, beginX + Length * 31 / 32, beginY - Width / 32)
-        g.DrawString("TL1", New Font("宋体", i_size), Brushes.LightBlue, beginX + Length * 9 / 16 + 5, beginY + Width * 6 / 16 + 2)
-        g.DrawString("TL2", New Font("宋体", i_size), Brushes.LightBlue, beginX + Length * 15 / 16 + 8, beginY + Width / 16 + 5)
+        g.DrawString("TL1", textFont, Brushes.LightBlue, beginX + Length * 9 / 16 + 5, beginY + Width * 6 / 16 + 2)
+        g.DrawString("TL2", textFont, Brushes.LightBlue, beginX + Length * 15 / 16 + 8, beginY + Width / 16 + 5)
 
         ' The side length is Length/16 + Width/8. The dimension lines further down reuse this
         ' exact width and height, so they must change together.
@@ -149,16 +153,17 @@ Partial Public Class FuncGraphyClass
         Dim p As New Pen(Color.LawnGreen, 5)
         g.DrawLine(p, beginX + Length * 17 / 32, beginY + Width * 17 / 16, beginX + Length * 19 / 32 + Width / 8, beginY + Width * 17 / 16)
         g.DrawLine(p, beginX + Length * 27 / 32, beginY + Width * 17 / 16, beginX + Length * 29 / 32 + Width / 8, beginY + Width * 17 / 16)
+        p.Dispose()
         '标注TL
-        g.DrawString("TL1", New Font("宋体", i_size), Brushes.LightBlue, beginX + Length * 9 / 16 + Width / 16 - (i_size * 3 / 2), beginY + Width * 17 / 16 + 2)
-        g.DrawString("TL2", New Font("宋体", i_size), Brushes.LightBlue, beginX + Length * 14 / 16 + Width / 16 - i_size * 3 / 2, beginY + Width * 17 / 16 + 2)
+        g.DrawString("TL1", textFont, Brushes.LightBlue, beginX + Length * 9 / 16 + Width / 16 - (i_size * 3 / 2), beginY + Width * 17 / 16 + 2)
+        g.DrawString("TL2", textFont, Brushes.LightBlue, beginX + Length * 14 / 16 + Width / 16 - i_size * 3 / 2, beginY + Width * 17 / 16 + 2)
         '标注文字
 
-        g.DrawString("单跑直行楼梯(双侧靠墙)", New Font("宋体", i_size + 2), Brushes.White, beginX, beginY - Width * 3 / 16)
-        g.DrawString("梯段阶数n1=", New Font("宋体", i_size + 1), Brushes.White, beginX, beginY + Width * 26 / 32)
-        g.DrawString("梁搁置长度:", New Font("宋体", i_size + 1), Brushes.White, beginX, beginY + Width * 29 / 32)
-        g.DrawString("扶手距边:", New Font("宋体", i_size + 1), Brushes.White, beginX, beginY + Width * 32 / 32)
-        g.DrawString("踢脚高度:", New Font("宋体", i_size + 1), Brushes.White, beginX, beginY + Width * 35 / 32)
+        g.DrawString("单跑直行楼梯(双侧靠墙)", textFont2, Brushes.White, beginX, beginY - Width * 3 / 16)
+        g.DrawString("梯段阶数n1=", textFont1, Brushes.White, beginX, beginY + Width * 26 / 32)
+        g.DrawString("梁搁置长度:", textFont1, Brushes.White, beginX, beginY + Width * 29 / 32)
+        g.DrawString("扶手距边:", textFont1, Brushes.White, beginX, beginY + Width * 32 / 32)
+        g.DrawString("踢脚高度:", textFont1, Brushes.White, beginX, beginY + Width * 35 / 32)
 
         ' Dimension pattern: the main line is offset by b or c, and each end gets a tick 2*c long
         ' centred on it.
@@ -191,15 +196,15 @@ Partial Public Class FuncGraphyClass
         g.DrawLine(Pens.White, beginX + Length * 9 / 16, beginY + Width * 7 / 16 + b, beginX + Length * 15 / 16, beginY + Width * 7 / 16 + b)
         g.DrawLine(Pens.White, beginX + Length * 9 / 16, beginY + Width * 7 / 16 + b - c, beginX + Length * 9 / 16, beginY + Width * 7 / 16 + b + c)
         g.DrawLine(Pens.White, beginX + Length * 15 / 16, beginY + Width * 7 / 16 + b - c, beginX + Length * 15 / 16, beginY + Width * 7 / 16 + b + c)
-        g.DrawString("(n1-1)*b1", New Font("宋体", i_size), Brushes.Red, beginX + Length * 3 / 4 - 3 * i_size, beginY + Width * 7 / 16 + b - i_size - 3)
+        g.DrawString("(n1-1)*b1", textFont, Brushes.Red, beginX + Length * 3 / 4 - 3 * i_size, beginY + Width * 7 / 16 + b - i_size - 3)
 
         '标注三个标识符
         g.DrawLine(Pens.White, beginX + Length * 10 / 16 - c, beginY + Width * 3 / 16, beginX + Length * 10 / 16 - c, beginY + Width * 4 / 16)
         g.DrawLine(Pens.White, beginX + Length * 10 / 16, beginY + Width * 3 / 16, beginX + Length * 10 / 16 - 2 * c, beginY + Width * 3 / 16)
         g.DrawLine(Pens.White, beginX + Length * 10 / 16, beginY + Width * 3 / 16 - c, beginX + Length * 11 / 16, beginY + Width * 3 / 16 - c)
         g.DrawLine(Pens.White, beginX + Length * 10 / 16, beginY + Width * 3 / 16, beginX + Length * 10 / 16, beginY + Width * 3 / 16 - 2 * c)
-        g.DrawString("h1=", New Font("宋体", i_size), Brushes.White, beginX + Length * 10 / 16 - c - 32 - 3 * i_size, beginY + Width * 3 / 16)
-        g.DrawString("b1=", New Font("宋体", i_size), Brushes.White, beginX + Length * 11 / 16 - 32 - 3 * i_size, beginY + Width * 3 / 16 - 2 * c - 16)
+        g.DrawString("h1=", textFont, Brushes.White, beginX + Length * 10 / 16 - c - 32 - 3 * i_size, beginY + Width * 3 / 16)
+        g.DrawString("b1=", textFont, Brushes.White, beginX + Length * 11 / 16 - 32 - 3 * i_size, beginY + Width * 3 / 16 - 2 * c - 16)
 
         '标注扶手
         g.DrawLine(Pens.White, beginX + Length * 13 / 16, beginY + Width / 16, beginX + Length * 40 / 48, beginY + Width * 5 / 48)
@@ -222,6 +227,9 @@ Partial Public Class FuncGraphyClass
         g.DrawLine(Pens.White, beginX + Length * 29 / 32 + Width / 8 + c, beginY + Width * 11 / 16, beginX + Length * 29 / 32 + Width / 8 + c, beginY + Width * 13 / 16 + Length / 16)
         g.DrawLine(Pens.White, beginX + Length * 29 / 32 + Width / 8, beginY + Width * 11 / 16, beginX + Length * 29 / 32 + Width / 8 + 2 * c, beginY + Width * 11 / 16)
         g.DrawLine(Pens.White, beginX + Length * 29 / 32 + Width / 8, beginY + Width * 13 / 16 + Length / 16, beginX + Length * 29 / 32 + Width / 8 + 2 * c, beginY + Width * 13 / 16 + Length / 16)
+        textFont.Dispose()
+        textFont1.Dispose()
+        textFont2.Dispose()
 
     End Sub
 
