@@ -99,8 +99,11 @@ Partial Public Class FuncGraphyClass
         ' gives fs = 18, while Width = 16 gives -1 and is clamped.
         fs = Width / 16 - 2
         If fs < 1 Then fs = 1
-        g.DrawString("TL1", New Font("宋体", fs), Brushes.LightBlue, Lx + Length / 4 - CInt(Width / 16), Ly)
-        g.DrawString("TL2", New Font("宋体", fs), Brushes.LightBlue, Lx + Length / 4 - CInt(Width / 16), Ly + Width / 2)
+        Dim fnt As New Font("宋体", fs)
+        Dim fnt1 As New Font("宋体", fs + 1)
+        Dim fnt2 As New Font("宋体", fs + 2)
+        g.DrawString("TL1", fnt, Brushes.LightBlue, Lx + Length / 4 - CInt(Width / 16), Ly)
+        g.DrawString("TL2", fnt, Brushes.LightBlue, Lx + Length / 4 - CInt(Width / 16), Ly + Width / 2)
         Dim p1, p2, p3, p4, p5, p6, p7 As PointF
         Dim p8, p9, p10, p11, p12, p13, p14 As PointF
         Dim p15, p16, p17 As PointF
@@ -160,19 +163,22 @@ Partial Public Class FuncGraphyClass
         g.DrawPolygon(Pens.Yellow, ps)
         g.DrawLine(Pens.White, Lx + Length * 9 / 16 + 5, Ly + Width * 6 / 16 + 2, Lx + Length * 17 / 32, Ly + Width * 6 / 16)
         g.DrawLine(Pens.White, Lx + Length * 15 / 16 + 8, Ly + Width / 16 + 5, Lx + Length * 31 / 32, Ly - Width / 32)
-        g.DrawString("TL1", New Font("宋体", fs), Brushes.LightBlue, Lx + Length * 9 / 16 + 5, Ly + Width * 6 / 16 + 2)
-        g.DrawString("TL2", New Font("宋体", fs), Brushes.LightBlue, Lx + Length * 15 / 16 + 8, Ly + Width / 16 + 5)
+        g.DrawString("TL1", fnt, Brushes.LightBlue, Lx + Length * 9 / 16 + 5, Ly + Width * 6 / 16 + 2)
+        g.DrawString("TL2", fnt, Brushes.LightBlue, Lx + Length * 15 / 16 + 8, Ly + Width / 16 + 5)
         g.DrawRectangle(Pens.LightBlue, Lx + Length * 17 / 32, Ly + Width * 11 / 16, Length / 16 + Width / 8, Length / 16 + Width / 8)
         g.DrawRectangle(Pens.LightBlue, Lx + Length * 27 / 32, Ly + Width * 11 / 16, Length / 16 + Width / 8, Length / 16 + Width / 8)
         Dim ppp1 As New Pen(Color.LawnGreen, 5)
         g.DrawLine(ppp1, Lx + Length * 17 / 32, Ly + Width * 17 / 16, Lx + Length * 19 / 32 + Width / 8, Ly + Width * 17 / 16)
         g.DrawLine(ppp1, Lx + Length * 27 / 32, Ly + Width * 17 / 16, Lx + Length * 29 / 32 + Width / 8, Ly + Width * 17 / 16)
-        g.DrawString("TL1", New Font("宋体", fs), Brushes.LightBlue, Lx + Length * 9 / 16 + Width / 16 - fs * 3 / 2, Ly + Width * 17 / 16 + 2)
-        g.DrawString("TL2", New Font("宋体", fs), Brushes.LightBlue, Lx + Length * 14 / 16 + Width / 16 - fs * 3 / 2, Ly + Width * 17 / 16 + 2)
-        g.DrawString("单跑直行楼梯(无墙)", New Font("宋体", fs + 2), Brushes.White, Lx, Ly - Width * 3 / 16)
-        g.DrawString("梯段阶数n1=", New Font("宋体", fs + 1), Brushes.White, Lx, Ly + Width * 26 / 32)
-        g.DrawString("楼梯栏杆高度:", New Font("宋体", fs + 1), Brushes.White, Lx, Ly + Width * 29 / 32)
-        g.DrawString("扶手距边:", New Font("宋体", fs + 1), Brushes.White, Lx, Ly + Width * 32 / 32)
+        ppp1.Dispose()
+        g.DrawString("TL1", fnt, Brushes.LightBlue, Lx + Length * 9 / 16 + Width / 16 - fs * 3 / 2, Ly + Width * 17 / 16 + 2)
+        g.DrawString("TL2", fnt, Brushes.LightBlue, Lx + Length * 14 / 16 + Width / 16 - fs * 3 / 2, Ly + Width * 17 / 16 + 2)
+        g.DrawString("单跑直行楼梯(无墙)", fnt2, Brushes.White, Lx, Ly - Width * 3 / 16)
+        g.DrawString("梯段阶数n1=", fnt1, Brushes.White, Lx, Ly + Width * 26 / 32)
+        g.DrawString("楼梯栏杆高度:", fnt1, Brushes.White, Lx, Ly + Width * 29 / 32)
+        g.DrawString("扶手距边:", fnt1, Brushes.White, Lx, Ly + Width * 32 / 32)
+        fnt1.Dispose()
+        fnt2.Dispose()
         ' This vertical dimension sits b left of the plan and spans the flight from Width/16 to
         ' Width/2, with ticks 2*c long at each end. Box 4 is placed beside it.
         g.DrawLine(Pens.White, Lx + Length / 8 - b, Ly + Width / 16, Lx + Length / 8 - b, Ly + Width / 2)
@@ -201,13 +207,14 @@ Partial Public Class FuncGraphyClass
         g.DrawLine(Pens.White, Lx + Length * 9 / 16, Ly + Width * 7 / 16 + b, Lx + Length * 15 / 16, Ly + Width * 7 / 16 + b)
         g.DrawLine(Pens.White, Lx + Length * 9 / 16, Ly + Width * 7 / 16 + b - c, Lx + Length * 9 / 16, Ly + Width * 7 / 16 + b + c)
         g.DrawLine(Pens.White, Lx + Length * 15 / 16, Ly + Width * 7 / 16 + b - c, Lx + Length * 15 / 16, Ly + Width * 7 / 16 + b + c)
-        g.DrawString("(n1-1)*b1", New Font("宋体", fs), Brushes.Red, Lx + Length * 3 / 4 - 3 * fs, Ly + Width * 7 / 16 + b - fs - 3)
+        g.DrawString("(n1-1)*b1", fnt, Brushes.Red, Lx + Length * 3 / 4 - 3 * fs, Ly + Width * 7 / 16 + b - fs - 3)
         g.DrawLine(Pens.White, Lx + Length * 10 / 16 - c, Ly + Width * 3 / 16, Lx + Length * 10 / 16 - c, Ly + Width * 4 / 16)
         g.DrawLine(Pens.White, Lx + Length * 10 / 16, Ly + Width * 3 / 16, Lx + Length * 10 / 16 - 2 * c, Ly + Width * 3 / 16)
         g.DrawLine(Pens.White, Lx + Length * 10 / 16, Ly + Width * 3 / 16 - c, Lx + Length * 11 / 16, Ly + Width * 3 / 16 - c)
         g.DrawLine(Pens.White, Lx + Length * 10 / 16, Ly + Width * 3 / 16, Lx + Length * 10 / 16, Ly + Width * 3 / 16 - 2 * c)
-        g.DrawString("h1=", New Font("宋体", fs), Brushes.White, Lx + Length * 10 / 16 - c - 32 - 3 * fs, Ly + Width * 3 / 16)
-        g.DrawString("b1=", New Font("宋体", fs), Brushes.White, Lx + Length * 11 / 16 - 32 - 3 * fs, Ly + Width * 3 / 16 - 2 * c - 16)
+        g.DrawString("h1=", fnt, Brushes.White, Lx + Length * 10 / 16 - c - 32 - 3 * fs, Ly + Width * 3 / 16)
+        g.DrawString("b1=", fnt, Brushes.White, Lx + Length * 11 / 16 - 32 - 3 * fs, Ly + Width * 3 / 16 - 2 * c - 16)
+        fnt.Dispose()
         ' This is the leader from the top step to box 6.
         g.DrawLine(Pens.White, Lx + Length * 13 / 16, Ly + Width / 16, Lx + Length * 40 / 48, Ly + Width * 5 / 48)
         g.DrawLine(Pens.White, Lx + Length * 40 / 48, Ly + Width * 4 / 96, Lx + Length * 38 / 48, Ly + Width * 8 / 96)
