@@ -36,7 +36,9 @@ Partial Public Class FuncGraphyClass
         ' Sweeping 0 to 90 degrees draws its lower-right quarter, from the right end down to the
         ' bottom edge.
         g.DrawArc(Pens.Yellow, x3 + Length / 4 - Length * 7 / 20, y3 - Width, Length * 7 / 10, Width * 2, 0, 90)
-        g.DrawString("墙厚：", New System.Drawing.Font("宋体", p), Brushes.White, x3, y3 - b)
+        Using labelFont As New System.Drawing.Font("宋体", p)
+            g.DrawString("墙厚：", labelFont, Brushes.White, x3, y3 - b)
+        End Using
         g.DrawLine(Pens.Yellow, x3 + Length * 3 / 20, y3, x3 + Length * 3 / 20, y3 + Width)
         ' This line ends exactly on the arc. It sits Length/20 past the centre, which is 1/7 of
         ' the radius, so the arc depth there is Width*sqrt(1 - 1/49) = Width*4*sqrt(3)/7.
@@ -182,22 +184,25 @@ Partial Public Class FuncGraphyClass
         ' A 5-pixel pen draws the short thick stroke at the rail's right end.
         Dim p1 As New System.Drawing.Pen(Color.Yellow, 5)
         g.DrawLine(p1, x3 + Length + Width / 24, y3 + Width / 24, x3 + Length - Width / 24, y3 + Width / 8)
+        p1.Dispose()
         ' As in the wall sketch, p is the label font size in points. Length 300 gives 12, and
         ' Length must exceed 12.5 to keep p above 0.
         Dim p As Integer = Length / 25
-        g.DrawString("栏杆高度：", New System.Drawing.Font("宋体", p), Brushes.White, x3 - p * 4, y3 - Width / 4)
-        g.DrawString("扶手", New System.Drawing.Font("宋体", p), Brushes.White, x3 - p * 2, y3 - Width / 10)
-        g.DrawString("栏杆", New System.Drawing.Font("宋体", p), Brushes.White, x3 - p * 2, y3 + Width / 3)
+        Dim labelFont As New System.Drawing.Font("宋体", p)
+        g.DrawString("栏杆高度：", labelFont, Brushes.White, x3 - p * 4, y3 - Width / 4)
+        g.DrawString("扶手", labelFont, Brushes.White, x3 - p * 2, y3 - Width / 10)
+        g.DrawString("栏杆", labelFont, Brushes.White, x3 - p * 2, y3 + Width / 3)
         g.DrawLine(Pens.White, x3, y3 + Width * 5 / 4, x3 + Width / 4, y3 + Width * 5 / 4)
-        g.DrawString("A-A", New System.Drawing.Font("宋体", p), Brushes.White, x3 + Width / 8 - p, y3 + Width * 13 / 12)
+        g.DrawString("A-A", labelFont, Brushes.White, x3 + Width / 8 - p, y3 + Width * 13 / 12)
         g.DrawLine(Pens.White, x3 + Length / 2, y3 - Width / 4, x3 + Length / 2, y3)
-        g.DrawString("A", New System.Drawing.Font("宋体", p), Brushes.White, x3 + Length / 2 + 2, y3 - Width / 8 - 5)
+        g.DrawString("A", labelFont, Brushes.White, x3 + Length / 2 + 2, y3 - Width / 8 - 5)
         g.DrawLine(Pens.White, x3 + CInt(Length / 2), y3 + Width, x3 + Length / 2, y3 + Width * 5 / 4)
-        g.DrawString("A", New System.Drawing.Font("宋体", p), Brushes.White, x3 + Length / 2 + 2, y3 + Width * 9 / 8 - 5)
-        g.DrawString("扶手弯头", New System.Drawing.Font("宋体", p), Brushes.White, x3 + Length - p * 5, y3 - Width / 8)
+        g.DrawString("A", labelFont, Brushes.White, x3 + Length / 2 + 2, y3 + Width * 9 / 8 - 5)
+        g.DrawString("扶手弯头", labelFont, Brushes.White, x3 + Length - p * 5, y3 - Width / 8)
         g.DrawLine(Pens.Yellow, x3 + CInt(Width * 14 / 12), y3 + Width * 5 / 12, x3 + Width * 16 / 12, y3 + Width * 5 / 12)
-        g.DrawString("栏杆", New System.Drawing.Font("宋体", p), Brushes.White, x3 + Width * 17 / 12 + 2, y3 + Width * 5 / 12 - p)
-        g.DrawString("间距", New System.Drawing.Font("宋体", p), Brushes.White, x3 + Width * 17 / 12 + 2, y3 + Width * 5 / 12)
+        g.DrawString("栏杆", labelFont, Brushes.White, x3 + Width * 17 / 12 + 2, y3 + Width * 5 / 12 - p)
+        g.DrawString("间距", labelFont, Brushes.White, x3 + Width * 17 / 12 + 2, y3 + Width * 5 / 12)
+        labelFont.Dispose()
     End Sub
     Private Sub juxing2(ByVal pnlshow As System.Windows.Forms.Panel, ByVal graphyid As Integer, ByVal Length As Double, ByVal Width As Double, ByVal sizes As Integer(), ByRef textCol As Collection)
 
@@ -302,7 +307,9 @@ Partial Public Class FuncGraphyClass
         g.DrawLine(Pens.Yellow, x3 + Length * 4 / 5, y3 + Width * 7 / 9, x3 + Length * 19 / 20, y3 + Width * 5 / 9)
         ' Same rule as the other labels: Length must exceed 12.5 or p rounds to 0.
         Dim p As Integer = Length / 25
-        g.DrawString("板厚：", New System.Drawing.Font("宋体", p), Brushes.White, x3, y3)
+        Using labelFont As New System.Drawing.Font("宋体", p)
+            g.DrawString("板厚：", labelFont, Brushes.White, x3, y3)
+        End Using
     End Sub
     Private Sub menchuang1(ByVal pnlshow As System.Windows.Forms.Panel, ByVal graphyid As Integer, ByVal Length As Double, ByVal Width As Double, ByVal sizes As Integer(), ByRef textCol As Collection)
         b = a / 5
