@@ -42,6 +42,9 @@ Partial Public Class FuncGraphyClass
         ' the Font constructor never receives zero.
         fontsize = Width / 20 - 2
         If fontsize < 1 Then fontsize = 1
+        Dim txtFont As New Font("宋体", fontsize)
+        Dim labelFont As New Font("宋体", fontsize + 1)
+        Dim titleFont As New Font("宋体", fontsize + 2)
         Dim i As Integer
         '标准层平面图
         loc1 = New PointF(startX + FirstWid * 2, startY)
@@ -50,12 +53,12 @@ Partial Public Class FuncGraphyClass
         ' 10 around the plan.
         g.DrawRectangle(Pens.LightBlue, loc1.X, loc1.Y, FirstWid * 5, hei)
         textpt = GetTextPt(loc1, loc2)
-        g.DrawString("TL1", New Font("宋体", fontsize), Brushes.LightBlue, loc1.X + FirstWid * 1.5, loc1.Y)
+        g.DrawString("TL1", txtFont, Brushes.LightBlue, loc1.X + FirstWid * 1.5, loc1.Y)
         loc1 = New PointF(startX + FirstWid * 2, startY + hei * 10)
         loc2 = New PointF(startX + FirstWid * 7, startY + hei * 10)
         g.DrawRectangle(Pens.LightBlue, loc1.X, loc1.Y, FirstWid * 5, hei)
         textpt = GetTextPt(loc1, loc2)
-        g.DrawString("TL2", New Font("宋体", fontsize), Brushes.LightBlue, loc1.X + FirstWid * 1.5, loc1.Y)
+        g.DrawString("TL2", txtFont, Brushes.LightBlue, loc1.X + FirstWid * 1.5, loc1.Y)
         g.DrawLine(Pens.Yellow, startX + FirstWid * 2.5, startY + hei, startX + FirstWid * 2.5, startY + hei * 10)
         g.DrawLine(Pens.Yellow, startX + FirstWid * 6.5, startY + hei, startX + FirstWid * 6.5, startY + hei * 10)
         ' Tread lines at rows 2-4 and 7-9 lie inside the flight bands dimensioned below: rows 1-4
@@ -151,8 +154,8 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(txt)
         textCol.Add(txt)
 
-        g.DrawString("双跑直行楼梯(单边靠墙)", New Font("宋体", fontsize + 2), Brushes.White, startX, startY - hei * 4)
-        g.DrawString("梯段阶数n1=", New Font("宋体", fontsize + 1), Brushes.White, startX, startY + hei * 14)
+        g.DrawString("双跑直行楼梯(单边靠墙)", titleFont, Brushes.White, startX, startY - hei * 4)
+        g.DrawString("梯段阶数n1=", labelFont, Brushes.White, startX, startY + hei * 14)
         ' Both ends are the same point, so the box is placed from that single point beside the
         ' label text rather than on a dimension line.
         loc1 = New PointF(startX + FirstWid * 5, startY + hei * 14)
@@ -164,7 +167,7 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(txt)
         textCol.Add(txt)
 
-        g.DrawString("梯段阶数n2=", New Font("宋体", fontsize + 1), Brushes.White, startX, startY + hei * 16)
+        g.DrawString("梯段阶数n2=", labelFont, Brushes.White, startX, startY + hei * 16)
         loc1 = New PointF(startX + FirstWid * 5, startY + hei * 16)
         loc2 = loc1
         c_AberID = 18
@@ -174,7 +177,7 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(txt)
         textCol.Add(txt)
 
-        g.DrawString("栏杆高度:", New Font("宋体", fontsize + 1), Brushes.White, startX, startY + hei * 18)
+        g.DrawString("栏杆高度:", labelFont, Brushes.White, startX, startY + hei * 18)
         loc1 = New PointF(startX + FirstWid * 5, startY + hei * 18)
         loc2 = loc1
         c_AberID = 19
@@ -184,7 +187,7 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(txt)
         textCol.Add(txt)
 
-        g.DrawString("扶手距边:", New Font("宋体", fontsize + 1), Brushes.White, startX, startY + hei * 20)
+        g.DrawString("扶手距边:", labelFont, Brushes.White, startX, startY + hei * 20)
         loc1 = New PointF(startX + FirstWid * 5, startY + hei * 20)
         loc2 = loc1
         c_AberID = 20
@@ -194,7 +197,7 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(txt)
         textCol.Add(txt)
 
-        g.DrawString("踢脚高度:", New Font("宋体", fontsize + 1), Brushes.White, startX, startY + hei * 22)
+        g.DrawString("踢脚高度:", labelFont, Brushes.White, startX, startY + hei * 22)
         loc1 = New PointF(startX + FirstWid * 5, startY + hei * 22)
         loc2 = loc1
         c_AberID = 21
@@ -331,6 +334,7 @@ Partial Public Class FuncGraphyClass
         loc1 = New PointF(firstPt.X + FirstWid * 2, firstPt.Y)
         ' Spans one hei down from firstPt, the height of the first step.
         loc2 = New PointF(firstPt.X + FirstWid * 2, firstPt.Y + hei)
+        g.DrawLine(Pens.White, loc1.X, loc1.Y, loc2.X, loc2.Y)
         DrawBZLine(loc1, True)
         DrawBZLine(loc2, True)
         c_AberID = 8
@@ -345,7 +349,7 @@ Partial Public Class FuncGraphyClass
         loc2 = New PointF(pt.X + FirstWid, pt.Y - hei)
         g.DrawLine(Pens.White, loc1, loc2)
         DrawBZLine(loc1, False)
-        g.DrawString("b1=", New Font("宋体", fontsize), Brushes.White, pt.X - FirstWid * 2, pt.Y - hei * 2)
+        g.DrawString("b1=", txtFont, Brushes.White, pt.X - FirstWid * 2, pt.Y - hei * 2)
         c_AberID = 9
         txt = GetTextBox(c_AberID + 1, sizes(c_AberID))
         textpt = GetTextPt(loc1, loc2)
@@ -358,7 +362,7 @@ Partial Public Class FuncGraphyClass
         loc2 = New PointF(pt.X + FirstWid, pt.Y - hei)
         g.DrawLine(Pens.White, loc1, loc2)
         DrawBZLine(loc1, False)
-        g.DrawString("b2=", New Font("宋体", fontsize), Brushes.White, pt.X - FirstWid * 2, pt.Y - hei * 2)
+        g.DrawString("b2=", txtFont, Brushes.White, pt.X - FirstWid * 2, pt.Y - hei * 2)
         c_AberID = 13
         txt = GetTextBox(c_AberID + 1, sizes(c_AberID))
         textpt = GetTextPt(loc1, loc2)
@@ -373,7 +377,7 @@ Partial Public Class FuncGraphyClass
         loc2 = New PointF(pt.X, pt.Y - hei)
         g.DrawLine(Pens.White, loc1, loc2)
         DrawBZLine(loc2, True)
-        g.DrawString("h1=", New Font("宋体", fontsize), Brushes.White, pt.X - FirstWid * 2, pt.Y - hei)
+        g.DrawString("h1=", txtFont, Brushes.White, pt.X - FirstWid * 2, pt.Y - hei)
         c_AberID = 10
         txt = GetTextBox(c_AberID + 1, sizes(c_AberID))
         textpt = GetTextPt(loc1, loc2)
@@ -386,7 +390,7 @@ Partial Public Class FuncGraphyClass
         loc2 = New PointF(pt.X, pt.Y - hei)
         g.DrawLine(Pens.White, loc1, loc2)
         DrawBZLine(loc2, True)
-        g.DrawString("h2=", New Font("宋体", fontsize), Brushes.White, pt.X - FirstWid * 2, pt.Y - hei)
+        g.DrawString("h2=", txtFont, Brushes.White, pt.X - FirstWid * 2, pt.Y - hei)
         c_AberID = 14
         txt = GetTextBox(c_AberID + 1, sizes(c_AberID))
         textpt = GetTextPt(loc1, loc2)
@@ -415,7 +419,7 @@ Partial Public Class FuncGraphyClass
         ' These two dimensions show formula text instead of a textbox, so they use no sizes entry
         ' and add nothing to textCol.
         textpt = GetTextPt(loc1, loc2)
-        g.DrawString("(n1-1)*b1", New Font("宋体", fontsize), Brushes.Red, textpt.X - FirstWid, textpt.Y)
+        g.DrawString("(n1-1)*b1", txtFont, Brushes.Red, textpt.X - FirstWid, textpt.Y)
         '第二跑宽标注
         loc1 = New PointF(firstPt.X, mPt.Y + hei * 2)
         loc2 = New PointF(pts1(pts1.Length - 1).X, mPt.Y + hei * 2)
@@ -423,13 +427,13 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(loc1, False)
         DrawBZLine(loc2, False)
         textpt = GetTextPt(loc1, loc2)
-        g.DrawString("(n2-1)*b2", New Font("宋体", fontsize), Brushes.Red, textpt.X - FirstWid, textpt.Y)
+        g.DrawString("(n2-1)*b2", txtFont, Brushes.Red, textpt.X - FirstWid, textpt.Y)
         ' The leaders start half a grid unit (Length/40, Width/40) off the flight ends and tag the
         ' TL2 and TL1 beams at their lower ends.
         g.DrawLine(Pens.White, mPt.X + Length / 40, mPt.Y + Width / 40, mPt.X + Length / 40, mPt.Y + hei * 2 + Width / 40)
         g.DrawLine(Pens.White, firstPt.X + Length / 40, firstPt.Y + Width / 40, firstPt.X + Length / 40, firstPt.Y + hei * 4 + Width / 40)
-        g.DrawString("TL2", New Font("宋体", fontsize), Brushes.LightBlue, mPt.X + Length / 40, mPt.Y + hei * 2 + Width / 40)
-        g.DrawString("TL1", New Font("宋体", fontsize), Brushes.LightBlue, firstPt.X + Length / 40, firstPt.Y + hei * 4 + Width / 40)
+        g.DrawString("TL2", txtFont, Brushes.LightBlue, mPt.X + Length / 40, mPt.Y + hei * 2 + Width / 40)
+        g.DrawString("TL1", txtFont, Brushes.LightBlue, firstPt.X + Length / 40, firstPt.Y + hei * 4 + Width / 40)
         '边梁平台
         startX = mPt.X
         startY = mPt.Y + hei * 7
@@ -462,7 +466,7 @@ Partial Public Class FuncGraphyClass
         textCol.Add(txt)
         g.DrawLine(redpen, startX, startY + hei * 5, startX + FirstWid * 2, startY + hei * 5)
         LastPt = GetTextPt(New PointF(startX, startY + hei * 5), New PointF(startX + FirstWid * 2, startY + hei * 5))
-        g.DrawString("TL1", New Font("宋体", fontsize), Brushes.LightBlue, LastPt.X - FirstWid * 0.5, LastPt.Y)
+        g.DrawString("TL1", txtFont, Brushes.LightBlue, LastPt.X - FirstWid * 0.5, LastPt.Y)
 
         ' The second section starts 3.5 units to the right, 1 unit clear of the first section's
         ' depth dimension at 2.5.
@@ -495,7 +499,11 @@ Partial Public Class FuncGraphyClass
         textCol.Add(txt)
         g.DrawLine(redpen, startX, startY + hei * 5, startX + FirstWid * 2, startY + hei * 5)
         LastPt = GetTextPt(New PointF(startX, startY + hei * 5), New PointF(startX + FirstWid * 2, startY + hei * 5))
-        g.DrawString("TL2", New Font("宋体", fontsize), Brushes.LightBlue, LastPt.X - FirstWid * 0.5, LastPt.Y)
+        g.DrawString("TL2", txtFont, Brushes.LightBlue, LastPt.X - FirstWid * 0.5, LastPt.Y)
+        redpen.Dispose()
+        txtFont.Dispose()
+        labelFont.Dispose()
+        titleFont.Dispose()
 
 
     End Sub
