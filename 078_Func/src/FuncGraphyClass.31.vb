@@ -51,6 +51,9 @@ Partial Public Class FuncGraphyClass
         ' from getting a size of zero, which Font rejects.
         textFontSize = (Width / 20) - 2
         If (textFontSize < 1) Then textFontSize = 1
+        Dim smallFont As New Font("宋体", textFontSize)
+        Dim labelFont As New Font("宋体", textFontSize + 1)
+        Dim titleFont As New Font("宋体", textFontSize + 2)
 
         ' The four TL rectangles sit at grid rows 0, 4, 6 and 10. The yellow treads and dimensions
         ' below are placed against these same rows, so moving one rectangle means moving them too.
@@ -59,25 +62,25 @@ Partial Public Class FuncGraphyClass
 
         g.DrawRectangle(Pens.LightBlue, pt7.X, pt7.Y, smbaseX * 5, smbaseY)
         pv1 = Me.GetTextPt(pt7, pt1)
-        g.DrawString("TL1", New Font("宋体", textFontSize), Brushes.LightBlue, pt7.X + smbaseX * 1.5, pt7.Y)
+        g.DrawString("TL1", smallFont, Brushes.LightBlue, pt7.X + smbaseX * 1.5, pt7.Y)
 
         pt7 = New PointF(startX + smbaseX * 2, startY + smbaseY * 10)
         pt1 = New PointF(startX + smbaseX * 7, startY + smbaseY * 10)
         g.DrawRectangle(Pens.LightBlue, pt7.X, pt7.Y, smbaseX * 5, smbaseY)
         pv1 = Me.GetTextPt(pt7, pt1)
-        g.DrawString("TL4", New Font("宋体", textFontSize), Brushes.LightBlue, pt7.X + smbaseX * 1.5, pt7.Y)
+        g.DrawString("TL4", smallFont, Brushes.LightBlue, pt7.X + smbaseX * 1.5, pt7.Y)
 
         pt7 = New PointF(startX + smbaseX * 2, startY + smbaseY * 4)
         pt1 = New PointF(startX + smbaseX * 7, startY + smbaseY * 4)
         g.DrawRectangle(Pens.LightBlue, pt7.X, pt7.Y, smbaseX * 5, smbaseY)
         pv1 = Me.GetTextPt(pt7, pt1)
-        g.DrawString("TL2", New Font("宋体", textFontSize), Brushes.LightBlue, pt7.X + smbaseX * 1.5, pt7.Y)
+        g.DrawString("TL2", smallFont, Brushes.LightBlue, pt7.X + smbaseX * 1.5, pt7.Y)
 
         pt7 = New PointF(startX + smbaseX * 2, startY + smbaseY * 6)
         pt1 = New PointF(startX + smbaseX * 7, startY + smbaseY * 6)
         g.DrawRectangle(Pens.LightBlue, pt7.X, pt7.Y, smbaseX * 5, smbaseY)
         pv1 = Me.GetTextPt(pt7, pt1)
-        g.DrawString("TL3", New Font("宋体", textFontSize), Brushes.LightBlue, pt7.X + smbaseX * 1.5, pt7.Y)
+        g.DrawString("TL3", smallFont, Brushes.LightBlue, pt7.X + smbaseX * 1.5, pt7.Y)
 
         ' The side lines run from row 1 to row 10. The tread lines fall on rows 2 to 4 and 7 to 9
         ' (1 + ii), leaving rows 5 and 6 open between the two flights.
@@ -161,11 +164,11 @@ Partial Public Class FuncGraphyClass
         textCol.Add(tb)
 
 
-        g.DrawString("双跑直行楼梯(双边靠墙)", New Font("宋体", textFontSize + 2), Brushes.White, startX, startY - smbaseY * 4)
+        g.DrawString("双跑直行楼梯(双边靠墙)", titleFont, Brushes.White, startX, startY - smbaseY * 4)
 
         ' Each label row puts its box at column 5 of the same row. Setting pt1 = pt7 gives
         ' GetTextPt a zero-length span, so only this point decides where the box goes.
-        g.DrawString("梯段阶数n1=", New Font("宋体", textFontSize + 1), Brushes.White, startX, startY + smbaseY * 14)
+        g.DrawString("梯段阶数n1=", labelFont, Brushes.White, startX, startY + smbaseY * 14)
         pt7 = New PointF(startX + smbaseX * 5, startY + smbaseY * 14)
         pt1 = pt7
         sizeIndex = 15
@@ -175,7 +178,7 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(tb)
         textCol.Add(tb)
 
-        g.DrawString("梯段阶数n2=", New Font("宋体", textFontSize + 1), Brushes.White, startX, startY + smbaseY * 16)
+        g.DrawString("梯段阶数n2=", labelFont, Brushes.White, startX, startY + smbaseY * 16)
         pt7 = New PointF(startX + smbaseX * 5, startY + smbaseY * 16)
         pt1 = pt7
         sizeIndex = 16
@@ -185,7 +188,7 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(tb)
         textCol.Add(tb)
 
-        g.DrawString("栏杆高度:", New Font("宋体", textFontSize + 1), Brushes.White, startX, startY + smbaseY * 18)
+        g.DrawString("栏杆高度:", labelFont, Brushes.White, startX, startY + smbaseY * 18)
         pt7 = New PointF(startX + smbaseX * 5, startY + smbaseY * 18)
         pt1 = pt7
         sizeIndex = 17
@@ -195,7 +198,7 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(tb)
         textCol.Add(tb)
 
-        g.DrawString("扶手距边:", New Font("宋体", textFontSize + 1), Brushes.White, startX, startY + smbaseY * 20)
+        g.DrawString("扶手距边:", labelFont, Brushes.White, startX, startY + smbaseY * 20)
         pt7 = New PointF(startX + smbaseX * 5, startY + smbaseY * 20)
         pt1 = pt7
         sizeIndex = 18
@@ -205,7 +208,7 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(tb)
         textCol.Add(tb)
 
-        g.DrawString("踢脚高度:", New Font("宋体", textFontSize + 1), Brushes.White, startX, startY + smbaseY * 22)
+        g.DrawString("踢脚高度:", labelFont, Brushes.White, startX, startY + smbaseY * 22)
         pt7 = New PointF(startX + smbaseX * 5, startY + smbaseY * 22)
         pt1 = pt7
         sizeIndex = 19
@@ -351,9 +354,9 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(tb)
         textCol.Add(tb)
 
-        ' Only the end marks are drawn for index 6 here; no connecting line is drawn between them.
         pt7 = New PointF(pf1.X + smbaseX * 2, pf1.Y)
         pt1 = New PointF(pf1.X + smbaseX * 2, pf1.Y + smbaseY)
+        g.DrawLine(Pens.White, pt7.X, pt7.Y, pt1.X, pt1.Y)
         Me.DrawBZLine(pt7, True)
         Me.DrawBZLine(pt1, True)
         sizeIndex = 6
@@ -370,7 +373,7 @@ Partial Public Class FuncGraphyClass
         pt1 = New PointF(bigpt.X + smbaseX, bigpt.Y - smbaseY)
         g.DrawLine(Pens.White, pt7, pt1)
         Me.DrawBZLine(pt7)
-        g.DrawString("b1=", New Font("宋体", textFontSize), Brushes.White, bigpt.X - smbaseX * 2, bigpt.Y - smbaseY * 2)
+        g.DrawString("b1=", smallFont, Brushes.White, bigpt.X - smbaseX * 2, bigpt.Y - smbaseY * 2)
 
         sizeIndex = 11
         tb = GetTextBox(CStr(sizeIndex + 1), CStr(sizes(sizeIndex)))
@@ -384,7 +387,7 @@ Partial Public Class FuncGraphyClass
         pt1 = New PointF(bigpt.X + smbaseX, bigpt.Y - smbaseY)
         g.DrawLine(Pens.White, pt7, pt1)
         Me.DrawBZLine(pt7)
-        g.DrawString("b2=", New Font("宋体", textFontSize), Brushes.White, bigpt.X - smbaseX * 2, bigpt.Y - smbaseY * 2)
+        g.DrawString("b2=", smallFont, Brushes.White, bigpt.X - smbaseX * 2, bigpt.Y - smbaseY * 2)
 
         sizeIndex = 7
         tb = GetTextBox(CStr(sizeIndex + 1), CStr(sizes(sizeIndex)))
@@ -400,7 +403,7 @@ Partial Public Class FuncGraphyClass
         pt1 = New PointF(bigpt1.X, bigpt1.Y - smbaseY)
         g.DrawLine(Pens.White, pt7, pt1)
         Me.DrawBZLine(pt1, True)
-        g.DrawString("h1=", New Font("宋体", textFontSize), Brushes.White, bigpt1.X - smbaseX * 2, bigpt1.Y - smbaseY)
+        g.DrawString("h1=", smallFont, Brushes.White, bigpt1.X - smbaseX * 2, bigpt1.Y - smbaseY)
         sizeIndex = 12
         tb = GetTextBox(CStr(sizeIndex + 1), CStr(sizes(sizeIndex)))
         pt = Me.GetTextPt(pt7, pt1)
@@ -413,7 +416,7 @@ Partial Public Class FuncGraphyClass
         pt1 = New PointF(bigpt1.X, bigpt1.Y - smbaseY)
         g.DrawLine(Pens.White, pt7, pt1)
         Me.DrawBZLine(pt1, True)
-        g.DrawString("h2=", New Font("宋体", textFontSize), Brushes.White, bigpt1.X - smbaseX * 2, bigpt1.Y - smbaseY)
+        g.DrawString("h2=", smallFont, Brushes.White, bigpt1.X - smbaseX * 2, bigpt1.Y - smbaseY)
         sizeIndex = 8
         tb = GetTextBox(CStr(sizeIndex + 1), CStr(sizes(sizeIndex)))
         pt = Me.GetTextPt(pt7, pt1)
@@ -442,7 +445,7 @@ Partial Public Class FuncGraphyClass
         Me.DrawBZLine(pt7)
         Me.DrawBZLine(pt1)
         dpt = Me.GetTextPt(pt7, pt1)
-        g.DrawString("(n1-1)*b1", New Font("宋体", textFontSize), Brushes.Red, dpt.X - smbaseX, dpt.Y)
+        g.DrawString("(n1-1)*b1", smallFont, Brushes.Red, dpt.X - smbaseX, dpt.Y)
 
         pt7 = New PointF(pf1.X, lastpt.Y + smbaseY * 2)
         pt1 = New PointF(pts(pts.Length - 1).X, lastpt.Y + smbaseY * 2)
@@ -451,7 +454,7 @@ Partial Public Class FuncGraphyClass
         Me.DrawBZLine(pt7)
         Me.DrawBZLine(pt1)
         dpt = Me.GetTextPt(pt7, pt1)
-        g.DrawString("(n2-1)*b2", New Font("宋体", textFontSize), Brushes.Red, dpt.X - smbaseX, dpt.Y)
+        g.DrawString("(n2-1)*b2", smallFont, Brushes.Red, dpt.X - smbaseX, dpt.Y)
 
 
         ' Leaders from the end and start of the section down to the TL4 and TL1 labels. They are
@@ -461,10 +464,10 @@ Partial Public Class FuncGraphyClass
         g.DrawLine(Pens.White, pf1.X + Length / 40, pf1.Y + Width / 40, pf1.X + Length / 40, pf1.Y + smbaseY * 4 + Width / 40)
 
 
-        g.DrawString("TL4", New Font("宋体", textFontSize), Brushes.LightBlue, lastpt.X + Length / 40, lastpt.Y + smbaseY * 2 + Width / 40)
+        g.DrawString("TL4", smallFont, Brushes.LightBlue, lastpt.X + Length / 40, lastpt.Y + smbaseY * 2 + Width / 40)
 
 
-        g.DrawString("TL1", New Font("宋体", textFontSize), Brushes.LightBlue, pf1.X + Length / 40, pf1.Y + smbaseY * 4 + Width / 40)
+        g.DrawString("TL1", smallFont, Brushes.LightBlue, pf1.X + Length / 40, pf1.Y + smbaseY * 4 + Width / 40)
 
         ' baseX and BaseY are captured here because lastpt is reused for label positions from the
         ' first section onward. Later sections must offset from baseX, not from lastpt.
@@ -504,7 +507,7 @@ Partial Public Class FuncGraphyClass
         ' Thick line under each section, 5 rows below its top, with the TL label centred on it.
         g.DrawLine(pen, lastpt1.X, lastpt1.Y + smbaseY * 5, lastpt1.X + smbaseX * 2, lastpt1.Y + smbaseY * 5)
         lastpt = Me.GetTextPt(New PointF(lastpt1.X, lastpt1.Y + smbaseY * 5), New PointF(lastpt1.X + smbaseX * 2, lastpt1.Y + smbaseY * 5))
-        g.DrawString("TL1", New Font("宋体", textFontSize), Brushes.LightBlue, lastpt.X - smbaseX * 0.5, lastpt.Y)
+        g.DrawString("TL1", smallFont, Brushes.LightBlue, lastpt.X - smbaseX * 0.5, lastpt.Y)
 
         ' Sections repeat every 3.5 cells (0, 3.5, 7, 10.5). That leaves 1.5 cells between
         ' neighbours, enough for the height dimension at +2.5.
@@ -537,7 +540,7 @@ Partial Public Class FuncGraphyClass
         textCol.Add(tb)
         g.DrawLine(pen, lastpt1.X, lastpt1.Y + smbaseY * 5, lastpt1.X + smbaseX * 2, lastpt1.Y + smbaseY * 5)
         lastpt = Me.GetTextPt(New PointF(lastpt1.X, lastpt1.Y + smbaseY * 5), New PointF(lastpt1.X + smbaseX * 2, lastpt1.Y + smbaseY * 5))
-        g.DrawString("TL2", New Font("宋体", textFontSize), Brushes.LightBlue, lastpt.X - smbaseX * 0.5, lastpt.Y)
+        g.DrawString("TL2", smallFont, Brushes.LightBlue, lastpt.X - smbaseX * 0.5, lastpt.Y)
 
 
         lastpt1 = New PointF(baseX + smbaseX * 7, BaseY)
@@ -568,7 +571,7 @@ Partial Public Class FuncGraphyClass
         textCol.Add(tb)
         g.DrawLine(pen, lastpt1.X, lastpt1.Y + smbaseY * 5, lastpt1.X + smbaseX * 2, lastpt1.Y + smbaseY * 5)
         lastpt = Me.GetTextPt(New PointF(lastpt1.X, lastpt1.Y + smbaseY * 5), New PointF(lastpt1.X + smbaseX * 2, lastpt1.Y + smbaseY * 5))
-        g.DrawString("TL3", New Font("宋体", textFontSize), Brushes.LightBlue, lastpt.X - smbaseX * 0.5, lastpt.Y)
+        g.DrawString("TL3", smallFont, Brushes.LightBlue, lastpt.X - smbaseX * 0.5, lastpt.Y)
 
         lastpt1 = New PointF(baseX + smbaseX * 10.5, BaseY)
         g.DrawRectangle(Pens.LightBlue, lastpt1.X, lastpt1.Y, smbaseX * 2, smbaseY * 3)
@@ -600,7 +603,11 @@ Partial Public Class FuncGraphyClass
         textCol.Add(tb)
         g.DrawLine(pen, lastpt1.X, lastpt1.Y + smbaseY * 5, lastpt1.X + smbaseX * 2, lastpt1.Y + smbaseY * 5)
         lastpt = Me.GetTextPt(New PointF(lastpt1.X, lastpt1.Y + smbaseY * 5), New PointF(lastpt1.X + smbaseX * 2, lastpt1.Y + smbaseY * 5))
-        g.DrawString("TL4", New Font("宋体", textFontSize), Brushes.LightBlue, lastpt.X - smbaseX * 0.5, lastpt.Y)
+        g.DrawString("TL4", smallFont, Brushes.LightBlue, lastpt.X - smbaseX * 0.5, lastpt.Y)
+        smallFont.Dispose()
+        labelFont.Dispose()
+        titleFont.Dispose()
+        pen.Dispose()
 
 
     End Sub
