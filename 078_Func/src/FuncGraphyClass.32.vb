@@ -45,20 +45,23 @@ Partial Public Class FuncGraphyClass
         If tbSize < 1 Then
             tbSize = 1
         End If
+        Dim fnt As New Font("宋体", tbSize)
+        Dim fnt1 As New Font("宋体", tbSize + 1)
+        Dim fnt2 As New Font("宋体", tbSize + 2)
 
         '画走道TL1
         ept1 = New PointF(x + dx * 2, y)
         ept2 = New PointF(x + dx * 7, y)
         g.DrawRectangle(Pens.LightBlue, ept1.X, ept1.Y, dx * 5, dy)
         ptCoolWay = GetTextPt(ept1, ept2)
-        g.DrawString("TL1", New Font("宋体", tbSize), Brushes.LightBlue, ept1.X + dx * 1.5F, ept1.Y)
+        g.DrawString("TL1", fnt, Brushes.LightBlue, ept1.X + dx * 1.5F, ept1.Y)
 
         '画走道TL2
         ept1 = New PointF(x + dx * 2, y + dy * (1 + 1 + 6 + 2))
         ept2 = New PointF(x + dx * 7, y + dy * (1 + 1 + 6 + 2))
         g.DrawRectangle(Pens.LightBlue, ept1.X, ept1.Y, dx * 5, dy)
         ptCoolWay = GetTextPt(ept1, ept2)
-        g.DrawString("TL2", New Font("宋体", tbSize), Brushes.LightBlue, ept1.X + dx * 1.5F, ept1.Y)
+        g.DrawString("TL2", fnt, Brushes.LightBlue, ept1.X + dx * 1.5F, ept1.Y)
 
         '画楼梯段
         g.DrawLine(Pens.Yellow, x + dx * (1 + 1.5F), y + dy * (1), x + dx * (1 + 1.5F), y + dy * (1 + 1 + 6 + 2))
@@ -160,9 +163,9 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(tb)
         textCol.Add(tb, Nothing, Nothing, Nothing)
 
-        g.DrawString("双跑直行楼梯(无墙)", New Font("宋体", tbSize + 2), Brushes.White, x, y - dy * 4)
+        g.DrawString("双跑直行楼梯(无墙)", fnt2, Brushes.White, x, y - dy * 4)
 
-        g.DrawString("梯段阶数n1=", New Font("宋体", tbSize + 1), Brushes.White, x, y + dy * (8 + 6))
+        g.DrawString("梯段阶数n1=", fnt1, Brushes.White, x, y + dy * (8 + 6))
         ' Both ends are the same point, so only that point sets where the box goes.
         ept1 = New PointF(x + dx * 5, y + dy * (8 + 6))
         ept2 = ept1
@@ -173,7 +176,7 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(tb)
         textCol.Add(tb, Nothing, Nothing, Nothing)
 
-        g.DrawString("梯段阶数n2=", New Font("宋体", tbSize + 1), Brushes.White, x, y + dy * (8 + 8))
+        g.DrawString("梯段阶数n2=", fnt1, Brushes.White, x, y + dy * (8 + 8))
         ept1 = New PointF(x + dx * 5, y + dy * (8 + 8))
         ept2 = ept1
         k = 18
@@ -183,7 +186,7 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(tb)
         textCol.Add(tb, Nothing, Nothing, Nothing)
 
-        g.DrawString("栏杆高度:", New Font("宋体", tbSize + 1), Brushes.White, x, y + dy * (8 + 10))
+        g.DrawString("栏杆高度:", fnt1, Brushes.White, x, y + dy * (8 + 10))
         ept1 = New PointF(x + dx * 5, y + dy * (8 + 10))
         ept2 = ept1
         k = 19
@@ -193,7 +196,7 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(tb)
         textCol.Add(tb, Nothing, Nothing, Nothing)
 
-        g.DrawString("扶手距边:", New Font("宋体", tbSize + 1), Brushes.White, x, y + dy * (8 + 12))
+        g.DrawString("扶手距边:", fnt1, Brushes.White, x, y + dy * (8 + 12))
         ept1 = New PointF(x + dx * 5, y + dy * (8 + 12))
         ept2 = ept1
         k = 20
@@ -365,7 +368,7 @@ Partial Public Class FuncGraphyClass
         g.DrawLine(Pens.White, ept1, ept2)
         ' Only the near end gets a mark, and h1 and h2 likewise mark only ept2.
         DrawBZLine(ept1, False)
-        g.DrawString("b1=", New Font("宋体", tbSize), Brushes.White, ptCorner.X - dx * 2, ptCorner.Y - dy * 2)
+        g.DrawString("b1=", fnt, Brushes.White, ptCorner.X - dx * 2, ptCorner.Y - dy * 2)
         k = 13
         tb = GetTextBox(k + 1, sizes(k))
         ptCoolWay = GetTextPt(ept1, ept2)
@@ -379,7 +382,7 @@ Partial Public Class FuncGraphyClass
         ept2 = New PointF(ptCorner.X + dx, ptCorner.Y - dy)
         g.DrawLine(Pens.White, ept1, ept2)
         DrawBZLine(ept1, False)
-        g.DrawString("b2=", New Font("宋体", tbSize), Brushes.White, ptCorner.X - dx * 2, ptCorner.Y - dy * 2)
+        g.DrawString("b2=", fnt, Brushes.White, ptCorner.X - dx * 2, ptCorner.Y - dy * 2)
 
         k = 9
         tb = GetTextBox(k + 1, sizes(k))
@@ -395,7 +398,7 @@ Partial Public Class FuncGraphyClass
         ept2 = New PointF(ptHeight.X, ptHeight.Y - dy)
         g.DrawLine(Pens.White, ept1, ept2)
         DrawBZLine(ept2, True)
-        g.DrawString("h1=", New Font("宋体", tbSize), Brushes.White, ptHeight.X - dx * 2, ptHeight.Y - dy)
+        g.DrawString("h1=", fnt, Brushes.White, ptHeight.X - dx * 2, ptHeight.Y - dy)
 
         k = 14
         tb = GetTextBox(k + 1, sizes(k))
@@ -409,7 +412,7 @@ Partial Public Class FuncGraphyClass
         ept2 = New PointF(ptHeight.X, ptHeight.Y - dy)
         g.DrawLine(Pens.White, ept1, ept2)
         DrawBZLine(ept2, True)
-        g.DrawString("h2=", New Font("宋体", tbSize), Brushes.White, ptHeight.X - dx * 2, ptHeight.Y - dy)
+        g.DrawString("h2=", fnt, Brushes.White, ptHeight.X - dx * 2, ptHeight.Y - dy)
 
         k = 10
         tb = GetTextBox(k + 1, sizes(k))
@@ -438,7 +441,7 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(ept1, False)
         DrawBZLine(ept2, False)
         ptCoolWay = GetTextPt(ept1, ept2)
-        g.DrawString("(n1-1)*b1", New Font("宋体", tbSize), Brushes.Red, ptCoolWay.X - dx, ptCoolWay.Y)
+        g.DrawString("(n1-1)*b1", fnt, Brushes.Red, ptCoolWay.X - dx, ptCoolWay.Y)
 
         '(n2-1)*b2
         ept1 = New PointF(pt4.X, ptLast.Y + dy * 2)
@@ -447,13 +450,13 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(ept1, False)
         DrawBZLine(ept2, False)
         ptCoolWay = GetTextPt(ept1, ept2)
-        g.DrawString("(n2-1)*b2", New Font("宋体", tbSize), Brushes.Red, ptCoolWay.X - dx, ptCoolWay.Y)
+        g.DrawString("(n2-1)*b2", fnt, Brushes.Red, ptCoolWay.X - dx, ptCoolWay.Y)
 
         '画探出的引出尺寸线
         g.DrawLine(Pens.White, ptLast.X + CSng(Length / 40), ptLast.Y + CSng(Width / 40), ptLast.X + CSng(Length / 40), ptLast.Y + dy * 2 + CSng(Width / 40))
         g.DrawLine(Pens.White, pt4.X + CSng(Length / 40), pt4.Y + CSng(Width / 40), pt4.X + CSng(Length / 40), pt4.Y + dy * 4 + CSng(Width / 40))
-        g.DrawString("TL2", New Font("宋体", tbSize), Brushes.LightBlue, ptLast.X + CSng(Length / 40), ptLast.Y + dy * 2 + CSng(Width / 40))
-        g.DrawString("TL1", New Font("宋体", tbSize), Brushes.LightBlue, pt4.X + CSng(Length / 40), pt4.Y + dy * 4 + CSng(Width / 40))
+        g.DrawString("TL2", fnt, Brushes.LightBlue, ptLast.X + CSng(Length / 40), ptLast.Y + dy * 2 + CSng(Width / 40))
+        g.DrawString("TL1", fnt, Brushes.LightBlue, pt4.X + CSng(Length / 40), pt4.Y + dy * 4 + CSng(Width / 40))
 
         '画上1-2跨楼梯间平台板
         Dim x2 As Single, y2 As Single
@@ -496,7 +499,7 @@ Partial Public Class FuncGraphyClass
         '画上走道处断面不开门的TL1编号
         g.DrawLine(pen, ptdc1.X, ptdc1.Y + dy * 5, ptdc1.X + dx * 2, ptdc1.Y + dy * 5)
         ptSpan = GetTextPt(New PointF(ptdc1.X, ptdc1.Y + dy * 5), New PointF(ptdc1.X + dx * 2, ptdc1.Y + dy * 5))
-        g.DrawString("TL1", New Font("宋体", tbSize), Brushes.LightBlue, ptSpan.X - dx * 0.5F, ptSpan.Y)
+        g.DrawString("TL1", fnt, Brushes.LightBlue, ptSpan.X - dx * 0.5F, ptSpan.Y)
 
         '画上2-5跨楼梯间平台板
         ptdc1 = New PointF(x2 + dx * (1 + 2 + 0.5F), y2) '左上角点
@@ -531,7 +534,11 @@ Partial Public Class FuncGraphyClass
         '画上走道处断面不开门的TL2编号
         g.DrawLine(pen, ptdc1.X, ptdc1.Y + dy * 5, ptdc1.X + dx * 2, ptdc1.Y + dy * 5)
         ptSpan = GetTextPt(New PointF(ptdc1.X, ptdc1.Y + dy * 5), New PointF(ptdc1.X + dx * 2, ptdc1.Y + dy * 5))
-        g.DrawString("TL2", New Font("宋体", tbSize), Brushes.LightBlue, ptSpan.X - dx * 0.5F, ptSpan.Y)
+        g.DrawString("TL2", fnt, Brushes.LightBlue, ptSpan.X - dx * 0.5F, ptSpan.Y)
+        fnt.Dispose()
+        fnt1.Dispose()
+        fnt2.Dispose()
+        pen.Dispose()
 
 
     End Sub
