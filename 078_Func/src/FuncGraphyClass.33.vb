@@ -74,7 +74,7 @@ Partial Public Class FuncGraphyClass
         g.DrawRectangle(Pens.LightBlue, pta.X, pta.Y, rectWidth * 5, disy)
 
         ptText1 = GetTextPt(pta, ptb)
-        g.DrawString("TL1", New Font("宋体", textFontDis), Brushes.LightBlue, pta.X + rectWidth * 1.5, pta.Y)
+        DrawSongtiText("TL1", textFontDis, Brushes.LightBlue, pta.X + rectWidth * 1.5, pta.Y)
 
         pta = New PointF(x + rectWidth * 2, y + disy * 15)
         ptb = New PointF(x + rectWidth * 7, y + disy * 15)
@@ -82,7 +82,7 @@ Partial Public Class FuncGraphyClass
         g.DrawRectangle(Pens.LightBlue, pta.X, pta.Y, rectWidth * 5, disy)
 
         ptText1 = GetTextPt(pta, ptb)
-        g.DrawString("TL2", New Font("宋体", textFontDis), Brushes.LightBlue, pta.X + rectWidth * 1.5, pta.Y)
+        DrawSongtiText("TL2", textFontDis, Brushes.LightBlue, pta.X + rectWidth * 1.5, pta.Y)
 
 
         ' The stair edges are inset half a column from the landing rectangles, at columns 2.5 and
@@ -243,12 +243,12 @@ Partial Public Class FuncGraphyClass
         If textFontDis < 1 Then textFontDis = 1
 
         ' The title sits four rows above the box, that is Width/5 above y.
-        g.DrawString("三跑直行楼梯(单边靠墙)", New Font("宋体", textFontDis + 2), Brushes.White, x, y - disy * 4)
+        DrawSongtiText("三跑直行楼梯(单边靠墙)", textFontDis + 2, Brushes.White, x, y - disy * 4)
 
         ' Label rows go every two rows from 13 to 23, which is 0.65·Width to 1.15·Width. The plan
         ' ends at 16/30 of Width, so the labels fall below it. sizes 24 to 29 fill n1, n2, n3,
         ' railing height, handrail offset and kick height.
-        g.DrawString("梯段阶数n1=", New Font("宋体", textFontDis + 1), Brushes.White, x, y + disy * 13)
+        DrawSongtiText("梯段阶数n1=", textFontDis + 1, Brushes.White, x, y + disy * 13)
         pta = New PointF(x + rectWidth * 5, y + disy * 13)
         ' pta equals ptb, so GetTextPt gets a zero-length segment.
         ptb = pta
@@ -259,7 +259,7 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(txtBox)
         textCol.Add(txtBox)
 
-        g.DrawString("梯段阶数n2=", New Font("宋体", textFontDis + 1), Brushes.White, x, y + disy * 15)
+        DrawSongtiText("梯段阶数n2=", textFontDis + 1, Brushes.White, x, y + disy * 15)
         pta = New PointF(x + rectWidth * 5, y + disy * 15)
         ptb = pta
         j = 25
@@ -270,7 +270,7 @@ Partial Public Class FuncGraphyClass
         textCol.Add(txtBox)
 
 
-        g.DrawString("梯段阶数n3=", New Font("宋体", textFontDis + 1), Brushes.White, x, y + disy * 17)
+        DrawSongtiText("梯段阶数n3=", textFontDis + 1, Brushes.White, x, y + disy * 17)
         pta = New PointF(x + rectWidth * 5, y + disy * 17)
         ptb = pta
         j = 26
@@ -281,7 +281,7 @@ Partial Public Class FuncGraphyClass
         textCol.Add(txtBox)
 
 
-        g.DrawString("栏杆高度:", New Font("宋体", textFontDis + 1), Brushes.White, x, y + disy * 19)
+        DrawSongtiText("栏杆高度:", textFontDis + 1, Brushes.White, x, y + disy * 19)
         pta = New PointF(x + rectWidth * 5, y + disy * 19)
         ptb = pta
         j = 27
@@ -291,7 +291,7 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(txtBox)
         textCol.Add(txtBox)
 
-        g.DrawString("扶手距边:", New Font("宋体", textFontDis + 1), Brushes.White, x, y + disy * 21)
+        DrawSongtiText("扶手距边:", textFontDis + 1, Brushes.White, x, y + disy * 21)
         pta = New PointF(x + rectWidth * 5, y + disy * 21)
         ptb = pta
         j = 28
@@ -301,7 +301,7 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(txtBox)
         textCol.Add(txtBox)
 
-        g.DrawString("踢脚高度:", New Font("宋体", textFontDis + 1), Brushes.White, x, y + disy * 23)
+        DrawSongtiText("踢脚高度:", textFontDis + 1, Brushes.White, x, y + disy * 23)
         pta = New PointF(x + rectWidth * 5, y + disy * 23)
         ptb = pta
         j = 29
@@ -595,7 +595,7 @@ Partial Public Class FuncGraphyClass
 
         g.DrawLine(Pens.White, pta, ptb)
         DrawBZLine(pta, False)
-        g.DrawString("b2=", New Font("宋体", textFontDis), Brushes.White, pt0.X - rectWidth * 2, pt0.Y - disy * 2)
+        DrawSongtiText("b2=", textFontDis, Brushes.White, pt0.X - rectWidth * 2, pt0.Y - disy * 2)
         j = 16
         txtBox = GetTextBox(j + 1, sizes(j))
         ptText1 = GetTextPt(pta, ptb)
@@ -610,7 +610,7 @@ Partial Public Class FuncGraphyClass
 
         g.DrawLine(Pens.White, pta, ptb)
         DrawBZLine(pta, False)
-        g.DrawString("b3=", New Font("宋体", textFontDis), Brushes.White, pt0.X - rectWidth * 2, pt0.Y - disy * 2)
+        DrawSongtiText("b3=", textFontDis, Brushes.White, pt0.X - rectWidth * 2, pt0.Y - disy * 2)
 
         j = 12
         txtBox = GetTextBox(j + 1, sizes(j))
@@ -627,7 +627,7 @@ Partial Public Class FuncGraphyClass
         g.DrawLine(Pens.White, pta, ptb)
         DrawBZLine(pta, False)
 
-        g.DrawString("b1=", New Font("宋体", textFontDis), Brushes.White, pt0.X - rectWidth * 2, pt0.Y - disy * 2)
+        DrawSongtiText("b1=", textFontDis, Brushes.White, pt0.X - rectWidth * 2, pt0.Y - disy * 2)
         j = 20
         txtBox = GetTextBox(j + 1, sizes(j))
         ptText1 = GetTextPt(pta, ptb)
@@ -644,7 +644,7 @@ Partial Public Class FuncGraphyClass
 
         g.DrawLine(Pens.White, pta, ptb)
         DrawBZLine(ptb, True)
-        g.DrawString("h2=", New Font("宋体", textFontDis), Brushes.White, pt0.X - rectWidth * 2, pt0.Y - disy)
+        DrawSongtiText("h2=", textFontDis, Brushes.White, pt0.X - rectWidth * 2, pt0.Y - disy)
 
         j = 17
         txtBox = GetTextBox(j + 1, sizes(j))
@@ -659,7 +659,7 @@ Partial Public Class FuncGraphyClass
 
         g.DrawLine(Pens.White, pta, ptb)
         DrawBZLine(ptb, True)
-        g.DrawString("h3=", New Font("宋体", textFontDis), Brushes.White, pt0.X - rectWidth * 2, pt0.Y - disy)
+        DrawSongtiText("h3=", textFontDis, Brushes.White, pt0.X - rectWidth * 2, pt0.Y - disy)
 
         j = 13
         txtBox = GetTextBox(j + 1, sizes(j))
@@ -675,7 +675,7 @@ Partial Public Class FuncGraphyClass
 
         g.DrawLine(Pens.White, pta, ptb)
         DrawBZLine(ptb, True)
-        g.DrawString("h1=", New Font("宋体", textFontDis), Brushes.White, pt0.X - rectWidth * 2, pt0.Y - disy)
+        DrawSongtiText("h1=", textFontDis, Brushes.White, pt0.X - rectWidth * 2, pt0.Y - disy)
 
         j = 21
         txtBox = GetTextBox(j + 1, sizes(j))
@@ -715,7 +715,7 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(pta, False)
         DrawBZLine(ptb, False)
         ptText1 = GetTextPt(pta, ptb)
-        g.DrawString("(n1-1)*b1", New Font("宋体", textFontDis), Brushes.Red, ptText1.X - rectWidth, ptText1.Y)
+        DrawSongtiText("(n1-1)*b1", textFontDis, Brushes.Red, ptText1.X - rectWidth, ptText1.Y)
 
         pta = New PointF(pts4(pts4.Length - 1).X, pt3.Y + disy * 2)
         ptb = New PointF(pts3(pts3.Length - 1).X, pt3.Y + disy * 2)
@@ -724,7 +724,7 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(pta, False)
         DrawBZLine(ptb, False)
         ptText1 = GetTextPt(pta, ptb)
-        g.DrawString("(n2-1)*b2", New Font("宋体", textFontDis), Brushes.Red, ptText1.X - rectWidth, ptText1.Y)
+        DrawSongtiText("(n2-1)*b2", textFontDis, Brushes.Red, ptText1.X - rectWidth, ptText1.Y)
 
 
         pta = New PointF(pts1(pts1.Length - 1).X, pt3.Y + disy * 2)
@@ -735,7 +735,7 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(ptb, False)
 
         ptText1 = GetTextPt(pta, ptb)
-        g.DrawString("(n3-1)*b3", New Font("宋体", textFontDis), Brushes.Red, ptText1.X - rectWidth, ptText1.Y)
+        DrawSongtiText("(n3-1)*b3", textFontDis, Brushes.Red, ptText1.X - rectWidth, ptText1.Y)
 
 
         ' Length/40 and Width/40 are half a column and half a row. The leaders are 2 and 4 rows
@@ -743,8 +743,8 @@ Partial Public Class FuncGraphyClass
         g.DrawLine(Pens.White, pt3.X + CSng(Length / 40), pt3.Y + CSng(Width / 40), pt3.X + CSng(Length / 40), pt3.Y + disy * 2 + CSng(Width / 40))
         g.DrawLine(Pens.White, pts1(1).X + CSng(Length / 40), pts1(1).Y + CSng(Width / 40), pts1(1).X + CSng(Length / 40), pts1(1).Y + disy * 4 + CSng(Width / 40))
 
-        g.DrawString("TL2", New Font("宋体", textFontDis), Brushes.LightBlue, pt3.X + CSng(Length / 40), pt3.Y + disy * 2 + CSng(Width / 40))
-        g.DrawString("TL1", New Font("宋体", textFontDis), Brushes.LightBlue, pts1(1).X + CSng(Length / 40), pts1(1).Y + disy * 4 + CSng(Width / 40))
+        DrawSongtiText("TL2", textFontDis, Brushes.LightBlue, pt3.X + CSng(Length / 40), pt3.Y + disy * 2 + CSng(Width / 40))
+        DrawSongtiText("TL1", textFontDis, Brushes.LightBlue, pts1(1).X + CSng(Length / 40), pts1(1).Y + disy * 4 + CSng(Width / 40))
 
         ' 画详图
 
@@ -802,7 +802,7 @@ Partial Public Class FuncGraphyClass
         ptb = New PointF(x + rectWidth * 2, y + disy * 5)
 
         ptText2 = GetTextPt(pta, ptb)
-        g.DrawString("TL1", New Font("宋体", textFontDis), Brushes.LightBlue, ptText2.X - rectWidth * 0.5, ptText2.Y)
+        DrawSongtiText("TL1", textFontDis, Brushes.LightBlue, ptText2.X - rectWidth * 0.5, ptText2.Y)
 
         ' 画休息平台二。
         x = pt3.X - rectWidth * 3 + rectWidth * 3.5
@@ -850,9 +850,16 @@ Partial Public Class FuncGraphyClass
         ptb = New PointF(x + rectWidth * 2, y + disy * 5)
 
         ptText2 = GetTextPt(pta, ptb)
-        g.DrawString("TL2", New Font("宋体", textFontDis), Brushes.LightBlue, ptText2.X - rectWidth * 0.5, ptText2.Y)
+        DrawSongtiText("TL2", textFontDis, Brushes.LightBlue, ptText2.X - rectWidth * 0.5, ptText2.Y)
 
+        linePen.Dispose()
 
+    End Sub
+
+    Private Sub DrawSongtiText(ByVal s As String, ByVal size As Single, ByVal brush As Brush, ByVal px As Single, ByVal py As Single)
+        Using f As New Font("宋体", size)
+            g.DrawString(s, f, brush, px, py)
+        End Using
     End Sub
 
 
