@@ -75,6 +75,7 @@ Partial Public Class FuncGraphyClass
         If fontSize < 1 Then
             fontSize = 1
         End If
+        Dim columnFont As Font = New Font("宋体", fontSize)
 
         '最左边的参数
         topPt = New PointF(baseX + baseL * 2, baseY)
@@ -84,37 +85,37 @@ Partial Public Class FuncGraphyClass
         downPt = New PointF(baseX + baseL * 7, baseY)
         g.DrawRectangle(Pens.LightBlue, topPt.X, topPt.Y, baseL * 5, b)
         textPt1 = GetTextPt(topPt, downPt)
-        g.DrawString("TL1", New Font("宋体", fontSize), Brushes.LightBlue, topPt.X + baseL * 1.5F, topPt.Y)
+        g.DrawString("TL1", columnFont, Brushes.LightBlue, topPt.X + baseL * 1.5F, topPt.Y)
 
         topPt = New PointF(baseX + baseL * 2, baseY + b * 15)
         downPt = New PointF(baseX + baseL * 7, baseY + b * 15)
         g.DrawRectangle(Pens.LightBlue, topPt.X, topPt.Y, baseL * 5, b)
         textPt1 = GetTextPt(topPt, downPt)
-        g.DrawString("TL6", New Font("宋体", fontSize), Brushes.LightBlue, topPt.X + baseL * 1.5F, topPt.Y)
+        g.DrawString("TL6", columnFont, Brushes.LightBlue, topPt.X + baseL * 1.5F, topPt.Y)
 
         topPt = New PointF(baseX + baseL * 2, baseY + b * 4)
         downPt = New PointF(baseX + baseL * 7, baseY + b * 4)
         g.DrawRectangle(Pens.LightBlue, topPt.X, topPt.Y, baseL * 5, b)
         textPt1 = GetTextPt(topPt, downPt)
-        g.DrawString("TL2", New Font("宋体", fontSize), Brushes.LightBlue, topPt.X + baseL * 1.5F, topPt.Y)
+        g.DrawString("TL2", columnFont, Brushes.LightBlue, topPt.X + baseL * 1.5F, topPt.Y)
 
         topPt = New PointF(baseX + baseL * 2, baseY + b * 6)
         downPt = New PointF(baseX + baseL * 7, baseY + b * 6)
         g.DrawRectangle(Pens.LightBlue, topPt.X, topPt.Y, baseL * 5, b)
         textPt1 = GetTextPt(topPt, downPt)
-        g.DrawString("TL3", New Font("宋体", fontSize), Brushes.LightBlue, topPt.X + baseL * 1.5F, topPt.Y)
+        g.DrawString("TL3", columnFont, Brushes.LightBlue, topPt.X + baseL * 1.5F, topPt.Y)
 
         topPt = New PointF(baseX + baseL * 2, baseY + b * 9)
         downPt = New PointF(baseX + baseL * 7, baseY + b * 9)
         g.DrawRectangle(Pens.LightBlue, topPt.X, topPt.Y, baseL * 5, b)
         textPt1 = GetTextPt(topPt, downPt)
-        g.DrawString("TL4", New Font("宋体", fontSize), Brushes.LightBlue, topPt.X + baseL * 1.5F, topPt.Y)
+        g.DrawString("TL4", columnFont, Brushes.LightBlue, topPt.X + baseL * 1.5F, topPt.Y)
 
         topPt = New PointF(baseX + baseL * 2, baseY + b * 11)
         downPt = New PointF(baseX + baseL * 7, baseY + b * 11)
         g.DrawRectangle(Pens.LightBlue, topPt.X, topPt.Y, baseL * 5, b)
         textPt1 = GetTextPt(topPt, downPt)
-        g.DrawString("TL5", New Font("宋体", fontSize), Brushes.LightBlue, topPt.X + baseL * 1.5F, topPt.Y)
+        g.DrawString("TL5", columnFont, Brushes.LightBlue, topPt.X + baseL * 1.5F, topPt.Y)
 
         ' Two yellow rails run from row 1 to row 15, at 2.5 and 6.5 baseL. The three loops add
         ' step lines at rows 2-4, 7-9 and 12-14, leaving rows 5-6 and 10-11 open between the
@@ -219,12 +220,15 @@ Partial Public Class FuncGraphyClass
         If fontSize < 1 Then
             fontSize = 1
         End If
+        Dim titleFont As Font = New Font("宋体", fontSize + 2)
+        Dim labelFont As Font = New Font("宋体", fontSize + 1)
+        Dim textFont As Font = New Font("宋体", fontSize)
         ' The title sits 4b above baseY, outside the Length by Width area.
-        g.DrawString("三跑直行楼梯(双边靠墙)", New Font("宋体", fontSize + 2), Brushes.White, baseX, baseY - b * 4)
+        g.DrawString("三跑直行楼梯(双边靠墙)", titleFont, Brushes.White, baseX, baseY - b * 4)
         ' The label rows fall every 2b from row 13 to row 23. Each box sits 5 baseL from baseX and
         ' holds sizes(22) to sizes(27). Here topPt and downPt are the same point, so GetTextPt
         ' receives a zero-length segment.
-        g.DrawString("梯段阶数n1=", New Font("宋体", fontSize + 1), Brushes.White, baseX, baseY + b * 13)
+        g.DrawString("梯段阶数n1=", labelFont, Brushes.White, baseX, baseY + b * 13)
         topPt = New PointF(baseX + baseL * 5, baseY + b * 13)
         downPt = topPt
         sizeIndex = 22
@@ -232,7 +236,7 @@ Partial Public Class FuncGraphyClass
         textPt1 = GetTextPt(topPt, downPt)
         sizeTextBox.Location = New Point(textPt1.X, textPt1.Y)
         pnlshow.Controls.Add(sizeTextBox)
-        g.DrawString("梯段阶数n2=", New Font("宋体", fontSize + 1), Brushes.White, baseX, baseY + b * 15)
+        g.DrawString("梯段阶数n2=", labelFont, Brushes.White, baseX, baseY + b * 15)
         topPt = New PointF(baseX + baseL * 5, baseY + b * 15)
         downPt = topPt
         sizeIndex = 23
@@ -240,7 +244,7 @@ Partial Public Class FuncGraphyClass
         textPt1 = GetTextPt(topPt, downPt)
         sizeTextBox.Location = New Point(textPt1.X, textPt1.Y)
         pnlshow.Controls.Add(sizeTextBox)
-        g.DrawString("梯段阶数n3=", New Font("宋体", fontSize + 1), Brushes.White, baseX, baseY + b * 17)
+        g.DrawString("梯段阶数n3=", labelFont, Brushes.White, baseX, baseY + b * 17)
         topPt = New PointF(baseX + baseL * 5, baseY + b * 17)
         downPt = topPt
         sizeIndex = 24
@@ -249,7 +253,7 @@ Partial Public Class FuncGraphyClass
         sizeTextBox.Location = New Point(textPt1.X, textPt1.Y)
         pnlshow.Controls.Add(sizeTextBox)
 
-        g.DrawString("梁搁置长度:", New Font("宋体", fontSize + 1), Brushes.White, baseX, baseY + b * 19)
+        g.DrawString("梁搁置长度:", labelFont, Brushes.White, baseX, baseY + b * 19)
         topPt = New PointF(baseX + baseL * 5, baseY + b * 19)
         downPt = topPt
         sizeIndex = 25
@@ -258,7 +262,7 @@ Partial Public Class FuncGraphyClass
         sizeTextBox.Location = New Point(textPt1.X, textPt1.Y)
         pnlshow.Controls.Add(sizeTextBox)
 
-        g.DrawString("扶手距边:", New Font("宋体", fontSize + 1), Brushes.White, baseX, baseY + b * 21)
+        g.DrawString("扶手距边:", labelFont, Brushes.White, baseX, baseY + b * 21)
         topPt = New PointF(baseX + baseL * 5, baseY + b * 21)
         downPt = topPt
         sizeIndex = 26
@@ -267,7 +271,7 @@ Partial Public Class FuncGraphyClass
         sizeTextBox.Location = New Point(textPt1.X, textPt1.Y)
         pnlshow.Controls.Add(sizeTextBox)
 
-        g.DrawString("踢脚高度:", New Font("宋体", fontSize + 1), Brushes.White, baseX, baseY + b * 23)
+        g.DrawString("踢脚高度:", labelFont, Brushes.White, baseX, baseY + b * 23)
         topPt = New PointF(baseX + baseL * 5, baseY + b * 23)
         downPt = topPt
         sizeIndex = 27
@@ -490,7 +494,7 @@ Partial Public Class FuncGraphyClass
         downPt = New PointF(tmpPt3.X + baseL, tmpPt3.Y - b)
         g.DrawLine(Pens.White, topPt, downPt)
         DrawBZLine(topPt)
-        g.DrawString("b2=", New Font("宋体", fontSize), Brushes.White, tmpPt3.X - baseL * 2, tmpPt3.Y - b * 2)
+        g.DrawString("b2=", textFont, Brushes.White, tmpPt3.X - baseL * 2, tmpPt3.Y - b * 2)
         sizeIndex = 14
         sizeTextBox = GetTextBox(sizeIndex + 1, sizes(sizeIndex))
         textPt1 = GetTextPt(topPt, downPt)
@@ -502,7 +506,7 @@ Partial Public Class FuncGraphyClass
         downPt = New PointF(tmpPt3.X + baseL, tmpPt3.Y - b)
         g.DrawLine(Pens.White, topPt, downPt)
         DrawBZLine(topPt)
-        g.DrawString("b3=", New Font("宋体", fontSize), Brushes.White, tmpPt3.X - baseL * 2, tmpPt3.Y - b * 2)
+        g.DrawString("b3=", textFont, Brushes.White, tmpPt3.X - baseL * 2, tmpPt3.Y - b * 2)
 
         sizeIndex = 10
         sizeTextBox = GetTextBox(sizeIndex + 1, sizes(sizeIndex))
@@ -515,7 +519,7 @@ Partial Public Class FuncGraphyClass
         downPt = New PointF(tmpPt3.X + baseL, tmpPt3.Y - b)
         g.DrawLine(Pens.White, topPt, downPt)
         DrawBZLine(topPt)
-        g.DrawString("b1=", New Font("宋体", fontSize), Brushes.White, tmpPt3.X - baseL * 2, tmpPt3.Y - b * 2)
+        g.DrawString("b1=", textFont, Brushes.White, tmpPt3.X - baseL * 2, tmpPt3.Y - b * 2)
         sizeIndex = 18
         sizeTextBox = GetTextBox(sizeIndex + 1, sizes(sizeIndex))
         textPt1 = GetTextPt(topPt, downPt)
@@ -530,7 +534,7 @@ Partial Public Class FuncGraphyClass
         downPt = New PointF(tmpPt3.X, tmpPt3.Y - b)
         g.DrawLine(Pens.White, topPt, downPt)
         DrawBZLine(downPt, True)
-        g.DrawString("h2=", New Font("宋体", fontSize), Brushes.White, tmpPt3.X - baseL * 2, tmpPt3.Y - b)
+        g.DrawString("h2=", textFont, Brushes.White, tmpPt3.X - baseL * 2, tmpPt3.Y - b)
         sizeIndex = 15
         sizeTextBox = GetTextBox(sizeIndex + 1, sizes(sizeIndex))
         textPt1 = GetTextPt(topPt, downPt)
@@ -543,7 +547,7 @@ Partial Public Class FuncGraphyClass
         downPt = New PointF(tmpPt3.X, tmpPt3.Y - b)
         g.DrawLine(Pens.White, topPt, downPt)
         DrawBZLine(downPt, True)
-        g.DrawString("h3=", New Font("宋体", fontSize), Brushes.White, tmpPt3.X - baseL * 2, tmpPt3.Y - b)
+        g.DrawString("h3=", textFont, Brushes.White, tmpPt3.X - baseL * 2, tmpPt3.Y - b)
         sizeIndex = 11
         sizeTextBox = GetTextBox(sizeIndex + 1, sizes(sizeIndex))
         textPt1 = GetTextPt(topPt, downPt)
@@ -556,7 +560,7 @@ Partial Public Class FuncGraphyClass
         downPt = New PointF(tmpPt3.X, tmpPt3.Y - b)
         g.DrawLine(Pens.White, topPt, downPt)
         DrawBZLine(downPt, True)
-        g.DrawString("h1=", New Font("宋体", fontSize), Brushes.White, tmpPt3.X - baseL * 2, tmpPt3.Y - b)
+        g.DrawString("h1=", textFont, Brushes.White, tmpPt3.X - baseL * 2, tmpPt3.Y - b)
         sizeIndex = 19
         sizeTextBox = GetTextBox(sizeIndex + 1, sizes(sizeIndex))
         textPt1 = GetTextPt(topPt, downPt)
@@ -582,7 +586,7 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(topPt, False)
         DrawBZLine(downPt, False)
         textPt1 = GetTextPt(topPt, downPt)
-        g.DrawString("(n1-1)*b1", New Font("宋体", fontSize), Brushes.Red, textPt1.X - baseL, textPt1.Y)
+        g.DrawString("(n1-1)*b1", textFont, Brushes.Red, textPt1.X - baseL, textPt1.Y)
 
         topPt = New PointF(pts3(pts3.Length - 1).X, stepLast2Pt.Y + b * 2)
         downPt = New PointF(pts2(pts2.Length - 1).X, stepLast2Pt.Y + b * 2)
@@ -590,7 +594,7 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(topPt, False)
         DrawBZLine(downPt, False)
         textPt1 = GetTextPt(topPt, downPt)
-        g.DrawString("(n2-1)*b2", New Font("宋体", fontSize), Brushes.Red, textPt1.X - baseL, textPt1.Y)
+        g.DrawString("(n2-1)*b2", textFont, Brushes.Red, textPt1.X - baseL, textPt1.Y)
 
         topPt = New PointF(step1Pts(step1Pts.Length - 1).X, stepLast2Pt.Y + b * 2)
         downPt = New PointF(step1Pts(0).X - baseL, stepLast2Pt.Y + b * 2)
@@ -598,15 +602,15 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(topPt, False)
         DrawBZLine(downPt, False)
         textPt1 = GetTextPt(topPt, downPt)
-        g.DrawString("(n3-1)*b3", New Font("宋体", fontSize), Brushes.Red, textPt1.X - baseL, textPt1.Y)
+        g.DrawString("(n3-1)*b3", textFont, Brushes.Red, textPt1.X - baseL, textPt1.Y)
 
         '画尺寸的延长线
         g.DrawLine(Pens.White, stepLast2Pt.X + CSng(Length / 40.0), stepLast2Pt.Y + CSng(Width / 40.0), stepLast2Pt.X + CSng(Length / 40.0), stepLast2Pt.Y + b * 2 + CSng(Width / 40.0))
         ' The extension lines and their TL labels are offset by Length/40 and Width/40 from the
         ' flight end points. For Length 400 and Width 600, that is 10 and 15.
         g.DrawLine(Pens.White, stepFirstPt.X + CSng(Length / 40.0), stepFirstPt.Y + CSng(Width / 40.0), stepFirstPt.X + CSng(Length / 40.0), stepFirstPt.Y + b * 4 + CSng(Width / 40.0))
-        g.DrawString("TL6", New Font("宋体", fontSize), Brushes.LightBlue, stepLast2Pt.X + CSng(Length / 40.0), stepLast2Pt.Y + b * 2 + CSng(Width / 40.0))
-        g.DrawString("TL1", New Font("宋体", fontSize), Brushes.LightBlue, stepFirstPt.X + CSng(Length / 40.0), stepFirstPt.Y + b * 4 + CSng(Width / 40.0))
+        g.DrawString("TL6", textFont, Brushes.LightBlue, stepLast2Pt.X + CSng(Length / 40.0), stepLast2Pt.Y + b * 2 + CSng(Width / 40.0))
+        g.DrawString("TL1", textFont, Brushes.LightBlue, stepFirstPt.X + CSng(Length / 40.0), stepFirstPt.Y + b * 4 + CSng(Width / 40.0))
 
         '第一跑的支撑梁
         b = Width / 20.0
@@ -652,7 +656,7 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(sizeTextBox)
         g.DrawLine(beamPen, beamPt.X, beamPt.Y + b * 5, beamPt.X + baseL * 2, beamPt.Y + b * 5)
         beamTextPt = GetTextPt(New PointF(beamPt.X, beamPt.Y + b * 5), New PointF(beamPt.X + baseL * 2, beamPt.Y + b * 5))
-        g.DrawString("TL1", New Font("宋体", fontSize), Brushes.LightBlue, beamTextPt.X - baseL * 0.5F, beamTextPt.Y)
+        g.DrawString("TL1", textFont, Brushes.LightBlue, beamTextPt.X - baseL * 0.5F, beamTextPt.Y)
 
 
         '第一阶的第2个支撑梁
@@ -680,7 +684,7 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(sizeTextBox)
         g.DrawLine(beamPen, beamPt.X, beamPt.Y + b * 5, beamPt.X + baseL * 2, beamPt.Y + b * 5)
         beamTextPt = GetTextPt(New PointF(beamPt.X, beamPt.Y + b * 5), New PointF(beamPt.X + baseL * 2, beamPt.Y + b * 5))
-        g.DrawString("TL2", New Font("宋体", fontSize), Brushes.LightBlue, beamTextPt.X - baseL * 0.5F, beamTextPt.Y)
+        g.DrawString("TL2", textFont, Brushes.LightBlue, beamTextPt.X - baseL * 0.5F, beamTextPt.Y)
 
 
         '第一阶的第3个支撑梁
@@ -708,7 +712,7 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(sizeTextBox)
         g.DrawLine(beamPen, beamPt.X, beamPt.Y + b * 5, beamPt.X + baseL * 2, beamPt.Y + b * 5)
         beamTextPt = GetTextPt(New PointF(beamPt.X, beamPt.Y + b * 5), New PointF(beamPt.X + baseL * 2, beamPt.Y + b * 5))
-        g.DrawString("TL3", New Font("宋体", fontSize), Brushes.LightBlue, beamTextPt.X - baseL * 0.5F, beamTextPt.Y)
+        g.DrawString("TL3", textFont, Brushes.LightBlue, beamTextPt.X - baseL * 0.5F, beamTextPt.Y)
 
         '第一阶的第4个支撑梁
         beamPt = New PointF(baseX + baseL * 10.5F, baseY)
@@ -735,7 +739,7 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(sizeTextBox)
         g.DrawLine(beamPen, beamPt.X, beamPt.Y + b * 5, beamPt.X + baseL * 2, beamPt.Y + b * 5)
         beamTextPt = GetTextPt(New PointF(beamPt.X, beamPt.Y + b * 5), New PointF(beamPt.X + baseL * 2, beamPt.Y + b * 5))
-        g.DrawString("TL4", New Font("宋体", fontSize), Brushes.LightBlue, beamTextPt.X - baseL * 0.5F, beamTextPt.Y)
+        g.DrawString("TL4", textFont, Brushes.LightBlue, beamTextPt.X - baseL * 0.5F, beamTextPt.Y)
 
         '第一阶的第5个支撑梁
         beamPt = New PointF(baseX + baseL * 13.5F, baseY)
@@ -762,7 +766,7 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(sizeTextBox)
         g.DrawLine(beamPen, beamPt.X, beamPt.Y + b * 5, beamPt.X + baseL * 2, beamPt.Y + b * 5)
         beamTextPt = GetTextPt(New PointF(beamPt.X, beamPt.Y + b * 5), New PointF(beamPt.X + baseL * 2, beamPt.Y + b * 5))
-        g.DrawString("TL5", New Font("宋体", fontSize), Brushes.LightBlue, beamTextPt.X - baseL * 0.5F, beamTextPt.Y)
+        g.DrawString("TL5", textFont, Brushes.LightBlue, beamTextPt.X - baseL * 0.5F, beamTextPt.Y)
 
         '第一阶的第6个支撑梁
         beamPt = New PointF(baseX + baseL * 16.5F, baseY)
@@ -789,7 +793,7 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(sizeTextBox)
         g.DrawLine(beamPen, beamPt.X, beamPt.Y + b * 5, beamPt.X + baseL * 2, beamPt.Y + b * 5)
         beamTextPt = GetTextPt(New PointF(beamPt.X, beamPt.Y + b * 5), New PointF(beamPt.X + baseL * 2, beamPt.Y + b * 5))
-        g.DrawString("TL6", New Font("宋体", fontSize), Brushes.LightBlue, beamTextPt.X - baseL * 0.5F, beamTextPt.Y)
+        g.DrawString("TL6", textFont, Brushes.LightBlue, beamTextPt.X - baseL * 0.5F, beamTextPt.Y)
 
 
         ' Boxes were added to the panel in drawing order, so textCol receives them in this order,
@@ -801,6 +805,11 @@ Partial Public Class FuncGraphyClass
                 textCol.Add(CType(pnlshow.Controls(index), TextBox))
             Next
         End If
+        beamPen.Dispose()
+        columnFont.Dispose()
+        titleFont.Dispose()
+        labelFont.Dispose()
+        textFont.Dispose()
     End Sub
 
 End Class
