@@ -33,6 +33,7 @@ Partial Public Class FuncGraphyClass
         Dim size02 As Single = Width / 30
         ' Clearing first keeps text boxes from an earlier sketch off the panel, so textCol only
         ' receives the boxes placed here.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         pta = Nothing
         ptb = Nothing
@@ -45,18 +46,19 @@ Partial Public Class FuncGraphyClass
         ' 0, so the clamp to 1 is needed because a Font needs a size above zero.
         Dim fontsize As Integer = Width / 30 - 2
         If fontsize < 1 Then fontsize = 1
+        Dim fntPlan As New Font("宋体", fontsize)
         pta = New PointF(l + size01 * 2, w)
         ptb = New PointF(l + size01 * 7, w)
         ' The plan beam boxes are 5 units wide and one unit tall, and the label starts 1.5 units
         ' in.
         g.DrawRectangle(Pens.LightBlue, pta.X, pta.Y, size01 * 5, size02)
         ptc = GetTextPt(pta, ptb)
-        g.DrawString("TL1", New Font("宋体", fontsize), Brushes.LightBlue, pta.X + size01 * 1.5F, pta.Y)
+        g.DrawString("TL1", fntPlan, Brushes.LightBlue, pta.X + size01 * 1.5F, pta.Y)
         pta = New PointF(l + size01 * 2, w + size02 * 15)
         ptb = New PointF(l + size01 * 7, w + size02 * 15)
         g.DrawRectangle(Pens.LightBlue, pta.X, pta.Y, size01 * 5, size02)
         ptc = GetTextPt(pta, ptb)
-        g.DrawString("TL2", New Font("宋体", fontsize), Brushes.LightBlue, pta.X + size01 * 1.5F, pta.Y)
+        g.DrawString("TL2", fntPlan, Brushes.LightBlue, pta.X + size01 * 1.5F, pta.Y)
 
         ' The plan flights span x from 2.5 to 6.5 units, between the TL1 box at row 0 and the TL2
         ' box at row 15.
@@ -174,13 +176,16 @@ Partial Public Class FuncGraphyClass
         size02 = Width / 20
         fontsize = Width / 20 - 2
         If fontsize < 1 Then fontsize = 1
+        Dim fnt As New Font("宋体", fontsize)
+        Dim fntLabel As New Font("宋体", fontsize + 1)
+        Dim fntTitle As New Font("宋体", fontsize + 2)
 
         ' The title sits four rows above w, so it lies above the Length by Width area.
-        g.DrawString("三跑直行楼梯(无墙)", New Font("宋体", fontsize + 2), Brushes.White, l, w - size02 * 4)
+        g.DrawString("三跑直行楼梯(无墙)", fntTitle, Brushes.White, l, w - size02 * 4)
 
         ' The label rows start at w + 13 * Width / 20 = w + 0.65 * Width. That is below the plan,
         ' whose lowest dimension line sits at w + 17 * Width / 30, about w + 0.57 * Width.
-        g.DrawString("梯段阶数n1=", New Font("宋体", fontsize + 1), Brushes.White, l, w + size02 * 13)
+        g.DrawString("梯段阶数n1=", fntLabel, Brushes.White, l, w + size02 * 13)
         pta = New PointF(l + size01 * 5, w + size02 * 13)
         ptb = pta
         textid = 24
@@ -189,7 +194,7 @@ Partial Public Class FuncGraphyClass
         txtbox.Location = New Point(ptc.X, ptc.Y)
         pnlshow.Controls.Add(txtbox)
 
-        g.DrawString("梯段阶数n2=", New Font("宋体", fontsize + 1), Brushes.White, l, w + size02 * 15)
+        g.DrawString("梯段阶数n2=", fntLabel, Brushes.White, l, w + size02 * 15)
         pta = New PointF(l + size01 * 5, w + size02 * 15)
         ptb = pta
         textid = 25
@@ -198,7 +203,7 @@ Partial Public Class FuncGraphyClass
         txtbox.Location = New Point(ptc.X, ptc.Y)
         pnlshow.Controls.Add(txtbox)
 
-        g.DrawString("梯段阶数n3=", New Font("宋体", fontsize + 1), Brushes.White, l, w + size02 * 17)
+        g.DrawString("梯段阶数n3=", fntLabel, Brushes.White, l, w + size02 * 17)
         pta = New PointF(l + size01 * 5, w + size02 * 17)
         ptb = pta
         textid = 26
@@ -207,7 +212,7 @@ Partial Public Class FuncGraphyClass
         txtbox.Location = New Point(ptc.X, ptc.Y)
         pnlshow.Controls.Add(txtbox)
 
-        g.DrawString("栏杆高度:", New Font("宋体", fontsize + 1), Brushes.White, l, w + size02 * 19)
+        g.DrawString("栏杆高度:", fntLabel, Brushes.White, l, w + size02 * 19)
         pta = New PointF(l + size01 * 5, w + size02 * 19)
         ptb = pta
         textid = 27
@@ -216,7 +221,7 @@ Partial Public Class FuncGraphyClass
         txtbox.Location = New Point(ptc.X, ptc.Y)
         pnlshow.Controls.Add(txtbox)
 
-        g.DrawString("扶手距边:", New Font("宋体", fontsize + 1), Brushes.White, l, w + size02 * 21)
+        g.DrawString("扶手距边:", fntLabel, Brushes.White, l, w + size02 * 21)
         pta = New PointF(l + size01 * 5, w + size02 * 21)
         ptb = pta
         textid = 28
@@ -414,7 +419,7 @@ Partial Public Class FuncGraphyClass
         ptb = New PointF(p7.X + size01, p7.Y - size02)
         g.DrawLine(Pens.White, pta, ptb)
         DrawBZLine(pta, False)
-        g.DrawString("b2=", New Font("宋体", fontsize), Brushes.White, p7.X - size01 * 2, p7.Y - size02 * 2)
+        g.DrawString("b2=", fnt, Brushes.White, p7.X - size01 * 2, p7.Y - size02 * 2)
         textid = 16
         txtbox = GetTextBox(textid + 1, sizes(textid))
         ptc = GetTextPt(pta, ptb)
@@ -426,7 +431,7 @@ Partial Public Class FuncGraphyClass
         ptb = New PointF(p7.X + size01, p7.Y - size02)
         g.DrawLine(Pens.White, pta, ptb)
         DrawBZLine(pta, False)
-        g.DrawString("b3=", New Font("宋体", fontsize), Brushes.White, p7.X - size01 * 2, p7.Y - size02 * 2)
+        g.DrawString("b3=", fnt, Brushes.White, p7.X - size01 * 2, p7.Y - size02 * 2)
         textid = 12
         txtbox = GetTextBox(textid + 1, sizes(textid))
         ptc = GetTextPt(pta, ptb)
@@ -438,7 +443,7 @@ Partial Public Class FuncGraphyClass
         ptb = New PointF(p7.X + size01, p7.Y - size02)
         g.DrawLine(Pens.White, pta, ptb)
         DrawBZLine(pta, False)
-        g.DrawString("b1=", New Font("宋体", fontsize), Brushes.White, p7.X - size01 * 2, p7.Y - size02 * 2)
+        g.DrawString("b1=", fnt, Brushes.White, p7.X - size01 * 2, p7.Y - size02 * 2)
         textid = 20
         txtbox = GetTextBox(textid + 1, sizes(textid))
         ptc = GetTextPt(pta, ptb)
@@ -452,7 +457,7 @@ Partial Public Class FuncGraphyClass
         ptb = New PointF(p8.X, p8.Y - size02)
         g.DrawLine(Pens.White, pta, ptb)
         DrawBZLine(ptb, True)
-        g.DrawString("h2=", New Font("宋体", fontsize), Brushes.White, p8.X - size01 * 2, p8.Y - size02)
+        g.DrawString("h2=", fnt, Brushes.White, p8.X - size01 * 2, p8.Y - size02)
 
         textid = 17
         txtbox = GetTextBox(textid + 1, sizes(textid))
@@ -465,7 +470,7 @@ Partial Public Class FuncGraphyClass
         ptb = New PointF(p8.X, p8.Y - size02)
         g.DrawLine(Pens.White, pta, ptb)
         DrawBZLine(ptb, True)
-        g.DrawString("h3=", New Font("宋体", fontsize), Brushes.White, p8.X - size01 * 2, p8.Y - size02)
+        g.DrawString("h3=", fnt, Brushes.White, p8.X - size01 * 2, p8.Y - size02)
 
         textid = 13
         txtbox = GetTextBox(textid + 1, sizes(textid))
@@ -478,7 +483,7 @@ Partial Public Class FuncGraphyClass
         ptb = New PointF(p8.X, p8.Y - size02)
         g.DrawLine(Pens.White, pta, ptb)
         DrawBZLine(ptb, True)
-        g.DrawString("h1=", New Font("宋体", fontsize), Brushes.White, p8.X - size01 * 2, p8.Y - size02)
+        g.DrawString("h1=", fnt, Brushes.White, p8.X - size01 * 2, p8.Y - size02)
 
         textid = 21
         txtbox = GetTextBox(textid + 1, sizes(textid))
@@ -491,7 +496,7 @@ Partial Public Class FuncGraphyClass
         g.DrawLine(Pens.White, pta.X, pta.Y, ptb.X, ptb.Y)
         DrawBZLine(pta, True)
         DrawBZLine(ptb, True)
-        textid = 28
+        textid = 15
         txtbox = GetTextBox(textid + 1, sizes(textid))
         ptc = GetTextPt(pta, ptb)
         txtbox.Location = New Point(ptc.X, ptc.Y)
@@ -505,7 +510,7 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(pta, False)
         DrawBZLine(ptb, False)
         ptc = GetTextPt(pta, ptb)
-        g.DrawString("(n1-1)*b1", New Font("宋体", fontsize), Brushes.Red, ptc.X - size01, ptc.Y)
+        g.DrawString("(n1-1)*b1", fnt, Brushes.Red, ptc.X - size01, ptc.Y)
 
         pta = New PointF(ptsl2(ptsl2.Length - 1).X, pt2.Y + size02 * 2)
         ptb = New PointF(ptsTL1(ptsTL1.Length - 1).X, pt2.Y + size02 * 2)
@@ -513,7 +518,7 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(pta, False)
         DrawBZLine(ptb, False)
         ptc = GetTextPt(pta, ptb)
-        g.DrawString("(n2-1)*b2", New Font("宋体", fontsize), Brushes.Red, ptc.X - size01, ptc.Y)
+        g.DrawString("(n2-1)*b2", fnt, Brushes.Red, ptc.X - size01, ptc.Y)
 
         pta = New PointF(ptsl1(ptsl1.Length - 1).X, pt2.Y + size02 * 2)
         ptb = New PointF(ptsl1(0).X - size01, pt2.Y + size02 * 2)
@@ -521,13 +526,13 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(pta, False)
         DrawBZLine(ptb, False)
         ptc = GetTextPt(pta, ptb)
-        g.DrawString("(n3-1)*b3", New Font("宋体", fontsize), Brushes.Red, ptc.X - size01, ptc.Y)
+        g.DrawString("(n3-1)*b3", fnt, Brushes.Red, ptc.X - size01, ptc.Y)
 
 
         g.DrawLine(Pens.White, pt2.X + CSng(Length / 40), pt2.Y + CSng(Width / 40), pt2.X + CSng(Length / 40), pt2.Y + size02 * 2 + CSng(Width / 40))
         g.DrawLine(Pens.White, pt0.X + CSng(Length / 40), pt0.Y + CSng(Width / 40), pt0.X + CSng(Length / 40), pt0.Y + size02 * 4 + CSng(Width / 40))
-        g.DrawString("TL2", New Font("宋体", fontsize), Brushes.LightBlue, pt2.X + CSng(Length / 40), pt2.Y + size02 * 2 + CSng(Width / 40))
-        g.DrawString("TL1", New Font("宋体", fontsize), Brushes.LightBlue, pt0.X + CSng(Length / 40), pt0.Y + size02 * 4 + CSng(Width / 40))
+        g.DrawString("TL2", fnt, Brushes.LightBlue, pt2.X + CSng(Length / 40), pt2.Y + size02 * 2 + CSng(Width / 40))
+        g.DrawString("TL1", fnt, Brushes.LightBlue, pt0.X + CSng(Length / 40), pt0.Y + size02 * 4 + CSng(Width / 40))
 
         size02 = Width / 20
         size01 = Length / 20
@@ -562,7 +567,7 @@ Partial Public Class FuncGraphyClass
         ' outlines.
         g.DrawLine(pen1, p9.X, p9.Y + size02 * 5, p9.X + size01 * 2, p9.Y + size02 * 5)
         pt1 = GetTextPt(New PointF(p9.X, p9.Y + size02 * 5), New PointF(p9.X + size01 * 2, p9.Y + size02 * 5))
-        g.DrawString("TL1", New Font("宋体", fontsize), Brushes.LightBlue, pt1.X - size01 * 0.5F, pt1.Y)
+        g.DrawString("TL1", fnt, Brushes.LightBlue, pt1.X - size01 * 0.5F, pt1.Y)
         ' TL2 starts 3.5 units right of TL1. TL1 spans 2 units and its height dimension sits at
         ' 2.5, leaving a one-unit gap.
         p9 = New PointF(l2 + size01 * 3.5F, w2)
@@ -589,7 +594,12 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(txtbox)
         g.DrawLine(pen1, p9.X, p9.Y + size02 * 5, p9.X + size01 * 2, p9.Y + size02 * 5)
         pt1 = GetTextPt(New PointF(p9.X, p9.Y + size02 * 5), New PointF(p9.X + size01 * 2, p9.Y + size02 * 5))
-        g.DrawString("TL2", New Font("宋体", fontsize), Brushes.LightBlue, pt1.X - size01 * 0.5F, pt1.Y)
+        g.DrawString("TL2", fnt, Brushes.LightBlue, pt1.X - size01 * 0.5F, pt1.Y)
+        pen1.Dispose()
+        fntPlan.Dispose()
+        fnt.Dispose()
+        fntLabel.Dispose()
+        fntTitle.Dispose()
         ' Every control on the panel is cast to TextBox, so only text boxes may be added to
         ' pnlshow in this method, or the cast throws InvalidCastException. Boxes are appended in
         ' the order they were added to the panel, not in textid order, and anything already in

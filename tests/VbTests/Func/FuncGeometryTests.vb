@@ -104,4 +104,23 @@ Public Class FuncGeometryTests
             Assert.That(drawn, [Is].GreaterThan(50))
         End Using
     End Sub
+
+    <Test>
+    Public Sub ThreeFlightStairSketchGivesEverySizeItsOwnBox()
+        Using panel As New Panel With {.Width = 600, .Height = 400}
+            Dim sketch As New Func.FuncGraphyClass()
+            Dim bmp As Bitmap = Nothing
+            Dim sizes(32) As Integer
+            For i As Integer = 0 To 32
+                sizes(i) = 100 + i
+            Next
+            ' 109: the three-flight stair without walls; the dialog reads the values back by box name "1" to "33"
+            sketch.Drawgraphy(109, panel, bmp, sizes, 0, New Collection, New Collection)
+            Assert.That(panel.Controls.Count, [Is].EqualTo(33))
+            For n As Integer = 1 To 33
+                Assert.That(panel.Controls(CStr(n)), [Is].Not.Null, "box " & n)
+                Assert.That(panel.Controls(CStr(n)).Text, [Is].EqualTo(CStr(sizes(n - 1))), "box " & n)
+            Next
+        End Using
+    End Sub
 End Class
