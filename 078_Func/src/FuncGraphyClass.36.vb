@@ -38,25 +38,28 @@ Partial Public Class FuncGraphyClass
         '//确定字符大小
         Dim FontSize As Integer = Width / 20 - 2
         If FontSize < 1 Then FontSize = 1
+        Dim fontNormal As New Font("宋体", FontSize)
+        Dim fontLabel As New Font("宋体", FontSize + 1)
+        Dim fontTitle As New Font("宋体", FontSize + 2)
 
         '//楼板
         p1 = New System.Drawing.PointF(StartX + x * 2, StartY)
         p2 = New System.Drawing.PointF(StartX + x * 7.5, StartY)
         g.DrawRectangle(Pens.LightBlue, p1.X, p1.Y, x * 5.5, y)
         ptText = GetTextPt(p1, p2)
-        g.DrawString("TL3", New Font("宋体", FontSize), Brushes.LightBlue, p1.X + x * 2, p1.Y)
+        g.DrawString("TL3", fontNormal, Brushes.LightBlue, p1.X + x * 2, p1.Y)
 
         p1 = New System.Drawing.PointF(StartX + x * 2, StartY + y * 3)
         p2 = New System.Drawing.PointF(StartX + x * 7.5, StartY + y * 3)
         g.DrawRectangle(Pens.LightBlue, p1.X, p1.Y, x * 5.5, y)
         ptText = GetTextPt(p1, p2)
-        g.DrawString("TL1", New Font("宋体", FontSize), Brushes.LightBlue, p1.X + x * 2, p1.Y)
+        g.DrawString("TL1", fontNormal, Brushes.LightBlue, p1.X + x * 2, p1.Y)
 
         p1 = New System.Drawing.PointF(StartX + x * 2, StartY + y * 10)
         p2 = New System.Drawing.PointF(StartX + x * 7, StartY + y * 10)
         g.DrawRectangle(Pens.LightBlue, p1.X, p1.Y, x * 5.5, y)
         ptText = GetTextPt(p1, p2)
-        g.DrawString("TL2", New Font("宋体", FontSize), Brushes.LightBlue, p1.X + x * 2, p1.Y)
+        g.DrawString("TL2", fontNormal, Brushes.LightBlue, p1.X + x * 2, p1.Y)
 
         '//休息平台
         '//左支撑线
@@ -65,7 +68,7 @@ Partial Public Class FuncGraphyClass
         p1 = New System.Drawing.PointF(StartX + x * 2, StartY + y * 1.5)
         p2 = New System.Drawing.PointF(StartX + x * 7.5, StartY + y * 1.5)
         ptText = GetTextPt(p1, p2)
-        g.DrawString("休息平台", New Font("宋体", FontSize), Brushes.LightBlue, p1.X + x * 0.5, p1.Y)
+        g.DrawString("休息平台", fontNormal, Brushes.LightBlue, p1.X + x * 0.5, p1.Y)
 
         '//梯段1
         g.DrawLine(Pens.Yellow, StartX + x * 2.5, StartY + y * 4, StartX + x * 2.5, StartY + y * 10)
@@ -137,8 +140,8 @@ Partial Public Class FuncGraphyClass
         textBox.Location = New Point(ptText.X, ptText.Y)
         pnlshow.Controls.Add(textBox)
         '//标输出注
-        g.DrawString("标准双跑楼梯(类型一)", New Font("宋体", FontSize + 2), Brushes.White, StartX, StartY - y * 4)
-        g.DrawString("梯段阶数n1=", New Font("宋体", FontSize + 1), Brushes.White, StartX, StartY + y * 14)
+        g.DrawString("标准双跑楼梯(类型一)", fontTitle, Brushes.White, StartX, StartY - y * 4)
+        g.DrawString("梯段阶数n1=", fontLabel, Brushes.White, StartX, StartY + y * 14)
         p1 = New System.Drawing.PointF(StartX + x * 5, StartY + y * 14)
         ' Making p2 equal to p1 gives GetTextPt a zero-length segment, so the box sits 5 units
         ' right of its label on the same row.
@@ -150,7 +153,7 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(textBox)
 
 
-        g.DrawString("板搁置长度=", New Font("宋体", FontSize + 1), Brushes.White, StartX, StartY + y * 15.5)
+        g.DrawString("板搁置长度=", fontLabel, Brushes.White, StartX, StartY + y * 15.5)
         p1 = New System.Drawing.PointF(StartX + x * 5, StartY + y * 15.5)
         p2 = p1
         index = 11
@@ -160,7 +163,7 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(textBox)
 
 
-        g.DrawString("梁搁置长度=", New Font("宋体", FontSize + 1), Brushes.White, StartX, StartY + y * 17)
+        g.DrawString("梁搁置长度=", fontLabel, Brushes.White, StartX, StartY + y * 17)
         p1 = New System.Drawing.PointF(StartX + x * 5, StartY + y * 17)
         p2 = p1
         index = 12
@@ -169,7 +172,7 @@ Partial Public Class FuncGraphyClass
         textBox.Location = New Point(ptText.X, ptText.Y)
         pnlshow.Controls.Add(textBox)
 
-        g.DrawString("扶手高度=", New Font("宋体", FontSize + 1), Brushes.White, StartX, StartY + y * 18.5)
+        g.DrawString("扶手高度=", fontLabel, Brushes.White, StartX, StartY + y * 18.5)
         p1 = New System.Drawing.PointF(StartX + x * 5, StartY + y * 18.5)
         p2 = p1
         index = 13
@@ -177,7 +180,7 @@ Partial Public Class FuncGraphyClass
         ptText = GetTextPt(p1, p2)
         textBox.Location = New Point(ptText.X, ptText.Y)
         pnlshow.Controls.Add(textBox)
-        g.DrawString("扶手距边=", New Font("宋体", FontSize + 1), Brushes.White, StartX, StartY + y * 21)
+        g.DrawString("扶手距边=", fontLabel, Brushes.White, StartX, StartY + y * 21)
         p1 = New System.Drawing.PointF(StartX + x * 5, StartY + y * 21)
         p2 = p1
         index = 14
@@ -185,7 +188,7 @@ Partial Public Class FuncGraphyClass
         ptText = GetTextPt(p1, p2)
         textBox.Location = New Point(ptText.X, ptText.Y)
         pnlshow.Controls.Add(textBox)
-        g.DrawString("踢脚高度=", New Font("宋体", FontSize + 1), Brushes.White, StartX, StartY + y * 23.5)
+        g.DrawString("踢脚高度=", fontLabel, Brushes.White, StartX, StartY + y * 23.5)
         p1 = New System.Drawing.PointF(StartX + x * 5, StartY + y * 23.5)
         p2 = p1
         index = 15
@@ -207,7 +210,7 @@ Partial Public Class FuncGraphyClass
         p1 = New System.Drawing.PointF(gr1(0).X - x, gr1(0).Y + y)
         p2 = New System.Drawing.PointF(p1.X, p2.Y)
         ptText = GetTextPt(p1, p2)
-        g.DrawString("TL2", New Font("宋体", FontSize), Brushes.LightBlue, p1.X, p1.Y)
+        g.DrawString("TL2", fontNormal, Brushes.LightBlue, p1.X, p1.Y)
         '//下平台n1*h1
         p1 = New System.Drawing.PointF(gr1(gr1.Length - 1).X + x * 5, gr1(0).Y)
         p2 = New System.Drawing.PointF(p1.X, gr1(gr1.Length - 1).Y)
@@ -215,7 +218,7 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(p1, True)
         DrawBZLine(p2, True)
         ptText = GetTextPt(p1, p2)
-        g.DrawString("n1*h1", New Font("宋体", FontSize + 1), Brushes.White, ptText.X, ptText.Y)
+        g.DrawString("n1*h1", fontLabel, Brushes.White, ptText.X, ptText.Y)
         Dim p01 As New PointF(gr1(0).X, gr1(0).Y)
         Dim p02 As New PointF(gr1(0).X, gr1(0).Y + y * 3)
         Dim p03 As New PointF(p02.X + x, p02.Y)
@@ -237,12 +240,12 @@ Partial Public Class FuncGraphyClass
         p1 = New System.Drawing.PointF(gr2(1).X, gr2(1).Y)
         p2 = New System.Drawing.PointF(p1.X, p2.Y)
         ptText = GetTextPt(p1, p2)
-        g.DrawString("TL3", New Font("宋体", FontSize), Brushes.LightBlue, p1.X, p1.Y)
+        g.DrawString("TL3", fontNormal, Brushes.LightBlue, p1.X, p1.Y)
         '//梯面线
         p1 = New System.Drawing.PointF(gr2(7).X + x, gr2(7).Y)
         p2 = New System.Drawing.PointF(p1.X, p2.Y)
         ptText = GetTextPt(p1, p2)
-        g.DrawString("TL1", New Font("宋体", FontSize), Brushes.LightBlue, p1.X, p1.Y)
+        g.DrawString("TL1", fontNormal, Brushes.LightBlue, p1.X, p1.Y)
         p1 = New System.Drawing.PointF(gr2(0).X + x, gr2(0).Y)
         p2 = New System.Drawing.PointF(p1.X, p1.Y + y)
         g.DrawLine(Pens.White, p1.X, p1.Y, p2.X, p2.Y)
@@ -305,7 +308,7 @@ Partial Public Class FuncGraphyClass
         p2 = New PointF(ptTL.X + x, ptTL.Y - y)
         g.DrawLine(Pens.White, p1, p2)
         DrawBZLine(p1, False)
-        g.DrawString("b1=", New Font("宋体", FontSize), Brushes.White, ptTL.X - x * 2, ptTL.Y - y * 2)
+        g.DrawString("b1=", fontNormal, Brushes.White, ptTL.X - x * 2, ptTL.Y - y * 2)
         index = 4
         textBox = GetTextBox(CStr(index + 1), CStr(sizes(index)))
         ptText = GetTextPt(p1, p2)
@@ -318,7 +321,7 @@ Partial Public Class FuncGraphyClass
         p2 = New PointF(pRight0.X, pRight0.Y - y)
         g.DrawLine(Pens.White, p1, p2)
         DrawBZLine(p2, True)
-        g.DrawString("h1=", New Font("宋体", FontSize), Brushes.White, pRight0.X - x * 2, pRight0.Y - y)
+        g.DrawString("h1=", fontNormal, Brushes.White, pRight0.X - x * 2, pRight0.Y - y)
         index = 5
         textBox = GetTextBox(CStr(index + 1), CStr(sizes(index)))
         ptText = GetTextPt(p1, p2)
@@ -350,7 +353,7 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(p1, False)
         DrawBZLine(p2, False)
         ptText = GetTextPt(p1, p2)
-        g.DrawString("(n1-1)*b1", New Font("宋体", FontSize), Brushes.Red, ptText.X - x, ptText.Y)
+        g.DrawString("(n1-1)*b1", fontNormal, Brushes.Red, ptText.X - x, ptText.Y)
         '//设置小方块
         y = Width / 20
         x = Length / 20
@@ -393,7 +396,7 @@ Partial Public Class FuncGraphyClass
         '//标tl1
         g.DrawLine(pen, ptBox.X, ptBox.Y + y * 5, ptBox.X + x * 2, ptBox.Y + y * 5)
         point = GetTextPt(New PointF(ptBox.X, ptBox.Y + y * 5), New PointF(ptBox.X + x * 2, ptBox.Y + y * 5))
-        g.DrawString("TL1", New Font("宋体", FontSize), Brushes.LightBlue, point.X - x * 0.5, point.Y)
+        g.DrawString("TL1", fontNormal, Brushes.LightBlue, point.X - x * 0.5, point.Y)
 
         ptBox = New System.Drawing.PointF(StartX1 + x * 3.5, StartY1)
         g.DrawRectangle(Pens.LightBlue, ptBox.X, ptBox.Y, x * 2, y * 3)
@@ -423,7 +426,7 @@ Partial Public Class FuncGraphyClass
         '//标tl2
         g.DrawLine(pen, ptBox.X, ptBox.Y + y * 5, ptBox.X + x * 2, ptBox.Y + y * 5)
         point = GetTextPt(New PointF(ptBox.X, ptBox.Y + y * 5), New PointF(ptBox.X + x * 2, ptBox.Y + y * 5))
-        g.DrawString("TL2", New Font("宋体", FontSize), Brushes.LightBlue, point.X - x * 0.5, point.Y)
+        g.DrawString("TL2", fontNormal, Brushes.LightBlue, point.X - x * 0.5, point.Y)
 
         ptBox = New System.Drawing.PointF(StartX1 + x * 7, StartY1)
         g.DrawRectangle(Pens.LightBlue, ptBox.X, ptBox.Y, x * 2, y * 3)
@@ -453,7 +456,7 @@ Partial Public Class FuncGraphyClass
         '//标tl3
         g.DrawLine(pen, ptBox.X, ptBox.Y + y * 5, ptBox.X + x * 2, ptBox.Y + y * 5)
         point = GetTextPt(New PointF(ptBox.X, ptBox.Y + y * 5), New PointF(ptBox.X + x * 2, ptBox.Y + y * 5))
-        g.DrawString("TL3", New Font("宋体", FontSize), Brushes.LightBlue, point.X - x * 0.5, point.Y)
+        g.DrawString("TL3", fontNormal, Brushes.LightBlue, point.X - x * 0.5, point.Y)
 
         ' textCol receives the boxes in the order they were added, not in index order: 0, 1, 2, 3,
         ' 10 to 15, 7, 9, 6, 4, 5, 8, then 16 to 21. textCol is appended to, never cleared, and
@@ -466,6 +469,10 @@ Partial Public Class FuncGraphyClass
 
         End If
 
+        pen.Dispose()
+        fontNormal.Dispose()
+        fontLabel.Dispose()
+        fontTitle.Dispose()
     End Sub
 
 #End Region
