@@ -44,6 +44,7 @@ Partial Public Class FuncGraphyClass
 
         ' This must run before any box is added. The final loop collects every control on the
         ' panel, so controls left from an earlier sketch would be collected and cast as well.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         p1 = Nothing
         p2 = Nothing
@@ -56,26 +57,29 @@ Partial Public Class FuncGraphyClass
         ' and a Font of that size throws, so the value is clamped to 1.
         i = CInt(Width / 20 - 2)
         If i < 1 Then i = 1
+        Dim lblFont As New Font("宋体", i)
+        Dim lblFont1 As New Font("宋体", i + 1)
+        Dim lblFont2 As New Font("宋体", i + 2)
 
         p1 = New PointF(rectX + step1 * 2, rectY)
         p2 = New PointF(rectX + step1 * 7.5, rectY)
         g.DrawRectangle(Pens.LightBlue, p1.X, p1.Y, step1 * 5.5, step2)
 
         ptt1 = GetTextPt(p1, p2)
-        g.DrawString("TL3", New Font("宋体", i), Brushes.LightBlue, p1.X + step1 * 2, p1.Y)
+        g.DrawString("TL3", lblFont, Brushes.LightBlue, p1.X + step1 * 2, p1.Y)
 
         p1 = New PointF(rectX + step1 * 2, rectY + step2 * 3)
         p2 = New PointF(rectX + step1 * 7.5, rectY + step2 * 3)
         g.DrawRectangle(Pens.LightBlue, p1.X, p1.Y, step1 * 5.5, step2)
 
         ptt1 = GetTextPt(p1, p2)
-        g.DrawString("TL1", New Font("宋体", i), Brushes.LightBlue, p1.X + step1 * 2, p1.Y)
+        g.DrawString("TL1", lblFont, Brushes.LightBlue, p1.X + step1 * 2, p1.Y)
 
         p1 = New PointF(rectX + step1 * 2, rectY + step2 * 8)
         p2 = New PointF(rectX + step1 * 7, rectY + step2 * 8)
         g.DrawRectangle(Pens.LightBlue, p1.X, p1.Y, step1 * 5.5, step2)
         ptt1 = GetTextPt(p1, p2)
-        g.DrawString("TL2", New Font("宋体", i), Brushes.LightBlue, p1.X + step1 * 2, p1.Y)
+        g.DrawString("TL2", lblFont, Brushes.LightBlue, p1.X + step1 * 2, p1.Y)
 
 
         g.DrawLine(Pens.White, rectX + step1 * 2.5, rectY + step2 * 1, rectX + step1 * 2.5, rectY + step2 * 3)
@@ -83,7 +87,7 @@ Partial Public Class FuncGraphyClass
         p1 = New PointF(rectX + step1 * 2, rectY + step2 * 1.5)
         p2 = New PointF(rectX + step1 * 7.5, rectY + step2 * 1.5)
         ptt1 = GetTextPt(p1, p2)
-        g.DrawString("休息平台", New Font("宋体", i), Brushes.LightBlue, p1.X + step1 * 0.5, p1.Y)
+        g.DrawString("休息平台", lblFont, Brushes.LightBlue, p1.X + step1 * 0.5, p1.Y)
 
 
         g.DrawLine(Pens.Yellow, rectX + step1 * 2.5, rectY + step2 * 4, rectX + step1 * 2.5, rectY + step2 * 11)
@@ -179,11 +183,11 @@ Partial Public Class FuncGraphyClass
         textBox1.Location = New System.Drawing.Point(CInt(ptt1.X), CInt(ptt1.Y))
         pnlshow.Controls.Add(textBox1)
         ' The title sits four rows above the plan, two points larger than the labels.
-        g.DrawString("标准双跑楼梯(类型二)", New Font("宋体", i + 2), Brushes.White, rectX, rectY - step2 * 4)
+        g.DrawString("标准双跑楼梯(类型二)", lblFont2, Brushes.White, rectX, rectY - step2 * 4)
 
         ' Parameter rows sit 1.5 rows apart, with their boxes 5 units in. Both ends passed to
         ' GetTextPt are the same point.
-        g.DrawString("梯段阶数n1=", New Font("宋体", i + 1), Brushes.White, rectX, rectY + step2 * 14)
+        g.DrawString("梯段阶数n1=", lblFont1, Brushes.White, rectX, rectY + step2 * 14)
         p1 = New PointF(rectX + step1 * 5, rectY + step2 * 14)
         p2 = p1
         index1 = 17
@@ -192,7 +196,7 @@ Partial Public Class FuncGraphyClass
         textBox1.Location = New System.Drawing.Point(CInt(ptt1.X), CInt(ptt1.Y))
         pnlshow.Controls.Add(textBox1)
 
-        g.DrawString("梯段阶数n2=", New Font("宋体", i + 1), Brushes.White, rectX, rectY + step2 * 15.5)
+        g.DrawString("梯段阶数n2=", lblFont1, Brushes.White, rectX, rectY + step2 * 15.5)
         p1 = New PointF(rectX + step1 * 5, rectY + step2 * 15.5)
         p2 = p1
         index1 = 18
@@ -200,7 +204,7 @@ Partial Public Class FuncGraphyClass
         ptt1 = GetTextPt(p1, p2)
         textBox1.Location = New System.Drawing.Point(CInt(ptt1.X), CInt(ptt1.Y))
         pnlshow.Controls.Add(textBox1)
-        g.DrawString("板搁置长度=", New Font("宋体", i + 1), Brushes.White, rectX, rectY + step2 * 17)
+        g.DrawString("板搁置长度=", lblFont1, Brushes.White, rectX, rectY + step2 * 17)
         p1 = New PointF(rectX + step1 * 5, rectY + step2 * 17)
         p2 = p1
         index1 = 19
@@ -209,7 +213,7 @@ Partial Public Class FuncGraphyClass
         textBox1.Location = New System.Drawing.Point(CInt(ptt1.X), CInt(ptt1.Y))
         pnlshow.Controls.Add(textBox1)
 
-        g.DrawString("梁搁置长度=", New Font("宋体", i + 1), Brushes.White, rectX, rectY + step2 * 18.5)
+        g.DrawString("梁搁置长度=", lblFont1, Brushes.White, rectX, rectY + step2 * 18.5)
         p1 = New PointF(rectX + step1 * 5, rectY + step2 * 18.5)
         p2 = p1
         index1 = 20
@@ -219,7 +223,7 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(textBox1)
 
 
-        g.DrawString("扶手高度=", New Font("宋体", i + 1), Brushes.White, rectX, rectY + step2 * 20)
+        g.DrawString("扶手高度=", lblFont1, Brushes.White, rectX, rectY + step2 * 20)
         p1 = New PointF(rectX + step1 * 5, rectY + step2 * 20)
         p2 = p1
         index1 = 21
@@ -228,7 +232,7 @@ Partial Public Class FuncGraphyClass
         textBox1.Location = New System.Drawing.Point(CInt(ptt1.X), CInt(ptt1.Y))
         pnlshow.Controls.Add(textBox1)
 
-        g.DrawString("扶手距边=", New Font("宋体", i + 1), Brushes.White, rectX, rectY + step2 * 21.5)
+        g.DrawString("扶手距边=", lblFont1, Brushes.White, rectX, rectY + step2 * 21.5)
         p1 = New PointF(rectX + step1 * 5, rectY + step2 * 21.5)
         p2 = p1
         index1 = 22
@@ -237,7 +241,7 @@ Partial Public Class FuncGraphyClass
         textBox1.Location = New System.Drawing.Point(CInt(ptt1.X), CInt(ptt1.Y))
         pnlshow.Controls.Add(textBox1)
 
-        g.DrawString("踢脚高度=", New Font("宋体", i + 1), Brushes.White, rectX, rectY + step2 * 23)
+        g.DrawString("踢脚高度=", lblFont1, Brushes.White, rectX, rectY + step2 * 23)
         p1 = New PointF(rectX + step1 * 5, rectY + step2 * 23)
         p2 = p1
         index1 = 23
@@ -256,7 +260,7 @@ Partial Public Class FuncGraphyClass
         p1 = New PointF(ponintRollSteps(0).X - step1 * 4, ponintRollSteps(0).Y + step2)
         p2 = New PointF(p1.X, p2.Y)
         ptt1 = GetTextPt(p1, p2)
-        g.DrawString("TL2", New Font("宋体", i), Brushes.LightBlue, p1.X, p1.Y)
+        g.DrawString("TL2", lblFont, Brushes.LightBlue, p1.X, p1.Y)
 
         p1 = New PointF(ponintRollSteps(ponintRollSteps.Length - 1).X + step1 * 5, ponintRollSteps(0).Y)
         p2 = New PointF(p1.X, ponintRollSteps(ponintRollSteps.Length - 1).Y)
@@ -300,12 +304,12 @@ Partial Public Class FuncGraphyClass
         p1 = New PointF(ponintRollSteps11(1).X, ponintRollSteps11(1).Y)
         p2 = New PointF(p1.X, p2.Y)
         ptt1 = GetTextPt(p1, p2)
-        g.DrawString("TL3", New Font("宋体", i), Brushes.LightBlue, p1.X, p1.Y)
+        g.DrawString("TL3", lblFont, Brushes.LightBlue, p1.X, p1.Y)
 
         p1 = New PointF(ponintRollSteps11(7).X + step1, ponintRollSteps11(7).Y)
         p2 = New PointF(p1.X, p2.Y)
         ptt1 = GetTextPt(p1, p2)
-        g.DrawString("TL1", New Font("宋体", i), Brushes.LightBlue, p1.X, p1.Y)
+        g.DrawString("TL1", lblFont, Brushes.LightBlue, p1.X, p1.Y)
 
         p1 = New PointF(ponintRollSteps11(0).X + step1, ponintRollSteps11(0).Y)
         p2 = New PointF(p1.X, p1.Y + step2)
@@ -395,7 +399,7 @@ Partial Public Class FuncGraphyClass
         p2 = New PointF(p21.X + step1, p21.Y - step2)
         g.DrawLine(Pens.White, p1, p2)
         Call DrawBZLine(p1, False)
-        g.DrawString("b1=", New Font("宋体", i), Brushes.White, p21.X - step1 * 1.5, p21.Y - step2 * 2)
+        g.DrawString("b1=", lblFont, Brushes.White, p21.X - step1 * 1.5, p21.Y - step2 * 2)
 
         index1 = 6
         textBox1 = Me.GetTextBox(CStr(index1 + 1), CStr(sizes(index1)))
@@ -408,7 +412,7 @@ Partial Public Class FuncGraphyClass
         p2 = New PointF(p21.X + step1, p21.Y - step2)
         g.DrawLine(Pens.White, p1, p2)
         Call DrawBZLine(p1, False)
-        g.DrawString("b2=", New Font("宋体", i), Brushes.White, p21.X - step1 * 1.5, p21.Y - step2 * 2)
+        g.DrawString("b2=", lblFont, Brushes.White, p21.X - step1 * 1.5, p21.Y - step2 * 2)
 
         index1 = 10
         textBox1 = Me.GetTextBox(CStr(index1 + 1), CStr(sizes(index1)))
@@ -421,7 +425,7 @@ Partial Public Class FuncGraphyClass
         p2 = New PointF(p23.X, p23.Y - step2)
         g.DrawLine(Pens.White, p1, p2)
         Call DrawBZLine(p2, True)
-        g.DrawString("h1=", New Font("宋体", i), Brushes.White, p23.X - step1 * 1.5, p23.Y - step2)
+        g.DrawString("h1=", lblFont, Brushes.White, p23.X - step1 * 1.5, p23.Y - step2)
 
         index1 = 7
         textBox1 = Me.GetTextBox(CStr(index1 + 1), CStr(sizes(index1)))
@@ -434,7 +438,7 @@ Partial Public Class FuncGraphyClass
         p2 = New PointF(p23.X, p23.Y - step2)
         g.DrawLine(Pens.White, p1, p2)
         Call DrawBZLine(p2, True)
-        g.DrawString("h2=", New Font("宋体", i), Brushes.White, p23.X - step1 * 1.5, p23.Y - step2)
+        g.DrawString("h2=", lblFont, Brushes.White, p23.X - step1 * 1.5, p23.Y - step2)
 
         index1 = 11
         textBox1 = Me.GetTextBox(CStr(index1 + 1), CStr(sizes(index1)))
@@ -474,7 +478,7 @@ Partial Public Class FuncGraphyClass
         Call DrawBZLine(p1, False)
         Call DrawBZLine(p2, False)
         ptt1 = GetTextPt(p1, p2)
-        g.DrawString("(n1-1)*b1", New Font("宋体", i), Brushes.Red, ptt1.X - step1, ptt1.Y)
+        g.DrawString("(n1-1)*b1", lblFont, Brushes.Red, ptt1.X - step1, ptt1.Y)
 
         p1 = New PointF(ponintRollSteps(0).X + step1, ponintRollSteps(0).Y - step2 * 3)
         p2 = New PointF(ponintRollSteps(ponintRollSteps.Length - 1).X, p1.Y)
@@ -482,7 +486,7 @@ Partial Public Class FuncGraphyClass
         Call DrawBZLine(p1, False)
         Call DrawBZLine(p2, False)
         ptt1 = GetTextPt(p1, p2)
-        g.DrawString("(n2-1)*b2", New Font("宋体", i), Brushes.Red, ptt1.X - step1, ptt1.Y)
+        g.DrawString("(n2-1)*b2", lblFont, Brushes.Red, ptt1.X - step1, ptt1.Y)
 
         ' These are recomputed from the unchanged Length and Width, so the values equal those at
         ' the start.
@@ -530,7 +534,7 @@ Partial Public Class FuncGraphyClass
         ' beam name.
         g.DrawLine(pen1, p00.X, p00.Y + step2 * 5, p00.X + step1 * 2, p00.Y + step2 * 5)
         ptt1 = GetTextPt(New PointF(p00.X, p00.Y + step2 * 5), New PointF(p00.X + step1 * 2, p00.Y + step2 * 5))
-        g.DrawString("TL1", New Font("宋体", i), Brushes.LightBlue, ptt1.X - step1 * 0.5, ptt1.Y)
+        g.DrawString("TL1", lblFont, Brushes.LightBlue, ptt1.X - step1 * 0.5, ptt1.Y)
 
         p00 = New PointF(rectX + step1 * 3.5, rectY)
         g.DrawRectangle(Pens.LightBlue, p00.X, p00.Y, step1 * 2, step2 * 3)
@@ -559,7 +563,7 @@ Partial Public Class FuncGraphyClass
 
         g.DrawLine(pen1, p00.X, p00.Y + step2 * 5, p00.X + step1 * 2, p00.Y + step2 * 5)
         ptt1 = GetTextPt(New PointF(p00.X, p00.Y + step2 * 5), New PointF(p00.X + step1 * 2, p00.Y + step2 * 5))
-        g.DrawString("TL2", New Font("宋体", i), Brushes.LightBlue, ptt1.X - step1 * 0.5, ptt1.Y)
+        g.DrawString("TL2", lblFont, Brushes.LightBlue, ptt1.X - step1 * 0.5, ptt1.Y)
 
         p00 = New PointF(rectX + step1 * 7, rectY)
         g.DrawRectangle(Pens.LightBlue, p00.X, p00.Y, step1 * 2, step2 * 3)
@@ -588,7 +592,7 @@ Partial Public Class FuncGraphyClass
 
         g.DrawLine(pen1, p00.X, p00.Y + step2 * 5, p00.X + step1 * 2, p00.Y + step2 * 5)
         ptt1 = GetTextPt(New PointF(p00.X, p00.Y + step2 * 5), New PointF(p00.X + step1 * 2, p00.Y + step2 * 5))
-        g.DrawString("TL3", New Font("宋体", i), Brushes.LightBlue, ptt1.X - step1 * 0.5, ptt1.Y)
+        g.DrawString("TL3", lblFont, Brushes.LightBlue, ptt1.X - step1 * 0.5, ptt1.Y)
 
         ' Every control on the panel is cast to TextBox. This holds only because the panel was
         ' cleared first and nothing but text boxes is added afterwards. Boxes are collected in the
@@ -600,6 +604,11 @@ Partial Public Class FuncGraphyClass
                 textCol.Add(CType(pnlshow.Controls(index1), TextBox))
             Next
         End If
+
+        pen1.Dispose()
+        lblFont.Dispose()
+        lblFont1.Dispose()
+        lblFont2.Dispose()
 
     End Sub
 
