@@ -46,6 +46,9 @@ Partial Public Class FuncGraphyClass
         Dim pt11 As PointF
         Dim pt12 As PointF
         Dim txtbox As TextBox
+        Dim labelFont As Font
+        Dim labelFont1 As Font
+        Dim titleFont As Font
 
         b = a / 5
         c = b / 4
@@ -54,6 +57,7 @@ Partial Public Class FuncGraphyClass
         ''''踏步宽度
         stepWidth = Length / 20
         ''''清空面板
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         ''''初始化
         pt1 = New PointF(0, 0)
@@ -73,6 +77,9 @@ Partial Public Class FuncGraphyClass
         If fontsize < 1 Then
             fontsize = 1
         End If
+        labelFont = New Font("宋体", fontsize)
+        labelFont1 = New Font("宋体", fontsize + 1)
+        titleFont = New Font("宋体", fontsize + 2)
 
 
         ' x0, y0 is the top-left of a Length by Width area centred on CenterPt. Every position
@@ -84,26 +91,26 @@ Partial Public Class FuncGraphyClass
         pt2 = New PointF(x0 + stepWidth * 7.5, y0)
         g.DrawRectangle(Pens.LightBlue, pt1.X, pt1.Y, stepWidth * 5.5, gh)
         pt11 = GetTextPt(pt1, pt2)
-        g.DrawString("TL3", New Font("宋体", fontsize), Brushes.LightBlue, pt1.X + stepWidth * 2, pt1.Y)
+        g.DrawString("TL3", labelFont, Brushes.LightBlue, pt1.X + stepWidth * 2, pt1.Y)
         '''''休息平台一标高
         pt1 = New PointF(x0 + stepWidth * 2, y0 + gh * 3)
         pt2 = New PointF(x0 + stepWidth * 7.5, y0 + gh * 3)
         g.DrawRectangle(Pens.LightBlue, pt1.X, pt1.Y, stepWidth * 5.5, gh)
         pt11 = GetTextPt(pt1, pt2)
-        g.DrawString("TL1", New Font("宋体", fontsize), Brushes.LightBlue, pt1.X + stepWidth * 2, pt1.Y)
+        g.DrawString("TL1", labelFont, Brushes.LightBlue, pt1.X + stepWidth * 2, pt1.Y)
         '''''下层休息平台标高
         pt1 = New PointF(x0 + stepWidth * 2, y0 + gh * 8)
         pt2 = New PointF(x0 + stepWidth * 7, y0 + gh * 8)
         g.DrawRectangle(Pens.LightBlue, pt1.X, pt1.Y, stepWidth * 5.5, gh)
         pt11 = GetTextPt(pt1, pt2)
-        g.DrawString("TL2", New Font("宋体", fontsize), Brushes.LightBlue, pt1.X + stepWidth * 2, pt1.Y)
+        g.DrawString("TL2", labelFont, Brushes.LightBlue, pt1.X + stepWidth * 2, pt1.Y)
         '''''休息平台尺寸
         g.DrawLine(Pens.White, x0 + stepWidth * 2.5, y0 + gh, x0 + stepWidth * 2.5, y0 + gh * 3)
         g.DrawLine(Pens.White, x0 + stepWidth * 7, y0 + gh, x0 + stepWidth * 7, y0 + gh * 3)
         pt1 = New PointF(x0 + stepWidth * 2, y0 + gh * 1.5)
         pt2 = New PointF(x0 + stepWidth * 7.5, y0 + gh * 1.5)
         pt11 = GetTextPt(pt1, pt2)
-        g.DrawString("休息平台", New Font("宋体", fontsize), Brushes.LightBlue, pt1.X + stepWidth * 0.5, pt1.Y)
+        g.DrawString("休息平台", labelFont, Brushes.LightBlue, pt1.X + stepWidth * 0.5, pt1.Y)
         '''''辅助对话框尺寸
         g.DrawLine(Pens.Yellow, x0 + stepWidth * 2.5, y0 + gh * 4, x0 + stepWidth * 2.5, y0 + gh * 11)
         g.DrawLine(Pens.Yellow, x0 + stepWidth * 4.5, y0 + gh * 4, x0 + stepWidth * 4.5, y0 + gh * 11)
@@ -186,10 +193,10 @@ Partial Public Class FuncGraphyClass
         txtbox.Location = New Point(pt11.X, pt11.Y)
         pnlshow.Controls.Add(txtbox)
         '''''标题及底部文字
-        g.DrawString("标准双跑楼梯(类型三)", New Font("宋体", fontsize + 2), Brushes.White, x0, y0 - gh * 4)
+        g.DrawString("标准双跑楼梯(类型三)", titleFont, Brushes.White, x0, y0 - gh * 4)
         ' These labels stand 1.5 gh apart from row 14 to row 23, each with its box 5 stepWidth
         ' right of x0. With gh 20 the rows lie 280 to 460 below y0.
-        g.DrawString("梯段阶数n1=", New Font("宋体", fontsize + 1), Brushes.White, x0, y0 + gh * 14)
+        g.DrawString("梯段阶数n1=", labelFont1, Brushes.White, x0, y0 + gh * 14)
         pt1 = New PointF(x0 + stepWidth * 5, y0 + gh * 14)
         pt2 = pt1
         j = 16
@@ -197,7 +204,7 @@ Partial Public Class FuncGraphyClass
         pt11 = GetTextPt(pt1, pt2)
         txtbox.Location = New Point(pt11.X, pt11.Y)
         pnlshow.Controls.Add(txtbox)
-        g.DrawString("梯段阶数n2=", New Font("宋体", fontsize + 1), Brushes.White, x0, y0 + gh * 15.5)
+        g.DrawString("梯段阶数n2=", labelFont1, Brushes.White, x0, y0 + gh * 15.5)
         pt1 = New PointF(x0 + stepWidth * 5, y0 + gh * 15.5)
         pt2 = pt1
         j = 17
@@ -205,7 +212,7 @@ Partial Public Class FuncGraphyClass
         pt11 = GetTextPt(pt1, pt2)
         txtbox.Location = New Point(pt11.X, pt11.Y)
         pnlshow.Controls.Add(txtbox)
-        g.DrawString("板搁置长度=", New Font("宋体", fontsize + 1), Brushes.White, x0, y0 + gh * 17)
+        g.DrawString("板搁置长度=", labelFont1, Brushes.White, x0, y0 + gh * 17)
         pt1 = New PointF(x0 + stepWidth * 5, y0 + gh * 17)
         pt2 = pt1
         j = 18
@@ -213,7 +220,7 @@ Partial Public Class FuncGraphyClass
         pt11 = GetTextPt(pt1, pt2)
         txtbox.Location = New Point(pt11.X, pt11.Y)
         pnlshow.Controls.Add(txtbox)
-        g.DrawString("梁搁置长度=", New Font("宋体", fontsize + 1), Brushes.White, x0, y0 + gh * 18.5)
+        g.DrawString("梁搁置长度=", labelFont1, Brushes.White, x0, y0 + gh * 18.5)
         pt1 = New PointF(x0 + stepWidth * 5, y0 + gh * 18.5)
         pt2 = pt1
         j = 19
@@ -221,7 +228,7 @@ Partial Public Class FuncGraphyClass
         pt11 = GetTextPt(pt1, pt2)
         txtbox.Location = New Point(pt11.X, pt11.Y)
         pnlshow.Controls.Add(txtbox)
-        g.DrawString("扶手高度=", New Font("宋体", fontsize + 1), Brushes.White, x0, y0 + gh * 20)
+        g.DrawString("扶手高度=", labelFont1, Brushes.White, x0, y0 + gh * 20)
         pt1 = New PointF(x0 + stepWidth * 5, y0 + gh * 20)
         pt2 = pt1
         j = 20
@@ -229,7 +236,7 @@ Partial Public Class FuncGraphyClass
         pt11 = GetTextPt(pt1, pt2)
         txtbox.Location = New Point(pt11.X, pt11.Y)
         pnlshow.Controls.Add(txtbox)
-        g.DrawString("扶手距边=", New Font("宋体", fontsize + 1), Brushes.White, x0, y0 + gh * 21.5)
+        g.DrawString("扶手距边=", labelFont1, Brushes.White, x0, y0 + gh * 21.5)
         pt1 = New PointF(x0 + stepWidth * 5, y0 + gh * 21.5)
         pt2 = pt1
         j = 21
@@ -237,7 +244,7 @@ Partial Public Class FuncGraphyClass
         pt11 = GetTextPt(pt1, pt2)
         txtbox.Location = New Point(pt11.X, pt11.Y)
         pnlshow.Controls.Add(txtbox)
-        g.DrawString("踢脚高度=", New Font("宋体", fontsize + 1), Brushes.White, x0, y0 + gh * 23)
+        g.DrawString("踢脚高度=", labelFont1, Brushes.White, x0, y0 + gh * 23)
         pt1 = New PointF(x0 + stepWidth * 5, y0 + gh * 23)
         pt2 = pt1
         j = 22
@@ -256,7 +263,7 @@ Partial Public Class FuncGraphyClass
         pt1 = New PointF(rgf(0).X - stepWidth * 4, rgf(0).Y + gh)
         pt2 = New PointF(pt1.X, pt2.Y)
         pt11 = GetTextPt(pt1, pt2)
-        g.DrawString("TL2", New Font("宋体", fontsize), Brushes.LightBlue, pt1.X, pt1.Y)
+        g.DrawString("TL2", labelFont, Brushes.LightBlue, pt1.X, pt1.Y)
         pt1 = New PointF(rgf(rgf.Length - 1).X + stepWidth * 5, rgf(0).Y)
         pt2 = New PointF(pt1.X, rgf(rgf.Length - 1).Y)
         g.DrawLine(Pens.White, pt1.X, pt1.Y, pt2.X, pt2.Y)
@@ -287,11 +294,11 @@ Partial Public Class FuncGraphyClass
         pt1 = New PointF(rgfD(1).X, rgfD(1).Y)
         pt2 = New PointF(pt1.X, pt2.Y)
         pt11 = GetTextPt(pt1, pt2)
-        g.DrawString("TL3", New Font("宋体", fontsize), Brushes.LightBlue, pt1.X, pt1.Y)
+        g.DrawString("TL3", labelFont, Brushes.LightBlue, pt1.X, pt1.Y)
         pt1 = New PointF(rgfD(7).X + stepWidth, rgfD(7).Y)
         pt2 = New PointF(pt1.X, pt2.Y)
         pt11 = GetTextPt(pt1, pt2)
-        g.DrawString("TL1", New Font("宋体", fontsize), Brushes.LightBlue, pt1.X, pt1.Y)
+        g.DrawString("TL1", labelFont, Brushes.LightBlue, pt1.X, pt1.Y)
         pt1 = New PointF(rgfD(0).X + stepWidth, rgfD(0).Y)
         pt2 = New PointF(pt1.X, pt1.Y + gh)
         g.DrawLine(Pens.White, pt1.X, pt1.Y, pt2.X, pt2.Y)
@@ -364,7 +371,7 @@ Partial Public Class FuncGraphyClass
         pt2 = New PointF(pt12.X + stepWidth, pt12.Y - gh)
         g.DrawLine(Pens.White, pt1, pt2)
         DrawBZLine(pt1, False)
-        g.DrawString("b1=", New Font("宋体", fontsize), Brushes.White, pt12.X - stepWidth * 1.5, pt12.Y - gh * 2)
+        g.DrawString("b1=", labelFont, Brushes.White, pt12.X - stepWidth * 1.5, pt12.Y - gh * 2)
         j = 6
         txtbox = GetTextBox(j + 1, sizes(j))
         pt11 = GetTextPt(pt1, pt2)
@@ -375,7 +382,7 @@ Partial Public Class FuncGraphyClass
         pt2 = New PointF(pt12.X + stepWidth, pt12.Y - gh)
         g.DrawLine(Pens.White, pt1, pt2)
         DrawBZLine(pt1, False)
-        g.DrawString("b2=", New Font("宋体", fontsize), Brushes.White, pt12.X - stepWidth * 1.5, pt12.Y - gh * 2)
+        g.DrawString("b2=", labelFont, Brushes.White, pt12.X - stepWidth * 1.5, pt12.Y - gh * 2)
         j = 10
         txtbox = GetTextBox(j + 1, sizes(j))
         pt11 = GetTextPt(pt1, pt2)
@@ -386,7 +393,7 @@ Partial Public Class FuncGraphyClass
         pt2 = New PointF(pt10.X, pt10.Y - gh)
         g.DrawLine(Pens.White, pt1, pt2)
         DrawBZLine(pt2, True)
-        g.DrawString("h1=", New Font("宋体", fontsize), Brushes.White, pt10.X - stepWidth * 1.5, pt10.Y - gh)
+        g.DrawString("h1=", labelFont, Brushes.White, pt10.X - stepWidth * 1.5, pt10.Y - gh)
         j = 7
         txtbox = GetTextBox(j + 1, sizes(j))
         pt11 = GetTextPt(pt1, pt2)
@@ -397,7 +404,7 @@ Partial Public Class FuncGraphyClass
         pt2 = New PointF(pt10.X, pt10.Y - gh)
         g.DrawLine(Pens.White, pt1, pt2)
         DrawBZLine(pt2, True)
-        g.DrawString("h2=", New Font("宋体", fontsize), Brushes.White, pt10.X - stepWidth * 1.5, pt10.Y - gh)
+        g.DrawString("h2=", labelFont, Brushes.White, pt10.X - stepWidth * 1.5, pt10.Y - gh)
         j = 11
         txtbox = GetTextBox(j + 1, sizes(j))
         pt11 = GetTextPt(pt1, pt2)
@@ -429,14 +436,14 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(pt1, False)
         DrawBZLine(pt2, False)
         pt11 = GetTextPt(pt1, pt2)
-        g.DrawString("(n1-1)*b1", New Font("宋体", fontsize), Brushes.Red, pt11.X - stepWidth, pt11.Y)
+        g.DrawString("(n1-1)*b1", labelFont, Brushes.Red, pt11.X - stepWidth, pt11.Y)
         pt1 = New PointF(rgf(0).X + stepWidth, rgf(0).Y - gh * 3)
         pt2 = New PointF(rgf(rgf.Length - 1).X, pt1.Y)
         g.DrawLine(Pens.White, pt1.X, pt1.Y, pt2.X, pt2.Y)
         DrawBZLine(pt1, False)
         DrawBZLine(pt2, False)
         pt11 = GetTextPt(pt1, pt2)
-        g.DrawString("(n2-1)*b2", New Font("宋体", fontsize), Brushes.Red, pt11.X - stepWidth, pt11.Y)
+        g.DrawString("(n2-1)*b2", labelFont, Brushes.Red, pt11.X - stepWidth, pt11.Y)
         ''''绘制平台
         gh = Width / 20
         ''''踏步宽度
@@ -449,6 +456,8 @@ Partial Public Class FuncGraphyClass
         If fontsize < 1 Then
             fontsize = 1
         End If
+        labelFont.Dispose()
+        labelFont = New Font("宋体", fontsize)
 
         ' Platform details start three steps left of ptEnd and 7 gh below it. Three blocks follow
         ' at offsets 0, 3.5 and 7 stepWidth, each 2 wide, with the height dimension at 2.5 inside
@@ -481,7 +490,7 @@ Partial Public Class FuncGraphyClass
         ' ''' Line
         g.DrawLine(linePen, platformPt.X, platformPt.Y + gh * 5, platformPt.X + stepWidth * 2, platformPt.Y + gh * 5)
         labelPt = GetTextPt(New PointF(platformPt.X, platformPt.Y + gh * 5), New PointF(platformPt.X + stepWidth * 2, platformPt.Y + gh * 5))
-        g.DrawString("TL1", New Font("宋体", fontsize), Brushes.LightBlue, labelPt.X - stepWidth * 0.5, labelPt.Y)
+        g.DrawString("TL1", labelFont, Brushes.LightBlue, labelPt.X - stepWidth * 0.5, labelPt.Y)
 
         platformPt = New PointF(x01 + stepWidth * 3.5, y01)
         g.DrawRectangle(Pens.LightBlue, platformPt.X, platformPt.Y, stepWidth * 2, gh * 3)
@@ -508,7 +517,7 @@ Partial Public Class FuncGraphyClass
         ' ''' Line
         g.DrawLine(linePen, platformPt.X, platformPt.Y + gh * 5, platformPt.X + stepWidth * 2, platformPt.Y + gh * 5)
         labelPt = GetTextPt(New PointF(platformPt.X, platformPt.Y + gh * 5), New PointF(platformPt.X + stepWidth * 2, platformPt.Y + gh * 5))
-        g.DrawString("TL2", New Font("宋体", fontsize), Brushes.LightBlue, labelPt.X - stepWidth * 0.5, labelPt.Y)
+        g.DrawString("TL2", labelFont, Brushes.LightBlue, labelPt.X - stepWidth * 0.5, labelPt.Y)
 
         platformPt = New PointF(x01 + stepWidth * 7, y01)
         g.DrawRectangle(Pens.LightBlue, platformPt.X, platformPt.Y, stepWidth * 2, gh * 3)
@@ -535,7 +544,7 @@ Partial Public Class FuncGraphyClass
         ' ''' Line
         g.DrawLine(linePen, platformPt.X, platformPt.Y + gh * 5, platformPt.X + stepWidth * 2, platformPt.Y + gh * 5)
         labelPt = GetTextPt(New PointF(platformPt.X, platformPt.Y + gh * 5), New PointF(platformPt.X + stepWidth * 2, platformPt.Y + gh * 5))
-        g.DrawString("TL3", New Font("宋体", fontsize), Brushes.LightBlue, labelPt.X - stepWidth * 0.5, labelPt.Y)
+        g.DrawString("TL3", labelFont, Brushes.LightBlue, labelPt.X - stepWidth * 0.5, labelPt.Y)
 
         ''''收集文本框
         If pnlshow.Controls.Count > 0 Then
@@ -548,6 +557,10 @@ Partial Public Class FuncGraphyClass
                 textCol.Add(CType(pnlshow.Controls(idx), TextBox))
             Next
         End If
+        linePen.Dispose()
+        labelFont.Dispose()
+        labelFont1.Dispose()
+        titleFont.Dispose()
 
     End Sub
 
