@@ -14,6 +14,7 @@ Partial Public Class FuncGraphyClass
         Dim iFont As Integer
         ' This must run first. The final loop hands back every control on the panel, so clearing
         ' here keeps only this call's boxes in textCol.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
 
         Dim ptY1 As New PointF
@@ -28,6 +29,9 @@ Partial Public Class FuncGraphyClass
         ' Font constructors below from getting a size of zero or less, which they reject.
         iFont = Width / 20 - 2
         If iFont < 1 Then iFont = 1
+        Dim fnt0 As New Font("宋体", iFont)
+        Dim fnt1 As New Font("宋体", iFont + 1)
+        Dim fnt2 As New Font("宋体", iFont + 2)
 
         g.DrawLine(Pens.Yellow, xBegtest + LX * 2.5, yBegtest + LX * 1, xBegtest + LX * 4.5, yBegtest + LX * 1)
         g.DrawLine(Pens.Yellow, xBegtest + LX * 2.5, yBegtest + LX * 3, xBegtest + LX * 4.5, yBegtest + LX * 3)
@@ -58,7 +62,7 @@ Partial Public Class FuncGraphyClass
         p_text1 = New PointF(xBegtest + LX * 5, yBegtest + LX * 3 + LY * 4)
         g.DrawRectangle(Pens.LightBlue, pt10.X, pt10.Y, LX * 3, LY)
         p_text1 = GetTextPt(pt10, p_text1)
-        g.DrawString("TL1", New Font("宋体", iFont), Brushes.LightBlue, pt10.X + LX * 2, pt10.Y)
+        g.DrawString("TL1", fnt0, Brushes.LightBlue, pt10.X + LX * 2, pt10.Y)
 
         pt10 = New PointF(xBegtest + LX * 2.5 + LX * 5, yBegtest + LX * 0.5) '长边
         p_text1 = New PointF(xBegtest + LX * 3 + LX * 5, yBegtest + LX * 0.5)
@@ -148,8 +152,8 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(txtx1)
 
         ' The parameter rows start at 14 LY and are spaced 1.5 LY apart, below the plan.
-        g.DrawString("转角双跑楼梯(内侧靠墙)", New Font("宋体", iFont + 2), Brushes.White, xBegtest, yBegtest - LY * 4)
-        g.DrawString("梯段阶数n1=", New Font("宋体", iFont + 1), Brushes.White, xBegtest, yBegtest + LY * 14)
+        g.DrawString("转角双跑楼梯(内侧靠墙)", fnt2, Brushes.White, xBegtest, yBegtest - LY * 4)
+        g.DrawString("梯段阶数n1=", fnt1, Brushes.White, xBegtest, yBegtest + LY * 14)
         ptY1 = New PointF(xBegtest + LX * 5, yBegtest + LY * 14)
         ' Both ends are the same point, so the box is anchored just after the label text rather
         ' than on a dimension line.
@@ -160,7 +164,7 @@ Partial Public Class FuncGraphyClass
         txtx1.Location = New Point(p_text1.X, p_text1.Y)
         pnlshow.Controls.Add(txtx1)
 
-        g.DrawString("梯段阶数n2=", New Font("宋体", iFont + 1), Brushes.White, xBegtest, yBegtest + LY * 15.5)
+        g.DrawString("梯段阶数n2=", fnt1, Brushes.White, xBegtest, yBegtest + LY * 15.5)
         ptY1 = New PointF(xBegtest + LX * 5, yBegtest + LY * 15.5)
         ptY2 = ptY1
         j = 16
@@ -169,7 +173,7 @@ Partial Public Class FuncGraphyClass
         txtx1.Location = New Point(p_text1.X, p_text1.Y)
         pnlshow.Controls.Add(txtx1)
 
-        g.DrawString("栏杆高度=", New Font("宋体", iFont + 1), Brushes.White, xBegtest, yBegtest + LY * 17)
+        g.DrawString("栏杆高度=", fnt1, Brushes.White, xBegtest, yBegtest + LY * 17)
         ptY1 = New PointF(xBegtest + LX * 5, yBegtest + LY * 17.0)
         ptY2 = ptY1
         j = 17
@@ -178,7 +182,7 @@ Partial Public Class FuncGraphyClass
         txtx1.Location = New Point(p_text1.X, p_text1.Y)
         pnlshow.Controls.Add(txtx1)
 
-        g.DrawString("扶手距边=", New Font("宋体", iFont + 1), Brushes.White, xBegtest, yBegtest + LY * 18.5)
+        g.DrawString("扶手距边=", fnt1, Brushes.White, xBegtest, yBegtest + LY * 18.5)
         ptY1 = New PointF(xBegtest + LX * 5, yBegtest + LY * 18.5)
         ptY2 = ptY1
         j = 18
@@ -187,7 +191,7 @@ Partial Public Class FuncGraphyClass
         txtx1.Location = New Point(p_text1.X, p_text1.Y)
         pnlshow.Controls.Add(txtx1)
 
-        g.DrawString("踢脚高度=", New Font("宋体", iFont + 1), Brushes.White, xBegtest, yBegtest + LY * 20)
+        g.DrawString("踢脚高度=", fnt1, Brushes.White, xBegtest, yBegtest + LY * 20)
         ptY1 = New PointF(xBegtest + LX * 5, yBegtest + LY * 20)
         ptY2 = ptY1
         j = 19
@@ -257,14 +261,14 @@ Partial Public Class FuncGraphyClass
         g.DrawLine(Pens.White, ptY1.X, ptY1.Y, ptY2.X, ptY2.Y)
         DrawBZLine(ptY1, True) : DrawBZLine(ptY2, True)
         p_text1 = GetTextPt(ptY1, ptY2)
-        g.DrawString("n2*h2", New Font("宋体", iFont), Brushes.Red, p_text1.X, p_text1.Y)
+        g.DrawString("n2*h2", fnt0, Brushes.Red, p_text1.X, p_text1.Y)
 
         ptY1 = New PointF(ptU(0).X + LX * 3, ptU(0).Y) '长边
         ptY2 = New PointF(ptU(0).X + LX * 3, ptU(UBound(ptU)).Y)
         g.DrawLine(Pens.White, ptY1.X, ptY1.Y, ptY2.X, ptY2.Y)
         DrawBZLine(ptY1, True) : DrawBZLine(ptY2, True)
         p_text1 = GetTextPt(ptY1, ptY2)
-        g.DrawString("n1*h1", New Font("宋体", iFont), Brushes.Red, p_text1.X, p_text1.Y)
+        g.DrawString("n1*h1", fnt0, Brushes.Red, p_text1.X, p_text1.Y)
 
         ' The second flight starts 5 LX right of and 3 LY above the first, so both sections share
         ' one drawing.
@@ -349,7 +353,7 @@ Partial Public Class FuncGraphyClass
         ptY2 = New PointF(ptB4.X + LX, ptB4.Y - LY)
         g.DrawLine(Pens.White, ptY1, ptY2)
         DrawBZLine(ptY1, False)
-        g.DrawString("b2=", New Font("宋体", iFont), Brushes.White, ptB4.X - LX * 1.5, ptB4.Y - LY * 2)
+        g.DrawString("b2=", fnt0, Brushes.White, ptB4.X - LX * 1.5, ptB4.Y - LY * 2)
         j = 11
         txtx1 = GetTextBox(j + 1, sizes(j))
         p_text1 = GetTextPt(ptY1, ptY2)
@@ -361,7 +365,7 @@ Partial Public Class FuncGraphyClass
         ptY2 = New PointF(ptB4.X + LX, ptB4.Y - LY)
         g.DrawLine(Pens.White, ptY1, ptY2)
         DrawBZLine(ptY1, False)
-        g.DrawString("b1=", New Font("宋体", iFont), Brushes.White, ptB4.X - LX * 1.5, ptB4.Y - LY * 2)
+        g.DrawString("b1=", fnt0, Brushes.White, ptB4.X - LX * 1.5, ptB4.Y - LY * 2)
         j = 7
         txtx1 = GetTextBox(j + 1, sizes(j))
         p_text1 = GetTextPt(ptY1, ptY2)
@@ -374,7 +378,7 @@ Partial Public Class FuncGraphyClass
         ptY2 = New PointF(ptA4.X, ptA4.Y - LY)
         g.DrawLine(Pens.White, ptY1, ptY2)
         DrawBZLine(ptY2, True)
-        g.DrawString("h2=", New Font("宋体", iFont), Brushes.White, ptA4.X - LX * 1.5, ptA4.Y - LY)
+        g.DrawString("h2=", fnt0, Brushes.White, ptA4.X - LX * 1.5, ptA4.Y - LY)
         j = 12
         txtx1 = GetTextBox(j + 1, sizes(j))
         p_text1 = GetTextPt(ptY1, ptY2)
@@ -386,7 +390,7 @@ Partial Public Class FuncGraphyClass
         ptY2 = New PointF(ptA4.X, ptA4.Y - LY)
         g.DrawLine(Pens.White, ptY1, ptY2)
         DrawBZLine(ptY2, True)
-        g.DrawString("h1=", New Font("宋体", iFont), Brushes.White, ptA4.X - LX * 1.5, ptA4.Y - LY)
+        g.DrawString("h1=", fnt0, Brushes.White, ptA4.X - LX * 1.5, ptA4.Y - LY)
         j = 8
         txtx1 = GetTextBox(j + 1, sizes(j))
         p_text1 = GetTextPt(ptY1, ptY2)
@@ -401,7 +405,7 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(ptA1, False)
         DrawBZLine(ptA2, False)
         p_text1 = GetTextPt(ptA1, ptA2)
-        g.DrawString("(n1-1)*b1", New Font("宋体", iFont), Brushes.Red, p_text1.X - LX, p_text1.Y)
+        g.DrawString("(n1-1)*b1", fnt0, Brushes.Red, p_text1.X - LX, p_text1.Y)
 
         ' Drawn 3 LY above the second flight's start, 1 LX in, to its last point.
         ptA1 = New PointF(ptU3(0).X + LX, ptU3(0).Y - LY * 3)
@@ -410,7 +414,7 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(ptA1, False)
         DrawBZLine(ptA2, False)
         p_text1 = GetTextPt(ptA1, ptA2)
-        g.DrawString("(n2-1)*b2", New Font("宋体", iFont), Brushes.Red, p_text1.X - LX, p_text1.Y)
+        g.DrawString("(n2-1)*b2", fnt0, Brushes.Red, p_text1.X - LX, p_text1.Y)
 
         LY = Width / 20
         LX = Length / 20
@@ -448,7 +452,7 @@ Partial Public Class FuncGraphyClass
         ' The 5-wide green pen draws a beam bar 2 LY below each outline, labelled TL1 or TL2.
         g.DrawLine(pQ, pt1.X, pt1.Y + LY * 5, pt1.X + LX * 2, pt1.Y + LY * 5)
         pt10 = GetTextPt(New PointF(pt1.X, pt1.Y + LY * 5), New PointF(pt1.X + LX * 2, pt1.Y + LY * 5))
-        g.DrawString("TL1", New Font("宋体", iFont), Brushes.LightBlue, pt10.X - LX * 0.5, pt10.Y)
+        g.DrawString("TL1", fnt0, Brushes.LightBlue, pt10.X - LX * 0.5, pt10.Y)
 
         ' The second beam is offset 3.5 LX, which leaves room for the first beam's height box.
         pt1 = New PointF(xBegtest + LX * 3.5, yBegtest)
@@ -476,7 +480,7 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(txtx1)
         g.DrawLine(pQ, pt1.X, pt1.Y + LY * 5, pt1.X + LX * 2, pt1.Y + LY * 5)
         pt10 = GetTextPt(New PointF(pt1.X, pt1.Y + LY * 5), New PointF(pt1.X + LX * 2, pt1.Y + LY * 5))
-        g.DrawString("TL2", New Font("宋体", iFont), Brushes.LightBlue, pt10.X - LX * 0.5, pt10.Y)
+        g.DrawString("TL2", fnt0, Brushes.LightBlue, pt10.X - LX * 0.5, pt10.Y)
         ' Every control is cast to TextBox. This only holds because the panel was cleared at the
         ' start and only TextBoxes were added. The Collection is one-based and follows panel
         ' order, so item 1 is the sizes(0) box, item 3 is the sizes(3) box and item 4 is the
@@ -486,5 +490,9 @@ Partial Public Class FuncGraphyClass
                 textCol.Add(CType(pnlshow.Controls.Item(j), TextBox))
             Next
         End If
+        pQ.Dispose()
+        fnt0.Dispose()
+        fnt1.Dispose()
+        fnt2.Dispose()
     End Sub
 End Class
