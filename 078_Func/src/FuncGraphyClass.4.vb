@@ -55,10 +55,14 @@ Partial Public Class FuncGraphyClass
         g.DrawLine(bluepen, x + (Length * 2 / 3), y + (Width / 4), x + (Length * 5 / 6), y + (Width / 3))
         g.DrawLine(bluepen, x + (Length * 2 / 3), y + (Width * 5 / 12), x + (Length * 5 / 6), y + (Width / 2))
 
+        bluepen.Dispose()
+        whitepen.Dispose()
         ' The Integer assignment rounds the size. A Length of 10 or less gives 0, and a Font of
         ' size 0 throws. For example, Length 300 gives 15.
         font1size = Length / 20
-        g.DrawString("楼地面", New Font("宋体", font1size), Brushes.Orange, x + (Length / 2 - font1size * 2), y + (Width * 3 / 4 - 6))
+        Using font1 As New Font("宋体", font1size)
+            g.DrawString("楼地面", font1, Brushes.Orange, x + (Length / 2 - font1size * 2), y + (Width * 3 / 4 - 6))
+        End Using
 
     End Sub
 
