@@ -54,6 +54,7 @@ Partial Public Class FuncGraphyClass
         ' The panel must be cleared before any box is added. The loop at the end casts every panel
         ' control to TextBox, so a leftover control of another type would throw
         ' InvalidCastException there.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
 
         ipt21 = New PointF
@@ -72,6 +73,9 @@ Partial Public Class FuncGraphyClass
         ' width 40 gives 0, which becomes 1.
         ii = (Width / 20) - 2
         If ii < 1 Then ii = 1
+        Dim fntII As New Font("宋体", ii)
+        Dim fntII1 As New Font("宋体", (ii + 1))
+        Dim fntII2 As New Font("宋体", (ii + 2))
 
         g.DrawLine(Pens.Yellow, x1 + x2 * 2.5, y1 + x2 * 1, x1 + x2 * 4.5, y1 + x2 * 1)
         g.DrawLine(Pens.Yellow, x1 + x2 * 2.5, y1 + x2 * 3, x1 + x2 * 4.5, y1 + x2 * 3)
@@ -107,7 +111,7 @@ Partial Public Class FuncGraphyClass
 
         ipt = GetTextPt(ipt21, ipt22)
         ' The first label uses a font sized from ii, while later labels use the shared class font.
-        g.DrawString("TL1", New Font("宋体", ii), Brushes.LightBlue, ipt21.X + x2 * 2, ipt21.Y)
+        g.DrawString("TL1", fntII, Brushes.LightBlue, ipt21.X + x2 * 2, ipt21.Y)
 
         ipt21 = New PointF(x1 + x2 * 2.5 + x2 * 5, y1 + (x2 * 0.5))
         ipt22 = New PointF(x1 + x2 * 3 + x2 * 5, y1 + (x2 * 0.5))
@@ -175,8 +179,8 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(tb)
 
         ' The title sits four rows above the plan, two points larger than the labels.
-        g.DrawString("转角双跑楼梯(双侧靠墙)", New Font("宋体", (ii + 2)), Brushes.White, x1, y1 - y2 * 4)
-        g.DrawString("梯段阶数n1=", New Font("宋体", (ii + 1)), Brushes.White, x1, y1 + y2 * 14)
+        g.DrawString("转角双跑楼梯(双侧靠墙)", fntII2, Brushes.White, x1, y1 - y2 * 4)
+        g.DrawString("梯段阶数n1=", fntII1, Brushes.White, x1, y1 + y2 * 14)
         ' Labels start at x1, with rows 1.5 grid units apart from row 14 to row 23. Each box lines
         ' up with its label row.
         ipt21 = New PointF(x1 + x2 * 5, y1 + y2 * 14)
@@ -189,7 +193,7 @@ Partial Public Class FuncGraphyClass
         tb.Location = New System.Drawing.Point(ipt.X, ipt.Y)
         pnlshow.Controls.Add(tb)
 
-        g.DrawString("梯段阶数n2=", New Font("宋体", (ii + 1)), Brushes.White, x1, y1 + y2 * 15.5)
+        g.DrawString("梯段阶数n2=", fntII1, Brushes.White, x1, y1 + y2 * 15.5)
 
         ipt21 = New PointF(x1 + x2 * 5, y1 + y2 * 15.5)
         ipt22 = ipt21
@@ -199,7 +203,7 @@ Partial Public Class FuncGraphyClass
         tb.Location = New System.Drawing.Point(ipt.X, ipt.Y)
         pnlshow.Controls.Add(tb)
 
-        g.DrawString("板搁置长度:", New Font("宋体", (ii + 1)), Brushes.White, x1, y1 + y2 * 17)
+        g.DrawString("板搁置长度:", fntII1, Brushes.White, x1, y1 + y2 * 17)
 
         ipt21 = New PointF(x1 + x2 * 5, y1 + y2 * 17)
         ipt22 = ipt21
@@ -209,7 +213,7 @@ Partial Public Class FuncGraphyClass
         tb.Location = New System.Drawing.Point(ipt.X, ipt.Y)
         pnlshow.Controls.Add(tb)
 
-        g.DrawString("梁搁置长度:", New Font("宋体", (ii + 1)), Brushes.White, x1, y1 + y2 * 18.5)
+        g.DrawString("梁搁置长度:", fntII1, Brushes.White, x1, y1 + y2 * 18.5)
 
         ipt21 = New PointF(x1 + x2 * 5, y1 + y2 * 18.5)
         ipt22 = ipt21
@@ -219,7 +223,7 @@ Partial Public Class FuncGraphyClass
         tb.Location = New System.Drawing.Point(ipt.X, ipt.Y)
         pnlshow.Controls.Add(tb)
 
-        g.DrawString("栏杆高度=", New Font("宋体", (ii + 1)), Brushes.White, x1, y1 + y2 * 20)
+        g.DrawString("栏杆高度=", fntII1, Brushes.White, x1, y1 + y2 * 20)
 
         ipt21 = New PointF(x1 + x2 * 5, y1 + y2 * 20)
         ipt22 = ipt21
@@ -229,7 +233,7 @@ Partial Public Class FuncGraphyClass
         tb.Location = New System.Drawing.Point(ipt.X, ipt.Y)
         pnlshow.Controls.Add(tb)
 
-        g.DrawString("扶手距边=", New Font("宋体", (ii + 1)), Brushes.White, x1, y1 + y2 * 21.5)
+        g.DrawString("扶手距边=", fntII1, Brushes.White, x1, y1 + y2 * 21.5)
 
         ipt21 = New PointF(x1 + x2 * 5, y1 + y2 * 21.5)
         ipt22 = ipt21
@@ -239,7 +243,7 @@ Partial Public Class FuncGraphyClass
         tb.Location = New System.Drawing.Point(ipt.X, ipt.Y)
         pnlshow.Controls.Add(tb)
 
-        g.DrawString("踢脚高度=", New Font("宋体", (ii + 1)), Brushes.White, x1, y1 + y2 * 23)
+        g.DrawString("踢脚高度=", fntII1, Brushes.White, x1, y1 + y2 * 23)
 
         ipt21 = New PointF(x1 + x2 * 5, y1 + y2 * 23)
         ipt22 = ipt21
@@ -312,7 +316,7 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(ipt22, True) ' 边
         ipt = GetTextPt(ipt21, ipt22)
         ' Red text marks values derived from other inputs, so it gets no input box.
-        g.DrawString("n2*h2", New Font("宋体", ii), Brushes.Red, ipt.X, ipt.Y)
+        g.DrawString("n2*h2", fntII, Brushes.Red, ipt.X, ipt.Y)
 
         ' The vertical extent spans from the first to the last point of bzs, which is the total
         ' rise of flight one.
@@ -322,7 +326,7 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(ipt21, True) ' 边长
         DrawBZLine(ipt22, True) ' 边
         ipt = GetTextPt(ipt21, ipt22)
-        g.DrawString("n1*h1", New Font("宋体", ii), Brushes.Red, ipt.X, ipt.Y)
+        g.DrawString("n1*h1", fntII, Brushes.Red, ipt.X, ipt.Y)
 
 
         ipt28 = New PointF(bzs(0).X + x2 * 5, bzs(0).Y - y2 * 3)
@@ -421,7 +425,7 @@ Partial Public Class FuncGraphyClass
         ipt22 = New PointF(ipt23.X + (x2), ipt23.Y - y2)
         g.DrawLine(Pens.White, ipt21, ipt22)
         DrawBZLine(ipt21, False) ' 边长
-        g.DrawString("b2=", New Font("宋体", ii), Brushes.White, ipt23.X - x2 * 1.5, ipt23.Y - y2 * 2)
+        g.DrawString("b2=", fntII, Brushes.White, ipt23.X - x2 * 1.5, ipt23.Y - y2 * 2)
         ij = 9
         tb = GetTextBox((ij + 1), sizes(ij))
         ipt = GetTextPt(ipt21, ipt22)
@@ -433,7 +437,7 @@ Partial Public Class FuncGraphyClass
         ipt22 = New PointF(ipt23.X + (x2), ipt23.Y - y2)
         g.DrawLine(Pens.White, ipt21, ipt22)
         DrawBZLine(ipt21, False) ' 边长
-        g.DrawString("b1=", New Font("宋体", ii), Brushes.White, ipt23.X - x2 * 1.5, ipt23.Y - y2 * 2)
+        g.DrawString("b1=", fntII, Brushes.White, ipt23.X - x2 * 1.5, ipt23.Y - y2 * 2)
         ij = 5
         tb = GetTextBox((ij + 1), sizes(ij))
         ipt = GetTextPt(ipt21, ipt22)
@@ -445,7 +449,7 @@ Partial Public Class FuncGraphyClass
         ipt22 = New PointF(ipt24.X, ipt24.Y - y2)
         g.DrawLine(Pens.White, ipt21, ipt22)
         DrawBZLine(ipt22, True) ' 边长
-        g.DrawString("h2=", New Font("宋体", ii), Brushes.White, ipt24.X - x2 * 1.5, ipt24.Y - y2)
+        g.DrawString("h2=", fntII, Brushes.White, ipt24.X - x2 * 1.5, ipt24.Y - y2)
         ij = 10
         tb = GetTextBox((ij + 1), sizes(ij))
         ipt = GetTextPt(ipt21, ipt22)
@@ -457,7 +461,7 @@ Partial Public Class FuncGraphyClass
         ipt22 = New PointF(ipt24.X, ipt24.Y - y2)
         g.DrawLine(Pens.White, ipt21, ipt22)
         DrawBZLine(ipt22, True) ' 边长
-        g.DrawString("h1=", New Font("宋体", ii), Brushes.White, ipt24.X - x2 * 1.5, ipt24.Y - y2)
+        g.DrawString("h1=", fntII, Brushes.White, ipt24.X - x2 * 1.5, ipt24.Y - y2)
         ij = 6
         tb = GetTextBox((ij + 1), sizes(ij))
         ipt = GetTextPt(ipt21, ipt22)
@@ -471,7 +475,7 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(ipt21, False) ' 边长
         DrawBZLine(ipt22, False) ' 边
         ipt = GetTextPt(ipt21, ipt22)
-        g.DrawString("(n1-1)*b1", New Font("宋体", ii), Brushes.Red, ipt.X - (x2), ipt.Y)
+        g.DrawString("(n1-1)*b1", fntII, Brushes.Red, ipt.X - (x2), ipt.Y)
 
         ipt21 = New PointF(bts(0).X + (x2), bts(0).Y - (y2 * 3))
         ipt22 = New PointF(bts(bts.Length - 1).X, ipt21.Y)
@@ -479,7 +483,7 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(ipt21, False) ' 边长
         DrawBZLine(ipt22, False) ' 边
         ipt = GetTextPt(ipt21, ipt22)
-        g.DrawString("(n2-1)*b2", New Font("宋体", ii), Brushes.Red, ipt.X - (x2), ipt.Y)
+        g.DrawString("(n2-1)*b2", fntII, Brushes.Red, ipt.X - (x2), ipt.Y)
 
         ' The scale and font size are recomputed from length and width so the beam details below
         ' use the plan scale, whatever x2, y2 and ii hold after the step helpers ran.
@@ -523,7 +527,7 @@ Partial Public Class FuncGraphyClass
         g.DrawLine(ipen, ipt16.X, ipt16.Y + y2 * 5, ipt16.X + x2 * 2, ipt16.Y + y2 * 5)
 
         ipt20 = GetTextPt(New PointF(ipt16.X, ipt16.Y + y2 * 5), New PointF(ipt16.X + x2 * 2, ipt16.Y + y2 * 5))
-        g.DrawString("TL1", New Font("宋体", ii), Brushes.LightBlue, ipt20.X - x2 * 0.5, ipt20.Y)
+        g.DrawString("TL1", fntII, Brushes.LightBlue, ipt20.X - x2 * 0.5, ipt20.Y)
 
         ' The second section is offset 3.5 columns: two for the first section plus room for its
         ' height dimension at 2.5.
@@ -555,7 +559,7 @@ Partial Public Class FuncGraphyClass
         g.DrawLine(ipen, ipt16.X, ipt16.Y + y2 * 5, ipt16.X + x2 * 2, ipt16.Y + y2 * 5)
 
         ipt20 = GetTextPt(New PointF(ipt16.X, ipt16.Y + y2 * 5), New PointF(ipt16.X + x2 * 2, ipt16.Y + y2 * 5))
-        g.DrawString("TL2", New Font("宋体", ii), Brushes.LightBlue, ipt20.X - x2 * 0.5, ipt20.Y)
+        g.DrawString("TL2", fntII, Brushes.LightBlue, ipt20.X - x2 * 0.5, ipt20.Y)
 
 
         ' Panel controls keep insertion order, so textCol receives the boxes in drawing order
@@ -566,6 +570,11 @@ Partial Public Class FuncGraphyClass
                 textCol.Add(DirectCast(pnlshow.Controls.Item(jj), TextBox))
             Next
         End If
+
+        ipen.Dispose()
+        fntII.Dispose()
+        fntII1.Dispose()
+        fntII2.Dispose()
 
     End Sub
 
