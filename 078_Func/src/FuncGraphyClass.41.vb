@@ -46,6 +46,7 @@ Partial Public Class FuncGraphyClass
         th = Width / 20       '
         ' Clearing first matters for the loop at the end. Every control left on the panel is cast
         ' to TextBox and added to textCol, so only the boxes created here may be present.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         LeftPt = New PointF
         RightPt = New PointF
@@ -65,6 +66,9 @@ Partial Public Class FuncGraphyClass
         If n < 1 Then
             n = 1
         End If
+        Dim fontN As New Font("宋体", n)
+        Dim fontN1 As New Font("宋体", n + 1)
+        Dim fontN2 As New Font("宋体", n + 2)
         '------------------------------------------------------------------------------
         '楼梯―4个平面图
         '1线
@@ -97,7 +101,7 @@ Partial Public Class FuncGraphyClass
         RightPt = New PointF(x1 + delta * 5, y1 + delta * 3 + th * (7 - 3))
         g.DrawRectangle(Pens.LightBlue, LeftPt.X, LeftPt.Y, delta * 3, th)
         TextPt = GetTextPt(LeftPt, RightPt)
-        g.DrawString("TL1", New Font("宋体", n), Brushes.LightBlue, LeftPt.X + delta * 2, LeftPt.Y)
+        g.DrawString("TL1", fontN, Brushes.LightBlue, LeftPt.X + delta * 2, LeftPt.Y)
         '标注:TL2
         LeftPt = New PointF(x1 + delta * 2.5 + delta * 5, y1 + delta * 0.5)
         RightPt = New PointF(x1 + delta * 3 + delta * 5, y1 + delta * 0.5)
@@ -198,9 +202,9 @@ Partial Public Class FuncGraphyClass
 
 
         '标注:转角双跑楼梯
-        g.DrawString("转角双跑楼梯(外侧靠墙)", New Font("宋体", n + 2), Brushes.White, x1, y1 - th * 4)
+        g.DrawString("转角双跑楼梯(外侧靠墙)", fontN2, Brushes.White, x1, y1 - th * 4)
         '
-        g.DrawString("梯段阶数n1=", New Font("宋体", n + 1), Brushes.White, x1, y1 + th * 14)
+        g.DrawString("梯段阶数n1=", fontN1, Brushes.White, x1, y1 + th * 14)
         ' RightPt equals LeftPt, so GetTextPt receives a zero-length span and the box is placed
         ' from this single point. The rows below step by 2 th, from 14 th to 22 th.
         LeftPt = New PointF(x1 + delta * 5, y1 + th * 14)
@@ -211,7 +215,7 @@ Partial Public Class FuncGraphyClass
         TextBox.Location = New Point(CInt(TextPt.X), CInt(TextPt.Y))
         pnlshow.Controls.Add(TextBox)
         '
-        g.DrawString("梯段阶数n2=", New Font("宋体", n + 1), Brushes.White, x1, y1 + th * 16)
+        g.DrawString("梯段阶数n2=", fontN1, Brushes.White, x1, y1 + th * 16)
         LeftPt = New PointF(x1 + delta * 5, y1 + th * 16)
         RightPt = LeftPt
         i = 17
@@ -220,7 +224,7 @@ Partial Public Class FuncGraphyClass
         TextBox.Location = New Point(CInt(TextPt.X), CInt(TextPt.Y))
         pnlshow.Controls.Add(TextBox)
         '
-        g.DrawString("栏杆高度=", New Font("宋体", n + 1), Brushes.White, x1, y1 + th * 18)
+        g.DrawString("栏杆高度=", fontN1, Brushes.White, x1, y1 + th * 18)
         LeftPt = New PointF(x1 + delta * 5, y1 + th * 18)
         RightPt = LeftPt
         i = 18
@@ -230,7 +234,7 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(TextBox)
 
         '
-        g.DrawString("扶手距边=", New Font("宋体", n + 1), Brushes.White, x1, y1 + th * 20)
+        g.DrawString("扶手距边=", fontN1, Brushes.White, x1, y1 + th * 20)
         LeftPt = New PointF(x1 + delta * 5, y1 + th * 20)
         RightPt = LeftPt
         i = 19
@@ -239,7 +243,7 @@ Partial Public Class FuncGraphyClass
         TextBox.Location = New Point(CInt(TextPt.X), CInt(TextPt.Y))
         pnlshow.Controls.Add(TextBox)
 
-        g.DrawString("踢脚高度=", New Font("宋体", n + 1), Brushes.White, x1, y1 + th * 22)
+        g.DrawString("踢脚高度=", fontN1, Brushes.White, x1, y1 + th * 22)
         LeftPt = New PointF(x1 + delta * 5, y1 + th * 22)
         RightPt = LeftPt
         i = 20
@@ -312,7 +316,7 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(LeftPt, True)
         DrawBZLine(RightPt, True)
         TextPt = GetTextPt(LeftPt, RightPt)
-        g.DrawString("n2*h2", New Font("宋体", n), Brushes.Red, TextPt.X, TextPt.Y)
+        g.DrawString("n2*h2", fontN, Brushes.Red, TextPt.X, TextPt.Y)
 
         ' Unlike n2*h2, this span follows the drawn flight height, from the first to the last
         ' outline point.
@@ -323,7 +327,7 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(RightPt, True)
         '标注:(n1*h1) 
         TextPt = GetTextPt(LeftPt, RightPt)
-        g.DrawString("n1*h1", New Font("宋体", n), Brushes.Red, TextPt.X, TextPt.Y)
+        g.DrawString("n1*h1", fontN, Brushes.Red, TextPt.X, TextPt.Y)
 
         ' The second flight starts 5 delta right of the first flight's base and 3 th higher, level
         ' with the top of the block drawn above that base.
@@ -419,7 +423,7 @@ Partial Public Class FuncGraphyClass
         RightPt = New PointF(R1Pt4.X + delta, R1Pt4.Y - th)
         g.DrawLine(Pens.White, LeftPt, RightPt)
         DrawBZLine(LeftPt, False)
-        g.DrawString("b2=", New Font("宋体", n), Brushes.White, R1Pt4.X - delta * 1.5, R1Pt4.Y - th * 2)
+        g.DrawString("b2=", fontN, Brushes.White, R1Pt4.X - delta * 1.5, R1Pt4.Y - th * 2)
         i = 12 '
         TextBox = GetTextBox(CStr(i + 1), CStr(sizes(i)))
         TextPt = GetTextPt(LeftPt, RightPt)
@@ -433,7 +437,7 @@ Partial Public Class FuncGraphyClass
         RightPt = New PointF(R1Pt4.X + delta, R1Pt4.Y - th)
         g.DrawLine(Pens.White, LeftPt, RightPt)
         DrawBZLine(LeftPt, False)
-        g.DrawString("b1=", New Font("宋体", n), Brushes.White, R1Pt4.X - delta * 1.5, R1Pt4.Y - th * 2)
+        g.DrawString("b1=", fontN, Brushes.White, R1Pt4.X - delta * 1.5, R1Pt4.Y - th * 2)
         i = 8 '
         TextBox = GetTextBox(CStr(i + 1), CStr(sizes(i)))
         TextPt = GetTextPt(LeftPt, RightPt)
@@ -445,7 +449,7 @@ Partial Public Class FuncGraphyClass
         '标注:h2 
         g.DrawLine(Pens.White, LeftPt, RightPt)
         DrawBZLine(RightPt, True)
-        g.DrawString("h2=", New Font("宋体", n), Brushes.White, LeftPt.X - delta * 1.5, LeftPt.Y - th)
+        g.DrawString("h2=", fontN, Brushes.White, LeftPt.X - delta * 1.5, LeftPt.Y - th)
         i = 13 '
         TextBox = GetTextBox(CStr(i + 1), CStr(sizes(i)))
         TextPt = GetTextPt(LeftPt, RightPt)
@@ -457,7 +461,7 @@ Partial Public Class FuncGraphyClass
         '标注:h1 
         g.DrawLine(Pens.White, LeftPt, RightPt)
         DrawBZLine(RightPt, True)
-        g.DrawString("h1=", New Font("宋体", n), Brushes.White, LeftPt.X - delta * 1.5, LeftPt.Y - th)
+        g.DrawString("h1=", fontN, Brushes.White, LeftPt.X - delta * 1.5, LeftPt.Y - th)
         i = 9 '
         TextBox = GetTextBox(CStr(i + 1), CStr(sizes(i)))
         TextPt = GetTextPt(LeftPt, RightPt)
@@ -471,7 +475,7 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(LeftPt, False)
         DrawBZLine(RightPt, False)
         TextPt = GetTextPt(LeftPt, RightPt)
-        g.DrawString("(n1-1)*b1", New Font("宋体", n), Brushes.Red, TextPt.X - delta, TextPt.Y)
+        g.DrawString("(n1-1)*b1", fontN, Brushes.Red, TextPt.X - delta, TextPt.Y)
 
         ' Measured 3 th above the second flight's first point, from one delta to its right up to
         ' the last point.
@@ -481,7 +485,7 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(LeftPt, False)
         DrawBZLine(RightPt, False)
         TextPt = GetTextPt(LeftPt, RightPt)
-        g.DrawString("(n2-1)*b2", New Font("宋体", n), Brushes.Red, TextPt.X - delta, TextPt.Y)
+        g.DrawString("(n2-1)*b2", fontN, Brushes.Red, TextPt.X - delta, TextPt.Y)
 
         th = Width / 20
         delta = Length / 20
@@ -519,7 +523,7 @@ Partial Public Class FuncGraphyClass
         '画梁
         g.DrawLine(PenLine, PubPt2.X, PubPt2.Y + th * 5, PubPt2.X + delta * 2, PubPt2.Y + th * 5)
         TextPt = GetTextPt(New PointF(PubPt2.X, PubPt2.Y + th * 5), New PointF(PubPt2.X + delta * 2, PubPt2.Y + th * 5))
-        g.DrawString("TL1", New Font("宋体", n), Brushes.LightBlue, TextPt.X - delta * 0.5, TextPt.Y)
+        g.DrawString("TL1", fontN, Brushes.LightBlue, TextPt.X - delta * 0.5, TextPt.Y)
 
         PubPt2 = New PointF(xpos2 + delta * 3.5, ypos2)
         g.DrawRectangle(Pens.LightBlue, PubPt2.X, PubPt2.Y, delta * 2, th * 3)
@@ -547,7 +551,7 @@ Partial Public Class FuncGraphyClass
         '画梁
         g.DrawLine(PenLine, PubPt2.X, PubPt2.Y + th * 5, PubPt2.X + delta * 2, PubPt2.Y + th * 5)
         TextPt = GetTextPt(New PointF(PubPt2.X, PubPt2.Y + th * 5), New PointF(PubPt2.X + delta * 2, PubPt2.Y + th * 5))
-        g.DrawString("TL2", New Font("宋体", n), Brushes.LightBlue, TextPt.X - delta * 0.5, TextPt.Y)
+        g.DrawString("TL2", fontN, Brushes.LightBlue, TextPt.X - delta * 0.5, TextPt.Y)
 
         ' Boxes enter textCol in the order Controls.Add placed them, not in sizes order. Indices
         ' 16 to 20 come before 11, 7 and 15, and the rest follow in placement order. Matching a
@@ -558,6 +562,10 @@ Partial Public Class FuncGraphyClass
                 textCol.Add(CType(pnlshow.Controls(i), TextBox))
             Next
         End If
+        PenLine.Dispose()
+        fontN.Dispose()
+        fontN1.Dispose()
+        fontN2.Dispose()
 
     End Sub
 
