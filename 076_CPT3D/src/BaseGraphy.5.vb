@@ -33,15 +33,15 @@ Partial Public Class BaseGraphy
         wline.uphight0 = hbg10 : wline.uphight1 = hbg20
         Dim maxuphight As Integer
         ' When both top heights are equal, H is the height above the sill; e.g. 3000 and dheight
-        ' 900 give H = 2100, written as "H=2.1". Otherwise H is the larger top height with no sill
-        ' taken off. CInt rounds a fraction to the nearest integer, with halves going to the even
+        ' 900 give H = 2100, written as "H=2.1". Otherwise H is the larger top height less the
+        ' sill. CInt rounds a fraction to the nearest integer, with halves going to the even
         ' one.
         If uHeight1 = uheight2 Then
             maxuphight = CInt(uHeight1 - dheight)
             uHeight1 = 0
             uheight2 = 0
         Else
-            maxuphight = CInt(Math.Max(uHeight1, uheight2))
+            maxuphight = CInt(Math.Max(uHeight1, uheight2) - dheight)
             uHeight1 -= dheight
             uheight2 -= dheight
 
