@@ -217,7 +217,9 @@ Partial Public Class BaseGraphy
                 Exit Sub
             Case 84
                 tmpht = tmpheight - dheight
-                PubModule.Cad3D.AddArcSolidOnY(originpt.X, originpt.Y, radius, wply, tmpht, ang0, ang1, floorHeight + dheight)
+                If tmpht > 0 Then
+                    PubModule.Cad3D.AddArcSolidOnY(originpt.X, originpt.Y, radius, wply, tmpht, ang0, ang1, floorHeight + dheight)
+                End If
 
                 ' A band of height arr(2) starts arr(1) above the sill and is cut short at the
                 ' top. For example, a sill of 900 with 600 and 300 gives a band from 1500 to 1800.
