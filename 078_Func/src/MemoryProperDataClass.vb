@@ -747,9 +747,9 @@ Public Class MemoryProperDataClass
         ' Looks for the rafts on the layer Swalefno gives for fno and 807, within this block's
         ' MBR. UpHeight ends as the top of the last overlapping table-mode raft, and DownHeight as
         ' the lowest top minus ply among them. For example, tops 0 and 200 with plies 500 and 800
-        ' give DownHeight -600 and UpHeight 200. A raft whose IsProper is not 1 is taken without
-        ' the overlap test and resets both values. The result is False when no raft contributes,
-        ' and the outputs are then left untouched.
+        ' give DownHeight -600 and UpHeight 200. A raft whose IsProper is not 1 takes its own
+        ' UpHeight1 the same way, and is skipped when that is not numeric. The result is False
+        ' when no raft contributes, and the outputs are then left untouched.
         Dim block As CadLib.GraphicsBlock = CadObj.GetObjValue(fno, fid)
         If block Is Nothing Then Return False
         Dim mbr As New CadLib.MBRVar
@@ -781,9 +781,12 @@ Public Class MemoryProperDataClass
                     End If
                 End If
             Else
-                fblock = True
-                UpHeight = CInt(_lay_cpt_property.UpHeight1)
-                DownHeight = UpHeight - nHeight
+                probl = CadObj.GetObjValue(dkFno, proFid)
+                If IsNumeric(_lay_cpt_property.UpHeight1) AndAlso OverlayClass.IsOverGraphy1(block, probl) = True Then
+                    UpHeight = CInt(_lay_cpt_property.UpHeight1)
+                    If fblock = False OrElse UpHeight - nHeight < DownHeight Then DownHeight = UpHeight - nHeight
+                    fblock = True
+                End If
             End If
         Next
         If fblock = True Then
