@@ -16,6 +16,7 @@ Partial Public Class FuncGraphyClass
         Dim Sy As Single = CenterPt.Y - Width / 2
 
         ' Clearing first keeps the boxes of an earlier sketch from staying under the new ones.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         Dim loc As Point
         For i = 1 To 11

@@ -140,6 +140,7 @@ Partial Public Class FuncGraphyClass
         Dim x As Single = CenterPt.X - Length / 2
         Dim y As Single = CenterPt.Y - Width / 2
         ' Clearing the panel drops earlier text boxes, but textCol is only appended to.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         Dim W1 As TextBox = New TextBox
         W1.Name = "1"
@@ -220,6 +221,7 @@ Partial Public Class FuncGraphyClass
         ' x, y is the top-left corner, so the Length by Width box is centred on CenterPt.
         Dim x As Single = CenterPt.X - Length / 2
         Dim y As Single = CenterPt.Y - Width / 2
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         Dim P1 As PointF = New PointF(x, y + Width * 5 / 6)
         Dim P2 As PointF = New PointF(x, y + Width / 3)

@@ -27,6 +27,7 @@ Partial Public Class FuncGraphyClass
         y = CenterPt.Y - Width / 2
         ' This removes the boxes from the previous call so they do not pile up. textCol is only
         ' appended to here.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         Dim loc As Drawing.Point
 

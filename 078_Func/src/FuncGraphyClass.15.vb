@@ -28,6 +28,7 @@ Partial Public Class FuncGraphyClass
 
         ' This removes the previous diagram's boxes so that repeated calls do not stack them on
         ' the panel.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
 
         For i As Integer = 1 To 11

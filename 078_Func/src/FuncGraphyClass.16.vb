@@ -20,6 +20,7 @@ Partial Public Class FuncGraphyClass
 
         ' Removes the boxes of the previous sketch so that repeated calls leave only these eleven
         ' on the panel.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         Dim pt As Point
 

@@ -24,6 +24,7 @@ Partial Public Class FuncGraphyClass
         OriginY = CenterPt.Y - Width / 2
         ' Clear the panel first so that repeated calls do not stack another twelve boxes on top of
         ' the old ones.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         Dim point As Point
         For i As Integer = 1 To 12

@@ -21,6 +21,7 @@ Partial Public Class FuncGraphyClass
         x = CenterPt.X - Length / 2
         y = CenterPt.Y - Width / 2
         ' This removes the boxes from any earlier drawing before the ten new ones are added.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
 
         Dim newpoint As Point

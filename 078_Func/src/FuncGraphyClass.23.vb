@@ -14,6 +14,7 @@ Partial Public Class FuncGraphyClass
         Dim sy As Single = CenterPt.Y - Width / 2
 
         'TextBox设置
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         Dim p As Point
         For i As Integer = 1 To 10

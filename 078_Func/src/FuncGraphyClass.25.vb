@@ -23,6 +23,7 @@ Partial Public Class FuncGraphyClass
         startY = CenterPt.Y - Width / 2
         ' Clearing first stops repeated calls from stacking boxes on the panel. It does not touch
         ' textCol.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         For i As Integer = 1 To 10
             Dim tm As New TextBox

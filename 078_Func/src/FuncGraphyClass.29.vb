@@ -19,6 +19,7 @@ Partial Public Class FuncGraphyClass
         Ly = CenterPt.Y - Width / 2
         ' Earlier boxes are removed first so that repeated calls do not stack 17 more boxes on the
         ' panel.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         ' sizes must hold at least 17 values, because box i reads sizes(i - 1). Each box's
         ' position matches the dimension line or label drawn below, so moving a line means moving

@@ -11,6 +11,7 @@ Partial Public Class FuncGraphyClass
         Dim x3 As Single = CenterPt.X - Length / 2 'Length 为几何图形的长度
         Dim y3 As Single = CenterPt.Y - Width / 2 'Width 为几何图形的宽度
         ' This removes boxes left by any earlier sketch before the new ones are added.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         Dim Text1 As New System.Windows.Forms.TextBox
         ' Name gets the number as text ("1"), one more than the box's index in sizes. Boxes are
@@ -65,6 +66,7 @@ Partial Public Class FuncGraphyClass
         c = b / 2
         Dim x3 As Single = CenterPt.X - Length / 2 'Length 为几何图形的长度
         Dim y3 As Single = CenterPt.Y - Width / 2 'Width 为几何图形的宽度
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         ' sizes needs at least five entries here. A shorter array throws IndexOutOfRangeException
         ' after some boxes are already added.
@@ -133,6 +135,7 @@ Partial Public Class FuncGraphyClass
 
         Dim x3 As Single = CenterPt.X - Length / 2 'Length 为几何图形的长度
         Dim y3 As Single = CenterPt.Y - Width / 2 'Width 为几何图形的宽度
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         Dim Text1 As New System.Windows.Forms.TextBox
         Text1.Name = 1
@@ -214,6 +217,7 @@ Partial Public Class FuncGraphyClass
         ' 300 gives a 200-wide box starting 100 left of the centre.
         Dim x3 As Single = CenterPt.X - Length / 3 'Length 为几何图形的长度
         Dim y3 As Single = CenterPt.Y - Width / 3 'Width 为几何图形的宽度
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         Dim Text1 As New System.Windows.Forms.TextBox
         Text1.Name = 1
@@ -238,6 +242,7 @@ Partial Public Class FuncGraphyClass
         c = b / 2
         Dim x3 As Single = CenterPt.X - Length / 3 'Length 为几何图形的长度
         Dim y3 As Single = CenterPt.Y - Width / 3 'Width 为几何图形的宽度
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         Dim Text1 As New System.Windows.Forms.TextBox
         Text1.Name = 1
@@ -260,6 +265,7 @@ Partial Public Class FuncGraphyClass
 
         Dim x3 As Single = CenterPt.X - Length / 2 'Length 为几何图形的长度
         Dim y3 As Single = CenterPt.Y - Width / 2 'Width 为几何图形的宽度
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         Dim Text1 As New System.Windows.Forms.TextBox
         Text1.Name = 1
@@ -316,6 +322,7 @@ Partial Public Class FuncGraphyClass
         c = b / 2
         Dim x3 As Single = CenterPt.X - Length / 3 'Length 为几何图形的长度
         Dim y3 As Single = CenterPt.Y - Width / 3 'Width 为几何图形的宽度
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         For i = 1 To 2
             Dim Textn As New System.Windows.Forms.TextBox

@@ -27,6 +27,7 @@ Partial Public Class FuncGraphyClass
         Dim loc1, loc2, textpt As PointF
         Dim txt As TextBox
         '清空
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         loc1 = Nothing
         loc2 = Nothing

@@ -36,6 +36,7 @@ Partial Public Class FuncGraphyClass
 
         ' Boxes from any earlier call are removed first, so redrawing does not stack a second set
         ' on the panel.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
 
         pt7 = New PointF

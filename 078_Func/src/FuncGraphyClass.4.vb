@@ -24,6 +24,7 @@ Partial Public Class FuncGraphyClass
         Dim y As Single = CenterPt.Y - Width / 2
         ' This removes any text boxes left on the panel by an earlier drawing before this one is
         ' drawn.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         Dim bluepen As New Pen(Color.White, 5)
         Dim whitepen As New Pen(Color.White, 3)
@@ -76,6 +77,7 @@ Partial Public Class FuncGraphyClass
 
         Dim x As Single = CenterPt.X - Length / 2
         Dim y As Single = CenterPt.Y - Width / 2
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         Dim bluepen As New Pen(Color.White, 5)
         Dim whitepen As New Pen(Color.White, 3)
@@ -137,6 +139,7 @@ Partial Public Class FuncGraphyClass
 
         Dim x As Single = CenterPt.X - Length / 2
         Dim y As Single = CenterPt.Y - Width / 2
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         Dim redPen As New Pen(Color.Orange, 5)
         Dim coralpen As New Pen(Color.DarkGray, 7)
@@ -200,6 +203,7 @@ Partial Public Class FuncGraphyClass
 
         Dim x As Single = CenterPt.X - Length / 2
         Dim y As Single = CenterPt.Y - Width / 2
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         Dim coralpen As New Pen(Color.DarkGray, 5)
         Dim pt1, pt2, pt3, pt4 As PointF
@@ -244,6 +248,7 @@ Partial Public Class FuncGraphyClass
 
         Dim x As Single = CenterPt.X - Length / 2
         Dim y As Single = CenterPt.Y - Width / 2
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         Dim yellowpen As New Pen(Color.Yellow, 2)
         Dim bluepen As New Pen(Color.DarkGray, 2)
@@ -307,6 +312,7 @@ Partial Public Class FuncGraphyClass
         ' on the bounding box.
         Dim x As Single = CenterPt.X - Length / 3
         Dim y As Single = CenterPt.Y - Width / 3
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         Dim yellowpen As New Pen(Color.Yellow, 1)
         Dim bluepen As New Pen(Color.Blue, 1)

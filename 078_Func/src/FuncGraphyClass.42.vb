@@ -29,6 +29,7 @@ Partial Public Class FuncGraphyClass
 
         ' The panel is cleared first so that the loop at the end collects only the boxes made in
         ' this call.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         Dim StartPt, EndPt, ptTemp As PointF
         Dim tb As TextBox = Nothing

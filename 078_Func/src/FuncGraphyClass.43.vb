@@ -26,6 +26,7 @@ Partial Public Class FuncGraphyClass
         ' Clearing first keeps the cast loop at the end valid. A control left on the panel
         ' that is not a TextBox would make CType throw InvalidCastException, and leftover
         ' boxes would be collected a second time.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         Dim pt1 As New PointF
         Dim pt2 As New PointF

@@ -40,6 +40,7 @@ Partial Public Class FuncGraphyClass
         dhigh = b / 20
         ' This must run before any box is added. Otherwise boxes from an earlier sketch would
         ' stay on the panel and be collected into textCol a second time at the end.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         pt = New PointF
         pb = New PointF

@@ -15,6 +15,7 @@ Partial Public Class FuncGraphyClass
         BZLength = BZLengthBase / 4
         ' Clearing first leaves only this diagram's boxes on the panel, so the collection loop at
         ' the end gathers exactly these 32 boxes.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         Dim pen1 As New Pen(Color.LawnGreen, 5)
         ' The origin sits Length left of CenterPt and Width / 2 above it. Every position is then a

@@ -43,6 +43,7 @@ Partial Public Class FuncGraphyClass
 
         ' The panel must start empty. The loop at the end casts every child to TextBox and returns
         ' all of them, so leftover controls would either be returned again or fail the cast.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         ptTextnew1 = Nothing
         ptTextnew2 = Nothing

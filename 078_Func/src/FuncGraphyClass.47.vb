@@ -34,6 +34,7 @@ Partial Public Class FuncGraphyClass
         Dim y As Single = CSng(pnlshow.Size.Height - Width) / 2
         ' This removes the previous figure's size boxes before the new ones are added. textCol is
         ' not cleared here.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         g.DrawRectangle(Pens.Yellow, x, y, CSng(Length / 2), CSng(Width / 2))
         g.DrawRectangle(Pens.Yellow, x + CSng(Length / 2), y, CSng(Length / 2), CSng(Width))
@@ -108,6 +109,7 @@ Partial Public Class FuncGraphyClass
         '计算中心点坐标
         Dim x As Single = CSng(pnlshow.Size.Width - Length) / 2
         Dim y As Single = CSng(pnlshow.Size.Height - Width) / 2
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         g.DrawRectangle(Pens.Yellow, x, y, CSng(Length / 3), CSng(Width / 2))
         g.DrawRectangle(Pens.Yellow, x + CSng(Length / 3), y, CSng(Length / 3), CSng(Width))
@@ -179,6 +181,7 @@ Partial Public Class FuncGraphyClass
         Dim p0, p1, p2, p3 As PointF
         Dim x As Single = CSng(CenterPt.X - Length / 2)
         Dim y As Single = CSng(CenterPt.Y - Width / 2)
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         Dim pen1 = New Pen(Color.White, 5)
         Dim pen2 = New Pen(Color.White, 3)
@@ -230,6 +233,7 @@ Partial Public Class FuncGraphyClass
         Dim p10 As PointF()
         Dim x As Single = CSng(CenterPt.X - Length / 2)
         Dim y As Single = CSng(CenterPt.Y - Width / 2)
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         g.DrawRectangle(Pens.Yellow, x, y + CSng(Width / 2), CInt(Length / 4), CInt(Width / 2))
 
@@ -265,6 +269,7 @@ Partial Public Class FuncGraphyClass
         Dim _r As Integer = CInt(Length / 20)
         Dim x As Single = CSng(CenterPt.X - Length / 2)
         Dim y As Single = CSng(CenterPt.Y - Width / 2)
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         g.DrawRectangle(Pens.Yellow, x, y, CInt(Length), CInt(Width))
         ' The ellipse is centred at (x + L/4, y) with half-axes 7L/20 and W. From 0 to 90 degrees
@@ -324,6 +329,7 @@ Partial Public Class FuncGraphyClass
         Dim _r As Integer = CInt(Length / 20)
         Dim x As Single = CSng(CenterPt.X - Length / 2)
         Dim y As Single = CSng(CenterPt.Y - Width / 2)
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
 
         p0 = New PointF(x + CSng(Length / 2), y)
@@ -352,6 +358,7 @@ Partial Public Class FuncGraphyClass
         Dim p10 As PointF()
         Dim x As Single = CSng(CenterPt.X - Length / 2)
         Dim y As Single = CSng(CenterPt.Y - Width / 2)
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         g.DrawRectangle(Pens.Yellow, x, y + CSng(Width / 2), CInt(Length / 4), CInt(Width / 2))
 

@@ -20,6 +20,7 @@ Partial Public Class FuncGraphyClass
         ' give p = 150.
         p = CenterPt.X - Length / 2
         p1 = CenterPt.Y - Width / 2
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         g.DrawRectangle(Pens.Yellow, p + CSng(Length / 4), p1 + CSng(Width / 4), CInt(Length / 2), CInt(Width * 3 / 4))
         Dim p4 As New PointF(p + Length / 4, p1 + Width / 4)
@@ -55,6 +56,7 @@ Partial Public Class FuncGraphyClass
         p = CenterPt.X - Length / 2
         p1 = CenterPt.Y - Width / 2
         ' textCol is not cleared here, so a reused collection keeps boxes from earlier calls.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         '========================================================
         Dim p2 As New Point
@@ -109,6 +111,7 @@ Partial Public Class FuncGraphyClass
         c = Length / 20
         p = CenterPt.X - Length / 2
         p1 = CenterPt.Y - Width / 2
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         '========================================================
 

@@ -19,6 +19,7 @@ Partial Public Class FuncGraphyClass
         starty = CenterPt.Y - Width / 2.0F
         ' Clearing removes the labels of an earlier drawing, but textCol is only appended to here,
         ' so it keeps earlier labels unless the caller empties it.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
 
         Dim fontsize As Integer

@@ -22,6 +22,7 @@ Partial Public Class FuncGraphyClass
         Dim y As Single = CenterPt.Y - Width / 3
         Dim tbpt As Point, Text As TextBox
         ' Removes the boxes of the previously drawn figure before the new ones are added.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         For i As Integer = 1 To 3
             Text = New TextBox
@@ -93,6 +94,7 @@ Partial Public Class FuncGraphyClass
         ' Length.
         Dim x As Single = CenterPt.X - Length / 2
         Dim y As Single = CenterPt.Y - Width / 2
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         Dim Text As TextBox
         Text = New TextBox
@@ -160,6 +162,7 @@ Partial Public Class FuncGraphyClass
         Dim x As Single = CenterPt.X - Length / 3
         Dim y As Single = CenterPt.Y - Width / 3
         Dim tbpt As Point, Text As TextBox
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         For i As Integer = 1 To 6
             Text = New TextBox
@@ -236,6 +239,7 @@ Partial Public Class FuncGraphyClass
         Dim x As Single = CenterPt.X - Length / 3
         Dim y As Single = CenterPt.Y - Width / 3
         Dim tbpt As Point, Text As TextBox
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         For i As Integer = 1 To 5
             Text = New TextBox

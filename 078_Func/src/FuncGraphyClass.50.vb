@@ -15,6 +15,7 @@ Partial Public Class FuncGraphyClass
         y = CenterPt.Y - Width / 2
         ' Removes the boxes from the previous sketch so repeated calls do not stack them on the
         ' panel.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         Dim n As Integer = Length / 24
         If n < 1 Then n = 1

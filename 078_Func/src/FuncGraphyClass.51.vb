@@ -24,6 +24,7 @@ Partial Public Class FuncGraphyClass
 
         ' Clearing stops repeated calls from stacking old boxes on the panel. textCol is not
         ' cleared here, so each call appends eight more boxes to whatever the caller passed in.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         For num As Integer = 1 To 8
             txt = New TextBox

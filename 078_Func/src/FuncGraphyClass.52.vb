@@ -12,6 +12,7 @@ Partial Public Class FuncGraphyClass
         Dim xst, yst As Single
         xst = CenterPt.X - Length / 2
         yst = CenterPt.Y - Width / 2
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         Dim myPen As New Pen(Color.White, 2)
         ' Draws an oblique box filling Length by Width around CenterPt, with back edges shifted a

@@ -25,6 +25,7 @@ Partial Public Class FuncGraphyClass
 
         ' Clears the previous boxes from the panel; textCol is only appended to here, never
         ' cleared.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         '添加textbox
         For i As Integer = 1 To 7
@@ -123,6 +124,7 @@ Partial Public Class FuncGraphyClass
         location.X = CenterPt.X - Length / 2
         location.Y = CenterPt.Y - Width / 2
 
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         '添加textbox
         For i As Integer = 1 To 11

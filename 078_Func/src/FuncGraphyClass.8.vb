@@ -21,6 +21,7 @@ Partial Public Class FuncGraphyClass
         Dim Y As Single = CenterPt.Y - Width / 2
         ' Drops the previous sketch's boxes so redraws don't stack them. textCol is only appended
         ' to here.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         'start
         For i As Integer = 1 To 11

@@ -95,6 +95,7 @@ Partial Public Class FuncGraphyClass
             Case 11
                 ' Ids 11, 37 and 38 only remove the text boxes, and the returned bitmap stays
                 ' blank.
+                ClearPanelBoxes(pnlshow)
                 pnlshow.Controls.Clear()
             Case 12
                 Rate = 1.5
@@ -193,8 +194,10 @@ Partial Public Class FuncGraphyClass
                 Call compare(pnlshow, graphyid)
                 Call wumian(pnlshow, graphyid, length, width, sizes, textCol)
             Case 37
+                ClearPanelBoxes(pnlshow)
                 pnlshow.Controls.Clear()
             Case 38
+                ClearPanelBoxes(pnlshow)
                 pnlshow.Controls.Clear()
             Case 39
                 Rate = 0.6666666666666666
@@ -462,6 +465,7 @@ Partial Public Class FuncGraphyClass
                 ' wide gives xdist 81.
                 xdist = pnlshow.Width / 5
                 ydist = pnlshow.Height / 5
+                ClearPanelBoxes(pnlshow)
                 pnlshow.Controls.Clear()
                 ' This is the only branch that passes pid and index on.
                 Call GetPictrueSize(graphyid, sizes, pnlshow, pid)
@@ -518,6 +522,7 @@ Partial Public Class FuncGraphyClass
         ' Width 100 gives x = 100, y = 66.7 and a 100 by 67 rectangle.
         Dim x As Single = CenterPt.X - Length / 3
         Dim y As Single = CenterPt.Y - Width / 3
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         Dim txtpoint As Point
         ' Box 1 shows sizes(0), the horizontal dimension, and box 2 shows sizes(1), the vertical
@@ -571,6 +576,7 @@ Partial Public Class FuncGraphyClass
         c = b / 2
         Dim x As Single = CenterPt.X - Length / 3
         Dim y As Single = CenterPt.Y - Width / 3
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         Dim txtpoint As Point
         ' Only sizes(0) is needed, so an empty sizes array throws here.
