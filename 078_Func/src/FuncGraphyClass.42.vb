@@ -44,6 +44,9 @@ Partial Public Class FuncGraphyClass
         ' zero, so the size is clamped to 1 for a small Width.
         intFont = (Width / 20) - 2
         If intFont < 1 Then intFont = 1
+        Dim labelFont As New Font("宋体", intFont)
+        Dim labelFont1 As New Font("宋体", intFont + 1)
+        Dim titleFont As New Font("宋体", intFont + 2)
         '****画楼梯****'
         '第一跑
         g.DrawLine(Pens.Yellow, LeftTopStartPt.X + CellW * 2.5, LeftTopStartPt.Y + CellW * 1, LeftTopStartPt.X + CellW * 4.5, LeftTopStartPt.Y + CellW * 1)
@@ -76,7 +79,7 @@ Partial Public Class FuncGraphyClass
         EndPt = New PointF(LeftTopStartPt.X + CellW * 5, LeftTopStartPt.Y + CellW * 3 + CellH * 4)
         g.DrawRectangle(Pens.LightBlue, StartPt.X, StartPt.Y, CellW * 3, CellH)
         ptclass = GetTextPt(StartPt, EndPt)
-        g.DrawString("TL1", New Font("宋体", CInt(intFont)), Brushes.LightBlue, StartPt.X + CellW * 2, StartPt.Y)
+        g.DrawString("TL1", labelFont, Brushes.LightBlue, StartPt.X + CellW * 2, StartPt.Y)
 
         StartPt = New PointF(LeftTopStartPt.X + CellW * 2.5 + CellW * 5, LeftTopStartPt.Y + CellW * 0.5)
         EndPt = New PointF(LeftTopStartPt.X + CellW * 3 + CellW * 5, LeftTopStartPt.Y + CellW * 0.5)
@@ -167,8 +170,8 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(tb)
 
 
-        g.DrawString("转角双跑楼梯(无墙)", New Font("宋体", intFont + 2), Brushes.White, LeftTopStartPt.X, LeftTopStartPt.Y - CellH * 4)
-        g.DrawString("梯段阶数n1=", New Font("宋体", intFont + 1), Brushes.White, LeftTopStartPt.X, LeftTopStartPt.Y + CellH * 14)
+        g.DrawString("转角双跑楼梯(无墙)", titleFont, Brushes.White, LeftTopStartPt.X, LeftTopStartPt.Y - CellH * 4)
+        g.DrawString("梯段阶数n1=", labelFont1, Brushes.White, LeftTopStartPt.X, LeftTopStartPt.Y + CellH * 14)
         StartPt = New PointF(LeftTopStartPt.X + CellW * 5, LeftTopStartPt.Y + CellH * 14)
         ' A zero-length segment is passed, so the box is placed from this single point beside the
         ' text label.
@@ -178,7 +181,7 @@ Partial Public Class FuncGraphyClass
         ptclass = GetTextPt(StartPt, EndPt)
         tb.Location = New Point(ptclass.X, ptclass.Y)
         pnlshow.Controls.Add(tb)
-        g.DrawString("梯段阶数n2=", New Font("宋体", intFont + 1), Brushes.White, LeftTopStartPt.X, LeftTopStartPt.Y + CellH * 15.5)
+        g.DrawString("梯段阶数n2=", labelFont1, Brushes.White, LeftTopStartPt.X, LeftTopStartPt.Y + CellH * 15.5)
         StartPt = New PointF(LeftTopStartPt.X + CellW * 5, LeftTopStartPt.Y + CellH * 15.5)
         EndPt = StartPt
         j = 16
@@ -187,7 +190,7 @@ Partial Public Class FuncGraphyClass
         tb.Location = New Point(ptclass.X, ptclass.Y)
         pnlshow.Controls.Add(tb)
 
-        g.DrawString("栏杆高度=", New Font("宋体", intFont + 1), Brushes.White, LeftTopStartPt.X, LeftTopStartPt.Y + CellH * 17)
+        g.DrawString("栏杆高度=", labelFont1, Brushes.White, LeftTopStartPt.X, LeftTopStartPt.Y + CellH * 17)
         StartPt = New PointF(LeftTopStartPt.X + CellW * 5, LeftTopStartPt.Y + CellH * 17)
         EndPt = StartPt
         j = 17
@@ -196,7 +199,7 @@ Partial Public Class FuncGraphyClass
         tb.Location = New Point(ptclass.X, ptclass.Y)
         pnlshow.Controls.Add(tb)
 
-        g.DrawString("扶手距边=", New Font("宋体", intFont + 1), Brushes.White, LeftTopStartPt.X, LeftTopStartPt.Y + CellH * 18.5)
+        g.DrawString("扶手距边=", labelFont1, Brushes.White, LeftTopStartPt.X, LeftTopStartPt.Y + CellH * 18.5)
         StartPt = New PointF(LeftTopStartPt.X + CellW * 5, LeftTopStartPt.Y + CellH * 18.5)
         EndPt = StartPt
         j = 18
@@ -205,7 +208,7 @@ Partial Public Class FuncGraphyClass
         tb.Location = New Point(ptclass.X, ptclass.Y)
         pnlshow.Controls.Add(tb)
 
-        g.DrawString("踢脚高度=", New Font("宋体", intFont + 1), Brushes.White, LeftTopStartPt.X, LeftTopStartPt.Y + CellH * 20)
+        g.DrawString("踢脚高度=", labelFont1, Brushes.White, LeftTopStartPt.X, LeftTopStartPt.Y + CellH * 20)
         StartPt = New PointF(LeftTopStartPt.X + CellW * 5, LeftTopStartPt.Y + CellH * 20)
         EndPt = StartPt
         j = 19
@@ -274,14 +277,14 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(StartPt, True)
         DrawBZLine(EndPt, True)
         ptclass = GetTextPt(StartPt, EndPt)
-        g.DrawString("n2*h2", New Font("宋体", intFont), Brushes.Red, ptclass.X, ptclass.Y)
+        g.DrawString("n2*h2", labelFont, Brushes.Red, ptclass.X, ptclass.Y)
         StartPt = New PointF(allStep(0).X + CellW * 3, allStep(0).Y)
         EndPt = New PointF(allStep(0).X + CellW * 3, allStep(allStep.Length - 1).Y)
         g.DrawLine(Pens.White, StartPt.X, StartPt.Y, EndPt.X, EndPt.Y)
         DrawBZLine(StartPt, True)
         DrawBZLine(EndPt, True)
         ptclass = GetTextPt(StartPt, EndPt)
-        g.DrawString("n1*h1", New Font("宋体", intFont), Brushes.Red, ptclass.X, ptclass.Y)
+        g.DrawString("n1*h1", labelFont, Brushes.Red, ptclass.X, ptclass.Y)
         '突出部分
         Dim lx2p As PointF = New PointF(allStep(0).X + CellW * 5, allStep(0).Y - CellH * 3)
         Dim allStep2() As PointF = Nothing
@@ -368,7 +371,7 @@ Partial Public Class FuncGraphyClass
         EndPt = New PointF(lx6p.X + CellW, lx6p.Y - CellH)
         g.DrawLine(Pens.White, StartPt, EndPt)
         DrawBZLine(StartPt)
-        g.DrawString("b2=", New Font("宋体", intFont), Brushes.White, lx6p.X - CellW * 1.5, lx6p.Y - CellH * 2)
+        g.DrawString("b2=", labelFont, Brushes.White, lx6p.X - CellW * 1.5, lx6p.Y - CellH * 2)
         j = 11
         tb = GetTextBox(CStr(j + 1), CStr(sizes(j)))
         ptclass = GetTextPt(StartPt, EndPt)
@@ -380,7 +383,7 @@ Partial Public Class FuncGraphyClass
         EndPt = New PointF(lx6p.X + CellW, lx6p.Y - CellH)
         g.DrawLine(Pens.White, StartPt, EndPt)
         DrawBZLine(StartPt)
-        g.DrawString("b1=", New Font("宋体", intFont), Brushes.White, lx6p.X - CellW * 1.5, lx6p.Y - CellH * 2)
+        g.DrawString("b1=", labelFont, Brushes.White, lx6p.X - CellW * 1.5, lx6p.Y - CellH * 2)
         j = 7
         tb = GetTextBox(CStr(j + 1), CStr(sizes(j)))
         ptclass = GetTextPt(StartPt, EndPt)
@@ -394,7 +397,7 @@ Partial Public Class FuncGraphyClass
         EndPt = New PointF(lx7p.X, lx7p.Y - CellH)
         g.DrawLine(Pens.White, StartPt, EndPt)
         DrawBZLine(EndPt, True)
-        g.DrawString("h2=", New Font("宋体", intFont), Brushes.White, lx7p.X - CellW * 1.5, lx7p.Y - CellH)
+        g.DrawString("h2=", labelFont, Brushes.White, lx7p.X - CellW * 1.5, lx7p.Y - CellH)
         j = 12
         tb = GetTextBox(CStr(j + 1), CStr(sizes(j)))
         ptclass = GetTextPt(StartPt, EndPt)
@@ -406,7 +409,7 @@ Partial Public Class FuncGraphyClass
         EndPt = New PointF(lx7p.X, lx7p.Y - CellH)
         g.DrawLine(Pens.White, StartPt, EndPt)
         DrawBZLine(EndPt, True)
-        g.DrawString("h1=", New Font("宋体", intFont), Brushes.White, lx7p.X - CellW * 1.5, lx7p.Y - CellH)
+        g.DrawString("h1=", labelFont, Brushes.White, lx7p.X - CellW * 1.5, lx7p.Y - CellH)
         j = 8
         tb = GetTextBox(CStr(j + 1), CStr(sizes(j)))
         ptclass = GetTextPt(StartPt, EndPt)
@@ -419,7 +422,7 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(StartPt)
         DrawBZLine(EndPt)
         ptclass = GetTextPt(StartPt, EndPt)
-        g.DrawString("(n1-1)*b1", New Font("宋体", intFont), Brushes.Red, ptclass.X - CellW, ptclass.Y)
+        g.DrawString("(n1-1)*b1", labelFont, Brushes.Red, ptclass.X - CellW, ptclass.Y)
 
         StartPt = New PointF(allStep2(0).X + CellW, allStep2(0).Y - CellH * 3)
         EndPt = New PointF(allStep2(allStep2.Length - 1).X, StartPt.Y)
@@ -427,7 +430,7 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(StartPt)
         DrawBZLine(EndPt)
         ptclass = GetTextPt(StartPt, EndPt)
-        g.DrawString("(n2-1)*b2", New Font("宋体", intFont), Brushes.Red, ptclass.X - CellW, ptclass.Y)
+        g.DrawString("(n2-1)*b2", labelFont, Brushes.Red, ptclass.X - CellW, ptclass.Y)
 
         '---latheight---'
         CellH = Width / 20
@@ -466,7 +469,7 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(tb)
         g.DrawLine(pen, latop.X, latop.Y + CellH * 5, latop.X + CellW * 2, latop.Y + CellH * 5)
         ptTemp = GetTextPt(New PointF(latop.X, latop.Y + CellH * 5), New PointF(latop.X + CellW * 2, latop.Y + CellH * 5))
-        g.DrawString("TL1", New Font("宋体", CInt(intFont)), Brushes.LightBlue, ptTemp.X - CellW * 0.5, ptTemp.Y)
+        g.DrawString("TL1", labelFont, Brushes.LightBlue, ptTemp.X - CellW * 0.5, ptTemp.Y)
 
 
         ' The second beam is 3.5 cells right of the first, which leaves a 1.5-cell gap after the
@@ -497,7 +500,7 @@ Partial Public Class FuncGraphyClass
 
         g.DrawLine(pen, latop.X, latop.Y + CellH * 5, latop.X + CellW * 2, latop.Y + CellH * 5)
         ptTemp = GetTextPt(New PointF(latop.X, latop.Y + CellH * 5), New PointF(latop.X + CellW * 2, latop.Y + CellH * 5))
-        g.DrawString("TL2", New Font("宋体", CInt(intFont)), Brushes.LightBlue, ptTemp.X - CellW * 0.5, ptTemp.Y)
+        g.DrawString("TL2", labelFont, Brushes.LightBlue, ptTemp.X - CellW * 0.5, ptTemp.Y)
 
 
         ' Every control on the panel is cast to TextBox. This holds only while this method adds
@@ -510,6 +513,10 @@ Partial Public Class FuncGraphyClass
                 textCol.Add(CType(pnlshow.Controls.Item(i), TextBox))
             Next
         End If
+        pen.Dispose()
+        labelFont.Dispose()
+        labelFont1.Dispose()
+        titleFont.Dispose()
 
     End Sub
 #End Region

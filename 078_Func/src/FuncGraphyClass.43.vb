@@ -42,6 +42,9 @@ Partial Public Class FuncGraphyClass
         If fontSize < 1 Then
             fontSize = 1
         End If
+        Dim labelFont As New Font("宋体", fontSize)
+        Dim labelFont1 As New Font("宋体", fontSize + 1)
+        Dim titleFont As New Font("宋体", fontSize + 2)
 
         '第一梯段
         g.DrawLine(Pens.Yellow, startX + unitL * 2.5F, startY + unitL * 1, startX + unitL * 4.5F, startY + unitL * 1)
@@ -80,7 +83,7 @@ Partial Public Class FuncGraphyClass
         pt2 = New PointF(startX + unitL * 9.5F, startY + unitL * 3 + unitW * 6)
         g.DrawRectangle(Pens.LightBlue, pt1.X, pt1.Y, unitL * 7.5F, unitW)
         pt = GetTextPt(pt1, pt2)
-        g.DrawString("TL1", New Font("宋体", fontSize), Brushes.LightBlue, pt1.X + unitL * 3, pt1.Y)
+        g.DrawString("TL1", labelFont, Brushes.LightBlue, pt1.X + unitL * 3, pt1.Y)
 
         pt1 = New PointF(startX + unitL * 2.5F, startY + unitL * 3 + unitW * 8)
         pt2 = New PointF(startX + unitL * 4.5F, startY + unitL * 3 + unitW * 8)
@@ -153,12 +156,12 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(txt)
 
         ' The title sits 4 unitW above startY, two points larger than the dimension text.
-        g.DrawString("转角三跑楼梯(类型一)", New Font("宋体", fontSize + 2), Brushes.White, startX, startY - unitW * 4)
+        g.DrawString("转角三跑楼梯(类型一)", titleFont, Brushes.White, startX, startY - unitW * 4)
 
         ' Each label box passes the same point as both ends, so GetTextPt receives a
         ' zero-length span at the label's row, 5 unitL right of startX. Rows step by 1.5
         ' unitW, from 14 to 24.5 unitW below startY.
-        g.DrawString("梯段阶数n1=", New Font("宋体", fontSize + 1), Brushes.White, startX, startY + unitW * 14)
+        g.DrawString("梯段阶数n1=", labelFont1, Brushes.White, startX, startY + unitW * 14)
         pt1 = New PointF(startX + unitL * 5, startY + unitW * 14)
         pt2 = pt1
         mypara = 21
@@ -167,7 +170,7 @@ Partial Public Class FuncGraphyClass
         txt.Location = New Point(pt.X, pt.Y)
         pnlshow.Controls.Add(txt)
 
-        g.DrawString("梯段阶数n2=", New Font("宋体", fontSize + 1), Brushes.White, startX, startY + unitW * 15.5F)
+        g.DrawString("梯段阶数n2=", labelFont1, Brushes.White, startX, startY + unitW * 15.5F)
         pt1 = New PointF(startX + unitL * 5, startY + unitW * 15.5F)
         pt2 = pt1
         mypara = 22
@@ -176,7 +179,7 @@ Partial Public Class FuncGraphyClass
         txt.Location = New Point(pt.X, pt.Y)
         pnlshow.Controls.Add(txt)
 
-        g.DrawString("梯段阶数n3=", New Font("宋体", fontSize + 1), Brushes.White, startX, startY + unitW * 17)
+        g.DrawString("梯段阶数n3=", labelFont1, Brushes.White, startX, startY + unitW * 17)
         pt1 = New PointF(startX + unitL * 5, startY + unitW * 17)
         pt2 = pt1
         mypara = 23
@@ -185,7 +188,7 @@ Partial Public Class FuncGraphyClass
         txt.Location = New Point(pt.X, pt.Y)
         pnlshow.Controls.Add(txt)
 
-        g.DrawString("板搁置长度:", New Font("宋体", fontSize + 1), Brushes.White, startX, startY + unitW * 18.5F)
+        g.DrawString("板搁置长度:", labelFont1, Brushes.White, startX, startY + unitW * 18.5F)
         pt1 = New PointF(startX + unitL * 5, startY + unitW * 18.5F)
         pt2 = pt1
         mypara = 24
@@ -194,7 +197,7 @@ Partial Public Class FuncGraphyClass
         txt.Location = New Point(pt.X, pt.Y)
         pnlshow.Controls.Add(txt)
 
-        g.DrawString("梁搁置长度:", New Font("宋体", fontSize + 1), Brushes.White, startX, startY + unitW * 20)
+        g.DrawString("梁搁置长度:", labelFont1, Brushes.White, startX, startY + unitW * 20)
         pt1 = New PointF(startX + unitL * 5, startY + unitW * 20)
         pt2 = pt1
         mypara = 25
@@ -203,7 +206,7 @@ Partial Public Class FuncGraphyClass
         txt.Location = New Point(pt.X, pt.Y)
         pnlshow.Controls.Add(txt)
 
-        g.DrawString("栏杆高度=", New Font("宋体", fontSize + 1), Brushes.White, startX, startY + unitW * 21.5F)
+        g.DrawString("栏杆高度=", labelFont1, Brushes.White, startX, startY + unitW * 21.5F)
         pt1 = New PointF(startX + unitL * 5, startY + unitW * 21.5F)
         pt2 = pt1
         mypara = 26
@@ -213,7 +216,7 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(txt)
 
         '扶手距边距离
-        g.DrawString("扶手距边=", New Font("宋体", fontSize + 1), Brushes.White, startX, startY + unitW * 23)
+        g.DrawString("扶手距边=", labelFont1, Brushes.White, startX, startY + unitW * 23)
         pt1 = New PointF(startX + unitL * 5, startY + unitW * 23)
         pt2 = pt1
         mypara = 27
@@ -223,7 +226,7 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(txt)
 
         '踢脚线高度
-        g.DrawString("踢脚高度=", New Font("宋体", fontSize + 1), Brushes.White, startX, startY + unitW * 24.5F)
+        g.DrawString("踢脚高度=", labelFont1, Brushes.White, startX, startY + unitW * 24.5F)
         pt1 = New PointF(startX + unitL * 5, startY + unitW * 24.5F)
         pt2 = pt1
         mypara = 28
@@ -280,7 +283,7 @@ Partial Public Class FuncGraphyClass
         textPt = GetTextPt(pt1, pt2)
         ' The text is shifted left by half a unitL from the centre point returned by
         ' GetTextPt.
-        g.DrawString("(n1-1)*b1", New Font("宋体", fontSize), Brushes.LightBlue, textPt.X - unitL * 0.5F, textPt.Y)
+        g.DrawString("(n1-1)*b1", labelFont, Brushes.LightBlue, textPt.X - unitL * 0.5F, textPt.Y)
 
         '第三梯段
         textjiao = New PointF(startX + unitL * 25, startY + unitW * 3)
@@ -328,7 +331,7 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(pt1, 0)
         DrawBZLine(pt2, 0)
         textPt = GetTextPt(pt1, pt2)
-        g.DrawString("(n2-1)*b2", New Font("宋体", fontSize), Brushes.LightBlue, textPt.X - unitL * 0.5F, textPt.Y)
+        g.DrawString("(n2-1)*b2", labelFont, Brushes.LightBlue, textPt.X - unitL * 0.5F, textPt.Y)
 
         '第四梯段
         textjiao = New PointF(startX + unitL * 35, startY + unitW * 3)
@@ -374,7 +377,7 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(pt1, 0)
         DrawBZLine(pt2, 0)
         textPt = GetTextPt(pt1, pt2)
-        g.DrawString("(n3-1)*b3", New Font("宋体", fontSize), Brushes.LightBlue, textPt.X - unitL * 0.5F, textPt.Y)
+        g.DrawString("(n3-1)*b3", labelFont, Brushes.LightBlue, textPt.X - unitL * 0.5F, textPt.Y)
 
         '踏步
         Dim epta As New PointF(ptarr(0).X, ptarr(ptarr.Length - 1).Y)
@@ -432,7 +435,7 @@ Partial Public Class FuncGraphyClass
         pt2 = New PointF(htpt4.X + unitL, htpt4.Y - unitW)
         g.DrawLine(Pens.White, pt1, pt2)
         DrawBZLine(pt1, 0)
-        g.DrawString("b1=", New Font("宋体", fontSize), Brushes.White, htpt4.X - unitL * 1.5F, htpt4.Y - unitW * 2)
+        g.DrawString("b1=", labelFont, Brushes.White, htpt4.X - unitL * 1.5F, htpt4.Y - unitW * 2)
         mypara = 6
         txt = GetTextBox((mypara + 1), sizes(mypara))
         pt = GetTextPt(pt1, pt2)
@@ -444,7 +447,7 @@ Partial Public Class FuncGraphyClass
         pt2 = New PointF(htpt4.X + unitL, htpt4.Y - unitW)
         g.DrawLine(Pens.White, pt1, pt2)
         DrawBZLine(pt1, 0)
-        g.DrawString("b2=", New Font("宋体", fontSize), Brushes.White, htpt4.X - unitL * 1.5F, htpt4.Y - unitW * 2)
+        g.DrawString("b2=", labelFont, Brushes.White, htpt4.X - unitL * 1.5F, htpt4.Y - unitW * 2)
         mypara = 11
         txt = GetTextBox((mypara + 1), sizes(mypara))
         pt = GetTextPt(pt1, pt2)
@@ -456,7 +459,7 @@ Partial Public Class FuncGraphyClass
         pt2 = New PointF(htpt4.X + unitL, htpt4.Y - unitW)
         g.DrawLine(Pens.White, pt1, pt2)
         DrawBZLine(pt1, 0)
-        g.DrawString("b3=", New Font("宋体", fontSize), Brushes.White, htpt4.X - unitL * 1.5F, htpt4.Y - unitW * 2)
+        g.DrawString("b3=", labelFont, Brushes.White, htpt4.X - unitL * 1.5F, htpt4.Y - unitW * 2)
         mypara = 16
         txt = GetTextBox((mypara + 1), sizes(mypara))
         pt = GetTextPt(pt1, pt2)
@@ -470,7 +473,7 @@ Partial Public Class FuncGraphyClass
         g.DrawLine(Pens.White, pt1, pt2)
         ' Only the upper end gets the DrawBZLine mark. The lower end sits on ptarr(5) itself.
         DrawBZLine(pt2, 1)
-        g.DrawString("h1=", New Font("宋体", fontSize), Brushes.White, epta1.X - unitL * 1.5F, epta1.Y - unitW)
+        g.DrawString("h1=", labelFont, Brushes.White, epta1.X - unitL * 1.5F, epta1.Y - unitW)
         mypara = 7
         txt = GetTextBox((mypara + 1), sizes(mypara))
         pt = GetTextPt(pt1, pt2)
@@ -482,7 +485,7 @@ Partial Public Class FuncGraphyClass
         pt2 = New PointF(epta1.X, epta1.Y - unitW)
         g.DrawLine(Pens.White, pt1, pt2)
         DrawBZLine(pt2, 1)
-        g.DrawString("h2=", New Font("宋体", fontSize), Brushes.White, epta1.X - unitL * 1.5F, epta1.Y - unitW)
+        g.DrawString("h2=", labelFont, Brushes.White, epta1.X - unitL * 1.5F, epta1.Y - unitW)
         mypara = 12
         txt = GetTextBox((mypara + 1), sizes(mypara))
         pt = GetTextPt(pt1, pt2)
@@ -494,7 +497,7 @@ Partial Public Class FuncGraphyClass
         pt2 = New PointF(epta1.X, epta1.Y - unitW)
         g.DrawLine(Pens.White, pt1, pt2)
         DrawBZLine(pt2, 1)
-        g.DrawString("h3=", New Font("宋体", fontSize), Brushes.White, epta1.X - unitL * 1.5F, epta1.Y - unitW)
+        g.DrawString("h3=", labelFont, Brushes.White, epta1.X - unitL * 1.5F, epta1.Y - unitW)
         mypara = 17
         txt = GetTextBox((mypara + 1), sizes(mypara))
         pt = GetTextPt(pt1, pt2)
@@ -545,7 +548,7 @@ Partial Public Class FuncGraphyClass
         g.DrawLine(tlPen, ptn1.X, ptn1.Y + unitW * 5, ptn1.X + unitL * 2, ptn1.Y + unitW * 5)
 
         textPt = Me.GetTextPt(New PointF(ptn1.X, ptn1.Y + unitW * 5), New PointF(ptn1.X + unitL * 2, ptn1.Y + unitW * 5))
-        g.DrawString("TL1", New Font("宋体", fontSize), Brushes.LightBlue, textPt.X - unitL * 0.5F, textPt.Y)
+        g.DrawString("TL1", labelFont, Brushes.LightBlue, textPt.X - unitL * 0.5F, textPt.Y)
 
         ' Every control on the panel is cast to TextBox and appended to textCol in panel
         ' order. Panel order is the order the boxes were added, not the sizes index order.
@@ -557,6 +560,10 @@ Partial Public Class FuncGraphyClass
                 textCol.Add(CType(pnlshow.Controls(j), TextBox))
             Next
         End If
+        tlPen.Dispose()
+        labelFont.Dispose()
+        labelFont1.Dispose()
+        titleFont.Dispose()
     End Sub
 
 End Class

@@ -56,6 +56,9 @@ Partial Public Class FuncGraphyClass
         ' rejects, so the size is held at 1.
         n = (b / 20) - 2
         If n < 1 Then n = 1
+        Dim labelFont As New Font("宋体", n, FontStyle.Regular)
+        Dim labelFont1 As New Font("宋体", n + 1, FontStyle.Regular)
+        Dim titleFont As New Font("宋体", n + 2, FontStyle.Regular)
         '   踏步1                              
         g.DrawLine(Pens.Yellow, dw + dblen * 2.5, dh + dblen * 1, dw + dblen * 4.5, dh + dblen * 1)
         g.DrawLine(Pens.Yellow, dw + dblen * 2.5, dh + dblen * 3, dw + dblen * 3.5, dh + dblen * 3)
@@ -97,7 +100,7 @@ Partial Public Class FuncGraphyClass
         pb = New PointF(dw + dblen * 9.5, dh + dblen * 3 + dhigh * 6)
         g.DrawRectangle(Pens.LightBlue, pt.X, pt.Y, dblen * 7.5, dhigh)
         pt1 = GetTextPt(pt, pb)
-        g.DrawString("TL1", New Font("宋体", n), Brushes.LightBlue, pt.X + dblen * 3, pt.Y)
+        g.DrawString("TL1", labelFont, Brushes.LightBlue, pt.X + dblen * 3, pt.Y)
 
         ' Bottom dimension chain of the plan. The three segments share their endpoints at 4.5
         ' and 7.5 dblen, so the chain is continuous. They take sizes 0, 1 and 2 from left to
@@ -185,9 +188,9 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(tb)
 
         '////////////////////////////////////////////////////////
-        g.DrawString("转角三跑楼梯(类型二)", New Font("宋体", n + 2, FontStyle.Regular), Brushes.White, dw, dh - dhigh * 4)
+        g.DrawString("转角三跑楼梯(类型二)", titleFont, Brushes.White, dw, dh - dhigh * 4)
 
-        g.DrawString("梯段阶数n1=", New Font("宋体", n + 1, FontStyle.Regular), Brushes.White, dw, dh + dhigh * 14)
+        g.DrawString("梯段阶数n1=", labelFont1, Brushes.White, dw, dh + dhigh * 14)
         ' pt and pb are the same point, so the box is placed from a zero-length span. It sits
         ' a fixed 5 dblen from the left edge, beside its label. Label rows step 1.5 dhigh
         ' apart, from 14 to 24.5.
@@ -199,7 +202,7 @@ Partial Public Class FuncGraphyClass
         tb.Location = New System.Drawing.Point(pt1.X, pt1.Y)
         pnlshow.Controls.Add(tb)
 
-        g.DrawString("梯段阶数n2=", New Font("宋体", n + 1, FontStyle.Regular), Brushes.White, dw, dh + dhigh * 15.5)
+        g.DrawString("梯段阶数n2=", labelFont1, Brushes.White, dw, dh + dhigh * 15.5)
         pt = New PointF(dw + dblen * 5, dh + dhigh * 15.5)
         pb = pt
         j = 23
@@ -208,7 +211,7 @@ Partial Public Class FuncGraphyClass
         tb.Location = New System.Drawing.Point(pt1.X, pt1.Y)
         pnlshow.Controls.Add(tb)
 
-        g.DrawString("梯段阶数n3=", New Font("宋体", n + 1, FontStyle.Regular), Brushes.White, dw, dh + dhigh * 17)
+        g.DrawString("梯段阶数n3=", labelFont1, Brushes.White, dw, dh + dhigh * 17)
         pt = New PointF(dw + dblen * 5, dh + dhigh * 17)
         pb = pt
         j = 24
@@ -217,7 +220,7 @@ Partial Public Class FuncGraphyClass
         tb.Location = New System.Drawing.Point(pt1.X, pt1.Y)
         pnlshow.Controls.Add(tb)
 
-        g.DrawString("板搁置长度:", New Font("宋体", n + 1, FontStyle.Regular), Brushes.White, dw, dh + dhigh * 18.5)
+        g.DrawString("板搁置长度:", labelFont1, Brushes.White, dw, dh + dhigh * 18.5)
         pt = New PointF(dw + dblen * 5, dh + dhigh * 18.5)
         pb = pt
         j = 25
@@ -226,7 +229,7 @@ Partial Public Class FuncGraphyClass
         tb.Location = New System.Drawing.Point(pt1.X, pt1.Y)
         pnlshow.Controls.Add(tb)
 
-        g.DrawString("梁搁置长度:", New Font("宋体", n + 1, FontStyle.Regular), Brushes.White, dw, dh + dhigh * 20)
+        g.DrawString("梁搁置长度:", labelFont1, Brushes.White, dw, dh + dhigh * 20)
         pt = New PointF(dw + dblen * 5, dh + dhigh * 20)
         pb = pt
         j = 26
@@ -235,7 +238,7 @@ Partial Public Class FuncGraphyClass
         tb.Location = New System.Drawing.Point(pt1.X, pt1.Y)
         pnlshow.Controls.Add(tb)
 
-        g.DrawString("栏杆高度=", New Font("宋体", n + 1, FontStyle.Regular), Brushes.White, dw, dh + dhigh * 21.5)
+        g.DrawString("栏杆高度=", labelFont1, Brushes.White, dw, dh + dhigh * 21.5)
         pt = New PointF(dw + dblen * 5, dh + dhigh * 21.5)
         pb = pt
         j = 27
@@ -244,7 +247,7 @@ Partial Public Class FuncGraphyClass
         tb.Location = New System.Drawing.Point(pt1.X, pt1.Y)
         pnlshow.Controls.Add(tb)
 
-        g.DrawString("扶手距边=", New Font("宋体", n + 1, FontStyle.Regular), Brushes.White, dw, dh + dhigh * 23)
+        g.DrawString("扶手距边=", labelFont1, Brushes.White, dw, dh + dhigh * 23)
         pt = New PointF(dw + dblen * 5, dh + dhigh * 23)
         pb = pt
         j = 28
@@ -253,7 +256,7 @@ Partial Public Class FuncGraphyClass
         tb.Location = New System.Drawing.Point(pt1.X, pt1.Y)
         pnlshow.Controls.Add(tb)
 
-        g.DrawString("踢脚高度=", New Font("宋体", n + 1, FontStyle.Regular), Brushes.White, dw, dh + dhigh * 24.5)
+        g.DrawString("踢脚高度=", labelFont1, Brushes.White, dw, dh + dhigh * 24.5)
         pt = New PointF(dw + dblen * 5, dh + dhigh * 24.5)
         pb = pt
         j = 29
@@ -325,7 +328,7 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(pt)
         DrawBZLine(pb)
         pt1 = GetTextPt(pt, pb)
-        g.DrawString("(n1-1)*b1", New Font("宋体", n, FontStyle.Regular), Brushes.LightBlue, pt1.X - dblen / 2, pt1.Y)
+        g.DrawString("(n1-1)*b1", labelFont, Brushes.LightBlue, pt1.X - dblen / 2, pt1.Y)
         '************************************************************************************************************
         '////第二跑楼梯////第二跑楼梯////第二跑楼梯////第二跑楼梯////第二跑楼梯////第二跑楼梯////第二跑楼梯////第二跑楼梯
         '************************************************************************************************************
@@ -386,7 +389,7 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(pt)
         DrawBZLine(pb)
         pt1 = GetTextPt(pt, pb)
-        g.DrawString("(n2-1)*b2", New Font("宋体", n, FontStyle.Regular), Brushes.LightBlue, pt1.X - dblen / 2, pt1.Y)
+        g.DrawString("(n2-1)*b2", labelFont, Brushes.LightBlue, pt1.X - dblen / 2, pt1.Y)
         '************************************************************************************************************
         '////第三跑楼梯////第三跑楼梯////第三跑楼梯////第三跑楼梯////第三跑楼梯////第三跑楼梯////
         '************************************************************************************************************
@@ -440,7 +443,7 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(pt)
         DrawBZLine(pb)
         pt1 = GetTextPt(pt, pb)
-        g.DrawString("(n3-1)*b3", New Font("宋体", n, FontStyle.Regular), Brushes.LightBlue, pt1.X - dblen / 2, pt1.Y)
+        g.DrawString("(n3-1)*b3", labelFont, Brushes.LightBlue, pt1.X - dblen / 2, pt1.Y)
 
         '************************************************************************************************************
         '**********************    楼梯的坡度线   楼梯的坡度线   楼梯的坡度线   **********************
@@ -508,7 +511,7 @@ Partial Public Class FuncGraphyClass
         pb = New PointF(pf.X + dblen, pf.Y - dhigh)
         g.DrawLine(Pens.White, pt, pb)
         DrawBZLine(pt)
-        g.DrawString("b1=", New Font("宋体", n, FontStyle.Regular), Brushes.White, pf.X - dblen * 1.5, pf.Y - dhigh * 2)
+        g.DrawString("b1=", labelFont, Brushes.White, pf.X - dblen * 1.5, pf.Y - dhigh * 2)
         j = 7
         tb = GetTextBox(j + 1, sizes(j))
         pt1 = GetTextPt(pt, pb)
@@ -520,7 +523,7 @@ Partial Public Class FuncGraphyClass
         pb = New PointF(pf.X + dblen, pf.Y - dhigh)
         g.DrawLine(Pens.White, pt, pb)
         DrawBZLine(pt)
-        g.DrawString("b2=", New Font("宋体", n, FontStyle.Regular), Brushes.White, pf.X - dblen * 1.5, pf.Y - dhigh * 2)
+        g.DrawString("b2=", labelFont, Brushes.White, pf.X - dblen * 1.5, pf.Y - dhigh * 2)
         j = 12
         tb = GetTextBox(j + 1, sizes(j))
         pt1 = GetTextPt(pt, pb)
@@ -532,7 +535,7 @@ Partial Public Class FuncGraphyClass
         pb = New PointF(pf.X + dblen, pf.Y - dhigh)
         g.DrawLine(Pens.White, pt, pb)
         DrawBZLine(pt)
-        g.DrawString("b3=", New Font("宋体", n, FontStyle.Regular), Brushes.White, pf.X - dblen * 1.5, pf.Y - dhigh * 2)
+        g.DrawString("b3=", labelFont, Brushes.White, pf.X - dblen * 1.5, pf.Y - dhigh * 2)
         j = 17
         tb = GetTextBox(j + 1, sizes(j))
         pt1 = GetTextPt(pt, pb)
@@ -545,7 +548,7 @@ Partial Public Class FuncGraphyClass
         pb = New PointF(pf.X, pf.Y - dhigh)
         g.DrawLine(Pens.White, pt, pb)
         DrawBZLine(pb, True)
-        g.DrawString("h1=", New Font("宋体", n, FontStyle.Regular), Brushes.White, pf.X - dblen * 1.5, pf.Y - dhigh)
+        g.DrawString("h1=", labelFont, Brushes.White, pf.X - dblen * 1.5, pf.Y - dhigh)
         j = 8
         tb = GetTextBox(j + 1, sizes(j))
         pt1 = GetTextPt(pt, pb)
@@ -557,7 +560,7 @@ Partial Public Class FuncGraphyClass
         pb = New PointF(pf.X, pf.Y - dhigh)
         g.DrawLine(Pens.White, pt, pb)
         DrawBZLine(pb, True)
-        g.DrawString("h2=", New Font("宋体", n, FontStyle.Regular), Brushes.White, pf.X - dblen * 1.5, pf.Y - dhigh)
+        g.DrawString("h2=", labelFont, Brushes.White, pf.X - dblen * 1.5, pf.Y - dhigh)
         j = 13
         tb = GetTextBox(j + 1, sizes(j))
         pt1 = GetTextPt(pt, pb)
@@ -569,7 +572,7 @@ Partial Public Class FuncGraphyClass
         pb = New PointF(pf.X, pf.Y - dhigh)
         g.DrawLine(Pens.White, pt, pb)
         DrawBZLine(pb, True)
-        g.DrawString("h3=", New Font("宋体", n, FontStyle.Regular), Brushes.White, pf.X - dblen * 1.5, pf.Y - dhigh)
+        g.DrawString("h3=", labelFont, Brushes.White, pf.X - dblen * 1.5, pf.Y - dhigh)
         j = 18
         tb = GetTextBox(j + 1, sizes(j))
         pt1 = GetTextPt(pt, pb)
@@ -617,7 +620,7 @@ Partial Public Class FuncGraphyClass
 
         g.DrawLine(greenPen, pft10.X, pft10.Y + dhigh * 5, pft10.X + dblen * 2, pft10.Y + dhigh * 5)
         pt1 = GetTextPt(New PointF(pft10.X, pft10.Y + dhigh * 5), New PointF(pft10.X + dblen * 2, pft10.Y + dhigh * 5))
-        g.DrawString("TL1", New Font("宋体", n, FontStyle.Regular), Brushes.LightBlue, pt1.X - dblen * 0.5, pt1.Y)
+        g.DrawString("TL1", labelFont, Brushes.LightBlue, pt1.X - dblen * 0.5, pt1.Y)
 
         ' Boxes land in textCol in the order they were added to the panel, not in sizes order:
         ' 0, 1, 2, 5, 6, 3, 4, then 22 to 29, and so on. Reordering any block above changes
@@ -629,6 +632,10 @@ Partial Public Class FuncGraphyClass
                 textCol.Add(CType(pnlshow.Controls(i), TextBox))
             Next
         End If
+        greenPen.Dispose()
+        labelFont.Dispose()
+        labelFont1.Dispose()
+        titleFont.Dispose()
     End Sub
 
 End Class

@@ -34,6 +34,9 @@ Partial Public Class FuncGraphyClass
         If textboxsize < 1 Then
             textboxsize = 1
         End If
+        Dim labelFont As New Font("宋体", textboxsize)
+        Dim labelFont1 As New Font("宋体", textboxsize + 1)
+        Dim titleFont As New Font("宋体", textboxsize + 2)
         Dim textb As TextBox = Nothing
 
         Dim tmppt1 As New PointF
@@ -95,7 +98,7 @@ Partial Public Class FuncGraphyClass
         tmppt2 = New PointF(xlen + wid1 * 9.5, ylen + wid1 * 3 + wid2 * 6)
         g.DrawRectangle(Pens.LightBlue, tmppt1.X, tmppt1.Y, wid1 * 7.5, wid2)
         sp1 = GetTextPt(tmppt1, tmppt2)
-        g.DrawString("TL1", New Font("宋体", textboxsize), Brushes.LightBlue, tmppt1.X + wid1 * 3, tmppt1.Y)
+        g.DrawString("TL1", labelFont, Brushes.LightBlue, tmppt1.X + wid1 * 3, tmppt1.Y)
 
         tmppt1 = New PointF(xlen + wid1 * 2.5, ylen + wid1 * 3 + wid2 * 8)
         tmppt2 = New PointF(xlen + wid1 * 4.5, ylen + wid1 * 3 + wid2 * 8)
@@ -207,11 +210,11 @@ Partial Public Class FuncGraphyClass
 
         ' Title and value labels use textboxsize + 2 and + 1, so they stay one or two points
         ' larger than the small labels.
-        g.DrawString("转角三跑楼梯(类型三)", New Font("宋体", textboxsize + 2), Brushes.White, xlen, ylen - wid2 * 2 * 2)
+        g.DrawString("转角三跑楼梯(类型三)", titleFont, Brushes.White, xlen, ylen - wid2 * 2 * 2)
 
         ' Value rows start at 14 wid2 below ylen and are spaced 1.5 wid2 apart. Their boxes sit at
         ' 5 wid1, for indexes 22 to 29.
-        g.DrawString("梯段阶数n1=", New Font("宋体", textboxsize + 1), Brushes.White, xlen, ylen + wid2 * 14)
+        g.DrawString("梯段阶数n1=", labelFont1, Brushes.White, xlen, ylen + wid2 * 14)
         tmppt1 = New PointF(xlen + wid1 * 5, ylen + wid2 * 14)
         ' There is no dimension line here. Both ends are the same point, so GetTextPt receives a
         ' single label position.
@@ -224,7 +227,7 @@ Partial Public Class FuncGraphyClass
         textb.Location = New Point(sp1.X, sp1.Y)
         pnlshow.Controls.Add(textb)
 
-        g.DrawString("梯段阶数n2=", New Font("宋体", textboxsize + 1), Brushes.White, xlen, ylen + wid2 * 15.5)
+        g.DrawString("梯段阶数n2=", labelFont1, Brushes.White, xlen, ylen + wid2 * 15.5)
         tmppt1 = New PointF(xlen + wid1 * 5, ylen + wid2 * 15.5)
         tmppt2 = tmppt1
         i = 23
@@ -235,7 +238,7 @@ Partial Public Class FuncGraphyClass
         textb.Location = New Point(sp1.X, sp1.Y)
         pnlshow.Controls.Add(textb)
 
-        g.DrawString("梯段阶数n3=", New Font("宋体", textboxsize + 1), Brushes.White, xlen, ylen + wid2 * 17)
+        g.DrawString("梯段阶数n3=", labelFont1, Brushes.White, xlen, ylen + wid2 * 17)
         tmppt1 = New PointF(xlen + wid1 * 5, ylen + wid2 * 17)
         tmppt2 = tmppt1
         i = 24
@@ -246,7 +249,7 @@ Partial Public Class FuncGraphyClass
         textb.Location = New Point(sp1.X, sp1.Y)
         pnlshow.Controls.Add(textb)
 
-        g.DrawString("板搁置长度:", New Font("宋体", textboxsize + 1), Brushes.White, xlen, ylen + wid2 * 18.5)
+        g.DrawString("板搁置长度:", labelFont1, Brushes.White, xlen, ylen + wid2 * 18.5)
         tmppt1 = New PointF(xlen + wid1 * 5, ylen + wid2 * 18.5)
         tmppt2 = tmppt1
         i = 25
@@ -257,7 +260,7 @@ Partial Public Class FuncGraphyClass
         textb.Location = New Point(sp1.X, sp1.Y)
         pnlshow.Controls.Add(textb)
 
-        g.DrawString("梁搁置长度:", New Font("宋体", textboxsize + 1), Brushes.White, xlen, ylen + wid2 * 20)
+        g.DrawString("梁搁置长度:", labelFont1, Brushes.White, xlen, ylen + wid2 * 20)
         tmppt1 = New PointF(xlen + wid1 * 5, ylen + wid2 * 20)
         tmppt2 = tmppt1
         i = 26
@@ -268,7 +271,7 @@ Partial Public Class FuncGraphyClass
         textb.Location = New Point(sp1.X, sp1.Y)
         pnlshow.Controls.Add(textb)
 
-        g.DrawString("栏杆高度=", New Font("宋体", textboxsize + 1), Brushes.White, xlen, ylen + wid2 * 21.5)
+        g.DrawString("栏杆高度=", labelFont1, Brushes.White, xlen, ylen + wid2 * 21.5)
         tmppt1 = New PointF(xlen + wid1 * 5, ylen + wid2 * 21.5)
         tmppt2 = tmppt1
         i = 27
@@ -279,7 +282,7 @@ Partial Public Class FuncGraphyClass
         textb.Location = New Point(sp1.X, sp1.Y)
         pnlshow.Controls.Add(textb)
 
-        g.DrawString("扶手距边=", New Font("宋体", textboxsize + 1), Brushes.White, xlen, ylen + wid2 * 23)
+        g.DrawString("扶手距边=", labelFont1, Brushes.White, xlen, ylen + wid2 * 23)
         tmppt1 = New PointF(xlen + wid1 * 5, ylen + wid2 * 23)
         tmppt2 = tmppt1
         i = 28
@@ -290,7 +293,7 @@ Partial Public Class FuncGraphyClass
         textb.Location = New Point(sp1.X, sp1.Y)
         pnlshow.Controls.Add(textb)
 
-        g.DrawString("踢脚高度=", New Font("宋体", textboxsize + 1), Brushes.White, xlen, ylen + wid2 * 24.5)
+        g.DrawString("踢脚高度=", labelFont1, Brushes.White, xlen, ylen + wid2 * 24.5)
         tmppt1 = New PointF(xlen + wid1 * 5, ylen + wid2 * 24.5)
         tmppt2 = tmppt1
         i = 29
@@ -366,7 +369,7 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(tmppt2, False)
 
         sp2 = GetTextPt(tmppt1, tmppt2)
-        g.DrawString("(n1-1)*b1", New Font("宋体", textboxsize), Brushes.LightBlue, sp2.X - wid1 * 0.5, sp2.Y)
+        g.DrawString("(n1-1)*b1", labelFont, Brushes.LightBlue, sp2.X - wid1 * 0.5, sp2.Y)
 
         '第二组
 
@@ -433,7 +436,7 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(tmppt2, False)
 
         sp2 = GetTextPt(tmppt1, tmppt2)
-        g.DrawString("(n2-1)*b2", New Font("宋体", textboxsize), Brushes.LightBlue, sp2.X - wid1 * 0.5, sp2.Y)
+        g.DrawString("(n2-1)*b2", labelFont, Brushes.LightBlue, sp2.X - wid1 * 0.5, sp2.Y)
 
         '第三组
 
@@ -499,7 +502,7 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(tmppt2, False)
 
         sp2 = GetTextPt(tmppt1, tmppt2)
-        g.DrawString("(n3-1)*b3", New Font("宋体", textboxsize), Brushes.LightBlue, sp2.X - wid1 * 0.5, sp2.Y)
+        g.DrawString("(n3-1)*b3", labelFont, Brushes.LightBlue, sp2.X - wid1 * 0.5, sp2.Y)
 
         ' vp2 takes the x of flight 1's first point and the y of its last point. It anchors the
         ' TL1 section below.
@@ -573,7 +576,7 @@ Partial Public Class FuncGraphyClass
         g.DrawLine(Pens.White, tmppt1, tmppt2)
         DrawBZLine(tmppt1, False)
 
-        g.DrawString("b1=", New Font("宋体", textboxsize), Brushes.White, tmppt3.X - wid1 * 1.5, tmppt3.Y - wid2 * 2)
+        g.DrawString("b1=", labelFont, Brushes.White, tmppt3.X - wid1 * 1.5, tmppt3.Y - wid2 * 2)
 
         i = 7
 
@@ -588,7 +591,7 @@ Partial Public Class FuncGraphyClass
         tmppt2 = New PointF(tmppt3.X + wid1, tmppt3.Y - wid2)
         g.DrawLine(Pens.White, tmppt1, tmppt2)
         DrawBZLine(tmppt1, False)
-        g.DrawString("b2=", New Font("宋体", textboxsize), Brushes.White, tmppt3.X - wid1 * 1.5, tmppt3.Y - wid2 * 2)
+        g.DrawString("b2=", labelFont, Brushes.White, tmppt3.X - wid1 * 1.5, tmppt3.Y - wid2 * 2)
 
         i = 12
 
@@ -603,7 +606,7 @@ Partial Public Class FuncGraphyClass
         tmppt2 = New PointF(tmppt3.X + wid1, tmppt3.Y - wid2)
         g.DrawLine(Pens.White, tmppt1, tmppt2)
         DrawBZLine(tmppt1, False)
-        g.DrawString("b3=", New Font("宋体", textboxsize), Brushes.White, tmppt3.X - wid1 * 1.5, tmppt3.Y - wid2 * 2)
+        g.DrawString("b3=", labelFont, Brushes.White, tmppt3.X - wid1 * 1.5, tmppt3.Y - wid2 * 2)
 
         i = 17
 
@@ -621,7 +624,7 @@ Partial Public Class FuncGraphyClass
         g.DrawLine(Pens.White, tmppt1, tmppt2)
         DrawBZLine(tmppt2, True)
 
-        g.DrawString("h1=", New Font("宋体", textboxsize), Brushes.White, tmppt3.X - wid1 * 1.5, tmppt3.Y - wid2 * 1.0)
+        g.DrawString("h1=", labelFont, Brushes.White, tmppt3.X - wid1 * 1.5, tmppt3.Y - wid2 * 1.0)
 
         i = 8
 
@@ -636,7 +639,7 @@ Partial Public Class FuncGraphyClass
         tmppt2 = New PointF(tmppt3.X, tmppt3.Y - wid2)
         g.DrawLine(Pens.White, tmppt1, tmppt2)
         DrawBZLine(tmppt2, True)
-        g.DrawString("h2=", New Font("宋体", textboxsize), Brushes.White, tmppt3.X - wid1 * 1.5, tmppt3.Y - wid2 * 1.0)
+        g.DrawString("h2=", labelFont, Brushes.White, tmppt3.X - wid1 * 1.5, tmppt3.Y - wid2 * 1.0)
 
         i = 13
 
@@ -651,7 +654,7 @@ Partial Public Class FuncGraphyClass
         tmppt2 = New PointF(tmppt3.X, tmppt3.Y - wid2)
         g.DrawLine(Pens.White, tmppt1, tmppt2)
         DrawBZLine(tmppt2, True)
-        g.DrawString("h3=", New Font("宋体", textboxsize), Brushes.White, tmppt3.X - wid1 * 1.5, tmppt3.Y - wid2 * 1.0)
+        g.DrawString("h3=", labelFont, Brushes.White, tmppt3.X - wid1 * 1.5, tmppt3.Y - wid2 * 1.0)
 
         i = 18
 
@@ -708,7 +711,7 @@ Partial Public Class FuncGraphyClass
 
         sp2 = Me.GetTextPt(New PointF(tmppt4.X, tmppt4.Y + wid2 * 5), New PointF(tmppt4.X + wid1 * 2, tmppt4.Y + wid2 * 5))
 
-        g.DrawString("TL1", New Font("宋体", textboxsize), Brushes.LightBlue, sp2.X - wid1 * 0.5, sp2.Y)
+        g.DrawString("TL1", labelFont, Brushes.LightBlue, sp2.X - wid1 * 0.5, sp2.Y)
 
         ' Every control is cast to TextBox, so adding any other control type to pnlshow here would
         ' throw. textCol must not be Nothing. It is appended to and not cleared, and it receives
@@ -718,6 +721,10 @@ Partial Public Class FuncGraphyClass
                 textCol.Add(CType(pnlshow.Controls(idx), TextBox))
             Next
         End If
+        pen1.Dispose()
+        labelFont.Dispose()
+        labelFont1.Dispose()
+        titleFont.Dispose()
     End Sub
 
 

@@ -61,6 +61,9 @@ Partial Public Class FuncGraphyClass
         If fontsize < 1 Then
             fontsize = 1
         End If
+        Dim labelFont As New Font("宋体", fontsize)
+        Dim labelFont1 As New Font("宋体", fontsize + 1)
+        Dim titleFont As New Font("宋体", fontsize + 2)
         ' i = 3 to 7 draws five tread lines across the left flight, between 2.5 and 4.5 wid.
         For i = 3 To 7
             g.DrawLine(Pens.Yellow, x + wid * 2.5, y + wid * 1 + hei * i, x + wid * 4.5, y + wid * 1 + hei * i)
@@ -106,7 +109,7 @@ Partial Public Class FuncGraphyClass
         g.DrawRectangle(Pens.LightBlue, pt11f.X, pt11f.Y, wid * 7.5, hei)
 
         ptTextnew2 = GetTextPt(pt11f, ptTextnew1)
-        g.DrawString("TL1", New Font("宋体", fontsize), Brushes.LightBlue, pt11f.X + wid * 3, pt11f.Y)
+        g.DrawString("TL1", labelFont, Brushes.LightBlue, pt11f.X + wid * 3, pt11f.Y)
 
         pt11f = New PointF(x + wid * 2.5, y + wid * 3 + hei * 8)
         ptTextnew1 = New PointF(x + wid * 4.5, y + wid * 3 + hei * 8)
@@ -209,8 +212,8 @@ Partial Public Class FuncGraphyClass
         txt.Location = New Point(ptTextnew2.X, ptTextnew2.Y)
         pnlshow.Controls.Add(txt)
 
-        g.DrawString("转角三跑楼梯(类型四)", New Font("宋体", fontsize + 2), Brushes.White, x, y - hei * 4)
-        g.DrawString("梯段阶数n1=", New Font("宋体", fontsize + 1), Brushes.White, x, y + hei * 14)
+        g.DrawString("转角三跑楼梯(类型四)", titleFont, Brushes.White, x, y - hei * 4)
+        g.DrawString("梯段阶数n1=", labelFont1, Brushes.White, x, y + hei * 14)
         ' Both ends are the same point, so each parameter box is anchored at a single point 5 wid
         ' right of its label instead of at a dimension span.
         pt11f = New PointF(x + wid * 5, y + hei * 14)
@@ -223,7 +226,7 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(txt)
 
 
-        g.DrawString("梯段阶数n2=", New Font("宋体", fontsize + 1), Brushes.White, x, y + hei * 15.5)
+        g.DrawString("梯段阶数n2=", labelFont1, Brushes.White, x, y + hei * 15.5)
         pt11f = New PointF(x + wid * 5, y + hei * 15.5)
         ptTextnew1 = pt11f
         j = 24
@@ -233,7 +236,7 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(txt)
 
 
-        g.DrawString("梯段阶数n3=", New Font("宋体", fontsize + 1), Brushes.White, x, y + hei * 17)
+        g.DrawString("梯段阶数n3=", labelFont1, Brushes.White, x, y + hei * 17)
         pt11f = New PointF(x + wid * 5, y + hei * 17)
         ptTextnew1 = pt11f
         j = 25
@@ -242,7 +245,7 @@ Partial Public Class FuncGraphyClass
         txt.Location = New Point(ptTextnew2.X, ptTextnew2.Y)
         pnlshow.Controls.Add(txt)
 
-        g.DrawString("板搁置长度:", New Font("宋体", fontsize + 1), Brushes.White, x, y + hei * 18.5)
+        g.DrawString("板搁置长度:", labelFont1, Brushes.White, x, y + hei * 18.5)
         pt11f = New PointF(x + wid * 5, y + hei * 18.5)
         ptTextnew1 = pt11f
         j = 26
@@ -251,7 +254,7 @@ Partial Public Class FuncGraphyClass
         txt.Location = New Point(ptTextnew2.X, ptTextnew2.Y)
         pnlshow.Controls.Add(txt)
 
-        g.DrawString("梁搁置长度:", New Font("宋体", fontsize + 1), Brushes.White, x, y + hei * 20)
+        g.DrawString("梁搁置长度:", labelFont1, Brushes.White, x, y + hei * 20)
         pt11f = New PointF(x + wid * 5, y + hei * 20)
         ptTextnew1 = pt11f
         j = 27
@@ -260,7 +263,7 @@ Partial Public Class FuncGraphyClass
         txt.Location = New Point(ptTextnew2.X, ptTextnew2.Y)
         pnlshow.Controls.Add(txt)
 
-        g.DrawString("栏杆高度=", New Font("宋体", fontsize + 1), Brushes.White, x, y + hei * 21.5)
+        g.DrawString("栏杆高度=", labelFont1, Brushes.White, x, y + hei * 21.5)
         pt11f = New PointF(x + wid * 5, y + hei * 21.5)
         ptTextnew1 = pt11f
         j = 28
@@ -269,7 +272,7 @@ Partial Public Class FuncGraphyClass
         txt.Location = New Point(ptTextnew2.X, ptTextnew2.Y)
         pnlshow.Controls.Add(txt)
 
-        g.DrawString("扶手距边=", New Font("宋体", fontsize + 1), Brushes.White, x, y + hei * 23)
+        g.DrawString("扶手距边=", labelFont1, Brushes.White, x, y + hei * 23)
         pt11f = New PointF(x + wid * 5, y + hei * 23)
         ptTextnew1 = pt11f
         j = 29
@@ -279,7 +282,7 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(txt)
 
 
-        g.DrawString("踢脚高度=", New Font("宋体", fontsize + 1), Brushes.White, x, y + hei * 24.5)
+        g.DrawString("踢脚高度=", labelFont1, Brushes.White, x, y + hei * 24.5)
         pt11f = New PointF(x + wid * 5, y + hei * 24.5)
         ptTextnew1 = pt11f
         j = 30
@@ -344,7 +347,7 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(pt1, False)
         DrawBZLine(pt2, False)
         ptcenter = GetTextPt(pt1, pt2)
-        g.DrawString("(n1-1)*b1", New Font("宋体", fontsize), Brushes.LightBlue, ptcenter.X - wid * 0.5, ptcenter.Y)
+        g.DrawString("(n1-1)*b1", labelFont, Brushes.LightBlue, ptcenter.X - wid * 0.5, ptcenter.Y)
 
 
         '中间梯段
@@ -398,7 +401,7 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(pt1, False)
         DrawBZLine(pt2, False)
         ptcenter = GetTextPt(pt1, pt2)
-        g.DrawString("(n2-1)*b2", New Font("宋体", fontsize), Brushes.LightBlue, ptcenter.X - wid * 0.5, ptcenter.Y)
+        g.DrawString("(n2-1)*b2", labelFont, Brushes.LightBlue, ptcenter.X - wid * 0.5, ptcenter.Y)
 
         '下梯段
 
@@ -449,7 +452,7 @@ Partial Public Class FuncGraphyClass
         DrawBZLine(pt1, False)
         DrawBZLine(pt2, False)
         ptcenter = GetTextPt(pt1, pt2)
-        g.DrawString("(n3-1)*b3", New Font("宋体", fontsize), Brushes.LightBlue, ptcenter.X - wid * 0.5, ptcenter.Y)
+        g.DrawString("(n3-1)*b3", labelFont, Brushes.LightBlue, ptcenter.X - wid * 0.5, ptcenter.Y)
 
 
         ' ptStart must be taken from the upper flight. It anchors the TL1 section drawn after all
@@ -528,7 +531,7 @@ Partial Public Class FuncGraphyClass
         pt2 = New PointF(pt13.X + wid, pt13.Y - hei)
         g.DrawLine(Pens.White, pt1, pt2)
         DrawBZLine(pt1, False)
-        g.DrawString("b1=", New Font("宋体", fontsize), Brushes.White, pt13.X - wid * 1.5, pt13.Y - hei * 2)
+        g.DrawString("b1=", labelFont, Brushes.White, pt13.X - wid * 1.5, pt13.Y - hei * 2)
         j = 8
         txt = GetTextBox(CStr(j + 1), CStr(sizes(j)))
         ptTextnew2 = GetTextPt(pt1, pt2)
@@ -541,7 +544,7 @@ Partial Public Class FuncGraphyClass
         pt2 = New PointF(pt13.X + wid, pt13.Y - hei)
         g.DrawLine(Pens.White, pt1, pt2)
         DrawBZLine(pt1, False)
-        g.DrawString("b2=", New Font("宋体", fontsize), Brushes.White, pt13.X - wid * 1.5, pt13.Y - hei * 2)
+        g.DrawString("b2=", labelFont, Brushes.White, pt13.X - wid * 1.5, pt13.Y - hei * 2)
         j = 13
         txt = GetTextBox(CStr(j + 1), CStr(sizes(j)))
         ptTextnew2 = GetTextPt(pt1, pt2)
@@ -554,7 +557,7 @@ Partial Public Class FuncGraphyClass
         pt2 = New PointF(pt13.X + wid, pt13.Y - hei)
         g.DrawLine(Pens.White, pt1, pt2)
         DrawBZLine(pt1, False)
-        g.DrawString("b3=", New Font("宋体", fontsize), Brushes.White, pt13.X - wid * 1.5, pt13.Y - hei * 2)
+        g.DrawString("b3=", labelFont, Brushes.White, pt13.X - wid * 1.5, pt13.Y - hei * 2)
         j = 18
         txt = GetTextBox(CStr(j + 1), CStr(sizes(j)))
         ptTextnew2 = GetTextPt(pt1, pt2)
@@ -568,7 +571,7 @@ Partial Public Class FuncGraphyClass
         pt2 = New PointF(pt13.X, pt13.Y - hei)
         g.DrawLine(Pens.White, pt1, pt2)
         DrawBZLine(pt2, True)
-        g.DrawString("h1=", New Font("宋体", fontsize), Brushes.White, pt13.X - wid * 1.5, pt13.Y - hei)
+        g.DrawString("h1=", labelFont, Brushes.White, pt13.X - wid * 1.5, pt13.Y - hei)
         j = 9
         txt = GetTextBox(CStr(j + 1), CStr(sizes(j)))
         ptTextnew2 = GetTextPt(pt1, pt2)
@@ -581,7 +584,7 @@ Partial Public Class FuncGraphyClass
         pt2 = New PointF(pt13.X, pt13.Y - hei)
         g.DrawLine(Pens.White, pt1, pt2)
         DrawBZLine(pt2, True)
-        g.DrawString("h2=", New Font("宋体", fontsize), Brushes.White, pt13.X - wid * 1.5, pt13.Y - hei)
+        g.DrawString("h2=", labelFont, Brushes.White, pt13.X - wid * 1.5, pt13.Y - hei)
         j = 14
         txt = GetTextBox(CStr(j + 1), CStr(sizes(j)))
         ptTextnew2 = GetTextPt(pt1, pt2)
@@ -593,7 +596,7 @@ Partial Public Class FuncGraphyClass
         pt2 = New PointF(pt13.X, pt13.Y - hei)
         g.DrawLine(Pens.White, pt1, pt2)
         DrawBZLine(pt2, True)
-        g.DrawString("h3=", New Font("宋体", fontsize), Brushes.White, pt13.X - wid * 1.5, pt13.Y - hei)
+        g.DrawString("h3=", labelFont, Brushes.White, pt13.X - wid * 1.5, pt13.Y - hei)
 
         j = 19
         txt = GetTextBox(CStr(j + 1), CStr(sizes(j)))
@@ -644,7 +647,7 @@ Partial Public Class FuncGraphyClass
         pnlshow.Controls.Add(txt)
         g.DrawLine(pn, ptcenter.X, ptcenter.Y + hei * 5, ptcenter.X + wid * 2, ptcenter.Y + hei * 5)
         ptTextnew2 = GetTextPt(New PointF(ptcenter.X, ptcenter.Y + hei * 5), New PointF(ptcenter.X + wid * 2, ptcenter.Y + hei * 5))
-        g.DrawString("TL1", New Font("宋体", fontsize), Brushes.LightBlue, ptTextnew2.X - wid * 0.5, ptTextnew2.Y)
+        g.DrawString("TL1", labelFont, Brushes.LightBlue, ptTextnew2.X - wid * 0.5, ptTextnew2.Y)
 
         ' Every child is returned in panel order, which is the order they were added. textCol must
         ' not be Nothing, and it is appended to, not cleared.
@@ -655,6 +658,10 @@ Partial Public Class FuncGraphyClass
                 textCol.Add(CType(pnlshow.Controls.Item(i), TextBox))
             Next
         End If
+        pn.Dispose()
+        labelFont.Dispose()
+        labelFont1.Dispose()
+        titleFont.Dispose()
 
     End Sub
  

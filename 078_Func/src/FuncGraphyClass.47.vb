@@ -91,6 +91,7 @@ Partial Public Class FuncGraphyClass
         obj.Location = New Point(center.X, center.Y)
         pnlshow.Controls.Add(obj)
         textCol.Add(obj)
+        pen1.Dispose()
     End Sub
     ''' <summary>
     ''' Same layout as MLC123, but with three equal thirds, where only the middle third is full
@@ -169,6 +170,7 @@ Partial Public Class FuncGraphyClass
         obj.Location = New Point(center.X, center.Y)
         pnlshow.Controls.Add(obj)
         textCol.Add(obj)
+        pen1.Dispose()
     End Sub
 
 
@@ -204,6 +206,8 @@ Partial Public Class FuncGraphyClass
         g.DrawLine(pen1, x + CSng(Length * 5 / 6), y + CSng(Width / 3), x + CSng(Length * 5 / 6), y + CSng(Width / 2))
         g.DrawLine(pen1, x + CSng(Length * 2 / 3), y + CSng(Width / 4), x + CSng(Length * 5 / 6), y + CSng(Width / 3))
         g.DrawLine(pen1, x + CSng(Length * 2 / 3), y + CSng(Width * 5 / 12), x + CSng(Length * 5 / 6), y + CSng(Width / 2))
+        pen1.Dispose()
+        pen2.Dispose()
         g.DrawLine(Pens.White, x, y + CSng(Width / 4), x + CSng(Length / 2), y + CSng(Width / 2))
         g.DrawLine(Pens.White, x + CSng(Length), y + CSng(Width / 4), x + CSng(Length / 2), y + CSng(Width / 2))
         g.DrawLine(Pens.White, x + CSng(Length / 10), y + CSng(Width / 5), x + CSng(Length * 3 / 5), y + CSng(Width * 9 / 20))
@@ -220,7 +224,9 @@ Partial Public Class FuncGraphyClass
         ' the 3/4 line.
         Dim high As Integer = CInt(Width / 16)
         If high < 1 Then high = 1
-        g.DrawString("建筑面积", New Font("宋体", CSng(high + 5)), Brushes.LawnGreen, x + CSng(Length / 2) - 3 * (high + 5), y + CSng(Width * 3 / 4 - (high + 5) / 2))
+        Using labelFont As New Font("宋体", CSng(high + 5))
+            g.DrawString("建筑面积", labelFont, Brushes.LawnGreen, x + CSng(Length / 2) - 3 * (high + 5), y + CSng(Width * 3 / 4 - (high + 5) / 2))
+        End Using
     End Sub
     ''' <summary>
     ''' Wall with a coating layer. A yellow block outline is drawn, and a filled orange-red band is
@@ -318,6 +324,7 @@ Partial Public Class FuncGraphyClass
         p9 = New PointF(3) {p4, p1, p6, p3}
         g.DrawLines(mPen, p8)
         g.DrawLines(mPen, p9)
+        mPen.Dispose()
     End Sub
     ''' <summary>
     ''' Site levelling: a diamond with its corners at the midpoints of the bounding box.
@@ -339,6 +346,7 @@ Partial Public Class FuncGraphyClass
         p8 = New PointF(3) {p0, p1, p2, p3}
         Dim mPen = New Pen(Color.White, 2)
         g.DrawPolygon(mPen, p8)
+        mPen.Dispose()
         ' Each line starts and ends on opposite edges of the diamond, at one third and two thirds
         ' of the way along them. Together they split the diamond into a 3 by 3 grid. For example,
         ' (L/6, W/3) satisfies x/(L/2) + y/(W/2) = 1, so it lies on the upper-left edge.

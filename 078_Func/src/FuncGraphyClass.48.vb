@@ -133,7 +133,9 @@ Partial Public Class FuncGraphyClass
         textCol.Add(tx)
 
         g.DrawRectangle(Pens.Yellow, p, p1 + CInt(Width / 3), CInt(Length), CInt(Width / 2))
-        g.DrawString("宽度：", New Font("宋体", c), Brushes.White, p, p1 + CInt(Width / 3) - CSng(b))
+        Using labelFont As New Font("宋体", c)
+            g.DrawString("宽度：", labelFont, Brushes.White, p, p1 + CInt(Width / 3) - CSng(b))
+        End Using
     End Sub
 #End Region
 

@@ -158,18 +158,20 @@ Partial Public Class FuncGraphyClass
         p = New System.Drawing.PointF(startx + CSng(Length * 23.0F / 24.0F), starty + CSng(Width / 4.0F))
         pnts = New System.Drawing.PointF(11) {p1, p5, p6, p7, p8, p9, p10, p11, p2, p4, p3, p}
         g.DrawPolygon(Pens.Yellow, pnts)
-        ' A new Font is built for each string at fontsize, rather than the shared font used by the
+        ' One Font at fontsize is built for these strings, rather than the shared font used by the
         ' labels.
-        g.DrawString("1", New Font("宋体", fontsize), System.Drawing.Brushes.GreenYellow, startx - Length / 5.0F - fontsize, starty + Width / 2.0F - fontsize / 20)
-        g.DrawString("1", New Font("宋体", fontsize), System.Drawing.Brushes.GreenYellow, startx + Length / 5.0F, starty + Width / 2.0F - fontsize / 2)
-        g.DrawString("2|", New Font("宋体", fontsize), System.Drawing.Brushes.GreenYellow, startx - fontsize / 2, starty - fontsize * 2)
-        g.DrawString("2|", New Font("宋体", fontsize), System.Drawing.Brushes.GreenYellow, startx - fontsize / 2, starty + Width + 5)
-        g.DrawString("-", New Font("宋体", fontsize), System.Drawing.Brushes.GreenYellow, startx - Length / 5.0F - fontsize, starty + Width / 2.0F + fontsize / 2)
-        g.DrawString("-", New Font("宋体", fontsize), System.Drawing.Brushes.GreenYellow, startx + Length / 5.0F, starty + Width / 2.0F + fontsize / 2)
-        g.DrawString("1-1", New Font("宋体", fontsize), System.Drawing.Brushes.GreenYellow, startx + Length / 2.0F - fontsize, starty + Width + 5)
-        g.DrawString("---", New Font("宋体", fontsize), System.Drawing.Brushes.GreenYellow, startx + Length / 2.0F - fontsize, starty + Width + fontsize + 5)
-        g.DrawString("2-2", New Font("宋体", fontsize), System.Drawing.Brushes.GreenYellow, startx + Length - fontsize, starty + Width + 5)
-        g.DrawString("---", New Font("宋体", fontsize), System.Drawing.Brushes.GreenYellow, startx + Length - fontsize, starty + Width + fontsize + 5)
+        Using labelFont As New Font("宋体", fontsize)
+            g.DrawString("1", labelFont, System.Drawing.Brushes.GreenYellow, startx - Length / 5.0F - fontsize, starty + Width / 2.0F - fontsize / 20)
+            g.DrawString("1", labelFont, System.Drawing.Brushes.GreenYellow, startx + Length / 5.0F, starty + Width / 2.0F - fontsize / 2)
+            g.DrawString("2|", labelFont, System.Drawing.Brushes.GreenYellow, startx - fontsize / 2, starty - fontsize * 2)
+            g.DrawString("2|", labelFont, System.Drawing.Brushes.GreenYellow, startx - fontsize / 2, starty + Width + 5)
+            g.DrawString("-", labelFont, System.Drawing.Brushes.GreenYellow, startx - Length / 5.0F - fontsize, starty + Width / 2.0F + fontsize / 2)
+            g.DrawString("-", labelFont, System.Drawing.Brushes.GreenYellow, startx + Length / 5.0F, starty + Width / 2.0F + fontsize / 2)
+            g.DrawString("1-1", labelFont, System.Drawing.Brushes.GreenYellow, startx + Length / 2.0F - fontsize, starty + Width + 5)
+            g.DrawString("---", labelFont, System.Drawing.Brushes.GreenYellow, startx + Length / 2.0F - fontsize, starty + Width + fontsize + 5)
+            g.DrawString("2-2", labelFont, System.Drawing.Brushes.GreenYellow, startx + Length - fontsize, starty + Width + 5)
+            g.DrawString("---", labelFont, System.Drawing.Brushes.GreenYellow, startx + Length - fontsize, starty + Width + fontsize + 5)
+        End Using
         '画标注线和文字
         g.DrawLine(Pens.White, startx - Length / 18.0F, starty + Width * 2.0F / 3.0F + c, startx + Length / 18.0F, starty + Width * 2.0F / 3.0F + c)
         g.DrawLine(Pens.White, startx - Length / 18.0F, starty + Width * 2.0F / 3.0F + c / 2.0F, startx - Length / 18.0F, starty + Width * 2.0F / 3.0F + c * 3.0F / 2.0F)

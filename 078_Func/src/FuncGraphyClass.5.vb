@@ -74,14 +74,16 @@ Partial Public Class FuncGraphyClass
         ' throws on a zero size. The same limit applies to Length / 12 and Length / 15 further
         ' down.
         Dim fs As Integer = Length / 20
+        Dim labelFont As New Font("宋体", fs)
 
-        Me.g.DrawString("剖面图", New Font("宋体", fs), System.Drawing.Brushes.White, x + CSng(Length / 3 - fs * 2), y + CSng(Length / 9 - fs / 2))
+        Me.g.DrawString("剖面图", labelFont, System.Drawing.Brushes.White, x + CSng(Length / 3 - fs * 2), y + CSng(Length / 9 - fs / 2))
         ' The four characters are stacked down the right side, beside the upper block's thickness
         ' dimension.
-        Me.g.DrawString("承", New Font("宋体", fs), System.Drawing.Brushes.White, x + CSng(Length * 2 / 3), y - fs)
-        Me.g.DrawString("台", New Font("宋体", fs), System.Drawing.Brushes.White, x + CSng(Length * 2 / 3), y + CSng(Length * 2 / 27 - fs))
-        Me.g.DrawString("厚", New Font("宋体", fs), System.Drawing.Brushes.White, x + CSng(Length * 2 / 3), y + CSng(Length * 4 / 27 - fs / 2))
-        Me.g.DrawString("度", New Font("宋体", fs), System.Drawing.Brushes.White, x + CSng(Length * 2 / 3), y + CSng(Length * 2 / 9 + 1))
+        Me.g.DrawString("承", labelFont, System.Drawing.Brushes.White, x + CSng(Length * 2 / 3), y - fs)
+        Me.g.DrawString("台", labelFont, System.Drawing.Brushes.White, x + CSng(Length * 2 / 3), y + CSng(Length * 2 / 27 - fs))
+        Me.g.DrawString("厚", labelFont, System.Drawing.Brushes.White, x + CSng(Length * 2 / 3), y + CSng(Length * 4 / 27 - fs / 2))
+        Me.g.DrawString("度", labelFont, System.Drawing.Brushes.White, x + CSng(Length * 2 / 3), y + CSng(Length * 2 / 9 + 1))
+        labelFont.Dispose()
     End Sub
 
     ''' <summary>
@@ -147,7 +149,9 @@ Partial Public Class FuncGraphyClass
 
         Me.g.FillPolygon(System.Drawing.Brushes.DarkGray, fill3)
         Dim fs As Integer = Length / 12
-        Me.g.DrawString("满堂基础", New Font("宋体", fs), System.Drawing.Brushes.White, x + CSng(Length / 2 - fs * 3), y + CSng(Length * 2 / 5 - fs / 2))
+        Using labelFont As New Font("宋体", fs)
+            Me.g.DrawString("满堂基础", labelFont, System.Drawing.Brushes.White, x + CSng(Length / 2 - fs * 3), y + CSng(Length * 2 / 5 - fs / 2))
+        End Using
     End Sub
 
     ''' <summary>
@@ -219,12 +223,14 @@ Partial Public Class FuncGraphyClass
         Me.g.DrawLine(Pens.White, x + CSng(Length / 3), y + CSng(Width / 15), x + CSng(Length / 3), y - CSng(Me.b - 16))
 
         Dim fs As Integer = Length / 15
-        Me.g.DrawString("剖面", New Font("宋体", fs), System.Drawing.Brushes.White, x + CSng(Length / 3 - fs * 3 / 2), y - CSng(Me.b))
+        Dim labelFont As New Font("宋体", fs)
+        Me.g.DrawString("剖面", labelFont, System.Drawing.Brushes.White, x + CSng(Length / 3 - fs * 3 / 2), y - CSng(Me.b))
         ' The characters are spaced c apart, starting c above the top edge.
-        Me.g.DrawString("承", New Font("宋体", fs), System.Drawing.Brushes.White, x + CSng(Length * 2 / 3), y - CSng(Me.c))
-        Me.g.DrawString("台", New Font("宋体", fs), System.Drawing.Brushes.White, x + CSng(Length * 2 / 3), y)
-        Me.g.DrawString("厚", New Font("宋体", fs), System.Drawing.Brushes.White, x + CSng(Length * 2 / 3), y + CSng(Me.c))
-        Me.g.DrawString("度", New Font("宋体", fs), System.Drawing.Brushes.White, x + CSng(Length * 2 / 3), y + CSng(2 * Me.c))
+        Me.g.DrawString("承", labelFont, System.Drawing.Brushes.White, x + CSng(Length * 2 / 3), y - CSng(Me.c))
+        Me.g.DrawString("台", labelFont, System.Drawing.Brushes.White, x + CSng(Length * 2 / 3), y)
+        Me.g.DrawString("厚", labelFont, System.Drawing.Brushes.White, x + CSng(Length * 2 / 3), y + CSng(Me.c))
+        Me.g.DrawString("度", labelFont, System.Drawing.Brushes.White, x + CSng(Length * 2 / 3), y + CSng(2 * Me.c))
+        labelFont.Dispose()
 
     End Sub
 
@@ -284,10 +290,12 @@ Partial Public Class FuncGraphyClass
         Me.g.DrawLine(Pens.White, x + CSng(Length * 2 / 3 + Me.b - Me.c), y + CSng(Width * 8 / 15), x + CSng(Length * 2 / 3 + Me.b + Me.c), y + CSng(Width * 8 / 15))
         Me.g.DrawLine(Pens.White, x + CSng(Length * 2 / 3 + Me.b - Me.c), y + CSng(Width * 2 / 3), x + CSng(Length * 2 / 3 + Me.b + Me.c), y + CSng(Width * 2 / 3))
         Dim fs As Integer = Length / 15
-        Me.g.DrawString("承", New Font("宋体", fs), System.Drawing.Brushes.White, x + CInt(Length * 2 / 3), y - CSng(Me.c))
-        Me.g.DrawString("台", New Font("宋体", fs), System.Drawing.Brushes.White, x + CInt(Length * 2 / 3), y)
-        Me.g.DrawString("厚", New Font("宋体", fs), System.Drawing.Brushes.White, x + CInt(Length * 2 / 3), y + CSng(Me.c))
-        Me.g.DrawString("度", New Font("宋体", fs), System.Drawing.Brushes.White, x + CInt(Length * 2 / 3), y + CSng(2 * Me.c))
+        Dim labelFont As New Font("宋体", fs)
+        Me.g.DrawString("承", labelFont, System.Drawing.Brushes.White, x + CInt(Length * 2 / 3), y - CSng(Me.c))
+        Me.g.DrawString("台", labelFont, System.Drawing.Brushes.White, x + CInt(Length * 2 / 3), y)
+        Me.g.DrawString("厚", labelFont, System.Drawing.Brushes.White, x + CInt(Length * 2 / 3), y + CSng(Me.c))
+        Me.g.DrawString("度", labelFont, System.Drawing.Brushes.White, x + CInt(Length * 2 / 3), y + CSng(2 * Me.c))
+        labelFont.Dispose()
     End Sub
 
 End Class

@@ -38,6 +38,7 @@ Partial Public Class FuncGraphyClass
         pts2(1) = kanweipt2
         pts2(2) = kanweipt3
         g.DrawLines(myPen, pts2)
+        myPen.Dispose()
     End Sub
 
     Private Sub DaiWindow(ByVal pnlshow As Panel, ByVal graphyid As Integer, _

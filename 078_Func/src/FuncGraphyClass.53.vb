@@ -253,7 +253,9 @@ Partial Public Class FuncGraphyClass
                 SetValues(Y1, sizecol, YValues)
                 iSOk = True
             Else
-                g.DrawString("厚度:", New Font("宋体", 9), Brushes.White, 10, 1)
+                Using labelFont As New Font("宋体", 9)
+                    g.DrawString("厚度:", labelFont, Brushes.White, 10, 1)
+                End Using
                 ISShowHight = True
             End If
         Next

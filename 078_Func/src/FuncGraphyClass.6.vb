@@ -287,8 +287,10 @@ Partial Public Class FuncGraphyClass
 
         ' Labels "1" above the top dimension and below the bottom one, and "1-1" under the right
         ' view.
-        g.DrawString("1", New Font("宋体", 10), Brushes.Red, location.X + Length * 2 / 9, location.Y + Width / 4 - b * 3 / 2)
-        g.DrawString("1", New Font("宋体", 10), Brushes.Red, location.X + Length * 2 / 9, location.Y + Width / 2 + b * 2)
-        g.DrawString("1-1", New Font("宋体", 10), Brushes.Red, location.X + Length * 6 / 9, location.Y + Width * 7 / 12 + b * 2)
+        Using fntMark As New Font("宋体", 10)
+            g.DrawString("1", fntMark, Brushes.Red, location.X + Length * 2 / 9, location.Y + Width / 4 - b * 3 / 2)
+            g.DrawString("1", fntMark, Brushes.Red, location.X + Length * 2 / 9, location.Y + Width / 2 + b * 2)
+            g.DrawString("1-1", fntMark, Brushes.Red, location.X + Length * 6 / 9, location.Y + Width * 7 / 12 + b * 2)
+        End Using
     End Sub
 End Class

@@ -188,14 +188,16 @@ Partial Public Class FuncGraphyClass
         '代表窗洞文字
         Dim Fontlength = CInt(Length / 24)
         If Fontlength < 1 Then Fontlength = 1
-        g.DrawString("窗洞", New Font("宋体", Fontlength), Brushes.White, X + Length / 6 - Fontlength - 2, Y + Width * 5 / 8 - Fontlength / 2)
-        g.DrawString("玻璃窗", New Font("宋体", Fontlength), Brushes.White, X + Length / 6 - Fontlength * 3 / 2 - 5, Y + Width * 7 / 24 + 4)
-        g.DrawString("侧板", New Font("宋体", Fontlength), Brushes.White, X + Length / 16 - Fontlength, Y + Width / 2 - 5)
-        g.DrawString("顶板", New Font("宋体", Fontlength), Brushes.White, X + Length * 5 / 6 - Fontlength * 2, Y + Width / 12 - Fontlength)
-        g.DrawString("底板", New Font("宋体", Fontlength), Brushes.White, X + Length * 5 / 6 - Fontlength * 2, Y + Width * 7 / 12)
-        g.DrawString("窗", New Font("宋体", Fontlength), Brushes.White, X + Length * 23 / 24 - Fontlength / 4, Y + Width / 6 + Fontlength - 1)
-        g.DrawString("洞", New Font("宋体", Fontlength), Brushes.White, X + Length * 23 / 24 - Fontlength / 4, Y + Width / 2 - Fontlength * 2 + 1)
-        g.DrawString("矩形飘窗（左侧板）", New Font("宋体", Fontlength), Brushes.White, X - Fontlength * 3, Y - Fontlength * 2)
+        Using fntText As New Font("宋体", Fontlength)
+            g.DrawString("窗洞", fntText, Brushes.White, X + Length / 6 - Fontlength - 2, Y + Width * 5 / 8 - Fontlength / 2)
+            g.DrawString("玻璃窗", fntText, Brushes.White, X + Length / 6 - Fontlength * 3 / 2 - 5, Y + Width * 7 / 24 + 4)
+            g.DrawString("侧板", fntText, Brushes.White, X + Length / 16 - Fontlength, Y + Width / 2 - 5)
+            g.DrawString("顶板", fntText, Brushes.White, X + Length * 5 / 6 - Fontlength * 2, Y + Width / 12 - Fontlength)
+            g.DrawString("底板", fntText, Brushes.White, X + Length * 5 / 6 - Fontlength * 2, Y + Width * 7 / 12)
+            g.DrawString("窗", fntText, Brushes.White, X + Length * 23 / 24 - Fontlength / 4, Y + Width / 6 + Fontlength - 1)
+            g.DrawString("洞", fntText, Brushes.White, X + Length * 23 / 24 - Fontlength / 4, Y + Width / 2 - Fontlength * 2 + 1)
+            g.DrawString("矩形飘窗（左侧板）", fntText, Brushes.White, X - Fontlength * 3, Y - Fontlength * 2)
+        End Using
 
 
     End Sub
