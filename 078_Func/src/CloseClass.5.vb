@@ -61,7 +61,7 @@ Partial Public Class CloseClass
         '20140130修改
         obj2.GetBegEndPoint(pt4, pt5)
         If IsPtDblNothing(pt4) Or IsPtDblNothing(pt5) Then Return False
-        Using path As New System.Drawing.Drawing2D.GraphicsPath
+        Dim path As New System.Drawing.Drawing2D.GraphicsPath
         If TypeOf obj1 Is PolyLineBlock Then
             ' Closed outline pt2, pt3, pt1, pt5, pt4, pt0, back to pt2. It joins the wfno + 1 line
             ' to the ends of the other two lines. Point holds integers, so the hit test works on
@@ -100,7 +100,9 @@ Partial Public Class CloseClass
 
         ' True only when ddpt falls inside the wall outline. Object types other than polyline and
         ' arc always give False.
-        Return path.IsVisible(ComponentMath.PointDblToPointF(ddpt))
+        ' UnionTransPath hands back a new path ByRef, so the one disposed is the one tested.
+        Using path
+            Return path.IsVisible(ComponentMath.PointDblToPointF(ddpt))
         End Using
     End Function
 
