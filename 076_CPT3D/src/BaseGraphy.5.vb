@@ -52,8 +52,8 @@ Partial Public Class BaseGraphy
         ' decimal separator.
         Dim parent As String = "FNO=" & fno & ";" & "ID=" & fid & ";" & "PenCode=" & p.PenCode & ";"
         Dim h As String = "H=" & maxuphight / div & ";"
-        ' CZ1 and CZ2 are the top heights at pt0 and pt1, taken from the wall line.
-        Dim localstr As String = "CZ1=" & wline.uphight0 / div & ";CZ2=" & wline.uphight1 / div & ";"
+        ' CZ1 and CZ2 are the top heights at pt0 and pt1, taken from the wall line, less the sill.
+        Dim localstr As String = "CZ1=" & (wline.uphight0 - dheight) / div & ";CZ2=" & (wline.uphight1 - dheight) / div & ";"
         ' Z is the floor base plus the sill height; e.g. floorHeight 6000 and dheight 900 give
         ' "Z=6.9".
         Dim z As String = "Z=" & (floorHeight + dheight) / div & ";"
