@@ -31,6 +31,7 @@ Partial Public Class FuncGraphyClass
 
         Dim pen As Pen
         ' The panel is emptied first so repeated redraws do not stack boxes from an earlier call.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         Dim ept1, ept2, ptCoolWay As PointF
         Dim tb As TextBox = Nothing

@@ -29,6 +29,7 @@ Partial Public Class FuncGraphyClass
 
         ' Drops boxes left from a previous draw, so each redraw does not stack a second set on the
         ' panel.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
 
         Dim ptText1 As PointF ' text 

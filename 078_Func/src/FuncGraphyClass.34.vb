@@ -55,6 +55,7 @@ Partial Public Class FuncGraphyClass
         ' Clearing must come first. The loop at the end collects every control on the panel, so
         ' anything left from an earlier drawing would also be appended to textCol, and a
         ' non-TextBox would fail the cast.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         topPt = Nothing
         downPt = Nothing

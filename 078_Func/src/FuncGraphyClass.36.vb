@@ -27,6 +27,7 @@ Partial Public Class FuncGraphyClass
         Dim y As Single = Width / 20
         ' Clearing first keeps the panel holding only this drawing's boxes, which the collection
         ' loop at the end depends on.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         Dim p1 As New System.Drawing.PointF
         Dim p2 As New System.Drawing.PointF
