@@ -108,22 +108,26 @@ Partial Public Class FuncGraphyClass
         g.DrawLine(Pens.White, x + (Length * 5 / 8), y + (Width * 53 / 96), x + Length, y + (Width * 5 / 6))
 
         font1size = Length / 25
+        Dim labelFont As New Font("宋体", font1size)
 
         ' graphyid 56 draws one label line. Any other value draws two.
         If graphyid = 56 Then
 
             g.DrawLine(Pens.YellowGreen, x, y + (Width * 7 / 12), x + (Length * 5 / 12), y + (Width * 7 / 12))
 
-            g.DrawString("踢脚线", New Font("宋体", font1size), Brushes.YellowGreen, x, y + (Width * 7 / 12 - font1size))
+            g.DrawString("踢脚线", labelFont, Brushes.YellowGreen, x, y + (Width * 7 / 12 - font1size))
         Else
 
             g.DrawLine(Pens.YellowGreen, x, y + (Width / 6), x + (Length * 5 / 12), y + (Width / 6))
             g.DrawLine(Pens.YellowGreen, x, y + (Width * 11 / 24), x + (Length * 5 / 12), y + (Width * 11 / 24))
 
-            g.DrawString("墙面", New Font("宋体", font1size), Brushes.YellowGreen, x, y + (Width / 6 - font1size))
-            g.DrawString("墙裙", New Font("宋体", font1size), Brushes.YellowGreen, x, y + (Width * 11 / 24 - font1size))
+            g.DrawString("墙面", labelFont, Brushes.YellowGreen, x, y + (Width / 6 - font1size))
+            g.DrawString("墙裙", labelFont, Brushes.YellowGreen, x, y + (Width * 11 / 24 - font1size))
 
         End If
+        labelFont.Dispose()
+        bluepen.Dispose()
+        whitepen.Dispose()
     End Sub
 
 
@@ -190,8 +194,13 @@ Partial Public Class FuncGraphyClass
         g.DrawLine(lightpen, x + (Length / 4), y + (Length * 7 / 12), x + (Length / 4), y + (Length * 3 / 4))
 
         font1size = Length / 15
-        g.DrawString("天棚", New Font("宋体", font1size), Brushes.White, x + (Length / 2 - font1size), y + (Length / 3 - font1size / 2))
+        Using labelFont As New Font("宋体", font1size)
+            g.DrawString("天棚", labelFont, Brushes.White, x + (Length / 2 - font1size), y + (Length / 3 - font1size / 2))
+        End Using
 
+        redPen.Dispose()
+        coralpen.Dispose()
+        lightpen.Dispose()
     End Sub
 
 
@@ -231,12 +240,15 @@ Partial Public Class FuncGraphyClass
         g.DrawLine(Pens.White, x + (Length / 6), y + (Width * 23 / 24), x + (Length * 5 / 8), y + (Width * 23 / 24))
 
         font1size = Length / 12
+        Dim labelFont As New Font("宋体", font1size)
 
-        g.DrawString("柱面", New Font("宋体", font1size), Brushes.White, x + (Length / 6 - font1size / 2), y + (Width * 29 / 72 - font1size))
-        g.DrawString("柱裙", New Font("宋体", font1size), Brushes.White, x + (Length / 6 - font1size / 2), y + (Width * 59 / 72 - font1size))
-        g.DrawString("柱踢脚", New Font("宋体", font1size), Brushes.White, x + (Length / 6 - font1size * 2), y + (Width * 23 / 24 - font1size))
+        g.DrawString("柱面", labelFont, Brushes.White, x + (Length / 6 - font1size / 2), y + (Width * 29 / 72 - font1size))
+        g.DrawString("柱裙", labelFont, Brushes.White, x + (Length / 6 - font1size / 2), y + (Width * 59 / 72 - font1size))
+        g.DrawString("柱踢脚", labelFont, Brushes.White, x + (Length / 6 - font1size * 2), y + (Width * 23 / 24 - font1size))
 
 
+        labelFont.Dispose()
+        coralpen.Dispose()
     End Sub
 
 
@@ -292,6 +304,8 @@ Partial Public Class FuncGraphyClass
         g.DrawCurve(bluepen, points3)
 
 
+        yellowpen.Dispose()
+        bluepen.Dispose()
     End Sub
 
     Private Overloads Sub tiaoxing(ByVal pnlshow As Panel, ByVal graphyid As Integer, ByVal Length As Double, ByVal Width As Double, sizes As Integer(), ByRef textCol As Collection)
@@ -409,6 +423,8 @@ Partial Public Class FuncGraphyClass
         g.DrawLine(Pens.White, x + (Length * 2 / 3 + b - c), y + (Width * 12 / 27), x + (Length * 2 / 3 + b + c), y + (Width * 12 / 27))
         g.DrawLine(Pens.White, x + (Length * 2 / 3 + b - c), y + (Width * 2 / 3), x + (Length * 2 / 3 + b + c), y + (Width * 2 / 3))
 
+        yellowpen.Dispose()
+        bluepen.Dispose()
     End Sub
 
 End Class
