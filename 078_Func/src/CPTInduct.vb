@@ -860,8 +860,8 @@ Public Class CPTInduct
     ''' <summary>
     ''' True when countitem is empty, or when the destination component's shape has a count item
     ''' matching it. Custom-area shapes compare names exactly against pub_class_DeFinedCount. Other
-    ''' shapes use ComponentMath.IsSameCountItem against pub_cpt_count and return the destination's
-    ''' name in recountItem.
+    ''' shapes use ComponentMath.IsSameCountItem against pub_cpt_count. Both return the matched
+    ''' destination name in recountItem.
     ''' </summary>
     Private Function IsTheSameCountitem(ByVal countitem As String, ByVal pub_id As Integer, ByRef recountItem As String) As Boolean
         ' recountItem is left as the caller set it, so callers that pre-set "" store an empty
