@@ -236,7 +236,6 @@ Partial Public Class BaseGraphy
                 Dim line2 As LineHight = New LineHight()
                 line2.pt0 = dpt0 : line2.downhight0 = dh : line2.uphight0 = uph1
                 line2.pt1 = dpt1 : line2.downhight1 = dh : line2.uphight1 = uph1
-                Dim temp1 As Collection = New Collection()
                 WlineKouWline(Line1, line2, col)
 
         End Select
