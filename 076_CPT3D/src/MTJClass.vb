@@ -36,11 +36,7 @@ Public Class MTJClass
             Dim cptpt1 As New PointDouble
             Dim cptpt2 As New PointDouble, curjzb1 As Double = 0, curjzb2 As Double = 0
             GetLay_cpt_tipboard_param(l5cj.id3, cptpt1, cptpt2, curjzb2, curjzb1)
-            If TypeOf obj Is UnionBlock Then
-                ADDXieMian2(fno, fid, obj.PenCode, union, structx, cptpt1, curjzb1, cptpt2, curjzb2, mtjPly, floorHeight)
-            ElseIf TypeOf obj Is PolyLineBlock Then
-                ADDXieMian2(fno, fid, obj.PenCode, union, structx, cptpt1, curjzb1, cptpt2, curjzb2, mtjPly, floorHeight)
-            End If
+            ADDXieMian2(fno, fid, obj.PenCode, union, structx, cptpt1, curjzb1, cptpt2, curjzb2, mtjPly, floorHeight)
         Else
             Dim bdheight As Double = 0, updheight As Double = 0
             MemoryProperDataClass.GetMTJUDHeight(CadObj, fno, fid, updheight, bdheight)
