@@ -456,8 +456,6 @@ Partial Public Class FuncGraphyClass
         If fontsize < 1 Then
             fontsize = 1
         End If
-        labelFont.Dispose()
-        labelFont = New Font("宋体", fontsize)
 
         ' Platform details start three steps left of ptEnd and 7 gh below it. Three blocks follow
         ' at offsets 0, 3.5 and 7 stepWidth, each 2 wide, with the height dimension at 2.5 inside
