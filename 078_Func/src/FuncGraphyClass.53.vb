@@ -253,9 +253,7 @@ Partial Public Class FuncGraphyClass
                 SetValues(Y1, sizecol, YValues)
                 iSOk = True
             Else
-                Using labelFont As New Font("宋体", 9)
-                    g.DrawString("厚度:", labelFont, Brushes.White, 10, 1)
-                End Using
+                g.DrawString("厚度:", font, Brushes.White, 10, 1)
                 ISShowHight = True
             End If
         Next
