@@ -934,8 +934,8 @@ Public Class GirderBreakClass
     End Sub
     ''' <summary>
     ''' Returns in Ps the arc start, the crossings not at either end, and the arc end. Each point is
-    ''' then followed by the remaining point with the smallest angle from it at the centre; Ps(0)
-    ''' stays the arc start.
+    ''' then followed by the remaining crossing reached first along the arc from it; Ps(0) stays the
+    ''' arc start and the arc end stays last.
     ''' </summary>
     Private Sub ComminuteNewArc(ByVal CrossPts() As PointDouble, ByRef Ps() As PointDouble)
         '新弧断裂
@@ -954,9 +954,9 @@ Public Class GirderBreakClass
         Dim dist As Double = 1000, dist1 As Double = 0
         Dim tempPt As New PointDouble
         For i As Integer = 0 To Ps.Length - 3
-            dist = GetTowLinesAngle(Ps(i), Ps(i + 1), rArcs.OriginPt)
-            For j As Integer = i + 2 To Ps.Length - 1
-                dist1 = GetTowLinesAngle(Ps(i), Ps(j), rArcs.OriginPt)
+            dist = GetArcSweep(rArcs.OriginPt, GetLineAngle(Ps(i), rArcs.OriginPt), Ps(i + 1))
+            For j As Integer = i + 2 To Ps.Length - 2
+                dist1 = GetArcSweep(rArcs.OriginPt, GetLineAngle(Ps(i), rArcs.OriginPt), Ps(j))
                 If dist1 < dist Then
                     dist = dist1
                     tempPt = Ps(i + 1)
@@ -1048,6 +1048,10 @@ Public Class GirderBreakClass
         For i As Integer = 0 To MediPs.Length - 1 Step 2
             ComponentMath.GetArcLineIntersectPt(MediPs(i), MediPs(i + 1), rArcs.OriginPt, rArcs.Radius, rArcs.StartAngle, rArcs.EndAngle, CrossPts)
             If CrossPts Is Nothing OrElse CrossPts.Length = 0 Then Continue For
+            ' The crossing farthest from the piece's first end is handled first, so a nearer one
+            ' still lies on the shortened piece.
+            Dim headPt As PointDouble = MediPs(i)
+            Array.Sort(CrossPts, Function(a As PointDouble, b As PointDouble) CalcDistance(headPt, b).CompareTo(CalcDistance(headPt, a)))
             For j As Integer = 0 To CrossPts.Length - 1
                 ishead = True : istail = True
                 If IsArcLineBreak(rArcs.OriginPt, rArcs.Radius, rArcs.StartAngle, rArcs.EndAngle, MediPs(i), MediPs(i + 1), CrossPts(j)) = True Then
@@ -1089,6 +1093,11 @@ Public Class GirderBreakClass
         For i As Integer = 0 To MidArcs.Length - 1
             ComponentMath.GetTowArcIntersectPt(rArcs.OriginPt, rArcs.Radius, rArcs.StartAngle, rArcs.EndAngle, MidArcs(i).OriginPt, MidArcs(i).Radius, MidArcs(i).StartAngle, MidArcs(i).EndAngle, crossPts)
             If crossPts Is Nothing Then Continue For
+            ' The crossing farthest along the piece is handled first, so an earlier one still lies
+            ' on the shortened piece.
+            Dim arcOrg As PointDouble = MidArcs(i).OriginPt
+            Dim arcStart As Double = MidArcs(i).StartAngle
+            Array.Sort(crossPts, Function(a As PointDouble, b As PointDouble) GetArcSweep(arcOrg, arcStart, b).CompareTo(GetArcSweep(arcOrg, arcStart, a)))
             crossPts1 = Nothing
             GetArcTowPs(MidArcs(i).OriginPt, MidArcs(i).Radius, MidArcs(i).StartAngle, MidArcs(i).EndAngle, crossPts1)
             For j As Integer = 0 To crossPts.Length - 1
@@ -1422,6 +1431,14 @@ Public Class GirderBreakClass
             If IsSamePoint(CPt, CType(CrossPS(i), PointDouble)) Then Return True
         Next
         Return False
+    End Function
+    ''' <summary>
+    ''' Angle swept in the increasing direction from FromAngle to Pt about OriginPt, in 0 to 360.
+    ''' </summary>
+    Private Function GetArcSweep(ByVal OriginPt As PointDouble, ByVal FromAngle As Double, ByVal Pt As PointDouble) As Double
+        Dim sweep As Double = (GetLineAngle(Pt, OriginPt) - FromAngle) Mod 360
+        If sweep < 0 Then sweep += 360
+        Return sweep
     End Function
     ''' <summary>
     ''' Returns the width parameter of a component type. It returns 0 for type 0, for "栏杆", on query

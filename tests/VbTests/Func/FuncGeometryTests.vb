@@ -65,6 +65,23 @@ Public Class FuncGeometryTests
         Assert.That(met.Y, [Is].EqualTo(at350.Y).Within(1))
     End Sub
 
+
+    <Test>
+    Public Sub ANewArcCutsAStoredChordAtBothCrossings()
+        ' GirderBreakClass.DrawArc: the upper half circle of radius 500 about (1000, 2000) meets the stored line y = 2300
+        ' at x = 1000 -+ 400, so the line falls into three pieces and so does the arc
+        Using d As New CadLibTests.Drawing()
+            d.AddLine(1, 0, 2300, 2000, 2300)
+            Dim gb As New Func.GirderBreakClass With {.fno = CadLibTests.Drawing.Fno, .CadObj = d.Cad}
+            gb.DrawArc(Pt(1000, 2000), 500, 0, 180, 0)
+            Dim fids() As Integer = Nothing
+            d.Cad.GetLayerObj(CadLibTests.Drawing.Fno, -10000, -10000, 10000, 10000, fids, True)
+            Dim shapes = fids.Select(Function(f) d.Cad.GetObjValue(CadLibTests.Drawing.Fno, f)).ToList()
+            Assert.That(shapes.OfType(Of PolyLineBlock)().Count(), [Is].EqualTo(3))
+            Assert.That(shapes.OfType(Of ArcBlock)().Count(), [Is].EqualTo(3))
+        End Using
+    End Sub
+
     <Test>
     Public Sub SectionShapesAreNamedByTheirCorners()
         Dim kind = Function(g As GraphicsBlock) Func.SameGraphyClass.GetJMType(g)
