@@ -269,8 +269,11 @@ Public Class GraphyClass
         Dim gp As New System.Drawing.Drawing2D.GraphicsPath
         ' Width and height come from the glyph outline of the caption in Arial, style 2, at
         ' TextSize. The width centres the text and half the height sets the gap from the line.
-        gp.AddString(obj.TextStr, New FontFamily("arial"), 2, obj.TextSize, New Point(0, 0), StringFormat.GenericDefault)
+        Dim ff As New FontFamily("arial")
+        gp.AddString(obj.TextStr, ff, 2, obj.TextSize, New Point(0, 0), StringFormat.GenericDefault)
         Dim rect As RectangleF = gp.GetBounds()
+        gp.Dispose()
+        ff.Dispose()
         sz.Width = rect.Width
         sz.Height = rect.Height
         Dim h As Double = sz.Width
@@ -335,6 +338,7 @@ Public Class GraphyClass
         Dim F As New Font("arial", obj.TextSize)
         ' The text is measured with the CadCore graphics object and an Arial font at TextSize.
         sz = cadobj.g.g.MeasureString(obj.TextStr, F)
+        F.Dispose()
 
         Dim h As Double = sz.Width
         Dim d As Double = sz.Height / 2 + Hight
