@@ -432,7 +432,7 @@ Public Class LayParamClass
         Dim newid2 As Integer = 0
         If id2 <> 0 Then
             newid2 = GetLay_Pole_paramNextId()
-            Insertlay_pole_param(newid2, pt1.X, pt1.Y, Rotate, pole_jxAng)
+            Insertlay_pole_param(newid2, pt1.X, pt1.Y, pole_Rotate + Rotate, pole_jxAng)
         Else
             newid2 = 0
         End If
@@ -1026,6 +1026,7 @@ Public Class LayParamClass
                 Params(Params.Length - 2) = query.Tables(0).Rows(i).Item("name")
                 Params(Params.Length - 1) = query.Tables(0).Rows(i).Item("Value")
             Next
+            layparam = True
         End If
 
         Return layparam
@@ -1054,6 +1055,7 @@ Public Class LayParamClass
                 ps(2) = query.Tables(0).Rows(i).Item("Value")
                 Param.Add(ps, query.Tables(0).Rows(i).Item("name"))
             Next
+            layparam = True
         End If
 
         Return layparam
