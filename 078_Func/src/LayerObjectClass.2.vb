@@ -223,8 +223,8 @@ Partial Public Class LayerObjectClass
                 LMAng = 360 - CType(obj1, ArcBlock).StartAng
                 LEAng2 = 360 - CType(obj2, ArcBlock).EndAng
                 LMAng2 = 360 - CType(obj2, ArcBlock).StartAng
-                ' All four end points are placed on obj1's centre and radius, so only the angles
-                ' of obj2 matter from here on.
+                ' All four end points are placed on obj1's centre and radius, so apart from the
+                ' containment check only the angles of obj2 matter from here on.
                 LOPt = ComponentMath.GetExtendPt(OPt, LEAng, Radius)
                 DOPt = ComponentMath.GetExtendPt(OPt, LMAng, Radius)
                 ZOPt = ComponentMath.GetExtendPt(OPt, LEAng2, Radius)
@@ -234,7 +234,7 @@ Partial Public Class LayerObjectClass
                 LSAng = ComponentMath.GetTowLinesAngle(LOPt, DOPt, OPt)
                 ZAng = ComponentMath.GetTowLinesAngle(LOPt, ZOPt, OPt)
                 DAng = ComponentMath.GetTowLinesAngle(LOPt, DOPt2, OPt)
-                If Not ComponentMath.IsArcContainArc(OPt, Radius, LEAng, LMAng, OPt, Radius2, LEAng2, LMAng2) Then Return Nothing
+                If Not ComponentMath.IsArcContainArc(OPt, Radius, LEAng, LMAng, ComponentMath.GetOriginPtByMbr(obj2.DblMbr), Radius2, LEAng2, LMAng2) Then Return Nothing
                 ' Both ends of obj2 within LSAng, with ZAng below DAng, means obj2 lies inside
                 ' obj1, so obj2 itself is returned rather than a copy.
                 If (LSAng >= ZAng) AndAlso (LSAng >= DAng) Then
@@ -338,7 +338,7 @@ Partial Public Class LayerObjectClass
                 LEAng2 = 360 - CType(obj2, ArcBlock).EndAng
                 LMAng2 = 360 - CType(obj2, ArcBlock).StartAng
 
-                ' Unlike GetCrossPartObj, this check uses obj2's own centre and a tolerance of 2.
+                ' Unlike GetCrossPartObj, this check uses a tolerance of 2.
                 If Not ComponentMath.IsArcParallel(OPt, Radius, LEAng, LMAng, OPt2, Radius2, 2) Then
                     Return 0
                 End If
@@ -451,10 +451,24 @@ Partial Public Class LayerObjectClass
                 StartAng = 360 - CType(obj2, ArcBlock).StartAng
                 ComponentMath.GetArcLineIntersectPt(CType(obj1, PolyLineBlock).ps(0), CType(obj1, PolyLineBlock).ps(1), ArcOPt, ArcRadius, EndAng, StartAng, InterSecPt)
                 ' A line and an arc with no intersection return Nothing.
-                If InterSecPt Is Nothing Then Return Nothing
+                If InterSecPt Is Nothing OrElse InterSecPt.Length = 0 Then Return Nothing
+                CrossPt = InterSecPt(0)
             End If
         ElseIf TypeOf obj1 Is ArcBlock Then
             If TypeOf obj2 Is PolyLineBlock Then
+                Dim ArcOPt As PointDouble
+                Dim ArcRadius As Double
+                Dim EndAng As Double
+                Dim StartAng As Double
+                Dim InterSecPt As PointDouble()
+                InterSecPt = Nothing
+                ArcOPt = ComponentMath.GetOriginPtByMbr(obj1.DblMbr)
+                ArcRadius = ComponentMath.GetRadiusByMbr(obj1.DblMbr)
+                EndAng = 360 - CType(obj1, ArcBlock).EndAng
+                StartAng = 360 - CType(obj1, ArcBlock).StartAng
+                ComponentMath.GetArcLineIntersectPt(CType(obj2, PolyLineBlock).ps(0), CType(obj2, PolyLineBlock).ps(1), ArcOPt, ArcRadius, EndAng, StartAng, InterSecPt)
+                If InterSecPt Is Nothing OrElse InterSecPt.Length = 0 Then Return Nothing
+                CrossPt = InterSecPt(0)
             ElseIf TypeOf obj2 Is ArcBlock Then
                 Dim InterSecPt As PointDouble()
                 Dim OPt As PointDouble
@@ -467,6 +481,8 @@ Partial Public Class LayerObjectClass
                 Radius = ComponentMath.GetRadiusByMbr(obj1.DblMbr)
                 Radius2 = ComponentMath.GetRadiusByMbr(obj2.DblMbr)
                 ComponentMath.GetTowArcIntersectPt(OPt, Radius, ROPt, Radius2, InterSecPt)
+                If InterSecPt Is Nothing OrElse InterSecPt.Length = 0 Then Return Nothing
+                CrossPt = InterSecPt(0)
             Else
                 Return Nothing
             End If

@@ -65,6 +65,29 @@ Public Class FuncGeometryTests
         Assert.That(met.Y, [Is].EqualTo(at350.Y).Within(1))
     End Sub
 
+    <Test>
+    Public Sub AnArcMeetsALineOrAnotherArcWhereTheyCross()
+        ' LayerObjectClass.GetTowGraphyPt: the circle of radius 500 about (1000, 1000) meets the line x = 1300, and the
+        ' circle of radius 500 about (1600, 1000), at (1300, 1000 -+ 400)
+        Dim arc = Func.LayerObjectClass.ConstructGraphy(Pt(1000, 1000), 500, 0, 180)
+        Dim line = Func.LayerObjectClass.ConstructGraphy(Pt(1300, 0), Pt(1300, 2000))
+        Dim arc2 = Func.LayerObjectClass.ConstructGraphy(Pt(1600, 1000), 500, 90, 270)
+        For Each met As PointDouble In {Func.LayerObjectClass.GetTowGraphyPt(arc, line), Func.LayerObjectClass.GetTowGraphyPt(arc, arc2)}
+            Assert.That(met.X, [Is].EqualTo(1300).Within(0.01))
+            Assert.That(Math.Abs(met.Y - 1000), [Is].EqualTo(400).Within(0.01))
+        Next
+    End Sub
+
+    <Test>
+    Public Sub ArcsOnFarApartCentresShareNoPart()
+        ' LayerObjectClass.GetCrossPartObj: arcs of one radius over the same angles, one about (1000, 1000) and one
+        ' about (5000, 1000), don't touch; the same arcs on one centre overlap
+        Dim arc = Func.LayerObjectClass.ConstructGraphy(Pt(1000, 1000), 500, 0, 90)
+        Dim far = Func.LayerObjectClass.ConstructGraphy(Pt(5000, 1000), 500, 30, 120)
+        Dim near = Func.LayerObjectClass.ConstructGraphy(Pt(1000, 1000), 500, 30, 120)
+        Assert.That(Func.LayerObjectClass.GetCrossPartObj(arc, far), [Is].Null)
+        Assert.That(Func.LayerObjectClass.GetCrossPartObj(arc, near), [Is].Not.Null)
+    End Sub
 
     <Test>
     Public Sub ANewArcCutsAStoredChordAtBothCrossings()
