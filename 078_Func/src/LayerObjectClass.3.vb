@@ -64,8 +64,8 @@ Partial Public Class LayerObjectClass
                 Ep = GetExtendPt(P2, Lineang, -len1)
                 ReDim ps(1)
                 ' The 2-unit tolerance decides which of the two points counts as lying on
-                ' CenterPt's radius, and that point is placed first.
-                If Math.Abs(CalcDistance(Sp, Ori) - CalcDistance(CenterPt, Ori)) < 2 Then
+                ' the arc's radius, and that point is placed first.
+                If Math.Abs(CalcDistance(Sp, Ori) - r) < 2 Then
                     ps(0) = Sp
                     ps(1) = Ep
                 Else
@@ -128,13 +128,13 @@ Partial Public Class LayerObjectClass
             Lineang = GetLineAngle(startPt, Ori)
             ps(1) = GetExtendPt(startPt, Lineang, len2)
         Else
-            Dim tempPt As New PointDouble
-            Dim radius As Double, leng As Double, ang As Double
-            Dim tempAng As Double, tempAng1 As Double
+            Dim tempPt As PointDouble = GetOriginPtByMbr(obj1.DblMbr)
+            Dim radius As Double = GetRadiusByMbr(obj2.DblMbr), leng As Double = GetRadiusByMbr(obj1.DblMbr), ang As Double = 360 - CType(obj1, ArcBlock).EndAng
+            Dim tempAng As Double = 360 - CType(obj1, ArcBlock).StartAng, tempAng1 As Double = 360 - CType(obj2, ArcBlock).StartAng
             StartPt1 = GetExtendPt(tempPt, ang, leng)
             EndPt = GetExtendPt(tempPt, tempAng, leng)
-            Dim tempPt3 As New PointDouble
-            Dim tempAng2 As Double
+            Dim tempPt3 As PointDouble = GetOriginPtByMbr(obj2.DblMbr)
+            Dim tempAng2 As Double = 360 - CType(obj2, ArcBlock).EndAng
             StartPt2_ = GetExtendPt(tempPt3, tempAng2, radius)
             EndPt2 = GetExtendPt(tempPt3, tempAng1, radius)
             ReDim ps(1)
@@ -221,13 +221,13 @@ Partial Public Class LayerObjectClass
             Lineang = GetLineAngle(startPt, Ori)
             ps(1) = GetExtendPt(startPt, Lineang, len2)
         Else
-            Dim tempPt As New PointDouble
-            Dim radius As Double, leng As Double, ang As Double
-            Dim tempAng As Double, tempAng1 As Double
+            Dim tempPt As PointDouble = GetOriginPtByMbr(obj1.DblMbr)
+            Dim radius As Double = GetRadiusByMbr(obj2.DblMbr), leng As Double = GetRadiusByMbr(obj1.DblMbr), ang As Double = 360 - CType(obj1, ArcBlock).EndAng
+            Dim tempAng As Double = 360 - CType(obj1, ArcBlock).StartAng, tempAng1 As Double = 360 - CType(obj2, ArcBlock).StartAng
             StartPt1 = GetExtendPt(tempPt, ang, leng)
             EndPt = GetExtendPt(tempPt, tempAng, leng)
-            Dim tempPt3 As New PointDouble
-            Dim tempAng2 As Double
+            Dim tempPt3 As PointDouble = GetOriginPtByMbr(obj2.DblMbr)
+            Dim tempAng2 As Double = 360 - CType(obj2, ArcBlock).EndAng
             StartPt2_ = GetExtendPt(tempPt3, tempAng2, radius)
             EndPt2 = GetExtendPt(tempPt3, tempAng1, radius)
             ReDim ps(1)
