@@ -299,7 +299,7 @@ Partial Public Class LayerObjectClass
             Else
                 Return False
             End If
-        ElseIf TypeOf (obj2) Is CadLib.ArcBlock Then
+        ElseIf TypeOf (obj1) Is CadLib.ArcBlock And TypeOf (obj2) Is CadLib.ArcBlock Then
             Dim cpt1 As PointDouble = ComponentMath.GetOriginPtByMbr(obj1.DblMbr)
             Dim cpt2 As PointDouble = ComponentMath.GetOriginPtByMbr(obj2.DblMbr)
             If ComponentMath.IsSamePoint(cpt1, cpt2) Then
