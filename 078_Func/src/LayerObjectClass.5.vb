@@ -546,10 +546,15 @@ Partial Public Class LayerObjectClass
         gb.fno = tempFno
         gb.UpdataPrj_Layer_set()
         gb.InitLayer(CadObj, "临时图层", m_file)
+        Try
         Dim ips() As Collection = Nothing
         If TypeOf graphy Is PolyLineBlock Then
             Dim Ps() As PointDouble = DirectCast(graphy, PolyLineBlock).ps
-            If Ps Is Nothing Then Exit Sub
+            If Ps Is Nothing Then
+                CadObj.DelLayer(tempFno, True)
+                gb.UpdataPrj_Layer_set()
+                Exit Sub
+            End If
             For i As Integer = 0 To Ps.Length - 2
                 gb.DrawLine(Ps(i), Ps(i + 1), 0)
             Next
@@ -608,6 +613,11 @@ Partial Public Class LayerObjectClass
             End If
         End If
         '删除图层即结束
+        Catch
+            CadObj.DelLayer(tempFno, True)
+            gb.UpdataPrj_Layer_set()
+            Throw
+        End Try
     End Sub
 
     ''' <summary>
