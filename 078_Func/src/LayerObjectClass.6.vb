@@ -51,7 +51,7 @@ Partial Public Class LayerObjectClass
             Else
                 Return False
             End If
-        ElseIf TypeOf QFGObj Is CadLib.ArcBlock Then
+        ElseIf TypeOf QFGObj Is CadLib.ArcBlock AndAlso TypeOf MCDObj Is CadLib.ArcBlock Then
             Dim Arc0Center As CadLib.PointDouble = GetOriginPtByMbr(MCDObj.DblMbr)
             Dim Arc0R As Double = GetRadiusByMbr(MCDObj.DblMbr)
             Dim Arc0S, Arc0E As Double
