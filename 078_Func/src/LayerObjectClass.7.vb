@@ -189,10 +189,9 @@ Partial Public Class LayerObjectClass
         rect = New RectangleF
         rect.X = ellip.DblMbr.XMin
         rect.Y = ellip.DblMbr.YMin
-        rect.Width = CInt(ellip.DblMbr.XMax - ellip.DblMbr.XMin)
-        ' Only the X extent is used. The shape is tested as a circle whose diameter is that width
-        ' rounded to an integer.
-        rect.Height = rect.Width
+        rect.Width = ellip.DblMbr.XMax - ellip.DblMbr.XMin
+        ' Both extents are used, so the shape is tested as a true ellipse.
+        rect.Height = ellip.DblMbr.YMax - ellip.DblMbr.YMin
         grapyPath.AddEllipse(rect)
         Dim bvalue As Boolean = grapyPath.IsVisible(PointDblToPoint(pt))
         grapyPath.Dispose()
@@ -209,7 +208,7 @@ Partial Public Class LayerObjectClass
     Public Shared Function Swalefno(ByVal fno As Int32, ByVal Mfno As Int32) As Int32
         ' The sheet part is fno / 100000 and the logical part Mfno replaces the low five digits.
         ' Example: fno 300012 with Mfno 5 gives 300005.
-        Return CInt(fno / 100000) * 100000 + Mfno
+        Return (fno \ 100000) * 100000 + Mfno
     End Function
     ''' <summary>
     ''' 获取图幅号
@@ -219,7 +218,7 @@ Partial Public Class LayerObjectClass
     ''' <remarks></remarks>
     Public Shared Function GetPaperIdByFno(ByVal fno As Int32) As Int32
         ' Example: 300012 gives sheet 3.
-        Return CInt(fno / 100000)
+        Return fno \ 100000
     End Function
     ''' <summary>
     ''' 获取逻辑层号
@@ -403,6 +402,9 @@ Partial Public Class LayerObjectClass
                 Else
                     Continue For
                 End If
+                If IsSamePoint(bEndPtNext(1), bEndPtNow(1)) AndAlso NextAngle = TempAngle Then
+                    Continue For
+                End If
                 subAngle = 0
                 ' The angle difference is taken modulo 360 in the requested turning direction, and
                 ' the smallest turn wins. Example: TempAngle 350 and NextAngle 10 give 20
@@ -433,6 +435,9 @@ Partial Public Class LayerObjectClass
                     End If
                 End If
             Next
+            If bptcount = Int32.MaxValue Then
+                Return Nothing
+            End If
             Dim lqPt1 As CadLib.PointDouble
             Dim lqPt2 As CadLib.PointDouble
             If IsSamePoint(bpt, pt) Then
@@ -819,7 +824,7 @@ Partial Public Class LayerObjectClass
         Rect.Y = EllipObj.DblMbr.YMin
         Rect.Width = EllipObj.DblMbr.XMax - EllipObj.DblMbr.XMin
         Rect.Height = EllipObj.DblMbr.YMax - EllipObj.DblMbr.YMin
-        ' Unlike the ellipse containment test, both extents are used, so a true ellipse is
+        ' As in the ellipse containment test, both extents are used, so a true ellipse is
         ' produced. The caller owns the path and must dispose it.
         Path.AddArc(Rect, 0, 360)
     End Sub
