@@ -459,18 +459,22 @@ Partial Public Class LayerObjectClass
     ''' that vertex, as a point inside the closed union.
     ''' </summary>
     Public Shared Function GetUnionIntPt(ByVal Union As UnionBlock) As PointDouble
-        Dim Path As New Drawing2D.GraphicsPath
+        Dim Path As Drawing2D.GraphicsPath = Nothing
         Call UnionTransPath(Union, Path)
 
         Dim ps() As PointDouble = Nothing
         Call GraphyTransPs(Union, ps)
         Dim Pt1, Pt2, Pt3 As PointDouble
 
-        ' Pt1 and Pt2 are the first segment's ends and Pt3 is the second segment's begin point, so
-        ' the union needs at least two segments.
+        ' Pt1 and Pt2 are the first segment's ends and Pt3 is the second segment's end that is not
+        ' Pt2, so the union needs at least two segments.
         Pt1 = ps(0)
         Pt2 = ps(1)
-        Pt3 = ps(2)
+        If IsSamePoint(ps(2), Pt2) Then
+            Pt3 = ps(3)
+        Else
+            Pt3 = ps(2)
+        End If
 
         Dim Ang As Double = 0
         Dim IntPt As New PointDouble
@@ -480,7 +484,9 @@ Partial Public Class LayerObjectClass
         BaseAng = BaseAng + Ang / 2
 
         IntPt = GetExtendPt(Pt2, BaseAng, 5.0)
-        If Path.IsVisible(CSng(IntPt.X), CSng(IntPt.Y)) Then
+        Dim Inside As Boolean = Path.IsVisible(CSng(IntPt.X), CSng(IntPt.Y))
+        Path.Dispose()
+        If Inside Then
             Return IntPt
         Else
             ' If the first probe lies outside, the opposite direction is taken and that point is

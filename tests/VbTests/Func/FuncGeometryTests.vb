@@ -90,6 +90,17 @@ Public Class FuncGeometryTests
     End Sub
 
     <Test>
+    Public Sub UnionProbePointLiesInsideTheOutline()
+        ' LayerObjectClass.GetUnionIntPt: a 100 by 100 square of four segments, each starting where the last ends
+        Dim sq = Func.LayerObjectClass.ConstructGraphy(New GraphicsBlock() {
+            Func.LayerObjectClass.ConstructGraphy(Pt(1000, 1000), Pt(1100, 1000)), Func.LayerObjectClass.ConstructGraphy(Pt(1100, 1000), Pt(1100, 1100)),
+            Func.LayerObjectClass.ConstructGraphy(Pt(1100, 1100), Pt(1000, 1100)), Func.LayerObjectClass.ConstructGraphy(Pt(1000, 1100), Pt(1000, 1000))})
+        Dim probe As PointDouble = Func.LayerObjectClass.GetUnionIntPt(CType(sq, UnionBlock))
+        Assert.That(probe.X, [Is].InRange(1000.0, 1100.0))
+        Assert.That(probe.Y, [Is].InRange(1000.0, 1100.0))
+    End Sub
+
+    <Test>
     Public Sub ANewArcCutsAStoredChordAtBothCrossings()
         ' GirderBreakClass.DrawArc: the upper half circle of radius 500 about (1000, 2000) meets the stored line y = 2300
         ' at x = 1000 -+ 400, so the line falls into three pieces and so does the arc
