@@ -56,13 +56,13 @@ Partial Public Class LayerObjectClass
             ElseIf TypeOf areaobj Is EllipseBlock Then
                 Return LineEllipArea(obj, areaobj)
             ElseIf TypeOf areaobj Is UnionBlock Then
-                ' Union members that are not polylines are tested as arcs.
+                ' Union members that are arcs are tested as arcs; other non-polyline members are skipped.
                 For Each g As GraphicsBlock In CType(areaobj, UnionBlock).data
                     If TypeOf g Is PolyLineBlock Then
                         If LinePolyArea(obj, g) Then
                             Return True
                         End If
-                    Else
+                    ElseIf TypeOf g Is ArcBlock Then
                         If LineArcArea(obj, g) Then
                             Return True
                         End If
@@ -81,7 +81,7 @@ Partial Public Class LayerObjectClass
                         If ArcPolyArea(obj, g) Then
                             Return True
                         End If
-                    Else
+                    ElseIf TypeOf g Is ArcBlock Then
                         If ArcArcArea(obj, g) Then
                             Return True
                         End If
@@ -207,7 +207,7 @@ Partial Public Class LayerObjectClass
             ' if the path holds it. Only a point that fails both checks ends the loop.
             If Not ComponentMath.IsOnArea(points(index), srcObj) Then
                 IsOut = True
-                If Not path.IsVisible(ComponentMath.PointDblToPoint(points(index))) Then
+                If Not path.IsVisible(ComponentMath.PointDblToPointF(points(index))) Then
                     Exit For
                 End If
             End If
