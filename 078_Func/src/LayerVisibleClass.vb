@@ -206,7 +206,7 @@ Public Class LayerVisibleClass
             layerThis.Visiable = IsVisiable
             CadObj.SetLayerInfo(fnos(i), layerThis)
 
-            CadObj.SetLayerFilter(fnos(i), Nothing, False)
+            CadObj.SetLayerFilter(fnos(i), If(filers Is Nothing OrElse filers.Length = 0, Nothing, filers), False)
 
         Next
 
