@@ -127,7 +127,9 @@ Partial Public Class LibGraphyClass
         ' (x + 3*Length/5, y).
         g.DrawArc(Pens.Yellow, CInt(x + Length / 4), CInt(y), CInt(Length * 7 / 10), CInt(Width * 2), 180, 90)
 
-        g.DrawString("墙厚：", New Font("宋体", size), Brushes.White, x, y - b)
+        Using captionFont As New Font("宋体", size)
+            g.DrawString("墙厚：", captionFont, Brushes.White, x, y - b)
+        End Using
 
         Dim p1 As PointF    '左上1
         Dim p2 As PointF    '左上2
@@ -271,7 +273,9 @@ Partial Public Class LibGraphyClass
         g.DrawArc(Pens.Yellow, CInt(x + Length / 4 - Length * 7 / 20), CInt(y - Width), CInt(Length * 7 / 10), CInt(Width * 2), 0, 90)
 
 
-        g.DrawString("墙厚：", New Font("宋体", size), Brushes.White, x, y - b)
+        Using captionFont As New Font("宋体", size)
+            g.DrawString("墙厚：", captionFont, Brushes.White, x, y - b)
+        End Using
 
         ' Each course line stops on the arc. At depth t*Width the ellipse lies
         ' 7*Length/20*Sqrt(1 - t^2) right of its centre, so t = 1/4 gives
@@ -325,7 +329,9 @@ Partial Public Class LibGraphyClass
         ' and the Sqrt constants below depend on it.
         g.DrawArc(Pens.Yellow, CInt(x + Length / 4 - Length * 7 / 20), CInt(y - Width), CInt(Length * 7 / 10), CInt(Width * 2), 0, 90)
 
-        g.DrawString("墙厚：", New Font("宋体", size), Brushes.White, x, y - b)
+        Using captionFont As New Font("宋体", size)
+            g.DrawString("墙厚：", captionFont, Brushes.White, x, y - b)
+        End Using
 
 
         g.DrawLine(Pens.Yellow, x + 3 * Length / 20, y, x + 3 * Length / 20, y + Width)
@@ -413,17 +419,19 @@ Partial Public Class LibGraphyClass
         ' ff = Length/6 sizes every caption here, e.g. Length 60 gives 10. A Length of 3 or
         ' less rounds to 0, which Font rejects.
         Dim ff As Integer = Length / 6
-        g.DrawString("压顶宽度", New Font("宋体", ff), Brushes.White, x + Length / 2 - ff * 3, y - b - ff)
-        g.DrawString("厚度", New Font("宋体", ff), Brushes.White, x + Length / 4 - ff * 2 / 3, y + Width + b + 2)
-        g.DrawString("高", New Font("宋体", ff), Brushes.White, x - 2 * b, y + Width * 7 / 12 - ff * 2)
-        g.DrawString("度", New Font("宋体", ff), Brushes.White, x - 2 * b, y + Width * 7 / 12 + ff)
-        g.DrawString("压", New Font("宋体", ff), Brushes.White, x + Length + 2 * b, y + Width / 4 - ff * 9 / 4)
-        g.DrawString("顶", New Font("宋体", ff), Brushes.White, x + Length + 2 * b, y + Width / 4 - ff * 5 / 4)
-        g.DrawString("高", New Font("宋体", ff), Brushes.White, x + Length + 2 * b, y + Width / 4)
-        g.DrawString("度", New Font("宋体", ff), Brushes.White, x + Length + 2 * b, y + Width / 4 + ff * 5 / 4)
-        '写栏板
-        g.DrawLine(Pens.White, x + Length / 4, y + Width - b, x + Length, y + Width - b)
-        g.DrawString("栏板", New Font("宋体", ff), Brushes.White, x + Length + 5, y + Width - b - ff / 2)
+        Using captionFont As New Font("宋体", ff)
+            g.DrawString("压顶宽度", captionFont, Brushes.White, x + Length / 2 - ff * 3, y - b - ff)
+            g.DrawString("厚度", captionFont, Brushes.White, x + Length / 4 - ff * 2 / 3, y + Width + b + 2)
+            g.DrawString("高", captionFont, Brushes.White, x - 2 * b, y + Width * 7 / 12 - ff * 2)
+            g.DrawString("度", captionFont, Brushes.White, x - 2 * b, y + Width * 7 / 12 + ff)
+            g.DrawString("压", captionFont, Brushes.White, x + Length + 2 * b, y + Width / 4 - ff * 9 / 4)
+            g.DrawString("顶", captionFont, Brushes.White, x + Length + 2 * b, y + Width / 4 - ff * 5 / 4)
+            g.DrawString("高", captionFont, Brushes.White, x + Length + 2 * b, y + Width / 4)
+            g.DrawString("度", captionFont, Brushes.White, x + Length + 2 * b, y + Width / 4 + ff * 5 / 4)
+            '写栏板
+            g.DrawLine(Pens.White, x + Length / 4, y + Width - b, x + Length, y + Width - b)
+            g.DrawString("栏板", captionFont, Brushes.White, x + Length + 5, y + Width - b - ff / 2)
+        End Using
 
         ' sizes(0) is the thickness below, sizes(1) the coping height at right, sizes(2) the
         ' coping width above and sizes(3) the height at left. The rows for this pid must come
