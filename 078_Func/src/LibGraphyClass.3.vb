@@ -66,24 +66,27 @@ Partial Public Class LibGraphyClass
         Dim p As New Pen(Color.Yellow, 5)
         ' The thick diagonal at the right end marks the handrail bend named by the 扶手弯头 label.
         g.DrawLine(p, l + CSng(Length + Width / 24), w + CSng(Width / 24), l + CSng(Length - Width / 24), w + CSng(Width / 8)) '斜线
+        p.Dispose()
         ' Label font size scales with Length: Length = 250 gives 10. A Length of 12.5 or less
         ' rounds to 0, and Font rejects a size of 0 with ArgumentException.
         Dim size As Integer = CInt(Length / 25)
-        g.DrawString("栏杆高度：", New Font("宋体", size), Brushes.White, l - size * 4, w - CSng(Width / 4))
-        g.DrawString("扶手", New Font("宋体", size), Brushes.White, l - size * 2, w - CSng(Width / 10))
-        g.DrawString("栏杆", New Font("宋体", size), Brushes.White, l - size * 2, w + CSng(Width / 3))
+        Dim lblFont As New Font("宋体", size)
+        g.DrawString("栏杆高度：", lblFont, Brushes.White, l - size * 4, w - CSng(Width / 4))
+        g.DrawString("扶手", lblFont, Brushes.White, l - size * 2, w - CSng(Width / 10))
+        g.DrawString("栏杆", lblFont, Brushes.White, l - size * 2, w + CSng(Width / 3))
         g.DrawLine(Pens.White, l, w + CSng(Width * 5 / 4), l + CSng(Width / 4), w + CSng(Width * 5 / 4))
-        g.DrawString("A-A", New Font("宋体", size), Brushes.White, l + CSng(Width / 8) - size, w + CSng(Width * 13 / 12))
+        g.DrawString("A-A", lblFont, Brushes.White, l + CSng(Width / 8) - size, w + CSng(Width * 13 / 12))
         ' Section cut marks at mid-length above and below the elevation match the A-A title under
         ' the section.
         g.DrawLine(Pens.White, l + CSng(Length / 2), w - CSng(Width / 4), l + CSng(Length / 2), w)
-        g.DrawString("A", New Font("宋体", size), Brushes.White, l + CSng(Length / 2) + 2, w - CSng(Width / 8) - 5)
+        g.DrawString("A", lblFont, Brushes.White, l + CSng(Length / 2) + 2, w - CSng(Width / 8) - 5)
         g.DrawLine(Pens.White, l + CInt(Length / 2), w + CSng(Width), l + CSng(Length / 2), w + CSng(Width * 5 / 4))
-        g.DrawString("A", New Font("宋体", size), Brushes.White, l + CSng(Length / 2 + 2), w + CSng(Width * 9 / 8 - 5))
-        g.DrawString("扶手弯头", New Font("宋体", size), Brushes.White, l + CSng(Length - size * 5), w - CSng(Width / 8))
+        g.DrawString("A", lblFont, Brushes.White, l + CSng(Length / 2 + 2), w + CSng(Width * 9 / 8 - 5))
+        g.DrawString("扶手弯头", lblFont, Brushes.White, l + CSng(Length - size * 5), w - CSng(Width / 8))
         g.DrawLine(Pens.Yellow, l + CInt(Width * 14 / 12), w + CSng(Width * 5 / 12), l + CSng(Width * 16 / 12), w + CSng(Width * 5 / 12))
-        g.DrawString("栏杆", New Font("宋体", size), Brushes.White, l + CSng(Width * 17 / 12) + 2, w + CSng(Width * 5 / 12) - size)
-        g.DrawString("间距", New Font("宋体", size), Brushes.White, l + CSng(Width * 17 / 12) + 2, w + CSng(Width * 5 / 12))
+        g.DrawString("栏杆", lblFont, Brushes.White, l + CSng(Width * 17 / 12) + 2, w + CSng(Width * 5 / 12) - size)
+        g.DrawString("间距", lblFont, Brushes.White, l + CSng(Width * 17 / 12) + 2, w + CSng(Width * 5 / 12))
+        lblFont.Dispose()
         ' Drawn at the same height as the 栏杆高度： label, so sizes(0) reads as the railing height. It
         ' uses the shared font field, which must be set first.
         g.DrawString(sizes(0), font, Brushes.LawnGreen, CInt(l + 22), CInt(w - Width / 4))
@@ -190,7 +193,9 @@ Partial Public Class LibGraphyClass
         g.DrawLine(Pens.Yellow, l + CSng(Length * 19 / 20), w + CSng(Width * 4 / 9), l + CSng(Length * 19 / 20), w + CSng(Width * 5 / 9))
         g.DrawLine(Pens.Yellow, l + CSng(Length * 4 / 5), w + CSng(Width * 7 / 9), l + CSng(Length * 19 / 20), w + CSng(Width * 5 / 9))
         Dim size As Integer = CInt(Length / 25)
-        g.DrawString("板厚：", New Font("宋体", size), Brushes.White, l, w)
+        Dim lblFont As New Font("宋体", size)
+        g.DrawString("板厚：", lblFont, Brushes.White, l, w)
+        lblFont.Dispose()
         ' A fixed 40-pixel offset puts the thickness after the 板厚： label, whatever Length is.
         g.DrawString(sizes(0), font, Brushes.LawnGreen, CInt(l + 40), CInt(w + 2))
         g.Dispose()
@@ -280,6 +285,7 @@ Partial Public Class LibGraphyClass
         g.DrawLine(p, l, w + CSng(Length / 3), l, w + CSng(Width * 2 / 3))
         g.DrawLine(p, l + CSng(Length * 2 / 3), w + CSng(Length / 3), l + CSng(Length * 2 / 3), w + CSng(Width * 2 / 3))
         g.DrawLine(p, l + CSng(Length * 2 / 3), w + CSng(Width * 2 / 3), l, w + CSng(Width * 2 / 3))
+        p.Dispose()
         g.DrawArc(Pens.Yellow, CInt(l + c / 2), CInt(w + c / 2), CInt(Length * 2 / 3 - c), CInt(Length * 2 / 3 - c), 180, 180)
         ' The inner frame height is Width*2/3 - Length/3 - c/2, which stays positive only while
         ' Width is more than about Length/2. Length = 300, Width = 450 and c = 10 give 195.
