@@ -53,6 +53,7 @@ Partial Public Class LibGraphyClass
         g.DrawLine(Pens.White, startX + CSng(Length * 2 / 3 + b - c), startY, startX + CSng(Length * 2 / 3 + b + c), startY)
         g.DrawLine(Pens.White, startX + CSng(Length * 2 / 3 + b - c), startY + CSng(Length * 2 / 3), startX + CSng(Length * 2 / 3 + b + c), startY + CSng(Length * 2 / 3))
         g.DrawString(sizes(0), font, Brushes.LawnGreen, CInt(startX + Length * 2 / 3 + b + 2), CInt(startY + Length / 3 - 4))
+        pen.Dispose()
         g.Dispose()
     End Sub
     Private Sub menchuang5(ByVal pnlshow As Panel, ByVal graphyid As Integer, ByVal Length As Double, ByVal Width As Double)
@@ -106,6 +107,7 @@ Partial Public Class LibGraphyClass
         ' The y value is the midpoint of the springing line (L/3) and the bottom (2W/3). With L =
         ' 180 and W = 240 that gives 30 + 80 = 110.
         g.DrawString(sizes(1), font, Brushes.LawnGreen, CInt(startX + Length * 2 / 3 + b + 2), CInt(startY + Length / 6 + Width / 3 - 4))
+        pen.Dispose()
         g.Dispose()
     End Sub
 
@@ -206,6 +208,8 @@ Partial Public Class LibGraphyClass
         '画第四排
         g.DrawLine(Pens.White, startX + CSng(Length * 4 / 10), startY + CSng(Width * 9 / 20), startX + CSng(Length * 9 / 10), startY + CSng(Width / 5))
 
+        pen.Dispose()
+        pen1.Dispose()
         g.Dispose()
     End Sub
 
@@ -245,7 +249,11 @@ Partial Public Class LibGraphyClass
         Dim size As Integer = Length / 20
         ' The x value is shifted left by two font sizes from the middle for the three-character
         ' label.
-        g.DrawString("楼地面", New Font("宋体", size), Brushes.Orange, startX + CSng(Length / 2 - size * 2), startY + CSng(Width * 3 / 4 - 6))
+        Dim labelFont As New Font("宋体", size)
+        g.DrawString("楼地面", labelFont, Brushes.Orange, startX + CSng(Length / 2 - size * 2), startY + CSng(Width * 3 / 4 - 6))
+        labelFont.Dispose()
+        pen.Dispose()
+        pen1.Dispose()
         g.Dispose()
     End Sub
 
@@ -293,10 +301,14 @@ Partial Public Class LibGraphyClass
         '写字
         Dim size As Integer = Length / 25
         ' Each label sits size units above the line it names, at the left edge.
-        g.DrawString("墙面", New Font("宋体", size), Brushes.YellowGreen, startX, startY + CSng(Width / 6 - size))
-        g.DrawString("墙裙", New Font("宋体", size), Brushes.YellowGreen, startX, startY + CSng(Width * 11 / 24 - size))
-        g.DrawString("踢脚线", New Font("宋体", size), Brushes.YellowGreen, startX, startY + CSng(Width * 7 / 12 - size))
+        Dim labelFont As New Font("宋体", size)
+        g.DrawString("墙面", labelFont, Brushes.YellowGreen, startX, startY + CSng(Width / 6 - size))
+        g.DrawString("墙裙", labelFont, Brushes.YellowGreen, startX, startY + CSng(Width * 11 / 24 - size))
+        g.DrawString("踢脚线", labelFont, Brushes.YellowGreen, startX, startY + CSng(Width * 7 / 12 - size))
 
+        labelFont.Dispose()
+        pen.Dispose()
+        pen1.Dispose()
         g.Dispose()
     End Sub
 
@@ -352,7 +364,12 @@ Partial Public Class LibGraphyClass
         Dim size As Integer = Length / 15
         ' The label is centred on the top face's middle (L/2, L/3), shifted back by size and
         ' size/2 for the two characters.
-        g.DrawString("天棚", New Font("宋体", size), Brushes.White, startX + CSng(Length / 2 - size), startY + CSng(Length / 3 - size / 2))
+        Dim labelFont As New Font("宋体", size)
+        g.DrawString("天棚", labelFont, Brushes.White, startX + CSng(Length / 2 - size), startY + CSng(Length / 3 - size / 2))
+        labelFont.Dispose()
+        pen.Dispose()
+        pen1.Dispose()
+        pen2.Dispose()
         g.Dispose()
     End Sub
 End Class
