@@ -48,9 +48,12 @@ Partial Public Class LibGraphyClass
 		' 0, which Font rejects.
 		Dim fontsize As Integer = Length / 12
 		' Each label is lifted by one font size so it sits just above its white leader line.
-		g.DrawString("柱面", New Font("宋体", fontsize), Brushes.White, centerX + Length / 6 - fontsize / 2, centerY + Width * 29 / 72 - fontsize)
-		g.DrawString("柱裙", New Font("宋体", fontsize), Brushes.White, centerX + Length / 6 - fontsize / 2, centerY + Width * 59 / 72 - fontsize)
-		g.DrawString("柱踢脚", New Font("宋体", fontsize), Brushes.White, centerX + Length / 6 - fontsize * 2, centerY + Width * 23 / 24 - fontsize)
+		Dim labelFont As New Font("宋体", fontsize)
+		g.DrawString("柱面", labelFont, Brushes.White, centerX + Length / 6 - fontsize / 2, centerY + Width * 29 / 72 - fontsize)
+		g.DrawString("柱裙", labelFont, Brushes.White, centerX + Length / 6 - fontsize / 2, centerY + Width * 59 / 72 - fontsize)
+		g.DrawString("柱踢脚", labelFont, Brushes.White, centerX + Length / 6 - fontsize * 2, centerY + Width * 23 / 24 - fontsize)
+		labelFont.Dispose()
+		g_pen.Dispose()
 
 		g.Dispose()
 	End Sub
@@ -82,6 +85,7 @@ Partial Public Class LibGraphyClass
 		g.DrawLine(Pens.White, centerX + Width * 3 / 8 + Length * 7 / 16, centerY + Width / 8, centerX + Width * 3 / 8 + Length * 3 / 8, centerY + Width * 2 / 8)
 		g.DrawLine(Pens.White, centerX + Width * 3 / 8 + Length * 3 / 8, centerY, centerX + Width * 3 / 8 + Length * 3 / 8, centerY + Width * 2 / 8)
 
+		g_pen.Dispose()
 		g_pen = New Pen(Color.DarkGray, 2)
 		g.DrawLine(g_pen, centerX + 4, centerY + Width * 7 / 8 - 4, centerX + Width * 3 / 8 + 4, centerY + Width / 8)
 		g.DrawLine(g_pen, centerX + 4, centerY + Width * 7 / 8 - 4, centerX + Length * 3 / 8, centerY + Width * 7 / 8 - 4)
@@ -100,6 +104,7 @@ Partial Public Class LibGraphyClass
 		Dim pt23 As New Drawing.PointF(centerX + Length * 2 / 4 + Width * 3 / 16 - 4, centerY + Width / 2)
 		points = {pt21, pt22, pt23}
 		g.DrawCurve(g_pen, points)
+		g_pen.Dispose()
 
 		g.Dispose()
 	End Sub
@@ -253,11 +258,13 @@ Partial Public Class LibGraphyClass
 
 		' Length 240 gives 12. A Length of 10 or less rounds to 0, which Font rejects.
 		Dim fontsize As Integer = Length / 20
-		g.DrawString("剖面图", New Font("宋体", fontsize), Brushes.White, centerX + Length / 3 - fontsize * 2, centerY + Length / 9 - fontsize / 2)
-		g.DrawString("承", New Font("宋体", fontsize), Brushes.White, centerX + Length * 2 / 3, centerY - fontsize)
-		g.DrawString("台", New Font("宋体", fontsize), Brushes.White, centerX + Length * 2 / 3, centerY + Length * 2 / 27 - fontsize)
-		g.DrawString("厚", New Font("宋体", fontsize), Brushes.White, centerX + Length * 2 / 3, centerY + Length * 4 / 27 - fontsize / 2)
-		g.DrawString("度", New Font("宋体", fontsize), Brushes.White, centerX + Length * 2 / 3, centerY + Length * 2 / 9 + 1)
+		Dim labelFont As New Font("宋体", fontsize)
+		g.DrawString("剖面图", labelFont, Brushes.White, centerX + Length / 3 - fontsize * 2, centerY + Length / 9 - fontsize / 2)
+		g.DrawString("承", labelFont, Brushes.White, centerX + Length * 2 / 3, centerY - fontsize)
+		g.DrawString("台", labelFont, Brushes.White, centerX + Length * 2 / 3, centerY + Length * 2 / 27 - fontsize)
+		g.DrawString("厚", labelFont, Brushes.White, centerX + Length * 2 / 3, centerY + Length * 4 / 27 - fontsize / 2)
+		g.DrawString("度", labelFont, Brushes.White, centerX + Length * 2 / 3, centerY + Length * 2 / 9 + 1)
+		labelFont.Dispose()
 
 
 		' At least three parameter rows are required. sizes(1) sits at 14/27, the midpoint of the
@@ -340,7 +347,9 @@ Partial Public Class LibGraphyClass
 
 		'-----------尺寸-------------
 		Dim fontsize As Integer = Length / 12
-		g.DrawString("满堂基础", New Font("宋体", fontsize), Brushes.White, centerX + Length / 2 - fontsize * 3, centerY + Length * 2 / 5 - fontsize / 2)
+		Dim labelFont As New Font("宋体", fontsize)
+		g.DrawString("满堂基础", labelFont, Brushes.White, centerX + Length / 2 - fontsize * 3, centerY + Length * 2 / 5 - fontsize / 2)
+		labelFont.Dispose()
 		' Only one parameter row is needed, and an empty result has already returned.
 		g.DrawString(sizes(0), font, Brushes.LawnGreen, CInt(centerX + 2), CInt(centerY))
 
