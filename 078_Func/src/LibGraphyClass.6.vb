@@ -76,11 +76,13 @@ Partial Public Class LibGraphyClass
         ' The caption font size follows Length. Length must exceed 7.5, or CInt gives 0 and the
         ' Font constructor rejects it.
         Dim x4 As Integer = CInt(Length / 15)
-        g.DrawString("剖面", New Font("宋体", x4), Brushes.White, X + CSng(Length / 3 - (x4 * 3) / 2), Y - CSng(b))
-        g.DrawString("承", New Font("宋体", x4), Brushes.White, X + CSng(Length * 2 / 3), Y - CSng(c))
-        g.DrawString("台", New Font("宋体", x4), Brushes.White, X + CSng(Length * 2 / 3), Y)
-        g.DrawString("厚", New Font("宋体", x4), Brushes.White, X + CSng(Length * 2 / 3), Y + CSng(c))
-        g.DrawString("度", New Font("宋体", x4), Brushes.White, X + CSng(Length * 2 / 3), Y + CSng(2 * c))
+        Using captionFont As New Font("宋体", x4)
+            g.DrawString("剖面", captionFont, Brushes.White, X + CSng(Length / 3 - (x4 * 3) / 2), Y - CSng(b))
+            g.DrawString("承", captionFont, Brushes.White, X + CSng(Length * 2 / 3), Y - CSng(c))
+            g.DrawString("台", captionFont, Brushes.White, X + CSng(Length * 2 / 3), Y)
+            g.DrawString("厚", captionFont, Brushes.White, X + CSng(Length * 2 / 3), Y + CSng(c))
+            g.DrawString("度", captionFont, Brushes.White, X + CSng(Length * 2 / 3), Y + CSng(2 * c))
+        End Using
 
         ' Each value sits at the midpoint of its span, and the fixed pixel offsets move the text
         ' off the line. sizes(1) goes above the bottom line and the others go below it.
@@ -144,10 +146,12 @@ Partial Public Class LibGraphyClass
         g.DrawLine(Pens.White, X + CSng(Length * 2 / 3 + b - c), Y + CSng(Width * 2 / 3), X + CSng(Length * 2 / 3 + b + c), Y + CSng(Width * 2 / 3))
 
         Dim x4 As Integer = CInt(Length / 15)
-        g.DrawString("承", New Font("宋体", x4), Brushes.White, X + CInt(Length * 2 / 3), Y - CSng(c))
-        g.DrawString("台", New Font("宋体", x4), Brushes.White, X + CInt(Length * 2 / 3), Y)
-        g.DrawString("厚", New Font("宋体", x4), Brushes.White, X + CInt(Length * 2 / 3), Y + CSng(c))
-        g.DrawString("度", New Font("宋体", x4), Brushes.White, X + CInt(Length * 2 / 3), Y + CSng(2 * c))
+        Using captionFont As New Font("宋体", x4)
+            g.DrawString("承", captionFont, Brushes.White, X + CInt(Length * 2 / 3), Y - CSng(c))
+            g.DrawString("台", captionFont, Brushes.White, X + CInt(Length * 2 / 3), Y)
+            g.DrawString("厚", captionFont, Brushes.White, X + CInt(Length * 2 / 3), Y + CSng(c))
+            g.DrawString("度", captionFont, Brushes.White, X + CInt(Length * 2 / 3), Y + CSng(2 * c))
+        End Using
 
         g.DrawString(sizes(0), font, Brushes.LawnGreen, CInt(X + Length / 3 - 13), CInt(Y + Width * 2 / 3 + b + 2))
         ' 3/5 and 2/5 Width are the midpoints of the spans from 8/15 to 2/3 and from 4/15 to 8/15.
