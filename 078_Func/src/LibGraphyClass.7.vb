@@ -240,11 +240,13 @@ Partial Public Class LibGraphyClass
 
         ' Red section labels are placed about 1.5b to 2b beyond their dimension lines so they do
         ' not overlap the ticks.
-        g.DrawString("1", New System.Drawing.Font("宋体", 10), Brushes.Red, x + CSng((Length * 2.0 / 9.0)), y + CSng((Width / 4 - Me.b * 3 / 2)))
+        Using labelFont As New System.Drawing.Font("宋体", 10)
+            g.DrawString("1", labelFont, Brushes.Red, x + CSng((Length * 2.0 / 9.0)), y + CSng((Width / 4 - Me.b * 3 / 2)))
 
-        g.DrawString("1", New System.Drawing.Font("宋体", 10), Brushes.Red, x + CSng((Length * 2.0 / 9.0)), y + CSng((Width / 2 + Me.b * 2)))
+            g.DrawString("1", labelFont, Brushes.Red, x + CSng((Length * 2.0 / 9.0)), y + CSng((Width / 2 + Me.b * 2)))
 
-        g.DrawString("1-1", New System.Drawing.Font("宋体", 10), Brushes.Red, x + CSng((Length * 6.0 / 9.0)), y + CSng((Width * 7.0 / 12.0 + Me.b * 2)))
+            g.DrawString("1-1", labelFont, Brushes.Red, x + CSng((Length * 6.0 / 9.0)), y + CSng((Width * 7.0 / 12.0 + Me.b * 2)))
+        End Using
 
         ' Values are drawn in green next to their dimension lines. Positions are rounded to whole
         ' pixels by CInt. The fixed offsets, such as -13 or -25, are pixel nudges for the text, so
