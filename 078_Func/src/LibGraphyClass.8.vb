@@ -113,18 +113,22 @@ Partial Public Class LibGraphyClass
         ' f = 20. Any Length of 12 or less gives f = 0, and the Font constructor then throws
         ' ArgumentException because its size must be above zero.
         Dim f As Integer = Length / 24
-        g.DrawString("1", New Drawing.Font("宋体", 10), Brushes.Red, m + CSng(Length * 29 / 96) - 5, n + CSng(Width / 4 - b * 3 / 2))
-        g.DrawString("1", New Drawing.Font("宋体", 10), Brushes.Red, m + CSng(Length * 29 / 96) - 5, n + CSng(Width / 2 + b))
-        g.DrawString("1-1", New Drawing.Font("宋体", 10), Brushes.Red, m + CSng(Length * 13 / 18), n + CSng(Width * 7 / 12 + b))
-        g.DrawString("窗洞", New Drawing.Font("宋体", f), Brushes.White, m + CSng(Length / 6) - f - 2, n + CSng(Width * 5 / 8 - f / 2))
-        g.DrawString("玻璃窗", New Drawing.Font("宋体", f), Brushes.White, m + CSng(Length / 6 - f * 3 / 2) - 5, n + CSng(Width * 7 / 24) + 4)
-        g.DrawString("侧板", New Drawing.Font("宋体", f), Brushes.White, m + CSng(Length / 16 - f), n + CSng(Width / 2) - 5)
-        g.DrawString("侧板", New Drawing.Font("宋体", f), Brushes.White, m + CSng(Length * 13 / 48 - f * 2), n + CSng(Width / 2) - 5)
-        g.DrawString("顶板", New Drawing.Font("宋体", f), Brushes.White, m + CSng(Length * 5 / 6 - f * 2), n + CSng(Width / 12) - f)
-        g.DrawString("底板", New Drawing.Font("宋体", f), Brushes.White, m + CSng(Length * 5 / 6 - f * 2), n + CSng(Width * 7 / 12))
-        g.DrawString("窗", New Drawing.Font("宋体", f), Brushes.White, m + CSng(Length * 23 / 24 - f / 4), n + CSng(Width / 6) + f - 1)
-        g.DrawString("洞", New Drawing.Font("宋体", f), Brushes.White, m + CSng(Length * 23 / 24 - f / 4), n + CSng(Width / 2 - f * 2) + 1)
-        g.DrawString("矩形飘窗（双侧板）", New Drawing.Font("宋体", f), Brushes.White, m - f * 3, n - f * 2)
+        Dim fnt10 As Drawing.Font = New Drawing.Font("宋体", 10)
+        g.DrawString("1", fnt10, Brushes.Red, m + CSng(Length * 29 / 96) - 5, n + CSng(Width / 4 - b * 3 / 2))
+        g.DrawString("1", fnt10, Brushes.Red, m + CSng(Length * 29 / 96) - 5, n + CSng(Width / 2 + b))
+        g.DrawString("1-1", fnt10, Brushes.Red, m + CSng(Length * 13 / 18), n + CSng(Width * 7 / 12 + b))
+        fnt10.Dispose()
+        Dim fntF As Drawing.Font = New Drawing.Font("宋体", f)
+        g.DrawString("窗洞", fntF, Brushes.White, m + CSng(Length / 6) - f - 2, n + CSng(Width * 5 / 8 - f / 2))
+        g.DrawString("玻璃窗", fntF, Brushes.White, m + CSng(Length / 6 - f * 3 / 2) - 5, n + CSng(Width * 7 / 24) + 4)
+        g.DrawString("侧板", fntF, Brushes.White, m + CSng(Length / 16 - f), n + CSng(Width / 2) - 5)
+        g.DrawString("侧板", fntF, Brushes.White, m + CSng(Length * 13 / 48 - f * 2), n + CSng(Width / 2) - 5)
+        g.DrawString("顶板", fntF, Brushes.White, m + CSng(Length * 5 / 6 - f * 2), n + CSng(Width / 12) - f)
+        g.DrawString("底板", fntF, Brushes.White, m + CSng(Length * 5 / 6 - f * 2), n + CSng(Width * 7 / 12))
+        g.DrawString("窗", fntF, Brushes.White, m + CSng(Length * 23 / 24 - f / 4), n + CSng(Width / 6) + f - 1)
+        g.DrawString("洞", fntF, Brushes.White, m + CSng(Length * 23 / 24 - f / 4), n + CSng(Width / 2 - f * 2) + 1)
+        g.DrawString("矩形飘窗（双侧板）", fntF, Brushes.White, m - f * 3, n - f * 2)
+        fntF.Dispose()
         ' The Integer values convert implicitly to String, and these labels use the shared font
         ' field.
         g.DrawString(sizes(0), font, Brushes.LawnGreen, CInt(m + Length / 6 - 13), CInt(n + Width * 2 / 3 + b + 3))
@@ -189,6 +193,7 @@ Partial Public Class LibGraphyClass
         g.DrawEllipse(p, m + CInt(Length * 3 / 10 + d * 3 / 4), n + CInt(Width / 3 + d * 3 / 4), d + 2, d + 2)
         g.DrawEllipse(p, m + CInt(Length * 3 / 10 + d * 3 / 4), n + CInt(Width * 2 / 3 - d * 7 / 4) - 2, d + 2, d + 2)
         g.DrawEllipse(p, m + CInt(Length * 3 / 10 + d * 3 / 4), n + CInt(Width * 2 / 3 + d * 3 / 4), d + 2, d + 2)
+        p.Dispose()
         g.Dispose()
     End Sub
     ''' <summary>
