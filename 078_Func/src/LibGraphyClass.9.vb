@@ -58,6 +58,7 @@ Partial Public Class LibGraphyClass
                 g_db.SqlParameters.Add(graphyid)
                 g_db.SqlParameters.Add(p)
                 If g_db.QueryInterfacePara(sql, dsp) = False Then Exit Sub
+                If p1 <> 0 AndAlso dsp.Tables(0).Rows.Count = 0 Then Exit Sub
                 Dim aa As Int32
 
                 ' Example: id -3 whose value is 40 gives aa = -40. Id 0 means zero without using
@@ -75,6 +76,7 @@ Partial Public Class LibGraphyClass
                 g_db.SqlParameters.Add(graphyid)
                 g_db.SqlParameters.Add(q)
                 If g_db.QueryInterfacePara(sql, dsq) = False Then Exit Sub
+                If q1 <> 0 AndAlso dsq.Tables(0).Rows.Count = 0 Then Exit Sub
                 Dim bb As Int32
 
                 If q1 < 0 Then
@@ -90,6 +92,7 @@ Partial Public Class LibGraphyClass
                 g_db.SqlParameters.Add(graphyid)
                 g_db.SqlParameters.Add(r)
                 If g_db.QueryInterfacePara(sql, dsr) = False Then Exit Sub
+                If r1 <> 0 AndAlso dsr.Tables(0).Rows.Count = 0 Then Exit Sub
                 Dim cc As Int32
 
                 If r1 < 0 Then
@@ -105,6 +108,7 @@ Partial Public Class LibGraphyClass
                 g_db.SqlParameters.Add(graphyid)
                 g_db.SqlParameters.Add(s)
                 If g_db.QueryInterfacePara(sql, dss) = False Then Exit Sub
+                If s1 <> 0 AndAlso dss.Tables(0).Rows.Count = 0 Then Exit Sub
                 Dim dd As Int32
 
                 If s1 < 0 Then
@@ -161,6 +165,7 @@ Partial Public Class LibGraphyClass
                 g.DrawLine(Pens.White, Xbig / Rate + CenterPt.X - (PictruePt.X) / Rate + 15, CenterPt.Y + (PictruePt.Y) / Rate - dd, Xbig / Rate + CenterPt.X - (PictruePt.X) / Rate + 25, CenterPt.Y + (PictruePt.Y) / Rate - dd)
                 g.DrawLine(Pens.White, Xbig / Rate + CenterPt.X - (PictruePt.X) / Rate + 15, CenterPt.Y + (PictruePt.Y) / Rate, Xbig / Rate + CenterPt.X - (PictruePt.X) / Rate + 25, CenterPt.Y + (PictruePt.Y) / Rate)
                 If a4 <> 0 Then g.DrawString(CStr(a4), fo, Brushes.LawnGreen, CInt(Xbig / Rate + CenterPt.X - (PictruePt.X) / Rate + 20), CInt(CenterPt.Y + (PictruePt.Y) / Rate - dd / 2))
+                fo.Dispose()
 
             Else
                 ' The arc row has six signed ids in columns 2 to 7, read as three x/y pairs for
@@ -327,6 +332,7 @@ Partial Public Class LibGraphyClass
                 g.DrawLine(Pens.White, Xbig / Rate + CenterPt.X - (PictruePt.X) / Rate + 15, CenterPt.Y + (PictruePt.Y) / Rate - cdv, Xbig / Rate + CenterPt.X - (PictruePt.X) / Rate + 25, CenterPt.Y + (PictruePt.Y) / Rate - cdv)
                 g.DrawLine(Pens.White, Xbig / Rate + CenterPt.X - (PictruePt.X) / Rate + 15, CenterPt.Y + (PictruePt.Y) / Rate, Xbig / Rate + CenterPt.X - (PictruePt.X) / Rate + 25, CenterPt.Y + (PictruePt.Y) / Rate)
                 If q1p <> 0 Then g.DrawString(CStr(q1p), fo, Brushes.LawnGreen, CInt(Xbig / Rate + CenterPt.X - (PictruePt.X) / Rate + 20), CInt(CenterPt.Y + (PictruePt.Y) / Rate - cdv / 2))
+                fo.Dispose()
 
             End If
 
