@@ -51,6 +51,8 @@ Partial Public Class LibGraphyClass
         ' Drawing done through CreateGraphics is not kept by the panel and is lost the next time
         ' it repaints. Each drawing routine disposes g, so g has to be created anew on every call,
         ' as done here.
+        If g IsNot Nothing Then g.Dispose()
+        pnlshow.Refresh()
         g = pnlshow.CreateGraphics
         Select Case graphyid
             Case 1
@@ -94,8 +96,7 @@ Partial Public Class LibGraphyClass
                 compare(pnlshow)
                 zhuanqiang(pnlshow, graphyid, length, width)
             Case 11
-                ' These ids only remove child controls. Controls.Clear does not erase anything
-                ' already drawn on the panel surface.
+                ' These ids only remove child controls; the Refresh above has wiped the panel.
                 pnlshow.Controls.Clear()
             Case 12
                 Rate = 1.5
