@@ -381,6 +381,8 @@ Public Class MemoryProperDataClass
                 End If
                 If Not IsNumeric(_lay_cpt_property.DownHeight) Then
                     dowHeight = GetWallDowHeight(CadObj, wfno, wfid)
+                Else
+                    dowHeight = CInt(_lay_cpt_property.DownHeight)
                 End If
             End If
         Else
@@ -415,8 +417,9 @@ Public Class MemoryProperDataClass
                 End If
                 If Not IsNumeric(_lay_cpt_property.DownHeight) Then
                     dowHeight = GetWallDowHeight(CadObj, wfno, wfid)
+                Else
+                    dowHeight = CInt(_lay_cpt_property.DownHeight)
                 End If
-                GetWallUDHeight(CadObj, wfno, wfid, floorHeight, upHeight, dowHeight)
             End If
 
 
