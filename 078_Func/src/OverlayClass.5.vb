@@ -44,8 +44,9 @@ Partial Public Class OverlayClass
         'Arc限制在GraphicsBlock中
         If TypeOf obj Is PolyLineBlock Then
             ' pnts is created once outside the segment loop, so breaks from every segment
-            ' accumulate and each pass rebuilds its pieces from all breaks found so far.
+            ' accumulate and the pieces are built once from all of them after the loop.
             Dim pnts() As PointDouble
+            Dim IsCross As Boolean = False
             pnts = New PointDouble(1) {}
             pnts(0) = pts(0)
             pnts(1) = pts(1)
@@ -61,6 +62,7 @@ Partial Public Class OverlayClass
                 If TempPnts Is Nothing OrElse TempPnts.Length < 2 Then
                     Continue For
                 End If
+                IsCross = True
                 For j As Integer = 0 To TempPnts.Length - 1
                     ' A candidate counts only if it lies within both the mirrored arc span and
                     ' the segment itself.
@@ -77,6 +79,8 @@ Partial Public Class OverlayClass
                         End If
                     End If
                 Next
+            Next
+            If Not IsCross Then Exit Sub
                 OrderArc(pnts, ArcObj)
                 If pnts Is Nothing Then Exit Sub
                 Dim TempPt As New PointF
@@ -107,9 +111,7 @@ Partial Public Class OverlayClass
                     pnts1(pnts1.Length - 1) = pnts(j + 1)
                 Next
 
-                ' Exit Sub leaves the whole method, not just this segment, so later segments
-                ' are not examined and ArcObjs holds only the pieces gathered in earlier
-                ' passes.
+                ' If no piece survives, the method returns with ArcObjs still Nothing.
                 If pnts1 Is Nothing Then Exit Sub
                 Dim TempArg() As Double = Nothing
                 ' TempArg is read in start/end pairs, and each pair becomes one output arc on
@@ -121,11 +123,9 @@ Partial Public Class OverlayClass
                     Else
                         ReDim Preserve ArcObjs(ArcObjs.Length)
                     End If
-                    ' Each new arc is appended, so ArcObjs gathers results across segments and
-                    ' members.
+                    ' Each new arc is appended to ArcObjs.
                     ArcObjs(ArcObjs.Length - 1) = LayerObjectClass.ConstructGraphy(OriginPt, Radius, TempArg(j), TempArg(j + 1))
                 Next
-            Next
             OrderArc(pnts, ArcObj)
 
             'union
@@ -138,6 +138,7 @@ Partial Public Class OverlayClass
                     ' For a union, the breaks start again from the two arc ends for every
                     ' member.
                     Dim pnts() As PointDouble
+                    Dim IsCross As Boolean = False
                     pnts = New PointDouble(1) {}
                     pnts(0) = pts(0)
                     pnts(1) = pts(1)
@@ -151,6 +152,7 @@ Partial Public Class OverlayClass
                         If TempPnts Is Nothing OrElse TempPnts.Length < 2 Then
                             Continue For
                         End If
+                        IsCross = True
                         For j As Integer = 0 To TempPnts.Length - 1
                             If ComponentMath.IsBreakArc(OriginPt, Radius, HEndAng, Held, TempPnts(j)) Then
                                 If ComponentMath.IsBreakLine(bgvalue(si), bgvalue(si + 1), TempPnts(j)) Then
@@ -162,8 +164,10 @@ Partial Public Class OverlayClass
                                 End If
                             End If
                         Next
+                    Next
+                    If Not IsCross Then Continue For
                         OrderArc(pnts, ArcObj)
-                        If pnts Is Nothing Then Exit Sub
+                        If pnts Is Nothing Then Continue For
                         Dim TempPt As New PointF
                         Dim pnts1() As PointDouble
                         pnts1 = Nothing
@@ -187,7 +191,7 @@ Partial Public Class OverlayClass
                             pnts1(pnts1.Length - 1) = pnts(j + 1)
                         Next
 
-                        If pnts1 Is Nothing Then Exit Sub
+                        If pnts1 Is Nothing Then Continue For
                         Dim TempArg() As Double = Nothing
                         UnionArc(pnts1, OriginPt, TempArg)
                         For j As Integer = 0 To TempArg.Length - 1 Step 2
@@ -198,7 +202,6 @@ Partial Public Class OverlayClass
                             End If
                             ArcObjs(ArcObjs.Length - 1) = LayerObjectClass.ConstructGraphy(OriginPt, Radius, TempArg(j), TempArg(j + 1))
                         Next
-                    Next
                 Else
                     ' Any member that is not a PolyLineBlock is cast to ArcBlock, and a member
                     ' of another type makes this cast fail.
@@ -239,7 +242,7 @@ Partial Public Class OverlayClass
                         End If
                     Next
                     OrderArc(pnts, ArcObj)
-                    If pnts Is Nothing Then Exit Sub
+                    If pnts Is Nothing Then Continue For
                     Dim TempPt As New PointF
                     Dim pnts1() As PointDouble
                     pnts1 = Nothing
@@ -260,9 +263,9 @@ Partial Public Class OverlayClass
                         pnts1(pnts1.Length - 2) = pnts(dj)
                         pnts1(pnts1.Length - 1) = pnts(dj + 1)
                     Next
-                    ' If no piece of this member survives, the method returns and any
-                    ' remaining union members are skipped.
-                    If pnts1 Is Nothing Then Exit Sub
+                    ' If no piece of this member survives, the loop moves on to the next
+                    ' union member.
+                    If pnts1 Is Nothing Then Continue For
                     Dim TempArg() As Double = Nothing
                     UnionArc(pnts1, OriginPt, TempArg)
                     For dj As Integer = 0 To TempArg.Length - 1 Step 2

@@ -174,4 +174,22 @@ Public Class FuncGeometryTests
             Next
         End Using
     End Sub
+
+    <Test>
+    Public Sub ArcCrossingTwoSidesOfAnAreaIsCutOnce()
+        ' OverlayClass.FGLineObj1Graphy (walls and decorations under beams): the quarter arc of radius 1000 about
+        ' (5000, 5000) enters the area x >= 5300, y >= 5600 through its bottom side at 36.87 degrees and leaves it
+        ' through its left side at 72.54 degrees; the parts outside, 0 to 36.87 and 72.54 to 90 degrees, come back
+        ' once each
+        Dim arc As GraphicsBlock = Func.LayerObjectClass.ConstructGraphy(Pt(5000, 5000), 1000, 0, 90)
+        Dim inside() As GraphicsBlock = Nothing
+        Dim outside() As GraphicsBlock = Nothing
+        Func.OverlayClass.FGLineObj1Graphy(Nothing, arc, Outline(5300, 5600, 7000, 5600, 7000, 7000, 5300, 7000), inside, outside)
+        Assert.That(outside.Length, [Is].EqualTo(2))
+        Dim sweep As Double = 0
+        For Each piece As ArcBlock In outside
+            sweep += piece.EndAng - piece.StartAng
+        Next
+        Assert.That(sweep, [Is].EqualTo(36.87 + 90 - 72.54).Within(0.1))
+    End Sub
 End Class
