@@ -506,10 +506,9 @@ NextLine:
                             If TypeOf tObjinUn Is PolyLineBlock Then  '对于管理图元中的多段线
 
                                 tIntPolyPtary = CType(tObjinUn, PolyLineBlock).ps
-                                ' A managed polyline with no points ends the whole call, not only
-                                ' this element. LineObjs and ArcObjs keep what was gathered before
-                                ' it.
-                                If tIntPolyPtary Is Nothing Then Exit Sub
+                                ' A managed polyline with no points is skipped, and the next
+                                ' managed element is tested.
+                                If tIntPolyPtary Is Nothing Then Continue For
 
                                 For obPind = 0 To tIntPolyPtary.Length - 2
 
