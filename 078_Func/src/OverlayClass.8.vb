@@ -230,11 +230,17 @@ Partial Public Class OverlayClass
                     ArcObjs(ArcObjs.Length - 1) = Func.LayerObjectClass.ConstructGraphy(ObjP, EllipR, 0, 360)
                 End If
             Else
+                Dim OtherStart As Double = StartAngle
+                Dim OtherEnd As Double = EndAngle
+                If TypeOf ObjTemp Is CadLib.ArcBlock Then
+                    OtherStart = 360 - CType(ObjTemp, CadLib.ArcBlock).EndAng
+                    OtherEnd = 360 - CType(ObjTemp, CadLib.ArcBlock).StartAng
+                End If
                 For j As Integer = 0 To ArcInterPs.Length - 1
                     If Func.ComponentMath.IsBreakArc(ObjP, EllipR, StartAngle, EndAngle, ArcInterPs(j)) Then
-                        ' Same mirrored range as for union members; reaching this cast requires
-                        ' obj to be an ArcBlock.
-                        If Func.ComponentMath.IsBreakArc(OtherP, objR, 360 - CType(ObjTemp, CadLib.ArcBlock).EndAng, 360 - CType(ObjTemp, CadLib.ArcBlock).StartAng, ArcInterPs(j)) Then
+                        ' Same mirrored range as for union members when obj is an ArcBlock; an
+                        ' ellipse is tested over the full circle.
+                        If Func.ComponentMath.IsBreakArc(OtherP, objR, OtherStart, OtherEnd, ArcInterPs(j)) Then
                             If Func.ComponentMath.IsSamePoint(ArcInterPs(j), Ps1(0)) Or Func.ComponentMath.IsSamePoint(ArcInterPs(j), Ps1(1)) Then
                                 Continue For
                             Else
