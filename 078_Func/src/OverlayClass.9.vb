@@ -236,10 +236,10 @@ Partial Public Class OverlayClass
             tmppts = Nothing
             ComponentMath.GetTowArcIntersectPt(orPt, r, orp2, r2, tmppts)
             Dim ipt2 As Integer
-            ' If the two circles do not give two crossings, only concentric arcs produce a result:
-            ' one full 0 to 360 circle of radius r, after which the routine ends. With distinct
-            ' centres, ArcObjs stays Nothing.
-            If tmppts Is Nothing OrElse tmppts.Length < 2 Then
+            ' If the two circles do not give two crossings and the arcs are concentric, the result
+            ' is one full 0 to 360 circle of radius r, after which the routine ends. With distinct
+            ' centres, the whole arc is kept or dropped by the tests below.
+            If (tmppts Is Nothing OrElse tmppts.Length < 2) AndAlso ComponentMath.IsSamePoint(orPt, orp2) Then
                 If ComponentMath.IsSamePoint(orPt, orp2) = True Then
                     If ArcObjs Is Nothing Then
                         ReDim ArcObjs(0)
@@ -256,6 +256,7 @@ Partial Public Class OverlayClass
                     Exit Sub
                 End If
             Else
+                If tmppts Is Nothing OrElse tmppts.Length < 2 Then tmppts = New PointDouble() {}
                 For ipt2 = 0 To tmppts.Length - 1
                     If ComponentMath.IsBreakArc(orPt, r, EnAng, StAng, tmppts(ipt2)) = False Then Continue For
                     If ComponentMath.IsBreakArc(orp2, r2, 360 - CType(tmpg, ArcBlock).EndAng, 360 - CType(tmpg, ArcBlock).StartAng, tmppts(ipt2)) = False Then Continue For
@@ -348,7 +349,9 @@ Partial Public Class OverlayClass
                 tmpg = CType(obj, UnionBlock).data(i2)
                 If TypeOf tmpg Is PolyLineBlock Then
                     P2 = CType(tmpg, PolyLineBlock).ps
-                    If ComponentMath.IsOnSect(pt, P2(0), P2(1)) Then Return True
+                    For i3 As Integer = 0 To P2.Length - 2
+                        If ComponentMath.IsOnSect(pt, P2(i3), P2(i3 + 1)) Then Return True
+                    Next
                 Else
                     Dim orPt As PointDouble = ComponentMath.GetOriginPtByMbr(tmpg.DblMbr)
                     Dim r As Double = ComponentMath.GetRadiusByMbr(tmpg.DblMbr)
@@ -415,7 +418,9 @@ Partial Public Class OverlayClass
                 tmpg = CType(obj, UnionBlock).data(i2)
                 If TypeOf tmpg Is PolyLineBlock Then
                     P2 = CType(tmpg, PolyLineBlock).ps
-                    If ComponentMath.IsOnSect(pt1, P2(0), P2(1)) AndAlso ComponentMath.IsOnSect(pt2, P2(0), P2(1)) Then Return True
+                    For i3 As Integer = 0 To P2.Length - 2
+                        If ComponentMath.IsOnSect(pt1, P2(i3), P2(i3 + 1)) AndAlso ComponentMath.IsOnSect(pt2, P2(i3), P2(i3 + 1)) Then Return True
+                    Next
                 Else
                     Dim orPt As PointDouble = ComponentMath.GetOriginPtByMbr(tmpg.DblMbr)
                     Dim r As Double = ComponentMath.GetRadiusByMbr(tmpg.DblMbr)
