@@ -182,12 +182,12 @@ Public Class PaperClass
     '返回一个图纸的同类型图纸。
     Public Shared Function GetmPaperByyfno(ByVal yfno As Integer, ByVal mfloorNum As Integer) As Integer
         ' VB Mod keeps the sign of the dividend, so for a negative id the remainder is -3 to 0 and
-        ' adding 4 lifts it to 1 to 4. For id -2, -2 Mod 4 is -2 and the type is 2.
+        ' adding 4 and reducing Mod 4 again gives 0 to 3. For id -2, -2 Mod 4 is -2 and the type is 2.
         Dim curpaperid As Integer
         If yfno < 0 Then
             curpaperid = LayerObjectClass.GetPaperIdByFno(yfno)
             Dim ptype As Integer = curpaperid Mod 4
-            ptype = ptype + 4
+            ptype = (ptype + 4) Mod 4
             Return GetPaperId(ptype, mfloorNum)
         Else
             ' For non-negative ids the type comes from the id minus one, which matches the +1 in
@@ -226,7 +226,7 @@ Public Class PaperClass
                         If i = layfrom Then
                             floors(floors.Length - 1) = "基础层"
                         Else
-                            floors(floors.Length - 1) = "基础层~" & i
+                            floors(floors.Length - 1) = "基础层~" & (i - 1)
                         End If
                     ElseIf i - 1 > lastmaxpaperLayerfrom Then
                         floors(floors.Length - 1) = lastmaxpaperLayerfrom & "~" & i - 1
@@ -258,7 +258,7 @@ Public Class PaperClass
                         If i = layfrom Then
                             floors(floors.Length - 1) = "基础层"
                         Else
-                            floors(floors.Length - 1) = "基础层~" & i
+                            floors(floors.Length - 1) = "基础层~" & (i - 1)
                         End If
                     ElseIf i - 1 > lastmaxpaperLayerfrom Then
                         floors(floors.Length - 1) = lastmaxpaperLayerfrom & "~" & i - 1
@@ -289,7 +289,7 @@ Public Class PaperClass
                         If i = layfrom Then
                             floors(floors.Length - 1) = "基础层"
                         Else
-                            floors(floors.Length - 1) = "基础层~" & i
+                            floors(floors.Length - 1) = "基础层~" & (i - 1)
                         End If
                     ElseIf i - 1 > lastmaxpaperLayerfrom Then
                         floors(floors.Length - 1) = lastmaxpaperLayerfrom & "~" & i - 1
@@ -314,7 +314,7 @@ Public Class PaperClass
                     If lastmaxpaperLayerfrom = -100 Then
                         floors(floors.Length - 1) = "基础层~" & i
                     Else
-                        floors(floors.Length - 1) = lastmaxpaperLayerfrom & "~" & i - 1
+                        floors(floors.Length - 1) = lastmaxpaperLayerfrom & "~" & i
                     End If
                 End If
 
@@ -957,10 +957,14 @@ Public Class PaperClass
                             floors.Add("基础层~" & (i - 1))
                         End If
                     ElseIf i - 1 > lastmaxpaperLayerfrom Then
-                        ' When the previous group ran up to the skipped floor 0, it is labelled by
-                        ' its first floor alone: "-1" rather than "-1~0".
+                        ' When the previous group ran up to the skipped floor 0, its label ends at
+                        ' -1: "-3~-1", or "-1" alone rather than "-1~0".
                         If i - 1 = 0 Then
-                            floors.Add(CStr(lastmaxpaperLayerfrom))
+                            If lastmaxpaperLayerfrom < -1 Then
+                                floors.Add(lastmaxpaperLayerfrom & "~" & (i - 2))
+                            Else
+                                floors.Add(CStr(lastmaxpaperLayerfrom))
+                            End If
                         Else
                             floors.Add(lastmaxpaperLayerfrom & "~" & (i - 1))
                         End If
@@ -1190,6 +1194,9 @@ Public Class PaperClass
                     End If
                 Next
                 For k = layerform To layerto
+                    If (k = 0) Then
+                        Continue For
+                    End If
                     aa = GetFloorHeight(k)
                     bb = 0
                     For j = k + 1 To layerto

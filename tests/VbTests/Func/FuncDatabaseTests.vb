@@ -109,4 +109,22 @@ Public Class FuncDatabaseTests
         Exec("insert into pub_cpt_item values (1, 32, 'KL2', '框架梁', 16, 3)")
         Assert.That(Func.DBOperationClass.GetCptDestring(32), [Is].EqualTo(""))
     End Sub
+
+    <Test>
+    Public Sub BasementFloorsStayInOneGroup()
+        ' PaperClass.ResolveFloor (the floor groups of the reports and the floor filter): floors -3 to -1 share their
+        ' papers and 1 to 2 theirs; there is no floor 0
+        Exec("create table prj_floor (floornum nvarchar(20))")
+        Exec("create table prj_paper (id int, pid int, layerfrom int, layerto int)")
+        For Each floor As String In {"基础层", "-3", "-2", "-1", "1", "2"}
+            Exec("insert into prj_floor values ('" & floor & "')")
+        Next
+        For t As Integer = 1 To 3
+            Exec("insert into prj_paper values (" & (10 + t) & ", " & t & ", -3, -1)")
+            Exec("insert into prj_paper values (" & (20 + t) & ", " & t & ", 1, 2)")
+        Next
+        Dim floors As New ArrayList
+        Func.PaperClass.ResolveFloor(floors)
+        Assert.That(floors, [Is].EqualTo({"基础层", "-3~-1", "1~2"}))
+    End Sub
 End Class
