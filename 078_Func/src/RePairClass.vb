@@ -176,9 +176,9 @@ Public Class RePairClass
             Return
         End If
         If CInt(DestDs.Tables(0).Rows(0)(0)) <> SrcDs.Tables(0).Rows.Count Then
-            ' This delete has no condition, so rows of every pid are removed before the master
-            ' rows are copied in.
-            sql = "delete from pub_cpt_count "
+            ' This delete removes only rows with pid below 1000 before the master rows are
+            ' copied in.
+            sql = "delete from pub_cpt_count where pid<1000"
             db.SqlParameters.Clear()
             db.ExecSQLPara(sql, True, "", CommandType.Text)
             sql = "insert into pub_cpt_count values(?,?,?,?)"

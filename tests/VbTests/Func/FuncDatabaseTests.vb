@@ -111,6 +111,33 @@ Public Class FuncDatabaseTests
     End Sub
 
     <Test>
+    Public Sub RepairKeepsTheCountItemsOfTheProjectsOwnShapes()
+        ' RePairClass.RePairProject as a project opens (081 MainForm): when the project holds another number of count
+        ' items of the library shapes (pid below 1000) than the master, the master's replace them; the items of the
+        ' project's own shapes (pid 1000 and up) stay
+        Dim file As String = Path.Combine(_folder, "Master.sdf")
+        Using engine As New SqlCeEngine("Data Source=" & file)
+            engine.CreateDatabase()
+        End Using
+        Dim master As New SqlDB.DbClass()
+        master.DbLogin(file, "")
+        For Each db As SqlDB.DbClass In {master, _db}
+            Assert.That(db.ExecSQLPara("create table pub_cpt_count (pid int, id int, name nvarchar(50), condition int)", True, ""), [Is].True)
+            Assert.That(db.ExecSQLPara("insert into pub_cpt_count values (5, 1, '体积', 0)", True, ""), [Is].True)
+        Next
+        Assert.That(master.ExecSQLPara("insert into pub_cpt_count values (5, 2, '模板面积', 0)", True, ""), [Is].True)
+        Exec("insert into pub_cpt_count values (1001, 3, '体积', 0)")
+        Func.RePairClass.RePairpub_cpt_count(master, _db)
+        master.Dispose()
+        Dim ds As DataSet = Nothing
+        _db.SqlParameters.Clear()
+        Assert.That(_db.QueryInterfacePara("select pid, name from pub_cpt_count order by pid, id", ds, ""), [Is].True)
+        Assert.That(ds.Tables(0).Rows.Count, [Is].EqualTo(3))
+        Assert.That(ds.Tables(0).Rows(1)("name"), [Is].EqualTo("模板面积"))
+        Assert.That(ds.Tables(0).Rows(2)("pid"), [Is].EqualTo(1001))
+    End Sub
+
+    <Test>
     Public Sub BasementFloorsStayInOneGroup()
         ' PaperClass.ResolveFloor (the floor groups of the reports and the floor filter): floors -3 to -1 share their
         ' papers and 1 to 2 theirs; there is no floor 0
