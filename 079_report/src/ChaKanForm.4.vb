@@ -391,8 +391,7 @@ Partial Public Class ChaKanForm
     End Sub
 
     ''' <summary>
-    ''' Changes only the ForeColor of whole rows; the BackColor of column 1 set by marking is not
-    ''' touched.
+    ''' Greys the ForeColor of whole rows and restores the BackColor of column 1 set by marking.
     ''' </summary>
     Private Sub 取消标记ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 取消标记ToolStripMenuItem.Click
         If Me.TreeGJFormula.SelectedItems Is Nothing Then Return
@@ -402,6 +401,7 @@ Partial Public Class ChaKanForm
 
         For i = 0 To Me.TreeGJFormula.SelectedItems.Count - 1
             Me.TreeGJFormula.SelectedItems(i).ForeColor = Color.Gray
+            Me.TreeGJFormula.SelectedItems(i).SubItems(1).BackColor = Me.TreeGJFormula.BackColor
         Next
 
     End Sub

@@ -101,6 +101,18 @@ Public Class ReportWindowTests
         Assert.That(_window.TreeGJFormula.Items.Count, [Is].EqualTo(4))
     End Sub
 
+
+    <Test>
+    Public Sub UnmarkingARowTakesItsMarkAway()
+        ClickNode(_window.TreeGouJian, _window.TreeGouJian.Nodes(0).Nodes(0).Nodes(0))   ' 框架柱
+        Dim row = _window.TreeGJFormula.Items(0)
+        row.Selected = True
+        _window.标记ToolStripMenuItem.PerformClick()
+        Assert.That(row.SubItems(1).BackColor, [Is].EqualTo(Color.Red))
+        _window.取消标记ToolStripMenuItem.PerformClick()
+        Assert.That(row.SubItems(1).BackColor, [Is].Not.EqualTo(Color.Red))
+    End Sub
+
     <Test>
     Public Sub DisplayControlKeepsOnlyTheChosenFloorsAndClasses()
         ' what 显示控制 (SetGuiZeForm) leaves for 按控制显示: floor 1 of the framed columns
