@@ -116,6 +116,7 @@ Public Class CsDeJJReport
         fontHead.Dispose()
         fontTail.Dispose()
         fontData.Dispose()
+        fbFont.Dispose()
         boldPen.Dispose()
     End Sub
 
@@ -213,7 +214,7 @@ Public Class CsDeJJReport
         fmt.FormatFlags = Nothing
         fmt.Alignment = StringAlignment.Center
         fmt.LineAlignment = StringAlignment.Center
-        gdi.DrawString("措施定额工程量计算式", fontCaption, Brushes.Black, rect, fmt)
+        If needPrint Then gdi.DrawString("措施定额工程量计算式", fontCaption, Brushes.Black, rect, fmt)
 
         curY += iCaption
     End Sub
@@ -230,7 +231,7 @@ Public Class CsDeJJReport
         fmt.LineAlignment = StringAlignment.Center
         Dim strTmp As String = ""
         PubJssClass.GetPrjName(strTmp)
-        gdi.DrawString("工程名称:" & strTmp, fontHead, Brushes.Black, rect, fmt)
+        If needPrint Then gdi.DrawString("工程名称:" & strTmp, fontHead, Brushes.Black, rect, fmt)
 
         rect.X = curX + rect.Width
         rect.Y = curY
@@ -239,7 +240,7 @@ Public Class CsDeJJReport
 
         rect.Width = margin.Width / 5
         rect.Height = iHead
-        gdi.DrawString("第" & thisPage & "页，共" & print.pages & "页", fontHead, Brushes.Black, rect, fmt)
+        If needPrint Then gdi.DrawString("第" & thisPage & "页，共" & print.pages & "页", fontHead, Brushes.Black, rect, fmt)
 
         curY += iHead
 
@@ -247,8 +248,8 @@ Public Class CsDeJJReport
     Private Sub PrintTitle(ByRef gdi As Graphics)
         ' Two bold rules frame the column header band. Together with the steps of 2 and iTitle +
         ' 4, curY ends iTitle + 6 below the first rule.
-        gdi.DrawLine(boldPen, curX, curY, margin.Right, curY)
-        gdi.DrawLine(boldPen, curX, curY + iTitle + 1, margin.Right, curY + iTitle + 1)
+        If needPrint Then gdi.DrawLine(boldPen, curX, curY, margin.Right, curY)
+        If needPrint Then gdi.DrawLine(boldPen, curX, curY + iTitle + 1, margin.Right, curY + iTitle + 1)
         curY += 2
         Dim x As Single = curX
         Dim i As Integer
@@ -260,7 +261,7 @@ Public Class CsDeJJReport
         For i = 0 To fields.Length - 1
             rect.X = x
             rect.Width = fields(i).width
-            gdi.DrawString(fields(i).title, fontTitle, Brushes.Black, rect, fmt)
+            If needPrint Then gdi.DrawString(fields(i).title, fontTitle, Brushes.Black, rect, fmt)
             x += fields(i).width
         Next
         curY += iTitle + 4
@@ -688,6 +689,7 @@ Public Class CsDeJJReport
             file.Dispose()
             file = Nothing
         Catch ex As System.IO.IOException
+            If file IsNot Nothing Then file.Dispose()
             MsgBox("此文件已打开，请关闭后在导出", MsgBoxStyle.Information, "导出EXECl文件")
             Exit Sub
         End Try
