@@ -121,6 +121,7 @@ Public Class CsQdDeReport
         fontHead.Dispose()
         fontTail.Dispose()
         fontData.Dispose()
+        fbFont.Dispose()
         boldPen.Dispose()
     End Sub
 
@@ -227,7 +228,7 @@ Public Class CsQdDeReport
         fmt.FormatFlags = 0
         fmt.Alignment = StringAlignment.Center
         fmt.LineAlignment = StringAlignment.Center
-        gdi.DrawString("措施定额工程量计算式", fontCaption, Brushes.Black, rect, fmt)
+        If needPrint Then gdi.DrawString("措施定额工程量计算式", fontCaption, Brushes.Black, rect, fmt)
         curY += iCaption
     End Sub
     Private Sub PrintHead(ByRef gdi As Graphics)
@@ -242,7 +243,7 @@ Public Class CsQdDeReport
         fmt.LineAlignment = StringAlignment.Center
         Dim prjname As String = ""
         PubJssClass.GetPrjName(prjname)
-        gdi.DrawString("工程名称:" & prjname, fontHead, Brushes.Black, rect, fmt)
+        If needPrint Then gdi.DrawString("工程名称:" & prjname, fontHead, Brushes.Black, rect, fmt)
 
         rect.X = curX + rect.Width
         rect.Y = curY
@@ -250,15 +251,15 @@ Public Class CsQdDeReport
         fmt.LineAlignment = StringAlignment.Center
         rect.Width = margin.Width / 5
         rect.Height = iHead
-        gdi.DrawString("第" & thisPage & "页，共" & print.pages & "页", fontHead, Brushes.Black, rect, fmt)
+        If needPrint Then gdi.DrawString("第" & thisPage & "页，共" & print.pages & "页", fontHead, Brushes.Black, rect, fmt)
         curY += iHead
     End Sub
 
     Private Sub PrintTitle(ByRef gdi As Graphics)
-        gdi.DrawLine(boldPen, curX, curY, margin.Right, curY)
+        If needPrint Then gdi.DrawLine(boldPen, curX, curY, margin.Right, curY)
         ' The lower title rule sits just below the title text. Together with the 2 added before
         ' the text, the final step leaves curY 6 below where the title started.
-        gdi.DrawLine(boldPen, curX, curY + iTitle + 1, margin.Right, curY + iTitle + 1)
+        If needPrint Then gdi.DrawLine(boldPen, curX, curY + iTitle + 1, margin.Right, curY + iTitle + 1)
         curY += 2
         Dim x As Single = curX
         rect.Y = curY
@@ -269,7 +270,7 @@ Public Class CsQdDeReport
         For i As Integer = 0 To fields.Length - 1
             rect.X = x
             rect.Width = fields(i).width
-            gdi.DrawString(fields(i).title, fontTitle, Brushes.Black, rect, fmt)
+            If needPrint Then gdi.DrawString(fields(i).title, fontTitle, Brushes.Black, rect, fmt)
             x += fields(i).width
         Next
         curY += iTitle + 4
@@ -682,22 +683,24 @@ Public Class CsQdDeReport
             If endfor Then Exit Do
             ' An .xls sheet holds at most 65536 rows, so output continues on a new sheet named
             ' 列表2, 列表3 and so on.
-            If k > 65536 Then
+            If k > 65535 Then
                 sheet = Workbook.CreateSheet("列表" & Sheetcount)
                 ExcelHead(Workbook, sheet, "措施清单定额工程量计算式")
                 Sheetcount += 1
                 k = 3
             End If
         Loop
+        Dim S As FileStream = Nothing
         Try
             ' FileMode.Create overwrites an existing file. An IOException is taken to mean the
             ' file is open in another program.
-            Dim S As New FileStream(SaveFileName, FileMode.Create)
+            S = New FileStream(SaveFileName, FileMode.Create)
             Workbook.Write(S)
             S.Close()
             S.Dispose()
             S = Nothing
         Catch ex As IOException
+            If S IsNot Nothing Then S.Dispose()
             MsgBox("此文件已打开，请关闭后在导出", MsgBoxStyle.Information, "导出EXECl文件")
             Exit Sub
         End Try
