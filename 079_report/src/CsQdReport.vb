@@ -109,6 +109,7 @@ Public Class CsQdReport
     fontHead.Dispose()
     fontTail.Dispose()
     fontData.Dispose()
+    fbFont.Dispose()
     boldPen.Dispose()
   End Sub
 
@@ -218,7 +219,7 @@ Public Class CsQdReport
     fmt.Alignment = StringAlignment.Center
     fmt.LineAlignment = StringAlignment.Center
 
-    gdi.DrawString("措施清单工程量计算式", fontCaption, Brushes.Black, rect, fmt)
+    If needPrint Then gdi.DrawString("措施清单工程量计算式", fontCaption, Brushes.Black, rect, fmt)
 
     curY += iCaption
   End Sub
@@ -239,7 +240,7 @@ Public Class CsQdReport
 
     Dim prjname As String = ""
     PubJssClass.GetPrjName(prjname)
-    gdi.DrawString("工程名称:" + prjname, fontHead, Brushes.Black, rect, fmt)
+    If needPrint Then gdi.DrawString("工程名称:" + prjname, fontHead, Brushes.Black, rect, fmt)
 
     rect.X = curX + rect.Width
     rect.Y = curY
@@ -250,7 +251,7 @@ Public Class CsQdReport
     rect.Width = margin.Width / 5
     rect.Height = iHead
 
-    gdi.DrawString("第" & thisPage & "页，共" & print.pages & "页", fontHead, Brushes.Black, rect, fmt)
+    If needPrint Then gdi.DrawString("第" & thisPage & "页，共" & print.pages & "页", fontHead, Brushes.Black, rect, fmt)
 
     curY += iHead
   End Sub
@@ -259,8 +260,8 @@ Public Class CsQdReport
   ''' Two bold rules bracket the column titles. curY advances iTitle + 6 in total.
   ''' </summary>
   Private Sub PrintTitle(ByRef gdi As Graphics)
-    gdi.DrawLine(boldPen, curX, curY, margin.Right, curY)
-    gdi.DrawLine(boldPen, curX, curY + iTitle + 1, margin.Right, curY + iTitle + 1)
+    If needPrint Then gdi.DrawLine(boldPen, curX, curY, margin.Right, curY)
+    If needPrint Then gdi.DrawLine(boldPen, curX, curY + iTitle + 1, margin.Right, curY + iTitle + 1)
     curY += 2
 
     Dim x As Single = curX
@@ -276,7 +277,7 @@ Public Class CsQdReport
       rect.X = x
       rect.Width = fields(i).width
 
-      gdi.DrawString(fields(i).title, fontTitle, Brushes.Black, rect, fmt)
+      If needPrint Then gdi.DrawString(fields(i).title, fontTitle, Brushes.Black, rect, fmt)
 
       x += fields(i).width
     Next
@@ -700,7 +701,7 @@ Public Class CsQdReport
         Exit While
       End If
       ' Long listings continue on a new sheet, 列表2, 列表3 and so on, again from row index 3.
-      If rowindx > 65536 Then
+      If rowindx > 65535 Then
         hssfsheet = hssfbook.CreateSheet("列表" & page)
         ExcelHead(hssfbook, hssfsheet, "措施清单工程量计算式")
         page = page + 1
@@ -711,8 +712,11 @@ Public Class CsQdReport
       ' FileMode.Create replaces an existing file. An IOException, such as the file being open in
       ' another program, shows a message and saves nothing.
       Dim file As New System.IO.FileStream(fileName, System.IO.FileMode.Create)
-      hssfbook.Write(file)
-      file.Close()
+      Try
+        hssfbook.Write(file)
+      Finally
+        file.Close()
+      End Try
       file.Dispose()
       file = Nothing
     Catch ex As IO.IOException
