@@ -120,6 +120,7 @@ Public Class DORLETORCsDeReport
         fontHead.Dispose()
         fontTail.Dispose()
         fontData.Dispose()
+        fbFont.Dispose()
         boldPen.Dispose()
     End Sub
 
@@ -204,7 +205,7 @@ Public Class DORLETORCsDeReport
         fmt.FormatFlags = 0
         fmt.Alignment = StringAlignment.Center
         fmt.LineAlignment = StringAlignment.Center
-        gdi.DrawString("措施项目定额(定额模式)", fontCaption, Brushes.Black, rect, fmt)
+        If needPrint Then gdi.DrawString("措施项目定额(定额模式)", fontCaption, Brushes.Black, rect, fmt)
         curY += iCaption
     End Sub
 
@@ -220,23 +221,23 @@ Public Class DORLETORCsDeReport
         fmt.LineAlignment = StringAlignment.Center
         Dim prjName As String = ""
         Call PubJssClass.GetPrjName(prjName)
-        gdi.DrawString("工程名称:" + prjName, fontHead, Brushes.Black, rect, fmt)
+        If needPrint Then gdi.DrawString("工程名称:" + prjName, fontHead, Brushes.Black, rect, fmt)
         rect.X = curX + rect.Width
         rect.Y = curY
         fmt.Alignment = StringAlignment.Far
         fmt.LineAlignment = StringAlignment.Center
         rect.Width = margin.Width / 5
         rect.Height = iHead
-        gdi.DrawString("第" & thisPage & "页，共" & print.pages & "页", fontHead, Brushes.Black, rect, fmt)
+        If needPrint Then gdi.DrawString("第" & thisPage & "页，共" & print.pages & "页", fontHead, Brushes.Black, rect, fmt)
         curY += iHead
     End Sub
 
     Private Sub PrintTitle(ByRef gdi As Graphics)
         '画表格
-        gdi.DrawLine(boldPen, curX, curY, margin.Right, curY)
+        If needPrint Then gdi.DrawLine(boldPen, curX, curY, margin.Right, curY)
         ' The title band is bounded by two bold lines iTitle+1 apart. Together with the 2 and 4
         ' added to curY, the first data row starts below the lower line.
-        gdi.DrawLine(boldPen, curX, curY + iTitle + 1, margin.Right, curY + iTitle + 1)
+        If needPrint Then gdi.DrawLine(boldPen, curX, curY + iTitle + 1, margin.Right, curY + iTitle + 1)
         curY += 2
         ' Despite the name, y1 holds an x position that moves across the columns.
         Dim y1 As Single = curX  '标题的左边位置
@@ -249,7 +250,7 @@ Public Class DORLETORCsDeReport
         For col = 0 To fields.Length - 1
             rect.X = y1
             rect.Width = fields(col).width
-            gdi.DrawString(fields(col).title, fontTitle, Brushes.Black, rect, fmt)
+            If needPrint Then gdi.DrawString(fields(col).title, fontTitle, Brushes.Black, rect, fmt)
             y1 += fields(col).width
         Next
         curY += iTitle + 4
@@ -372,7 +373,7 @@ Public Class DORLETORCsDeReport
         ' printed ones.
         curY += actualHeight
         '画横线 
-        gdi.DrawLine(Pens.Black, curX, curY, margin.Right, curY)
+        If needPrint Then gdi.DrawLine(Pens.Black, curX, curY, margin.Right, curY)
         curY += 1
         Return True
     End Function
@@ -528,7 +529,7 @@ Public Class DORLETORCsDeReport
         Loop
 
         ' 写入到客户端 
-        Dim file As FileStream
+        Dim file As FileStream = Nothing
         Try
             file = New FileStream(path, FileMode.Create)
             workbook.Write(file)
@@ -536,6 +537,7 @@ Public Class DORLETORCsDeReport
             file.Dispose()
             file = Nothing
         Catch ex As IOException
+            If file IsNot Nothing Then file.Dispose()
             MsgBox("此文件已打开，请关闭后在导出", MsgBoxStyle.Information, "导出EXECl文件")
             Exit Sub
         End Try

@@ -119,4 +119,56 @@ Public Class ReportExportTests
         Assert.That(CType(bill.SelectSingleNode("DELIST/ITEM"), XmlElement).GetAttribute("dorletor"), [Is].EqualTo("2.55"))
         Assert.That(doc.SelectSingleNode("//Folder[@name='措施项目']/file/CALCJSX/ITEM/@bm").Value, [Is].EqualTo("011702002"))
     End Sub
+
+    <Test>
+    Public Sub AChosenPagePrintsAsInTheWholeReport()
+        ' 工程量 → 措施定额 (DORLETORCsDeReport): twelve sections on small pages; 打印 of page 2 alone (PreviewForm puts
+        ' the chosen pages in allowPages) lays page 1 out on the same sheet first
+        report.ReportModule.g_db = _project.Project
+        Dim tree As New TreeListView()
+        For i = 1 To 12
+            Dim section As New TreeListViewItem(CStr(i))
+            section.SubItems.AddRange({"17-" & i, "矩形柱模板", "m2", "6"})
+            tree.Items.Add(section)
+        Next
+        Dim job = Function(chosen As String()) As List(Of Bitmap)
+                        Dim doc As New PageDocument()
+                        Dim rp As New report.DORLETORCsDeReport
+                        rp.Init(tree, doc, 5)
+                        ' Mono gives no page margins without an installed printer: the first job's margins stay unset
+                        GetType(report.DORLETORCsDeReport).GetField("isfirst", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(rp, True)
+                        For Each p In chosen
+                            rp.allowPages.Add(p, p)
+                        Next
+                        Return doc.Pages()
+                    End Function
+        Dim whole = job({}), second = job({"2"})
+        Assert.That(whole.Count, [Is].GreaterThan(1))
+        Assert.That(second.Count, [Is].EqualTo(1))
+        Dim same = Enumerable.Range(0, 400 * 300).All(Function(n) whole(1).GetPixel(n Mod 400, n \ 400) = second(0).GetPixel(n Mod 400, n \ 400))
+        Assert.That(same, [Is].True)
+    End Sub
+
+    ''' <summary>Prints a job as the print controller does, each page on a 400 x 300 bitmap.</summary>
+    Private Class PageDocument
+        Inherits Drawing.Printing.PrintDocument
+
+        Public Function Pages() As List(Of Bitmap)
+            Dim result As New List(Of Bitmap)
+            OnBeginPrint(New Drawing.Printing.PrintEventArgs())
+            Dim more = True
+            While more
+                Dim page As New Bitmap(400, 300)
+                Using g = Graphics.FromImage(page)
+                    g.Clear(Color.White)
+                    Dim e As New Drawing.Printing.PrintPageEventArgs(g, New Rectangle(20, 20, 360, 260), New Rectangle(0, 0, 400, 300), DefaultPageSettings)
+                    OnPrintPage(e)
+                    more = e.HasMorePages
+                End Using
+                result.Add(page)
+            End While
+            OnEndPrint(New Drawing.Printing.PrintEventArgs())
+            Return result
+        End Function
+    End Class
 End Class
