@@ -103,6 +103,7 @@ Public Class DORLETORFbDeReport
         fontHead.Dispose()
         fontTail.Dispose()
         fontData.Dispose()
+        fbFont.Dispose()
         boldPen.Dispose()
     End Sub
     '打印页
@@ -181,7 +182,7 @@ Public Class DORLETORFbDeReport
         fmt.FormatFlags = 0
         fmt.Alignment = StringAlignment.Center
         fmt.LineAlignment = StringAlignment.Center
-        gdi.DrawString("分部项目定额（定额模式）", fontCaption, Brushes.Black, rect, fmt)
+        If needPrint Then gdi.DrawString("分部项目定额（定额模式）", fontCaption, Brushes.Black, rect, fmt)
         curY += iCaption
     End Sub
     '表头
@@ -198,23 +199,23 @@ Public Class DORLETORFbDeReport
         Dim sjs As String = ""
         PubJssClass.GetPrjName(sjs)
 
-        gdi.DrawString("工程名称:" + sjs, fontHead, Brushes.Black, rect, fmt)
+        If needPrint Then gdi.DrawString("工程名称:" + sjs, fontHead, Brushes.Black, rect, fmt)
         rect.X = curX + rect.Width
         rect.Y = curY
         fmt.Alignment = StringAlignment.Far
         fmt.LineAlignment = StringAlignment.Center
         rect.Width = margin.Width / 5
         rect.Height = iHead
-        gdi.DrawString("第" & thisPage & "页，共" & (print.pages) & "页", fontHead, Brushes.Black, rect, fmt)
+        If needPrint Then gdi.DrawString("第" & thisPage & "页，共" & (print.pages) & "页", fontHead, Brushes.Black, rect, fmt)
         curY += iHead
     End Sub
 
     '表格标题
     Private Sub PrintTitle(ByRef gdi As Graphics)
-        gdi.DrawLine(boldPen, curX, curY, margin.Right, curY)
+        If needPrint Then gdi.DrawLine(boldPen, curX, curY, margin.Right, curY)
         ' The two bold rules frame the column-title row, which is iTitle + 1 high. curY then moves
         ' down by 2 + iTitle + 4 in total.
-        gdi.DrawLine(boldPen, curX, curY + iTitle + 1, margin.Right, curY + iTitle + 1)
+        If needPrint Then gdi.DrawLine(boldPen, curX, curY + iTitle + 1, margin.Right, curY + iTitle + 1)
         curY += 2
         Dim thisX As Single = curX
         rect.Y = curY
@@ -226,7 +227,7 @@ Public Class DORLETORFbDeReport
         For i = 0 To fields.Length - 1
             rect.X = thisX
             rect.Width = fields(i).width
-            gdi.DrawString(fields(i).title, fontTitle, Brushes.Black, rect, fmt)
+            If needPrint Then gdi.DrawString(fields(i).title, fontTitle, Brushes.Black, rect, fmt)
             thisX += fields(i).width
         Next
         curY += iTitle + 4
@@ -339,7 +340,7 @@ Public Class DORLETORFbDeReport
         End If
         '画线
         curY += actualHeight
-        gdi.DrawLine(Pens.Black, curX, curY, margin.Right, curY)
+        If needPrint Then gdi.DrawLine(Pens.Black, curX, curY, margin.Right, curY)
         curY += 1
 
         Return True
@@ -486,6 +487,7 @@ Public Class DORLETORFbDeReport
             objfile.Dispose()
             objfile = Nothing
         Catch ex As IOException
+            If objfile IsNot Nothing Then objfile.Dispose()
             MsgBox("此文件已打开，请关闭后在导出", MsgBoxStyle.Information, "导出EXECl文件")
             Exit Sub
         End Try
