@@ -39,6 +39,7 @@ Public Class DllAddClass
         Dim frm As New XmlOutForm
         ReportModule.g_db = g_db
         frm.ShowDialog()
+        frm.Dispose()
 
     End Sub
 
@@ -51,6 +52,7 @@ Public Class DllAddClass
         Dim frm As New ShouGaoForm
         ReportModule.g_db = g_db
         frm.ShowDialog()
+        frm.Dispose()
 
     End Sub
 
