@@ -99,6 +99,7 @@ Public Class DorletorCsQdDeReport
         fontHead.Dispose()
         fontTail.Dispose()
         fontData.Dispose()
+        fbFont.Dispose()
         boldPen.Dispose()
     End Sub
     ''' <summary>
@@ -210,7 +211,7 @@ Public Class DorletorCsQdDeReport
         fmt.FormatFlags = 0
         fmt.Alignment = StringAlignment.Center
         fmt.LineAlignment = StringAlignment.Center
-        gdi.DrawString("措施项目清单与定额", fontCaption, Brushes.Black, rect, fmt)
+        If needPrint Then gdi.DrawString("措施项目清单与定额", fontCaption, Brushes.Black, rect, fmt)
 
         curY += iCaption
     End Sub
@@ -228,7 +229,7 @@ Public Class DorletorCsQdDeReport
 
         Dim strPrjName As String = ""
         Call PubJssClass.GetPrjName(strPrjName)
-        gdi.DrawString("工程名称:" & strPrjName, fontHead, Brushes.Black, rect, fmt)
+        If needPrint Then gdi.DrawString("工程名称:" & strPrjName, fontHead, Brushes.Black, rect, fmt)
 
         rect.X = curX + rect.Width
         rect.Y = curY
@@ -236,15 +237,15 @@ Public Class DorletorCsQdDeReport
         fmt.LineAlignment = StringAlignment.Center
         rect.Width = margin.Width / 5
         rect.Height = iHead
-        gdi.DrawString("第" & thisPage & "页，共" & print.pages & "页", fontHead, Brushes.Black, rect, fmt)
+        If needPrint Then gdi.DrawString("第" & thisPage & "页，共" & print.pages & "页", fontHead, Brushes.Black, rect, fmt)
 
         curY += iHead
     End Sub
     Private Sub PrintTitle(ByRef gdi As Graphics)
         ' Two bold lines frame the column-title row. The extra 2 above and 4 below keep the text
         ' off those lines.
-        gdi.DrawLine(boldPen, curX, curY, margin.Right, curY)
-        gdi.DrawLine(boldPen, curX, curY + iTitle + 1, margin.Right, curY + iTitle + 1)
+        If needPrint Then gdi.DrawLine(boldPen, curX, curY, margin.Right, curY)
+        If needPrint Then gdi.DrawLine(boldPen, curX, curY + iTitle + 1, margin.Right, curY + iTitle + 1)
 
         curY += 2
 
@@ -261,7 +262,7 @@ Public Class DorletorCsQdDeReport
         For i = 0 To fields.Length - 1
             rect.X = fX
             rect.Width = fields(i).width
-            gdi.DrawString(fields(i).title, fontTitle, Brushes.Black, rect, fmt)
+            If needPrint Then gdi.DrawString(fields(i).title, fontTitle, Brushes.Black, rect, fmt)
             fX += fields(i).width
         Next
         curY += iTitle + 4
@@ -382,7 +383,9 @@ Public Class DorletorCsQdDeReport
 
 
         curY += actualHeight
-        gdi.DrawLine(Pens.Black, curX, curY, margin.Right, curY)
+        If needPrint Then
+            gdi.DrawLine(Pens.Black, curX, curY, margin.Right, curY)
+        End If
         curY += 1
 
         Return True
@@ -546,6 +549,7 @@ Public Class DorletorCsQdDeReport
             file.Dispose()
             file = Nothing
         Catch ex As System.IO.IOException
+            If file IsNot Nothing Then file.Dispose()
             MsgBox("此文件已打开，请关闭后在导出", MsgBoxStyle.Information, "导出EXECl文件")
             Return
         End Try
