@@ -115,6 +115,7 @@ Public Class DorletorCsQdReport
         fontHead.Dispose()
         fontTail.Dispose()
         fontData.Dispose()
+        fbFont.Dispose()
         boldPen.Dispose()
     End Sub
 
@@ -202,7 +203,7 @@ Public Class DorletorCsQdReport
         fmt.Alignment = StringAlignment.Center
         fmt.LineAlignment = StringAlignment.Center
 
-        gdi.DrawString("措施项目清单", fontCaption, Brushes.Black, rect, fmt)
+        If Me.needPrint Then gdi.DrawString("措施项目清单", fontCaption, Brushes.Black, rect, fmt)
 
         curY += iCaption
     End Sub
@@ -222,7 +223,7 @@ Public Class DorletorCsQdReport
 
         Dim prjName As String = ""
         PubJssClass.GetPrjName(prjName)
-        gdi.DrawString("工程名称:" & prjName, fontHead, Brushes.Black, rect, fmt)
+        If Me.needPrint Then gdi.DrawString("工程名称:" & prjName, fontHead, Brushes.Black, rect, fmt)
 
         '打印第xxx页，共xxx页
         rect.X = curX + rect.Width
@@ -231,7 +232,7 @@ Public Class DorletorCsQdReport
         fmt.LineAlignment = StringAlignment.Center
         rect.Width = margin.Width / 5
         rect.Height = iHead
-        gdi.DrawString("第" & thisPage & "页，共" & print.pages & "页", fontHead, Brushes.Black, rect, fmt)
+        If Me.needPrint Then gdi.DrawString("第" & thisPage & "页，共" & print.pages & "页", fontHead, Brushes.Black, rect, fmt)
 
         curY += iHead
     End Sub
@@ -240,8 +241,8 @@ Public Class DorletorCsQdReport
     Private Sub PrintTitle(ByRef gdi As Graphics)
         ' The title band is framed by two bold lines iTitle+1 apart. The +2 here and the
         ' +iTitle+4 below move curY past the lower line, iTitle+6 in total.
-        gdi.DrawLine(boldPen, curX, curY, margin.Right, curY)
-        gdi.DrawLine(boldPen, curX, curY + iTitle + 1, margin.Right, curY + iTitle + 1)
+        If Me.needPrint Then gdi.DrawLine(boldPen, curX, curY, margin.Right, curY)
+        If Me.needPrint Then gdi.DrawLine(boldPen, curX, curY + iTitle + 1, margin.Right, curY + iTitle + 1)
         curY += 2
 
         Dim i As Integer, x As Single
@@ -255,7 +256,7 @@ Public Class DorletorCsQdReport
             rect.X = x
             rect.Width = fields(i).width
 
-            gdi.DrawString(fields(i).title, fontTitle, Brushes.Black, rect, fmt)
+            If Me.needPrint Then gdi.DrawString(fields(i).title, fontTitle, Brushes.Black, rect, fmt)
 
             x += fields(i).width
         Next
@@ -522,7 +523,7 @@ Public Class DorletorCsQdReport
 
             ' Continues on a new sheet named 列表2, 列表3 and so on, with the same header and data
             ' again from row 3.
-            If rowIndex > 65536 Then
+            If rowIndex > 65535 Then
                 '新建一个sheet，继续输出
                 sheet = wb.CreateSheet("列表" & sheetnum)
                 '表头
@@ -541,6 +542,7 @@ Public Class DorletorCsQdReport
             file.Dispose()
             file = Nothing
         Catch ex As IO.IOException
+            If file IsNot Nothing Then file.Dispose()
             MsgBox("此文件已打开，请关闭后在导出", MsgBoxStyle.Information, "导出EXECl文件")
             Exit Sub
         End Try
