@@ -124,6 +124,7 @@ Public Class FbDeJJReport
         fontHead.Dispose()
         fontTail.Dispose()
         fontData.Dispose()
+        fbFont.Dispose()
         boldPen.Dispose()
     End Sub
 
@@ -225,7 +226,7 @@ Public Class FbDeJJReport
         fmt.Alignment = StringAlignment.Center
         fmt.LineAlignment = StringAlignment.Center
 
-        gdi.DrawString("分部定额工程量计算式", fontCaption, Brushes.Black, rect, fmt)
+        If needPrint Then gdi.DrawString("分部定额工程量计算式", fontCaption, Brushes.Black, rect, fmt)
 
         curY = curY + iCaption
     End Sub
@@ -245,7 +246,7 @@ Public Class FbDeJJReport
         fmt.LineAlignment = StringAlignment.Center
         PubJssClass.GetPrjName(prjName)
         s = "工程名称:" & prjName
-        gdi.DrawString(s, fontHead, Brushes.Black, rect, fmt)
+        If needPrint Then gdi.DrawString(s, fontHead, Brushes.Black, rect, fmt)
 
         rect.X = curX + rect.Width
         rect.Y = curY
@@ -253,7 +254,7 @@ Public Class FbDeJJReport
         fmt.LineAlignment = StringAlignment.Center
         rect.Width = margin.Width / 5
         rect.Height = iHead
-        gdi.DrawString("第" & thisPage & "页，共" & print.pages & "页", fontHead, Brushes.Black, rect, fmt)
+        If needPrint Then gdi.DrawString("第" & thisPage & "页，共" & print.pages & "页", fontHead, Brushes.Black, rect, fmt)
 
         curY = curY + iHead
     End Sub
@@ -261,8 +262,8 @@ Public Class FbDeJJReport
     Private Sub PrintTitle(ByRef gdi As Graphics)
         ' Two bold rules enclose the column-title band. The second sits one unit below the band
         ' height.
-        gdi.DrawLine(boldPen, curX, curY, margin.Right, curY)
-        gdi.DrawLine(boldPen, curX, curY + iTitle + 1, margin.Right, curY + iTitle + 1)
+        If needPrint Then gdi.DrawLine(boldPen, curX, curY, margin.Right, curY)
+        If needPrint Then gdi.DrawLine(boldPen, curX, curY + iTitle + 1, margin.Right, curY + iTitle + 1)
 
         curY += 2
         Dim x As Single = curX
@@ -279,7 +280,7 @@ Public Class FbDeJJReport
             rect.Width = fields(i).width
 
 
-            gdi.DrawString(fields(i).title, fontTitle, Brushes.Black, rect, fmt)
+            If needPrint Then gdi.DrawString(fields(i).title, fontTitle, Brushes.Black, rect, fmt)
 
             x = x + fields(i).width
         Next
@@ -564,6 +565,7 @@ Public Class FbDeJJReport
 
     Private Function PrintLevel4(ByRef gdi As Graphics) As Boolean
         If Not CalcDataHeight(gdi) Then Return False
+        If curItem.Level > level Then Return True
 
         Dim i As Integer
         Dim x As Integer = curX
@@ -573,8 +575,6 @@ Public Class FbDeJJReport
                 If i >= curItem.SubItems.Count OrElse curItem.SubItems(i).Text = "" Then
                     x = x + fields(i).width
                 Else
-                    If curItem.Level > level Then Return True
-
                     If fields(i).AutoWrap Then
                         fmt.FormatFlags = StringFormatFlags.LineLimit
                     Else
@@ -713,14 +713,16 @@ Public Class FbDeJJReport
             End If
         Loop
 
+        Dim fs As System.IO.FileStream = Nothing
         Try
             ' FileMode.Create overwrites an existing file of the same name.
-            Dim fs As New System.IO.FileStream(file, IO.FileMode.Create)
+            fs = New System.IO.FileStream(file, IO.FileMode.Create)
             book.Write(fs)
             fs.Close()
             fs.Dispose()
             fs = Nothing
         Catch ex As System.IO.IOException
+            If fs IsNot Nothing Then fs.Close()
             MsgBox("此文件已打开，请关闭后在导出", MsgBoxStyle.Information, "导出EXECl文件")
             Return
         End Try
