@@ -248,7 +248,6 @@ Public Class FbDeJJView
         ' With a single item the loop below never runs, so the floor row and totals are
         ' finished here.
         If arylist.Count = 1 Then
-            currentDeItem.SubItems.Add(currentDe.dw)
             If CInt(currentDe.floorfrom) <> CInt(currentDe.floorto) Then
                 ' When either end is -100, the span is measured from PaperClass.GetMinLay to
                 ' floorto instead of from floorfrom.
@@ -592,7 +591,7 @@ nextEnd:
                     End If
                     ResultSum = ResultSum + lastResult * Layer
                     currentlay = ComponentMath.CTDbl(lastResult) & "×" & Layer + 1 & "层"
-                    If lastValue <> lastResult Then
+                    If Math.Abs(lastResult - lastValue) > 0.001 Then
                         lastResult = lastResult * (Layer + 1)
                         If currentFormula = "" Then
                             currentFormula = ComponentMath.CTDbl(lastResult)

@@ -86,6 +86,13 @@ Public Class ReportWindowTests
     End Sub
 
     <Test>
+    Public Sub ASingleQuotaKeepsItsQuantityAndFormulaInTheirColumns()
+        _window.TabZong.SelectedIndex = 2
+        _window.TabControCuos.SelectedIndex = 2   ' 定额计价模式: one quota only
+        Assert.That(Texts(_window.TreeCSJJ.Items(0).Items(0)), [Is].EqualTo({"1", "17-1" & vbCrLf & "矩形柱模板", "m2", "6", "6"}))
+    End Sub
+
+    <Test>
     Public Sub ComponentTreeShowsTheItemsOfTheClickedClassOnly()
         Dim columns = _window.TreeGouJian.Nodes(0).Nodes(0)
         ClickNode(_window.TreeGouJian, columns.Nodes(0))   ' 框架柱
