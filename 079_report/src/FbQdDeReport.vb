@@ -145,6 +145,7 @@ Public Class FbQdDeReport
         fontHead.Dispose()
         fontTail.Dispose()
         fontData.Dispose()
+        fbFont.Dispose()
 
 
         boldPen.Dispose()
@@ -209,14 +210,22 @@ Begin:
                         True, False)
 
         '打印标题、表头
-        Call PrintCaption(gdi)
-        Call PrintHead(gdi)
+        If needPrint Then
+            Call PrintCaption(gdi)
+            Call PrintHead(gdi)
+        Else
+            curY += iCaption + iHead
+        End If
 
         '表头和表格本身记录纵坐标值
         Dim y As Single = curY
 
         '打印表头标题
-        Call PrintTitle(gdi)
+        If needPrint Then
+            Call PrintTitle(gdi)
+        Else
+            curY += iTitle + 1
+        End If
         'MOD    允许新一页的h2继续引用h1
         If IsNewPage Then
             ' When a split group continues, its name block on this page starts below the table
@@ -511,7 +520,7 @@ Begin:
 
         End If
         '打印列间竖线
-        gdi.DrawLine(Pens.Black, curX + fields(0).width, curY - 2, curX + fields(0).width, curY + actualHeight)
+        If needPrint Then gdi.DrawLine(Pens.Black, curX + fields(0).width, curY - 2, curX + fields(0).width, curY + actualHeight)
         '最后打印下边横线(多加打一行上，保证连续性)
         curY += actualHeight
 
@@ -590,7 +599,7 @@ Begin:
 
         End If
         '打印列间竖线
-        gdi.DrawLine(Pens.Black, curX + fields(0).width, curY - 2, curX + fields(0).width, curY + actualHeight)
+        If needPrint Then gdi.DrawLine(Pens.Black, curX + fields(0).width, curY - 2, curX + fields(0).width, curY + actualHeight)
 
 
         '最后打印下边横线(多加打一行上，保证连续性)
@@ -960,7 +969,7 @@ Begin:
             End If
             ' An .xls sheet holds at most 65536 rows, so later rows go to new sheets named 列表2,
             ' 列表3 and so on, restarting at row 3.
-            If xxcellrow > 65536 Then
+            If xxcellrow > 65535 Then
                 curSheet = hssfworkBook.CreateSheet("列表" & n)
                 '表头标题
                 Call ExcelHead(hssfworkBook, curSheet, "分部清单定额工程量计算式")
@@ -969,8 +978,8 @@ Begin:
             End If
         Loop
 
+        Dim file As FileStream = Nothing
         Try
-            Dim file As FileStream
             file = New FileStream(strFilePath, FileMode.Create)
             hssfworkBook.Write(file)
             file.Close()
@@ -978,6 +987,7 @@ Begin:
             file = Nothing
 
         Catch msg As IOException
+            If file IsNot Nothing Then file.Close()
 
             ' An IOException while creating or writing the file is reported as the file being open
             ' elsewhere.
@@ -1177,7 +1187,7 @@ Begin:
 
         Dim len As Single
         Dim abc As HSSFCell
-        For o As Integer = 0 To DirectCast(curItem, System.Windows.Forms.ListViewItem).SubItems.Count - 1
+        For o As Integer = 0 To DirectCast(curItem, System.Windows.Forms.ListViewItem).SubItems.Count
 
             If o < 6 Then
                 If o = 0 Then
@@ -1218,12 +1228,13 @@ Begin:
         Next
         '合并这一行的单元
         If DirectCast(curItem, System.Windows.Forms.ListViewItem).SubItems.Count < 6 Then
-            For i As Integer = DirectCast(curItem, System.Windows.Forms.ListViewItem).SubItems.Count To 5
+            For i As Integer = DirectCast(curItem, System.Windows.Forms.ListViewItem).SubItems.Count + 1 To 5
                 abc = row.CreateCell(i)
                 abc.SetCellValue("")
                 abc.CellStyle = style1
             Next
         End If
+        grd.Dispose()
     End Sub
 
 End Class
