@@ -133,6 +133,7 @@ Public Class FbQdDeResultReport
         fontHead.Dispose()
         fontTail.Dispose()
         fontData.Dispose()
+        fbFont.Dispose()
 
         boldPen.Dispose()
     End Sub
@@ -245,7 +246,7 @@ Public Class FbQdDeResultReport
         fmt.FormatFlags = 0
         fmt.Alignment = StringAlignment.Center '设置文字的对齐方式
         fmt.LineAlignment = StringAlignment.Center
-        gdi.DrawString("分部分项工程量清单与定额", fontCaption, Brushes.Black, rect, fmt)
+        If needPrint Then gdi.DrawString("分部分项工程量清单与定额", fontCaption, Brushes.Black, rect, fmt)
         curY = curY + iCaption
     End Sub
 
@@ -261,7 +262,7 @@ Public Class FbQdDeResultReport
         fmt.LineAlignment = StringAlignment.Center
         Dim pname As String = ""
         PubJssClass.GetPrjName(pname)
-        gdi.DrawString("工程名称:" + pname, fontHead, Brushes.Black, rect, fmt)
+        If needPrint Then gdi.DrawString("工程名称:" + pname, fontHead, Brushes.Black, rect, fmt)
         '右
         rect.X = curX + rect.Width
         rect.Y = curY
@@ -269,15 +270,15 @@ Public Class FbQdDeResultReport
         fmt.LineAlignment = StringAlignment.Center
         rect.Width = margin.Width / 5
         rect.Height = iHead
-        gdi.DrawString("第" & thisPage & "页，共" & print.pages & "页", fontHead, Brushes.Black, rect, fmt)
+        If needPrint Then gdi.DrawString("第" & thisPage & "页，共" & print.pages & "页", fontHead, Brushes.Black, rect, fmt)
         curY = curY + iHead
     End Sub
 
     Private Sub PrintTitle(ByRef gdi As Graphics)
-        gdi.DrawLine(boldPen, curX, curY, margin.Right, curY)
+        If needPrint Then gdi.DrawLine(boldPen, curX, curY, margin.Right, curY)
         ' The heading sits between two bold lines iTitle + 1 apart; the +2 and +4 below step
         ' over them.
-        gdi.DrawLine(boldPen, curX, curY + iTitle + 1, margin.Right, curY + iTitle + 1)
+        If needPrint Then gdi.DrawLine(boldPen, curX, curY + iTitle + 1, margin.Right, curY + iTitle + 1)
         curY = curY + 2
 
         Dim vx As Single = curX
@@ -289,7 +290,7 @@ Public Class FbQdDeResultReport
         For i = 0 To fields.Length - 1
             rect.X = vx
             rect.Width = fields(i).width
-            gdi.DrawString(fields(i).title, fontTitle, Brushes.Black, rect, fmt)
+            If needPrint Then gdi.DrawString(fields(i).title, fontTitle, Brushes.Black, rect, fmt)
             vx += fields(i).width
         Next
 
@@ -570,13 +571,17 @@ Public Class FbQdDeResultReport
             End If
         Loop
 
+        Dim file As FileStream = Nothing
         Try
-            Dim file As New FileStream(fileName, FileMode.Create)
+            file = New FileStream(fileName, FileMode.Create)
             workbook.Write(file)
             file.Close()
             file.Dispose()
             file = Nothing
         Catch ex As IOException
+            If file IsNot Nothing Then
+                file.Close()
+            End If
             MsgBox("此文件已打开，请关闭后在导出", MsgBoxStyle.Information, "导出EXECl文件")
             Exit Sub
         End Try
