@@ -522,7 +522,7 @@ Public Class FbQdDeView : Inherits ViewClass
                 If Not qddeResult.floorfrom = nextdeResult.floorfrom Then
                     If Not qddeResult.floorfrom = qddeResult.floorto Then
                         If qddeResult.floorfrom = -100 Or qddeResult.floorto = -100 Then
-                            fromFloor = Math.Abs(CDbl(qddeResult.floorto) - PaperClass.GetMinLay + 1)
+                            fromFloor = Math.Abs(CDbl(qddeResult.floorto) - PaperClass.GetMinLay) + 1
                         Else
                             fromFloor = Math.Abs(CDbl(qddeResult.floorto) - CDbl(qddeResult.floorfrom))
                         End If
@@ -600,7 +600,7 @@ Public Class FbQdDeView : Inherits ViewClass
             Else
                 If CInt(qddeResult.floorfrom) <> CInt(qddeResult.floorto) Then
                     If qddeResult.floorfrom = -100 Or qddeResult.floorto = -100 Then
-                        fromFloor = Math.Abs(CInt(qddeResult.floorto) - PaperClass.GetMinLay + 1)
+                        fromFloor = Math.Abs(CInt(qddeResult.floorto) - PaperClass.GetMinLay) + 1
                     Else
                         fromFloor = Math.Abs(CInt(qddeResult.floorto) - CInt(qddeResult.floorfrom))
                     End If
@@ -733,7 +733,7 @@ Public Class FbQdDeView : Inherits ViewClass
             If idx = quanbuqd.Count - 1 Then
                 If CInt(qddeResult.floorfrom) <> CInt(qddeResult.floorto) Then
                     If qddeResult.floorfrom = -100 Or qddeResult.floorto = -100 Then
-                        ToFloor = Math.Abs(CDbl(qddeResult.floorto) - PaperClass.GetMinLay + 1)
+                        ToFloor = Math.Abs(CDbl(qddeResult.floorto) - PaperClass.GetMinLay) + 1
                     Else
                         ToFloor = Math.Abs(CInt(qddeResult.floorto) - CInt(qddeResult.floorfrom))
                     End If
