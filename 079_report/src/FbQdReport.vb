@@ -125,6 +125,7 @@ Public Class FbQdReport
         fontHead.Dispose()
         fontTail.Dispose()
         fontData.Dispose()
+        fbFont.Dispose()
 
         boldPen.Dispose()
 
@@ -257,7 +258,7 @@ Public Class FbQdReport
         fmt.Alignment = StringAlignment.Center
         fmt.LineAlignment = StringAlignment.Center
 
-        gdi.DrawString("分部清单工程量计算式", fontCaption, Brushes.Black, rect, fmt)
+        If needPrint Then gdi.DrawString("分部清单工程量计算式", fontCaption, Brushes.Black, rect, fmt)
         curY = curY + iCaption
     End Sub
     Private Sub PrintHead(ByRef gdi As Graphics)
@@ -271,7 +272,7 @@ Public Class FbQdReport
 
         Dim prjName As String = ""
         Call PubJssClass.GetPrjName(prjName)
-        gdi.DrawString("工程名称:" & prjName, fontHead, Brushes.Black, rect, fmt)
+        If needPrint Then gdi.DrawString("工程名称:" & prjName, fontHead, Brushes.Black, rect, fmt)
 
         rect.X = curX + rect.Width
         rect.Y = curY
@@ -280,16 +281,18 @@ Public Class FbQdReport
 
         rect.Width = margin.Width / 5
         rect.Height = iHead
-        gdi.DrawString("第" & thisPage & "页，共" & print.pages & "页", fontHead, Brushes.Black, rect, fmt)
+        If needPrint Then gdi.DrawString("第" & thisPage & "页，共" & print.pages & "页", fontHead, Brushes.Black, rect, fmt)
 
         curY = curY + iHead
     End Sub
     Private Sub PrintTitle(ByRef gdi As Graphics)
-        '顶框
-        gdi.DrawLine(boldPen, curX, curY, margin.Right, curY)
-        gdi.DrawLine(boldPen, curX + fields(0).width, curY, curX + fields(0).width, curY + iTitle)
-        '底框
-        gdi.DrawLine(boldPen, curX, curY + iTitle, margin.Right, curY + iTitle)
+        If needPrint Then
+            '顶框
+            gdi.DrawLine(boldPen, curX, curY, margin.Right, curY)
+            gdi.DrawLine(boldPen, curX + fields(0).width, curY, curX + fields(0).width, curY + iTitle)
+            '底框
+            gdi.DrawLine(boldPen, curX, curY + iTitle, margin.Right, curY + iTitle)
+        End If
 
         ' The title row takes iTitle + 1 units: 2 above the text, then iTitle − 1.
         curY = curY + 2
@@ -308,7 +311,7 @@ Public Class FbQdReport
         For k = 0 To fields.Length - 1
             rect.X = sx
             rect.Width = fields(k).width
-            gdi.DrawString(fields(k).title, fontTitle, Brushes.Black, rect, fmt)
+            If needPrint Then gdi.DrawString(fields(k).title, fontTitle, Brushes.Black, rect, fmt)
 
             sx = sx + fields(k).width
         Next
@@ -491,7 +494,7 @@ Public Class FbQdReport
 
             Next
         End If
-        gdi.DrawLine(Pens.Black, curX + fields(0).width, curY - 2, curX + fields(0).width, curY + actualHeight)
+        If needPrint Then gdi.DrawLine(Pens.Black, curX + fields(0).width, curY - 2, curX + fields(0).width, curY + actualHeight)
         curY = curY + actualHeight
         '绘制边
         If needPrint Then
@@ -555,7 +558,7 @@ Public Class FbQdReport
 
             Next
         End If
-        gdi.DrawLine(Pens.Black, curX + fields(0).width, curY - 2, curX + fields(0).width, curY + actualHeight)
+        If needPrint Then gdi.DrawLine(Pens.Black, curX + fields(0).width, curY - 2, curX + fields(0).width, curY + actualHeight)
         curY = curY + actualHeight
         '绘制边
         If needPrint Then
@@ -915,7 +918,7 @@ Public Class FbQdReport
             End If
             ' A .xls sheet holds at most 65,536 rows, so output continues on a new sheet named
             ' 列表2, 列表3 and so on, with data again from row 3.
-            If curRow > 65536 Then
+            If curRow > 65535 Then
                 curSheet = hssfworkbook.CreateSheet("列表" & fileInt)
                 Call ExcelHead(hssfworkbook, curSheet, "分部清单工程量计算式")
                 fileInt = fileInt + 1
@@ -932,6 +935,7 @@ Public Class FbQdReport
             fs.Dispose()
             fs = Nothing
         Catch ex As System.IO.IOException
+            If fs IsNot Nothing Then fs.Close()
             MsgBox("此文件已打开，请关闭后在导出", MsgBoxStyle.Information, "导出EXECl文件")
             Exit Sub
         End Try
@@ -1131,6 +1135,7 @@ Public Class FbQdReport
                 curCell.CellStyle = style1
             Next
         End If
+        grd.Dispose()
     End Sub
 
 End Class
