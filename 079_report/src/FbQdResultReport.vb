@@ -88,6 +88,7 @@ Public Class FbQdResultReport
         fontHead.Dispose()
         fontTail.Dispose()
         fontData.Dispose()
+        fbFont.Dispose()
         boldPen.Dispose()
     End Sub
     Protected Shadows Sub PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
@@ -160,7 +161,7 @@ Loopdata:
         fmt.FormatFlags = Nothing
         fmt.Alignment = Drawing.StringAlignment.Center
         fmt.LineAlignment = Drawing.StringAlignment.Center
-        gdi.DrawString("分部分项工程量清单", fontCaption, Brushes.Black, rect, fmt)
+        If needPrint Then gdi.DrawString("分部分项工程量清单", fontCaption, Brushes.Black, rect, fmt)
         curY = curY + iCaption
     End Sub
 
@@ -174,22 +175,22 @@ Loopdata:
         fmt.LineAlignment = Drawing.StringAlignment.Center
         Dim prjName As String = ""
         PubJssClass.GetPrjName(prjName)
-        gdi.DrawString("工程名称:" & prjName, fontHead, Brushes.Black, rect, fmt)
+        If needPrint Then gdi.DrawString("工程名称:" & prjName, fontHead, Brushes.Black, rect, fmt)
         rect.X = curX + rect.Width
         rect.Y = curY
         fmt.Alignment = Drawing.StringAlignment.Far
         fmt.LineAlignment = Drawing.StringAlignment.Center
         rect.Width = margin.Width / 5 : rect.Height = iHead
         ' print.pages is the total worked out by GetAllpages, for example "第3页，共12页".
-        gdi.DrawString("第" & thisPage & "页，共" & print.pages & "页", fontHead, Brushes.Black, rect, fmt)
+        If needPrint Then gdi.DrawString("第" & thisPage & "页，共" & print.pages & "页", fontHead, Brushes.Black, rect, fmt)
         curY = curY + iHead
     End Sub
 
     Private Sub PrintTitle(ByRef gdi As Drawing.Graphics)
-        gdi.DrawLine(boldPen, curX, curY, margin.Right, curY)
+        If needPrint Then gdi.DrawLine(boldPen, curX, curY, margin.Right, curY)
         ' The second rule sits iTitle + 1 below the first. Together with the +2 and +4 offsets,
         ' the title band takes iTitle + 6 in height.
-        gdi.DrawLine(boldPen, curX, curY + iTitle + 1, margin.Right, curY + iTitle + 1)
+        If needPrint Then gdi.DrawLine(boldPen, curX, curY + iTitle + 1, margin.Right, curY + iTitle + 1)
         curY = curY + 2
         Dim x As Single = curX
         rect.Y = curY : rect.Height = iTitle
@@ -198,7 +199,7 @@ Loopdata:
         fmt.LineAlignment = Drawing.StringAlignment.Center
         For col = 0 To fields.Length - 1
             rect.X = x : rect.Width = fields(col).width
-            gdi.DrawString(fields(col).title, fontTitle, Brushes.Black, rect, fmt)
+            If needPrint Then gdi.DrawString(fields(col).title, fontTitle, Brushes.Black, rect, fmt)
             x = x + fields(col).width
         Next
         curY = curY + iTitle + 4
@@ -430,7 +431,7 @@ Loopdata:
                 If done Then Exit While
                 ' Further rows go to a new sheet, named 列表2, 列表3 and so on, with its own header
                 ' and data again from row 3.
-                If idx > 65536 Then '新建列表
+                If idx > 65535 Then '新建列表
                     sheet = workbook.CreateSheet("列表" & curSheetNum)
                     ExcelHeadResult(workbook, sheet, "分部分项工程量清单")
                     curSheetNum += 1 : idx = 3 '新建表头
@@ -444,6 +445,7 @@ Loopdata:
                 fs.Close() : fs.Dispose()
                 fs = Nothing
             Catch err As System.IO.IOException
+                If fs IsNot Nothing Then fs.Close()
                 MsgBox("此文件已打开，请关闭后在导出", MsgBoxStyle.OkOnly + MsgBoxStyle.Information, "导出EXECl文件")
                 Return
             End Try
