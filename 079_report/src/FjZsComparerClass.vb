@@ -23,7 +23,7 @@ Public Class FjZsComparerClass
             Return 1
         End If
 
-        If (xI.parent_no <> yI.parent_no) Then
+        If (Trim(xI.parent_no) <> Trim(yI.parent_no)) Then
             ' Ordering uses the trimmed values, so leading or trailing spaces do not affect where
             ' a row goes.
             If Trim(xI.parent_no) < Trim(yI.parent_no) Then Return -1
