@@ -148,7 +148,7 @@ Public Class GetDataClass
             dataresult.qdde_orderid = 1
             ' A bill is its own parent.
             dataresult.parent_no = dataresult.qd_no
-            dataresult.Parent_name = dataresult.Parent_name
+            dataresult.Parent_name = dataresult.qd_na
             dataresult.countitem = ""
             ' For a repeated qd_no the first row is kept.
             If qdkcol.Contains(dataresult.qd_no) Then
@@ -194,8 +194,10 @@ Public Class GetDataClass
             dataresult.qdde_orderid = 2
             dataresult.countitem = ""
             ' The key is the parent bill number and the quota number joined by a comma, e.g. bill
-            ' "Q1" with quota "D1" gives "Q1,D1". A repeated pair makes Add raise an error.
-            dekcol.Add(dataresult, dataresult.parent_no & "," & dataresult.qd_no)
+            ' "Q1" with quota "D1" gives "Q1,D1". For a repeated pair the first row is kept.
+            If Not dekcol.Contains(dataresult.parent_no & "," & dataresult.qd_no) Then
+                dekcol.Add(dataresult, dataresult.parent_no & "," & dataresult.qd_no)
+            End If
         Next
         ds.Dispose()
         ds = Nothing
@@ -372,9 +374,9 @@ Public Class GetDataClass
                 ' "12,7". GetResult builds the same key. Only the first remark per key is kept.
                 str1 = str2.ToString & "," & fid.ToString
                 If addCol.Contains(str1) Then Continue For
-                ' Keeps the marker "增加层数：" (5 characters) plus the one character after it, 6 in
-                ' all. A remark that ends right at the marker makes Substring raise an error.
-                str4 = str3.Substring(str3.IndexOf("增加层数："), str.Length + 1)
+                ' Keeps the marker "增加层数：" (5 characters) plus the one character after it, if any.
+                If str3.IndexOf(str) < 0 Then Continue For
+                str4 = str3.Substring(str3.IndexOf(str), Math.Min(str.Length + 1, str3.Length - str3.IndexOf(str)))
                 addCol.Add(str4, str1)
             End If
         Next
@@ -665,11 +667,11 @@ Public Class GetDataClass
                 Dim arr As ArrayList = Nothing
 
 
-                If qdkResultcol.Contains(result.fid) Then
-                    arr = qdkResultcol(CStr(result.fid))
+                If csdeResultcol.Contains(result.fid) Then
+                    arr = csdeResultcol(CStr(result.fid))
                 Else
                     arr = New ArrayList()
-                    qdkResultcol.Add(arr, result.fid)
+                    csdeResultcol.Add(arr, result.fid)
                 End If
                 arr.Add(result)
 
@@ -919,7 +921,7 @@ Public Class GetDataClass
                     result.floorfrom = PubJssClass.SgFloornum
                     result.floorto = PubJssClass.SgFloornum
                     ' An empty result is reported as 0.
-                    If row(3) Is Nothing OrElse row(3) = "" Then
+                    If row(3) Is Nothing OrElse IsDBNull(row(3)) OrElse row(3) = "" Then
                         result.result = 0
                     Else
                         result.result = row(3)
@@ -945,7 +947,7 @@ Public Class GetDataClass
                     result.itemid = row(1)
                     result.floorfrom = PubJssClass.SgFloornum
                     result.floorto = PubJssClass.SgFloornum
-                    If row(3) Is Nothing OrElse row(3) = "" Then
+                    If row(3) Is Nothing OrElse IsDBNull(row(3)) OrElse row(3) = "" Then
                         result.result = 0
                     Else
                         result.result = row(3)
@@ -967,7 +969,7 @@ Public Class GetDataClass
                     result.itemid = row(1)
                     result.floorfrom = PubJssClass.SgFloornum
                     result.floorto = PubJssClass.SgFloornum
-                    If row(3) Is Nothing OrElse row(3) = "" Then
+                    If row(3) Is Nothing OrElse IsDBNull(row(3)) OrElse row(3) = "" Then
                         result.result = 0
                     Else
                         result.result = row(3)
@@ -1147,7 +1149,7 @@ Public Class GetDataClass
                     result.itemid = row(1)
                     result.floorfrom = PubJssClass.SgFloornum
                     result.floorto = PubJssClass.SgFloornum
-                    If row(3) Is Nothing OrElse row(3) = "" Then
+                    If row(3) Is Nothing OrElse IsDBNull(row(3)) OrElse row(3) = "" Then
                         result.result = 0
                     Else
                         result.result = row(3)
@@ -1169,7 +1171,7 @@ Public Class GetDataClass
                     result.itemid = row(1)
                     result.floorfrom = PubJssClass.SgFloornum
                     result.floorto = PubJssClass.SgFloornum
-                    If row(3) Is Nothing OrElse row(3) = "" Then
+                    If row(3) Is Nothing OrElse IsDBNull(row(3)) OrElse row(3) = "" Then
                         result.result = 0
                     Else
                         result.result = row(3)

@@ -110,6 +110,17 @@ Public Class ReportWindowTests
 
 
     <Test>
+    Public Sub ARepeatedBillNumberInTheLibraryStillGivesTheBillTab()
+        ' the library holds 010502001 twice, the second time under the measures
+        _window.Close()
+        ReportProject.Exec(_project.Project, "insert into pub_qdk values (2, 0, '010502001', '矩形柱', 'm3', 3)")
+        Call New report.DllAddClass().LoadReport(_project.Project, _project.SystemDb, Nothing, New ToolStripComboBox(), New ToolStripComboBox(), New Form())
+        _window = OpenFormsNow().OfType(Of report.ChaKanForm)().Single()
+        _window.TabZong.SelectedIndex = 1
+        Assert.That(_window.TreeFbQdFormula.Items(0).Items(0).SubItems(3).Text, [Is].EqualTo("2.55"))
+    End Sub
+
+    <Test>
     Public Sub UnmarkingARowTakesItsMarkAway()
         ClickNode(_window.TreeGouJian, _window.TreeGouJian.Nodes(0).Nodes(0).Nodes(0))   ' 框架柱
         Dim row = _window.TreeGJFormula.Items(0)
