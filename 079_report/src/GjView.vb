@@ -485,6 +485,7 @@ Public Class GjView
                                 End If
 
                             End If
+                        End If
 
                             If data.pro.Contains("清单") Then
                                 row.SubItems.Add(CTDbl(Hjmp))
@@ -509,7 +510,6 @@ Public Class GjView
                                     row.SubItems.Add(sgCaclstr)
                                 End If
                             End If
-                        End If
 
                         ' Opens the next header from row j. The loop repeats only when a measure
                         ' list without its quota is skipped, which moves j on.

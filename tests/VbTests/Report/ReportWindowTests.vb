@@ -108,6 +108,13 @@ Public Class ReportWindowTests
         Assert.That(_window.TreeGJFormula.Items.Count, [Is].EqualTo(4))
     End Sub
 
+    <Test>
+    Public Sub ComponentTreeTotalsABillItemWhoseLastFloorsSpanSeveral()
+        ClickNode(_window.TreeGouJian, _window.TreeGouJian.Nodes(0).Nodes(0).Nodes(0))   ' 框架柱
+        ' the bill item ends on floors 2 to 3: 0.75 + 0.9 x 2; its quota of the same total refers to it
+        Assert.That(Texts(_window.TreeGJFormula.Items(0)).Skip(2), [Is].EqualTo({"m3", "2.55", ""}))
+        Assert.That(Texts(_window.TreeGJFormula.Items(1)).Skip(3), [Is].EqualTo({"2.55", "同上清单计算式子"}))
+    End Sub
 
     <Test>
     Public Sub ARepeatedBillNumberInTheLibraryStillGivesTheBillTab()
