@@ -267,7 +267,7 @@ Partial Public Class GjdeView : Inherits report.ViewClass
                         Str = CTDbl(allvalue) & "×" & n + 1 & " 层"
                         allvalue = allvalue * (n + 1)
 
-                        itemSon.SubItems(1).Text = GetFloorStr(donuts.floorto) & "-" & GetFloorStr(donuts.floorfrom) & " 层"
+                        itemSon.SubItems(1).Text = GetFloorStr(donuts.floorfrom) & "-" & GetFloorStr(donuts.floorto) & " 层"
                         itemSon.SubItems.Add(donuts.dw)
                         itemSon.SubItems.Add(CTDbl(allvalue))
                         itemSon.SubItems.Add(Str)
