@@ -220,7 +220,7 @@ Public Class GjReportView
         fmt.Alignment = StringAlignment.Center
         fmt.LineAlignment = StringAlignment.Center
 
-        gdi.DrawString("工程量计算式（按构件）", fontCaption, Brushes.Black, rect, fmt)
+        If needPrint Then gdi.DrawString("工程量计算式（按构件）", fontCaption, Brushes.Black, rect, fmt)
         curY += iCaption
     End Sub
     Private Sub PrintHead(ByRef gdi As Graphics)
@@ -237,7 +237,7 @@ Public Class GjReportView
         Dim prjName As String = ""
         Call PubJssClass.GetPrjName(prjName)
 
-        gdi.DrawString("工程名称:" & prjName, fontHead, Brushes.Black, rect, fmt)
+        If needPrint Then gdi.DrawString("工程名称:" & prjName, fontHead, Brushes.Black, rect, fmt)
 
         rect.X = curX + rect.Width
         rect.Y = curY
@@ -246,17 +246,19 @@ Public Class GjReportView
         rect.Width = margin.Width / 5
         rect.Height = iHead
 
-        gdi.DrawString("第" & thisPage & "页，共" & print.pages & "页", fontHead, Brushes.Black, rect, fmt)
+        If needPrint Then gdi.DrawString("第" & thisPage & "页，共" & print.pages & "页", fontHead, Brushes.Black, rect, fmt)
         curY += iHead
     End Sub
     Private Sub PrintTitle(ByRef gdi As Graphics)
 
-        '画最上部的线
-        gdi.DrawLine(boldPen, curX, curY, margin.Right, curY)
-        '画序号列右侧的竖线
-        gdi.DrawLine(boldPen, curX + fields(0).width, curY, curX + fields(0).width, curY + iTitle)
-        '画最下部的线
-        gdi.DrawLine(boldPen, curX, curY + iTitle, margin.Right, curY + iTitle)
+        If needPrint Then
+            '画最上部的线
+            gdi.DrawLine(boldPen, curX, curY, margin.Right, curY)
+            '画序号列右侧的竖线
+            gdi.DrawLine(boldPen, curX + fields(0).width, curY, curX + fields(0).width, curY + iTitle)
+            '画最下部的线
+            gdi.DrawLine(boldPen, curX, curY + iTitle, margin.Right, curY + iTitle)
+        End If
         ' The net advance is 2 + iTitle - 1 = iTitle + 1. That leaves curY one below the title's
         ' bottom line, the same rule the data rows follow.
         curY += 2
@@ -269,7 +271,7 @@ Public Class GjReportView
         For i As Integer = 0 To fields.Length - 1
             rect.X = x
             rect.Width = fields(i).width
-            gdi.DrawString(fields(i).title, fontTitle, Brushes.Black, rect, fmt)
+            If needPrint Then gdi.DrawString(fields(i).title, fontTitle, Brushes.Black, rect, fmt)
             x += fields(i).width
         Next
 
@@ -469,7 +471,9 @@ Public Class GjReportView
                 x += fields(x1).width
             Next
         End If
-        gdi.DrawLine(Pens.Black, curX + fields(0).width + 2, curY, curX + fields(0).width + 2, curY + actualHeight)
+        If needPrint Then
+            gdi.DrawLine(Pens.Black, curX + fields(0).width + 2, curY, curX + fields(0).width + 2, curY + actualHeight)
+        End If
         curY += actualHeight
         If needPrint Then
             gdi.DrawLine(Pens.Black, curX, curY, margin.Right, curY)
@@ -803,7 +807,7 @@ Public Class GjReportView
                 rownum = 3
             End If
         Loop
-        Dim file As System.IO.FileStream
+        Dim file As System.IO.FileStream = Nothing
         Try
             ' FileMode.Create overwrites an existing file.
             file = New System.IO.FileStream(bookPath, IO.FileMode.Create)
@@ -814,6 +818,8 @@ Public Class GjReportView
         Catch ex As System.IO.IOException
             MsgBox("此文件已打开，请关闭后在导出", MsgBoxStyle.Information, "导出EXECl文件")
             Exit Sub
+        Finally
+            If file IsNot Nothing Then file.Dispose()
         End Try
         curBook.Dispose()
         curBook = Nothing
@@ -933,7 +939,7 @@ Public Class GjReportView
 
         Dim itmCount As Integer
 
-        For x1 = 0 To curItem.SubItems.Count - 1
+        For x1 = 0 To curItem.SubItems.Count
 
             ' Only the first six columns are exported.
             If x1 < 6 Then
@@ -972,13 +978,14 @@ Public Class GjReportView
             End If
         Next
         If curItem.SubItems.Count < 6 Then
-            ' Padding starts at Count because this loop writes only up to Count - 1.
-            For itmCount = curItem.SubItems.Count To 5
+            ' Padding starts at Count + 1 because this loop writes up to column Count.
+            For itmCount = curItem.SubItems.Count + 1 To 5
                 cell = DirectCast(row.CreateCell(itmCount), HSSFCell)
                 cell.SetCellValue("")
                 cell.CellStyle = style1
             Next
         End If
+        grd.Dispose()
 
     End Sub
 
