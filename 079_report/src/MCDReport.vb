@@ -110,6 +110,7 @@ Public Class MCDReport
         fontHead.Dispose()
         fontTail.Dispose()
         fontData.Dispose()
+        fbFont.Dispose()
         boldPen.Dispose()
     End Sub
 
@@ -147,13 +148,23 @@ Public Class MCDReport
             ' An empty allowPages means every page is printed.
             needPrint = (allowPages.Count = 0) OrElse allowPages.Contains(thisPage)
 
-            PrintCaption(gdi)
-            PrintHead(gdi)
+            If needPrint Then
+                PrintCaption(gdi)
+                PrintHead(gdi)
+            Else
+                curY += iCaption
+                curY += iHead
+            End If
 
             ' This is the top of the header row, so the vertical borders run from the header down
             ' to the last data row.
             Dim curY1 As Integer = curY
-            PrintTitle(gdi)
+            If needPrint Then
+                PrintTitle(gdi)
+            Else
+                curY += 2
+                curY += iTitle + 4
+            End If
             e.HasMorePages = PrintData(e)
 
             If needPrint Then
@@ -510,9 +521,9 @@ Public Class MCDReport
                 If flag Then
                     Exit Do
                 End If
-                ' When the row counter passes 65536, the .xls per-sheet row limit, output
+                ' When the row counter reaches 65536, past the .xls per-sheet row limit, output
                 ' continues on a new sheet with the header repeated.
-                If curRow > 65536 Then
+                If curRow >= 65536 Then
                     worksheet = workbook.CreateSheet("列表" & iii)
                     ExcelHeadMCD(workbook, worksheet, "门窗洞汇总表")
 
@@ -521,8 +532,9 @@ Public Class MCDReport
                 End If
             Loop
 
+        Dim file As FileStream = Nothing
         Try
-            Dim file As New FileStream(fileName, FileMode.Create)
+            file = New FileStream(fileName, FileMode.Create)
             workbook.Write(file)
             file.Close()
             file.Dispose()
@@ -530,6 +542,10 @@ Public Class MCDReport
         Catch ex As IO.IOException
             MsgBox("此文件已打开，请关闭后在导出", MsgBoxStyle.Information, "导出EXECl文件")
             Return
+        Finally
+            If file IsNot Nothing Then
+                file.Dispose()
+            End If
         End Try
         workbook.Dispose()
         workbook = Nothing
