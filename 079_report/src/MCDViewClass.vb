@@ -26,7 +26,7 @@ Public Class MCDViewClass
 
     ''' <summary>
     ''' Loads door, window and opening rows into col, then bay windows through PcDataInsert. If the
-    ''' query fails or returns no rows, PcDataInsert is not called, so bay windows are not loaded
+    ''' query fails, PcDataInsert is not called, so bay windows are not loaded
     ''' either.
     ''' </summary>
     Overrides Sub DataInsert(ByVal nebn As Boolean, ByVal zerobn As Boolean, ByVal floorbn As Boolean, ByVal iscombine As Boolean)
@@ -46,6 +46,11 @@ Public Class MCDViewClass
         tab_Dset = Nothing
         g_db.SqlParameters.Clear()
         If (g_db.QueryInterfacePara(Strsql, tab_Dset, "查询门窗洞出错") = False) Then
+            Exit Sub
+        End If
+
+        If tab_Dset Is Nothing OrElse tab_Dset.Tables(0).Rows.Count = 0 Then
+            PcDataInsert()
             Exit Sub
         End If
 
