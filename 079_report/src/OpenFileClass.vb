@@ -13,10 +13,10 @@ Public Class OpenFileClass
 
     Public Function SetFileAndStart() As Boolean
 
-        Dim b As New Object
+        Dim b As Object = Nothing
         Dim c As String = Nothing
-        ' GetValue returns Nothing only when the command key is absent, which is read here as the
-        ' application not being installed.
+        ' GetValue returns Nothing when the command key or its value is absent, which is read here as
+        ' the application not being installed.
         Dim d1 = Registry.GetValue(userRoot & "\" & skeyname & "\Shell\Open\Command", c, b)
         If d1 Is Nothing Then
             MsgBox("未安装此软件")
@@ -27,7 +27,7 @@ Public Class OpenFileClass
         Return True
     End Function
     Public Sub OpenFilePath(ByVal filePath As String)
-        Dim b As New Object
+        Dim b As Object = Nothing
         Dim c As String = Nothing
         Dim d1 = Registry.GetValue(userRoot & "\" & skeyname & "\Shell\Open\Command", c, b)
         '记得返回值要转换为字符串
