@@ -412,6 +412,12 @@ Public Class OutResultsClass
                     insert_out_dek_result(d1.parent_no, d1.qd_no, d1.qd_na, d1.dw, PubJssClass.CTDbl(d1.result))
                 End If
                 d1 = nextd
+                If fbcol.Contains(d1.fb_name) Then
+                    nowfbid = CInt(fbcol(d1.fb_name))
+                Else
+                    insert_out_fb(nowfbid, d1.fb_name)
+                    fbcol.Add(nowfbid, d1.fb_name)
+                End If
                 no = 0
                 qd_no = d1.qd_no
                 qd_na = d1.qd_na
@@ -438,7 +444,8 @@ Public Class OutResultsClass
                 End If
                 no = no + 1
                 d1 = nextd
-                qd_no = d1.qd_no & tqdStr & CStr(no)
+                qd_no = d1.qd_no
+                d1.qd_no = d1.qd_no & tqdStr & CStr(no)
                 qd_na = d1.qd_na
                 If Not d1.value Is Nothing Then
                     If d1.value <> "" Then
