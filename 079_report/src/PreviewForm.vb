@@ -29,7 +29,7 @@ Public Class PreviewForm
             ' Cleared so pages chosen for an earlier print don't carry over.
             basePrint.allowPages.Clear()
             If pd.PrinterSettings.PrintRange = Printing.PrintRange.CurrentPage Then
-                basePrint.allowPages.Add(CStr(ctlPrint.StartPage), CStr(ctlPrint.StartPage))
+                basePrint.allowPages.Add(CStr(ctlPrint.StartPage + 1), CStr(ctlPrint.StartPage + 1))
             Else
                 Dim p As Integer
                 If pd.PrinterSettings.PrintRange = Printing.PrintRange.SomePages Then
