@@ -277,23 +277,26 @@ Public Class SetGuiZeForm
             If flootHeight = firstheight Then
                 layerform = firstlayer
                 For i = layerform To layerto
+                    If i = 0 Then Continue For
                     If flootHeight = PaperClass.GetFloorHeight(i) Then
                         If i = layerto Then
                             TreeviewFloor.Items.Add("基础层" & "~" & layerto)
                             Exit Sub
                         End If
                     Else
-                        TreeviewFloor.Items.Add("基础层" & "~" & (i - 1))
+                        TreeviewFloor.Items.Add("基础层" & "~" & If(i - 1 = 0, -1, i - 1))
                         layerform = i
                         Exit For
                     End If
                 Next
                 For i = layerform To layerto
+                    If i = 0 Then Continue For
                     flootHeight = PaperClass.GetFloorHeight(i)
                     m = 0
                     For j = i + 1 To layerto
+                        If j = 0 Then Continue For
                         If flootHeight <> PaperClass.GetFloorHeight(j) Then
-                            TreeviewFloor.Items.Add(i & "~" & (j - 1))
+                            TreeviewFloor.Items.Add(i & "~" & If(j - 1 = 0, -1, j - 1))
                             ' Reassigning the loop variable makes Next resume at j, the first
                             ' floor with the new height.
                             i = j - 1
@@ -316,8 +319,9 @@ Public Class SetGuiZeForm
                         flootHeight = PaperClass.GetFloorHeight(i)
                         m = 0
                         For j = i + 1 To layerto
+                            If j = 0 Then Continue For
                             If flootHeight <> PaperClass.GetFloorHeight(j) Then
-                                TreeviewFloor.Items.Add(i & "~" & (j - 1))
+                                TreeviewFloor.Items.Add(i & "~" & If(j - 1 = 0, -1, j - 1))
                                 i = j - 1
                                 Exit For
                             End If
@@ -337,8 +341,9 @@ Public Class SetGuiZeForm
                     k = PaperClass.GetFloorHeight(i)
                     m = 0
                     For j = i + 1 To layerto
+                        If j = 0 Then Continue For
                         If k <> PaperClass.GetFloorHeight(j) Then
-                            TreeviewFloor.Items.Add(i & "~" & (j - 1))
+                            TreeviewFloor.Items.Add(i & "~" & If(j - 1 = 0, -1, j - 1))
                             i = j - 1
                             Exit For
                         End If
@@ -547,13 +552,13 @@ Public Class SetGuiZeForm
                         If (iflr - 1) > tmp_flrfrom Then
                             floors.Add(tmp_flrfrom & "~" & (iflr - 1))
                         Else
-                            floors.Add(tmp_flrfrom)
+                            floors.Add(CStr(tmp_flrfrom))
                         End If
                     End If
 
                     tmp_flrfrom = iflr
                     If iflr = Range_flrto Then
-                        floors.Add(tmp_flrfrom)
+                        floors.Add(CStr(tmp_flrfrom))
                     End If
 
                     Continue For
@@ -576,13 +581,13 @@ Public Class SetGuiZeForm
                             If (iflr - 1) > tmp_flrfrom Then
                                 floors.Add(tmp_flrfrom & "~" & (iflr - 1))
                             Else
-                                floors.Add(tmp_flrfrom)
+                                floors.Add(CStr(tmp_flrfrom))
                             End If
                         End If
 
                         tmp_flrfrom = iflr
                         If iflr = Range_flrto Then
-                            floors.Add(tmp_flrfrom)
+                            floors.Add(CStr(tmp_flrfrom))
                         End If
 
                         Continue For
@@ -605,13 +610,13 @@ Public Class SetGuiZeForm
                                 If (iflr - 1) > tmp_flrfrom Then
                                     floors.Add(tmp_flrfrom & "~" & (iflr - 1))
                                 Else
-                                    floors.Add(tmp_flrfrom)
+                                    floors.Add(CStr(tmp_flrfrom))
                                 End If
                             End If
 
                             tmp_flrfrom = iflr
                             If iflr = Range_flrto Then
-                                floors.Add(tmp_flrfrom)
+                                floors.Add(CStr(tmp_flrfrom))
                             End If
                         Else
                             If iflr = Range_flrto Then
