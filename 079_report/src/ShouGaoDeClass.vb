@@ -287,7 +287,7 @@ Partial Public Class ShouGaoDeClass
                     If dg1.floorfrom <> dg1.floorto Then
                         Dim rCJA As Integer
                         If dg1.floorfrom = -100 Or dg1.floorto = -100 Then
-                            rCJA = Math.Abs(dg1.floorto - PaperClass.GetMinLay() + 1)
+                            rCJA = Math.Abs(dg1.floorto - PaperClass.GetMinLay()) + 1
                         Else
                             rCJA = Math.Abs(dg1.floorto - dg1.floorfrom)
                         End If
@@ -736,6 +736,10 @@ Partial Public Class ShouGaoDeClass
                             End If
                         End If
                     Next
+                    If c3 = str.Length Then
+                        str1 = str1 + netxt + "]"
+                        i = str.Length - 1
+                    End If
                 End If
 
             Else
@@ -761,15 +765,14 @@ Partial Public Class ShouGaoDeClass
         ist = (formulaStr.Length + n1) - (n2 + msStr.Length)
         If ist < 0 Then
             Dim i As Integer
-            ' This loop runs |ist| + 1 times, so the padded string ends one column wider than the
-            ' other.
-            For i = 0 To Math.Abs(ist)
+            ' This loop runs |ist| times, so the padded string ends as wide as the other.
+            For i = 1 To Math.Abs(ist)
                 formulaStr = formulaStr + " "
             Next
         ElseIf ist > 0 Then
             Dim i As Integer
-            ' With ist = 2 from the example above, 外墙 gains three spaces.
-            For i = 0 To ist
+            ' With ist = 2 from the example above, 外墙 gains two spaces.
+            For i = 1 To ist
                 msStr = msStr + " "
             Next
         End If
