@@ -370,26 +370,26 @@ Partial Public Class ShouGaoQDClass
 
                         End If
                     End If
-                    ' Contains matches both 清单 and 措施清单. Their total is kept in qdresult so that
-                    ' the norms under them can be compared with it.
-                    If temp.pro.Contains("清单") Then
-                        qdrow.Attributes("dorletor").InnerXml = PubJssClass.CTDbl(preresult)
-                        qdresult = preresult
-                    ElseIf temp.pro = "定额" Then
-                        ' A norm whose total equals its bill item's total within 0.001 shows only
-                        ' that total followed by sameQdStr, and its floor detail is dropped.
-                        ' RemoveAll also clears the KONG element's attributes.
-                        If Math.Abs(preresult - qdresult) <= 0.001 Then
-                            nrow.Attributes("dorletor").InnerXml = PubJssClass.CTDbl(qdresult)
-                            nrow.Attributes("jss").InnerXml = PubJssClass.CTDbl(qdresult) & sameQdStr
-                            layerdrow.RemoveAll()
-                        Else
-                            nrow.Attributes("dorletor").InnerXml = PubJssClass.CTDbl(preresult)
-                        End If
-                    ElseIf temp.pro = "措施定额" Then
+                End If
+                ' Contains matches both 清单 and 措施清单. Their total is kept in qdresult so that
+                ' the norms under them can be compared with it.
+                If temp.pro.Contains("清单") Then
+                    qdrow.Attributes("dorletor").InnerXml = PubJssClass.CTDbl(preresult)
+                    qdresult = preresult
+                ElseIf temp.pro = "定额" Then
+                    ' A norm whose total equals its bill item's total within 0.001 shows only
+                    ' that total followed by sameQdStr, and its floor detail is dropped.
+                    ' RemoveAll also clears the KONG element's attributes.
+                    If Math.Abs(preresult - qdresult) <= 0.001 Then
+                        nrow.Attributes("dorletor").InnerXml = PubJssClass.CTDbl(qdresult)
+                        nrow.Attributes("jss").InnerXml = PubJssClass.CTDbl(qdresult) & sameQdStr
+                        layerdrow.RemoveAll()
+                    Else
                         nrow.Attributes("dorletor").InnerXml = PubJssClass.CTDbl(preresult)
-                        nrow.Attributes("jss").InnerXml = allgclstr
                     End If
+                ElseIf temp.pro = "措施定额" Then
+                    nrow.Attributes("dorletor").InnerXml = PubJssClass.CTDbl(preresult)
+                    nrow.Attributes("jss").InnerXml = allgclstr
                 End If
 
                 begidx = rowindex
@@ -460,7 +460,7 @@ Partial Public Class ShouGaoQDClass
                         If temp.floorfrom <> temp.floorto Then
                             If temp.floorfrom = -100 Or temp.floorto = -100 Then
 
-                                layercount2 = Math.Abs(temp.floorto - PaperClass.GetMinLay + 1)
+                                layercount2 = Math.Abs(temp.floorto - PaperClass.GetMinLay) + 1
                             Else
                                 layercount2 = Math.Abs(temp.floorto - temp.floorfrom)
                             End If
@@ -632,30 +632,30 @@ Partial Public Class ShouGaoQDClass
 
                             End If
                         End If
+                    End If
 
-                        If temp.pro.Contains("清单") Then
-                            qdrow.Attributes("dorletor").InnerXml = PubJssClass.CTDbl(preresult)
-                            qdresult = preresult
-                        ElseIf temp.pro = "定额" Then
-                            If Math.Abs(preresult - qdresult) <= 0.001 Then
-
-
-                                nrow.Attributes("dorletor").InnerXml = PubJssClass.CTDbl(qdresult)
-                                nrow.Attributes("jss").InnerXml = PubJssClass.CTDbl(qdresult) & sameQdStr
-                                layerdrow.RemoveAll()
+                    If temp.pro.Contains("清单") Then
+                        qdrow.Attributes("dorletor").InnerXml = PubJssClass.CTDbl(preresult)
+                        qdresult = preresult
+                    ElseIf temp.pro = "定额" Then
+                        If Math.Abs(preresult - qdresult) <= 0.001 Then
 
 
-                            Else
+                            nrow.Attributes("dorletor").InnerXml = PubJssClass.CTDbl(qdresult)
+                            nrow.Attributes("jss").InnerXml = PubJssClass.CTDbl(qdresult) & sameQdStr
+                            layerdrow.RemoveAll()
 
 
-                                nrow.Attributes("dorletor").InnerXml = PubJssClass.CTDbl(preresult)
-                                layerdrow = xmldoc.CreateElement("", "KONG", "")
+                        Else
 
-                            End If
-                        ElseIf temp.pro = "措施定额" Then
+
                             nrow.Attributes("dorletor").InnerXml = PubJssClass.CTDbl(preresult)
                             layerdrow = xmldoc.CreateElement("", "KONG", "")
+
                         End If
+                    ElseIf temp.pro = "措施定额" Then
+                        nrow.Attributes("dorletor").InnerXml = PubJssClass.CTDbl(preresult)
+                        layerdrow = xmldoc.CreateElement("", "KONG", "")
                     End If
                     begidx = rowindex
                     temp = dr
@@ -850,7 +850,7 @@ Partial Public Class ShouGaoQDClass
                         End If
                     End If
                 End If
-                If temp.pro = "清单" Then
+                If temp.pro.Contains("清单") Then
                     qdrow.Attributes("dorletor").InnerXml = PubJssClass.CTDbl(preresult)
                     qdresult = preresult
                 ElseIf temp.pro = "定额" Then
@@ -1041,6 +1041,10 @@ Partial Public Class ShouGaoQDClass
                             Exit For
                         End If
                     Next
+                    If ms3 > str.Length - 1 Then
+                        ch = ch & qzch2 & "]"
+                        ms = str.Length - 1
+                    End If
                 End If
             Else
                 ch = ch & curch
@@ -1127,9 +1131,9 @@ Partial Public Class ShouGaoQDClass
         Dim addcengstr As String = "增加层数："
         If remark.Contains(addcengstr) Then
             gj_no = "自定义特征1"
-            ' Takes the marker and exactly one character after it. A remark containing "增加层数：3"
+            ' Takes the marker and the one character after it, if any. A remark containing "增加层数：3"
             ' adds "增加层数：3" as 自定义特征1.
-            strcengstr = remark.Substring(remark.IndexOf(addcengstr), addcengstr.Length + 1)
+            strcengstr = remark.Substring(remark.IndexOf(addcengstr), Math.Min(addcengstr.Length + 1, remark.Length - remark.IndexOf(addcengstr)))
             gj_name = strcengstr
             tzstr = tzstr & gj_no & "∵∴" & gj_name & "∵∴-1/*/"
         End If
@@ -1157,16 +1161,16 @@ Partial Public Class ShouGaoQDClass
         fStrLen = StrLength(formulaStr)
         mStrLen = StrLength(msStr)
         ' Width is Length plus the count of non-ASCII characters, so a Chinese character counts as
-        ' two. The narrower string gets one more space than the difference: widths 5 and 3 add 3
+        ' two. The narrower string gets as many spaces as the difference: widths 5 and 3 add 2
         ' spaces to the second string.
         difNum = formulaStr.Length + fStrLen - (mStrLen + msStr.Length)
         '第一字符串与第二字符串 
         If difNum < 0 Then '第一个空格数小于第二个空格数,第一个补齐空格
-            For i = 0 To Math.Abs(difNum)
+            For i = 1 To Math.Abs(difNum)
                 formulaStr = formulaStr & " "
             Next
         ElseIf difNum > 0 Then 'fStrLen>mStrLen,第二个补齐空格
-            For j = 0 To difNum
+            For j = 1 To difNum
                 msStr = msStr & " "
             Next
         End If

@@ -113,6 +113,8 @@ Public Class ReportExportTests
         Assert.That(file.GetAttribute("name"), [Is].EqualTo("柱"))
         Dim bill = CType(file.SelectSingleNode("CALCJSX/ITEM"), XmlElement)
         Assert.That(bill.GetAttribute("bm"), [Is].EqualTo("010502001"))
+        ' the bill item's total, with its last floor block over floors 2 to 3
+        Assert.That(bill.GetAttribute("dorletor"), [Is].EqualTo("2.55"))
         Dim floors = bill.SelectNodes("KONG/KITEM").Cast(Of XmlElement)().Select(
             Function(k) String.Join("|", {k.GetAttribute("mc"), k.GetAttribute("dorletor"), k.GetAttribute("jss"), k.GetAttribute("sm")})).ToArray()
         Assert.That(floors, [Is].EqualTo({"1层|||", "KZ1|0.75|0.5[*]0.5[*]3|A/1", "2-3层|||", "KZ1|1.8|(0.5[*]0.6[*]3)×2[层]|B/1"}))
