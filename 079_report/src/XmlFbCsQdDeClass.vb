@@ -226,7 +226,10 @@ Public Class XmlFbCsQdDeClass
             dequery = result.qd_no
             xmlqd = doc.CreateElement("", "qd", "")
             sFbName = result.qd_na
-
+            '特征
+            tempresult = PubJssClass.GetReMark(result, Me.addfloorcol)
+            '设置定额名称
+            PubJssClass.GetDeNamedqmode(sFbName, tempresult, Me.addfloorcol)
             Add_xmlemel(xmlqd, (result.qd_no), sFbName, (result.dw), result.result)
             ' 措施清单 rows go under the fxcs container, not under the fxgc qdxm.
             xmlcsqdxm.AppendChild(xmlqd)
@@ -237,6 +240,17 @@ Public Class XmlFbCsQdDeClass
             xmlqd.AppendChild(xmltzxm)
             Add_tz_node(xmltzxm, result.qd_no, result)
 
+        Else
+            xmlde = doc.CreateElement("", "de", "")
+
+            sFbName = result.qd_na
+            '特征
+
+            tempresult = PubJssClass.GetReMark(result, Me.addfloorcol)
+            '设置定额名称
+            PubJssClass.GetDeNamedqmode(sFbName, tempresult, Me.addfloorcol)
+            Add_xmlemel(xmlde, (result.qd_no), sFbName, (result.dw), 0)
+            xmldexm.AppendChild(xmlde)
         End If
 
         floors = GetFloors(result.floorfrom, result.floorto)
@@ -338,6 +352,17 @@ Public Class XmlFbCsQdDeClass
                     xmlqd.AppendChild(xmltzxm)
                     Add_tz_node(xmltzxm, result.qd_no, result)
 
+                Else
+                    xmlde = doc.CreateElement("", "de", "")
+
+                    sFbName = result.qd_na
+                    '特征
+
+                    tempresult = PubJssClass.GetReMark(result, Me.addfloorcol)
+                    '设置定额名称
+                    PubJssClass.GetDeNamedqmode(sFbName, tempresult, Me.addfloorcol)
+                    Add_xmlemel(xmlde, (result.qd_no), sFbName, (result.dw), 0)
+                    xmldexm.AppendChild(xmlde)
                 End If
 
 
