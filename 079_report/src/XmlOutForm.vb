@@ -9,6 +9,7 @@ Public Class XmlOutForm
     Private mode As Integer
     Private prjname As String
     Private isFirst As Boolean = True
+    Private saveFailed As Boolean
     Public qdkResultCol As New Microsoft.VisualBasic.Collection    '分部清单量
     Public DekResultCol As New Microsoft.VisualBasic.Collection    '分部定额量
     Public CsqdResultcol As New Microsoft.VisualBasic.Collection   '措施清单量
@@ -35,12 +36,15 @@ Public Class XmlOutForm
             ' mode also decides which items Load put in CheckListgcl, so the save routine must
             ' match it or the index checks in GetListByQd/GetListByde see the wrong count and
             ' export nothing.
+            saveFailed = False
             If mode = 0 Then '按清单
                 SaveFbCsQd(.FileName)
             Else    '按定额
                 SaveFbCsQdByDejj(.FileName)
             End If
-            MsgBox("导出成功！")
+            If Not saveFailed Then
+                MsgBox("导出成功！")
+            End If
         End With
     End Sub
 
@@ -98,6 +102,7 @@ Public Class XmlOutForm
             Try
                 domDoc.Save(filename)
             Catch ex As Exception
+                saveFailed = True
                 MsgBox("此文件已打开，请关闭后在导出", MsgBoxStyle.Information, "导出XML文件")
             End Try
         Finally
@@ -188,6 +193,7 @@ Public Class XmlOutForm
             Try
                 domDoc.Save(filename)
             Catch ex As Exception
+                saveFailed = True
                 MsgBox("此文件已打开，请关闭后在导出", MsgBoxStyle.Information, "导出XML文件")
             End Try
         Finally
