@@ -115,6 +115,8 @@ Public Class ZBForm
 
         '从自定义的计算项目表
         sql = "select  a.name,b.typename ,c.cpttype from pub_class_DeFinedCount a,pub_cpt_class b,pub_cpt_type c where a.pid=b.id and b.pid=c.id order by c.id,b.id "
+        g_db.SqlParameters.Clear()
+        If g_db.QueryInterfacePara(sql, ds, "查询计算项目出错") = False Then Exit Sub
 
         If ds IsNot Nothing Then
             If ds.Tables(0).Rows.Count = 0 Then Exit Sub
@@ -196,7 +198,7 @@ Public Class ZBForm
                 type = ds.Tables(0).Rows(i)(1)
                 If zbcol.Contains(type) Then
                     zcol = zbcol(type)
-                    zcol.Add(item, item)
+                    If zcol.Contains(item) = False Then zcol.Add(item, item)
                 Else
                     zcol = New Collection
                     zcol.Add(item, item)
@@ -704,7 +706,7 @@ Public Class ZBForm
 
         ' The row is added to the grid directly instead of reloading, using the id and order_id
         ' that Add_pub_zb_countitem returns ByRef.
-        GrdCountiem.Rows.Add(nextid, nextorderid, pid, gjtype, countitem)
+        GrdCountiem.Rows.Add(nextid, nextorderid, zb_pid, gjtype, countitem)
         GrdCountiem.CurrentCell = GrdCountiem.Rows(GrdCountiem.Rows.Count - 1).Cells(3)
         Dim zcol As Collection
         ' Registering the key here lets the list and combo filters treat the item as assigned
@@ -1171,11 +1173,12 @@ Public Class ZBForm
         typebool = False
         zbnamebool = False
         Dim f As New MarqueeProgressClass()
+        Dim fs As System.IO.StreamReader = Nothing
         Try
 
             f.StartProgress("正在复制数据")
 
-            Dim fs As New System.IO.StreamReader(filename, System.Text.Encoding.UTF8)
+            fs = New System.IO.StreamReader(filename, System.Text.Encoding.UTF8)
             Dim Tmp As String = Nothing
             Do
                 Tmp = fs.ReadLine()
@@ -1228,6 +1231,7 @@ Public Class ZBForm
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "信息")
             Exit Sub
         Finally
+            If fs IsNot Nothing Then fs.Close()
             f.EndProgress()
         End Try
 
