@@ -121,6 +121,7 @@ Public Class ZBReport
         fontHead.Dispose()
         fontTail.Dispose()
         fontData.Dispose()
+        fbFont.Dispose()
         boldPen.Dispose()
     End Sub
 
@@ -200,7 +201,7 @@ Public Class ZBReport
         fmt.FormatFlags = 0
         fmt.Alignment = StringAlignment.Center
         fmt.LineAlignment = StringAlignment.Center
-        gdi.DrawString("工程量汇总指标", fontCaption, Brushes.Black, rect, fmt)
+        If Me.needPrint Then gdi.DrawString("工程量汇总指标", fontCaption, Brushes.Black, rect, fmt)
         curY += iCaption
     End Sub
 
@@ -220,14 +221,14 @@ Public Class ZBReport
         fmt.LineAlignment = StringAlignment.Center
         Dim prjname As String = ""
         PubJssClass.GetPrjName(prjname)
-        gdi.DrawString("工程名称:" + prjname, fontHead, Brushes.Black, rect, fmt)
+        If Me.needPrint Then gdi.DrawString("工程名称:" + prjname, fontHead, Brushes.Black, rect, fmt)
         rect.X = curX + rect.Width
         rect.Y = curY
         fmt.Alignment = StringAlignment.Far
         fmt.LineAlignment = StringAlignment.Center
         rect.Width = margin.Width / 5
         rect.Height = iHead
-        gdi.DrawString("第" & thisPage & "页，共" & print.pages & "页", fontHead, Brushes.Black, rect, fmt)
+        If Me.needPrint Then gdi.DrawString("第" & thisPage & "页，共" & print.pages & "页", fontHead, Brushes.Black, rect, fmt)
         curY += iHead
     End Sub
     ''' <summary>
@@ -235,10 +236,10 @@ Public Class ZBReport
     ''' </summary>
     ''' <param name="gdi"></param>
     Private Sub PrintTitle(ByRef gdi As System.Drawing.Graphics)
-        gdi.DrawLine(Me.boldPen, curX, curY, margin.Right, curY) '最上面的线跟页头区分开,多画一条横线
+        If Me.needPrint Then gdi.DrawLine(Me.boldPen, curX, curY, margin.Right, curY) '最上面的线跟页头区分开,多画一条横线
         ' The second bold line sits one pixel below the title band. curY moves 2 before the
         ' titles and iTitle + 4 after, clearing both lines.
-        gdi.DrawLine(Me.boldPen, curX, curY + iTitle + 1, margin.Right, curY + iTitle + 1) '标题头的上下边
+        If Me.needPrint Then gdi.DrawLine(Me.boldPen, curX, curY + iTitle + 1, margin.Right, curY + iTitle + 1) '标题头的上下边
         curY += 2
         Dim x As Single = curX
         Dim i As Integer
@@ -250,7 +251,7 @@ Public Class ZBReport
         For i = 0 To fields.Length - 1
             rect.X = x
             rect.Width = fields(i).width
-            gdi.DrawString(fields(i).title, fontTitle, Brushes.Black, rect, fmt)
+            If Me.needPrint Then gdi.DrawString(fields(i).title, fontTitle, Brushes.Black, rect, fmt)
             x += fields(i).width
         Next
         curY += Me.iTitle + 4
@@ -462,9 +463,9 @@ Public Class ZBReport
 
             If ends Then Exit While
 
-            ' Once iRow passes 65536, starts another sheet named 列表2, 列表3 and so on, repeats
+            ' Once iRow reaches 65536, starts another sheet named 列表2, 列表3 and so on, repeats
             ' the heading and restarts at row 3.
-            If iRow > 65536 Then
+            If iRow >= 65536 Then
                 sheet = TryCast(workBook.CreateSheet("列表" & fileNum), NPOI.HSSF.UserModel.HSSFSheet)
                 ExcelHeadZB(workBook, sheet, "工程量汇总指标")
                 fileNum += 1
