@@ -60,7 +60,7 @@ Public Class ZbOutForm
         If dlg.ShowDialog = Windows.Forms.DialogResult.Cancel Then Return
         Dim file_name As String
         file_name = dlg.FileName
-        Dim file As StreamWriter
+        Dim file As StreamWriter = Nothing
         Dim item
         Dim id As Integer
         Try
@@ -80,6 +80,8 @@ Public Class ZbOutForm
             MsgBox("导出成功", MsgBoxStyle.OkOnly, "信息")
         Catch ex As IOException
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "信息")
+        Finally
+            If file IsNot Nothing Then file.Dispose()
         End Try
 
     End Sub
