@@ -215,7 +215,7 @@ Public Class ZsReport
         Me.fmt.Alignment = StringAlignment.Center
         Me.fmt.LineAlignment = StringAlignment.Center
 
-        gdi.DrawString("房间装饰汇总表", Me.fontCaption, Brushes.Black, Me.rect, Me.fmt)
+        If Me.needPrint Then gdi.DrawString("房间装饰汇总表", Me.fontCaption, Brushes.Black, Me.rect, Me.fmt)
 
         Me.curY += Me.iCaption
     End Sub
@@ -235,7 +235,7 @@ Public Class ZsReport
         Dim prjName As String = ""
         Call PubJssClass.GetPrjName(prjName)
 
-        gdi.DrawString("工程名称:" & prjName, Me.fontHead, Brushes.Black, rect, fmt)
+        If Me.needPrint Then gdi.DrawString("工程名称:" & prjName, Me.fontHead, Brushes.Black, rect, fmt)
 
         rect.X = Me.curX + rect.Width
         rect.Y = Me.curY
@@ -244,16 +244,16 @@ Public Class ZsReport
 
         rect.Width = Me.margin.Width / 5
         rect.Height = Me.iHead
-        gdi.DrawString("第" & Me.thisPage & "页，共" & Me.print.pages & "页", Me.fontHead, Brushes.Black, rect, fmt)
+        If Me.needPrint Then gdi.DrawString("第" & Me.thisPage & "页，共" & Me.print.pages & "页", Me.fontHead, Brushes.Black, rect, fmt)
 
         Me.curY += Me.iHead
     End Sub
 
     Private Sub PrintTitle(ByRef gdi As Graphics)
-        gdi.DrawLine(Me.boldPen, Me.curX, Me.curY, Me.margin.Right, Me.curY)
+        If Me.needPrint Then gdi.DrawLine(Me.boldPen, Me.curX, Me.curY, Me.margin.Right, Me.curY)
         ' The second bold line sits iTitle + 1 below the first. With the 2 and 4 added to curY,
         ' the title band takes iTitle + 6 in total.
-        gdi.DrawLine(Me.boldPen, Me.curX, Me.curY + Me.iTitle + 1, Me.margin.Right, Me.curY + Me.iTitle + 1)
+        If Me.needPrint Then gdi.DrawLine(Me.boldPen, Me.curX, Me.curY + Me.iTitle + 1, Me.margin.Right, Me.curY + Me.iTitle + 1)
 
         Me.curY += 2
 
@@ -268,7 +268,7 @@ Public Class ZsReport
         For i As Integer = 0 To Me.fields.Length - 1
             rect.X = limitX
             rect.Width = Me.fields(i).width
-            gdi.DrawString(Me.fields(i).title, Me.fontTitle, Brushes.Black, Me.rect, Me.fmt)
+            If Me.needPrint Then gdi.DrawString(Me.fields(i).title, Me.fontTitle, Brushes.Black, Me.rect, Me.fmt)
 
             limitX += Me.fields(i).width
         Next
@@ -607,9 +607,9 @@ Public Class ZsReport
             End If
 
             If bExit Then Exit Do
-            ' Once the row counter passes 65536, output moves on to a new sheet with the same
+            ' Once the row counter reaches 65536, output moves on to a new sheet with the same
             ' header. sheetNO starts at 2 because the first sheet is 列表1.
-            If nowCol > 65536 Then
+            If nowCol >= 65536 Then
                 sheet = wb.CreateSheet("列表" & sheetNO)
                 ExcelHeadFjZs(wb, sheet, "房间装饰汇总表")
                 sheetNO += 1
