@@ -169,6 +169,7 @@ Public Class AccessDBClass
             Next
 
             oleCmd.CommandText = sSql
+            oleCmd.CommandType = CmdType
             ' Without bCommit the change stays in the open transaction until a later commit.
             oleCmd.ExecuteNonQuery()
 
@@ -191,6 +192,7 @@ Public Class AccessDBClass
         End Try
 
         SqlParameters.Clear()
+        oleCmd.CommandType = CommandType.Text
         If Not bSuc Then
             RollbackTransaction()
         End If
