@@ -180,6 +180,7 @@ Public Class DbClass
             Next
 
             oSqlCmd.CommandText = sSql
+            oSqlCmd.CommandType = CmdType
             oSqlCmd.ExecuteNonQuery()
 
             ' With bCommit False the change waits in the open transaction for a later commit.
@@ -201,6 +202,7 @@ Public Class DbClass
             Err.Clear()
         End Try
 
+        oSqlCmd.CommandType = CommandType.Text
         SqlParameters.Clear()
         If Not bSuc Then
             RollbackTransaction()
