@@ -82,7 +82,7 @@ Public Class CalRuleParamClass
     Private Sub Entermbd(ByVal sroucedbname As String)
         Dim connectionStr As System.String
         connectionStr = "Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" & sroucedbname
-        Dim OleDbCn As New OleDbConnection()
+        Using OleDbCn As New OleDbConnection()
 
         OleDbCn.ConnectionString = connectionStr
         OleDbCn.Open()
@@ -173,6 +173,7 @@ Public Class CalRuleParamClass
             ExecuteInsert(Cmd1, sql, sysobj.id, sysobj.pid, sysobj.Unit, sysobj.isAddfloor, sysobj.KeyWord)
         Next
 
+        End Using
     End Sub
 
     ''' <summary>
@@ -182,7 +183,7 @@ Public Class CalRuleParamClass
     Private Sub Updatambd(ByVal sroucedbname As String)
         Dim connectionStr As System.String
         connectionStr = "Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" & sroucedbname
-        Dim OleDbCn As New OleDbConnection()
+        Using OleDbCn As New OleDbConnection()
 
         OleDbCn.ConnectionString = connectionStr
         OleDbCn.Open()
@@ -332,6 +333,7 @@ Public Class CalRuleParamClass
                 Next
             End If
         End If
+        End Using
     End Sub
 
 
