@@ -213,6 +213,7 @@ Public Class CalcRule
         cmd.Parameters.Clear()
         cmd.CommandType = CommandType.Text
         cmd.Connection = cn
+        Try
         paramCol = New Collection
         Sql = "select * from sys_cpt_Default_countrule"
         cmd.CommandText = Sql
@@ -324,6 +325,9 @@ Public Class CalcRule
             maindb.SqlParameters.Add(defaultrule.KeyWord, Nothing, Nothing, Nothing)
             maindb.ExecSQLPara(Sql, True, "", CommandType.Text)
         Next
+        Finally
+            cn.Dispose()
+        End Try
 
     End Sub
 
@@ -417,7 +421,7 @@ Public Class CalcRule
         Dim strs() As String = Directory.GetFileSystemEntries(DirectoryPath)
         cmbRule.Items.Clear()
         If strs Is Nothing OrElse strs.Length = 0 Then
-            cmbRule.SelectedIndex = 0
+            cmbRule.SelectedIndex = -1
             Exit Sub
         End If
         For i As Integer = 0 To strs.Length - 1
@@ -749,7 +753,7 @@ Public Class CalcRule
     '更新sys_cpt_count_proper 是否增加层标识
     Private Sub Updatesys_cpt_count_proper(ByVal pid As Int32, ByVal isAddfloor As Int32)
         ' An existing entry keeps its id, KeyWord and Unit and only takes the new flag. A new
-        ' entry gets id 0 with empty text, and its flag is stored as 0 whatever value was passed.
+        ' entry gets id 0 with empty text and takes the passed flag.
         Dim tableCol As Collection = paramCol.Item("sys_cpt_count_proper")
         Dim param As sys_cpt_count_proper = Nothing
         If tableCol.Contains(CStr(pid)) = True Then
@@ -759,7 +763,7 @@ Public Class CalcRule
             param = New sys_cpt_count_proper
             param.id = 0
             param.pid = pid
-            param.isAddfloor = 0
+            param.isAddfloor = isAddfloor
             param.KeyWord = ""
             param.Unit = ""
         End If
@@ -1004,7 +1008,7 @@ Public Class CalcRule
         Dim v As String
         For i As Int32 = 1 To ItemValues.Count
             v = ItemValues.Item(i)
-            If CalcItems.Contains(formal) Then
+            If CalcItems.Contains(v) OrElse "[]()+-*×/><AB".Contains(v) Then
             Else
                 Return False
             End If
@@ -1082,9 +1086,8 @@ Public Class CalcRule
         End If
     End Sub
     ''' <summary>
-    ''' The new item has condition 0 and is added in memory under its component. Item throws if that
-    ''' component had no items in the rule file. The change is recorded by component pid, not by
-    ''' item id.
+    ''' The new item has condition 0 and is added in memory under its component, whose item group
+    ''' GetNextZDYCountStuf has made. The change is recorded by component pid, not by item id.
     ''' </summary>
     Private Sub AddZDYCountName(ByVal pid As Int32, ByVal nextid As Int32, ByVal name As String)
         Dim tc As New sys_cpt_count
@@ -1135,6 +1138,7 @@ Public Class CalcRule
         Dim itemName As String
         itemName = "自定义项目"
         Dim paraCol As Collection = paramCol.Item("sys_cpt_count")
+        If paraCol.Contains(CStr(pid)) = False Then paraCol.Add(New Collection, CStr(pid))
         Dim item As Collection = paraCol.Item(CStr(pid))
         Dim maxid As Int32 = 0
         Dim nextid As Int32 = 0
@@ -1355,6 +1359,7 @@ Public Class CalcRule
         cn.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" & ruledbname
         cn.Open()
         If Not Olecmd Is Nothing Then
+            If Olecmd.Connection IsNot Nothing Then Olecmd.Connection.Close()
             Olecmd.Dispose()
             Olecmd = Nothing
         End If

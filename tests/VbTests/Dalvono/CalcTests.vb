@@ -46,5 +46,55 @@ Namespace DalvonoTests
                 Assert.That(stored(), [Is].EqualTo(before))
             End Using
         End Sub
+
+        <Test>
+        Public Sub RuleAdjustmentOpensOnAnEmptyRuleFolder()
+            ' 计算规则调整 with the program's rule folder (计算规则) there but empty: the window opens with no rule file
+            Dim folder As String = IO.Path.Combine(Application.StartupPath, "计算规则")
+            IO.Directory.CreateDirectory(folder)
+            Try
+                Using p As New DalvonoProject(), watcher As New MessageBoxWatcher()
+                    Dim rules As Integer = -1
+                    Using t = DalvonoProject.Answer(Of DALVONO.CalcRule)(Sub(f)
+                                                                             rules = f.cmbRule.Items.Count
+                                                                             f.DialogResult = DialogResult.Cancel
+                                                                         End Sub)
+                        p.Main.ToolStripBtnCalAdust.PerformClick()
+                    End Using
+                    Assert.That(rules, [Is].EqualTo(0))
+                    Assert.That(watcher.Texts, [Is].Empty)
+                End Using
+            Finally
+                IO.Directory.Delete(folder)
+            End Try
+        End Sub
+
+        <Test>
+        Public Sub ADeductionOfSeveralItemsIsKeptForTheItem()
+            ' 计算规则调整: the rule file's tables as LoadMdb holds them (Jet can't run here) and a component listed with
+            ' its items 体积 and 模板面积; item 1 opened, its 扣减计算项目 typed as 体积+模板面积
+            Using p As New DalvonoProject(), watcher As New MessageBoxWatcher(DialogResult.No)
+                Dim color As Drawing.Color
+                Using t = DalvonoProject.Answer(Of DALVONO.CalcRule)(
+                    Sub(f)
+                        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+                        Dim tables As New Collection
+                        tables.Add(New Collection, "sys_cpt_Default_condition2")
+                        GetType(DALVONO.CalcRule).GetField("paramCol", flags).SetValue(f, tables)
+                        Dim items = CType(GetType(DALVONO.CalcRule).GetField("CalcItems", flags).GetValue(f), Collection)
+                        items.Add(1, "体积")
+                        items.Add(2, "模板面积")
+                        f.txtCurcountItem.Tag = 1
+                        f.txtcondition2.Text = "体积+模板面积"
+                        color = f.txtcondition2.BackColor
+                        f.DialogResult = DialogResult.Cancel
+                    End Sub)
+                    p.Main.ToolStripBtnCalAdust.PerformClick()
+                End Using
+                Assert.That(color, [Is].EqualTo(Drawing.SystemColors.Window))
+                ' the edit is held: closing asks whether to save it
+                Assert.That(watcher.Texts, [Is].EqualTo({"是否需要保存调整的计算规则？"}))
+            End Using
+        End Sub
     End Class
 End Namespace
