@@ -268,6 +268,10 @@ Public Class FormBegin
         ' txtPath holds the selected item's full path. It must contain a backslash and a dot, or
         ' the Substring calls below throw outside the Try.
         ProName = txtPath.Text
+        If ProName = "" Then ''没有选择工程
+            MsgBox("选择工程！", MsgBoxStyle.Information, "算量")
+            Exit Sub
+        End If
 
         If ProName = g_lastMainFile Then
             MsgBox("当前工程不能重命名！", MsgBoxStyle.Information, "算量")

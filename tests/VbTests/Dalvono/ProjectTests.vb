@@ -107,6 +107,34 @@ Namespace DalvonoTests
         End Sub
 
         <Test>
+        Public Sub RenamingWithNoProjectPickedAsksForOne()
+            ' 打开工程 → the welcome window: its first entry (打开更多工程...) picked, 重命名 from the list's menu; then the
+            ' project picked again
+            Using p As New DalvonoProject(), watcher As New MessageBoxWatcher()
+                Dim failed As Exception = Nothing
+                Dim begin As DALVONO.FormBegin = Nothing
+                Using t = DalvonoProject.Answer(Of DALVONO.FormBegin)(Sub(f)
+                                                                          begin = f
+                                                                          f.ListProj.SelectedIndex = 0
+                                                                          Try
+                                                                              f.reName.PerformClick()
+                                                                          Catch ex As Exception
+                                                                              failed = ex
+                                                                          End Try
+                                                                          f.projpathName = p.ProjectFile
+                                                                          f.reValue = 1
+                                                                          f.DialogResult = DialogResult.OK
+                                                                      End Sub)
+                    p.Main.mniOpenProj.PerformClick()
+                End Using
+                ' (the closed window and the message box it owned let go: Mono fails on them when finalized at exit)
+                begin.Dispose()
+                Assert.That(failed, [Is].Null)
+                Assert.That(watcher.Texts, [Is].EqualTo({"选择工程！"}))
+            End Using
+        End Sub
+
+        <Test>
         Public Sub ANewProjectIsMadeFromTheWelcomeWindowAndOpensAgain()
             ' 欢迎 → 新建工程 → 楼1.sdf → 工程设置 on the new project: floor 1 (增加楼层), a paper on each of the four
             ' tabs (增加图纸), the beam-end conditions (which the blank project leaves empty), then 保存
