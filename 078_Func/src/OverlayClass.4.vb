@@ -341,10 +341,9 @@ Partial Public Class OverlayClass
                         If TypeOf Obj4 Is PolyLineBlock Then
                             '-----------圓-與線-------------------
                             Dim LinePs() As PointDouble = CType(Obj4, PolyLineBlock).ps
-                            ' An element of obj without points ends the whole call. Elements of
-                            ' UnioObj not yet reached give no pieces, while pieces already added
-                            ' stay in the outputs.
-                            If LinePs Is Nothing Then Exit Sub
+                            ' An element of obj without points is skipped, and the next element
+                            ' is tested.
+                            If LinePs Is Nothing Then Continue For
 
                             For k As Integer = 0 To LinePs.Length - 2
                                 Cross = Nothing
