@@ -59,6 +59,7 @@ Partial Public Class LibGraphyClass
             g_db.SqlParameters.Add(graphyid)
             g_db.SqlParameters.Add(Math.Abs(CInt(Ds.Tables(0).Rows(i).Item("x1"))))
             If g_db.QueryInterfacePara(sql, Ds2) = False Then Exit Sub
+            If CInt(Ds.Tables(0).Rows(i).Item("x1")) <> 0 AndAlso Ds2.Tables(0).Rows.Count = 0 Then Exit Sub
 
             Dim x1 As Integer
             ' The id's sign is applied to the value read. Id 0 means coordinate 0, and its lookup
@@ -78,6 +79,7 @@ Partial Public Class LibGraphyClass
             g_db.SqlParameters.Add(graphyid)
             g_db.SqlParameters.Add(Math.Abs(CInt(Ds.Tables(0).Rows(i).Item("x2"))))
             If g_db.QueryInterfacePara(sql, Ds3) = False Then Exit Sub
+            If CInt(Ds.Tables(0).Rows(i).Item("x2")) <> 0 AndAlso Ds3.Tables(0).Rows.Count = 0 Then Exit Sub
 
             Dim x2 As Integer
             If CInt(Ds.Tables(0).Rows(i).Item("x2")) < 0 Then
@@ -94,6 +96,7 @@ Partial Public Class LibGraphyClass
             g_db.SqlParameters.Add(graphyid)
             g_db.SqlParameters.Add(Math.Abs(CInt(Ds.Tables(0).Rows(i).Item("x3"))))
             If g_db.QueryInterfacePara(sql, Ds4) = False Then Exit Sub
+            If CInt(Ds.Tables(0).Rows(i).Item("x3")) <> 0 AndAlso Ds4.Tables(0).Rows.Count = 0 Then Exit Sub
 
             Dim x3 As Integer
             If CInt(Ds.Tables(0).Rows(i).Item("x3")) < 0 Then
@@ -110,6 +113,7 @@ Partial Public Class LibGraphyClass
             g_db.SqlParameters.Add(graphyid)
             g_db.SqlParameters.Add(Math.Abs(CInt(Ds.Tables(0).Rows(i).Item("y1"))))
             If g_db.QueryInterfacePara(sql, Ds5) = False Then Exit Sub
+            If CInt(Ds.Tables(0).Rows(i).Item("y1")) <> 0 AndAlso Ds5.Tables(0).Rows.Count = 0 Then Exit Sub
 
             Dim y1 As Integer
             If CInt(Ds.Tables(0).Rows(i).Item("y1")) < 0 Then
@@ -126,6 +130,7 @@ Partial Public Class LibGraphyClass
             g_db.SqlParameters.Add(graphyid)
             g_db.SqlParameters.Add(Math.Abs(CInt(Ds.Tables(0).Rows(i).Item("y2"))))
             If g_db.QueryInterfacePara(sql, Ds6) = False Then Exit Sub
+            If CInt(Ds.Tables(0).Rows(i).Item("y2")) <> 0 AndAlso Ds6.Tables(0).Rows.Count = 0 Then Exit Sub
 
             Dim y2 As Integer
             If CInt(Ds.Tables(0).Rows(i).Item("y2")) < 0 Then
@@ -142,6 +147,7 @@ Partial Public Class LibGraphyClass
             g_db.SqlParameters.Add(graphyid)
             g_db.SqlParameters.Add(Math.Abs(CInt(Ds.Tables(0).Rows(i).Item("y3"))))
             If g_db.QueryInterfacePara(sql, Ds7) = False Then Exit Sub
+            If CInt(Ds.Tables(0).Rows(i).Item("y3")) <> 0 AndAlso Ds7.Tables(0).Rows.Count = 0 Then Exit Sub
 
             Dim y3 As Integer
             If CInt(Ds.Tables(0).Rows(i).Item("y3")) < 0 Then
