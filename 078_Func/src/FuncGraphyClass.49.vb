@@ -161,7 +161,7 @@ Partial Public Class FuncGraphyClass
         ' One Font at fontsize is built for these strings, rather than the shared font used by the
         ' labels.
         Using labelFont As New Font("宋体", fontsize)
-            g.DrawString("1", labelFont, System.Drawing.Brushes.GreenYellow, startx - Length / 5.0F - fontsize, starty + Width / 2.0F - fontsize / 20)
+            g.DrawString("1", labelFont, System.Drawing.Brushes.GreenYellow, startx - Length / 5.0F - fontsize, starty + Width / 2.0F - fontsize / 2)
             g.DrawString("1", labelFont, System.Drawing.Brushes.GreenYellow, startx + Length / 5.0F, starty + Width / 2.0F - fontsize / 2)
             g.DrawString("2|", labelFont, System.Drawing.Brushes.GreenYellow, startx - fontsize / 2, starty - fontsize * 2)
             g.DrawString("2|", labelFont, System.Drawing.Brushes.GreenYellow, startx - fontsize / 2, starty + Width + 5)
