@@ -210,8 +210,6 @@ Partial Public Class FuncGraphyClass
         ' For example, 290 units across 400 pixels gives 290 / 300 ≈ 0.97. The larger axis rate
         ' wins so both directions fit.
         Rate = CSng(ZDYlength / (pnlshow.Width * 3 / 4))
-        ' Later code divides by Rate, so a zero extent falls back to 1.
-        If Rate = 0 Then Rate = 1
         Dim rate2 As Single = ZDYwidth / (pnlshow.Height * 3 / 4)
         If rate2 > Rate Then
             Rate = rate2
@@ -225,6 +223,8 @@ Partial Public Class FuncGraphyClass
             b = a / 5
             c = b / 2
         End If
+        ' Later code divides by Rate, so when both extents are zero it falls back to 1.
+        If Rate = 0 Then Rate = 1
         pnlshow.Refresh()
     End Sub
 
