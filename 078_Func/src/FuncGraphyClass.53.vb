@@ -279,10 +279,12 @@ Partial Public Class FuncGraphyClass
         End If
 
 
-        For n As Integer = 0 To TextBox.Length - 1
-            pnlshow.Controls.Add(TextBox(n))
-            textCol.Add(TextBox(n))
-        Next
+        If TextBox IsNot Nothing Then
+            For n As Integer = 0 To TextBox.Length - 1
+                pnlshow.Controls.Add(TextBox(n))
+                textCol.Add(TextBox(n))
+            Next
+        End If
         ' g is disposed here, so the field must hold a new Graphics before the next drawing
         ' call.
         g.Dispose()
