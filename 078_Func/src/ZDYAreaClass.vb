@@ -236,7 +236,7 @@ Public Class ZDYAreaClass
                 Dim etotalangle As Double = 360
                 Dim j As Integer
                 j = CInt(pubparams.Tables(0).Rows(i).Item("x1"))
-                eradius = CDbl(xyList(j - 1)) / 2
+                eradius = CDbl(xyList(j - 1))
                 If JXAngle <> -1 Then
                     Dim extPt As PointDouble = ComponentMath.GetExtendPt(pt, JXAngle, 100)
                     einsertpt = ComponentMath.GetJXPt(pt, extPt, einsertpt)
@@ -975,6 +975,7 @@ Public Class ZDYAreaClass
     Public Shared Sub GetValueId(ByVal value As Single, ByRef param() As ZDYPapram, ByRef id As Integer, ByVal mapid As Integer, ByVal isx As Integer)
         Dim ppppp As ZDYPapram
         If Math.Abs(value - 0) > 0.1 Then
+            value = Math.Abs(value)
             If Not IsSameValue(param, value, isx, id) Then
                 id = GetNextIdbyPid(mapid)
                 If param Is Nothing Then
