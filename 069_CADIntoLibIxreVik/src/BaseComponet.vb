@@ -2645,7 +2645,7 @@ Public MustInherit Class BaseComponet
                 Dim endangle As Double = 360
                 Dim val As Integer
                 val = CInt(Tempdb.Tables(0).Rows(i).Item("x1"))
-                radius = CDbl(value.Item(val - 1)) / 2
+                radius = CDbl(value.Item(val - 1))
                 If JXAngle <> -1 Then
                     Dim tempx As PointDouble
                     tempx = GetExtendPt(pt, JXAngle, 100)

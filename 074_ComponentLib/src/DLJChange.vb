@@ -561,6 +561,7 @@ Public Class DLJChange
     ''' </summary>
     Private Sub GetValueId(ByVal value As Single, ByRef param() As ZDYPapram, ByRef id As Integer, ByVal mapid As Integer, ByVal isx As Integer)
         If Math.Abs(value - 0) > 0.1 Then
+            value = Math.Abs(value)
             If Not IsSameValue(param, value, isx, id) Then
                 ' The new id is max+1 read from the database, so its row must be written
                 ' before the next call or two values would get the same id. The insert below

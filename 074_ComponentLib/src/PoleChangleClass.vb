@@ -783,6 +783,7 @@ Public Class PoleChangleClass
     ''' </summary>
     Private Sub GetValueId(ByVal value As Single, ByRef param() As ZDYPapram, ByRef id As Integer, ByVal mapid As Integer, ByVal isx As Integer)
         If Math.Abs(value - 0) > 0.1 Then
+            value = Math.Abs(value)
             If Not IsSameValue(param, value, isx, id) Then
 
                 id = GetNextIdbyPid(mapid)
@@ -1250,7 +1251,7 @@ Public Class PoleChangleClass
             ElseIf CInt(result.Tables(0).Rows(i)("IsLine")) = 3 Then
                 Dim pt1 As PointDouble = pt, R1 As Double = 0, R2 As Double = 0, Angle1 As Double = 360, value As Integer
                 value = result.Tables(0).Rows(i)("x1")
-                R1 = CDbl(ParamValues(value - 1)) / 2
+                R1 = CDbl(ParamValues(value - 1))
                 If JXAngle <> -1 Then '获取基于角度的点
                     Dim JXptAftrR As PointDouble   '基于半径，角度为JXAngle的点
                     JXptAftrR = GetExtendPt(pt, JXAngle, 100)
