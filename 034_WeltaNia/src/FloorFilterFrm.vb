@@ -322,7 +322,7 @@ Public Class FloorFilterFrm
                 Else
                     If i - 1 > fromlay Then
                         If i - 1 = 0 Then
-                            floors.Add(CStr(fromlay))
+                            If fromlay < -1 Then floors.Add(fromlay & "~" & i - 2) Else floors.Add(CStr(fromlay))
                         Else
                             floors.Add(fromlay & "~" & i - 1)
                         End If

@@ -645,7 +645,7 @@ Public Class SetGuiZeForm
                 Else
                     If i - 1 > currLayer Then
                         If i - 1 = 0 Then
-                            floors.Add(CStr(currLayer))
+                            If currLayer < -1 Then floors.Add(currLayer & "~" & i - 2) Else floors.Add(CStr(currLayer))
                         Else
                             floors.Add(currLayer & "~" & i - 1)
                         End If

@@ -404,7 +404,7 @@ Public Class SetGuiZeForm
                     If (iflr - 1) > Range_flrfrom Then
                         ' Keeps a label from ending at floor 0, which does not exist.
                         If (iflr - 1) = 0 Then
-                            floors.Add(CStr(Range_flrfrom))
+                            If Range_flrfrom < -1 Then floors.Add(Range_flrfrom & "~" & (iflr - 2)) Else floors.Add(CStr(Range_flrfrom))
                         Else
                             floors.Add(Range_flrfrom & "~" & (iflr - 1))
                         End If
