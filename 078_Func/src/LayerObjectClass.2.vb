@@ -456,19 +456,7 @@ Partial Public Class LayerObjectClass
             End If
         ElseIf TypeOf obj1 Is ArcBlock Then
             If TypeOf obj2 Is PolyLineBlock Then
-                Dim ArcOPt As PointDouble
-                Dim ArcRadius As Double
-                Dim EndAng As Double
-                Dim StartAng As Double
-                Dim InterSecPt As PointDouble()
-                InterSecPt = Nothing
-                ArcOPt = ComponentMath.GetOriginPtByMbr(obj1.DblMbr)
-                ArcRadius = ComponentMath.GetRadiusByMbr(obj1.DblMbr)
-                EndAng = 360 - CType(obj1, ArcBlock).EndAng
-                StartAng = 360 - CType(obj1, ArcBlock).StartAng
-                ComponentMath.GetArcLineIntersectPt(CType(obj2, PolyLineBlock).ps(0), CType(obj2, PolyLineBlock).ps(1), ArcOPt, ArcRadius, EndAng, StartAng, InterSecPt)
-                If InterSecPt Is Nothing OrElse InterSecPt.Length = 0 Then Return Nothing
-                CrossPt = InterSecPt(0)
+                Return GetTowGraphyPt(obj2, obj1)
             ElseIf TypeOf obj2 Is ArcBlock Then
                 Dim InterSecPt As PointDouble()
                 Dim OPt As PointDouble
