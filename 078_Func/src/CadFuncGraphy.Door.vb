@@ -15,6 +15,7 @@ Partial Public Class FuncGraphyClass
         Dim StartPtX As Single = CenterPt.X - Length / 3
         Dim StartPtY As Single = CenterPt.Y - Width / 3
 
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         Dim i As Integer
         ' Box i shows sizes(i - 1) and is added to textCol in the same order, so the one-based
@@ -102,6 +103,7 @@ Partial Public Class FuncGraphyClass
         Dim StartPtY As Single = CenterPt.Y - Width / 3
 
 
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         For i = 1 To 2
             Dim tempText As New TextBox
@@ -155,6 +157,7 @@ Partial Public Class FuncGraphyClass
         Dim StartPtX As Single = CenterPt.X - Length / 3
         Dim StartPtY As Single = CenterPt.Y - Width / 3
 
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
 
         Dim tempText As New TextBox
@@ -205,6 +208,7 @@ Partial Public Class FuncGraphyClass
         Dim StartPtX As Single = CenterPt.X - Length / 3
         Dim StartPtY As Single = CenterPt.Y - Width / 3
 
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         Dim i As Integer
         For i = 1 To 3
@@ -275,6 +279,7 @@ Partial Public Class FuncGraphyClass
 
         Dim StartPtX As Single = CenterPt.X - Length / 3
         Dim StartPtY As Single = CenterPt.Y - Width / 3
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         Dim i As Integer
         For i = 1 To 2
@@ -324,6 +329,7 @@ Partial Public Class FuncGraphyClass
 
         Dim StartPtX As Single = CenterPt.X - Length / 3
         Dim StartPtY As Single = CenterPt.Y - Width / 3
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
         Dim i As Integer
         For i = 1 To 4
@@ -384,6 +390,7 @@ Partial Public Class FuncGraphyClass
         Dim StartPtY As Single = CenterPt.Y - Width / 2
         ' This view adds no size boxes. Clearing the panel removes those left by a previously
         ' drawn symbol.
+        ClearPanelBoxes(pnlshow)
         pnlshow.Controls.Clear()
 
         Dim WhitePen As New Pen(Color.White, 5)
