@@ -20,10 +20,10 @@ Public Class CPT3DViewClass
     Private ReShowFids() As Integer '要重新绘制的fid
     ''' <summary>
     ''' Fills layerData with one entry per layer fno, keyed by the fno as a string, each holding the
-    ''' paper ids whose floor range covers FloorNum. The entries are added to what is already there;
-    ''' nothing is cleared here.
+    ''' paper ids whose floor range covers FloorNum. What an earlier call left is cleared first.
     ''' </summary>
     Private Sub GetLayerData(ByVal FloorNum As Integer, ByVal IsAxes As Boolean)
+        layerData.Clear()
         Dim oDs As DataSet = Nothing
         Dim sSql As String = ""
 
@@ -199,7 +199,6 @@ Public Class CPT3DViewClass
         End If
 
         curFloorNum = FloorNum
-        layerData.Clear()
         GetLayerData(FloorNum, False)
         CalcByFno(PoleClass.MFno, New PoleClass)
         CalcByFno(YXClass.MFno, New YXClass)
@@ -248,7 +247,6 @@ Public Class CPT3DViewClass
         End If
 
         curFloorNum = FloorNum
-        layerData.Clear()
         GetLayerData(FloorNum, False)
 
         Dim Arr As Integer
