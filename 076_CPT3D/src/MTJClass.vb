@@ -45,18 +45,10 @@ Public Class MTJClass
             ' bottom of -1600 give H=600/div and Z=-1600/div.
             Dim H As String = "H=" & (updheight - bdheight) / div & ";"
             Dim Z As String = "Z=" & bdheight / div & ";"
-            Dim ply As PolyLineBlock
             ' Only SLAB types emit an element; other types draw nothing.
             Select Case gtype
                 Case GraphyType.SLAB
-                    If TypeOf obj Is PolyLineBlock Then
-                        ply = obj
-                        ' A polyline with fewer than two points is skipped.
-                        If ply.ps.Length < 2 Then Exit Sub
-                        Cad3D.AddBuildingElement(mtjinfo & "T=IfcPlate;" & H & Z & structx)
-                    ElseIf TypeOf obj Is UnionBlock Then
-                        Cad3D.AddBuildingElement(mtjinfo & "T=IfcPlate;" & H & Z & structx)
-                    End If
+                    Cad3D.AddBuildingElement(mtjinfo & "T=IfcPlate;" & H & Z & structx)
             End Select
         End If
     End Sub
