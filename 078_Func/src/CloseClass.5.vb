@@ -322,7 +322,9 @@ Partial Public Class CloseClass
                 tmp.LinePs2.Pt = ddpt
                 tmp.LinePs2.fno = fno
                 tmp.LinePs2.fid = wallfids(i)
-                If AllPsIndexOf(AllPs, resultPt) = -1 OrElse AllPsIndexOf(AllPs, ddpt) = -1 Then Return
+                Dim fid1 As Integer = AllPsIndexOf(AllPs, resultPt)
+                Dim fid2 As Integer = AllPsIndexOf(AllPs, ddpt)
+                If fid1 = -1 OrElse fid2 = -1 Then Return
                 DataPs.Add(tmp)
 
                 Dim AngleTmp As New Angle
@@ -333,13 +335,10 @@ Partial Public Class CloseClass
                 AngleTmp.d = GetLineAngle(AngleTmp.LinePs2.Pt, AngleTmp.LinePs1.Pt)
                 ' Unlike Check3, no point is added to AllPs here. resultPt and ddpt must already be
                 ' listed, or nothing is added.
-                Dim fid1 As Integer = AllPsIndexOf(AllPs, AngleTmp.LinePs1.Pt)
-                If fid1 = -1 Then Return
                 LinkPsAngle(fid1).Add(AngleTmp)
 
-                fid1 = AllPsIndexOf(AllPs, AngleTmp.LinePs2.Pt)
                 AngleTmp.d = GetLineAngle(AngleTmp.LinePs1.Pt, AngleTmp.LinePs2.Pt)
-                LinkPsAngle(fid1).Add(AngleTmp)
+                LinkPsAngle(fid2).Add(AngleTmp)
                 Return
             End If
         Next
