@@ -391,21 +391,7 @@ Public Class DBOperationClass
     ''' The order id is counted within one class, pid, of pub_cpt_item; an empty class gives 1.
     ''' </summary>
     Public Shared Function GetNextPub_cpt_itemOrderid(ByVal pid As Integer) As Integer
-        Dim rs As DataSet = Nothing
-        Dim sql As String = "select max(orderid) from pub_cpt_item  where pid=?"
-        g_db.SqlParameters.Clear()
-        g_db.SqlParameters.Add(pid)
-        If Not g_db.QueryInterfacePara(sql, rs, "查询公共构件表出错!") Then Return 1
-        If Convert.IsDBNull(rs.Tables(0).Rows(0)(0)) Then
-            rs.Dispose()
-            rs = Nothing
-            Return 1
-        End If
-
-        Dim nextorderid As Integer = CInt(rs.Tables(0).Rows(0)(0)) + 1
-        rs.Dispose()
-        rs = Nothing
-        Return nextorderid
+        Return GetNextOrderid(pid, "pub_cpt_item")
     End Function
     ''' <summary>
     ''' Order ids for instances are counted per paper and per component class. The first query finds
