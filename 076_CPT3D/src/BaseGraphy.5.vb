@@ -32,20 +32,10 @@ Partial Public Class BaseGraphy
         wline.downhight0 = dheight : wline.downhight1 = dheight
         wline.uphight0 = hbg10 : wline.uphight1 = hbg20
         Dim maxuphight As Integer
-        ' When both top heights are equal, H is the height above the sill; e.g. 3000 and dheight
-        ' 900 give H = 2100, written as "H=2.1". Otherwise H is the larger top height less the
-        ' sill. CInt rounds a fraction to the nearest integer, with halves going to the even
-        ' one.
-        If uHeight1 = uheight2 Then
-            maxuphight = CInt(uHeight1 - dheight)
-            uHeight1 = 0
-            uheight2 = 0
-        Else
-            maxuphight = CInt(Math.Max(uHeight1, uheight2) - dheight)
-            uHeight1 -= dheight
-            uheight2 -= dheight
-
-        End If
+        ' H is the larger top height less the sill; e.g. 3000 and dheight 900 give H = 2100,
+        ' written as "H=2.1". CInt rounds a fraction to the nearest integer, with halves going to
+        ' the even one.
+        maxuphight = CInt(Math.Max(uHeight1, uheight2) - dheight)
 
         ' The descriptor is a list of KEY=value pairs ended by ";", so no value may contain ";".
         ' Numbers are turned into text with the current culture, so the reader must use the same

@@ -93,12 +93,11 @@ Partial Public Class BaseGraphy
         ' example, tops of 2400 and 2400 with dheight 900 give H=1.5, CZ1=0, CZ2=0. With unequal
         ' tops, H is the higher top less dheight and CZ holds each top less dheight. For example,
         ' 2400 and 2700 give H=1.8, CZ1=1.5, CZ2=1.8.
+        tempheight = CInt(Math.Max(uHeight1, uheight2) - dheight)
         If uHeight1 = uheight2 Then
-            tempheight = CInt((uHeight1 - dheight))
             uHeight1 = 0
             uheight2 = 0
         Else
-            tempheight = CInt(Math.Max(uHeight1, uheight2) - dheight)
             uHeight1 = uHeight1 - dheight
             uheight2 = uheight2 - dheight
         End If

@@ -230,15 +230,13 @@ Partial Public Class WallClass
         wply = MemoryProperDataClass.GetWallPlyByType(gyeg.type)
         GetWallUDHeight(fno, fid, uHeight1, uHeight2, dHeight, ps1, ps2)
 
-        Dim o As Double
+        Dim o As Double = Math.Max(uHeight1, uHeight2) - dHeight
         '判断坡屋面
         If uHeight1 = uHeight2 Then
-            o = uHeight1 - dHeight
             uHeight1 = 0
             uHeight2 = 0
         Else
             '坡屋面
-            o = Math.Max(uHeight1, uHeight2) - dHeight
             uHeight1 = uHeight1 - dHeight
             uHeight2 = uHeight2 - dHeight
         End If
