@@ -59,6 +59,7 @@ Partial Public Class FormImpProj
         RemoveHandler destCad.ComponentLeftClick, AddressOf DestComponentLeftClick
         destCad.ReBindPanel(pnlMain)
         srcCad = Nothing
+        If srcDb IsNot Nothing Then srcDb.Dispose()
     End Sub
 
     Private Sub tabMain_SelectedIndexChanged(sender As Object, e As EventArgs) Handles tabMain.SelectedIndexChanged
@@ -139,6 +140,7 @@ Partial Public Class FormImpProj
         If Not OpenProj() Then
             Me.ButtonPoint.Enabled = False
             srcCad = Nothing
+            srcFileName = ""
         Else
             Me.ButtonPoint.Enabled = True
             AddHandler srcCad.ComponentLeftClick, AddressOf SrcComponentLeftClick
@@ -572,6 +574,7 @@ NoData:
                 dlg.SetProgress("正在打开图纸" & CInt(dlg.GetCurProgress()) & "%", v)
                 ssql = "select fno from prj_layer_fno order by id"
                 If srcDb.QueryInterfacePara(ssql, dsData1, "查询图层信息出错") = False Then
+                    dlg.EndProgress()
                     Return False
                 End If
                 For Each row2 In dsData1.Tables(0).Rows
@@ -582,7 +585,9 @@ NoData:
                 Next
             Next
         Catch ex As Exception
+            MsgBox(ex.Message)
             dlg.EndProgress()
+            Return False
         End Try
         dlg.EndProgress()
         srcCad.Repaint(1)
@@ -926,6 +931,7 @@ NoData:
         Catch ex As Exception
             MsgBox(ex.Message)
             mData.EndProgress()
+            Return
         End Try
         mData.EndProgress()
         MsgBox("导入成功!")

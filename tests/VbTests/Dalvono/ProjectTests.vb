@@ -160,5 +160,56 @@ Namespace DalvonoTests
                 Assert.That(watcher.Texts, [Is].Empty)
             End Using
         End Sub
+
+        <Test>
+        Public Sub MergingAProjectOpensItAgainAfterAFailedOpenAndPutsItsGridAtTheTarget()
+            ' the project to merge: a copy of this one with its grid (axes 1 and 2 at x 1000 and 7000, A and B at y 2000
+            ' and 6500), saved; its empty drawing (CadEmpty.DAM) is missing at first
+            Using p As New DalvonoProject(), watcher As New MessageBoxWatcher()
+                p.DrawAxes()
+                p.Main.mniSave.PerformClick()
+                ' (a write that commits the project database, as 工程设置's makes)
+                p.Exec("update prj_project set name=name")
+                Dim source As String = IO.Path.Combine(p.SysPath, "Project", "源")
+                IO.Directory.CreateDirectory(source)
+                For Each f In IO.Directory.GetFiles(IO.Path.GetDirectoryName(p.ProjectFile))
+                    If Not f.EndsWith("-journal") Then IO.File.Copy(f, IO.Path.Combine(source, If(f.EndsWith(".sdf"), "源.sdf", IO.Path.GetFileName(f))))
+                Next
+                IO.File.Move(IO.Path.Combine(source, "CadEmpty.DAM"), IO.Path.Combine(p.SysPath, "CadEmpty.DAM"))
+                Dim opened As New List(Of Boolean)
+                Dim failed As Exception = Nothing
+                ' 工程合并: 打开工程 on it (named with a backslash before the file, as the program splits it), which fails;
+                ' the file put back, 打开工程 on it again; then the grid (轴网) ticked, 选择基准点: its point (1000, 2000), then
+                ' the target (21000, 2000) in this project
+                Using files As New FileDialogDriver(source & "\源.sdf", source & "\源.sdf"),
+                      t = DalvonoProject.Answer(Of DALVONO.FormImpProj)(
+                          Sub(f)
+                              Try
+                                  f.ButtonOpen.PerformClick()
+                                  opened.Add(f.ButtonPoint.Enabled)
+                                  IO.File.Move(IO.Path.Combine(p.SysPath, "CadEmpty.DAM"), IO.Path.Combine(source, "CadEmpty.DAM"))
+                                  f.ButtonOpen.PerformClick()
+                                  opened.Add(f.ButtonPoint.Enabled)
+                                  Dim src = CType(GetType(DALVONO.FormImpProj).GetField("srcCad", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f), CadLib.CadCore)
+                                  src.Lock()
+                                  f.TreeViewCom.Nodes(0).Nodes(0).Checked = True
+                                  f.ButtonPoint.PerformClick()
+                                  ComponentLibTests.ToolInput.Click(src, New CadLib.PointDouble(1000, 2000))
+                                  ComponentLibTests.ToolInput.Click(p.Cad, New CadLib.PointDouble(21000, 2000))
+                              Catch ex As Exception
+                                  failed = ex
+                              End Try
+                              f.Close()
+                          End Sub)
+                    p.Main.BtnPrjUnion.PerformClick()
+                End Using
+                Assert.That(failed, [Is].Null)
+                Assert.That(opened, [Is].EqualTo({False, True}))
+                Assert.That(watcher.Texts, [Is].EqualTo({"载入图层数据不成功", "导入成功!"}))
+                ' the copied grid moved by (20000, 0): beside this project's own
+                Dim starts = p.Objects(p.PaperLayer(0, 1)).Values.Select(Function(a) a.Value.caption & "@" & CType(a.Key, CadLib.PolyLineBlock).ps(0).X & "," & CType(a.Key, CadLib.PolyLineBlock).ps(0).Y)
+                Assert.That(starts, [Is].EquivalentTo({"1@1000,2000", "2@7000,2000", "A@1000,2000", "B@1000,6500", "1@21000,2000", "2@27000,2000", "A@21000,2000", "B@21000,6500"}))
+            End Using
+        End Sub
     End Class
 End Namespace
