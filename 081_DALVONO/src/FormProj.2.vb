@@ -323,7 +323,7 @@ Partial Public Class FormProj
         g_Projectdb.SqlParameters.Add(TQQType, Nothing, Nothing, Nothing)
         g_Projectdb.SqlParameters.Add(floorNum, Nothing, Nothing, Nothing)
         g_Projectdb.SqlParameters.Add(floorNum, Nothing, Nothing, Nothing)
-        g_Projectdb.QueryInterfacePara(sql, ds, "")
+        If Not g_Projectdb.QueryInterfacePara(sql, ds, "") Then Return ""
         ' When no row matches, the result is "". GetInsIds also uses "" for a floor missing from
         ' the grids, so such a floor counts as unchanged. When several rows match, the first one
         ' returned is used.
@@ -376,7 +376,7 @@ Partial Public Class FormProj
             sql = "select a.id from ins_cpt_item a,ins_cpt_item_property b where a.pid=? and a.id=b.pid and b.name='砼强度' and b.value='随工程设置'"
             g_Projectdb.SqlParameters.Clear()
             g_Projectdb.SqlParameters.Add(cpt_Item_PId, Nothing, Nothing, Nothing)
-            g_Projectdb.QueryInterfacePara(sql, ds2, "")
+            If Not g_Projectdb.QueryInterfacePara(sql, ds2, "") Then Continue For
             If ds2.Tables(0).Rows.Count() = 0 Then Continue For
             Dim oldLength As Integer = 0
             ' The array grows by the row count of each query, and new ids start at the old length.
