@@ -345,7 +345,7 @@ Partial Public Class FormProj
             layerTo = Getlayerto(CStr(grdfloor.Rows(i).Cells(0).Value))
             ' The first row whose range covers floorNum wins, and 0 is returned when none does.
             If layerFrom <= floorNum AndAlso layerTo >= floorNum Then '如果存在这样的一个层段 
-                GetFloorHeight = CInt(grdfloor.Rows(i).Cells(1).Value)
+                GetFloorHeight = CInt(grdfloor.Rows(i).Cells(2).Value)
                 Exit Function
             End If
         Next
@@ -360,11 +360,11 @@ Partial Public Class FormProj
     ''' <remarks></remarks>
     Private Sub BtnDelFloor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnDelFloor.Click
         ' The foundation row and floor 1 cannot be removed because floor 1 supplies the base level
-        ' for every elevation. A range starting at 1 passes this check.
+        ' for every elevation. A range starting at 1 counts as floor 1.
         If CStr(grdfloor.CurrentRow.Cells(0).Value).Contains("基础层") Then
             MsgBox("不能删除基础层！", MsgBoxStyle.OkOnly)
             Exit Sub
-        ElseIf CStr(grdfloor.CurrentRow.Cells(0).Value) = "1" Then
+        ElseIf IsFirstFloor(CStr(grdfloor.CurrentRow.Cells(0).Value)) Then
             MsgBox("不能删除1层！", MsgBoxStyle.OkOnly)
             Exit Sub
         Else

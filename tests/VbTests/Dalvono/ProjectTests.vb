@@ -211,5 +211,27 @@ Namespace DalvonoTests
                 Assert.That(starts, [Is].EquivalentTo({"1@1000,2000", "2@7000,2000", "A@1000,2000", "B@1000,6500", "1@21000,2000", "2@27000,2000", "A@21000,2000", "B@21000,6500"}))
             End Using
         End Sub
+
+        <Test>
+        Public Sub DeletingTheFloorRangeThatStartsAtFloor1IsRefused()
+            ' floors 1 and 2 set as one row (1~2): floor 1 gives the base level of every elevation
+            Using p As New DalvonoProject(Sub(db) DalvonoProject.Exec(db, "update prj_floor set floorNum='1~2'")),
+                  watcher As New MessageBoxWatcher()
+                Dim floors As New List(Of String)
+                Using t = DalvonoProject.Answer(Of DALVONO.FormProj)(
+                    Sub(f)
+                        ' 楼层设置: the row 1~2 picked, 删除楼层
+                        f.TabControl1.SelectedTab = f.TabPage4
+                        f.grdfloor.CurrentCell = f.grdfloor.Rows(0).Cells(0)
+                        f.BtnDelFloor.PerformClick()
+                        floors.AddRange(f.grdfloor.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(0).Value)))
+                        f.DialogResult = DialogResult.Cancel
+                    End Sub)
+                    p.Main.mniProjInfo.PerformClick()
+                End Using
+                Assert.That(watcher.Texts, [Is].EqualTo({"不能删除1层！"}))
+                Assert.That(floors, [Is].EqualTo({"1~2"}))
+            End Using
+        End Sub
     End Class
 End Namespace
