@@ -111,8 +111,8 @@ Partial Public Class FormProj
         ' No column list is given, so the four values must follow the table's own column order.
         sql = "insert into prj_cpt_GirderTJ  values (?,?,?,?)"
         g_Projectdb.SqlParameters.Clear()
-        ' CInt and CSng throw on text that isn't numeric; IsRightData checks txthntqd, txtxs and
-        ' txtpj before saving.
+        ' CInt and CSng throw on text that isn't numeric; IsRightData checks txthntqd, txtxs,
+        ' txtpj and txtbjcs before saving.
         g_Projectdb.SqlParameters.Add(CInt(txthntqd.Text))
         g_Projectdb.SqlParameters.Add(CSng(txtxs.Text))
         g_Projectdb.SqlParameters.Add(CSng(txtpj.Text))
@@ -339,6 +339,11 @@ Partial Public Class FormProj
         If Not IsNumeric(txtpj.Text) Then
             MsgBox("坡角(度数)不对", MsgBoxStyle.Information, "算量")
             txtpj.Focus()
+            Return False
+        End If
+        If Not IsNumeric(txtbjcs.Text) Then
+            MsgBox("边界参数不对", MsgBoxStyle.Information, "算量")
+            txtbjcs.Focus()
             Return False
         End If
 

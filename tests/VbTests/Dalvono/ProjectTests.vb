@@ -233,5 +233,35 @@ Namespace DalvonoTests
                 Assert.That(floors, [Is].EqualTo({"1~2"}))
             End Using
         End Sub
+
+        <Test>
+        Public Sub SavingWithTheBoundaryParameterEmptyIsRefused()
+            ' a project whose 工程设置 saved its floors (floor 1 above the foundation floor) and beam-end conditions
+            Using p As New DalvonoProject(Sub(db)
+                                              DalvonoProject.Exec(db, "update prj_floor set tqd='C30'")
+                                              DalvonoProject.Exec(db, "insert into prj_floor (floorNum, floorheight, ldm_height, tqd) values ('基础层', 1000, 0, 'C30')")
+                                              DalvonoProject.Exec(db, "insert into prj_cpt_GirderTJ (hntqd, xs, pj, bjcs) values (30, 1.5, 45, 500)")
+                                          End Sub),
+                  watcher As New MessageBoxWatcher()
+                Dim failed As Exception = Nothing
+                Using t = DalvonoProject.Answer(Of DALVONO.FormProj)(
+                    Sub(f)
+                        ' 梁头计算条件: 边界参数 cleared, then 保存
+                        f.txtbjcs.Text = ""
+                        Try
+                            f.btnSave.PerformClick()
+                        Catch ex As Exception
+                            failed = ex
+                        End Try
+                        If Not f.IsDisposed Then f.DialogResult = DialogResult.Cancel
+                    End Sub)
+                    p.Main.mniProjInfo.PerformClick()
+                End Using
+                Assert.That(failed, [Is].Null)
+                Assert.That(watcher.Texts, [Is].EqualTo({"边界参数不对"}))
+                Dim girder As DataRow = p.Rows("select hntqd, xs, pj, bjcs from prj_cpt_GirderTJ")(0)
+                Assert.That({CDbl(girder("hntqd")), CDbl(girder("xs")), CDbl(girder("pj")), CDbl(girder("bjcs"))}, [Is].EqualTo({30, 1.5, 45, 500}))
+            End Using
+        End Sub
     End Class
 End Namespace
