@@ -248,7 +248,7 @@ Partial Public Class FormProj
             If grdpaper2.CurrentCell.ColumnIndex = 1 Then
                 ' When a start floor is picked and the end is still empty, the end copies the
                 ' start, giving a one-floor range.
-                If grdpaper2.CurrentRow.Cells(2).Value Is Nothing OrElse CType(grdpaper2.CurrentCell.Value, String) = "" Then
+                If grdpaper2.CurrentRow.Cells(2).Value Is Nothing OrElse CType(grdpaper2.CurrentRow.Cells(2).Value, String) = "" Then
                     grdpaper2.CurrentRow.Cells(2).Value = grdpaper2.CurrentCell.Value
                 End If
             End If
@@ -258,7 +258,7 @@ Partial Public Class FormProj
             dgv.CurrentCell.Value = ComboFloor.Text
 
             If dgv.CurrentCell.ColumnIndex = 1 Then
-                If dgv.CurrentRow.Cells(2).Value Is Nothing OrElse CType(dgv.CurrentCell.Value, String) = "" Then
+                If dgv.CurrentRow.Cells(2).Value Is Nothing OrElse CType(dgv.CurrentRow.Cells(2).Value, String) = "" Then
                     dgv.CurrentRow.Cells(2).Value = dgv.CurrentCell.Value
                 End If
 
@@ -317,6 +317,7 @@ Partial Public Class FormProj
         If IsCrossfloor(CType(floorfrom, Integer), CType(floorto, Integer), CType(ComboFloor.Parent, DataGridView), CType(ComboFloor.Parent, DataGridView).CurrentRow.Index) = True Then
             Me.labMsg.Text = "楼层交叉"
             Me.IsRight = False
+            Exit Sub
         Else
             Me.labMsg.Text = ""
         End If
@@ -420,12 +421,11 @@ Partial Public Class FormProj
             If i = index Then Continue For
             fromfloor = PaperClass.Getlayerfrom(CType(Me.grdfloor.Rows(i).Cells(0).Value, String)) '多个楼列表
             tofloor = PaperClass.Getlayerto(CType(Me.grdfloor.Rows(i).Cells(0).Value, String))
-            If fromfloor > layerto Or tofloor < layerfrom Then
-                Return False
-            Else
+            If Not (fromfloor > layerto Or tofloor < layerfrom) Then
                 Return True
             End If
         Next
+        Return False
     End Function
 
     ''' <summary>

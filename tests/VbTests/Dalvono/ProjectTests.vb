@@ -263,5 +263,67 @@ Namespace DalvonoTests
                 Assert.That({CDbl(girder("hntqd")), CDbl(girder("xs")), CDbl(girder("pj")), CDbl(girder("bjcs"))}, [Is].EqualTo({30, 1.5, 45, 500}))
             End Using
         End Sub
+
+        <Test>
+        Public Sub AFloorNumberTakenByALaterRowIsRefused()
+            ' floors 4 to 1 above the foundation floor, each its own row
+            Using p As New DalvonoProject(Sub(db)
+                                              DalvonoProject.Exec(db, "delete from prj_floor")
+                                              For Each floor As String In {"4", "3", "2", "1", "基础层"}
+                                                  DalvonoProject.Exec(db, "insert into prj_floor (floorNum, floorheight, ldm_height, tqd) values ('" & floor & "', 3000, 0, 'C30')")
+                                              Next
+                                          End Sub),
+                  watcher As New MessageBoxWatcher()
+                Dim floors As New List(Of String)
+                Using t = DalvonoProject.Answer(Of DALVONO.FormProj)(
+                    Sub(f)
+                        ' 楼层设置: floor 4's number typed over as 2, which the row of floor 2 holds
+                        f.TabControl1.SelectedTab = f.TabPage4
+                        f.grdfloor.CurrentCell = f.grdfloor.Rows(0).Cells(0)
+                        f.grdfloor.BeginEdit(True)
+                        f.grdfloor.EditingControl.Text = "2"
+                        f.grdfloor.EndEdit()
+                        floors.AddRange(f.grdfloor.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(0).Value)))
+                        f.DialogResult = DialogResult.Cancel
+                    End Sub)
+                    p.Main.mniProjInfo.PerformClick()
+                End Using
+                Assert.That(watcher.Texts, [Is].EqualTo({"有楼层交叉"}))
+                Assert.That(floors, [Is].EqualTo({"4", "3", "2", "1", "基础层"}))
+            End Using
+        End Sub
+
+        <Test>
+        Public Sub APaperRangeOverTheFloorOfAnotherPaperIsNotSaved()
+            ' floors 3 to 1 above the foundation floor; the 轴网 paper on floor 2
+            Using p As New DalvonoProject(Sub(db)
+                                              DalvonoProject.Exec(db, "delete from prj_floor")
+                                              For Each floor As String In {"3", "2", "1", "基础层"}
+                                                  DalvonoProject.Exec(db, "insert into prj_floor (floorNum, floorheight, ldm_height, tqd) values ('" & floor & "', 3000, 0, 'C30')")
+                                              Next
+                                              DalvonoProject.Exec(db, "update prj_paper set layerfrom=2, layerto=2 where pid=0")
+                                              DalvonoProject.Exec(db, "insert into prj_cpt_GirderTJ (hntqd, xs, pj, bjcs) values (30, 1.5, 45, 500)")
+                                          End Sub),
+                  watcher As New MessageBoxWatcher()
+                Using t = DalvonoProject.Answer(Of DALVONO.FormProj)(
+                    Sub(f)
+                        ' 图纸设置 → 轴网: 增加图纸 (it starts at 基础层), its end floor picked as 3 from the list, then 保存
+                        f.TabControl1.SelectedTab = f.TabPage2
+                        f.tabPaper.SelectedTab = f.TabPage9
+                        f.BtnPaperAdd.PerformClick()
+                        ' (the grid keeps its rows by floor, highest first)
+                        Dim added As Integer = f.grdPaper.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells(1).Value) = "基础层").Index
+                        f.grdPaper.CurrentCell = f.grdPaper.Rows(added).Cells(2)
+                        GetType(DALVONO.FormProj).GetMethod("ComboVisible", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.grdPaper, added})
+                        f.ComboFloor.SelectedItem = "3"
+                        f.btnSave.PerformClick()
+                        If Not f.IsDisposed Then f.DialogResult = DialogResult.Cancel
+                    End Sub)
+                    p.Main.mniProjInfo.PerformClick()
+                End Using
+                Assert.That(watcher.Texts, [Is].EqualTo({"起始楼层不能大于终止楼层 或者 楼层交叉 "}))
+                Assert.That(p.Rows("select layerfrom, layerto from prj_paper where pid=0").Cast(Of DataRow).Select(Function(r) CInt(r(0)) & "~" & CInt(r(1))), [Is].EqualTo({"2~2"}))
+            End Using
+        End Sub
     End Class
 End Namespace
