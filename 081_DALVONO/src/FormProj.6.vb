@@ -357,6 +357,11 @@ Partial Public Class FormProj
                         number = CInt(bc.Item(1))
                         If number <> 0 Then
                             str = str.Replace("-"c, "~"c)
+                            Dim aa() As String = str.Split("~"c)
+                            If CInt(aa(0)) > CInt(aa(1)) Then
+                                FloorCheckout2 = False
+                                Exit Function
+                            End If
                         End If
                         FloorCheckout2 = True
 
@@ -372,7 +377,7 @@ Partial Public Class FormProj
                         ElseIf Math.Abs(number2 - number1) = 1 Then
                             FloorCheckout2 = False
                         Else
-                            str = str.Substring(0, number2) & "~" & str.Substring(number2 + 1, str.Length - number2 - 1)
+                            str = lenstring.Substring(0, number2) & "~" & lenstring.Substring(number2 + 1, lenstring.Length - number2 - 1)
                             FloorCheckout2 = True
                         End If
                     Else
@@ -381,17 +386,18 @@ Partial Public Class FormProj
                         Dim number2 As Integer = CInt(bc.Item(2))
                         Dim number3 As Integer = CInt(bc.Item(3))
                         ' With three dashes, there is a leading minus, then a separator, then a
-                        ' minus on the end floor right after it. "-3--1" gives "-3~-1". This
-                        ' branch builds the result from the current grdfloor cell, not from str.
+                        ' minus on the end floor right after it. "-3--1" gives "-3~-1", while "-1--3"
+                        ' fails.
                         If number1 <> 0 Then
                             FloorCheckout2 = False
                         ElseIf Math.Abs(number2 - number1) = 1 Then
                             FloorCheckout2 = False
                         ElseIf Math.Abs(number3 - number2) <> 1 Then
                             FloorCheckout2 = False
+                        ElseIf CInt(lenstring.Substring(0, number2)) > CInt(lenstring.Substring(number2 + 1)) Then
+                            FloorCheckout2 = False
                         Else
-                            Dim subval As String = CStr(grdfloor.CurrentCell.Value)
-                            str = subval.Substring(0, number2) & "~" & subval.Substring(number2 + 1, subval.Length - number2 - 1)
+                            str = lenstring.Substring(0, number2) & "~" & lenstring.Substring(number2 + 1, lenstring.Length - number2 - 1)
                             FloorCheckout2 = True
                         End If
                     End If
@@ -430,8 +436,8 @@ Partial Public Class FormProj
 
     ''' <summary>
     ''' Returns 0 for blank text, and -1 for a "-" past the first character or any character other
-    ''' than digits, "-" and ".". Otherwise it returns 1. The text is not parsed: "-0.45" gives 1,
-    ''' and "3-2" gives -1.
+    ''' than digits, "-" and ".". Otherwise it returns 1. The text must also pass IsNumeric: "-0.45"
+    ''' gives 1, and "3-2" or "-" gives -1.
     ''' </summary>
     Private Function Value_Checkout(ByVal str As String) As Integer
         Dim Count As Integer
@@ -441,7 +447,7 @@ Partial Public Class FormProj
         If lenstring = "" Then
             Value_Checkout = 0
             Exit Function
-        ElseIf lenstring.LastIndexOf("-") > 0 Then
+        ElseIf lenstring.LastIndexOf("-") > 0 OrElse Not IsNumeric(lenstring) Then
             Value_Checkout = -1
             Exit Function
         Else
@@ -570,7 +576,11 @@ Partial Public Class FormProj
                 If MessageBox.Show("算量模式改变,将会删除构件相关的清单和定额.", "算量模式", MessageBoxButtons.OKCancel, MessageBoxIcon.Question) = DialogResult.OK Then
                     Chagedata(isnew)
                 Else
-                    Me.Radioqd.Checked = Not Me.Radioqd.Checked
+                    If Me.Radioqd.Checked Then
+                        Me.Radiode.Checked = True
+                    Else
+                        Me.Radioqd.Checked = True
+                    End If
                 End If
             End If
         End If
