@@ -279,7 +279,7 @@ Partial Public Class FormProj
             Else
                 FloorNum = "基础层"
             End If
-
+            Exit Sub
         End If
         Dim lmax As Integer
         Dim lmin As Integer
