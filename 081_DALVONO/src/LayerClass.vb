@@ -97,7 +97,7 @@ Public Class LayerClass
         Dim _classname As String
         For Each Row As DataRow In dsSet.Tables(0).Rows
             _classname = Row.Item("name")
-            If keyword.Contains(_classname) Then
+            If keyword IsNot Nothing AndAlso keyword.Contains(_classname) Then
                 _classname = _classname + "(" + CStr(keyword(_classname)) + ")"
             End If
             LNode = PNode.Nodes.Add(_classname)
@@ -130,7 +130,7 @@ Public Class LayerClass
         Dim _classname As String
         For i As Integer = 0 To dsSet.Tables(0).Rows.Count - 1
             _classname = dsSet.Tables(0).Rows(i).Item("name")
-            If keyword.Contains(_classname) Then
+            If keyword IsNot Nothing AndAlso keyword.Contains(_classname) Then
                 _classname = _classname + "(" + CStr(keyword(_classname)) + ")"
             End If
             CNode = PNode.Nodes.Add(_classname)
@@ -189,7 +189,7 @@ Public Class LayerClass
             Return nodetxt
         End If
 
-        If keyword1.Contains(_nodeText) Then
+        If keyword1 IsNot Nothing AndAlso keyword1.Contains(_nodeText) Then
             Return nodetxt.Replace("(" + _nodeText + ")", "")
         Else
             Return nodetxt
@@ -586,7 +586,7 @@ Public Class LayerClass
             End If
         Else
             If IslayerStyle(GetNodeText(CurNode.Text)) Then
-                SetStyleCPTVisiableByPaper(CurNode.Checked, CurNode.Tag, GetNodeText(CurNode.Text))
+                SetStyleCPTVisiableByPaper(CurNode.Checked, CurNode.Parent.Tag, GetNodeText(CurNode.Text))
             Else
                 Dim filter As String = ""
                 Dim iFilters() As Integer = Nothing

@@ -95,5 +95,20 @@ Namespace DalvonoTests
                 Assert.That({mbr.XMin, mbr.YMin, mbr.XMax, mbr.YMax}, [Is].EqualTo({4700.0, 4700.0, 5300.0, 5300.0}).Within(0.001))
             End Using
         End Sub
+
+        <Test>
+        Public Sub TickingALayerWithNoPenCodeShowsItOnTheFloorsPapers()
+            ' the layer 柱 holds 暗柱, which has no pen code (prj_layer_sub): it is shown or hidden as a whole; hidden on
+            ' the floor's 柱网平面图 (paper 2)
+            Using p As New DalvonoProject(Sub(db)
+                                              DalvonoProject.Exec(db, "insert into prj_layer (id, name, parentname, layername) values (1, '柱', null, '柱')")
+                                              DalvonoProject.Exec(db, "insert into prj_layer (id, name, parentname, layername) values (2, '暗柱', '柱', '柱')")
+                                              DalvonoProject.Exec(db, "insert into prj_layer_set (paperid, layername, layershow, layerfilter) values (2, '暗柱', 0, '')")
+                                          End Sub)
+                ' ticked in the layer panel: shown again on the floor's papers
+                p.Main.TreeLayer.Nodes(0).Nodes(0).Nodes(0).Checked = True
+                Assert.That(p.Rows("select layershow from prj_layer_set where paperid=2 and layername='暗柱'")(0)(0), [Is].EqualTo(1))
+            End Using
+        End Sub
     End Class
 End Namespace

@@ -73,6 +73,20 @@ Namespace DalvonoTests
         End Sub
 
         <Test>
+        Public Sub OpeningAProjectWithLayersAndNoLayerKeysShowsItsLayerTree()
+            ' the layer 柱 with its class 框架柱, and no keys for them (prj_layer_keyWord empty, as in the blank project)
+            Using p As New DalvonoProject(Sub(db)
+                                              DalvonoProject.Exec(db, "insert into prj_layer (id, name, parentname, layername) values (1, '柱', null, '柱')")
+                                              DalvonoProject.Exec(db, "insert into prj_layer (id, name, parentname, layername) values (2, '框架柱', '柱', '柱')")
+                                          End Sub)
+                ' the layer panel (open at the start) shows the tree of the floor's layers, all shown
+                Dim root As TreeNode = p.Main.TreeLayer.Nodes(0)
+                Assert.That({root.Text, root.Nodes(0).Text, root.Nodes(0).Nodes(0).Text}, [Is].EqualTo({"全部", "柱", "框架柱"}))
+                Assert.That(root.Nodes(0).Nodes(0).Checked, [Is].True)
+            End Using
+        End Sub
+
+        <Test>
         Public Sub SavingProjectSettingsWritesTheProjectAndItsBeamEndConditions()
             ' the project's floors as 工程设置 saves them: floor 1 above the foundation floor (基础层), each with its
             ' concrete grade
