@@ -20,9 +20,9 @@ Partial Public Class MainForm
         DS = Nothing
         dbData.SqlParameters.Clear()
         dbData.SqlParameters.Add(pid)
-        If Not dbData.QueryInterfacePara(strSql, DS, "查询图纸出错") Then Exit Sub
-        If DS Is Nothing Then Exit Sub
-        If DS.Tables(0).Rows.Count = 0 Then Exit Sub
+        If Not dbData.QueryInterfacePara(strSql, DS, "查询图纸出错") Then IsSetNoneState = True : Exit Sub
+        If DS Is Nothing Then IsSetNoneState = True : Exit Sub
+        If DS.Tables(0).Rows.Count = 0 Then IsSetNoneState = True : Exit Sub
         ComboPaperType.Text = DS.Tables(0).Rows(0)(2)
         IsSetNoneState = True
     End Sub
@@ -115,11 +115,11 @@ Partial Public Class MainForm
         Dim fnos As Integer()
         fnos = Nothing
         CadObj.GetAllObjs(CadObj.GetRealFno(99), fnos)
-        If fnos Is Nothing Then Exit Sub
-        If fnos.Length = 0 Then Exit Sub
-        For i = 0 To fnos.Length - 1
-            CadObj.DeleteObject(CadObj.GetRealFno(99), fnos(i))
-        Next
+        If fnos IsNot Nothing AndAlso fnos.Length > 0 Then
+            For i = 0 To fnos.Length - 1
+                CadObj.DeleteObject(CadObj.GetRealFno(99), fnos(i))
+            Next
+        End If
         Dim DataFnos As Integer()
         DataFnos = Nothing
         CadObj.GetAllObjs(CadObj.GetRealFno(98), DataFnos)
@@ -548,8 +548,7 @@ Partial Public Class MainForm
         path = Application.StartupPath & "\data\default\MainDB.sdf"
         maindb.DbLogin(path, "YOUR_DB_PASSWORD")
         maindb.SqlParameters.Clear()
-        maindb.QueryInterfacePara(strSql, ds, "")
-        If ds.Tables(0).Rows.Count = 0 Then
+        If Not maindb.QueryInterfacePara(strSql, ds, "") OrElse ds.Tables(0).Rows.Count = 0 Then
             Exit Sub
         End If
 
