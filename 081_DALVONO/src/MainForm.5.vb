@@ -127,6 +127,9 @@ Partial Public Class MainForm
         End If
         ' These three handlers pass 2D edits on to the 3D view. BtnCadOut_Click detaches the same
         ' three, so keep the two lists in step.
+        RemoveHandler CadObj.ComponentGJChange, AddressOf ComponentGJChange
+        RemoveHandler CadObj.ComponentGJDelete, AddressOf ComponentGJDelete
+        RemoveHandler CadObj.ComponentReShow3D, AddressOf ComponentReShow3D
         AddHandler CadObj.ComponentGJChange, AddressOf ComponentGJChange
         AddHandler CadObj.ComponentGJDelete, AddressOf ComponentGJDelete
         AddHandler CadObj.ComponentReShow3D, AddressOf ComponentReShow3D
@@ -199,6 +202,9 @@ Partial Public Class MainForm
         If Not CadObj.IsRunning Then
             Exit Sub
         End If
+        RemoveHandler CadObj.ComponentGJChange, AddressOf ComponentGJChange
+        RemoveHandler CadObj.ComponentGJDelete, AddressOf ComponentGJDelete
+        RemoveHandler CadObj.ComponentReShow3D, AddressOf ComponentReShow3D
         AddHandler CadObj.ComponentGJChange, AddressOf ComponentGJChange
         AddHandler CadObj.ComponentGJDelete, AddressOf ComponentGJDelete
         AddHandler CadObj.ComponentReShow3D, AddressOf ComponentReShow3D
@@ -500,8 +506,8 @@ Partial Public Class MainForm
     End Sub
     ''' <summary>
     ''' Strips this drawing layer id out of the wfno and mfno text of every CAD_Save_fno_Wall row.
-    ''' The id is removed as its digits followed by a comma, e.g. wfno "300012,300013," with fno
-    ''' 300012 becomes "300013,". Only rows where a list changed are written back.
+    ''' The id is removed as a whole entry between commas, e.g. wfno "300012,300013," with fno
+    ''' 300012 becomes "300013,", and "1300012," stays. Only rows where a list changed are written back.
     ''' </summary>
     Private Sub Delete_CAD_Save_fno_wall(ByVal fno As Integer)
         Dim bool_Replace As Boolean
@@ -519,17 +525,16 @@ Partial Public Class MainForm
             bool_Replace = False
             str = ds.Tables(0).Rows(i)("wfno")
 
-            ' Contains receives the Integer fno, which is converted to its decimal text before
-            ' matching.
-            If str.Contains(fno) Then
+            ' A leading comma is added so that only a whole id, bounded by commas, is matched.
+            If ("," & str).Contains("," & fno & ",") Then
                 bool_Replace = True
-                str = str.Replace(fno & ",", "")
+                str = ("," & str).Replace("," & fno & ",", ",").Substring(1)
             End If
 
             m_mfno = ds.Tables(0).Rows(i)("mfno")
-            If m_mfno.Contains(fno) Then
+            If ("," & m_mfno).Contains("," & fno & ",") Then
                 bool_Replace = True
-                m_mfno = m_mfno.Replace(fno & ",", "")
+                m_mfno = ("," & m_mfno).Replace("," & fno & ",", ",").Substring(1)
             End If
 
             If bool_Replace Then
