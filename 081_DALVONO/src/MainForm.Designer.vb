@@ -1491,7 +1491,7 @@ Partial Class MainForm
         'mniReDo
         '
         Me.mniReDo.Name = "mniReDo"
-        Me.mniReDo.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.R), System.Windows.Forms.Keys)
+        Me.mniReDo.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.Y), System.Windows.Forms.Keys)
         Me.mniReDo.Size = New System.Drawing.Size(180, 22)
         Me.mniReDo.Text = "重复(&R)"
         '
