@@ -474,7 +474,13 @@ Public Class ProjClass '工程类有新建打开另存为等操作
             Return False
         End If
 
-        SaveClass.SaveAs(PubProc.ProjectPath, projpathname)
+        Try
+            SaveClass.SaveAs(PubProc.ProjectPath, projpathname)
+        Catch ex As Exception
+            MsgBox(ex.Message)
+            Return False
+        End Try
+        Return True
     End Function
 
     Public Function ProjectChangName(ByVal OldprjName As String, ByVal newPrjName As String) As Boolean

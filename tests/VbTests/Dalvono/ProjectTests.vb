@@ -227,6 +227,20 @@ Namespace DalvonoTests
         End Sub
 
         <Test>
+        Public Sub SaveAsThatFailsIsReported()
+            ' 工程 → 另存为 to 楼3 while one of the project's files is held by another program, so that it can't be read
+            Using p As New DalvonoProject(), watcher As New MessageBoxWatcher(),
+                  held As New IO.FileStream(IO.Path.Combine(IO.Path.GetDirectoryName(p.ProjectFile), "CadEmpty.DAX"), IO.FileMode.Open, IO.FileAccess.ReadWrite, IO.FileShare.None),
+                  files As New FileDialogDriver(IO.Path.Combine(p.SysPath, "Project", "楼3"))
+                Dim title As String = p.Main.Text
+                p.Main.mniSaveAs.PerformClick()
+                Assert.That(watcher.Texts.Count, [Is].EqualTo(1))
+                Assert.That(watcher.Texts(0), Does.Contain("CadEmpty.DAX"))
+                Assert.That(p.Main.Text, [Is].EqualTo(title))
+            End Using
+        End Sub
+
+        <Test>
         Public Sub DeletingTheFloorRangeThatStartsAtFloor1IsRefused()
             ' floors 1 and 2 set as one row (1~2): floor 1 gives the base level of every elevation
             Using p As New DalvonoProject(Sub(db) DalvonoProject.Exec(db, "update prj_floor set floorNum='1~2'")),
