@@ -273,7 +273,7 @@ Public  Class ProjectSJClass
     End Function
     ''' <summary>
     ''' Rebuilds prj_layerCAD_set with an orderid column and writes the existing rows back sorted by
-    ''' fileName.
+    ''' fileName, the rows of one file sharing one orderid.
     ''' </summary>
     Private Function SJ0265to0266(ByVal db As SqlDB.DbClass) As Boolean
         Dim ds As DataSet = Nothing
@@ -304,10 +304,9 @@ Public  Class ProjectSJClass
         Dim col As New Collection
         Dim orderid As Integer = 0
         For i As Integer = 0 To ds.Tables(0).Rows.Count - 1
-            If col.Contains(CStr(ds.Tables(0).Rows(i).Item(2))) = False Then
+            If col.Contains(CStr(ds.Tables(0).Rows(i).Item(0))) = False Then
                 orderid = orderid + 1
-            Else
-                col.Add("", CStr(ds.Tables(0).Rows(i).Item(2)))
+                col.Add("", CStr(ds.Tables(0).Rows(i).Item(0)))
             End If
             sql = "insert into prj_layerCAD_set values(?,?,?,?)"
             db.SqlParameters.Clear()
@@ -799,6 +798,7 @@ Public  Class ProjectSJClass
             ' A failed sys_qdk insert ends the step before sys_dek is touched. Failed sys_dek
             ' inserts below are passed over and the loop goes on.
             If db.ExecSQLPara(sql) = False Then
+                dbsys.Dispose()
                 Return False
             End If
         Next
@@ -807,6 +807,7 @@ Public  Class ProjectSJClass
         ' ds is overwritten with the sys_dek rows, and their columns 0 to 12 are bound in master
         ' order.
         dbsys.QueryInterfacePara(sql, ds)
+        dbsys.Dispose()
         sql = "drop table sys_dek"
         db.SqlParameters.Clear()
         db.ExecSQLPara(sql)
@@ -899,12 +900,14 @@ Public  Class ProjectSJClass
             db.SqlParameters.Add(ds.Tables(0).Rows(i).Item(9))
 
             If db.ExecSQLPara(sql) = False Then
+                dbsys.Dispose()
                 Return False
             End If
         Next
         sql = "select * from sys_dek"
         dbsys.SqlParameters.Clear()
         dbsys.QueryInterfacePara(sql, ds)
+        dbsys.Dispose()
         sql = "drop table sys_dek"
         db.SqlParameters.Clear()
         db.ExecSQLPara(sql)
@@ -2051,6 +2054,7 @@ Public  Class ProjectSJClass
         sql = "select * from pub_cpt_count where pid>=102 and pid<=120"
         dbsys.SqlParameters.Clear()
         dbsys.QueryInterfacePara(sql, ds)
+        dbsys.Dispose()
         For i As Integer = 0 To ds.Tables(0).Rows.Count - 1
             sql = "insert into pub_cpt_count values(?,?,?,?)"
             db.SqlParameters.Clear()
@@ -2082,6 +2086,7 @@ Public  Class ProjectSJClass
         sql = "select * from pub_cpt_graphy_param where pid=24 or pid=27"
         dbsys.SqlParameters.Clear()
         dbsys.QueryInterfacePara(sql, ds)
+        dbsys.Dispose()
         For i As Integer = 0 To ds.Tables(0).Rows.Count - 1
             sql = "insert into pub_cpt_graphy_param values(?,?,?,?,?)"
             db.SqlParameters.Clear()
@@ -2122,7 +2127,7 @@ Public  Class ProjectSJClass
         sql = "delete from pub_cpt_property where id=119"
         db.SqlParameters.Clear()
         db.ExecSQLPara(sql)
-        sql = "insert into pub_cpt_property values(52,119,'楼层 底标高(mm)','取满堂基底',0,1,22)"
+        sql = "insert into pub_cpt_property values(52,119,'楼层 底标高(mm)','取满堂基底',22,1,0)"
         db.SqlParameters.Clear()
         db.ExecSQLPara(sql)
         sql = "insert into prj_type_dict values(127,22,'取满堂基底')"
@@ -2319,14 +2324,14 @@ Public  Class ProjectSJClass
         db.SqlParameters.Clear()
         db.ExecSQLPara(sql)
 
-        sql = "insert into pub_class_fno values(66,301)"
+        sql = "insert into pub_class_fno values(66,501)"
         db.SqlParameters.Clear()
         db.ExecSQLPara(sql)
 
-        sql = "insert into pub_class_fno values(66,302)"
+        sql = "insert into pub_class_fno values(66,502)"
         db.SqlParameters.Clear()
         db.ExecSQLPara(sql)
-        sql = "insert into pub_class_fno values(66,303)"
+        sql = "insert into pub_class_fno values(66,503)"
         db.SqlParameters.Clear()
         db.ExecSQLPara(sql)
     End Function
@@ -2341,6 +2346,7 @@ Public  Class ProjectSJClass
         Dim sql As String = "select no from  prj_project"
         db1.SqlParameters.Clear()
         If db1.QueryInterfacePara(sql, ds, "查询数据库版本号出错") = False Then
+            db1.Dispose()
             Return "0"
         End If
         Dim curNo As String = CStr(ds.Tables(0).Rows(0).Item(0))

@@ -47,6 +47,8 @@ Namespace DalvonoTests
                   p As New DalvonoProject(Sub(db)
                                               DalvonoProject.Exec(db, "update prj_project set no='0241', name='楼1'")
                                               DalvonoProject.Exec(db, "insert into prj_cpt_GirderTJ (hntqd, xs, pj, bjcs) values (30, 1.5, 45, 0)")
+                                              ' two imported CAD files of two layers each, one shown and one hidden
+                                              DalvonoProject.Exec(db, "insert into prj_layerCAD_set (fileName, layername, layershow) values ('b.dxf', 'L1', 1), ('a.dxf', 'L1', 0), ('a.dxf', 'L2', 1), ('b.dxf', 'L2', 0)")
                                               For Each added As String In {"lay_Param", "prj_cpt_TQD2", "sys_tipmsg"}
                                                   DalvonoProject.Exec(db, "drop table " & added)
                                               Next
@@ -65,7 +67,12 @@ Namespace DalvonoTests
                 Assert.That(p.Rows("select parentname from prj_layer where id=76")(0)(0), [Is].EqualTo("杂项"))
                 Assert.That(p.Rows("select pencode from prj_layer_sub where id=65")(0)(0), [Is].EqualTo(11))
                 Assert.That(p.Rows("select name, value, ispublic from pub_cpt_property where pid=66 and id=258")(0).ItemArray, [Is].EqualTo({"门宽(mm)", "800", 1}))
-                Assert.That(p.Rows("select fno from pub_class_fno where pid=66 order by fno").Cast(Of DataRow).Select(Function(r) CInt(r(0))), [Is].EqualTo({301, 302, 303}))
+                Assert.That(p.Rows("select fno from pub_class_fno where pid=66 order by fno").Cast(Of DataRow).Select(Function(r) CInt(r(0))), [Is].EqualTo({501, 502, 503}))
+                ' 平整场地's 楼层 底标高 (取满堂基底) offers the choices of dictionary type 22 and is copied to new items (ispublic 0)
+                Assert.That(p.Rows("select typedictid, ispublic from pub_cpt_property where id=119")(0).ItemArray, [Is].EqualTo({22, 0}))
+                ' each CAD file's layers share one place in the file order (上移/下移 move a file by its orderid)
+                Assert.That(p.Rows("select fileName, orderid from prj_layerCAD_set order by fileName, layername").Cast(Of DataRow).Select(Function(r) r(0) & ":" & CStr(r(1))),
+                            [Is].EqualTo({"a.dxf:1", "a.dxf:1", "b.dxf:2", "b.dxf:2"}))
                 Assert.That(p.Rows("select type_value from prj_type_dict where id=116")(0)(0), [Is].EqualTo("随工程设置"))
                 Assert.That(p.Rows("select tqd from prj_cpt_TQD2 where cptclass='基础梁'")(0)(0), [Is].EqualTo("C30"))
                 Assert.That(watcher.Texts, [Is].Empty)
