@@ -84,7 +84,7 @@ Public Class SaveClass
                 End If
             Next
         Catch ex As Exception
-
+            Throw
         Finally
             ProgFrm.EndProgress()
         End Try
@@ -114,6 +114,7 @@ Public Class SaveClass
             End If
 
         End If
+        sysdbdata.Dispose()
     End Function
 
     ''另存

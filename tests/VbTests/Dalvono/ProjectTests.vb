@@ -234,6 +234,41 @@ Namespace DalvonoTests
         End Sub
 
         <Test>
+        Public Sub ACopyUnderANewNameThatFailsIsReportedAndNotListed()
+            ' 打开工程 → the welcome window: the project picked, 更名复制 to 楼2 while one of its files is held by another
+            ' program, so that it can't be read
+            Using p As New DalvonoProject(), watcher As New MessageBoxWatcher()
+                Dim listed As List(Of String) = Nothing
+                Dim begin As DALVONO.FormBegin = Nothing
+                Using t = DalvonoProject.Answer(Of DALVONO.FormBegin)(Sub(f)
+                                                                          begin = f
+                                                                          f.ListProj.SelectedIndex = 1
+                                                                          ' (its path as the program keeps it on Windows: 更名复制 splits it at backslashes)
+                                                                          f.txtPath.Text = p.ProjectFile.Replace("/", "\")
+                                                                          Using t2 = DalvonoProject.Answer(Of DALVONO.ChangNameProjectDlg)(Sub(d)
+                                                                                                                                                d.txtPath.Text = "楼2"
+                                                                                                                                                d.DialogResult = DialogResult.OK
+                                                                                                                                            End Sub)
+                                                                              Using held As New IO.FileStream(IO.Path.Combine(IO.Path.GetDirectoryName(p.ProjectFile), "CadEmpty.DAX"), IO.FileMode.Open, IO.FileAccess.ReadWrite, IO.FileShare.None)
+                                                                                  f.BtnChangName.PerformClick()
+                                                                              End Using
+                                                                          End Using
+                                                                          listed = f.ListProj.Items.Cast(Of Object).Select(Function(o) CStr(o)).ToList()
+                                                                          f.projpathName = p.ProjectFile
+                                                                          f.reValue = 1
+                                                                          f.DialogResult = DialogResult.OK
+                                                                      End Sub)
+                    p.Main.mniOpenProj.PerformClick()
+                End Using
+                begin.Dispose()
+                ' the copy that failed is told, and not listed as a project
+                Assert.That(watcher.Texts.Count, [Is].EqualTo(1))
+                Assert.That(watcher.Texts(0), Does.Contain("CadEmpty.DAX"))
+                Assert.That(listed, [Is].EqualTo({"打开更多工程...", "楼1"}))
+            End Using
+        End Sub
+
+        <Test>
         Public Sub SaveAsThatFailsIsReported()
             ' 工程 → 另存为 to 楼3 while one of the project's files is held by another program, so that it can't be read
             Using p As New DalvonoProject(), watcher As New MessageBoxWatcher(),
