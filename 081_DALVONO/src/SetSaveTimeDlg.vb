@@ -6,9 +6,13 @@ Public Class SetSaveTimeDlg
     Public form As MainForm
 
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
+        If Not IsNumeric(txtSave.Text) OrElse Not IsNumeric(txtCopy.Text) OrElse CInt(txtSave.Text) <= 0 OrElse CInt(txtCopy.Text) <= 0 Then
+            MsgBox("请输入大于零的分钟数！")
+            Exit Sub
+        End If
         Me.UpdateSaveTime()
-        ' Minutes become milliseconds, e.g. 5 gives 300000. The text must be numeric here even
-        ' when UpdateSaveTime skipped saving, and zero is rejected by Timer.Interval.
+        ' Minutes become milliseconds, e.g. 5 gives 300000. The text was checked above to be
+        ' numeric and above zero, since zero is rejected by Timer.Interval.
         form.TimerSave.Interval = CInt(txtSave.Text) * 60000
         form.TimerBF.Interval = CInt(txtCopy.Text) * 60000
         form.TimerSave.Enabled = True

@@ -128,6 +128,27 @@ Namespace DalvonoTests
         End Sub
 
         <Test>
+        Public Sub AutoSaveSettingsRefuseZeroMinutes()
+            ' 自动保存备份设置: 0 minutes typed for 自动保存时间间隔, then 确定
+            Using p As New DalvonoProject(), watcher As New MessageBoxWatcher()
+                Dim failed As Exception = Nothing
+                Using t = DalvonoProject.Answer(Of DALVONO.SetSaveTimeDlg)(Sub(f)
+                                                                               f.txtSave.Text = "0"
+                                                                               Try
+                                                                                   f.OK_Button.PerformClick()
+                                                                               Catch ex As Exception
+                                                                                   failed = ex
+                                                                               End Try
+                                                                               If Not f.IsDisposed Then f.DialogResult = DialogResult.Cancel
+                                                                           End Sub)
+                    p.Main.自动保存备份设置ToolStripMenuItem.PerformClick()
+                End Using
+                Assert.That(failed, [Is].Null)
+                Assert.That(watcher.Texts, [Is].EqualTo({"请输入大于零的分钟数！"}))
+            End Using
+        End Sub
+
+        <Test>
         Public Sub RenamingWithNoProjectPickedAsksForOne()
             ' 打开工程 → the welcome window: its first entry (打开更多工程...) picked, 重命名 from the list's menu; then the
             ' project picked again
