@@ -270,6 +270,9 @@ Public Class WHotKey
                 If g_db.QueryInterfacePara(sSQL, ds1, "查询图层信息") = False Then
                     Exit Sub
                 End If
+                If ds1.Tables(0).Rows.Count = 0 Then
+                    Exit Sub
+                End If
 
                 ds2 = Nothing
                 sSQL = "select * from prj_layer_set where layername=? and paperid=?"
@@ -281,8 +284,11 @@ Public Class WHotKey
                 If g_db.QueryInterfacePara(sSQL, ds2, "查询图层信息") = False Then
                     Exit Sub
                 End If
+                If ds2.Tables(0).Rows.Count = 0 Then
+                    Exit Sub
+                End If
                 iFilter = Nothing
-                filter = ds2.Tables(0).Rows(0)(3)
+                filter = If(IsDBNull(ds2.Tables(0).Rows(0)(3)), "", ds2.Tables(0).Rows(0)(3))
                 ' Parent shown: toggle this pencode in its filter. Parent hidden: show the parent
                 ' and filter every other pencode, so only this entry appears. For example,
                 ' pencodes 1, 2, 3 and key 2 give ",1-,3-".
@@ -430,14 +436,20 @@ Public Class WHotKey
             Exit Sub
         End If
 
-        ' The lists are compared position by position, zero slots included. A match needs the
-        ' query to return the pencodes in the same order as iFilter.
+        ' The lists are compared position by position, zero slots included. The queried
+        ' pencodes are sorted first so they line up with iFilter.
         If iFilter.Length <> ds.Tables(0).Rows.Count Then
             Exit Sub
         End If
+        Dim codes() As Integer
+        ReDim codes(ds.Tables(0).Rows.Count - 1)
+        For k As Integer = 0 To codes.Length - 1
+            codes(k) = CInt(ds.Tables(0).Rows(k)(0))
+        Next
+        Call OrderFilter(codes, codes)
         tmpValue = True
         For i = 0 To iFilter.Length - 1
-            If iFilter(i) <> CInt(ds.Tables(0).Rows(i)(0)) Then
+            If iFilter(i) <> codes(i) Then
                 tmpValue = False
                 Exit For
             End If
@@ -472,9 +484,9 @@ Public Class WHotKey
 
         layer = New CadLib.GLayer
         filter = Nothing
-        ' With no codes nothing is applied to the CAD layers.
+        ' With no codes the CAD layers are set with no filter.
         If iFilter Is Nothing Then
-            Exit Sub
+            iFilter = New Integer() {}
         End If
         ' Each non-zero code c becomes the pair c, c+1. For example, {3,0,7} gives {3,4,7,8}.
         ' Zeros are entries GetFilter removed.

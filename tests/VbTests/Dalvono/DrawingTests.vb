@@ -110,5 +110,19 @@ Namespace DalvonoTests
                 Assert.That(p.Rows("select layershow from prj_layer_set where paperid=2 and layername='暗柱'")(0)(0), [Is].EqualTo(1))
             End Using
         End Sub
+
+        <Test>
+        Public Sub ALayerKeyOnAPaperWithoutThatLayersSettingsChangesNothing()
+            ' the key K for the class 框架柱 (level 2) of the layer 柱 on 柱网平面图, whose paper has no settings for 柱 yet
+            Using p As New DalvonoProject(Sub(db) DalvonoProject.Exec(db, "insert into prj_layer_keyWord (keyword, classname, keylevel, papertype) values ('K', '框架柱', 2, '柱网平面图')")),
+                  watcher As New MessageBoxWatcher()
+                ' the layer panel closed (查看图层), then K in the drawing (WHotKey.HotKeyDown once the drawing has the focus)
+                p.Main.mniViewLayer.PerformClick()
+                Dim hotKey As Object = p.Field("hotKey")
+                hotKey.GetType().GetMethod("KeyDownDid", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(hotKey, {"框架柱", 2, "柱网平面图"})
+                Assert.That(p.Rows("select * from prj_layer_set where layername='柱'").Count, [Is].EqualTo(0))
+                Assert.That(watcher.Texts, [Is].Empty)
+            End Using
+        End Sub
     End Class
 End Namespace
