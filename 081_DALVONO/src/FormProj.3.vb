@@ -565,7 +565,7 @@ Partial Public Class FormProj
         '要删除的图纸
         sql = "select id from prj_paper "
         g_Projectdb.SqlParameters.Clear()
-        g_Projectdb.QueryInterfacePara(sql, ds)
+        If Not g_Projectdb.QueryInterfacePara(sql, ds) Then Exit Sub
         Dim idnews() As Integer
         If Not ds.Tables(0).Rows Is Nothing Then
             ReDim idnews(ds.Tables(0).Rows.Count - 1)

@@ -34,7 +34,7 @@ Partial Public Class FormProj
         End If
         sqlstr = "select * from pub_fb"
         projdb.SqlParameters.Clear()
-        projdb.QueryInterfacePara(sqlstr, ds, "")
+        If Not projdb.QueryInterfacePara(sqlstr, ds, "") Then Exit Sub
         Dim k, i, j, m, n, p, w, e, s, g, h As Integer
         For k = 0 To ds.Tables(0).Rows.Count - 1
             ' The insert has no column list, so the order of the Add calls must match the column
@@ -52,7 +52,7 @@ Partial Public Class FormProj
         Next
         sqlstr = "select * from pub_qdk"
         projdb.SqlParameters.Clear()
-        projdb.QueryInterfacePara(sqlstr, ds, "查询工程公共清单库表出错！")
+        If Not projdb.QueryInterfacePara(sqlstr, ds, "查询工程公共清单库表出错！") Then Exit Sub
         For i = 0 To ds.Tables(0).Rows.Count - 1
             sqlstr = "insert into  pub_qdk values(?,?,?,?,?,?,?,?,?,?,?,?)"
             g_Projectdb.SqlParameters.Clear()
@@ -72,7 +72,7 @@ Partial Public Class FormProj
         Next
         sqlstr = "select * from pub_dek"
         projdb.SqlParameters.Clear()
-        projdb.QueryInterfacePara(sqlstr, ds, "查询工程公共定额库表出错！")
+        If Not projdb.QueryInterfacePara(sqlstr, ds, "查询工程公共定额库表出错！") Then Exit Sub
         For j = 0 To ds.Tables(0).Rows.Count - 1
             sqlstr = "insert into  pub_dek values(?,?,?,?,?,?,?,?,?,?,?,?,?,?)"
             g_Projectdb.SqlParameters.Clear()
@@ -95,7 +95,7 @@ Partial Public Class FormProj
         'ins_cpt_item_detail_add
         sqlstr = "select * from ins_cpt_item_detail_add"
         projdb.SqlParameters.Clear()
-        projdb.QueryInterfacePara(sqlstr, ds, "查询构件实例附加尺寸表出错！")
+        If Not projdb.QueryInterfacePara(sqlstr, ds, "查询构件实例附加尺寸表出错！") Then Exit Sub
         For g = 0 To ds.Tables(0).Rows.Count - 1
             sqlstr = "insert into  ins_cpt_item_detail_add values(?,?,?,?)"
             g_Projectdb.SqlParameters.Clear()
@@ -107,7 +107,7 @@ Partial Public Class FormProj
         Next
         sqlstr = "select * from sys_qd_xmtz2"
         projdb.SqlParameters.Clear()
-        projdb.QueryInterfacePara(sqlstr, ds, "查询工程公共项目特征表出错！")
+        If Not projdb.QueryInterfacePara(sqlstr, ds, "查询工程公共项目特征表出错！") Then Exit Sub
         For h = 0 To ds.Tables(0).Rows.Count - 1
             sqlstr = "insert into  sys_qd_xmtz2 values(?,?,?,?,?,?)"
             g_Projectdb.SqlParameters.Clear()
@@ -121,7 +121,7 @@ Partial Public Class FormProj
         Next
         sqlstr = "select * from pub_cpt_gj"
         projdb.SqlParameters.Clear()
-        projdb.QueryInterfacePara(sqlstr, ds, "查询手工大样名称表出错！")
+        If Not projdb.QueryInterfacePara(sqlstr, ds, "查询手工大样名称表出错！") Then Exit Sub
         For s = 0 To ds.Tables(0).Rows.Count - 1
             sqlstr = "insert into  pub_cpt_gj values(?,?,?)"
             g_Projectdb.SqlParameters.Clear()
@@ -134,7 +134,7 @@ Partial Public Class FormProj
         Next
         sqlstr = "select * from pub_cpt_formula"
         projdb.SqlParameters.Clear()
-        projdb.QueryInterfacePara(sqlstr, ds, "查询手工计算式子表出错！")
+        If Not projdb.QueryInterfacePara(sqlstr, ds, "查询手工计算式子表出错！") Then Exit Sub
         For w = 0 To ds.Tables(0).Rows.Count - 1
             sqlstr = "insert into  pub_cpt_formula values(?,?,?,?,?,?,?,?,?,?,?,?)"
             g_Projectdb.SqlParameters.Clear()
@@ -160,7 +160,7 @@ Partial Public Class FormProj
             g_Projectdb.ExecSQLPara(sqlstr, True, "删除构件项目表出错！")
             sqlstr = "select * from pub_cpt_item"
             projdb.SqlParameters.Clear()
-            projdb.QueryInterfacePara(sqlstr, ds, "查询构件表出错！")
+            If Not projdb.QueryInterfacePara(sqlstr, ds, "查询构件表出错！") Then Exit Sub
             For e = 0 To ds.Tables(0).Rows.Count - 1
                 sqlstr = "insert into  pub_cpt_item values(?,?,?,?,?,?)"
                 g_Projectdb.SqlParameters.Clear()
@@ -177,7 +177,7 @@ Partial Public Class FormProj
             g_Projectdb.ExecSQLPara(sqlstr, True, "删除构件公共实例图形参数项目表出错！")
             sqlstr = "select * from pub_cpt_item_param"
             projdb.SqlParameters.Clear()
-            projdb.QueryInterfacePara(sqlstr, ds, "查询构件公共实例图形参数表出错！")
+            If Not projdb.QueryInterfacePara(sqlstr, ds, "查询构件公共实例图形参数表出错！") Then Exit Sub
             For m = 0 To ds.Tables(0).Rows.Count - 1
                 sqlstr = "insert into  pub_cpt_item_param values(?,?,?)"
                 g_Projectdb.SqlParameters.Clear()
@@ -191,7 +191,7 @@ Partial Public Class FormProj
             g_Projectdb.ExecSQLPara(sqlstr, True, "删除构件公共实例属性项目表出错！")
             sqlstr = "select * from pub_cpt_item_property"
             projdb.SqlParameters.Clear()
-            projdb.QueryInterfacePara(sqlstr, ds, "查询构件公共实例属性表出错！")
+            If Not projdb.QueryInterfacePara(sqlstr, ds, "查询构件公共实例属性表出错！") Then Exit Sub
             For i = 0 To ds.Tables(0).Rows.Count - 1
                 sqlstr = "insert into  pub_cpt_item_property values(?,?,?,?,?)"
                 g_Projectdb.SqlParameters.Clear()
@@ -205,7 +205,7 @@ Partial Public Class FormProj
 
             sqlstr = "select * from pub_cpt_item_detail"
             projdb.SqlParameters.Clear()
-            projdb.QueryInterfacePara(sqlstr, ds, "查询构件实例清单项目表出错！")
+            If Not projdb.QueryInterfacePara(sqlstr, ds, "查询构件实例清单项目表出错！") Then Exit Sub
             For n = 0 To ds.Tables(0).Rows.Count - 1
                 sqlstr = "insert into  pub_cpt_item_detail values(?,?,?,?,?,?,?,?,?,?,?)"
                 g_Projectdb.SqlParameters.Clear()
