@@ -252,7 +252,7 @@ Public Class LayerVisibleClass
                 layerThis = New CadLib.GLayer
                 ' A blank layerfilter clears the filter. Any other value is resolved into filter
                 ' settings, which are applied to every fno of this layer name.
-                If CType(dataLayer.Tables(0).Rows(j).Item("layerfilter"), String) = "" Then
+                If IsDBNull(dataLayer.Tables(0).Rows(j).Item("layerfilter")) OrElse CType(dataLayer.Tables(0).Rows(j).Item("layerfilter"), String) = "" Then
                     For Each rowThis In dataFno.Tables(0).Rows
                         fno = paperids(i) * 100000 + CType(rowThis.Item("fno"), Integer)
                         If CadObj.HaveLayer(fno) = False Then Continue For

@@ -333,7 +333,7 @@ Public Class LayerClass
                 Node.Nodes(i).Checked = True
             Else
                 Dim penCodes() As Integer = Nothing
-                Dim strFilter As String = dsSet.Tables(0).Rows(0).Item("layerfilter")
+                Dim strFilter As String = If(IsDBNull(dsSet.Tables(0).Rows(0).Item("layerfilter")), "", dsSet.Tables(0).Rows(0).Item("layerfilter"))
                 ResolveFilter(strFilter, penCodes)
 
                 ' A leaf is unchecked only when its pen code appears in the stored layerfilter for
@@ -385,7 +385,7 @@ Public Class LayerClass
         End If
         Dim OldiFilters() As Integer = Nothing
         Dim iVisible As Integer
-        Dim tempFilter As String = dsSet.Tables(0).Rows(0).Item("layerfilter")
+        Dim tempFilter As String = If(IsDBNull(dsSet.Tables(0).Rows(0).Item("layerfilter")), "", dsSet.Tables(0).Rows(0).Item("layerfilter"))
 
         tempFilter = tempFilter.Replace(",", "")
         Dim strs() As String = Nothing
