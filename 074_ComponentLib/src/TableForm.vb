@@ -878,11 +878,11 @@ Public Class TableForm
         Dim alltemp() As Integer = Nothing, i As Integer
         ' Temporary objects are removed from both the TCNO and TFCNO layers for paperid.
         CadObj.GetAllObjs(getSign.GetRealCNO(paperid, BaseComponet.TCNO), alltemp) '获取所有图层上的元素
-        If alltemp Is Nothing Then Exit Sub
-        If alltemp.Length = 0 Then Exit Sub
-        For i = 0 To alltemp.Length - 1
-            CadObj.DeleteObject(getSign.GetRealCNO(paperid, BaseComponet.TCNO), alltemp(i)) '删除内容
-        Next
+        If alltemp IsNot Nothing AndAlso alltemp.Length > 0 Then
+            For i = 0 To alltemp.Length - 1
+                CadObj.DeleteObject(getSign.GetRealCNO(paperid, BaseComponet.TCNO), alltemp(i)) '删除内容
+            Next
+        End If
 
         Dim newitem() As Integer = Nothing
         CadObj.GetAllObjs(getSign.GetRealCNO(paperid, BaseComponet.TFCNO), newitem)
