@@ -573,8 +573,8 @@ insert into prj_paper_fno (pid, id, fno) values (2, 77, 404);
 insert into prj_paper_fno (pid, id, fno) values (2, 78, 405);
 -- SJ0257to0258 (ProjectSJClass.vb:1923): Prj_TQD_CPTType; concrete-grade count items; read by 079 GetDataClass.vb:27, 048 GetDataClass.vb:68
 insert into Prj_TQD_CPTType (id, type, class, countitem) values (24, '梁板', '楼梯', '楼梯混凝土');
--- SJ0259to0260 (ProjectSJClass.vb:2071): pub_cpt_property, property 119 (delete-then-insert, net row; its 7th value 22 lands in ispublic, see notes); class properties; read by 078 AddCptClass.vb:84 (by pid and ispublic 0/1), 074 ComHeightDlg.vb:237/331, DDTZDlg.vb:112, ComTQDTZCDlg.vb:90
-insert into pub_cpt_property (pid, id, name, value, typedictid, checkneed, ispublic) values (52, 119, '楼层 底标高(mm)', '取满堂基底', 0, 1, 22);
+-- SJ0259to0260 (ProjectSJClass.vb:2071): pub_cpt_property, property 119 (delete-then-insert, net row; type 22's choice list); class properties; read by 078 AddCptClass.vb:84 (by pid and ispublic 0/1), 074 ComHeightDlg.vb:237/331, DDTZDlg.vb:112, ComTQDTZCDlg.vb:90
+insert into pub_cpt_property (pid, id, name, value, typedictid, checkneed, ispublic) values (52, 119, '楼层 底标高(mm)', '取满堂基底', 22, 1, 0);
 -- SJ0259to0260 (ProjectSJClass.vb:2071): prj_type_dict, type 22; property choice lists by type_no; read by 074 ComHeightDlg.vb:390, ComTQDTZCDlg.vb:161
 insert into prj_type_dict (id, type_no, type_value) values (127, 22, '取满堂基底');
 -- SJ0260to0261 (ProjectSJClass.vb:2133): pub_cpt_graphy, rectangle shapes of classes 14 圈梁 and 16 过梁; shapes of a class (pid = class id); read by 074/078 shape lists, 078 DBOperationClass.vb:1641
@@ -639,10 +639,10 @@ insert into prj_layer_pen (fno, id, penwidth, pencolorr, pencolorg, pencolorb) v
 insert into prj_layer_pen (fno, id, penwidth, pencolorr, pencolorg, pencolorb) values (502, 12, 1, 0, 0, 255);
 insert into prj_layer_pen (fno, id, penwidth, pencolorr, pencolorg, pencolorb) values (503, 11, 1, 0, 255, 0);
 insert into prj_layer_pen (fno, id, penwidth, pencolorr, pencolorg, pencolorb) values (503, 12, 1, 0, 0, 255);
--- SJ0263to0264 (ProjectSJClass.vb:2185): pub_class_fno, class 66 -> fno 301-303 as the upgrade writes it (beam layers; its pens are fno 501-503), see notes; class -> drawing layer numbers; read by 078 LayerObjectClass.7.vb:71, 074 BaseComponet.vb:1922
-insert into pub_class_fno (pid, fno) values (66, 301);
-insert into pub_class_fno (pid, fno) values (66, 302);
-insert into pub_class_fno (pid, fno) values (66, 303);
+-- SJ0263to0264 (ProjectSJClass.vb:2185): pub_class_fno, class 66 -> fno 501-503, the door layers whose pens the step makes; class -> drawing layer numbers; read by 078 LayerObjectClass.7.vb:71, 074 BaseComponet.vb:1922
+insert into pub_class_fno (pid, fno) values (66, 501);
+insert into pub_class_fno (pid, fno) values (66, 502);
+insert into pub_class_fno (pid, fno) values (66, 503);
 -- SJ0264to0265 (ProjectSJClass.vb:326): pub_class_DeFinedCount, class 10 栏板; custom-shape count items per class (pid = class id); read by 078 DBOperationClass.vb:1641, CPTInduct.vb:874
 insert into pub_class_DeFinedCount (pid, id, name, condition) values (10, 1076, '栏板模板', 0);
 insert into pub_class_DeFinedCount (pid, id, name, condition) values (10, 1077, '栏板体积', 0);
