@@ -83,8 +83,6 @@ Public Class SaveClass
 
                 End If
             Next
-        Catch ex As Exception
-            Throw
         Finally
             ProgFrm.EndProgress()
         End Try
