@@ -262,13 +262,14 @@ Public Class LayoutCheckReportForm
                 cItem.ResetLinesLength(False)
             Next
 
+            Dim listSnapShot As List(Of ConduitLineItem) = Me._listViewItems.Select(Function(i) CType(i.Clone, ConduitLineItem)).ToList
             RevitData.SendEscToRevit()
             ExterEventHandler.Raise(Sub(uiapp As UIApplication)
                                         Using t As New Transaction(Me._doc)
                                             t.Start("update layout")
                                             ' The full list, including rows that were not
                                             ' selected, is written back to the element.
-                                            Me._layoutBll.SetLayoutList(currentSelectedElement, Me._listViewItems, True)
+                                            Me._layoutBll.SetLayoutList(currentSelectedElement, listSnapShot, True)
                                             t.Commit()
                                         End Using
 
