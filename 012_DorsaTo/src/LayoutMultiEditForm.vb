@@ -30,13 +30,23 @@ Public Class LayoutMultiEditForm
         If String.IsNullOrEmpty(Me.cbxLineCount.Text) Then
             conduitItem.LineCount = 0
         Else
-            conduitItem.LineCount = Integer.Parse(Me.cbxLineCount.Text)
+            Dim lineCount As Integer
+            If Not Integer.TryParse(Me.cbxLineCount.Text, lineCount) Then
+                MessageBox.Show("请输入有效的数字。")
+                Exit Sub
+            End If
+            conduitItem.LineCount = lineCount
         End If
 
         If String.IsNullOrEmpty(Me.cbxScale.Text) Then
             conduitItem.Scale = 0
         Else
-            conduitItem.Scale = Double.Parse(Me.cbxScale.Text)
+            Dim scale As Double
+            If Not Double.TryParse(Me.cbxScale.Text, scale) Then
+                MessageBox.Show("请输入有效的数字。")
+                Exit Sub
+            End If
+            conduitItem.Scale = scale
         End If
 
         conduitItem.WeakStrongElec = IIf(String.IsNullOrEmpty(Me.cbxWeakStrongElect.Text), String.Empty, Me.cbxWeakStrongElect.Text)
@@ -46,7 +56,12 @@ Public Class LayoutMultiEditForm
         If String.IsNullOrEmpty(Me.txtSectionArea.Text) Then
             conduitItem.SectionArea = 0
         Else
-            conduitItem.SectionArea = Double.Parse(Me.txtSectionArea.Text)
+            Dim sectionArea As Double
+            If Not Double.TryParse(Me.txtSectionArea.Text, sectionArea) Then
+                MessageBox.Show("请输入有效的数字。")
+                Exit Sub
+            End If
+            conduitItem.SectionArea = sectionArea
         End If
 
         ' ConduitItem stays Nothing unless OK is clicked, so callers should read it only after
@@ -73,7 +88,7 @@ Public Class LayoutMultiEditForm
     End Sub
 
     ''' <summary>
-    ''' No decimal point is accepted here, because the count is read with Integer.Parse.
+    ''' No decimal point is accepted here, because the count is read with Integer.TryParse.
     ''' </summary>
     Private Sub cbxLineCount_KeyPress(sender As Object, e As KeyPressEventArgs) Handles cbxLineCount.KeyPress
         If (Not Char.IsNumber(e.KeyChar)) AndAlso (e.KeyChar <> ChrW(8)) Then
