@@ -36,10 +36,8 @@ Public Class LinesLayoutExecute
 
         Else
             ' Revit's main window becomes the owner, so the modeless window stays in front of it.
-            Dim thisProcess As System.Diagnostics.Process = System.Diagnostics.Process.GetCurrentProcess()
-            Dim parentIntPtr As IntPtr = thisProcess.MainWindowHandle
             ' Show returns at once, so the command ends while the window stays open.
-            mainForm.Show(System.Windows.Forms.Control.FromHandle(parentIntPtr))
+            mainForm.Show(New PeltaTia.WindowsHandler())
         End If
         Return Result.Succeeded
 
