@@ -27,10 +27,11 @@ Public Class LinesLengthSettingForm
         End If
         ' If GetLengthArray returns Nothing, the grid binds an empty list.
         gdcLength.DataSource = Me._listData
+        btnCancel.CausesValidation = False
     End Sub
     Private Sub cbxLineLength_Validating(sender As Object, e As CancelEventArgs) Handles cbxLineLength.Validating
-        Dim key As String = Me.gvLength.GetFocusedValue.ToString
-        Dim lengthValue As String = Me.cbxLineLength.OwnerEdit.Text
+        Dim key As String = Convert.ToString(Me.gvLength.GetFocusedValue)
+        Dim lengthValue As String = CType(sender, DevExpress.XtraEditors.BaseEdit).Text
         If String.IsNullOrEmpty(lengthValue) = True Then
             MsgBox("长度不能为空")
             e.Cancel = True
@@ -80,17 +81,18 @@ Public Class LinesLengthSettingForm
     Private Sub btnMultiEdit_Click(sender As Object, e As EventArgs) Handles btnMultiEdit.Click
         Dim rowHandles As Integer() = Me.gvLength.GetSelectedRows
         If rowHandles.Count > 0 Then
-            Dim form As New MultiEditLineLengthForm
-            If form.ShowDialog = DialogResult.OK Then
-                For Each rowIndex In rowHandles
-                    Dim item As TreeNodeItem = Me.gvLength.GetRow(rowIndex)
-                    ' Every selected row receives the same value from the batch dialog.
-                    item.Tag = form.LengthValue
-                Next
-                ' The rows sit in a plain List, which raises no change events, so the grid must be
-                ' refreshed to show the new Tags.
-                Me.gvLength.RefreshData()
-            End If
+            Using form As New MultiEditLineLengthForm
+                If form.ShowDialog = DialogResult.OK Then
+                    For Each rowIndex In rowHandles
+                        Dim item As TreeNodeItem = Me.gvLength.GetRow(rowIndex)
+                        ' Every selected row receives the same value from the batch dialog.
+                        item.Tag = form.LengthValue
+                    Next
+                    ' The rows sit in a plain List, which raises no change events, so the grid must be
+                    ' refreshed to show the new Tags.
+                    Me.gvLength.RefreshData()
+                End If
+            End Using
         End If
     End Sub
     Private Sub btnOk_Click(sender As Object, e As EventArgs) Handles btnOk.Click
