@@ -2,6 +2,7 @@ Public Class MultiEditLineLengthForm
     Public LengthValue As String = String.Empty
     Private Sub MultiEditLineLengthForm_Load(sender As Object, e As EventArgs) Handles Me.Load
         cbxLineLength.SelectedIndex = 0
+        btnCancel.CausesValidation = False
     End Sub
 
     ''' <summary>
@@ -37,6 +38,7 @@ Public Class MultiEditLineLengthForm
     End Sub
 
     Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
+        AutoValidate = AutoValidate.Disable
         Close()
     End Sub
 End Class
