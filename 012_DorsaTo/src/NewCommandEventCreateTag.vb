@@ -128,7 +128,7 @@ Public Class NewCommandEventCreateTag
             ' The tray type parameter is written before the tags are made, so the new tags read
             ' the updated value. Horizontal trays take Tbx_CableType and vertical trays take
             ' TextBox2.
-            If frm.Tbx_CableType.Text IsNot Nothing AndAlso frm.cb_CableType.Checked Then
+            If Not String.IsNullOrEmpty(frm.Tbx_CableType.Text) AndAlso frm.cb_CableType.Checked Then
                 Using setTrans As New Transaction(m_doc, "Set CableType")
                     setTrans.Start()
                     For Each item In horTypeList
@@ -142,7 +142,7 @@ Public Class NewCommandEventCreateTag
                 End Using
             End If
 
-            If frm.TextBox2.Text IsNot Nothing AndAlso frm.cb_CableVerType.Checked Then
+            If Not String.IsNullOrEmpty(frm.TextBox2.Text) AndAlso frm.cb_CableVerType.Checked Then
 
                 Using setTrans As New Transaction(m_doc, "Set CableType")
                     setTrans.Start()
@@ -340,7 +340,7 @@ Public Class NewCommandEventCreateTag
         ElseIf frm.cb_CableVerType.Checked AndAlso frm.cb_CableVerSize.Checked Then
             verTypeStr = "桥架类型 尺寸"
         ElseIf frm.cb_CableVerSysType.Checked Then
-            verTypeStr = "设备类型 "
+            verTypeStr = "设备类型"
         ElseIf frm.cb_CableVerType.Checked Then
             verTypeStr = "桥架类型"
         ElseIf frm.cb_CableVerSize.Checked Then
@@ -562,7 +562,7 @@ Public Class NewCommandEventCreateTag
         ' Accessories have no run direction of their own, so each one borrows it from the first
         ' curve-based element whose box overlaps its box in the active view. The picked elements
         ' are excluded, so one accessory cannot classify another.
-        If Not frm.TabControl1.SelectedTab.Text Is "套管" Then
+        If frm.TabControl1.SelectedTab.Text <> "套管" Then
             For Each elem As Element In elems
                 Try
                     If Not elem.IsValidObject Then
@@ -593,7 +593,7 @@ Public Class NewCommandEventCreateTag
 
 
 
-            If frm.TabControl1.SelectedTab.Text Is "套管" Then
+            If frm.TabControl1.SelectedTab.Text = "套管" Then
                 Dim linkedIds = elems.Select(Function(x) x.Id).ToList()
 
                 For Each e As Element In elems
