@@ -161,7 +161,7 @@ Public Class OpenFrm
                             Oldradius = Oldradius + (result / 304.8)
                             OutRadius = OutRadius + (result / 304.8)  '加上额外保护层厚度     
                         Else
-                            Double.TryParse(Me.txtGDDiameter.Text, result)
+                            Double.TryParse(Me.txtXGDiameter.Text, result)
                             Oldradius = Oldradius + (result / 304.8)
                             OutRadius = OutRadius + (result / 304.8)
                         End If
@@ -237,6 +237,7 @@ Public Class OpenFrm
                 trans.Commit()
             Catch ec As Exception
                 trans.RollBack()
+                Autodesk.Revit.UI.TaskDialog.Show("开洞", ec.Message)
 
             End Try
 
