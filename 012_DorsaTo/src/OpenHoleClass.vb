@@ -70,11 +70,11 @@ Public Class OpenHoleClass
                 ' and dirW.
                 pDiameter.Set(douD * 2) '设置族的直径
 
-                Dim douZ As Double = xyz1.Z
+                Dim douZ As Double = xyz1.Z - lev.Elevation
                 Dim plevel As Parameter = fyIns.get_Parameter(BuiltInParameter.INSTANCE_ELEVATION_PARAM)
-                ' The elevation is set one radius below the intersection height: Z 10 with
-                ' radius 0.6 gives 9.4.
-                plevel.Set(xyz1.Z - douD)
+                ' The elevation is set one radius below the intersection height above the
+                ' level: Z 10 on a level at 0 with radius 0.6 gives 9.4.
+                plevel.Set(douZ - douD)
 
             Catch ex As Exception
 
@@ -152,7 +152,10 @@ Public Class OpenHoleClass
         Try
 
             Dim xyzC As XYZ = Comm.DirectionAxisByLine(TryCast(curve, Line))
-            If xyzC.Z <> 0 Then Return
+            If xyzC.Z <> 0 Then
+                st.RollBack()
+                Return
+            End If
             '获取柱子面
             Dim face1 As Face = Comm.FindElementFace(elem, xyzC)
             'xyz可能方向不正确   选取立面 或者面的法向量有问题
@@ -318,9 +321,9 @@ Public Class OpenHoleClass
         Dim newcurve As Curve = Line.CreateBound(fstPt, secondaryPt)
         Dim symbol As FamilySymbol = Nothing
         If IsRectangles Then
-            ' Both name parts use dWidth, so rectangular floor sleeves of the same width share
-            ' one type whatever their height.
-            symbol = GetFamily(doc, "矩形洞口套管", dWidth, dWidth)
+            ' The name uses dWidth and dHeigh, so rectangular floor sleeves share a type only
+            ' when both sizes match.
+            symbol = GetFamily(doc, "矩形洞口套管", dWidth, dHeigh)
         Else
             symbol = GetFamily(doc, "圆形洞口套管", dWidth)
         End If
@@ -332,22 +335,20 @@ Public Class OpenHoleClass
         If IsRectangles Then
             Dim Lpara As Parameter = symbol2.GetParameters("洞高度")(0)
             Dim valueL As Double = Lpara.AsDouble
-            ' Adds the type's current value scaled by 1/304.8 to twice dHeigh, so the result
-            ' depends on what was stored before in the same named type.
-            Lpara.Set(dHeigh * 2 + Lpara.AsDouble / 304.8)
+            Lpara.Set(dHeigh * 2)
 
             Dim Wpara As Parameter = symbol2.GetParameters("洞宽度")(0)
             Dim valueW As Double = Wpara.AsDouble
-            Wpara.Set(dWidth * 2 + Wpara.AsDouble / 304.8)
+            Wpara.Set(dWidth * 2)
 
             Dim pdistance As Parameter = symbol2.GetParameters("套管与洞口间距")(0)
             pdistance.Set(distance)
         Else
             Dim Rpara As Parameter = symbol2.GetParameters("套管内径")(0)
             Dim valueR As Double = Rpara.AsDouble
-            ' distance is divided by 304.8 before it is added to the radius. dWidth 0.5 and
-            ' distance 30.48 give 0.6, which is set as a 1.2 diameter.
-            Dim tempR As Double = dWidth + distance / 304.8
+            ' distance is added to the radius. dWidth 0.5 and distance 0.1 give 0.6, which is
+            ' set as a 1.2 diameter.
+            Dim tempR As Double = dWidth + distance
             Rpara.Set(tempR * 2)
 
             Dim tubepara As Parameter = symbol2.GetParameters("套管厚度")(0)
@@ -426,26 +427,25 @@ Public Class OpenHoleClass
         If IsRectangles Then
             Dim Lpara As Parameter = symbol2.GetParameters("套管高度")(0)
             Dim valueL As Double = Lpara.AsDouble
-            ' Same additive rule as the floor sleeve: twice the sum of dHeigh and the current
-            ' value divided by 304.8.
-            Dim tempL As Double = dHeigh + valueL / 304.8
+            Dim tempL As Double = dHeigh
             Lpara.Set(tempL * 2)
 
             Dim Wpara As Parameter = symbol2.GetParameters("套管宽度")(0)
             Dim valueW As Double = Wpara.AsDouble
-            tempL = dWidth + valueW / 304.8
+            tempL = dWidth
             Wpara.Set(tempL * 2)
         Else
 
             Dim Rpara As Parameter = symbol2.GetParameters("内半径")(0)
             Dim valueR As Double = Rpara.AsDouble
-            Dim tempR As Double = dWidth
+            Dim tempR As Double = dWidth - 0.03280839895013123
             Rpara.Set(tempR)
 
             Dim tubepara As Parameter = symbol2.GetParameters("外半径")(0)
             Dim valueD = tubepara.AsDouble
-            ' The outer radius is the inner radius dWidth plus a fixed constant.
-            tempR = dWidth + 0.06561679790026247
+            ' As for the wall sleeve, which shares the type name: the outer radius equals dWidth
+            ' and the inner radius is smaller by the fixed constant.
+            tempR = dWidth
             tubepara.Set(tempR)
         End If
 
@@ -687,6 +687,8 @@ Public Class OpenHoleClass
                                 Next
                             Next
                             cur1 = curline
+                            xyz1_1 = curline.GetEndPoint(0)
+                            xyz1_2 = curline.GetEndPoint(1)
                             listCur(i) = New KeyValuePair(Of Curve, Element)(curline, listCur(i).Value)
                             del.Add(j)
                         End If
@@ -760,10 +762,10 @@ Public Class OpenHoleClass
 
                         Dim pf As PlanarFace = TryCast(f, PlanarFace)
                         If Not pf Is Nothing Then
-                            ' Normals within [angle, angle + 0.01) radians of wall.Orientation
-                            ' match, so angle 0 picks the side the wall faces. There is no
+                            ' Normals whose angle to wall.Orientation lies within 0.01 radians
+                            ' of angle match, so angle 0 picks the side the wall faces. There is no
                             ' Exit For, so the last match over all solids wins.
-                            If angle + 0.0 <= pf.FaceNormal.AngleTo(wall.Orientation) AndAlso pf.FaceNormal.AngleTo(wall.Orientation) < angle + 0.01 Then
+                            If angle - 0.01 <= pf.FaceNormal.AngleTo(wall.Orientation) AndAlso pf.FaceNormal.AngleTo(wall.Orientation) < angle + 0.01 Then
                                 face1 = f
                             End If
 
