@@ -81,9 +81,9 @@ Public Class OpenHoleFunctionClass
                 ' The diameter is twice (dWidth + dirW), so dztl is the radius. The offset is then
                 ' set one radius below the intersection height.
                 directPara.Set(dztl * 2)
-                Dim wallLev As Double = xyz.Z
+                Dim wallLev As Double = xyz.Z - wallLevel.Elevation
                 Dim fjvb As Parameter = famInst.Parameter(CType(-1001361, BuiltInParameter)) '偏移量
-                fjvb.Set(xyz.Z - dztl) 'xyz是线与面的交点 dztl是直径的一半
+                fjvb.Set(wallLev - dztl) 'xyz是线与面的交点 dztl是直径的一半
             Catch ex As Exception
 
             End Try
@@ -241,8 +241,8 @@ Public Class OpenHoleFunctionClass
                     xyzT_R -= vec.Normalize() * wid
                     Dim xyzT_L = xyz + (-XYZ.BasisZ) * hei
                     xyzT_L -= vec.Normalize() * wid
-                    Dim xyzT_S = xyz - XYZ.BasisZ * wid
-                    xyzT_S += vec.Normalize() * hei
+                    Dim xyzT_S = xyz - XYZ.BasisZ * hei
+                    xyzT_S += vec.Normalize() * wid
 
 
                     curve_t1 = Line.CreateBound(xyzT_N, xyzT_R)
@@ -375,7 +375,7 @@ Public Class OpenHoleFunctionClass
 
         Dim fm As FamilySymbol = Nothing
         If IsRectangles Then
-            fm = GetFamily(doc, "矩形洞口套管", dWidth, dWidth)
+            fm = GetFamily(doc, "矩形洞口套管", dWidth, dHeigh)
         Else
             fm = GetFamily(doc, "圆形洞口套管", dWidth, 0)
         End If
@@ -385,18 +385,18 @@ Public Class OpenHoleFunctionClass
         If IsRectangles Then
             Dim dMh As Parameter = FSymbol.GetParameters("洞高度")(0)
             Dim hei As Double = dMh.AsDouble()
-            dMh.Set(dHeigh * 2 + dMh.AsDouble / 304.8)
+            dMh.Set(dHeigh * 2)
             Dim dMw As Parameter = FSymbol.GetParameters("洞宽度")(0)
             Dim wid As Double = dMw.AsDouble()
-            dMw.Set(dWidth * 2 + dMw.AsDouble / 304.8)
+            dMw.Set(dWidth * 2)
             Dim dtg As Parameter = FSymbol.GetParameters("套管与洞口间距")(0)
             dtg.Set(distance)
         Else
             Dim diaMet As Parameter = FSymbol.GetParameters("套管内径")(0)
             Dim dia As Double = diaMet.AsDouble()
-            ' distance is treated as millimetres and converted to feet. The sum is a radius, so it
-            ' is doubled to give the inner diameter.
-            Dim tgNj As Double = dWidth + distance / 304.8
+            ' distance is in feet like the sizes, as OpenHoleClass.OpenFun passes it. The sum is a
+            ' radius, so it is doubled to give the inner diameter.
+            Dim tgNj As Double = dWidth + distance
             diaMet.Set(tgNj * 2)
             Dim dPh As Parameter = FSymbol.GetParameters("套管厚度")(0)
             dPh.Set(10 / 304.8)
@@ -470,21 +470,21 @@ Public Class OpenHoleFunctionClass
         If IsRectangles Then
             Dim sleeve_Height As Parameter = fSymbol.GetParameters("套管高度")(0)
             Dim sle_Height As Double = sleeve_Height.AsDouble()
-            Dim d As Double = (dHeigh + sle_Height / 304.8)
+            Dim d As Double = dHeigh
             sleeve_Height.Set(d * 2)
             Dim sleeve_Width As Parameter = fSymbol.GetParameters("套管宽度")(0)
             Dim sle_Width As Double = sleeve_Width.AsDouble()
-            d = (dWidth + sle_Width / 304.8)
+            d = dWidth
             sleeve_Width.Set(d * 2)
         Else
             Dim sleeve_inside As Parameter = fSymbol.GetParameters("内半径")(0)
             Dim sle_inside As Double = sleeve_inside.AsDouble()
-            Dim d As Double = dWidth
+            Dim d As Double = dWidth - 10 / 304.8
             sleeve_inside.Set(d)
             Dim sleeve_outside As Parameter = fSymbol.GetParameters("外半径")(0)
             Dim sle_outside As Double = sleeve_outside.AsDouble()
-            ' The outer radius is 20 mm more than the inner radius, which equals dWidth.
-            d = dWidth + 20 / 304.8
+            ' The inner radius is 10 mm less than the outer radius, which equals dWidth.
+            d = dWidth
             sleeve_outside.Set(d)
         End If
     End Sub
@@ -594,7 +594,7 @@ Public Class OpenHoleFunctionClass
                     If pface IsNot Nothing Then
                         ' There is no Exit For, so when several faces match, the last one found is
                         ' returned.
-                        If ang + 0 <= pface.FaceNormal.AngleTo(wall.Orientation) AndAlso pface.FaceNormal.AngleTo(wall.Orientation) < ang + 0.01 Then
+                        If Math.Abs(pface.FaceNormal.AngleTo(wall.Orientation) - ang) < 0.01 Then
                             sourceFace = face
                         End If
                     End If
