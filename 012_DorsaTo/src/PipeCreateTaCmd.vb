@@ -24,8 +24,8 @@ Public Class PipeCreateTaCmd
 
         '添加管标注
         Dim createPipe As New PipeTagCreateFrm
-        ' The owner is looked up from the process main window handle.
-        createPipe.Show(Control.FromHandle(Process.GetCurrentProcess.MainWindowHandle))
+        ' The owner is Revit's main window.
+        createPipe.Show(New PeltaTia.WindowsHandler())
         Return Result.Succeeded
     End Function
 
