@@ -333,12 +333,12 @@ Public Class QJConnectFrm
 
                                                 ' If the point is on collinearElem1 only, that run
                                                 ' is split with the third run as branch. If it is on
-                                                ' the second curve only, the third run is used as
-                                                ' the main run.
+                                                ' the second curve only, collinearElem2 is split
+                                                ' with the third run as branch.
                                                 If boolIsContainCrv1Cross = True AndAlso boolIsContainOtherCross = False Then
                                                     isMakeSuccess = Me.CreateTeeFitting(collinearElem1, tempElem, intsectPt1)
                                                 ElseIf boolIsContainCrv1Cross = False AndAlso boolIsContainOtherCross = True Then
-                                                    isMakeSuccess = Me.CreateTeeFitting(tempElem, collinearElem1, intsectPt1)
+                                                    isMakeSuccess = Me.CreateTeeFitting(collinearElem2, tempElem, intsectPt1)
                                                 ElseIf boolIsContainCrv1Cross = True AndAlso boolIsContainOtherCross = True Then
                                                 End If
                                             End If
@@ -678,11 +678,12 @@ Public Class QJConnectFrm
         ' to the largest value recorded for that name, so the tee is built from equal sizes.
         ' MEPCurveRollBackInfo later writes the recorded originals back. Example: widths 0.5, 0.3
         ' and 0.4 all become 0.5 for the fitting, then return to 0.5, 0.3 and 0.4. The maximum is
-        ' reset to 0 after each name, so width and height are equalised separately.
+        ' reset to 0 for each name, so width and height are equalised separately.
         Dim resethorizontalDiameter As Double = 0
         If Not cableTrayList.Item(0).Category.Id.IntegerValue = -2008000 Then
             For Each tempCableTray In cableTrayList
                 For Each paramName In PipeTypePatameterName
+                    resethorizontalDiameter = 0
                     Dim tempResetNmaeAlongValue = From sa In paramValueList
                                                   Where sa.ParamDic.Keys.Contains(paramName)
                     tempResetNmaeAlongValue.ToList.ForEach(
@@ -696,7 +697,6 @@ Public Class QJConnectFrm
                     If tempFamiltyParamter Is Nothing Then Continue For
 
                     tempFamiltyParamter.Set(resethorizontalDiameter)
-                    resethorizontalDiameter = 0
                 Next
             Next
         End If
