@@ -94,6 +94,10 @@ Public Class RaberPropertySettingForm
             trans.Commit()
         Catch ex As Exception
             trans.RollBack()
+            MsgBox(ex.Message & vbLf & ex.StackTrace, vbOKOnly, "提示")
+            trans.Start()
+            document.ActiveView.DetailLevel = oldLevel
+            trans.Commit()
         End Try
     End Sub
 
@@ -132,6 +136,10 @@ Public Class RaberPropertySettingForm
             trans.Commit()
         Catch ex As Exception
             trans.RollBack()
+            MsgBox(ex.Message & vbLf & ex.StackTrace, vbOKOnly, "提示")
+            trans.Start()
+            document.ActiveView.DetailLevel = oldLevel
+            trans.Commit()
         End Try
         ' Sends Esc so that a pick prompt still open in OperationElement is cancelled before the
         ' form closes.
