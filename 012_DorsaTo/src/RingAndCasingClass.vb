@@ -198,6 +198,8 @@ Public Class RingAndCasingClass
         Dim defintionFile = PubModule.m_app.OpenSharedParameterFile()
         If defintionFile Is Nothing Then
             MsgBox("打开失败。", MsgBoxStyle.OkOnly, "提示")
+            trans.RollBack()
+            Exit Sub
         End If
 
         Dim theDefGrps = defintionFile.Groups
