@@ -61,11 +61,11 @@ Public Class SelectFloorForm
 
     Private Sub tvwCompontype_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tvwCompontype.DoubleClick
         ' Double-clicking a type node does nothing.
-        If tvwCompontype.SelectedNode.Level = 1 Then
-            For Each elem As Element In elemList
+        If tvwCompontype.SelectedNode IsNot Nothing AndAlso tvwCompontype.SelectedNode.Level = 1 Then
+            For Each elem As Element In ViewNameDic(tvwCompontype.SelectedNode.Parent.Text)
                 Dim plan As ViewPlan = CType(elem, ViewPlan)
                 If Not plan Is Nothing Then
-                    ' Matched by name, so the first plan in elemList with that name is opened.
+                    ' Matched by name among the plans under the selected type node.
                     If tvwCompontype.SelectedNode.Text = plan.Name Then
                         uiDoc.ActiveView = plan
                         Me.DialogResult = System.Windows.Forms.DialogResult.OK
@@ -79,8 +79,8 @@ Public Class SelectFloorForm
     End Sub
 
     Private Sub BtnOpen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnOpen.Click
-        If Me.tvwCompontype.SelectedNode.Level = 1 Then
-            For Each elem As Element In elemList
+        If Me.tvwCompontype.SelectedNode IsNot Nothing AndAlso Me.tvwCompontype.SelectedNode.Level = 1 Then
+            For Each elem As Element In ViewNameDic(Me.tvwCompontype.SelectedNode.Parent.Text)
                 Dim plan As ViewPlan = CType(elem, ViewPlan)
                 If Not plan Is Nothing Then
                     If Me.tvwCompontype.SelectedNode.Text = plan.Name Then

@@ -137,4 +137,27 @@ Public Class DorsaToClearHeightTests
         End Using
         Assert.That(DorsaTo.RegionHeightAnalysisFrm.ClearHightSet.ClearHeightDatas.Select(Function(r) r.ID).OrderBy(Function(i) i), [Is].EqualTo({11, 12}))
     End Sub
+
+    ''' <summary>Outside a plan the analysis commands first open the floor picker (SelectFloorForm); a level's ceiling
+    ''' plan carries the floor plan's name, and the plan opened is the one picked under its view type.</summary>
+    <Test>
+    Public Sub ThePickedFloorPlanOpensNotTheCeilingPlanOfTheSameName()
+        Dim doc = DorsaToMepTests.OpenModel(<Model version="2019">
+                                                <Level id="2" name="F1" elevation="0"/>
+                                                <ViewFamilyType id="3" name="天花板平面" family="CeilingPlan"/>
+                                                <ViewPlan id="4" name="F1" level="2" type="3"/>
+                                                <ViewFamilyType id="5" name="楼层平面" family="FloorPlan"/>
+                                                <ViewPlan id="6" name="F1" level="2" type="5"/>
+                                            </Model>, "FloorPicker")
+        Dim ui As New UIApplication(doc.Application)
+        Using frm As New DorsaTo.SelectFloorForm()
+            frm.init(ui)
+            frm.Show()
+            Dim tree = CType(frm.Controls.Find("tvwCompontype", True).Single(), TreeView)
+            tree.SelectedNode = tree.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "楼层平面").Nodes(0)
+            CType(frm.Controls.Find("BtnOpen", True).Single(), Button).PerformClick()
+            Assert.That(frm.DialogResult, [Is].EqualTo(DialogResult.OK))
+        End Using
+        Assert.That(ui.ActiveUIDocument.ActiveView.Id.IntegerValue, [Is].EqualTo(6))
+    End Sub
 End Class
