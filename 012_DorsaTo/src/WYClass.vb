@@ -69,18 +69,20 @@ Public Class WYClass
                         hasExpendFlag = False
 
                         util = conh.MEPCurveElbow(newPip2, pip)
-                        Dim tranStu As TransactionStatus = ts.Commit()
-                        If tranStu <> TransactionStatus.Committed OrElse Not util Then
+                        If util Then
+                            ts.Commit()
+                        Else
                             ts.RollBack()
                         End If
                     Else
                         util = conh.MEPCurveElbow(newPip, pip)
-                        Dim tranStu As TransactionStatus = ts.Commit()
-                        If tranStu <> TransactionStatus.Committed OrElse Not util Then ts.RollBack()
+                        If util Then ts.Commit() Else ts.RollBack()
                     End If
 
 
                 Catch ex As Exception
+                    If ts.GetStatus() = TransactionStatus.Started Then ts.RollBack()
+                    TaskDialog.Show("提示", ex.Message)
                 End Try
                 ' Assimilate merges whatever was committed inside the group into one undo step.
                 tran.Assimilate()
@@ -162,14 +164,18 @@ Public Class WYClass
                                 CType(newPip4.Location, LocationCurve).Curve = ocline2
                                 aConh.MEPCurveTee(pip, newPip4, newPip3)
                             End If
+                            flag2 = True
                         Catch ex As Exception
                         End Try
                     End If
-                    Dim tranStu As TransactionStatus = ts.Commit()
-                    If tranStu <> TransactionStatus.Committed OrElse flag2 Then
+                    If flag2 Then
+                        ts.Commit()
+                    Else
                         ts.RollBack()
                     End If
                 Catch ex As Exception
+                    If ts.GetStatus() = TransactionStatus.Started Then ts.RollBack()
+                    TaskDialog.Show("提示", ex.Message)
                 End Try
             End Using
             tran.Assimilate()
@@ -212,8 +218,8 @@ Public Class WYClass
             t.Start("绘制P弯")
             Try
                 ' Only a connector lying exactly at the insertion point counts as the inlet. If
-                ' there is none, uInConn stays Nothing, Pipe.Create throws, and the trap is left
-                ' unrotated.
+                ' there is none, uInConn stays Nothing, Pipe.Create throws, the error is shown and the
+                ' trap is left unrotated.
                 uInConn = UFamily(faInst, sbXZ, uOutConn)
                 Pipe.Create(document, p.GetTypeId(), p.ReferenceLevel.Id, sbConnOut, uInConn)
                 uconnLine = Line.CreateBound(sbConnOut.Origin, uInConn.Origin)
@@ -286,10 +292,11 @@ Public Class WYClass
                 ' inlet therefore stays on that pipe while the outlet swings around it.
                 ElementTransformUtils.RotateElement(document, faInst.Id, Line.CreateBound(sbConnOut.Origin, uInConn.Origin), rotateA)
             Catch ex As Exception
-
+                t.RollBack()
+                TaskDialog.Show("提示", ex.Message)
+                Return Nothing
             End Try
-            ' Commit runs even after an exception, which keeps the placed trap and anything drawn
-            ' before the failure.
+            ' Commit runs only when the trap was piped and turned without an exception.
             t.Commit()
         End Using
         Return faInst
@@ -333,14 +340,14 @@ Public Class WYClass
                     Dim newPipConn As Connector = Comm.Common.ConnectorByNearbyXYZ(newPip, newnearPt)
                     Dim nCureve As Curve = curve.Clone()
                     nCureve.MakeUnbound()
-                    Dim cuntPt As IntersectionResult = nCureve.Project(nearPt)
+                    Dim cuntPt As IntersectionResult = nCureve.Project(newnearPt)
 
                     Dim conh As New PipeConnectionCommon(document)
                     Dim util1, util2, hasExpendFlag As Boolean
                     util1 = False : util2 = False
-                    ' A horizontal pipe is added only when nearPt is off the unbound drain line by
-                    ' more than 0.01.
-                    If cuntPt.XYZPoint.DistanceTo(nearPt) > 0.01 Then
+                    ' A horizontal pipe is added only when the foot of the drop is off the unbound
+                    ' drain line by more than 0.01.
+                    If cuntPt.XYZPoint.DistanceTo(newnearPt) > 0.01 Then
                         Dim newPip2 As Pipe = Pipe.Create(document, pip.GetTypeId(), pip.ReferenceLevel.Id, newPipConn, nearPt)
                         util1 = conh.MEPCurveElbow(newPip, newPip2)
 
@@ -363,11 +370,13 @@ Public Class WYClass
                                     CType(newPip4.Location, LocationCurve).Curve = ocline2
                                     conh.MEPCurveTee(pip, newPip4, newPip3)
                                 End If
+                                util2 = True
                             Catch ex As Exception
                             End Try
                         End If
-                        Dim tranStu As TransactionStatus = ts.Commit()
-                        If tranStu <> TransactionStatus.Committed OrElse Not util1 OrElse Not util2 Then
+                        If util1 AndAlso util2 Then
+                            ts.Commit()
+                        Else
                             ts.RollBack()
                         End If
                     Else
@@ -390,11 +399,13 @@ Public Class WYClass
                                     CType(newPip4.Location, LocationCurve).Curve = ocline2
                                     conh.MEPCurveTee(pip, newPip4, newPip3)
                                 End If
+                                util1 = True
                             Catch ex As Exception
                             End Try
                         End If
-                        Dim tranStu As TransactionStatus = ts.Commit()
-                        If tranStu <> TransactionStatus.Committed OrElse Not util1 Then
+                        If util1 Then
+                            ts.Commit()
+                        Else
                             ts.RollBack()
                         End If
                     End If
@@ -404,6 +415,7 @@ Public Class WYClass
                     If ts.HasStarted Then
                         ts.RollBack()
                     End If
+                    TaskDialog.Show("提示", ex.Message)
                 End Try
             End Using
 
@@ -441,7 +453,7 @@ Public Class WYClass
                 uInConn = UFamily(faInst, sbXZ, uOutConn)
                 Pipe.Create(document, p.GetTypeId(), p.ReferenceLevel.Id, sbConnOut, uInConn)
                 uconnLine = Line.CreateBound(sbConnOut.Origin, uInConn.Origin)
-                Dim uElbowConn = UFamily(faInst, nPt, uOtherConn)
+                Dim uElbowConn = UFamily(faInst, sbXZ, uOtherConn)
 
                 Dim pcurve = TryCast(p.Location, LocationCurve)
 
@@ -484,7 +496,9 @@ Public Class WYClass
                 End If
                 ElementTransformUtils.RotateElement(document, faInst.Id, Line.CreateBound(sbConnOut.Origin, uInConn.Origin), rotateA)
             Catch ex As Exception
-
+                t.RollBack()
+                TaskDialog.Show("提示", ex.Message)
+                Return Nothing
             End Try
             t.Commit()
         End Using
