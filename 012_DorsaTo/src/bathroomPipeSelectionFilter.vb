@@ -8,7 +8,7 @@ Public Class BathroomPipeSelectionFilter
     Public Function AllowElement(ByVal elem As Element) As Boolean Implements ISelectionFilter.AllowElement
         ' True for Pipe instances or for any element in the Plumbing Fixtures category, so fixture
         ' families count alongside pipes.
-        If TypeOf elem Is Pipe Or elem.Category.Id.IntegerValue = BuiltInCategory.OST_PlumbingFixtures = True Then
+        If TypeOf elem Is Pipe OrElse (elem.Category IsNot Nothing AndAlso elem.Category.Id.IntegerValue = BuiltInCategory.OST_PlumbingFixtures = True) Then
             '选择管道或卫浴装置对象
             Return True
         Else
