@@ -68,7 +68,7 @@ Public Class LayeredColorSetting
 
         ColorSettingData.Add(pile)
         gvwColorSetting.RefreshData()
-        gvwColorSetting.FocusedRowHandle = (data.Count) - 1
+        gvwColorSetting.FocusedRowHandle = (ColorSettingData.Count) - 1
     End Sub
 
     Private Sub DelBtn_Click(sender As Object, e As EventArgs) Handles DelBtn.Click
@@ -145,6 +145,9 @@ Public Class LayeredColorSetting
                     ' Example: with LastRowNum 4, the third data row reports 75 percent.
                     SingleProgress.SetProgress("正在读取数据！请等待！", ((count) / (workSheet.LastRowNum)) * 100)
                     Dim RowdataRow = workSheet.GetRow(rowIndex)
+                    If RowdataRow Is Nothing Then
+                        Continue For
+                    End If
                     Dim pileName As String = NPOIClass.getCellValue(RowdataRow.GetCell(intCellCount(0)), workBook)
                     Dim ColorStr As String = NPOIClass.getCellValue(RowdataRow.GetCell(intCellCount(1)), workBook)
 
@@ -194,7 +197,7 @@ Public Class LayeredColorSetting
         With sfd
             .Title = "另存文件"
             .FileName = "分层土配色方案.xls"
-            .Filter = "Excel文件(*.xls,*.xlsx)|*.xls;*.xlsx"
+            .Filter = "Excel文件(*.xls)|*.xls"
         End With
         If sfd.ShowDialog = Windows.Forms.DialogResult.OK Then
             SingleProgress.Start()
@@ -237,11 +240,12 @@ Public Class LayeredColorSetting
             Next
 
             Try
-                Using stm = IO.File.OpenWrite(sfd.FileName)
+                Using stm = IO.File.Create(sfd.FileName)
                     f1.Write(stm)
                 End Using
             Catch ex As Exception
                 MsgBox("请先关闭打开的文件！", 64, "提示")
+                SingleProgress.Close()
                 Return False
             End Try
             SingleProgress.Close()

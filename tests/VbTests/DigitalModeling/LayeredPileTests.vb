@@ -40,4 +40,28 @@ Public Class LayeredPileTests
                         [Is].EqualTo({"粉质黏土2=200,120,40"}))
         End Using
     End Sub
+
+    ''' <summary>The colour window's 导入 reads every row of a sheet that has a blank row between its rows.</summary>
+    <Test>
+    Public Sub ColoursImportedFromASheetWithABlankRow_AreAllRead()
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "colours-" & Guid.NewGuid().ToString("N") & ".xls")
+        Dim book As New NPOI.HSSF.UserModel.HSSFWorkbook()
+        Dim sheet = book.CreateSheet("Sheet1")
+        For Each r In {({0, "名称", "颜色"}), ({1, "粉质黏土2", "200,120,40"}), ({3, "中风化岩5", "10,20,30"})}
+            Dim row = sheet.CreateRow(CInt(r(0)))
+            row.CreateCell(0).SetCellValue(CStr(r(1)))
+            row.CreateCell(1).SetCellValue(CStr(r(2)))
+        Next
+        Using stream = IO.File.Create(file)
+            book.Write(stream)
+        End Using
+
+        Using owner As New LayeredPileFoundationFrm(), setting As New LayeredColorSetting(owner),
+              boxes As New MessageBoxWatcher(), dialogs As New FileDialogDriver(file)
+            Assert.That(setting.ReadExcel(), [Is].True)
+            Assert.That(boxes.Texts, [Is].Empty)
+            Assert.That(setting.ColorSettingData.Select(Function(c) c.Name & "=" & c.Fillcolor.R & "," & c.Fillcolor.G & "," & c.Fillcolor.B),
+                        [Is].EqualTo({"粉质黏土2=200,120,40", "中风化岩5=10,20,30"}))
+        End Using
+    End Sub
 End Class
