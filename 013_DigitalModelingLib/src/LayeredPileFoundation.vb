@@ -48,7 +48,7 @@ Public Class LayeredPileFoundation
         ' The selected entry's Value is the parameter id that holds each pile's match key. It
         ' stays -1 when the dictionary is empty. The dictionary order is assumed to match the
         ' combo box item order.
-        If pForm.MatchNameDic.Count > 0 AndAlso Not pForm.MatchNameDic.Count < pForm.CbMatchName.SelectedIndex Then
+        If pForm.CbMatchName.SelectedIndex >= 0 AndAlso pForm.CbMatchName.SelectedIndex < pForm.MatchNameDic.Count Then
             name = pForm.MatchNameDic.ToList()(pForm.CbMatchName.SelectedIndex).Value
         End If
         Dim xEle = pForm.GetFillEle()
@@ -77,7 +77,7 @@ Public Class LayeredPileFoundation
                     End If
                     ' The match key must be a key in PoleDataDic, otherwise the pile is left
                     ' unsplit.
-                    If Not pForm.PoleDataDic.ContainsKey(para.AsString()) Then
+                    If para.AsString() Is Nothing OrElse Not pForm.PoleDataDic.ContainsKey(para.AsString()) Then
                         Continue For
                     End If
                     '判断构件是否已添加岩土名称参数
@@ -166,7 +166,7 @@ Public Class LayeredPileFoundation
     ''' </summary>
     Public Sub UpDateColor()
         Dim name As Integer = -1
-        If pForm.MatchNameDic.Count > 0 AndAlso Not pForm.MatchNameDic.Count < pForm.CbMatchName.SelectedIndex Then
+        If pForm.CbMatchName.SelectedIndex >= 0 AndAlso pForm.CbMatchName.SelectedIndex < pForm.MatchNameDic.Count Then
             name = pForm.MatchNameDic.ToList()(pForm.CbMatchName.SelectedIndex).Value
         End If
         Dim xEle = pForm.GetFillEle()
@@ -199,6 +199,7 @@ Public Class LayeredPileFoundation
                 MsgBox(ResourceStrings.StringTable.GetString(4118), MsgBoxStyle.Information, ResourceStrings.StringTable.GetString(950))
             Catch ex As Exception
                 tr.RollBack()
+                MsgBox(ex.Message, MsgBoxStyle.Information, ResourceStrings.StringTable.GetString(950))
             End Try
         End Using
     End Sub
