@@ -465,7 +465,7 @@ Public Class LayeredPileFoundationFrm
         If file.ShowDialog() = DialogResult.OK Then
             SingleProgress.Start()
             SingleProgress.SetProgressTipInfo("导入数据中。。。")
-            Dim NPOIbook = New HSSFWorkbook()
+            Dim NPOIbook As IWorkbook = If(Strings.Right(file.FileName, 1) = "x", CType(New XSSFWorkbook(), IWorkbook), New HSSFWorkbook())
             Dim NPOIsheet = NPOIbook.CreateSheet("Sheet1")
             ' Only the first spelling of each header is written, so an exported file matches
             ' HeadList on re-import.
@@ -479,7 +479,7 @@ Public Class LayeredPileFoundationFrm
                 nun += 1
             Next
             Try
-                Using fs = System.IO.File.OpenWrite(file.FileName)
+                Using fs = System.IO.File.Create(file.FileName)
                     NPOIbook.Write(fs) 'write    
                 End Using
             Catch ex As Exception

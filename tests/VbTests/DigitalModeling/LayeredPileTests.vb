@@ -41,6 +41,21 @@ Public Class LayeredPileTests
         End Using
     End Sub
 
+    ''' <summary>导出 to a .xlsx file (the dialog offers it) and 导入 of that file give the piles back.</summary>
+    <Test>
+    Public Sub PilesExportedAsXlsx_AreImportedBack()
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "piles-" & Guid.NewGuid().ToString("N") & ".xlsx")
+        Using form As New LayeredPileFoundationFrm(), boxes As New MessageBoxWatcher(), dialogs As New FileDialogDriver(file, file)
+            form.PoleData.Add(New GdcDataClass("ZH1", 12.5, 3, "粉质黏土", "2"))
+            Assert.That(form.ExportExcel(form.ColorSettingData), [Is].True)
+            form.PoleData.Clear()
+            Assert.That(form.ReadExcel(), [Is].True)
+            Assert.That(boxes.Texts, [Is].Empty)
+            Assert.That(form.PoleData.Select(Function(p) String.Join("|", p.Id, p.Thickness, p.BottomDepth, p.NameOfRockSoil, p.LayerNumber)),
+                        [Is].EqualTo({"ZH1|12.5|3|粉质黏土|2"}))
+        End Using
+    End Sub
+
     ''' <summary>The colour window's 导入 reads every row of a sheet that has a blank row between its rows.</summary>
     <Test>
     Public Sub ColoursImportedFromASheetWithABlankRow_AreAllRead()
