@@ -120,12 +120,16 @@ Public Class MoveRailing
 
 
     ''' <summary>
-    ''' Mid-height of the floor's bounding box in the active view. For example, Min.Z 2.5 and Max.Z
+    ''' Mid-height of the floor's bounding box in the active view, or of its model bounding box when
+    ''' it is not visible there. For example, Min.Z 2.5 and Max.Z
     ''' 3.0 give 2.75.
     ''' </summary>
     Public Function GetFloorZ(ByVal ele As Element) As Double
         Dim f As Floor = ele
         Dim box = f.BoundingBox(doc.ActiveView)
+        If box Is Nothing Then
+            box = f.BoundingBox(Nothing)
+        End If
         Return (box.Min.Z + box.Max.Z) / 2
     End Function
 End Class
