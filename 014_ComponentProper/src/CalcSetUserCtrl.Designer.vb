@@ -433,7 +433,7 @@ Partial Class CalcSetUserCtrl
         '
         Me.RepositoryItemTextEdit1.AutoHeight = False
         Me.RepositoryItemTextEdit1.Mask.EditMask = "f1"
-        Me.RepositoryItemTextEdit1.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.RegEx
+        Me.RepositoryItemTextEdit1.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.Numeric
         Me.RepositoryItemTextEdit1.Name = "RepositoryItemTextEdit1"
         '
         'GridColumn3
@@ -449,7 +449,7 @@ Partial Class CalcSetUserCtrl
         '
         Me.RepositoryItemTextEdit2.AutoHeight = False
         Me.RepositoryItemTextEdit2.Mask.EditMask = "f1"
-        Me.RepositoryItemTextEdit2.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.RegEx
+        Me.RepositoryItemTextEdit2.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.Numeric
         Me.RepositoryItemTextEdit2.Name = "RepositoryItemTextEdit2"
         '
         'GridColumn4
@@ -465,7 +465,7 @@ Partial Class CalcSetUserCtrl
         '
         Me.RepositoryItemTextEdit3.AutoHeight = False
         Me.RepositoryItemTextEdit3.Mask.EditMask = "f1"
-        Me.RepositoryItemTextEdit3.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.RegEx
+        Me.RepositoryItemTextEdit3.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.Numeric
         Me.RepositoryItemTextEdit3.Name = "RepositoryItemTextEdit3"
         '
         'GridColumn5
@@ -481,7 +481,7 @@ Partial Class CalcSetUserCtrl
         '
         Me.RepositoryItemTextEdit4.AutoHeight = False
         Me.RepositoryItemTextEdit4.Mask.EditMask = "f1"
-        Me.RepositoryItemTextEdit4.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.RegEx
+        Me.RepositoryItemTextEdit4.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.Numeric
         Me.RepositoryItemTextEdit4.Name = "RepositoryItemTextEdit4"
         '
         'SplitContainer3
@@ -529,7 +529,7 @@ Partial Class CalcSetUserCtrl
         Me.txthntqd.Location = New System.Drawing.Point(232, 208)
         Me.txthntqd.Name = "txthntqd"
         Me.txthntqd.Properties.Mask.EditMask = "f1"
-        Me.txthntqd.Properties.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.RegEx
+        Me.txthntqd.Properties.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.Numeric
         Me.txthntqd.Size = New System.Drawing.Size(42, 20)
         Me.txthntqd.TabIndex = 33
         '
@@ -559,7 +559,7 @@ Partial Class CalcSetUserCtrl
         Me.txtbjcs.Location = New System.Drawing.Point(355, 208)
         Me.txtbjcs.Name = "txtbjcs"
         Me.txtbjcs.Properties.Mask.EditMask = "f1"
-        Me.txtbjcs.Properties.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.RegEx
+        Me.txtbjcs.Properties.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.Numeric
         Me.txtbjcs.Size = New System.Drawing.Size(45, 20)
         Me.txtbjcs.TabIndex = 14
         '
@@ -579,7 +579,7 @@ Partial Class CalcSetUserCtrl
         Me.txtpj.Location = New System.Drawing.Point(355, 239)
         Me.txtpj.Name = "txtpj"
         Me.txtpj.Properties.Mask.EditMask = "f1"
-        Me.txtpj.Properties.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.RegEx
+        Me.txtpj.Properties.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.Numeric
         Me.txtpj.Size = New System.Drawing.Size(45, 20)
         Me.txtpj.TabIndex = 16
         '
@@ -609,7 +609,7 @@ Partial Class CalcSetUserCtrl
         Me.txtxs.Location = New System.Drawing.Point(232, 240)
         Me.txtxs.Name = "txtxs"
         Me.txtxs.Properties.Mask.EditMask = "f1"
-        Me.txtxs.Properties.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.RegEx
+        Me.txtxs.Properties.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.Numeric
         Me.txtxs.Size = New System.Drawing.Size(42, 20)
         Me.txtxs.TabIndex = 15
         '
@@ -663,7 +663,7 @@ Partial Class CalcSetUserCtrl
         '
         Me.RepositoryItemTextEdit5.AutoHeight = False
         Me.RepositoryItemTextEdit5.Mask.EditMask = "f1"
-        Me.RepositoryItemTextEdit5.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.RegEx
+        Me.RepositoryItemTextEdit5.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.Numeric
         Me.RepositoryItemTextEdit5.Name = "RepositoryItemTextEdit5"
         '
         'GroupBox6

@@ -94,6 +94,20 @@ Public Class ProjectSettingTests
                           End Sub)
     End Sub
 
+    ''' <summary>A number typed into one of the page's number boxes is kept when the box is left.</summary>
+    <Test>
+    Public Sub ANumberTypedIntoABoxIsSaved()
+        RunProjectSetting(Sub(f)
+                              Dim box = f.CalcSetUserCtrl1.txtbjcs
+                              box.Focus()
+                              box.Controls.OfType(Of TextBox)().Single().Text = "0.5"
+                              f.btnOK.Focus()
+                              f.btnOK.PerformClick()
+                          End Sub)
+
+        Assert.That(Store().GetProperValue("边坡基坑内部工程量计入增量"), [Is].EqualTo("0.5"))
+    End Sub
+
     ''' <summary>取消 on a project without a data set leaves none behind.</summary>
     <Test>
     Public Sub CancelWritesNothing()
