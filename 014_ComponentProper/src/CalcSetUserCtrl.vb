@@ -25,7 +25,7 @@ Public Class CalcSetUserCtrl
     Public Prj_PropertyCol As New Collection
     Public Prj_PropertyList As New List(Of PropertyData)
     ''' <summary>
-    ''' Holds the last non-blank value seen while a cell of either grid was being edited. Both grids
+    ''' Holds the value a cell of either grid had before the current edit began. Both grids
     ''' share it, and it is written back when an edit ends blank or non-numeric.
     ''' </summary>
     Public PreValue As String = Nothing '值改变前的值
@@ -121,7 +121,7 @@ Public Class CalcSetUserCtrl
         DataGridView1.Rows(1).Cells(1).Value = False
         DataGridView1.Rows(1).Cells(4).Value = False
         DataGridView1.Rows.Insert(2)
-        DataGridView1.Rows(1).Cells(0).ReadOnly = True
+        DataGridView1.Rows(2).Cells(0).ReadOnly = True
         DataGridView1.Rows(2).Cells(0).Value = "其它模板"
         DataGridView1.Rows(2).Cells(1).Value = False
         DataGridView1.Rows(2).Cells(4).Value = False
@@ -548,22 +548,19 @@ Public Class CalcSetUserCtrl
     End Sub
 
     Private Sub GridView2_CCellValueChanging(sender As Object, e As DevExpress.XtraGrid.Views.Base.CellValueChangedEventArgs) Handles GridView2.CellValueChanging
-        ' e.Value is the text being typed, so PreValue ends as the last non-blank text of this
-        ' edit, or an earlier edit's value if this one never had any.
-        If Not String.IsNullOrWhiteSpace(e.Value) Then
-            PreValue = e.Value
-        End If
+        ' The bound row still holds the value from before this edit, so PreValue takes that value
+        ' rather than the text being typed.
+        PreValue = Convert.ToString(GridView2.GetRowCellValue(e.RowHandle, e.Column))
     End Sub
 
 
     Private Sub GridView1_CellValueChanging(sender As Object, e As DevExpress.XtraGrid.Views.Base.CellValueChangedEventArgs) Handles GridView1.CellValueChanging
-        If Not String.IsNullOrWhiteSpace(e.Value) Then PreValue = e.Value
+        PreValue = Convert.ToString(GridView1.GetRowCellValue(e.RowHandle, e.Column))
     End Sub
 
     Private Sub GridView1_CellValueChanged(sender As Object, e As DevExpress.XtraGrid.Views.Base.CellValueChangedEventArgs) Handles GridView1.CellValueChanged
         If IsShowTipFromChanging Then Exit Sub
-        ' A blank cell is put back to PreValue, which may come from GridView2 if that grid was
-        ' edited last.
+        ' A blank cell is put back to PreValue, the value it had before this edit.
         If String.IsNullOrWhiteSpace(e.Value) Then
             MessageBox.Show("不能为空")
             IsShowTipFromChanging = True

@@ -108,6 +108,28 @@ Public Class ProjectSettingTests
         Assert.That(Store().GetProperValue("边坡基坑内部工程量计入增量"), [Is].EqualTo("0.5"))
     End Sub
 
+    ''' <summary>An earthwork cell whose text is deleted is told off and gets back the value it held.</summary>
+    <Test>
+    Public Sub AnEmptiedEarthworkCellGetsItsValueBack()
+        Dim texts As List(Of String) = Nothing
+        RunProjectSetting(Sub(f)
+                              Dim view = f.CalcSetUserCtrl1.GridView1
+                              view.FocusedRowHandle = 0
+                              view.FocusedColumn = f.CalcSetUserCtrl1.GridColumn5
+                              view.ShowEditor()
+                              Using watcher As New MessageBoxWatcher()
+                                  ' the 基坑 row's 离结构距离, 9: its one character deleted in the editor's box
+                                  view.ActiveEditor.Controls.OfType(Of TextBox)().Single().Text = ""
+                                  view.CloseEditor()
+                                  f.btnOK.PerformClick()
+                                  texts = watcher.Texts
+                              End Using
+                          End Sub)
+
+        Assert.That(texts, [Is].EqualTo({"不能为空"}))
+        Assert.That(Store().GetProperValue("三类土（接触能）"), [Is].EqualTo("1.15,95,95,9"))
+    End Sub
+
     ''' <summary>取消 on a project without a data set leaves none behind.</summary>
     <Test>
     Public Sub CancelWritesNothing()
