@@ -35,6 +35,7 @@ Public Class AscriptionProjectFrm
         '将TreeView1折叠
         TreeView1.Nodes(0).Expand()
         TreeView1.Nodes(0).Collapse()
+        m_bExpandNode1 = False
         ' Every node starts checked until a section is selected.
         SetStatu()
     End Sub
@@ -434,7 +435,7 @@ Public Class AscriptionProjectFrm
                 SetStatu1()
                 For Each node As TreeNode In TreeView1.Nodes
                     For Each subNode As TreeNode In node.Nodes
-                        If str.Contains(subNode.Text) Then
+                        If Split(str, ",").Contains(subNode.Text) Then
                             subNode.Checked = True
                             subNode.ImageIndex = 1
                             subNode.StateImageIndex = 1
