@@ -348,7 +348,7 @@ Public Class AutoALEx
                     End If
 
                     Dim ts As New Transaction(doc, "Everything")
-                    Dim beamsym As FamilySymbol
+                    Dim beamsym As FamilySymbol = Nothing
                     Try
                         ts.Start()
                         If AutoFLForm.m_AddWallName Then
@@ -356,11 +356,12 @@ Public Class AutoALEx
                         Else
                             beamsym = NewBeamType(doc, "CX暗梁", "AL", w, h, False) '创建暗梁族类型
                         End If
-                        RevitDBOClass.AddProperty(beamsym, RevitDBOClass.GetEntity("暗梁", doc, Nothing, ""))
                         If beamsym Is Nothing Then
                             Return Elems
                         End If
+                        RevitDBOClass.AddProperty(beamsym, RevitDBOClass.GetEntity("暗梁", doc, Nothing, ""))
                     Catch ex As Exception
+                        If beamsym Is Nothing Then Return Elems
                     Finally
                         ts.Commit()
                     End Try
@@ -469,6 +470,12 @@ Public Class AutoALEx
                             End If
                         Next
                     Catch ex As Exception
+                        Dim cr4 As New CheckResult
+                        cr4.FunctionName = "布置暗梁"
+                        cr4.FailReason = ex.Message
+                        cr4.ProcessingMode = ex.Message
+                        cr4.ElemID = curWall.Id.ToString
+                        crs.Add(cr4)
                     Finally
                         ts.Commit()
                     End Try
@@ -528,6 +535,7 @@ Public Class AutoALEx
                     Return Elems
                 End If
             Catch ex As Exception
+                Return Elems
             Finally
                 ts.Commit()
             End Try
@@ -616,6 +624,12 @@ Public Class AutoALEx
                     End If
                 Next
             Catch ex As Exception
+                Dim cr4 As New CheckResult
+                cr4.FunctionName = "布置暗梁"
+                cr4.FailReason = ex.Message
+                cr4.ProcessingMode = ex.Message
+                cr4.ElemID = curWall.Id.ToString
+                crs.Add(cr4)
             Finally
                 ts.Commit()
             End Try
