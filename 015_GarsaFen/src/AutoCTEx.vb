@@ -131,6 +131,7 @@ Public Class AutoCTEx
         ' All sills of a run are created in the single transaction NewBeam and committed together.
         Dim jTrans As New Autodesk.Revit.DB.Transaction(doc, "NewBeam")
         jTrans.Start()
+        Try
         For Each doorK As FamilyInstance In dRes
             ' The bar shows the percent for the item about to be placed: with 4 items it shows 25,
             ' 50, 75 and 100. VB "/" divides as Double, so the value does not truncate to 0.
@@ -158,6 +159,13 @@ Public Class AutoCTEx
         Next
 
         jTrans.Commit()
+        Catch ex As Exception
+            If jTrans.GetStatus() = TransactionStatus.Started Then
+                jTrans.RollBack()
+            End If
+            bar.EndProgress()
+            Throw
+        End Try
 
         For Each iStr As String In gjpass
             Dim sArr As String() = Split(iStr, "_")
@@ -297,7 +305,7 @@ Public Class AutoCTEx
                     Dim canSet As Boolean = False
                     For Each elem As Element In wallList
                         '非砌体墙不处理
-                        If AutoGLEx.isStructWall(dwall) = False Then
+                        If TypeOf elem Is Wall AndAlso AutoGLEx.isStructWall(CType(elem, Wall)) = False Then
                             canSet = True
                             Exit For
                         End If
@@ -396,7 +404,7 @@ Public Class AutoCTEx
                 Dim hOffset As Double = iRule.DTL / 304.8
 
                 '创建族
-                Dim beamType As FamilySymbol = GeometryClass.NewBeamType(doc, "CX窗台", "CT", dwall.Width, H, False)
+                Dim beamType As FamilySymbol = GeometryClass.NewBeamType(doc, "CX窗台", "CT", B, H, False)
                 ' A missing beam type moves on to the next rule, so a later rule whose range also
                 ' holds the width can still place the sill.
                 If beamType Is Nothing Then
@@ -787,7 +795,7 @@ Public Class AutoCTEx
                     Dim canSet As Boolean = False
                     For Each elem As Element In wallList
                         '非砌体墙不处理
-                        If AutoGLEx.isStructWall(dwall) = False Then
+                        If TypeOf elem Is Wall AndAlso AutoGLEx.isStructWall(CType(elem, Wall)) = False Then
                             canSet = True
                             Exit For
                         End If
@@ -871,7 +879,7 @@ Public Class AutoCTEx
                 End If
                 Dim hOffset As Double = iRule.DTL / 304.8
                 '创建族
-                Dim beamType As FamilySymbol = GeometryClass.NewBeamType(doc, "CX窗台", "CT", dwall.Width, H, False)
+                Dim beamType As FamilySymbol = GeometryClass.NewBeamType(doc, "CX窗台", "CT", B, H, False)
                 If beamType Is Nothing Then
                     Continue For
                 End If
@@ -1025,7 +1033,7 @@ Public Class AutoCTEx
 
     ''' <summary>
     ''' Creates one beam on dCurve after ExtendCurve and a trim to the wall by CurveIsOn. Returns
-    ''' its id, or Nothing when no type is given or creation returns Nothing.
+    ''' its id, or Nothing when no type is given, the trim gives no curve, or creation returns Nothing.
     ''' </summary>
     Private Function NewBeamCheckWall(doc As Document, beamType As FamilySymbol, dCurve As Curve, Z As Double, dtl As Double, level As Level, wall As Wall) As ElementId
         If beamType Is Nothing Then
@@ -1034,6 +1042,9 @@ Public Class AutoCTEx
         Dim beam As FamilyInstance = Nothing
         Dim bCurve As Curve = GeometryMath.ExtendCurve(dCurve, dtl, 2, Z)
         bCurve = CurveIsOn(wall, bCurve)
+        If bCurve Is Nothing Then
+            Return Nothing
+        End If
         Dim beamStructType As StructuralType = StructuralType.Beam
 
         ' Revit requires a symbol to be active before an instance of it is placed.
