@@ -29,14 +29,18 @@ Partial Public Class AutoColEx
         Dim isEntry As Boolean = True
         Dim listSolid As New List(Of Solid)
 
-        ' While isEntry is True, only GeometryInstance items are read and their nested solids
-        ' are gathered. Once an instance yields no solids, later items are read as top-level
-        ' solids.
+        ' While isEntry is True, GeometryInstance items are read and their nested solids
+        ' are gathered, and top-level solids are kept as well. Once an instance yields no
+        ' solids, later items are read as top-level solids.
         While geIt.MoveNext
             '判断出构件是否是组
             If isEntry Then
                 Dim geoIn As GeometryInstance = TryCast(geIt.Current, GeometryInstance)
-                If geoIn Is Nothing Then Continue While
+                If geoIn Is Nothing Then
+                    Dim topSolid As Solid = TryCast(geIt.Current, Solid)
+                    If topSolid IsNot Nothing Then listSolid.Add(topSolid)
+                    Continue While
+                End If
                 Dim geoE As GeometryElement = geoIn.GetInstanceGeometry
                 Dim geEm As IEnumerator(Of GeometryObject) = geoE.GetEnumerator
                 While geEm.MoveNext
@@ -135,6 +139,8 @@ Partial Public Class AutoColEx
             ' below also lands in the caller's list. When curves is Nothing, tmpCurves starts
             ' as a new empty list.
             tmpCurves = curves
+        Else
+            curves = tmpCurves
         End If
 
         '如果没有相交的柱子，进行处理
@@ -344,9 +350,15 @@ Partial Public Class AutoColEx
                 If Math.Abs(itCur.GetEndPoint(0).Z - curves(j).GetEndPoint(0).Z) > 0.01 Then
                     Continue For
                 End If
-                ' curves(j) is rebuilt as a straight line between its endpoints at itCur's
-                ' height, so two segments are compared in one plane.
-                Dim itCurve As Curve = Autodesk.Revit.DB.Line.CreateBound(New XYZ(curves(j).GetEndPoint(0).X, curves(j).GetEndPoint(0).Y, itCur.GetEndPoint(0).Z), New XYZ(curves(j).GetEndPoint(1).X, curves(j).GetEndPoint(1).Y, itCur.GetEndPoint(0).Z))
+                ' curves(j) is brought to itCur's height (an arc is moved, other curves are
+                ' rebuilt as a straight line between their endpoints), so two segments are
+                ' compared in one plane.
+                Dim itCurve As Curve
+                If TypeOf curves(j) Is Arc Then
+                    itCurve = curves(j).CreateTransformed(Transform.CreateTranslation(New XYZ(0, 0, itCur.GetEndPoint(0).Z - curves(j).GetEndPoint(0).Z)))
+                Else
+                    itCurve = Autodesk.Revit.DB.Line.CreateBound(New XYZ(curves(j).GetEndPoint(0).X, curves(j).GetEndPoint(0).Y, itCur.GetEndPoint(0).Z), New XYZ(curves(j).GetEndPoint(1).X, curves(j).GetEndPoint(1).Y, itCur.GetEndPoint(0).Z))
+                End If
                 If GeometryMath.CurveOnCurve(itCur, itCurve, False) Then
                     Dim cL As Curve = itCur
                     Dim cS As Curve = itCurve
@@ -428,29 +440,19 @@ Partial Public Class AutoColEx
                     cutCurve1 = GeometryClass.CreateLine(cutCurve1.GetEndPoint(0), center)
                 ElseIf cutCurve1.[GetType]() Is GetType(Arc) Then
                     Dim arcW As Arc = TryCast(cutCurve1, Arc)
-                    ' The value is +1 or −1 for an arc in a horizontal plane, and it flips the
-                    ' angle signs for clockwise arcs.
-                    Dim dir As Double = arcW.XDirection.CrossProduct(arcW.YDirection).Z
                     Dim currentEx As XYZ = cutCurve1.GetEndPoint(0)
                     Dim currentEndNew As XYZ = center
-                    ' AngleTo returns 0 to π, and π is added for points with negative Y.
-                    Dim angStart As Double = m_XAxis.AngleTo(currentEx)
-                    If currentEx.Y < 0 Then
-                        angStart += Math.PI
-                    End If
-                    Dim angEnd As Double = m_XAxis.AngleTo(currentEndNew)
-                    If currentEndNew.Y < 0 Then
-                        angEnd += Math.PI
-                    End If
-                    angStart = angStart * dir
-                    angEnd = angEnd * dir
+                    ' The angles are the arc's own parameters of the two points, measured in its
+                    ' XDirection and YDirection as Arc.Create takes them.
+                    Dim angStart As Double = arcW.Project(currentEx).Parameter
+                    Dim angEnd As Double = arcW.Project(currentEndNew).Parameter
                     If angEnd < angStart Then
                         Dim tmpDiNum As Double = angStart
                         angStart = angEnd
                         angEnd = tmpDiNum
                     End If
 
-                    If angStart - angEnd >= 0.00263 Then
+                    If angEnd - angStart >= 0.00263 Then
                         cutCurve1 = Arc.Create(arcW.Center, arcW.Radius, angStart, angEnd, arcW.XDirection,
                                               arcW.YDirection)
                     End If
@@ -464,26 +466,17 @@ Partial Public Class AutoColEx
                     cutCurve2 = GeometryClass.CreateLine(center, cutCurve2.GetEndPoint(1))
                 ElseIf cutCurve2.[GetType]() Is GetType(Arc) Then
                     Dim arcW As Arc = TryCast(cutCurve2, Arc)
-                    Dim dir As Double = arcW.XDirection.CrossProduct(arcW.YDirection).Z
                     Dim currentEx As XYZ = center
                     Dim currentEndNew As XYZ = cutCurve2.GetEndPoint(1)
-                    Dim angStart As Double = m_XAxis.AngleTo(currentEx)
-                    If currentEx.Y < 0 Then
-                        angStart += Math.PI
-                    End If
-                    Dim angEnd As Double = m_XAxis.AngleTo(currentEndNew)
-                    If currentEndNew.Y < 0 Then
-                        angEnd += Math.PI
-                    End If
-                    angStart = angStart * dir
-                    angEnd = angEnd * dir
+                    Dim angStart As Double = arcW.Project(currentEx).Parameter
+                    Dim angEnd As Double = arcW.Project(currentEndNew).Parameter
                     If angEnd < angStart Then
                         Dim tmpDiNum As Double = angStart
                         angStart = angEnd
                         angEnd = tmpDiNum
                     End If
 
-                    If angStart - angEnd >= 0.00263 Then
+                    If angEnd - angStart >= 0.00263 Then
                         cutCurve2 = Arc.Create(arcW.Center, arcW.Radius, angStart, angEnd, arcW.XDirection,
                                               arcW.YDirection)
                     End If
