@@ -378,6 +378,9 @@ Partial Public Class AutoColEx
     ''' the box between base and top. When none qualifies, the offset is left unchanged.
     ''' </summary>
     Private Sub getColumnUpset(box As BoundingBoxXYZ, DownLevel As Level, UpLevel As Level, LevelDownOffset As Double, ByRef LevelUpOffset As Double)
+        If UpLevel Is Nothing Then
+            UpLevel = DownLevel
+        End If
         Dim boxfilter As New BoundingBoxIntersectsFilter(New Outline(box.Min, box.Max))
         Dim floorfilter As FilteredElementCollector = New FilteredElementCollector(m_activeDoc).OfClass(GetType(Floor)).WherePasses(boxfilter)
         Dim beamfilter As FilteredElementCollector = New FilteredElementCollector(m_activeDoc).OfCategory(BuiltInCategory.OST_StructuralFraming).WherePasses(boxfilter)
@@ -416,7 +419,12 @@ Partial Public Class AutoColEx
         Else
             If floorElems IsNot Nothing Then
                 For Each elem As Element In floorElems
-                    Dim bottom As Double = elem.get_BoundingBox(m_activeDoc.ActiveView).Min.Z
+                    Dim floorBox As BoundingBoxXYZ = elem.get_BoundingBox(m_activeDoc.ActiveView)
+                    If floorBox Is Nothing Then
+                        floorBox = elem.get_BoundingBox(Nothing)
+                    End If
+                    If floorBox Is Nothing Then Continue For
+                    Dim bottom As Double = floorBox.Min.Z
                     If bottom > DownLevel.ProjectElevation + LevelDownOffset AndAlso
                         bottom < UpLevel.ProjectElevation + LevelUpOffset Then
                         ' Slabs whose underside is within 0.19685 of the base are skipped, so
