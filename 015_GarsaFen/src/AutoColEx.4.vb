@@ -154,7 +154,7 @@ Partial Public Class AutoColEx
                     Dim cr1 As CheckResult = New CheckResult
                     Dim boundbox1 As BoundingBoxXYZ = checkColumnByPoint(columnB, columnH, insertPt1, _
                     level_down, level_up, level_downOffset, level_upOffset)
-                    getColumnUpset(boundbox0, level_down, level_up, level_downOffset, level_upOffset)
+                    getColumnUpset(boundbox1, level_down, level_up, level_downOffset, level_upOffset)
                     Dim elementCols1 As IList(Of Element) = RevitIntersectClass.GetElementByBoxAndCategory(m_activeDoc, BuiltInCategory.OST_StructuralColumns, boundbox1)
                     If bCover Then
                         For Each elc As Element In elementCols1
