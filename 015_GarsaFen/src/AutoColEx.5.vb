@@ -241,11 +241,13 @@ Partial Public Class AutoColEx
                                 getColumnUpset(checkucc1, Wll, Wuu, GZZ_Uplevel, GZZ_UpTime)
                                 Dim fec1 As IList(Of Element) = RevitIntersectClass.GetElementByBoxAndCategory(m_activeDoc, BuiltInCategory.OST_StructuralColumns, checkucc1)
                                 If bCover Then
-                                    For Each er In querry
-                                        If Not m_DelElemIds.Contains(er.Id.IntegerValue) Then
-                                            m_DelElemIds.Add(er.Id.IntegerValue)
-                                        End If
-                                    Next
+                                    If fec1 IsNot Nothing Then
+                                        For Each er In fec1
+                                            If Not m_DelElemIds.Contains(er.Id.IntegerValue) Then
+                                                m_DelElemIds.Add(er.Id.IntegerValue)
+                                            End If
+                                        Next
+                                    End If
                                     Dim columnS11 As ElementId = GeometryClass.NewColumn(m_activeDoc, myc, p31, angle, Wll, Wuu, GZZ_Uplevel, GZZ_UpTime, False)
                                     If columnS11 IsNot Nothing Then
                                         If dkjqVoid IsNot Nothing Then
@@ -445,7 +447,7 @@ Partial Public Class AutoColEx
                                     '判断这个点的位置处已经有柱
                                     Dim checkucc1 = checkColumnByPoint(Mlle, Mlhe, p4, Wll, Wuu, Wll_height, Wuu_height)
                                     Dim csopc As New BoundingBoxIntersectsFilter(New Outline(
-                                                                                 New XYZ(checkucc1.Min.X - 0.3, checkucc1.Min.Y - 0.3, checkucc1.Min.Z),
+                                                                                 New XYZ(checkucc1.Min.X - 0.03, checkucc1.Min.Y - 0.03, checkucc1.Min.Z),
                                                                                  New XYZ(checkucc1.Max.X + 0.03, checkucc1.Max.Y + 0.03, checkucc1.Max.Z)))
                                     Dim csopc1 = New BoundingBoxIntersectsFilter(New Outline(
                                                                                  New XYZ(checkucc1.Min.X + Mlle * 0.2, checkucc1.Min.Y + Mlhe * 0.2, checkucc1.Min.Z),
@@ -805,7 +807,7 @@ Partial Public Class AutoColEx
                                 '判断这个点的位置处已经有柱
                                 '第1个点
 
-                                Dim oangle As Double = Mlle / lxgp0.Radius
+                                Dim oangle As Double = Mlle / lxgp0.Radius / 2
                                 Dim cc1 As Double = Math.Cos(dstartAngle + lxgp0.GetEndParameter(0) + oangle)
                                 Dim s1 As Double = Math.Sin(dstartAngle + lxgp0.GetEndParameter(0) + oangle) * NWpp
                                 Dim tmpPStart1 As New XYZ(lxgp0.Center.X + lxgp0.Radius * cc1, lxgp0.Center.Y + lxgp0.Radius * s1, 0)
@@ -821,11 +823,17 @@ Partial Public Class AutoColEx
 
                                 ''第2个点
                                 Dim angle2 As Double = m_XAxis.AngleTo(v2)
-                                If v1.Y < 0 Then
+                                If v2.Y < 0 Then
                                     angle2 = -angle2
                                 End If
-                                GeometryClass.NewColumn(m_activeDoc, myc, tmpPStart1, 0, Wll, Wuu, Wll_height, Wuu_height, True)
-                                GeometryClass.NewColumn(m_activeDoc, myc, tmpPStartEnd, 0, Wll, Wuu, Wll_height, Wuu_height, True)
+                                Dim columnS1 = GeometryClass.NewColumn(m_activeDoc, myc, tmpPStart1, angle, Wll, Wuu, Wll_height, Wuu_height, True)
+                                Dim columnS2 = GeometryClass.NewColumn(m_activeDoc, myc, tmpPStartEnd, angle2, Wll, Wuu, Wll_height, Wuu_height, True)
+                                If columnS1 IsNot Nothing Then
+                                    m_NewElemIds.Add(columnS1.IntegerValue)
+                                End If
+                                If columnS2 IsNot Nothing Then
+                                    m_NewElemIds.Add(columnS2.IntegerValue)
+                                End If
 
                             End If
                         Next
@@ -925,6 +933,10 @@ Partial Public Class AutoColEx
                     End If
 
                     If GeometryGraphy.GetLocationCurve(wall).Length > lvlgHight1 Then
+                        If bAb3ds = False Then
+                            GetWallOpeningCurve(wall, curve, abcds, True)
+                            bAb3ds = True
+                        End If
                         If abcds Is Nothing OrElse abcds.Count = 0 Then
                             NewColumnForLine(GeometryGraphy.GetLocationCurve(wall), lvlgHight1, ruleindex, gjDy, myc, Wll, Wuu, Wll_height, Wuu_height, abcds)
                         ElseIf abcds.Count = 1 Then
@@ -937,7 +949,7 @@ Partial Public Class AutoColEx
                                 p01 -= 2 * Math.PI
                             End If
                             arc2 = Arc.Create(arc1.Center, arc1.Radius, p01, p02, arc1.XDirection, arc1.YDirection)
-                            If arc2.Length > tmpLtd2 Then
+                            If arc2.Length > lvlgHight1 Then
                                 NewColumnForLine(arc2, lvlgHight1, ruleindex, gjDy, myc, Wll, Wuu, Wll_height, Wuu_height, abcds)
                             End If
                             p01 = abcds(0).GetEndParameter(1)
@@ -948,7 +960,7 @@ Partial Public Class AutoColEx
                                 p01 -= 2 * Math.PI
                             End If
                             arc2 = Arc.Create(arc1.Center, arc1.Radius, p01, p02, arc1.XDirection, arc1.YDirection)
-                            If arc2.Length > tmpLtd2 Then
+                            If arc2.Length > lvlgHight1 Then
                                 NewColumnForLine(arc2, lvlgHight1, ruleindex, gjDy, myc, Wll, Wuu, Wll_height, Wuu_height, abcds)
                             End If
                         ElseIf abcds.Count >= 2 Then
@@ -961,7 +973,7 @@ Partial Public Class AutoColEx
                                 p01 -= 2 * Math.PI
                             End If
                             arc2 = Arc.Create(arc1.Center, arc1.Radius, p01, p02, arc1.XDirection, arc1.YDirection)
-                            If arc2.Length > tmpLtd2 Then
+                            If arc2.Length > lvlgHight1 Then
                                 NewColumnForLine(arc2, lvlgHight1, ruleindex, gjDy, myc, Wll, Wuu, Wll_height, Wuu_height, abcds)
                             End If
                             p01 = abcds(abcds.Count - 1).GetEndParameter(1)
@@ -972,14 +984,14 @@ Partial Public Class AutoColEx
                                 p01 -= 2 * Math.PI
                             End If
                             arc2 = Arc.Create(arc1.Center, arc1.Radius, p01, p02, arc1.XDirection, arc1.YDirection)
-                            If arc2.Length > tmpLtd2 Then
+                            If arc2.Length > lvlgHight1 Then
                                 NewColumnForLine(arc2, lvlgHight1, ruleindex, gjDy, myc, Wll, Wuu, Wll_height, Wuu_height, abcds)
                             End If
                             For xd = 0 To abcds.Count - 2
                                 Dim arc3 = TryCast(abcds(xd + 0), Arc)
                                 Dim arc4 = TryCast(abcds(xd + 1), Arc)
                                 arc2 = Arc.Create(arc1.Center, arc1.Radius, arc3.GetEndParameter(1), arc4.GetEndParameter(0), arc1.XDirection, arc1.YDirection)
-                                If arc2.Length > tmpLtd2 Then
+                                If arc2.Length > lvlgHight1 Then
                                     NewColumnForLine(arc2, lvlgHight1, ruleindex, gjDy, myc, Wll, Wuu, Wll_height, Wuu_height, abcds)
                                 End If
                             Next
@@ -988,6 +1000,7 @@ Partial Public Class AutoColEx
                 End If
             End If
         Catch ex As Exception
+            Return False
         End Try
         Return True
     End Function
