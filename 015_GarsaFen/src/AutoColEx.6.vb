@@ -239,7 +239,7 @@ Partial Public Class AutoColEx
                 Dim retIds As New List(Of Element)
                 Dim delColIds As New List(Of Element)
                 Dim gzzBox As BoundingBoxXYZ = checkColumnAndWallByPoint(gjd, gjH, startCurve.GetEndPoint(0), baseLev, topLev, retIds, delColIds, baseOffset, topOffset)
-                getColumnUpset(wall.BoundingBox(m_activeDoc.GetElement(wall.OwnerViewId)), baseLev, topLev, baseOffset, topOffset)
+                getColumnUpset(gzzBox, baseLev, topLev, baseOffset, topOffset)
 
                 If Not retIds Is Nothing AndAlso retIds.Count <> 0 Then
                     ' Another element of one of these component types at the spot blocks placement
