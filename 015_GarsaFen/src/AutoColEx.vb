@@ -274,6 +274,7 @@ Partial Public Class AutoColEx
 
             Dim resultList As New List(Of CheckResult)
             m_DelElemIds.Clear()
+            m_NewElemIds.Clear()
 
             bCover = False ' 是否覆盖
             Dim gjzBehaviorIds As New List(Of String) '构件ID_规则索引_墙构件ID
@@ -337,6 +338,7 @@ Partial Public Class AutoColEx
             ' All columns are created in this transaction. Unjoining and deleting happen in a
             ' second one after it is committed.
             Dim trans = New Transaction(m_activeDoc, "NewColumn")
+            Try
             trans.Start()
 
 
@@ -461,7 +463,7 @@ Partial Public Class AutoColEx
             'delete all
             If m_DelElemIds.Count >= 0 Then
                 For i As Integer = 0 To m_DelElemIds.Count - 1
-                    If (m_NewElemIds.Contains(i)) Then
+                    If (m_NewElemIds.Contains(m_DelElemIds(i))) Then
                         Continue For
                     End If
                     Dim delId As ElementId = New ElementId(m_DelElemIds(i))
@@ -469,6 +471,16 @@ Partial Public Class AutoColEx
                 Next
             End If
             trans.Commit()
+            Catch
+                If trans.GetStatus() = TransactionStatus.Started Then
+                    trans.RollBack()
+                End If
+                formProgress.EndProgress()
+                ColumnForm.WindowState = FormWindowState.Normal
+                Throw
+            Finally
+                trans.Dispose()
+            End Try
             If (formProgress IsNot Nothing) Then
                 formProgress.EndProgress()
             End If
@@ -480,9 +492,7 @@ Partial Public Class AutoColEx
                 showform.InitTreeView(app.ActiveUIDocument, resultList)
                 ' Revit's main window is passed as the owner, so the modeless result list stays in
                 ' front of it.
-                Dim hwnd As IntPtr = Process.GetCurrentProcess().MainWindowHandle
-                Dim window = System.Windows.Forms.Control.FromHandle(hwnd)
-                showform.Show(window)
+                showform.Show(New PeltaTia.WindowsHandler())
             End If
         End If
     End Sub
