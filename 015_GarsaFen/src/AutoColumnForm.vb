@@ -696,9 +696,11 @@ Public Class AutoColumnForm
                 Dim value As String = rule.WallWidthMin & "," & rule.WallWidthMax & "," & rule.B & "," & rule.H
                 data.SetPropertyValue(name, value)
             Next
-            ' The first three values of pdic, in enumeration order, are saved as the three setting
-            ' strings. Fewer than three entries throws, and the whole transaction rolls back.
-            SaveRule(data, pdic.Values(0).First.Value, pdic.Values(1).First.Value, pdic.Values(2).First.Value)
+            ' The three setting entries of pdic, looked up by key, are saved as the three setting
+            ' strings. Without them the stored settings are left as they are.
+            If pdic.ContainsKey("构造柱规则1") AndAlso pdic.ContainsKey("构造柱规则2") AndAlso pdic.ContainsKey("构造柱规则3") Then
+                SaveRule(data, pdic("构造柱规则1").First.Value, pdic("构造柱规则2").First.Value, pdic("构造柱规则3").First.Value)
+            End If
             set_data.Commit()
         Catch ex As Exception
             set_data.RollBack()
@@ -724,10 +726,11 @@ Public Class AutoColumnForm
 
     Private Sub RulesGrid_Paint(sender As Object, e As PaintEventArgs) Handles RulesGrid.Paint
         '边框
-        Dim pn As System.Drawing.Pen = New System.Drawing.Pen(System.Drawing.Color.FromArgb(206, 206, 206))
-        ' The rectangle is drawn one pixel in from the right and bottom edges so the border stays
-        ' visible. For a 465×159 grid it covers 0,0 to 464,158.
-        e.Graphics.DrawRectangle(pn, New System.Drawing.Rectangle(0, 0, Me.RulesGrid.Width - 1, Me.RulesGrid.Height - 1))
+        Using pn As System.Drawing.Pen = New System.Drawing.Pen(System.Drawing.Color.FromArgb(206, 206, 206))
+            ' The rectangle is drawn one pixel in from the right and bottom edges so the border stays
+            ' visible. For a 465×159 grid it covers 0,0 to 464,158.
+            e.Graphics.DrawRectangle(pn, New System.Drawing.Rectangle(0, 0, Me.RulesGrid.Width - 1, Me.RulesGrid.Height - 1))
+        End Using
     End Sub
 
     Private Sub BtnSetrule_Click(sender As Object, e As EventArgs)
