@@ -91,6 +91,7 @@ Public Class AutoDC
             tCreatedc.Commit()
         Catch ex As Exception
             tCreatedc.RollBack()
+            MsgBox(ex.Message, , "异常")
         End Try
         If fp IsNot Nothing Then
             fp.EndProgress()
