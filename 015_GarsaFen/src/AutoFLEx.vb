@@ -304,8 +304,7 @@ Public Class AutoFLEx
             resultform.InitTreeView(app.ActiveUIDocument, listAllFLs)
             ' Shown modeless and parented to Revit's main window, so the list stays open while the
             ' model is used.
-            Dim npc As IntPtr = Process.GetCurrentProcess().MainWindowHandle
-            resultform.Show(Control.FromHandle(npc))
+            resultform.Show(New PeltaTia.WindowsHandler())
 
         End If
     End Sub
@@ -363,17 +362,21 @@ Public Class AutoFLEx
             If fs Is Nothing Then Return
             RevitDBOClass.AddProperty(fs, RevitDBOClass.GetEntity("反梁", doc, Nothing, ""))
         Catch ex As Exception
-
+            If tran.GetStatus() = TransactionStatus.Started Then tran.RollBack()
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, "提示：")
+            Return
         Finally
-            ' Commit sits in Finally, so the type is saved even on the early Return or an
-            ' exception. The placement prompt below cannot run while a transaction is open.
-            tran.Commit()
+            ' Commit sits in Finally, so the type is saved even on the early Return. The placement
+            ' prompt below cannot run while a transaction is open.
+            If tran.GetStatus() = TransactionStatus.Started Then tran.Commit()
         End Try
         Try
             ' Cancelling placement throws, and this ends the command quietly.
             m_uiapp.ActiveUIDocument.PromptForFamilyInstancePlacement(fs)
-        Catch ex As Exception
+        Catch ex As Autodesk.Revit.Exceptions.OperationCanceledException
 
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, "提示：")
         End Try
     End Sub
     ''' <summary>
@@ -426,9 +429,18 @@ Public Class AutoFLEx
             Try
                 fs = GeometryClass.NewBeamType(doc, "CX反梁", BeamForm.m_BeamRuleList(AutoFLForm.m_SelectRule).Name, w, h, False)
                 ' A missing type ends the whole run and returns the beams made so far.
-                If fs Is Nothing Then Return result
+                If fs Is Nothing Then
+                    frmProg.EndProgress()
+                    Return result
+                End If
             Catch ex As Exception
-
+                Dim crFLType = New CheckResult()
+                crFLType.FunctionName = "布置反梁"
+                crFLType.FailReason = "反梁类型创建失败：" + ex.Message
+                crFLType.ProcessingMode = "该墙未布置反梁，请检查反梁规则后重新布置。"
+                crFLType.ElemID = curWall.Id.ToString()
+                crs.Add(crFLType)
+                Continue For
             Finally
 
             End Try
@@ -520,8 +532,8 @@ Public Class AutoFLEx
 
                 crs.Add(crFLIgnore)
             End If
-            Try
-                For i As Integer = 0 To listbeamcurves.Count - 1
+            For i As Integer = 0 To listbeamcurves.Count - 1
+                Try
                     Dim colElementIds As New List(Of Element)
                     Dim tSolid As Solid = GeometryClass.CreateSolidFormCurve(doc, listbeamcurves(i), w, h, New XYZ(0, 0, -1))
                     Dim ElementBoxTmp As New BoundingBoxXYZ
@@ -562,9 +574,15 @@ Public Class AutoFLEx
                         Dim ele As Element = doc.GetElement(id)
                         result.Add(ele)
                     End If
-                Next
-            Catch ex As Exception
-            End Try
+                Catch ex As Exception
+                    Dim crFLError = New CheckResult()
+                    crFLError.FunctionName = "布置反梁"
+                    crFLError.FailReason = "反梁布置失败：" + ex.Message
+                    crFLError.ProcessingMode = "该段反梁未布置，请核查模型后重新布置。"
+                    crFLError.ElemID = curWall.Id.ToString()
+                    crs.Add(crFLError)
+                End Try
+            Next
         Next
         If frmProg IsNot Nothing Then
             frmProg.EndProgress()
@@ -741,9 +759,19 @@ Public Class AutoFLEx
                     Try
                         fs = GeometryClass.NewBeamType(doc, "CX反梁", BeamForm.m_BeamRuleList(AutoFLForm.m_SelectRule).Name, w, h, False)
                         RevitDBOClass.AddProperty(fs, RevitDBOClass.GetEntity("反梁", doc, Nothing, ""))
-                        If fs Is Nothing Then Return result
+                        If fs Is Nothing Then
+                            tran.Commit()
+                            frmProg.EndProgress()
+                            Return result
+                        End If
                     Catch ex As Exception
-
+                        Dim crFLType = New CheckResult()
+                        crFLType.FunctionName = "布置反梁"
+                        crFLType.FailReason = "反梁类型创建失败：" + ex.Message
+                        crFLType.ProcessingMode = "该墙未布置反梁，请检查反梁规则后重新布置。"
+                        crFLType.ElemID = curWall.Id.ToString()
+                        crs.Add(crFLType)
+                        Continue For
                     Finally
 
                     End Try
@@ -814,8 +842,8 @@ Public Class AutoFLEx
                         crFLIgnore.ProcessingMode = "生成反梁长度小于等于门窗洞宽且生成位置被门窗洞占据，请核查模型进行调整后重新布置。"
                         crs.Add(crFLIgnore)
                     End If
-                    Try
-                        For i As Integer = 0 To listbeamcurves.Count - 1
+                    For i As Integer = 0 To listbeamcurves.Count - 1
+                        Try
                             Dim colElementIds As New List(Of Element)
                             Dim tSolid As Solid = GeometryClass.CreateSolidFormCurve(doc, listbeamcurves(i), w, h, New XYZ(0, 0, -1))
                             Dim ElementBoxTmp As New BoundingBoxXYZ
@@ -865,10 +893,15 @@ Public Class AutoFLEx
                                     m_listCustomBox.Add(custom)
                                 End If
                             End If
-                        Next
-                    Catch ex As Exception
-
-                    End Try
+                        Catch ex As Exception
+                            Dim crFLError = New CheckResult()
+                            crFLError.FunctionName = "布置反梁"
+                            crFLError.FailReason = "反梁布置失败：" + ex.Message
+                            crFLError.ProcessingMode = "该段反梁未布置，请核查模型后重新布置。"
+                            crFLError.ElemID = curWall.Id.ToString()
+                            crs.Add(crFLError)
+                        End Try
+                    Next
                 Next
                 tran.Commit()
 
@@ -944,10 +977,10 @@ Public Class AutoFLEx
                  And ((x.Y1 >= y1 And x.Y1 <= y2) OrElse (x.Y2 >= y1 And x.Y2 <= y2) OrElse (x.Y1 < y1 And x.Y2 > y2) _
                    OrElse Math.Abs(x.Y1 - y1) < 0.001 OrElse Math.Abs(x.Y1 - y2) < 0.001 OrElse Math.Abs(x.Y2 - y1) < 0.001 _
                   OrElse Math.Abs(x.Y2 - y2) < 0.001) _
-                 And ((x.Z1 >= z1 And x.Z1 <= z2) OrElse (x.Z2 >= z1 And x.Z2 <= z2) OrElse (x.Z1 < z1 And x.Z2 > z2)) _
+                 And ((x.Z1 >= z1 And x.Z1 <= z2) OrElse (x.Z2 >= z1 And x.Z2 <= z2) OrElse (x.Z1 < z1 And x.Z2 > z2) _
                   OrElse
                   Math.Abs(x.Z1 - z1) < 0.001 OrElse Math.Abs(x.Z1 - z2) < 0.001 OrElse Math.Abs(x.Z2 - z1) < 0.001 OrElse
-                  Math.Abs(x.Z2 - z2) < 0.001
+                  Math.Abs(x.Z2 - z2) < 0.001)
             Select x
         For Each bx As CustomBox In listBoxes
             colInterElems.Add(doc.GetElement(New ElementId(bx.ID)))
