@@ -318,8 +318,9 @@ Public Class AutoFLForm
     End Sub
 
     Private Sub RulesGrid_Paint(sender As Object, e As PaintEventArgs) Handles RulesGrid.Paint
-        Dim borderPen = New Pen(System.Drawing.Color.FromArgb(206, 206, 206))
-        e.Graphics.DrawRectangle(borderPen, New System.Drawing.Rectangle(0, 0, RulesGrid.Width - 1, RulesGrid.Height - 1))
+        Using borderPen = New Pen(System.Drawing.Color.FromArgb(206, 206, 206))
+            e.Graphics.DrawRectangle(borderPen, New System.Drawing.Rectangle(0, 0, RulesGrid.Width - 1, RulesGrid.Height - 1))
+        End Using
     End Sub
 
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
@@ -327,6 +328,7 @@ Public Class AutoFLForm
             MsgBox("请先选中布置规则。", , "提示")
             Exit Sub
         End If
+        m_SelectRule = RulesGrid.SelectedCells(0).RowIndex
         m_bPickObject = "批量"
         m_BeamRuleList = RefreshRules(m_BeamRuleList)
 
