@@ -92,8 +92,13 @@ Public Class AutoFloorEx
     Private Sub typeNameChange()
         Dim trans As New Transaction(m_doc, "Type ReName")
         trans.Start()
-        SelElem.Name = newValue
-        trans.Commit()
+        Try
+            SelElem.Name = newValue
+            trans.Commit()
+        Catch ex As Exception
+            trans.RollBack()
+            MsgBox("修改属性出错", MsgBoxStyle.OkOnly, "提示")
+        End Try
     End Sub
     Private Sub typeGridValueChange()
         Dim trans As New Transaction(m_doc, "Extend Property")
@@ -118,7 +123,7 @@ Public Class AutoFloorEx
         For Each elemId In elemIds
             If m_doc.GetElement(elemId) Is Nothing Then Continue For
             If Not m_doc.GetElement(elemId).IsValidObject Then Continue For
-            m_doc.Delete(elemIds)
+            m_doc.Delete(elemId)
         Next
         trans.Commit()
         ' Read after the commit but before the grid reloads, so this is the row position of the
@@ -217,9 +222,13 @@ Public Class AutoFloorEx
                 Catch ex As Exception
                     MsgBox("修改属性出错", MsgBoxStyle.OkOnly, "提示")
                 End Try
-            ' This branch has no Try, unlike the others.
+            ' Other properties are written under their own names.
             Case Else
-                SetPropertyValue(SelElem, Pname, newValue, m_doc)
+                Try
+                    SetPropertyValue(SelElem, Pname, newValue, m_doc)
+                Catch ex As Exception
+                    MsgBox("修改属性出错", MsgBoxStyle.OkOnly, "提示")
+                End Try
         End Select
         trans.Commit()
     End Sub
@@ -266,7 +275,10 @@ Public Class AutoFloorEx
                                            Offset)
                     ' Cleared so each GetMidBoard call sees only the latest point.
                     pts.Clear()
+                Catch ex As Autodesk.Revit.Exceptions.OperationCanceledException
+                    Exit While
                 Catch ex As Exception
+                    MsgBox(ex.Message)
                     Exit While
                 End Try
             End While
@@ -483,8 +495,13 @@ Public Class AutoFloorEx
         Else
 
             ' The combo text is taken as metres. Example: "-1.5" gives -1.5 * 1000 / 304.8 =
-            ' -4.921 ft. Non-numeric text throws here because there is no Catch.
-            BottomElevation = CDbl(aff.ComboBox3.Text) * 1000 / 304.8
+            ' -4.921 ft. Non-numeric text is reported and nothing is created.
+            Try
+                BottomElevation = CDbl(aff.ComboBox3.Text) * 1000 / 304.8
+            Catch ex As Exception
+                MsgBox("底部标高输入有误", MsgBoxStyle.OkOnly, "提示")
+                Exit Sub
+            End Try
         End If
 
 
