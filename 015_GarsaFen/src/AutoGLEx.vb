@@ -167,6 +167,7 @@ Public Class AutoGLEx
         Dim Iindex = 0
         Dim Itotal = openlist3.Count + openlist4.Count
         trans.Start()
+        Try
         For Each OpenInstant As FamilyInstance In openlist3
             ' Progress is the 1-based position over the door, window and opening count. For
             ' example, the 3rd of 10 shows 30.
@@ -185,9 +186,14 @@ Public Class AutoGLEx
             NewGLbyWall(doc, wall1, AutoGLForm.m_BeamRuleList, GjFamilys, problemElemIds)
         Next
         trans.Commit()
-        If Not fpl Is Nothing Then
-            fpl.EndProgress()
-        End If
+        Finally
+            If trans.GetStatus() = TransactionStatus.Started Then
+                trans.RollBack()
+            End If
+            If Not fpl Is Nothing Then
+                fpl.EndProgress()
+            End If
+        End Try
 
         ' Unjoining and deleting happen in a second transaction, after every beam is placed. Every
         ' overlap search during placement therefore still sees the old beams it is comparing
@@ -347,7 +353,7 @@ Public Class AutoGLEx
                         If Not softElems Is Nothing AndAlso softElems.Count <> 0 Then
 
                             pp.FunctionName = "布置过梁"
-                            pp.ElemID = floorElemIds(0).ToString()
+                            pp.ElemID = softElems(0).Id.ToString()
                             pp.RoomID = hostWall.Id.ToString()
                             pp.FailReason = "过梁遇到板"
                             pp.ProcessingMode = "生成位置已布楼板，不再布置过梁。"
@@ -723,7 +729,7 @@ Public Class AutoGLEx
                     Dim walls As IList(Of Element) = RevitLibIxreVik.RevitIntersectClass.GetElementByBoxAndCategory(doc, BuiltInCategory.OST_Walls, offsetCurveBox)
                     Dim bFind1 As Boolean = False
                     For Each w As Element In walls
-                        If Not isStructWall(hostWall) Then
+                        If Not isStructWall(w) Then
                             bFind1 = True
                             Exit For
                         End If
@@ -746,7 +752,7 @@ Public Class AutoGLEx
                         If Not softElems Is Nothing AndAlso softElems.Count <> 0 Then
 
                             pp.FunctionName = "布置过梁"
-                            pp.ElemID = floorElemIds(0).ToString()
+                            pp.ElemID = softElems(0).Id.ToString()
                             pp.RoomID = hostWall.Id.ToString()
                             pp.FailReason = "过梁遇到板"
                             pp.ProcessingMode = "生成位置已布楼板，不再布置过梁。"
@@ -942,6 +948,9 @@ Public Class AutoGLEx
                     newBeamId = NewBeam(doc, beamType, sCurve, Topz, maxDtl, Lev1, hostWall)
                 Else
                     newBeamId = NewBeam(doc, beamType, sCurve, ostartZ + maxH, maxDtl, Lev1, hostWall)
+                End If
+                If Not newBeamId Is Nothing Then
+                    m_NewElemIds.Add(newBeamId)
                 End If
 
                 Exit For
@@ -1324,7 +1333,7 @@ Public Class AutoGLEx
                             Dim se2 As CadLib.GraphicsBlock = Nothing
                             Graphics2DLib.Graphics2D.GetLocationGraphy(doc, m_app, e, se2)
                             If se2 Is Nothing Then
-                                Return Nothing
+                                Continue For
                             End If
                             ' The neighbour's location graphic is widened by half its width, so
                             ' the test runs against its full thickness.
@@ -1371,7 +1380,7 @@ Public Class AutoGLEx
                             Dim se2 As CadLib.GraphicsBlock = Nothing
                             Graphics2DLib.Graphics2D.GetLocationGraphy(doc, m_app, e, se2)
                             If se2 Is Nothing Then
-                                Return Nothing
+                                Continue For
                             End If
                             Dim rect As CadLib.GraphicsBlock = LayerObjectClass.GetAreaObj(se2, CInt(width / 2))
                             If rect Is Nothing Then
