@@ -260,10 +260,10 @@ Public Class AutoGLForm
         If e.RowIndex = -1 Then
             Return
         End If
-        If (e.ColumnIndex = 6 OrElse e.ColumnIndex = 9) AndAlso RulesGrid.Rows(e.RowIndex).Cells(5).Value.ToString() = "单排配筋" Then
+        If (e.ColumnIndex = 6 OrElse e.ColumnIndex = 9) AndAlso Convert.ToString(RulesGrid.Rows(e.RowIndex).Cells(5).Value) = "单排配筋" Then
             Return
         End If
-        If e.ColumnIndex = 8 AndAlso RulesGrid.Rows(e.RowIndex).Cells(5).Value.ToString() = "矩形配筋" Then
+        If e.ColumnIndex = 8 AndAlso Convert.ToString(RulesGrid.Rows(e.RowIndex).Cells(5).Value) = "矩形配筋" Then
             Return
         End If
         ' The row is recorded before the column checks. That way, clicking the checkbox column
@@ -464,7 +464,7 @@ Public Class AutoGLForm
         If RulesGrid.Rows.Count = 0 Then
             Return
         End If
-        If m_ClickRow = -1 Then
+        If m_ClickRow = -1 OrElse m_ClickRow >= RulesGrid.Rows.Count Then
             m_ClickRow = RulesGrid.Rows.Count - 1
         End If
         RulesGrid.Rows.RemoveAt(m_ClickRow)
@@ -553,8 +553,9 @@ Public Class AutoGLForm
     ''' inside the grid.
     ''' </summary>
     Private Sub RulesGrid_Paint(sender As System.Object, e As System.Windows.Forms.PaintEventArgs) Handles RulesGrid.Paint
-        Dim backPen As New Pen(System.Drawing.Color.FromArgb(206, 206, 206))
-        e.Graphics.DrawRectangle(backPen, New System.Drawing.Rectangle(0, 0, RulesGrid.Width - 1, RulesGrid.Height - 1))
+        Using backPen As New Pen(System.Drawing.Color.FromArgb(206, 206, 206))
+            e.Graphics.DrawRectangle(backPen, New System.Drawing.Rectangle(0, 0, RulesGrid.Width - 1, RulesGrid.Height - 1))
+        End Using
 
     End Sub
 
