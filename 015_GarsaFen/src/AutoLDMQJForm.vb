@@ -47,10 +47,11 @@ Public Class AutoLDMQJForm
         Try
             For i As Integer = 0 To m_roomTypes.Count - 1
                 TypeGrid.Rows.Insert(i)
-                TypeGrid.Rows(i).Cells(0).Value = m_rooms(i).Id.ToString
+                Dim room As Room = FirstRoomNamed(m_roomTypes(i))
+                TypeGrid.Rows(i).Cells(0).Value = room.Id.ToString
                 TypeGrid.Rows(i).Cells(1).Value = m_roomTypes(i)
                 ' Any failure ends the fill early and leaves the rows filled so far.
-                TypeGrid.Rows(i).Cells(2).Value = RevitLibIxreVik.RevitDBOClass.GetPropertyValue(m_rooms(i), "起卷批量高度", doc)
+                TypeGrid.Rows(i).Cells(2).Value = RevitLibIxreVik.RevitDBOClass.GetPropertyValue(room, "起卷批量高度", doc)
             Next
         Catch ex As Exception
 
@@ -214,7 +215,7 @@ Public Class AutoLDMQJForm
                 isExit = False
             Next
         Catch ex As Exception
-
+            isExit = False
         End Try
 
     End Sub
@@ -247,9 +248,10 @@ Public Class AutoLDMQJForm
             Try
                 For i As Integer = 0 To m_roomTypes.Count - 1
                     TypeGrid.Rows.Insert(i)
-                    TypeGrid.Rows(i).Cells(0).Value = m_rooms(i).Id.ToString
+                    Dim room As Room = FirstRoomNamed(m_roomTypes(i))
+                    TypeGrid.Rows(i).Cells(0).Value = room.Id.ToString
                     TypeGrid.Rows(i).Cells(1).Value = m_roomTypes(i)
-                    TypeGrid.Rows(i).Cells(2).Value = RevitLibIxreVik.RevitDBOClass.GetPropertyValue(m_rooms(i), "起卷批量高度", doc)
+                    TypeGrid.Rows(i).Cells(2).Value = RevitLibIxreVik.RevitDBOClass.GetPropertyValue(room, "起卷批量高度", doc)
                 Next
             Catch ex As Exception
 
@@ -530,7 +532,7 @@ Public Class AutoLDMQJForm
 
                 End If
             Catch ex As Exception
-
+                MsgBox(ex.StackTrace & ex.Message)
             Finally
                 trans.Commit()
             End Try
@@ -543,6 +545,13 @@ Public Class AutoLDMQJForm
             End If
         End If
     End Sub
+
+    Private Function FirstRoomNamed(ByVal name As String) As Room
+        For Each r As Room In m_rooms
+            If RevitLibIxreVik.RevitVersionClass.GetElemParameter(r, "名称").AsString = name Then Return r
+        Next
+        Return Nothing
+    End Function
 
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
         Me.Close()

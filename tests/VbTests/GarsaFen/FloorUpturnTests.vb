@@ -66,4 +66,51 @@ Public Class FloorUpturnTests
             Assert.That(w.Parameter(BuiltInParameter.WALL_USER_HEIGHT_PARAM).AsDouble() / Mm, [Is].EqualTo(300).Within(0.5))
         Next
     End Sub
+
+    ''' <summary>
+    ''' 选房间布置's window (AutoLDMQJForm) lists each room name once; its row reads and writes the 起卷批量高度 of a room of
+    ''' that name, also when two rooms share a name.
+    ''' </summary>
+    <Test>
+    Public Sub FloorUpturnByRoom_EachNameRowHoldsTheHeightOfARoomOfThatName()
+        Dim doc As Document = Open(
+            <Model version="2019">
+                <Level id="2" name="F1" elevation="0"/>
+                <Room id="10" number="1" level="2"><Param builtIn="ROOM_NAME" value="卧室"/>
+                    <Line from="0,0,0" to="3000,0,0"/><Line from="3000,0,0" to="3000,3000,0"/>
+                    <Line from="3000,3000,0" to="0,3000,0"/><Line from="0,3000,0" to="0,0,0"/>
+                </Room>
+                <Room id="11" number="2" level="2"><Param builtIn="ROOM_NAME" value="卧室"/>
+                    <Line from="3000,0,0" to="6000,0,0"/><Line from="6000,0,0" to="6000,3000,0"/>
+                    <Line from="6000,3000,0" to="3000,3000,0"/><Line from="3000,3000,0" to="3000,0,0"/>
+                </Room>
+                <Room id="12" number="3" level="2"><Param builtIn="ROOM_NAME" value="厨房"/>
+                    <Line from="6000,0,0" to="9000,0,0"/><Line from="9000,0,0" to="9000,3000,0"/>
+                    <Line from="9000,3000,0" to="6000,3000,0"/><Line from="6000,3000,0" to="6000,0,0"/>
+                </Room>
+            </Model>)
+        ShippedPropertyClasses(doc)
+        Change(doc, Sub()
+                        For Each pair In {({10, "200"}), ({11, "200"}), ({12, "300"})}
+                            Dim room = doc.GetElement(New ElementId(CInt(pair(0))))
+                            RevitDBOClass.AddProperty(room, RevitDBOClass.GetEntity("房间", doc))
+                            RevitDBOClass.SetPropertyValue(room, "起卷批量高度", CStr(pair(1)), doc)
+                        Next
+                    End Sub)
+        FuncIxreVik.PubModule.doc = doc   ' what the add-in's start hands the shared code for the open document
+        Dim form As New AutoLDMQJForm
+        form.Init(doc, doc.Application, New List(Of Level) From {CType(doc.GetElement(New ElementId(2)), Level)})
+        form.Show()
+        Try
+            Dim rows = form.TypeGrid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells(1).Value) & ":" & CStr(r.Cells(2).Value))
+            Assert.That(rows, [Is].EqualTo({"卧室:200", "厨房:300"}))
+            ' a height typed into the 厨房 row goes to the kitchen
+            form.TypeGrid.Rows(1).Cells(2).Value = "250"
+        Finally
+            form.Close()
+            form.Dispose()
+        End Try
+        Assert.That(RevitDBOClass.GetPropertyValue(doc.GetElement(New ElementId(12)), "起卷批量高度", doc), [Is].EqualTo("250"))
+        Assert.That(RevitDBOClass.GetPropertyValue(doc.GetElement(New ElementId(11)), "起卷批量高度", doc), [Is].EqualTo("200"))
+    End Sub
 End Class
