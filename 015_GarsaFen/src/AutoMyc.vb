@@ -55,7 +55,7 @@ Public Class AutoMyc
     ''' <param name="columns">将要创建马牙槎的构造柱列</param>
     Public Sub CreateMYC(columns As List(Of Element))
         ' All columns are placed in one transaction, which is committed only after the loop.
-        Dim tra As Transaction = New Transaction(doc, "zzz")
+        Using tra As Transaction = New Transaction(doc, "zzz")
         tra.Start()
         For Each clo In columns
             Dim gbox As BoundingBoxXYZ = clo.get_BoundingBox(doc.ActiveView)
@@ -110,13 +110,14 @@ Public Class AutoMyc
                     Dim bw = walls(0)
                     For Each w In walls
                         If (w.Id.ToString = bw.Id.ToString) Then Continue For
-                        CreateMyc_xz(clo, bw, w)
+                        If (Not CreateMyc_xz(clo, bw, w) Is Nothing) Then Exit For
                     Next
                 End If
             End If
 
         Next
         tra.Commit()
+        End Using
     End Sub
 
     ''' <summary>
@@ -167,14 +168,14 @@ Public Class AutoMyc
         GetWallHeightParameter(doc, wall, bLevel, tLevel, bH, tH)
 
         angle = 0
-        Dim line As Line = wlocation
+        Dim dir As XYZ = wlocation.ComputeDerivatives(endP, True).BasisX.Normalize()
 
         ' At end 1 the reference axis is -X, which turns the column 180° from the end-0 case.
         ' AngleOnPlaneTo measures counterclockwise about +Z.
         If (endP = 0) Then
-            angle = New XYZ(1, 0, 0).AngleOnPlaneTo(line.Direction, New XYZ(0, 0, 1))
+            angle = New XYZ(1, 0, 0).AngleOnPlaneTo(dir, New XYZ(0, 0, 1))
         Else
-            angle = New XYZ(-1, 0, 0).AngleOnPlaneTo(line.Direction, New XYZ(0, 0, 1))
+            angle = New XYZ(-1, 0, 0).AngleOnPlaneTo(dir, New XYZ(0, 0, 1))
         End If
 
         Dim columnId = NewColumn(doc, cfs, CType(clo.Location, LocationPoint).Point, angle, bLevel, tLevel, bH, tH, False)
@@ -552,6 +553,7 @@ Public Class AutoMyc
                 family = editDoc.LoadFamily(doc, loadoptions)
             End If
             editDoc.Close(False)
+            newTypes = GetFamilySymbols(family)
         End If
         ' Collection keys ignore case, so names differing only in case count as one type, and the
         ' first one is kept.
