@@ -323,6 +323,7 @@ Public Class AutoPLFLForm
         formProgress.StartProgress("开始布置，请稍等...")
         Dim count As Integer = rooms.Count
         Dim index As Integer = 0
+        Try
         For Each room As Autodesk.Revit.DB.Architecture.Room In rooms
             ' The percentage counts the room being placed. For example, the first of 4 rooms shows
             ' 25.
@@ -479,13 +480,19 @@ Public Class AutoPLFLForm
                     Call RevitLibIxreVik.RevitDBOClass.AddProperty(beamtype, RevitDBOClass.GetEntity("反梁", doc, Nothing, ""))
 
                     ' Without a beam type the whole run stops and returns only the beams made so
-                    ' far. Exceptions in the block are swallowed, and beamtype keeps its previous
-                    ' value.
+                    ' far. An exception in the block is recorded as a failure and the wall is
+                    ' skipped.
                     If beamtype Is Nothing Then
                         Return piles
                     End If
                 Catch ex As Exception
-
+                    Dim crType As New CheckResult
+                    crType.FunctionName = "布置反梁"
+                    crType.FailReason = "反梁类型获取失败"
+                    crType.ProcessingMode = "无法获取反梁类型，请检查反梁规则后重新布置。"
+                    crType.ElemID = walltmp.Id.ToString()
+                    crs.Add(crType)
+                    Continue For
                 Finally
 
                 End Try
@@ -603,9 +610,8 @@ Public Class AutoPLFLForm
                     crs.Add(cr_)
                 End If
 
-                Try
-
-                    For n As Integer = 0 To curveList.Count - 1
+                For n As Integer = 0 To curveList.Count - 1
+                    Try
                         Dim existElems As New List(Of Autodesk.Revit.DB.Element)()
                         ' The solid is extruded downward by Lh from the raised curve, so it covers
                         ' the same space the new beam will occupy. It is tested against every
@@ -673,21 +679,26 @@ Public Class AutoPLFLForm
                             piles.Add(pile)
 
                         End If
-                    Next
+                    Catch ex As Exception
+                        Dim crBeam As New CheckResult
+                        crBeam.FunctionName = "布置反梁"
+                        crBeam.FailReason = "反梁生成失败"
+                        crBeam.ProcessingMode = "反梁生成失败，请核查模型进行调整后重新布置。"
+                        crBeam.ElemID = walltmp.Id.ToString()
+                        crs.Add(crBeam)
+                    Finally
 
-
-                Catch ex As Exception
-
-                Finally
-
-                End Try
+                    End Try
+                Next
 
             Next
 
         Next
+        Finally
         If formProgress IsNot Nothing Then
             formProgress.EndProgress()
         End If
+        End Try
 
 
         Return piles
@@ -763,11 +774,11 @@ Public Class AutoPLFLForm
                             (Math.Abs(x.Y2 - fa) < 0.001)) And
                            ((x.Z1 >= fb And x.Z1 <= fc) OrElse
                             (x.Z2 >= fb And x.Z2 <= fc) OrElse
-                            (x.Z1 < fb And x.Z2 > fc)) OrElse
+                            (x.Z1 < fb And x.Z2 > fc) OrElse
                             (Math.Abs(x.Z1 - fb) < 0.001) OrElse
                             (Math.Abs(x.Z1 - fc) < 0.001) OrElse
                             (Math.Abs(x.Z2 - fb) < 0.001) OrElse
-                            (Math.Abs(x.Z2 - fc) < 0.001)
+                            (Math.Abs(x.Z2 - fc) < 0.001))
 
 
         For Each customBox As CustomBox In collect1
@@ -909,15 +920,23 @@ Public Class AutoPLFLForm
                 End If
             Next
 
+            Dim savedOldValue As String = m_oldValue
             For i As Integer = 0 To TypeGrid.Rows.Count - 1
                 Dim text1 As String = TypeGrid.Rows(i).Cells(1).Value.ToString()
                 If builtList.Contains(text1) Then
                     ' Each assignment raises CellValueChanged, so bulk text gets the same
                     ' validation. Invalid text reverts row by row, with one message per row.
+                    If TypeGrid.Rows(i).Cells(2).Value Is Nothing Then
+                        m_oldValue = ""
+                    Else
+                        m_oldValue = TypeGrid.Rows(i).Cells(2).Value.ToString()
+                    End If
                     TypeGrid.Rows(i).Cells(2).Value = updateFrm.TextBox1.Text
                 End If
             Next
+            m_oldValue = savedOldValue
 
         End If
+        updateFrm.Dispose()
     End Sub
 End Class
