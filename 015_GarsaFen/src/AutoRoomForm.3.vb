@@ -203,7 +203,8 @@ ReadOut:
             If roomIdStr = "" Then Continue For
 
             Dim roomEle As Element = doc.GetElement(New ElementId(CInt(roomIdStr)))
-            If roomEle.Category.Name = roomData.Name Then
+            Dim nameParam = RevitVersionClass.GetElemParameter(roomEle, "名称")
+            If nameParam IsNot Nothing AndAlso nameParam.AsString = roomData.Name Then
                 ReplaceZs.Add(zsEle)
             End If
         Next
@@ -293,7 +294,7 @@ ReadOut:
             If Not m_roomTypes.Contains(roomName) Then
                 m_roomTypes.Add(roomName)
             End If
-        Else
+        End If
             Dim roomData As GarsaFen.RoomSettingData = Decorate.m_roomDataCol(roomName)
             TreeViewRoomZS.Nodes.Clear()
             Dim roomNode As TreeNode = TreeViewRoomZS.Nodes.Add(roomName)
@@ -380,7 +381,6 @@ ReadOut:
                     roomData.QqIds.Remove(item)
                 Next
             End If
-        End If
 
         TreeViewRoomZS.ExpandAll()
     End Sub
