@@ -24,12 +24,19 @@ Partial Public Class AutoRoomForm
                 For Each zsElem As Element In zsElems
                     roomName = GetPropertyValue(zsElem, "所属房间", doc)
                     If roomName <> "" Then
-                        ' The 所属房间 value is read as an integer element id, and CInt throws on
-                        ' non-numeric text. An element is deleted only when the element with that
-                        ' id has a category whose name equals roomData.Name.
-                        Dim room As Element = doc.GetElement(New ElementId(CInt(roomName)))
-                        If room Is Nothing OrElse room.Category Is Nothing Then Continue For
-                        If room.Category.Name = roomData.Name Then delIdList.Add(zsElem.Id)
+                        ' The 所属房间 value holds the room name or the room's integer element id.
+                        ' An element is deleted when that name, or the 名称 of the room with that
+                        ' id, equals roomData.Name.
+                        If roomName = roomData.Name Then
+                            delIdList.Add(zsElem.Id)
+                            Continue For
+                        End If
+                        Dim roomId As Integer
+                        If Not Integer.TryParse(roomName, roomId) Then Continue For
+                        Dim room As Element = doc.GetElement(New ElementId(roomId))
+                        If room Is Nothing Then Continue For
+                        Dim nameParam = GetElemParameter(room, "名称")
+                        If nameParam IsNot Nothing AndAlso nameParam.AsString = roomData.Name Then delIdList.Add(zsElem.Id)
                     End If
                 Next
             End If
@@ -311,7 +318,7 @@ Partial Public Class AutoRoomForm
                 Else
                     MsgBox("请输入正整数！", vbOKOnly, "提示")
                     PropertyGrid.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = oldValue
-                    GoTo Ending
+                    Return False
                 End If
             End If
 
