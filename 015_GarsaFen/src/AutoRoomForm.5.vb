@@ -351,7 +351,7 @@ Partial Public Class AutoRoomForm
 
         End Try
         ' Each sheet is read and imported on its own. Sheets with no usable data are skipped.
-        Dim wk As New NPOI.HSSF.UserModel.HSSFWorkbook(fs)
+        Dim wk As NPOI.SS.UserModel.IWorkbook = If(Path.GetExtension(ofd.FileName).ToLowerInvariant() = ".xlsx", CType(New NPOI.XSSF.UserModel.XSSFWorkbook(fs), NPOI.SS.UserModel.IWorkbook), New NPOI.HSSF.UserModel.HSSFWorkbook(fs))
 
         Dim workNum = wk.NumberOfSheets
 

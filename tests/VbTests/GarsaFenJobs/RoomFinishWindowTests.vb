@@ -10,7 +10,8 @@ Imports VbTests.RevitModels
 ''' 015's 房间检查 (RoomAuto; no licence check): the command opens the room-finish window (AutoRoomForm, 房间装饰布置)
 ''' on the active plan's level, listing its rooms by name with their five finish classes; a finish type double-clicked
 ''' in the type list hangs on the selected room name, and 选择布置 places the hung finishes in the rooms picked; another
-''' type double-clicked swaps the placed finishes of the room, if the user agrees.
+''' type double-clicked swaps the placed finishes of the room, if the user agrees; the Excel import hangs a workbook's
+''' finishes on its room names.
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA)>
 Public Class RoomFinishWindowTests
@@ -110,5 +111,36 @@ Public Class RoomFinishWindowTests
         Dim finishes = New FilteredElementCollector(doc).OfClass(GetType(Floor)).Cast(Of Floor)().
             Where(Function(f) {9, 11}.Contains(f.GetTypeId().IntegerValue)).ToList()
         Assert.That(finishes.Select(Function(f) f.GetTypeId().IntegerValue), [Is].EqualTo({11}))
+    End Sub
+
+    <Test>
+    Public Sub RoomFinishWindow_AnXlsxWorkbookHangsItsFloorFinishOnTheRoomName()
+        Dim doc = Model()
+        Dim ui As New UIApplication(doc.Application)
+        ui.ActiveUIDocument.ActiveView = CType(doc.GetElement(New ElementId(22)), View)
+        ' the workbook the user picks, of the newer format that the open dialog offers: 卧室 gets a new floor finish 地砖40
+        Dim book = IO.Path.Combine(IO.Path.GetTempPath(), "房间装饰.xlsx")
+        Dim workbook As New NPOI.XSSF.UserModel.XSSFWorkbook()
+        Dim sheet = workbook.CreateSheet("房间装饰")
+        Dim header = sheet.CreateRow(0), row = sheet.CreateRow(1)
+        header.CreateCell(0).SetCellValue("房间名")
+        header.CreateCell(1).SetCellValue("楼地面")
+        row.CreateCell(0).SetCellValue("卧室")
+        row.CreateCell(1).SetCellValue("地砖40")
+        Using file = IO.File.Create(book)
+            workbook.Write(file)
+        End Using
+        Assert.That(New RoomAuto().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
+        Dim form = OpenFormsNow().OfType(Of AutoRoomForm)().Single()
+        Try
+            ' the window's import, once its rules are shown
+            Using boxes As New MessageBoxWatcher(), files As New FileDialogDriver(book)
+                form.ImportExcel(Nothing, Nothing)
+                Assert.That(boxes.Texts, [Is].Empty)
+            End Using
+        Finally
+            form.Close()
+        End Try
+        Assert.That(doc.GetElement(CType(Decorate.m_roomDataCol("卧室"), RoomSettingData).LdmId).Name, [Is].EqualTo("地砖40"))
     End Sub
 End Class
