@@ -18,10 +18,10 @@ Partial Public Class AutoRoomForm
         t.Start()
         For i As Integer = 0 To addList.Count - 1
             Dim datas As ZSExcel = addList(i)
-            ' A row with an empty room name ends the whole import here, so rows after it are not
+            ' A row with an empty room name is skipped here, and the rows after it are still
             ' processed.
             If datas.roomName = "" Then
-                Return
+                Continue For
             End If
             Dim roomData As New RoomSettingData
 
@@ -210,10 +210,12 @@ Partial Public Class AutoRoomForm
                                         qqExists = True
                                         If RevitDBOClass.GetPropertyValue(qqType0, "构件类型", doc) = "墙裙" Then
                                             qqId = qqType0.Id
-                                            ' A matching existing type is added here and again
-                                            ' guarded by Contains below. A name repeated in the
-                                            ' list yields a single id.
-                                            qqIds.Add(qqId)
+                                            ' A matching existing type is added once, as a new
+                                            ' one is below, so a name repeated in the list yields
+                                            ' a single id.
+                                            If Not qqIds.Contains(qqId) Then
+                                                qqIds.Add(qqId)
+                                            End If
                                         Else
                                             MsgBox("墙裙名称：(" & qqchongshi & ")已被占用，且构件类型不为墙裙")
                                         End If
@@ -307,7 +309,9 @@ Partial Public Class AutoRoomForm
                                         nqmExists = True
                                         If RevitDBOClass.GetPropertyValue(nqmType0, "构件类型", doc) = "内墙面" Then
                                             nqmId = nqmType0.Id
-                                            nqmIds.Add(nqmId)
+                                            If Not nqmIds.Contains(nqmId) Then
+                                                nqmIds.Add(nqmId)
+                                            End If
                                         Else
                                             MsgBox("内墙面名称：(" & nqmchongshi & ")已被占用，且构件类型不为内墙面")
                                         End If
