@@ -46,7 +46,7 @@ Partial Public Class AutoRoomForm
             For j As Integer = 0 To sheet.GetRow(i).LastCellNum - 1
                 ' Empty cells are skipped, leaving that field as "" in the record.
                 If Not IsNothing(sheet.GetRow(i).GetCell(j)) AndAlso sheet.GetRow(i).GetCell(j).ToString <> "" Then
-                    Dim headerName As String = sheet.GetRow(0).GetCell(j).ToString
+                    Dim headerName As String = If(IsNothing(sheet.GetRow(0).GetCell(j)), "", sheet.GetRow(0).GetCell(j).ToString)
                     ' Columns are matched by exact header text, so column order does not matter
                     ' but a renamed header is ignored.
                     Select Case headerName
@@ -171,7 +171,7 @@ Partial Public Class AutoRoomForm
                 For j As Integer = 0 To s.Count - 1
                     Dim nq As Element = doc.GetElement(New ElementId(CInt(s(j))))
                     If Not IsNothing(nq) Then
-                        If j = 0 Then
+                        If name = "" Then
                             name = nq.Name
                             mat = GetPropertyValue(nq, "依附墙体材质", doc)
                         Else
@@ -198,7 +198,7 @@ Partial Public Class AutoRoomForm
                 For j As Integer = 0 To s.Count - 1
                     Dim qq As Element = doc.GetElement(New ElementId(CInt(s(j))))
                     If Not IsNothing(qq) Then
-                        If j = 0 Then
+                        If name = "" Then
                             name = qq.Name
                             mat = GetPropertyValue(qq, "依附墙体材质", doc)
                             high = GetPropertyValue(qq, "无连接高度", doc)
