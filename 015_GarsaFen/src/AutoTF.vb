@@ -158,8 +158,8 @@ Public Class AutoTF
         End If
         ' Elevation is in feet: *304.8 gives mm and /1000 gives metres. At level 0 with offset
         ' -1500, the bottom is -1.5 m, which is below a -0.5 m face. An equal bottom and face
-        ' still passes.
-        If (m_activeDoc.ActiveView.GenLevel.Elevation * 304.8) / 1000 + tf_BG > CDbl(TfForm.ComboBox5.Text) Then
+        ' is rejected.
+        If (m_activeDoc.ActiveView.GenLevel.Elevation * 304.8) / 1000 + tf_BG >= CDbl(TfForm.ComboBox5.Text) Then
             MsgBox("手动绘制时开挖底标高需低于开挖面标高，即开挖面标高为-0.5m，开挖底标高必须小于-0.5m，请正确定义开挖底标高和开挖面标高后重新点击手动绘制功能。", , "提示")
             Return False
         End If
