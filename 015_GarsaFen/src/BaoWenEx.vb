@@ -73,7 +73,7 @@ Public Class BaoWenEx
             result = Autodesk.Revit.UI.TaskDialog.Show("提示", "是否删除构件实例", Autodesk.Revit.UI.TaskDialogCommonButtons.Yes Or Autodesk.Revit.UI.TaskDialogCommonButtons.No)
             If result = TaskDialogResult.Yes Then
                 For Each tb As TextNote In elementIdColl
-                    If Not tb.GroupId Is Nothing Then
+                    If Not tb.GroupId.Equals(ElementId.InvalidElementId) Then
                         GeometryClass.DeleteElement(doc, tb.GroupId, False)
                     End If
                 Next
@@ -133,6 +133,7 @@ Public Class BaoWenEx
                             bCancel = True
                             MsgBox("类型名重复", MsgBoxStyle.Critical)
                             Me.BaoWenForm.TypeGrid.Rows(changeCell.RowIndex).Cells(1).Value = s.Name
+                            Return
                         Else
                             s.Name = newName
 
@@ -149,6 +150,8 @@ Public Class BaoWenEx
                 Else
                     MsgBox("重命名不能为空", MsgBoxStyle.Critical)
                     Me.BaoWenForm.TypeGrid.Rows(changeCell.RowIndex).Cells(1).Value = s.Name
+                    t.Commit()
+                    Return
                 End If
 
             End If
