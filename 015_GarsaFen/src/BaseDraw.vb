@@ -285,6 +285,7 @@ Public Class BaseDraw
                 Dim idStr As String = RevitDBOClass.GetProperValue(b, doc, "侧壁防水ID集合")
                 ' The stored id list is rebuilt from entries that still resolve to elements, and
                 ' this wall's id is appended.
+                If idStr Is Nothing Then idStr = ""
                 Dim ss() As String = idStr.Split(";"c)
                 Dim ids As New List(Of ElementId)
                 For Each s As String In ss
@@ -297,17 +298,17 @@ Public Class BaseDraw
                         Continue For
                     End If
                     ids.Add(e1.Id)
-                    idStr = ""
-                    For i = 0 To ids.Count - 1
-                        idStr += ids(i).ToString
-                        If i <> ids.Count - 1 Then
-                            idStr += ";"
-                        End If
-                    Next
-                    idStr += ";"
-                    idStr += elem.Id.ToString
-                    RevitDBOClass.SetProperValue(b, doc, "侧壁防水ID集合", idStr)
                 Next
+                idStr = ""
+                For i = 0 To ids.Count - 1
+                    idStr += ids(i).ToString
+                    If i <> ids.Count - 1 Then
+                        idStr += ";"
+                    End If
+                Next
+                If ids.Count > 0 Then idStr += ";"
+                idStr += elem.Id.ToString
+                RevitDBOClass.SetProperValue(b, doc, "侧壁防水ID集合", idStr)
                 Return True
             End If
         Next
@@ -1046,6 +1047,7 @@ Public Class BaseDraw
                 End If
                 trans.Commit()
             Catch ex As Exception
+                MsgBox("构件ID：" & elem.Id.IntegerValue.ToString & " 布置土方时，发生异常。", MsgBoxStyle.OkOnly, "错误：")
             Finally
                 If trans.HasStarted Then
                     trans.Commit()
@@ -1320,10 +1322,11 @@ Public Class BaseDraw
                 Dim dc As Floor = TryCast(doc.GetElement(id), Floor)
                 If Not dc Is Nothing Then
                     Dim bx As BoundingBoxXYZ = dc.BoundingBox(doc.GetElement(dc.OwnerViewId))
-                    bl = dc.Parameter(BuiltInParameter.FLOOR_ATTR_THICKNESS_PARAM).AsDouble()
-                    If Math.Abs(bx.Max.Z - bx.Min.Z - bl) > 0.01 Then
+                    Dim t As Double = dc.Parameter(BuiltInParameter.FLOOR_ATTR_THICKNESS_PARAM).AsDouble()
+                    If Math.Abs(bx.Max.Z - bx.Min.Z - t) > 0.01 Then
                         Continue For
                     End If
+                    bl = t
                 End If
             Next
         End If
@@ -1401,15 +1404,28 @@ Public Class BaseDraw
                 newType = famDoc.FamilyManager.NewType("TF")
             End If
         Catch ex As Exception
+            If trans.GetStatus() = TransactionStatus.Started Then
+                trans.RollBack()
+            End If
+            MsgBox("生成土方族时，发生异常。", MsgBoxStyle.OkOnly, "错误：")
         Finally
-            ' Commits even after an exception, so a partly built family is still saved and loaded.
-            trans.Commit()
+            ' Commits the finished family. A failed build is rolled back and not saved.
+            If trans.GetStatus() = TransactionStatus.Started Then
+                trans.Commit()
+            End If
         End Try
+        If trans.GetStatus() <> TransactionStatus.Committed Then
+            famDoc.Close(False)
+            Return Nothing
+        End If
         Dim sfo As New SaveAsOptions()
         Dim SName As String = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location) & "\RFA\" & "TF" & Suffix & ".rfa"
         sfo.OverwriteExistingFile = True
-        famDoc.SaveAs(SName, sfo)
-        famDoc.Close(False)
+        Try
+            famDoc.SaveAs(SName, sfo)
+        Finally
+            famDoc.Close(False)
+        End Try
         Dim fa As Family = Nothing
         Dim trans1 As New Transaction(doc, "Everything")
         Try
@@ -1866,6 +1882,12 @@ Public Class BaseDraw
                         ls.Add(flo)
                     End If
                 Catch ex As Exception
+                    Dim cr As New CheckResult
+                    cr.FailReason = "垫层生成失败"
+                    cr.FunctionName = "布置垫层"
+                    cr.ElemID = elem.Id.ToString
+                    cr.ProcessingMode = "垫层生成失败，请核查基础边线后重新布置。"
+                    crs.Add(cr)
 
                 End Try
 
@@ -2294,6 +2316,7 @@ Public Class BaseDraw
                         Return
                     ElseIf str = System.Windows.Forms.DialogResult.Yes Then
                         NewLinesNoClear(False)
+                        Return
                     End If
 
                 End If
@@ -2377,6 +2400,9 @@ Public Class BaseDraw
             doc.Delete(LineId)
         Next
         trans1.Commit()
+        If flo Is Nothing Then
+            Return Nothing
+        End If
         Dim trans2 As New Transaction(doc, "Everything")
         trans2.Start()
         ' Links to a raft in a separate transaction after the floor is committed.
