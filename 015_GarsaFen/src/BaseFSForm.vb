@@ -240,8 +240,9 @@ Public Class BaseFSForm
     End Sub
 
     Private Sub TypeGrid_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles TypeGrid.Paint
-        Dim pen As System.Drawing.Pen = New System.Drawing.Pen(System.Drawing.Color.FromArgb(206, 206, 206))          '网格线的颜色
-        e.Graphics.DrawRectangle(pen, New System.Drawing.Rectangle(0, 0, TypeGrid.Width - 1, TypeGrid.Height - 1))           '围绕datagridview画个矩形
+        Using pen As System.Drawing.Pen = New System.Drawing.Pen(System.Drawing.Color.FromArgb(206, 206, 206))          '网格线的颜色
+            e.Graphics.DrawRectangle(pen, New System.Drawing.Rectangle(0, 0, TypeGrid.Width - 1, TypeGrid.Height - 1))           '围绕datagridview画个矩形
+        End Using
     End Sub
     Private Sub BaseFSForm_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         ' Clears the shared reference to this window once it closes.
