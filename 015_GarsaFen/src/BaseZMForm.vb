@@ -127,7 +127,7 @@ Public Class BaseZMForm
     Private Sub InputControl()
         ' IsNumeric is tested first so the Integer conversion cannot throw on text. Zero is
         ' rejected and the value saved on Enter is put back.
-        If IsNumeric(ComboBox1.Text) = False OrElse ComboBox1.Text = "" OrElse CType(ComboBox1.Text, Integer) = 0 Then
+        If IsNumeric(ComboBox1.Text) = False OrElse ComboBox1.Text = "" OrElse Math.Abs(CDbl(ComboBox1.Text)) > Integer.MaxValue OrElse CType(ComboBox1.Text, Integer) = 0 Then
             MsgBox("请输入正整数！", MsgBoxStyle.Information, "提示")
             ComboBox1.Text = OldValue
             Return
@@ -200,5 +200,6 @@ Public Class BaseZMForm
 
     Private Sub BaseZMForm_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         FuncIxreVik.PubModule.m_Handler.RestoreData()
+        If m_ExEvent IsNot Nothing Then m_ExEvent.Dispose()
     End Sub
 End Class
