@@ -21,7 +21,7 @@ Public Class BeamDataCopy
     ''' <summary>
     ''' Must run before either button is used, because every read and write of the current model's
     ''' settings goes through m_data. If construction fails, the transaction is rolled back and
-    ''' m_data stays unset.
+    ''' the error is passed on to the caller.
     ''' </summary>
     Public Sub init()
         Dim ts As New Transaction(PubModule.doc, "生成数据集")
@@ -31,6 +31,7 @@ Public Class BeamDataCopy
             ts.Commit()
         Catch ex As Exception
             ts.RollBack()
+            Throw
         End Try
     End Sub
 
@@ -125,6 +126,7 @@ Public Class BeamDataCopy
             RevitClass.IsOpenDoc = False
             ts.Commit()
 
+            Try
             For Each node As TreeNode In m_chooseList
                 ' Dispatch is by the tree node Text set in the designer, and the same texts are
                 ' the top-level keys in the export file. Renaming a node breaks both the dispatch
@@ -218,7 +220,10 @@ Public Class BeamDataCopy
             Next
             ' The source model is released only after every selected type has been read from it.
             ' Every Get*Rule call above depends on newDoc still being alive.
-            newDoc.Dispose()
+            Finally
+                newDoc.Close(False)
+                newDoc.Dispose()
+            End Try
         Else
             Dim listData As String = File.ReadAllText(TextBox1.Text)
             Dim m_dicModel As New Dictionary(Of String, Dictionary(Of String, Dictionary(Of String, String)))
@@ -374,6 +379,8 @@ Public Class BeamDataCopy
         ' The extra byte stays zero.
         Dim bytes() As Byte = New Byte(m_Stream.Length) {}
         m_Stream.Read(bytes, 0, bytes.Length)
+        m_Stream.Close()
+        storageObject.GetType().InvokeMember("Close", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.InvokeMethod, Nothing, storageObject, Nothing)
 
         Dim UTF8String As String
         ' The stream is decoded as UTF-16 little-endian (Encoding.Unicode), whatever the variable
