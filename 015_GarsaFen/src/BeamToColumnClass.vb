@@ -22,6 +22,9 @@ Public Class BeamToColumnClass
 
         '先获取柱子周边的构件
         Dim ColumnBox As BoundingBoxXYZ = column.BoundingBox(doc.ActiveView)
+        If ColumnBox Is Nothing Then
+            ColumnBox = column.BoundingBox(V3D)
+        End If
         ' Range is in feet, Revit's internal length unit. The default 0.164042 ft × 304.8 = 50
         ' mm.
         Dim InflateTranlate As XYZ = New XYZ(Range, Range, Range)
@@ -159,6 +162,7 @@ Public Class BeamToColumnClass
             Exit Sub
         End If
         For i As Integer = 0 To ListBeams.Count - 1
+            listbeamCount.Clear()
 
             '墙或梁构件
             Dim beamElements As IList(Of Element) = ListBeams(i)
@@ -411,8 +415,8 @@ Public Class BeamToColumnClass
 
                                     Dim ismoved1 As Boolean = False
                                     Dim ismoved2 As Boolean = False
-                                    ismoved1 = GeometryMath.PtOnCurve_2D(newPoint, newCurve1)
-                                    ismoved2 = GeometryMath.PtOnCurve_2D(newPoint, newCurve2)
+                                    ismoved1 = GeometryMath.PtOnCurve_2D(newPoint, firstCurve2d)
+                                    ismoved2 = GeometryMath.PtOnCurve_2D(newPoint, secondCurve2d)
 
                                     ' The new curves are built from these points projected
                                     ' onto the original curves, not from the plan point
@@ -441,7 +445,7 @@ Public Class BeamToColumnClass
                                             If newSecondCurve.Length > DirectCast(bE2.Location, LocationCurve).Curve.Length + UnitConversion.MiliMterTransFeet_VB(8.7 / 3.3) Then
                                                 DirectCast(bE2.Location, LocationCurve).Curve = newSecondCurve
 
-                                                If listbeamCount.Contains(k) Then
+                                                If Not listbeamCount.Contains(k) Then
                                                     listbeamCount.Add(k)
                                                 End If
                                             End If

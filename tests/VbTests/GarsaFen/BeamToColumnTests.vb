@@ -10,9 +10,9 @@ Imports VbTests.RevitModels
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA)>
 Public Class BeamToColumnTests
-    ''' <summary>A 500x500 column at the origin on F1; two walls that stop 50 mm short of two opposite faces, parallel
-    ''' but 100 mm apart, so their centre lines can't meet in it.</summary>
-    Private Shared Function Model() As Document
+    ''' <summary>A 500x500 column at the origin on F1; two walls that stop 50 mm short of two faces (by default of two
+    ''' opposite faces, parallel but 100 mm apart, so their centre lines can't meet in it).</summary>
+    Private Shared Function Model(Optional secondFrom As String = "300,100,0", Optional secondTo As String = "4000,100,0") As Document
         Return Open(
             <Model version="2019">
                 <Level id="2" name="F1" elevation="0"/>
@@ -23,7 +23,7 @@ Public Class BeamToColumnTests
                 </Family>
                 <Column id="11" symbol="10" at="0,0,0" rotation="0" baseLevel="2" baseOffset="0" topLevel="3" topOffset="0"/>
                 <Wall id="5" type="4" baseLevel="2" baseOffset="0" height="3000"><Line from="-4000,0,0" to="-300,0,0"/></Wall>
-                <Wall id="6" type="4" baseLevel="2" baseOffset="0" height="3000"><Line from="300,100,0" to="4000,100,0"/></Wall>
+                <Wall id="6" type="4" baseLevel="2" baseOffset="0" height="3000"><Line from=<%= secondFrom %> to=<%= secondTo %>/></Wall>
             </Model>)
     End Function
 
@@ -45,5 +45,24 @@ Public Class BeamToColumnTests
         Assert.That(results(0).FunctionName, [Is].EqualTo("墙在柱内相交"))
         Dim a = DirectCast(doc.GetElement(New ElementId(5)).Location, LocationCurve).Curve
         Assert.That(a.GetEndPoint(1).DistanceTo(New XYZ(-300 * Mm, 0, 0)), [Is].LessThan(0.000001))
+    End Sub
+
+    <Test>
+    Public Sub WallToColumn_WallsAtRightAnglesAreExtendedToMeetInTheColumn()
+        Dim doc = Model("0,300,0", "0,4000,0")
+        Dim column = doc.GetElement(New ElementId(11))
+        Dim results As New List(Of ComponentFunctionLib.CheckResult)
+        Dim range As Double = BeamToColumnForm.m_Range / 304.8
+        Change(doc, Sub()
+                        Dim walls = BeamToColumnClass.GetBeams(doc, column, Nothing, range, "Wall")
+                        BeamToColumnClass.BeamToBeam(doc, walls, column, range, results)
+                    End Sub)
+        Assert.That(results, [Is].Empty)
+        ' both centre lines now end at the column's centre; the second wall keeps its far end
+        Dim a = DirectCast(doc.GetElement(New ElementId(5)).Location, LocationCurve).Curve
+        Dim b = DirectCast(doc.GetElement(New ElementId(6)).Location, LocationCurve).Curve
+        Assert.That(a.GetEndPoint(1).DistanceTo(XYZ.Zero), [Is].LessThan(0.000001))
+        Assert.That(b.GetEndPoint(0).DistanceTo(XYZ.Zero), [Is].LessThan(0.000001))
+        Assert.That(b.GetEndPoint(1).DistanceTo(New XYZ(0, 4000 * Mm, 0)), [Is].LessThan(0.000001))
     End Sub
 End Class
