@@ -375,6 +375,7 @@ Public Class CADListForm
                     If kkk.Name = name Then
                         kkk.ImageIndex = i
                         kkk.SelectedImageIndex = i
+                        ReFreshNode(kkk)
                     End If
                 Next
 
