@@ -54,12 +54,14 @@ Partial Class ChangeElemsNameFrm
         '
         Me.Column4.HeaderText = "族类别"
         Me.Column4.Name = "Column4"
+        Me.Column4.SortMode = System.Windows.Forms.DataGridViewColumnSortMode.NotSortable
         Me.Column4.Width = 70
         '
         'Column3
         '
         Me.Column3.HeaderText = "族名称"
         Me.Column3.Name = "Column3"
+        Me.Column3.SortMode = System.Windows.Forms.DataGridViewColumnSortMode.NotSortable
         Me.Column3.Width = 70
         '
         'Column1
