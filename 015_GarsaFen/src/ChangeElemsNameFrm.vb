@@ -28,6 +28,7 @@ Public Class ChangeElemsNameFrm
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         Dim t As New Transaction(doc, "changeName")
         t.Start()
+        Try
         For i = 0 To DgvTypes.RowCount - 1
             Dim newName As String = DgvTypes.Rows(i).Cells(3).Value.ToString()
             ' Empty or unchanged names are skipped.
@@ -51,6 +52,15 @@ Public Class ChangeElemsNameFrm
             End If
         Next
         t.Commit()
+        Catch ex As Exception
+            If t.GetStatus() = TransactionStatus.Started Then
+                t.RollBack()
+            End If
+            MsgBox(ex.Message, , "提示")
+            Return
+        Finally
+            t.Dispose()
+        End Try
         Me.Close()
     End Sub
     Private Function ElementTypeDuplicate(ByVal doc As Document, ByVal type As ElementType, ByVal newName As String) As ElementType
