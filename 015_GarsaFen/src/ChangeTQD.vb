@@ -75,15 +75,16 @@ Public Class ChangeTQD
         ' Used only if the form returns OK. Cancel returns before any transaction starts.
         Dim str_TQD As String = "C25"
 
-        Dim fm As New ChangeTQDFrm
-        fm.init(num)
-        fm.ShowDialog()
-        If fm.DialogResult = Forms.DialogResult.OK Then
-            str_TQD = fm.selectTQD
-        Else
-            '点击取消按钮
-            Return Result.Succeeded
-        End If
+        Using fm As New ChangeTQDFrm
+            fm.init(num)
+            fm.ShowDialog()
+            If fm.DialogResult = Forms.DialogResult.OK Then
+                str_TQD = fm.selectTQD
+            Else
+                '点击取消按钮
+                Return Result.Succeeded
+            End If
+        End Using
 
         Dim c = 0
         Dim ts As New Transaction(m_activeDoc, "ChangeTQDLevel")
