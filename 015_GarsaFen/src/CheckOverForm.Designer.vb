@@ -88,7 +88,7 @@ Partial Class CheckOverForm
         'ElemID2
         '
         Me.ElemID2.Caption = "ID2"
-        Me.ElemID2.FieldName = "ElemID1"
+        Me.ElemID2.FieldName = "ElemID2"
         Me.ElemID2.Name = "ElemID2"
         '
         'ElemName1
