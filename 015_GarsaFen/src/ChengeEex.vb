@@ -106,7 +106,7 @@ Public Class ChengeEex
     ''' and copying its custom data, all in one transaction.
     ''' </summary>
     Public Sub ChangeName()
-        Dim t As New Transaction(m_activeDoc, "changetypename")
+        Using t As New Transaction(m_activeDoc, "changetypename")
         t.Start()
         Dim liststr(ce.list.Count) As String
         For i = 0 To ce.list.Count - 1
@@ -224,6 +224,7 @@ Public Class ChengeEex
         Next
         ce.GridControl1.DataSource = TABLE
         t.Commit()
+        End Using
     End Sub
     Public Function GetName() As String Implements IExternalEventHandler.GetName
         Return "sss"
