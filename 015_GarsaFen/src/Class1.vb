@@ -43,7 +43,7 @@ Public Class Class1
         If rule.H = -1 Then
             h = width
         Else
-            h = Unit.CovertToYC(rule.H)
+            h = rule.H
         End If
 
     End Sub
