@@ -52,10 +52,11 @@ Public Class ColorChangeClass
         Return Result.Succeeded
     End Function
     Private Sub ReSelectTag()
+        Do
         Dim elem As Element = Nothing
 
         ' Pressing Esc makes PickObject throw, and the catch ends the pick loop. Each
-        ' successful pick calls this method again, so picking repeats until it is cancelled.
+        ' successful pick starts the loop again, so picking repeats until it is cancelled.
         Try
             Dim refer As Reference = m_revit.Application.ActiveUIDocument.Selection.PickObject(ObjectType.Element, New ComponentFunctionLib.TJSelectFilter(), "选择构件")
             elem = m_activeDoc.GetElement(refer.ElementId)
@@ -64,12 +65,12 @@ Public Class ColorChangeClass
 
         End Try
         If elem Is Nothing Then
-            ReSelectTag()
+            Continue Do
         End If
         Dim mElem As Element = m_activeDoc.GetElement(elem.Id)
         RedElem(mElem)
         RevitLibIxreVik.RevitVersionClass.SetSelectElemId(m_revit.Application.ActiveUIDocument, mElem.Id)
-        ReSelectTag()
+        Loop
     End Sub
     Private Sub RedElem(ByVal elem As Element)
         ' Only the element coloured most recently is kept here.
@@ -84,8 +85,8 @@ Public Class ColorChangeClass
 
         Dim fillElem As Element = Nothing
         For i As Integer = 0 To allFill.Count - 1
-            ' The solid fill pattern is found by the name 实体填充.
-            If allFill(i).Name = "实体填充" Then
+            ' The solid fill pattern is found by its solid fill flag.
+            If CType(allFill(i), FillPatternElement).GetFillPattern().IsSolidFill Then
                 fillElem = allFill(i)
                 Exit For
             End If
