@@ -57,10 +57,9 @@ Public Class ColumnApp
         ' Registered before Show, so any command started while this window is open sees it and
         ' refuses to run.
         PubModule.m_Handler.m_Form = colForm
-        Dim main_window_handle As IntPtr = System.Diagnostics.Process.GetCurrentProcess.MainWindowHandle
         ' Modeless Show: Execute returns at once while the window stays open over the Revit
         ' main window.
-        colForm.Show(Control.FromHandle(main_window_handle))
+        colForm.Show(New PeltaTia.WindowsHandler())
         Return Result.Succeeded
 
     End Function
