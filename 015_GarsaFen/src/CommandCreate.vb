@@ -146,7 +146,7 @@ Public Class MergeBeamClass
                                         Dim beamStartOffset3, beamStartOffset4 As Double
                                         beamStartOffset3 = SelectBeam2.Parameter(BuiltInParameter.STRUCTURAL_BEAM_END_Z_OFFSET_PARAM).AsDouble '起点偏移值
                                         beamStartOffset4 = SelectBeam2.Parameter(BuiltInParameter.STRUCTURAL_BEAM_END_Y_OFFSET_PARAM).AsDouble '终点偏移值
-                                        If beamStartOffset1 - beamStartOffset3 > 0.0001 OrElse beamStartOffset2 - beamStartOffset4 > 0.0001 Then
+                                        If Math.Abs(beamStartOffset1 - beamStartOffset3) > 0.0001 OrElse Math.Abs(beamStartOffset2 - beamStartOffset4) > 0.0001 Then
                                             MsgBox("两根梁的偏移值不一致，不支持合并梁，请重新选择结构框架梁进行合并。", vbOKOnly, "提示")
                                             ReExecute(uiapp)
                                         Else
@@ -154,7 +154,7 @@ Public Class MergeBeamClass
                                             Dim endLocationOffset1 As Double = E1SelectBeam1.Parameter(BuiltInParameter.END_JAMB_EXTERNAL_OFFSET).AsDouble
                                             Dim startLocationOffset2 As Double = E1SelectBeam2.Parameter(BuiltInParameter.START_JAMB_EXTERNAL_OFFSET).AsDouble
                                             Dim endLocationOffset2 As Double = E1SelectBeam2.Parameter(BuiltInParameter.END_JAMB_EXTERNAL_OFFSET).AsDouble
-                                            If startLocationOffset1 - startLocationOffset2 > 0.0001 OrElse endLocationOffset1 - endLocationOffset2 > 0.0001 Then
+                                            If Math.Abs(startLocationOffset1 - startLocationOffset2) > 0.0001 OrElse Math.Abs(endLocationOffset1 - endLocationOffset2) > 0.0001 Then
                                                 MsgBox("两根梁的起点和终点偏移值不一致，不支持合并梁，请重新选择结构框架梁进行合并。", vbOKOnly, "提示")
                                                 ReExecute(uiapp)
                                             Else
@@ -322,6 +322,8 @@ Public Class MergeBeamClass
             Return True
         ElseIf GeometryMath.PtOnCurve_2D(C1.GetEndPoint(0), C2) OrElse GeometryMath.PtOnCurve_2D(C1.GetEndPoint(1), C2) Then
             Return True
+        ElseIf L1C1 Is Nothing OrElse L2C1 Is Nothing OrElse L1C2 Is Nothing OrElse L2C2 Is Nothing Then
+            Return False
         ElseIf L1C1.Length > C1.Length AndAlso L2C1.Length > C1.Length Then
             Return False
         ElseIf L1C2.Length > C1.Length AndAlso L2C2.Length > C1.Length Then
