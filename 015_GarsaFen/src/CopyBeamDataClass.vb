@@ -36,6 +36,7 @@ Public Class CopyBeamDataClass
         ' The dialog is modal, so Execute returns only after it closes and the result is
         ' always Succeeded.
         frm.ShowDialog()
+        frm.Dispose()
         Return Result.Succeeded
     End Function
 
