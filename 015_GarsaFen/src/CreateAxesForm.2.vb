@@ -39,6 +39,12 @@ Partial Public Class CreateAxesForm
             If disposing AndAlso components IsNot Nothing Then
                 components.Dispose()
             End If
+            If disposing Then
+                LRpen.Dispose()
+                LRBrush.Dispose()
+                UDPen.Dispose()
+                UDBrush.Dispose()
+            End If
         Finally
             ' Runs in Finally so the base form still releases its window handle even if disposing
             ' the designer container throws.
