@@ -21,7 +21,7 @@ Partial Public Class CreateAxesForm
             m_data = New RevitLibIxreVik.DataSaveInDataStorage(PubModule.doc)
             tr.Commit()
         Catch ex As Exception
-            tr.RollBack()
+            If tr.GetStatus() = TransactionStatus.Started Then tr.RollBack()
             ' The stack trace is shown before the message.
             MsgBox(ex.StackTrace + ex.Message)
         End Try
