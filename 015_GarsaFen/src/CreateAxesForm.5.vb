@@ -18,13 +18,13 @@ Partial Public Class CreateAxesForm
             Dim Information As String = ""
             If Not IsNumeric(grdRight.CurrentCell.Value) Then
                 Information = "输入不合法"
-            ElseIf grdRight.CurrentCell.Value.ToString.Length > 6 Then
+            ElseIf grdRight.CurrentCell.ColumnIndex = 1 AndAlso Math.Abs(CDbl(grdRight.CurrentCell.Value)) > 9144000 Then
+                Information = "请输入±9144000间的数字！"
+            ElseIf grdRight.CurrentCell.ColumnIndex <> 1 AndAlso grdRight.CurrentCell.Value.ToString.Length > 6 Then
                 Information = "超出运算范围"
             ElseIf CInt(grdRight.CurrentCell.Value) = 0 Then
                 Information = "输入不合法"
 
-            ElseIf grdRight.CurrentCell.ColumnIndex = 1 AndAlso Math.Abs(CInt(grdRight.CurrentCell.Value)) > 9144000 Then
-                Information = "请输入±9144000间的数字！"
             ElseIf grdRight.CurrentCell.ColumnIndex = 2 AndAlso (CInt(grdRight.CurrentCell.Value) > 100 OrElse CInt(grdRight.CurrentCell.Value) <= 0) Then
                 Information = "请输入1到100间的数字！"
             End If
@@ -122,13 +122,13 @@ Partial Public Class CreateAxesForm
             Dim Information As String = ""
             If Not IsNumeric(grdLeft.CurrentCell.Value) Then
                 Information = "输入不合法"
-            ElseIf grdLeft.CurrentCell.Value.ToString.Length > 6 Then
+            ElseIf grdLeft.CurrentCell.ColumnIndex = 1 AndAlso Math.Abs(CDbl(grdLeft.CurrentCell.Value)) > 9144000 Then
+                Information = "请输入±9144000间的数字！"
+            ElseIf grdLeft.CurrentCell.ColumnIndex <> 1 AndAlso grdLeft.CurrentCell.Value.ToString.Length > 6 Then
                 Information = "超出运算范围"
             ElseIf CInt(grdLeft.CurrentCell.Value) = 0 Then
                 Information = "输入不合法"
 
-            ElseIf grdLeft.CurrentCell.ColumnIndex = 1 AndAlso Math.Abs(CInt(grdLeft.CurrentCell.Value)) > 9144000 Then
-                Information = "请输入±9144000间的数字！"
             ElseIf grdLeft.CurrentCell.ColumnIndex = 2 AndAlso (CInt(grdLeft.CurrentCell.Value) > 100 OrElse CInt(grdLeft.CurrentCell.Value) <= 0) Then
                 Information = "请输入1到100间的数字！"
             End If
