@@ -109,7 +109,7 @@ Partial Public Class CreateAxesForm
         ' Loops over these grids stop at RowCount - 2, so the last row is never read. Cells(1) is
         ' the spacing and Cells(2) its repeat count; rows (3000, 2) and (6000, 1) total 12000.
         For i As Integer = 0 To grdDown.RowCount - 2
-            xTotal += CInt(grdDown.Rows(i).Cells(1).Value) * CInt(grdDown.Rows(i).Cells(2).Value)
+            xTotal += CSng(grdDown.Rows(i).Cells(1).Value) * CInt(grdDown.Rows(i).Cells(2).Value)
         Next
         xTotal2 = 0
         For i As Integer = 0 To grdUp.RowCount - 2
