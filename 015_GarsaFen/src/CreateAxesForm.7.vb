@@ -239,7 +239,7 @@ Partial Public Class CreateAxesForm
             End If
             If CheckBoxAngle.Checked Then
                 ' The angle arc is drawn in the margin beyond the outermost ring.
-                InsertRadii = InsertRadii + ArcMargin
+                InsertRadii = InsertRadii + ArcMargin / 2
                 g.DrawArc(LRpen, XCenter - InsertRadii, YCenter - InsertRadii, InsertRadii * 2, InsertRadii * 2, 0, -hudu2)
 
                 fmat.LineAlignment = StringAlignment.Near
@@ -251,6 +251,7 @@ Partial Public Class CreateAxesForm
                 '左下轴线
                 g.DrawLine(LRpen, CSng(XCenter + (InsertRadii - 5) * Math.Cos(hudu)), CSng(YCenter - (InsertRadii - 5) * Math.Sin(hudu)), CSng(XCenter + (InsertRadii + 5) * Math.Cos(hudu)), CSng(YCenter - (InsertRadii + 5) * Math.Sin(hudu)))
             End If
+            MyFont.Dispose()
         End If
 
         ' radii / Rate is the inner radius in pixels.
@@ -329,6 +330,7 @@ Partial Public Class CreateAxesForm
     End Sub
 
     Private Sub pnlShowArc_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles pnlShowArc.Paint
+        If bmp Is Nothing Then Return
 
         e.Graphics.DrawImageUnscaled(bmp, 0, 0)
 
@@ -338,6 +340,7 @@ Partial Public Class CreateAxesForm
         ' its rotation.
         e.Graphics.DrawLine(WhiteLine, CSng(pnlShowArc.Width / 2), CSng(pnlShowArc.Height / 2), CSng(pnlShowArc.Width - 10), CSng(pnlShowArc.Height / 2))
         e.Graphics.DrawLine(WhiteLine, CSng(pnlShowArc.Width / 2), CSng(pnlShowArc.Height / 2), CSng(pnlShowArc.Width / 2), CSng(10))
+        WhiteLine.Dispose()
 
     End Sub
 #End Region
