@@ -90,9 +90,9 @@ Public Class CreateOrthogonalGridsData
     End Sub
     '创建辅助轴网
     Public Sub CreateGrids()
-        ' OrElse short-circuits, so CreateYGrids2 runs only when CreateXGrids2 reports no
-        ' failures. The counts are not used further.
-        If CreateXGrids2() <> 0 OrElse CreateYGrids2() <> 0 Then
+        ' Or evaluates both sides, so CreateYGrids2 runs whatever CreateXGrids2 reports. The
+        ' counts are not used further.
+        If CreateXGrids2() <> 0 Or CreateYGrids2() <> 0 Then
 
         End If
     End Sub
@@ -257,8 +257,8 @@ Public Class CreateOrthogonalGridsData
         For Each leftcom As Integer In leftCommon
             Try
                 Dim cos As Double = Math.Cos((Math.PI / 2) - AxesOrder.ZHAngle)
-                Dim linestart1 As New Autodesk.Revit.DB.XYZ(m_xOrigin - 12, (m_yOrigin + CDbl(AxesOrder.RightValue(leftcom))) * cos, 0)
-                Dim lineend1 As New Autodesk.Revit.DB.XYZ(m_xOrigin + m_xMaxLength + 12, (m_yOrigin + CDbl(AxesOrder.RightValue(leftcom))) * cos, 0)
+                Dim linestart1 As New Autodesk.Revit.DB.XYZ(m_xOrigin - 12, m_yOrigin + CDbl(AxesOrder.RightValue(leftcom)) * cos, 0)
+                Dim lineend1 As New Autodesk.Revit.DB.XYZ(m_xOrigin + m_xMaxLength + 12, m_yOrigin + CDbl(AxesOrder.RightValue(leftcom)) * cos, 0)
                 ' The end points are passed in reverse, so right-only grids start on the side
                 ' opposite the left-only and shared grids.
                 Dim line1 As Autodesk.Revit.DB.Line = NewLine(lineend1, linestart1)     '创建有角度的线
