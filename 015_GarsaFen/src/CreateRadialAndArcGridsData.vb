@@ -200,7 +200,7 @@ Public Class CreateRadialAndArcGridsData
             Exit Sub
         End If
         '创建标注
-        Dim tran As New Transaction(m_revitDoc, "CreateDimension")
+        Using tran As New Transaction(m_revitDoc, "CreateDimension")
         ' Revit refuses to start this transaction if another one is already open on the
         ' document.
         tran.Start()
@@ -242,6 +242,7 @@ Public Class CreateRadialAndArcGridsData
 
             IResultArray1.Clear()
             IResultArray2.Clear()
+            If grid2 IsNot Nothing Then
             grid2.Curve.Intersect((GridList1.Item(n).Curve), IResultArray1)
             grid2.Curve.Intersect((GridList1.Item(n + 1).Curve), IResultArray2)
 
@@ -259,6 +260,7 @@ Public Class CreateRadialAndArcGridsData
             End If
 
 
+            End If
             ra.Clear()
         Next
 
@@ -277,13 +279,14 @@ Public Class CreateRadialAndArcGridsData
 
             ' The casts hold because the radial grids are always created from straight lines.
             Dim direction1 As XYZ = CType(grid1.Curve, Line).Direction
-            Dim direction2 As XYZ = CType(grid2.Curve, Line).Direction
+            Dim direction2 As XYZ = Nothing
+            If grid2 IsNot Nothing Then direction2 = CType(grid2.Curve, Line).Direction
 
             ' The two end directions are turned by opposite quarter turns, and the overall
             ' dimension is shifted 2 units along the result. This keeps it clear of the
             ' pairwise dimensions on the same radial line.
             direction1 = RevitGeometryLib.MeMatrix.MatrixRotationOnZ(direction1, Math.PI / 2)
-            direction2 = RevitGeometryLib.MeMatrix.MatrixRotationOnZ(direction2, -Math.PI / 2)
+            If grid2 IsNot Nothing Then direction2 = RevitGeometryLib.MeMatrix.MatrixRotationOnZ(direction2, -Math.PI / 2)
 
             grid1.Curve.Intersect((GridList1.Item(0).Curve), IResultArray1)
             grid1.Curve.Intersect((GridList1.Item(GridList1.Count - 1).Curve), IResultArray2)
@@ -300,6 +303,7 @@ Public Class CreateRadialAndArcGridsData
                 End If
             End If
 
+            If grid2 IsNot Nothing Then
             grid2.Curve.Intersect((GridList1.Item(0).Curve), IResultArray1)
             grid2.Curve.Intersect((GridList1.Item(GridList1.Count - 1).Curve), IResultArray2)
 
@@ -316,9 +320,11 @@ Public Class CreateRadialAndArcGridsData
                 End If
             End If
 
+            End If
             ra.Clear()
         End If
         tran.Commit()
+        End Using
     End Sub
 
 End Class
