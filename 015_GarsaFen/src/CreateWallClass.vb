@@ -49,23 +49,31 @@ Public Class CreateWallClass
             Exit Sub
         End Try
 
-        ' A path ending in "x" is read with the XSSF (.xlsx) reader; anything else goes to the
-        ' HSSF (.xls) reader.
-        If Right(fileStream.Name, 1) = "x" Then
-            Dim workbook As NPOI.XSSF.UserModel.XSSFWorkbook = New NPOI.XSSF.UserModel.XSSFWorkbook(fileStream)
-            Dim sheetCount As Integer = workbook.NumberOfSheets
-            Dim mEsabData As ExcelData = GetDataBySheet(workbook.GetSheetAt(0))
-            ' Only the first sheet is read, and the base offset given to every Wall.Create is
-            ' 0.
-            CreateWallByExcelData(m_activeDoc, New ElementId(311), mEsabData.wallName, mEsabData.baseZ, mEsabData.ptX, mEsabData.ptY, mEsabData.wallLength, mEsabData.wallHight, mEsabData.wallWidth, 0, mEsabData.bwLength, mEsabData.bwHight, mEsabData.bwWidth, mEsabData.zsLength, mEsabData.zsHight, mEsabData.zsWidth)
-        Else
-            Dim workbook As NPOI.HSSF.UserModel.HSSFWorkbook = New NPOI.HSSF.UserModel.HSSFWorkbook(fileStream)
-            '通过索引获取sheet
-            Dim sheetCount As Integer = workbook.NumberOfSheets
-            GetDataBySheet(workbook.GetSheetAt(0))
-            Dim mEsabData As ExcelData = GetDataBySheet(workbook.GetSheetAt(0))
-            CreateWallByExcelData(m_activeDoc, New ElementId(311), mEsabData.wallName, mEsabData.baseZ, mEsabData.ptX, mEsabData.ptY, mEsabData.wallLength, mEsabData.wallHight, mEsabData.wallWidth, 0, mEsabData.bwLength, mEsabData.bwHight, mEsabData.bwWidth, mEsabData.zsLength, mEsabData.zsHight, mEsabData.zsWidth)
-        End If
+        Dim levelId As ElementId = New ElementId(311)
+        If Not TypeOf m_activeDoc.GetElement(levelId) Is Level Then levelId = New FilteredElementCollector(m_activeDoc).OfClass(GetType(Level)).FirstElementId()
+        ' A path ending in "x" (either case) is read with the XSSF (.xlsx) reader; anything
+        ' else goes to the HSSF (.xls) reader.
+        Try
+            If LCase(Right(fileStream.Name, 1)) = "x" Then
+                Dim workbook As NPOI.XSSF.UserModel.XSSFWorkbook = New NPOI.XSSF.UserModel.XSSFWorkbook(fileStream)
+                Dim sheetCount As Integer = workbook.NumberOfSheets
+                Dim mEsabData As ExcelData = GetDataBySheet(workbook.GetSheetAt(0))
+                If mEsabData Is Nothing Then Exit Sub
+                ' Only the first sheet is read, and the base offset given to every Wall.Create is
+                ' 0.
+                CreateWallByExcelData(m_activeDoc, levelId, mEsabData.wallName, mEsabData.baseZ, mEsabData.ptX, mEsabData.ptY, mEsabData.wallLength, mEsabData.wallHight, mEsabData.wallWidth, 0, mEsabData.bwLength, mEsabData.bwHight, mEsabData.bwWidth, mEsabData.zsLength, mEsabData.zsHight, mEsabData.zsWidth)
+            Else
+                Dim workbook As NPOI.HSSF.UserModel.HSSFWorkbook = New NPOI.HSSF.UserModel.HSSFWorkbook(fileStream)
+                '通过索引获取sheet
+                Dim sheetCount As Integer = workbook.NumberOfSheets
+                GetDataBySheet(workbook.GetSheetAt(0))
+                Dim mEsabData As ExcelData = GetDataBySheet(workbook.GetSheetAt(0))
+                If mEsabData Is Nothing Then Exit Sub
+                CreateWallByExcelData(m_activeDoc, levelId, mEsabData.wallName, mEsabData.baseZ, mEsabData.ptX, mEsabData.ptY, mEsabData.wallLength, mEsabData.wallHight, mEsabData.wallWidth, 0, mEsabData.bwLength, mEsabData.bwHight, mEsabData.bwWidth, mEsabData.zsLength, mEsabData.zsHight, mEsabData.zsWidth)
+            End If
+        Finally
+            fileStream.Close()
+        End Try
 
         Exit Sub
     End Sub
@@ -119,53 +127,53 @@ Public Class CreateWallClass
                                 ' The name comes from the cell just right of the label.
                                 ' Numeric values below come from three cells right of their
                                 ' label.
-                                res.wallName = sheet.GetRow(rowNum).GetCell(i + 1).ToString()
+                                res.wallName = Convert.ToString(sheet.GetRow(rowNum).GetCell(i + 1))
                             Case "墙板底标高"
-                                If IsNumeric(sheet.GetRow(rowNum).GetCell(i + 3).ToString()) Then
+                                If IsNumeric(Convert.ToString(sheet.GetRow(rowNum).GetCell(i + 3))) Then
                                     res.baseZ = CDbl(sheet.GetRow(rowNum).GetCell(i + 3).ToString())
                                 End If
                             Case "结构层中心坐标X"
-                                If IsNumeric(sheet.GetRow(rowNum).GetCell(i + 3).ToString()) Then
+                                If IsNumeric(Convert.ToString(sheet.GetRow(rowNum).GetCell(i + 3))) Then
                                     res.ptX = CDbl(sheet.GetRow(rowNum).GetCell(i + 3).ToString())
                                 End If
                             Case "结构层中心坐标Y"
-                                If IsNumeric(sheet.GetRow(rowNum).GetCell(i + 3).ToString()) Then
+                                If IsNumeric(Convert.ToString(sheet.GetRow(rowNum).GetCell(i + 3))) Then
                                     res.ptY = CDbl(sheet.GetRow(rowNum).GetCell(i + 3).ToString())
                                 End If
                             Case "结构层宽度W"
-                                If IsNumeric(sheet.GetRow(rowNum).GetCell(i + 3).ToString()) Then
+                                If IsNumeric(Convert.ToString(sheet.GetRow(rowNum).GetCell(i + 3))) Then
                                     res.wallLength = CDbl(sheet.GetRow(rowNum).GetCell(i + 3).ToString())
                                 End If
                             Case "结构层高度H"
-                                If IsNumeric(sheet.GetRow(rowNum).GetCell(i + 3).ToString()) Then
+                                If IsNumeric(Convert.ToString(sheet.GetRow(rowNum).GetCell(i + 3))) Then
                                     res.wallHight = CDbl(sheet.GetRow(rowNum).GetCell(i + 3).ToString())
                                 End If
                             Case "结构层厚度B"
-                                If IsNumeric(sheet.GetRow(rowNum).GetCell(i + 3).ToString()) Then
+                                If IsNumeric(Convert.ToString(sheet.GetRow(rowNum).GetCell(i + 3))) Then
                                     res.wallWidth = CDbl(sheet.GetRow(rowNum).GetCell(i + 3).ToString())
                                 End If
                             Case "保温层宽度W"
-                                If IsNumeric(sheet.GetRow(rowNum).GetCell(i + 3).ToString()) Then
+                                If IsNumeric(Convert.ToString(sheet.GetRow(rowNum).GetCell(i + 3))) Then
                                     res.bwLength = CDbl(sheet.GetRow(rowNum).GetCell(i + 3).ToString())
                                 End If
                             Case "保温层高度H"
-                                If IsNumeric(sheet.GetRow(rowNum).GetCell(i + 3).ToString()) Then
+                                If IsNumeric(Convert.ToString(sheet.GetRow(rowNum).GetCell(i + 3))) Then
                                     res.bwHight = CDbl(sheet.GetRow(rowNum).GetCell(i + 3).ToString())
                                 End If
                             Case "保温层厚度B"
-                                If IsNumeric(sheet.GetRow(rowNum).GetCell(i + 3).ToString()) Then
+                                If IsNumeric(Convert.ToString(sheet.GetRow(rowNum).GetCell(i + 3))) Then
                                     res.bwWidth = CDbl(sheet.GetRow(rowNum).GetCell(i + 3).ToString())
                                 End If
                             Case "饰面层宽度W"
-                                If IsNumeric(sheet.GetRow(rowNum).GetCell(i + 3).ToString()) Then
+                                If IsNumeric(Convert.ToString(sheet.GetRow(rowNum).GetCell(i + 3))) Then
                                     res.zsLength = CDbl(sheet.GetRow(rowNum).GetCell(i + 3).ToString())
                                 End If
                             Case "饰面层高度H"
-                                If IsNumeric(sheet.GetRow(rowNum).GetCell(i + 3).ToString()) Then
+                                If IsNumeric(Convert.ToString(sheet.GetRow(rowNum).GetCell(i + 3))) Then
                                     res.zsHight = CDbl(sheet.GetRow(rowNum).GetCell(i + 3).ToString())
                                 End If
                             Case "饰面层厚度B"
-                                If IsNumeric(sheet.GetRow(rowNum).GetCell(i + 3).ToString()) Then
+                                If IsNumeric(Convert.ToString(sheet.GetRow(rowNum).GetCell(i + 3))) Then
                                     res.zsWidth = CDbl(sheet.GetRow(rowNum).GetCell(i + 3).ToString())
                                 End If
                         End Select
@@ -203,13 +211,14 @@ Public Class CreateWallClass
 
         Dim byWallType As ElementId = GetWallType(doc, typeName & "-保温", bwWidth / 304.8)
         Dim zsWallType As ElementId = GetWallType(doc, typeName & "-饰面", zsWidth / 304.8)
-        ' Each layer line lies on a face of the structural wall, offset by ±width/2 along
-        ' Orientation. Each layer wall is therefore centred on that face line.
-        Dim linePt1 As XYZ = wallLine.GetEndPoint(0) + mWall.Orientation * width / 304.8 / 2
-        Dim linePt2 As XYZ = wallLine.GetEndPoint(1) + mWall.Orientation * width / 304.8 / 2
+        ' Each insulation line is offset by ±(width + bwWidth)/2 along Orientation, so each
+        ' insulation wall stands against a face of the structural wall. Each finish line lies a
+        ' further (bwWidth + zsWidth)/2 outward, against the insulation.
+        Dim linePt1 As XYZ = wallLine.GetEndPoint(0) + mWall.Orientation * (width + bwWidth) / 304.8 / 2
+        Dim linePt2 As XYZ = wallLine.GetEndPoint(1) + mWall.Orientation * (width + bwWidth) / 304.8 / 2
         Dim newLine As Line = Line.CreateBound(linePt1, linePt2)
-        Dim linePt11 As XYZ = wallLine.GetEndPoint(0) - mWall.Orientation * width / 304.8 / 2
-        Dim linePt12 As XYZ = wallLine.GetEndPoint(1) - mWall.Orientation * width / 304.8 / 2
+        Dim linePt11 As XYZ = wallLine.GetEndPoint(0) - mWall.Orientation * (width + bwWidth) / 304.8 / 2
+        Dim linePt12 As XYZ = wallLine.GetEndPoint(1) - mWall.Orientation * (width + bwWidth) / 304.8 / 2
         Dim newLine1 As Line = Line.CreateBound(linePt11, linePt12)
 
         ' Each end grows by half the size difference. With length 3000 and bwLength 3200, each
@@ -218,8 +227,8 @@ Public Class CreateWallClass
         Dim cc As Curve = ExtendLine(newLine, (bwLength - length) / 304.8 / 2)
         Dim cc1 As Curve = ExtendLine(newLine1, (bwLength - length) / 304.8 / 2)
 
-        Dim cc2 As Curve = ExtendLine(newLine, (zsLength - length) / 304.8 / 2)
-        Dim cc3 As Curve = ExtendLine(newLine1, (zsLength - length) / 304.8 / 2)
+        Dim cc2 As Curve = ExtendLine(newLine.CreateTransformed(Transform.CreateTranslation(mWall.Orientation * (bwWidth + zsWidth) / 304.8 / 2)), (zsLength - length) / 304.8 / 2)
+        Dim cc3 As Curve = ExtendLine(newLine1.CreateTransformed(Transform.CreateTranslation(mWall.Orientation.Negate() * (bwWidth + zsWidth) / 304.8 / 2)), (zsLength - length) / 304.8 / 2)
         ' The same Transaction object is started again after its first commit. All four layer
         ' walls form one undo step.
         trans.Start()

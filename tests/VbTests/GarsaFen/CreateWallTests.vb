@@ -73,14 +73,15 @@ Public Class CreateWallTests
         Assert.That(wall.LevelId.IntegerValue, [Is].EqualTo(311))
         Assert.That(CType(wall.Location, LocationCurve).Curve.GetEndPoint(0).Z / Mm, [Is].EqualTo(1500).Within(0.001))
 
-        ' one on each face (100 mm either side), 100 mm longer at each end for insulation, 200 mm for the finish
+        ' one against each face (its centre 125 mm either side), the finish against it (160 mm), 100 mm longer at each
+        ' end for insulation, 200 mm for the finish
         Dim insulation = Walls(doc, "外墙板-保温")
         Assert.That(insulation.Select(Function(w) w.WallType.Width / Mm), [Is].EqualTo({50, 50}).Within(0.001))
-        Assert.That(insulation.Select(AddressOf Ends), [Is].EquivalentTo({New Double() {900, 1900, 900, 5100}, New Double() {1100, 1900, 1100, 5100}}))
+        Assert.That(insulation.Select(AddressOf Ends), [Is].EquivalentTo({New Double() {875, 1900, 875, 5100}, New Double() {1125, 1900, 1125, 5100}}))
         Assert.That(insulation.Select(Function(w) w.get_Parameter(BuiltInParameter.WALL_USER_HEIGHT_PARAM).AsDouble() / Mm), [Is].All.EqualTo(2900).Within(0.001))
         Dim finish = Walls(doc, "外墙板-饰面")
         Assert.That(finish.Select(Function(w) w.WallType.Width / Mm), [Is].EqualTo({20, 20}).Within(0.001))
-        Assert.That(finish.Select(AddressOf Ends), [Is].EquivalentTo({New Double() {900, 1800, 900, 5200}, New Double() {1100, 1800, 1100, 5200}}))
+        Assert.That(finish.Select(AddressOf Ends), [Is].EquivalentTo({New Double() {840, 1800, 840, 5200}, New Double() {1160, 1800, 1160, 5200}}))
     End Sub
 
     <Test>
@@ -92,6 +93,13 @@ Public Class CreateWallTests
         Assert.That(wall.WallType.Id.IntegerValue, [Is].EqualTo(4))
         Assert.That(wall.WallType.Width / Mm, [Is].EqualTo(300).Within(0.001))
         Assert.That(Walls(doc, "外墙板-保温").Count, [Is].EqualTo(2))
+    End Sub
+
+    <Test>
+    Public Sub CreateWall_TheWallsStandOnTheLevelOfAModelWithoutElement311()
+        Dim doc = Open(<Model version="2019"><WallType id="4" name="常规 - 200mm" width="100"/><Level id="2" name="F1" elevation="0"/></Model>)
+        Run(doc, Sheet(New NPOI.XSSF.UserModel.XSSFWorkbook()))
+        Assert.That(New FilteredElementCollector(doc).OfClass(GetType(Wall)).Cast(Of Wall)().Select(Function(w) w.LevelId.IntegerValue), [Is].EqualTo({2, 2, 2, 2, 2}))
     End Sub
 
     <Test>
