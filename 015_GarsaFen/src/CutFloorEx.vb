@@ -299,6 +299,7 @@ Public Class CutFloorEx
         End If
         m_uiapp = uiapp
         m_app = uiapp.Application
+        m_uidoc = uidoc
         m_activeDoc = uidoc.Document
         Dim view_plan As ViewPlan = TryCast(m_activeDoc.ActiveView, ViewPlan)
         If view_plan Is Nothing Then
@@ -429,7 +430,8 @@ Public Class CutFloorEx
             Dim splitFloor As CurveArrArray = GeometryClass.CutCurveArr(floorclass, objFloorLines)
             Dim floorLevel As Level = CType(m_activeDoc.GetElement(m_Floor.get_Parameter(BuiltInParameter.LEVEL_PARAM).AsElementId()), Level)
             Dim OffSet As Double = m_Floor.get_Parameter(BuiltInParameter.FLOOR_HEIGHTABOVELEVEL_PARAM).AsDouble()
-            ' Nothing means the lines did not split the boundary. The drawn lines are deleted and
+            ' Nothing means the lines did not split the boundary. The drawn lines and any pieces
+            ' already created are deleted and
             ' the whole pick-and-draw flow is started again through init. This call then returns
             ' without cutting any further boards.
             If splitFloor Is Nothing Then
@@ -439,6 +441,9 @@ Public Class CutFloorEx
                 For Each EId In m_LineIds
                     m_activeDoc.Delete(EId)
                 Next
+                For Each f In AllFloor
+                    m_activeDoc.Delete(f.Id)
+                Next
                 trans.Commit()
 
                 Threading.Thread.Sleep(10)
@@ -446,23 +451,27 @@ Public Class CutFloorEx
                 Return
             End If
             Dim AllNewFloor As List(Of Floor) = New List(Of Floor)
+            Dim AllNewLoops As List(Of CurveArray) = New List(Of CurveArray)
+            Dim createError As String = Nothing
             trans.Start()
             For Each cua In splitFloor
                 Dim newfloor As Floor = Nothing
                 Try
                     ' The category id decides which creation call is used. For any other category,
-                    ' or when creation throws, newfloor stays Nothing and that piece is skipped.
+                    ' newfloor stays Nothing and that piece is skipped. When creation throws, the
+                    ' error is kept and the cut is undone.
                     If m_Floor.Category.Id.IntegerValue = -2000032 Then
                         newfloor = RevitLibIxreVik.RevitVersionClass.NewFloor(m_activeDoc, cua, CType(m_activeDoc.GetElement(m_Floor.GetTypeId()), FloorType), floorLevel, True)
                     ElseIf m_Floor.Category.Id.IntegerValue = -2001300 Then
                         newfloor = RevitLibIxreVik.RevitVersionClass.NewFoundationSlab(m_activeDoc, cua, CType(m_activeDoc.GetElement(m_Floor.GetTypeId()), FloorType), floorLevel, True, New XYZ(0, 0, -1))
                     End If
                 Catch ex As Exception
-
+                    createError = ex.Message
                 End Try
 
                 If Not newfloor Is Nothing Then
                     AllNewFloor.Add(newfloor)
+                    AllNewLoops.Add(CType(cua, CurveArray))
                     AllFloor.Add(newfloor)
                     newfloor.get_Parameter(BuiltInParameter.FLOOR_HEIGHTABOVELEVEL_PARAM).[Set](OffSet)
                     If Not GeometryMath.double_equals(fangxiang, 0) AndAlso Not GeometryMath.double_equals(fangxiang, Math.PI) Then
@@ -501,6 +510,17 @@ Public Class CutFloorEx
                 End If
 
             Next
+            If createError IsNot Nothing Then
+                For Each EId In m_LineIds
+                    m_activeDoc.Delete(EId)
+                Next
+                For Each f In AllFloor
+                    m_activeDoc.Delete(f.Id)
+                Next
+                trans.Commit()
+                MsgBox("板(" & m_Floor.Id.IntegerValue & ")未分割成功：" & createError, , "提示：")
+                Return
+            End If
             trans.Commit()
             Dim allHole As CurveArrArray = New CurveArrArray()
             ' Holes are cut by the same drawn lines, and a hole the lines miss is kept whole. All
@@ -521,7 +541,7 @@ Public Class CutFloorEx
 
             If allHole.Size > 0 Then
                 For k = 0 To AllNewFloor.Count - 1
-                    GeometryClass.AddOpening(AllNewFloor(k), splitFloor(k), allHole, m_activeDoc)
+                    GeometryClass.AddOpening(AllNewFloor(k), AllNewLoops(k), allHole, m_activeDoc)
 
                 Next
             End If
