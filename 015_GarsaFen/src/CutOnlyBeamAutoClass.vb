@@ -32,12 +32,12 @@ Public Class CutOnlyBeamAutoClass
         End If
         Dim cheRes As List(Of CheckResult) = New List(Of CheckResult)
         Dim beamList As List(Of Element) = New List(Of Element)
-        beamList.AddRange(GetRevitElementClass.GetElementByClassName(m_activeDoc, "框架梁"))
-        beamList.AddRange(GetRevitElementClass.GetElementByClassName(m_activeDoc, "独立梁"))
-        beamList.AddRange(GetRevitElementClass.GetElementByClassName(m_activeDoc, "次梁"))
-        beamList.AddRange(GetRevitElementClass.GetElementByClassName(m_activeDoc, "暗梁"))
-        beamList.AddRange(GetRevitElementClass.GetElementByClassName(m_activeDoc, "连梁"))
-        beamList.AddRange(GetRevitElementClass.GetElementByClassName(m_activeDoc, "楼梯梁"))
+        beamList.AddRange(GetRevitElementClass.GetElementByClassName(m_activeDoc, "框架梁", m_activeDoc.ActiveView))
+        beamList.AddRange(GetRevitElementClass.GetElementByClassName(m_activeDoc, "独立梁", m_activeDoc.ActiveView))
+        beamList.AddRange(GetRevitElementClass.GetElementByClassName(m_activeDoc, "次梁", m_activeDoc.ActiveView))
+        beamList.AddRange(GetRevitElementClass.GetElementByClassName(m_activeDoc, "暗梁", m_activeDoc.ActiveView))
+        beamList.AddRange(GetRevitElementClass.GetElementByClassName(m_activeDoc, "连梁", m_activeDoc.ActiveView))
+        beamList.AddRange(GetRevitElementClass.GetElementByClassName(m_activeDoc, "楼梯梁", m_activeDoc.ActiveView))
         ' An empty list still runs the steps below. Only the report form shows the failure.
         If beamList.Count = 0 Then
             Dim cr As CheckResult = New CheckResult()
@@ -67,8 +67,8 @@ Public Class CutOnlyBeamAutoClass
             ' Probe solid built from the location curve with the beam width and half the beam
             ' height, in direction -Z. A floor must reach into it to count as under the beam.
             s = GeometryClass.CreateSolidFormCurve(m_activeDoc, GetLocationCurve(beam), width, height / 2, New XYZ(0, 0, -1))
-            ' Floors are searched only in the active view. Beams here are collected without a view
-            ' argument.
+            ' Floors are searched only in the active view. Beams here are also collected from the
+            ' active view.
             RevitIntersectClass.GetElementByInteserct(m_activeDoc, m_activeDoc.ActiveView.Id, GetType(Floor), BuiltInCategory.OST_Floors, s, elems)
             ' With no floor under it, the whole beam is retyped in place and never split.
             If (IsNothing(elems) OrElse elems.Count = 0) Then
@@ -206,7 +206,7 @@ Public Class CutOnlyBeamAutoClass
         beamList.AddRange(GetRevitElementClass.GetElementByClassName(m_activeDoc, "楼梯梁", m_activeDoc.ActiveView))
 
         '创建事务
-        Dim tr As Transaction = New Transaction(m_activeDoc, "New Beam")
+        Using tr As Transaction = New Transaction(m_activeDoc, "New Beam")
         tr.Start()
         '新创建的单梁
         Dim newBeamList As List(Of Element) = New List(Of Element)
@@ -237,6 +237,7 @@ Public Class CutOnlyBeamAutoClass
         '完成后选中新创建的单梁
         RevitVersionClass.SetSelectElemIds(uidoc, newBeamIds)
         tr.Commit()
+        End Using
 
     End Sub
     Private Function GetDLelems(ByVal doc As Document, ByVal beam As Element, ByVal floors As List(Of Element), Optional ByRef cr As CheckResult = Nothing) As List(Of Element)
