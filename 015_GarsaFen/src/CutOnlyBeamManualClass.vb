@@ -105,14 +105,20 @@ Public Class CutOnlyBeamManualClass
         End If
 
         Dim NewBeam As Element = Nothing
-        ' The catch swallows any error and Finally still commits, so steps completed before an
-        ' exception are kept and NewBeam stays Nothing.
+        ' On an error the cut is rolled back, the message is shown, the helper lines are
+        ' removed in a new transaction that Finally commits, and NewBeam stays Nothing.
         Try
             t1.Start()
             NewBeam = CutBeam(m_activeDoc, Beam, mC1, mC2)
             m_activeDoc.Delete(mC1.Id)
             m_activeDoc.Delete(mC2.Id)
         Catch ex As Exception
+            If t1.GetStatus() = TransactionStatus.Started Then t1.RollBack()
+            NewBeam = Nothing
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, "提示：")
+            t1.Start()
+            m_activeDoc.Delete(mC1.Id)
+            m_activeDoc.Delete(mC2.Id)
         Finally
             t1.Commit()
         End Try
