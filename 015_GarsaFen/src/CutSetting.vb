@@ -119,5 +119,9 @@ Public Class CutSetting
     Private Sub CutSetting_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
         ' This runs on every close, including Cancel and the title-bar button.
         PubModule.m_Handler.RestoreData()
+        If m_ExEvent IsNot Nothing Then
+            m_ExEvent.Dispose()
+            m_ExEvent = Nothing
+        End If
     End Sub
 End Class
