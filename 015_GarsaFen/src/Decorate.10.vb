@@ -107,7 +107,7 @@ Partial Public Class Decorate
                 If linea Is Nothing Then
                     Continue For
                 End If
-                Dim topSlab As Floor = Nothing, topZ As Double = 0
+                Dim topSlab As Floor = Nothing, topZ As Double = Double.MinValue
                 For Each slab In slabs
                     Dim l As Level = m_activeDoc.GetElement(slab.Parameter(BuiltInParameter.LEVEL_PARAM).AsElementId)
                     Dim offset As Double = slab.Parameter(BuiltInParameter.FLOOR_HEIGHTABOVELEVEL_PARAM).AsDouble
@@ -122,8 +122,7 @@ Partial Public Class Decorate
                         Continue For
                     End If
                     ' For each slab the highest Z where the probe passes through its solid is
-                    ' kept. Because topZ starts at 0, a slab whose top is at or below 0 is never
-                    ' chosen.
+                    ' kept, and the slab with the highest such Z is chosen.
                     Dim maxValue As Double = -9999
                     For Each cvsint In curveInts
                         Dim seg1 As Curve = cvsint
@@ -238,8 +237,8 @@ Partial Public Class Decorate
             Next
         End If
 
-        ' The transaction is committed in Finally on every path, including the early Return and
-        ' swallowed exceptions. Walls made before a failure are kept.
+        ' The transaction is committed in Finally on the normal path and the early Return. On an
+        ' exception it is rolled back, the error is shown and an empty list is returned.
         Dim t1 As New Transaction(m_activeDoc, "New Decorate")
         Try
             t1.Start()
@@ -266,9 +265,11 @@ Partial Public Class Decorate
                 End If
             Next
         Catch ex As Exception
-
+            If t1.GetStatus() = TransactionStatus.Started Then t1.RollBack()
+            elems.Clear()
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, "提示")
         Finally
-            t1.Commit()
+            If t1.GetStatus() = TransactionStatus.Started Then t1.Commit()
         End Try
 
         Return elems
@@ -322,9 +323,11 @@ Partial Public Class Decorate
                 End If
             Next
         Catch ex As Exception
-
+            If t1.GetStatus() = TransactionStatus.Started Then t1.RollBack()
+            elems.Clear()
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, "提示")
         Finally
-            t1.Commit()
+            If t1.GetStatus() = TransactionStatus.Started Then t1.Commit()
         End Try
 
         Return elems
@@ -421,9 +424,11 @@ Partial Public Class Decorate
                 elems.AddRange(ret)
             Next
         Catch ex As Exception
-
+            If t1.GetStatus() = TransactionStatus.Started Then t1.RollBack()
+            elems.Clear()
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, "提示")
         Finally
-            t1.Commit()
+            If t1.GetStatus() = TransactionStatus.Started Then t1.Commit()
         End Try
 
         Return elems

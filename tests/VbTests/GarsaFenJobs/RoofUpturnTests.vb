@@ -14,6 +14,17 @@ Imports VbTests.RevitModels
 Public Class RoofUpturnTests
     <Test>
     Public Sub RoofUpturn_EachWallSideOfThePickedRoomGetsAnUpturnOnTheSlabTop()
+        PlaceOnSlabAt(100)
+    End Sub
+
+    ''' <summary>A roof slab whose top lies below the level's elevation of 0 carries the upturns as well.</summary>
+    <Test>
+    Public Sub RoofUpturn_ASlabTopBelowZeroCarriesTheUpturnsToo()
+        PlaceOnSlabAt(-50)
+    End Sub
+
+    ''' <summary>The room on RF (elevation 0) over a roof slab at the given offset in mm; the upturns sit on its top.</summary>
+    Private Shared Sub PlaceOnSlabAt(slabOffset As Integer)
         Dim doc As Document = Open(
             <Model version="2019">
                 <Level id="2" name="RF" elevation="0"/>
@@ -26,7 +37,7 @@ Public Class RoofUpturnTests
                 <Wall id="7" type="4" baseLevel="2" baseOffset="0" height="1200"><Line from="4000,3000,0" to="0,3000,0"/></Wall>
                 <Wall id="8" type="4" baseLevel="2" baseOffset="0" height="1200"><Line from="0,3000,0" to="0,0,0"/></Wall>
                 <FloorType id="11" name="屋面板150" thickness="150"/>
-                <Floor id="12" type="11" level="2" offset="100">
+                <Floor id="12" type="11" level="2" offset=<%= slabOffset %>>
                     <Line from="-100,-100,0" to="4100,-100,0"/><Line from="4100,-100,0" to="4100,3100,0"/>
                     <Line from="4100,3100,0" to="-100,3100,0"/><Line from="-100,3100,0" to="-100,-100,0"/>
                 </Floor>
@@ -59,7 +70,7 @@ Public Class RoofUpturnTests
         Assert.That(upturns.Count, [Is].EqualTo(4))
         Assert.That(made.Select(Function(e) e.Id), [Is].EquivalentTo(upturns.Select(Function(e) e.Id)))
         For Each w In upturns
-            Assert.That(w.get_Parameter(BuiltInParameter.WALL_BASE_OFFSET).AsDouble() / Mm, [Is].EqualTo(100).Within(0.5))
+            Assert.That(w.get_Parameter(BuiltInParameter.WALL_BASE_OFFSET).AsDouble() / Mm, [Is].EqualTo(slabOffset).Within(0.5))
             Assert.That(w.get_Parameter(BuiltInParameter.WALL_USER_HEIGHT_PARAM).AsDouble() / Mm, [Is].EqualTo(300).Within(0.5))
             Assert.That(w.get_Parameter(BuiltInParameter.WALL_ATTR_ROOM_BOUNDING).AsInteger(), [Is].EqualTo(0))
             Assert.That(RevitDBOClass.GetProperValue(w, doc, "构件类型"), [Is].EqualTo("屋面起卷"))
