@@ -178,11 +178,14 @@ Partial Public Class Decorate
             ' Any exception from the branch is swallowed here. The caller only sees Nothing, and
             ' the user only sees a message box.
             NewFlTypeId = Nothing
+            tr.RollBack()
             MsgBox("新建类型异常", , "异常")
         Finally
-            ' Commit runs on success and failure alike. A type or material created before an
-            ' exception therefore stays in the document even though Nothing is returned.
-            tr.Commit()
+            ' Commit runs only when the transaction was not rolled back, so a type or material
+            ' created before an exception does not stay in the document.
+            If tr.GetStatus() = TransactionStatus.Started Then
+                tr.Commit()
+            End If
         End Try
         Return NewFlTypeId
     End Function
@@ -347,9 +350,12 @@ Partial Public Class Decorate
             End If
         Catch ex As Exception
             NewFlTypeId = Nothing
+            tr.RollBack()
             MsgBox("新建类型异常", , "异常")
         Finally
-            tr.Commit()
+            If tr.GetStatus() = TransactionStatus.Started Then
+                tr.Commit()
+            End If
         End Try
         Return NewFlTypeId
     End Function
