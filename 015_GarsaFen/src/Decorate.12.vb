@@ -235,7 +235,7 @@ Partial Public Class Decorate
 							modified.Curve = ComponentFunctionLib.GeometryClass.CreateLine(previous.Curve.GetEndPoint(0), current.Curve.GetEndPoint(1))
 							modified.Element = previous.Element
 						ElseIf previous.Curve.GetType Is GetType(Arc) Then
-							modified.Curve = Arc.Create(previous.Curve.GetEndPoint(0), previous.Curve.GetEndPoint(1), current.Curve.GetEndPoint(1))
+							modified.Curve = Arc.Create(previous.Curve.GetEndPoint(0), current.Curve.GetEndPoint(1), previous.Curve.GetEndPoint(1))
 							modified.Element = previous.Element
 						End If
 						curSegmentsEx.Add(modified)
@@ -326,7 +326,7 @@ Partial Public Class Decorate
 							modified.Curve = ComponentFunctionLib.GeometryClass.CreateLine(previous.Curve.GetEndPoint(0), current.Curve.GetEndPoint(1))
 							modified.Element = previous.Element
 						ElseIf previous.Curve.GetType Is GetType(Arc) Then
-							modified.Curve = Arc.Create(previous.Curve.GetEndPoint(0), previous.Curve.GetEndPoint(1), current.Curve.GetEndPoint(1))
+							modified.Curve = Arc.Create(previous.Curve.GetEndPoint(0), current.Curve.GetEndPoint(1), previous.Curve.GetEndPoint(1))
 							modified.Element = previous.Element
 						End If
 						re_segmentEx.Add(modified)
