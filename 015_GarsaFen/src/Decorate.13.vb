@@ -113,6 +113,7 @@ Partial Public Class Decorate
             detCurve = CurveToPlane(detCurve, pl)
         End If
         Dim matchingcu As Curve = Nothing
+        Dim bestcu As Curve = Nothing
         Dim L As Double = 0.0
         For Each elem As Element In elems
             Dim types As String() = {""}
@@ -126,6 +127,10 @@ Partial Public Class Decorate
                 Case "柱"
                     types = New String() {"框架柱", "墙柱", "构造柱", "柱帽"}
             End Select
+            If types(0) <> "" Then
+                Dim elemLX As String = RevitDBOClass.GetProperValue(elem, m_activeDoc, "构件类型")
+                If elemLX Is Nothing OrElse Not types.Contains(elemLX) Then Continue For
+            End If
             Dim edgeArray As EdgeArray = GetPmEdgeArrFromInstance(m_activeDoc, m_activeDoc.Application, elem, -1)
             If edgeArray Is Nothing OrElse edgeArray.Size = 0 Then Continue For
             Dim curveArray As CurveArray = EdgeArrToCurveArr(edgeArray)
@@ -158,15 +163,17 @@ Partial Public Class Decorate
             If L = 0 Then
                 L = matchingcu.Length
                 element = elem
+                bestcu = matchingcu
             Else
                 If matchingcu.Length > L Then
                     L = matchingcu.Length
                     element = elem
+                    bestcu = matchingcu
                 End If
             End If
         Next
-        ' MatchingCurve is written only when the caller passes in a non-Nothing curve.
-        If MatchingCurve IsNot Nothing Then MatchingCurve = matchingcu
+        ' MatchingCurve receives the matched edge of the returned element.
+        MatchingCurve = bestcu
         Return element
     End Function
 
@@ -435,9 +442,8 @@ Partial Public Class Decorate
                         Dim pl As Plane = RevitVersionClass.NewPlane(XYZ.BasisZ, inspectCurve.GetEndPoint(0))
                         Dim curveArray As CurveArray = EdgeArrToCurveArr(edgeArray)
                         curveArray = CurveArrToPlane(curveArray, pl)
-                        ' An empty projected edge set ends the search over all walls, not just
-                        ' this one.
-                        If curveArray.Size = 0 Then Exit For
+                        ' An empty projected edge set skips only this wall.
+                        If curveArray.Size = 0 Then Continue For
                         matchingcu = GetCurveOnCurveArray(inspectCurve, curveArray, False)
                         ' The first wall with an edge on inspectCurve is used.
                         If matchingcu IsNot Nothing Then Exit For
@@ -519,8 +525,8 @@ Partial Public Class Decorate
             Dim hostElem As Element = doc.GetElement(curveData.HostElemId)
             If hostElem Is Nothing Then Continue For
             If (hostElem.Category.Id.IntegerValue = -2000066 OrElse hostElem.Category.Id.IntegerValue = -2000066) OrElse hostElem.Category.Id.IntegerValue = -2000066 Then
-                Dim PreviousCurveData As CustomCurveData = curveDatas(index - 1)
-                Dim nextCurveData As CustomCurveData = curveDatas(index + 1)
+                Dim PreviousCurveData As CustomCurveData = curveDatas((index - 1 + curveDatas.Count) Mod curveDatas.Count)
+                Dim nextCurveData As CustomCurveData = curveDatas((index + 1) Mod curveDatas.Count)
             End If
         Next
     End Sub
