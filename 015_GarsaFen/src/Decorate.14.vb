@@ -46,6 +46,7 @@ Partial Public Class Decorate
                 End If
             Next
             For Each id In rs
+                If If(bCover, deleteIdList1.Contains(elem.Id), deleteIdList.Contains(id)) Then Continue For
                 Dim e = m_activeDoc.GetElement(id)
                 Dim a = ComponentFunctionLib.GeometryClass.GetSolidFromInstance(m_activeDoc, elem)
                 ' Without a solid for the new element no pair can be compared, so its remaining
@@ -53,7 +54,7 @@ Partial Public Class Decorate
                 If (a.Count = 0) Then Exit For
                 Dim sld1 = a(0)
                 a = ComponentFunctionLib.GeometryClass.GetSolidFromInstance(m_activeDoc, e)
-                If (a.Count = 0) Then Exit For
+                If (a.Count = 0) Then Continue For
                 Dim sld2 = a(0)
                 Dim boolsolid As Solid = Nothing
                 ' A failed intersection leaves boolsolid Nothing, so the pair is not reported.
