@@ -31,12 +31,12 @@ Partial Public Class Decorate
             Dim curveElem As CurveElement = TryCast(elem, CurveElement)
             If curveElem Is Nothing Then Continue For
             If i = 0 Then
-                minX = curveElem.GeometryCurve.GetEndPoint(0).X
-                minY = curveElem.GeometryCurve.GetEndPoint(0).Y
-                minZ = curveElem.GeometryCurve.GetEndPoint(0).Z
-                maxX = curveElem.GeometryCurve.GetEndPoint(1).X
-                maxY = curveElem.GeometryCurve.GetEndPoint(1).Y
-                maxZ = curveElem.GeometryCurve.GetEndPoint(1).Z
+                minX = Math.Min(curveElem.GeometryCurve.GetEndPoint(0).X, curveElem.GeometryCurve.GetEndPoint(1).X)
+                minY = Math.Min(curveElem.GeometryCurve.GetEndPoint(0).Y, curveElem.GeometryCurve.GetEndPoint(1).Y)
+                minZ = Math.Min(curveElem.GeometryCurve.GetEndPoint(0).Z, curveElem.GeometryCurve.GetEndPoint(1).Z)
+                maxX = Math.Max(curveElem.GeometryCurve.GetEndPoint(0).X, curveElem.GeometryCurve.GetEndPoint(1).X)
+                maxY = Math.Max(curveElem.GeometryCurve.GetEndPoint(0).Y, curveElem.GeometryCurve.GetEndPoint(1).Y)
+                maxZ = Math.Max(curveElem.GeometryCurve.GetEndPoint(0).Z, curveElem.GeometryCurve.GetEndPoint(1).Z)
             Else
                 minX = Math.Min(curveElem.GeometryCurve.GetEndPoint(0).X, minX)
                 minY = Math.Min(curveElem.GeometryCurve.GetEndPoint(0).Y, minY)
@@ -102,7 +102,7 @@ Partial Public Class Decorate
             decorateGroupIdList.Add(decorateGroup.Id)
         End If
         ' This runs even when no group was created, and then passes an empty id list.
-        DecorateData.UpdateRoomDecorateData(m_activeDoc, hostElem, decorateGroupIdList)
+        DecorateData.UpdateRoomDecorateData(m_activeDoc, TryCast(hostElem, Room), decorateGroupIdList)
     End Sub
     ''' <summary>
     ''' 创建闭合区域的填充区域
@@ -111,7 +111,7 @@ Partial Public Class Decorate
                                  Optional hostElem As Element = Nothing, Optional ByRef cr As CheckResult = Nothing)
         ' An empty line list or a missing type ends the run before any element is created.
         If LineIds.Count = 0 OrElse typeId Is Nothing Then
-            cr.FailReason = "未找到闭合区间"
+            If cr IsNot Nothing Then cr.FailReason = "未找到闭合区间"
             Return
         End If
         Dim typeName As String = m_activeDoc.GetElement(typeId).Name
@@ -330,7 +330,7 @@ Partial Public Class Decorate
                 dicDecorate.Add(elem.Id.IntegerValue, GeometryGraphy.GetLocationCurve(elem))
             Next
         Catch ex As Exception
-
+            TaskDialog.Show("提示：", ex.Message)
         Finally
             ' The transaction is committed even when building fails, so partial results are kept.
             ' The temporary lines are deleted for every class except building area.
