@@ -85,6 +85,7 @@ Partial Public Class Decorate
 
                         If CurveInfo Is Nothing Then
                             MsgBox("房间 墙体未闭合！", MsgBoxStyle.OkOnly, "提示")
+                            transactionForModify.RollBack()
                             Exit Sub
                         End If
 
@@ -99,7 +100,10 @@ Partial Public Class Decorate
                                 Next
                             Case Is = nqmClassid, qqClassid
                                 Dim decorateNewtype As Element = m_activeDoc.GetElement(m_TypeId)
-                                If decorateNewtype Is Nothing Then Exit Sub
+                                If decorateNewtype Is Nothing Then
+                                    transactionForModify.RollBack()
+                                    Exit Sub
+                                End If
                                 Dim q As String = GetPropertyValue(decorateNewtype, "依附墙体材质", m_activeDoc)
                                 '内墙面和墙裙不覆盖房间的边界线
                                 For Each ele As BoundarySegmentEx In CurveInfo
