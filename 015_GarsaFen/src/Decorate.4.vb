@@ -410,11 +410,11 @@ Partial Public Class Decorate
                     If Not GeometryMath.double_equals(baseoffset, Offset) Then '距离
                         bAdjust = True
                         Dim h1 As Double = Offset - baseoffset
-                        Dim p11 = New XYZ(curve.GetEndPoint(0).X, curve.GetEndPoint(0).Y, 0)
+                        Dim p11 = New XYZ(curve.GetEndPoint(0).X, curve.GetEndPoint(0).Y, Math.Max(0, -h1))
                         ' Sloped beam face: the bottom edge rises by h1 from the first end to the
                         ' second while the height stays the same. This gives a four-sided profile
                         ' with z measured from the wall base.
-                        Dim p21 = New XYZ(curve.GetEndPoint(1).X, curve.GetEndPoint(1).Y, h1)  '基部偏移大，梁底
+                        Dim p21 = New XYZ(curve.GetEndPoint(1).X, curve.GetEndPoint(1).Y, Math.Max(0, h1))  '基部偏移大，梁底
                         Dim p22 = New XYZ(p21.X, p21.Y, p21.Z + height)
                         Dim p12 = New XYZ(p11.X, p11.Y, p11.Z + height)
                         Dim line11 As Line = GeometryClass.CreateLine(p11, p21)
@@ -442,14 +442,14 @@ Partial Public Class Decorate
         ' Below 0.1 ft (about 30 mm) no wall is made.
         If height < 0.1 Then Return Nothing
         ' A SubTransaction can only start while a Transaction is open on m_activeDoc. It is
-        ' committed even when creation throws, so whatever was made before the failure stays in
-        ' the model.
+        ' rolled back when creation throws, so nothing made before the failure stays in the
+        ' model.
         Dim subT As New SubTransaction(m_activeDoc)
         subT.Start()
 
         Dim newWall As Wall = Nothing
         ' Exceptions from creation or property setting are swallowed. The caller then gets
-        ' Nothing, or a wall whose properties may be only partly set.
+        ' Nothing.
         Try
             If bAdjust Then '不规则墙
                 newWall = GeometryClass.NewNonRectangularWall(m_activeDoc, newCurveList, decorateType.Id, HostLevelId, True)
@@ -476,9 +476,10 @@ Partial Public Class Decorate
             End If
 
         Catch ex As Exception
-
+            subT.RollBack()
+            newWall = Nothing
         Finally
-            subT.Commit()
+            If Not subT.HasEnded() Then subT.Commit()
         End Try
         Return newWall
     End Function
