@@ -400,7 +400,8 @@ Partial Public Class Decorate
             ' Rotation and writable slope are zeroed so the finish stays flat at FloorOffset above
             ' the level.
             If Not oFloor Is Nothing Then
-                oFloor.get_Parameter(BuiltInParameter.STRUCTURAL_ROTATION_ANGLE).Set(0)
+                Dim pRotation = oFloor.get_Parameter(BuiltInParameter.STRUCTURAL_ROTATION_ANGLE)
+                If Not pRotation Is Nothing AndAlso Not pRotation.IsReadOnly Then pRotation.Set(0)
                 Dim pSlopeAngle = oFloor.get_Parameter(BuiltInParameter.STRUCTURAL_SLOPE_ANGLE)
                 If Not pSlopeAngle Is Nothing AndAlso Not pSlopeAngle.IsReadOnly Then pSlopeAngle.Set(0)
                 oFloor.get_Parameter(BuiltInParameter.FLOOR_HEIGHTABOVELEVEL_PARAM).Set(FloorOffset)
