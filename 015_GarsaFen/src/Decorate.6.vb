@@ -61,9 +61,9 @@ Partial Public Class Decorate
                     ' ends the whole method.
                     If clockwiseCurveArr.Item(i) Is Nothing OrElse clockwiseCurveArr.Item(i).GetType IsNot GetType(Line) _
                 AndAlso clockwiseCurveArr.Item(i).GetType IsNot GetType(Arc) Then
-                        ' Committing here keeps the floors made in earlier passes, but returning
-                        ' skips the second transaction, so none of them get their openings cut.
-                        transccreate.Commit()
+                        ' Rolling back here removes the floors made in earlier passes, so none of
+                        ' them is left without its openings.
+                        transccreate.RollBack()
                         Return
                     End If
                 Next
@@ -81,7 +81,8 @@ Partial Public Class Decorate
                     ' the floor again after the commit.
                     dicHoleArr.Add(boardnew.Id.IntegerValue, cvarr)
                 Catch ex As Exception
-                    transccreate.Commit()
+                    transccreate.RollBack()
+                    MsgBox(ex.Message, MsgBoxStyle.OkOnly, "提示")
                     Return
                 End Try
             Else
@@ -103,7 +104,8 @@ Partial Public Class Decorate
                     Next
                     dicHoleArr.Add(boardnew.Id.IntegerValue, cvarr)
                 Catch ex As Exception
-                    transccreate.Commit()
+                    transccreate.RollBack()
+                    MsgBox(ex.Message, MsgBoxStyle.OkOnly, "提示")
                     Return
                 End Try
             End If
@@ -114,8 +116,8 @@ Partial Public Class Decorate
 
         '将CurveArray生成楼板加入当前楼板，并将洞口线加入当前楼板
         transccreate.Start()
-        ' An exception stops the remaining openings, but the openings already made are still
-        ' committed at the end.
+        ' An exception stops the remaining openings, rolls back the openings already made and is
+        ' shown.
         Try
             If dicHoleArr.Count > 0 Then
                 Dim board As Floor = Nothing
@@ -133,7 +135,9 @@ Partial Public Class Decorate
                 Next
             End If
         Catch ex As Exception
-
+            transccreate.RollBack()
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, "提示")
+            Return
         End Try
 
         transccreate.Commit()
@@ -199,14 +203,16 @@ Partial Public Class Decorate
         ' The cast throws if the referenced face is not planar.
         Dim geometryFace As PlanarFace = CType(selectElem.GetGeometryObjectFromReference(selectFace), PlanarFace)
         Dim normalZ As Double = geometryFace.FaceNormal.Z
-        ' Only an exactly vertical normal creates walls; any other face creates nothing.
-        If geometryFace.FaceNormal.Z = 0 Then
+        Dim createdElem As Element = Nothing
+        ' Only a vertical normal, within a small tolerance, creates walls; any other face creates nothing.
+        If Math.Abs(normalZ) < 0.00001 Then
             Dim transccreate As New Transaction(m_activeDoc, "CreateWall")
             transccreate.Start()
             For Each curveand As CurveLoop In geometryFace.GetEdgesAsCurveLoops()
                 ' A non-rectangular loop is built as a profile wall from all of its curves.
                 If Not curveand.IsRectangular(curveand.GetPlane()) Then
                     Dim narrwall As Wall = GeometryClass.NewNonRectangularWall(m_activeDoc, curveand.ToList(), Decorate.m_TypeId, selectElem.LevelId, False)
+                    createdElem = narrwall
                 Else
                     Dim minZ As Double = Double.MaxValue
                     Dim maxZ As Double = curveand.ToArray()(0).GetEndPoint(0).Z
@@ -231,11 +237,12 @@ Partial Public Class Decorate
                     Dim level As Level = CType(m_activeDoc.GetElement(selectElem.LevelId), Level)
                     Dim offsetZ As Double = minZ - level.Elevation
                     Dim newWall As Wall = Wall.Create(m_activeDoc, firstcurve, Decorate.m_TypeId, selectElem.LevelId, wallheight, offsetZ, True, True)
+                    createdElem = newWall
                 End If
             Next
             transccreate.Commit()
         End If
-
+        Return createdElem
     End Function
 
 
@@ -272,6 +279,9 @@ Partial Public Class Decorate
                 End If
             End If
         Next
+        If lowCurve Is Nothing Then
+            Return
+        End If
         bottomMidZ = bottomMidZ - 0 * slope / 304.8
         Dim pts As XYZ = (lowCurve.GetEndPoint(0))
         Dim pte As XYZ = (lowCurve.GetEndPoint(1))
