@@ -20,8 +20,8 @@ Partial Public Class Decorate
     Public Shared Function NewDecorateElemForRoom(ByVal rooms As List(Of Element), ByRef crs As List(Of CheckResult)) As List(Of Element)
         Dim tran As New Transaction(m_activeDoc, "New Decorate")
 
-        ' The updater flag stays set while elements are created and is cleared in the Finally at
-        ' the end.
+        ' The updater flag stays set while elements are created and is cleared before the function
+        ' returns.
         RoomUpdater.m_bNewDreateForRoom = True
 
         NewDecorateElemForRoom = New List(Of Element)
@@ -52,6 +52,7 @@ Partial Public Class Decorate
             tcd.FailReason = "未找到房间名称"
             tcd.ProcessingMode = "图形中没有房间名称，请先定义房间名称或用其他布置方式。"
             tcd.ElemID = ""
+            RoomUpdater.m_bNewDreateForRoom = False
             Exit Function
         End If
         Dim CustomCurveDatas = New List(Of CustomCurveData)
@@ -117,7 +118,7 @@ Partial Public Class Decorate
                         ' list are treated as adjacent.
                         If nIndex = 0 Then
                             LSegXiangMao = bSegs(bSegs.Count - 1)
-                            RSegXiangMao = bSegs(nIndex + 1)
+                            RSegXiangMao = bSegs((nIndex + 1) Mod bSegs.Count)
                         ElseIf nIndex = bSegs.Count - 1 Then
                             LSegXiangMao = bSegs(nIndex - 1)
                             RSegXiangMao = bSegs(0)
@@ -162,7 +163,7 @@ Partial Public Class Decorate
                             tcd.ProcessingMode = "房间边界为房间分隔线，无法布置电梯井壁；请核查模型进行调整后重新布置。"
                             tcd.ElemID = bSeg.Element.Id.ToString
                             crs.Add(tcd)
-                            Continue For
+                            nIndex = nIndex + 1 : Continue For
                         Else
                             Dim bhostTypeName = GetProperValue(bSeg.Element, m_activeDoc, "构件类型")
                             ' Lift-shaft linings need a host whose type property is one of the two
@@ -174,7 +175,7 @@ Partial Public Class Decorate
                                 tcd.ProcessingMode = "房间边界的该构件类型不属于砼墙，请进行分类后再进行布置。"
                                 tcd.ElemID = bSeg.Element.Id.ToString
                                 crs.Add(tcd)
-                                Continue For
+                                nIndex = nIndex + 1 : Continue For
                             End If
                         End If
                         Dim crd As CheckResult = Nothing
@@ -200,7 +201,11 @@ Partial Public Class Decorate
                     sysType = m_activeDoc.GetElement(m_TypeId)
                     ' Wall finishes and dadoes need the chosen type to exist. Otherwise the
                     ' elements created so far are returned at once.
-                    If sysType Is Nothing Then Return NewDecorateElemForRoom
+                    If sysType Is Nothing Then
+                        tran.Commit()
+                        RoomUpdater.m_bNewDreateForRoom = False
+                        Return NewDecorateElemForRoom
+                    End If
 
                     Dim nIndex As Integer = 0
                     For Each bSeg As BoundarySegmentEx In bSegs
@@ -211,7 +216,7 @@ Partial Public Class Decorate
                         Dim RSegXiangMao As BoundarySegmentEx
                         If nIndex = 0 Then
                             LSegXiangMao = bSegs(bSegs.Count - 1)
-                            RSegXiangMao = bSegs(nIndex + 1)
+                            RSegXiangMao = bSegs((nIndex + 1) Mod bSegs.Count)
                         ElseIf nIndex = bSegs.Count - 1 Then
                             LSegXiangMao = bSegs(nIndex - 1)
                             RSegXiangMao = bSegs(0)
@@ -422,6 +427,10 @@ Partial Public Class Decorate
             Return JSJlist
         End If
         Dim level As Level = GetFloorLevel(m_activeDoc, m_activeDoc.ActiveView.GenLevel)
+        If level Is Nothing Then
+            MsgBox("无法布置，请确认楼层设置是否正确", , "提示：")
+            Return JSJlist
+        End If
         Dim endlength As Double = 9.842519685
         Dim WidthHeightLeng As String = GetPropertyValue(jsjType, "顶高度", m_activeDoc)
 
