@@ -17,6 +17,9 @@ Partial Public Class Decorate
     Public Shared Function NewJSJ(levels As List(Of Level),
                                       Optional ByRef crs As List(Of ComponentFunctionLib.CheckResult) = Nothing) As List(Of Element)
         Dim newElems As New List(Of Element)
+        If crs Is Nothing Then
+            crs = New List(Of ComponentFunctionLib.CheckResult)
+        End If
         Dim trans As New Transaction(m_activeDoc, "New Decorate")
         Dim RVType = TryCast(m_activeDoc.GetElement(m_TypeId), WallType)
         If RVType Is Nothing Then
@@ -115,6 +118,9 @@ Partial Public Class Decorate
     End Function
     Public Shared Sub NewBuildingAreaLines(levels As List(Of Level),
                                       Optional ByRef crs As List(Of ComponentFunctionLib.CheckResult) = Nothing)
+        If crs Is Nothing Then
+            crs = New List(Of ComponentFunctionLib.CheckResult)
+        End If
         Dim ViewPs = RevitLibIxreVik.RevitFloorClass.GetFloorViewPs(m_activeDoc)
         For Each RVLevel As Level In levels
             ' m_LineIds is shared state. It is cleared per level so each group receives only this
@@ -145,6 +151,9 @@ Partial Public Class Decorate
                     RVViewP = m
                 End If
             Next
+            If RVViewP Is Nothing Then
+                Continue For
+            End If
             Dim CurveDatas As New List(Of CustomCurveData)
             GeometryClass.GetOutWallCurves(m_activeDoc, elemIds, False, CurveDatas, RVLevel.Elevation)
             Dim trans As New Transaction(m_activeDoc, "New Decorate")
@@ -271,6 +280,7 @@ Partial Public Class Decorate
         Next
         If Floors.Count <> 0 Then
             For Each floor As Autodesk.Revit.DB.Floor In Floors
+                m_LineIds.Clear()
                 Dim Trans As New Transaction(m_activeDoc, "New Decorate")
                 Trans.Start()
                 Dim pmedgearr As Autodesk.Revit.DB.EdgeArray = ComponentFunctionLib.GeometryClass.GetPmEdgeArrFromInstance(m_activeDoc, m_app, floor, -1)
