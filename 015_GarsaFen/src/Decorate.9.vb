@@ -25,6 +25,9 @@ Partial Public Class Decorate
             ' Only the start point of each curve is used, raised by half the slab's default
             ' thickness. For example, a 0.5 ft slab puts the point 0.25 ft above the curve.
             Dim pa As SlabShapeVertex = tpFloor.SlabShapeEditor.DrawPoint(tpCurve.GetEndPoint(0) + New XYZ(0, 0, (tpFloor.Parameter(BuiltInParameter.FLOOR_ATTR_DEFAULT_THICKNESS_PARAM).AsDouble / 2)))
+            If pa Is Nothing Then
+                Continue For
+            End If
             Dim pb As SlabShapeVertex = tpFloor.SlabShapeEditor.DrawPoint(pa.Position)
         Next
 
@@ -112,7 +115,7 @@ Partial Public Class Decorate
                 End If
             End If
         Next
-        Dim roofType As RoofType = CType(m_activeDoc.GetElement(m_TypeId), RoofType)
+        Dim roofType As RoofType = CType(m_activeDoc.GetElement(typeId), RoofType)
         Dim mdc As Autodesk.Revit.DB.ModelCurveArray = New Autodesk.Revit.DB.ModelCurveArray
 
         Dim footPrintRoof As Autodesk.Revit.DB.FootPrintRoof = m_activeDoc.Create.NewFootPrintRoof(curveArray, level, roofType, mdc)
@@ -229,7 +232,6 @@ Partial Public Class Decorate
                         If footPrintRoof IsNot Nothing Then
                             footPrintRoof.Parameter(BuiltInParameter.ROOF_ATTR_DEFINES_SLOPE_PARAM).Set(0)
                             RoofMatchingToCurveArr(footPrintRoof, outcurves)
-                            resultlist.Add(footPrintRoof)
                         End If
 
                         Dim curvearrarr As New CurveArrArray
@@ -239,13 +241,17 @@ Partial Public Class Decorate
                             End If
                         Next
                         ' Holes are keyed by roof id so they can be cut after the roof is
-                        ' committed. Any failure in this block is swallowed, and the Finally
-                        ' commit keeps whatever was made.
+                        ' committed. Any failure in this block is shown and rolls the roof back,
+                        ' so the roof is listed only once this block has run through.
                         dicHandleToholes.Add(footPrintRoof.Id.IntegerValue, curvearrarr)
+                        resultlist.Add(footPrintRoof)
                     Catch ex As Exception
-
+                        tpunj.RollBack()
+                        MsgBox(ex.Message, MsgBoxStyle.OkOnly, "提示")
                     Finally
-                        tpunj.Commit()
+                        If tpunj.GetStatus() = TransactionStatus.Started Then
+                            tpunj.Commit()
+                        End If
                     End Try
 
 
@@ -264,17 +270,22 @@ Partial Public Class Decorate
                                 End If
                                 For Each curvearr As CurveArray In tpholearr
                                     ' True cuts the hole perpendicular to the roof face.
-                                    m_activeDoc.Create.NewOpening(tprofFace, curvearr, True)
+                                    Try
+                                        m_activeDoc.Create.NewOpening(tprofFace, curvearr, True)
+                                    Catch ex2 As Exception
+                                        MsgBox(ex2.Message, MsgBoxStyle.OkOnly, "提示")
+                                    End Try
 
                                 Next
 
                             Next
                         End If
                     Catch ex1 As Exception
-
+                        MsgBox(ex1.Message, MsgBoxStyle.OkOnly, "提示")
                     End Try
 
                     tpunj.Commit()
+                    dicHandleToholes.Clear()
                 Next
 
 
