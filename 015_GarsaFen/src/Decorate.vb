@@ -155,7 +155,7 @@ Partial Public Class Decorate
                 ' both lists.
                 If floorElem.LevelId.IntegerValue = curLevel.Id.IntegerValue Then
                     m_AllLastlevelFloorIds.Add(floorElem.Id)
-                ElseIf floorElem.LevelId.IntegerValue = nextLevel.Id.IntegerValue Then
+                ElseIf nextLevel IsNot Nothing AndAlso floorElem.LevelId.IntegerValue = nextLevel.Id.IntegerValue Then
                     m_AllFloorIds.Add(floorElem.Id)
                 End If
             Next
@@ -173,7 +173,7 @@ Partial Public Class Decorate
         For Each floorElem In floors
             If floorElem.LevelId.IntegerValue = curLevel.Id.IntegerValue Then
                 m_AllLastlevelFloorIds.Add(floorElem.Id)
-            ElseIf floorElem.LevelId.IntegerValue = nextLevel.Id.IntegerValue Then
+            ElseIf nextLevel IsNot Nothing AndAlso floorElem.LevelId.IntegerValue = nextLevel.Id.IntegerValue Then
                 m_AllFloorIds.Add(floorElem.Id)
             End If
         Next
@@ -225,7 +225,7 @@ Partial Public Class Decorate
         For Each floorElem In floors
             If floorElem.LevelId.IntegerValue = level.Id.IntegerValue Then
                 m_AllLastlevelFloorIds.Add(floorElem.Id)
-            ElseIf floorElem.LevelId.IntegerValue = nextLevel.Id.IntegerValue Then
+            ElseIf nextLevel IsNot Nothing AndAlso floorElem.LevelId.IntegerValue = nextLevel.Id.IntegerValue Then
                 m_AllFloorIds.Add(floorElem.Id)
             End If
         Next
@@ -255,9 +255,9 @@ Partial Public Class Decorate
             ' When GetLastFloorLevel gives no level, the "筏板基础" elements take the place of the
             ' slabs.
             If nextLevel Is Nothing Then
-                m_AllLastlevelFloorIds = GetLevelBoxElementIdByClassName(m_activeDoc, "筏板基础", lvl)
+                m_AllLastlevelFloorIds.AddRange(GetLevelBoxElementIdByClassName(m_activeDoc, "筏板基础", lvl))
             Else
-                m_AllLastlevelFloorIds = GetLevelBoxElementIdByClassName(m_activeDoc, "现浇板", nextLevel)
+                m_AllLastlevelFloorIds.AddRange(GetLevelBoxElementIdByClassName(m_activeDoc, "现浇板", nextLevel))
             End If
         Next
     End Sub
@@ -470,7 +470,7 @@ Partial Public Class Decorate
                     gpis.Add(grp.Id)
                 End If
             Next
-            DecorateData.UpdateRoomDecorateData(m_activeDoc, CType(hostElem, Room), gpis)
+            DecorateData.UpdateRoomDecorateData(m_activeDoc, TryCast(hostElem, Room), gpis)
         Catch ex As Exception
             MsgBox("成组异常", MsgBoxStyle.OkOnly, "异常")
         Finally
