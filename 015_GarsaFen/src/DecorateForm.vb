@@ -50,12 +50,10 @@ Public Class DecorateTP
         ' The class id here must match the one passed to Decorate.Init above. Both read the same
         ' Decorate field.
         form.Init(Decorate.m_activeDoc, Decorate.tpClassid)
-        ' Revit's main window handle is used as the owner so the form is tied to the host window.
-        Dim revitProcess As Process = Process.GetCurrentProcess()
-        Dim handle As IntPtr = revitProcess.MainWindowHandle
+        ' Revit's main window is used as the owner so the form is tied to the host window.
         ' Show is modeless. Execute returns Succeeded while the form stays open, so the form's
         ' work happens after the command has ended.
-        form.Show(Control.FromHandle(handle))
+        form.Show(New PeltaTia.WindowsHandler())
         Return Result.Succeeded
     End Function
 
