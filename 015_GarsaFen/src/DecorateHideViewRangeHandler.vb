@@ -23,7 +23,7 @@ Public Class DecorateHideViewRangeHandler
         tran.Start()
         ' The view range is changed only when one of the tested offsets is non-zero. When all are
         ' zero the range stays as it is.
-        If topOffset <> 0 OrElse bottomOffset <> 0 OrElse bottomOffset <> 0 OrElse cutOffset <> 0 Then
+        If topOffset <> 0 OrElse bottomOffset <> 0 OrElse depthOffset <> 0 OrElse cutOffset <> 0 Then
             SetViewRange(doc)
         End If
         Try
