@@ -42,11 +42,13 @@ Public Class DecorateLDMQJ
         Dim tempFrm As New LDMQJForm
         ''记录窗体
         If GeometryClass.IsFromOpen(tempFrm) Then
+            tempFrm.Dispose()
             Return Result.Succeeded
         End If
         ' When Init fails, the command still returns Succeeded, and the form is neither stored
         ' nor shown.
         If Not Decorate.Init(commandData.Application, commandData.Application.ActiveUIDocument, Decorate.ldmqjClassid) Then
+            tempFrm.Dispose()
             Return Result.Succeeded
         End If
         ' This uses Decorate.m_activeDoc, which Decorate.Init sets, not this class's own
@@ -55,8 +57,7 @@ Public Class DecorateLDMQJ
         ' Stored before Show so that a later run of this command stops at the m_Form check
         ' while this modeless window is registered.
         PubModule.m_Handler.m_Form = tempFrm
-        Dim _currentWnd = System.Diagnostics.Process.GetCurrentProcess().MainWindowHandle
-        Dim ownerWindow As System.Windows.Forms.IWin32Window = System.Windows.Forms.Control.FromHandle(_currentWnd)
+        Dim ownerWindow As System.Windows.Forms.IWin32Window = New PeltaTia.WindowsHandler()
         tempFrm.Show(ownerWindow)
         Return Result.Succeeded
     End Function
