@@ -69,7 +69,7 @@ Public Class AxesOrderClass
     Public Bstart As Boolean = True
     '角度轴线
     Public Function AngleAxesOrder(ByVal grdAngle As DataGridView) As Boolean
-        ' Labels continue from element 0 of AxesAngle. Asc runs before the numeric test, so the
+        ' Labels continue from AngInitValue, unprefixed. Asc runs before the numeric test, so the
         ' start must not be empty; InitAngleCase ensures that. A letter start moves one character
         ' code per axis with no letters skipped, so start "A" and count 3 give B, C, D, while the
         ' alternate list gets "-A1", "-A2", "-A3" and keeps counting across rows.
@@ -77,7 +77,7 @@ Public Class AxesOrderClass
         If grdAngle.Rows.Count > 1 Then
             Dim strvalue As String = "1"
             If Me.AxesAngle.Count > 0 Then
-                strvalue = Me.AxesAngle(0)
+                strvalue = Me.AngInitValue
             End If
             Dim isinteger As Boolean = True
             isinteger = IsNumeric(strvalue)
@@ -130,7 +130,7 @@ Public Class AxesOrderClass
         If grdLength.Rows.Count > 1 Then
             Dim strvalue As String = "1"
             If Me.AxesLength.Count > 0 Then
-                strvalue = Me.AxesLength(0)
+                strvalue = Me.LenInitValue
             End If
             Dim isinteger As Boolean = True
             isinteger = IsNumeric(strvalue)
