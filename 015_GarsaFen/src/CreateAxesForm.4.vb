@@ -429,16 +429,16 @@ Partial Public Class CreateAxesForm
     Private Sub grdUp_CellEndEdit(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles grdUp.CellEndEdit
         If grdUp.CurrentCell.ColumnIndex = 1 Or grdUp.CurrentCell.ColumnIndex = 2 Then
             Dim Str As String = ""
-            ' The length test comes before every CInt, so entries longer than six characters are
-            ' rejected before conversion.
+            ' The spacing's range test and the count's length test come before every CInt, so
+            ' entries too large for it are rejected before conversion.
             If Not IsNumeric(grdUp.CurrentCell.Value) Then
                 Str = "输入不合法"
-            ElseIf grdUp.CurrentCell.Value.ToString.Length > 6 Then
+            ElseIf grdUp.CurrentCell.ColumnIndex = 1 AndAlso Math.Abs(CDbl(grdUp.CurrentCell.Value)) > 9144000 Then
+                Str = "请输入±9144000间的数字！"
+            ElseIf grdUp.CurrentCell.ColumnIndex <> 1 AndAlso grdUp.CurrentCell.Value.ToString.Length > 6 Then
                 Str = "超出运算范围"
             ElseIf CInt(grdUp.CurrentCell.Value) = 0 Then
                 Str = "输入不合法"
-            ElseIf grdUp.CurrentCell.ColumnIndex = 1 AndAlso Math.Abs(CInt(grdUp.CurrentCell.Value)) > 9144000 Then
-                Str = "请输入±9144000间的数字！"
             ElseIf grdUp.CurrentCell.ColumnIndex = 2 AndAlso (CInt(grdUp.CurrentCell.Value) > 100 OrElse CInt(grdUp.CurrentCell.Value) <= 0) Then
                 Str = "请输入1到100间的数字！"
             End If
@@ -542,12 +542,12 @@ Partial Public Class CreateAxesForm
             Dim Str As String = ""
             If Not IsNumeric(grdDown.CurrentCell.Value) Then
                 Str = "输入不合法"
-            ElseIf grdDown.CurrentCell.Value.ToString.Length > 6 Then
+            ElseIf grdDown.CurrentCell.ColumnIndex = 1 AndAlso Math.Abs(CDbl(grdDown.CurrentCell.Value)) > 9144000 Then
+                Str = "请输入±9144000间的数字！"
+            ElseIf grdDown.CurrentCell.ColumnIndex <> 1 AndAlso grdDown.CurrentCell.Value.ToString.Length > 6 Then
                 Str = "超出运算范围"
             ElseIf CInt(grdDown.CurrentCell.Value) = 0 Then
                 Str = "输入不合法"
-            ElseIf grdDown.CurrentCell.ColumnIndex = 1 AndAlso Math.Abs(CInt(grdDown.CurrentCell.Value)) > 9144000 Then
-                Str = "请输入±9144000间的数字！"
             ElseIf grdDown.CurrentCell.ColumnIndex = 2 AndAlso (CInt(grdDown.CurrentCell.Value) > 100 OrElse CInt(grdDown.CurrentCell.Value) <= 0) Then
                 Str = "请输入1到100间的数字！"
             End If
