@@ -144,7 +144,7 @@ Public Class NewCommandEventCreateTag
 
                 ' Horizontal trays get only the horizontal text and vertical trays only the
                 ' vertical text. Elements without a "桥架类型" parameter are left as they are.
-                If frm.Tbx_CableType.Text IsNot Nothing AndAlso frm.cb_CableType.Checked Then
+                If Not String.IsNullOrEmpty(frm.Tbx_CableType.Text) AndAlso frm.cb_CableType.Checked Then
                     ' This is written and committed before tagging, so the tags placed next show
                     ' the new value, and a failed tagging does not undo it.
                     Using tras As New Transaction(doc, "Set CableType")
@@ -159,7 +159,7 @@ Public Class NewCommandEventCreateTag
                     End Using
                 End If
 
-                If frm.TextBox2.Text IsNot Nothing AndAlso frm.cb_CableVerType.Checked Then
+                If Not String.IsNullOrEmpty(frm.TextBox2.Text) AndAlso frm.cb_CableVerType.Checked Then
                     '选中后修改竖直参数
                     Using tras As New Transaction(doc, "Set CableType")
                         tras.Start()
