@@ -510,9 +510,7 @@ Public Class AscriptionProjectFrm
                 For Each rt As TreeNode In TreeView1.Nodes
                     For Each sub1 As TreeNode In rt.Nodes
                         For Each sub2 As TreeNode In sub1.Nodes
-                            ' Matching is a substring test on the joined default string, not a
-                            ' comparison of whole entries.
-                            If s.Contains(sub2.Text) OrElse s.Contains(sub2.Text & "-" & sub1.Text) Then
+                            If Split(s, ",").Contains(sub2.Text) OrElse Split(s, ",").Contains(sub2.Text & "-" & sub1.Text) Then
                                 sub2.Checked = True
                                 sub2.ImageIndex = 1
                                 sub2.StateImageIndex = 1
