@@ -95,7 +95,7 @@ Public Class BathroomPipeSelectionFilter
     Public Function AllowElement(ByVal elem As Autodesk.Revit.DB.Element) As Boolean Implements Autodesk.Revit.UI.Selection.ISelectionFilter.AllowElement
         ' Pipes are matched by class, but plumbing fixtures by category id, since fixtures are
         ' family instances with no class of their own.
-        If TypeOf elem Is Autodesk.Revit.DB.Plumbing.Pipe Or elem.Category.Id.IntegerValue = Autodesk.Revit.DB.BuiltInCategory.OST_PlumbingFixtures Then
+        If TypeOf elem Is Autodesk.Revit.DB.Plumbing.Pipe OrElse (elem.Category IsNot Nothing AndAlso elem.Category.Id.IntegerValue = Autodesk.Revit.DB.BuiltInCategory.OST_PlumbingFixtures) Then
             Return True
         Else
             Return False
