@@ -322,6 +322,7 @@ Partial Public Class GeometryClass
             End If
 
             famDoc.Close(False)
+            familyList = GetFamilySymbols(biProject)
         End If
 
         '名称重复
