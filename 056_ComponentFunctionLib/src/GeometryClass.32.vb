@@ -132,7 +132,7 @@ Partial Public Class GeometryClass
                 maxZ = Math.Round(bbxyz.Max.Z + 0.19685039370078738, 5)
             End If
 
-            ' On X and Y, a box counts when one of its ends lies inside the padded range, or it
+            ' On each axis, a box counts when one of its ends lies inside the padded range, or it
             ' spans the whole range, or one of its ends is within 0.001 ft of a bound.
             Dim interBox = boxList.Where(Function(x) ((x.X1 >= minX And x.X1 <= maxX) OrElse
                                                           (x.X2 >= minX And x.X2 <= maxX) OrElse
@@ -146,9 +146,9 @@ Partial Public Class GeometryClass
                                                           Math.Abs(x.Y2 - maxY) < 0.001) And
                                                          ((x.Z1 >= minZ And x.Z1 <= maxZ) OrElse
                                                           (x.Z2 >= minZ And x.Z2 <= maxZ) OrElse
-                                                          (x.Z1 < minZ And x.Z2 > maxZ)) OrElse
+                                                          (x.Z1 < minZ And x.Z2 > maxZ) OrElse
                                                          Math.Abs(x.Z1 - minZ) < 0.001 OrElse Math.Abs(x.Z1 - maxZ) < 0.001 OrElse Math.Abs(x.Z2 - minZ) < 0.001 OrElse
-                                                         Math.Abs(x.Z2 - maxZ) < 0.001)
+                                                         Math.Abs(x.Z2 - maxZ) < 0.001))
 
             Dim interElems As New Microsoft.VisualBasic.Collection
 
