@@ -507,10 +507,11 @@ Public Class AscriptionProjectFrm
             If p.ProjectName = ListBox1.SelectedItem.ToString Then
                 p.ProjectElems = s
                 SetStatu1()
+                Dim entries As String() = Split(s, ",")
                 For Each rt As TreeNode In TreeView1.Nodes
                     For Each sub1 As TreeNode In rt.Nodes
                         For Each sub2 As TreeNode In sub1.Nodes
-                            If Split(s, ",").Contains(sub2.Text) OrElse Split(s, ",").Contains(sub2.Text & "-" & sub1.Text) Then
+                            If entries.Contains(sub2.Text) OrElse entries.Contains(sub2.Text & "-" & sub1.Text) Then
                                 sub2.Checked = True
                                 sub2.ImageIndex = 1
                                 sub2.StateImageIndex = 1
