@@ -55,29 +55,11 @@ Public Class LayeredPileFoundationExecute
 
         LayeredPileFoundationFrm.Init()
 
-        Dim parent As IntPtr = System.Diagnostics.Process.GetCurrentProcess.MainWindowHandle
-
         ' Shown modeless, so Execute returns while the window stays open over the Revit main
-        ' window. Where the process names no main window (0, as under Mono) it is shown unowned.
-        LayeredPileFoundationFrm.Show(If(parent = IntPtr.Zero, Nothing, New WindowOwner(parent)))
+        ' window.
+        LayeredPileFoundationFrm.Show(New PeltaTia.WindowsHandler())
 
 
         Return Result.Succeeded
     End Function
-
-    Private Class WindowOwner
-        Implements System.Windows.Forms.IWin32Window
-
-        Private ReadOnly _handle As IntPtr
-
-        Public Sub New(handle As IntPtr)
-            _handle = handle
-        End Sub
-
-        Public ReadOnly Property Handle As IntPtr Implements System.Windows.Forms.IWin32Window.Handle
-            Get
-                Return _handle
-            End Get
-        End Property
-    End Class
 End Class
