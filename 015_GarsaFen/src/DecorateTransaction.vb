@@ -145,13 +145,15 @@ Public Class DecorateTransaction
         If collection IsNot Nothing AndAlso collection.ToList.Count <> 0 Then
             res = TaskDialog.Show("提示", "是否删除构件实例", TaskDialogCommonButtons.No Or TaskDialogCommonButtons.Yes)
             If res = TaskDialogResult.Yes Then
-                ' For text notes the containing group is deleted rather than the note. Other
-                ' matches are deleted by their own id. A match is any element whose name equals
+                ' For text notes in a group the containing group is deleted rather than the note.
+                ' Other matches are deleted by their own id. A match is any element whose name equals
                 ' the type name in the focused grid row.
                 For Each e As Element In collection
                     If TypeOf (e) Is TextNote Then
-                        If e.GroupId IsNot Nothing Then
+                        If e.GroupId IsNot Nothing AndAlso e.GroupId <> ElementId.InvalidElementId Then
                             GeometryClass.DeleteElement(m_doc, e.GroupId, False)
+                        Else
+                            GeometryClass.DeleteElement(m_doc, e.Id, False)
                         End If
                     Else
                         GeometryClass.DeleteElement(m_doc, e.Id, False)
@@ -296,11 +298,11 @@ Public Class DecorateTransaction
         Dim newFace = False
         Dim newElems As New List(Of Element)
         If Decorate.m_drawType = DrawType.Manual Then
-            Decorate.crs = New List(Of CheckResult)
-            Decorate.NewLines(True)
             If Not Decorate.CheckViewPlan(m_uiapp, m_uiapp.ActiveUIDocument.Document) Then
                 Exit Sub
             End If
+            Decorate.crs = New List(Of CheckResult)
+            Decorate.NewLines(True)
         ElseIf Decorate.m_drawType = DrawType.PickRoom Then
             If Not Decorate.CheckViewPlan(m_uiapp, m_uiapp.ActiveUIDocument.Document) Then
                 Exit Sub
@@ -499,6 +501,9 @@ Public Class DecorateTransaction
             ' listeners finish the job. DocumentChanged marks that something was placed, and the
             ' next Idling pass copies the type's stored properties onto the instances. Only manual
             ' mode subscribes, because level mode has already created its areas before this point.
+            IdleFlag = False
+            RemoveHandler m_uiapp.Idling, AddressOf IdlingHandler
+            RemoveHandler m_uiapp.Application.DocumentChanged, AddressOf DocumentChangedForSomething
             AddHandler m_uiapp.Idling, AddressOf IdlingHandler
             AddHandler m_uiapp.Application.DocumentChanged, AddressOf DocumentChangedForSomething
         End If
@@ -800,16 +805,24 @@ Public Class DecorateTransaction
                             Dim arrMd As New ModelCurveArray
                             Dim tr As New Transaction(m_doc, "newRoof")
                             tr.Start()
-                            Dim nr As FootPrintRoof = m_doc.Create.NewFootPrintRoof(cur, currentLevel, roof, arrMd)
-                            If Not nr Is Nothing Then
-                                nr.Parameter(BuiltInParameter.ROOF_FOOTPRINT_LOCATION_PARAM).Set(0)
-                            End If
-                            ' Covered elements are deleted in the same transaction that creates
-                            ' the new roof.
-                            For Each e As Element In ElementList
-                                m_doc.Delete(e.Id)
-                            Next
-                            tr.Commit()
+                            Try
+                                Dim nr As FootPrintRoof = m_doc.Create.NewFootPrintRoof(cur, currentLevel, roof, arrMd)
+                                If Not nr Is Nothing Then
+                                    nr.Parameter(BuiltInParameter.ROOF_FOOTPRINT_LOCATION_PARAM).Set(0)
+                                End If
+                                ' Covered elements are deleted in the same transaction that creates
+                                ' the new roof.
+                                For Each e As Element In ElementList
+                                    m_doc.Delete(e.Id)
+                                Next
+                                tr.Commit()
+                            Catch
+                                If tr.GetStatus() = TransactionStatus.Started Then
+                                    tr.RollBack()
+                                End If
+                                cd.Cancel()
+                                Throw
+                            End Try
                             Exit For
                         Next
                         cd.Cancel()
@@ -1491,7 +1504,7 @@ Public Class DecorateTransaction
                 Dim p = System.Diagnostics.Process.GetCurrentProcess().MainWindowHandle
                 view_Check.Show(Control.FromHandle(p))
             End If
-            If m_doc.ActiveView.GetType.ToString.Contains("plan") Then
+            If TypeOf m_doc.ActiveView Is ViewPlan Then
                 OverCreate()
             End If
         End If
