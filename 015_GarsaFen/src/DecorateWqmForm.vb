@@ -63,13 +63,14 @@ Public Class DecorateWqmForm
                     Continue For
                 End If
 
-                TypeGrid.Rows.Insert(i)
-                TypeGrid.Rows(i).Cells(0).Value = types(i).Id.ToString
-                TypeGrid.Rows(i).Cells(1).Value = types(i).Name
-                TypeGrid.Rows(i).Cells(2).Value = RevitDBOClass.GetPropertyValue(types(i), "描述", doc)
+                Dim row As Integer = m_TypeIdColl.Count
+                TypeGrid.Rows.Insert(row)
+                TypeGrid.Rows(row).Cells(0).Value = types(i).Id.ToString
+                TypeGrid.Rows(row).Cells(1).Value = types(i).Name
+                TypeGrid.Rows(row).Cells(2).Value = RevitDBOClass.GetPropertyValue(types(i), "描述", doc)
                 ' Column 3 is filled only for the wall finish class.
                 If classId = Decorate.wqmClassid Then
-                    TypeGrid.Rows(i).Cells(3).Value = RevitDBOClass.GetPropertyValue(types(i), "依附墙体材质", doc)
+                    TypeGrid.Rows(row).Cells(3).Value = RevitDBOClass.GetPropertyValue(types(i), "依附墙体材质", doc)
                 End If
                 m_TypeIdColl.Add(types(i).Id, types(i).Name)
             Next
@@ -98,7 +99,7 @@ Public Class DecorateWqmForm
             End If
 
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, "提示：")
         End Try
 
         m_bCellValueChangedMsg = True
@@ -121,6 +122,9 @@ Public Class DecorateWqmForm
 
         If Not types Is Nothing AndAlso types.Count <> 0 Then
             For Each type As Autodesk.Revit.DB.Element In types
+                If Me.m_TypeIdColl_tq.Contains(type.Name) OrElse Me.m_TypeIdColl_zq.Contains(type.Name) Then
+                    Continue For
+                End If
                 Dim strType As String = RevitDBOClass.GetPropertyValue(type, "依附墙体材质", doc)
                 If strType = "所有墙体通用" Then
                     Me.ComboBox1.Items.Add(type.Name)
@@ -364,12 +368,14 @@ Public Class DecorateWqmForm
         End If
     End Sub
     Private Sub TypeGrid_Paint(sender As Object, e As PaintEventArgs) Handles TypeGrid.Paint
-        Dim pen As System.Drawing.Pen = New System.Drawing.Pen(System.Drawing.Color.FromArgb(206, 206, 206))
-        e.Graphics.DrawRectangle(pen, New System.Drawing.Rectangle(0, 0, Me.TypeGrid.Width - 1, Me.TypeGrid.Height - 1))
+        Using pen As System.Drawing.Pen = New System.Drawing.Pen(System.Drawing.Color.FromArgb(206, 206, 206))
+            e.Graphics.DrawRectangle(pen, New System.Drawing.Rectangle(0, 0, Me.TypeGrid.Width - 1, Me.TypeGrid.Height - 1))
+        End Using
     End Sub
     Private Sub PropertyGrid_Paint(sender As Object, e As PaintEventArgs) Handles PropertyGrid.Paint
-        Dim pen As System.Drawing.Pen = New System.Drawing.Pen(System.Drawing.Color.FromArgb(206, 206, 206))
-        e.Graphics.DrawRectangle(pen, New System.Drawing.Rectangle(0, 0, Me.PropertyGrid.Width - 1, Me.PropertyGrid.Height - 1))
+        Using pen As System.Drawing.Pen = New System.Drawing.Pen(System.Drawing.Color.FromArgb(206, 206, 206))
+            e.Graphics.DrawRectangle(pen, New System.Drawing.Rectangle(0, 0, Me.PropertyGrid.Width - 1, Me.PropertyGrid.Height - 1))
+        End Using
     End Sub
     Private Sub PropertyGrid_CellClick(sender As Object, e As DataGridViewCellEventArgs) Handles PropertyGrid.CellClick
         ' Only the value column opens the picker, and header clicks are ignored.
@@ -515,12 +521,12 @@ Public Class DecorateWqmForm
 
         ' An empty collection leaves the id as Nothing. Otherwise the id is looked up by the text
         ' shown in the combo box.
-        If Me.m_TypeIdColl_tq.Count = 0 Then
+        If Me.m_TypeIdColl_tq.Count = 0 OrElse Not Me.m_TypeIdColl_tq.Contains(Me.ComboBox1.Text) Then
             Decorate.m_TypeId_tqbw = Nothing
         Else
             Decorate.m_TypeId_tqbw = CType(m_TypeIdColl_tq(Me.ComboBox1.Text), ElementId)
         End If
-        If Me.m_TypeIdColl_zq.Count = 0 Then
+        If Me.m_TypeIdColl_zq.Count = 0 OrElse Not Me.m_TypeIdColl_zq.Contains(Me.ComboBox2.Text) Then
             Decorate.m_TypeId_zqbw = Nothing
         Else
             Decorate.m_TypeId_zqbw = CType(m_TypeIdColl_zq(Me.ComboBox2.Text), ElementId)
