@@ -256,7 +256,7 @@ Public Class DecorateXM
 
             ' Keywords may be separated by full-width or ASCII commas, and a single matching
             ' keyword is enough. For example, "石材，涂料" matches any name containing either word.
-            Dim regKey = key.Replace("，", ",").Split(",").ToList()
+            Dim regKey = key.Replace("，", ",").Split(",").Where(Function(s) s <> "").ToList()
             For Each k In regKey
                 If pKey.Contains(k) Then
                     bk = True
@@ -364,5 +364,12 @@ Public Class DecorateXM
 
     Private Sub DecorateXM_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
         PubModule.m_Handler.RestoreData()
+    End Sub
+
+    Private Sub DecorateXM_FormClosed(sender As Object, e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+        If m_ExEvent IsNot Nothing Then
+            m_ExEvent.Dispose()
+            m_ExEvent = Nothing
+        End If
     End Sub
 End Class
