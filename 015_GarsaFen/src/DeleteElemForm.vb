@@ -17,8 +17,12 @@ Public Class DeleteElemForm
         Try
             doc.Delete(New Autodesk.Revit.DB.ElementId(id))
         Catch ex As Exception
+            t.RollBack()
+            TaskDialog.Show("Delete Elem", ex.Message)
         Finally
-            t.Commit()
+            If t.GetStatus() = TransactionStatus.Started Then
+                t.Commit()
+            End If
         End Try
 
     End Sub
