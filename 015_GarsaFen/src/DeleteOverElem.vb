@@ -20,12 +20,16 @@ Public Class DeleteOverElem
             tran.Start()
             Try
                 For i As Integer = 0 To DeletElems.Count - 1
-                    app.ActiveUIDocument.Document.Delete(DeletElems(i))
+                    Try
+                        app.ActiveUIDocument.Document.Delete(DeletElems(i))
+                    Catch ex As Exception
+
+                    End Try
                 Next
             Catch ex As Exception
 
             Finally
-                ' Commit runs even after an error, so deletions made before the failure are kept.
+                ' Each delete fails on its own, so the rest are still deleted and committed.
                 tran.Commit()
             End Try
         ElseIf HandleStr = "SW" Then
