@@ -54,7 +54,9 @@ Public Class DimensionPoleGzForm
 
                 End Try
             Next
+        Catch ex As Autodesk.Revit.Exceptions.OperationCanceledException
         Catch ex As Exception
+            TaskDialog.Show("错误", ex.Message)
         Finally
             finishedHashSet.Clear()
         End Try
@@ -474,12 +476,14 @@ Public Class DimensionPoleGzForm
             Sub(uiapp As UIApplication)
                 ' No selection filter is used. NewPoleGzDimension needs a FamilyInstance, so any
                 ' other element fails at the conversion.
-                Dim ref = uiapp.ActiveUIDocument.Selection.PickObject(ObjectType.Element)
-                Dim ele = doc.GetElement(ref)
-                Dim dimType = GetDimensionType()
-                NewPoleGzDimension(ele, dimType)
-
-                finishedHashSet.Clear()
+                Try
+                    Dim ref = uiapp.ActiveUIDocument.Selection.PickObject(ObjectType.Element)
+                    Dim ele = doc.GetElement(ref)
+                    Dim dimType = GetDimensionType()
+                    NewPoleGzDimension(ele, dimType)
+                Finally
+                    finishedHashSet.Clear()
+                End Try
             End Sub
             )
     End Sub
