@@ -298,7 +298,7 @@ Public Class ElemListForm
         ' Clicking a node's expand glyph raises BeforeExpand and then this click. The flag set
         ' there makes the click only clear the flag, so expanding does not toggle visibility. Both
         ' trees share this flag.
-        If Not m_bExpandNode1 Then
+        If Not m_bExpandNode1 AndAlso CType(sender, TreeView).HitTest(e.Location).Location <> TreeViewHitTestLocations.PlusMinus Then
             ChangeStatu(e.Node) ' 仅实现视觉效果 
             Dim dicElementtj As New Dictionary(Of String, List(Of ElementId))
             m_Handler.m_Event = EnumResultEvent_ESH.ShowHide
@@ -336,7 +336,9 @@ Public Class ElemListForm
     ' Return: None
     ' </_AR_SUBROUTINE_GUID_>
     Private Sub TreeView1_BeforeExpand(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeViewCancelEventArgs) Handles TreeView1.BeforeExpand, TreeView2.BeforeExpand
-        If m_bInit1 Then ' 初始化状态的展开操作
+        If sender Is TreeView2 AndAlso m_bInit3 Then
+            m_bInit3 = False
+        ElseIf sender IsNot TreeView2 AndAlso m_bInit1 Then ' 初始化状态的展开操作
             m_bInit1 = False
         Else
             m_bExpandNode1 = True

@@ -41,9 +41,7 @@ Public Class ElemShowHideTests
             Assert.That(walls.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text), [Is].EquivalentTo({"200", "300"}))
             Assert.That(walls.ImageIndex, [Is].EqualTo(0))
             Dim type200 = walls.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "200")
-            ' Mono raises BeforeExpand for Init_TJ's own expanding of the second tree (before the window is shown), which
-            ' marks the next click as one on an expand glyph; a click on a node's label doesn't expand: the flag is clear
-            GetType(ElemListForm).GetField("m_bExpandNode1", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(form, False)
+            ' Init_TJ's own expanding of both trees' roots leaves the first click on a label to toggle the type
             Using boxes As New MessageBoxWatcher()
                 GetType(TreeView).GetMethod("OnNodeMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).
                     Invoke(form.TreeView1, {New TreeNodeMouseClickEventArgs(type200, MouseButtons.Left, 1, 0, 0)})
