@@ -32,7 +32,7 @@ Public Class ErrorReport
         ' Index 0 is "全部"; selecting it raises TextChanged, so LoadRoom fills the tree before the
         ' next line.
         CBBLevel.SelectedIndex = 0
-        TVRoom.SelectedNode = TVRoom.Nodes(0).Nodes(0)
+        If TVRoom.Nodes(0).Nodes.Count > 0 Then TVRoom.SelectedNode = TVRoom.Nodes(0).Nodes(0)
     End Sub
 
     ''' <summary>
@@ -72,6 +72,7 @@ Public Class ErrorReport
     Private Sub TVRoom_AfterSelect(sender As Object, e As TreeViewEventArgs) Handles TVRoom.AfterSelect
         For i As Integer = 0 To imperfectRooms.Count - 1
             If imperfectRooms(i).Id.ToString = TVRoom.SelectedNode.Name Then
+                DGVZs.Rows.Clear()
                 For j As Integer = 0 To imperfectRooms(i).ZsName.Count - 1
                     ' Reason is read at the same index, so it needs at least as many entries as
                     ' ZsName.
