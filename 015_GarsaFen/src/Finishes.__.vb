@@ -87,13 +87,13 @@ Partial Public Class Decorate
             ElseIf cross1.Count = 0 Then
                 dCurves.Add(lowCurve)
             Else
-                CutCurve(lowCurve, cross1)
+                dCurves.AddRange(CutCurve(lowCurve, cross1))
             End If
 
         Next
 
 
-        Return dCurvesList
+        Return dCurves
     End Function
 #End Region
 
@@ -129,9 +129,9 @@ Partial Public Class Decorate
 
         '创建外轮廓线集合
         Dim LowZ As Curve = locationCurve
-        ' The top outline is the location curve raised by the wall's base offset, read in internal
+        ' The top outline is the location curve raised by the given height, read in internal
         ' units.
-        Dim HigZ As Curve = locationCurve.CreateTransformed(Transform.CreateTranslation(New XYZ(0, 0, HostElem.Parameter(BuiltInParameter.WALL_BASE_OFFSET).AsDouble)))
+        Dim HigZ As Curve = locationCurve.CreateTransformed(Transform.CreateTranslation(New XYZ(0, 0, height)))
 
         ' These vertical lines join matching ends of the bottom and top outlines, closing the
         ' four-sided outline.
@@ -207,7 +207,7 @@ Partial Public Class Decorate
                         If lineCross1 IsNot Nothing AndAlso lineCross2 IsNot Nothing Then
 
                             cross.Add(lineCross1(0).XYZPoint)
-                            cross.Add(lineCross1(1).XYZPoint)
+                            cross.Add(lineCross2(0).XYZPoint)
 
                             newCurves.Add(CutCurve(curve, cross)(1))
                             Exit For
@@ -232,7 +232,7 @@ Partial Public Class Decorate
 
         ' The opening is made inside one transaction so it forms a single undoable change. Start
         ' must come before any model edit.
-        Dim tp1 As Transaction = New Transaction(doc, "Create Opening")
+        Using tp1 As Transaction = New Transaction(doc, "Create Opening")
         tp1.Start()
 
         doc.Create.NewOpening(dWall, XYZ.Zero, XYZ.Zero)
@@ -241,6 +241,7 @@ Partial Public Class Decorate
         Next
 
         tp1.Commit()
+        End Using
 
         Return dCurvesList
     End Function
