@@ -26,7 +26,12 @@ Public Class FloorConnectionCommand
         End If
 
         ' Preloads the joint families before the form exists.
-        LoadFamily(doc)
+        Try
+            LoadFamily(doc)
+        Catch ex As Exception
+            message = ex.Message
+            Return Result.Failed
+        End Try
 
         Dim ConnectionForm As New SlabEdgeForm()
         ConnectionForm.m_fdoc = doc
@@ -44,8 +49,7 @@ Public Class FloorConnectionCommand
         If ConnectionForm.m_mode = ConnectionMode.None Then
             Return Result.Succeeded
         End If
-        Dim hd As IntPtr = Process.GetCurrentProcess.MainWindowHandle
-        Dim ownerWindow As IWin32Window = System.Windows.Forms.Control.FromHandle(hd)
+        Dim ownerWindow As IWin32Window = New PeltaTia.WindowsHandler()
         ' Modeless, so Execute returns while the form stays open.
         ConnectionForm.Show(ownerWindow)
         Return Result.Succeeded
@@ -53,7 +57,7 @@ Public Class FloorConnectionCommand
 
     ''预加载与筏板连接有关的族文件，解决内存问题
     Private Sub LoadFamily(ByVal doc As Document)
-        ' Any exception rolls back all three loads together and the command still goes on.
+        ' Any exception rolls back all three loads together, and the form is not opened.
         Using trans As New Transaction(doc, "LoadFamily")
             trans.Start()
             Try
@@ -64,7 +68,7 @@ Public Class FloorConnectionCommand
 
             Catch ex As Exception
                 trans.RollBack()
-                Exit Sub
+                Throw
             End Try
 
             trans.Commit()
