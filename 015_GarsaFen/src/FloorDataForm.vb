@@ -72,6 +72,7 @@ Public Class FloorDataForm
         gcColorSetting.RefreshDataSource()
         Categorys.Clear()
         CategoryIDs.Clear()
+        rowData = -1
     End Sub
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
