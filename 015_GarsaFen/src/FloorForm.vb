@@ -20,7 +20,6 @@ Public Class FloorForm
     ''' here.
     ''' </summary>
     Public Sub init(uiApp As UIApplication)
-        InitializeComponent()
         uiDoc = uiApp.ActiveUIDocument
         doc = uiDoc.Document
     End Sub
