@@ -58,8 +58,8 @@ Public Class FsEx
         Dim boardType As FloorType = TryCast(doc.GetElement(BaseDraw.m_TypeId), FloorType)
         Dim collect As New Collection
         Dim bases = GetRevitElementClass.GetElementIdByClassName(doc, "筏板基础")
-        ' This loop only ends through the Catch below: cancelling PickPoint or any other exception
-        ' leaves the method silently.
+        ' This loop only ends through the Catch below: cancelling PickPoint leaves the method
+        ' silently, and any other exception is shown before leaving.
         While True
             Dim pt3d As XYZ = XYZ.Zero
             Try
@@ -206,7 +206,10 @@ Public Class FsEx
                 End If
                 ' collect holds only the current pick.
                 collect.Clear()
+            Catch ex As Autodesk.Revit.Exceptions.OperationCanceledException
+                Exit Sub
             Catch ex As Exception
+                MsgBox(ex.Message, MsgBoxStyle.OkOnly, "提示")
                 Exit Sub
             End Try
 
@@ -407,8 +410,13 @@ Public Class FsEx
                 t.Start()
                 ' True makes the opening perpendicular to the floor face; each opening gets its
                 ' own transaction.
-                doc.Create.NewOpening(fs, curvarry, True)
-                t.Commit()
+                Try
+                    doc.Create.NewOpening(fs, curvarry, True)
+                    t.Commit()
+                Catch ex As Exception
+                    If t.GetStatus() = TransactionStatus.Started Then t.RollBack()
+                    MsgBox(ex.Message, MsgBoxStyle.OkOnly, "提示")
+                End Try
             End If
         Next
 
@@ -485,8 +493,8 @@ Public Class FsEx
         If bases Is Nothing OrElse bases.Count = 0 Then
             Exit Sub
         End If
-        ' One transaction covers all rafts; an exception stops the loop silently, and the commit
-        ' keeps the rafts already processed.
+        ' One transaction covers all rafts; an exception stops the loop, is shown, and rolls back
+        ' the rafts already processed.
         Dim t As New Transaction(doc, "Everything")
         Try
             t.Start()
@@ -497,8 +505,11 @@ Public Class FsEx
             Next
 
         Catch ex As Exception
+            If t.GetStatus() = TransactionStatus.Started Then t.RollBack()
+            failids.Clear()
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, "提示")
         Finally
-            If t.HasStarted Then t.Commit()
+            If t.GetStatus() = TransactionStatus.Started Then t.Commit()
         End Try
 
         '如果删除路径，就注释掉下面代码
