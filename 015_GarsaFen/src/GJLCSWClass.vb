@@ -137,7 +137,7 @@ Public Class GJQYXSClass
         Next
 
         ' A selection of only rebar ends here, after the view has already been created.
-        If selElemIds Is Nothing OrElse selElemIds.Count = 0 Then Return Result.Cancelled
+        If selElemIds Is Nothing OrElse selElemIds.Count = 0 OrElse bFirst Then Return Result.Cancelled
         '-----------2019.7.1 修改-
         ' boundingBox增加边距
         Dim offSet = New XYZ(3, 3, 3)
@@ -281,7 +281,7 @@ Public Class GJQYXSClass
         Next
 
         ' When every object is rebar, nothing is hidden or boxed.
-        If selElemIds Is Nothing OrElse selElemIds.Count = 0 Then Return
+        If selElemIds Is Nothing OrElse selElemIds.Count = 0 OrElse bFirst Then Return
         '-----------2019.9.6 修改-
         ' boundingBox增加边距
         Dim offSet = New XYZ(3, 3, 3)
