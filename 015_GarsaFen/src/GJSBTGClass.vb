@@ -415,6 +415,7 @@ Public Class GJSBTGClass
                 If ComponentFunctionLib.GeometryMath.double_equals(eletemp.GetEndPoint(0).Z, eletemp.GetEndPoint(1).Z) Then
                     Dim wallHeight As Double = eletemp.GetEndPoint(0).Z - (baseLevel.Elevation + baseOffset)
                     If wallHeight <= 0 Then
+                        k = k + 1
                         Continue For
                     End If
 
@@ -498,7 +499,7 @@ Public Class GJSBTGClass
                                                      openingType,
                                                      haveSupport,
                                                      newLevel,
-                                                     StructuralType.UnknownFraming)
+                                                     StructuralType.NonStructural)
             End If
         Next
         t.Commit()
