@@ -286,10 +286,10 @@ Imports RevitGeometryLib
                     If TypeOf (v) Is Line Then
                         '将斜墙进行转换
                         Dim newcurves As New List(Of Curve)
-                        ' The profile runs between the base level elevation and the sloped
+                        ' The profile runs between the computed top line and the sloped
                         ' foundation top at each end.
-                        Dim pt0 As New XYZ(resetu_.GetEndPoint(0).X, resetu_.GetEndPoint(0).Y, baseLevel.Elevation)
-                        Dim pt1 As New XYZ(resetu_.GetEndPoint(1).X, resetu_.GetEndPoint(1).Y, baseLevel.Elevation)
+                        Dim pt0 As New XYZ(resetu_.GetEndPoint(0).X, resetu_.GetEndPoint(0).Y, resetu_.GetEndPoint(0).Z)
+                        Dim pt1 As New XYZ(resetu_.GetEndPoint(1).X, resetu_.GetEndPoint(1).Y, resetu_.GetEndPoint(1).Z)
                         Dim pt2 As New XYZ(pt1.X, pt1.Y, v.GetEndPoint(1).Z)
                         Dim pt3 As New XYZ(pt0.X, pt0.Y, v.GetEndPoint(0).Z)
                         Dim l1 As Line = GeometryClass.CreateLine(pt0, pt1)
@@ -331,7 +331,7 @@ Imports RevitGeometryLib
                     openingType.Activate()
                 End If
                 Dim lev As Level = m_activeDoc.GetElement(hostElem.LevelId)
-                m_activeDoc.Create.NewFamilyInstance(opendata.Point, openingType, hostElem, lev, Autodesk.Revit.DB.Structure.StructuralType.UnknownFraming)
+                m_activeDoc.Create.NewFamilyInstance(opendata.Point, openingType, hostElem, lev, Autodesk.Revit.DB.Structure.StructuralType.NonStructural)
             End If
         Next
         tran.Commit()
