@@ -66,13 +66,16 @@ Public Class GeometryClassOther
     Function GetGroup(ByVal doc As Document, ByVal level As Level, ByVal ClassName As String) As List(Of Group)
         Dim ViewPs As List(Of ViewPlan) = RevitLibIxreVik.RevitFloorClass.GetFloorViewPs(doc)
         Dim ViewP As ViewPlan = Nothing
-        ' If several plan views share the level, the last one wins. If none does, ViewP stays
-        ' Nothing and the next call fails.
+        ' If several plan views share the level, the last one wins. If none does, an empty
+        ' list is returned.
         For Each vp As ViewPlan In ViewPs
             If vp.GenLevel.Id = level.Id Then
                 ViewP = vp
             End If
         Next
+        If ViewP Is Nothing Then
+            Return New List(Of Group)
+        End If
         ' Reveal-hidden mode changes the view, so it needs an open transaction. Rolling back after
         ' collecting leaves the view unchanged, while hidden groups are still included.
         Dim SubT As New SubTransaction(doc)
@@ -97,6 +100,9 @@ Public Class GeometryClassOther
                 ViewP = vp
             End If
         Next
+        If ViewP Is Nothing Then
+            Return New List(Of Group)
+        End If
         ' Keeps only groups whose bounding box contains pt, within tolerance.
         Dim ff As New BoundingBoxContainsPointFilter(pt, tolerance)
         Dim SubT As New SubTransaction(doc)
