@@ -174,9 +174,9 @@ Public Class GuidWin
     Private Sub gw_MouseLeftButtonDown(sender As Object, e As Input.MouseButtonEventArgs)
         Try
             ' index - 1 is the step now shown. Tags in strs advance on a click, "statusbar"
-            ' closes the window, and other tags ignore the click. Before the first step or
-            ' past the last one, the lookup throws and the click does nothing.
-            If strs.Contains(list.Item(index - 1).Gj1) Then
+            ' closes the window, and other tags ignore the click. Before the first step the
+            ' lookup throws, and on the last step the click does nothing.
+            If strs.Contains(list.Item(index - 1).Gj1) AndAlso index < list.Count Then
                 can.Children.Clear()
                 showMask(index + 1, list.Item(index).Uc1, list.Item(index).Content1, list.Item(index).Jd1)
             ElseIf list.Item(index - 1).Gj1 = "statusbar" Then
