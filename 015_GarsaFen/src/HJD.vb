@@ -279,6 +279,7 @@ Public Class Hjd
                         D1 = elemcurveArray(0)
                         Dim wallFace As Integer = wall.WallType.Parameter(BuiltInParameter.FUNCTION_PARAM).AsInteger
                         Dim index1 As Integer = 0
+                        Dim wallTypeId As ElementId = m_TypeId3
 
                         ' A FUNCTION_PARAM value of 0 is WallFunction.Interior. Interior walls get
                         ' a new sunken type built from the chosen type's section data. Other walls
@@ -318,11 +319,10 @@ Public Class Hjd
                                 ' exception still leaves this method.
                                 trans.Commit()
                             End Try
-                            ' m_TypeId3 is a Shared field, so the new type replaces the chosen
+                            ' The new type is used for this wall only. m_TypeId3 keeps the chosen
                             ' wall type for every later wall and line in this run and for later
-                            ' runs. getMaxWidth for this run has already been taken from the old
-                            ' type.
-                            m_TypeId3 = hjbType.Id
+                            ' runs. getMaxWidth for this run has already been taken from it.
+                            wallTypeId = hjbType.Id
                         Else
                             Dim midpt As XYZ = RevitGeometryLib.GeometryGraphy.GetCenterPtForCurve(curve)
                             If midpt.DistanceTo(D1.GetEndPoint(1)) < midpt.DistanceTo(D1.GetEndPoint(0)) Then
@@ -338,7 +338,7 @@ Public Class Hjd
                             hData.curve = baseCurve1
                             hData.AutoH = wall.Width
                             hData.Zoffset = DHBase
-                            hData.HJDTypeId = m_TypeId3
+                            hData.HJDTypeId = wallTypeId
                             DataList.Add(hData)
                         End If
                     Next
