@@ -100,7 +100,7 @@ Public Class HideCADs
             frm.Init(app.ActiveUIDocument)
             Dim mwHandle As System.IntPtr = Process.GetCurrentProcess.MainWindowHandle
             ' Owning the list window by the Revit main window keeps it in front.
-            frm.Show(System.Windows.Forms.Control.FromHandle(mwHandle))
+            frm.Show(New PeltaTia.WindowsHandler())
             frm.Location = formpt
             frm.Size = size
         End If
