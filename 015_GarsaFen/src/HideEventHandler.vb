@@ -46,10 +46,11 @@ Public Class HideEventHandler
         Dim doc As Document = app.ActiveUIDocument.Document
         Select Case m_Event
             Case EnumResultEvent_ESH.ChangeTab
-                Dim t As New Transaction(doc, "Other")
-                t.Start()
-                doc.ActiveView.DisplayStyle = m_DisplayStyle
-                t.Commit()
+                Using t As New Transaction(doc, "Other")
+                    t.Start()
+                    doc.ActiveView.DisplayStyle = m_DisplayStyle
+                    t.Commit()
+                End Using
             Case EnumResultEvent_ESH.ShowHide
                 Dim elemIds As New List(Of ElementId)
                 Dim t As New Transaction(doc, "Elem Show or Hide")
@@ -72,15 +73,15 @@ Public Class HideEventHandler
                     If elemIds IsNot Nothing Then
                         If elemIds.Count <> 0 Then
                             t.Start()
-                            ' Commit sits in Finally, so any exception from the call is
-                            ' swallowed and whatever it had already changed is still
-                            ' committed.
+                            ' If the call throws, the transaction is rolled back and the
+                            ' exception is passed on.
                             Try
                                 RevitLibIxreVik.RevitClass.UnhideElements(doc, doc.ActiveView, elemIds)
+                                t.Commit()
                             Catch ex As Exception
                                 '方法执行之前已经启动事务
-                            Finally
-                                t.Commit()
+                                t.RollBack()
+                                Throw
                             End Try
 
                         End If
@@ -97,11 +98,11 @@ Public Class HideEventHandler
                             t.Start()
                             Try
                                 RevitLibIxreVik.RevitClass.HideElements(doc, doc.ActiveView, elemIds)
-
+                                t.Commit()
                             Catch ex As Exception
                                 '方法执行之前已经启动事务
-                            Finally
-                                t.Commit()
+                                t.RollBack()
+                                Throw
                             End Try
 
                         End If
@@ -114,7 +115,7 @@ Public Class HideEventHandler
                 elemForm.funName = funName
                 elemForm.Init_TJ(app.ActiveUIDocument)
                 Dim hd As IntPtr = Process.GetCurrentProcess.MainWindowHandle
-                Dim ownerWindow As IWin32Window = System.Windows.Forms.Control.FromHandle(hd)
+                Dim ownerWindow As IWin32Window = New PeltaTia.WindowsHandler()
                 ' Modeless, owned by Revit's main window. Location and Size are applied after
                 ' Show.
                 elemForm.Show(ownerWindow)
@@ -128,10 +129,11 @@ Public Class HideEventHandler
 
 
             Case EnumResultEvent_ESH.Colsed
-                Dim t As New Transaction(doc, "Other")
-                t.Start()
-                doc.ActiveView.DisplayStyle = m_DisplayStyle
-                t.Commit()
+                Using t As New Transaction(doc, "Other")
+                    t.Start()
+                    doc.ActiveView.DisplayStyle = m_DisplayStyle
+                    t.Commit()
+                End Using
         End Select
 
     End Sub
