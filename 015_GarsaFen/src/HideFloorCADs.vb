@@ -135,10 +135,12 @@ Public Class HideFloorCADs
 
             End If
             Dim f As List(Of Element) = New List(Of Element)
-            ' If floor creation throws, f stays empty and the steps below do nothing.
+            ' If floor creation throws, the error is shown and the form stays open.
             Try
                 f = ComponentFunctionLib.GeometryClass.AutoCreateFloor_New(m_app, doc, doc.ActiveView.GenLevel, gfd.m_ClassNames, gfd.m_Type, bDel, gfd.ruleInt, 0, li)
             Catch ex As Exception
+                MsgBox(ex.Message, , "提示")
+                Return
 
             End Try
 
@@ -195,7 +197,7 @@ Public Class HideFloorCADs
                 Dim cf0 = New MisplacementForm
                 cf0.InitTreeView(m_app.ActiveUIDocument, li)
                 Dim hwndParent As IntPtr = System.Diagnostics.Process.GetCurrentProcess().MainWindowHandle
-                cf0.Show(Control.FromHandle(hwndParent))
+                cf0.Show(New PeltaTia.WindowsHandler())
             End If
 
 
@@ -249,6 +251,7 @@ Public Class HideFloorCADs
                     DelEle.Add(m.Id)
                 Next
             Catch ex As Exception
+                If t2.GetStatus() = TransactionStatus.Started Then t2.RollBack()
             End Try
 
         Next
@@ -256,10 +259,12 @@ Public Class HideFloorCADs
         Dim grp As Autodesk.Revit.DB.Group = Nothing
         Try
             t2.Start()
-            ' The group type takes the form's text as its name.
+            ' The group type takes the form's text as its name when no other type has it.
             grp = CreatGroup(lineModel, gfd.Text)
             t2.Commit()
         Catch ex As Exception
+            If t2.GetStatus() = TransactionStatus.Started Then t2.RollBack()
+            grp = Nothing
         End Try
         If grp Is Nothing Then Return
         ' The group id goes in DelEle after its lines, so the next redraw deletes them both.
@@ -320,7 +325,10 @@ Public Class HideFloorCADs
             listIds.Add(e.Id)
         Next
         grp = doc.Create.NewGroup(listIds)
-        grp.GroupType.Name = starName
+        Try
+            grp.GroupType.Name = starName
+        Catch ex As Autodesk.Revit.Exceptions.ArgumentException
+        End Try
 
         Return grp
     End Function
@@ -471,6 +479,7 @@ Public Class HideFloorCADs
                 ' cannot be read, so picking stops.
                 If TypeOf Geometry Is Mesh Then
                     MsgBox("该图层的线条样式厚度不为0，请将厚度设置为0。", , "提示：")
+                    gfd.WindowState = FormWindowState.Normal
                     Exit Sub
 
                 End If
@@ -542,9 +551,10 @@ Public Class HideFloorCADs
 
                 If TypeOf Geometry Is Mesh Then
                     MsgBox("该图层的线条样式厚度不为0，请将厚度设置为0。", , "提示：")
-                    ' Returning here skips TcGsVisitable, so layers hidden earlier in this session
-                    ' stay hidden.
-                    Exit Sub
+                    ' Leaving the loop here still runs TcGsVisitable, so layers hidden earlier in
+                    ' this session are shown again.
+                    gfd.WindowState = FormWindowState.Normal
+                    Exit While
 
                 End If
                 Dim GraphicStyle = TryCast(doc.GetElement(Geometry.GraphicsStyleId), GraphicsStyle)
@@ -658,7 +668,7 @@ Public Class HideFloorCADs
                                         If IsContainData(gfd.floordataList, ft.pname, ft) Then
                                             ft.Texts.Add(textgb, LineList)
                                         Else
-                                            ft.width = CDbl(str)
+                                            ft.width = CDbl(sz)
                                             ft.Texts.Add(textgb, LineList)
                                             gfd.floordataList.Add(ft)
                                         End If
@@ -727,8 +737,8 @@ Public Class HideFloorCADs
                 End If
 
             Catch ex As Exception
-                ' PickObject throws when the user cancels, which is the only way out of the
-                ' picking loop.
+                ' PickObject throws when the user cancels. Cancelling, like a layer with a non-zero
+                ' line thickness above, ends the picking loop.
                 gfd.WindowState = FormWindowState.Normal
 
                 Exit While
