@@ -396,7 +396,7 @@ Partial Public Class HjdDrawForm
                 val = GetValue(HJDData, type)
                 ChangeValue(val, TextBox.Text, m_TabIndex)
                 prjvalue = TextBox.Text
-                ChangeHjdData(HJDData, type, TextBox.Text)
+                ChangeHjdData(HJDData, type, val)
                 Return True
             Else
                 MsgBox("输入格式有误", , "提示")
