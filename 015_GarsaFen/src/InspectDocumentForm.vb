@@ -416,8 +416,8 @@ Public Class InspectDocumentForm
                     For Each Elem In Elems
                         Dim CollidedElem As IList(Of Element) = Nothing
                         RevitClass.GetElementByInteserct(doc, Elem, CollidedElem)
-                        ' Any exception skips the remaining collided elements of this element. The
-                        ' search goes on with the next element.
+                        ' A failure on one collided element skips only that element. The search
+                        ' goes on with the rest.
                         Try
 
                             If CollidedElem IsNot Nothing Then
@@ -441,6 +441,7 @@ Public Class InspectDocumentForm
                                             Continue For
                                         End If
                                         If ClassName = subNode.Text Then
+                                            Try
                                             ' Only the first solid of each element is compared.
                                             Dim s1 = GeometryClass.GetSolidFromInstance(doc, Elem)(0)
                                             Dim s2 = GeometryClass.GetSolidFromInstance(doc, Elem1)(0)
@@ -452,6 +453,9 @@ Public Class InspectDocumentForm
                                             If s3 IsNot Nothing AndAlso s3.Volume > Math.Min(s1.Volume, s2.Volume) * 0.8 Then
                                                 m_OverElems.Add({Elem.Id.ToString, Elem1.Id.ToString, Elem.Name & "(" & Elem.Id.ToString & ")", Elem1.Name & "(" & Elem1.Id.ToString & ")", subNode.Text, Node.Text})
                                             End If
+                                            Catch ex1 As Exception
+                                                System.Diagnostics.Debug.WriteLine(Elem.Id.ToString & " / " & Elem1.Id.ToString & ": " & ex1.Message)
+                                            End Try
                                         End If
                                     Next
                                 End If
