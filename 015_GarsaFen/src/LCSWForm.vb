@@ -232,9 +232,9 @@ Public Class LCSWForm
         End If
 
 
-        ' This compares the floor span before the offsets are added, since they are applied only
+        ' This compares the floor span with the offsets included, before they are applied
         ' below.
-        If GeometryMath.double_equals(m_UpZ - m_DownZ, 0) Then
+        If GeometryMath.double_equals((m_UpZ + m_UpOffset) - (m_DownZ + m_DownOffset), 0) OrElse (m_UpZ + m_UpOffset) < (m_DownZ + m_DownOffset) Then
             MsgBox("偏移值引起的数据异常！", , "提示：")
             Exit Sub
         End If
