@@ -27,7 +27,7 @@ Public Class LDMEventHandler
     Public Sub Execute(ByVal app As Autodesk.Revit.UI.UIApplication) Implements Autodesk.Revit.UI.IExternalEventHandler.Execute
         Dim doc As Document = app.ActiveUIDocument.Document
         m_app = app
-        doc = app.ActiveUIDocument.Document
+        Me.doc = app.ActiveUIDocument.Document
         ' "Pick" returns before the outer transaction starts. PickElems opens its own "SetView"
         ' transaction when it needs one.
         If m_FunName = "Pick" Then
@@ -42,7 +42,7 @@ Public Class LDMEventHandler
             ' In single-change mode only list elements whose Name equals m_elem.Name are written.
             ' Otherwise every element in m_listElem gets the values.
             If m_isSingleChange Then
-                If m_elem Is Nothing Then
+                If m_elem IsNot Nothing Then
                     For Each elem In m_listElem
                         If elem.Name = m_elem.Name Then
                             ' Only numeric text or the literal "随附加尺寸" is written. Any other text
@@ -59,14 +59,14 @@ Public Class LDMEventHandler
                 Else
                     If IsNumeric(m_txtDc) OrElse m_txtDc = "随附加尺寸" Then
                         For Each oldElem In m_listElem
-                            If oldElem.Name = m_elem.Name Then
+                            If m_elem IsNot Nothing AndAlso oldElem.Name = m_elem.Name Then
                                 RevitDBOClass.SetPropertyValue(oldElem, "垫层", m_txtDc, doc)
                             End If
                         Next
                     End If
                     If IsNumeric(m_txtHtt) OrElse m_txtHtt = "随附加尺寸" Then
                         For Each oldElem In m_listElem
-                            If oldElem.Name = m_elem.Name Then
+                            If m_elem IsNot Nothing AndAlso oldElem.Name = m_elem.Name Then
                                 RevitDBOClass.SetPropertyValue(oldElem, "回填土", m_txtHtt, doc)
                             End If
                         Next
