@@ -5,6 +5,6 @@ Public Class LDMQJJQFrm
 
     Private Sub BaseDCJQFrm_Load(sender As Object, e As EventArgs) Handles Me.Load
         ' Shows the embedded help image when the dialog opens.
-        PictureBox1.Image = Image.FromHbitmap(My.Resources.Resources.楼地面起卷设置.GetHbitmap)
+        PictureBox1.Image = My.Resources.Resources.楼地面起卷设置
     End Sub
 End Class
