@@ -132,6 +132,7 @@ Public Class LDMSettingFrm
             colData = rName
 
         Else
+            rbtnRoom.Checked = True
             Dim listRoom As List(Of Room) = listRooms
             Dim rName As Collection = rc.ExtractRoomName(listRoom)
             tvRoomNode.Nodes.Clear()
@@ -172,7 +173,7 @@ Public Class LDMSettingFrm
                     Dim addValue As Double = 0
                     For Each dr As DataRow In ds.Tables(0).Rows
                         ' Rows lacking typename, id, countitem or name are skipped.
-                        If dr("typename") Is Nothing OrElse CStr(dr("typename")).Length = 0 Then
+                        If dr("typename") Is Nothing OrElse IsDBNull(dr("typename")) OrElse CStr(dr("typename")).Length = 0 Then
                             Continue For
                         Else
                             If dr("id") Is Nothing OrElse CStr(dr("id")).Length = 0 Then
@@ -182,16 +183,17 @@ Public Class LDMSettingFrm
                             End If
                             typename = CStr(dr("typename"))
                         End If
-                        If dr("countitem") Is Nothing OrElse CStr(dr("countitem")).Length = 0 Then
+                        If dr("countitem") Is Nothing OrElse IsDBNull(dr("countitem")) OrElse CStr(dr("countitem")).Length = 0 Then
                             Continue For
                         Else
                             cItem = CStr(dr("countitem"))
                         End If
-                        If dr("name") Is Nothing OrElse CStr(dr("name")).Length = 0 Then
+                        If dr("name") Is Nothing OrElse IsDBNull(dr("name")) OrElse CStr(dr("name")).Length = 0 Then
                             Continue For
                         Else
                             addName = CStr(dr("name"))
                         End If
+                        addValue = 0
                         If Not dr("value") Is Nothing Then
                             If IsNumeric(dr("value")) Then
                                 addValue = dr("value")
@@ -571,7 +573,7 @@ Public Class LDMSettingFrm
     ''' <summary>
     ''' Collects the vertical extent of the given elements for the plan view range, in Revit
     ''' internal feet. Top and cut take the highest Max.Z, bottom and depth the lowest Min.Z.
-    ''' Elements without an owner view, or without a bounding box in it, are skipped. If none
+    ''' Elements without a bounding box, in their owner view or else in the model, are skipped. If none
     ''' qualify, the outputs keep their incoming values apart from the adjustments at the end.
     ''' </summary>
     Private Sub GetViewRangeOffset(doc As Document, type As String, listRoom As List(Of Element), ByRef topOffset As Double, ByRef cutOffset As Double, ByRef bottomOffset As Double, ByRef depthOffset As Double)
@@ -585,9 +587,10 @@ Public Class LDMSettingFrm
         For Each r As Element In listRoom
 
             If r.OwnerViewId Is Nothing OrElse r.OwnerViewId.IntegerValue = -1 Then
-                Continue For
+                bb1 = r.BoundingBox(Nothing)
+            Else
+                bb1 = r.BoundingBox(doc.GetElement(r.OwnerViewId))
             End If
-            bb1 = r.BoundingBox(doc.GetElement(r.OwnerViewId))
             If bb1 Is Nothing Then
                 Continue For
             End If
