@@ -101,8 +101,10 @@ Public Class LineUpdater
             ' deleted.
             If m_bCloseLines = 1 Then m_bCloseLines = -1
         End If
-        ' Any deletion, of one id or many, removes only the last tracked id.
-        If data.GetDeletedElementIds().Count <> 0 Then m_LineIds.RemoveAt(m_LineIds.Count - 1)
+        ' Each deleted id is removed from the tracked ids.
+        For Each deletedId As ElementId In data.GetDeletedElementIds()
+            m_LineIds.Remove(deletedId)
+        Next
     End Sub
 
     Public Function GetAdditionalInformation() As String Implements IUpdater.GetAdditionalInformation
@@ -155,16 +157,16 @@ Public Class LineUpdater
             Case "踢脚线", "内墙面", "外墙面", "墙裙", "外墙防水", "砼墙保温", "砖墙保温", "电梯井壁", "楼地面起卷"
                 Dim walls As IList(Of Element) = Nothing
                 Dim columns As IList(Of Element) = Nothing
+                Dim hostElems As New List(Of Element)
                 For Each curve As Curve In curves
                     Dim solid As Solid = GeometryClass.CreateSolidFormCurve(Decorate.m_activeDoc, curve, 0.016, 32.8, New XYZ(0, 0, 1))
                     columns = Nothing
                     walls = Nothing
                     RevitIntersectClass.GetElementByInteserct(Decorate.m_activeDoc, GetType(Wall), solid, walls, wallIds)
                     RevitIntersectClass.GetElementByInteserct(Decorate.m_activeDoc, GetType(FamilyInstance), BuiltInCategory.OST_StructuralColumns, solid, columns, columnIds)
+                    If walls IsNot Nothing Then hostElems.AddRange(walls)
+                    If columns IsNot Nothing Then hostElems.AddRange(columns)
                 Next
-                Dim hostElems As New List(Of Element)
-                hostElems.AddRange(walls)
-                hostElems.AddRange(columns)
                 Dim matchElem As Element = Nothing
                 For Each curve As Curve In curves
                     ' Walls are tried before columns, so a column matches only when no wall
@@ -173,6 +175,7 @@ Public Class LineUpdater
                     If matchElem Is Nothing Then
                         matchElem = Decorate.GetMatchingElemForEdge(hostElems, curve, "柱", Nothing, Nothing)
                     End If
+                    If matchElem Is Nothing Then Exit For
                 Next
                 ' Every check warns with the same message and carries on, so one drawing can
                 ' raise several message boxes.
@@ -204,6 +207,7 @@ Public Class LineUpdater
                             ' This CType needs the intersect call to fill a List(Of Element);
                             ' any other IList type would throw here.
                             insulationElem = Decorate.GetMatchingElemForLocation(CType(insulations, List(Of Element)), curve, "")
+                            If (insulationBase = "无保温" AndAlso insulationElem IsNot Nothing) OrElse (insulationBase = "有保温" AndAlso insulationElem Is Nothing) Then Exit For
                         Next
                         If insulationBase = "无保温" AndAlso insulationElem IsNot Nothing Then
                             MsgBox("绘制位置偏离，请重新绘制等", MsgBoxStyle.OkOnly, "提示")
@@ -234,6 +238,7 @@ Public Class LineUpdater
                     columns = Nothing
                     RevitIntersectClass.GetElementByInteserct(Decorate.m_activeDoc, GetType(FamilyInstance), BuiltInCategory.OST_StructuralColumns, solid, columns, columnIds)
                     matchColumn = Decorate.GetMatchingElemForEdge(CType(columns, List(Of Element)), curve, "柱", Nothing, Nothing)
+                    If matchColumn Is Nothing Then Exit For
                 Next
                 If columns Is Nothing OrElse columns.Count = 0 Then
                     MsgBox("绘制位置偏离，请重新绘制等", MsgBoxStyle.OkOnly, "提示")
@@ -246,8 +251,10 @@ Public Class LineUpdater
                 Dim matchBeam As Element = Nothing
                 For Each curve As Curve In curves
                     Dim solid As Solid = GeometryClass.CreateSolidFormCurve(Decorate.m_activeDoc, curve, 0.016, 32.8, New XYZ(0, 0, 1))
+                    beams = Nothing
                     RevitIntersectClass.GetElementByInteserct(Decorate.m_activeDoc, GetType(FamilyInstance), BuiltInCategory.OST_StructuralFraming, solid, beams, beamIds)
                     matchBeam = Decorate.GetMatchingElemForEdge(CType(beams, List(Of Element)), curve, "梁", Nothing, Nothing)
+                    If matchBeam Is Nothing Then Exit For
                 Next
                 If beams Is Nothing OrElse beams.Count = 0 Then
                     MsgBox("绘制位置偏离，请重新绘制等", MsgBoxStyle.OkOnly, "提示")
