@@ -38,7 +38,7 @@ Public Class LoadFamilyEx
         doc = app.ActiveUIDocument.Document
         uiapp = app
         ' Any funName other than the two cases returns without starting this transaction.
-        Dim tran As New Transaction(doc, "LoadFamily")
+        Using tran As New Transaction(doc, "LoadFamily")
         Select Case funName
             Case "LoadFamily"
                 tran.Start()
@@ -51,6 +51,7 @@ Public Class LoadFamilyEx
                 ' the document. The request is only posted here and runs after Execute
                 ' returns.
                 tran.Commit()
+                If ElemType Is Nothing Then Return
                 Try
                     uiapp.ActiveUIDocument.PostRequestForElementTypePlacement(ElemType)
                 Catch ex As Exception
@@ -59,6 +60,7 @@ Public Class LoadFamilyEx
             Case Else
                 Return
         End Select
+        End Using
     End Sub
 
     ''' <summary>
