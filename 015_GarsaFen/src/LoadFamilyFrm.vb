@@ -8,6 +8,7 @@ Public Class LoadFamilyFrm
     Dim m_ExEvent As ExternalEvent
     Dim doc As Document
     Dim kw As String = ""
+    Dim shownKw As String = ""
     Public Gdcs As List(Of GroupDataClass) = New List(Of GroupDataClass)
 
     Public Sub Init(ByVal doc As Document)
@@ -98,8 +99,10 @@ Public Class LoadFamilyFrm
         ' With no matches, the tiles, page list and labels from the previous view stay as they
         ' are.
         If classNs.Count = 0 Then
+            kw = shownKw
             MsgBox("未找到含有该关键字族！", MsgBoxStyle.OkOnly, "")
         Else
+            shownKw = kw
             ComboBox1.Items.Clear()
 
             Label5.Text = "共有" + classNs.Count.ToString() + "条记录，每页10条记录"
@@ -118,7 +121,9 @@ Public Class LoadFamilyFrm
         End If
     End Sub
     Private Sub ComboBox1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBox1.SelectedIndexChanged
-        GroupBox2.Controls.Clear()
+        Do While GroupBox2.Controls.Count > 0
+            GroupBox2.Controls(0).Dispose()
+        Loop
         Dim classNs As List(Of String) = New List(Of String)
         ' A fresh instance receives the filtered names, so keyword matches are never added to the
         ' lists stored in Gdcs.
@@ -207,7 +212,7 @@ Public Class LoadFamilyFrm
 
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
-        If ComboBox1.SelectedIndex = 0 Then
+        If ComboBox1.SelectedIndex <= 0 Then
             Exit Sub
         End If
         ComboBox1.SelectedIndex = ComboBox1.SelectedIndex - 1
