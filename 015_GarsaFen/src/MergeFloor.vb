@@ -195,7 +195,9 @@ Public Class MergeFloor
                     ' For example, 3048 mm becomes 10 ft.
                     MaxCurveArray = TurnCurveArray(MaxAreas.OrderByDescending(Function(x) x.CalcArea).ToList()(0), CurLevel)
                 Catch ex As Exception
-
+                    MsgBox("无法生成合并后的板轮廓，请重新选择楼板进行合并。", MsgBoxStyle.Information, "提示")
+                    SelectFloor.Clear()
+                    Continue While
                 End Try
 
                 Dim FIndexList As Collection = New Collection
@@ -209,9 +211,10 @@ Public Class MergeFloor
                 CADIntoLibIxreVik.LaneChange.GetAllMaxArea(FIndexList, holeMaxAreas)
 
                 ' Creation, openings and deletions share one transaction and commit together.
-                Dim trans As Transaction = New Transaction(m_activeDoc, "CreateFloor")
+                Dim newfloor As Floor
+                Using trans As Transaction = New Transaction(m_activeDoc, "CreateFloor")
                 trans.Start()
-                Dim newfloor As Floor = RevitVersionClass.NewFloor(m_activeDoc, MaxCurveArray, dbFloorType, CurLevel, False)
+                newfloor = RevitVersionClass.NewFloor(m_activeDoc, MaxCurveArray, dbFloorType, CurLevel, False)
 
                 If newfloor IsNot Nothing AndAlso newfloor.IsValidObject Then
                     ' Regenerate so the new slab's geometry is current before its shape is edited.
@@ -269,7 +272,7 @@ Public Class MergeFloor
                                 ' 200 mm slab is 0.656 ft thick, so the raise is 0.328 ft.
                                 curve = TurnCurveArray(grs, CurLevel, newfloor.get_Parameter(BuiltInParameter.FLOOR_ATTR_THICKNESS_PARAM).AsDouble, points)
                             Catch ex As Exception
-
+                                Throw
                             End Try
 
                             CurList.Add(curve)
@@ -287,6 +290,7 @@ Public Class MergeFloor
                     Next
                 End If
                 trans.Commit()
+                End Using
 
                 ' Yes starts another merge round with an empty selection.
                 If newfloor IsNot Nothing AndAlso newfloor.IsValidObject Then
