@@ -20,7 +20,7 @@ Public Class NQMEventHandler
         Me.m_app = app
         ' PickElems reads the doc field, not this local, so the field must be set before the
         ' "Pick" event is raised.
-        doc = app.ActiveUIDocument.Document
+        Me.doc = app.ActiveUIDocument.Document
         If Me.m_FunName = "Pick" Then
             PickElems()
         Else
