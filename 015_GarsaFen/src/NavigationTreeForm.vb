@@ -47,7 +47,8 @@ Public Class NavigationTreeForm
             ' Modify panel.
             Dim SetForegroundWindow As AutomationElement = revit.FindFirst(TreeScope.Children, New PropertyCondition(AutomationElement.AutomationIdProperty, "3543"))
             If Not SetForegroundWindow Is Nothing Then
-                Host = SetForegroundWindow.FindFirst(TreeScope.Children, New PropertyCondition(AutomationElement.NameProperty, "RibbonHostWindow"))
+                Dim ribbonHost As AutomationElement = SetForegroundWindow.FindFirst(TreeScope.Children, New PropertyCondition(AutomationElement.NameProperty, "RibbonHostWindow"))
+                If ribbonHost IsNot Nothing Then Host = ribbonHost
             End If
             m_app = app
             m_Handler = New OpenFunc()
@@ -745,6 +746,9 @@ Public Class NavigationTreeForm
                     Me.DataGridView1.Rows(i).Cells(1).ToolTipText = ""
                     Me.DataGridView1.Rows(i).Cells(3).Value = ""
                 Next
+                Me.m_Handler.m_elemid = New ElementId(0)
+                Me.m_Handler.m_TypeName = setRoom(0)
+                Exit Sub
             Case Else
                 Me.DataGridView1.Visible = True
                 Me.Button3.Visible = True
