@@ -124,7 +124,7 @@ SetViewPrj: '设置视口可见性隐藏参照平面
         ''设置视口可见性
         view.Parameter(BuiltInParameter.VIEW_PHASE_FILTER).Set(New ElementId(-1)) ''-1阶段
         view.Parameter(BuiltInParameter.VIEW_DETAIL_LEVEL).Set(0) '默认
-        view.Parameter(BuiltInParameter.VIEW_DISCIPLINE).Set(New ElementId(-1)) ''建筑/空 选择
+        view.Parameter(BuiltInParameter.VIEW_DISCIPLINE).Set(CInt(ViewDiscipline.Architectural)) ''建筑/空 选择
         view.Parameter(BuiltInParameter.VIEW_SCALE_PULLDOWN_METRIC).Set(4095) '1:出图
         If m_SelNode = "砌体拉结筋" Then
             view.Parameter(BuiltInParameter.VIEW_SKETCH_PLANE_HIDDEN).Set(2)
@@ -270,7 +270,8 @@ SetViewPrj: '设置视口可见性隐藏参照平面
         End If
 
 
-        ' Once IdleFlag is set, the handler runs a single pass and then detaches.
+        ' Once IdleFlag is set, the handler runs a single pass, clears the flag and then detaches.
+        IdleFlag = False
         RemoveHandler theApp.Idling, AddressOf IdlingHandler
     End Sub
 
