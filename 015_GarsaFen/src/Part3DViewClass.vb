@@ -60,10 +60,13 @@ Public Class Part3DViewClass
                 End Try
             Next
 
+        Catch
+            trans.RollBack()
+            Throw
         Finally
-            ' This commit also runs on an early Return or an exception, so any changes made so far
-            ' are kept.
-            trans.Commit()
+            ' This commit also runs on an early Return, before any change has been made; after an
+            ' exception the transaction has already been rolled back.
+            If trans.GetStatus() = TransactionStatus.Started Then trans.Commit()
         End Try
         Return V3
     End Function
