@@ -368,7 +368,7 @@ Public Class PickFaceEx
                     Next
                     Dim hei As Double = depthtemp - lvl.Elevation
 
-                    For Each curve1 As CurveLoop In f.GetEdgesAsCurveLoops()
+                    For Each curve1 As CurveLoop In New CurveLoop() {list3}
                         decoWall = Wall.Create(m_activeDoc, curve1.ToList, lmid, lvl.Id, True)
                         decoWall.Parameter(BuiltInParameter.WALL_KEY_REF_PARAM).Set(0)
                         decoWall.Parameter(BuiltInParameter.WALL_BASE_OFFSET).Set(hei)
@@ -513,7 +513,7 @@ Public Class PickFaceEx
             ' flagged as profile edited.
             If edgeLoop.HasPlane() AndAlso Not edgeLoop.IsRectangular(edgeLoop.GetPlane()) Then
                 t.Start("修改属性")
-                RevitDBOClass.SetPropertyValue(decoWall, "是否为轮廓编辑", "是", m_activeDoc)
+                RevitDBOClass.SetPropertyValue(decoWall, "是否为轮廓编辑", "是", doc)
                 t.Commit()
 
             Else
@@ -590,9 +590,8 @@ Public Class PickFaceEx
         tpRoof.Document.Regenerate()
 
         For Each bc As Autodesk.Revit.DB.Curve In CurveArr
-            ' Here the points are raised by half the roof's level offset parameter, not by a
-            ' thickness.
-            Dim pnt As SlabShapeVertex = tpRoof.SlabShapeEditor.DrawPoint(bc.GetEndPoint(0) + New XYZ(0, 0, tpRoof.Parameter(BuiltInParameter.ROOF_LEVEL_OFFSET_PARAM).AsDouble() / 2))
+            ' Here the points are raised by half the roof thickness.
+            Dim pnt As SlabShapeVertex = tpRoof.SlabShapeEditor.DrawPoint(bc.GetEndPoint(0) + New XYZ(0, 0, tpRoof.Parameter(BuiltInParameter.ROOF_ATTR_THICKNESS_PARAM).AsDouble() / 2))
 
             tpRoof.SlabShapeEditor.DrawPoint(pnt.Position)
         Next
