@@ -37,10 +37,9 @@ Public Class PickFaceZS
         ' The form is stored before it is shown, so the check above blocks later runs while
         ' this modeless form is open.
         FuncIxreVik.PubModule.m_Handler.m_Form = frm
-        Dim mainWindowHandle = System.Diagnostics.Process.GetCurrentProcess.MainWindowHandle
         ' Shown modeless and owned by the host main window, so Execute returns while the form
         ' stays open.
-        frm.Show(System.Windows.Forms.Control.FromHandle(mainWindowHandle))
+        frm.Show(New PeltaTia.WindowsHandler())
         Return Autodesk.Revit.UI.Result.Succeeded
     End Function
 End Class
