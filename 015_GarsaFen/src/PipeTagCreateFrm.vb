@@ -20,6 +20,13 @@ Public Class PipeTagCreateFrm
         m_externalEvent = ExternalEvent.Create(m_CommandEvent)
     End Sub
 
+    Private Sub PipeTagCreateFrm_FormClosed(sender As Object, e As EventArgs) Handles MyBase.FormClosed
+        If m_externalEvent IsNot Nothing Then
+            m_externalEvent.Dispose()
+            m_externalEvent = Nothing
+        End If
+    End Sub
+
     Private Sub btn_PickboxTag_Click(sender As Object, e As EventArgs) Handles btn_PickboxTag.Click
         ' Only this tab's checkboxes count; the others and the text boxes are ignored.
         If Not cb_PipeSysType.Checked AndAlso Not cb_PipeSize.Checked AndAlso Not cb_PipeLevel.Checked AndAlso Not cb_VerPipeSize.Checked AndAlso Not cb_VerPipeSysType.Checked Then
