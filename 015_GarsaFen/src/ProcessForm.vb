@@ -244,7 +244,7 @@ Public Class ProcessForm
             ImgNum -= 1
             Button2.Enabled = True
             If ImgNum = 0 Then Button1.Enabled = False
-            PictureBox1.Image = DecryptClass.Decrypt_Img(filePath & (ImgNum + 1).ToString & ProcessTypeName & ".png")
+            SetStepImage(DecryptClass.Decrypt_Img(filePath & (ImgNum + 1).ToString & ProcessTypeName & ".png"))
             For Each Controls As Control In PictureBox1.Controls
                 ' Every child of PictureBox1 must have a Tag that CInt can convert; an unset Tag
                 ' converts to 0, so the type check keeps buttons and the label from being
@@ -260,7 +260,7 @@ Public Class ProcessForm
             ImgNum -= 1
             Button2.Enabled = True
             If ImgNum = 0 Then Button1.Enabled = False
-            PictureBox1.Image = DecryptClass.Decrypt_Img(filePath & (ImgNum + 1).ToString & ProcessTypeName & ".png")
+            SetStepImage(DecryptClass.Decrypt_Img(filePath & (ImgNum + 1).ToString & ProcessTypeName & ".png"))
             For Each Controls As Control In PictureBox1.Controls
                 ' Tags "5" to "11" minus 5 match ImgNum 0 to 6; the Tag "100" of the line and logo
                 ' never matches.
@@ -279,7 +279,7 @@ Public Class ProcessForm
             Button1.Enabled = True
             ' Rebar has twelve steps, so the last index is 11; the image loaded is "12钢筋流程.png".
             If ImgNum = 11 Then Button2.Enabled = False
-            PictureBox1.Image = DecryptClass.Decrypt_Img(filePath & (ImgNum + 1).ToString & ProcessTypeName & ".png")
+            SetStepImage(DecryptClass.Decrypt_Img(filePath & (ImgNum + 1).ToString & ProcessTypeName & ".png"))
             For Each Controls As Control In PictureBox1.Controls
                 If CInt(Controls.Tag) = ImgNum AndAlso Controls.GetType().ToString() = "System.Windows.Forms.PictureBox" Then
                     Controls.BackColor = Color.DeepSkyBlue
@@ -292,7 +292,7 @@ Public Class ProcessForm
             Button1.Enabled = True
             ' Civil and installation have seven steps, last index 6.
             If ImgNum = 6 Then Button2.Enabled = False
-            PictureBox1.Image = DecryptClass.Decrypt_Img(filePath & (ImgNum + 1).ToString & ProcessTypeName & ".png")
+            SetStepImage(DecryptClass.Decrypt_Img(filePath & (ImgNum + 1).ToString & ProcessTypeName & ".png"))
 
             For Each Controls As Control In PictureBox1.Controls
                 If CInt(Controls.Tag) - 5 = ImgNum AndAlso Controls.GetType().ToString() = "System.Windows.Forms.PictureBox" Then
@@ -323,7 +323,7 @@ Public Class ProcessForm
 
 
             c.BackColor = Color.DeepSkyBlue
-            PictureBox1.Image = DecryptClass.Decrypt_Img(filePath & (ImgNum + 1).ToString & ProcessTypeName & ".png")
+            SetStepImage(DecryptClass.Decrypt_Img(filePath & (ImgNum + 1).ToString & ProcessTypeName & ".png"))
             If ImgNum = 11 Then
                 Button2.Enabled = False
             Else
@@ -348,7 +348,7 @@ Public Class ProcessForm
             ImgNum = CInt(c.Tag) - 5
 
             c.BackColor = Color.DeepSkyBlue
-            PictureBox1.Image = DecryptClass.Decrypt_Img(filePath & (ImgNum + 1).ToString & ProcessTypeName & ".png")
+            SetStepImage(DecryptClass.Decrypt_Img(filePath & (ImgNum + 1).ToString & ProcessTypeName & ".png"))
             If ImgNum = 6 Then
                 Button2.Enabled = False
             Else
@@ -370,7 +370,7 @@ Public Class ProcessForm
             ImgNum = CInt(c.Tag) - 5
 
             c.BackColor = Color.DeepSkyBlue
-            PictureBox1.Image = DecryptClass.Decrypt_Img(filePath & (ImgNum + 1).ToString & ProcessTypeName & ".png")
+            SetStepImage(DecryptClass.Decrypt_Img(filePath & (ImgNum + 1).ToString & ProcessTypeName & ".png"))
             If ImgNum = 6 Then
                 Button2.Enabled = False
             Else
@@ -393,6 +393,12 @@ Public Class ProcessForm
         Dim backRef As String = IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location) & "\Resources\" & name & ".png"
         Return backRef
     End Function
+
+    Private Sub SetStepImage(ByVal img As Image)
+        Dim old As Image = PictureBox1.Image
+        PictureBox1.Image = img
+        If old IsNot Nothing Then old.Dispose()
+    End Sub
 
     Private Sub PictureBox1_MouseDown(sender As Object, e As MouseEventArgs) Handles PictureBox1.MouseDown
         ' The picture box holds mouse capture after MouseDown; it is released so the system move
