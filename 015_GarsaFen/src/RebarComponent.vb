@@ -121,9 +121,10 @@ Public Class RebarComponent
                 GeometryClass.UpdateIds(doc, hostElem, fname, Group.Id, fname)
             End If
         Catch ex As Exception
+            If T.GetStatus() = TransactionStatus.Started Then T.RollBack()
             MsgBox("成组异常", , "异常")
         Finally
-            T.Commit()
+            If T.GetStatus() = TransactionStatus.Started Then T.Commit()
         End Try
     End Sub
 
@@ -254,9 +255,10 @@ Public Class RebarComponent
                 flag = True
             End If
         Catch ex As Exception
+            If T.GetStatus() = TransactionStatus.Started Then T.RollBack()
             MsgBox("成组异常", , "异常")
         Finally
-            T.Commit()
+            If T.GetStatus() = TransactionStatus.Started Then T.Commit()
         End Try
         Return flag
     End Function
