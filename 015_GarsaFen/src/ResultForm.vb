@@ -121,7 +121,7 @@ Public Class ResultForm
 
 
                 Dim l1 = RevitGeometryLib.GeometryGraphy.GetLocationCurve(elem)
-                If l1.GetEndPoint(0).Z > wallbase OrElse l1.GetEndPoint(0).Z > wallbase Then
+                If l1.GetEndPoint(0).Z > wallbase OrElse l1.GetEndPoint(1).Z > wallbase Then
                     ElemGrid.Rows.Item(i).Cells(4).Value = strMsg2
                     ElemGrid.Rows.Item(i).Cells(5).Value = "删除"
                 Else
