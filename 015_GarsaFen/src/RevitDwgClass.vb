@@ -186,7 +186,7 @@ Public Class RevitDwgClass
         End If
         ' X and Y come from the import origin and Z from the level elevation. Text corners take
         ' their Z from here.
-        m_Offset = New XYZ(ImportElem.GetTransform().Origin.X, ImportElem.GetTransform().Origin.Y, level.Elevation)
+        m_Offset = New XYZ(ImportElem.GetTransform().Origin.X, ImportElem.GetTransform().Origin.Y, If(level Is Nothing, ImportElem.GetTransform().Origin.Z, level.Elevation))
         ' AngleTo is unsigned (0 to π), so a clockwise and a counter-clockwise rotation give the
         ' same value.
         m_Angle = ImportElem.GetTransform().BasisX.AngleTo(XYZ.BasisX)
@@ -446,11 +446,11 @@ Public Class RevitDwgClass
 
         End If
         Dim image = CADImport.CADImage.CreateImageByExtension(path)
-        image.LoadFromFile(path)
         If image Is Nothing Then
             MsgBox("链接CAD文件源文件丢失需要重新载入！", vbOKOnly, "提示：")
             Throw New Exception("链接CAD文件源文件丢失需要重新载入！")
         End If
+        image.LoadFromFile(path)
         If image.CurrentLayout.Count = 0 Then
             Return
         End If
@@ -630,15 +630,15 @@ Public Class RevitDwgClass
     ''' <summary>
     ''' Maps a text's point and top-left corner from block space into the insert's space and adds
     ''' the insert angle. For example, with angle 0, scale (2,2), block base (0,0) and insert point
-    ''' (100,50), the point (10,0) becomes (20,0). Then ((20+100)*2, (0+50)*2) = (240,100).
+    ''' (100,50), the point (10,0) becomes (20,0). Then (20+100, 0+50) = (120,50).
     ''' </summary>
     Private Shared Sub TransInsert(ByRef txtdata As TextData, ByVal Angle As Double, ByVal insertPt As CADImport.DPoint, ByVal scalePt As CADImport.DPoint, ByVal blockPt As CADImport.DPoint, ByVal blcokscalePt As CADImport.DPoint)
         If Not txtdata Is Nothing Then
             Dim lPtDown As New CadLib.PointDouble(txtdata.Point.X, txtdata.Point.Y)
             RoatScalPt(lPtDown, Angle, scalePt.X, scalePt.Y,
                        New CadLib.PointDouble(blockPt.X, blockPt.Y))
-            lPtDown.X = (lPtDown.X - blockPt.X + insertPt.X) * scalePt.X
-            lPtDown.Y = (lPtDown.Y - blockPt.Y + insertPt.Y) * scalePt.Y
+            lPtDown.X = lPtDown.X - blockPt.X + insertPt.X
+            lPtDown.Y = lPtDown.Y - blockPt.Y + insertPt.Y
 
             lPtDown = GraphicsMathLib.ComponentMath.PointDoubleToXYZ(lPtDown)
             txtdata.Point = New XYZ(lPtDown.X, lPtDown.Y, txtdata.Point.Z)
@@ -646,8 +646,8 @@ Public Class RevitDwgClass
             Dim lPt As New CadLib.PointDouble(txtdata.TopLeftPt.X, txtdata.TopLeftPt.Y)
             RoatScalPt(lPt, Angle, scalePt.X, scalePt.Y,
                        New CadLib.PointDouble(blockPt.X, blockPt.Y))
-            lPt.X = (lPt.X - blockPt.X + insertPt.X) * scalePt.X
-            lPt.Y = (lPt.Y - blockPt.Y + insertPt.Y) * scalePt.Y
+            lPt.X = lPt.X - blockPt.X + insertPt.X
+            lPt.Y = lPt.Y - blockPt.Y + insertPt.Y
             lPt = GraphicsMathLib.ComponentMath.PointDoubleToXYZ(lPt)
 
             txtdata.TopLeftPt = New XYZ(lPt.X, lPt.Y, txtdata.TopLeftPt.Z)
