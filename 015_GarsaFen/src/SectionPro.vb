@@ -291,6 +291,8 @@ Public Class SectionPro
         For Each c In cvals
             ' Each region has its own Try, so one region that fails to build does not stop the
             ' others.
+            Dim st = New SubTransaction(doc)
+            st.Start()
             Try
                 '删除重叠施工段
                 Dim zhishis = GetRevitElementClass.GetElementByClassName(doc, "施工段")
@@ -335,7 +337,10 @@ Public Class SectionPro
                 If Not floorpl Is Nothing AndAlso floorpl.IsValidObject Then
                     floorlist.Add(floorpl)
                 End If
+                st.Commit()
             Catch ex As Exception
+                st.RollBack()
+                MsgBox("施工段创建失败：" & ex.Message, , "提示")
             End Try
         Next
         ts.Commit()
@@ -361,9 +366,11 @@ Public Class SectionPro
             ' Order numbers are rewritten as 1..n in display order, which closes gaps left by
             ' delete, copy or move. For example, orders 1, 3, 4 become 1, 2, 3.
             RevitDBOClass.SetPropertyValue(sectionprojectlist(i), "顺序号", (i + 1).ToString(), doc)
-            spf.TypeGrid.Rows.Insert(i)
-            spf.TypeGrid.Rows(i).Cells(0).Value = sectionprojectlist(i).Id.ToString()
-            spf.TypeGrid.Rows(i).Cells(1).Value = sectionprojectlist(i).Name
+            ' A skipped name leaves fewer rows than i, so the new row goes at the end.
+            Dim row_i As Integer = spf.TypeGrid.Rows.Count
+            spf.TypeGrid.Rows.Insert(row_i)
+            spf.TypeGrid.Rows(row_i).Cells(0).Value = sectionprojectlist(i).Id.ToString()
+            spf.TypeGrid.Rows(row_i).Cells(1).Value = sectionprojectlist(i).Name
             m_TypeIdColl.Add(sectionprojectlist(i).Id, sectionprojectlist(i).Name)
         Next
         m_bCellValueChangedMsg = True
@@ -487,9 +494,9 @@ Public Class SectionPro
         If spf.TypeGrid.SelectedRows.Count = 0 Then
             Return
         End If
-        ' Instances are matched to the selected type by Ceiling element name against the type
+        ' Instances are matched to the selected type by Floor element name against the type
         ' name shown in the grid.
-        Dim fec = New FilteredElementCollector(doc).OfClass(GetType(Ceiling))
+        Dim fec = New FilteredElementCollector(doc).OfClass(GetType(Floor))
         Dim ei = fec.ToElements().Where(Function(elem) elem.Name = CStr(spf.TypeGrid.SelectedRows(0).Cells(1).Value)).Select(Function(elem) elem)
         Dim dia As TaskDialogResult = TaskDialogResult.None '在循环外声明一个返回值
         If Not ei Is Nothing AndAlso ei.ToList().Count <> 0 Then
@@ -639,6 +646,7 @@ Public Class SectionPro
             Exit Sub
         End If
         m_SelectTypeId = New ElementId(CInt(spf.TypeGrid.SelectedRows(0).Cells(0).Value))
+        m_ChangeType = m_SelectTypeId
 
         '--显示属性
         If m_bShowProperty Then
@@ -674,6 +682,8 @@ Public Class SectionPro
         ' The placement request only runs after this command returns, so the work after
         ' drawing is done in two steps. DocumentChanged arms IdleFlag once and then
         ' unsubscribes itself. IdlingHandler does nothing until that flag is set.
+        RemoveHandler m_app.Idling, AddressOf IdlingHandler
+        RemoveHandler m_app.Application.DocumentChanged, AddressOf DocumentChangedForSomething
         AddHandler m_app.Idling, AddressOf IdlingHandler
         AddHandler m_app.Application.DocumentChanged, AddressOf DocumentChangedForSomething
     End Sub
@@ -711,6 +721,7 @@ Public Class SectionPro
         End If
         ' After one pass over the new instances the handler unsubscribes, so the offset is
         ' applied once per drawing session.
+        IdleFlag = False
         RemoveHandler uiapp.Idling, AddressOf IdlingHandler
     End Sub
 

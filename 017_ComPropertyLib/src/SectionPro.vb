@@ -421,9 +421,11 @@ Public Class SectionPro
                 ' Rewrites 顺序号 as the display position, so stored numbers such as 2, 5, 9 become
                 ' 1, 2, 3. This write is why the refresh needs a transaction.
                 RevitDBOClass.SetPropertyValue(elements(i), "顺序号", (i + 1).ToString, m_doc)
-                spf.TypeGrid.Rows.Insert(i)
-                spf.TypeGrid.Rows(i).Cells(0).Value = elements(i).Id.ToString
-                spf.TypeGrid.Rows(i).Cells(1).Value = elements(i).Name
+                ' A skipped name leaves fewer rows than i, so the new row goes at the end.
+                Dim row_i As Integer = spf.TypeGrid.Rows.Count
+                spf.TypeGrid.Rows.Insert(row_i)
+                spf.TypeGrid.Rows(row_i).Cells(0).Value = elements(i).Id.ToString
+                spf.TypeGrid.Rows(row_i).Cells(1).Value = elements(i).Name
                 m_TypeIdColl.Add(elements(i).Id, elements(i).Name)
             End If
         Next
@@ -671,6 +673,7 @@ Public Class SectionPro
         If spf.TypeGrid.SelectedRows(0).Cells(0).Value Is Nothing Then Exit Sub
 
         m_SelectTypeId = New ElementId(CType(spf.TypeGrid.SelectedRows(0).Cells(0).Value, Integer))
+        m_ChangeType = m_SelectTypeId
         If m_bShowProperty Then
             ReadOtherProperty()
         End If
@@ -856,7 +859,7 @@ Public Class SectionPro
         ReadOtherProperty()
     End Sub
     Private Sub Pgc_CellValueChanged(e As DevExpress.XtraVerticalGrid.Events.CellValueChangedEventArgs)
-        ' Edits apply to m_ChangeType, the type set when the grid selection was last refreshed.
+        ' Edits apply to m_ChangeType, the selected type.
         If m_ChangeType Is Nothing Then Exit Sub
         Dim tran As New Transaction(m_doc, "ChangeProperty")
         tran.Start()
