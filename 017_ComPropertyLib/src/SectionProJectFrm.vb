@@ -37,6 +37,7 @@ Public Class SectionProJectFrm
         ' a command name on the handler and raises the external event. Revit runs the handler
         ' later, not during this call.
         m_Handler.m_TypeIdColl = New Collection
+        m_TypeIdColl = New Collection
         m_Handler.specialtyTypes = types
         m_bCellValueChangedMsg = True
         m_Handler.m_bCellValueChangedMsg = True
@@ -82,15 +83,17 @@ Public Class SectionProJectFrm
         Tran.Start()
         ' Order numbers are rewritten to run 1, 2, 3 in list order, which closes gaps: stored 1,
         ' 3, 4 become 1, 2, 3. This needs the open transaction.
+        Dim row_i As Integer = 0
         For ty_i As Integer = 0 To typelist.Count - 1
             ' m_TypeIdColl is keyed by name. A type whose name is already listed is skipped and
             ' keeps its old order number.
             If Me.m_TypeIdColl.Contains(typelist.Item(ty_i).Name) Then Continue For
             RevitLibIxreVik.RevitDBOClass.SetPropertyValue(typelist.Item(ty_i), "顺序号", (ty_i + 1).ToString, doc)
-            TypeGrid.Rows.Insert(ty_i, New Object() {})
-            TypeGrid.Rows(ty_i).Cells(0).Value = CStr(typelist.Item(ty_i).Id.ToString)
-            TypeGrid.Rows(ty_i).Cells(1).Value = typelist.Item(ty_i).Name
+            TypeGrid.Rows.Insert(row_i, New Object() {})
+            TypeGrid.Rows(row_i).Cells(0).Value = CStr(typelist.Item(ty_i).Id.ToString)
+            TypeGrid.Rows(row_i).Cells(1).Value = typelist.Item(ty_i).Name
             m_TypeIdColl.Add(typelist.Item(ty_i).Id, typelist.Item(ty_i).Name)
+            row_i += 1
         Next
         m_bCellValueChangedMsg = True
         If Not m_SelectTypeId Is Nothing Then
