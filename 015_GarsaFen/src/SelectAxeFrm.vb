@@ -124,6 +124,10 @@ Public Class SelectAxeFrm
         list = New List(Of CurveArray)
         '首先获取到轴网点，组成闭合区域，确认各个角点的坐标 
         Dim Level As Level = doc.ActiveView.GenLevel
+        If Level Is Nothing Then
+            MsgBox("当前视图没有关联标高，请在平面视图中进行布置！", , "提示")
+            Return
+        End If
         For Each ele As Element In eles
             If ele.GetType() = GetType(Grid) Then
                 Dim gr As Grid = ele
