@@ -87,8 +87,8 @@ Public Class SelectElementFromTagClass
             Dim newCurve As Curve = curve.CreateTransformed(trf)
             midCurveA.Append(newCurve)
         Next
-        ' The height is fixed at 5000 mm: 5000 / 304.8 ≈ 16.40 ft.
-        Dim newfly As Family = NewBlendFamily(m_activeDoc, m_app, newCurveA, midCurveA, 5000 / 304.8, "zzz")
+        ' The height is passed through in internal units (feet).
+        Dim newfly As Family = NewBlendFamily(m_activeDoc, m_app, newCurveA, midCurveA, height, "zzz")
         If newfly Is Nothing Then Exit Sub
         Dim flyList As List(Of Element) = (RevitVersionClass.GetFamilySymbols(newfly))
         ' This takes the first type, so the loaded family must have at least one.
@@ -177,10 +177,8 @@ Public Class SelectElementFromTagClass
                     Dim newCurve As Curve = curve.CreateTransformed(trf)
                     newcurveArray.Append(newCurve)
                 Next
-                For Each curve As Curve In curveArray
-                    ' This appends the untranslated curves after the translated ones, so this
-                    ' profile holds both copies of the outline.
-                    newcurveArray.Append(curve)
+                For Each curve As Curve In newcurveArray
+                    ' The top profile is the translated outline raised by 1 mm.
                     Dim moveh As Double = 1 / 304.8
                     Dim trf As Transform = Transform.CreateTranslation(New XYZ(0, 0, moveh))
                     Dim newCurve As Curve = curve.CreateTransformed(trf)
@@ -190,12 +188,14 @@ Public Class SelectElementFromTagClass
 
                 Dim matIdparameter As Parameter = blend.Parameter(BuiltInParameter.MATERIAL_ID_PARAM)
                 matIdparameter.[Set](mId)
-                Dim heightParameter As Parameter = blend.Parameter(BuiltInParameter.EXTRUSION_END_PARAM)
+                Dim heightParameter As Parameter = blend.Parameter(BuiltInParameter.BLEND_END_PARAM)
                 heightParameter.[Set](height)
             Next
 
         Catch ex As Exception
-
+            t.RollBack()
+            famDoc.Close(False)
+            Return Nothing
         End Try
 
         t.Commit()
@@ -266,18 +266,20 @@ Public Class SelectElementFromTagClass
             Dim p As Plane = RevitVersionClass.NewPlane(XYZ.BasisZ, XYZ.Zero)
             Dim sp As SketchPlane = SketchPlane.Create(famDoc, p)
             ' NewBlend takes the top profile first and the base profile second.
-            ' EXTRUSION_END_PARAM then sets the height of the top profile.
+            ' BLEND_END_PARAM then sets the height of the top profile.
             Dim blend As Autodesk.Revit.DB.Blend = famDoc.FamilyCreate.NewBlend(True, curveArrayTop, curveArrayBottom, sp)
 
             Dim matIdparameter As Parameter = blend.Parameter(BuiltInParameter.MATERIAL_ID_PARAM)
             matIdparameter.[Set](mId)
-            Dim heightParameter As Parameter = blend.Parameter(BuiltInParameter.EXTRUSION_END_PARAM)
+            Dim heightParameter As Parameter = blend.Parameter(BuiltInParameter.BLEND_END_PARAM)
             heightParameter.[Set](height)
 
             ' This adds a type named "TF" so the loaded family has a type to place.
             Dim fmg As FamilyType = famDoc.FamilyManager.NewType("TF")
         Catch ex As Exception
-
+            t.RollBack()
+            famDoc.Close(False)
+            Return Nothing
         End Try
 
         t.Commit()
@@ -319,12 +321,15 @@ Public Class SelectElementFromTagClass
         tran.Start()
         ' CreateText truncates any existing file, so the shared parameter file starts empty on
         ' every call.
-        Dim fs As StreamWriter = File.CreateText("C:\Users\designer\Desktop\RevitParameters.txt")
+        Dim paraFilePath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), "RevitParameters.txt")
+        Dim fs As StreamWriter = File.CreateText(paraFilePath)
         fs.Close()
-        m_app.SharedParametersFilename = "C:\Users\designer\Desktop\RevitParameters.txt"
+        m_app.SharedParametersFilename = paraFilePath
         Dim defFile As DefinitionFile = m_app.OpenSharedParameterFile
         If defFile Is Nothing Then
             MsgBox("打开失败。", vbOKOnly, "提示")
+            tran.RollBack()
+            Exit Sub
         End If
 
         Dim dgs As DefinitionGroups = defFile.Groups
@@ -445,9 +450,8 @@ Public Class SelectElementFromTagClass
         Dim fillPatternColl As IList(Of Element) = (New FilteredElementCollector(m_activeDoc)).OfClass(GetType(FillPatternElement)).ToElements
         Dim fillPatterEle As Element = Nothing
         For n As Integer = 0 To fillPatternColl.Count - 1
-            ' The first fill pattern whose name contains this text is used as the solid fill
-            ' for both cut and projection.
-            If fillPatternColl(n).Name.Contains("实体填充") Then
+            ' The first solid fill pattern is used for both cut and projection.
+            If CType(fillPatternColl(n), FillPatternElement).GetFillPattern().IsSolidFill Then
                 fillPatterEle = fillPatternColl(n)
                 Exit For
             End If
