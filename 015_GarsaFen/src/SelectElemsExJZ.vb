@@ -48,10 +48,9 @@ Public Class SelectElemsExJZ
         LevelLst = RevitLibIxreVik.RevitFloorClass.GetFloorLevels(m_activeDoc)
 
         frm.Init(m_activeDoc, m_app, LevelLst)
-        Dim mainWindowHandle = System.Diagnostics.Process.GetCurrentProcess.MainWindowHandle
         ' Modeless and owned by the host main window. Execute returns while the form stays
         ' open.
-        frm.Show(System.Windows.Forms.Control.FromHandle(mainWindowHandle))
+        frm.Show(New PeltaTia.WindowsHandler())
         Return Autodesk.Revit.UI.Result.Succeeded
 
 
