@@ -323,7 +323,7 @@ Public Class SelectElemsForm
                             m_taes.Add(tag)
                         End If
                     Else
-                        _listResult.Add(New TreeNodeItem(sy.Id.IntegerValue, 0, sy.Name + "(" + elemList.Count.ToString + ")", 0))
+                        _listResult.Add(New TreeNodeItem(sy.Id.IntegerValue, 0, sy.Name, 0))
                         Dim tag As New TypeAndELems
                         tag.TypeID = sy.Id.IntegerValue
                         Dim eids As New List(Of Integer)
