@@ -154,7 +154,7 @@ Partial Class SelectLevelForm
         '
         'SelectLevelForm
         '
-        Me.AcceptButton = Me.BtnCancel
+        Me.AcceptButton = Me.BtnOk
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
         Me.ClientSize = New System.Drawing.Size(216, 431)
         Me.Controls.Add(Me.Panel1)
