@@ -61,6 +61,7 @@ Public Class SetColumnEx
             Next
         End If
         Dim trans As Transaction = New Transaction(m_doc, "SetZS")
+        Try
         trans.Start()
 
         Dim deleteMembalance As List(Of ElementId) = New List(Of ElementId)()
@@ -160,18 +161,18 @@ Public Class SetColumnEx
                                             If (curveWallItem.Distance(arcPoint1) > 0.001) Then
                                                 Dim arcSplit As Arc
                                                 If arcPoint1.DistanceTo(pointWallOne) > arcPoint1.DistanceTo(pointWallTwo) Then
-                                                    arcSplit = Arc.Create(arcPoint1, pointWallTwo, arcCurve.Center)
+                                                    arcSplit = Arc.Create(arcPoint1, pointWallTwo, PointOnArc(arcCurve, arcPoint1, pointWallTwo))
                                                 Else
-                                                    arcSplit = Arc.Create(arcPoint1, pointWallOne, arcCurve.Center)
+                                                    arcSplit = Arc.Create(arcPoint1, pointWallOne, PointOnArc(arcCurve, arcPoint1, pointWallOne))
                                                 End If
                                                 memberCurves.Add(arcSplit)
                                             End If
                                             If (curveWallItem.Distance(arcPoint2) > 0.001) Then
                                                 Dim arcSplit As Arc
                                                 If (arcPoint2.DistanceTo(pointWallOne) > arcPoint2.DistanceTo(pointWallTwo)) Then
-                                                    arcSplit = Arc.Create(pointWallTwo, arcPoint2, arcCurve.Center)
+                                                    arcSplit = Arc.Create(pointWallTwo, arcPoint2, PointOnArc(arcCurve, pointWallTwo, arcPoint2))
                                                 Else
-                                                    arcSplit = Arc.Create(pointWallOne, arcPoint2, arcCurve.Center)
+                                                    arcSplit = Arc.Create(pointWallOne, arcPoint2, PointOnArc(arcCurve, pointWallOne, arcPoint2))
                                                 End If
                                                 memberCurves.Add(arcSplit)
                                             End If
@@ -313,7 +314,21 @@ Public Class SetColumnEx
         Next
 
         trans.Commit()
+        Catch
+            If trans.GetStatus() = TransactionStatus.Started Then
+                trans.RollBack()
+            End If
+            Throw
+        Finally
+            trans.Dispose()
+        End Try
     End Sub
+
+    Private Function PointOnArc(source As Arc, p1 As XYZ, p2 As XYZ) As XYZ
+        Dim t1 As Double = source.Project(p1).Parameter
+        Dim t2 As Double = source.Project(p2).Parameter
+        Return source.Evaluate((t1 + t2) / 2, False)
+    End Function
 
     ''' <summary>
     ''' Returns an existing type with the same class, category, name and family, or duplicates one.
