@@ -298,6 +298,7 @@ Public Class SetViewFrm
     End Sub
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+        Dim oldImg As System.Drawing.Image = Button1.BackgroundImage
         If btnStr = "展开" Then
             Dim strs As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location) & "\Resources\SetViewImage\收缩.png"
             Dim pics As System.Drawing.Image = System.Drawing.Image.FromFile(strs)
@@ -311,6 +312,7 @@ Public Class SetViewFrm
             btnStr = "展开"
             TreeView1.CollapseAll()
         End If
+        If oldImg IsNot Nothing Then oldImg.Dispose()
     End Sub
 
     Private Sub SetViewFrm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
