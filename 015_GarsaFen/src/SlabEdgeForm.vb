@@ -140,6 +140,7 @@ Public Class SlabEdgeForm
             peids = m_fuiApp.ActiveUIDocument.Selection.PickObjects(ObjectType.Element, New FloorSelectFilter2, "选择板")
 
         Catch ex As System.Exception
+            WindowState = FormWindowState.Normal
             Return
         End Try
 
@@ -154,8 +155,9 @@ Public Class SlabEdgeForm
         If eleList.Count < 2 Then
             MessageBox.Show("请选择两块类型相同的板", "提示")
             ' The recursive call prompts again and fills the shared eleList. On return this call
-            ' carries on to the checks below with that list.
+            ' ends, since the recursive call has already run the checks below.
             ReSel2(ischeck)
+            Return
         End If
         If ischeck Then
             ' CheckFloors sets m_funName and the title from the category of the last floor in the
@@ -176,6 +178,7 @@ Public Class SlabEdgeForm
 
             End If
             ReSel2(ischeck)
+            Return
         End If
         WindowState = FormWindowState.Normal
 
@@ -1019,7 +1022,7 @@ Public Class SlabEdgeForm
         End If
     End Sub
 
-    Private Sub txtTopEqualAng_Leave(sender As Object, e As EventArgs) Handles txtUnEqualAng.Leave
+    Private Sub txtTopEqualAng_Leave(sender As Object, e As EventArgs) Handles txtTopEqualAng.Leave
         Dim strText As String = "90"
         If sender Is Nothing Then
             Return
