@@ -79,9 +79,8 @@ Public Class SplitFloorClass
             Dim curArrArrHole As New CurveArrArray()
             Dim geoList As List(Of Face) = GeometryClass.GetUFaceFromInstance1(m_activeDoc, m_app, elem)
             If geoList Is Nothing OrElse geoList.Count = 0 Then
-                ' This ends the command for all remaining elements, and the deletion pass at the
-                ' end is not reached.
-                Return Result.Succeeded
+                ' This skips the element, which is kept and not queued for deletion.
+                Continue For
             End If
             ' The normal is sampled at the face centre; an angle of 0 or pi means a horizontal
             ' face, anything else means a sloped slab.
@@ -196,12 +195,9 @@ Public Class SplitFloorClass
                     End If
                 Next
                 trans.Start()
-                If sketch.Size > 0 Then
-                    ' createFloors holds every slab made from this element so far, so each pass
-                    ' applies the sketch to all of them, not only the latest one.
-                    For i As Integer = 0 To createFloors.Count - 1
-                        GeometryClass.AddOpening(createFloors(i), list, sketch, m_activeDoc)
-                    Next
+                If sketch.Size > 0 AndAlso createFloor IsNot Nothing Then
+                    ' The sketch of this region is applied only to the slab made from this region.
+                    GeometryClass.AddOpening(createFloor, list, sketch, m_activeDoc)
                 End If
                 trans.Commit()
             Next
@@ -299,7 +295,8 @@ Public Class SplitFloorClass
             doc.Delete(elem.Id)
 
         Catch ex As Exception
-
+            trans.RollBack()
+            Return elem
         End Try
         trans.Commit()
         trans.Start()
@@ -322,7 +319,8 @@ Public Class SplitFloorClass
 
             End If
         Catch ex As Exception
-
+            trans.RollBack()
+            Throw
         End Try
         trans.Commit()
         Return create
