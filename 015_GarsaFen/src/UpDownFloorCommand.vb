@@ -37,7 +37,12 @@ Public Class UpDownFloorCommand
             ShowFloorConnectionMessage()
             Return Result.Failed
         End If
-        LoadFamily(doc)
+        Try
+            LoadFamily(doc)
+        Catch ex As Exception
+            message = ex.Message
+            Return Result.Failed
+        End Try
         '处理量模型
         Dim IsQuanliang As Boolean
         Dim form As New SlabEdgeForm
@@ -67,7 +72,7 @@ Public Class UpDownFloorCommand
     Private Sub LoadFamily(ByVal doc As Document)
 
         ' All three families load in one transaction; one failure rolls back every load, and the
-        ' form still opens.
+        ' form is not opened.
         Using ts As New Transaction(doc, "LoadFamily")
             ts.Start()
             Try
@@ -76,7 +81,7 @@ Public Class UpDownFloorCommand
                 GeometryClass.GetFamily(doc, "筏板三角形连接体")
             Catch ex As Exception
                 ts.RollBack()
-                Exit Sub
+                Throw
             End Try
             ts.Commit()
         End Using
