@@ -17,7 +17,7 @@ Public Class UpdateFlData
                     Else
                         ' This rejects fractions: for "2.5", CInt gives 2, the difference is 0.5,
                         ' so the message is shown.
-                        If Abs(CInt(TextBox1.Text) - TextBox1.Text) > 0 Then
+                        If CDbl(TextBox1.Text) > Integer.MaxValue OrElse Abs(CInt(TextBox1.Text) - TextBox1.Text) > 0 Then
                             MsgBox("请输入正整数高度！", , "提示")
                         Else
                             Me.DialogResult = Windows.Forms.DialogResult.OK
