@@ -123,7 +123,7 @@ Public Class UpdateProperty
         Dim xmlRootElem As Xml.XmlElement = doc.DocumentElement
 
         Dim GuidsXmlNodes As Xml.XmlNodeList = xmlRootElem.GetElementsByTagName("Guids")
-        If GuidsXmlNodes Is Nothing Then
+        If GuidsXmlNodes Is Nothing OrElse GuidsXmlNodes.Count = 0 Then
             Return
         End If
 
@@ -262,7 +262,7 @@ Public Class UpdateProperty
                     PValues.Add(realCZLX, "材质类型")
                 End If
 
-                Dim realSMX As String = preCZLX
+                Dim realSMX As String = twospreSM
                 If PValues.Contains("实密性") = False Then
                     PValues.Add(realSMX, "实密性")
                 End If
