@@ -39,9 +39,12 @@ Public Class RoomUpdater
         Dim doc As Document = data.GetDocument
         'Revit 修改
         If data.GetModifiedElementIds.Count <> 0 Then
-            ' An exception on any element ends the loop for every remaining id in this batch.
-            Try
-                For Each id As ElementId In data.GetModifiedElementIds
+            ' An exception on one element rolls back that element's changes, and the loop goes
+            ' on with the remaining ids in this batch.
+            For Each id As ElementId In data.GetModifiedElementIds
+                Dim st As New SubTransaction(doc)
+                Try
+                    st.Start()
                     Dim itemelement As Element = doc.GetElement(id)
                     Dim strWallIDArray As String = RevitLibIxreVik.RevitDBOClass.GetPropertyValue(itemelement, "装饰ID集合", doc)
 
@@ -148,10 +151,18 @@ Public Class RoomUpdater
                         ' room is skipped.
                         RevitLibIxreVik.RevitDBOClass.SetPropertyValue(itemelement, "面积", CType(itemelement, Room).Area.ToString, doc)
                     End If
-                Next
-            Catch ex As Exception
-
-            End Try
+                Catch ex As Exception
+                    If st.HasStarted() AndAlso Not st.HasEnded() Then
+                        st.RollBack()
+                    End If
+                    TaskDialog.Show("提示", ex.Message)
+                Finally
+                    If st.HasStarted() AndAlso Not st.HasEnded() Then
+                        st.Commit()
+                    End If
+                    st.Dispose()
+                End Try
+            Next
         End If
 
 

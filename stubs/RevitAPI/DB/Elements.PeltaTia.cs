@@ -86,6 +86,7 @@ namespace Autodesk.Revit.DB
         }
 
         public TransactionStatus GetStatus() => _status;
+        public bool HasStarted() => _status != TransactionStatus.Uninitialized;
         public bool HasEnded() => _status == TransactionStatus.Committed || _status == TransactionStatus.RolledBack;
         public void Dispose() { if (_status == TransactionStatus.Started && _doc.OpenTransaction == _owner) RollBack(); }
     }
