@@ -14,10 +14,9 @@ Public Class UserProbClass
     Public Function Execute(ByVal commandData As ExternalCommandData, ByRef message As String, ByVal elements As ElementSet) As Result Implements IExternalCommand.Execute
         Try
             Dim previewForm = New UserProbLib.Form1()
-            Dim formOwner As IntPtr = Process.GetCurrentProcess.MainWindowHandle
             ' Any exception from building or showing the form is displayed, and the command
             ' still reports success.
-            previewForm.Show(Control.FromHandle(formOwner))
+            previewForm.Show(New PeltaTia.WindowsHandler())
         Catch ex As Exception
             MsgBox(ex.Message, , "提示")
         End Try
