@@ -133,17 +133,19 @@ Public Class ViewRangeForm
                 RevitDBOClass.SetPropertyValue(viewPlan, "基础范围", viewRange3, doc)
                 mTran.Commit()
             End If
-            ' The stored text is "top;cut;btm; det". Field 0 is never read back, so top always
-            ' comes from the level gap. A value with fewer than four fields, or a non-integer
-            ' field, makes this throw.
+            ' The stored text is "top;cut;btm; det". Field 0 gives the top. A value with fewer
+            ' than four fields, or a non-integer field, makes this throw.
+            m_Handler.top1 = CInt(viewRange.Split(";"c)(0))
             m_Handler.cut1 = CInt(viewRange.Split(";"c)(1))
             m_Handler.btm1 = CInt(viewRange.Split(";"c)(2))
             m_Handler.det1 = CInt(viewRange.Split(";"c)(3))
 
+            m_Handler.top2 = CInt(viewRange2.Split(";"c)(0))
             m_Handler.cut2 = CInt(viewRange2.Split(";"c)(1))
             m_Handler.btm2 = CInt(viewRange2.Split(";"c)(2))
             m_Handler.det2 = CInt(viewRange2.Split(";"c)(3))
 
+            m_Handler.top3 = CInt(viewRange3.Split(";"c)(0))
             m_Handler.cut3 = CInt(viewRange3.Split(";"c)(1))
             m_Handler.btm3 = CInt(viewRange3.Split(";"c)(2))
             m_Handler.det3 = CInt(viewRange3.Split(";"c)(3))

@@ -45,4 +45,27 @@ Public Class ViewRangeCommandTests
             form.Dispose()
         End Try
     End Sub
+
+    <Test>
+    Public Sub ViewRange_ShowsTheStoredTopOfAPreset()
+        Dim data = Model()
+        Dim doc = data.Application.ActiveUIDocument.Document
+        Dim plan = doc.GetElement(New ElementId(22))
+        Call New ViewRangeClass().Execute(data, "", New ElementSet())
+        OpenFormsNow().OfType(Of ViewRangeForm)().Single().Close()
+        Using t As New Transaction(doc, "top")
+            t.Start()
+            RevitDBOClass.SetPropertyValue(plan, "门窗范围", "3300;2100;0;0", doc)
+            t.Commit()
+        End Using
+
+        Call New ViewRangeClass().Execute(data, "", New ElementSet())
+        Dim form = OpenFormsNow().OfType(Of ViewRangeForm)().Single()
+        Try
+            Assert.That(form.Controls.Find("TextBox1_1", True).Single().Text, [Is].EqualTo("3300"))
+        Finally
+            form.Close()
+            form.Dispose()
+        End Try
+    End Sub
 End Class
