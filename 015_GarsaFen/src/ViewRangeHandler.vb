@@ -53,11 +53,12 @@ Public Class ViewRangeHandler
 
             End Select
         Catch ex As Exception
-
+            trans.RollBack()
+            TaskDialog.Show("提示", ex.Message)
         Finally
-            ' Commit also runs after a caught exception, so steps that finished before the
-            ' failure are kept.
-            trans.Commit()
+            ' Commit runs only when no step failed; after a caught exception the
+            ' transaction has already been rolled back.
+            If trans.GetStatus() = TransactionStatus.Started Then trans.Commit()
         End Try
     End Sub
 
