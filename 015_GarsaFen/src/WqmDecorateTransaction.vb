@@ -182,11 +182,17 @@ Public Class WqmDecorateTransaction
                         End If
 
                     Catch ex As Exception
+                        tran.RollBack()
                         MsgBox("重命名出现异常", , "提示")
+                        ' The old name is put back with CellValueChanged muted, so it is not sent
+                        ' as a new rename.
+                        Me.ZsForm.m_bCellValueChangedMsg = False
+                        Me.ZsForm.TypeGrid.Rows(Me.changeCell.RowIndex).Cells(1).Value = Me.ZsForm.m_oldValue
+                        Me.ZsForm.m_bCellValueChangedMsg = True
                     Finally
-                        ' The commit runs even when the rename throws; the error is only reported
-                        ' by a message box.
-                        tran.Commit()
+                        ' The commit runs only when the rename did not throw; a failed rename is
+                        ' rolled back and the old name restored in the grid.
+                        If tran.GetStatus() = TransactionStatus.Started Then tran.Commit()
                     End Try
 
                 End If
@@ -195,8 +201,8 @@ Public Class WqmDecorateTransaction
         Else
             tx = New Transaction(Me.doc, "Extend Property")
             tx.Start()
+            Dim propName As String = ""
             Try
-                Dim propName As String = ""
                 ' Column headers map to stored property names: 依附材质 to 依附墙体材质 and 依附基层 to 保温基层.
                 ' Any other header leaves propName empty.
                 Dim headerText As String = ZsForm.TypeGrid.Columns(Me.changeCell.ColumnIndex).HeaderText
@@ -211,10 +217,15 @@ Public Class WqmDecorateTransaction
                 Dim propValue As String = CStr(Me.ZsForm.TypeGrid.Rows(Me.changeCell.RowIndex).Cells(Me.changeCell.ColumnIndex).Value)
                 RevitLibIxreVik.RevitDBOClass.SetPropertyValue(elem, propName, propValue, doc)
             Catch ex As Exception
+                tx.RollBack()
                 MsgBox("修改属性出错", , "提示")
+                ' The stored value is put back with CellValueChanged muted, so it is not written again.
+                Me.ZsForm.m_bCellValueChangedMsg = False
+                Me.ZsForm.TypeGrid.Rows(Me.changeCell.RowIndex).Cells(Me.changeCell.ColumnIndex).Value = RevitLibIxreVik.RevitDBOClass.GetPropertyValue(elem, propName, doc)
+                Me.ZsForm.m_bCellValueChangedMsg = True
             Finally
-                ' The commit runs even when setting the value throws.
-                tx.Commit()
+                ' The commit runs only when setting the value did not throw.
+                If tx.GetStatus() = TransactionStatus.Started Then tx.Commit()
             End Try
         End If
     End Sub
