@@ -196,9 +196,9 @@ Public Class ZQSJCClass
         End If
         Dim mtrans As New Transaction(m_activeDoc, "ZQSJC")
         mtrans.Start()
-        ' The new value is measured from level0's elevation. Example: level0 at 0 and a base top
-        ' at -1.5 give -1.5.
-        Dim new_offset As Double = down_up_z - level0.Elevation
+        ' The new value is measured from the column's base level elevation. Example: base level at
+        ' 0 and a base top at -1.5 give -1.5.
+        Dim new_offset As Double = down_up_z - baseLevel.Elevation
         elem.Parameter(BuiltInParameter.FAMILY_BASE_LEVEL_OFFSET_PARAM).Set(new_offset)
         mtrans.Commit()
 
@@ -269,7 +269,7 @@ Public Class ZQSJCClass
                     Dim isInsert As Boolean = False
                     Dim insertIndex As Integer = 0
                     For Each oldCi As Integer In indexs
-                        Dim pt1 = GeometryGraphy.GetCenterPtForCurve(resetD_curves(indexs(oldCi)))
+                        Dim pt1 = GeometryGraphy.GetCenterPtForCurve(resetD_curves(oldCi))
                         Dim dis As Double = wallPt.DistanceTo(pt1)
                         If centerDis < dis Then
                             isInsert = True
@@ -516,6 +516,7 @@ Public Class ZQSJCClass
             Dim ufaces_1 As List(Of PlanarFace) = GeometryClass.GetUFaceFromInstance(m_activeDoc, m_app, base)
 
             If ufaces_1.Count = 0 Then
+                t.RollBack()
                 Continue For
             End If
             Dim pface_1 As Face = ufaces_1(0)
@@ -610,10 +611,10 @@ Public Class ZQSJCClass
         ' Vertical probes at both ends of baseCrPt run down to 40.5 below the base level; the
         ' highest hit on each probe is the base top at that end.
         Dim stpt As New XYZ(baseCrPt.GetEndPoint(0).X, baseCrPt.GetEndPoint(0).Y, baseLevel.Elevation - 40.5)
-        Dim stpt_1 As New XYZ(baseCrPt.GetEndPoint(0).X, baseCrPt.GetEndPoint(0).Y, baseLevel.Elevation + baseOffset + oldOffset)
+        Dim stpt_1 As New XYZ(baseCrPt.GetEndPoint(0).X, baseCrPt.GetEndPoint(0).Y, baseLevel.Elevation + baseOffset)
         Dim ln1 As Line = GeometryClass.CreateLine(stpt_1, stpt)
         Dim ept As New XYZ(baseCrPt.GetEndPoint(1).X, baseCrPt.GetEndPoint(1).Y, baseLevel.Elevation - 40.5)
-        Dim ept_1 As New XYZ(baseCrPt.GetEndPoint(1).X, baseCrPt.GetEndPoint(1).Y, baseLevel.Elevation + baseOffset + oldOffset)
+        Dim ept_1 As New XYZ(baseCrPt.GetEndPoint(1).X, baseCrPt.GetEndPoint(1).Y, baseLevel.Elevation + baseOffset)
         Dim ln2 As Line = GeometryClass.CreateLine(ept_1, ept)
 
         Dim stZ As Double = -9999

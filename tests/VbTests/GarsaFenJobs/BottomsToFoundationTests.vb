@@ -14,8 +14,9 @@ Imports VbTests.RevitModels
 <TestFixture, Apartment(Threading.ApartmentState.STA)>
 Public Class BottomsToFoundationTests
     ''' <summary>Frame column 11 on F1 over a strip foundation 500 mm thick, whose top is 4000 mm below F1 (under a wall
-    ''' from there up to F1); frame column 12 far from it.</summary>
-    Private Shared Function Model() As Document
+    ''' from there up to F1); frame column 12 far from it. With column11OnF2, column 11 stands in the same place but is
+    ''' measured from F2 (its base 3000 below F2).</summary>
+    Private Shared Function Model(Optional column11OnF2 As Boolean = False) As Document
         Dim doc As Document = Open(
             <Model version="2019">
                 <Level id="2" name="F1" elevation="0"/>
@@ -27,7 +28,7 @@ Public Class BottomsToFoundationTests
                 <Family id="9" name="矩形柱" category="OST_StructuralColumns">
                     <Symbol id="10" name="400x400"><Param name="b" type="Length" value="400"/><Param name="h" type="Length" value="400"/></Symbol>
                 </Family>
-                <Column id="11" symbol="10" at="0,0,0" rotation="0" baseLevel="2" baseOffset="0" topLevel="3" topOffset="0"/>
+                <Column id="11" symbol="10" at="0,0,0" rotation="0" baseLevel=<%= If(column11OnF2, 3, 2) %> baseOffset=<%= If(column11OnF2, -3000, 0) %> topLevel="3" topOffset="0"/>
                 <Column id="12" symbol="10" at="20000,0,0" rotation="0" baseLevel="2" baseOffset="0" topLevel="3" topOffset="0"/>
             </Model>)
         ShippedPropertyClasses(doc)
@@ -62,6 +63,23 @@ Public Class BottomsToFoundationTests
     <Test>
     Public Sub BottomsToFoundation_ZQSJCLowersTheColumnOverTheFoundation()
         Dim doc = Model()
+        ResetColumnsByZQSJC(doc, 11, 12)
+        Dim baseOffset = Function(id As Integer) doc.GetElement(New ElementId(id)).Parameter(BuiltInParameter.FAMILY_BASE_LEVEL_OFFSET_PARAM).AsDouble() / Mm
+        Assert.That(baseOffset(11), [Is].EqualTo(-4000).Within(0.5))
+        Assert.That(baseOffset(12), [Is].EqualTo(0).Within(0.001))
+    End Sub
+
+    ''' <summary>The new base offset of a column measured from F2 is taken from F2, its own base level: the foundation's
+    ''' top (-4000) lies 7000 below F2.</summary>
+    <Test>
+    Public Sub BottomsToFoundation_ZQSJCMeasuresTheNewOffsetFromTheColumnsOwnBaseLevel()
+        Dim doc = Model(True)
+        ResetColumnsByZQSJC(doc, 11)
+        Assert.That(doc.GetElement(New ElementId(11)).Parameter(BuiltInParameter.FAMILY_BASE_LEVEL_OFFSET_PARAM).AsDouble() / Mm, [Is].EqualTo(-7000).Within(0.5))
+    End Sub
+
+    ''' <summary>Runs ZQSJCClass's private method (see above) on the given columns.</summary>
+    Private Shared Sub ResetColumnsByZQSJC(doc As Document, ParamArray ids() As Integer)
         Dim ui As New UIApplication(doc.Application)
         Dim command As New ZQSJCClass()
         Dim flags = BindingFlags.NonPublic Or BindingFlags.Instance
@@ -71,13 +89,10 @@ Public Class BottomsToFoundationTests
         Dim lowest As Level = RevitFloorClass.GetFloorLevels(doc)(0)
         Dim reset = GetType(ZQSJCClass).GetMethod("ResetBaseOffsetParam_Column", flags)
         Using boxes As New MessageBoxWatcher()
-            For Each id In {11, 12}
+            For Each id In ids
                 reset.Invoke(command, {doc.GetElement(New ElementId(id)), lowest, New ComponentFunctionLib.CheckResult})
             Next
             Assert.That(boxes.Texts, [Is].Empty)
         End Using
-        Dim baseOffset = Function(id As Integer) doc.GetElement(New ElementId(id)).Parameter(BuiltInParameter.FAMILY_BASE_LEVEL_OFFSET_PARAM).AsDouble() / Mm
-        Assert.That(baseOffset(11), [Is].EqualTo(-4000).Within(0.5))
-        Assert.That(baseOffset(12), [Is].EqualTo(0).Within(0.001))
     End Sub
 End Class
