@@ -143,6 +143,9 @@ Public Class CutEventHandler
             tran.Commit()
         Catch ex As Exception
             tran.RollBack()
+            Pro.EndProgress()
+            MsgBox("连接失败：" & ex.Message, MsgBoxStyle.Critical, "提示")
+            Return
         End Try
         ' The elapsed time is read before EndProgress so the message does not depend on the
         ' form after it ends.
