@@ -75,9 +75,8 @@ Public Class ColumnAppCommon
         End If
         Dim msForm As New MisplacementForm
         msForm.InitTreeView(app.ActiveUIDocument, resultList)
-        ' The form is owned by the Revit main window handle and shown modeless.
-        Dim ptr As IntPtr = System.Diagnostics.Process.GetCurrentProcess.MainWindowHandle
-        msForm.Show(Control.FromHandle(ptr))
+        ' The form is owned by the Revit main window and shown modeless.
+        msForm.Show(New PeltaTia.WindowsHandler())
     End Sub
     ''' <summary>
     ''' 设置构件计算信息
@@ -307,7 +306,7 @@ Public Class ColumnAppCommon
                     curves.Add(l1)
                     Return
                 End If
-            ElseIf curve.Length - GeometryClass.CreateLine(line1.GetEndPoint(1), line2.GetEndPoint(1)).Length < 0.00263 Then
+            ElseIf Math.Abs(curve.Length - GeometryClass.CreateLine(line1.GetEndPoint(1), line2.GetEndPoint(1)).Length) < 0.00263 Then
                 If Math.Abs(curve.GetEndPoint(0).X - line1.GetEndPoint(0).X) < 0.001 AndAlso Math.Abs(curve.GetEndPoint(0).Y - line1.GetEndPoint(0).Y) < 0.001 AndAlso Math.Abs(curve.GetEndPoint(1).X - line2.GetEndPoint(0).X) < 0.001 AndAlso Math.Abs(curve.GetEndPoint(1).Y - line2.GetEndPoint(0).Y) < 0.001 Then
                     'remove curve
                     curves.Remove(curve)
@@ -320,8 +319,8 @@ Public Class ColumnAppCommon
                     Return
                 End If
             ElseIf (ret1 IsNot Nothing OrElse ret2 IsNot Nothing) Then
-                curves.Remove(curve)
                 If curve.GetType() Is GetType(Line) Then
+                    curves.Remove(curve)
                     If ret1 IsNot Nothing Then
                         Dim cL As Line = GeometryClass.CreateLine(curve.GetEndPoint(0), ret1(0).XYZPoint)
                         curves.Add(cL)
@@ -469,7 +468,7 @@ Public Class ColumnAppCommon
                     Return False
                 End If
             Else
-                Dim Abretfirst As Curve = GeometryMath.ExtendCurve(GeometryClass.CreateLine(New XYZ(wLocation.GetEndPoint(0).X, wLocation.GetEndPoint(0).Y, wLocation.GetEndPoint(0).Z), New XYZ(wLocation.GetEndPoint(1).X, wLocation.GetEndPoint(1).Y, wLocation.GetEndPoint(0).Z)), wall.Width, 2, -9999)
+                Dim Abretfirst As Curve = GeometryMath.ExtendCurve(GeometryClass.CreateLine(New XYZ(beamCurve.GetEndPoint(0).X, beamCurve.GetEndPoint(0).Y, wLocation.GetEndPoint(0).Z), New XYZ(beamCurve.GetEndPoint(1).X, beamCurve.GetEndPoint(1).Y, wLocation.GetEndPoint(0).Z)), wall.Width, 2, -9999)
                 Dim Abretseconder As Curve = GeometryMath.ExtendCurve(wLocation, wall.Width, 2, -9999)
                 If Abretfirst.Intersect(Abretseconder) <> SetComparisonResult.Equal AndAlso Abretfirst.Intersect(Abretseconder) <> SetComparisonResult.Overlap AndAlso Abretfirst.Intersect(Abretseconder) <> SetComparisonResult.Subset Then
                     Return False
