@@ -232,6 +232,7 @@ Public Class checkRepeatedForm
         progress.LabelTime.Location = New System.Drawing.Point(178, 149)
         progress.labelTip.Visible = True
         progress.StartProgress("开始查询，请稍等...")
+        Try
         Dim index As Integer = 0
         Dim targetView3D As View3D = GetView3D()
         For Each id In selectLevels
@@ -330,7 +331,9 @@ Public Class checkRepeatedForm
                 Next
             Next
         Next
-        If progress IsNot Nothing Then progress.EndProgress()
+        Finally
+            If progress IsNot Nothing Then progress.EndProgress()
+        End Try
         If m_OverElems IsNot Nothing AndAlso m_OverElems.Count <> 0 Then
             Dim checkoveform As New CheckOverForm
             checkoveform.InitData(doc)
