@@ -50,9 +50,9 @@ Public Class CheckClassNameDatas
                 Dim strClassName As String = ""
                 ' The transaction is opened only when the edited name differs from the model.
                 If et.Name <> ElemTypeStr Then
-                    Dim trans As Transaction = New Transaction(m_doc, "SetEntity")
-                    trans.Start()
                     Dim aTaes As TypeAndElems = Nothing
+                    Using trans As Transaction = New Transaction(m_doc, "SetEntity")
+                    trans.Start()
                     Dim aElemList As List(Of ElementId) = New List(Of ElementId)
                     Dim newType = ccn.ElementTypeDuplicate(m_doc, et, ElemTypeStr)
                     ' Nothing means the new name already exists. The cell is reset to the current
@@ -112,6 +112,7 @@ Public Class CheckClassNameDatas
                     ' Committed on both branches, including when the name was rejected as a
                     ' duplicate.
                     trans.Commit()
+                    End Using
                     If aTaes IsNot Nothing Then
                         Dim aTypeList = RevitLibIxreVik.GetRevitElementClass.GetElementByTypeId(FuncIxreVik.PubModule.doc, aTaes.TypeId)
                         For Each ElemItem In aTypeList
@@ -154,12 +155,12 @@ Public Class CheckClassNameDatas
     ''' into the grid.
     ''' </summary>
     Public Sub ChangeName(ByVal m_activeDoc As Document)
+        Dim MyForm As New ChangeE
         Dim t_CreateControl As Transaction = New Transaction(m_activeDoc, "changetypename")
         t_CreateControl.Start()
         ' A Return inside this Try still runs Finally, so the transaction is committed even when
-        ' nothing was selected or an exception was swallowed.
+        ' nothing was selected. After an exception it is rolled back instead.
         Try
-            Dim MyForm As New ChangeE
             MyForm.m_activeDoc = m_doc
             MyForm.Text = "批量改名"
             Dim elist As List(Of Element) = New List(Of Element)
@@ -187,7 +188,7 @@ Public Class CheckClassNameDatas
             ' any key is skipped, so each name appears once in the table. For A(X), B(X), A(Y) the
             ' result is X:[A,B].
             For y = 0 To elist.Count - 1
-                Dim ifcparamter = elist(y).Parameter(BuiltInParameter.ALL_MODEL_TYPE_NAME).AsString
+                Dim ifcparamter = If(elist(y).Parameter(BuiltInParameter.ALL_MODEL_TYPE_NAME).AsString, "")
                 If HostPageDic.ContainsKey(ifcparamter) = True Then
                     If HostPageDicKeyListALL.Contains(elist(y).Name) = False Then
                         HostPageDic(ifcparamter).Add(elist(y).Name)
@@ -198,7 +199,7 @@ Public Class CheckClassNameDatas
                     Dim ifcnamelist As New List(Of String)
                     ifcnamelist.Add(elist(y).Name)
 
-                    HostPageDic.Add(elist(y).Parameter(BuiltInParameter.ALL_MODEL_TYPE_NAME).AsString, ifcnamelist)
+                    HostPageDic.Add(ifcparamter, ifcnamelist)
                 End If
             Next
             MyForm.GridControl1.DataSource = Nothing
@@ -223,17 +224,17 @@ Public Class CheckClassNameDatas
             Dim mainWindowPtr As IntPtr = System.Diagnostics.Process.GetCurrentProcess().MainWindowHandle
             MyForm.ShowDialog(System.Windows.Forms.Control.FromHandle(mainWindowPtr))
             Dim m As Integer = 0
-            ' Pairs the m-th selected grid row with the m-th dialog row by position, so the two
-            ' lists must share order and count.
+            ' The m-th selected grid row gets the name that its own element (elist2(m)) has after the dialog.
             For Each Elii As Integer In ccn.GridView1.GetSelectedRows().ToList()
-
-                ccn.GridView1.SetRowCellValue(Elii, "ElemType", MyForm.GridView1.GetDataRow(m)("ElemName").ToString)
+                ccn.GridView1.SetRowCellValue(Elii, "ElemType", elist2(m).Name)
                 m = m + 1
             Next
         Catch ex As Exception
-
+            t_CreateControl.RollBack()
+            MsgBox(ex.Message, 0, "提示")
         Finally
-            t_CreateControl.Commit()
+            If t_CreateControl.GetStatus() = TransactionStatus.Started Then t_CreateControl.Commit()
+            MyForm.Dispose()
         End Try
 
     End Sub
@@ -242,10 +243,10 @@ Public Class CheckClassNameDatas
     ''' the results back to the grid.
     ''' </summary>
     Public Sub ChangeFamilyName(ByVal m_activeDoc As Document)
+        Dim MyForm As New ChangeFamilyE
         Dim t_CreateControl As Transaction = New Transaction(m_activeDoc, "changetypename")
         t_CreateControl.Start()
         Try
-            Dim MyForm As New ChangeFamilyE
             MyForm.m_activeDoc = m_doc
             MyForm.Text = "批量改族名"
             Dim elist As List(Of Element) = New List(Of Element)
@@ -255,6 +256,7 @@ Public Class CheckClassNameDatas
                 FamilyNameList.Add(m_Element.Name)
             Next
             Dim Familylist As List(Of Element) = New List(Of Element)
+            Dim rowFamilies As New List(Of Element)
             For Each Elii As Integer In ccn.GridView1.GetSelectedRows().ToList()
                 ' CType to ElementType throws if the row's element is not a type.
                 Dim Eli = m_doc.GetElement(New ElementId(CInt(ccn.GridView1.GetDataRow(Elii)("ID").ToString)))
@@ -266,6 +268,7 @@ Public Class CheckClassNameDatas
                     End If
                 Next
                 ' Rows whose family name matches no loaded Family are skipped.
+                rowFamilies.Add(newElem)
                 If newElem Is Nothing Then Continue For
                 ' Several selected types of one family add that family only once.
                 If Not Familylist.Contains(newElem) Then Familylist.Add(newElem)
@@ -323,19 +326,21 @@ Public Class CheckClassNameDatas
                 Dim mainWindowPtr As IntPtr = System.Diagnostics.Process.GetCurrentProcess().MainWindowHandle
                 MyForm.ShowDialog(System.Windows.Forms.Control.FromHandle(mainWindowPtr))
                 Dim m As Integer = 0
-                ' The FamilyType write-back uses the same positional pairing as ChangeName.
+                ' The m-th selected grid row gets the name that its own family (rowFamilies(m)) has after the dialog.
                 For Each row As Integer In ccn.GridView1.GetSelectedRows().ToList()
-                    Dim m_group As String = ccn.GridView1.GetGroupRowValue(row).ToString
-                    ccn.GridView1.SetRowCellValue(row, "FamilyType", MyForm.GridView1.GetDataRow(m)("ElemName").ToString)
+                    Dim m_group As String = Convert.ToString(ccn.GridView1.GetGroupRowValue(row))
+                    If rowFamilies(m) IsNot Nothing Then ccn.GridView1.SetRowCellValue(row, "FamilyType", rowFamilies(m).Name)
                     m = m + 1
                 Next
             End If
             ccn.GridView1.Focus()
             ccn.GridView1.RefreshData()
         Catch ex As Exception
-
+            t_CreateControl.RollBack()
+            MsgBox(ex.Message, 0, "提示")
         Finally
-            t_CreateControl.Commit()
+            If t_CreateControl.GetStatus() = TransactionStatus.Started Then t_CreateControl.Commit()
+            MyForm.Dispose()
         End Try
     End Sub
     ''' <summary>
