@@ -120,7 +120,7 @@ Public Class CheckClassNameFrm
 
     Public Function getImageByte(imagePath As String) As Byte()
         Dim files As New IO.FileStream(imagePath, IO.FileMode.Open)
-        Dim byteImage(files.Length) As Byte
+        Dim byteImage(files.Length - 1) As Byte
         files.Read(byteImage, 0, byteImage.Length)
         files.Close()
 
@@ -436,16 +436,16 @@ Public Class CheckClassNameFrm
     Public Function GetAllElemCol(doc As Document) As Collection
         '创建新的3D视图，确保能显示所有族类型的构件
         Dim m_new3View As View3D = RevitClass.Create3DView(doc, "临时三维视图")
+        If m_new3View Is Nothing Then
+            MsgBox("数据获取发生异常！", vbOKOnly, "提示：")
+            Return m_AllElems
+        End If
+
         Dim tran As New Transaction(doc, "ChangePhase")
         tran.Start()
         Dim paragModel As Parameter = m_new3View.Parameter(BuiltInParameter.VIEW_PHASE)
         paragModel.Set(New ElementId(-1))
         tran.Commit()
-
-        If m_new3View Is Nothing Then
-            MsgBox("数据获取发生异常！", vbOKOnly, "提示：")
-            Return m_AllElems
-        End If
 
         m_AllElems.Clear()
         ' Only elements visible in the temporary view count as placed. The view is deleted once
@@ -531,6 +531,7 @@ Public Class CheckClassNameFrm
 
         Dim elemIds As New List(Of ElementId)
         For Each rowIndex As Integer In GridView1.GetSelectedRows.ToList
+            If GridView1.GetDataRow(rowIndex) Is Nothing Then Continue For
             Dim eid As New ElementId(CInt(GridView1.GetDataRow(rowIndex)("ID").ToString))
             For Each tae As TypeAndElems In TaesList
                 If tae.TypeId.IntegerValue = eid.IntegerValue Then
