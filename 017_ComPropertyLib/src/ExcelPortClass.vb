@@ -16,7 +16,7 @@ Imports System.IO
 ''' </summary>
 Public Class ExcelPortClass
     ''' <summary>
-    ''' Returns False only when the dialog is cancelled. All edits run inside one transaction.
+    ''' Returns False when the dialog is cancelled or the import fails. All edits run inside one transaction.
     ''' </summary>
     Public Shared Function ReadExcel(ByVal doc As Document) As Boolean
         Dim open As New Windows.Forms.OpenFileDialog
@@ -28,8 +28,8 @@ Public Class ExcelPortClass
             progress.StartProgress("正在导入excel表格！")
             Try
                 tran.Start()
-                Dim fs As New FileStream(open.FileName, FileMode.Open, FileAccess.Read)
                 Dim workbook As IWorkbook = Nothing
+                Using fs As New FileStream(open.FileName, FileMode.Open, FileAccess.Read)
                 If open.FileName.Contains(".xlsx") Then '2007以后版本
                     Dim xssfworkbook As New XSSFWorkbook(fs) '获取整个工作簿
                     workbook = xssfworkbook
@@ -37,6 +37,7 @@ Public Class ExcelPortClass
                     Dim hssfworkbook As New NPOI.HSSF.UserModel.HSSFWorkbook(fs)
                     workbook = hssfworkbook
                 End If
+                End Using
                 Dim sh As ISheet = workbook.GetSheetAt(0)
                 Dim dataRow As IRow = sh.GetRow(0)
                 Dim excelRow As IRow = sh.GetRow(1)
@@ -83,14 +84,16 @@ Public Class ExcelPortClass
                     Next
                 Next
             Catch ex As Exception
+                If tran.GetStatus() = TransactionStatus.Started Then tran.RollBack()
+                TaskDialog.Show("导入excel表格", ex.Message)
             Finally
                 progress.SetProgress("正在导入excel表格！", 100)
-                ' The commit runs in Finally, so if an exception ends the loop, values already
-                ' set are kept and the remaining rows are skipped.
-                tran.Commit()
+                ' The commit runs in Finally only while the transaction is still open; if an
+                ' exception ends the loop, the transaction is rolled back and nothing is kept.
+                If tran.GetStatus() = TransactionStatus.Started Then tran.Commit()
             End Try
             progress.EndProgress()
-            Return True
+            Return tran.GetStatus() = TransactionStatus.Committed
         End If
         Return False
     End Function
@@ -189,7 +192,7 @@ Public Class ExcelPortClass
             Next
             ' Row 0 is hidden but must stay in the sheet, because import compares its ids.
             row00.ZeroHeight = True
-            Using fileStream = File.OpenWrite(save.FileName)
+            Using fileStream = File.Create(save.FileName)
                 workbook.Write(fileStream)
             End Using
             progress.EndProgress()

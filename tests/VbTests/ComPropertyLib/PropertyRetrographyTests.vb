@@ -116,6 +116,18 @@ Public Class PropertyRetrographyTests
     End Sub
 
     <Test>
+    Public Sub AnIdThatIsNoNumberStopsTheImportWithItsErrorAndKeepsNoRow()
+        Dim unit = Param(5, "施工单位").Id.IntegerValue, part = Param(5, "段号").Id.IntegerValue
+        ' the second row's id is text: the first row's values are undone and no success is reported
+        Dim file = Sheet({Nothing, unit, part}, {"ID", "施工单位", "段号"}, {5, "乙", "7"}, {"六", "丙", "3"})
+        Dim texts = Import(file)
+        Assert.That(texts, Has.Count.EqualTo(1))
+        Assert.That(texts, Has.No.Member("导入成功"))
+        Assert.That(Param(5, "施工单位").AsString(), [Is].EqualTo("甲"))
+        Assert.That(Param(5, "段号").AsInteger(), [Is].EqualTo(1))
+    End Sub
+
+    <Test>
     Public Sub CancelledDialogChangesNothing()
         Assert.That(Import(Nothing), [Is].Empty)
         Assert.That(Param(5, "施工单位").AsString(), [Is].EqualTo("甲"))
