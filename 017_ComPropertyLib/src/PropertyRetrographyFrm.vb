@@ -59,7 +59,8 @@ Public Class PropertyRetrographyFrm
         lbSelectedField.DisplayMember = "FieldName"
 
         '载入数据
-        Dim proStr As String = m_data.GetProperValue("属性反写功能")
+        Dim proStr As String = ""
+        If m_data IsNot Nothing Then proStr = m_data.GetProperValue("属性反写功能")
         ' The stored selection uses the same JSON shape as a saved configuration file, so
         ' LoadDataBySQL handles both.
         Dim tbData As TbPropertyRetrography = JsonConvert.DeserializeObject(Of TbPropertyRetrography)(proStr)
@@ -318,11 +319,17 @@ Public Class PropertyRetrographyFrm
                 _allProperties.Add(itmData)
             Next
         Else
-            ' Removal is by FieldId, so a field shared with a category that is still checked is
-            ' removed as well.
+            ' Removal is by FieldId. A field shared with a category that is still checked is kept.
+            Dim keepProperties As New List(Of FieldDataClass)
+            For Each keepElem As Element In GetFamilyInsterce(elems, _selectNodeNames)
+                keepProperties.AddRange(GetProperties(keepElem))
+            Next
             For Each itmData As FieldDataClass In properties
                 If _selectProperties.Count = 0 AndAlso _allProperties.Count = 0 Then
                     Exit For
+                End If
+                If keepProperties.Exists(Function(k) k.FieldId = itmData.FieldId) Then
+                    Continue For
                 End If
 
                 Dim intUBound As Integer = _allProperties.Count - 1
@@ -476,6 +483,9 @@ Public Class PropertyRetrographyFrm
 
         lbOptionalField.Refresh()
         lbSelectedField.Refresh()
+
+        '刷新搜索控件
+        DoSearch()
     End Sub
 
     '全清按钮事件
@@ -509,7 +519,9 @@ Public Class PropertyRetrographyFrm
             itm.CheckState = CheckState.Unchecked
 
         Next
-        ' _selectNodeNames is not cleared here. LoadDataBySQL only adds to it.
+        ' Remembered checked categories and tree nodes are cleared, as LoadDataBySQL only adds to them.
+        _selectNodeNames.Clear()
+        TreeList1.Nodes.Clear()
         _allProperties.Clear()
         _selectProperties.Clear()
 
