@@ -537,7 +537,7 @@ Public Class SectionPro
     End Sub
     Private Sub BtnDel()
         If spf.TypeGrid.SelectedRows.Count = 0 Then Exit Sub
-        Dim filteredElements = New FilteredElementCollector(m_doc).OfClass(GetType(Ceiling)).ToElements().Where(Function(element) element.Name = CStr(spf.TypeGrid.SelectedRows(0).Cells(1).Value))
+        Dim filteredElements = New FilteredElementCollector(m_doc).OfClass(GetType(Floor)).ToElements().Where(Function(element) element.Name = CStr(spf.TypeGrid.SelectedRows(0).Cells(1).Value))
         Dim list = filteredElements.Select(Function(element) element)
         Dim res As TaskDialogResult = TaskDialogResult.None
         If list IsNot Nothing AndAlso list.ToList.Count <> 0 Then
@@ -704,6 +704,9 @@ Public Class SectionPro
         ' instances are therefore handled later in IdlingHandler, not here.
         m_app.ActiveUIDocument.PostRequestForElementTypePlacement(selectElemType)
 
+        IdleFlag = False
+        RemoveHandler m_app.Idling, AddressOf IdlingHandler
+        RemoveHandler m_app.Application.DocumentChanged, AddressOf DocumentChangedForSomething
         AddHandler m_app.Idling, AddressOf IdlingHandler
         AddHandler m_app.Application.DocumentChanged, AddressOf DocumentChangedForSomething
     End Sub
