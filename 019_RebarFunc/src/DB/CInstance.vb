@@ -168,9 +168,11 @@ Namespace DB
                 ' "顺序号" is set to "U" in the same transaction, before "腾齐点".
                 RevitDBOClass.SetPropertyValue(tElem, "顺序号", "U", doc)
                 RevitDBOClass.SetPropertyValue(tElem, "腾齐点", strValue, doc)
-            Catch ex As Exception
-            Finally
                 tx.Commit()
+            Catch ex As Exception
+                If tx.GetStatus() = TransactionStatus.Started Then tx.RollBack()
+                TaskDialog.Show("设置属性值", ex.Message)
+            Finally
             End Try
 
             Try
