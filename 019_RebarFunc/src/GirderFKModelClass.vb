@@ -206,16 +206,16 @@ Public Class GirderFKModelClass
         g_db.ExecSQLPara(strSQL, True, "", CommandType.Text)
     End Sub
     Public Shared Sub UpdateFkData(ByVal GFK As GirderFKModel)
-        Dim strSQL As String = $"update {GirderFKModel.BuildingsName} set A1={GFK.A1},Leftsteel={GFK.Leftsteel}," &
-                                $"Centersteel={GFK.Centersteel},JLSteel={GFK.JLSteel},Rightsteel={GFK.Rightsteel}," &
-                                $"Bottomsteel={GFK.Bottomsteel},Sidesteel={GFK.Sidesteel},Isthrough={GFK.Isthrough}," &
-                                $"Tiepiece={GFK.Tiepiece},Hooppj={GFK.Hooppj},LimbNum={GFK.LimbNum}," &
-                                $"Leftencryptlentgh={GFK.Leftencryptlentgh},Rightencryptlentgh={GFK.Rightencryptlentgh}," &
-                                $"Leftencryptpj={GFK.Leftencryptpj},Rightencryptpj={GFK.Rightencryptpj}," &
-                                $"Secondwidth='{GFK.Secondwidth}',SecondNum={GFK.SecondNum}," &
-                                $"Additionhoop={GFK.Additionhoop},Hangsteel={GFK.Hangsteel}," &
-                                $"Ysteellen='{GFK.Ysteellen}',Ysteelhight='{GFK.Ysteelhight}',Addsteel={GFK.Addsteel}," &
-                                $"Addhoop={GFK.Addhoop}," &
+        Dim strSQL As String = $"update {GirderFKModel.BuildingsName} set A1={GFK.A1},A2={GFK.A2},Leftsteel='{GFK.Leftsteel}'," &
+                                $"Centersteel='{GFK.Centersteel}',JLSteel='{GFK.JLSteel}',Rightsteel='{GFK.Rightsteel}'," &
+                                $"Bottomsteel='{GFK.Bottomsteel}',Sidesteel='{GFK.Sidesteel}',Isthrough='{GFK.Isthrough}'," &
+                                $"Tiepiece='{GFK.Tiepiece}',Hooppj='{GFK.Hooppj}',LimbNum='{GFK.LimbNum}'," &
+                                $"Leftencryptlentgh='{GFK.Leftencryptlentgh}',Rightencryptlentgh='{GFK.Rightencryptlentgh}'," &
+                                $"Leftencryptpj='{GFK.Leftencryptpj}',Rightencryptpj='{GFK.Rightencryptpj}'," &
+                                $"Secondwidth='{GFK.Secondwidth}',SecondNum='{GFK.SecondNum}'," &
+                                $"Additionhoop='{GFK.Additionhoop}',Hangsteel='{GFK.Hangsteel}'," &
+                                $"Ysteellen='{GFK.Ysteellen}',Ysteelhight='{GFK.Ysteelhight}',Addsteel='{GFK.Addsteel}'," &
+                                $"Addhoop='{GFK.Addhoop}'," &
                                 $"Yasteel='{GFK.Yasteel}',Diansteel='{GFK.Diansteel}',Jiaosteel='{GFK.Jiaosteel}'," &
                                 $"LeftEleId={GFK.LeftEleId},RightEleId={GFK.RightEleId},objebt='{GFK.objebt}'," &
                                 $"Girdernum={GFK.Girdernum},PID={GFK.PID},LeftType={GFK.LeftType},RightType={GFK.RightType}" &
