@@ -212,11 +212,9 @@ Public Class NewPFBGCalss
                 ' means that end follows the span.
                 If LeftLimbId.Length > 0 Then
                     isLeftUpdate = GetGirderGjzs(Me, False, LeftLimbId, "", value, leftLimbNum1, 2)
-                    isLeftUpdate = isUpdateGjzs
                 End If
                 If RightLimbId.Length > 0 Then
                     isRightUpdate = GetGirderGjzs(Me, False, RightLimbId, "", value, rightLimbNum1, 2)
-                    isRightUpdate = isUpdateGjzs
                 End If
             Else
                 isUpdateGjzs = GetGirderGjzs(Me, False, LimbId, value, "", limbNum1, 1)
@@ -576,11 +574,9 @@ Public Class NewPFBGCalss
 
                 If LeftLimbId.Length > 0 Then
                     isLeftUpdate = GetGirderGjzs(Me, False, LeftLimbId, value, "", leftLimbNum1, 1)
-                    isLeftUpdate = isUpdateGjzs
                 End If
                 If RightLimbId.Length > 0 Then
                     isRightUpdate = GetGirderGjzs(Me, False, RightLimbId, value, "", rightLimbNum1, 1)
-                    isRightUpdate = isUpdateGjzs
                 End If
             Else
                 isUpdateGjzs = GetGirderGjzs(Me, False, LimbId, "", value, limbNum1, 2)
@@ -589,11 +585,9 @@ Public Class NewPFBGCalss
 
                 If LeftLimbId.Length > 0 Then
                     isLeftUpdate = GetGirderGjzs(Me, False, LeftLimbId, "", value, leftLimbNum1, 2)
-                    isLeftUpdate = isUpdateGjzs
                 End If
                 If RightLimbId.Length > 0 Then
                     isRightUpdate = GetGirderGjzs(Me, False, RightLimbId, "", value, rightLimbNum1, 2)
-                    isRightUpdate = isUpdateGjzs
                 End If
 
             End If
@@ -846,7 +840,7 @@ Public Class NewPFBGCalss
                 Return False
             Else
 
-                If Not GetGirderGjzs(Me, doUpdateGjzs, limName, "", "", CInt(value)) Then
+                If Not GetGirderGjzs(Me, doUpdateGjzs, value, "", "", CInt(value)) Then
                     MsgBox("下部钢筋不符合规范,导致肢数发生变化，请修改。", MsgBoxStyle.Information, "提示")
                     Return False
                 End If
@@ -1696,7 +1690,7 @@ Public Class NewPFBGCalss
         ' The span number is one-based: _kh 0 gives "1".
         Kh = (_kh + 1).ToString
 
-        _typeName = TypeName
+        _typeName = pBeamIns.ClassName
         Dim libeature As String = GetPropertyValue(insEle, "钢筋所属", doc)
 
         Me.gInfo = gInfo
