@@ -311,16 +311,16 @@ Public Class RebarCreateClass
             Dim continuousCurves As New List(Of Curve)
             If revitCurves.Count > 0 Then continuousCurves.Add(revitCurves(0))
             ' Each following curve is reversed when its start lies more than 0.0001 from the end
-            ' of the preceding converted curve, which is compared unreversed. This makes the
+            ' of the preceding curve as already placed in the chain. This makes the
             ' plane's curves run end to start.
             For k As Integer = 0 To revitCurves.Count - 2
-                If revitCurves(k).GetEndPoint(1).DistanceTo(revitCurves(k + 1).GetEndPoint(0)) > 0.0001 Then
+                If continuousCurves(k).GetEndPoint(1).DistanceTo(revitCurves(k + 1).GetEndPoint(0)) > 0.0001 Then
                     continuousCurves.Add(revitCurves(k + 1).CreateReversed())
                 Else
                     continuousCurves.Add(revitCurves(k + 1))
                 End If
             Next
-            diffPlaneCurves.Add(continuousCurves)
+            If continuousCurves.Count > 0 Then diffPlaneCurves.Add(continuousCurves)
         Next
         ' Only the free-form path below uses diffPlaneCurves. The 2019+ standard path and the
         ' pre-2019 path rebuild curves from cxRebar.
@@ -356,8 +356,8 @@ Public Class RebarCreateClass
     ''' first curve starts. If any joint misses, the list is left as given.
     ''' </summary>
     Private Shared Sub GetContinuousCurvesForMultiPlane(ByRef diffPlaneCurves As List(Of IList(Of Curve)))
-        ' With zero planes the loop does not run, and the list becomes a single empty list.
-        If diffPlaneCurves Is Nothing OrElse diffPlaneCurves.Count = 1 Then Exit Sub
+        ' With zero planes or one the list is left as given.
+        If diffPlaneCurves Is Nothing OrElse diffPlaneCurves.Count <= 1 Then Exit Sub
         Dim previousCurve As IList(Of Curve) = diffPlaneCurves.Item(0)
         Dim i As Integer = 1
         Dim judge As Boolean = True
@@ -541,7 +541,7 @@ Public Class RebarCreateClass
     End Function
 
     ''' <summary>
-    ''' Returns Nothing, not an empty list, when the shape name is not cached. It returns an empty
+    ''' Returns an empty list when the shape name is not cached. It returns an empty
     ''' list when "图心方位直径" is missing or not positive.
     ''' </summary>
     Public Shared Function CreateCxShapeRebar(pRvtRebarTypeData As RvtRebarCreateTypeData,
@@ -553,7 +553,7 @@ Public Class RebarCreateClass
         Dim shapeName As String = cxRebar.RebarShapeName
         Dim pRebarShapeType As Rebar.RebarShape
         If Not ParamMgr.RvtRebarParam.BarShapes.ContainsKey(shapeName) Then
-            Return Nothing
+            Return New List(Of Rebar.Rebar)
         Else
             pRebarShapeType = ParamMgr.RvtRebarParam.BarShapes.Item(shapeName)
         End If
