@@ -270,7 +270,7 @@ Partial Public Class RebarGriderClass
             ElseIf pLeftSup Is Nothing AndAlso pRightSup Is Nothing Then
                 ' With no outer supports, the inner supports of the first and last spans are used,
                 ' measuring both from the start point.
-                If listOrderSpan.Count > 1 Then
+                If listOrderSpan.Count > 1 AndAlso listOrderSpan(0).RightSupport IsNot Nothing AndAlso listOrderSpan(listOrderSpan.Count - 1).LeftSupport IsNot Nothing Then
                     pLeftSup = listOrderSpan(0).RightSupport
                     pRightSup = listOrderSpan(listOrderSpan.Count - 1).LeftSupport
                     Dim dmin As Double = pLeftSup.Solid.GetMinDistByXYZ(pGp1.Paragraph.Curve.Starxyz)
