@@ -261,9 +261,10 @@ Partial Public Class RebarGriderClass
                         i = ii
                     Else '判断中间的梁是否是双主梁
                         If Not ngi1.leftObj Is Nothing AndAlso Not ngi.leftObj Is Nothing AndAlso ngi1.leftObj.element.Id = ngi.leftObj.element.Id Then
-                            ' A beam sharing this beam's left support is absorbed, but i is not
+                            ' A beam sharing this beam's left support is absorbed, and i is
                             ' advanced.
                             ngi.ObjCol.Add(ngi1)
+                            i = ii
                         Else
                             Exit For
                         End If
