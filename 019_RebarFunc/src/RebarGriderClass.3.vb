@@ -356,14 +356,14 @@ Partial Public Class RebarGriderClass
         Else
 
             ' insId is placed unquoted, so the query only runs when insId is numeric.
-            Dim strSql As String = "SELECT * FROM ins_cpt_item_rebar_property_calcSet where pid=" & insId & ""
+            Dim strSql As String = "SELECT * FROM lay_cpt_item_rebar_property_calcSet where pid=" & insId & ""
             Dim ds As DataSet = Nothing
             If IsNumeric(insId) Then SqlPublicModule.g_db.QueryInterfacePara(strSql, ds, "")
             If Not ds Is Nothing AndAlso ds.Tables.Count > 0 AndAlso ds.Tables(0).Rows.Count > 0 Then
                 Return ds.Tables(0).Rows(0).Item("InitialValue")
             End If
             ' Single quotes are doubled to keep pid inside the string literal.
-            strSql = "SELECT * FROM lay_cpt_item_rebar_property_calcSet where pid='" & Replace(pid, "'", "''") & "'"
+            strSql = "SELECT * FROM ins_cpt_item_rebar_property_calcSet where pid='" & Replace(pid, "'", "''") & "'"
             ds = Nothing
             SqlPublicModule.g_db.QueryInterfacePara(strSql, ds, "")
             If Not ds Is Nothing AndAlso ds.Tables.Count > 0 AndAlso ds.Tables(0).Rows.Count > 0 Then
