@@ -237,6 +237,7 @@ Partial Public Class RebarGriderClass
 
                 ' Only j > i is visited, so each pair is tested once.
                 For j As Integer = i + 1 To templist.Count - 1
+                    If delList.Contains(girderEle) Then Exit For
                     If delList.Contains(templist(j)) Then
                         Continue For
 
@@ -435,7 +436,7 @@ Partial Public Class RebarGriderClass
         If RebarDbUtility.SupportCol.Contains(key) Then
             supportStr = RebarDbUtility.SupportCol(key)
         End If
-        supportStr = supportStr.Replace("墙体,", "").Replace("墙体结合柱,", "").Replace("柱,", "").Replace("圈梁,", "").Replace("柱圈梁,", "")
+        supportStr = supportStr.Replace("墙体,", "").Replace("墙体结合柱,", "").Replace("柱,", "").Replace("柱圈梁,", "").Replace("圈梁,", "")
         ' Appending ",1" makes "1" an entry of its own after Split, wherever "1" appeared in the
         ' string.
         If supportStr.Contains("1") Then supportStr &= ",1"
