@@ -174,7 +174,7 @@ Partial Public Class RebarGriderClass
             Dim temEle As Element = PoleList(k)
             ' A column already queued loses no further comparisons, and it cannot push out others.
             If PoleRemoveList.Contains(temEle) Then Continue For
-            If listCol.Contains(temEle.Id.ToString()) Then Continue For
+            If newListCol.Contains(temEle.Id.ToString()) Then Continue For
             Dim elekey As String = temEle.Id.ToString()
             Dim GirderPoleGraphy As GraphicsBlock = Nothing
             If GraphysDic.ContainsKey(temEle.Id.ToString()) Then
@@ -186,7 +186,7 @@ Partial Public Class RebarGriderClass
             For i = k + 1 To PoleList.Count - 1
                 If PoleList(k).Id = PoleList(i).Id Then Continue For
                 If PoleRemoveList.Contains(PoleList(i)) Then Continue For
-                If listCol.Contains(PoleList(i).Id.ToString()) Then Continue For
+                If newListCol.Contains(PoleList(i).Id.ToString()) Then Continue For
                 Dim GPGraphy As GraphicsBlock = Nothing
                 If GraphysDic.ContainsKey(PoleList(i).Id.ToString()) Then
                     GPGraphy = GraphysDic.Item(PoleList(i).Id.ToString())
