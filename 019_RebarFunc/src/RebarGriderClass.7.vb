@@ -226,6 +226,7 @@ Partial Public Class RebarGriderClass
             If exColumnListSelf.Count = 0 Then
                 Exit Do
             End If
+            Dim countBefore As Integer = exColumnListSelf.Count
             For i1 As Integer = exColumnListSelf.Count - 1 To 0 Step -1
                 If orderedIds IsNot Nothing Then
                     If orderedIds.Contains(exColumnListSelf(i1).IntegerValue) Then
@@ -233,6 +234,9 @@ Partial Public Class RebarGriderClass
                     End If
                 End If
             Next
+            If exColumnListSelf.Count = countBefore Then
+                Exit Do
+            End If
         Loop
         If orderedIds IsNot Nothing Then
             For i1 As Integer = 0 To orderedIds.Length - 1
@@ -440,6 +444,7 @@ Partial Public Class RebarGriderClass
     ''' returns True.
     ''' </summary>
     Public Shared Function IsSolidIntersect(solid1 As Solid, solid2 As Solid, hostCurve As Curve, height As Double, box1 As BoundingBoxXYZ) As Boolean
+        If hostCurve Is Nothing Then Return False
         Dim point1 As XYZ = box1.Min
         Dim intec As IntersectionResult = hostCurve.Project(point1)
         If intec IsNot Nothing Then
