@@ -254,7 +254,7 @@ Partial Public Class RebarGriderClass
             ' mean of the two lowerHeight values.
             If Math.Round(dist, 5) > (lowerHeight + lowerHeight2) / 2 Then Continue For
             Dim curve22 = RevitGeometryLib.GeometryGraphy.GetLocationCurve(ele2)
-            If TypeOf curve22 Is Line OrElse TypeOf curve Is Arc Then
+            If TypeOf curve22 Is Line OrElse TypeOf curve22 Is Arc Then
             Else
                 Continue For
             End If
@@ -386,8 +386,8 @@ Partial Public Class RebarGriderClass
     ''' </summary>
     Private Shared Function BeamName_Key(ele As Element, i As Integer, s As String) As String
         Dim keystr = s
-        ' When the name ends at or before 0-based index i + 1, the key is s alone.
-        If ele.Name.Length <= i + 1 Then Return s
+        ' When nothing follows s in the name, the key is s alone.
+        If ele.Name.Length <= i + s.Length - 1 OrElse ele.Name.Length < i + 1 Then Return s
 
 
         Dim nas = ele.Name.Substring(i + 1, ele.Name.Length - i - 1)
