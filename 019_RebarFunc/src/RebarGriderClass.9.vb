@@ -489,11 +489,13 @@ Partial Public Class RebarGriderClass
                 Dim elm As Element = m_doc.GetElement(New ElementId(jgId))
                 RevitDBOClass.SetPropertyValue(elm, KSGriderData.m_SaveConnPosParam, newPJValue, m_doc)
             Next
-        Catch ex As Exception
-        Finally
-            ' Commit runs even after an exception, which the Catch swallows. Elements set before a
-            ' failure stay set and later ones are skipped.
             trans.Commit()
+        Catch ex As Exception
+            ' Any failure rolls back every element set so far and is passed on to the caller.
+            If trans.GetStatus() = TransactionStatus.Started Then
+                trans.RollBack()
+            End If
+            Throw
         End Try
 
     End Sub
