@@ -348,7 +348,7 @@ Partial Public Class RebarGriderClass
 
                 For k As Integer = 1 To idsCol.Count
                     Dim tempCol As Collection = idsColObjCol.Item(k)
-                    If Not tempCol Is Nothing And tempCol.Count > 0 Then
+                    If Not tempCol Is Nothing AndAlso tempCol.Count > 0 Then
                         ' Spans of a forward-running entry are added in stored order. Otherwise
                         ' they are added in reverse order with left and right supports swapped, so
                         ' the sides follow the reversed run.
@@ -383,8 +383,11 @@ Partial Public Class RebarGriderClass
                                     tempInfo.leftObj = New KSGriderData
                                     tempInfo.leftObj.typeIndeSet(tempRightData.typeInde).elementSet(Func.PubModule.doc.GetElement(New ElementId(tempRightData.eleId))).eleIdSet(tempRightData.eleId).lineObjSet(tempRightData.lineObj).areObjSet(tempRightData.areObj)
                                 End If
-                                ' The union ids follow the swapped sides and are set only where
+                                ' The union ids are swapped with the sides, then set again where
                                 ' the new side has an element.
+                                Dim tempUnion As String = tempInfo.leftObjUnion
+                                tempInfo.leftObjUnion = tempInfo.rightObjUnion
+                                tempInfo.rightObjUnion = tempUnion
                                 If Not tempInfo.leftObj Is Nothing AndAlso Not tempInfo.leftObj.element Is Nothing Then
                                     tempInfo.leftObjUnion = tempInfo.leftObj.element.Id.ToString
                                 End If
