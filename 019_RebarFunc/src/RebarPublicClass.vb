@@ -72,12 +72,12 @@ Public Class RebarPublicClass
         Dim GirderHeight As Double = 0 ''//梁变截面提取的最大宽度
         Call MemoryProperDataClass.GetGriderHeight(doc, girderEle, 0, GirderHeight)
         Dim eleList As New List(Of Element)
+        Dim poleMbrList As New List(Of GraphicsBlock)
         For i As Integer = 0 To poleList.Count - 1
             If eleIdList.Contains(poleList.Item(i).Id) Then Continue For
             Dim curEle As Element = poleList.Item(i)
             Dim curObj As GraphicsBlock = Nothing
             Dim className As String = RevitLib.RevitDBOClass.GetPropertyValue(doc.GetElement(curEle.GetTypeId()), ConstLinkStringClass.ElementClass, doc)
-            Dim poleMbrList As New List(Of GraphicsBlock)
             ' Columns use their outline directly. Crossing beams count as supports only when their
             ' location lines cross the girder. Their outline is built with half the girder height,
             ' and all other classes are skipped.
