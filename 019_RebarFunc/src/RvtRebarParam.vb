@@ -40,7 +40,9 @@ Public Class RvtRebarParam
             aTran.Start()
             LoadRebarShapeFamily(doc, aIsFirstLoading, BarShapes)
         Finally
-            aTran.Commit()
+            If aTran IsNot Nothing AndAlso aTran.GetStatus() = TransactionStatus.Started Then
+                aTran.Commit()
+            End If
             ' The transaction is committed even when family loading throws, so any families
             ' already loaded are kept. The document is saved only when LoadRebarRelated flagged a
             ' first load.
