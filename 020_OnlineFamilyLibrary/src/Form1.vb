@@ -26,6 +26,8 @@ Public Class Form1
             ' Shown only when InitData accepts the token and user.
             If (frm.InitData(api.TokenID, strUserName)) Then
                 frm.Show(Control.FromHandle(Me.Handle))
+            Else
+                frm.Dispose()
             End If
         End If
 
