@@ -161,6 +161,8 @@ Public Class OnlineFamilyLibraryFrm
                 ' Review rights depend only on the department name being exactly "研发".
                 If departmentName <> "研发" Then '非研发，无审核权限
                     tabAudit.Parent = Nothing
+                ElseIf tabAudit.Parent Is Nothing Then
+                    tabAudit.Parent = tabUser
                 End If
         End Select
     End Sub
@@ -244,9 +246,9 @@ Public Class OnlineFamilyLibraryFrm
         ' Unsubmitted items sort before other statuses, and within a status the newest comes
         ' first. ToFamilyListItemModel uses the same order.
         uctlFamilyInfoList_My.DataSource = oldList.OrderBy(Function(x) x.AuditStatus).ThenByDescending(Function(x) x.CreatedTime).ToList()
-        ' This adds the size of the merged list, not the appended list. For example, a server
-        ' count of 10 with a 6-row page and 2 appended items gives 18.
-        Dim dataCount = uctlFamilyInfoList_My.DataCount + oldList.Count
+        ' This adds the size of the appended list. For example, a server count of 10 with 2
+        ' appended items gives 12.
+        Dim dataCount = uctlFamilyInfoList_My.DataCount + list.Count
         uctlFamilyInfoList_My.DataCount = dataCount
         uctlFamilyInfoList_My.Refresh()
 
@@ -277,7 +279,9 @@ Public Class OnlineFamilyLibraryFrm
                 ' Reading the bytes first avoids holding the file open the way Image.FromFile
                 ' does.
                 Using ms As New MemoryStream(PeltaTia.FileHelpClass.FileReadByte(familyInfoItem.PictureAnnexFilePath))
-                    familyInfoItem.Photo = System.Drawing.Image.FromStream(ms)
+                    Using img = System.Drawing.Image.FromStream(ms)
+                        familyInfoItem.Photo = New Bitmap(img)
+                    End Using
                 End Using
             End If
             list.Add(familyInfoItem)
@@ -353,7 +357,7 @@ Public Class OnlineFamilyLibraryFrm
             Return
         End If
         _updateDir.DirectoryList = Me.directoryList
-        If _updateDir.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+        If _updateDir.ShowDialog(Me) = Windows.Forms.DialogResult.OK AndAlso _updateDir.TreeSelectDire IsNot Nothing Then
             Dim list = uctlFamilyInfoList_My.DataSource
             ' Only unsubmitted or rejected items can be recategorised. The change stays local
             ' until submit.
@@ -394,17 +398,21 @@ Public Class OnlineFamilyLibraryFrm
                     ' same name from different folders share one PNG.
                     Dim filePath As String = $"{PubModule.MyDirectoryRoot}\{upload.Name}.png"
                     Dim st As New Storage(item)
-                    upload.RevitVersion = st.PartAtomInfo.RevitVersion
-                    Dim image As System.Drawing.Image = st.ThumbnailImage.GetPreviewAsImage()
-                    upload.Photo = image
-                    If Not upload.Photo Is Nothing Then
-                        upload.PictureAnnexFilePath = filePath
-                        Dim bit As Bitmap = New Bitmap(image)
-                        Dim gh As Graphics = Graphics.FromImage(bit)
-                        bit.Save(upload.PictureAnnexFilePath)
-                        gh.Dispose()
-                    End If
-                    st.Dispose()
+                    Try
+                        upload.RevitVersion = st.PartAtomInfo.RevitVersion
+                        Dim image As System.Drawing.Image = st.ThumbnailImage.GetPreviewAsImage()
+                        upload.Photo = image
+                        If Not upload.Photo Is Nothing Then
+                            upload.PictureAnnexFilePath = filePath
+                            Using bit As Bitmap = New Bitmap(image)
+                                Dim gh As Graphics = Graphics.FromImage(bit)
+                                bit.Save(upload.PictureAnnexFilePath)
+                                gh.Dispose()
+                            End Using
+                        End If
+                    Finally
+                        st.Dispose()
+                    End Try
                     uploadList.Add(upload)
                 Next
                 ' New files are kept only locally, with status 未提交, until submitted.
@@ -552,7 +560,7 @@ Public Class OnlineFamilyLibraryFrm
             Return
         End If
         Dim checkList = list.Where(Function(x) x.IsCheck).ToList()
-        If checkList.Any(Function(x) x.AuditStatus <> AuditStatusEnum.未提交 AndAlso x.AuditStatus <> AuditStatusEnum.审核不通过 AndAlso x.AuditStatus <> AuditStatusEnum.未审核) Then
+        If checkList.Any(Function(x) x.AuditStatus <> AuditStatusEnum.未提交 AndAlso x.AuditStatus <> AuditStatusEnum.审核不通过 AndAlso x.AuditStatus <> AuditStatusEnum.待审核) Then
             MsgBox("请选择审核状态为‘未提交’、‘待审核’和‘审核不通过’", MsgBoxStyle.OkOnly, "提示")
             Return
         End If
@@ -585,7 +593,7 @@ Public Class OnlineFamilyLibraryFrm
                 Else
                     ' Setting a non-zero status here drops the item from the 未提交 cache rebuilt
                     ' below, so a successful upload is not appended again.
-                    item.AuditStatus = AuditStatusEnum.审核通过
+                    item.AuditStatus = AuditStatusEnum.待审核
                 End If
             Else
                 ' Resubmitted items go back to 待审核 with their current category. A category of
@@ -593,18 +601,18 @@ Public Class OnlineFamilyLibraryFrm
                 If Not onlineFamilyAPI.UpdateFamilyLibraryFile_AuditStatusCategory(onlineFamilyAPI.CurreOrgID, item.ID, AuditStatusEnum.待审核, item.CategoryID.ToString()) Then
                     failed = $"{failed}{item.Name}、"
                 Else
-                    item.AuditStatus = AuditStatusEnum.审核通过
+                    item.AuditStatus = AuditStatusEnum.待审核
                 End If
             End If
 
         Next
 
-        ' The cache is rebuilt and the list reloaded only when every item succeeded. A partial
-        ' failure leaves both as they were.
+        ' Items submitted just now leave the cache whatever happened to the others; the list is
+        ' reloaded only when every item succeeded.
+        Me.listUncommitted.RemoveAll(Function(x) x.AuditStatus <> AuditStatusEnum.未提交)
         If Not String.IsNullOrEmpty(failed) Then
             MsgBox($"{failed} 提交失败 ", MsgBoxStyle.OkOnly, "提示")
         Else
-            Me.listUncommitted = list.Where(Function(x) x.AuditStatus = AuditStatusEnum.未提交).ToList()
             TabMyUpload()
         End If
 
