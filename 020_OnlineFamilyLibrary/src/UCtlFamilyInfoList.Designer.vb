@@ -204,7 +204,7 @@ Partial Class UCtlFamilyInfoList
         'GridColumn17
         '
         Me.GridColumn17.Caption = "上传日期"
-        Me.GridColumn17.DisplayFormat.FormatString = "YYYY/MM/DD HH:MM"
+        Me.GridColumn17.DisplayFormat.FormatString = "yyyy/MM/dd HH:mm"
         Me.GridColumn17.FieldName = "CreatedTime"
         Me.GridColumn17.Name = "GridColumn17"
         Me.GridColumn17.OptionsColumn.AllowEdit = False
