@@ -198,12 +198,12 @@ Public Class UCtlFamilyInfoList
                 ' never-toggled header ticks every row.
                 If checkBoxColumn.Tag IsNot Nothing AndAlso checkBoxColumn.Tag.ToString() = "1" Then
                     checkBoxColumn.Tag = "0"
-                    For i As Integer = 0 To GridView1.RowCount
+                    For i As Integer = 0 To GridView1.DataRowCount - 1
                         GridView1.SetRowCellValue(i, "IsCheck", False)
                     Next
                 Else
                     checkBoxColumn.Tag = "1"
-                    For i As Integer = 0 To GridView1.RowCount
+                    For i As Integer = 0 To GridView1.DataRowCount - 1
                         GridView1.SetRowCellValue(i, "IsCheck", True)
                     Next
                 End If
