@@ -229,7 +229,11 @@ Public Class UCtlTreeFamilyList
         Dim result = OnlineFamilyAPI.GetDirectoryFamilyLibraryFile(OnlineFamilyAPI.CurreOrgID, directoryId.ToString, FindName, _pageIndex, 18)
         ' The grid is cleared before the result is checked. A null result leaves it empty and
         ' keeps the previous _count.
+        Dim oldItems = Me.tablPnlFamilyItem.Controls.Cast(Of Control)().ToList()
         Me.tablPnlFamilyItem.Controls.Clear()
+        For Each oldItem In oldItems
+            oldItem.Dispose()
+        Next
         If result IsNot Nothing Then
             ' Next stays enabled on every successful query. The upper bound is enforced in
             ' btnNextPage_Click.
@@ -247,11 +251,16 @@ Public Class UCtlTreeFamilyList
                     If Not IsPathInside(filepath, imagefileName) Then
                         itemimge = My.Resources.下载
                     ElseIf IsDirectoryExistFileName(filepath, item.PictureAnnexFile.Name) Then
-                        ' A Bitmap built from a file keeps that file open while the bitmap lives.
-                        itemimge = New Bitmap(imagefileName)
+                        ' A Bitmap built from a file keeps that file open while it lives, so the
+                        ' tile gets a copy and the file is closed at once.
+                        Using fileImage As New Bitmap(imagefileName)
+                            itemimge = New Bitmap(fileImage)
+                        End Using
                     Else
                         If OnlineFamilyAPI.DownloadFile(item.PictureAnnexFile.ID.ToString, imagefileName) Then
-                            itemimge = New Bitmap(imagefileName)
+                            Using fileImage As New Bitmap(imagefileName)
+                                itemimge = New Bitmap(fileImage)
+                            End Using
                         Else
                             itemimge = My.Resources.下载
                         End If
@@ -409,9 +418,12 @@ Public Class UCtlTreeFamilyList
     ''' <remarks></remarks>
     Private Sub btnSkip_Click(sender As Object, e As EventArgs) Handles btnSkip.Click
         Dim pageIndex As Integer = 0
-        ' The mask allows digits only. Empty text fails to parse and does nothing. The number is
-        ' not checked against the page count here.
+        ' The mask allows digits only. Empty text fails to parse and does nothing. A number
+        ' outside the page count does nothing.
         If Not Integer.TryParse(txtSkip.Text, pageIndex) Then
+            Return
+        End If
+        If pageIndex < 1 OrElse pageIndex > Math.Max(1, CInt(Math.Ceiling(_count / _pageSize))) Then
             Return
         End If
         _pageIndex = pageIndex
