@@ -105,8 +105,8 @@ Partial Public Class AutoColumnReportForm
             If ds IsNot Nothing Then
                 If ds.Tables.Count > 0 Then
                     For Each row As DataRow In ds.Tables(0).Rows
-                        Dim Type As String = CStr(row(StringResources.StringTable.GetString(17014)))
-                        Dim name As String = CStr(row(StringResources.StringTable.GetString(17036)))
+                        Dim Type As String = Convert.ToString(row(StringResources.StringTable.GetString(17014)))
+                        Dim name As String = Convert.ToString(row(StringResources.StringTable.GetString(17036)))
                         ' Rows with a blank type or name are skipped and never reach the lookup.
                         If String.IsNullOrWhiteSpace(Type) OrElse String.IsNullOrWhiteSpace(name) Then Continue For
 
