@@ -223,14 +223,14 @@ Partial Public Class AutoColumnReportForm
             tempStr1 = node.Item(0)
         End If
         Dim item As TreeListViewItem = New TreeListViewItem(tempStr1)
-        If node.Item(1) Is Nothing Then item.SubItems.Add("") Else item.SubItems.Add(node.Item(1))
-        If node.Item(2) Is Nothing Then item.SubItems.Add("") Else item.SubItems.Add(node.Item(2))
-        If node.Item(3) Is Nothing Then item.SubItems.Add("") Else item.SubItems.Add(node.Item(3))
-        If node.Item(4) Is Nothing Then item.SubItems.Add("") Else item.SubItems.Add(node.Item(4))
-        If node.Item(5) Is Nothing Then item.SubItems.Add("") Else item.SubItems.Add(node.Item(5))
-        If node.Item(6) Is Nothing Then item.SubItems.Add("") Else item.SubItems.Add(node.Item(6))
-        If node.Item(7) Is Nothing Then item.SubItems.Add("") Else item.SubItems.Add(node.Item(7))
-        If node.Item(8) Is Nothing Then item.SubItems.Add("") Else item.SubItems.Add(node.Item(8))
+        If node.Item(1) Is Nothing OrElse IsDBNull(node.Item(1)) Then item.SubItems.Add("") Else item.SubItems.Add(node.Item(1))
+        If node.Item(2) Is Nothing OrElse IsDBNull(node.Item(2)) Then item.SubItems.Add("") Else item.SubItems.Add(node.Item(2))
+        If node.Item(3) Is Nothing OrElse IsDBNull(node.Item(3)) Then item.SubItems.Add("") Else item.SubItems.Add(node.Item(3))
+        If node.Item(4) Is Nothing OrElse IsDBNull(node.Item(4)) Then item.SubItems.Add("") Else item.SubItems.Add(node.Item(4))
+        If node.Item(5) Is Nothing OrElse IsDBNull(node.Item(5)) Then item.SubItems.Add("") Else item.SubItems.Add(node.Item(5))
+        If node.Item(6) Is Nothing OrElse IsDBNull(node.Item(6)) Then item.SubItems.Add("") Else item.SubItems.Add(node.Item(6))
+        If node.Item(7) Is Nothing OrElse IsDBNull(node.Item(7)) Then item.SubItems.Add("") Else item.SubItems.Add(node.Item(7))
+        If node.Item(8) Is Nothing OrElse IsDBNull(node.Item(8)) Then item.SubItems.Add("") Else item.SubItems.Add(node.Item(8))
 
         reitem.Items.Add(item)
         If node.Nodes.Count > 0 Then
@@ -332,7 +332,7 @@ Partial Public Class AutoColumnReportForm
     Private Sub BtnSetFloor_Click(sender As Object, e As EventArgs) Handles BtnSetFloor.Click
         Dim setGuiZeForm As SetGuiZeForm
         setGuiZeForm = SetGuiZeForm.InitForm()
-        setGuiZeForm.Show()
+        setGuiZeForm.Hide()
         ' Only DialogResult.Yes clears the cached views and reloads the data.
         If setGuiZeForm.ShowDialog = DialogResult.Yes Then
             InitData()
@@ -454,7 +454,7 @@ Partial Public Class AutoColumnReportForm
     Private Sub btnDisplaySetting_Click(sender As Object, e As EventArgs) Handles btnDisplaySetting.Click
         Dim displayControlFrm As DisplayControlFrm
         displayControlFrm = DisplayControlFrm.InitForm()
-        displayControlFrm.Show()
+        displayControlFrm.Hide()
         If displayControlFrm.ShowDialog = DialogResult.Yes Then
             InitData()
             RepaintData()
