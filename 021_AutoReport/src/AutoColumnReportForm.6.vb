@@ -481,7 +481,7 @@ Partial Public Class AutoColumnReportForm
                 For Each col As XmlElement In xe.ChildNodes
                     ' A missing or non-numeric attribute makes CInt throw, which ends the whole
                     ' write at that point.
-                    Dim column As Tuple(Of String, Integer, Integer, Integer) = New Tuple(Of String, Integer, Integer, Integer)(col.GetAttribute("Column"), CInt(col.GetAttribute("TextAlignment")), CInt(col.GetAttribute("ImageAlignment")), CInt(col.GetAttribute("Visible")))
+                    Dim column As Tuple(Of String, Integer, Integer, Integer) = New Tuple(Of String, Integer, Integer, Integer)(col.GetAttribute("Column"), CInt(col.GetAttribute("Num")), CInt(col.GetAttribute("TextAlignment")), CInt(col.GetAttribute("ImageAlignment")))
                     strSql = String.Format("insert into PROJECCONFIGColumn(Num,Column,TextAlignment,ImageAlignment,FileName) values('{0}','{1}','{2}','{3}','{4}')", column.Item2, column.Item1.Replace("'", "''"), column.Item3, column.Item4, xe.GetAttribute("FileName").Replace("'", "''"))
                     g_db.ExecSQLPara(strSql, True, "", CommandType.Text)
 
