@@ -76,13 +76,15 @@ Public Class BatchExport
     ''' same name.
     ''' </summary>
     Public Sub Save()
+        Dim stream As FileStream = Nothing
         Try
-            Dim stream = New FileStream(fileName, FileMode.Create)
+            stream = New FileStream(fileName, FileMode.Create)
             workbook.Write(stream)
             stream.Close()
             stream.Dispose()
             stream = Nothing
         Catch ex As IOException
+            If stream IsNot Nothing Then stream.Dispose()
             MsgBox("数据已经保存至同名输出文件" & vbCrLf & "代码保存失败,可能文件已存在或保存目录不存在", vbOKOnly + vbInformation, "导出数据错误")
             Exit Sub
         End Try
@@ -807,6 +809,7 @@ Public Class BatchExport
             End Select
 
         Next
+        grd.Dispose()
         If curItem.SubItems.Count < 6 Then
             For i = curItem.SubItems.Count To 5
                 cell = row.CreateCell(i)
@@ -869,6 +872,7 @@ Public Class BatchExport
             End Select
 
         Next
+        grd.Dispose()
         ' Columns 0 to Count - 1 are already written, so padding starts at Count and fills up to
         ' column 5.
         If curItem.SubItems.Count < 6 Then
@@ -1448,6 +1452,7 @@ Public Class BatchExport
                 cell.CellStyle = style1
             Next
         End If
+        grd.Dispose()
     End Sub
 
     ''' <summary>
@@ -2286,7 +2291,7 @@ Public Class BatchExport
                 End Try
                 SetExcelHead(workbook, sheet, "总计价表", projectName)
                 count += 1
-                rowCursor = 3
+                rowCursor = 5
             End If
         End While
     End Sub
@@ -2371,7 +2376,7 @@ Public Class BatchExport
                 End Try
                 SetExcelHead(workbook, sheet, "总计价表", projectName)
                 count += 1
-                rowCursor = 3
+                rowCursor = 5
             End If
         End While
     End Sub
