@@ -103,8 +103,8 @@ Partial Public Class ChaKanReportForm
         If SqlDbOperating.SqlPublicModule.g_db.QueryInterfacePara(szsql, ds, "") Then
             If ds IsNot Nothing AndAlso ds.Tables.Count > 0 Then
                 For Each dr As DataRow In ds.Tables(0).Rows
-                    Dim itementNameID As String = dr("itementCodes")
-                    Dim itementName As String = dr("itementName")
+                    Dim itementNameID As String = dr("itementCodes").ToString()
+                    Dim itementName As String = dr("itementName").ToString()
                     If String.IsNullOrWhiteSpace(itementNameID) OrElse String.IsNullOrWhiteSpace(itementName) Then Continue For
                     If Not IsNeedCalcType(itementNameID) Then Continue For  '判断该单构件在后端没有进行统计，不用前端统计
                     ' The key joins the code and the name, so one name under two codes gives two
