@@ -145,7 +145,7 @@ Partial Public Class ChaKanReportForm
 
     Private Sub BtnSetFloor_Click(sender As Object, e As EventArgs) Handles BtnSetFloor.Click
         Dim setGUIZEFm As SetGuiZeForm = SetGuiZeForm.InitForm()
-        setGUIZEFm.Show()
+        setGUIZEFm.ShowDialog()
         ' Data is reloaded only when the settings form reports Yes.
         If (setGUIZEFm.DialogResult = DialogResult.Yes) Then
             Dim isUpdate As Boolean = True
@@ -219,7 +219,9 @@ Partial Public Class ChaKanReportForm
         g_db.SqlParameters.Clear()
         g_db.SqlParameters.Add(qd_no)
         g_db.SqlParameters.Add(gjName)
-        g_db.SqlParameters.Add(gjName)
+        If isZdy = True Then
+            g_db.SqlParameters.Add(gjName)
+        End If
         g_db.SqlParameters.Add(id)
         g_db.ExecSQLPara(selUpdateSql)
     End Sub
@@ -440,7 +442,7 @@ Partial Public Class ChaKanReportForm
     End Sub
     Private Sub btnDisplaySetting_Click(sender As Object, e As EventArgs) Handles btnDisplaySetting.Click
         Dim displayFrm As DisplayControlFrm = DisplayControlFrm.InitForm()
-        displayFrm.Show()
+        displayFrm.ShowDialog()
         If displayFrm.DialogResult = DialogResult.Yes Then
             InitData()
             RepaintData()
