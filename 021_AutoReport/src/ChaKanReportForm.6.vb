@@ -47,7 +47,7 @@ Partial Public Class ChaKanReportForm
             Dim FBNodeName As TreeNode = Nothing
             Dim _dicFBXM As New Dictionary(Of String, List(Of String))
             For Each _rowFB As DataRow In _dsFBName.Tables(0).Rows
-                If _rowFB.Table.Columns.Contains("CL_CateId") Then
+                If _rowFB.Table.Columns.Contains("CL_CateId") AndAlso Not dicNotShowReusltType.ContainsKey(_rowFB("CL_Name").ToString()) Then
                     If _dicFBXM.ContainsKey(_rowFB("CL_CateId")) Then
                         If Not _dicFBXM(_rowFB("CL_CateId")).Contains(_rowFB("CL_Name").ToString()) Then
                             _dicFBXM(_rowFB("CL_CateId")).Add(_rowFB("CL_Name").ToString())
@@ -273,6 +273,7 @@ Partial Public Class ChaKanReportForm
                 End If
             End If
         End If
+        watchBatchExpFrom.Dispose()
     End Sub
 
     ''' <summary>
@@ -290,6 +291,7 @@ Partial Public Class ChaKanReportForm
                 nodeFBXM = nodeSub
             End If
         Next
+        If nodeFBXM Is Nothing Then Exit Sub
 
         ' A childless node is a single sub-item, and its parent's text becomes the project name.
         If nodeFBXM.Nodes.Count = 0 Then
@@ -337,7 +339,7 @@ Partial Public Class ChaKanReportForm
     ''' <summary>显示设置</summary>
     Private Sub btnShowSetting_auto_Click(sender As Object, e As EventArgs) Handles btnShowSetting_auto.Click
         Dim displayFrm As DisplayControlFrm = DisplayControlFrm.InitForm
-        displayFrm.Show()
+        displayFrm.ShowDialog()
         If displayFrm.DialogResult = DialogResult.Yes Then
             InitData()
             RepaintData()
