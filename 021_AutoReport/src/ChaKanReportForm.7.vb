@@ -449,7 +449,7 @@ Partial Public Class ChaKanReportForm
         Dim nodeArr1() As String = {"分项工程类型名称", gjName}
         tl.Nodes.Add(nodeArr1)
 
-        Dim nodeArr2() As String = {"默认特征值", CStr(resultSet.Tables(0).Rows(0)(1))}
+        Dim nodeArr2() As String = {"默认特征值", resultSet.Tables(0).Rows(0)(1).ToString()}
         tl.Nodes.Add(nodeArr2)
 
         For Each strAll In arr
