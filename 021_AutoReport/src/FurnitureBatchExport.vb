@@ -85,13 +85,15 @@ Public Class FurnitureBatchExport
     ''' The whole workbook is written in one go; FileMode.Create replaces an existing file.
     ''' </summary>
     Public Sub Save()
+        Dim fs As FileStream = Nothing
         Try
-            Dim fs As New FileStream(fileName, FileMode.Create)
+            fs = New FileStream(fileName, FileMode.Create)
             workbook.Write(fs)
             fs.Close()
             fs.Dispose()
             fs = Nothing
         Catch ex As IOException
+            If fs IsNot Nothing Then fs.Dispose()
             MsgBox("请关闭已打开的同名文件后重试！", MsgBoxStyle.Information, "报表导出")
             Return
 
@@ -719,6 +721,7 @@ Public Class FurnitureBatchExport
 
         ' This Graphics only serves CalcHeight for measuring text; nothing from it is written to
         ' the sheet.
+        If grd IsNot Nothing Then grd.Dispose()
         grd = Graphics.FromImage(b)
         Dim cell As XSSFCell
         For i = 0 To Me.curItem.SubItems.Count - 1
@@ -764,6 +767,7 @@ Public Class FurnitureBatchExport
 
     Private Sub ExpQDDEOrSWLLevel3(ByRef row As XSSFRow, xh As Integer, ByRef xh1 As Integer)
 
+        If grd IsNot Nothing Then grd.Dispose()
         grd = Graphics.FromImage(b)
         Dim cell As XSSFCell
         For i = 0 To Me.curItem.SubItems.Count - 1
@@ -1278,6 +1282,7 @@ Public Class FurnitureBatchExport
     End Sub
 
     Private Sub ExpFbFxMxLevel4(ByRef row As XSSFRow)
+        If grd IsNot Nothing Then grd.Dispose()
         grd = Graphics.FromImage(b)
         Dim cell As XSSFCell
         For i = 0 To Me.curItem.SubItems.Count - 1
