@@ -219,7 +219,7 @@ Public Class AutoQDDEApplication
                                                 ElseIf fv = MatchValue.MatchValue_OneLayer Then
                                                     ' The one-layer keyword accepts only a floorfrom
                                                     ' that converts to the number 1.
-                                                    If CDbl(curValue) <> 1 Then
+                                                    If Not IsNumeric(curValue) OrElse CDbl(curValue) <> 1 Then
                                                         flg1 = False
                                                         Exit For
                                                     End If
@@ -668,9 +668,8 @@ Public Class AutoQDDEApplication
                                                             Exit For
                                                         End If
                                                     Case MatchField.MatchField_NotEqual, MatchField.MatchField_NotEqualSign
-                                                        ' NotEqual with a single value uses containment, not
-                                                        ' equality. A value that merely contains the rule
-                                                        ' text is rejected.
+                                                        ' NotEqual with a single value uses equality. Only a
+                                                        ' value equal to the rule text is rejected.
                                                         If curValue = "" Then
                                                             flg1 = False
                                                             Exit For
@@ -711,7 +710,7 @@ Public Class AutoQDDEApplication
                                                                 Exit For
                                                             End If
                                                         Else
-                                                            If curValue.Contains(fv) Then
+                                                            If curValue = fv Then
                                                                 flg1 = False
                                                                 Exit For
                                                             End If
@@ -850,7 +849,7 @@ Public Class AutoQDDEApplication
                             If ad.prop <> mode Then Continue For '只取执行当前计算类型的规则项目
                             If drs.countitem = ad.countitem Then
                                 '如果工程量的子项和清单定额表中的一致、那么添加到自动清单定额表中
-                                sql = String.Format("INSERT INTO qddeauto (qddeautoid,papername,fid,fno,qd_name,qd_dw,countitem,prop,addstr,calcrule,express) VALUES ({0},'{1}',{2},{3},'{4}','{5}','{6}','{7}','{8}','{9}','{10}') where Not EXISTS(select @QDDEAUTOIDCou:=count (*) from qddeauto where qddeautoid ={11}) ",
+                                sql = String.Format("INSERT INTO qddeauto (qddeautoid,papername,fid,fno,qd_name,qd_dw,countitem,prop,addstr,calcrule,express) VALUES ({0},'{1}',{2},{3},'{4}','{5}','{6}','{7}','{8}','{9}','{10}')",
                                                     qddeId, psId, ad.parent_id, ad.qd_no, QuoteText(ad.qd_name), QuoteText(ad.qd_dw), QuoteText(ad.countitem), QuoteText(ad.prop), QuoteText(ad.addstr),
                                                     QuoteText(ad.calcrule), QuoteText(ad.express), qddeId)
 
@@ -1084,7 +1083,7 @@ Public Class AutoQDDEApplication
         _HssfCellStyle11.BorderBottom = NPOI.SS.UserModel.BorderStyle.Thin
         _HssfCellStyle11.BorderRight = NPOI.SS.UserModel.BorderStyle.Thin
         _HssfCellStyle11.BorderTop = NPOI.SS.UserModel.BorderStyle.Thin
-        _HssfCellStyle11.BorderBottom = NPOI.SS.UserModel.BorderStyle.Thin
+        _HssfCellStyle11.BorderLeft = NPOI.SS.UserModel.BorderStyle.Thin
         _HssfCellStyle11.WrapText = True
 
         Dim cell As HSSFCell
@@ -1420,7 +1419,7 @@ Public Class AutoQDDEApplication
                 ' NameOf gives the literal "floorfrom". Characteristic lines containing it are
                 ' held back and numbered after the applied properties.
                 If cus.Contains(NameOf(calcItem.floorfrom)) Then
-                    propsFromFloor = propsFromFloor + cus + ","
+                    propsFromFloor = propsFromFloor + cus + "∑"
                 Else
                     prop = prop + String.Format("{0}、", no) + cus + vbCrLf
                     no = no + 1
@@ -1431,7 +1430,7 @@ Public Class AutoQDDEApplication
         ' Each applied entry must split on "∈" into a name and a non-empty value, or it is skipped
         ' without using up a number.
         If Not String.IsNullOrEmpty(calcItem.applyProperty) Then
-            Dim arrProps() As String = calcItem.applyProperty.Split("∑"c)
+            Dim arrProps() As String = calcItem.applyProperty.Split(","c)
             For Each ap In arrProps
                 If String.IsNullOrEmpty(ap) Then Continue For
                 Dim arrIt() As String = ap.Split("∈"c)
