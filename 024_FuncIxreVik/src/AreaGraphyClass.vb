@@ -153,6 +153,7 @@ Public Class AreaGraphyClass
                         Dim tptPoint As XYZ
                         Dim tptDirc As XYZ
                         Dim tptEleRef As Element = tptDoc.GetElement(ref.ElementId)
+                        If Not TypeOf tptEleRef Is ReferencePlane Then Continue For
                         Dim refPlane As ReferencePlane = tptEleRef
                         tptPoint = refPlane.BubbleEnd
                         tptDirc = GetPlane(refPlane).Normal
@@ -259,10 +260,11 @@ Public Class AreaGraphyClass
 
         ' The parameter write needs an open transaction on PubModule.doc; it is committed on every
         ' focus loss.
-        Dim trans As New Transaction(PubModule.doc, "截面尺寸")
-        trans.Start()
-        updateAreaValue(symbol, dimesionTextId, Dimension, pnlShow)
-        trans.Commit()
+        Using trans As New Transaction(PubModule.doc, "截面尺寸")
+            trans.Start()
+            updateAreaValue(symbol, dimesionTextId, Dimension, pnlShow)
+            trans.Commit()
+        End Using
     End Sub
 
     Public Sub TextKeyDown(sender As Object, e As KeyEventArgs)
@@ -299,6 +301,7 @@ Public Class AreaGraphyClass
         ' was left.
         For i As Integer = 1 To Dimension.Count
             Dim tptList As List(Of Dimen) = Dimension(i)
+            If tptList.Count = 0 Then Continue For
             ' Only the first entry is read, for the parameter name shared by the whole list.
             Dim tpt As Dimen = tptList(0)
             If dimesionTextId.Contains(tpt.name) Then
@@ -311,8 +314,10 @@ Public Class AreaGraphyClass
                     ' index.
                     Dim tptTextBox As TextBox = pnlshow.Controls(id.ToString)
                     Dim tptValueStr As String = tptTextBox.Text
-                    ' Each box must hold a whole number, since CType to Integer fails on empty or
-                    ' non-numeric text.
+                    Dim tptValue As Double
+                    If Not Double.TryParse(tptValueStr, tptValue) Then Return
+                    ' A box without a number leaves the values unwritten; CType rounds a decimal
+                    ' to a whole number.
                     total += CType(tptValueStr, Integer)
                 Next
                 Dim tptParam As Parameter = GetElemParameter(ele, tpt.name)
