@@ -864,7 +864,7 @@ Partial Public Class AxesTableClass
                 End If
             End If
             Dim newPt As CadLib.PointDouble = GraphicsMathLib.LayerObjectClass.GetNeedLQPt(cadObj, theGraphy, fno, SPt, True)
-            theGraphy = cadObj.GetObjValue(fno, refFid)
+            theGraphy = cadObj.GetObjValue(fno, refid)
             theGraphy.GetBegEndPoint(lineSPt, lineEPt)
             If GraphicsMathLib.ComponentMath.IsSamePoint(lineSPt, newPt) Or GraphicsMathLib.ComponentMath.IsSamePoint(lineEPt, newPt) Then
                 refid = refid
@@ -952,8 +952,8 @@ Partial Public Class AxesTableClass
         Dim xpt2 As CadLib.PointDouble
         xpt1.Y = mbr.YMin
         xpt2.Y = mbr.YMax
-        xpt1.X = (mbr.YMax + mbr.YMin) / 2
-        xpt2.X = (mbr.YMax + mbr.YMin) / 2
+        xpt1.X = (mbr.XMax + mbr.XMin) / 2
+        xpt2.X = (mbr.XMax + mbr.XMin) / 2
 
         Dim ycol As Collection
         If xcol.Count > 1 Then
@@ -1595,7 +1595,7 @@ Partial Public Class AxesTableClass
             ' A line within 1 of the point names it directly.
             If dist < 1 Then
                 AxesNum = AxesLines(i).AxesNum
-                orderstr = orderstr & i + 1
+                orderstr = i + 1
                 Exit Sub
             Else
                 Ang = ComponentMath.GetLineAngle(AxesLines(i).pt2, AxesLines(i).pt1)
