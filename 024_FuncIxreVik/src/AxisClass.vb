@@ -243,11 +243,12 @@ Public NotInheritable Class AxisClass
             Dim DisMin As Double = Double.MaxValue
             Dim PtObj As PointDouble = GraphicsMathLib.ComponentMath.GetOriginPtByMbr(Obj.DblMbr)
 
-            ' StrAxes1 is declared outside the loop, so it keeps the labels from every region
-            ' scanned so far, not only from the closest one.
+            ' StrAxes1 is declared outside the loop and cleared for each region, so it holds
+            ' only the labels of the region being scanned.
             Dim StrAxes1 As String = ""
             Dim IsInt As Boolean = False
             For i = 0 To AxesArea.Length - 1
+                StrAxes1 = ""
                 Dim LIS1 As String = ""
                 Dim sbh As String = ""
                 Dim LrUD As String = ""
@@ -289,14 +290,14 @@ Public NotInheritable Class AxisClass
                 '获取弧线相交的轴网编号
                 AxesObj.GetArcAxesNum(AxesArea(i).Angle, ps, LIS1, sbh)
                 If LIS1 <> "" Then
-                    StrAxes = StrAxes & LIS1 & "×"
+                    StrAxes1 = StrAxes1 & LIS1 & "×"
                     LIS1 = ""
                 End If
 
                 '获取弧线相交的轴网编号
                 AxesObj.GetArcAxesNum(AxesArea(i).Length, ps, LIS1, LrUD)
                 If LIS1 <> "" Then
-                    StrAxes = StrAxes & LIS1 & "×"
+                    StrAxes1 = StrAxes1 & LIS1 & "×"
                     LIS1 = ""
                 End If
 
@@ -482,7 +483,7 @@ Public NotInheritable Class AxisClass
                 LIS1 = ""
             End If
 
-            AxesObj.GetAxesNum(AxesArea(i).UD, pt2, LIS1, OrderLR)
+            AxesObj.GetAxesNum(AxesArea(i).UD, pt2, LIS1, OrderUD)
             If LIS1 <> "" Then
                 StrAxes2 = StrAxes2 & LIS1 & ","
                 LIS1 = ""
