@@ -255,6 +255,7 @@ Public Class CADConvertClass
 
             '2018.5.2调整将Union数据元素转换为直线段连接成多段线
             UnionTransOrderPs(Union, pts)
+            If pts Is Nothing Then Exit Sub
 
             '2017.12.5调整对pts顺序后处理
             TransOrderPs(pts)
@@ -308,7 +309,7 @@ Public Class CADConvertClass
 
     Private Shared Sub UnionTransOrderPs(Union As CadLib.UnionBlock, ByRef ps() As PointDouble)
         ps = Nothing
-        If Union Is Nothing OrElse Union.data.Count = 0 Then Exit Sub
+        If Union Is Nothing OrElse Union.data.Count < 2 Then Exit Sub
         Dim ent As CadLib.GraphicsBlock = Nothing
         Dim lstp As New PointDouble
         Dim endp As New PointDouble

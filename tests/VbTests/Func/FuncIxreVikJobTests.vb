@@ -98,6 +98,16 @@ Public Class FuncIxreVikJobTests
     End Sub
 
     <Test>
+    Public Sub ARoundOutlineOfOneCurveBecomesOneRevitCurve()
+        ' CADConvertClass.GraphicsBlockToCurveA, as the column conversion (069 ComPoleChangeClass) hands it an outline:
+        ' a round column drawn as one closed circle of radius 300
+        Dim outline As New CadLib.UnionBlock
+        outline.data.Add(New CadLib.ArcBlock With {.StartAng = 0, .EndAng = 360, .DblMbr = New CadLib.MBRDoubleVar With {.XMin = -300, .YMin = -300, .XMax = 300, .YMax = 300}})
+        Dim curves As CurveArray = FuncIxreVik.CADConvertClass.GraphicsBlockToCurveA(outline, New CadLib.PointDouble(0, 0))
+        Assert.That(curves.Size, [Is].EqualTo(1))
+    End Sub
+
+    <Test>
     Public Sub ModelChangeRunsInTheHostWithTheDialogsValue()
         Dim handler = FuncIxreVik.PubModule.m_RevitHandler
         handler.mIObj = New LevelDialog()
