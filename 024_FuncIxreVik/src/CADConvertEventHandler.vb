@@ -297,22 +297,25 @@ Public Class CADConvertEventHandler
                 Dim view As ViewPlan = TryCast(doc.ActiveView, ViewPlan)
                 Dim view_type As ViewFamilyType = TryCast(doc.GetElement(view.GetTypeId()), ViewFamilyType)
                 If view_type.ViewFamily.ToString() = "FloorPlan" OrElse view_type.ViewFamily.ToString() = "StructuralPlan" Then
-                    Dim ts As Transaction = New Transaction(doc, "Import CAD")
-                    ts.Start()
-                    RevitDwgClass.SetSelectedDwgVisible(True)
-                    ts.Commit()
+                    Using ts As Transaction = New Transaction(doc, "Import CAD")
+                        ts.Start()
+                        RevitDwgClass.SetSelectedDwgVisible(True)
+                        ts.Commit()
+                    End Using
                 End If
             End If
 
             Dim form_name As String = ""
             form_name = form.ClassName
 
-            ' The cache is saved before the form closes. If any step throws, the form is not
-            ' closed, but the handler state is still reset.
+            ' The cache is saved before the form closes. If any step throws, the error is shown
+            ' and the form is still closed before the handler state is reset.
             Cache.SaveCacheData(form_name, RevitDwgClass.ZFCol, RevitDwgClass.ZLCol, RevitDwgClass.GJCol, RevitDwgClass.AllLayerCol, RevitDwgClass.CADGroupCol)
             m_Form.Close()
             RestoreData()
         Catch ex As Exception
+            TaskDialog.Show("提示", ex.Message)
+            m_Form.Close()
             RestoreData()
         End Try
 
@@ -530,13 +533,13 @@ Public Class CADConvertEventHandler
                 LayerCol.Remove(LayerName)
             End If
         Next
-        ' This check runs before LayerCol.Clear, so it sees the counts as they stand at this
-        ' point.
+        ' This check runs after LayerCol.Clear, so it sees the counts with this collection
+        ' already emptied.
+        LayerCol.Clear()
         If RevitDwgClass.ZFCol.Count = 0 AndAlso RevitDwgClass.ZLCol.Count = 0 AndAlso RevitDwgClass.GJCol.Count = 0 Then
             RevitDwgClass.AllLayerCol.Clear()
             RevitDwgClass.m_AllLayerName.Clear()
         End If
-        LayerCol.Clear()
         listZF.Items.Clear()
     End Sub
 

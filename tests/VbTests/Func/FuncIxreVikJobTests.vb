@@ -98,6 +98,38 @@ Public Class FuncIxreVikJobTests
     End Sub
 
     <Test>
+    Public Sub DeletingAllLayersOfTheOnlyFilledListForgetsTheDrawingsLayers()
+        ' the dialog's "delete all" on the column list, while the beam and component lists are empty: no layer is
+        ' chosen any more, so the drawing's extracted layers go too
+        Dim handler = FuncIxreVik.PubModule.m_Handler
+        Using dialog As New ConversionDialog()
+            Dim list As New ListBox()
+            list.Items.AddRange({"2-WALL", "2-COLU"})
+            FuncIxreVik.RevitDwgClass.ZFCol = New Collection
+            FuncIxreVik.RevitDwgClass.ZLCol = New Collection
+            FuncIxreVik.RevitDwgClass.GJCol = New Collection
+            FuncIxreVik.RevitDwgClass.AllLayerCol = New Collection
+            FuncIxreVik.RevitDwgClass.m_AllLayerName.Clear()
+            For Each name As String In {"2-WALL", "2-COLU"}
+                FuncIxreVik.RevitDwgClass.ZFCol.Add(name, name)
+                FuncIxreVik.RevitDwgClass.AllLayerCol.Add(name, name)
+                FuncIxreVik.RevitDwgClass.m_AllLayerName.Add(name)
+            Next
+
+            handler.m_Form = dialog
+            handler.m_ButtonType = FuncIxreVik.EnumButtonType.DelAll
+            handler.DelBtn = New FuncIxreVik.DelButton With {.ListBox = list, .objCol = FuncIxreVik.RevitDwgClass.ZFCol}
+            FuncIxreVik.PubModule.m_ExEvent.Raise()
+
+            Assert.That(list.Items.Count, [Is].EqualTo(0))
+            Assert.That(FuncIxreVik.RevitDwgClass.ZFCol.Count, [Is].EqualTo(0))
+            Assert.That(FuncIxreVik.RevitDwgClass.AllLayerCol.Count, [Is].EqualTo(0))
+            Assert.That(FuncIxreVik.RevitDwgClass.m_AllLayerName, [Is].Empty)
+            handler.RestoreData()
+        End Using
+    End Sub
+
+    <Test>
     Public Sub ARoundOutlineOfOneCurveBecomesOneRevitCurve()
         ' CADConvertClass.GraphicsBlockToCurveA, as the column conversion (069 ComPoleChangeClass) hands it an outline:
         ' a round column drawn as one closed circle of radius 300
