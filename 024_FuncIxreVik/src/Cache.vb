@@ -100,7 +100,7 @@ Public Class Cache
                     layerData.AllLayerCol.Add(col, lay)
 
                     '添加分组
-                    Dim layName As String = lay.ToString.Substring(0, lay.ToString.IndexOf("-"))
+                    Dim layName As String = lay.ToString.Split("-"c)(0)
                     ' The group key is the text before the first hyphen of the layer name, so
                     ' "S1-COL" looks up "S1".
                     If CADGroupCol.Contains(layName) Then
@@ -135,7 +135,7 @@ Public Class Cache
                     layerData.AllLayerCol.Add(col, lay)
 
                     '添加分组
-                    Dim layName As String = lay.ToString.Substring(0, lay.ToString.IndexOf("-"))
+                    Dim layName As String = lay.ToString.Split("-"c)(0)
                     If CADGroupCol.Contains(layName) Then
                         If Not layerData.CADGroupCol.Contains(layName) Then
                             Try
@@ -164,7 +164,7 @@ Public Class Cache
                     layerData.AllLayerCol.Add(col, lay)
 
                     '添加分组
-                    Dim layName As String = lay.ToString.Substring(0, lay.ToString.IndexOf("-"))
+                    Dim layName As String = lay.ToString.Split("-"c)(0)
                     If CADGroupCol.Contains(layName) Then
                         If Not layerData.CADGroupCol.Contains(layName) Then
                             Try
