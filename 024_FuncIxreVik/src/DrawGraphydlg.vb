@@ -127,6 +127,7 @@ Public Class DrawGraphydlg
 
         drawPanel.Focus()
         srcCad.Repaint()
+        Return True
     End Function
 
     Private Sub InitLayer1(ByRef CadObj As CadLib.CadCore, ByVal projectpath As String)
@@ -255,10 +256,11 @@ Public Class DrawGraphydlg
             PsDblToPs(ps, ps1)
             srcCad.g.DrawLines(Pens.White, ps1)
             Dim TempSize As Double = CalcDistance(towPs(0), towPs(1))
-            Dim font1 As New Font("arial", 10)
+            Using font1 As New Font("arial", 10)
             ' Converting to Integer rounds to the nearest integer, with ties going to the even
             ' number. The label sits at the midpoint of the offset segment ps(1) to ps(2).
             srcCad.g.DrawString(CType(TempSize, Integer), font1, Brushes.White, (ps(2).X + ps(1).X) / 2, (ps(2).Y + ps(1).Y) / 2)
+            End Using
         Else
             Dim secOriginPt As New PointDouble
             Dim secRadius As Double = 0
@@ -313,10 +315,11 @@ Public Class DrawGraphydlg
             srcCad.g.DrawLine(Pens.White, ps1(2), ps1(3))
             DrawArc(secOriginPt, secRadius, _
             tempArcEndAng, tempArcStartAng, srcCad, False)
-            Dim font1 As New Font("arial", 10)
+            Using font1 As New Font("arial", 10)
             ' TempLs(1) and TempLs(2) are the two offset ends, so the label sits at the middle of
             ' the offset chord.
             srcCad.g.DrawString(R, font1, Brushes.White, (TempLs(2).X + TempLs(1).X) / 2, (TempLs(2).Y + TempLs(1).Y) / 2)
+            End Using
         End If
 
     End Sub
@@ -383,6 +386,7 @@ Public Class DrawGraphydlg
 
         '计算一个弧的文字位置，放到弦的中点与圆心的延长线和弧的交点上
         Dim TempAng As Double = (StartAngle + EndAngle) / 2 '中心角
+        If StartAngle > EndAngle Then TempAng += 180
         Dim StrPt As PointDouble = GetExtendPt(OriginPt, TempAng, Radius)
 
         Dim CangQieSlope As Double = GraphicsMathLib.ComponentMath.GetTangentSlope(StrPt, OriginPt, Radius, StartAngle, EndAngle)
@@ -407,6 +411,7 @@ Public Class DrawGraphydlg
         ' Unlike CalcLabPos, this measures on the canvas Graphics with a font of point size
         ' TextSize.
         size1 = srcCad.g.g.MeasureString(obj.TextStr, font1)
+        font1.Dispose()
 
         Dim secWidth As Double = size1.Width
         Dim secHeight As Double = size1.Height / 2 + Hight
@@ -526,11 +531,13 @@ Public Class DrawGraphydlg
 
         Dim size1 As New SizeF
         Dim gp As New System.Drawing.Drawing2D.GraphicsPath()
+        Dim ff As New FontFamily("arial")
         ' Measures the caption with a GraphicsPath at em size TextSize, so the width and height
         ' are in drawing units rather than screen pixels.
-        gp.AddString(obj.TextStr, New FontFamily("arial"), CInt(System.Drawing.FontStyle.Italic), obj.TextSize, _
+        gp.AddString(obj.TextStr, ff, CInt(System.Drawing.FontStyle.Italic), obj.TextSize, _
                    New Point(0, 0), StringFormat.GenericDefault)
         Dim rec As RectangleF = gp.GetBounds()
+        gp.Dispose() : ff.Dispose()
         size1.Width = rec.Width
         size1.Height = rec.Height
         Dim secWidth As Double = size1.Width
@@ -610,6 +617,10 @@ Public Class DrawGraphydlg
                 Dim TempCurAng As Double = 360 - obja.StartAng
 
                 Dim tempAng As Double = Math.Abs(tempStartAng - TempCurAng)
+                If tempStartAng > TempCurAng Then
+                    tempAng = 360 - tempAng
+                    TempCurAng += 360
+                End If
                 ' The end points alone miss an arc's bulge, so three more arc points are added:
                 ' the mid angle and the mid angle plus or minus a quarter of the sweep. For
                 ' example, angles 270 and 330 add points at 300, 315 and 285.
