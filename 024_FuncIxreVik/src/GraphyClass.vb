@@ -278,10 +278,12 @@ Public Class GraphyClass
         Dim m As SizeF = Nothing
         '用路径测量文字尺寸
         Dim GP As New GraphicsPath
+        Dim ff As New FontFamily("arial")
         ' The text is measured as a path in italic Arial at TextSize, with no drawing surface
         ' needed. The label's box comes from the path bounds.
-        GP.AddString(obj.TextStr, New FontFamily("arial"), 2, obj.TextSize, New System.Drawing.Point(0, 0), StringFormat.GenericDefault)
+        GP.AddString(obj.TextStr, ff, 2, obj.TextSize, New System.Drawing.Point(0, 0), StringFormat.GenericDefault)
         Dim r As RectangleF = GP.GetBounds()
+        GP.Dispose() : ff.Dispose()
         m.Width = r.Width : m.Height = r.Height
 
         Dim sltextW As Double = m.Width
@@ -328,6 +330,7 @@ Public Class GraphyClass
         Dim m As SizeF = Nothing
         ' Measuring uses the canvas's own graphics, so it needs cadobj to have a drawing surface.
         m = cadobj.g.g.MeasureString(obj.TextStr, font)
+        font.Dispose()
         Dim sltextW As Double = m.Width
         Dim sltextH As Double = m.Height / 2 + Hight
         Dim pt As CadLib.PointDouble
