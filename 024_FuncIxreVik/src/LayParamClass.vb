@@ -70,7 +70,7 @@ Public Class LayParamClass
             Dim pt As New CadLib.PointDouble
             Dim propPt2 As New CadLib.PointDouble
             Dim downHeight As String = Nothing
-            SqlDbOperating.DBOperationClass.GetLay_cpt_property(cptid, pt, uppheight, propPt2, uppheight, upheight2, downHeight, IsProper)
+            SqlDbOperating.DBOperationClass.GetLay_cpt_property(cptid, pt, uppheight, propPt2, upheight2, downHeight, Nothing, IsProper)
             '0代表无构件高度*****************
             If IsProper = 1 Then
                 Dim lx As String = SqlDbOperating.DBOperationClass.GetClassName(Rec.type)
@@ -161,7 +161,7 @@ Public Class LayParamClass
         Dim Pole_cptid As Integer = 0
         If pole_paramId <> 0 Then
             Pole_cptid = SqlDbOperating.DBOperationClass.GetLay_Pole_paramNextId()
-            SqlDbOperating.DBOperationClass.Insertlay_pole_param(Pole_cptid, pole_pt.X, pole_pt.Y, Rotate, pole_jxAng)
+            SqlDbOperating.DBOperationClass.Insertlay_pole_param(Pole_cptid, pole_pt.X, pole_pt.Y, pole_eddy + Rotate, pole_jxAng)
         Else
             Pole_cptid = 0
         End If
@@ -727,9 +727,13 @@ Public Class LayParamClass
         Dim uppheight_3 As String = ""
         Dim cptId As Integer = cpt_itemId
         Dim IsProper As Integer = 0
-        If Not SqlDbOperating.DBOperationClass.GetLay_cpt_property(cptId, PtBeg, uppheight_1, PtEnd, uppheight_2, downheight, uppheight_3, IsProper) Then Return False
+        If Not SqlDbOperating.DBOperationClass.GetLay_cpt_property(cptId, PtBeg, uppheight_1, PtEnd, uppheight_2, downheight, zcdHeight, IsProper) Then Return False
         If GraphicsMathLib.ComponentMath.IsSamePoint(pt1, PtBeg) = True Or GraphicsMathLib.ComponentMath.IsSamePoint(pt1, PtEnd) = True Then
-            upheight1 = uppheight_1
+            If GraphicsMathLib.ComponentMath.IsSamePoint(pt1, PtBeg) Then
+                upheight1 = uppheight_1
+            Else
+                upheight1 = uppheight_2
+            End If
             If TypeOf obj Is CadLib.PolyLineBlock Then
                 upheight2 = GraphicsMathLib.ComponentMath.CalHeight(PtBeg, uppheight_1, PtEnd, uppheight_2, pt2)
             Else

@@ -88,6 +88,24 @@ Public Class FuncDatabaseTests
     End Sub
 
     <Test>
+    Public Sub ATurnedColumnKeepsTheTurnItWasPlacedWith()
+        ' 024 LayParamClass.EditLayParam, as the rotate command copies a placed column's rows: a column placed at 30
+        ' degrees and turned by a further 90 stands at 120
+        Exec("insert into lay_pole_Param values (3, 500, 0, 30, 0)")
+        Exec("insert into lay_cpt_item values (50, 0, 3, 0, 0)")
+        Using d As New CadLibTests.Drawing()
+            Dim column As New CadLib.PolyLineBlock With {.ps = {New CadLib.PointDouble(0, 0), New CadLib.PointDouble(1000, 0)}}
+            d.Cad.AppendObject(CadLibTests.Drawing.Fno, column, New CadLib.GraphyRec With {.fid = 1, .status = 50})
+            Dim item As Integer = FuncIxreVik.LayParamClass.EditLayParam(d.Cad, CadLibTests.Drawing.Fno, 1, New CadLib.PointDouble(0, 0), 90)
+            Dim propertyId, poleId, boardId, paramId As Integer
+            Assert.That(Func.LayParamClass.Getlay_cpt_itemIds(item, propertyId, poleId, boardId, paramId), [Is].True)
+            Dim x, y, turn, jxAng As Double
+            Assert.That(Func.LayParamClass.GetLay_pole_param(poleId, x, y, turn, jxAng), [Is].True)
+            Assert.That(turn, [Is].EqualTo(120).Within(0.001))
+        End Using
+    End Sub
+
+    <Test>
     Public Sub GirderHeightFollowsTheShapeKind()
         ' beams keep the height second, columns (18, 19, 20) first, other shapes have none
         Assert.That(Func.GraphySizeClass.GetGirderHeightBytype(7), [Is].EqualTo(600))
