@@ -61,10 +61,11 @@ Public Class AscriptionProjectFrm
         e.DrawBackground()
         e.DrawFocusRectangle()
         Dim y As Double = (e.Bounds.Height - e.Font.Height) / 2
-        Dim sf As New StringFormat()
-        sf.Alignment = StringAlignment.Near
-        sf.LineAlignment = StringAlignment.Center
-        e.Graphics.DrawString(ListBox1.Items(e.Index).ToString(), e.Font, New SolidBrush(Color.Black), e.Bounds, sf)
+        Using sf As New StringFormat()
+            sf.Alignment = StringAlignment.Near
+            sf.LineAlignment = StringAlignment.Center
+            e.Graphics.DrawString(ListBox1.Items(e.Index).ToString(), e.Font, Brushes.Black, e.Bounds, sf)
+        End Using
     End Sub
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         ' Sections are matched by name throughout, so the name is the key into pds; the dialog
@@ -161,6 +162,7 @@ Public Class AscriptionProjectFrm
             Next
         Next
         TreeView1.ExpandAll()
+        m_bExpandNode1 = False
     End Sub
 
     Private Sub AddSubNode(ByVal PNode As TreeNode, ByVal pid As Integer)
@@ -675,9 +677,11 @@ Public Class AscriptionProjectFrm
     Private Sub btnExpand_Click(sender As Object, e As EventArgs) Handles btnExpand.Click
         '使用ExpandAll方法展开所有节点
         TreeView1.ExpandAll()
+        m_bExpandNode1 = False
     End Sub
 
     Private Sub btnCollapse_Click(sender As Object, e As EventArgs) Handles btnCollapse.Click
         TreeView1.CollapseAll()
+        m_bExpandNode1 = False
     End Sub
 End Class
