@@ -296,6 +296,7 @@ Public Class BeamRebarClass
                 Else
                     Dim nextBeamEles = GetBeamList(rebarEle, doc)
                     For Each beamEle In nextBeamEles
+                        If TypeOf beamEle.Location Is LocationPoint Then Continue For
                         Dim beamCurve = CType(beamEle.Location, LocationCurve).Curve
                         Dim down = RevitGeometryLib.GeometryGraphy.GetBottomFaceFromInstance(doc, doc.Application, beamEle)
 
