@@ -136,6 +136,7 @@ Public Class DrawBitmapClass
         DrawLine(g, pt5, pt6, scaling, deltaX, deltaY)
     End Select
 
+    g.Dispose()
     Return l
   End Function
 
@@ -387,6 +388,7 @@ Public Class DrawBitmapClass
     Dim g As Graphics = Graphics.FromImage(l)
 
     DrawLineAndArc(g, Lineobjs, ArcObjs, scaling, origPt, mLength, mWidth)
+    g.Dispose()
 
     Return l
   End Function
@@ -412,6 +414,7 @@ Public Class DrawBitmapClass
     Dim g As Graphics = Graphics.FromImage(l)
 
     DrawLineAndArc(g, objs, scaling, origPt, mLength, mWidth, shook, ehook)
+    g.Dispose()
 
     Return l
   End Function
@@ -704,6 +707,7 @@ Public Class DrawBitmapClass
       Dim rect As RectangleF = New RectangleF(ComponentMath.PointDblToPoint(pt).X, ComponentMath.PointDblToPoint(pt).Y, 50, 20)
       g.DrawString(name, myFont, Brushes.Black, rect)
     Next
+    myFont.Dispose()
   End Sub
 
   Public Shared Function LoadNewBitMap(id As Integer, sys_rebar_graphy_nameDic As Dictionary(Of String, List(Of DataRow)), sys_rebar_graphyDic As Dictionary(Of String, List(Of DataRow)), Optional mLength As Integer = GraphyW, Optional mWidth As Integer = GraphyH) As System.Drawing.Bitmap
@@ -875,6 +879,7 @@ Public Class DrawBitmapClass
     DrawLineAndArc(g, Lineobjs, ArcObjs, scaling, origPt, mLength, mWidth)
 
     DrawBlName(g, ps, nameArr, scaling, origPt, mLength, mWidth)
+    g.Dispose()
 
     Return l
   End Function
@@ -980,7 +985,7 @@ Public Class DrawBitmapClass
         Dim pt2 As PointDouble = GetExtendPt(oPt, endAng, r)
 
 
-        oPt = TransPoint(oPt, origPt, 1 / rate, GraphyW, GraphyH)
+        oPt = TransPoint(oPt, origPt, rate, GraphyW, GraphyH)
         pt1 = TransPoint(pt1, origPt, rate, GraphyW, GraphyH)
         pt2 = TransPoint(pt2, origPt, rate, GraphyW, GraphyH)
 
