@@ -718,6 +718,7 @@ Public Class HjdEx
                         curve_Dir = hjdeme.Item(0)
                         Dim facingOrientation As Integer = wall.WallType.Parameter(BuiltInParameter.FUNCTION_PARAM).AsInteger()
                         Dim directionFlag As Integer = 0
+                        Dim wallTypeId As ElementId = m_TypeId3
                         ' FUNCTION_PARAM value 0 is WallFunction.Interior. For these walls a
                         ' sinking section type is swapped for its non-sinking counterpart, built
                         ' from the same widths in millimetres. The strip is placed at endpoint 0
@@ -756,9 +757,9 @@ Public Class HjdEx
                                 End Select
                                 tran.Commit()
                             End Using
-                            ' m_TypeId3 is a shared field, so the swapped type is used for every
-                            ' later wall and sketch line in this run.
-                            m_TypeId3 = hjdTypeTemp.Id
+                            ' The swapped type is used for this wall only; m_TypeId3 keeps the
+                            ' chosen type for later walls and sketch lines.
+                            wallTypeId = hjdTypeTemp.Id
                         Else
                             ' For other walls the side is chosen by which end of the clipped
                             ' segment is nearer the centre of the sketch line. Endpoint 1 is used
@@ -781,7 +782,7 @@ Public Class HjdEx
                             hjdCurve.AutoH = wall.Width
                             hjdCurve.Zoffset = baseOffsetValue
                             '墙、现浇板、梁
-                            hjdCurve.HJDTypeId = m_TypeId3
+                            hjdCurve.HJDTypeId = wallTypeId
                             hjdCurveList.Add(hjdCurve)
                         End If
 
