@@ -670,12 +670,13 @@ Public Class NQMSettingFrm
         Dim boxMinZ As Double = 0
         Dim isOrigin = True
         For Each roomElem As Element In listRoom
-            ' Bounding boxes are read in the element's owner view, so elements with no owner view
-            ' (-1) are skipped.
+            ' Bounding boxes are read in the element's owner view, or in the model for elements
+            ' with no owner view (-1).
             If roomElem.OwnerViewId Is Nothing OrElse roomElem.OwnerViewId.IntegerValue = -1 Then
-                Continue For
+                boundingBox = roomElem.get_BoundingBox(Nothing)
+            Else
+                boundingBox = roomElem.get_BoundingBox(doc.GetElement(roomElem.OwnerViewId))
             End If
-            boundingBox = roomElem.get_BoundingBox(doc.GetElement(roomElem.OwnerViewId))
 
             '修改本函数，有时boundingBox为空，添加本判断
             If boundingBox Is Nothing Then
