@@ -510,7 +510,7 @@ Public Class SBTGClass
                 End If
                 Dim newpt As XYZ = New XYZ(opD.Point.X, opD.Point.Y, opD.Point.Z)
                 Dim lvl As Level = m_activeDoc.GetElement(foundWall.LevelId)
-                Dim fa As FamilyInstance = m_activeDoc.Create.NewFamilyInstance(newpt, famsym, foundWall, lvl, StructuralType.UnknownFraming)
+                Dim fa As FamilyInstance = m_activeDoc.Create.NewFamilyInstance(newpt, famsym, foundWall, lvl, StructuralType.NonStructural)
                 Dim ent As ExtensibleStorage.Entity = RevitDBOClass.GetEntity(opD.ClassName, m_activeDoc, Nothing, "")
 
                 RevitDBOClass.AddProperty(fa, ent)
