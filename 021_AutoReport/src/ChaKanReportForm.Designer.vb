@@ -2088,7 +2088,7 @@ Partial Class ChaKanReportForm
         'TreeList7
         '
         Me.TreeList7.Columns.AddRange(New DevExpress.XtraTreeList.Columns.TreeListColumn() {Me.TreeListColumn200, Me.TreeListColumn201, Me.TreeListColumn202, Me.TreeListColumn203, Me.TreeListColumn204, Me.TreeListColumn205, Me.TreeListColumn206})
-        Me.TreeList7.Cursor = System.Windows.Forms.Cursors.SizeWE
+        Me.TreeList7.Cursor = System.Windows.Forms.Cursors.Default
         Me.TreeList7.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TreeList7.Location = New System.Drawing.Point(0, 0)
         Me.TreeList7.Name = StringResources.StringTable.ol99ukmDA(16018)
