@@ -20,8 +20,8 @@ Partial Public Class ChaKanForm
                     Dim count As String
 
                     For Each r As DataRow In ds.Tables(0).Rows
-                        classname = CType(r.Item("classname"), String)
-                        count = CType(r.Item("countitem"), String)
+                        classname = Convert.ToString(r.Item("classname"))
+                        count = Convert.ToString(r.Item("countitem"))
 
                         If String.IsNullOrWhiteSpace(classname) = True OrElse String.IsNullOrWhiteSpace(count) = True Then
                             Continue For
