@@ -242,7 +242,7 @@ Public Class AZAutoQDDEApplication
                                                     Case "全部"
                                                         Continue For
                                                     Case "首层"
-                                                        If calResValue <> 1 Then
+                                                        If Not IsNumeric(calResValue) OrElse calResValue <> 1 Then
                                                             b = False
                                                             Exit For
                                                         End If
@@ -752,7 +752,7 @@ Public Class AZAutoQDDEApplication
                                                                 Exit For
                                                             End If
                                                         Else
-                                                            If calResValue.Contains(value) Then
+                                                            If calResValue = value Then
                                                                 b = False
                                                                 Exit For
                                                             End If

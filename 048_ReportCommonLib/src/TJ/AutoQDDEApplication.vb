@@ -240,10 +240,9 @@ Public Class AutoQDDEApplication
                                                             ' non-numeric one.
                                                             Case "全部"
                                                                 Continue For
-                                                            ' The floor must be numeric here, or CDbl throws.
-                                                            ' Only floor 1 passes.
+                                                            ' Only floor 1 passes; a non-numeric floor fails.
                                                             Case "首层"
-                                                                If CDbl(propValueData) <> 1 Then
+                                                                If Not IsNumeric(propValueData) OrElse CDbl(propValueData) <> 1 Then
                                                                     isMatched = False
                                                                     Exit For
                                                                 End If
@@ -757,10 +756,9 @@ Public Class AutoQDDEApplication
                                                                         Exit For
                                                                     End If
                                                                 Else
-                                                                    ' A single value fails whenever the item value
-                                                                    ' contains it. For example, rule "C3" rejects item
-                                                                    ' value "C30".
-                                                                    If propValueData.Contains(propValue) Then
+                                                                    ' A single value fails only when the item value
+                                                                    ' equals it.
+                                                                    If propValueData = propValue Then
                                                                         isMatched = False
                                                                         Exit For
                                                                     End If

@@ -114,4 +114,13 @@ Public Class ReportCommonAutoBillTests
         Assert.That(byRule(3), [Is].EqualTo({304}))
         Assert.That(byRule.ContainsKey(4), [Is].False)
     End Sub
+
+    <Test>
+    Public Sub NotEqualRejectsOnlyTheEqualValue()
+        _project.Exec("delete from pub_calc_template")
+        Rule(1, "混凝土强度等级∈不等于∈C3")
+        Column(401, 1, "C30", 1)
+        Column(402, 1, "C3", 1)
+        Assert.That(Matched()(1), [Is].EqualTo({401}))
+    End Sub
 End Class
