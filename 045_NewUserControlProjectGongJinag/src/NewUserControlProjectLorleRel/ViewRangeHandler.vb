@@ -58,10 +58,12 @@ Public Class ViewRangeHandler
                     RevitDBOClass.SetPropertyValue(m_ViewPlan, "基础范围", top3 & ";" & cut3 & ";" & btm3 & ";" & det3, doc)
             End Select
         Catch ex As Exception
+            t.RollBack()
+            TaskDialog.Show("提示", ex.Message)
         Finally
-            ' Commit runs even after a caught exception, so changes made before the failure are
-            ' kept.
-            t.Commit()
+            ' Commit runs only when no step failed; after a caught exception the transaction has
+            ' already been rolled back.
+            If t.GetStatus() = TransactionStatus.Started Then t.Commit()
         End Try
     End Sub
     Private Sub SetViewRange(type As Integer)
