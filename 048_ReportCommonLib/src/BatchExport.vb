@@ -98,13 +98,15 @@ Public Class BatchExport
     ''' Save can be called again.
     ''' </summary>
     Public Sub Save(Optional ByVal isHide As Boolean = False)
+        Dim fs As FileStream = Nothing
         Try
-            Dim fs As FileStream = New FileStream(fileName, FileMode.Create)
+            fs = New FileStream(fileName, FileMode.Create)
             workbook.Write(fs)
             fs.Close()
             fs.Dispose()
             fs = Nothing
         Catch e As IOException
+            If fs IsNot Nothing Then fs.Dispose()
 
             MsgBox("此文件已打开，请关闭后在导出", MsgBoxStyle.Information, "导出EXECl文件")
 
@@ -802,6 +804,7 @@ Public Class BatchExport
             Next
         End If
 
+        grd.Dispose()
     End Sub
 
     Private Sub ExpQDDEOrSWLLevel3(ByRef row As NPOI.XSSF.UserModel.XSSFRow, ByVal xh As Integer, ByRef xh1 As Integer)
@@ -853,6 +856,7 @@ Public Class BatchExport
             Next
         End If
 
+        grd.Dispose()
     End Sub
 
     ''' <summary>
@@ -1346,6 +1350,7 @@ Public Class BatchExport
                 cell.CellStyle = style1
             Next
         End If
+        grd.Dispose()
     End Sub
 
     Public Sub ExpFbfxqdOrCSqdHzbExcel(data As TreeList, tableName As String)
