@@ -152,6 +152,7 @@ Partial Public Class ChaKanReportForm
             InitData()
             RepaintData()
         End If
+        setGUIZEFm.Dispose()
     End Sub
     ''' <summary>
     ''' Empties the twelve collections that GetDataResluts receives.
@@ -447,6 +448,7 @@ Partial Public Class ChaKanReportForm
             InitData()
             RepaintData()
         End If
+        displayFrm.Dispose()
     End Sub
     ''' <summary>
     ''' All roots share level 0, so either every root is expanded and its subtree is walked, or the

@@ -344,6 +344,7 @@ Partial Public Class ChaKanReportForm
             InitData()
             RepaintData()
         End If
+        displayFrm.Dispose()
     End Sub
 
     ''' <summary>应用规则</summary>
