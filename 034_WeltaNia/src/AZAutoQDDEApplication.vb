@@ -709,9 +709,8 @@ Public Class AZAutoQDDEApplication
                                                         End If
 
                                                     ' With a composite value, each piece is compared as
-                                                    ' a whole string. A plain value is tested with
-                                                    ' Contains instead, so <> with "DN" rejects "DN50"
-                                                    ' as well as "DN".
+                                                    ' a whole string. A plain value is compared the same
+                                                    ' way, so <> with "DN" rejects "DN" but not "DN50".
                                                     Case "<>", "不等于"
                                                         ' An empty result value fails <> whatever the rule
                                                         ' value is.
