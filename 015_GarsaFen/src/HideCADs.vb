@@ -98,7 +98,6 @@ Public Class HideCADs
 
             Dim frm As New CADListForm
             frm.Init(app.ActiveUIDocument)
-            Dim mwHandle As System.IntPtr = Process.GetCurrentProcess.MainWindowHandle
             ' Owning the list window by the Revit main window keeps it in front.
             frm.Show(New PeltaTia.WindowsHandler())
             frm.Location = formpt

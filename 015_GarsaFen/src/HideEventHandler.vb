@@ -114,7 +114,6 @@ Public Class HideEventHandler
                 Dim elemForm As New ElemListForm
                 elemForm.funName = funName
                 elemForm.Init_TJ(app.ActiveUIDocument)
-                Dim hd As IntPtr = Process.GetCurrentProcess.MainWindowHandle
                 Dim ownerWindow As IWin32Window = New PeltaTia.WindowsHandler()
                 ' Modeless, owned by Revit's main window. Location and Size are applied after
                 ' Show.

@@ -196,7 +196,6 @@ Public Class HideFloorCADs
             If li.Count <> 0 Then
                 Dim cf0 = New MisplacementForm
                 cf0.InitTreeView(m_app.ActiveUIDocument, li)
-                Dim hwndParent As IntPtr = System.Diagnostics.Process.GetCurrentProcess().MainWindowHandle
                 cf0.Show(New PeltaTia.WindowsHandler())
             End If
 

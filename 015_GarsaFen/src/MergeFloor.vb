@@ -265,15 +265,10 @@ Public Class MergeFloor
                                                                                 Return ptList
                                                                             End Function).ToList
                         For Each grs In holeMaxAreas
-                            Dim curve As CurveArray = Nothing
-                            Try
-                                ' Each hole edge point takes its Z from the nearest original hole
-                                ' point, raised by half the new slab's thickness. For example, a
-                                ' 200 mm slab is 0.656 ft thick, so the raise is 0.328 ft.
-                                curve = TurnCurveArray(grs, CurLevel, newfloor.get_Parameter(BuiltInParameter.FLOOR_ATTR_THICKNESS_PARAM).AsDouble, points)
-                            Catch ex As Exception
-                                Throw
-                            End Try
+                            ' Each hole edge point takes its Z from the nearest original hole
+                            ' point, raised by half the new slab's thickness. For example, a
+                            ' 200 mm slab is 0.656 ft thick, so the raise is 0.328 ft.
+                            Dim curve As CurveArray = TurnCurveArray(grs, CurLevel, newfloor.get_Parameter(BuiltInParameter.FLOOR_ATTR_THICKNESS_PARAM).AsDouble, points)
 
                             CurList.Add(curve)
                         Next

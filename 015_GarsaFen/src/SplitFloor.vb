@@ -96,7 +96,6 @@ Public Class SplitFloorClass
             ' Originals are deleted only after every element is processed, so their geometry and
             ' parameters stay readable through the loop.
             deleElems.Add(elem)
-            Dim createFloors As New List(Of Floor)
             Dim trans As New Transaction(m_activeDoc, "Cut Floor")
             For Each floorHoleCurveArray As GeometryClass.FloorHoleCurveArray In faceHoleCrvAryList
                 list = floorHoleCurveArray.floor
@@ -136,7 +135,6 @@ Public Class SplitFloorClass
 
                 End If
                 If createFloor IsNot Nothing Then
-                    createFloors.Add(createFloor)
                     ' Creation takes only the level, so the original height offset is copied on
                     ' afterwards.
                     createFloor.get_Parameter(BuiltInParameter.FLOOR_HEIGHTABOVELEVEL_PARAM).Set(offset)

@@ -851,7 +851,7 @@ Public Class AutoQDDEApplication
                                 '如果工程量的子项和清单定额表中的一致、那么添加到自动清单定额表中
                                 sql = String.Format("INSERT INTO qddeauto (qddeautoid,papername,fid,fno,qd_name,qd_dw,countitem,prop,addstr,calcrule,express) VALUES ({0},'{1}',{2},{3},'{4}','{5}','{6}','{7}','{8}','{9}','{10}')",
                                                     qddeId, psId, ad.parent_id, ad.qd_no, QuoteText(ad.qd_name), QuoteText(ad.qd_dw), QuoteText(ad.countitem), QuoteText(ad.prop), QuoteText(ad.addstr),
-                                                    QuoteText(ad.calcrule), QuoteText(ad.express), qddeId)
+                                                    QuoteText(ad.calcrule), QuoteText(ad.express))
 
                                 ' Both statements are built by string formatting, so every text
                                 ' value goes through QuoteText. Numeric fields are inserted as

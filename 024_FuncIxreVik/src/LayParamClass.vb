@@ -724,7 +724,6 @@ Public Class LayParamClass
         Dim PtEnd As New CadLib.PointDouble
         Dim uppheight_1 As String = ""
         Dim uppheight_2 As String = ""
-        Dim uppheight_3 As String = ""
         Dim cptId As Integer = cpt_itemId
         Dim IsProper As Integer = 0
         If Not SqlDbOperating.DBOperationClass.GetLay_cpt_property(cptId, PtBeg, uppheight_1, PtEnd, uppheight_2, downheight, zcdHeight, IsProper) Then Return False
