@@ -279,14 +279,11 @@ Public Class CreateRadialAndArcGridsData
 
             ' The casts hold because the radial grids are always created from straight lines.
             Dim direction1 As XYZ = CType(grid1.Curve, Line).Direction
-            Dim direction2 As XYZ = Nothing
-            If grid2 IsNot Nothing Then direction2 = CType(grid2.Curve, Line).Direction
 
             ' The two end directions are turned by opposite quarter turns, and the overall
             ' dimension is shifted 2 units along the result. This keeps it clear of the
             ' pairwise dimensions on the same radial line.
             direction1 = RevitGeometryLib.MeMatrix.MatrixRotationOnZ(direction1, Math.PI / 2)
-            If grid2 IsNot Nothing Then direction2 = RevitGeometryLib.MeMatrix.MatrixRotationOnZ(direction2, -Math.PI / 2)
 
             grid1.Curve.Intersect((GridList1.Item(0).Curve), IResultArray1)
             grid1.Curve.Intersect((GridList1.Item(GridList1.Count - 1).Curve), IResultArray2)
@@ -304,6 +301,7 @@ Public Class CreateRadialAndArcGridsData
             End If
 
             If grid2 IsNot Nothing Then
+            Dim direction2 As XYZ = RevitGeometryLib.MeMatrix.MatrixRotationOnZ(CType(grid2.Curve, Line).Direction, -Math.PI / 2)
             grid2.Curve.Intersect((GridList1.Item(0).Curve), IResultArray1)
             grid2.Curve.Intersect((GridList1.Item(GridList1.Count - 1).Curve), IResultArray2)
 

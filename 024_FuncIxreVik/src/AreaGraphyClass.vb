@@ -316,9 +316,9 @@ Public Class AreaGraphyClass
                     Dim tptValueStr As String = tptTextBox.Text
                     Dim tptValue As Double
                     If Not Double.TryParse(tptValueStr, tptValue) Then Return
-                    ' A box without a number leaves the values unwritten; CType rounds a decimal
+                    ' A box without a number leaves the values unwritten; CInt rounds a decimal
                     ' to a whole number.
-                    total += CType(tptValueStr, Integer)
+                    total += CInt(tptValue)
                 Next
                 Dim tptParam As Parameter = GetElemParameter(ele, tpt.name)
                 ' Revit stores lengths internally in feet, so the millimetre sum is divided by

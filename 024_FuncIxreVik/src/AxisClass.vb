@@ -243,12 +243,10 @@ Public NotInheritable Class AxisClass
             Dim DisMin As Double = Double.MaxValue
             Dim PtObj As PointDouble = GraphicsMathLib.ComponentMath.GetOriginPtByMbr(Obj.DblMbr)
 
-            ' StrAxes1 is declared outside the loop and cleared for each region, so it holds
-            ' only the labels of the region being scanned.
-            Dim StrAxes1 As String = ""
             Dim IsInt As Boolean = False
             For i = 0 To AxesArea.Length - 1
-                StrAxes1 = ""
+                ' StrAxes1 holds only the labels of the region being scanned.
+                Dim StrAxes1 As String = ""
                 Dim LIS1 As String = ""
                 Dim sbh As String = ""
                 Dim LrUD As String = ""
