@@ -172,7 +172,6 @@ Namespace DB
             Catch ex As Exception
                 If tx.GetStatus() = TransactionStatus.Started Then tx.RollBack()
                 TaskDialog.Show("设置属性值", ex.Message)
-            Finally
             End Try
 
             Try
