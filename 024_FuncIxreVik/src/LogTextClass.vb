@@ -21,6 +21,7 @@ Public Class LogTextClass
             System.IO.Directory.CreateDirectory(dir)
         End If
         Dim fs As FileStream
+        Dim existed As Boolean = File.Exists(logfile)
 
         If File.Exists(logfile) Then
             fs = New FileStream(logfile, FileMode.Append, FileAccess.Write)
@@ -28,7 +29,7 @@ Public Class LogTextClass
             fs = New FileStream(logfile, FileMode.Create, FileAccess.Write)
         End If
         '判断2秒内是否记录，是，退出,否，记录。。。
-        If CanWriteLogByTDOA(logfile) = False Then
+        If existed AndAlso CanWriteLogByTDOA(logfile) = False Then
             fs.Close()
             Return
         End If
@@ -52,6 +53,7 @@ Public Class LogTextClass
             System.IO.Directory.CreateDirectory(dir)
         End If
         Dim fs As FileStream
+        Dim existed As Boolean = File.Exists(logfile)
 
         If File.Exists(logfile) Then
             fs = New FileStream(logfile, FileMode.Append, FileAccess.Write)
@@ -59,7 +61,7 @@ Public Class LogTextClass
             fs = New FileStream(logfile, FileMode.Create, FileAccess.Write)
         End If
         '判断2秒内是否记录，是，退出,否，记录。。。
-        If CanWriteLogByTDOA(logfile) = False Then
+        If existed AndAlso CanWriteLogByTDOA(logfile) = False Then
             fs.Close()
             Return
         End If
