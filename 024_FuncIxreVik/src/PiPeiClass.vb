@@ -47,7 +47,7 @@ Public Class PiPeiClass
                     ' If the data's lowest real level sits above the lowest model level, that
                     ' model level counts as the basement and is left out. For example, data "基础~3"
                     ' with model levels 0, 3 and 6 appends only 3 and 6.
-                    If levelheight(1) > modelheight(0) Then
+                    If levelheight.Length > 1 AndAlso levelheight(1) > modelheight(0) Then
                         For i = 0 To modelstrs.Length - 1
                             If modelstrs(i) = modelheight(0).ToString Then
                                 Continue For

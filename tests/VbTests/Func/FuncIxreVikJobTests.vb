@@ -205,4 +205,14 @@ Public Class FuncIxreVikJobTests
         Assert.That(outline.data.Count, [Is].EqualTo(4))
         Assert.That({outline.DblMbr.XMin, outline.DblMbr.YMin, outline.DblMbr.XMax, outline.DblMbr.YMax}, [Is].EqualTo({0.0, 0.0, 1000.0, 500.0}).Within(0.001))
     End Sub
+
+    <Test>
+    Public Sub TableFloorsOfOnlyAFoundationAreNumberedBelowTheModelsLevel()
+        ' PiPeiClass.GetFloorNumCol (the table conversion's 层号 column): the data's one label "基础" and the model's
+        ' level at 0 are numbered -1 and 1
+        Dim floorNums As Collection = Nothing
+        Call New FuncIxreVik.PiPeiClass().GetFloorNumCol({"基础"}, floorNums)
+        Assert.That(floorNums.Count, [Is].EqualTo(2))
+        Assert.That(floorNums("基础"), [Is].EqualTo(-1))
+    End Sub
 End Class
