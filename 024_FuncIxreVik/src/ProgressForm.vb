@@ -26,6 +26,7 @@ Public Class MarqueeProgressClass
             Thread.Sleep(100)
             System.Windows.Forms.Application.DoEvents()
         End While
+        frm.Dispose()
     End Sub
 
     Public Sub StartProgress(ByVal tipInfo As String)
