@@ -5,6 +5,7 @@ Public Class ReadFileClass
 
     Public Shared Sub ReadAreaConfig(ByVal path As String, ByRef col As Collection)
         sr = New StreamReader(path, System.Text.Encoding.Default)
+        Try
         col = New Collection
         Do
             Dim strLine As String = ReadLine()
@@ -18,6 +19,9 @@ Public Class ReadFileClass
             If col.Contains(strings(0)) Then Continue Do
             col.Add(strings(1), strings(0))
         Loop
+        Finally
+            sr.Close()
+        End Try
     End Sub
 
     Private Shared Function ReadLine() As String
