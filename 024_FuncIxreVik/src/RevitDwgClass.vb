@@ -439,6 +439,7 @@ Public Class RevitDwgClass
 
     Public Shared Function GetBlockReferenceName(importInstance As ImportInstance, reference As Autodesk.Revit.DB.Reference) As String
         Dim grStyName As String = Nothing
+        Dim directShape As Autodesk.Revit.DB.DirectShape = Nothing
         Try
             Dim geoObj As Autodesk.Revit.DB.GeometryObject = importInstance.GetGeometryObjectFromReference(reference)
 
@@ -446,7 +447,6 @@ Public Class RevitDwgClass
             ' can be read back with references. The first GeometryInstance found there carries the
             ' block's graphics style. The shape is created and deleted in separate transactions,
             ' and the geometry is read between them.
-            Dim directShape As Autodesk.Revit.DB.DirectShape = Nothing
             Using trans As Autodesk.Revit.DB.Transaction = New Autodesk.Revit.DB.Transaction(m_doc)
                 trans.Start("Temp DirectShape")
                 directShape = RevitLibIxreVik.RevitVersionClass.CreateDirectShape(m_doc)
@@ -466,6 +466,16 @@ Public Class RevitDwgClass
             End Using
 
         Catch ex As Exception
+            If directShape IsNot Nothing AndAlso directShape.IsValidObject Then
+                Try
+                    Using trans As Autodesk.Revit.DB.Transaction = New Autodesk.Revit.DB.Transaction(m_doc)
+                        trans.Start("Temp DirectShape")
+                        m_doc.Delete(directShape.Id)
+                        trans.Commit()
+                    End Using
+                Catch ex1 As Exception
+                End Try
+            End If
         End Try
         Return grStyName
     End Function
@@ -477,10 +487,10 @@ Public Class RevitDwgClass
     ''' </summary>
     Public Shared Function GetBlockReferenceSymbolName(importInstance As ImportInstance, reference As Autodesk.Revit.DB.Reference) As String
         Dim grStyName As String = Nothing
+        Dim directShape As Autodesk.Revit.DB.DirectShape = Nothing
         Try
             Dim geoObj As Autodesk.Revit.DB.GeometryObject = importInstance.GetGeometryObjectFromReference(reference)
 
-            Dim directShape As Autodesk.Revit.DB.DirectShape = Nothing
             Using trans As Autodesk.Revit.DB.Transaction = New Autodesk.Revit.DB.Transaction(m_doc)
                 trans.Start("Temp DirectShape")
                 directShape = RevitLibIxreVik.RevitVersionClass.CreateDirectShape(m_doc)
@@ -500,6 +510,16 @@ Public Class RevitDwgClass
             End Using
 
         Catch ex As Exception
+            If directShape IsNot Nothing AndAlso directShape.IsValidObject Then
+                Try
+                    Using trans As Autodesk.Revit.DB.Transaction = New Autodesk.Revit.DB.Transaction(m_doc)
+                        trans.Start("Temp DirectShape")
+                        m_doc.Delete(directShape.Id)
+                        trans.Commit()
+                    End Using
+                Catch ex1 As Exception
+                End Try
+            End If
         End Try
         Return grStyName
     End Function
@@ -634,7 +654,7 @@ Public Class RevitDwgClass
                         End If
                         relayerDataList.Add(relayerData1)
 
-                        GetBlockGeometryInstanceData(reColl, relayerData1, CType(geoObj, GeometryInstance), Transform, ImportElem.Id.IntegerValue, BlockName, isSymbolName)
+                        GetBlockGeometryInstanceData(reColl, relayerData1, CType(geoObj, GeometryInstance), Nothing, ImportElem.Id.IntegerValue, BlockName, isSymbolName)
                     Else
                         GetGeometryInstanceBlockData(reColl, relayerDataDic, CType(geoObj, GeometryInstance), Transform, ImportElem.Id.IntegerValue, BlockName, isSymbolName)
                     End If
