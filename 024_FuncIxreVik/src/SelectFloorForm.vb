@@ -52,9 +52,8 @@ Public Class SelectFloorForm
             If elem Is Nothing Then
                 Return
             End If
-            ' Compares the hidden level name with the view's own name, so a level opens only when
-            ' some plan view has exactly that name.
-            If elem IsNot Nothing AndAlso Me.DGVLevel.SelectedRows(0).Cells(1).Value.ToString = elem.Name Then
+            ' Compares the hidden level name with the generating level's name of each floor plan view.
+            If elem.ViewType = ViewType.FloorPlan AndAlso elem.GenLevel IsNot Nothing AndAlso Me.DGVLevel.SelectedRows(0).Cells(1).Value.ToString = elem.GenLevel.Name Then
                 Me.uiDoc.ActiveView = elem
                 Me.DialogResult = DialogResult.OK
                 Exit For
@@ -74,8 +73,20 @@ Public Class SelectFloorForm
         Dim lstLevelInfos = New List(Of LevelInfo)
         Me.DGVLevel.Rows.Clear()
         If Me.CheckBox1.Checked = True Then
-            ' Unlike init, levels without a floor plan are not removed here.
+            ' As in init, levels without a floor plan are removed here.
             Me.m_levels = RevitLibIxreVik.RevitFloorClass.GetFloorLevels(Me.doc)
+            For i As Integer = Me.m_levels.Count - 1 To 0 Step -1
+                Dim hasPlan = False
+                For Each vp As ViewPlan In Me.elemList
+                    If vp.ViewType = ViewType.FloorPlan AndAlso vp.GenLevel IsNot Nothing AndAlso vp.GenLevel.Id.Equals(Me.m_levels(i).Id) Then
+                        hasPlan = True
+                        Exit For
+                    End If
+                Next
+                If Not hasPlan Then
+                    Me.m_levels.RemoveAt(i)
+                End If
+            Next
             Me.LevelOnDGV(Me.m_levels)
         Else
             Dim allLevels = New FilteredElementCollector(doc).OfClass(GetType(Level)).ToElements
@@ -151,9 +162,9 @@ Public Class SelectFloorForm
             If elem Is Nothing OrElse elem.GenLevel Is Nothing Then
                 Continue For
             End If
-            ' Matches on the generating level's name, so the first plan view of any plan type on
-            ' that level, in collector order, is opened.
-            If elem IsNot Nothing AndAlso Me.DGVLevel.Rows(e.RowIndex).Cells(1).Value.ToString = elem.GenLevel.Name Then
+            ' Matches on the generating level's name, so the first floor plan view on that level,
+            ' in collector order, is opened.
+            If elem.ViewType = ViewType.FloorPlan AndAlso Me.DGVLevel.Rows(e.RowIndex).Cells(1).Value.ToString = elem.GenLevel.Name Then
                 Me.uiDoc.ActiveView = elem
                 Me.DialogResult = DialogResult.OK
                 Exit For
