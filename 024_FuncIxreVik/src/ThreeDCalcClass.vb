@@ -131,7 +131,7 @@ Public Class ThreeDCalcClass
         Dim modulo As Double = CalcVectorModulo(vert1) * CalcVectorModulo(vert2)
         ' Angle in degrees, 0 to 180, from the dot product over the product of lengths; (1,0,0)
         ' and (0,1,0) give 90. A zero-length vector divides by zero and yields NaN.
-        Dim douAngle As Double = (180 * Math.Acos((xm + ym + zm) / modulo)) / Math.PI
+        Dim douAngle As Double = (180 * Math.Acos(Math.Max(-1.0, Math.Min(1.0, (xm + ym + zm) / modulo)))) / Math.PI
         ' Math.Round rounds half to even by default, so 90.5 becomes 90.
         Return Math.Round(douAngle)
     End Function
