@@ -65,9 +65,12 @@ Partial Public Class UpDownHeightClass
                         inst_para_bot_param = GetElemParameter(elem, "底部高程")
                     Case BuiltInCategory.OST_StructuralFraming
                         Dim geomLine As Curve = GetLocationCurve(elem)
-                        ' Framing takes the Z of end point 1 of its location curve, so a sloped
-                        ' beam reports the height at that end.
-                        Return ChangeType(geomLine.GetEndPoint(1).Z * 304.8)
+                        ' Framing takes the lowest Z of its geometry, or the lower end of its
+                        ' location curve when no geometry vertex is found.
+                        Dim beamMinZ As Double = Math.Min(geomLine.GetEndPoint(0).Z, geomLine.GetEndPoint(1).Z)
+                        Dim beamMaxZ As Double = beamMinZ
+                        GetMaxMinZValue(doc, doc.Application, elem, beamMaxZ, beamMinZ)
+                        Return ChangeType(beamMinZ * 304.8)
                     Case BuiltInCategory.OST_Doors, _
                         BuiltInCategory.OST_Windows
                         inst_para_bot_paramId = elem.Parameter(BuiltInParameter.FAMILY_LEVEL_PARAM)
