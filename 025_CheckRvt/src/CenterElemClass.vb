@@ -51,7 +51,7 @@ Public Class CenterElemClass
     ''' </summary>
     Public ir As InspectResult
     ''' <summary>
-    ''' Filled by GetRule and kept between calls.
+    ''' Filled by GetRule on each call.
     ''' </summary>
     Dim m_familyGL As Family = Nothing
     Dim m_uidoc As UIDocument
@@ -134,7 +134,7 @@ Public Class CenterElemClass
                 ' top at 13.0 ft give a cut offset of 10.0 ft.
                 BgCutPlan.SetOffset(PlanViewPlane.CutPlane, bb.Max.Z - pViewPlan.GenLevel.Elevation)
                 BgCutPlan.SetLevelId(PlanViewPlane.TopClipPlane, pViewPlan.GenLevel.Id)
-                BgCutPlan.SetOffset(PlanViewPlane.TopClipPlane, bb.Max.Z - pViewPlan.GenLevel.Elevation - 1 / 304.8)
+                BgCutPlan.SetOffset(PlanViewPlane.TopClipPlane, bb.Max.Z - pViewPlan.GenLevel.Elevation + 1 / 304.8)
                 BgCutPlan.SetLevelId(PlanViewPlane.BottomClipPlane, pViewPlan.GenLevel.Id)
                 ' The bottom clip and view depth both sit 1000 mm (about 3.28 ft) below the
                 ' element top.
@@ -568,6 +568,9 @@ Public Class CenterElemClass
         Dim RetunElev As Curve = GeometryMath.ExtendCurve(dCurve, dtl, 2, Z)
 
         RetunElev = CurveIsOn(hostWall, RetunElev)
+        If RetunElev Is Nothing Then
+            Return Nothing
+        End If
 
 
         Dim stru As Autodesk.Revit.DB.Structure.StructuralType = Autodesk.Revit.DB.Structure.StructuralType.Beam
@@ -797,6 +800,7 @@ Public Class CenterElemClass
         Dim collecter As FilteredElementCollector = Nothing
         Dim m_Doc As Document = doc
         Dim t_eles As IList(Of Element) = Nothing
+        m_familyGL = Nothing
         collecter = New FilteredElementCollector(m_Doc)
         collecter.OfClass(GetType(Family))
         t_eles = collecter.ToElements()

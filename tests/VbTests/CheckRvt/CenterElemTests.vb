@@ -31,6 +31,8 @@ Public Class CenterElemTests
         Assert.That(ui.ActiveUIDocument.Selection.GetElementIds().Select(Function(i) i.IntegerValue), [Is].EqualTo({5}))
         Dim range = plan.GetViewRange()
         Assert.That(range.GetOffset(PlanViewPlane.CutPlane) * 304.8, [Is].EqualTo(2500).Within(0.001))
+        ' the top of the range lies above the cut plane, as a valid view range must
+        Assert.That(range.GetOffset(PlanViewPlane.TopClipPlane) * 304.8, [Is].EqualTo(2501).Within(0.001))
         Assert.That(range.GetOffset(PlanViewPlane.ViewDepthPlane) * 304.8, [Is].EqualTo(1500).Within(0.001))
     End Sub
 End Class
