@@ -83,7 +83,7 @@ Public Class InspectDocumentExFrm
         If irs.Count > 0 Then Return
         Dim propDic As Dictionary(Of String, String) = dataSaveStorage.GetPropertyDic()
         For Each key In propDic.Keys
-            If key.Contains("复杂建筑检查数据") Then
+            If key.Contains("复杂建筑检查数据") AndAlso propDic(key) <> "" Then
                 Dim ir As InspectR = New InspectR()
                 ' Empty id fields stay Nothing on reload, which mirrors how SetIrs writes a
                 ' missing id as an empty field.
@@ -110,6 +110,11 @@ Public Class InspectDocumentExFrm
         ' Each record is written as "level,elemId,name,reason," with a trailing comma, for example
         ' "12345,67890,墙1,坐垫漏缺,". GetIrs reads fields 0 to 3 by position, so names and reasons
         ' must not contain commas.
+        For Each oldKey In dataSaveStorage.GetPropertyDic().Keys.ToList()
+            If oldKey.Contains("复杂建筑检查数据") Then
+                dataSaveStorage.SetPropertyValue(oldKey, "")
+            End If
+        Next
         For Each ir In irs
             Dim comment = ""
             If ir.Level Is Nothing Then
@@ -136,7 +141,7 @@ Public Class InspectDocumentExFrm
                 comment = comment & ir.reason & ","
             End If
 
-            dataSaveStorage.SetPropertyValue("复杂建筑检查数据", comment)
+            dataSaveStorage.SetPropertyValue("复杂建筑检查数据" & irs.IndexOf(ir).ToString(), comment)
         Next
         ts.Commit()
     End Sub
@@ -264,6 +269,7 @@ Public Class InspectDocumentExFrm
 
         ' allCount counts every entry in the enabled lists, but only checks that actually run
         ' advance nowCount. The final 100 % is therefore set explicitly after the run.
+        allCount = 0
         If CheckBox4.Checked Then
             allCount = QLJC.Count + allCount
         End If
@@ -279,6 +285,8 @@ Public Class InspectDocumentExFrm
 
         If CheckBox1.Checked Then
             m_IsUnJoin = True
+        Else
+            m_IsUnJoin = False
         End If
 
         Dim inspectClass = New InspectClass()
@@ -457,7 +465,7 @@ Public Class InspectDocumentExFrm
         End If
         ' When the height parameter is missing or zero, the width is used as the height.
         If GeometryGraphy.double_equals(oH, 0) Then
-            oH = oL
+            oH = oL * 304.8
         End If
     End Sub
 
@@ -831,7 +839,7 @@ Public Class InspectDocumentExFrm
             For Each elemId2 In doorAndWin
                 Dim elem = doc.GetElement(elemId2)
                 Dim famIns As FamilyInstance = CType(elem, FamilyInstance)
-                Dim wall As Wall = CType(famIns.Host, Wall)
+                Dim wall As Wall = TryCast(famIns.Host, Wall)
                 If TypeOf famIns.Host Is Wall Then
                     '测面砖底面
                     If ischeckWallThick Then
@@ -882,7 +890,7 @@ Public Class InspectDocumentExFrm
                 End If
 
                 '构造柱不算漏缺
-                If wall.Parameter(CType(-1002051, BuiltInParameter)).AsValueString() = "构造柱" Then
+                If wall Is Nothing OrElse wall.Parameter(CType(-1002051, BuiltInParameter)).AsValueString() = "构造柱" Then
                     Continue For
                 End If
 
@@ -894,7 +902,7 @@ Public Class InspectDocumentExFrm
                 End If
                 Dim pt = line.GetEndPoint(0)
                 Dim z = pt.Z
-                Dim topZ = z + wall.LookupParameter("底部偏移").AsDouble() * 304.8
+                Dim topZ = (z + wall.LookupParameter("底部偏移").AsDouble()) * 304.8
                 Dim openLength As Double, openHight As Double
                 GetOpeningData(famIns, openLength, openHight)
                 openHight = openHight / 304.8
@@ -918,7 +926,7 @@ Public Class InspectDocumentExFrm
                 If IscheckHoleDistance Then
                     Dim openDis As String = dataSaveStorage.GetProperValue("holeDistance")
                     Dim openDisConfig As Double = CDbl(openDis.Split(",")(2))
-                    If topZ - Z2 < openDisConfig Then
+                    If topZ - Z2 * 304.8 < openDisConfig Then
                         Dim insp1 = New InspectR
                         insp1.ElemId = elemId2
                         insp1.reason = "开洞底面距离梁下皮或板下皮距离不满足要求"
@@ -1637,7 +1645,7 @@ Public Class InspectDocumentExFrm
                     Dim vinPrt = doc.GetElement(yPtEle)
 
                     Dim famIns As FamilyInstance = CType(vinPrt, FamilyInstance)
-                    Dim wall As Wall = CType(famIns.Host, Wall)
+                    Dim wall As Wall = TryCast(famIns.Host, Wall)
 
                     If TypeOf famIns.Host Is Wall Then
                         Dim bBox_prt = vinPrt.BoundingBox(doc.GetElement(vinPrt.OwnerViewId))
@@ -1756,6 +1764,7 @@ Public Class InspectDocumentExFrm
 
         Dim solidArr() As Solid = Nothing
         Dim wallSideFace As Face = GetWallSideFace(hostElem)
+        If wallSideFace Is Nothing Then Return Nothing
         Dim wallNormal As XYZ = wallSideFace.ComputeNormal(New UV(0.5, 0.5))
         For Each caIns As CurveArray In caCol
             Dim pointHost As Double = GetPointToFaceDistance(caIns(0).GetEndPoint(0), wallSideFace)
@@ -2029,6 +2038,9 @@ Public Class InspectDocumentExFrm
                     Dim instance As GeometryInstance = CType(geoIn, GeometryInstance)
                     Dim geoElemIns As GeometryElement = instance.GetInstanceGeometry()
                     solid = GetSolidFromGeometryObject(geoElemIns)
+                    If solid IsNot Nothing AndAlso solid.Faces.Size > 0 AndAlso Math.Abs(solid.Volume) >= 0.0032808398950131233 Then
+                        Return solid
+                    End If
                 End If
             End If
         Next
