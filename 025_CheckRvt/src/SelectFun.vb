@@ -6,6 +6,8 @@ Public Class SelectFun
     Inherits System.Windows.Forms.Form
     Dim m_bExpandNode1 As Boolean = False
     Dim m_bInit1 As Boolean = True
+    Dim m_bLoadedTJ As Boolean = False
+    Dim m_bLoadedQ As Boolean = False
     Dim ValueBZ As String = ""
     Dim ValueQJ As String = ""
     Dim ValueFJ As String = ""
@@ -32,6 +34,7 @@ Public Class SelectFun
     ''' </summary>
     Private Sub SelectFun_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Me.TreeView1.ExpandAll()
+        m_bExpandNode1 = False
         InitImageList()
         SetStatu()
         SetCheck()
@@ -270,6 +273,7 @@ Public Class SelectFun
 
 
             If relatedKey.Item2.Equals("踢脚") Then
+                m_bLoadedTJ = True
                 LDMcheck.Visible = True
                 TPcheck.Visible = True
                 QMcheck.Visible = True
@@ -295,6 +299,7 @@ Public Class SelectFun
             End If
             If e.Node.Text = "墙" Then
                 If relatedKey.Item2.Equals("墙") Then
+                    m_bLoadedQ = True
                     If s.Contains("剪力墙厚度") Then
                         QTQHDCheck.CheckState = CheckState.Checked
                     Else
@@ -448,7 +453,7 @@ Public Class SelectFun
         '更新关键字数据
         For Each item As TreeNode In TreeView1.Nodes
             For Each subitem As TreeNode In item.Nodes
-                If subitem.Text = "踢脚" Then
+                If subitem.Text = "踢脚" AndAlso m_bLoadedTJ Then
                     Dim Keyword = ""
 
                     If LDMcheck.Checked Then
@@ -468,7 +473,7 @@ Public Class SelectFun
                     Keyword = Keyword.TrimEnd(",")
                     UpdateKeyword(New Tuple(Of String, String)("结构", "踢脚"), Keyword)
                 End If
-                If subitem.Text = "墙" Then
+                If subitem.Text = "墙" AndAlso m_bLoadedQ Then
                     Dim Keyword = ""
 
                     If QTQHDCheck.Checked Then
