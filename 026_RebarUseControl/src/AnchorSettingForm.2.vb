@@ -63,9 +63,9 @@ Partial Public Class AnchorSettingForm
         Try
             Dim selectDt As DataTable = selectStellTableLab()
             Dim mark As Boolean = False
-            ' A failed query also returns Nothing, so it is treated like an empty table and every
-            ' default is inserted again.
-            If selectDt Is Nothing OrElse selectDt.Rows.Count = 0 Then
+            ' A failed query returns Nothing. Nothing is inserted then, and the XML defaults are
+            ' only shown.
+            If selectDt IsNot Nothing AndAlso selectDt.Rows.Count = 0 Then
                 mark = True
             End If
             If docConfig Is Nothing Then
@@ -119,7 +119,7 @@ Partial Public Class AnchorSettingForm
                             ' not contain a single quote, or Select throws and the rest of the
                             ' load stops at the catch.
                             Dim where As String = "name = '" + xeParam.GetAttribute("Classify") + "' and caption='" + xeParamSon.GetAttribute("Caption") + "'"
-                            Dim rows() As DataRow = selectDt.Select(where)
+                            Dim rows() As DataRow = If(selectDt Is Nothing, New DataRow() {}, selectDt.Select(where))
                             ' Only an exact single match is used. No match or duplicate rows fall
                             ' back to the XML default.
                             If rows.Length = 1 Then
