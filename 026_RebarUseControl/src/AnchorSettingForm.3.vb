@@ -37,8 +37,9 @@ Partial Public Class AnchorSettingForm
             Dim insertFlag As Boolean = False
             ' An empty table means first use. Every template default is then inserted and shown as
             ' is. Once any row exists, nothing more is inserted, and template entries with no row
-            ' use their default through the lookup below.
-            If dbTable Is Nothing Or dbTable.Rows.Count = 0 Then
+            ' use their default through the lookup below. A failed query (Nothing) inserts nothing
+            ' and shows the defaults.
+            If dbTable IsNot Nothing AndAlso dbTable.Rows.Count = 0 Then
                 insertFlag = True
             End If
 
@@ -101,7 +102,7 @@ Partial Public Class AnchorSettingForm
                             ' same Name under one Classify match two rows and fall back to the
                             ' default.
                             Dim selectStr As String = "Classify=" & lapParam.GetAttribute("Classify") & " and name = '" & lapMsg.GetAttribute("Name") & "'"
-                            Dim selectRow As DataRow() = dbTable.Select(selectStr)
+                            Dim selectRow As DataRow() = If(dbTable Is Nothing, New DataRow() {}, dbTable.Select(selectStr))
                             ' Only an exact single match is taken. Zero or several matching rows
                             ' leave value Nothing, so the template default is shown instead.
                             If selectRow.Length = 1 Then
@@ -176,7 +177,7 @@ Partial Public Class AnchorSettingForm
 
             Dim dbTable As DataTable = selectStellLa()
             Dim insertFlag As Boolean = False
-            If dbTable Is Nothing Or dbTable.Rows.Count = 0 Then
+            If dbTable IsNot Nothing AndAlso dbTable.Rows.Count = 0 Then
                 insertFlag = True
             End If
 
@@ -223,7 +224,7 @@ Partial Public Class AnchorSettingForm
                             ' from the criterion level, the same value used by the insert above.
                             Dim selectStr As String = "Classify=" & rebarList.GetAttribute("level") & " And name = '" & lapMsg.GetAttribute("Name") & "' and caption='" & lapMsg.GetAttribute("Caption") & "'"
 
-                            Dim selectRow As DataRow() = dbTable.Select(selectStr)
+                            Dim selectRow As DataRow() = If(dbTable Is Nothing, New DataRow() {}, dbTable.Select(selectStr))
                             If selectRow.Length = 1 Then
                                 value = selectRow(0)("value")
                             End If
@@ -309,7 +310,7 @@ Partial Public Class AnchorSettingForm
 
             Dim dbTable As DataTable = selectStellLaE()
             Dim insertFlag As Boolean = False
-            If dbTable Is Nothing Or dbTable.Rows.Count = 0 Then
+            If dbTable IsNot Nothing AndAlso dbTable.Rows.Count = 0 Then
                 insertFlag = True
             End If
 
@@ -359,7 +360,7 @@ Partial Public Class AnchorSettingForm
                         Else
                             Dim selectStr As String = "Classify=" & lapParam.GetAttribute("Classify") & " And name = '" & lapMsg.GetAttribute("Name") & "' and caption='" & lapMsg.GetAttribute("Caption") & "'"
 
-                            Dim selectRow As DataRow() = dbTable.Select(selectStr)
+                            Dim selectRow As DataRow() = If(dbTable Is Nothing, New DataRow() {}, dbTable.Select(selectStr))
                             If selectRow.Length = 1 Then
                                 value = selectRow(0)("value")
                             End If
@@ -457,7 +458,7 @@ Partial Public Class AnchorSettingForm
             Dim dbTable As DataTable = selectStellTableLL()
 
             Dim insertFlag As Boolean = False
-            If dbTable Is Nothing Or dbTable.Rows.Count = 0 Then
+            If dbTable IsNot Nothing AndAlso dbTable.Rows.Count = 0 Then
                 insertFlag = True
             End If
 
@@ -508,7 +509,7 @@ Partial Public Class AnchorSettingForm
                         Else
                             Dim selectStr As String = "Classify=" & rebarList.GetAttribute("level") & " And name = '" & lapMsg.GetAttribute("Name") & "' and caption='" & lapMsg.GetAttribute("Caption") & "'"
 
-                            Dim selectRow As DataRow() = dbTable.Select(selectStr)
+                            Dim selectRow As DataRow() = If(dbTable Is Nothing, New DataRow() {}, dbTable.Select(selectStr))
                             If selectRow.Length = 1 Then
                                 value = selectRow(0)("value")
                             End If
@@ -575,9 +576,9 @@ Partial Public Class AnchorSettingForm
             Dim dbTable As DataTable = selectStellJbmgsz()
 
             Dim insertFlag As Boolean = False
-            ' A failed load (Nothing) and an empty table both switch to insert mode, so the
-            ' defaults are written in either case.
-            If dbTable Is Nothing OrElse dbTable.Rows.Count = 0 Then
+            ' Only an empty table switches to insert mode. A failed load (Nothing) inserts nothing
+            ' and shows the defaults.
+            If dbTable IsNot Nothing AndAlso dbTable.Rows.Count = 0 Then
                 insertFlag = True
             End If
 
@@ -614,7 +615,7 @@ Partial Public Class AnchorSettingForm
                         Else
                             Dim selectStr As String = "Classify=" & item.level & " And name = '" & msg.Name & "' and caption='" & msg.Caption & "'"
 
-                            Dim selectRow As DataRow() = dbTable.Select(selectStr)
+                            Dim selectRow As DataRow() = If(dbTable Is Nothing, New DataRow() {}, dbTable.Select(selectStr))
                             If selectRow.Length = 1 Then
                                 value = selectRow(0)("value")
                             End If
@@ -650,7 +651,7 @@ Partial Public Class AnchorSettingForm
     End Sub
 
     Private Function selectStellJbmgsz() As DataTable
-        ' A Nothing data set gives Nothing, which the caller treats as first use.
+        ' A Nothing data set gives Nothing; the caller then inserts nothing and shows the defaults.
         Dim dtSet = SqlRebarData.Load_ins_cpt_item_rebar_jbmgsz()
         If dtSet Is Nothing Then Return Nothing
         Return dtSet.Tables(0)
