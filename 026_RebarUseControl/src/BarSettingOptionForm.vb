@@ -213,6 +213,7 @@ Public Class BarSettingOptionForm
         Dim constr As String = sfd.FileName
 
         Dim db = New SqlDB.DbClass
+        Try
         db.DbLogin(constr, "YOUR_DB_PASSWORD")
 
         Dim tabList As New List(Of String)
@@ -236,10 +237,6 @@ Public Class BarSettingOptionForm
         tabList.Add("pub_cpt_GridSetting")
         For Each tabName As String In tabList
 
-            Dim delStr As String = "delete from " & tabName
-            SqlDbOperating.SqlPublicModule.g_db.SqlParameters.Clear()
-            SqlDbOperating.SqlPublicModule.g_db.ExecSQLPara(delStr, True, "", CommandType.Text)
-
             Dim qureDs As New DataSet
             Dim queStr As String = "select * from " & tabName
             db.SqlParameters.Clear()
@@ -248,10 +245,18 @@ Public Class BarSettingOptionForm
             If qureDs Is Nothing OrElse qureDs.Tables.Count = 0 Then
                 Continue For
             End If
+
+            Dim delStr As String = "delete from " & tabName
+            SqlDbOperating.SqlPublicModule.g_db.SqlParameters.Clear()
+            SqlDbOperating.SqlPublicModule.g_db.ExecSQLPara(delStr, True, "", CommandType.Text)
             For Each Row As DataRow In qureDs.Tables(0).Rows
                 Dim valStr As String = ""
                 For i As Integer = 0 To Row.ItemArray.Length - 1
-                    valStr += "'" + Row.Item(i).ToString().Replace("'", "''") + "',"
+                    If Row.IsNull(i) Then
+                        valStr += "NULL,"
+                    Else
+                        valStr += "'" + Row.Item(i).ToString().Replace("'", "''") + "',"
+                    End If
                 Next
                 If valStr IsNot Nothing AndAlso valStr <> "" Then valStr = valStr.TrimEnd(",").Replace(vbLf, "")
                 Dim insStr As String = "insert into " & tabName & " values(" & valStr & ")"
@@ -260,7 +265,9 @@ Public Class BarSettingOptionForm
             Next
         Next
         MsgBox("导入成功！", , "提示")
-        db.Dispose()
+        Finally
+            db.Dispose()
+        End Try
         LoadFrom(selectedOption)
 
     End Sub
