@@ -102,7 +102,11 @@ Public Class BeamSupportSettingForm
             Exit Sub
         End If
         Dim name As String = row("className").ToString()
-        If Not Supportdic.ContainsKey(name) Then Exit Sub
+        If Not Supportdic.ContainsKey(name) Then
+            Me.gcFormula.DataSource = Nothing
+            Me.GridControl2.DataSource = Nothing
+            Exit Sub
+        End If
         Dim ele As Xml.XmlElement = Supportdic.Item(name)
         ' Spaces are stripped and "，" and "；" are both normalised to "," so the stored and shown
         ' forms split the same way.
@@ -434,6 +438,7 @@ Public Class BeamSupportSettingForm
             End If
         Next
 
+        If num >= _MainDt.Tables(0).Rows.Count Then Exit Sub
         Dim orilist As List(Of String) = _MainDt.Tables(0).Rows(num)(1).ToString.Replace(" ", "").Replace("，", ",").Replace("；", ",").Split(",").ToList()
         Dim defaultlist As List(Of String) = row("defaultName").ToString.Replace(" ", "").Replace("，", ",").Replace("；", ",").Split(",").ToList()
 
@@ -460,6 +465,7 @@ Public Class BeamSupportSettingForm
                 num += 1
             End If
         Next
+        If num >= _MainDt.Tables(0).Rows.Count Then Exit Sub
         Dim defaultlist As List(Of String) = _MainDt.Tables(0).Rows(num)(1).ToString.Replace(" ", "").Replace("，", ",").Replace("；", ",").Split(",").ToList()
 
         For Each item As String In defaultlist
