@@ -154,7 +154,7 @@ Public Class CalcPrecisionSet
         End If
         ComboBox1.Text = ""
         Dim column = Me.classTypes.ToList.IndexOf(tagValye).ToString
-        Dim dataTable As DataTable = DataTableDic(tagValye)
+        Dim dataTable As DataTable = If(DataTableDic.ContainsKey(tagValye), DataTableDic(tagValye), New DataTable)
         For Each datarow As DataRow In dataTable.Rows
             Dim key As String = datarow.Item("key")
             ' Deleting by name before inserting keeps one row per key, whatever class id that row
