@@ -55,6 +55,7 @@ Public Class CalcSetView
         ' Takes the three characters after the last dot, so at least three must follow it.
         Dim extension As String = imgPath.Substring(imgPath.LastIndexOf("."c) + 1, 3)
         If extension.Equals("emf") Then
+            If mtfile IsNot Nothing Then mtfile.Dispose()
             If IO.File.Exists(OldImgPath) Then
                 mtfile = New System.Drawing.Imaging.Metafile(OldImgPath)
             Else
@@ -66,7 +67,7 @@ Public Class CalcSetView
     End Sub
 
     Public Sub loadData()
-        LoadCalcSetData(VGControl, ClassName, Pubid, InsId)
+        LoadCalcSetData(VGControl, CalcSetClassName, Pubid, InsId)
         If VGControl Is Nothing OrElse VGControl.Rows.Count = 0 Then
             Return
         End If
@@ -401,6 +402,7 @@ Public Class CalcSetView
             remarkdlg.ZhuShiTextBox.ReadOnly = True
 
             remarkdlg.ShowDialog(Control.FromHandle(Handle))
+            remarkdlg.Dispose()
             ' Reloads after the dialog closes so values it stored show in the grid.
             loadData()
         End If
@@ -429,7 +431,7 @@ Public Class CalcSetView
 
     Private Sub VGControl_CellValueChanged(sender As Object, e As DevExpress.XtraVerticalGrid.Events.CellValueChangedEventArgs) Handles VGControl.CellValueChanged
         Dim tmpEvent As DevExpress.XtraVerticalGrid.Events.RowEventArgs = e
-        Dim NewValue As String = e.Value.ToString
+        Dim NewValue As String = If(e.Value Is Nothing, Nothing, e.Value.ToString)
         Dim blnError As Boolean = True
         If NewValue Is Nothing Then
             NewValue = ""
@@ -607,6 +609,7 @@ Public Class CalcSetView
         frmSet1.loadData()
         ' The dialog is owned by the process main window.
         frmSet1.ShowDialog(Control.FromHandle(Process.GetCurrentProcess().MainWindowHandle))
+        frmSet1.Dispose()
 
         Return True
     End Function
