@@ -303,7 +303,7 @@ Public Class CutLengthsForm
         Dim dctcdCol As Collection = SqlRebarData.GetNewDCJTCol()
         Dim msmempty As Boolean = False
         ' With no saved entries, the defaults are used.
-        If dctcdCol Is Nothing = True Or dctcdCol.Count = 0 Then
+        If dctcdCol Is Nothing = True OrElse dctcdCol.Count = 0 Then
             msmempty = True
         End If
         '获取表单中的默认值
