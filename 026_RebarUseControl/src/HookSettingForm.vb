@@ -163,7 +163,7 @@ Public Class HookSettingForm
             g_db.QueryInterfacePara(sSql222, ds, "")
             Dim Value222 As String = ""
             If ds Is Nothing OrElse ds.Tables.Count = 0 OrElse ds.Tables(0).Rows.Count = 0 Then
-                Value222 = wgNewValue(cn)(cd).ToString
+                If wgNewValue.ContainsKey(cn) AndAlso wgNewValue(cn).ContainsKey(cd) Then Value222 = wgNewValue(cn)(cd).ToString
             Else
                 Value222 = ds.Tables(0).Rows(0)(0).ToString
             End If

@@ -427,4 +427,24 @@ Public Class RebarSettingsTests
             Assert.That({table.Rows(0)("冷轧带肋钢筋直径范围"), table.Rows(1)("冷轧带肋钢筋直径范围")}, [Is].EqualTo({"4~12", "6~10"}))
         End Using
     End Sub
+
+    ''' <summary>
+    ''' A grade that has no hook length in a column of table one: a refused value there leaves the cell empty, as the file
+    ''' gives it no default, and nothing is kept.
+    ''' </summary>
+    <Test>
+    Public Sub LARefusedHookLengthWhereTheGradeHasNoDefaultLeavesTheCellEmpty()
+        WriteConfig("弯钩增加值表一.xml",
+            "<root><criterion><Node caption=""HPB300""><Param gjtype=""抗震"" CD=""箍筋90°"" default=""10d""/></Node>" &
+            "<Node caption=""HRB400""><Param gjtype=""非抗震"" CD=""箍筋90°"" default=""5d""/></Node></criterion></root>")
+        Using page As New RebarUseControl.HookSettingForm, boxes As New MessageBoxWatcher
+            page.init()
+            Dim view = Part(Of DevExpress.XtraGrid.Views.BandedGrid.BandedGridView)(page, "BandedGridView1")
+            view.FocusedRowHandle = 1
+            view.SetRowCellValue(1, "抗震箍筋90°", "d+d")
+            Assert.That(view.GetRowCellValue(1, "抗震箍筋90°"), [Is].EqualTo(""))
+            Assert.That(boxes.Texts.Count, [Is].EqualTo(1))
+            Assert.That(Rows("select * from ins_cpt_item_rebar_wghd1").Count, [Is].EqualTo(0))
+        End Using
+    End Sub
 End Class
