@@ -410,11 +410,11 @@ Public Class NodeForm
                     label.Text = coor.defaultValue
                     label.Tag = cellIndex
                     label.Name = coor.name
-                    label.Width = Me.CreateGraphics().MeasureString(label.Text, label.Font).ToSize().Width * 1.1
+                    label.Width = MeasureTextSize(label.Text, label.Font).Width * 1.1
                     label.BorderStyle = System.Windows.Forms.BorderStyle.None
                     label.BackColor = SystemColors.MenuText
                     label.TextAlign = ContentAlignment.TopCenter
-                    label.Height = Me.CreateGraphics().MeasureString(label.Text, label.Font).ToSize().Height
+                    label.Height = MeasureTextSize(label.Text, label.Font).Height
                     Dim pt As New PointDouble(coor.abscissa, coor.ordinate)
                     ' Keeps the unscaled XML point of the first box with this name, so
                     ' ResetBoxLocation can place it again after a resize.
@@ -437,11 +437,11 @@ Public Class NodeForm
                     textBox.Tag = String.Concat(coor.verifyCondition, "$", cellIndex, "$", coorIndex)
                     textBox.Name = coor.name
                     textBox.ForeColor = Color.Green
-                    textBox.Width = Me.CreateGraphics().MeasureString(textBox.Text, textBox.Font).ToSize().Width * 1.1
+                    textBox.Width = MeasureTextSize(textBox.Text, textBox.Font).Width * 1.1
                     textBox.BorderStyle = System.Windows.Forms.BorderStyle.None
                     textBox.BackColor = SystemColors.MenuText
                     textBox.TextAlign = HorizontalAlignment.Center
-                    textBox.Height = Me.CreateGraphics().MeasureString(textBox.Text, textBox.Font).ToSize().Height
+                    textBox.Height = MeasureTextSize(textBox.Text, textBox.Font).Height
                     textBox.AcceptsReturn = False
                     ' Red marks a value that differs from the baseline "default" in proItemArray;
                     ' green marks an equal value.
@@ -585,13 +585,13 @@ Public Class NodeForm
                 Dim newSize As Integer = CalcTextSize(GetTextSize(14, nodePic), sca)
                 '修改显示效果
                 box.Font = New Font("仿宋", newSize)
-                box.Width = Me.CreateGraphics().MeasureString(box.Text, box.Font).ToSize().Width * 1.05
-                box.Height = Me.CreateGraphics().MeasureString(box.Text, box.Font).ToSize().Height
+                box.Width = MeasureTextSize(box.Text, box.Font).Width * 1.05
+                box.Height = MeasureTextSize(box.Text, box.Font).Height
                 Dim showPt As Point = GetCaptionPt(pt.X, pt.Y, sca, nodePic)
                 If cellIndex2 = 0 Then
-                    box.Location = New Point(showPt.X, showPt.Y - (box.Height))
+                    box.Location = New Point(showPt.X - 20, showPt.Y - (box.Height))
                 Else
-                    box.Location = New Point(showPt.X + NodeStructureEmf.Columns(0).Width, showPt.Y - (box.Height))
+                    box.Location = New Point(showPt.X + NodeStructureEmf.Columns(0).Width - 20, showPt.Y - (box.Height))
                 End If
 
             ElseIf TypeOf ctrl Is Label Then
@@ -600,18 +600,23 @@ Public Class NodeForm
                 Dim firstCol As DataGridViewCell = NodeStructureEmf.Rows(selectedRowIndex).Cells(cellIndex2)
                 Dim nodePic As Metafile = CType(firstCol.Value, Metafile)
                 Dim sca As Double = GetSizeScale(firstCol.Size, nodePic)
-                Dim newSize As Integer = CalcTextSize(GetTextSize(14, nodePic), sca)
+                Dim isValueLabel As Boolean = BoxPtDic.ContainsKey(label.Name)
+                Dim newSize As Integer = CalcTextSize(GetTextSize(If(isValueLabel, 14, 20), nodePic), sca)
                 '修改显示效果
-                label.Font = New Font("仿宋", newSize)
-                label.Width = Me.CreateGraphics.MeasureString(label.Text, label.Font).ToSize.Width * 1.05
-                label.Height = Me.CreateGraphics().MeasureString(label.Text, label.Font).ToSize().Height
+                If isValueLabel Then
+                    label.Font = New Font("仿宋", newSize)
+                Else
+                    label.Font = New Font("宋体", newSize, FontStyle.Underline, GraphicsUnit.Point, CByte(134))
+                End If
+                label.Width = MeasureTextSize(label.Text, label.Font).Width * 1.05
+                label.Height = MeasureTextSize(label.Text, label.Font).Height
                 If BoxPtDic.ContainsKey(label.Name) Then
                     Dim pt As PointDouble = BoxPtDic.Item(label.Name)
                     Dim showPt As Point = GetCaptionPt(pt.X, pt.Y, sca, nodePic)
                     If cellIndex2 = 0 Then
-                        label.Location = New Point(showPt.X, showPt.Y - (label.Height))
+                        label.Location = New Point(showPt.X - 20, showPt.Y - (label.Height))
                     Else
-                        label.Location = New Point((showPt.X + NodeStructureEmf.Columns(0).Width), showPt.Y - (label.Height))
+                        label.Location = New Point((showPt.X + NodeStructureEmf.Columns(0).Width - 20), showPt.Y - (label.Height))
                     End If
                 Else
                     If cellIndex2 = 0 Then
@@ -673,6 +678,7 @@ Public Class NodeForm
         End If
 
         e.Graphics.DrawRectangle(pen, rect2)
+        pen.Dispose()
         e.Handled = True
     End Sub
 
@@ -695,7 +701,7 @@ Public Class NodeForm
     End Sub
     Private Sub TextBox1_ValueChange(sender As Object, e As EventArgs)
         Dim box As TextBox = CType(sender, TextBox)
-        Dim newWidth As Integer = Me.CreateGraphics().MeasureString(box.Text, box.Font).ToSize().Width
+        Dim newWidth As Integer = MeasureTextSize(box.Text, box.Font).Width
         ' An empty box keeps a width of 20 so it can still be clicked.
         If newWidth = 0 Then
             box.Width = 20
@@ -704,6 +710,12 @@ Public Class NodeForm
         End If
         NodeStructureEmf.Refresh()
     End Sub
+
+    Private Function MeasureTextSize(text As String, textFont As Font) As Size
+        Using g As Graphics = Me.CreateGraphics()
+            Return g.MeasureString(text, textFont).ToSize()
+        End Using
+    End Function
 
     Dim Updating As String = ""
     Private Sub TextBox1_GotFocus(sender As Object, e As EventArgs)
@@ -994,6 +1006,7 @@ Public Class NodeForm
     '恢复默认值
     Private Sub RecoverBtn_Click(sender As Object, e As EventArgs) Handles RecoverBtn.Click
         '清空数据列表中数据
+        If NodeStructureEmf.CurrentCell.Tag Is Nothing Then Return
         Dim currentNodeName As String = NodeStructureEmf.CurrentCell.Tag.ToString
         Dim modefy As Dictionary(Of String, List(Of CoorDinate)) = Nothing
         Dim unModefy As Dictionary(Of String, List(Of TableGridClass)) = Nothing
@@ -1023,8 +1036,15 @@ Public Class NodeForm
         End If
         '请求节点构造
         RefreshNewControl()
+        Dim oldPics As New List(Of Metafile)
+        For Each oldNode As NodeDataClass In nodeDataDic.Values
+            If oldNode.EmfPic IsNot Nothing Then oldPics.Add(oldNode.EmfPic)
+        Next
         nodeDataDic.Clear()
         DrawNodeEmf()
+        For Each oldPic As Metafile In oldPics
+            oldPic.Dispose()
+        Next
         Dim rowIndex As Integer = 0
         SetNodeNameData(rowIndex)
         SetUnchangeable(currentNodeName)
@@ -1045,7 +1065,7 @@ Public Class NodeForm
 
     ''' <summary>
     ''' Enter is always consumed. It moves focus to the next editable box in the current picture by
-    ''' coorIndex and wraps to box 0 when there is no next one.
+    ''' coorIndex and wraps to the lowest-numbered box when there is no next one.
     ''' </summary>
     Protected Overrides Function ProcessCmdKey(ByRef msg As Message, keyData As Keys) As Boolean
         '主要用于判断按下的是否为回车键
@@ -1053,6 +1073,10 @@ Public Class NodeForm
         If msg.WParam.ToInt32 = Keys.Enter Then
             ' Moving focus away first raises LostFocus, so the box being left is validated before
             ' focus moves on.
+            Dim focusedBox As Control = Nothing
+            For Each ctrl As Control In NodeStructureEmf.Controls
+                If ctrl.Focused Then focusedBox = ctrl
+            Next
             UnChangedGrv.Focus()
             Dim cellColumnIndex As Integer = NodeStructureEmf.CurrentCell.ColumnIndex
             For Each ctrl As Control In NodeStructureEmf.Controls
@@ -1065,16 +1089,18 @@ Public Class NodeForm
             Dim sortedDic As New SortedDictionary(Of Integer, TextBox)
             For Each item As TextBox In tempList
                 Dim tagstr() As String = item.Tag.ToString.Split("$")
-                If item.Focused Then selectBoxIndex = CInt(tagstr(2))
+                If item Is focusedBox Then selectBoxIndex = CInt(tagstr(2))
                 sortedDic.Add(CInt(tagstr(2)), item)
             Next
             If sortedDic.ContainsKey(selectBoxIndex) Then
-                Dim boxIndex As TextBox
-                Try
-                    boxIndex = sortedDic.Item(selectBoxIndex + 1)
-                Catch ex As Exception
-                    boxIndex = sortedDic.Item(0)
-                End Try
+                Dim boxIndex As TextBox = Nothing
+                For Each kv As KeyValuePair(Of Integer, TextBox) In sortedDic
+                    If boxIndex Is Nothing Then boxIndex = kv.Value
+                    If kv.Key > selectBoxIndex Then
+                        boxIndex = kv.Value
+                        Exit For
+                    End If
+                Next
                 boxIndex.Focus()
             End If
             Return True
