@@ -251,9 +251,9 @@ Public Class NodeSetViewForm
                 For Index As Integer = 0 To TabRowArr.Length - 1
                     Dim RowValueArr() As String = TabRowArr(Index).Split(":")
                     If RowValueArr.Length < 2 Then Continue For
-                    ' Table cells carry 5 fields: hint&method&Describe&flag&indexName. CellEndEdit
+                    ' Table cells carry 5 fields: hint&method&explain&flag&indexName. CellEndEdit
                     ' reads them by these positions.
-                    verifyCondition = hint + "&" + method + "&" + Describe + "&" + flag + "&" + indexName
+                    verifyCondition = hint + "&" + method + "&" + explain + "&" + flag + "&" + indexName
                     Dim TabGridEntity As TableGridClass = New TableGridClass
                     TabGridEntity.indexName = indexName
                     TabGridEntity.columnNameArr = ColumnArr.Split(";")
@@ -406,6 +406,7 @@ Public Class NodeSetViewForm
         Next
         For Each cont As Control In oldcontrols
             Me.Pnlshow.Controls.Remove(cont)
+            cont.Dispose()
         Next
     End Sub
     '添加参数
@@ -467,13 +468,13 @@ Public Class NodeSetViewForm
                 End If
                 lblLable.Text = bigCoorDinate.defaultValue
 
-                Dim lblWidth As Integer = Me.CreateGraphics.MeasureString(lblLable.Text, lblLable.Font).ToSize.Width * 1.1
+                Dim lblWidth As Integer = MeasureText(lblLable.Text, lblLable.Font).Width * 1.1
                 lblLable.Width = lblWidth
                 lblLable.BorderStyle = BorderStyle.None
                 lblLable.BackColor = System.Drawing.SystemColors.MenuText
                 lblLable.Tag = bigCoorDinate
                 lblLable.Name = bigCoorDinate.name
-                lblLable.Height = Me.CreateGraphics.MeasureString(lblLable.Text, lblLable.Font).ToSize.Height
+                lblLable.Height = MeasureText(lblLable.Text, lblLable.Font).Height
                 Dim XX As Integer = bigCoorDinate.abscissa
                 Dim YY As Integer = bigCoorDinate.ordinate
                 If mtfile.Width = 801 Then
@@ -494,7 +495,7 @@ Public Class NodeSetViewForm
                 TextBox1.Font = New Font("仿宋", (14 / rA))
             End If
             TextBox1.Text = bigCoorDinate.defaultValue
-            Dim sizeH As Integer = Me.CreateGraphics.MeasureString(TextBox1.Text, TextBox1.Font).ToSize.Width * 1.1
+            Dim sizeH As Integer = MeasureText(TextBox1.Text, TextBox1.Font).Width * 1.1
             TextBox1.ForeColor = Color.Green
             TextBox1.Width = sizeH
             TextBox1.BorderStyle = BorderStyle.None
@@ -515,7 +516,7 @@ Public Class NodeSetViewForm
                     TextBox1.ForeColor = Color.Red
                 End If
             End If
-            TextBox1.Height = Me.CreateGraphics.MeasureString(TextBox1.Text, TextBox1.Font).ToSize.Height
+            TextBox1.Height = MeasureText(TextBox1.Text, TextBox1.Font).Height
             Dim iX As Integer = bigCoorDinate.abscissa
             Dim iY As Integer = bigCoorDinate.ordinate
             If mtfile.Width = 801 Then
@@ -544,6 +545,11 @@ Public Class NodeSetViewForm
             Me.rtbText.Text = caption.Replace("/n", vbCrLf)
         End If
     End Sub
+    Private Function MeasureText(ByVal text As String, ByVal font As Font) As Size
+        Using g As Graphics = Me.CreateGraphics()
+            Return g.MeasureString(text, font).ToSize
+        End Using
+    End Function
     '加载图片
     Private Sub drawRabarImg(imgPath As String)
         If imgPath Is Nothing Then Exit Sub
@@ -551,6 +557,7 @@ Public Class NodeSetViewForm
         ' Requires at least three characters after the last dot. Only .emf files are drawn.
         Dim fileType As String = imgPath.Substring(imgPath.LastIndexOf("."c) + 1, 3)
         If fileType.Equals("emf") Then
+            If mtfile IsNot Nothing Then mtfile.Dispose()
             If File.Exists(imgPath) Then
                 mtfile = New Metafile(imgPath)
             Else
@@ -595,8 +602,8 @@ Public Class NodeSetViewForm
             Else
                 txtbox1.Font = New Font("仿宋", CInt(14 / rA))
             End If
-            txtbox1.Width = Me.CreateGraphics.MeasureString(txtbox1.Text, txtbox1.Font).ToSize.Width * 1.05
-            txtbox1.Height = Me.CreateGraphics.MeasureString(txtbox1.Text, txtbox1.Font).ToSize.Height
+            txtbox1.Width = MeasureText(txtbox1.Text, txtbox1.Font).Width * 1.05
+            txtbox1.Height = MeasureText(txtbox1.Text, txtbox1.Font).Height
             Dim XX As Integer = BCD.abscissa
             Dim YY As Integer = BCD.ordinate
             If mtfile.Width = 801 Then
@@ -631,6 +638,7 @@ Public Class NodeSetViewForm
                 SqlRebarData.UpdataNodeProperty(nodeKey, dia.SelectNodeName, NodeClassName, pubid, LayId, PropertyType)
             End If
         End If
+        dia.Dispose()
         Me.loadData()
     End Sub
     ''' <summary>
@@ -653,14 +661,16 @@ Public Class NodeSetViewForm
                 dic.Add(textname(1), tbox)
             Next
             If dic.ContainsKey(inganum) Then
-                Dim textnext As TextBox
-                Try
-                    ' Moves to the box numbered one higher. When there is none, focus wraps to box
-                    ' 0.
-                    textnext = dic.Item(inganum + 1)
-                Catch eex As Exception
-                    textnext = dic.Item(0)
-                End Try
+                Dim textnext As TextBox = Nothing
+                ' Moves to the next higher-numbered box. When there is none, focus wraps to the
+                ' lowest-numbered box.
+                For Each kv As KeyValuePair(Of Integer, TextBox) In dic
+                    If textnext Is Nothing Then textnext = kv.Value
+                    If kv.Key > inganum Then
+                        textnext = kv.Value
+                        Exit For
+                    End If
+                Next
                 textnext.Focus()
             End If
         End If
@@ -691,7 +701,7 @@ Public Class NodeSetViewForm
     ''' </summary>
     Private Sub TextBox1_ValueChange(sender As Object, e As EventArgs)
         Dim curTextBox As TextBox = CType(sender, TextBox)
-        Dim sizeH As Integer = Me.CreateGraphics.MeasureString(curTextBox.Text, curTextBox.Font).ToSize.Width
+        Dim sizeH As Integer = MeasureText(curTextBox.Text, curTextBox.Font).Width
 
         ' Empty text measures 0 wide. A single space and width 20 keep the box visible and
         ' clickable. Setting Text raises this event again with non-zero width.
@@ -799,7 +809,7 @@ Public Class NodeSetViewForm
         Dim rowName As String = UnChangedGrv.CurrentRow.Cells(0).Tag.ToString()
         Dim cell As DataGridViewCell = UnChangedGrv.CurrentCell
         Dim pv As String = cell.Tag.ToString()
-        ' Tag fields: 0 hint, 1 method, 2 explain, 3 flag, 4 Describe.
+        ' Tag fields: 0 hint, 1 method, 2 explain, 3 flag, 4 item key.
         Dim pr() As String = pv.Split("&")
         Dim hint As String = pr(0)
         Dim method As String = pr(1)
@@ -916,6 +926,7 @@ Public Class NodeSetViewForm
         ' Control.FromHandle returns Nothing if the main window is not a managed control, and the
         ' dialog then has no owner.
         Call nodeset.ShowDialog(Control.FromHandle(System.Diagnostics.Process.GetCurrentProcess.MainWindowHandle))
+        nodeset.Dispose()
         Return True
     End Function
 End Class
