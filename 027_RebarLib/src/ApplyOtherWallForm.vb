@@ -438,7 +438,7 @@ Public Class ApplyOtherWallForm
                             SqlPublicModule.g_db.SqlParameters.Add(DataR("HoudHouC").ToString, Nothing, Nothing, Nothing)
                             SqlPublicModule.g_db.SqlParameters.Add(GaoCheng2, Nothing, Nothing, Nothing)
                             SqlPublicModule.g_db.SqlParameters.Add(DataR("filePathc").ToString, Nothing, Nothing, Nothing)
-                            SqlPublicModule.g_db.SqlParameters.Add(DataR("duiHao").ToString, Nothing, Nothing, Nothing)
+                            SqlPublicModule.g_db.SqlParameters.Add(DataR("BuJinHuoFuJingC").ToString, Nothing, Nothing, Nothing)
                             SqlPublicModule.g_db.SqlParameters.Add(DataR("duiHaoC").ToString, Nothing, Nothing, Nothing)
                             SqlPublicModule.g_db.ExecSQLPara(sSQL, True, "", CommandType.Text)
                         Next
@@ -483,7 +483,7 @@ Public Class ApplyOtherWallForm
                             SqlPublicModule.g_db.SqlParameters.Add(elem1.Id.ToString, Nothing, Nothing, Nothing)
                             SqlPublicModule.g_db.SqlParameters.Add(DataR("HoudHou").ToString, Nothing, Nothing, Nothing)
                             SqlPublicModule.g_db.SqlParameters.Add(GaoCheng2, Nothing, Nothing, Nothing)
-                            SqlPublicModule.g_db.SqlParameters.Add(DataR("duiHao").ToString, Nothing, Nothing, Nothing)
+                            SqlPublicModule.g_db.SqlParameters.Add(DataR("filePath").ToString, Nothing, Nothing, Nothing)
                             SqlPublicModule.g_db.SqlParameters.Add(DataR("BuJinHuoFuJingGJ").ToString, Nothing, Nothing, Nothing)
                             SqlPublicModule.g_db.ExecSQLPara(sSQL, True, "", CommandType.Text)
                         Next
