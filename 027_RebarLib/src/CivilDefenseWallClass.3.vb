@@ -354,6 +354,7 @@ Partial Public Class CivilDefenseWallClass
                     TieListPoint = GetTieRebarLayerNormal(allPointList, gjInfo.zj)
                     ' If no normal can be found, the wall direction is used instead.
                     If ThreeDCalcClass.IsXYZDblNothing(TieListPoint) Then TieListPoint = BaseVX
+                    If allPointList.Count = 3 Then allPointList.RemoveAt(2)
                 End If
 
                 CalcNewRebar(gjInfo.gjxx, gzLockname, gzName, gjInfo.zj, gjInfo.lb, ClassName, ClassName,
