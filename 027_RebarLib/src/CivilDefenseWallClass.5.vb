@@ -416,8 +416,8 @@ Partial Public Class CivilDefenseWallClass
 #Region "解析所有钢筋截面信息"
 
     ''' <summary>
-    ''' Returns {horizontal, vertical} bar strings. Text without '@' is used for both. Text with '@'
-    ''' must have a '/' before the '@', or v1(1) is out of range.
+    ''' Returns {horizontal, vertical} bar strings. Text without '@', or without a '/' before the
+    ''' '@', is used for both.
     ''' </summary>
     Private Function GetSplitRebarInfo(gjxx As String) As String()
         Dim rettArr() As String = Nothing
@@ -427,6 +427,7 @@ Partial Public Class CivilDefenseWallClass
             Dim lineRein As String = ""
             Dim vertRein As String = ""
             Dim v1() As String = gjArr(0).Split(New Char() {"/"c})
+            If v1.Length < 2 Then Return {gjxx, gjxx}
             ' A numeric second part takes the first character of gjxx as a prefix. Example:
             ' "C12/14@200" gives "C12@200" and "C14@200".
             If IsNumeric(v1(1)) Then
