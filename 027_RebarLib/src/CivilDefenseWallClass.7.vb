@@ -211,7 +211,7 @@ Public Class GeometryUtility
             Return Nothing
         End If
 
-        Dim AsPt(PtsList.Count - 1) As PolyLineBlock
+        Dim AsPt(PtsList.Count - 2) As PolyLineBlock
         For i = 0 To PtsList.Count - 2
             Dim tPt As PointDouble = RevitCXConversionLib.TransformGraphy.XYToPointDouble(PtsList(i))
             Dim tPt2 As PointDouble = RevitCXConversionLib.TransformGraphy.XYToPointDouble(PtsList(i + 1))
@@ -262,7 +262,7 @@ Public Class GeometryData
         If bottomFace Is Nothing Then Return Nothing
         ' Each height is the Z at the centre of the first face found.
         geo.BottomH = DirectCast(bottomFace(0), Face).Evaluate(New UV(0.5, 0.5)).Z
-        Dim topFace As List(Of PlanarFace) = GeometryGraphy.GetTopFaceFromInstance(PubModule.m_doc, PubModule.m_app, elem)
+        Dim topFace As List(Of PlanarFace) = GeometryGraphy.GetTopFaceFromInstance(doc, app, elem)
         If topFace Is Nothing Then Return Nothing
         geo.TopH = DirectCast(topFace(0), Face).Evaluate(New UV(0.5, 0.5)).Z
         Dim pf As PlanarFace = topFace(0)
