@@ -254,7 +254,7 @@ Partial Public Class CivilDefenseWallClass
                         ' For a single straight segment, the length is the segment rounded to an
                         ' integer plus two zj. For example, 850.4 with zj 12 gives 874. This
                         ' overwrites the cjhh read from the solid.
-                        cjhh = CInt(cxList.Item(0).CalcDistance) + Info.zj * 2
+                        cjhh = CInt(cxList.Item(0).CalcDistance) + layInfo.zj * 2
                         strCalcFormula = cjhh.ToString
                     Else
                         For CxI As Integer = 0 To cxList.Count - 1
@@ -270,7 +270,7 @@ Partial Public Class CivilDefenseWallClass
                             ' Each segment adds its own adjustment based on its neighbours. The
                             ' first segment has no previous neighbour and the last has no next
                             ' one.
-                            strCalcFormula &= "+" & (GetResize(Info.lb, Info.zj, curCx, preCxCurve, nextCxCurve) + CInt(curCx.CalcDistance))
+                            strCalcFormula &= "+" & (GetResize(layInfo.lb, layInfo.zj, curCx, preCxCurve, nextCxCurve) + CInt(curCx.CalcDistance))
                         Next
                         strCalcFormula = strCalcFormula.TrimStart("+"c)
                     End If
@@ -298,7 +298,7 @@ Partial Public Class CivilDefenseWallClass
                                     '内排是从左边第内部向外算，因为是从左边开始，因此采用减去钢筋的方式
                                     recPt1 = GraphicsMathLib.ComponentMath.GetExtendPt(recPt1, recPt, -firstVarValue)
                                 Else
-                                    If retValue.Value > GraphicsMathLib.ComponentMath.CalcDistance(recPt1, recPt) Then
+                                    If firstVarValue > GraphicsMathLib.ComponentMath.CalcDistance(recPt1, recPt) Then
                                         firstVarValue -= GraphicsMathLib.ComponentMath.CalcDistance(recPt1, recPt) + layInfo.zj   '将第二段的起点
                                         recPt = recPt1      '角点需要重新定义
                                     Else
@@ -327,7 +327,7 @@ Partial Public Class CivilDefenseWallClass
                                 If hjI = cjSecList.Count - 1 Then
                                     recPt1 = GraphicsMathLib.ComponentMath.GetExtendPt(recPt1, recPt, -secondVarValue)
                                 Else
-                                    If retValue.Value > GraphicsMathLib.ComponentMath.CalcDistance(recPt1, recPt) Then
+                                    If secondVarValue > GraphicsMathLib.ComponentMath.CalcDistance(recPt1, recPt) Then
                                         secondVarValue -= GraphicsMathLib.ComponentMath.CalcDistance(recPt1, recPt) + layInfo.zj   '将第二段的起点
                                         recPt = recPt1      '角点需要重新定义
                                     Else
