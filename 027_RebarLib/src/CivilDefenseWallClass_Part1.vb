@@ -415,7 +415,7 @@ Partial Public Class CivilDefenseWallClass
             ' The 750 appears only in the expression text. The geometric length in hkstYd does not
             ' include it.
             anchoringManExpress = "(" + anchoringManExpress.TrimStart("+") + "+750)"
-            ledtExpress = hn & "(中部)+" + ledtExpress.TrimStart("+") + "+750)"
+            ledtExpress = hn & "(中部)-(" + ledtExpress.TrimStart("+") + "+750)"
         Else
             ' With no exposed or stagger length, the upper bar spans the whole segment height.
             anchoringManExpress = "51078"
