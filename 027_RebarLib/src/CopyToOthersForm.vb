@@ -92,11 +92,11 @@ Public Class CopyToOthersForm
                 End If
             End If
             newTreeNode = New TreeNode(name)
+            newTreeNode.Tag = id
+            treeNode.Nodes.Add(newTreeNode)
             If SelectNodeId = id Then
                 SourceTreeList.SelectedNode = newTreeNode
             End If
-            newTreeNode.Tag = id
-            treeNode.Nodes.Add(newTreeNode)
 
             RebarTreeAllChild(newTreeNode, id, dt)
         Next
