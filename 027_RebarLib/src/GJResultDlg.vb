@@ -103,8 +103,9 @@ Public Class GJResultDlg
             dialog1.dialog.LoadData(mCalBase, RebarFunc.PubModule.m_doc.PathName)
 
         Catch ex As Exception
-            dialog1.dialog.customPara = New CustomPrjParamBase
-            dialog1.dialog.LoadData(mCalBase, RebarFunc.PubModule.m_doc.PathName)
+            dialog1.dialog.mCalBase = Nothing
+            dialog1.dialog.grid.ItemsSource = Nothing
+            TaskDialog.Show("GJResult", ex.Message)
         End Try
 
     End Sub
