@@ -120,11 +120,12 @@ Public Class AddJsxmEntityClass
             viewBox.Min = New XYZ(-length, -6, 0)
             viewBox.Max = New XYZ(length, 6, 5)
             Dim saaa As Autodesk.Revit.DB.View = ViewSection.CreateSection(doc, allSidForm.First.Id, viewBox)
-
-        Finally
-            ' Commit runs even when a step throws, so earlier changes are kept and the exception
-            ' still propagates.
             tr.Commit()
+
+        Catch
+            ' A failed step rolls back the earlier changes and the exception still propagates.
+            If tr.GetStatus() = TransactionStatus.Started Then tr.RollBack()
+            Throw
         End Try
 
         Return Result.Succeeded
@@ -268,6 +269,7 @@ Public Class HoleBqjUsing
 
             Dim fenzu As New Transaction(m_activeDoc, "添加门窗赋值参数")
             fenzu.Start()
+            Try
 
             ' The first symbol of this family is activated inside a transaction so it can be
             ' placed later. This throws if the family is missing or has no symbols.
@@ -279,12 +281,15 @@ Public Class HoleBqjUsing
             End If
 
             fenzu.Commit()
+            Catch
+                If fenzu.GetStatus() = TransactionStatus.Started Then fenzu.RollBack()
+                Throw
+            End Try
 
             Dim fdf As New FloorHoleGJForm
             fdf.init(m_activeDoc)
             ' The modeless form is owned by the Revit main window so it stays above it.
-            Dim hwnd As IntPtr = System.Diagnostics.Process.GetCurrentProcess().MainWindowHandle
-            fdf.Show(System.Windows.Forms.Control.FromHandle(hwnd))
+            fdf.Show(New PeltaTia.WindowsHandler())
 
         End If
 
