@@ -57,9 +57,15 @@ Public Class LoadFmCommand
             BaseControlLib.Progress.MarqueeProgress.Start()
             BaseControlLib.Progress.MarqueeProgress.SetTipInfo("正在加载中。。。。")
             Dim gridBeamXmlList As System.Xml.XmlNodeList = rootElement.GetElementsByTagName("beam_gridbeam_setting")
-            ' Grid beam settings run outside any Try, while each later section has its own Try. In
-            ' those sections a failing category is dropped silently and the rest still load.
-            SavaGriderStteing(gridBeamXmlList)
+            ' An error in grid beam settings closes the progress window and is passed on, while each
+            ' later section has its own Try. In those sections a failing category is dropped
+            ' silently and the rest still load.
+            Try
+                SavaGriderStteing(gridBeamXmlList)
+            Catch
+                BaseControlLib.Progress.MarqueeProgress.close()
+                Throw
+            End Try
             Try
                 Dim RelationElementXmlList As System.Xml.XmlNodeList = rootElement.GetElementsByTagName("beam_column_points")
                 SavePole(RelationElementXmlList)
@@ -355,7 +361,7 @@ Public Class LoadFmCommand
                             Dim itemGridBeam As System.Xml.XmlElement = CType(girderBeamList(0), System.Xml.XmlElement)
                             ' ksId collects the distinct span RevitIds in XML order, each followed
                             ' by a comma.
-                            If Not ksId.Contains(beamId) Then
+                            If Not ("," & ksId).Contains("," & beamId & ",") Then
                                 ksId = ksId & beamId & ","
                             End If
                             Dim leftSteel As String = itemGridBeam.GetAttribute("LeftSteel")
@@ -381,10 +387,10 @@ Public Class LoadFmCommand
                             Dim steady2 As String = ReplaceSteadyValue(itemGridBeam.GetAttribute("Steady2"))
 
 
-                            If Not String.IsNullOrEmpty(steady1) AndAlso Not steadyRevitId.Contains(steady1) Then
+                            If Not String.IsNullOrEmpty(steady1) AndAlso Not ("," & steadyRevitId).Contains("," & steady1 & ",") Then
                                 steadyRevitId = steadyRevitId & steady1 & ","
                             End If
-                            If Not String.IsNullOrEmpty(steady2) AndAlso Not steadyRevitId.Contains(steady2) Then
+                            If Not String.IsNullOrEmpty(steady2) AndAlso Not ("," & steadyRevitId).Contains("," & steady2 & ",") Then
                                 steadyRevitId = steadyRevitId & steady2 & ","
                             End If
 
@@ -441,10 +447,12 @@ Public Class LoadFmCommand
                         RevitLib.RevitDBOClass.SetPropertyValue(itemGridBeam, "梁柱", allKsId2, doc)
 
                     Next
-                Catch ex As Exception
-                    MsgBox("梁梁关系下生成钢筋关系，异常。")
-                Finally
                     tx.Commit()
+                Catch ex As Exception
+                    If tx.HasStarted() Then
+                        tx.RollBack()
+                    End If
+                    MsgBox("梁梁关系下生成钢筋关系，异常。")
                 End Try
 
                 Dim colItemGridBeamCollect As New Collection
@@ -452,12 +460,10 @@ Public Class LoadFmCommand
                 Dim newGridBeamIds1 As String = ""
                 For index As Integer = 1 To colItemGridBeamCollect.Count
                     Dim ItemNewGridBeam As RebarFunc.NewGriderInfo = CType(colItemGridBeamCollect(index), RebarFunc.NewGriderInfo)
-                    ' This is a substring test on the comma-joined list, not a match against whole
-                    ' ids.
-                    If ItemNewGridBeam.leftObj IsNot Nothing AndAlso Not allKsId2.Contains(ItemNewGridBeam.leftObj.eleId.ToString) Then
+                    If ItemNewGridBeam.leftObj IsNot Nothing AndAlso Not ("," & allKsId2).Contains("," & ItemNewGridBeam.leftObj.eleId.ToString & ",") Then
                         newGridBeamIds1 = newGridBeamIds1 & ItemNewGridBeam.leftObj.eleId.ToString & ","
                     End If
-                    If ItemNewGridBeam.rightObj IsNot Nothing AndAlso Not allKsId2.Contains(ItemNewGridBeam.rightObj.eleId.ToString) Then
+                    If ItemNewGridBeam.rightObj IsNot Nothing AndAlso Not ("," & allKsId2).Contains("," & ItemNewGridBeam.rightObj.eleId.ToString & ",") Then
                         newGridBeamIds1 = newGridBeamIds1 & ItemNewGridBeam.rightObj.eleId.ToString & ","
                     End If
 
@@ -476,10 +482,12 @@ Public Class LoadFmCommand
                             Dim itemGridBeam As Element = doc.GetElement((New Autodesk.Revit.DB.ElementId(CInt(id))))
                             RevitLib.RevitDBOClass.SetPropertyValue(itemGridBeam, "梁柱", newGridBeamIds1, doc)
                         Next
-                    Catch ex As Exception
-                        MsgBox("梁梁关系下生成钢筋关系，异常。")
-                    Finally
                         tx.Commit()
+                    Catch ex As Exception
+                        If tx.HasStarted() Then
+                            tx.RollBack()
+                        End If
+                        MsgBox("梁梁关系下生成钢筋关系，异常。")
                     End Try
                 End If
 
@@ -885,30 +893,30 @@ Public Class LoadFmCommand
         End Function
         ''' <summary>
         ''' Error keys take the form name-revitId-floorName, and an unresolved floor leaves the
-        ''' floor part empty. Dictionary.Add throws on a repeated key, so a second error for the
-        ''' same name, id and floor leaves this method with an exception.
+        ''' floor part empty. A second error for the same name, id and floor replaces the earlier
+        ''' entry.
         ''' </summary>
         Private Sub AddError(name As String, floorId As String, revitId As String, type As String, exMessage As String)
             Dim levelKey As String = ""
             If String.IsNullOrEmpty(floorId) OrElse floorId.Equals("<Null>") Then
-                errorList.Add(name & "-" & revitId & "-", type & "属性字段为空，生成不完成。")
+                errorList(name & "-" & revitId & "-") = type & "属性字段为空，生成不完成。"
             Else
 
                 Dim floorName As String = ""
                 Try
                     floorName = doc.GetElement(New Autodesk.Revit.DB.ElementId(CInt(floorId))).Name
                 Catch ex As Exception
-                    errorList.Add(name & "-" & revitId & "-", "楼层ID找不到。需重新上传。")
+                    errorList(name & "-" & revitId & "-") = "楼层ID找不到。需重新上传。"
                     Return
                 End Try
 
                 If String.IsNullOrEmpty(revitId) OrElse revitId.Equals("<Null>") Then
-                    errorList.Add(name & "-" & revitId & "-" & floorName, type & "属性名称字段为空，生成不完成。")
+                    errorList(name & "-" & revitId & "-" & floorName) = type & "属性名称字段为空，生成不完成。"
                 Else
                     If String.IsNullOrEmpty(exMessage) Then
                         exMessage = type & "-生成失败，请使用图层功能重新生成。"
                     End If
-                    errorList.Add(name & "-" & revitId & "-" & floorName, exMessage)
+                    errorList(name & "-" & revitId & "-" & floorName) = exMessage
                 End If
 
             End If
@@ -919,7 +927,7 @@ Public Class LoadFmCommand
         ''' </summary>
         Private Sub AddError1(name As String, floorId As String, revitId As String, explain As String)
             Dim floorname As String = doc.GetElement(New Autodesk.Revit.DB.ElementId(CInt(floorId))).Name
-            errorList.Add(name & "-" & revitId & "-" & floorname, explain)
+            errorList(name & "-" & revitId & "-" & floorname) = explain
         End Sub
         '保存高级筋主表
         Public Sub Savegj_ins_gjzs_gjinfo(pid As Integer, gjxh As String, info As String, ishxg As String, isedit As Integer)
