@@ -39,7 +39,7 @@ Public Class ModifyComment
 
         ' All listed elements get the same comment, gjMode.Th, in one transaction, so Revit
         ' records the change as one undo step.
-        Dim ts2 As Autodesk.Revit.DB.Transaction = New Autodesk.Revit.DB.Transaction(doc, "修改注释")
+        Using ts2 As Autodesk.Revit.DB.Transaction = New Autodesk.Revit.DB.Transaction(doc, "修改注释")
         ts2.Start()
         For Each ss As String In list
 
@@ -52,6 +52,7 @@ Public Class ModifyComment
 
 
         ts2.Commit()
+        End Using
     End Sub
 
 
