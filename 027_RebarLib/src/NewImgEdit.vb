@@ -85,7 +85,6 @@ Public Class NewImgEdit
             djlx = "LX=""" & cbDJLX.Text & ""","
             tsqlcmd = tsqlcmd + djlx
         End If
-        DialogResult = System.Windows.Forms.DialogResult.OK
         UpdateData(tsqlcmd, dblValue, itemSql)
     End Sub
 
@@ -99,7 +98,7 @@ Public Class NewImgEdit
                 itemid = module1.Itemid
                 Dim slen As Integer = itemSql.Count - 1
                 For i As Integer = 0 To slen
-                    strsql = itemSql.Item(i)
+                    strsql = itemSql.Item(i) & " where Oid=" & reid
                     g_db.SqlParameters.Clear()
                     g_db.SqlParameters.Add(itemid, Nothing, Nothing, Nothing)
                     g_db.ExecSQLPara(strsql, True, "", CommandType.Text)
@@ -111,6 +110,7 @@ Public Class NewImgEdit
                 End If
 
             Next
+            DialogResult = System.Windows.Forms.DialogResult.OK
             Me.Close()
         End If
     End Sub
@@ -167,7 +167,10 @@ Public Class NewImgEdit
     End Sub
     Private Sub tbDJCD_TextChanged(sender As Object, e As EventArgs) Handles tbDJCD.TextChanged
         Dim str As String = tbDJCD.Text
-        Dim pattern As String = "\d+.\d+"
+        If str Is Nothing OrElse str = "" Then
+            Exit Sub
+        End If
+        Dim pattern As String = "^\d+(\.\d*)?$"
         Dim reg As New Regex(pattern)
         If reg.IsMatch(str) = False Then
             MsgBox("请填写整数或小数", MsgBoxStyle.OkOnly, "询问")
@@ -181,7 +184,7 @@ Public Class NewImgEdit
         If str Is Nothing OrElse str = "" Then
             Exit Sub
         End If
-        Dim pattern As String = "\d+.\d+"
+        Dim pattern As String = "^\d+(\.\d*)?$"
         Dim reg As New Regex(pattern)
         If reg.IsMatch(str) = False Then
             MsgBox("请填写整数或小数", MsgBoxStyle.OkOnly, "询问")
@@ -206,7 +209,10 @@ Public Class NewImgEdit
     End Sub
 
     Private Sub tbshl_TextChanged(sender As Object, e As EventArgs) Handles tbshl.TextChanged
-        Dim pattern As String = "\d+"
+        If tbshl.Text Is Nothing OrElse tbshl.Text = "" Then
+            Exit Sub
+        End If
+        Dim pattern As String = "^\d+$"
         Dim reg As New Regex(pattern)
         If reg.IsMatch(tbshl.Text) = False Then
             MsgBox("请填写整数", MsgBoxStyle.OkOnly, "询问")
@@ -267,7 +273,7 @@ Public Class NewImgEdit
         If listGJlx.Contains(gh) = False Then
             x = 1
         Else
-            For i As Integer = 1 To listGJlx.Count - 1
+            For i As Integer = 0 To listGJlx.Count - 1
                 If listGJlx.Item(i).ToString = gh Then
                     x = i + 1
                     Exit For
