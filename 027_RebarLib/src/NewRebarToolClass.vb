@@ -278,7 +278,6 @@ Public Class NewRebarToolClass
         Dim new3DBar = New List(Of List(Of CxCurve))()
         Dim new2DBar = New List(Of List(Of CxCurve))()
         Dim jsrebar = New List(Of DbGjInfo)()
-        Dim k = 0
         Dim sHook As String = pGj.DbGjxx.sHook
         Dim eHook As String = pGj.DbGjxx.eHook
 
@@ -318,7 +317,7 @@ Public Class NewRebarToolClass
                 Dim flag1 As Boolean = True
                 ' A section is used only if it matches the drawn view: the same element total, and
                 ' every element the same shape by area.
-                If Not IsLineObjpmNum(pCutPalne, tCutViewData) Then Continue For
+                If tCutViewData Is Nothing OrElse tCutViewData.ListLineObjpm Is Nothing OrElse Not IsLineObjpmNum(pCutPalne, tCutViewData) Then Continue For
                 For x = 0 To pCutPalne.ListLineObjpm.Count - 1
                     Dim flag11 = SameGraphyClass.IsSameAreaGraphy2(pCutPalne.ListLineObjpm(x), tCutViewData.ListLineObjpm(x))
                     If Not flag11 Then
@@ -346,7 +345,7 @@ Public Class NewRebarToolClass
                 tCutViewData = CxToolClass.GetPlaneViewData(CBase.CusElement.Elem, pHight, rebarname)
                 ' With the plan overload, True means the totals differ, so here too only matching
                 ' sections go on.
-                If Me.IsLineObjpmNum(pPlane, tCutViewData) Then Continue For
+                If tCutViewData Is Nothing OrElse Me.IsLineObjpmNum(pPlane, tCutViewData) Then Continue For
                 tDCJ = pGj.id
 
                 Dim tMxLimbCustom As New MxDrawFunction.LimbCustomTool(pPlane.Id, bhc, tCutViewData.ListLineObjpm, tDCJ, rebar, Nothing, Nothing)
@@ -355,9 +354,9 @@ Public Class NewRebarToolClass
             End If
 
             If tCutViewData Is Nothing Then Continue For
+            If rebar.obj Is Nothing Then Continue For
             '添加视口位置
             allPdata.Add(tCutViewData)
-            If rebar.obj Is Nothing Then Continue For
             Me.GetListCurve(rebar, tCutViewData, listCurve33, listpt, dictpt, IsCutPlane, pHight)
             new3DBar.Add(listCurve33)
             If rebar.DbGjxx.gjlx = CxTool.ECxtoolRebarType.异形筋 Then
@@ -374,8 +373,9 @@ Public Class NewRebarToolClass
             new3DBar = Me.VerticalArrangement(new3DBar, Normal)
         End If
         Dim isArcHook As Boolean
+        Dim index As Integer = 0
         For Each listCxCurve In new3DBar
-            Dim index As Integer = 0
+            isArcHook = False
             Dim listCurve_3D As List(Of CxCurve) = New List(Of CxCurve)()
             Dim allListCxCut As List(Of CxCurve) = New List(Of CxCurve)()
             Dim rebar As DbGjInfo = jsrebar(index)
@@ -466,8 +466,8 @@ Public Class NewRebarToolClass
             Dim gszj As String = ""
             ' 复杂筋 bars take the formula from GetHookdata plus the skin-length adjustment. Other
             ' types take per-segment lengths from GetSPGJHookData.
-            If jsrebar(k).DbGjxx.gjlx = CxTool.ECxtoolRebarType.复杂筋 Then
-                Me.GetHookdata(pGj.DbGjxx, sHook, eHook, pGj.DbGjxx.bzfs, zj, lb, new2DBar(k), jsj, gszj,
+            If rebar.DbGjxx.gjlx = CxTool.ECxtoolRebarType.复杂筋 Then
+                Me.GetHookdata(pGj.DbGjxx, sHook, eHook, pGj.DbGjxx.bzfs, zj, lb, allListCxCut, jsj, gszj,
                                           gjlap, qdyscd, zdyscd)
                 listCurve_3D = Me.AdjustCurvesSkinLength(listCurve_3D, False, lb, zj)
             Else
@@ -479,9 +479,8 @@ Public Class NewRebarToolClass
             Me.Getzs_R(pGj, pDic, reCount, listCurve_3D)
 
             Dim RebarTableName = CadLib.CxDataCommandWord.CAB2_CXGJtable
-            Dim mark = Tname & ";" & jsrebar(k).DbGjxx.Name & ";" & reCount.ToString & "-R"
-            Me.CalcCxRebar(CBase, CxRebarData, CBase.ClassName, pGj.DbGjxx.djfs, CBase.ClassName, RebarTableName, jsrebar(k).DbGjxx.gjxx, zj, lb, mark, jsj, gszj, "", 0, 0, 0, 0, "")
-            k += 1
+            Dim mark = Tname & ";" & rebar.DbGjxx.Name & ";" & reCount.ToString & "-R"
+            Me.CalcCxRebar(CBase, CxRebarData, CBase.ClassName, pGj.DbGjxx.djfs, CBase.ClassName, RebarTableName, rebar.DbGjxx.gjxx, zj, lb, mark, jsj, gszj, "", 0, 0, 0, 0, "")
         Next
     End Sub
 
@@ -957,6 +956,11 @@ Public Class NewRebarToolClass
                 Dim lineradi = RaldaZa.MxBase.MxMath.GeometryMath.GetLineRadian(radius2Dorig, radius2Dstart)
 
                 Dim origpt3d As CxXYZ
+                If IsCutPlane Then
+                    origpt3d = OfPoint(CutPlane, origpt)
+                Else
+                    origpt3d = New CxXYZ(origpt.X, origpt.Y, pHight)
+                End If
                 Dim tEll As CxArc = New CxArc(origpt3d, radiuslen, lineradi, lineradi + 360, DirectCast(CutPlane, CutView).CxPlane)
                 objDic.Add(index, tEll)
             End If
@@ -1203,11 +1207,11 @@ Public Class NewRebarToolClass
     ''' </summary>
     Private Function IsShortRebar(ByVal zj As Double, ByRef listCxCurve As List(Of CxCurve)) As Boolean
         If listCxCurve.Count = 0 OrElse listCxCurve Is Nothing Then Return True
-        Dim zxCurveLoop As CxCurveLoop = CxCurveLoop.CreateByListCurve(listCxCurve)
         If listCxCurve(0).CalcDistance() < 4 * zj Then listCxCurve.Remove(listCxCurve(0))
         If listCxCurve.Count = 0 OrElse listCxCurve Is Nothing Then Return True
         If listCxCurve(listCxCurve.Count - 1).CalcDistance() < 4 * zj Then listCxCurve.Remove(listCxCurve(listCxCurve.Count - 1))
         If listCxCurve.Count = 0 OrElse listCxCurve Is Nothing Then Return True
+        Dim zxCurveLoop As CxCurveLoop = CxCurveLoop.CreateByListCurve(listCxCurve)
         listCxCurve = CxSolidMath.MergeSameCurve(zxCurveLoop.ToLoopList, 20)
         Return False
     End Function
@@ -1342,6 +1346,7 @@ Public Class NewRebarToolClass
                 End If
                 Dim DCJ As Integer = pGj.id
                 Me.GetMaxPlane(CutView, DCJ, ZXSLQL1, ZXSLQL2, ZXSLQL3, IsCutPlane)
+                If ZXSLQL3 Is Nothing Then Return
                 Dim rebar As DbGjInfo = Nothing
                 Dim listpt = New List(Of PointDouble)()
                 Dim dictpt = New Dictionary(Of PointDouble, Double)()
@@ -1794,18 +1799,22 @@ Public Class NewRebarToolClass
             Dim pt2 As New CxXYZ(tCutView.Pt2.X, tCutView.Pt2.Y, oPt.Z)
             Dim sCutLine As New CxLine(pt1.GetExtendXyz(ZxCurve.Starxyz - oPt, oPt.CalcDistance(ZxCurve.Starxyz)), pt2.GetExtendXyz(ZxCurve.Starxyz - oPt, oPt.CalcDistance(ZxCurve.Starxyz)))
             Dim sCutViewData As CutViewData = CxToolClass.GetCutViewData(CBase.CusElement.Elem, sCutLine.Starxyz, sCutLine.Endxyz)
-            Dim sLimbCustom As New MxDrawFunction.LimbCustomTool(tCutView.Id, bhc, sCutViewData.ListLineObjpm)
-            Dim sListCJ = sLimbCustom.GetListCJ()
-            For Each tCj In sListCJ
-                If tCj.id = pCj.id Then sPt = Me.OfPoint(sCutViewData, tCj.oPt)
-            Next
+            If sCutViewData IsNot Nothing Then
+                Dim sLimbCustom As New MxDrawFunction.LimbCustomTool(tCutView.Id, bhc, sCutViewData.ListLineObjpm)
+                Dim sListCJ = sLimbCustom.GetListCJ()
+                For Each tCj In sListCJ
+                    If tCj.id = pCj.id Then sPt = Me.OfPoint(sCutViewData, tCj.oPt)
+                Next
+            End If
             Dim eCutLine As New CxLine(pt1.GetExtendXyz(ZxCurve.Endxyz - oPt, oPt.CalcDistance(ZxCurve.Endxyz)), pt2.GetExtendXyz(ZxCurve.Endxyz - oPt, oPt.CalcDistance(ZxCurve.Endxyz)))
             Dim eCutViewData As CutViewData = CxToolClass.GetCutViewData(CBase.CusElement.Elem, eCutLine.Starxyz, eCutLine.Endxyz)
-            Dim eLimbCustom As New MxDrawFunction.LimbCustomTool(tCutView.Id, bhc, eCutViewData.ListLineObjpm)
-            Dim eListCJ = eLimbCustom.GetListCJ()
-            For Each tCj In eListCJ
-                If tCj.id = pCj.id Then ePt = Me.OfPoint(eCutViewData, tCj.oPt)
-            Next
+            If eCutViewData IsNot Nothing Then
+                Dim eLimbCustom As New MxDrawFunction.LimbCustomTool(tCutView.Id, bhc, eCutViewData.ListLineObjpm)
+                Dim eListCJ = eLimbCustom.GetListCJ()
+                For Each tCj In eListCJ
+                    If tCj.id = pCj.id Then ePt = Me.OfPoint(eCutViewData, tCj.oPt)
+                Next
+            End If
             ZxCurve = New CxLine(sPt, ePt)
         Else
             Dim tPlaneView As PlaneView = pView
@@ -1815,18 +1824,22 @@ Public Class NewRebarToolClass
             Dim rebarname As String = Nothing
             Dim sHight As Double = ZxCurve.Starxyz.Z
             Dim sPlaneData As CutViewData = CxToolClass.GetPlaneViewData(CBase.CusElement.Elem, sHight, rebarname)
-            Dim sLimbCustom As New MxDrawFunction.LimbCustomTool(tPlaneView.Id, bhc, sPlaneData.ListLineObjpm)
-            Dim sListCJ = sLimbCustom.GetListCJ()
-            For Each tCj In sListCJ
-                If tCj.id = pCj.id Then sPt = New CxXYZ(tCj.oPt.X, tCj.oPt.Y, sHight)
-            Next
+            If sPlaneData IsNot Nothing Then
+                Dim sLimbCustom As New MxDrawFunction.LimbCustomTool(tPlaneView.Id, bhc, sPlaneData.ListLineObjpm)
+                Dim sListCJ = sLimbCustom.GetListCJ()
+                For Each tCj In sListCJ
+                    If tCj.id = pCj.id Then sPt = New CxXYZ(tCj.oPt.X, tCj.oPt.Y, sHight)
+                Next
+            End If
             Dim eHight As Double = ZxCurve.Endxyz.Z
             Dim ePlaneData As CutViewData = CxToolClass.GetPlaneViewData(CBase.CusElement.Elem, eHight, rebarname)
-            Dim eLimbCustom As New MxDrawFunction.LimbCustomTool(tPlaneView.Id, bhc, ePlaneData.ListLineObjpm)
-            Dim eListCJ = eLimbCustom.GetListCJ()
-            For Each tCj In eListCJ
-                If tCj.id = pCj.id Then ePt = New CxXYZ(tCj.oPt.X, tCj.oPt.Y, eHight)
-            Next
+            If ePlaneData IsNot Nothing Then
+                Dim eLimbCustom As New MxDrawFunction.LimbCustomTool(tPlaneView.Id, bhc, ePlaneData.ListLineObjpm)
+                Dim eListCJ = eLimbCustom.GetListCJ()
+                For Each tCj In eListCJ
+                    If tCj.id = pCj.id Then ePt = New CxXYZ(tCj.oPt.X, tCj.oPt.Y, eHight)
+                Next
+            End If
             ZxCurve = New CxLine(sPt, ePt)
         End If
     End Sub
@@ -2311,7 +2324,7 @@ ByRef rebardata As CxRebarDataClass, Optional Normal As CxXYZ = Nothing)
     ''' wins ties. Returns early if either section lacks the tool.
     ''' </summary>
     Private Sub GetMaxPlane(pCutPlane As CutView, pid As Integer, sCutPlane As CutViewData, eCutPlane As CutViewData,
-                            tCutPlane As CutViewData, IsCutPlane As Boolean)
+                            ByRef tCutPlane As CutViewData, IsCutPlane As Boolean)
         Dim pLimb1 As DbGjInfo = Nothing
         Dim pLimb2 As DbGjInfo = Nothing
         Dim tMxLimbCustom1 As New MxDrawFunction.LimbCustomTool(pCutPlane.Id, bhc, sCutPlane.ListLineObjpm, pid, pLimb1, Nothing, Nothing)
@@ -2340,7 +2353,7 @@ ByRef rebardata As CxRebarDataClass, Optional Normal As CxXYZ = Nothing)
         End If
     End Sub
     Private Sub GetMaxPlane(pPlane As PlaneView, pid As Integer, sCutPlane As CutViewData, eCutPlane As CutViewData,
-                            tCutPlane As CutViewData, IsCutPlane As Boolean)
+                            ByRef tCutPlane As CutViewData, IsCutPlane As Boolean)
         Dim pLimb1 As DbGjInfo = Nothing
         Dim pLimb2 As DbGjInfo = Nothing
         Dim tMxLimbCustom1 As New MxDrawFunction.LimbCustomTool(pPlane.Id, bhc, sCutPlane.ListLineObjpm, pid, pLimb1, Nothing, Nothing)
