@@ -109,7 +109,7 @@ Partial Public Class NewStairCalcClass
             ' actually reaches that beam's solid. Otherwise girderNode stays Nothing.
             If IsCanGetGirderInfo(nextStairRun.UpGrider) Then
                 Dim girderInfo As GirderInfoClass = IntersectEleDic(nextStairRun.UpGrider.Id.IntegerValue)
-                If WhetherAnchorGirder(endRunXyz, topXyz, girderInfo.solid) Then girderNode = Set_Node_AnchorUpperBeam_NoBend(endRunXyz, reinInfo, para.lineVert, style, girderInfo, addHook, False)
+                If WhetherAnchorGirder(endRunXyz, topXyz, girderInfo.solid) Then girderNode = Set_Node_AnchorUpperBeam_NoBend(endRunXyz, reinInfo, nextPara.lineVert, style, girderInfo, addHook, False)
             End If
             runLen = Func.ThreeDCalcClass.CalcDistance(endRunXyz, topXyz)
             ' Keep only the shortest bar path, shifted back by moveLen, as the line for the
@@ -121,7 +121,7 @@ Partial Public Class NewStairCalcClass
             End If
             ' AndAlso binds tighter than OrElse. The hook flips when the bar climbs, or when the
             ' anchor node holds two points.
-            If extendLen > 0 OrElse anchorNode IsNot Nothing AndAlso anchorNode.arrXyz.Length = 2 Then endHook = RebarHookOrientation.Right
+            If extendLen > 0 OrElse anchorNode IsNot Nothing AndAlso anchorNode.arrXyz.Length = 2 Then endHook = RebarHookOrientation.Right Else endHook = RebarHookOrientation.Left
             ' Point order is anchor point(s), flight top, next flight end; SetRebarJsJ reads the
             ' ends in this order.
             rebarPts = anchorPts.ToList()
@@ -181,6 +181,7 @@ Partial Public Class NewStairCalcClass
             ' landing solid is where the bar meets the next flight.
             Dim farXyz As XYZ = Func.ThreeDCalcClass.GetExpendPt(bendXyz, flatVert, 2 * NextLandClass.maxMbrLen / 304.8)
             Dim landXyz As XYZ = GraphicOperation.GetTheClosestIntersection(Line.CreateBound(farXyz, bendXyz), NextLandClass.solid)
+            If Func.ThreeDCalcClass.IsXYZDblNothing(landXyz) Then Continue For
             Dim startNode As NodeCalcClass = Nothing
             Dim endNode As NodeCalcClass
             Dim runLen As Double
