@@ -240,7 +240,7 @@ Partial Public Class NewStairCalcClass
                 mgStr = GetCalcSetValueByName(CalcStairSet.AnchorSet.非顶层梯板上部筋_直段_MG)
 
             Case mCalcName & CalcStairSet.AnchorSet.公共梯板上部钢筋伸入平台板内长度i, mCalcName & CalcStairSet.AnchorSet.公共梯板下部钢筋伸入平台板内长度i
-                mgStr = GetCalcSetValueByName(mCalcName & CalcStairSet.AnchorSet.公共梯板下部筋伸入平台板内长度MG)
+                mgStr = GetCalcSetValueByName(mCalcName & CalcStairSet.AnchorSet.公共梯板上部筋伸入平台板内长度MG)
             Case mCalcName & CalcStairSet.AnchorSet.边缘构件内钢筋锚固c, mCalcName & CalcStairSet.AnchorSet.附加筋a5
                 mgStr = GetCalcSetValueByName(mCalcName & CalcStairSet.AnchorSet.上部附加筋_直段_MG)
 
