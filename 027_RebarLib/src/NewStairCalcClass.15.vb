@@ -86,8 +86,9 @@ Partial Public Class NewStairCalcClass
                         Dim fxNode As XYZ = Nothing
                         ' A zero distance means the probe missed the landing, so no clipping is
                         ' done. The cover ptbbhc is removed so the bar ends inside the concrete.
-                        Dim landDist As Double = GetTheDistRunToFarLand(node, vert, landClass.maxMbrLen * 2, landClass.solid, fxNode) - ptbbhc
-                        If landDist <> 0 AndAlso arun > landDist Then
+                        Dim landDist As Double = GetTheDistRunToFarLand(node, vert, landClass.maxMbrLen * 2, landClass.solid, fxNode)
+                        If landDist <> 0 AndAlso arun > landDist - ptbbhc Then
+                            landDist -= ptbbhc
                             arun = landDist
                             ' Assigning a number to the String replaces the formula text with the
                             ' plain clipped length.
@@ -112,10 +113,10 @@ Partial Public Class NewStairCalcClass
             Dim nodeVert As XYZ = anchorXyz
             Dim exLen# = landClass.maxMbrLen * 2
             Dim fxNode As XYZ = Nothing
-            Dim arun As Double = GetTheDistRunToFarLand(nodeVert, vert, exLen, landClass.solid, fxNode) - ptbbhc '减去保护层厚度
-            If arun <> 0 AndAlso nodeLen > arun Then
-                nodeLen = arun
-                strRebarLen = arun
+            Dim arun As Double = GetTheDistRunToFarLand(nodeVert, vert, exLen, landClass.solid, fxNode)
+            If arun <> 0 AndAlso nodeLen > arun - ptbbhc Then
+                nodeLen = arun - ptbbhc '减去保护层厚度
+                strRebarLen = nodeLen
             End If
 
             Dim node As XYZ = ThreeDCalcClass.GetExpendPt(anchorXyz, vert, nodeLen / 304.8)
@@ -230,7 +231,7 @@ Partial Public Class NewStairCalcClass
             Dim fjzP As XYZ = Nothing  '分界线下主筋的断点
             If nodeLen > fjzgo Then
                 fjzP = pt_fJwQJ
-                lasStr = ldJSArun + fjzgo
+                lasStr = fjzgo
             Else
                 fjzP = ThreeDCalcClass.GetExpendPt(anchorXyz, vert, nodeLen / 304.8)
                 lasStr = strRebarLen
@@ -342,7 +343,7 @@ Partial Public Class NewStairCalcClass
     ''' <param name="landSideXyz"></param>
     ''' <returns></returns>
     Private Function GetTheDistRunToFarLand(oXyz As XYZ, vert As XYZ, exLen As Double, landSolid As Solid, ByRef landSideXyz As XYZ) As Double
-        Dim oneXyz As XYZ = ThreeDCalcClass.GetExpendPt(oXyz, vert, exLen * 304.8)
+        Dim oneXyz As XYZ = ThreeDCalcClass.GetExpendPt(oXyz, vert, exLen / 304.8)
         Dim twoXyz As XYZ = ThreeDCalcClass.GetExpendPt(oXyz, -vert, exLen / 304.8)
         landSideXyz = GraphicOperation.GetTheClosestIntersection(Line.CreateBound(oneXyz, twoXyz), landSolid)
         If ThreeDCalcClass.IsXYZDblNothing(landSideXyz) Then Return 0
