@@ -603,9 +603,9 @@ Partial Public Class NewStairCalcClass
                 If (Not IsXYZDblNothing(landIntersection)) Then
                     nowVector = endXyz2 - starXyz
                     If Not WhetherTheXyzIsInSolid(starXyz, stairLand.solid, New XYZ(0, 0, 1), stairLand.maxMbrLen * 2.0) Then
-                        starXyz = GetExpendPt(landIntersection, nowVector, tdbhc / 304.8)
-                    Else
                         endXyz2 = GetExpendPt(landIntersection, -nowVector, tdbhc / 304.8)
+                    Else
+                        starXyz = GetExpendPt(landIntersection, nowVector, tdbhc / 304.8)
                     End If
                     bhzlx = XmlNodeNameInfo.分布筋位置长度不包含保护层
                     strtygz = Math.Round(CalcDistance(starXyz, endXyz2))
