@@ -94,10 +94,10 @@ Partial Public Class NewStairCalcClass
         End Select
         ' Both ends use the same hook orientation.
         hookOrient = RebarHookOrientation.Left
-        For index As Integer = 0 To barCount - 2
+        For index As Integer = 0 To barCount - 1
             Dim offset As Double = cover + index * spacing
             ' Odd positions take reinInfos(1), so AnalyzeRebarInfo must return at least two
-            ' entries once barCount is 3 or more.
+            ' entries once barCount is 2 or more.
             Dim infoIndex As Integer = index Mod 2
             Dim reinInfo As ReinInfoAnalyClass = reinInfos(infoIndex)
             Dim addHook As Boolean = CheckIsAddHook(isHook, reinInfo.lb)
@@ -119,8 +119,8 @@ Partial Public Class NewStairCalcClass
             Dim barNormal As XYZ
             Dim rebarName As String
             ' Where a bar hits the landing, one end is cut back to the hit point and held
-            ' tdbhc from it. If barStart lies outside the landing solid, the start moves;
-            ' otherwise the end moves.
+            ' tdbhc from it. If barStart lies outside the landing solid, the end moves;
+            ' otherwise the start moves.
             If stairLand IsNot Nothing Then
                 Dim hitPt As XYZ = RebarFunc.GraphicOperation.GetTheClosestIntersection(Line.CreateBound(barStart, barEnd), stairLand.solid)
                 If Not Func.ThreeDCalcClass.IsXYZDblNothing(hitPt) Then
@@ -128,9 +128,9 @@ Partial Public Class NewStairCalcClass
                     ' longer needed here.
                     dir = barEnd - barStart
                     If Not RebarFunc.GraphicOperation.WhetherTheXyzIsInSolid(barStart, stairLand.solid, New XYZ(0, 0, 1), stairLand.maxMbrLen * 2) Then
-                        barStart = Func.ThreeDCalcClass.GetExpendPt(hitPt, dir, tdbhc / 304.8)
-                    Else
                         barEnd = Func.ThreeDCalcClass.GetExpendPt(hitPt, -dir, tdbhc / 304.8)
+                    Else
+                        barStart = Func.ThreeDCalcClass.GetExpendPt(hitPt, dir, tdbhc / 304.8)
                     End If
                     shapeText = btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(46312)
                     lenText = CStr(Math.Round(Func.ThreeDCalcClass.CalcDistance(barStart, barEnd)))
