@@ -79,7 +79,7 @@ Partial Public Class NewStairCalcClass
         ' JM 200 give 1100 / 200 = 5.5, which is rounded by the "yfjs" precision rule. If that
         ' gives 6 bars, jianj is 1100 / 5 = 220.
         Dim num As Integer = MyBase.SetNumericalValueByPrecision("yfjs", (len - 2 * lenAdd) / reinInfo.JM)
-        Dim jianj As Double = (len - 2 * lenAdd) / (num - 1)
+        Dim jianj As Double = If(num > 1, (len - 2 * lenAdd) / (num - 1), 0)
         Dim landObjAddBottom As GraphicsBlock = GetPlatFormPureObj(stairLand, elevation)
         Dim editCutCutObjDic As Dictionary(Of Integer, Dictionary(Of Integer, GraphicsBlock)) = stairLand.GetLandCutObjs(IntersectEleDic, elevation) '判断使用自己需要剪断的物体 
         Dim tydy As String = "水平筋" & (stairLand.Height - tbHou) & "-" & ptbbhc & "="
