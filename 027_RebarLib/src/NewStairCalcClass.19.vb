@@ -54,8 +54,8 @@ Partial Public Class NewStairCalcClass
         ' The spacing is reworked so that redis bars fill the span exactly. For example, span
         ' 3000, mgValue 50 and JM 200 give 2900/200 = 14.5. If that becomes 15 bars, the spacing
         ' is 2900/14, about 207.1.
-        Dim sceneRedis As Double = (lineDist - 2 * mgValue) / (redis - 1)
-        Dim expendBegPt As PointDouble = GraphicsMathLib.ComponentMath.GetExtendPt(far, lineAng, mgValue)
+        Dim sceneRedis As Double = (lineDist - 2 * mgValue) / Math.Max(redis - 1, 1)
+        Dim expendBegPt As PointDouble = GraphicsMathLib.ComponentMath.GetExtendPt(near, lineAng, mgValue)
         ' The construction line reaches 2 × maxMbrLen on each side so that it crosses the whole
         ' landing before it is clipped to objSolid.
         Dim extendPt As PointDouble = GraphicsMathLib.ComponentMath.GetExtendPt(expendBegPt, dirAng, 2 * stairLand.maxMbrLen)
