@@ -89,7 +89,7 @@ Partial Public Class NewStairCalcClass
         jsl = SetNumericalValueByPrecision("SL间距", (len - 2 * mgvalue) / frgs)
         ' The first and last bars sit mgvalue in from each end of the segment; e.g. len 3000,
         ' mgvalue 50 and a count of 15 give jg = 2900 / 14 ≈ 207.1.
-        jg = (len - 2 * mgvalue) / (jsl - 1)
+        jg = If(jsl > 1, (len - 2 * mgvalue) / (jsl - 1), 0)
         Dim lineAg1 = Math.Round(CalcDistance(ps(0), ps(1)))
         Dim sp1AngleN = GetLineAngle(endPt, firstPt)
         Dim sp As PointDouble = GetExtendPt(firstPt, sp1AngleN, mgvalue)
@@ -467,7 +467,7 @@ Partial Public Class NewStairCalcClass
     End Sub
 
     ''' <summary>
-    ''' Returns the first of the two points the helper gives back; callers treat a result that
+    ''' Returns the farthest of the two points the helper gives back; callers treat a result that
     ''' IsXYZDblNothing flags as no anchorage and skip the piece.
     ''' </summary>
     Private Function GetTheFarIntersectXyz(ByVal begXyz As XYZ, ByVal endXyz As XYZ, ByVal anchorGirderInfo As GirderInfoClass) As XYZ
@@ -475,7 +475,7 @@ Partial Public Class NewStairCalcClass
         Dim stP As XYZ = Nothing
         Dim endP As XYZ = Nothing
         GetTheClosestAndFarthestIntersection(ltob, anchorGirderInfo.solid, stP, endP)
-        Return stP
+        Return endP
     End Function
 
     ''' <summary>
