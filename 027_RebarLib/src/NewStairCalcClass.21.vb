@@ -31,7 +31,7 @@ Partial Public Class NewStairCalcClass
                     Continue For
                 End If
                 Dim pt As CadLib.PointDouble = GraphicsMathLib.ComponentMath.GetTowLineIntersecPt(pt1, pt2, spt, ept)
-                If GraphicsMathLib.ComponentMath.IsPtDblNothing(pt) Then
+                If GraphicsMathLib.ComponentMath.IsPtDblNothing(pt) OrElse Not GraphicsMathLib.ComponentMath.IsOnSect(pt, spt, ept) Then
                     Continue For
                 End If
                 ' Distances are rounded, so edges within half a unit tie and the first one in Data
@@ -260,7 +260,7 @@ Partial Public Class NewStairCalcClass
                     Dim edgeLen As Double = Math.Round(ComponentMath.CalcDistance(fbjClass.ps(0), fbjClass.ps(1)))
                     Dim lzZs As Integer = Me.SetNumericalValueByPrecision(Me.KZsGs, (edgeLen - lzGd3A) / curRebarInfo.JM)
                     '根据遍数重新计算间距值
-                    Dim lzJj As Double = (edgeLen - lzGd3A) / (lzZs - 1)
+                    Dim lzJj As Double = If(lzZs > 1, (edgeLen - lzGd3A) / (lzZs - 1), 0)
                     Dim cflGirder As GraphicsBlock = DirectCast(stairLand.topObj, CadLib.UnionBlock).Data(fbjClass.index)
                     Dim pts As CadLib.PointDouble() = (DirectCast(cflGirder, PolyLineBlock)).ps
                     Dim ofPts() As CadLib.PointDouble = pts
@@ -378,7 +378,7 @@ Partial Public Class NewStairCalcClass
                             End If
                         Else
                             bdyyjStr = mg2
-                            bpts = {bpt, ept}
+                            bpts1 = {bpt, ept}
                         End If
                         ' When both sides trimmed, the bar is the overlap of the two trimmed
                         ' copies, ordered so bpt is the end nearer the old start. No overlap drops
