@@ -414,6 +414,8 @@ Partial Public Class NewStairCalcClass
         End If
 
 
+        If reinInfo1 Is Nothing OrElse reinInfo2 Is Nothing Then Return False
+
         Dim maxZj As Double = Math.Max(reinInfo1.zj, reinInfo2.zj)
         Dim JM As Double = reinInfo1.JM
 
@@ -478,6 +480,7 @@ Partial Public Class NewStairCalcClass
             reinInfo1 = AnalyRebarInfo(gjxx)
             reinInfo2 = reinInfo1
         End If
+        If reinInfo1 Is Nothing OrElse reinInfo2 Is Nothing Then Return Nothing
 
         Return New ReinInfoAnalyClass() {reinInfo1, reinInfo2}
     End Function
@@ -602,9 +605,9 @@ Partial Public Class NewStairCalcClass
 
                 Dim curveList As List(Of Curve) = GetSoildCurveIntersetct(landInfo.solid, originCurve, False)
 
-                ' One element whose solid misses the curve empties the whole result, including
-                ' entries already collected.
-                If curveList Is Nothing OrElse curveList.Count = 0 Then Return New Dictionary(Of String, Collection)
+                ' An element whose solid misses the curve is skipped, and entries already
+                ' collected are kept.
+                If curveList Is Nothing OrElse curveList.Count = 0 Then Continue For
 
                 If curveList.Count = 1 Then
                     Dim tempPt1 As XYZ = curveList(0).GetEndPoint(0)
