@@ -340,7 +340,7 @@ Partial Public Class NewStairCalcClass
             ' The distance between the first two hits is the slab depth in feet, measured through
             ' the centre of the top outline's bounding rectangle.
             Dim varHeight As Double = ThreeDCalcClass.CalcDistance(pointList(0), pointList(1))
-            _offsetHeight = varHeight - stairRun.tbHeight / 2
+            _offsetHeight = varHeight - stairRun.tbHeight / 2 / 304.8
         End If
 
         Return _offsetHeight
