@@ -324,8 +324,8 @@ Partial Public Class NewStairCalcClass
         runClass.stairRun = stairRun
         runClass.tdHeight = tdHeight
         runClass.tdWidth = tdWidth
-        runClass.tbHeight = tbWidth
-        runClass.tbWidth = tbHeight
+        runClass.tbHeight = tbHeight
+        runClass.tbWidth = tbWidth
         runClass.tbCount = tbCount
         runClass.StrudDeep = tiDeep
         runClass.IsTmBeg = IsTmBeg
