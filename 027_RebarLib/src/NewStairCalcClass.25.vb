@@ -185,6 +185,7 @@ Partial Public Class NewStairCalcClass
             End If
             mList(mList.Length - 1) = i
         Next
+        If mList Is Nothing Then Return graphList(graphList.Count - 3).Value
         ' The middle of the kept pairs is chosen with CInt, which rounds halves to even: 3
         ' kept indices pick position 2, 5 pick position 2.
         Dim minIndex As Integer = CInt(mList.Count / 2)
@@ -275,10 +276,9 @@ Partial Public Class NewStairCalcClass
                             cols.Add(TryCast(curveLoopIterator.Current, Line))
                             Dim liObj As GraphicsBlock = Nothing
                             Graphics2D.GetGraphyByObjCol(cols, liObj)
-                            If Not liObj Is Nothing Then
-                                ' All three collections are keyed by the run id, so each run
-                                ' may add only one Line or Arc here. A second keyed Add with
-                                ' the same id throws.
+                            If Not liObj Is Nothing AndAlso Not stairRunLineObj.Contains(stairsRunId.ToString) Then
+                                ' All three collections are keyed by the run id, so only the
+                                ' first Line or Arc of each run is added here.
                                 stairRunLineObj.Add(liObj, stairsRunId.ToString)
                                 stairBaseZ.Add(mHei, stairsRunId.ToString)
                                 ' stairRunAreaObj alternates a keyed area object with an
@@ -292,7 +292,7 @@ Partial Public Class NewStairCalcClass
                             cols.Add(TryCast(curveLoopIterator.Current, Arc))
                             Dim liObj As GraphicsBlock = Nothing
                             Graphics2D.GetGraphyByObjCol(cols, liObj)
-                            If Not liObj Is Nothing Then
+                            If Not liObj Is Nothing AndAlso Not stairRunLineObj.Contains(stairsRunId.ToString) Then
                                 stairRunLineObj.Add(liObj, stairsRunId.ToString)
                                 stairBaseZ.Add(mHei, stairsRunId.ToString)
                                 stairRunAreaObj.Add(Cx2DGeometry.GetAreaObj(liObj, actualRunWidth / 2), stairsRunId.ToString)
