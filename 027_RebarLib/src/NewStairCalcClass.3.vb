@@ -119,7 +119,7 @@ Partial Public Class NewStairCalcClass
         If modTD IsNot Nothing Then
             If modTD.Th.Contains("Ⅰ2") Then
                 Dim TDFjzj As String = paraCol("TDFJZJ").ToString
-                Dim TDSPjzj As String = paraCol("TDFJZJ").ToString
+                Dim TDSPjzj As String = paraCol("TDSPJZJ").ToString
                 Set_StairRun_ATa_FJZJ(TDFjzj, TDSPjzj, modTD)
             End If
         End If
