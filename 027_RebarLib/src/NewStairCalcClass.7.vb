@@ -353,6 +353,7 @@ Partial Public Class NewStairCalcClass
                 Dim tpExpendPt As XYZ = ThreeDCalcClass.GetExpendPt(tpBjEndPt, p16Xyz, 2 * NextLandClass.maxMbrLen / 304.8)
                 Dim tpExpendLine_Test As Line = Line.CreateBound(tpExpendPt, tpBjEndPt)
                 Dim closePt As XYZ = GraphicOperation.GetTheClosestIntersection(tpExpendLine_Test, NextLandClass.solid)
+                If ThreeDCalcClass.IsXYZDblNothing(closePt) = True Then Continue For
                 '上平伸节点
                 Dim UpperBeamPt As XYZ = Nothing
                 Dim tpGirderInfo As GirderInfoClass = Nothing
@@ -410,10 +411,9 @@ Partial Public Class NewStairCalcClass
             If ThreeDCalcClass.IsSameXYZ(endReinPtArr(0), endReinPtArr(1)) Then
                 Dim tempPt As List(Of XYZ) = endReinPtArr.ToList
                 Dim tempfbj As List(Of XYZ) = fbjArr.ToList
-                ' Every point equal to the first is removed, so a start point that was
-                ' duplicated disappears entirely, not just one copy of it.
-                tempPt.RemoveAll(Function(p) p.IsAlmostEqualTo(endReinPtArr(0)))
-                tempfbj.RemoveAll(Function(p) p.IsAlmostEqualTo(fbjArr(0)))
+                ' Only the duplicated middle point is removed, so the start point stays.
+                tempPt.RemoveAt(1)
+                If tempfbj.Count > 1 AndAlso tempfbj(1).IsAlmostEqualTo(tempfbj(0)) Then tempfbj.RemoveAt(1)
                 endReinPtArr = tempPt.ToArray
                 fbjArr = tempfbj.ToArray
             End If
