@@ -432,7 +432,7 @@ Partial Public Class NewStairCalcClass
         hookStr = ""
         Dim JssLen As Double = 0, jssExplain As String = ""
         Dim Jss As String = GetCalcSetValueByName("条板宽度-主筋直径、混凝土厚等于整数")
-        MyBase.CalcFormulaValue(Jss, New RebarEngine.JssMapData({"条板的厚", "PTBBHC", "JXJ"}, New Object() {strudDeepValue, tdbhcValue, zj}, False), JssLen, jssExplain)
+        MyBase.CalcFormulaValue(Jss, New RebarEngine.JssMapData({"条板的厚", "PTBBHC", "JXJ"}, New Object() {strudDeepValue, ptbbhcValue, zj}, False), JssLen, jssExplain)
         ' A zero length from the formula leaves the points and texts unchanged.
         If JssLen = 0 Then Exit Sub
         If Not isTowardsUp Then wzVert = -wzVert
