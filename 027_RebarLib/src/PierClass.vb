@@ -1036,8 +1036,8 @@ Public Class PierClass
                             tempXyz = Nothing
                         Else
                             '顺向但是这里.退过头了.
-                            tempLine = tempXyz - tempBegXyz
                             tempBegXyz = nextXyz3
+                            tempLine = tempXyz - tempBegXyz
                         End If
                     End If
                 End If
@@ -1487,7 +1487,7 @@ Public Class PierClass
         Dim yPara As CapCalcParaClass = Nothing
         Dim boardEdge As GraphicsBlock = Nothing      '未被切除的面. 设置默认值.
         Dim topBoardEdge As GraphicsBlock = Nothing   '作为布置面的面. 设置默认值.
-        Dim cutSolid As Solid = oriSolidClass.cutSolid
+        Dim cutSolid As Solid = solidClass.cutSolid
         Dim topHeight As Double = 0
         Dim bottomHeight As Double = 0
         ' The cut solid's opposite end face decides the layout. When it exists the bars follow
@@ -2586,10 +2586,10 @@ Public Class PierClass
         Dim aimsBasisTopHeight As Double = 0.0
         Dim aimsBasisLowHeight As Double = 0.0
         '对顶层柱的处理，顶部应在梁下，不在一更改前的筋头显示在原来的筋位置
-        GetAimsTopAndBottomHeight(listAimsPg, IsPierTowardsUp, aimsBasisTopHeight, aimsBasisLowHeight)
+        Dim hasAims As Boolean = GetAimsTopAndBottomHeight(listAimsPg, IsPierTowardsUp, aimsBasisTopHeight, aimsBasisLowHeight)
         ' The third argument receives the support bottom extreme, so aimsBasisTopHeight is a
         ' bottom height. The layer sits bhc below the lower of the pier top and that height.
-        If aimsBasisTopHeight < naz2 Then naz2 = aimsBasisTopHeight
+        If hasAims AndAlso aimsBasisTopHeight < naz2 Then naz2 = aimsBasisTopHeight
         Dim zhamgH As Double = (naz2 - bhc) / 304.8
         Dim isAddHook As Boolean = False '是否添加弯钩
         Dim barStyle As RebarStyle = RebarStyle.Standard
@@ -2832,13 +2832,13 @@ Public Class PierClass
     End Sub
 
     ''' <summary>
-    ''' 获取向量与垂直线的角度
+    ''' 获取向量与垂直线夹角的余弦值
     ''' </summary>
     ''' <param name="vert">向量</param>
-    ''' <returns>角度</returns>
+    ''' <returns>余弦值</returns>
     ''' <remarks></remarks>
     Private Function CalcCosValueByVector(ByVal vert As XYZ) As Double
-        Dim cosValue As Double = Math.Abs(vert.AngleTo(New XYZ(0, 0, 1)))
+        Dim cosValue As Double = Math.Abs(Math.Cos(vert.AngleTo(New XYZ(0, 0, 1))))
         If cosValue = 0 Then
             cosValue = 1
         End If
