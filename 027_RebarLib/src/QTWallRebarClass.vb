@@ -125,6 +125,9 @@ Public Class QTWallRebarClass
                             Next
                         End If
                     Catch ex As Exception
+                        If wallList IsNot Nothing AndAlso wallList.Count > 0 Then
+                            errorList.Add(New ErrorData(wallList(0).Id.IntegerValue, ex.Message & ex.StackTrace, "生成墙承重出错!", 0, 0))
+                        End If
                     Finally
                         DoubleProgress.Close()
                         '新建房间标记
@@ -278,8 +281,8 @@ Public Class QTWallRebarClass
             t1.Start()
             m_doc.ActiveView.DisableTemporaryViewMode(TemporaryViewMode.TemporaryHideIsolate)
             '重新把不是管沟，泡台和墙的隐藏
-            If qtf.hideList IsNot Nothing AndAlso qtf.hideList.Count > 0 Then
-                HideElements(m_doc, m_doc.ActiveView, qtf.hideList)
+            If hideList IsNot Nothing AndAlso hideList.Count > 0 Then
+                HideElements(m_doc, m_doc.ActiveView, hideList)
             End If
         Catch ex As Exception
 
@@ -318,7 +321,7 @@ Public Class QTWallRebarClass
                         Continue For
                     End If
                     '判断是不是族
-                    If m_doc.GetElement(typeId).GetType.ToString.Contains("Instance") OrElse m_doc.GetElement(typeId).GetType.ToString.Contains("Symbol") Then
+                    If m_doc.GetElement(typeId).GetType.ToString.Contains("Instance") Then
                         Continue For
                     End If
                     Dim classifyString As String = GetPropertyValue(ele, "类别", Func.PubModule.doc)
@@ -326,12 +329,12 @@ Public Class QTWallRebarClass
                         Continue For
                     End If
                     '双梁，管沟，墙或者泡台要满足要求
-                    If "外墙板,悬挑板,封闭板,墙承,墙柱,变截面双梁,变截面单梁".Contains(classifyString) Then
+                    If "外墙板,悬挑板,封闭板,墙承,墙柱,变截面双梁,变截面单梁".Split(","c).Contains(classifyString) Then
                         idList.Add(ele.Id)
                         If ele.IsHidden(m_doc.ActiveView) Then
                             hideList.Add(ele.Id)
                         End If
-                    ElseIf "墙承重".Contains(classifyString) Then
+                    ElseIf classifyString = "墙承重" Then
                         idList.Add(ele.Id)
                         If ele.IsHidden(m_doc.ActiveView) Then
                             hideList.Add(ele.Id)
