@@ -290,7 +290,7 @@ Partial Public Class RebarCalcClass
                 Catch ex As Exception
                     ' The outer handler catches exceptions raised by the inner Commit and rolls
                     ' back.
-                    t.RollBack()
+                    If t.GetStatus() = TransactionStatus.Started Then t.RollBack()
                     CalDoc.JudgeBox(ex, cBase)
                 End Try
 
@@ -361,7 +361,7 @@ Partial Public Class RebarCalcClass
         Progress.DoubleProgress.SetProgressCPT("计算完成!", Progress.DoubleProgress.GetCurProgressCPT())
 
         ' Old rebar is deleted only after both passes, so it is gone before the new rebar is
-        ' created. A failed delete is ignored and the transaction is still committed.
+        ' created. A failed delete is rolled back and reported, and no new rebar is created.
         If delListRebar.Count > 0 Then
             Dim t As Transaction = Nothing
             Try
@@ -369,9 +369,11 @@ Partial Public Class RebarCalcClass
                 t.Start()
                 m_doc.Delete(delListRebar)
             Catch ex As Exception
-
+                If t IsNot Nothing AndAlso t.GetStatus() = TransactionStatus.Started Then t.RollBack()
+                CalDoc.JudgeBox(ex.Message, "删除草图上生失败的钢筋")
+                Return
             Finally
-                t.Commit()
+                If t IsNot Nothing AndAlso t.GetStatus() = TransactionStatus.Started Then t.Commit()
             End Try
         End If
 
@@ -501,10 +503,10 @@ Partial Public Class RebarCalcClass
             Try
                 CalSingleCPT(item, curName, calItem, isCptClear)
             Catch ex As Exception
-                ' A ProgressException closes the progress window, but the loop goes on with the
-                ' next element.
+                ' A ProgressException closes the progress window and leaves the calculation.
                 If TypeOf ex Is Exceptions.ProgressException Then
                     Progress.DoubleProgress.Close()
+                    Throw
                 Else
                     CalDoc.JudgeBox(ex.Message + ex.StackTrace, item.Id.IntegerValue, curName, 0, 0)
                 End If
@@ -816,7 +818,7 @@ Partial Public Class RebarCalcClass
 
         If Not GraphyTransFormClass.BoolIsEffectiveType(elm) Then
             ' This category test only chooses the message; the element is rejected either way.
-            If elm.Category IsNot Nothing AndAlso (elm.Category.Id.IntegerValue = -2000120) Then
+            If elm.Category IsNot Nothing AndAlso (elm.Category.Id.IntegerValue = CInt(BuiltInCategory.OST_Mass)) Then
                 errorMark = "内建模型为体量"
             End If
             Return False
