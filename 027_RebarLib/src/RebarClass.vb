@@ -68,6 +68,7 @@ Public Class RebarClass
             Return Autodesk.Revit.UI.Result.Succeeded
         End If
         ' The room flag is held True only while the calculation runs and is reset after it.
+        Try
         RoomUpdater.m_bNewDreateForRoom = True
         If m_doc.IsFamilyDocument Then
             Return Autodesk.Revit.UI.Result.Succeeded
@@ -82,8 +83,10 @@ Public Class RebarClass
         Dim RebarManag As New RebarCalcClass(CalParamMag)
         RebarManag.SingleCalcByItem(eleLst, CalcFlag, True)
 
-        RebarFunc.PubModule.IsWriteFile = True
-        RoomUpdater.m_bNewDreateForRoom = False
+        Finally
+            RebarFunc.PubModule.IsWriteFile = True
+            RoomUpdater.m_bNewDreateForRoom = False
+        End Try
         ' References kept by the result dialogs are dropped once the calculation ends.
         If Pro_gjResult IsNot Nothing Then
             Pro_gjResult.dialog.mCalBase = Nothing
@@ -301,11 +304,11 @@ Public Class JCLYJClass
                 g_db.SqlParameters.Clear()
                 g_db.SqlParameters.Add(GJ_ID_Value)
                 g_db.SqlParameters.Add(value)
-                g_db.SqlParameters.Add("0")
                 g_db.SqlParameters.Add(gj_type_name)
+                g_db.SqlParameters.Add("0")
                 g_db.SqlParameters.Add(Gj_1_id)
-                g_db.SqlParameters.Add("")
                 g_db.SqlParameters.Add(Gj_1_ref_Name)
+                g_db.SqlParameters.Add("")
                 g_db.ExecSQLPara(SQL_String)
                 ' Each gj_root becomes a prompt row linked to its group's row through GJ_ID_Value.
                 For r As Integer = 0 To xmlltr.Count - 1
@@ -356,7 +359,7 @@ Public Class JCLYJClass
     Private Shared Function GetNextGj_dg_graphy_paramId(ByVal tabelName As String, ByVal g_db As SqlDB.DbClass) As Integer
         Dim GJ_Value As DataSet = Nothing
         Dim StrSQL As String = ""
-        StrSQL = "select max(dg_graphy_param_id) from " + tabelName
+        StrSQL = "select max(" + If(tabelName = "gj_dg_graphy_prompt_param", "gj_prompt_param_id", "dg_graphy_param_id") + ") from " + tabelName
         g_db.SqlParameters.Clear()
         ' A failed query returns 0 and an empty table returns 1. Otherwise the result is the
         ' current maximum plus one, for example 41 gives 42. The maximum is read again before
@@ -428,13 +431,15 @@ Public Class QXWLFJBJClass
                       "@type_name,@check_flag,@lt_gj_param_1_id,@lt_gj_param_1_ref_name,@lt_gj_param_1_value,@lt_gj_param_2_ref_name,@lt_gj_no)"
                     Dim GJ_ID_Value As Integer = GetNextGj_lt_graphy_paramId(g_db)
                     g_db.SqlParameters.Clear()
-                    g_db.SqlParameters.Add(gj_no)
                     g_db.SqlParameters.Add(GJ_ID_Value)
+                    g_db.SqlParameters.Add(value)
+                    g_db.SqlParameters.Add(xmllel.GetAttribute("type_name"))
+                    g_db.SqlParameters.Add("0")
                     g_db.SqlParameters.Add(Gj_1_id)
                     g_db.SqlParameters.Add(Gj_1_ref_Name)
                     g_db.SqlParameters.Add(Gj_1_value)
-                    g_db.SqlParameters.Add(value)
                     g_db.SqlParameters.Add(Gj_2_ref_Name)
+                    g_db.SqlParameters.Add(gj_no)
                     g_db.ExecSQLPara(SQL_String)
                 Next
             Next
