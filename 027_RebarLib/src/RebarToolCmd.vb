@@ -53,7 +53,9 @@ Public Class RebarToolCmd
                 SingleSelection(commandData)
             Else
                 ' Exactly one preselected element is used without prompting.
-                ele = selElems(0)
+                For Each selElem As Element In selElems
+                    ele = selElem
+                Next
             End If
         End If
 
