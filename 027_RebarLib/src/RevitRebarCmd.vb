@@ -138,16 +138,18 @@ Public Class GirderDelDJClass
                     Dim idAll As String = RevitDBOClass.GetPropertyValue(LoopGroup, DBPZ_BeamGroupModelOID, m_doc)
                     Dim newID As String = idAll
                     Dim delID As String = gid & ("@" & group.Id.ToString())
-                    ' Entries in this list are comma-separated "gid@groupId" items. Removing
-                    ' "delID," first keeps an inner entry from leaving an empty slot: "A@5,B@7"
-                    ' minus "A@5" becomes "B@7". The plain Replace then catches an entry with no
-                    ' trailing comma.
-                    newID = newID.Replace(delID & ",", "")
-                    newID = newID.Replace(delID, "")
+                    ' Entries in this list are comma-separated "gid@groupId" items. Only whole
+                    ' entries equal to delID are dropped, so no empty slot is left: "A@5,B@7"
+                    ' minus "A@5" becomes "B@7".
+                    Dim idParts As List(Of String) = New List(Of String)(newID.Split(","c))
+                    idParts.RemoveAll(Function(s) s = delID)
+                    newID = String.Join(",", idParts)
                     RevitDBOClass.SetPropertyValue(LoopGroup, DBPZ_BeamGroupModelOID, newID, Document)
 
-                Finally
                     tr.Commit()
+                Catch
+                    If tr.GetStatus() = TransactionStatus.Started Then tr.RollBack()
+                    Throw
                 End Try
                 deleteListID.Add(group.Id)
             End If
@@ -158,8 +160,10 @@ Public Class GirderDelDJClass
         Try
             tr1.Start()
             Document.Delete(deleteListID)
-        Finally
             tr1.Commit()
+        Catch
+            If tr1.GetStatus() = TransactionStatus.Started Then tr1.RollBack()
+            Throw
         End Try
 
         Return Result.Succeeded
