@@ -146,10 +146,10 @@ Public Class Revit_Rebar_ResultForm
         ' handle.
         For i = 0 To DirectCast(Me.GridGj_Result.DataSource, List(Of SteelModuleDb)).Count - 1
             With DirectCast(Me.GridGj_Result.DataSource, List(Of SteelModuleDb))(i)
-                If .RebarIdStr.Contains(fjId) Then index = i
+                If .RebarIdStr.Split(","c).Contains(fjId) Then index = i
             End With
         Next
-        ' If several rows contain the id text, the last one wins. Focusing it raises
+        ' If several rows list the id, the last one wins. Focusing it raises
         ' FocusedRowChanged, which also selects those bars in the model.
         If index = -1 Then Return False Else GridView2.FocusedRowHandle = index
         Return True
@@ -202,7 +202,6 @@ Public Class Revit_Rebar_ResultForm
                         Dim GM As SteelModuleDb = zhujinCol.Item(zhujinCol.Count)
                         GM.Gs += MPM.Gs
                         GM.RebarIdStr = GM.RebarIdStr & "," & MPM.RebarIdStr
-                        GM.Gs += MPM.Gs
                     End If
                     RemoveIndexs.Add(MProwTo)
                 End If
