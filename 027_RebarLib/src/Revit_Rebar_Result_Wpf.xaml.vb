@@ -52,6 +52,7 @@ Public Class Revit_Rebar_Result_Wpf
         ' While the panel is hidden, the selection is ignored and the form is only reset to its
         ' empty state.
         If CType(paneCurve IsNot Nothing AndAlso paneCurve.IsShown(), Boolean) = False OrElse dialog1 Is Nothing Then
+            If dialog1 Is Nothing Then Return
             If dialog1.isFirstOpen Then
                 dialog1.isFirstOpen = False
                 dialog1.InsElm = Nothing
@@ -187,6 +188,7 @@ Public Class Revit_Rebar_Result_Wpf
     ''' </summary>
     Function init(app As UIApplication, doc As Document, insEle As Element, Optional textValue As String = "") As Boolean
 
+        Dim oldDialog As Revit_Rebar_ResultForm = dialog
         dialog = New Revit_Rebar_ResultForm
         If textValue.Length > 0 Then
             dialog.CurEleLabel.Text = textValue
@@ -209,6 +211,7 @@ Public Class Revit_Rebar_Result_Wpf
         dialog.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
 
         WindowsFormsHost1.Child = dialog
+        If oldDialog IsNot Nothing AndAlso oldDialog IsNot dialog Then oldDialog.Dispose()
         Return True
     End Function
 
