@@ -47,10 +47,10 @@ Partial Public Class SelectionForPostPouring
     ''' 对话框初始化
     ''' </summary>
     Public Sub Init(ByVal classType As String, selectType As String, ByVal hjdxz As String, ByVal colValues As Collection)
-        If classType.Contains("KZ") Then
-            classType = "KZ"
-        ElseIf classType.Contains("GJKZ") Then
+        If classType.Contains("GJKZ") Then
             classType = "GJKZ"
+        ElseIf classType.Contains("KZ") Then
+            classType = "KZ"
         ElseIf classType.Contains("BXB") Then
             classType = "BXB"
         ElseIf classType.Contains("GZ") Then
@@ -108,10 +108,12 @@ Partial Public Class SelectionForPostPouring
             End If
             Dim svrFileName As String = pathWay & "\" & numberIndex & ".emf"
             '加载图片
-            Dim tmpBmp As New Bitmap(200, 160)
+            Dim tmpBmp As Bitmap
             ' Image.FromFile throws when any thumbnail file is missing, which aborts loading the
             ' form.
-            tmpBmp = System.Drawing.Image.FromFile(svrFileName)
+            Using img As Image = System.Drawing.Image.FromFile(svrFileName)
+                tmpBmp = New Bitmap(img)
+            End Using
 
             colBmp.Add(tmpBmp)
             colTag.Add(seq)
@@ -173,7 +175,9 @@ Partial Public Class SelectionForPostPouring
         formSize = New Size(captionSize.Width, captionSize.Height)
         g.Dispose()
         '加载图片
+        Dim oldBmp As Bitmap = beltBmp
         beltBmp = LoadBeltBmp(name)
+        If oldBmp IsNot Nothing Then oldBmp.Dispose()
         '刷新PnlBitMap
         ImagePanel.Refresh()
         '清空Panel
@@ -435,6 +439,8 @@ Partial Public Class SelectionForPostPouring
 
         '绘制emf
         g.DrawImage(beltBmp, newBounds)
+        g.Dispose()
+        beltBmp.Dispose()
         Return newBmp
     End Function
 
