@@ -14,7 +14,7 @@ Public Class StairLandingControl
         Dim StairsID As Integer = CInt(tagSplit(0))
         Dim el As Element = RebarFunc.PubModule.m_doc.GetElement(New ElementId(StairsID))
         Dim HalfStairHY As Double = CDbl(tagSplit(1))
-        Dim StairLandingControlform As New MxDrawFunction.StairLandingEditForm()
+        Using StairLandingControlform As New MxDrawFunction.StairLandingEditForm()
         StairLandingControlform.Init(RebarFunc.PubModule.m_doc, el, HalfStairHY)
         BaseControlLib.ControlHelper.FormTool.SetFormCurrentScreen(StairLandingControlform)
         ' The dialog is owned by the host window, and only OK counts as success.
@@ -23,6 +23,7 @@ Public Class StairLandingControl
         Else
             Return False
         End If
+        End Using
     End Function
 
     Public Function GetControl(ExProInfo As ExcuteProInfo) As System.Windows.Forms.Control Implements IFExcutePro.GetControl
