@@ -331,10 +331,13 @@ Public Class StairsGraphicClass
         Dim hSize As SizeF
         hSize = New SizeF
         Dim Hpath As New System.Drawing.Drawing2D.GraphicsPath()
+        Dim hFamily As New FontFamily(btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(17610))
         ' The label size is the bounds of the string outline at emSize TextSize with style value
         ' 2. Only the width and height are used; the bounds position is not.
-        Hpath.AddString(obj.TextStr, New FontFamily(btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(17610)), 2, obj.TextSize, New System.Drawing.Point(0, 0), StringFormat.GenericDefault)  '字体
+        Hpath.AddString(obj.TextStr, hFamily, 2, obj.TextSize, New System.Drawing.Point(0, 0), StringFormat.GenericDefault)  '字体
         Dim Hrect As RectangleF = Hpath.GetBounds
+        hFamily.Dispose()
+        Hpath.Dispose()
         hSize.Width = Hrect.Width
         hSize.Height = Hrect.Height
         '水平长度
@@ -741,7 +744,7 @@ Public Class StairsGraphicClass
         Dim retPt(1) As PointDouble
         Dim ang As Double = ComponentMath.GetLineAngle(pt2, pt1)
         '如果在0°～90°或270°～360°,则起终点不交换
-        If (ang > 0 AndAlso ang <= 90) OrElse (ang > 270 AndAlso ang < 360) Then
+        If (ang >= 0 AndAlso ang <= 90) OrElse (ang > 270 AndAlso ang < 360) Then
             retPt(0) = pt1 '不交换
             retPt(1) = pt2 '不交换
         Else
