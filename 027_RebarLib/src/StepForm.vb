@@ -167,9 +167,16 @@ Public Class StepForm
         formSize = New Size(tempSize.Width, tempSize.Height)
         tempg.Dispose()
 
+        Dim oldBmp As Bitmap = stepBmp
         stepBmp = LoadStepBmp(TabIndex, name)
+        If oldBmp IsNot Nothing Then oldBmp.Dispose()
         ImagePanel.Refresh()
+        Dim oldCtls(ImagePanel.Controls.Count - 1) As Control
+        ImagePanel.Controls.CopyTo(oldCtls, 0)
         ImagePanel.Controls.Clear()
+        For Each oldCtl As Control In oldCtls
+            oldCtl.Dispose()
+        Next
         If stepParaCol Is Nothing Then stepParaCol = XmlRebarData.LoadStairStepXML()
         ' The lookup uses the tab's Tag, not its Text, because Load can change TabPage1's caption
         ' while the Tag keeps the XML key.
@@ -256,8 +263,10 @@ Public Class StepForm
 
     Public Function LoadStepBmp(ByVal index As Integer, ByVal name As String) As Bitmap
         Dim iconpath As String = pathArr(index) & name & ".jpg"
-        Dim Bmp As New Bitmap(ImagePanel.Width, ImagePanel.Height)
-        Bmp = Image.FromFile(iconpath)
+        Dim Bmp As Bitmap = Nothing
+        Using img As Image = Image.FromFile(iconpath)
+            Bmp = New Bitmap(img)
+        End Using
         Return Bmp
     End Function
     '绘制文字与文本框
@@ -504,7 +513,7 @@ Public Class StepForm
         If Me.curEle Is Nothing Then Exit Sub
         Dim index As Integer = TabControl1.SelectedIndex
         Dim method() As String = Nothing
-        If SelectTab = 0 Then
+        If index = 0 Then
             method = StepArr
         Else
             method = StepArr1
@@ -594,7 +603,9 @@ Public Class StepForm
         stairFrm.PreCellIndex(stairFrm.SelectTab) = index
         stairFrm.curEle = Ele
         stairFrm.StartPosition = FormStartPosition.CenterParent
-        If stairFrm.ShowDialog = DialogResult.OK Then
+        Dim dlgResult As DialogResult = stairFrm.ShowDialog
+        stairFrm.Dispose()
+        If dlgResult = DialogResult.OK Then
             Return True
         Else
 
