@@ -213,7 +213,7 @@ Partial Public Class UndergroundDiaphragmWallForm
         Dim mTextBox As TextBox = sender
         ' The value is upper-cased and "ф" is mapped to "∮" before the regex check. The text
         ' stored by ChangeText is the box text as typed.
-        Dim mValue As String = mTextBox.Text.ToUpper.Replace("ф".ToUpper, "∮").Replace("d", "")
+        Dim mValue As String = mTextBox.Text.ToUpper.Replace("ф".ToUpper, "∮").Replace("D", "")
         Dim msg As String = ""
         Dim mTrussRebar As XmlRebarData.TrussRebar = Nothing
         ' currType 1 means the single main diagram. currType 2 means the four side diagrams,
@@ -249,8 +249,8 @@ Partial Public Class UndergroundDiaphragmWallForm
                 MsgBox(msg, MsgBoxStyle.Information, "Right")
                 mTextBox.BackColor = System.Drawing.Color.FromArgb(0, 0, 0)
                 mTextBox.ForeColor = Color.Green
-                ' A rejected entry reverts to the text recorded at the last TextClick, and focus
-                ' stays in the box.
+                ' A rejected entry reverts to the text recorded when the box was entered or
+                ' clicked, and focus stays in the box.
                 mTextBox.Text = preValue
                 mTextBox.Select()
             End If
@@ -264,6 +264,7 @@ Partial Public Class UndergroundDiaphragmWallForm
         Dim mTextBox As TextBox = sender
         mTextBox.BackColor = Color.White
         mTextBox.ForeColor = Color.Black
+        preValue = mTextBox.Text
 
         ' Non-numeric text is fully selected on entry. Numeric text keeps the caret where the user
         ' placed it.
