@@ -347,14 +347,14 @@ Partial Public Class UndergroundDiaphragmWallForm
             g_db.ExecSQLPara(StrSQLCommand, True, "", CommandType.Text)
 
             StrSQLCommand = "
-                insert into 地下连续墙(ElementID,板顶相对标高,板顶绝对标高) valueS(?,?,?)
+                update 地下连续墙 set 板顶相对标高=?,板顶绝对标高=? where elementID =?
                 "
             g_db.SqlParameters.Clear()
-            g_db.SqlParameters.Add(NewElement.Id.ToString, Nothing, Nothing, Nothing)
             ' Same positional order as in LoadTreeView: ATOP goes to the relative column and ZBJ
             ' to the absolute one.
             g_db.SqlParameters.Add(ATOP, Nothing, Nothing, Nothing)
             g_db.SqlParameters.Add(ZBJ, Nothing, Nothing, Nothing)
+            g_db.SqlParameters.Add(NewElement.Id.ToString, Nothing, Nothing, Nothing)
             g_db.ExecSQLPara(StrSQLCommand, True, "", CommandType.Text)
 
             ' The dropdowns are cleared first so items do not pile up across selections.
