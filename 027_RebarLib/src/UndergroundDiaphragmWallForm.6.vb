@@ -53,7 +53,7 @@ Partial Public Class UndergroundDiaphragmWallForm
         ' The selected tree node's Tag identifies the wall panel, so a node must be selected
         ' before this runs.
         Dim MainData As String = CType(TreeView1.SelectedNode.Tag, String)
-        Dim StrSql As String = "delete from 设置钢筋_水平附加筋 where 主键SYS5GID = @主键SYS5GID "
+        Dim StrSql As String = "delete from 设置钢筋_地连墙单向水平附加筋 where 主键SYS5GID = @主键SYS5GID and 表面序号 = @表面序号 "
         Dim PrimaryKeyValue As String = ""
         ' The parameters are cleared before each statement so that values from the previous
         ' statement are not carried over. They are added in order, one per placeholder.
@@ -67,8 +67,8 @@ Partial Public Class UndergroundDiaphragmWallForm
         g_db.SqlParameters.Add(MainData, Nothing, Nothing, Nothing)
         g_db.SqlParameters.Add(row1("表面序号").ToString, Nothing, Nothing, Nothing)
         g_db.SqlParameters.Add(row1("表面_表面范围").ToString, Nothing, Nothing, Nothing)
-        g_db.SqlParameters.Add(ComboBoxEdit_XBQBJL.Text.ToString, Nothing, Nothing, Nothing)
         g_db.SqlParameters.Add(ComboBoxEdit_SBQBJL.Text.ToString, Nothing, Nothing, Nothing)
+        g_db.SqlParameters.Add(ComboBoxEdit_XBQBJL.Text.ToString, Nothing, Nothing, Nothing)
         g_db.SqlParameters.Add(row1("列_PJXX").ToString, Nothing, Nothing, Nothing)
         g_db.ExecSQLPara(StrSql, True, PrimaryKeyValue, CommandType.Text)
         ' The panel is reloaded after the save so the grids show what is stored.
@@ -125,7 +125,7 @@ Partial Public Class UndergroundDiaphragmWallForm
         g_db.SqlParameters.Add(row1("序号").ToString, Nothing, Nothing, Nothing)
         g_db.ExecSQLPara(StrSql, True, PrimaryKeyValue, CommandType.Text)
 
-        StrSql = "insert into 设置钢筋_桩附加筋 values(@截面宽度,@截面宽度标注分隔,@桩附加筋间距)"
+        StrSql = "insert into 设置钢筋_桩附加筋 values(@主键SYS5GID,@序号,@列_JSCD,@列_QBJL,@列_PJXX,@列_钢筋搭接长度)"
         g_db.SqlParameters.Clear()
         g_db.SqlParameters.Add(MainData, Nothing, Nothing, Nothing)
         g_db.SqlParameters.Add(row1("序号").ToString, Nothing, Nothing, Nothing)
@@ -179,7 +179,7 @@ Partial Public Class UndergroundDiaphragmWallForm
 
 
         Dim MainData As String = CType(TreeView1.SelectedNode.Tag, String)
-        Dim StrSql As String = "delete from 设置钢筋_连接件 where 主键SYS5GID = @主键SYS5GID "
+        Dim StrSql As String = "delete from 设置钢筋_连接件 where 主键SYS5GID = @主键SYS5GID and 表面序号 = @表面序号 "
         Dim PrimaryKeyValue As String = ""
         g_db.SqlParameters.Clear()
         g_db.SqlParameters.Add(MainData, Nothing, Nothing, Nothing)
@@ -259,7 +259,7 @@ Partial Public Class UndergroundDiaphragmWallForm
             End If
         End If
         ' The rows are queried again after the deletions so the rebuild sees only what remains.
-        command = "select * from 设置钢筋_地连墙单向水平附加筋 where 主键SYS5GID = @主键SYS5GID"
+        command = "select * from 设置钢筋_地连墙单向水平附加筋 where 主键SYS5GID = @主键SYS5GID order by 表面序号 asc"
 
         ds1 = New System.Data.DataSet
         g_db.SqlParameters.Clear()
@@ -304,8 +304,8 @@ Partial Public Class UndergroundDiaphragmWallForm
                     g_db.SqlParameters.Add(ele1.Id.ToString, Nothing, Nothing, Nothing)
                     g_db.SqlParameters.Add((index + 1).ToString, Nothing, Nothing, Nothing)
                     g_db.SqlParameters.Add("", Nothing, Nothing, Nothing)
-                    g_db.SqlParameters.Add(ComboBoxEdit_XBQBJL.Text.ToString, Nothing, Nothing, Nothing)
                     g_db.SqlParameters.Add(ComboBoxEdit_SBQBJL.Text.ToString, Nothing, Nothing, Nothing)
+                    g_db.SqlParameters.Add(ComboBoxEdit_XBQBJL.Text.ToString, Nothing, Nothing, Nothing)
                     g_db.SqlParameters.Add(tableRow.Item(2).ToString, Nothing, Nothing, Nothing)
                     g_db.ExecSQLPara(command, True, "", CommandType.Text)
                 End If
