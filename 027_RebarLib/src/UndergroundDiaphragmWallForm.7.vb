@@ -54,7 +54,7 @@ Partial Public Class UndergroundDiaphragmWallForm
             End If
             ' Queried again after the deletes, so only the remaining rows are copied into the
             ' grid.
-            sql = "select * from rebar_getRebarElementAcl where hostElementId=@hostElementId"
+            sql = "select * from rebar_getRebarElementAcl where hostElementId=@hostElementId order by AclNumber asc"
             g_db.SqlParameters.Clear()
             g_db.SqlParameters.Add(elem.Id.ToString)
             ds = New DataSet
@@ -91,15 +91,16 @@ Partial Public Class UndergroundDiaphragmWallForm
                         rowData(4) = diwarow.Item(4).ToString
                     Else
                         '默认值
-                        rowData(2) = (i + 1) * 50
-                        rowData(3) = "DB12"
-                        rowData(4) = "@200"
+                        rowData(1) = "DB12"
+                        rowData(2) = "@200"
+                        rowData(3) = (i + 1) * 50
                         sql = "insert into rebar_getRebarElementAcl(hostElementId,AclNumber,AclPosition,RebarSpacing,Diameter,UpLongitudinalDistance,DownLongitudinalDistance)values(@hostElementId,@AclNumber,@AclPosition,@RebarSpacing,@Diameter,@UpLongitudinalDistance,@DownLongitudinalDistance)"
                         g_db.SqlParameters.Clear()
                         g_db.SqlParameters.Add(elem.Id.ToString)
                         g_db.SqlParameters.Add((i + 1).ToString)
                         g_db.SqlParameters.Add("")
                         g_db.SqlParameters.Add(rowData(2).ToString)
+                        g_db.SqlParameters.Add(rowData(1).ToString)
                         g_db.SqlParameters.Add(rowData(3).ToString)
                         g_db.SqlParameters.Add(rowData(4).ToString)
                         g_db.ExecSQLPara(sql)
