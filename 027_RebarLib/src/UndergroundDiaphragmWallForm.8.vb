@@ -375,9 +375,9 @@ Partial Public Class UndergroundDiaphragmWallForm
             Case UndergroundDiaphragmWallEnum.HideWall
                 Dim RealListHideWallId As New List(Of ElementId)
                 '先过滤一下是否为视图中的族实例
-                For Each id In RealListHideWallId
+                For Each id In ListHideWallId
                     Dim Wall = doc.GetElement(id)
-                    If Wall.IsHidden(doc.ActiveView) Then
+                    If Wall IsNot Nothing AndAlso Wall.CanBeHidden(doc.ActiveView) Then
                         RealListHideWallId.Add(id)
                     End If
                 Next
