@@ -109,6 +109,7 @@ Partial Public Class UndergroundDiaphragmWallForm
                 g_db.SqlParameters.Add(mTrussRebar.GetInfoInt(6), Nothing, Nothing, Nothing)
                 g_db.SqlParameters.Add(mTrussRebar.GetInfoInt(7), Nothing, Nothing, Nothing)
                 g_db.SqlParameters.Add(mTrussRebar.GetInfoInt(8), Nothing, Nothing, Nothing)
+                g_db.SqlParameters.Add(mTrussRebar.GetInfoInt(9), Nothing, Nothing, Nothing)
                 g_db.ExecSQLPara(sqlstr, True, "", CommandType.Text)
             Else
                 sqlstr = "update BT_TCB_Truss_PARAMETER set Name = @Para, YZCInfo = @Para, ZCPSRInfo = @Para, WallAboveHeight = @Para, WallBelowHeight = @Para, ZXLBInfo = @Para, YBInfo = @Para, YBInfo2 = @Para, WBHPDBInfo = @Para, BLInfo = @Para where TCBRebarID = @Para;"
@@ -122,6 +123,7 @@ Partial Public Class UndergroundDiaphragmWallForm
                 g_db.SqlParameters.Add(mTrussRebar.GetInfoInt(6), Nothing, Nothing, Nothing)
                 g_db.SqlParameters.Add(mTrussRebar.GetInfoInt(7), Nothing, Nothing, Nothing)
                 g_db.SqlParameters.Add(mTrussRebar.GetInfoInt(8), Nothing, Nothing, Nothing)
+                g_db.SqlParameters.Add(mTrussRebar.GetInfoInt(9), Nothing, Nothing, Nothing)
                 ' The key is added last here because its placeholder sits in the where clause at
                 ' the end of the update, unlike the insert where it comes first.
                 g_db.SqlParameters.Add(TcbID, Nothing, Nothing, Nothing)
