@@ -1104,6 +1104,7 @@ Partial Class UndergroundDiaphragmWallForm
         SerializableAppearanceObject9.Options.UseForeColor = True
         Me.ButtonEditLeftCatheterRebar.Properties.Buttons.AddRange(New DevExpress.XtraEditors.Controls.EditorButton() {New DevExpress.XtraEditors.Controls.EditorButton(DevExpress.XtraEditors.Controls.ButtonPredefines.Ellipsis, "", -1, True, True, False, EditorButtonImageOptions3, New DevExpress.Utils.KeyShortcut(System.Windows.Forms.Keys.None), SerializableAppearanceObject9, SerializableAppearanceObject10, SerializableAppearanceObject11, SerializableAppearanceObject12, "", Nothing, Nothing, DevExpress.Utils.ToolTipAnchor.Default)})
         Me.ButtonEditLeftCatheterRebar.Properties.ButtonsStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder
+        Me.ButtonEditLeftCatheterRebar.Properties.ReadOnly = True
         Me.ButtonEditLeftCatheterRebar.Size = New System.Drawing.Size(130, 22)
         Me.ButtonEditLeftCatheterRebar.TabIndex = 18
         '
