@@ -17,6 +17,7 @@ Public Class UpdateRebarData
     Public e As DevExpress.XtraVerticalGrid.Events.CellValueChangedEventArgs
     Public Sub Execute(app As UIApplication) Implements IExternalEventHandler.Execute
         If listEle IsNot Nothing Then
+            Dim errMsg As String = ""
             For Each ele As Element In listEle
                 If ele Is Nothing Then
                     Continue For
@@ -51,8 +52,10 @@ Public Class UpdateRebarData
                     t1.Commit()
                 Catch ex As Exception
                     t1.RollBack()
+                    errMsg &= ele.Id.ToString() & ": " & ex.Message & vbCrLf
                 End Try
             Next
+            If errMsg <> "" Then TaskDialog.Show("更新直筋", errMsg)
         End If
     End Sub
     Public Function GetName() As String Implements IExternalEventHandler.GetName
