@@ -997,7 +997,7 @@ Public Class WallBaseGraphy
         If mInfo.extentCol IsNot Nothing Then
             Dim BoundColNames() As String = {"拉筋长出砖前面d1", "拉筋长出砖后面d2", "拉筋长出砖侧面d3", "拉筋长出砖侧面d4"}
             For Each sideCol As String In BoundColNames
-                Dim poleAbleOut As Double = mInfo.extentCol(sideCol)
+                Dim poleAbleOut As Double = If(IsNumeric(mInfo.extentCol(sideCol)), CDbl(mInfo.extentCol(sideCol)), Double.NaN)
                 Dim poleSideLen As Double = Double.MaxValue
                 ' A missing parameter leaves Double.MaxValue, so that side falls back to mBhcLen.
                 Try
@@ -1229,7 +1229,7 @@ Public Class WallBaseGraphy
     ''' </summary>
     Protected Function GetBrickWallEndLen(ByVal s As Double, ByVal bhc As Double, ByVal zj As Double) As Double
         Dim formula As String = GetCalcSetValueByName("搭实弯弧长不小于2.5D两者取大").ToLower
-        Dim jssMapData As New JssMapData(New String() {"s", "bhc"}, New Object() {s, bhc, zj}, False)
+        Dim jssMapData As New JssMapData(New String() {"s", "bhc", "d"}, New Object() {s, bhc, zj}, False)
         Dim endLen As Double = 0
         Dim jsj As String = Nothing
         MyBase.CalcFormulaValue(formula, jssMapData, endLen, jsj)
@@ -1240,9 +1240,9 @@ Public Class WallBaseGraphy
     Protected Sub GetWallBendingLength(ByRef isWz As Boolean, ByRef wzLen As Double)
         Dim set1 As String = GetCalcSetValueByName("弯折是否取消")
         If set1.Equals("取消") = False Then
-            isWz = False
-        Else
             isWz = True
+        Else
+            isWz = False
         End If
 
         Dim set2 As String = GetCalcSetValueByName("弯折长度")
@@ -1534,7 +1534,7 @@ Public Class WallBaseGraphy
             Dim chaoxiang As XYZ = Nothing ''有弯弧长，有钢筋锚入柱子的，朝向隔断长度不一样
             ' A straight bar has no plane of its own. A third point wzLen along sAng is added only
             ' to get a normal for the bar's orientation.
-            If tempPreList.Count = 2 Then ''朝向和长度一样长
+            If tempPreList.Count = 2 AndAlso wzLen <> 0 Then ''朝向和长度一样长
                 Dim curveArr As New CurveArray
                 Dim newPt As PointDouble = ComponentMath.GetExtendPt(zhujiePt, sAng, wzLen)
                 tempPtList.Add(newPt)
