@@ -124,7 +124,7 @@ Namespace Calculate
                 If pPlanarFace IsNot Nothing Then
                     Dim baseCurve = face.LoopList(0)
                     If baseCurve.Starxyz.Z < baseZ Then
-                        baseZ = baseCurve.Endxyz.Z
+                        baseZ = baseCurve.Starxyz.Z
                         baseFace = face
                     End If
                 End If
@@ -249,8 +249,8 @@ Namespace Calculate
             InstanceObj = GetInstanceObj(baseSolid)
 
             For Each other In listOtherSolid
-                Dim minZ As Double = Nothing
-                Dim maxZ As Double = Nothing
+                Dim minZ As Double = Double.MaxValue
+                Dim maxZ As Double = Double.MinValue
                 GetMaxAndMin(other, minZ, maxZ)
                 Dim fsjClass As New FSJClass
                 ' Each extra solid gives one FSJ level: its top Z minus Bhc.
@@ -606,7 +606,7 @@ Namespace Calculate
                 Dim min As Integer = BottomHeight
                 If downElementBaseInfo IsNot Nothing Then
                     min = downElementBaseInfo.BottomHeight
-                    Dim transform = CxTransform.TranslateTranform(CxXYZ.BasisZ * (BottomHeight - (BottomHeight - downElementBaseInfo.BottomHeight)))
+                    Dim transform = CxTransform.TranslateTranform(CxXYZ.BasisZ * (downElementBaseInfo.BottomHeight - BottomHeight))
                     Dim testSolid = Me.CalSolid.Solid.CreateTransformed(transform)
                     Dim solid = testSolid.Intersect(downElementBaseInfo.solid)
                     If solid IsNot Nothing AndAlso solid.Volume <> 0 Then '默认情况下圈梁压顶和地梁下部压顶是相等的不需要考虑求交      
