@@ -400,7 +400,7 @@ Public Class CxStorageDataClass
                 End If
             End If
             ' A segment whose direction cannot be found is not counted.
-            If dirSVector IsNot Nothing Then
+            If dirSVector IsNot Nothing AndAlso initVect IsNot Nothing Then
                 Dim ang As Double = dirSVector.GetTowVectorAngle(initVect)
                 '1号表
                 If wqTableNumber = 1 Then
