@@ -563,8 +563,8 @@ Public Class CxToolDBClass
     ''' </summary>
     Public Shared Function Insert_CxTool_cjinfo(pid As String, pxId As Integer, lineXh As String, dfb As Double, isJJ As Integer, lineXh1 As String,
                                            dfb1 As Double, ratio As Double, isShow As Integer, Optional ByVal Radius As Integer = 10) As Integer
-        ' The id comes from the section's own numbering and is what the caller receives. The
-        ' insert's Boolean result is not part of the return value.
+        ' The id comes from the section's own numbering and is what the caller receives when the
+        ' insert succeeds. A failed insert returns 0, which is never a generated id.
         Dim id As Integer = Get_CxTool_cjinfo_NextID(pxId)
         ' 13 positional values with no column list: id, the seven caption fields, pid, pxId, then
         ' a fixed 0, a fixed "" and the radius. All three cjinfo inserts use this same order.
@@ -584,6 +584,9 @@ Public Class CxToolDBClass
         SqlDbOperating.SqlPublicModule.g_db.SqlParameters.Add("", Nothing, Nothing, Nothing)
         SqlDbOperating.SqlPublicModule.g_db.SqlParameters.Add(Radius, Nothing, Nothing, Nothing)
         Dim b As Boolean = SqlDbOperating.SqlPublicModule.g_db.ExecSQLPara(sqlStr, True, "", CommandType.Text)
+        If Not b Then
+            Return 0
+        End If
 
         Return id
     End Function
@@ -632,7 +635,7 @@ Public Class CxToolDBClass
         SqlDbOperating.SqlPublicModule.g_db.SqlParameters.Add(cjInfo.PxId, Nothing, Nothing, Nothing)
         SqlDbOperating.SqlPublicModule.g_db.SqlParameters.Add(0, Nothing, Nothing, Nothing)
         SqlDbOperating.SqlPublicModule.g_db.SqlParameters.Add("", Nothing, Nothing, Nothing)
-        SqlDbOperating.SqlPublicModule.g_db.SqlParameters.Add(10, Nothing, Nothing, Nothing)
+        SqlDbOperating.SqlPublicModule.g_db.SqlParameters.Add(cjInfo.R, Nothing, Nothing, Nothing)
         Dim b As Boolean = SqlDbOperating.SqlPublicModule.g_db.ExecSQLPara(sqlStr, True, "", CommandType.Text)
 
         Return id
