@@ -351,7 +351,7 @@ Public Class FjByLine
         Return True
     End Function
 
-    Sub GetFjRebarSplenAndWzlenForNotExposed(pt As PointDouble, otherPt As PointDouble, targetBoardEle As RebarEngine.Calculate.CalBase, graphSupports As List(Of SupportInformation), isLeft As Boolean, isHole As Boolean, bvc As BoardValueClass)
+    Sub GetFjRebarSplenAndWzlenForNotExposed(pt As PointDouble, otherPt As PointDouble, targetBoardEle As RebarEngine.Calculate.CalBase, graphSupports As List(Of SupportInformation), isLeft As Boolean, isHole As Boolean, ByRef bvc As BoardValueClass)
         Dim sp As SupportInformation = Nothing
         Dim getBoardSupports As List(Of SupportInformation) = Nothing 'temp supportInformation
         GetPointSelfSupports(graphSupports, pt, getBoardSupports)
@@ -381,7 +381,7 @@ Public Class FjByLine
         End If
     End Sub
 
-    Function GetFjRebarSplenAndWzlenForExposed(ByRef pt As PointDouble, otherPt As PointDouble, boardList As List(Of RebarEngine.Calculate.CalBase), graphSupports As List(Of SupportInformation), isLeft As Boolean, bvc As BoardValueClass) As Boolean
+    Function GetFjRebarSplenAndWzlenForExposed(ByRef pt As PointDouble, otherPt As PointDouble, boardList As List(Of RebarEngine.Calculate.CalBase), graphSupports As List(Of SupportInformation), isLeft As Boolean, ByRef bvc As BoardValueClass) As Boolean
         '超出范围需要后退的点
         Dim usedBoards As List(Of RebarEngine.Calculate.CalBase) = boardList
         Dim targetBoardEle As RebarEngine.Calculate.CalBase = Nothing
