@@ -575,8 +575,8 @@ Public Class PileFoundationClass
         For i As Integer = 0 To num - 1
             Dim sumLen As Double = RemainGjClass.CalcLayoutMoveLen(i, num, 0, jmSpace, remainClass)
             Dim staggerLen As Double = firstLen + sumLen '此根箍筋的位置
-            ' Only the first hoop is raised by the bottom cover.
-            If i = 0 Then staggerLen += bottomBhc
+            ' Every hoop is raised by the bottom cover.
+            staggerLen += bottomBhc
             Dim curves As New List(Of CxCurve)
             Dim basePlane As New CxXYZ(0, 0, 1)
             Dim rotateAngle As Double = 0, topLevelVerNumExp As String = "", bottomLevelVerNumExp As String = ""
