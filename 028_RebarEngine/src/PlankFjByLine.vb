@@ -62,7 +62,7 @@ Public Class PlankFjByLine
                 areaFjFormInformation.edgeSupports = netBoardInformation.LineSifs
                 areaFjFormInformation.qbjl = fjQbjl
                 rebarFjGraphCol = DrawRebarLine(areaFjFormInformation)
-                FjSubSection(rebarFjGraphCol, rebarFjGraph, orignalVerOverGirders, notCrossGirders, arrRebarName)
+                FjSubSection(rebarFjGraphCol, rebarFjGraph, notCrossGirders, orignalVerOverGirders, arrRebarName)
             Next
         Next
     End Sub
