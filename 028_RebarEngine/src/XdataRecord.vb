@@ -156,10 +156,14 @@ Public Class BitmapUtility
 
     Public Shared Sub Insert_Sys_Rebar_Graphy_Name(id As Integer, keyValue As String)
         Dim sqlStr As String =
-                "insert into sys_rebar_graphy_name values(?,?)"
+                "insert into sys_rebar_graphy_name values(?,?,?,?,?,?)"
         g_db.SqlParameters.Clear()
         g_db.SqlParameters.Add(id)
         g_db.SqlParameters.Add(keyValue)
+        g_db.SqlParameters.Add(0)
+        g_db.SqlParameters.Add(0)
+        g_db.SqlParameters.Add(0)
+        g_db.SqlParameters.Add(0)
         g_db.ExecSQLPara(sqlStr, True, "添加图形")
 
     End Sub
@@ -224,12 +228,13 @@ Public Class BitmapUtility
     Public Shared Function Update_Sys_Rebar_Graphy(id As Integer, isLine As Integer, x1 As Double, y1 As Double, x2 As Double, y2 As Double, Optional x3 As Double = 0, Optional y3 As Double = 0) As Boolean
         ' This removes every segment row with this id before inserting.
         Delete_Sys_Rebar_Graphy(id)
-        Dim sql = "insert into sys_rebar_graphy values (?,?,?,?,?,?,?,?)"
+        Dim sql = "insert into sys_rebar_graphy values (?,?,?,?,?,?,?,?,?)"
 
         g_db.SqlParameters.Clear()
 
         g_db.SqlParameters.Add(id)
-
+        ' After the delete this is the only segment row, so it takes the first sequence number.
+        g_db.SqlParameters.Add(1)
         g_db.SqlParameters.Add(isLine)
         g_db.SqlParameters.Add(x1)
         g_db.SqlParameters.Add(y1)

@@ -140,4 +140,14 @@ Public Class RebarToolDatabaseTests
         Assert.That({straight.StartHookAng, straight.EndHookAng}, [Is].EqualTo({0, 0}))
         Assert.That(straight.StartHookType, [Is].Empty)
     End Sub
+
+    <Test>
+    Public Sub ASketchWithoutHooksKeepsItsNameAsNoHook()
+        BitmapUtility.Insert_Sys_Rebar_Graphy_Name(13, "0;2:1")
+        Dim ds As DataSet = Nothing
+        _db.SqlParameters.Clear()
+        Assert.That(_db.QueryInterfacePara("select keyvalue, sangle, eangle from sys_rebar_graphy_name where id=13", ds, ""), [Is].True)
+        Assert.That(ds.Tables(0).Rows.Count, [Is].EqualTo(1))
+        Assert.That({CInt(ds.Tables(0).Rows(0)("sangle")), CInt(ds.Tables(0).Rows(0)("eangle"))}, [Is].EqualTo({0, 0}))
+    End Sub
 End Class
