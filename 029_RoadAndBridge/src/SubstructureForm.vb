@@ -19,6 +19,7 @@ Public Class SubstructureForm
         If (System.IO.File.Exists(File)) Then
             workbook = WorkbookFactory.Create(File)
         End If
+        GetExcelData(workbook)
 
         Dim para As New List(Of ParaClass)
         para.Add(New ParaClass("桩基直径", 1600))
@@ -65,6 +66,7 @@ Public Class SubstructureForm
         ' and rows 1 to 3 are read.
         For i As Integer = 1 To rowcount
             Dim row As IRow = sheet.GetRow(i)
+            If row Is Nothing OrElse Enumerable.Range(0, 7).Any(Function(c) row.GetCell(c) Is Nothing) Then Continue For
             Dim pipeCap As PipeCapClass = New PipeCapClass()
             pipeCap._familytype = row(0).StringCellValue
             pipeCap.PipeName = row(1).StringCellValue
@@ -99,8 +101,12 @@ Public Class SubstructureForm
 
         ' WorkbookFactory works out the format from the stream's content, so both .xlsx and .xls
         ' files are accepted.
-        Dim workbook As IWorkbook = WorkbookFactory.Create(fs)
-        GetExcelData(workbook)
+        Try
+            Dim workbook As IWorkbook = WorkbookFactory.Create(fs)
+            GetExcelData(workbook)
+        Finally
+            fs.Dispose()
+        End Try
     End Sub
 
 
