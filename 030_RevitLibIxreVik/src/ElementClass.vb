@@ -55,6 +55,7 @@ Public Class ElementClass
                 elemType = "Component family instance"
             End If
         End If
+        TaskDialog.Show("Identify Element", elemType)
     End Sub
 
 
