@@ -588,12 +588,15 @@ Public Class RevitDBOClass
             Dim Type As String = GetPropertyValue(type1, "结构类型", doc)
             If Com <> Type Then
                 Try
-                    ClearProperty(element)
                     ' With no pCol or GUID, GetEntity only succeeds for a class already cached.
-                    ' Otherwise the GUID parse throws, the catch swallows it, and the element is
-                    ' left without its old entity.
-                    AddProperty(element, GetEntity(Type, doc))
-                    pList = GetProperties(element)
+                    ' Otherwise the GUID parse throws, the catch swallows it, and the element
+                    ' keeps its old entity.
+                    Dim pNewEntity As Entity = GetEntity(Type, doc)
+                    If pNewEntity IsNot Nothing Then
+                        ClearProperty(element)
+                        AddProperty(element, pNewEntity)
+                        pList = GetProperties(element)
+                    End If
                 Catch ex As Exception
                 End Try
             End If
@@ -1210,7 +1213,11 @@ Public Class RevitDBOClass
             Return ListValue
         End If
 
-        ListValue = objectPtr.Get(Of List(Of String))(field)
+        If field.ContainerType = ContainerType.Array Then
+            ListValue = objectPtr.Get(Of IList(Of String))(field).ToList()
+        ElseIf field.ContainerType = ContainerType.Simple Then
+            ListValue.Add(objectPtr.Get(Of String)(field))
+        End If
         Return ListValue
     End Function
     ''' <summary>
@@ -1237,7 +1244,11 @@ Public Class RevitDBOClass
         If field Is Nothing Then
             Return
         End If
-        objectPtr.[Set](Of List(Of String))(field, values)
+        If field.ContainerType = ContainerType.Array Then
+            objectPtr.[Set](Of IList(Of String))(field, values)
+        ElseIf field.ContainerType = ContainerType.Simple AndAlso values.Count > 0 Then
+            objectPtr.[Set](Of String)(field, values(0))
+        End If
         element.SetEntity(objectPtr)
     End Sub
     Public Shared Function GetProperties(element As Element) As List(Of PropertyData)
