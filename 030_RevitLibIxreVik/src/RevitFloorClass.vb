@@ -526,7 +526,7 @@ Public Class RevitFloorClass
         If pFloorDefs.Count > 0 Then
             minLayId = CInt(pFloorDefs(0).Number)
 
-            For i As Integer = 0 To pFloorDefs.Count - 2
+            For i As Integer = 0 To pFloorDefs.Count - 1
 
                 If CInt(pFloorDefs(i).Number) < minLayId Then
                     minLayId = CInt(pFloorDefs(i).Number)
@@ -544,7 +544,7 @@ Public Class RevitFloorClass
         If pFloorDefs.Count > 0 Then
             minLayId = CInt(pFloorDefs(0).Number)
 
-            For i As Integer = 0 To pFloorDefs.Count - 2
+            For i As Integer = 0 To pFloorDefs.Count - 1
 
                 If CInt(pFloorDefs(i).Number) < minLayId Then
                     minLayId = CInt(pFloorDefs(i).Number)
@@ -563,7 +563,7 @@ Public Class RevitFloorClass
         Dim pfloor As FloorDefinition = New FloorDefinition()
         If pFloorDefs.Count > 0 Then
             maxLayId = CInt(pFloorDefs(0).Number)
-            For i As Integer = 0 To pFloorDefs.Count - 2
+            For i As Integer = 0 To pFloorDefs.Count - 1
                 If CInt(pFloorDefs(i).Number) > maxLayId Then
                     maxLayId = CInt(pFloorDefs(i).Number)
                 End If
@@ -578,7 +578,7 @@ Public Class RevitFloorClass
         Dim pfloor As FloorDefinition = New FloorDefinition()
         If pFloorDefs.Count > 0 Then
             maxLayId = CInt(pFloorDefs(0).Number)
-            For i As Integer = 0 To pFloorDefs.Count - 2
+            For i As Integer = 0 To pFloorDefs.Count - 1
                 If CInt(pFloorDefs(i).Number) > maxLayId Then
                     maxLayId = CInt(pFloorDefs(i).Number)
                 End If

@@ -50,6 +50,12 @@ Public Class FloorLevelTests
     End Sub
 
     <Test>
+    Public Sub TheHighestFloorNumberCountsTheTopFloor()
+        Dim doc As Document = Open(Levels(0, 3000, 6000))
+        Assert.That(RevitFloorClass.GetMaxLay(doc), [Is].EqualTo(3))
+    End Sub
+
+    <Test>
     Public Sub HeightsBelongToTheFloorTheyReach()
         Dim doc As Document = Open(Levels(0, 3000, 6000))
         Dim floorAt = Function(z As Double) RevitFloorClass.GetFloorLevel(doc, z * Mm).Elevation / Mm
