@@ -244,7 +244,7 @@ Public Class AvoidanceAdjustmentClass
             ElseIf CurveIndex >= Index1 AndAlso CurveIndex <= Index2 Then
                 If newSelectmode = SelectMode.PickPoint Then
                     newListCurve.Add(thisCurve.CreateTransformed(tf))
-                Else
+                ElseIf CurveIndex = Index1 Then
                     ' For a line element, the run is replaced by one straight line stretched by
                     ' 1/cos, so that once rotated its end lies on the perpendicular through
                     ' EndPoint. Example: a 1000 mm run bent 30° becomes 1000 / cos 30° ≈ 1154.7
@@ -282,7 +282,7 @@ Public Class AvoidanceAdjustmentClass
         Dim hookType2 As ElementId = RebarS.GetHookTypeId(1)
 
 
-        Dim tr = New Transaction(m_doc, "Changerebar")
+        Using tr = New Transaction(m_doc, "Changerebar")
         tr.Start()
         ' Creating the new bar, copying its properties and deleting the old bar share one
         ' transaction, so they commit together.
@@ -294,8 +294,8 @@ Public Class AvoidanceAdjustmentClass
         ' regardless.
         Try
             For Each para As Parameter In newRebar.Parameters
-                If para.Definition.Name = "钢筋类型" Then para.Set(hookType1)
-                If para.Definition.Name = "结构类型" Then para.Set(hookType2)
+                If para.Id.IntegerValue = CInt(BuiltInParameter.REBAR_ELEM_HOOK_START_TYPE) Then para.Set(hookType1)
+                If para.Id.IntegerValue = CInt(BuiltInParameter.REBAR_ELEM_HOOK_END_TYPE) Then para.Set(hookType2)
             Next
         Catch ex As Exception
         End Try
@@ -314,6 +314,7 @@ Public Class AvoidanceAdjustmentClass
         End If
 
         tr.Commit()
+        End Using
 
     End Sub
     ''' <summary>
