@@ -167,7 +167,7 @@ Partial Class AvoidanceCheckForm
         Me.ComboBoxEdit1.Name = "ComboBoxEdit1"
         Me.ComboBoxEdit1.Properties.AutoComplete = False
         Me.ComboBoxEdit1.Properties.Buttons.AddRange(New DevExpress.XtraEditors.Controls.EditorButton() {New DevExpress.XtraEditors.Controls.EditorButton(DevExpress.XtraEditors.Controls.ButtonPredefines.Combo)})
-        Me.ComboBoxEdit1.Properties.Items.AddRange(New Object() {"0.00", "0.05", "0.10", "0.15", "0.20", "20.0厘米", "50.0厘米", "100.0厘米", "200.0厘米"})
+        Me.ComboBoxEdit1.Properties.Items.AddRange(New Object() {"0.00", "0.05", "0.10", "0.15", "0.20", "0.50", "1.00"})
         Me.ComboBoxEdit1.Size = New System.Drawing.Size(59, 20)
         Me.ComboBoxEdit1.TabIndex = 10
         '
