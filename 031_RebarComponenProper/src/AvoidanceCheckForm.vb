@@ -146,7 +146,7 @@ Public Class AvoidanceCheckForm
     ''' On failure the text captured on the last click is restored.
     ''' </summary>
     Private Sub ComboBoxEdit1_Leave(sender As Object, e As EventArgs) Handles ComboBoxEdit1.Leave
-        If Not Regex.Match(ComboBoxEdit1.Text, "(^-?[1-9]\d*\.\d*|^-?0\.\d*[1-9]\d*|^-?[0])$").Success Then
+        If Not Regex.Match(ComboBoxEdit1.Text, "(^-?[1-9]\d*\.\d*|^-?0\.\d*|^-?[0])$").Success Then
             MsgBox("请重新输入。", MsgBoxStyle.OkOnly, "提示")
             ComboBoxEdit1.Text = OldValue
         End If
@@ -154,7 +154,7 @@ Public Class AvoidanceCheckForm
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         Try
-            ' PickObjects throws when the user cancels with Esc; the empty Catch turns a cancel
+            ' PickObjects throws when the user cancels with Esc; the first Catch turns a cancel
             ' into no action.
             Dim refs = m_UIdoc.Selection.PickObjects(ObjectType.Element)
             Dim selection = New List(Of Element)()
@@ -171,7 +171,9 @@ Public Class AvoidanceCheckForm
             AvoidanceCheckReportClass.NewAvoidanceCheckReportEnum = AvoidanceCheckReportEnum.check
             m_Event.Raise()
 
+        Catch ex As Autodesk.Revit.Exceptions.OperationCanceledException
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, "提示")
         End Try
 
     End Sub

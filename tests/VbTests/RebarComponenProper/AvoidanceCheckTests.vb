@@ -72,4 +72,42 @@ Public Class AvoidanceCheckTests
             db.Dispose()
         End Try
     End Sub
+
+    ''' <summary>Tabbing through the gap field (间隙) with its default 0.00 keeps it, with no message.</summary>
+    <Test>
+    Public Sub LeavingTheGapFieldKeepsTheDefaultGap()
+        Dim doc As Document = Open(
+            <Model version="2019">
+                <Level id="2" name="F1" elevation="0"/>
+                <Level id="3" name="F2" elevation="3000"/>
+                <ViewFamilyType id="20" name="三维视图" family="ThreeDimensional"/>
+                <ViewPlan id="21" name="F1" level="2"/>
+            </Model>)
+        Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "avoid-" & Guid.NewGuid().ToString("N") & ".sdf")
+        Using engine As New SqlCeEngine("Data Source=" & file)
+            engine.CreateDatabase()
+        End Using
+        Dim db As New SqlDB.DbClass()
+        db.DbLogin(file, "")
+        SqlDbOperating.SqlPublicModule.g_db = db
+        RebarFunc.PubModule.InitRebarFunc(doc, "")
+        FuncIxreVik.PubModule.doc = doc
+        Try
+            Assert.That(New AvoidanceCheckCmd().Execute(New ExternalCommandData(New UIApplication(doc.Application)), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
+            Dim checkWindow = OpenFormsNow().OfType(Of AvoidanceCheckForm)().Single()
+            Dim gap = Ctl(Of DevExpress.XtraEditors.ComboBoxEdit)(checkWindow, "ComboBoxEdit1")
+            Using boxes As New MessageBoxWatcher()
+                checkWindow.ActiveControl = gap
+                checkWindow.ActiveControl = Ctl(Of Button)(checkWindow, "Button1")
+                Assert.That(boxes.Texts, [Is].Empty)
+            End Using
+            Assert.That(gap.Text, [Is].EqualTo("0.00"))
+        Finally
+            For Each f In OpenFormsNow().OfType(Of AvoidanceCheckForm)().ToList()
+                f.Close()
+            Next
+            SqlDbOperating.SqlPublicModule.g_db = Nothing
+            db.Dispose()
+        End Try
+    End Sub
 End Class
