@@ -31,10 +31,12 @@ Public Class AvoidanceCheckReportForm
         Dim ElementIdstring2 = Cls.id2
         Dim Element2 = PubModule.m_doc.GetElement(New ElementId(CInt(ElementIdstring2)))
 
+        If Element1 Is Nothing OrElse Element2 Is Nothing Then Exit Sub
         Dim bBox1 As BoundingBoxXYZ
         bBox1 = Element1.get_BoundingBox(V3D) 'Get the bounding box for specific view
         Dim bBox2 As BoundingBoxXYZ
         bBox2 = Element2.get_BoundingBox(V3D) 'Get the bounding box for specific view
+        If bBox1 Is Nothing OrElse bBox2 Is Nothing Then Exit Sub
 
         Dim bBoxCommon As BoundingBoxXYZ
         bBoxCommon = GetNewBoundingBox(bBox1, bBox2) 'Compute for the smallest bounding box containing both boxes
