@@ -40,6 +40,7 @@ Public Class BoardHaunchedForm
         Dim strSql As String = " select * from T_StructureFormSetting where FormName ='板加腋布置'"
         g_db.QueryInterfacePara(strSql, ds, Nothing)
         If ds.Tables.Count > 0 AndAlso ds.Tables(0).Rows.Count > 0 Then
+            Dim widthLoaded As Boolean = False
             For Each r As DataRow In ds.Tables(0).Rows
                 ' Settings rows are keyed by the text in the Del column, and these labels must
                 ' match the ones FormClosed writes.
@@ -49,9 +50,13 @@ Public Class BoardHaunchedForm
                     Case "Wall前面没用"
                         Me.ComboBox_JYJD.Text = r("DefaultValue")
                     Case "保留不用"
-                        Me.ComboBox_JYKD.Text = r("DefaultValue")
-                    Case "保留不用"
-                        Me.ComboBox_JYGD.Text = r("DefaultValue")
+                        ' FormClosed writes the width and then the height under this label.
+                        If widthLoaded Then
+                            Me.ComboBox_JYGD.Text = r("DefaultValue")
+                        Else
+                            Me.ComboBox_JYKD.Text = r("DefaultValue")
+                            widthLoaded = True
+                        End If
                     Case "板厚数据"
                         Me.ComboBox_JYCD.Text = r("DefaultValue")
                     Case "布置在被托梁下"
@@ -135,14 +140,20 @@ Public Class BoardHaunchedForm
             Me.listBeam = New List(Of Element)
             Me.listBeam.Add(beamObj)
             '选择板，如果选中板则只处理一个板
-            Me.chooseBoardReference = Me.uidoc.Selection.PickObject(ObjectType.Face, "选择需要加腋的板, 如果不需要则按ESC键取消")
+            Try
+                Me.chooseBoardReference = Me.uidoc.Selection.PickObject(ObjectType.Face, "选择需要加腋的板, 如果不需要则按ESC键取消")
+            Catch cancelEx As Autodesk.Revit.Exceptions.OperationCanceledException
+                Me.chooseBoardReference = Nothing
+            End Try
 
-            Dim boardObj As Element = RebarFunc.PubModule.m_doc.GetElement(Me.chooseBoardReference.ElementId)
-            beamClass = RevitDBOClass.GetPropertyValue(boardObj, FuncModule.UnNameAttachStr, RebarFunc.PubModule.m_doc)
-            '判断选中的板是否符合条件
-            If String.IsNullOrWhiteSpace(beamClass) OrElse Me.boardClassName.Contains(beamClass) = False Then
-                MsgBox("您选择的对象不是板，请重新选择！", MsgBoxStyle.OkOnly, "提示")
-                Exit Sub
+            If Me.chooseBoardReference IsNot Nothing Then
+                Dim boardObj As Element = RebarFunc.PubModule.m_doc.GetElement(Me.chooseBoardReference.ElementId)
+                beamClass = RevitDBOClass.GetPropertyValue(boardObj, FuncModule.UnNameAttachStr, RebarFunc.PubModule.m_doc)
+                '判断选中的板是否符合条件
+                If String.IsNullOrWhiteSpace(beamClass) OrElse Me.boardClassName.Contains(beamClass) = False Then
+                    MsgBox("您选择的对象不是板，请重新选择！", MsgBoxStyle.OkOnly, "提示")
+                    Exit Sub
+                End If
             End If
             RevitLib.RevitCommandManager.SendCommand(AddressOf CreateBoardHaunched, New Object() {})
         Catch ex As Exception
@@ -531,8 +542,8 @@ Public Class BoardHaunchedForm
     End Sub
 
     ''' <summary>
-    ''' One last-good value is shared by all four dimension inputs. It is captured on Click and
-    ''' restored when input is rejected.
+    ''' One last-good value is shared by all four dimension inputs. It is captured on Click or Enter
+    ''' and restored when input is rejected.
     ''' </summary>
     Dim oldValue As String = ""
 
@@ -548,7 +559,7 @@ Public Class BoardHaunchedForm
 
     End Sub
 
-    Private Sub ComboBox_JYKD_Click(sender As Object, e As EventArgs) Handles ComboBox_JYKD.Click
+    Private Sub ComboBox_JYKD_Click(sender As Object, e As EventArgs) Handles ComboBox_JYKD.Click, ComboBox_JYKD.Enter
         Me.oldValue = Me.ComboBox_JYKD.Text
     End Sub
 
@@ -562,7 +573,7 @@ Public Class BoardHaunchedForm
 
     End Sub
 
-    Private Sub ComboBox_JYGD_Click(sender As Object, e As EventArgs) Handles ComboBox_JYGD.Click
+    Private Sub ComboBox_JYGD_Click(sender As Object, e As EventArgs) Handles ComboBox_JYGD.Click, ComboBox_JYGD.Enter
         Me.oldValue = Me.ComboBox_JYGD.Text
     End Sub
 
@@ -585,7 +596,7 @@ Public Class BoardHaunchedForm
     ''' </summary>
     Dim read As Boolean = False
     Private Sub TextBox_JYGD_TextChanged(sender As Object, e As EventArgs) Handles TextBox_JYGD.TextChanged
-        ' Empty or invalid text reverts to the last value captured on Click.
+        ' Empty or invalid text reverts to the last value captured on Click or Enter.
         If Me.TextBox_JYGD.Text = "" OrElse RegexClass.VerifyOrdinary("^[1-9]{1}\d*$", Me.TextBox_JYGD.Text, "") = False Then
             Me.read = True
             Me.TextBox_JYGD.Text = Me.oldValue
@@ -610,11 +621,11 @@ Public Class BoardHaunchedForm
         Me.read = False
     End Sub
 
-    Private Sub TextBox_JYGD_Click(sender As Object, e As EventArgs) Handles TextBox_JYGD.Click
+    Private Sub TextBox_JYGD_Click(sender As Object, e As EventArgs) Handles TextBox_JYGD.Click, TextBox_JYGD.Enter
         Me.oldValue = Me.TextBox_JYGD.Text
     End Sub
 
-    Private Sub TextBox_JYKD_Click(sender As Object, e As EventArgs) Handles TextBox_JYKD.Click
+    Private Sub TextBox_JYKD_Click(sender As Object, e As EventArgs) Handles TextBox_JYKD.Click, TextBox_JYKD.Enter
         Me.oldValue = Me.TextBox_JYKD.Text
     End Sub
 
