@@ -71,7 +71,7 @@ Public Class BoardRebarData
                     If s.Id.IntegerValue = mElem.Id.IntegerValue Then
                         Continue For
                     End If
-                    If value = UCase(s.Name) Then
+                    If UCase(value) = UCase(s.Name) Then
                         MsgBox("该钢筋类型已有同名钢筋族，请换个名称吧！", , "提示")
                         Return
                     End If
@@ -130,7 +130,7 @@ Public Class BoardRebarData
                     Return
                 End If
             ElseIf NewCustomRebarClass.m_classId = NewCustomRebarClass.ljClassid Then
-                If Not RegexClass.Verify("^[1-9]{1}[0-9]@[0-9]{2,4}-Ｌ[1-9]{1}[0-9]{2,3}/[0-9]{2,3}$", value.ToUpper(), errMsg) And value <> "" Then
+                If Not RegexClass.Verify("^[1-9]{1}[0-9]@[0-9]{2,4}-L[1-9]{1}[0-9]{2,3}/[0-9]{2,3}$", value.ToUpper(), errMsg) And value <> "" Then
                     MsgBox(errMsg, , "提示")
                     Return
                 End If
@@ -162,7 +162,7 @@ Public Class BoardRebarData
             For Each p As Autodesk.Revit.DB.Parameter In mElem.Parameters
                 If p.Definition.Name = "名称" Then
                     p.Set(pValue)
-                    Exit For
+                    If NewCustomRebarClass.m_classId <> NewCustomRebarClass.fsjClassid Then Exit For
                 End If
                 ' For fsj, 钢筋规格 is the text after the last "-", e.g. "12-R1-AB12" gives "AB12".
                 If NewCustomRebarClass.m_classId = NewCustomRebarClass.fsjClassid Then
