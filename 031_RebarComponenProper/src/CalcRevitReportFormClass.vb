@@ -116,6 +116,10 @@ Public Class CalcRevitReportFormClass
                 list.Add(New ElementId(CInt(item)))
             End If
         Next
+        If list.Count = 0 Then
+            SetNullSelected()
+            Return
+        End If
         Dim elem As Element = doc.GetElement(list(0))
         If elem Is Nothing Then
             BaseControlLib.MessageHelper.MessageBoxEx.ShowMessageBox("未找到选择当前行所在位置", "命令提示", "", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.None, System.Windows.Forms.MessageBoxDefaultButton.Button1, System.Windows.Forms.MessageBoxOptions.ServiceNotification)
@@ -147,6 +151,10 @@ Public Class CalcRevitReportFormClass
                 list.Add(New ElementId(CInt(item)))
             End If
         Next
+        If list.Count = 0 Then
+            SetNullSelected()
+            Return
+        End If
         Dim elem As Element = doc.GetElement(list(0))
         If elem Is Nothing Then
             BaseControlLib.MessageHelper.MessageBoxEx.ShowMessageBox("未找到选择当前行所在位置", "命令提示", "", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.None, System.Windows.Forms.MessageBoxDefaultButton.Button1, System.Windows.Forms.MessageBoxOptions.ServiceNotification)
