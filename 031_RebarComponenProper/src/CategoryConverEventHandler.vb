@@ -30,10 +30,11 @@ Public Class CategoryConverEventHandler
                         mView = RevitLib.Part3DViewClass.Create3DView(doc, My.Resources.Strings_Run_Resource.Caption_CuttingSizeView, True)
 
                     Catch ex As Exception
-
-
+                        If tran.HasStarted() AndAlso Not tran.HasEnded() Then tran.RollBack()
+                        Autodesk.Revit.UI.TaskDialog.Show(GetName(), ex.Message)
+                        Return
                     Finally
-                        tran.Commit()
+                        If tran.HasStarted() AndAlso Not tran.HasEnded() Then tran.Commit()
 
                     End Try
 
