@@ -145,8 +145,10 @@ Public Class CategoryConversion
                 Format(fp.mElevation, "0.000") & ")"
 
             ComFloorCol.Add(fmins, fm.mElementId.ToString)
-            ' Dictionary.Add throws if two levels share the same Number.
-            FloorDic.Add(fm.Number, fm.mElementId.ToString)
+            ' If two levels share the same Number, the first one keeps the entry.
+            If Not FloorDic.ContainsKey(fm.Number) Then
+                FloorDic.Add(fm.Number, fm.mElementId.ToString)
+            End If
             InsFloorDic.Add(fm.mElementId.IntegerValue, fmins)
         Next
         If InsFloorDic.Count > 0 Then
