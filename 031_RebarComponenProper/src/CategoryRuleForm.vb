@@ -62,6 +62,8 @@ Public Class CategoryRuleForm
                 ' Cells(0) holds text, so ids compare as strings and "10" sorts before "9".
                 If (DataGridViewRow1.Cells(0).Value > DataGridViewRow2.Cells(0).Value.ToString) Then
                     result = 1
+                ElseIf (DataGridViewRow1.Cells(0).Value.ToString = DataGridViewRow2.Cells(0).Value.ToString) Then
+                    result = 0
                 End If
             End If
             Return (SortOrderModifier * result)
@@ -110,6 +112,7 @@ Public Class CategoryRuleForm
     '单元格双击事件
     Private Sub TypeRuleDGV_DoubleClick(sender As Object, e As EventArgs) Handles TypeRuleDGV.DoubleClick
         ' Only the keyword column opens the editor.
+        If TypeRuleDGV.CurrentCell Is Nothing Then Exit Sub
         If TypeRuleDGV.CurrentCell.ColumnIndex <> 3 Then Exit Sub
         Dim id As Integer = TypeRuleDGV.CurrentRow.Cells(0).Value.ToString
         Dim Name As String = TypeRuleDGV.CurrentRow.Cells(2).Value.ToString
