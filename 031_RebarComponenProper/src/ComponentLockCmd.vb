@@ -42,11 +42,14 @@ Public Class ComponentLockCmd
                 trans.Start()
                 lockHelper.LockComponent()
             Catch ex As Exception
+                If trans.GetStatus() = TransactionStatus.Started Then trans.RollBack()
+                message = ex.Message
+                Return Result.Failed
             Finally
                 BaseControlLib.Progress.MarqueeProgress.close()
-                ' The commit is in Finally, so the transaction is committed whether or not
-                ' LockComponent threw.
-                trans.Commit()
+                ' The commit is in Finally, and runs only while the transaction is still
+                ' started, that is when LockComponent did not throw.
+                If trans.GetStatus() = TransactionStatus.Started Then trans.Commit()
             End Try
             aOK = Result.Succeeded
         End If
