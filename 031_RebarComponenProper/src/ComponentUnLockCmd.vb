@@ -41,12 +41,14 @@ Public Class ComponentUnLockCmd
             Try
                 trans.Start()
                 lockHelper.UnLockComponent()
+                ' The transaction is committed only when UnLockComponent completes.
+                trans.Commit()
             Catch ex As Exception
+                If trans.GetStatus() = TransactionStatus.Started Then trans.RollBack()
+                message = ex.Message
+                Return Result.Failed
             Finally
                 BaseControlLib.Progress.MarqueeProgress.close()
-                ' The commit is in Finally, so the transaction is committed whether or not
-                ' UnLockComponent threw.
-                trans.Commit()
             End Try
             aOK = Result.Succeeded
         End If
