@@ -48,14 +48,14 @@ Public Class CuttingMaterialCombinatorialOptimizationSheet
         Dim dic As Dictionary(Of String, System.Reflection.PropertyInfo) = GetProDic()
         Dim bds As New List(Of BoundData)
         For i = 0 To vs.Length - 1
-            Dim value As String = vs(i)
+            Dim value As String = vs(i).Trim("{"c, "}"c)
             Dim infos() As String = value.Split(","c)
             Dim bd As BoundData = New BoundData(i + 1)
             For s = 0 To infos.Length - 1
                 ' Each field must be "name:value". Only text up to a second colon is kept, and the
-                ' name must equal a lowercased property name exactly, or Item throws.
+                ' lowercased name must equal a lowercased property name exactly, or Item throws.
                 Dim v() As String = infos(s).Split(":"c)
-                Dim key As String = v(0)
+                Dim key As String = v(0).ToLower
                 Dim v2 = v(1)
                 Dim info As System.Reflection.PropertyInfo = dic.Item(key)
                 info.SetValue(bd, v2)
