@@ -8,9 +8,11 @@ Public Class CuttingMaterialSummarySheet
     End Sub
     ''' <summary>
     ''' Parses the stored text into rows: terms are separated by ";", fields by ",", and each field
-    ''' is "name:value". The name is looked up in the lower-cased property map, so an unknown name
-    ''' throws KeyNotFoundException. Serial numbers come from term position, starting at 1.
+    ''' is "name:value", or a bare value named by its position (StoredFields). The name is looked up
+    ''' in the lower-cased property map, so an unknown name throws KeyNotFoundException. Serial
+    ''' numbers come from term position, starting at 1.
     ''' </summary>
+    Private Shared ReadOnly StoredFields() As String = {"specification", "cuttingmateriallength", "cuttingmaterialrootnumber", "restmaterialrootnumber", "actualamount", "calculation"}
     Public Function ReadData() As List(Of BoundData)
         Dim data As String = GetModifyData()
         If String.IsNullOrEmpty(data) Then
@@ -29,7 +31,10 @@ Public Class CuttingMaterialSummarySheet
             Dim bd As New BoundData(n + 1)
             For i = 0 To pts.Length - 1
                 Dim pt As String = pts(i)
+                If String.IsNullOrEmpty(pt) Then Continue For
                 Dim dts() = pt.Split(":"c)
+                ' StoreData writes the fields in column order, without their names.
+                If dts.Length < 2 Then dts = New String() {StoredFields(i), pt}
                 Dim pn As String = dts(0)
                 Dim v As String = dts(1)
                 Dim property1 As System.Reflection.PropertyInfo = properDic(pn)
@@ -148,12 +153,12 @@ Public Class CuttingMaterialSummarySheet
             For Each sd In speCollect
                 Dim data = sd.Data
                 ' Within one grade, orders rows by CuttingMaterialLength from greatest to least
-                ' using string comparison. b1 is refreshed after each swap.
+                ' using numeric comparison. b1 is refreshed after each swap.
                 For n = 0 To data.Count - 1 - 1
                     Dim b1 = data(n)
                     For i = n + 1 To data.Count - 1
                         Dim b2 = data(i)
-                        If b1.CuttingMaterialLength < b2.CuttingMaterialLength Then
+                        If Val(b1.CuttingMaterialLength) < Val(b2.CuttingMaterialLength) Then
                             Dim t = data(n)
                             data(n) = data(i)
                             data(i) = t
