@@ -19,8 +19,12 @@ Public Class DeleteEventHandler
         Try
             trans.Start()
             doc.Delete(idlist)
-        Finally
             trans.Commit()
+        Catch
+            If trans.GetStatus() = TransactionStatus.Started Then trans.RollBack()
+            Throw
+        Finally
+            trans.Dispose()
         End Try
 
     End Sub
