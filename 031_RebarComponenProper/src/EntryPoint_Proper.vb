@@ -163,6 +163,7 @@ Public Class OnePFSYClass
 			ClickPFSYShow(doc, app, uiApp, EleSelIdList)
 
 		Catch ex As Exception
+			MsgBox(ex.Message, vbOKOnly, "sdfgvFT")
 		End Try
 	End Sub
 
