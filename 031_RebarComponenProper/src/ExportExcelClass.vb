@@ -453,11 +453,12 @@ Public Class ExportExcelClass
                 ExportExceData(doc, app, AxesArea, cellstyleLock, cellunstyleLock, curSheet, rowsIndex, floorLevels, dicObj, beamInfoDic)
             Next
         Next
+        Dim fileStram1 As FileStream = Nothing
         Try
             ' FileMode.Create overwrites an existing file. Only IOException is caught, for example
             ' when the file is open elsewhere, and other errors propagate. Nothing is written to
             ' disk until all sheets are built.
-            Dim fileStram1 As New FileStream(fileName, FileMode.Create)
+            fileStram1 = New FileStream(fileName, FileMode.Create)
 
             book.Write(fileStram1)
             fileStram1.Close()
@@ -466,6 +467,10 @@ Public Class ExportExcelClass
             MsgBox("导出成功！", MsgBoxStyle.OkOnly, "提示")
         Catch ex As IOException
             MsgBox("文件被打开占用，请先关闭文件！", MsgBoxStyle.Information, "失败")
+        Finally
+            If fileStram1 IsNot Nothing Then
+                fileStram1.Close()
+            End If
         End Try
     End Sub
 
