@@ -60,6 +60,9 @@ Partial Public Class GirderBandedGridViewWpf
         dialog.m_app = app.Application
         dialog.app = app
         dialog.Load1(doc, eleid)
+        If dialog.reObj.Count = 0 Then
+            Return
+        End If
 
         Dim girder As Element = doc.GetElement(eleid)
 
@@ -252,7 +255,7 @@ Partial Public Class GirderBandedGridViewWpf
         Dim gridSource = GetGridDataSource(doc, reObj)
         Me.grid.ItemsSource = gridSource
         Me.ele = curEle(0)
-        Me.ExecuteExternalEvent(eleIdList, reObj, EnumGirderEvent.Addzz,
+        Me.ExecuteExternalEvent(RfeleIdList, reObj, EnumGirderEvent.Addzz,
             New List(Of Element), New List(Of Element))
     End Sub
 
@@ -367,13 +370,13 @@ Partial Public Class GirderBandedGridViewWpf
 
             '梁线变截面处理
 
-            CGCurve = GeometryOperation.ExtendCurve(CGCurve, GriderDistance / 304.8, 2, -9999)
+            Dim CGExtCurve As Autodesk.Revit.DB.Curve = GeometryOperation.ExtendCurve(CGCurve, GriderDistance / 304.8, 2, -9999)
             ' Both the beam curve and the crossing line are extended using GriderDistance in feet,
             ' so a crossing right at a span end still yields an intersection.
             djline = GeometryOperation.ExtendCurve(djline, GriderDistance / 304.8, 2, -9999)
             Dim DJResult As IntersectionResultArray = Nothing
             ' DJResult stays Nothing when the curves do not meet, so that crossing adds nothing.
-            CGCurve.Intersect(djline, DJResult)
+            CGExtCurve.Intersect(djline, DJResult)
             If DJResult Is Nothing Then
                 Continue For
             End If
@@ -401,6 +404,9 @@ Partial Public Class GirderBandedGridViewWpf
                 ' The note text is split on ";". The first part is taken as the hanger bar and the
                 ' second, trimmed, as the extra stirrups, so both parts must be present.
                 Dim DJhjParts() As String = Split(DJhjStr, ";")
+                If DJhjParts.Length < 2 Then
+                    Continue For
+                End If
                 ' Each crossing appends its value and a ";", and the last ";" is trimmed. Two
                 ' crossings give "a;b", and the three fields stay aligned entry for entry.
                 DJhj = DJhj & DJhjParts(0) & ";"
