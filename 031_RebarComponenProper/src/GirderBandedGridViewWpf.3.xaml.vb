@@ -171,8 +171,9 @@ Partial Public Class GirderBandedGridViewWpf
             Case "根数"
                 key = "PFSR"
             Case "箍筋"
-                ' Reads the grid's selected item, so a row must be selected.
-                If CType(TableView1.DataControl.SelectedItem, NewPFBGCalss).Ks = "PFSR" Then
+                ' Reads the grid's selected item; with no selection the key is "箍筋".
+                Dim selItem As NewPFBGCalss = TryCast(TableView1.DataControl.SelectedItem, NewPFBGCalss)
+                If selItem IsNot Nothing AndAlso selItem.Ks = "PFSR" Then
                     key = "PFSR"
                 Else
                     key = "箍筋"
@@ -225,7 +226,7 @@ Partial Public Class GirderBandedGridViewWpf
             End If
             Dim gj As String = GetPropertyValue(ce, "GJ", m_doc)
 
-            If gj = "箍筋" Then
+            If gj = "箍筋" AndAlso Not hoopList.Contains(ce) Then
                 hoopList.Add(ce)
             End If
 
@@ -235,7 +236,7 @@ Partial Public Class GirderBandedGridViewWpf
             ' The key "PFSR" matches every PFSR element regardless of row. Other keys also need
             ' NodeNumber = rows.
             If key = "PFSR" AndAlso gj = key Then
-                list.Add(ce)
+                If Not list.Contains(ce) Then list.Add(ce)
                 Continue For
             End If
 
@@ -260,11 +261,11 @@ Partial Public Class GirderBandedGridViewWpf
         addfrom.ShowDialog()
 
         ' The text is upper-cased, and a single hyphen becomes "~", e.g. "3-5" gives "3~5". Text
-        ' with more hyphens is left as it is.
+        ' with more hyphens, or in the "规格" column, is left as it is.
         Dim value = UCase(addfrom.txtValue.Text.ToString())
         Dim valueList As List(Of String) = value.Split("-").ToList()
 
-        If valueList.Count = 2 Then
+        If valueList.Count = 2 AndAlso CStr(Me.TableView1.DataControl.CurrentColumn.Header) <> "规格" Then
             value = valueList(0).ToString + "~" + valueList(1).ToString
         End If
 
@@ -370,6 +371,9 @@ Partial Public Class GirderBandedGridViewWpf
 
                     Dim key As String = ""
                     GetRowHandle(CStr(Me.TableView1.DataControl.CurrentColumn.Header), key)
+                    If CStr(Me.TableView1.DataControl.CurrentColumn.Header) = "箍筋" Then
+                        key = If(CType(Me.grid.GetRow(i), NewPFBGCalss).Ks = "PFSR", "PFSR", "箍筋")
+                    End If
                     If key Is Nothing OrElse key = "" Then
                         Continue For
                     End If
@@ -377,7 +381,7 @@ Partial Public Class GirderBandedGridViewWpf
                 Next
 
             Catch ex As Exception
-                MsgBox(ex.Message, MsgBoxStyle.OkOnly, MsgBoxStyle.OkOnly)
+                MsgBox(ex.Message, MsgBoxStyle.OkOnly, "提示")
             Finally
                 ' Cleared here too, so a failure part-way through the fill cannot leave
                 ' updateColumnValue blocked.
