@@ -107,7 +107,7 @@ Partial Public Class GirderBandedGridViewWpf
                 End If
             End If
 
-            If obj.Limbnum IsNot Nothing AndAlso selObj.Limbnum Is Nothing OrElse selObj.Limbnum = "" Then
+            If obj.Limbnum IsNot Nothing AndAlso (selObj.Limbnum Is Nothing OrElse selObj.Limbnum = "") Then
                 obj1.LimbId = obj.LimbId
                 obj1.Limbnum = obj.Limbnum
             End If
@@ -191,6 +191,9 @@ Partial Public Class GirderBandedGridViewWpf
                 ' GetRowHandle maps the column header to a column name. Columns with no mapped
                 ' name are cleared in the grid but get no PFSR lookup.
                 GetRowHandle(TableView1.DataControl.CurrentColumn.Header, colName)
+                If CStr(TableView1.DataControl.CurrentColumn.Header) = "箍筋" Then
+                    colName = If(CType(TableView1.DataControl.GetRow(rowhandle), NewPFBGCalss).Ks = "PFSR", "PFSR", "箍筋")
+                End If
                 If colName Is Nothing OrElse colName = "" Then
                     Continue For
                 End If
@@ -200,7 +203,7 @@ Partial Public Class GirderBandedGridViewWpf
             MsgBox("删除完毕!", MsgBoxStyle.OkOnly, RevitInfo)
 
         Catch ex As Exception
-            MsgBox(ex.Message, , MsgBoxStyle.AbortRetryIgnore)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, RevitInfo)
         Finally
             IsBatchUpdate = False
         End Try
@@ -398,6 +401,7 @@ Partial Public Class GirderBandedGridViewWpf
         ' A new handler and ExternalEvent replace the existing pair. Later calls on this instance
         ' use the new ones.
         m_Handler = New NewConvertEventHandler
+        If m_ExEvent IsNot Nothing AndAlso Not m_ExEvent.IsPending Then m_ExEvent.Dispose()
         m_ExEvent = ExternalEvent.Create(m_Handler)
         m_Handler.m_Event = EnumGirderEvent.Delete
 
@@ -450,7 +454,7 @@ Partial Public Class GirderBandedGridViewWpf
             MsgBox("删除完毕!", MsgBoxStyle.OkOnly, RevitInfo)
 
         Catch ex As Exception
-            MsgBox(ex.Message, , MsgBoxStyle.AbortRetryIgnore)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, RevitInfo)
         Finally
             IsBatchUpdate = False
         End Try
