@@ -205,11 +205,11 @@ Partial Public Class GirderBandedGridViewWpf
                 If fileDialog.FileName.Length = 0 Then Exit Sub
                 ' ".xlsx" has to be tested before ".xls", because every ".xlsx" name also contains
                 ' ".xls". Leaving with Exit Sub inside Using still closes the stream.
-                If fileDialog.FileName.IndexOf(".xlsx") > 0 Then
+                If fileDialog.FileName.IndexOf(".xlsx", System.StringComparison.OrdinalIgnoreCase) > 0 Then
 
                     MsgBox("请选择03版xls文件！", MsgBoxStyle.Information, "提示")
                     Exit Sub
-                ElseIf fileDialog.FileName.IndexOf(".xls") > 0 Then
+                ElseIf fileDialog.FileName.IndexOf(".xls", System.StringComparison.OrdinalIgnoreCase) > 0 Then
                     workbook = New HSSFWorkbook(stream)
 
                 End If
