@@ -81,7 +81,7 @@ Public Class GirderExcelDataClass
         Set(ByVal value As String)
             ' Each rebar field is validated against its own BeamSteelStrKey. Text that passes
             ' for one field can be blanked by another.
-            _yzzgj = GetBeamNewValue(BeamSteelStrKey.last_bp, value)
+            _yzzgj = GetBeamNewValue(BeamSteelStrKey.last_p, value)
         End Set
     End Property
 
@@ -176,7 +176,7 @@ Public Class GirderExcelDataClass
         Set(ByVal value As String)
             ' Trailing semicolons are removed before validation, so "A;" is checked as "A".
             ' Callers must not pass Nothing, because TrimEnd is called on the value directly.
-            _gj = GetBeamNewValue(BeamSteelStrKey.ljs, value.TrimEnd(";"c))
+            _gj = GetBeamNewValue(BeamSteelStrKey.stir, value.TrimEnd(";"c))
         End Set
     End Property
 
