@@ -187,12 +187,13 @@ Private IsBatchUpdate As Boolean = False
             levelel = Nothing
         Else
             ' Data-change reload of the beam at RfeleIdList(0). The flag is cleared only after
-            ' init succeeds. If that beam no longer exists, the method exits with the flag still
-            ' set and skips the selection handling below.
+            ' init succeeds. If that beam no longer exists, the flag is cleared and the method
+            ' exits, skipping the selection handling below.
             If RebarDbClass.IsUpdateProper Then
                 If RfeleIdList.Count > 0 Then
                     Dim val = doc.GetElement(RfeleIdList(0))
                     If val Is Nothing OrElse Not val.IsValidObject Then
+                        RebarDbClass.IsUpdateProper = False
                         Exit Sub
                     End If
                     UpdateGirderMaterial(doc)
@@ -217,6 +218,9 @@ Private IsBatchUpdate As Boolean = False
             Else
                 ' Each non-skipped selection gets a new handler and ExternalEvent, replacing the
                 ' one created lazily above.
+                If m_PMethodForm1.m_ExEvent IsNot Nothing AndAlso Not m_PMethodForm1.m_ExEvent.IsPending Then
+                    m_PMethodForm1.m_ExEvent.Dispose()
+                End If
                 m_PMethodForm1.m_Handler = New NewConvertEventHandler
                 m_PMethodForm1.m_ExEvent = ExternalEvent.Create(m_PMethodForm1.m_Handler)
             End If
