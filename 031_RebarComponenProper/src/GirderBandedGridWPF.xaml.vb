@@ -381,6 +381,7 @@ Partial Public Class GirderBandedGridViewWpf
                         newPFBG._limbnum = FormulaStrForColumn
                     End If
 
+                    FormulaStrForColumn = ""
                     If newPFBG.LeftLimbId <> "" Then
                         FormulaStrForColumn = Me.GetGirderGjzs(newPFBG.LeftLimbnum, newPFBG.Centersteel, newPFBG.Bottomsteel, curRowNewPfBgCalss)
                     End If
@@ -389,6 +390,7 @@ Partial Public Class GirderBandedGridViewWpf
                         newPFBG._leftlimbnum = FormulaStrForColumn
                     End If
 
+                    FormulaStrForColumn = ""
                     If newPFBG.RightLimbId <> "" Then
                         FormulaStrForColumn = Me.GetGirderGjzs(newPFBG.RightLimbnum, newPFBG.Centersteel, newPFBG.Bottomsteel, curRowNewPfBgCalss)
                     End If
