@@ -163,17 +163,17 @@ Public Class GirderDJFrm
             eleIdList.Add(New ElementId(476539))
             Dim djgjLayout As New DjGjLayout
             Dim trans As New Transaction(app.ActiveUIDocument.Document, "创建服务梁附加筋")
+            ' Changes are committed only when CustomDj completes; on an exception they are
+            ' rolled back.
             Try
                 trans.Start()
 
                 djgjLayout.CustomDj(app, KJmc, bzmc, len, eleIdList)
-
-            Catch ex As Exception
-
-            Finally
-                ' Commit runs in Finally and the Catch is empty, so whatever CustomDj changed
-                ' before an exception is still committed.
                 trans.Commit()
+            Catch ex As Exception
+                If trans.GetStatus() = TransactionStatus.Started Then
+                    trans.RollBack()
+                End If
             End Try
         End If
 
@@ -262,9 +262,9 @@ Public Class GirderDJFrm
             cmbdj.Text = UpdatingDj
         Else
             cmbdj.Text = strReplace
-            InsertGj_Input(UpdatingDj, "梁大筋修正字段")
+            InsertGj_Input(strReplace, "梁大筋修正字段")
 
-            If Not cmbdj.Items.Contains(UpdatingDj) Then
+            If Not cmbdj.Items.Contains(strReplace) Then
                 cmbdj.Items.Insert(cmbdj.Items.Count, strReplace)
             End If
         End If
@@ -369,6 +369,8 @@ Public Class GirderDJFrm
         '判断是否勾选附加筋节点
         If CheckBox2.Checked Or CheckBox3.Checked Then
             iSKl = True
+        Else
+            iSKl = False
         End If
         Dim s_key As String = Nothing
         If CheckBox1.Checked Then
@@ -510,7 +512,7 @@ Public Class GirderDJFrm
                             End If
                         End If
                     Next
-                    objFON = String.Join("/", arr.Where(Function(k) Not String.IsNullOrEmpty(k)))
+                    objFON = String.Join(";", arr.Where(Function(k) Not String.IsNullOrEmpty(k)))
                     RevitLib.RevitDBOClass.SetPropertyValue(FON, "钢筋图元数据", objFON, Me.doc)
                 Catch ex As Exception
                 Finally
