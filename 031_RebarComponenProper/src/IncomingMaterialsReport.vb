@@ -121,6 +121,9 @@ Public Class IncomingMaterialsReport
     End Sub
 
     Private Sub btnCalculateSetting_Click(sender As Object, e As EventArgs) Handles btnCalculateSetting.Click
+        If _cs IsNot Nothing Then
+            _cs.Dispose()
+        End If
         _cs = New CalculateSetting
         _cs.ShowDialog()
     End Sub
@@ -161,8 +164,8 @@ Public Class IncomingMaterialsReport
         _cmsSheet.SortData()
         Dim rtnDatas As New List(Of CuttingMaterialCombinatorialOptimizationSheet.BoundData)
         ' Declared outside both loops, so separators also fall between specifications. A separator
-        ' goes before each non-empty group except the first. A group that yields nothing resets
-        ' the flag, so the group after it gets no separator.
+        ' goes before each non-empty group except the first. A group that yields nothing leaves
+        ' the flag as it was.
         Dim isAdd As Boolean = False
 
         ''从计算设置中获取长、短边的原材长度
@@ -201,7 +204,7 @@ Public Class IncomingMaterialsReport
                 ''获取最优组合
                 Dim cmcoBoundData As List(Of CuttingMaterialCombinatorialOptimizationSheet.BoundData) = GetCuttingMaterialCombination(specification, rawCmsDataPair.Key, scrapMaterialLength, rawCmsDataPair.Value, isAdd)
                 If cmcoBoundData Is Nothing OrElse cmcoBoundData.Count = 0 Then
-                    isAdd = False
+                    isAdd = rtnDatas.Count > 0
                     Continue For
                 Else
                     ''isAdd:是否添加分隔行
@@ -244,8 +247,8 @@ Public Class IncomingMaterialsReport
             cmcoBoundDatas.Insert(0, New CuttingMaterialCombinatorialOptimizationSheet.BoundData(1))
         End If
 
-        ' The total row adds each pattern row once. RootNumber is summed on its own and is not
-        ' multiplied into the lengths.
+        ' The total row adds each pattern row's lengths once for every bar it is cut from, and
+        ' sums RootNumber on its own.
         Dim totalRowData As New CuttingMaterialCombinatorialOptimizationSheet.BoundData(1)
         totalRowData.Specification = "总计"   ''规格
         totalRowData.TotalRowSpecificationNumber = specification  ''合计行的规格数值
@@ -258,9 +261,9 @@ Public Class IncomingMaterialsReport
         cmcoBoundDatas.ForEach(Sub(x)
                                    ''计算合计行
                                    tRootNumber += x.RootNumber
-                                   tCuttingMaterialCombinationLength += x.CuttingMaterialCombinationLength
-                                   tRestMaterialLength += x.RestMaterialLength
-                                   tScrapMaterialLength += x.ScrapMaterialLength
+                                   tCuttingMaterialCombinationLength += x.CuttingMaterialCombinationLength * x.RootNumber
+                                   tRestMaterialLength += x.RestMaterialLength * x.RootNumber
+                                   tScrapMaterialLength += x.ScrapMaterialLength * x.RootNumber
                                End Sub)
 
         ''下料材料组合长度/剩余材料长度/废料长度 单位转换为米，并设置到合计行中
@@ -505,7 +508,7 @@ Public Class IncomingMaterialsReport
         tRestScrapMaterialStatisticalTableDatas.ForEach(Sub(x)
                                                             tTotalWeight += CDbl(x.TotalWeight)
                                                         End Sub)
-        totalRowData.TotalWeight = String.Format("{0}kg", tTotalWeight)
+        totalRowData.TotalWeight = String.Format("{0}t", tTotalWeight)
 
         tRestScrapMaterialStatisticalTableDatas.Add(totalRowData)
 
@@ -540,14 +543,16 @@ Public Class IncomingMaterialsReport
             Dim isCs As CalculateSetting.BoundData = Nothing
             ' Return only leaves the lambda for that item, so all settings are visited and isCs
             ' ends as the last one with this specification.
-            csDatas.ForEach(Sub(x)
-                                If x.Specification = specification Then
-                                    isc = True
-                                    isCs = x
-                                Else
-                                    Return
-                                End If
-                            End Sub)
+            If csDatas IsNot Nothing Then
+                csDatas.ForEach(Sub(x)
+                                    If x.Specification = specification Then
+                                        isc = True
+                                        isCs = x
+                                    Else
+                                        Return
+                                    End If
+                                End Sub)
+            End If
 
             '''获取密度
             Dim sRegex1 As New Regex("\d+\.\d+")
@@ -557,12 +562,12 @@ Public Class IncomingMaterialsReport
             Dim diameter As String = sRegex2.Match(specification).Value
 
             '''单支重量
-            Dim singleWeight As Double = 0.888
+            Dim singleWeight As Double = Math.PI / 4 * CDbl(diameter) ^ 2 * density / 1000
             '''总重
             Dim totalWeight As Double = 0
             ' With a setting, only pieces longer than LongRawMaterialLength are weighed; without
-            ' one, every piece is. The same 0.888 is used for every specification: 6000 mm × 100
-            ' pieces gives 0.888 × 6 × 100 / 1000 = 0.5328.
+            ' one, every piece is. The weight per metre comes from diameter and density: at 0.888,
+            ' 6000 mm × 100 pieces gives 0.888 × 6 × 100 / 1000 = 0.5328.
             If isc Then
                 cmsDatas.ForEach(Sub(x)
                                      If CInt(x.CuttingMaterialLength) > isCs.LongRawMaterialLength Then
@@ -619,9 +624,9 @@ Public Class IncomingMaterialsReport
                                    Dim sRegex2 As New Regex("\d+")
                                    Dim diameter As String = sRegex2.Match(data.Specification).Value
                                    '''单支重量
-                                   Dim singleWeight As Double = 0.888
-                                   ' Weight comes from stock length and bar count: 9000 mm and 3
-                                   ' bars give 0.888 × 9 × 3 / 1000 = 0.023976, rounded to 0.024.
+                                   Dim singleWeight As Double = Math.PI / 4 * CDbl(diameter) ^ 2 * density / 1000
+                                   ' Weight comes from stock length and bar count: at 0.888, 9000 mm
+                                   ' and 3 bars give 0.888 × 9 × 3 / 1000 = 0.023976, rounded to 0.024.
                                    Dim totalWeight As Double = Math.Round(singleWeight * (CInt(data.RawMaterialLength) / 1000) * CInt(data.IncomingMaterialRootNumber) / 1000, 3)
                                    data.TotalWeight = String.Format("{0}", totalWeight)
 
