@@ -47,6 +47,7 @@ Public Class NewDjtEventHandler
     Public IsEdit As Boolean = False
     Public key As String = ""
     Private count1 As Integer = 0
+    Private m_FloorView As View = Nothing
     Public ListDJStr As List(Of String)
     Public ListDJZLStr As List(Of String)
     Private ListGroup As List(Of Element)
@@ -158,21 +159,24 @@ Public Class NewDjtEventHandler
                         Try
                             ChooseDj(flag, eleIdList)
                         Catch ex As Exception
-
+                            Throw
                         End Try
                     End If
                 Catch ex As Exception
+                    If myTrans.GetStatus() = TransactionStatus.Started Then myTrans.RollBack()
+                    MsgBox(ex.Message, MsgBoxStyle.OkOnly, cstr_tip)
                 Finally
                     ts.EndProgress()
-                    If IsEdit Then
-                        MsgBox(cstr_endcs & ts.EndTime, MsgBoxStyle.OkOnly, cstr_tip)
-                    Else
-                        MsgBox(cstr_start & "节省时间：" & ts.EndTime, MsgBoxStyle.OkOnly, cstr_tip)
+                    ' Commit sits in Finally and runs only when no exception rolled the
+                    ' transaction back, so the timing message is shown only on success.
+                    If myTrans.GetStatus() = TransactionStatus.Started Then
+                        If IsEdit Then
+                            MsgBox(cstr_endcs & ts.EndTime, MsgBoxStyle.OkOnly, cstr_tip)
+                        Else
+                            MsgBox(cstr_start & "节省时间：" & ts.EndTime, MsgBoxStyle.OkOnly, cstr_tip)
+                        End If
+                        myTrans.Commit()
                     End If
-
-                    ' Commit sits in Finally. Whatever was created before an exception is kept,
-                    ' and the timing message is shown in every case.
-                    myTrans.Commit()
                 End Try
 
         End Select
@@ -311,7 +315,8 @@ Public Class NewDjtEventHandler
         If doc.Settings.Categories.Item(BuiltInCategory.OST_Lines).SubCategories.Contains(cambo_GJ) Then
             cate = doc.Settings.Categories.Item(BuiltInCategory.OST_Lines).SubCategories.Item(cambo_GJ)
         End If
-        ' b is set once any element has an intersecting partner. Lines go to the active view.
+        ' b is set once any element has an intersecting partner. Lines go to the active view, or
+        ' to the current level's plan during a floor run.
         For Each eleId As ElementId In eleIdList
             If eleIdKeyList.Contains(eleId) Then
                 Continue For
@@ -329,7 +334,7 @@ Public Class NewDjtEventHandler
             Dim fonStrList As New List(Of String)
             Call GetGirderCurve(ele, elementlist, TextDic, fonStrList)
 
-            NewCustomRebarClass.NewDj_ForPickPoint(cate, doc, TextDic, fonStrList, doc.ActiveView, GJzs)
+            NewCustomRebarClass.NewDj_ForPickPoint(cate, doc, TextDic, fonStrList, If(m_FloorView, doc.ActiveView), GJzs)
         Next
     End Sub
 
@@ -474,12 +479,14 @@ Public Class NewDjtEventHandler
 
             Next
 
+            m_FloorView = vp
             ' An exception on one level is caught here so that later levels still run.
             Try
                 ChooseDj(b, eles)
             Catch ex As Exception
 
             End Try
+            m_FloorView = Nothing
 
         Next
     End Sub
@@ -663,12 +670,12 @@ Public Class NewDjtEventHandler
     Public Sub DelDjEle(m_doc As Document, girder As Element, beam As Element)
         '底筋次梁，墙柱，连梁
         Dim str As String = GetPropertyValue(girder, cambo_GJ, m_doc)
-        ' For each ";" entry containing the beam id text, the element named by the entry's second
-        ' comma field is deleted.
+        ' For each ";" entry with a comma field equal to the beam id text, the element named by
+        ' the entry's second comma field is deleted.
         If str.Contains(beam.Id.ToString) Then
             Dim gjstlist = str.Split(";"c).ToList
             For Each itme In gjstlist
-                If itme.Contains(beam.Id.ToString) Then
+                If itme.Split(","c).Contains(beam.Id.ToString) Then
                     Dim cl = itme.Split(","c).ToList
                     If cl.Count > 1 AndAlso Not cl(1) Is Nothing AndAlso cl(1) <> "" AndAlso IsNumeric(cl(1)) Then
                         Dim eleAccessLadder As Element = m_doc.GetElement(New ElementId(CInt(cl(1))))
@@ -981,13 +988,13 @@ Public Class NewDjtEventHandler
                 Dim result As IntersectionResultArray = Nothing
                 faceline1.Intersect(faceline2, result)
                 ' The last intersection point is used. When there is none, pt stays Nothing and
-                ' dblength stays 0. Dr1's start point is flattened to Z = 0 while pt keeps its own
-                ' Z.
+                ' dblength stays 0. Both pt and Dr1's start point are flattened to Z = 0 for the
+                ' distance.
                 If result IsNot Nothing Then
                     For Each pt4 As IntersectionResult In result
                         pt = pt4.XYZPoint
                     Next
-                    dblength = CInt(Unit.CovertToMilliMeters(pt.DistanceTo(New XYZ(Dr1.GetEndPoint(0).X, Dr1.GetEndPoint(0).Y, 0))))
+                    dblength = CInt(Unit.CovertToMilliMeters(New XYZ(pt.X, pt.Y, 0).DistanceTo(New XYZ(Dr1.GetEndPoint(0).X, Dr1.GetEndPoint(0).Y, 0))))
                 End If
             End If
 
@@ -1202,7 +1209,7 @@ Public Class NewDjtEventHandler
             ' dropped rather than the last. For example, with 2 keys in reListLine and 3 texts,
             ' FonStrList(1) is removed. This keeps the label count in step with the curve groups.
             ' A Continue For taken higher up in this iteration skips this trim.
-            If FonStrList.Count > reListLine.Count Then FonStrList.Remove(FonStrList(FonStrList.Count - 2))
+            If FonStrList.Count > reListLine.Count Then FonStrList.RemoveAt(FonStrList.Count - 2)
 
         Next
 
@@ -1346,7 +1353,7 @@ Public Class NewDjtEventHandler
                 For Each pt4 As IntersectionResult In result
                     pt = pt4.XYZPoint
                 Next
-                dblength = CInt(Unit.CovertToMilliMeters(pt.DistanceTo(New XYZ(Dr1.GetEndPoint(0).X, Dr1.GetEndPoint(0).Y, 0))))
+                dblength = CInt(Unit.CovertToMilliMeters(New XYZ(pt.X, pt.Y, 0).DistanceTo(New XYZ(Dr1.GetEndPoint(0).X, Dr1.GetEndPoint(0).Y, 0))))
 
             End If
 
@@ -1401,9 +1408,9 @@ Public Class NewDjtEventHandler
                     modified = GetPropertyValue(Ele2, cambo_filenumber, RebarFunc.PubModule.m_doc) & "," & original
                 End If
             End If
-            ' Matching is a substring test on the entry text. Each numeric field of a matched
-            ' entry is then examined.
-            If original.Contains(ele1.Id.ToString) Then
+            ' An entry matches when one of its comma fields equals ele1's id. Each numeric field
+            ' of a matched entry is then examined.
+            If gjstlist1.Contains(ele1.Id.ToString) Then
                 For k = 0 To gjstlist1.Count - 1
                     If gjstlist1(k) Is Nothing OrElse gjstlist1(k).Length = 0 Then
                         Continue For
@@ -1419,6 +1426,7 @@ Public Class NewDjtEventHandler
                         ' member group's name. The first member of a matching group is read as a
                         ' TextElement.
                         For Each Item As Group In ListGroup
+                            If Not Item.IsValidObject Then Continue For
                             If Item.Parameter(CType(-1133503, BuiltInParameter)) Is Nothing Then
                                 Continue For
                             End If
@@ -1676,9 +1684,9 @@ Public Class NewDjtEventHandler
             Dim se3 As PointDouble = New PointDouble()
             St1.GetBegEndPoint(sr, se3)
             Dim St2 As GraphicsBlock = Nothing
-            St2 = LayerObjectClass.ConstructGraphy(se, se3)
+            St2 = LayerObjectClass.ConstructGraphy(se1, sr)
             Dim St4 As GraphicsBlock = Nothing
-            St4 = LayerObjectClass.ConstructGraphy(sr, se21)
+            St4 = LayerObjectClass.ConstructGraphy(se3, se2)
 
             Dim arcstr As XYZ = New XYZ(Unit.CovertToYC(arcCenterPt.X), Unit.CovertToYC(arcCenterPt.Y), 0)
             Dim arcstr1 As XYZ = New XYZ(arcCenterPt.X / 304.8, arcCenterPt.Y / 304.8, 0)
@@ -1977,14 +1985,13 @@ Public Class NewDjtEventHandler
         Dim reList As New List(Of Element)
         Dim seleEleList As New List(Of Element)
         ' Returns Nothing, not an empty list, when no beam touches ele. Floor runs return every
-        ' touching beam, including ele. Other runs keep only selected ids other than ele.
+        ' touching beam other than ele, once each. Other runs keep only selected ids other than ele.
         seleEleList = FilterElementClass.GetIntersectElements(RebarFunc.PubModule.m_doc, ele, cambo_Beam, 10)
         If seleEleList.Count = 0 Then
             Return Nothing
         Else
             If IsFloor = True Then
-                seleEleList.Distinct().ToList()
-                Return seleEleList
+                Return seleEleList.Where(Function(e1) e1.Id <> ele.Id).GroupBy(Function(e1) e1.Id.IntegerValue).Select(Function(g) g.First()).ToList()
             Else
                 For Each e1 In seleEleList
                     If e1.Id = ele.Id Then
