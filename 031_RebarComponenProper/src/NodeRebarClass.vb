@@ -116,10 +116,8 @@ Imports ProjectXmlAndImge
 
                  g_db.SqlParameters.Add(g_dg_raber_id)
                  g_db.SqlParameters.Add(gj_type)
-                 g_db.SqlParameters.Add("LayingPoint.Type")
-                 g_db.SqlParameters.Add(gj_name)
                  g_db.SqlParameters.Add(gj_api_command)
-                 g_db.SqlParameters.Add("")
+                 g_db.SqlParameters.Add(gj_name)
                  g_db.SqlParameters.Add(gj_DG_type)
                  g_db.SqlParameters.Add(Size)
 
@@ -147,8 +145,8 @@ Imports ProjectXmlAndImge
                      g_db.SqlParameters.Add(g_dg_raber_id)
                      g_db.SqlParameters.Add(param)
                      g_db.SqlParameters.Add(value)
-                     g_db.SqlParameters.Add(show_model)
                      g_db.SqlParameters.Add(cauculate_method_name)
+                     g_db.SqlParameters.Add(show_model)
                      g_db.ExecSQLPara(sql)
 
 
@@ -221,7 +219,7 @@ Imports ProjectXmlAndImge
 
              Next i
          Finally
-             tran.Commit()
+             If tran.GetStatus() = TransactionStatus.Started Then tran.Commit()
          End Try
 
      End Sub
