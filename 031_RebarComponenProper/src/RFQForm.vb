@@ -415,11 +415,14 @@ Public Class RFQForm
                 frm.Panel14.Visible = False
         End Select
         frm.ShowDialog()
-        If frm.DialogResult = DialogResult.OK Then
-            If Not IsNothing(frm.picturename) Then
+        Dim result As DialogResult = frm.DialogResult
+        Dim picturename As String = frm.picturename
+        frm.Dispose()
+        If result = DialogResult.OK Then
+            If Not IsNothing(picturename) Then
                 ' picturename is expected as "rowName|value"; the first part must equal a row Name
                 ' set in LoadVGridControl.
-                Dim names As String() = Split(frm.picturename, "|")
+                Dim names As String() = Split(picturename, "|")
                 VGridControl1.Rows(names(0)).Properties.Value = names(1)
                 RFQLoad()
 
@@ -518,7 +521,7 @@ Public Class RFQForm
             MsgBox("构件名称不能为空！", MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "提示")
             e.CancelEdit = True
             Exit Sub
-        ElseIf OldName.ToLower = label Then
+        ElseIf OldName.ToLower = label.ToLower Then
             e.CancelEdit = True
             Exit Sub
         End If
@@ -597,6 +600,7 @@ Public Class RFQForm
         VGridControl1.Focus()
     End Sub
     Private Sub VGridControl1_FocusedRowChanged(sender As System.Object, e As DevExpress.XtraVerticalGrid.Events.FocusedRowChangedEventArgs) Handles VGridControl1.FocusedRowChanged
+        If e.Row Is Nothing Then Exit Sub
         OldValue = e.Row.Properties.Value
 
         ' Captures the value before any edit so CellValueChanged can put it back when validation
@@ -658,7 +662,7 @@ Public Class RFQForm
                     Dim strs As String() = Split(value.ToUpper, " ")
                     For Each str As String In strs
                         Dim fff As String = ""
-                        If RegexClass.Verify("^(以下|以上|(\d*+[+-/]\d*+)(以下|以上)?)$", str, fff) Then
+                        If RegexClass.Verify("^(以下|以上|(\d*[+-/]\d*)(以下|以上)?)$", str, fff) Then
 
 
                         Else
@@ -753,6 +757,7 @@ Public Class RFQForm
 
     Private Sub 重命名ToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles 重命名ToolStripMenuItem.Click
         ' Starts the same label edit as the rename button; the BeforeLabelEdit checks apply.
+        If TreeView_WallConstruct.SelectedNode Is Nothing Then Exit Sub
         TreeView_WallConstruct.SelectedNode.BeginEdit()
     End Sub
 
