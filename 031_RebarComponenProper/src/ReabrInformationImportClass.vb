@@ -31,10 +31,12 @@ Public Class ReabrInformationImportClass
         ' An empty file ends the import before the workbook is read, so nothing is cleared or
         ' written.
         If fs.Length = 0 Then
+            fs.Close()
             Return
         End If
         Dim ps As POIFSFileSystem = New POIFSFileSystem(fs)
         Dim workbook As HSSFWorkbook = New HSSFWorkbook(ps)
+        fs.Close()
 
         '获取全部元素
         Dim elements As List(Of Element) = (New FilteredElementCollector(RebarFunc.PubModule.m_doc)).WhereElementIsNotElementType().ToElements()
@@ -66,6 +68,7 @@ Public Class ReabrInformationImportClass
 
         ' The list is reset on every import, so the report covers only this run.
         WrongElement = New List(Of String)
+        Dim tran As Autodesk.Revit.DB.Transaction = Nothing
         Try
             Dim ci As New Dictionary(Of String, List(Of GirderDataClass))
             Dim index As Integer = 0
@@ -78,7 +81,11 @@ Public Class ReabrInformationImportClass
             For zz As Integer = 2 To curSheet.LastRowNum
 
                 Dim curRow As HSSFRow = curSheet.GetRow(zz) '行
-                Dim Id As String = curRow.GetCell(2).ToString
+                If curRow Is Nothing Then Continue For
+                Dim Id As String = ""
+                If curRow.GetCell(2) IsNot Nothing Then
+                    Id = curRow.GetCell(2).ToString
+                End If
 
                 Dim gl As New GirderDataClass
                 gl.kh = Id
@@ -256,7 +263,7 @@ Public Class ReabrInformationImportClass
 
             ' All element writes share one transaction. A group that throws is skipped by the
             ' inner Catch, and the rest are still committed.
-            Dim tran As New Autodesk.Revit.DB.Transaction(RebarFunc.PubModule.m_doc, "设置梁的钢筋标识")
+            tran = New Autodesk.Revit.DB.Transaction(RebarFunc.PubModule.m_doc, "设置梁的钢筋标识")
             tran.Start()
             For Each keyvalue As KeyValuePair(Of String, List(Of GirderDataClass)) In ci
                 Try
@@ -406,7 +413,7 @@ Public Class ReabrInformationImportClass
                                         kdgkzzzzzm = kdgkzzzzjsz2s(j)
                                     End If
                                 End If
-                                kdgkzzzdj2 = kdgkzzzdj2 & "【柱ID :" & zjid.Id.ToString & "," & kdgkzzzstz2 & "," & kdgkzzzzzm & ";"
+                                kdgkzzzdj2 = kdgkzzzdj2 & "【柱ID :" & If(zjid Is Nothing, ".", zjid.Id.ToString) & "," & kdgkzzzstz2 & "," & kdgkzzzzzm & ";"
                             Next
 
                             ' The joined text goes only on the element of the first ID in
@@ -460,7 +467,10 @@ Public Class ReabrInformationImportClass
                 MsgBox(strMsg & ":柱构件ID没有找到相关的构件", MsgBoxStyle.OkOnly, "提示")
             End If
         Catch ex As Exception
-
+            If tran IsNot Nothing AndAlso tran.HasStarted() AndAlso Not tran.HasEnded() Then
+                tran.RollBack()
+            End If
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, "提示")
         End Try
     End Sub
 
@@ -473,6 +483,7 @@ Public Class ReabrInformationImportClass
         ' Rows are read from index 2, matching the beam sheet layout.
         For zz As Integer = 2 To curSheet.LastRowNum
             Dim curRow As HSSFRow = curSheet.GetRow(zz) '行
+            If curRow Is Nothing Then Continue For
 
             Dim Id As String = ""
             If curRow.GetCell(2) IsNot Nothing Then
