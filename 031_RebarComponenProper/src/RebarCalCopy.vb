@@ -56,8 +56,8 @@ Public Class RebarCalCopy
 
     Private Sub RebarCalCopy_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         IsShow = True
-        Dim classtypes() As String = Nothing
-        Dim gjType As Collection = Nothing
+        Dim classtypes() As String = New String() {}
+        Dim gjType As Collection = New Collection
         ' True skips catalog categories whose IsCreate is "否".
         LoadRebarDefinitionCatalogXml(classtypes, gjType, True)
 
@@ -211,7 +211,7 @@ Public Class RebarCalCopy
             Dim gjType_sub As New Collection
             For j As Integer = 0 To nodeList2.Count - 1
                 Dim value1 As String = CType(nodeList2.Item(j), XmlElement).GetAttribute("IsCreate")
-                If b AndAlso value1 IsNot Nothing AndAlso value1 <> "否" Then
+                If b AndAlso value1 IsNot Nothing AndAlso value1 = "否" Then
                     Continue For
                 End If
                 gjType_sub.Add(CType(nodeList2.Item(j), XmlElement).GetAttribute("名称"))
@@ -385,15 +385,15 @@ Public Class RebarCalCopy
                     While elemsIdstr <> ""
                         Dim Index As Integer = elemsIdstr.IndexOf("$")
                         Dim id_ As New ElementId(CInt(elemsIdstr.Substring(0, Index)))
-                        EleIdList.Add(id_)
+                        If Not EleIdList.Contains(id_) Then EleIdList.Add(id_)
                         elemsIdstr = elemsIdstr.Substring(Index, elemsIdstr.Length - Index)
                         elemsIdstr = elemsIdstr.Remove(0, 1)
                     End While
                 End If
                 If ClassNameList.Contains(ClassPara) Then
                     iIsEle = 1
-                    ' Only the picked element's own id is checked for duplicates. Ids taken from
-                    ' 混凝土图元 above are added without a check.
+                    ' The picked element's own id is checked for duplicates, as the ids taken from
+                    ' 混凝土图元 above are.
                     If EleIdList.Contains(Eles.Item(i).ElementId) Then
                         Continue For
                     Else
@@ -425,6 +425,7 @@ Public Class RebarCalCopy
             Return
         End If
         SingleProgress.Start()
+        Try
         Dim ElementIDName As New Dictionary(Of String, String)
         For Each eleid As ElementId In eleIdList
             Dim ele As Element = doc.GetElement(eleid)
@@ -442,6 +443,7 @@ Public Class RebarCalCopy
 
         ' A missing or empty gj_compute_result table stops the copy before anything is written.
         If Not (gj_compute_result IsNot Nothing AndAlso gj_compute_result.Tables.Count <> 0) OrElse gj_compute_result.Tables(0).Rows.Count = 0 Then
+            SingleProgress.Close()
             Return '错误
         End If
 
@@ -498,7 +500,7 @@ Public Class RebarCalCopy
                 If rebar_graphyIdDic.ContainsKey(temp) = False Then
                     rebar_graphyIdDic.Add(temp, CStr(newid))
                 End If
-                sql = "insert into rebar_graphy("
+                sql = "insert into rebar_graphy values("
                 For i As Integer = 0 To row.ItemArray.Length - 1
                     ' The insert has no column list. The template row's values must therefore
                     ' match the project table's column order one for one. Only id is replaced, and
@@ -517,7 +519,7 @@ Public Class RebarCalCopy
                 ' parent id.
                 If AllCalCopyDataList.ContainsKey(temp) Then
                     For Each Dr As DataRow In AllCalCopyDataList(temp)
-                        sql = "insert into rebar_graphy_mxd("
+                        sql = "insert into rebar_graphy_mxd values("
                         For i As Integer = 0 To Dr.ItemArray.Length - 1
                             If Dr.Table.Columns(i).ColumnName.ToLower = "rebar_graphy_id" Then
                                 sql += "'" & CStr(newid) & "',"
@@ -536,18 +538,18 @@ Public Class RebarCalCopy
 
         For Each RebarID As ElementId In eleIdList
             Dim RebarName As String = ElementIDName.Item(RebarID.ToString)
-            sql = "insert into gj_compute_result_copy(ParentID,cpt_name) values('" & SqlText(RebarID.ToString) & "','" & SqlText(RebarName) & "'"
+            sql = "insert into gj_compute_result_copy(ParentID,cpt_name) values('" & SqlText(RebarID.ToString) & "','" & SqlText(RebarName) & "')"
             g_db.ExecSQLPara(sql, True, "", CommandType.Text)
 
-            If AllCalDataList.ContainsKey(RebarName) = False Then
+            If AllCalDataList.ContainsKey(RebarID.ToString) = False Then
                 Continue For
             End If
-            If AllCalDataList(RebarName).ContainsKey(RebarID.ToString) = False Then
+            If AllCalDataList(RebarID.ToString).ContainsKey(RebarName) = False Then
                 Continue For
             End If
 
-            For Each DR As DataRow In AllCalDataList(RebarName).Item(RebarID.ToString)
-                sql = "insert into gj_compute_result("
+            For Each DR As DataRow In AllCalDataList(RebarID.ToString).Item(RebarName)
+                sql = "insert into gj_compute_result values("
                 For i As Integer = 0 To DR.ItemArray.Length - 1
                     ' bmphmapid points at a drawing, so it is rewritten to the new rebar_graphy
                     ' id. "-1" is written when no copied drawing exists for the template id.
@@ -567,6 +569,10 @@ Public Class RebarCalCopy
             Next
         Next
 
+        Catch
+            SingleProgress.Close()
+            Throw
+        End Try
         SingleProgress.Close()
         Dim cosTime As String = SingleProgress.GetNumTime
         MsgBox("复制" & eleIdList.Count & "根钢筋计算式成功。" & cosTime, , "提示")
@@ -642,9 +648,9 @@ Public Class RebarCalCopy
                             ' KeyValuePair of element name and id list. The walk goes exactly four
                             ' levels deep, so the tree built in Load must keep that depth.
                             Dim tagPair As KeyValuePair(Of String, List(Of String)) = CType(node4.Tag, KeyValuePair(Of String, List(Of String)))
-                            ' Keys are element names. If the same name is checked under two types,
-                            ' Add throws ArgumentException.
-                            classid.Add(tagPair.Key, tagPair.Value)
+                            ' Keys are element names. A name checked under two types is kept
+                            ' once.
+                            If Not classid.ContainsKey(tagPair.Key) Then classid.Add(tagPair.Key, tagPair.Value)
                         End If
                     Next
                 Next
@@ -709,14 +715,14 @@ Public Class RebarCalCopy
         copyCount = 0
         For i As Integer = 0 To levelList.Count - 1
             Dim curLevel As Level = levelList(i)
-            Dim level_name As String = "正在复制" & RevitDBOClass.GetPropertyValue(curLevel, "Name", doc) & "层的钢筋信息。"
+            Dim level_name As String = RevitDBOClass.GetPropertyValue(curLevel, "Name", doc)
             Dim num As Integer = 0
             For Each nameIDList As KeyValuePair(Of String, List(Of String)) In dic
                 Dim ele As Element = RebarFunc.PubModule.m_doc.GetElement(New ElementId(CInt(nameIDList.Key)))
                 Dim rebarname As String = ele.Name
-                SingleProgress.SetProgress("正在复制" & level_name & ";" & rebarname, i * level_progress + num * rebar_progress)
+                SingleProgress.SetProgress("正在复制" & level_name & "层的钢筋信息。" & ";" & rebarname, i * level_progress + num * rebar_progress)
                 For Each rebarid As String In nameIDList.Value
-                    sql = "insert into gj_compute_result_copy(ParentID,cpt_name) values('" & SqlText(level_name) & "','" & SqlText(rebarid)
+                    sql = "insert into gj_compute_result_copy(ParentID,cpt_name) values('" & SqlText(level_name) & "','" & SqlText(rebarid) & "')"
                     g_db.ExecSQLPara(sql, True, "", CommandType.Text)
                     If all_gj_compute_result.ContainsKey(level_name.ToString) = False Then
                         Continue For
@@ -729,7 +735,7 @@ Public Class RebarCalCopy
                     copyCount += 1
                     For Each DR As DataRow In all_gj_compute_result.Item(level_name.ToString).Item(rebarid)
 
-                        sql = "insert into gj_compute_result("
+                        sql = "insert into gj_compute_result values("
                         For i1 As Integer = 0 To DR.ItemArray.Length - 1
                             If DR.Table.Columns(i1).ColumnName.ToLower = "bmphmapid" Then
                                 Dim refvalue As String = "-1"
@@ -786,7 +792,7 @@ Public Class RebarCalCopy
         If rebar_graphyIdDic.ContainsKey(rebar_graphyID) = False Then
             rebar_graphyIdDic.Add(rebar_graphyID, CStr(newid))
         End If
-        Dim sql As String = "insert into rebar_graphy("
+        Dim sql As String = "insert into rebar_graphy values("
         For i As Integer = 0 To nameDr.ItemArray.Length - 1
             If nameDr.Table.Columns(i).ColumnName.ToLower = "id" Then
                 sql += "'" & CStr(newid) & "',"
@@ -799,7 +805,7 @@ Public Class RebarCalCopy
         g_db.ExecSQLPara(sql, True, "", CommandType.Text)
         If sys_rebar_graphyDic.ContainsKey(rebar_graphyID) Then
             For Each mDr As DataRow In sys_rebar_graphyDic.Item(rebar_graphyID)
-                sql = "insert into rebar_graphy_mxd("
+                sql = "insert into rebar_graphy_mxd values("
                 For i As Integer = 0 To mDr.ItemArray.Length - 1
                     ' Each detail row is moved to the new parent id. All other columns are copied
                     ' as they are.
