@@ -11,8 +11,8 @@ Partial Public Class RebarInfoCopy
     Private Sub RebarInfoCopy_Load(sender As Object, e As EventArgs)
         IsShow = True '每次打开窗体默认加载显示框和图例
 
-        Dim classtypes() As String = Nothing   '当前存在的构建类型
-        Dim gjType As Collection = Nothing
+        Dim classtypes() As String = New String() {}   '当前存在的构建类型
+        Dim gjType As Collection = New Collection
         'gjType为XML文件的@code值，classtype为钢筋类型
         '添加自定义
 
@@ -136,12 +136,12 @@ Partial Public Class RebarInfoCopy
             Dim codeNode As Xml.XmlElement = elemNodes.Item(j)
             Dim page As String = codeNode.GetAttribute("page")
 
-            ' With b True this method drops each Code whose page is 常用, but inside a kept Code it
+            ' With b True this method keeps only the Codes whose page is 常用, and inside a kept Code it
             ' keeps only the gj entries whose page is 常用. GetAttribute returns an empty string for
             ' a missing attribute, so a gj without page is dropped too.
             If b = True Then
                 If Not page Is Nothing Then
-                    If page = "常用" Then
+                    If Not page = "常用" Then
                         Continue For
                     End If
                 End If
