@@ -244,6 +244,7 @@ Partial Public Class NewStairCalcClass
                 '已上方向的扩的一点用来找平台板上面的点
                 Dim extendPt As XYZ = ThreeDCalcClass.GetExpendPt(bwLineStart, -vlineVert, (stairRun.tbWidth + PreLandClass.maxMbrLen) / 304.8 + 1)
                 Dim newIntesPt As XYZ = RebarFunc.GraphicOperation.GetTheClosestIntersection(Line.CreateBound(extendPt, bwLineStart), PreLandClass.solid)
+                If ThreeDCalcClass.IsXYZDblNothing(newIntesPt) Then Continue For
                 Dim BeamPOintLst As Collection = GetStairLandingGirder(PreLandClass, TransformGraphy.XYToPointDouble(bwLineStart), TransformGraphy.XYToPointDouble(extendPt))
                 Dim newIntersectline As XYZ = Nothing
                 Dim stairPTGirder As GirderInfoClass = Nothing

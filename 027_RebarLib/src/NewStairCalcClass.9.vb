@@ -399,6 +399,7 @@ Partial Public Class NewStairCalcClass
                 Dim landLine As Line = Line.CreateBound(statPoint, newSaturatedPt)
                 '边界点
                 Dim landPt As XYZ = GetTheClosestIntersection(landLine, PreLandClass.solid)
+                If IsXYZDblNothing(landPt) Then Continue For
                 Dim girderColl As Collection = GetStairLandingGirder(PreLandClass, XYToPointDouble(newSaturatedPt), XYToPointDouble(statPoint))
                 Dim landTbBotXYZ As XYZ = Nothing
                 Dim supportGirder As GirderInfoClass = Nothing
