@@ -10,6 +10,7 @@ Public Class ReadFileClass
 
     Public Shared Sub ReadAreaConfig(path As String, ByRef col As Microsoft.VisualBasic.Collection)
         sr = New StreamReader(path, Encoding.Default)
+        Try
         col = New Microsoft.VisualBasic.Collection
         Do
             Dim textline As String = ReadLine()
@@ -31,6 +32,9 @@ Public Class ReadFileClass
                 col.Add(result(1), result(0), Nothing, Nothing)
             End If
         Loop
+        Finally
+            sr.Close()
+        End Try
     End Sub
 
     Private Shared Function ReadLine() As String
