@@ -28,6 +28,7 @@ Public Class LoadingProgressClass
             Threading.Thread.Sleep(100)
             Application.DoEvents()
         End While
+        progress.Dispose()
     End Sub
 
     Public Sub StartProgress(ByVal tipInfo As String)
