@@ -55,10 +55,9 @@ Partial Public Class RevitElemParamClass
                         ' uses the "底部高程" value.
                         offSetDown = RevitVersionClass.GetElemParameter(elem, "底部高程")
                     Case BuiltInCategory.OST_StructuralFraming
-                        ' The bottom of a beam is taken as the Z of curve end 1, not the lower
-                        ' of the two ends. Example: an end Z of 10 ft gives 3048 mm.
-                        Dim beamCurve = GeometryGraphy.GetLocationCurve(elem)
-                        Return ChangeType(beamCurve.GetEndPoint(1).Z * 304.8)
+                        ' The bottom of a beam is the lowest Z of its geometry, as in 024's
+                        ' UpDownHeightClass.GetBotLevel.
+                        Return FuncIxreVik.UpDownHeightClass.GetBotLevel(doc, elem)
                     Case BuiltInCategory.OST_Doors, BuiltInCategory.OST_Windows
                         levelDown = elem.Parameter(BuiltInParameter.FAMILY_LEVEL_PARAM)
                         offSetDown = elem.Parameter(BuiltInParameter.INSTANCE_SILL_HEIGHT_PARAM)
