@@ -41,9 +41,9 @@ Public Class SelectFloorForm
         For Each vp As ViewPlan In elemList
             If vp Is Nothing OrElse vp.GenLevel Is Nothing Then
             ElseIf vp IsNot Nothing Then
-                ' Matched by level name from the hidden second column; the first plan view on that
+                ' Matched by level name from the hidden second column; the first floor plan view on that
                 ' level opens. Without a match the form still closes, without OK.
-                If DGVLevel.SelectedRows.Item(0).Cells(1).Value.ToString = vp.GenLevel.Name Then
+                If vp.ViewType = ViewType.FloorPlan AndAlso DGVLevel.SelectedRows.Item(0).Cells(1).Value.ToString = vp.GenLevel.Name Then
                     uiDoc.ActiveView = vp
                     DialogResult = Windows.Forms.DialogResult.OK
                     Exit For
@@ -146,7 +146,7 @@ Public Class SelectFloorForm
             For Each vp As ViewPlan In elemList
                 If vp Is Nothing OrElse vp.GenLevel Is Nothing Then
                 ElseIf vp IsNot Nothing Then
-                    If DGVLevel.Rows(currentIndex).Cells(1).Value.ToString = vp.GenLevel.Name Then
+                    If vp.ViewType = ViewType.FloorPlan AndAlso DGVLevel.Rows(currentIndex).Cells(1).Value.ToString = vp.GenLevel.Name Then
                         uiDoc.ActiveView = vp
                         DialogResult = Windows.Forms.DialogResult.OK
                         Exit For
