@@ -23,7 +23,7 @@ Public Class LogTextClass
         Dim fs As FileStream
         Dim existed As Boolean = File.Exists(logfile)
 
-        If File.Exists(logfile) Then
+        If existed Then
             fs = New FileStream(logfile, FileMode.Append, FileAccess.Write)
         Else
             fs = New FileStream(logfile, FileMode.Create, FileAccess.Write)
@@ -55,7 +55,7 @@ Public Class LogTextClass
         Dim fs As FileStream
         Dim existed As Boolean = File.Exists(logfile)
 
-        If File.Exists(logfile) Then
+        If existed Then
             fs = New FileStream(logfile, FileMode.Append, FileAccess.Write)
         Else
             fs = New FileStream(logfile, FileMode.Create, FileAccess.Write)

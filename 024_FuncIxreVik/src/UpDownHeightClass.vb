@@ -166,7 +166,8 @@ Partial Public Class UpDownHeightClass
             Next
         End If
 
-        ' With no vertices, maxZ and minZ keep the caller's values, which GetBotLevel starts at 0.
+        ' With no vertices, maxZ and minZ keep the caller's values, which GetBotLevel starts at 0
+        ' (for framing, at the lower end of its location curve).
         If lstVertex.Count > 0 Then
             maxZ = lstVertex(0).Z
             minZ = lstVertex(0).Z

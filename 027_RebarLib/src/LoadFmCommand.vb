@@ -449,9 +449,7 @@ Public Class LoadFmCommand
                     Next
                     tx.Commit()
                 Catch ex As Exception
-                    If tx.HasStarted() Then
-                        tx.RollBack()
-                    End If
+                    If tx.GetStatus() = TransactionStatus.Started Then tx.RollBack()
                     MsgBox("梁梁关系下生成钢筋关系，异常。")
                 End Try
 
@@ -484,9 +482,7 @@ Public Class LoadFmCommand
                         Next
                         tx.Commit()
                     Catch ex As Exception
-                        If tx.HasStarted() Then
-                            tx.RollBack()
-                        End If
+                        If tx.GetStatus() = TransactionStatus.Started Then tx.RollBack()
                         MsgBox("梁梁关系下生成钢筋关系，异常。")
                     End Try
                 End If

@@ -211,7 +211,7 @@ Public Class Revit_Rebar_Result_Wpf
         dialog.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
 
         WindowsFormsHost1.Child = dialog
-        If oldDialog IsNot Nothing AndAlso oldDialog IsNot dialog Then oldDialog.Dispose()
+        If oldDialog IsNot Nothing Then oldDialog.Dispose()
         Return True
     End Function
 

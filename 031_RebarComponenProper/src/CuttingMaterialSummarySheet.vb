@@ -6,13 +6,13 @@ Public Class CuttingMaterialSummarySheet
         bds = ReadData()
         grdCuttingMaterialSummarySheet.DataSource = bds
     End Sub
+    Private Shared ReadOnly StoredFields() As String = {"specification", "cuttingmateriallength", "cuttingmaterialrootnumber", "restmaterialrootnumber", "actualamount", "calculation"}
     ''' <summary>
     ''' Parses the stored text into rows: terms are separated by ";", fields by ",", and each field
     ''' is "name:value", or a bare value named by its position (StoredFields). The name is looked up
     ''' in the lower-cased property map, so an unknown name throws KeyNotFoundException. Serial
     ''' numbers come from term position, starting at 1.
     ''' </summary>
-    Private Shared ReadOnly StoredFields() As String = {"specification", "cuttingmateriallength", "cuttingmaterialrootnumber", "restmaterialrootnumber", "actualamount", "calculation"}
     Public Function ReadData() As List(Of BoundData)
         Dim data As String = GetModifyData()
         If String.IsNullOrEmpty(data) Then

@@ -156,11 +156,7 @@ Public Class NewDjtEventHandler
                     ElseIf IsEdit Then
                         EditDj()
                     Else
-                        Try
-                            ChooseDj(flag, eleIdList)
-                        Catch ex As Exception
-                            Throw
-                        End Try
+                        ChooseDj(flag, eleIdList)
                     End If
                 Catch ex As Exception
                     If myTrans.GetStatus() = TransactionStatus.Started Then myTrans.RollBack()
@@ -675,8 +671,8 @@ Public Class NewDjtEventHandler
         If str.Contains(beam.Id.ToString) Then
             Dim gjstlist = str.Split(";"c).ToList
             For Each itme In gjstlist
-                If itme.Split(","c).Contains(beam.Id.ToString) Then
-                    Dim cl = itme.Split(","c).ToList
+                Dim cl = itme.Split(","c).ToList
+                If cl.Contains(beam.Id.ToString) Then
                     If cl.Count > 1 AndAlso Not cl(1) Is Nothing AndAlso cl(1) <> "" AndAlso IsNumeric(cl(1)) Then
                         Dim eleAccessLadder As Element = m_doc.GetElement(New ElementId(CInt(cl(1))))
                         If eleAccessLadder IsNot Nothing Then
