@@ -20,10 +20,9 @@ Partial Public Class RebarInfoCopy
     ''' <param name="args"></param>
     Sub DoDataMerging(app As Autodesk.Revit.UI.UIApplication, args() As Object)
 
-        ' Both flags are read from the first argument, so the span step and the rebar step are
-        ' both decided by args(0).
+        ' The span step is decided by args(0) and the rebar step by args(1).
         Dim IsExcelImport As Boolean = CType(args(0), Boolean)
-        Dim IsDone = CType(args(0), Boolean)
+        Dim IsDone = CType(args(1), Boolean)
 
         If IsExcelImport Then
             ' The span settings run before the rebar copy so that an error left in ErrorText by
@@ -123,14 +122,20 @@ Partial Public Class RebarInfoCopy
                 linkDocument = app.OpenDocumentFile(rvtDir)
                 RevitClass.IsOpenDoc = False
             Catch ex As Exception
-                ' If the control file cannot be opened, nothing is written and no message is
-                ' shown.
+                ' If the control file cannot be opened, nothing is written and the error is
+                ' reported the same way as a missing control file.
+                If CheckBox_LKHB.Checked = True And CheckBox_GJHB.Checked = False Then
+                    SingleProgress.Close()
+                    MsgBox(ex.Message, vbOKOnly, "Revit")
+                Else
+                    ErrorText = ex.Message
+                End If
                 Exit Sub
             End Try
             Dim trans1 As New Transaction(doc, "复制联控构件信息")
             Try
                 ' One transaction covers all elements, so a failure on any element rolls back
-                ' every property already set and the error is not reported.
+                ' every property already set and the error is reported.
                 trans1.Start()
                 For Each id1 As ElementId In AllElementIds
                     ' Elements are matched by the same ElementId in both documents; ids with no
@@ -154,6 +159,13 @@ Partial Public Class RebarInfoCopy
                 trans1.Commit()
             Catch ex As Exception
                 trans1.RollBack()
+                If CheckBox_LKHB.Checked = True And CheckBox_GJHB.Checked = False Then
+                    SingleProgress.Close()
+                    MsgBox(ex.Message, vbOKOnly, "Revit")
+                Else
+                    ErrorText = ex.Message
+                End If
+                Exit Sub
             End Try
             ' The completion message and closing only happen in link-control-only mode, so in
             ' combined mode the form stays open for the rebar step.
