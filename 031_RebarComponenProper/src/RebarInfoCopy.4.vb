@@ -90,7 +90,7 @@ Partial Public Class RebarInfoCopy
             Dim label As String = dr(1).ToString
             Dim skstype As String = dr(2).ToString
             If Not DefalueGjzsTableIdDic.ContainsKey(sourceId) Then DefalueGjzsTableIdDic.Add(sourceId, id)
-            sSQL = "insert into DefalueGjzsTable (idd,label,SkStall) values(" + id + "," + label + "," + skstype + ")"
+            sSQL = "insert into DefalueGjzsTable (idd,label,SkStall) values(" + id + ",'" + label.Replace("'", "''") + "'," + skstype + ")"
             g_db.ExecSQLPara(sSQL, True, "", CommandType.Text)
             id += 1
         Next
@@ -108,12 +108,12 @@ Partial Public Class RebarInfoCopy
                 source = DefalueGjzsTableIdDic(source)
                 Dim value As String = ""
                 For i As Integer = 1 To dr.ItemArray.Length - 1
-                    value += "" + dr(i).ToString + ","
+                    value += "" + If(i = 1, source, dr(i).ToString) + ","
                 Next
                 If value IsNot Nothing AndAlso value <> "" Then
                     value = value.TrimEnd(",")
                 End If
-                value = "" + source + "," + value
+                value = "" + dr(0).ToString + "," + value
                 sSQL = "insert into " + tableName + " values(" + value + ")"
                 g_db.ExecSQLPara(sSQL, True, "", CommandType.Text)
             Next
@@ -274,7 +274,13 @@ Partial Public Class RebarInfoCopy
                 If Not ins_cpt_itemDic.ContainsKey(id) Then
                     ins_cpt_itemDic.Add(id, CStr(new_insertid))
                 End If
-                sSQL = "insert into ins_cpt_item values (" + CStr(new_insertid) + "," + siteid + "," + newcptid + "," + seat_pt_x + ")"
+                g_db.SqlParameters.Clear()
+                Dim restValues As String = ""
+                For k As Integer = 3 To dr.ItemArray.Length - 1
+                    restValues += ",?"
+                    g_db.SqlParameters.Add(dr(k))
+                Next
+                sSQL = "insert into ins_cpt_item values (" + CStr(new_insertid) + "," + siteid + "," + newcptid + restValues + ")"
                 g_db.ExecSQLPara(sSQL, True, "", CommandType.Text)
             End If
             new_insertid += 1
@@ -313,7 +319,7 @@ Partial Public Class RebarInfoCopy
                 ins_cpt_itemid = ins_cpt_itemDic(ins_cpt_itemid)
             End If
 
-            sSQL = "insert into ins_cpt_item_rebar_property values (" + ins_cpt_itemid + "," + new_insertid + "," + labelid + "," + valueofid + "," + valuetype + ")"
+            sSQL = "insert into ins_cpt_item_rebar_property values (" + ins_cpt_itemid + "," + new_insertid + ",'" + labelid.Replace("'", "''") + "'," + valueofid + "," + valuetype + ")"
 
 
             g_db.ExecSQLPara(sSQL, True, "", CommandType.Text)
