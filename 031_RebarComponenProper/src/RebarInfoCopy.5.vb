@@ -43,7 +43,7 @@ Partial Public Class RebarInfoCopy
                 Dim isUserChangeInfo As String = dataRow("isUserChangeInfo").ToString()
                 Dim isAutoChangeName As String = dataRow("isAutoChangeName").ToString()
                 Dim return_id As String = dataRow("return_id").ToString()
-                Dim sql = "insert into gj_ins_gjzs_cj(insert_cjzs_id,user_cj_id,gj_ins_gjzs_id,cjxh,gjdh,gllx,gjmc,haveCj,isUserChangeInfo,isAutoChangeName,return_id) values(" & id & "," & user_cj_id & "," & gj_ins_gjzs_id & "," & cjxh & "," & gjdh & "," & gllx & "," & gjmc & "," & haveCj & "," & isUserChangeInfo & "," & isAutoChangeName & "," & return_id & ")"
+                Dim sql = "insert into gj_ins_gjzs_cj(insert_cjzs_id,user_cj_id,gj_ins_gjzs_id,cjxh,gjdh,gllx,gjmc,isHaveCj,isUserChangeInfo,isAutoChangeName,return_id) values(" & id & "," & QuoteSqlValue(user_cj_id) & "," & QuoteSqlValue(gj_ins_gjzs_id) & "," & QuoteSqlValue(cjxh) & "," & QuoteSqlValue(gjdh) & "," & QuoteSqlValue(gllx) & "," & QuoteSqlValue(gjmc) & "," & QuoteSqlValue(haveCj) & "," & QuoteSqlValue(isUserChangeInfo) & "," & QuoteSqlValue(isAutoChangeName) & "," & QuoteSqlValue(return_id) & ")"
                 g_db.ExecSQLPara(sql, True, "", CommandType.Text)
             Next
 
@@ -74,7 +74,7 @@ Partial Public Class RebarInfoCopy
                 Dim gjdh As String = dataRow("gjdh").ToString()
                 Dim gjxh As String = dataRow("gjxh").ToString()
                 Dim isHaveAnyCj As String = dataRow("isHaveAnyCj").ToString()
-                Dim sql = "insert into gj_ins_gjzs_gj(insert_cjzs_id,gjuser,gjdh,gjxh,isHaveAnyCj) values(" & id & "," & gjuser & "," & gjdh & "," & gjxh & "," & isHaveAnyCj & ")"
+                Dim sql = "insert into gj_ins_gjzs_gj(insert_cjzs_id,gjuser,gjdh,gjxh,isHaveAnyCj) values(" & id & "," & QuoteSqlValue(gjuser) & "," & QuoteSqlValue(gjdh) & "," & QuoteSqlValue(gjxh) & "," & QuoteSqlValue(isHaveAnyCj) & ")"
                 g_db.ExecSQLPara(sql, True, "", CommandType.Text)
             Next
 
@@ -119,13 +119,13 @@ Partial Public Class RebarInfoCopy
                 End If
                 rebar_property_id = ins_cpt_itemDic.Item(rebar_property_id)
                 If Not havedelete.Contains(rebar_property_id) Then
-                    g_db.ExecSQLPara("DELETE  from  " & tableName & " where rebar_property_id = " & rebar_property_id & ")", True, "", CommandType.Text)
+                    g_db.ExecSQLPara("DELETE  from  " & tableName & " where rebar_property_id = " & rebar_property_id, True, "", CommandType.Text)
                 End If
                 havedelete.Add(rebar_property_id)
                 Dim type_property As String = dataRow("type_property").ToString()
                 Dim parameter_value As String = dataRow("parameter_value").ToString()
                 Dim parameter_type_value As String = dataRow("parameter_type_value").ToString()
-                stringsql = "insert into " & tableName & "(rebar_property_id,type_property,parameter_value,parameter_type_value) values(" & rebar_property_id & "," & type_property & "," & parameter_value & "," & parameter_type_value & ")"
+                stringsql = "insert into " & tableName & "(rebar_property_id,type_property,parameter_value,parameter_type_value) values(" & rebar_property_id & "," & QuoteSqlValue(type_property) & "," & QuoteSqlValue(parameter_value) & "," & QuoteSqlValue(parameter_type_value) & ")"
                 g_db.ExecSQLPara(stringsql, True, "", CommandType.Text)
 
             Next
@@ -242,7 +242,7 @@ Partial Public Class RebarInfoCopy
         Next
         For Each pair In dic
             Dim gir_itemId As String = pair.Key
-            stringsql = "delete  from  gj_ins_beam_gjzs_base_edit where cpt_itemId = " & gir_itemId & ")"
+            stringsql = "delete  from  gj_ins_beam_gjzs_base_edit where cpt_itemId = " & gir_itemId
             g_db.ExecSQLPara(stringsql, True, "", CommandType.Text)
             For Each datarow2 As DataRow In pair.Value
                 Dim uid As String = datarow2("uid")
@@ -258,9 +258,9 @@ Partial Public Class RebarInfoCopy
                 stringsql = "insert into gj_ins_beam_gjzs_base_edit values("
                 For index = 1 To datarow2.ItemArray.Length - 1
                     If index = 21 Then
-                        stringsql += "," & NewOrEdit & ","
+                        stringsql += QuoteSqlValue(NewOrEdit) & ","
                     Else
-                        stringsql += "," & datarow2(index).ToString() & ","
+                        stringsql += QuoteSqlValue(datarow2(index).ToString()) & ","
                     End If
                 Next
                 stringsql = stringsql.TrimEnd(",") + ")"
@@ -268,4 +268,9 @@ Partial Public Class RebarInfoCopy
             Next
         Next
     End Sub
+
+    Private Shared Function QuoteSqlValue(value As String) As String
+        If String.IsNullOrEmpty(value) Then Return "NULL"
+        Return "'" & value.Replace("'", "''") & "'"
+    End Function
 End Class
