@@ -20,8 +20,14 @@ Partial Public Class RebarInfoCopy
         If ds IsNot Nothing AndAlso ds.Tables.Count > 0 Then
 
 
+            Dim clearedWallIds As New List(Of String)
             For Each row As DataRow In ds.Tables(0).Rows
 
+                Dim wallId As String = row.Item("diaphragmwallid").ToString
+                If Not clearedWallIds.Contains(wallId) Then
+                    ExecSQLWithParameters("DELETE from tbl_wallhole WHERE diaphragmwallid = ?", wallId)
+                    clearedWallIds.Add(wallId)
+                End If
                 Dim wallName As String = row.Item("name").ToString
                 Dim belevation As String = row.Item("belevation").ToString
                 Dim wallHeight As String = row.Item("height").ToString
@@ -37,9 +43,10 @@ Partial Public Class RebarInfoCopy
                 Dim plan As String = row.Item("plan").ToString
 
 
-                Sql = "INSERT INTO tbl_wallhole(name,belevation,height,location,QK,GD,DX,locationangle,sx,sy,ex,ey,plan) VALUES(?,?,?,?,?,?,?,?,?,?,?,?,?)"
+                Sql = "INSERT INTO tbl_wallhole(diaphragmwallid,name,belevation,height,location,QK,GD,DX,locationangle,sx,sy,ex,ey,plan) VALUES(?,?,?,?,?,?,?,?,?,?,?,?,?,?)"
 
                 SqlDbOperating.SqlPublicModule.g_db.SqlParameters.Clear()
+                SqlDbOperating.SqlPublicModule.g_db.SqlParameters.Add(wallId, Nothing, Nothing, Nothing)
                 SqlDbOperating.SqlPublicModule.g_db.SqlParameters.Add(wallName, Nothing, Nothing, Nothing)
                 SqlDbOperating.SqlPublicModule.g_db.SqlParameters.Add(belevation, Nothing, Nothing, Nothing)
                 SqlDbOperating.SqlPublicModule.g_db.SqlParameters.Add(wallHeight, Nothing, Nothing, Nothing)
@@ -85,7 +92,7 @@ Partial Public Class RebarInfoCopy
 
 
         '查询之前地下室墙的数据
-        Sql = "SELECT * from tbl_Diaphragmwall_specialSPF WHERE diaphragmwallid=" & UnderWallId
+        Sql = "SELECT * from tbl_Diaphragmwall_specialSPF WHERE diaphragmwallid='" & UnderWallId & "'"
         Dim ds As New DataSet
         temp_db.QueryInterfacePara(Sql, ds, "")
         If ds.Tables(0).Rows.Count = 0 OrElse ds.Tables(0).Rows Is Nothing Then Exit Sub
@@ -115,7 +122,7 @@ Partial Public Class RebarInfoCopy
 
 
         '查询之前地下室墙的数据
-        Sql = "SELECT * from tbl_Diaphragmwall_axisOffset WHERE diaphragmwallid=" & UnderWallId
+        Sql = "SELECT * from tbl_Diaphragmwall_axisOffset WHERE diaphragmwallid='" & UnderWallId & "'"
         Dim ds As New DataSet
         temp_db.QueryInterfacePara(Sql, ds, "")
         If ds.Tables(0).Rows.Count = 0 OrElse ds.Tables(0).Rows Is Nothing Then Exit Sub
@@ -144,7 +151,7 @@ Partial Public Class RebarInfoCopy
 
 
         '查询之前地下室墙的数据
-        Sql = "SELECT * from tbl_Diaphragmwall_Tunnel WHERE diaphragmwallid=" & UnderWallId
+        Sql = "SELECT * from tbl_Diaphragmwall_Tunnel WHERE diaphragmwallid='" & UnderWallId & "'"
         Dim ds As New DataSet
         temp_db.QueryInterfacePara(Sql, ds, "")
         If ds.Tables(0).Rows.Count = 0 OrElse ds.Tables(0).Rows Is Nothing Then Exit Sub
@@ -152,8 +159,8 @@ Partial Public Class RebarInfoCopy
         For i As Integer = 0 To ds.Tables(0).Rows.Count - 1
 
             Dim row As DataRow = ds.Tables(0).Rows(i)
-            Dim lmsname As String = row.Item("spftype").ToString
-            Dim lmswidth As String = row.Item("spfheight").ToString
+            Dim lmsname As String = row.Item("lmsname").ToString
+            Dim lmswidth As String = row.Item("lmswidth").ToString
             Dim fbjwidth As String = row.Item("fbjwidth").ToString
             Dim lmsheight As String = row.Item("lmsheight").ToString
 
@@ -172,7 +179,7 @@ Partial Public Class RebarInfoCopy
 
 
         '查询之前地下室墙的数据
-        Sql = "SELECT * from tbl_Diaphragmwall_TrussRebar WHERE diaphragmwallid=" & UnderWallId
+        Sql = "SELECT * from tbl_Diaphragmwall_TrussRebar WHERE diaphragmwallid='" & UnderWallId & "'"
         Dim ds As New DataSet
         temp_db.QueryInterfacePara(Sql, ds, "")
         If ds.Tables(0).Rows.Count = 0 OrElse ds.Tables(0).Rows Is Nothing Then Exit Sub
@@ -205,7 +212,7 @@ Partial Public Class RebarInfoCopy
         ExecSQLWithParameters(Sql, UnderWallId)
 
         '查询之前地下室墙的数据
-        Sql = "SELECT * from tbl_Diaphragmwall_Depth WHERE diaphragmwallid=" & UnderWallId
+        Sql = "SELECT * from tbl_Diaphragmwall_Depth WHERE diaphragmwallid='" & UnderWallId & "'"
         Dim ds As New DataSet
         temp_db.QueryInterfacePara(Sql, ds, "")
         If ds.Tables(0).Rows.Count = 0 OrElse ds.Tables(0).Rows Is Nothing Then Exit Sub
@@ -232,7 +239,7 @@ Partial Public Class RebarInfoCopy
 
 
         '查询之前地下室墙的数据
-        Sql = "SELECT * from tbl_Diaphragmwall_othertrussrebar WHERE diaphragmwallid=" & UnderWallId
+        Sql = "SELECT * from tbl_Diaphragmwall_othertrussrebar WHERE diaphragmwallid='" & UnderWallId & "'"
         Dim ds As New DataSet
         temp_db.QueryInterfacePara(Sql, ds, "")
         If ds.Tables(0).Rows.Count = 0 OrElse ds.Tables(0).Rows Is Nothing Then Exit Sub
@@ -264,7 +271,7 @@ Partial Public Class RebarInfoCopy
 
 
         '查询之前地下室墙的数据
-        Sql = "SELECT * from tbl_diaphragmwall_report_result WHERE diaphragmwallid=" & UnderWallId
+        Sql = "SELECT * from tbl_diaphragmwall_report_result WHERE diaphragmwallid='" & UnderWallId & "'"
         Dim ds As New DataSet
         temp_db.QueryInterfacePara(Sql, ds, "")
         Dim id As String = CStr(SqlDbOperating.DBOperationClass.GetTableNextID("tbl_diaphragmwall_report_result"))
