@@ -138,7 +138,7 @@ Partial Public Class RebarInfoCopy
                 For Each row As DataRow In table1.Tables(0).Rows
                     strsql1 = "delete from BD_GjType where forderid=-12 and Id=@0"
                     g_db.SqlParameters.Clear()
-                    g_db.SqlParameters.Add(-1 * CInt(row("Id").ToString))
+                    g_db.SqlParameters.Add(CInt(row("Id").ToString))
                     g_db.ExecSQLPara(strsql1, True)
                 Next
             End If
@@ -184,7 +184,7 @@ Partial Public Class RebarInfoCopy
                     '这里还有参数
                     strsql1 = "select * from BD_GjSteelProperty where forderid=@0"
                     temp_db.SqlParameters.Clear()
-                    temp_db.SqlParameters.Add(-1 * Id)
+                    temp_db.SqlParameters.Add(-1 * CInt(row("Id").ToString))
                     Dim theTableDataSet1 As New DataSet
                     temp_db.QueryInterfacePara(strsql1, theTableDataSet1)
                     Dim id1 = DBOperationClass.GetTableNextID("BD_GjSteelProperty")
@@ -201,6 +201,7 @@ Partial Public Class RebarInfoCopy
                             g_db.SqlParameters.Add(Fno)
                             g_db.SqlParameters.Add(FName1)
                             g_db.ExecSQLPara(strsql1, True)
+                            id1 = id1 + 1
                         Next
                     End If
                     Id = Id + 1
@@ -293,7 +294,7 @@ Partial Public Class RebarInfoCopy
             Dim attName = row("Att_Name").ToString
             Dim attValue = row("Att_Value").ToString
             Dim attrType = row("Att_Type").ToString
-            Dim xnewId As String = ""
+            Dim xnewId As String = dataId
             ' Rows whose PX or steel property was not copied are skipped.
             If stpType = "BD_RebarGJTY_PX" Then
                 If pxIdMappingDic.ContainsKey(dataId) Then
