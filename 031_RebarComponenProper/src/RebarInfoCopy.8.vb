@@ -145,7 +145,7 @@ Partial Public Class RebarInfoCopy
         If String.IsNullOrEmpty(rangeView) Then
             Return rangeView
         End If
-        ' A value with no comma is returned unchanged without a lookup. Items are mapped one
+        ' A value with no comma is looked up as a single item. Items are mapped one
         ' by one and unknown items kept, e.g. "3,7" with {3→12} gives "12,7".
         If rangeView.Contains(",") Then
             Dim views = rangeView.Split(","c)
@@ -167,6 +167,9 @@ Partial Public Class RebarInfoCopy
 
             Return newRangeView
         Else
+            If pxIdMappingDic.ContainsKey(rangeView) Then
+                Return pxIdMappingDic(rangeView)
+            End If
             Return rangeView
         End If
 
@@ -288,9 +291,12 @@ Partial Public Class RebarInfoCopy
                 doc2 = app.OpenDocumentFile(DesignTreeView_Selected_Path)
             Catch ex As Exception
                 MarqueeTimeProgress.close()
+                RevitClass.IsOpenDoc = False
+                MsgBox(ex.Message, vbOKOnly, "提示")
                 Exit Sub
             End Try
 
+            Dim copyError As String = Nothing
             Dim ts = New Transaction(doc, "复制钢筋属性与梁跨信息")
             ' All five span parameters for all elements are set in one transaction; any
             ' exception rolls back every element.
@@ -320,11 +326,14 @@ Partial Public Class RebarInfoCopy
                 ts.Commit()
             Catch ex As Exception
                 ts.RollBack()
+                copyError = ex.Message
             End Try
             MarqueeTimeProgress.close()
-            ' The message and closing of the form happen only when span copying is the sole
+            ' The success message and closing of the form happen only when span copying is the sole
             ' option; with both options checked the path error goes to ErrorText instead.
-            If CheckBox_LKHB.Checked = True And CheckBox_GJHB.Checked = False Then
+            If copyError IsNot Nothing Then
+                MsgBox(copyError, vbOKOnly, "提示")
+            ElseIf CheckBox_LKHB.Checked = True And CheckBox_GJHB.Checked = False Then
                 Dim TimeInfo = MarqueeTimeProgress.GetNumTime()
                 MsgBox("复制梁跨信息成功" + TimeInfo, vbOKOnly, "提示")
                 Me.Close()
