@@ -137,10 +137,14 @@ Public Class RebarJointForm
         t1.Commit()
     End Sub
     Private Sub CreateLabel()
-        Dim tran = New Transaction(m_doc, "放置标注")
-        tran.Start()
-        labelElement = m_doc.Create.NewFamilyInstance(projectPoint, labelType, StructuralType.UnknownFraming)
-        tran.Commit()
+        Using tran = New Transaction(m_doc, "放置标注")
+            tran.Start()
+            If labelElement IsNot Nothing AndAlso labelElement.IsValidObject Then
+                m_doc.Delete(labelElement.Id)
+            End If
+            labelElement = m_doc.Create.NewFamilyInstance(projectPoint, labelType, StructuralType.UnknownFraming)
+            tran.Commit()
+        End Using
     End Sub
     Private Sub CreateNewRebar()
         Dim wds() As String = Nothing
@@ -150,6 +154,9 @@ Public Class RebarJointForm
         tran.Start()
         If selectionMode = 0 Then
             wds = TextBox1.Text.Split(",")
+            If labelElement IsNot Nothing AndAlso labelElement.IsValidObject Then
+                m_doc.Delete(labelElement.Id)
+            End If
 
         Else
             ReDim wds(0)
@@ -193,7 +200,9 @@ Public Class RebarJointForm
                 For Each wd As String In wds
                     Dim listResidualCurve = New List(Of Autodesk.Revit.DB.Curve)
                     BreakRebarCurve(listCurve1, wd, listResidualCurve, listCurve1)
-                    listRebarCurve.Add(listResidualCurve)
+                    If listResidualCurve.Count > 0 Then
+                        listRebarCurve.Add(listResidualCurve)
+                    End If
                 Next
                 If listCurve1.Count > 0 Then
                     listRebarCurve.Add(listCurve1)
@@ -226,7 +235,7 @@ Public Class RebarJointForm
                                         If Not rebarData.StartHook Is Nothing Then
 
                                             p.Set(rebarData.StartHook.Id)
-                                            reba.SetHookOrientation(0, RebarHookOrientation.Left)
+                                            reba.SetHookOrientation(0, rebarData.StartHookOrientation)
                                         End If
                                     End If
                                 End If
@@ -235,7 +244,7 @@ Public Class RebarJointForm
                                         If Not rebarData.EndHook Is Nothing Then
 
                                             p.Set(rebarData.EndHook.Id)
-                                            reba.SetHookOrientation(1, RebarHookOrientation.Left)
+                                            reba.SetHookOrientation(1, rebarData.EndHookOrientation)
                                         End If
                                     End If
                                 End If
@@ -290,6 +299,7 @@ Public Class RebarJointForm
                 If dic.ContainsKey(rebarData.ZJ) Then
                     fsId = dic(rebarData.ZJ)
                 Else
+                    m_doc.Delete(oldRebar.Id)
                     Continue For
                 End If
                 ' A coupler goes at end 1 of every piece except the last, where that end meets the
@@ -326,16 +336,22 @@ Public Class RebarJointForm
 
             ' length is reduced by every whole curve before the cut, so in the else branch it is
             ' local to curve l.
-            If length > l.Length * 304.8 Then
+            If length >= Math.Round(l.Length * 304.8, 3) Then
                 length = length - l.Length * 304.8
                 listCurve.Add(l)
+                ' A cut on the end of this curve leaves the curves after it whole.
+                If length <= 0 Then Exit For
             Else
                 ' Normalized parameter. For example, 500 mm on a 2000 mm curve gives 0.25. Both
-                ' sides of the cut are rebuilt as straight lines.
-                Dim point1 As XYZ = l.Evaluate(length / (l.Length * 304.8), True)
-                listCurve.Add(Autodesk.Revit.DB.Line.CreateBound(l.GetEndPoint(0), point1))
+                ' sides of the cut keep the shape of the original curve.
+                Dim cutParam As Double = l.ComputeRawParameter(length / (l.Length * 304.8))
+                Dim firstPart As Curve = l.Clone()
+                firstPart.MakeBound(l.GetEndParameter(0), cutParam)
+                listCurve.Add(firstPart)
 
-                listResidualCurve.Add(Autodesk.Revit.DB.Line.CreateBound(point1, l.GetEndPoint(1)))
+                Dim secondPart As Curve = l.Clone()
+                secondPart.MakeBound(cutParam, l.GetEndParameter(1))
+                listResidualCurve.Add(secondPart)
                 Exit For
             End If
         Next
