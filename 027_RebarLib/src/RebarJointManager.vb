@@ -56,8 +56,11 @@ Public Class RebarJointManager
                 RebarCreateClass.CreateReBarByCurve(rvtdata.ExtendTypeName, rvtdata.Host, rvtdata.BarType, curvelist, rvtdata.Normal, rvtdata.RebarStyle, leftHook, rightHook, rvtdata.StartHookOrientation, rvtdata.EndHookOrientation, True, True, Nothing)
             Next
         Catch ex As Exception
+            tran.RollBack()
         Finally
-            tran.Commit()
+            If tran.GetStatus() = TransactionStatus.Started Then
+                tran.Commit()
+            End If
         End Try
     End Sub
     Private Sub CreateModelLine(app As UIApplication, args() As Object)
@@ -85,11 +88,15 @@ Public Class RebarJointManager
             ' compare with DCCD.
             Dim m_DCurveLength As Double = m_oneBar.Length * 304.8
             Dim PT0 As XYZ = m_oneBar.GetEndPoint(0)
-            ' A curve that reaches the piece length is split; a shorter one is appended whole to
-            ' the current piece.
+            ' A line that reaches the piece length is split, and any other curve that reaches it
+            ' ends the piece whole; a shorter one is appended whole to the current piece.
             If breakLength + m_DCurveLength >= DCCD Then
                 If TypeOf m_oneBar Is Line Then
                     BreakLine(TryCast(m_oneBar, Line), DCCD, breakLength, reCurveList)
+                Else
+                    reCurveList(reCurveList.Count - 1).Add(m_oneBar)
+                    reCurveList.Add(New List(Of Curve)())
+                    breakLength = 0.0
                 End If
             Else
                 reCurveList(reCurveList.Count - 1).Add(m_oneBar)
