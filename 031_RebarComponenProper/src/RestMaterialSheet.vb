@@ -26,10 +26,10 @@ Public Class RestMaterialSheet
             End Get
             Set(value As String)
                 ' The value is upper-cased before checking, so "c12" is stored as "C12".
-                value = value.ToUpper()
+                If String.IsNullOrEmpty(value) = False Then value = value.ToUpper()
                 ' A rejected value leaves the previous value in place; the grid cell reverts to
-                ' it.
-                If IsCorrectSpecification(value) = True Then
+                ' it. A blank value is accepted so a cell can be cleared.
+                If String.IsNullOrEmpty(value) OrElse IsCorrectSpecification(value) = True Then
                     _specification = value
                 End If
 
@@ -144,7 +144,7 @@ Public Class RestMaterialSheet
                 Dim kvStr() As String = proStrs(index2).Split(":")
                 Dim propName As String = kvStr(0)
                 Dim propValue As String = kvStr(1)
-                ' The name must equal a property name in lower case, or the lookup throws.
+                ' The name must be a field label or a property name in lower case, or the lookup throws.
                 Dim proInfo = props(propName)
                 ' This goes through the property setters, so validation and its message boxes also
                 ' run while loading.
@@ -188,7 +188,7 @@ Public Class RestMaterialSheet
             bds.ForEach(Sub(x)
                             ' Values are not escaped, so a ";", "," or ":" typed in a cell splits
                             ' differently when read back.
-                            data &= $"规格:{x.Specification},余料长度:{x.RestMaterialLength},余料根数:{x.RestMaterialRootNumber},圆燕尾梁扣切料根数:{x.RestMaterialRootNumber},扣切料根数:{x.DeductCuttingMaterialRootNumber},剩余的余料根数:{x.SurplusRestMaterialRootNumber},备注:{x.Note};"
+                            data &= $"规格:{x.Specification},余料长度:{x.RestMaterialLength},余料根数:{x.RestMaterialRootNumber},圆燕尾梁扣切料根数:{x.DeductCuttingMaterialRootNumber},剩余的余料根数:{x.SurplusRestMaterialRootNumber},备注:{x.Note};"
                         End Sub)
             SqlRebarData.Updata_RebarIncomingMaterialsReport(RestMaterialSheetName, data)
         End If
@@ -204,6 +204,14 @@ Public Class RestMaterialSheet
             ' Keys are lower-cased, so two properties differing only in case would make Add throw.
             dic.Add(proInfo.Name.ToLower, proInfo)
         Next
+        ' Field labels used in the stored text.
+        dic.Add("规格", dic("specification"))
+        dic.Add("余料长度", dic("restmateriallength"))
+        dic.Add("余料根数", dic("restmaterialrootnumber"))
+        dic.Add("圆燕尾梁扣切料根数", dic("deductcuttingmaterialrootnumber"))
+        dic.Add("扣切料根数", dic("deductcuttingmaterialrootnumber"))
+        dic.Add("剩余的余料根数", dic("surplusrestmaterialrootnumber"))
+        dic.Add("备注", dic("note"))
         Return dic
     End Function
 
