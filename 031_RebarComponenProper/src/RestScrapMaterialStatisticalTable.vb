@@ -70,7 +70,7 @@ Public Class RestScrapMaterialStatisticalTable
                         ' Each row becomes one record, for example
                         ' "Specification:HRB400,RawMaterialLength:9000,…,Note:x;". ReadData looks
                         ' keys up by name, so their order here does not matter.
-                        modifyData &= $"Specification:{x.Specification},RawMaterialLength:{x.RawMaterialLength},IncomingMaterialRootNumber:{x.IncomingMaterialRootNumber},TotalWeight:{x.TotalWeight},FinishedProductUtilizationRate:{x.FinishedProductUtilizationRate},RestMaterialRate:{x.RestMaterialRate},Note:{x.Note};"
+                        modifyData &= $"Specification:{x.Specification},RawMaterialLength:{x.RawMaterialLength},IncomingMaterialRootNumber:{x.IncomingMaterialRootNumber},TotalWeight:{x.TotalWeight},FinishedProductUtilizationRate:{x.FinishedProductUtilizationRate},RestMaterialRate:{x.RestMaterialRate},ScrapMaterialRate:{x.ScrapMaterialRate},Note:{x.Note};"
                     End Sub)
         SqlRebarData.Updata_RebarIncomingMaterialsReport(ProductComponentName.进料明细表, modifyData)
     End Sub
