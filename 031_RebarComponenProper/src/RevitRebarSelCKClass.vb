@@ -118,11 +118,11 @@ Public Class RevitRebarSelCKClass
     Private Function GetSqlStr(ByVal listHost As List(Of Element), Optional ByRef whereStr As String = "") As Boolean
         Dim seperator() As Char = New Char() {","c, ";"c}
         Dim selIdText As String = ""  '选中构件的id信息
+        Dim seenIds As New HashSet(Of String)
 
         For i As Integer = 0 To listHost.Count - 1
-            ' Skips an element whose id text already appears anywhere in the accumulated list,
-            ' as a substring.
-            If selIdText.Contains(listHost(i).Id.ToString) Then
+            ' Skips an element whose id has already been handled.
+            If Not seenIds.Add(listHost(i).Id.ToString) Then
                 Continue For
             End If
 
@@ -148,7 +148,7 @@ Public Class RevitRebarSelCKClass
                     End If
                     managementIdText += "'" & managementIdList(index) & "',"
                 Next
-                componentId = managementIdText.TrimEnd(","c)
+                componentId = If(managementIdText Is Nothing, "'" & listHost(i).Id.ToString & "'", managementIdText.TrimEnd(","c))
             End If
             If componentId IsNot Nothing Then
                 componentId = componentId.TrimEnd(","c)
@@ -199,7 +199,7 @@ Public Class RevitRebarSelCKClass
 
             ' The level id is also added, so 工程编号 can match either the level's 编号 or its
             ' element id.
-            If Not level Is Nothing AndAlso level.IsValidObject AndAlso levelId.Contains(level.Id.ToString) = False Then
+            If Not level Is Nothing AndAlso level.IsValidObject AndAlso levelId.Contains("'" + level.Id.ToString + "',") = False Then
                 levelId = levelId + "'" + level.Id.ToString + "',"
             End If
 
