@@ -63,21 +63,28 @@ Public Class UpdateGirderDj
                         End If
                     Next
                 Else
-                    ParentJDId = GetPropertyValue(girderGroup, "ParentJDId", m_doc) '父构件梁Id
+                    Dim ParentJDIdStr As String = GetPropertyValue(girderGroup, "ParentJDId", m_doc) '父构件梁Id
                     TypeMark = GetPropertyValue(girderGroup, "TypeMark", m_doc)     '连接信息
-                    Dim ZTEle As Element = m_doc.GetElement(New ElementId(ParentJDId))
+                    Dim ZTEle As Element = Nothing
+                    If ParentJDIdStr IsNot Nothing AndAlso ParentJDIdStr <> "" AndAlso IsNumeric(ParentJDIdStr) Then
+                        ParentJDId = CInt(ParentJDIdStr)
+                        ZTEle = m_doc.GetElement(New ElementId(ParentJDId))
+                    End If
+                    If ZTEle IsNot Nothing Then
                     Try
                         Dim ztconid As String = GetPropertyValue(ZTEle, "conid", m_doc)
                         Dim strBx As String = ztconid '主体下肋信息
                         Dim strBx1 As String = (TypeMark + "&" + girderGroup.Id.ToString)
-                        ' Strip the entry with its "||" separator first, then any bare remainder
-                        ' when it is last. Example: conid "5&101||7&102" with TypeMark 5 and node
+                        ' Remove every entry equal to it and join the rest with "||". Example:
+                        ' conid "5&101||7&102" with TypeMark 5 and node
                         ' 101 becomes "7&102".
-                        strBx = strBx.Replace(strBx1 + "||", "")
-                        strBx = strBx.Replace(strBx1, "")
+                        Dim parts As New List(Of String)(strBx.Split(New String() {"||"}, StringSplitOptions.None))
+                        parts.RemoveAll(Function(p) p = strBx1)
+                        strBx = String.Join("||", parts)
                         SetPropertyValue(ZTEle, "conid", strBx, doc)
                     Finally
                     End Try
+                    End If
                     Editlist.Add(girderGroup.Id)
                 End If
             End If
@@ -107,9 +114,9 @@ Public Class UpdateGirderDj
                 If DJGroup Is Nothing Then Continue For
                 '底肋-梁
                 If ZTGroup IsNot Nothing Then
-                    ' Dictionary.Add throws if two selected nodes share one parent beam. Editdic
+                    ' EditDicEle keeps one rib per parent beam. Editdic
                     ' below merges such duplicates instead.
-                    EditDicEle.Add(ZTGroup, DJGroup)
+                    EditDicEle(ZTGroup) = DJGroup
                     If Editdic.ContainsKey(ZTGroup.Id) Then
                         Dim coll As Collection = Editdic(ZTGroup.Id)
                         ' The Collection is keyed by the rib id string, and adding an existing key
