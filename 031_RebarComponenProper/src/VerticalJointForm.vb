@@ -30,8 +30,11 @@ Public Class VerticalJointForm
                 For Each symbolId In listSymbol
                     Dim s = RebarFunc.PubModule.m_doc.GetElement(symbolId)
                     ' Keys are type names without the "垂直接头 " prefix, so each key should read as a
-                    ' bar diameter. Two types that strip to the same key make Add throw.
-                    dic.Add(s.Name.Replace("垂直接头 ", ""), symbolId)
+                    ' bar diameter. When two types strip to the same key, the prefixed type is kept.
+                    Dim key As String = s.Name.Replace("垂直接头 ", "")
+                    If s.Name.StartsWith("垂直接头 ") OrElse Not dic.ContainsKey(key) Then
+                        dic(key) = symbolId
+                    End If
                 Next
             End If
         Next
@@ -95,7 +98,9 @@ Public Class VerticalJointForm
                     CreateReabrJoint()
                 End Sub)
         Catch ex As Exception
-
+            If Not TypeOf ex Is Autodesk.Revit.Exceptions.OperationCanceledException Then
+                MessageBox.Show(ex.Message)
+            End If
         End Try
     End Sub
 
@@ -113,7 +118,10 @@ Public Class VerticalJointForm
                     End If
                 Next
             Catch ex As Exception
-                ' Cancelling the pick leaves without placing anything.
+                ' Cancelling the pick leaves without placing anything; any other failure is shown.
+                If Not TypeOf ex Is Autodesk.Revit.Exceptions.OperationCanceledException Then
+                    MessageBox.Show(ex.Message)
+                End If
                 Exit Sub
             End Try
             RevitLib.RevitCommandManager.SendCommand(

@@ -49,4 +49,36 @@ Public Class VerticalJointTests
         Assert.That(joined.RebarId.IntegerValue, [Is].EqualTo(44), "only the bar standing on bar 43 gets one")
         Assert.That(joined.End, [Is].EqualTo(1), "bar 44 runs downward, so its lower end is its end 1")
     End Sub
+
+    ''' <summary>The window opened a second time on the document, which now holds the family's types and their prefixed
+    ''' copies: it opens and places the coupler of the prefixed type.</summary>
+    <Test>
+    Public Sub SecondWindowAfterTheFamilyIsLoadedStillPlacesCouplers()
+        Dim doc As Document = Open(
+            <Model version="2019">
+                <Level id="2" name="F1" elevation="0"/>
+                <WallType id="3" name="200" width="200"/>
+                <Wall id="5" type="3" baseLevel="2" height="6000"><Line from="0,0,0" to="4000,0,0"/></Wall>
+                <RebarBarType id="40" name="16 HRB400" diameter="16"/>
+                <Rebar id="43" type="40" host="5" normal="0,1,0"><Line from="1000,0,0" to="1000,0,3000"/></Rebar>
+                <Rebar id="44" type="40" host="5" normal="0,1,0"><Line from="1000,0,3000" to="1000,0,6000"/></Rebar>
+            </Model>)
+        RebarFunc.PubModule.InitRebarFunc(doc, "")
+        FuncIxreVik.PubModule.doc = doc
+        Dim uiDoc As New UIDocument(doc)
+        Dim first As New VerticalJointForm With {.newUIDoc = uiDoc}
+        first.Show()
+        first.Close()
+        uiDoc.Selection.SetElementIds({New ElementId(43), New ElementId(44)})
+        Dim form As New VerticalJointForm With {.newUIDoc = uiDoc}
+        Try
+            form.Show()
+            CType(GetType(VerticalJointForm).GetProperty("Button2", BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.Public).GetValue(form), Button).PerformClick()
+        Finally
+            form.Close()
+        End Try
+        Dim couplers = New FilteredElementCollector(doc).OfClass(GetType(RebarCoupler)).ToList()
+        Assert.That(couplers, Has.Count.EqualTo(1))
+        Assert.That(doc.GetElement(couplers(0).GetTypeId()).Name, [Is].EqualTo("垂直接头 16"))
+    End Sub
 End Class
