@@ -420,15 +420,15 @@ Public Class WallHoleConfigurationClass
             End If
 
         Else
-            ' For non-circular holes, X is checked against all same-type entries in tempListCfg,
-            ' and Y only against those whose X is identical. If Y is blank, the X result is
+            ' For non-circular holes, X is checked against the same-type entries with the identical
+            ' thickness in tempList, and Y only against those whose X is identical. If Y is blank, the X result is
             ' returned as it stands.
             If Not String.IsNullOrWhiteSpace(HoleSize_X) Then
                 i = 0
                 isEffective = 0
                 Dim tempList2 As New List(Of WallHoleConfigurationClass)
-                While i < tempListCfg.Count
-                    Dim item As WallHoleConfigurationClass = tempListCfg(i)
+                While i < tempList.Count
+                    Dim item As WallHoleConfigurationClass = tempList(i)
                     If item.HoleSize_X = HoleSize_X Then
                         tempList2.Add(item)
                     Else
