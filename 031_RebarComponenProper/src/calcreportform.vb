@@ -70,6 +70,10 @@ Public Class CalcReportFormClass
                 If IsNothing(k) OrElse k = "" OrElse Not IsNumeric(k) Then Continue For
                 ids.Add(New Autodesk.Revit.DB.ElementId(CInt(k)))
             Next
+            If ids.Count = 0 Then
+                SetNullSelected()
+                Return
+            End If
 
             ' Only the first id is checked against the document. If it no longer exists, the user
             ' is told and the selection is cleared instead of centring.
@@ -105,6 +109,10 @@ Public Class CalcReportFormClass
                 If IsNothing(k) OrElse k = "" OrElse Not IsNumeric(k) Then Continue For
                 ids.Add(New Autodesk.Revit.DB.ElementId(CInt(k)))
             Next
+            If ids.Count = 0 Then
+                SetNullSelected()
+                Return
+            End If
 
             Dim eFirst = uiDoc.Document.GetElement(ids(0))
             If IsNothing(eFirst) Then
@@ -307,9 +315,8 @@ Public Class RebarSelCKClass
         Dim splitCharAry As Char() = {","c, ";"c}
         Dim strIds As String = ""
         For i As Integer = 0 To listHost.Count - 1
-            ' This is a substring test on the ids gathered so far, not an exact match on whole
-            ' ids.
-            If strIds.Contains(listHost(i).Id.ToString) Then
+            ' This is an exact match on whole quoted ids among those gathered so far.
+            If ("," + strIds).Contains(",'" + listHost(i).Id.ToString + "',") Then
                 Continue For
             End If
             Dim m_tch As String = RevitDBOClass.GetPropertyValue(listHost(i), "构件", RebarFunc.PubModule.m_doc)
@@ -320,7 +327,7 @@ Public Class RebarSelCKClass
                 Continue For
             End If
             If String.IsNullOrWhiteSpace(m_tch) Then
-                m_tch = ",'" + listHost(i).Id.ToString + ",'"
+                m_tch = "'" + listHost(i).Id.ToString + "'"
             Else
                 Dim m_tch_1 As String = Nothing
                 ' Repeated ids within one 构件 value are removed, and non-numeric entries are
@@ -328,13 +335,15 @@ Public Class RebarSelCKClass
                 Dim list = m_tch.Split(splitCharAry).Distinct.ToList
                 For j As Integer = 0 To list.Count - 1
                     If IsNothing(list(j)) OrElse list(j) = "" OrElse Not IsNumeric(list(j)) Then Continue For
-                    m_tch_1 += ",'" + list(j) + "',"
+                    m_tch_1 += "'" + list(j) + "',"
                 Next
                 m_tch = If(IsNothing(m_tch_1), Nothing, m_tch_1.TrimEnd(","))
             End If
             If Not IsNothing(m_tch) Then
                 m_tch = m_tch.TrimEnd(",")
             End If
+            ' A 构件 value with no numeric id adds nothing.
+            If IsNothing(m_tch) Then Continue For
 
             strIds += m_tch + ","
         Next
@@ -362,14 +371,14 @@ Public Class RebarSelCKClass
 
             Dim levelElem As Level = RevitFloorClass.GetElemFloorLevel(FuncIxreVik.PubModule.doc, listHost(i))
             Dim gcName As String = RevitDBOClass.GetPropertyValue(levelElem, "工程名称", FuncIxreVik.PubModule.doc)
-            If Not String.IsNullOrEmpty(GJMark) AndAlso GJMark <> "" AndAlso Not m_tch.Contains(GJMark) Then
+            If Not String.IsNullOrEmpty(GJMark) AndAlso GJMark <> "" AndAlso Not m_tch.Contains(",'" + GJMark.Replace("'", "''") + "',") Then
                 ' Single quotes are doubled so the value stays inside its SQL string literal.
                 m_tch += ",'" + GJMark.Replace("'", "''") + "',"
             End If
             If Not IsNothing(gcName) AndAlso gcName <> "" Then
                 m_lc_id += " or 构件 like '%" + gcName.Replace("'", "''") + "%'"
             End If
-            If Not IsNothing(levelElem) AndAlso levelElem.IsValidObject AndAlso Not m_lc_id.Contains(levelElem.Id.ToString) Then
+            If Not IsNothing(levelElem) AndAlso levelElem.IsValidObject AndAlso Not m_lc_id.Contains(",'" + levelElem.Id.ToString + "',") Then
                 m_lc_id += ",'" + levelElem.Id.ToString + "',"
             End If
 
