@@ -11,6 +11,7 @@ Partial Public Class FirstRportClass
     End Sub
 
     Public Overloads Function Init(ByRef docPrint As PrintDocument) As Boolean
+        If print IsNot Nothing Then print.Dispose()
         print = New PreviewForm()
         With print
             .basePrint = Me
@@ -112,9 +113,12 @@ Partial Public Class FirstRportClass
                 ' FileMode.Create overwrites an existing file; a file held open elsewhere raises
                 ' the IOException below.
                 Dim fs As New FileStream(filename, FileMode.Create)
-                workbook.Write(fs)
-                fs.Close()
-                fs.Dispose()
+                Try
+                    workbook.Write(fs)
+                Finally
+                    fs.Close()
+                    fs.Dispose()
+                End Try
                 fs = Nothing
                 ShowMessageBox("计算书另存为文件完成！", "保存成功", "", MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1, MessageBoxOptions.ServiceNotification)
             Catch ex As System.IO.IOException
@@ -157,9 +161,12 @@ Partial Public Class FirstRportClass
 
         Try
             Dim fs As New FileStream(filename, FileMode.Create)
-            workbook.Write(fs)
-            fs.Close()
-            fs.Dispose()
+            Try
+                workbook.Write(fs)
+            Finally
+                fs.Close()
+                fs.Dispose()
+            End Try
             fs = Nothing
             ShowMessageBox("计算书另存为文件完成！", "保存成功", "", MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1, MessageBoxOptions.ServiceNotification)
         Catch ex As System.IO.IOException
