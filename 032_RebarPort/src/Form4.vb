@@ -100,15 +100,15 @@ Public Class Form4
 
                         Dim str26 As String = ""
                         If IsAll = 1 Then
-                            str26 = "or c.LiangGuiId =" & IsAll & "'"
+                            str26 = " or c.LiangGuiId = '" & IsAll & "'"
                         End If
                         ' The trailing '' literal keeps the IN list valid when it is empty and
                         ' absorbs the last comma. A and B give ('A','B',''); no values give ('').
                         strlist = "(" & strlist & "" & "'')"
                         If m.Key = "立筋" Then
-                            str2 &= "系统.立筋=立筋,"
+                            str2 &= If(str2 = "", "", " or ") & "x.系统.立筋='立筋'"
                         Else
-                            str2 &= "系统.附加筋分类=" & Replace(m.Key, "'", "''") & " " & strlist & str26 & ","
+                            str2 &= If(str2 = "", "", " or ") & "(x.系统.附加筋分类='" & Replace(m.Key, "'", "''") & "' and (c.LiangGuiId in " & strlist & str26 & "))"
                         End If
                     End If
 
@@ -123,12 +123,12 @@ Public Class Form4
                 str2 = str2.TrimEnd(",")
             End If
             If Not isRevitReport Then
-                str2 &= " or x.系统.系统分类='不分钢筋'"
+                str2 &= If(str2 = "", "", " or ") & "x.系统.系统分类='不分钢筋'"
                 ' RealLength uses WorkingLength when present, else Length. It turns mm into
                 ' metres, multiplies by TotalNum and rounds to 3 places: 2500 mm × 4 gives 10.000.
                 SqlText = "select (case when a.WorkingLength is not null then round((a.WorkingLength/1000* a.TotalNum),3) else round((cast(a.Length as float)/1000* a.TotalNum),3)  end) as RealLength,  b.RftSpeciName ,d.Name AS SteelGradeName,a.LiangGuiId,x.系统.图元名称,x.系统.ClassId,* from Global_Building_RfctLines a LEft join Global_Model_RftSpeci b on a.RftSpeci = b.Id left  join RfctSln c on a.SlnID = c.SlnId left join Global_SysDict_CommMdlLgFrom d on c.SteelGradeMain  = d.Id left join view_Model_分类系统对照总合表 x on c.ClassId = x.系统. Id and b.RftSpezId = x.系统.钢筋规格 where  floorId in (" & str & ") and (" & str2 & ")"
             Else
-                SqlText = "select (case when a.WorkingLength is not null then round((a.WorkingLength/1000* a.TotalNum),3) else   round((cast(a.Length as float)/1000* a.TotalNum),3)  end) as RealLength, b.RftSpeciName ,d.Name AS SteelGradeName,a.LiangGuiId,x.系统.图元名称,x.系统.ClassId,* from Global_Building_RfctLines a LEft join Global_Model_RftSpeci b on a.RftSpeci = b.Id left  join RfctSln c on a.SlnID = c.SlnId left join Global_SysDict_CommMdlLgFrom d on c.SteelGradeMain = d.Id left join view_Model_分类系统对照总合表 x on c.ClassId = x.系统. Id and b.RftSpezId = x.系统.钢筋规格 where floorId in (" & str & ") and ( x.系统.附加筋分类=" & str2 & ")"
+                SqlText = "select (case when a.WorkingLength is not null then round((a.WorkingLength/1000* a.TotalNum),3) else   round((cast(a.Length as float)/1000* a.TotalNum),3)  end) as RealLength, b.RftSpeciName ,d.Name AS SteelGradeName,a.LiangGuiId,x.系统.图元名称,x.系统.ClassId,* from Global_Building_RfctLines a LEft join Global_Model_RftSpeci b on a.RftSpeci = b.Id left  join RfctSln c on a.SlnID = c.SlnId left join Global_SysDict_CommMdlLgFrom d on c.SteelGradeMain = d.Id left join view_Model_分类系统对照总合表 x on c.ClassId = x.系统. Id and b.RftSpezId = x.系统.钢筋规格 where floorId in (" & str & ") and ( x.系统.附加筋分类 in (" & str2 & "))"
             End If
         End If
         SqlText &= " order by cast(a.Id as int)"
