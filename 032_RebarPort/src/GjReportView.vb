@@ -113,7 +113,7 @@ Public Class GjReportView : Inherits ReportBaseClass
             newRow("customposition") = dr("customposition")
             dt.Rows.Add(newRow)
         Else
-            newRow(0) = "类型"
+            newRow(0) = -1
             newRow("rebarname") = Me.GridViewTable.GetGroupRowValue(rowIndex)
 
             Me.ReportViewHelper.SetRowAllColumnMerge(newRow, CStr(Me.GridViewTable.GetGroupRowValue(rowIndex)))
@@ -256,9 +256,9 @@ Public Class GjReportView : Inherits ReportBaseClass
                     IsNewPage = False
                 End If
                 e.HasMorePages = Me.PrintData(e, False)
-                ' The counting loop ends only when PrintData has left rowsIndex on the last row,
+                ' The counting loop ends only when PrintData reports that no rows remain,
                 ' or when there are no rows.
-                If (rowsIndex = data.Rows.Count - 1) OrElse data.Rows.Count = 0 Then
+                If (Not e.HasMorePages) OrElse data.Rows.Count = 0 Then
                     Exit Do
                 End If
             Loop
@@ -332,6 +332,7 @@ Public Class GjReportView : Inherits ReportBaseClass
                 item = GetNextItem(item, idx)
             Else
                 idx -= 1
+                item = GetNextItem(item, idx)
                 print.pages += 1
                 allx = curX
                 ally = curY
@@ -411,8 +412,7 @@ Public Class GjReportView : Inherits ReportBaseClass
                 If b = False Then print.pages += 1
                 Return True
             End If
-            ' Leaving rowsIndex on the last row is the end signal for the counting loop in
-            ' PrintPage.
+            ' Leaves rowsIndex on the last row once every row has been placed.
             If i = data.Rows.Count - 1 Then
                 Me.rowsIndex = i
             End If
@@ -446,7 +446,7 @@ Public Class GjReportView : Inherits ReportBaseClass
 
                 actualSize = gdi.MeasureString(dr(fields(i).className).ToString, fontData, measureSize, fmt)
                 '换页判断，当计算出的高度超过页面相应位置的宽度时，返回true重新调用PrintPage函数
-                If (curY + 34 + 1) > iTailY Then
+                If (curY + HeightValue + GetRowLineHeight(gdi, dr) + 1) > iTailY Then
                     ' A row already at the top of a page is placed even if it overflows, so one
                     ' tall row cannot cause endless page breaks.
                     If curY <= (margin.Top + iCaption + iHead + iTitle + 1) Then
@@ -464,6 +464,20 @@ Public Class GjReportView : Inherits ReportBaseClass
 
         Next
         Return True
+    End Function
+    Private Function GetRowLineHeight(ByRef gdi As Graphics, ByVal dr As DataRow) As Integer
+        Dim LineHt As Integer = 0
+        If CInt(dr("id")) < 0 Then Return 0
+        For k As Integer = 0 To fields.Length - 1
+            If fields(k).className <> "rebarpicture" Then
+                Dim sizef As SizeF = gdi.MeasureString(dr(fields(k).className).ToString, fontData)
+                Dim MyRowCount As Integer = CInt(Math.Ceiling(sizef.Width / fields(k).width - 2))
+                Dim cooi As Double = Math.Ceiling(sizef.Width Mod fields(k).width)
+                If cooi >= fields(k).width - 16 Then MyRowCount += 1
+                If LineHt < MyRowCount * 18 AndAlso MyRowCount > 0 Then LineHt = MyRowCount * 18
+            End If
+        Next
+        Return LineHt
     End Function
     Private Function PrintGrid(ByRef gdi As Graphics, ByVal dr As DataRow, ByVal col As Microsoft.VisualBasic.Collection, ByVal b As Boolean) As Boolean
         ' False means the row does not fit on this page. Nothing is drawn and curY is unchanged.
@@ -510,12 +524,17 @@ Public Class GjReportView : Inherits ReportBaseClass
                 ElseIf fields(k).className = "rebarpicture" Then
                     ' The picture is stretched to the column width and 36 high, the default
                     ' HeightValue.
-                    Dim Mybm As Bitmap = ByteToBitmap(CType(dr(fields(k).className), Byte()))
-                    Mybm = New Bitmap(Mybm, CInt(fields(k).width), 36)
-                    Dim pon As Point
-                    pon = New Point
-                    pon = New Point(CInt(tempx), CInt(Me.curY))
-                    If b = True Then gdi.DrawImage(Mybm, pon)
+                    If Not IsDBNull(dr(fields(k).className)) Then
+                        Dim Mybm As Bitmap = ByteToBitmap(CType(dr(fields(k).className), Byte()))
+                        Dim srcBm As Bitmap = Mybm
+                        Mybm = New Bitmap(Mybm, CInt(fields(k).width), 36)
+                        srcBm.Dispose()
+                        Dim pon As Point
+                        pon = New Point
+                        pon = New Point(CInt(tempx), CInt(Me.curY))
+                        If b = True Then gdi.DrawImage(Mybm, pon)
+                        Mybm.Dispose()
+                    End If
                 Else
 
                     Dim sizef As SizeF = gdi.MeasureString(dr(fields(k).className).ToString, fontData)
@@ -557,6 +576,7 @@ Public Class GjReportView : Inherits ReportBaseClass
         End If
         ' curY advances even when the page is not drawn, so skipped pages take up the same layout
         ' as drawn ones.
+        If Not needPrint Then LineHt = GetRowLineHeight(gdi, dr)
         Me.curY += HeightValue + LineHt
         If needPrint Then
             '下边线
@@ -616,11 +636,9 @@ Public Class GjReportView : Inherits ReportBaseClass
         ExpLeveData(row, rowindex, workbook)
         If Isfisrt Then
             Try
-                Dim fs As New FileStream(filename, FileMode.Create)
-                workbook.Write(fs)
-                fs.Close()
-                fs.Dispose()
-                fs = Nothing
+                Using fs As New FileStream(filename, FileMode.Create)
+                    workbook.Write(fs)
+                End Using
                 MsgBox("导出成功", MsgBoxStyle.OkOnly, "提示")
             Catch ex As IOException
                 MsgBox("请将已经打开的文件关闭。", MsgBoxStyle.Information, "提示")
@@ -662,7 +680,7 @@ Public Class GjReportView : Inherits ReportBaseClass
             Dim divement As Integer = CInt(Math.Floor(rowIndex / 20000))
             Dim modulement As Integer = rowIndex Mod 20000
             If modulement = 0 AndAlso divement > 0 Then
-                index = divement
+                index = 1
                 orgsheet = workbook.CreateSheet(ProjectName & "_P" & divement & "_续页")
                 row = orgsheet.CreateRow(0)
                 row.Height = 800
