@@ -82,16 +82,16 @@ Public Class NewReport
         '加载Excel
         Dim sc As New ServiceProcess.ServiceController("ExcelReportImportService")
         ' CanStop is False when the service is not running (or cannot be stopped), so Start is
-        ' tried only then. WaitForStatus has no timeout and blocks the form until the service
-        ' runs. Errors from Start or the wait are swallowed.
-        If Not sc.CanStop Then
-            Try
+        ' tried only then. WaitForStatus blocks the form until the service runs or the wait
+        ' times out. Errors from the status check, Start or the wait are swallowed.
+        Try
+            If Not sc.CanStop Then
                 sc.Start()
-                sc.WaitForStatus(ServiceProcess.ServiceControllerStatus.Running)
-            Catch ex As Exception
+                sc.WaitForStatus(ServiceProcess.ServiceControllerStatus.Running, TimeSpan.FromSeconds(30))
+            End If
+        Catch ex As Exception
 
-            End Try
-        End If
+        End Try
 
 
         ' Needs a first top node with at least one child. Setting focus raises FocusedNodeChanged,
@@ -211,7 +211,7 @@ Public Class NewReport
                     ClassSubStr = "(" & ClassSubStr & ")"
                     Dim numSql = ""
                     If (num = 1) Then
-                        numSql = " and ComponentTypeFirst="""" or Count = " & num & "'"
+                        numSql = " and ComponentTypeFirst='' or Count = '" & num & "'"
                     End If
                     If value = "节点设置" Then
                     ElseIf value = "非钢筋" Then
@@ -235,7 +235,7 @@ Public Class NewReport
              " WHERE  FloorId in (" & FloorIdStr & ") AND ComponentType in (" & classStr & ")"
 
             Else
-                sql = "SELECT DISTINCT FloorId,ComponentType,ComponentName,ComponentSplayerNumber, ComponentsEditionNum  from [dbo].[RebarPortCache] " &
+                sql = "SELECT DISTINCT FloorId,ComponentType,ComponentName,ComponentSplayerNumber, ComponentsEditionNum  from [dbo].[Revit_RebarPortCache] " &
              " WHERE  FloorId in (" & FloorIdStr & ") AND (ComponentNameCode in (" & classStr & "))"
             End If
         End If
@@ -345,6 +345,7 @@ Public Class NewReport
         ' the same holds for the child lookup below.
         Dim NodeList = doc.GetElementsByTagName(ProjectXmlAndImge.docConfigLib.TagNodeName)
         For Each node As Xml.XmlElement In NodeList
+            If node.ParentNode IsNot Nothing AndAlso node.ParentNode.Name = ProjectXmlAndImge.docConfigLib.TagNodeName Then Continue For
             Dim key1 As String = node.GetAttribute(ProjectXmlAndImge.docConfigLib.ColumnName)
             ' In area-select mode a top node is kept unless its IsArea attribute is "false".
             If IsAreaSelect = True Then
@@ -411,6 +412,9 @@ Public Class NewReport
         ReportLoad(className, dialogUserControlReportAll, FlSelectIndex * (-1), dt, gridC)
         dicDt.Add(TreeList_ReportItem.FocusedNode.GetValue(0), dt)
         gridDic.Add(TreeList_ReportItem.FocusedNode.GetValue(0), gridC)
+        For Each oldControl As Control In XtraTabPage1.Controls.Cast(Of Control)().ToList()
+            oldControl.Dispose()
+        Next
         XtraTabPage1.Controls.Clear()
         dialogUserControlReportAll.Dock = DockStyle.Fill
         XtraTabPage1.Controls.Add(dialogUserControlReportAll)
@@ -427,6 +431,9 @@ Public Class NewReport
                 dicDt.Add(TreeList_ReportItem.FocusedNode.GetValue(0) & "_Fl", dt)
                 gridDic.Add(TreeList_ReportItem.FocusedNode.GetValue(0) & "_Fl", gridC)
                 XtraTabControl1.TabPages.Add(XtraTabPage2)
+                For Each oldControl As Control In XtraTabPage2.Controls.Cast(Of Control)().ToList()
+                    oldControl.Dispose()
+                Next
                 XtraTabPage2.Controls.Clear()
                 dialogUserControlReportAll.Dock = DockStyle.Fill
                 XtraTabPage2.Controls.Add(dialogUserControlReportAll)
@@ -480,7 +487,7 @@ Public Class NewReport
         dt = dicDt(dName)
         gridC = gridDic(dName)
         ' The "_合并" suffix is added after the dictionary lookup, so the keys never carry it. The
-        ' name passed to ReportLoad, to the unit text and to the printer does carry it.
+        ' name passed to the unit text and to the printer does carry it; ReportLoad gets the bare name.
         If XtraTabControl1.SelectedTabPage.Text = "合并（直铁1）" Then
             dName += "_合并"
         End If
@@ -494,7 +501,7 @@ Public Class NewReport
         ' Plain preview reloads the report into dt and gridC; the expanded view prints the grid
         ' already on screen.
         If IsExpened = False Then
-            ReportLoad(dName, Nothing, FlSelectIndex * (-1), dt, gridC)
+            ReportLoad(TreeList_ReportItem.FocusedNode.GetValue(0).ToString, Nothing, If(XtraTabControl1.SelectedTabPageIndex = 1, FlSelectIndex, FlSelectIndex * (-1)), dt, gridC)
         End If
 
         Dim DWvalue As String = ""
@@ -656,11 +663,11 @@ Public Class NewReport
             Dim dt As New DataTable
             Dim gridC As New DevExpress.XtraGrid.GridControl
             Dim className1 As String
-            If className.Contains("合布分段回筋") Then
+            If className.EndsWith("_Fl") Then
                 className1 = className.Replace("_Fl", "")
                 ReportLoad(className1, Nothing, FlSelectIndex, dt, gridC)
             Else
-                ' Keys without 合布分段回筋 lose any "_合并" suffix and load with the negated split index.
+                ' Other keys lose any "_合并" suffix and load with the negated split index.
                 className1 = className.Replace("_合并", "")
                 ReportLoad(className1, Nothing, FlSelectIndex * (-1), dt, gridC)
             End If
@@ -712,11 +719,9 @@ Public Class NewReport
         Try
             ' FileMode.Create overwrites an existing file. An IOException, such as the file being
             ' open elsewhere, closes the progress bar and returns False.
-            Dim xlsstream As New FileStream(fileName, FileMode.Create)
-            doc.Write(xlsstream)
-            xlsstream.Close()
-            xlsstream.Dispose()
-            xlsstream = Nothing
+            Using xlsstream As New FileStream(fileName, FileMode.Create)
+                doc.Write(xlsstream)
+            End Using
         Catch ioe As IOException
             Progress.MarqueeTimeProgress.close()
             MessageHelper.MessageBoxEx.ShowMessageBox("Excel文件正在使用中,请关闭后操作!", "警告", "", MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1, MessageBoxOptions.ServiceNotification)
@@ -758,9 +763,8 @@ Public Class NewReport
             ReportView.GjResultData = PortData.floorClassCol
             ReportView.floorEleInfo = PortData.floorEleInfo
             ReportView.CreatePdf(sfd.FileName)
+            MessageHelper.MessageBoxEx.ShowMessageBox("导出PDF成功！", "提示", "", MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1, MessageBoxOptions.ServiceNotification)
         End If
-
-        MessageHelper.MessageBoxEx.ShowMessageBox("导出PDF成功！", "提示", "", MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1, MessageBoxOptions.ServiceNotification)
     End Sub
 
     Private Function SelectReport(ByVal DialogName As String) As List(Of Tuple(Of DataTable, DevExpress.XtraGrid.GridControl))
@@ -792,7 +796,7 @@ Public Class NewReport
                 Dim dt As New DataTable
                 Dim gridC As New DevExpress.XtraGrid.GridControl
                 Dim className1 As String
-                If className.Contains("合布分段回筋") Then
+                If className.EndsWith("_Fl") Then
                     className1 = className.Replace("_Fl", "")
                     ' Each selected report is loaded into its own table and grid, in the order the
                     ' keys were added.
@@ -961,7 +965,7 @@ Public Class NewReport
                 Exit For
             End If
         Next
-        Dim fid As String = dialogUserControlReport.gvRebarDetail.GetDataRow(rowIndex)("vobs1").ToString
+        Dim fid As String = If(hasVobs1, dialogUserControlReport.gvRebarDetail.GetDataRow(rowIndex)("vobs1").ToString, "")
         RaiseEvent NodeDoubleClick(Me, e, hasVobs1, fid)
 
     End Sub
@@ -989,7 +993,7 @@ Public Class NewReport
         If dataRow Is Nothing Then
             Exit Sub
         End If
-        If DirectCast(dataRow.ItemArray, Object()).Contains("vobs1") = False Then
+        If dataRow.Table.Columns.Contains("vobs1") = False Then
             Exit Sub
         End If
         Dim fId As String = dialogUserControlReport.gvGj.GetDataRow(rowIndex)("vobs1").ToString
