@@ -40,7 +40,7 @@ Public Class PreviewForm
             basePrint.allowPages.Clear()
             If dialog.PrinterSettings.PrintRange = PrintRange.CurrentPage Then
                 '当前页
-                basePrint.allowPages.Add(CStr(ctlPrint.StartPage), CStr(ctlPrint.StartPage))
+                basePrint.allowPages.Add(CStr(ctlPrint.StartPage + 1), CStr(ctlPrint.StartPage + 1))
             ElseIf dialog.PrinterSettings.PrintRange = PrintRange.SomePages Then
                 '某几页
                 For i As Integer = dialog.PrinterSettings.FromPage To dialog.PrinterSettings.ToPage
