@@ -213,7 +213,7 @@ Public Class RebarPortClass
                 End If
                 e.HasMorePages = PrintData(e, data, False)
                 '排除不足一页情况
-                If data.Rows.Count - 1 = rowsIndex OrElse data.Rows.Count = 0 Then
+                If e.HasMorePages = False OrElse data.Rows.Count = 0 Then
                     Exit Do
                 End If
             Loop
@@ -421,7 +421,9 @@ Public Class RebarPortClass
                         ' filled too. The trigger is a cell containing "顶" or a cell equal to "脚".
                         If Not (JiaoHuangFlag = False AndAlso cellText.Contains("顶") = False) OrElse cellText = "脚" Then
                             If b Then
-                                gdi.FillRectangle(New SolidBrush(Color.FromArgb(192, 255, 192)), rect)
+                                Using fillBrush As New SolidBrush(Color.FromArgb(192, 255, 192))
+                                    gdi.FillRectangle(fillBrush, rect)
+                                End Using
 
                             End If
                             JiaoHuangFlag = True
@@ -460,9 +462,11 @@ Public Class RebarPortClass
 
 
                         Dim myImage As Bitmap = ByteToBitmap(dr(fields(j).className))
+                        Dim srcImage As Bitmap = myImage
                         ' The picture is scaled to the column width and to 36, the same as the
                         ' default HeightValue, so it fills the cell.
                         myImage = New Bitmap(myImage, fields(j).width, 36)
+                        srcImage.Dispose()
 
                         Dim imageLocation As New Point(startX, curY)
                         If b Then
@@ -472,6 +476,7 @@ Public Class RebarPortClass
                             gdi.DrawLine(Pens.Black, rect.X, curY + HeightValue + textH, rect.X + rect.Width, curY + HeightValue + textH)
 
                         End If
+                        myImage.Dispose()
                     End If
 
                     startX += fields(j).width
@@ -653,11 +658,9 @@ Public Class RebarPortClass
             Try
                 ' FileMode.Create replaces an existing file. It throws IOException if another
                 ' program holds the file open.
-                Dim fs As IO.FileStream = New IO.FileStream(strPath, IO.FileMode.Create)
-                workbook.Write(fs)
-                fs.Close()
-                fs.Dispose()
-                fs = Nothing
+                Using fs As IO.FileStream = New IO.FileStream(strPath, IO.FileMode.Create)
+                    workbook.Write(fs)
+                End Using
                 MsgBox("成功导出excel文件!", MsgBoxStyle.OkOnly, "")
             Catch ioEx As IO.IOException
                 'open一个正在打开的文件，以排他方式，而导致一个IOException  
@@ -727,6 +730,7 @@ Public Class RebarPortClass
                 Dim cellText As String = dr(fields(j).className).ToString()
 
                 If TypeOf (dr(fields(j).className)) Is Byte() Then
+                    cellText = ""
 
                     Dim bytPic As Byte() = Nothing
                     Dim pictureIdx As Integer = 0
@@ -846,10 +850,12 @@ Public Class RebarPortClass
                 For j As Integer = 0 To fields.Length - 1
                     cell = rows.CreateCell(j)
                     Dim caption As String = Me.ReportViewHelper.GetParentColumnCaption(Me.ReportViewHelper.ListVisibleColumns(j))
-                    ' TrimStart with a string strips any leading characters found in the parent
-                    ' caption, treated as a set. For example, parent "AB" and caption "BAC" give
-                    ' "C".
-                    Dim cellName As String = Me.ReportViewHelper.ListVisibleColumns(j).Caption.TrimStart(caption)
+                    ' The parent caption is removed only when the caption starts with it. For
+                    ' example, parent "AB" and caption "ABC" give "C".
+                    Dim cellName As String = Me.ReportViewHelper.ListVisibleColumns(j).Caption
+                    If caption.Length > 0 AndAlso cellName.StartsWith(caption, StringComparison.Ordinal) Then
+                        cellName = cellName.Substring(caption.Length)
+                    End If
                     cell.SetCellValue(cellName)
                     listCellNames.Add(cellName)
                     cell.CellStyle = headerStyle
@@ -959,6 +965,9 @@ Public Class RebarPortClass
                         If parentColumnCaption = parentColumnCaptionNext Then
                             If cellval = cellvalNext Then
                                 ListCells.Add(iCell)
+                            ElseIf ListCells.Count > 0 Then
+                                curSheet.AddMergedRegion(New CellRangeAddress(iRows, iRows, ListCells(0), iCell))
+                                ListCells.Clear()
                             End If
 
                         Else
