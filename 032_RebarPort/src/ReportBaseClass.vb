@@ -75,6 +75,7 @@ Public Class ReportBaseClass
     Public Overridable Function Init(ByRef data As DataTable, ByRef docPrint As System.Drawing.Printing.PrintDocument, ByVal levelnum As Integer) As Boolean
         ' A new preview form is created on every call, so state kept on the previous form is
         ' dropped.
+        If print IsNot Nothing Then print.Dispose()
         print = New PreviewForm
         print.gridC = gridC
         print.ProjectName = ProjectName
@@ -499,7 +500,7 @@ Public Class ReportBaseClass
             fmt.FormatFlags = 0
             fmt.Alignment = StringAlignment.Center
             fmt.LineAlignment = StringAlignment.Near
-            Dim size As SizeF = gdi.MeasureString(oArray(i), New Font("じがんたびゐぎちしにあぢぢのぢだぐべわづぷぱ", 15, FontStyle.Bold))
+            Dim size As SizeF = gdi.MeasureString(oArray(i), fontLarge)
             Dim intLenth As Double = size.Width
             Dim newstr As String = Nothing
             ' When a value is too wide, the separator string is inserted each time the running
@@ -508,7 +509,7 @@ Public Class ReportBaseClass
             If intLenth > textLenth Then
                 Dim tepn As Single = 0
                 For Each chr As Char In oArray(i)
-                    tepn = tepn + gdi.MeasureString(chr, New Font("じがんたびゐぎちしにあぢぢのぢだぐべわづぷぱ", 15, FontStyle.Bold)).Width
+                    tepn = tepn + gdi.MeasureString(chr, fontLarge).Width
                     If tepn > textLenth Then
                         newstr = newstr & "ゆぷでぅぶどゆもびゑえさめじ" & chr.ToString
                         tepn = 0
