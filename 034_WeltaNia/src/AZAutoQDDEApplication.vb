@@ -18,6 +18,7 @@ Public Class AZAutoQDDEApplication
     Private _projDBOperation As ProjDBOperation
     Private _AzXmlConfig As AzXmlConfig3D
     Private _autoDataPreparation As AZAutoQDDEDataPreparation
+    Private _saveFailed As Boolean
 
 
     ''' <summary>
@@ -36,8 +37,9 @@ Public Class AZAutoQDDEApplication
     ''' Runs the bill pass and then the quota pass against the same rule set and the same catalogue
     ''' of bill and quota items. Returns False without touching the database when either the rules
     ''' or the catalogue come back empty. Once past those checks, both output tables are wiped, so a
-    ''' run that matches nothing still leaves them empty and returns True. dicUnmatchedQD receives
-    ''' the bill-pass results that no rule claimed.
+    ''' run that matches nothing still leaves them empty and returns True; a failed insert makes it
+    ''' return False. dicUnmatchedQD receives the bill-pass results that no rule claimed, and
+    ''' dicUnmatchedDE the quota-pass ones.
     ''' </summary>
     Public Function ApplyQDDEByZdyResult(ByRef dicUnmatchedQD As Dictionary(Of String, List(Of DataResluts)), ByRef dicUnmatchedDE As Dictionary(Of String, List(Of DataResluts))) As Boolean
         '获取规则数据
@@ -62,6 +64,7 @@ Public Class AZAutoQDDEApplication
         _projDb.ExecuteSQLCommand(strSql, True, "")
         strSql = "delete from ins_compute_result"
         _projDb.ExecuteSQLCommand(strSql, True, "")
+        _saveFailed = False
 
 
         '声明自动递增id
@@ -84,7 +87,8 @@ Public Class AZAutoQDDEApplication
         Dim dicDEUnmatchedResult As Dictionary(Of String, List(Of DataResluts)) = Nothing
         ApplyByMode(mode, dicRuleData, dicCycleCalcResult, dicDefaultQDDE, qddeId, resultId, dicDEUnmatchedResult)
         dicUnmatchedQD = dicQDUnmatchedResult
-        Return True
+        dicUnmatchedDE = dicDEUnmatchedResult
+        Return Not _saveFailed
 
 
     End Function
@@ -155,12 +159,12 @@ Public Class AZAutoQDDEApplication
                             If Not dicCalRes.ContainsKey("构件名称") Then dicCalRes.Add("构件名称", resQD.Gj_name)
                             If Not String.IsNullOrWhiteSpace(remark) Then
                                 ' The remark is a ∑-separated list of key∈value pairs: "A∈x∑B∈y"
-                                ' gives A→x and B→y. Each non-blank segment must contain ∈. The
+                                ' gives A→x and B→y. Segments without ∈ are skipped. The
                                 ' key is the text before the first ∈ and the value is everything
                                 ' after it, so a value may itself contain ∈.
                                 Dim allKeyValues As String() = remark.Split("∑")
                                 For Each strKeyValue As String In allKeyValues
-                                    If String.IsNullOrWhiteSpace(strKeyValue) Then
+                                    If String.IsNullOrWhiteSpace(strKeyValue) OrElse strKeyValue.IndexOf("∈") < 0 Then
                                         Continue For
                                     End If
                                     Dim key As String = strKeyValue.Substring(0, strKeyValue.IndexOf("∈"))
@@ -188,6 +192,7 @@ Public Class AZAutoQDDEApplication
                                     Dim allKeyValues As String() = rd.ruleValue.Split("∑")
 
                                     Dim b As Boolean = True
+                                    bIsUseQDDX = False
 
                                     Dim dicRuleValue As New Dictionary(Of String, RuleValue)
 
@@ -248,7 +253,7 @@ Public Class AZAutoQDDEApplication
                                                         End If
                                                     Case "非首层"
                                                         If Not IsDBNull(calResValue) Then
-                                                            If calResValue.Contains("1") Then
+                                                            If IsNumeric(calResValue) AndAlso CDbl(calResValue) = 1 Then
                                                                 b = False
                                                                 Exit For
                                                             End If
@@ -910,17 +915,17 @@ Public Class AZAutoQDDEApplication
                                     ' A failed insert does not stop the loop, and the result row
                                     ' below is still attempted.
                                     If Not _projDb.ExecuteSQLCommand(strSql, True, "") Then
-
+                                        _saveFailed = True
                                     End If
                                     ' No column list is given, so the 16 values must follow the
                                     ' table's column order. The sixth value is TQD and cptclass
-                                    ' joined by |. floorfrom and floorto go through CInt, and
-                                    ' result, fno, fid, pfid and ps_orderid are inlined unquoted,
-                                    ' so each must already be numeric text. The last column
-                                    ' receives an empty string.
-                                    strSql = String.Format("insert into ins_compute_result values({0},{1},{2},{3},'{4}','{5}',{6},{7},'{8}','{9}','{10}','{11}',{12},{13},'{14}','{15}')", resultId, qddeId, CInt(resQD.floorfrom), CInt(resQD.floorto), SqlText(resQD.papername), SqlText(String.Format("{0}|{1}", resQD.TQD, resQD.cptclass)), resQD.fno, resQD.fid, SqlText(resQD.Gj_name), SqlText(resQD.position), SqlText(resQD.formula), resQD.result, resQD.pfid, resQD.ps_orderid, SqlText(resQD.remark), "")
+                                    ' joined by |. floorfrom and floorto go through CInt, result
+                                    ' is quoted through SqlText, and fno, fid, pfid and ps_orderid
+                                    ' are inlined unquoted, so each must already be numeric text.
+                                    ' The last column receives an empty string.
+                                    strSql = String.Format("insert into ins_compute_result values({0},{1},{2},{3},'{4}','{5}',{6},{7},'{8}','{9}','{10}','{11}',{12},{13},'{14}','{15}')", resultId, qddeId, CInt(resQD.floorfrom), CInt(resQD.floorto), SqlText(resQD.papername), SqlText(String.Format("{0}|{1}", resQD.TQD, resQD.cptclass)), resQD.fno, resQD.fid, SqlText(resQD.Gj_name), SqlText(resQD.position), SqlText(resQD.formula), SqlText(resQD.result), resQD.pfid, resQD.ps_orderid, SqlText(resQD.remark), "")
                                     If Not _projDb.ExecuteSQLCommand(strSql, True, "") Then
-
+                                        _saveFailed = True
                                     End If
                                     ' resultId advances once for each written pairing, so two
                                     ' catalogue items for one result give two result rows with
@@ -1013,7 +1018,7 @@ Public Class AZAutoQDDEApplication
 
                 For Each dkr As DataResluts In lstRes
                     If Not dkr.matched Then
-                        dt.Rows.Add(index, strClassName, dkr.Gj_id, dkr.floorfrom, dkr.Gj_name, dkr.position, dkr.formula, dkr.remark, dkr.remark)
+                        dt.Rows.Add(index, strClassName, dkr.Gj_id, dkr.floorfrom, dkr.Gj_name, dkr.position, dkr.formula, dkr.result, dkr.remark)
                         index += 1
                     End If
                 Next
