@@ -394,6 +394,7 @@ Public Class AZAutoQDDEDataPreparation
                 dic2 = New Dictionary(Of String, List(Of AutoQDDEData))
                 dic1.Add(pid, dic2)
             End If
+            If autodte.countitem Is Nothing Then autodte.countitem = String.Empty
             If dic2.ContainsKey(autodte.countitem) Then
                 autodateList = dic2(autodte.countitem)
             Else
