@@ -244,8 +244,8 @@ Public Class AZSetGuiZeForm
     '初始化类型下拉选择框
     Private Sub InitCategory(ByRef chkCbItem As CheckedComboBoxEdit)
         chkCbItem.Properties.Items.Clear()
-        For Each model As AzSpecShowReusltModel In m_SpecShowReusltModelList
-            chkCbItem.Properties.Items.Add(model.CptType)
+        For Each spec As String In (From x In m_SpecShowReusltModelList Select x.SpecName).Distinct
+            chkCbItem.Properties.Items.Add(spec)
         Next
     End Sub
 
@@ -456,8 +456,9 @@ Public Class AZSetGuiZeForm
         m_isAuto = True
         If Not tvClassname.SelectedNode Is Nothing AndAlso tvClassname.SelectedNode.Level = 1 Then
             Dim specName = tvClassname.SelectedNode.Text
+            Dim categoryKey = String.Format("{0}|{1}", tvClassname.SelectedNode.Parent.Text, specName)
             For Each item As TreeNode In tvCountItem.Nodes
-                If m_dicAllCategoryItem.ContainsKey(specName & item.Text) Then
+                If m_dicAllCategoryItem.ContainsKey(categoryKey & categoryKey) Then
                     ' An empty unit dictionary means no unit filter, so every name that passes the
                     ' category check is ticked.
                     If m_dicAllUnitItem.Count = 0 Then
@@ -528,6 +529,7 @@ Public Class AZSetGuiZeForm
         Dim filterFrm As New FloorFilterFrm
         filterFrm.SetColFloorData(colFloorData)
         filterFrm.ShowDialog()
+        filterFrm.Dispose()
 
     End Sub
 
@@ -695,12 +697,11 @@ Public Class AZSetGuiZeForm
         '获取当前选择的节点信息
         Dim nodeText = String.Format("{0}|{1}{2}", tvClassname.SelectedNode.Parent.Text, tvClassname.SelectedNode.Text, e.Node.Text)
 
-        ' Only the first model matching spec, type and name is updated. This IsChecked value is
+        ' Every model matching spec, type and name is updated. These IsChecked values are
         ' what the OK button reads.
-        Dim model = m_SpecShowReusltModelList.FirstOrDefault(Function(x) x.SpecName = tvClassname.SelectedNode.Parent.Text AndAlso x.CptType = tvClassname.SelectedNode.Text AndAlso x.CptName = e.Node.Text)
-        If Not model Is Nothing Then
+        For Each model In m_SpecShowReusltModelList.Where(Function(x) x.SpecName = tvClassname.SelectedNode.Parent.Text AndAlso x.CptType = tvClassname.SelectedNode.Text AndAlso x.CptName = e.Node.Text)
             model.IsChecked = e.Node.Checked
-        End If
+        Next
     End Sub
 
     ''' <summary>
