@@ -13,7 +13,7 @@ Public Class BAMForm
     Dim db As SqlDB.DbClass
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Btnsdb.Click
         ' LoadResult writes through conn, so the local database has to be opened before it runs.
-        InitDB(txtsdb.Text)
+        If Not InitDB(txtsdb.Text) Then Exit Sub
         db = New DbClass
         db.DbLogin(txtmd.Text, "YOUR_DB_PASSWORD")
         LoadResult()
@@ -74,6 +74,7 @@ Public Class BAMForm
     Public Function InitDB(ByVal mdbSource As String, Optional ByVal password As String = "") As Boolean
         If mdbSource = "" Then Return False
         Try
+            If conn IsNot Nothing Then conn.Dispose()
             conn = New SQLiteConnection()
             Dim builder As New SQLiteConnectionStringBuilder()
             builder.DataSource = mdbSource
@@ -162,7 +163,7 @@ Public Class BAMForm
         cellStyle.BorderBottom = BorderStyle.THIN
         cellStyle.BorderRight = BorderStyle.THIN
         cellStyle.BorderTop = BorderStyle.THIN
-        cellStyle.BorderBottom = BorderStyle.THIN
+        cellStyle.BorderLeft = BorderStyle.THIN
         cellStyle.WrapText = True
 
 
@@ -229,6 +230,7 @@ Public Class BAMForm
         db.SqlParameters.Clear()
 
         db.QueryInterfacePara(sql, mfjds, "")
+        If mfjds Is Nothing Then Exit Sub
 
         ' Data starts at row 1 because row 0 holds the header.
         Dim m As Integer = 1
@@ -243,25 +245,25 @@ Public Class BAMForm
             cell.SetCellValue(mfjds.Tables(0).Rows(i).Item(0).ToString)
 
             cell = row.CreateCell(1)
-            cell.SetCellValue(mfjds.Tables(0).Rows(i).Item(1))
+            cell.SetCellValue(CellValue(mfjds.Tables(0).Rows(i).Item(1)))
             cell = row.CreateCell(2)
-            cell.SetCellValue(mfjds.Tables(0).Rows(i).Item(2))
+            cell.SetCellValue(CellValue(mfjds.Tables(0).Rows(i).Item(2)))
 
             cell = row.CreateCell(3)
-            cell.SetCellValue(mfjds.Tables(0).Rows(i).Item(3))
+            cell.SetCellValue(CellValue(mfjds.Tables(0).Rows(i).Item(3)))
             cell = row.CreateCell(4)
-            cell.SetCellValue(mfjds.Tables(0).Rows(i).Item(4))
+            cell.SetCellValue(CellValue(mfjds.Tables(0).Rows(i).Item(4)))
 
             cell = row.CreateCell(5)
-            cell.SetCellValue(mfjds.Tables(0).Rows(i).Item(5))
+            cell.SetCellValue(CellValue(mfjds.Tables(0).Rows(i).Item(5)))
 
             cell = row.CreateCell(6)
-            cell.SetCellValue(mfjds.Tables(0).Rows(i).Item(6))
+            cell.SetCellValue(CellValue(mfjds.Tables(0).Rows(i).Item(6)))
 
             cell = row.CreateCell(7)
-            cell.SetCellValue(mfjds.Tables(0).Rows(i).Item(7))
+            cell.SetCellValue(CellValue(mfjds.Tables(0).Rows(i).Item(7)))
             cell = row.CreateCell(8)
-            cell.SetCellValue(mfjds.Tables(0).Rows(i).Item(8))
+            cell.SetCellValue(CellValue(mfjds.Tables(0).Rows(i).Item(8)))
 
             ' An .xls sheet holds at most 65536 rows. Row 0 is the header, so each sheet takes
             ' 65535 data rows. After that a sheet named 列表2, then 列表3 and so on, is started with
@@ -278,10 +280,11 @@ Public Class BAMForm
 
 
         '写工作表到文件中
+        Dim fs As FileStream = Nothing
         Try
             ' FileMode.Create overwrites an existing file. An IOException, such as the file being
             ' open elsewhere, ends the export with a message and nothing is written.
-            Dim fs As New FileStream(filePath, FileMode.Create)
+            fs = New FileStream(filePath, FileMode.Create)
             workbook.Write(fs)
             fs.Close()
             fs.Dispose()
@@ -289,12 +292,21 @@ Public Class BAMForm
         Catch ex As IO.IOException
             MsgBox("此文件已打开，请关闭后在导出", MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "导出EXECl文件")
             Exit Sub
+        Finally
+            If fs IsNot Nothing Then
+                fs.Close()
+            End If
         End Try
         workbook = Nothing
         curSheet = Nothing
         MsgBox("导出报表成功")
 
     End Sub
+
+    Private Function CellValue(ByVal v As Object) As Object
+        If IsDBNull(v) Then Return ""
+        Return v
+    End Function
 
     Private Sub BAMForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
