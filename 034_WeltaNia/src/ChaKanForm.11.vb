@@ -267,9 +267,9 @@ Partial Public Class ChaKanForm
     Private Sub ExpExcel()
         Dim saveFileDialog1 As New SaveFileDialog()
 
-        saveFileDialog1.Filter = "指标(*.xlsx)|*.xlsx"
+        saveFileDialog1.Filter = "指标(*.xls)|*.xls"
 
-        saveFileDialog1.DefaultExt = "xlsx"
+        saveFileDialog1.DefaultExt = "xls"
 
         saveFileDialog1.Title = "导出Excel"
 
@@ -340,8 +340,9 @@ Partial Public Class ChaKanForm
 
         End If
 
+        Dim fs As FileStream = Nothing
         Try
-            Dim fs As New FileStream(sFileName, FileMode.Create)
+            fs = New FileStream(sFileName, FileMode.Create)
 
             workBook.Write(fs)
 
@@ -353,6 +354,10 @@ Partial Public Class ChaKanForm
         Catch ex As IOException
             MsgBox("此文件已打开，请关闭后在导出", MsgBoxStyle.Information, "导出EXECl文件")
             Return
+        Finally
+            If fs IsNot Nothing Then
+                fs.Close()
+            End If
         End Try
 
         MsgBox("导出报表成功", MsgBoxStyle.OkOnly, "提示")
