@@ -127,9 +127,8 @@ Partial Public Class ChaKanForm
             Dim floorName As String = ""
             '楼层
             If Not floorNode Is Nothing Then
-                ' The floor text is read from column 1 of the selected node itself, not from
-                ' floorNode.
-                Dim tmpFloor As String = selectNode(1)
+                ' The floor text is read from column 1 of floorNode.
+                Dim tmpFloor As String = floorNode(1)
                 ' .NET Framework has no Split(String) overload, so vbCrLf is narrowed to its first
                 ' char, vbCr, and every part after the first keeps a leading vbLf.
                 Dim strSplit() As String = tmpFloor.ToString.Split(vbCrLf)
@@ -617,10 +616,15 @@ Partial Public Class ChaKanForm
 
         If isModify Then
             Dim getDataFunCls As ReportCommonLib.GetDataClass = New ReportCommonLib.GetDataClass
-            ' The custom branch reloads with False for the QD-rule flag, whatever isQDRule was.
+            ' The custom branch reloads the collections that match isQDRule.
             If isZdy Then
-                ClearZdy()
-                getDataFunCls.GetZDYDataResluts(mode, m_dicNotShowResultClassname, False, swlResultCol, zdyUnionqdkResultCol, zdyUnionDekResultCol, zdyUnionCsqdResultcol, zdyUnionCsdeResultCol)
+                If isQDRule Then
+                    ClearZdyQD()
+                    getDataFunCls.GetZDYDataResluts(mode, m_dicNotShowResultClassname, True, swlQDResultCol, zdyQDUnionqdkResultCol, zdyQDUnionDekResultCol, zdyQDUnionCsqdResultcol, zdyQDUnionCsdeResultCol)
+                Else
+                    ClearZdy()
+                    getDataFunCls.GetZDYDataResluts(mode, m_dicNotShowResultClassname, False, swlResultCol, zdyUnionqdkResultCol, zdyUnionDekResultCol, zdyUnionCsqdResultcol, zdyUnionCsdeResultCol)
+                End If
             Else
                 ClearQdde()
                 getDataFunCls.GetDataResluts(mode, m_dicNotShowResultClassname, qdkResultCol, DekResultCol, CsqdResultcol, CsdeResultCol, sgqdkResultCol, sgDekResultCol, sgCsqdResultcol, sgCsdeResultCol, unionqdkResultCol, unionDekResultCol, unionCsqdResultcol, unionCsdeResultCol)
