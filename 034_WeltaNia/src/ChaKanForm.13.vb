@@ -433,6 +433,7 @@ Partial Public Class ChaKanForm
             InitData()
             RepaintData()
         End If
+        userdefindSettingFrm.Dispose()
     End Sub
 
     Private Sub tlZdyhzb_CustomDrawNodeCell(sender As Object, e As CustomDrawNodeCellEventArgs) Handles tlZdyhzb.CustomDrawNodeCell
@@ -503,6 +504,7 @@ Partial Public Class ChaKanForm
             InitData()
             RepaintData()
         End If
+        filterFrm.Dispose()
     End Sub
 
     Private Sub btnZdyhzOrder_Click(sender As Object, e As EventArgs) Handles btnZdyhzOrder.Click
@@ -519,6 +521,7 @@ Partial Public Class ChaKanForm
             InitData()
             RepaintData()
         End If
+        orderFrm.Dispose()
     End Sub
 
     Private Sub chkEnumerationMode_CheckedChanged(sender As Object, e As EventArgs) Handles chkEnumerationMode.CheckedChanged
@@ -536,6 +539,7 @@ Partial Public Class ChaKanForm
     Private Sub llblTip_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles llblTip.LinkClicked
         Dim deffrm As New DifferentStyleTipFrm
         deffrm.ShowDialog()
+        deffrm.Dispose()
     End Sub
 
     Private Sub tlZdyhzb_FilterPopupExcelQueryFilterCriteria(sender As Object, e As FilterPopupExcelQueryFilterCriteriaEventArgs) Handles tlZdyhzb.FilterPopupExcelQueryFilterCriteria
