@@ -15,7 +15,7 @@ Partial Public Class ChaKanForm
     ''' OK.
     ''' </summary>
     Private Sub btnBatchExport_Click(sender As Object, e As EventArgs) Handles btnBatchExport.Click
-        Dim frm As New BatchExportForm
+        Using frm As New BatchExportForm
 
         ' tv receives the custom summary tree. It is handed to the dialog and is also searched by
         ' name further down for the custom report sheets.
@@ -280,11 +280,11 @@ Partial Public Class ChaKanForm
 
                                                 Zhbview.DataInsert(s_isShowNegative, s_isShowZero, True, s_isUnionGirderFormula)
 
-                                                ' s_isShowCharacter is a field, not a local. Setting
-                                                ' it True here stays in effect for every later sheet
-                                                ' in this loop and for the form afterwards.
-                                                s_isShowCharacter = True
-                                                Zhbview.AddDORLETORTree(Zhbview.list, s_isShowCharacter, False, s_isAfterArrangement, s_isUnitTransform, False, "sys_qd_xmtz2_Az", False, False)
+                                                ' Characteristics are always shown on this sheet. A
+                                                ' local carries that, so the field s_isShowCharacter
+                                                ' keeps its setting for later sheets and the form.
+                                                Dim showCharacter As Boolean = True
+                                                Zhbview.AddDORLETORTree(Zhbview.list, showCharacter, False, s_isAfterArrangement, s_isUnitTransform, False, "sys_qd_xmtz2_Az", False, False)
                                             Finally
                                                 w.EndProgress()
                                             End Try
@@ -302,8 +302,8 @@ Partial Public Class ChaKanForm
 
                                                 Zhbview.DataInsert(s_isShowNegative, s_isShowZero, True, s_isUnionGirderFormula)
 
-                                                s_isShowCharacter = True
-                                                Zhbview.AddDORLETORTree(Zhbview.list, s_isShowCharacter, s_isAfterArrangement, s_isUnitTransform, False, "sys_qd_xmtz2_Az", False, False)
+                                                Dim showCharacter As Boolean = True
+                                                Zhbview.AddDORLETORTree(Zhbview.list, showCharacter, s_isAfterArrangement, s_isUnitTransform, False, "sys_qd_xmtz2_Az", False, False)
                                             Finally
                                                 w.EndProgress()
                                             End Try
@@ -435,6 +435,7 @@ Partial Public Class ChaKanForm
                                         Dim tl2 As New DevExpress.XtraTreeList.TreeList()
                                         Me.Controls.Add(tl2)
                                         tl2.Visible = False
+                                        Try
 
 
                                         ' The node is looked up in tv by text, product level first
@@ -473,7 +474,10 @@ Partial Public Class ChaKanForm
                                             batchExport.ExpZdyhzbExcel(tl2, sheetNameStr, tl2.Columns, False, Nothing)
                                         End If
 
-                                        Me.Controls.Remove(tl2)
+                                        Finally
+                                            Me.Controls.Remove(tl2)
+                                            tl2.Dispose()
+                                        End Try
                                     Next
                                 Next
 
@@ -493,6 +497,7 @@ Partial Public Class ChaKanForm
 
             End If
         End If
+        End Using
     End Sub
 
     '清单定额明细-模型规则
