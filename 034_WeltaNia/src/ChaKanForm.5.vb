@@ -254,9 +254,8 @@ Partial Public Class ChaKanForm
 
     Private Sub LoadCSQDDE(ByRef tb As TabControl, ByRef groupBx As GroupBox)
 
-        ' These pages share CsQdIsload, CsQdDeIsload and CsDeJJIsload with the parameterless
-        ' LoadCSQDDE. Whichever of the two measure views is opened first is the only one filled
-        ' for that page kind.
+        ' These pages use CsQdIsload, CsQdDeIsload and CsDeJJIsload. The parameterless
+        ' LoadCSQDDE keeps its own flags for the controls ending in 1.
         If TabFbFormula.SelectedIndex = 3 Then
             GRBFbqd.Text = "措施清单计算式子"
             If CsQdIsload Then Exit Sub
@@ -316,6 +315,10 @@ Partial Public Class ChaKanForm
         End If
     End Sub
 
+    Private CsQdIsload1 As Boolean
+    Private CsQdDeIsload1 As Boolean
+    Private CsDeJJIsload1 As Boolean
+
     ''' <summary>
     ''' Same loading as pages 3 to 5 of TabFbFormula, but into the TreeList controls ending in 1.
     ''' Nodes are not expanded afterwards.
@@ -323,8 +326,8 @@ Partial Public Class ChaKanForm
     Private Sub LoadCSQDDE()
         If TabControCuos.SelectedIndex = 0 Then
             GRBCS.Text = "措施清单计算式子"
-            If CsQdIsload Then Exit Sub
-            CsQdIsload = True
+            If CsQdIsload1 Then Exit Sub
+            CsQdIsload1 = True
             Dim zzObj As New ReportCommonLib.LoadingProgressClass
             Try
                 zzObj.StartProgress("正在取数据")
@@ -344,8 +347,8 @@ Partial Public Class ChaKanForm
         '措施定额计算
         If TabControCuos.SelectedIndex = 1 Then
             GRBCS.Text = "措施定额计算式子"
-            If CsQdDeIsload Then Exit Sub
-            CsQdDeIsload = True
+            If CsQdDeIsload1 Then Exit Sub
+            CsQdDeIsload1 = True
 
             Dim zzObj As New ReportCommonLib.LoadingProgressClass
             Try
@@ -362,8 +365,8 @@ Partial Public Class ChaKanForm
         End If
         If TabControCuos.SelectedIndex = 2 Then
             GRBCS.Text = "措施定额计价计算式子"
-            If CsDeJJIsload Then Exit Sub
-            CsDeJJIsload = True
+            If CsDeJJIsload1 Then Exit Sub
+            CsDeJJIsload1 = True
             Dim zzObj As New ReportCommonLib.LoadingProgressClass
             Try
                 zzObj.StartProgress("正在取数据")

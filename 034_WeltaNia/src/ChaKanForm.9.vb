@@ -744,6 +744,9 @@ Partial Public Class ChaKanForm
         Me.CsQdIsload = False
         Me.CsQdDeIsload = False
         Me.CsDeJJIsload = False
+        Me.CsQdIsload1 = False
+        Me.CsQdDeIsload1 = False
+        Me.CsDeJJIsload1 = False
 
         Me.DORLETOR_FBQDIsLoad = False
         Me.DORLETOR_FBQdDeIsLoad = False
