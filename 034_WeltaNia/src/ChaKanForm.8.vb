@@ -17,39 +17,39 @@ Partial Public Class ChaKanForm
     ''' </summary>
     Public Shared Sub NodeTransTreeListViewItem(ByVal node As TreeListNode, ByRef reitem As TreeListViewItem)
         Dim retext As String = ""
-        If IsNothing(node.Item(0)) Then
+        If IsNothing(node.Item(0)) OrElse IsDBNull(node.Item(0)) Then
             retext = ""
         Else
             retext = node.Item(0)
         End If
         Dim rootitem As TreeListViewItem = New TreeListViewItem(retext)
-        If IsNothing(node.Item(1)) Then
+        If IsNothing(node.Item(1)) OrElse IsDBNull(node.Item(1)) Then
             rootitem.SubItems.Add("")
         Else
             rootitem.SubItems.Add(node.Item(1))
         End If
-        If IsNothing(node.Item(2)) Then
+        If IsNothing(node.Item(2)) OrElse IsDBNull(node.Item(2)) Then
             rootitem.SubItems.Add("")
         Else
             rootitem.SubItems.Add(node.Item(2))
         End If
 
-        If IsNothing(node.Item(3)) Then
+        If IsNothing(node.Item(3)) OrElse IsDBNull(node.Item(3)) Then
             rootitem.SubItems.Add("")
         Else
             rootitem.SubItems.Add(node.Item(3))
         End If
-        If IsNothing(node.Item(4)) Then
+        If IsNothing(node.Item(4)) OrElse IsDBNull(node.Item(4)) Then
             rootitem.SubItems.Add("")
         Else
             rootitem.SubItems.Add(node.Item(4))
         End If
-        If IsNothing(node.Item(5)) Then
+        If IsNothing(node.Item(5)) OrElse IsDBNull(node.Item(5)) Then
             rootitem.SubItems.Add("")
         Else
             rootitem.SubItems.Add(node.Item(5))
         End If
-        If IsNothing(node.Item(6)) Then
+        If IsNothing(node.Item(6)) OrElse IsDBNull(node.Item(6)) Then
             rootitem.SubItems.Add("")
         Else
             rootitem.SubItems.Add(node.Item(6))
@@ -72,6 +72,7 @@ Partial Public Class ChaKanForm
     Public Shared Sub TreeListTransTreeListViewAdaptive(ByVal tl As DevExpress.XtraTreeList.TreeList, ByRef tlv As TreeListView, startI As Integer, count As Integer)
         tlv = New TreeListView
         tlv.BeginUpdate()
+        Try
         tlv.Items.SortOrder = SortOrder.None
         If tl Is Nothing Then
             Exit Sub
@@ -84,7 +85,7 @@ Partial Public Class ChaKanForm
             Dim node As DevExpress.XtraTreeList.Nodes.TreeListNode = tl.Nodes.Item(i)
             Dim rootItem As TreeListViewItem = Nothing
             Dim retext As String = ""
-            If IsNothing(node.Item(0)) Then
+            If IsNothing(node.Item(0)) OrElse IsDBNull(node.Item(0)) Then
                 retext = ""
             Else
                 retext = node.Item(0)
@@ -99,8 +100,7 @@ Partial Public Class ChaKanForm
                     If Not node.TreeList.Columns.Item(j).Visible Then
                         Continue For
                     End If
-                    ' DBNull is written as an empty string only at root level. Child rows check
-                    ' only for Nothing.
+                    ' DBNull is written as an empty string, as it is in child rows.
                     If IsNothing(node.Item(j)) OrElse IsDBNull(node.Item(j)) Then
                         rootItem.SubItems.Add("")
                     Else
@@ -118,7 +118,9 @@ Partial Public Class ChaKanForm
 
 
         Next
-        tlv.EndUpdate()
+        Finally
+            tlv.EndUpdate()
+        End Try
     End Sub
     ''' <summary>
     ''' Same copy as the overload above, from root 0 to at most root 10000. A tree with 25000 roots
@@ -127,6 +129,7 @@ Partial Public Class ChaKanForm
     Public Shared Sub TreeListTransTreeListViewAdaptive(ByVal tl As DevExpress.XtraTreeList.TreeList, ByRef tlv As TreeListView)
         tlv = New TreeListView
         tlv.BeginUpdate()
+        Try
         tlv.Items.SortOrder = SortOrder.None
         If tl Is Nothing Then
             Exit Sub
@@ -140,7 +143,7 @@ Partial Public Class ChaKanForm
             Dim node As DevExpress.XtraTreeList.Nodes.TreeListNode = tl.Nodes.Item(i)
             Dim rootItem As TreeListViewItem = Nothing
             Dim retext As String = ""
-            If IsNothing(node.Item(0)) Then
+            If IsNothing(node.Item(0)) OrElse IsDBNull(node.Item(0)) Then
                 retext = ""
             Else
                 retext = node.Item(0)
@@ -169,7 +172,9 @@ Partial Public Class ChaKanForm
 
 
         Next
-        tlv.EndUpdate()
+        Finally
+            tlv.EndUpdate()
+        End Try
     End Sub
 
     ''' <summary>
@@ -178,7 +183,7 @@ Partial Public Class ChaKanForm
     ''' </summary>
     Public Shared Sub NodeTransTreeListViewItemAdaptive(ByVal node As TreeListNode, ByRef tlvItem As TreeListViewItem)
         Dim retext As String = ""
-        If IsNothing(node.Item(0)) Then
+        If IsNothing(node.Item(0)) OrElse IsDBNull(node.Item(0)) Then
             retext = ""
         Else
             retext = node.Item(0)
@@ -189,7 +194,7 @@ Partial Public Class ChaKanForm
                 If Not node.TreeList.Columns.Item(i).Visible Then
                     Continue For
                 End If
-                If IsNothing(node.Item(i)) Then
+                If IsNothing(node.Item(i)) OrElse IsDBNull(node.Item(i)) Then
                     rootitem.SubItems.Add("")
                 Else
                     rootitem.SubItems.Add(node.Item(i))
@@ -266,6 +271,9 @@ Partial Public Class ChaKanForm
         End If
         If TabZong.SelectedTab.Name = "swlgcl" Then
             tlSwlhz.ExpandAll()
+        End If
+        If TabZong.SelectedTab.Name = "zbhz" Then
+            tlZbhz.ExpandAll()
         End If
         ' A new PrintDocument is made on each click, and each report gets the one made here.
         Dim pd As New System.Drawing.Printing.PrintDocument
