@@ -204,12 +204,12 @@ Public Class FilterFrm
             End If
         Next
         '获取配置中手动在过滤里手动添加的(为了解决手动添加的过滤数据无法选择问题)
-        If m_dicCharacter.ContainsKey(characterName) Then
-            Dim listcharacterClass As ArrayList = m_dicCharacter(characterName)
+        If Not String.IsNullOrWhiteSpace(m_curTypename) AndAlso m_dicCharacter.ContainsKey(m_curTypename) Then
+            Dim listcharacterClass As ArrayList = m_dicCharacter(m_curTypename)
             For Each reportcharacterclass As ReportCharacter In listcharacterClass
                 If reportcharacterclass.specName = m_specName AndAlso
                    reportcharacterclass.characterName = characterName Then
-                    If Not retList.Contains(reportcharacterclass.filterValue) Then
+                    If Not String.IsNullOrEmpty(reportcharacterclass.filterValue) AndAlso Not retList.Contains(reportcharacterclass.filterValue) Then
                         retList.Add(reportcharacterclass.filterValue)
                     Else
                         Continue For
