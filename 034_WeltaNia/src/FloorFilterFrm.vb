@@ -67,11 +67,14 @@ Public Class FloorFilterFrm
 
         For i As Integer = 0 To Me.TreeviewFloor.Items.Count - 1
             If Me.TreeviewFloor.GetItemChecked(i) Then
-                ' Both the ShouG and the union items are stored as the single floor SgFloornum
-                ' instead of being parsed.
-                If Me.TreeviewFloor.GetItemText(Me.TreeviewFloor.Items.Item(i)) = ShouG OrElse Me.TreeviewFloor.GetItemText(Me.TreeviewFloor.Items.Item(i)) = union Then
+                ' The ShouG and union items are stored as the single floors SgFloornum and
+                ' unionFloorNum instead of being parsed.
+                If Me.TreeviewFloor.GetItemText(Me.TreeviewFloor.Items.Item(i)) = ShouG Then
                     layerfrom = SgFloornum
                     layerto = SgFloornum
+                ElseIf Me.TreeviewFloor.GetItemText(Me.TreeviewFloor.Items.Item(i)) = union Then
+                    layerfrom = unionFloorNum
+                    layerto = unionFloorNum
                 Else
                     layerfrom = Getlayerfrom(Me.TreeviewFloor.GetItemText(Me.TreeviewFloor.Items.Item(i)))
                     layerto = Getlayerto(Me.TreeviewFloor.GetItemText(Me.TreeviewFloor.Items.Item(i)))
@@ -137,9 +140,9 @@ Public Class FloorFilterFrm
         Dim aFloorD As floorFromTo
 
         For Each aFloorD In colFloorData
-            ' Items are added already checked. SetFloorCheck and btnOK_Click parse the "from~to"
+            ' Items are added unchecked. SetFloorCheck and btnOK_Click parse the "from~to"
             ' text back, so its format must stay in step with them.
-            Me.TreeviewFloor.Items.Add(String.Format("{0}~{1}", aFloorD.layerfrom, aFloorD.layerto), True)
+            Me.TreeviewFloor.Items.Add(String.Format("{0}~{1}", aFloorD.layerfrom, aFloorD.layerto), False)
         Next
 
         SetFloorCheck()
