@@ -207,20 +207,25 @@ Public Class OrderFrm
     End Sub
 
     ''' <summary>
-    ''' Maps row N (1 to 5) to the field named in that row. It expects a field with orderIndex N to
-    ''' exist, because oldItem is used without a null check.
+    ''' Maps row N (1 to 5) to the field named in that row. When no field has orderIndex N, the
+    ''' row's field keeps its totalIndex.
     ''' </summary>
     Private Sub ModifyOrderValue()
         Dim arrCharacter As ArrayList = CustomReportShare.GetDicCharacterAndCountItemByList(m_dicCharacter, m_curTypename, CalculationMode.UnReportCalculation, True, m_specName)
         Dim userReport As New UserDefineReportSettingFrm
+        Dim slotValues As New Dictionary(Of Integer, Integer)
+        For Each characterItem As ReportCharacter In arrCharacter
+            If Not slotValues.ContainsKey(characterItem.orderIndex) Then slotValues.Add(characterItem.orderIndex, characterItem.totalIndex)
+        Next
         For Each characterItem As ReportCharacter In arrCharacter
             ' Because of the ElseIf chain, a field chosen in two rows takes only the settings of
             ' the first matching row.
             If characterItem.characterName = cbOrderCharacter1.Text Then
-                ' Swaps totalIndex between the chosen field and the field whose orderIndex equals
-                ' the row number. Example: row 2 picks A (totalIndex 7) and B has orderIndex 2
+                ' Swaps totalIndex between the chosen field and the field now holding the totalIndex
+                ' that the field with orderIndex equal to the row number had at the start. Example:
+                ' row 2 picks A (totalIndex 7) and B has orderIndex 2
                 ' (totalIndex 3), so afterwards A has 3 and B has 7. If A is B, nothing moves.
-                Dim oldItem As ReportCharacter = GetCharacterByOrderIndex(arrCharacter, 1)
+                Dim oldItem As ReportCharacter = GetSlotHolder(arrCharacter, slotValues, 1, characterItem)
                 Dim orderValue As Integer = oldItem.totalIndex
                 Dim newOrderValue As Integer = characterItem.totalIndex
                 ' Swaps run in list order, so a field already moved as oldItem for one row can be
@@ -230,7 +235,7 @@ Public Class OrderFrm
                 characterItem.ascending = IIf(rbtnAsc1.Checked, 1, 0)
                 characterItem.isTotal = IIf(chkIsTotal1.Checked, 1, 0)
             ElseIf characterItem.characterName = cbOrderCharacter2.Text Then
-                Dim oldItem As ReportCharacter = GetCharacterByOrderIndex(arrCharacter, 2)
+                Dim oldItem As ReportCharacter = GetSlotHolder(arrCharacter, slotValues, 2, characterItem)
                 Dim orderValue As Integer = oldItem.totalIndex
                 Dim newOrderValue As Integer = characterItem.totalIndex
                 characterItem.totalIndex = orderValue
@@ -238,7 +243,7 @@ Public Class OrderFrm
                 characterItem.ascending = IIf(rbtnAsc2.Checked, 1, 0)
                 characterItem.isTotal = IIf(chkIsTotal2.Checked, 1, 0)
             ElseIf characterItem.characterName = cbOrderCharacter3.Text Then
-                Dim oldItem As ReportCharacter = GetCharacterByOrderIndex(arrCharacter, 3)
+                Dim oldItem As ReportCharacter = GetSlotHolder(arrCharacter, slotValues, 3, characterItem)
                 Dim orderValue As Integer = oldItem.totalIndex
                 Dim newOrderValue As Integer = characterItem.totalIndex
                 characterItem.totalIndex = orderValue
@@ -246,7 +251,7 @@ Public Class OrderFrm
                 characterItem.ascending = IIf(rbtnAsc3.Checked, 1, 0)
                 characterItem.isTotal = IIf(chkIsTotal3.Checked, 1, 0)
             ElseIf characterItem.characterName = cbOrderCharacter4.Text Then
-                Dim oldItem As ReportCharacter = GetCharacterByOrderIndex(arrCharacter, 4)
+                Dim oldItem As ReportCharacter = GetSlotHolder(arrCharacter, slotValues, 4, characterItem)
                 Dim orderValue As Integer = oldItem.totalIndex
                 Dim newOrderValue As Integer = characterItem.totalIndex
                 characterItem.totalIndex = orderValue
@@ -254,7 +259,7 @@ Public Class OrderFrm
                 characterItem.ascending = IIf(rbtnAsc4.Checked, 1, 0)
                 characterItem.isTotal = IIf(chkIsTotal4.Checked, 1, 0)
             ElseIf characterItem.characterName = cbOrderCharacter5.Text Then
-                Dim oldItem As ReportCharacter = GetCharacterByOrderIndex(arrCharacter, 5)
+                Dim oldItem As ReportCharacter = GetSlotHolder(arrCharacter, slotValues, 5, characterItem)
                 Dim orderValue As Integer = oldItem.totalIndex
                 Dim newOrderValue As Integer = characterItem.totalIndex
                 characterItem.totalIndex = orderValue
@@ -367,6 +372,20 @@ Public Class OrderFrm
         Next
 
         Return Nothing
+    End Function
+
+    Private Function GetSlotHolder(ByVal arrCharacter As ArrayList, ByVal slotValues As Dictionary(Of Integer, Integer), ByVal orderIndex As Integer, ByVal fallback As ReportCharacter) As ReportCharacter
+        If Not slotValues.ContainsKey(orderIndex) Then
+            Return fallback
+        End If
+
+        For Each characterItem As ReportCharacter In arrCharacter
+            If characterItem.totalIndex = slotValues(orderIndex) Then
+                Return characterItem
+            End If
+        Next
+
+        Return fallback
     End Function
 
     ''' <summary>

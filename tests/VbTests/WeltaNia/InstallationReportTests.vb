@@ -75,6 +75,39 @@ Public Class InstallationReportTests
     End Sub
 
     <Test>
+    Public Sub OrderDialogSavesTwoFieldsExchangedBetweenRows()
+        ' 排序 (OrderFrm) of the custom summary: the field picked in row N takes the sort place of row N; here the two
+        ' fields trade rows, so they trade places
+        Using project As New ReportCommonProject(
+                "create table ins_userdefine_report_character (specName nvarchar(50), typename nvarchar(50), characterName nvarchar(50), orderIndex int, isTotal int, totalIndex int, ascending int)",
+                "insert into ins_userdefine_report_character values ('给排水', '管道', '材质', 1, 0, 1, 1)",
+                "insert into ins_userdefine_report_character values ('给排水', '管道', '规格', 2, 0, 2, 1)")
+            Dim fields As New ArrayList
+            For Each name In {"材质", "规格"}
+                fields.Add(New ReportCommonLib.ReportCharacter With {.specName = "给排水", .typename = "管道", .characterName = name,
+                           .orderIndex = fields.Count + 1, .totalIndex = fields.Count + 1, .state = 1, .ascending = 1})
+            Next
+            WeltaNia.PubModule.g_db = project.Db
+            Try
+                Using frm As New WeltaNia.OrderFrm()
+                    frm.m_specName = "给排水"
+                    frm.m_curTypename = "管道"
+                    frm.m_dicCharacter = New Dictionary(Of String, ArrayList) From {{"管道", fields}}
+                    frm.Show()
+                    Application.DoEvents()
+                    Find(Of ComboBox)(frm, "cbOrderCharacter1").SelectedItem = "规格"
+                    Find(Of ComboBox)(frm, "cbOrderCharacter2").SelectedItem = "材质"
+                    Find(Of Button)(frm, "btnOK").PerformClick()
+                End Using
+                Assert.That(project.Rows("select characterName, totalIndex from ins_userdefine_report_character order by orderIndex").Cast(Of DataRow)().
+                                Select(Function(r) r(0) & " " & r(1)), [Is].EqualTo({"材质 2", "规格 1"}))
+            Finally
+                WeltaNia.PubModule.g_db = Nothing
+            End Try
+        End Using
+    End Sub
+
+    <Test>
     Public Sub ExcelExportWritesTheProjectsResults()
         ' the project's database is made on a first opening; the results are in it when the command opens the project
         Dim doc = AzProjects.OpenModel(<Model version="2019"><Level id="2" name="F1" elevation="0"/></Model>, "Export")
