@@ -24,17 +24,17 @@ Public Class OutPutBAMCommand
         '项目的目录
 
         Dim projectPath As String = commandData.Application.ActiveUIDocument.Document.PathName
+        If String.IsNullOrEmpty(projectPath) Then Return Result.Failed
         '匹配文件名称
 
         Dim projectnameGJ As String = My.Computer.FileSystem.GetName(projectPath)
         Dim projectnameaz As String = My.Computer.FileSystem.GetName(projectPath)
         If projectnameGJ IsNot Nothing AndAlso projectnameGJ.Length > 0 Then
-            ' Replace changes every "rvt" in the name, not only the extension, so "myrvt.rvt"
-            ' becomes "mycxt.cxt".
-            projectnameGJ = projectnameGJ.Replace("rvt", "cxt")
+            ' Only the extension is changed, so "myrvt.rvt" becomes "myrvt.cxt".
+            projectnameGJ = IO.Path.ChangeExtension(projectnameGJ, "cxt")
         End If
         If projectnameaz IsNot Nothing AndAlso projectnameaz.Length > 0 Then
-            projectnameaz = projectnameaz.Replace("rvt", "cxa")
+            projectnameaz = IO.Path.ChangeExtension(projectnameaz, "cxa")
         End If
         ' Only the project's own folder is searched.
         Dim files As String() = IO.Directory.GetFiles(projectPath.Substring(0, projectPath.LastIndexOf("\") + 1))
