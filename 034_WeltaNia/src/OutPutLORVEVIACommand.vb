@@ -43,8 +43,9 @@ End Class
 
 
 ''' <summary>
-''' Sort keys in order: fb_orderid, is_cs, de_orderid, trimmed pro, TQD for volume items, trimmed
-''' remark, floorfrom, Gj_name, ps_orderid. Returns 0 only when every key used is equal.
+''' Sort keys in order: fb_orderid, is_cs, de_orderid, trimmed pro, volume items first, TQD for
+''' volume items, trimmed remark, floorfrom, Gj_name, ps_orderid. Returns 0 only when every key used
+''' is equal.
 ''' </summary>
 Public Class XmlCsJJReverserClass
     Implements IComparer
@@ -90,8 +91,8 @@ Public Class XmlCsJJReverserClass
 
         End If
 
-        ' TQD is a key only when both items count volume (体积). If only one or neither does, the
-        ' comparison moves on to remark.
+        ' Items that count volume (体积) sort before those that do not. TQD is a key only when both
+        ' items count volume. If neither does, the comparison moves on to remark.
         If a.countitem.Contains("体积") Then
             If b.countitem.Contains("体积") Then
 
@@ -106,7 +107,11 @@ Public Class XmlCsJJReverserClass
 
                 End If
 
+            Else
+                Return -1
             End If
+        ElseIf b.countitem.Contains("体积") Then
+            Return 1
         End If
 
         If Trim(a.remark) <> Trim(b.remark) Then
