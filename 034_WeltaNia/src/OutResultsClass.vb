@@ -409,6 +409,12 @@ Public Class OutResultsClass
 
                 firstds = ds
                 index = 0
+                If fbcol.Contains(firstds.fb_name) Then
+                    pid = fbcol(firstds.fb_name)
+                Else
+                    insert_out_fb(pid, firstds.fb_name)
+                    fbcol.Add(pid, firstds.fb_name)
+                End If
                 qd_no = firstds.qd_no
                 qd_na = firstds.qd_na
                 If firstds.value IsNot Nothing AndAlso firstds.value <> "" Then
@@ -431,7 +437,8 @@ Public Class OutResultsClass
 
                 index = index + 1
                 firstds = ds
-                qd_no = firstds.qd_no & tqdStr & index
+                qd_no = firstds.qd_no
+                firstds.qd_no = firstds.qd_no & tqdStr & index
 
                 qd_na = firstds.qd_na
                 If firstds.value IsNot Nothing AndAlso firstds.value <> "" Then
@@ -478,7 +485,7 @@ Public Class OutResultsClass
             Else
                 ' Only measure quota items accumulate. A repeated measure list line adds nothing.
                 If firstds.pro = "措施定额" Then
-                    IntCs = GetFloors(firstds.floorfrom, firstds.floorto)
+                    IntCs = GetFloors(ds.floorfrom, ds.floorto)
                     firstds.result += IntCs * ds.result
                 End If
             End If
