@@ -18,11 +18,12 @@ Public Class OutPutShouGaoCommand
             Return Result.Failed
         End If
         m_uidoc = commandData.Application.ActiveUIDocument
-        Dim da As ShouGaoForm = New ShouGaoForm()
-        ' The only difference between the two commands: True here, False in
-        ' OutPutShouGao17Command.
-        da.issl = True
-        da.ShowDialog()
+        Using da As ShouGaoForm = New ShouGaoForm()
+            ' The only difference between the two commands: True here, False in
+            ' OutPutShouGao17Command.
+            da.issl = True
+            da.ShowDialog()
+        End Using
         Return Result.Succeeded
     End Function
 End Class
@@ -38,9 +39,10 @@ Public Class OutPutShouGao17Command
             Return Result.Failed
         End If
         m_uidoc = commandData.Application.ActiveUIDocument
-        Dim da As ShouGaoForm = New ShouGaoForm()
-        da.issl = False
-        da.ShowDialog()
+        Using da As ShouGaoForm = New ShouGaoForm()
+            da.issl = False
+            da.ShowDialog()
+        End Using
         Return Result.Succeeded
     End Function
 End Class
