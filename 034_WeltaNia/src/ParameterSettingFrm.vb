@@ -38,35 +38,36 @@ Public Class ParameterSettingFrm
                 Dim paramVal As String = uCharacter.parameterValue
 
                 '解析表达式
+                ' An operator missing from the stored expression shows as 0. For example, "<3"
+                ' loads as >0, =0, <3, and OK then saves ">0,=0,<3".
+                Dim upperValue As Double = 0
+                Dim equalValue As Double = 0
+                Dim downValue As Double = 0
+
                 If String.IsNullOrWhiteSpace(paramVal) = False Then
                     Dim result() As String = paramVal.Split(","c)
-                    ' An operator missing from the stored expression shows as 0. For example, "<3"
-                    ' loads as >0, =0, <3, and OK then saves ">0,=0,<3".
-                    Dim upperValue As Double = 0
-                    Dim equalValue As Double = 0
-                    Dim downValue As Double = 0
 
                     For Each node As String In result
                         If node.Contains(">") Then
                             ' Everything after the first character is parsed, so each node must
-                            ' start with its operator. CDbl throws if the rest is not numeric.
+                            ' start with its operator. A rest that is not numeric loads as 0.
                             Dim pValue As String = node.Substring(1)
-                            upperValue = CDbl(pValue)
+                            Double.TryParse(pValue, upperValue)
                         ElseIf node.Contains("=") Then
                             Dim pValue As String = node.Substring(1)
-                            equalValue = CDbl(pValue)
+                            Double.TryParse(pValue, equalValue)
                         ElseIf node.Contains("<") Then
                             Dim pValue As String = node.Substring(1)
-                            downValue = CDbl(pValue)
+                            Double.TryParse(pValue, downValue)
                         End If
                     Next
-
-                    ' Rows are always added in the order >, =, <. ModifyParameterValue rebuilds
-                    ' the expression in that row order.
-                    dgvData.Rows.Add(uCharacter.characterName, paramUnit, ">", upperValue)
-                    dgvData.Rows.Add(uCharacter.characterName, paramUnit, "=", equalValue)
-                    dgvData.Rows.Add(uCharacter.characterName, paramUnit, "<", downValue)
                 End If
+
+                ' Rows are always added in the order >, =, <. ModifyParameterValue rebuilds
+                ' the expression in that row order.
+                dgvData.Rows.Add(uCharacter.characterName, paramUnit, ">", upperValue)
+                dgvData.Rows.Add(uCharacter.characterName, paramUnit, "=", equalValue)
+                dgvData.Rows.Add(uCharacter.characterName, paramUnit, "<", downValue)
 
                 ' Only the first character matching both spec and name is shown.
                 Exit For
@@ -146,8 +147,12 @@ Public Class ParameterSettingFrm
             Exit Sub
         End If
 
-        ' The candidate is the cell's stored value with the new key appended at its end.
+        ' The candidate is the editor's current text with the new key in place of the selection.
         Dim paramValue As String = Me.dgvParameterData.SelectedCells(0).Value.ToString() & e.KeyChar
+        Dim editBox As TextBox = TryCast(sender, TextBox)
+        If editBox IsNot Nothing Then
+            paramValue = editBox.Text.Remove(editBox.SelectionStart, editBox.SelectionLength).Insert(editBox.SelectionStart, e.KeyChar)
+        End If
 
         ' 正则表达式：只匹配数字或小数
         Dim pattern As String = ""
