@@ -35,8 +35,9 @@ Public Class Prompt
     ''' </summary>
     Public Sub ShowWithOutElementMessage()
 
-        Dim foo As New WELSAVIOLockPromptForm
-        foo.ShowDialog()
+        Using foo As New WELSAVIOLockPromptForm
+            foo.ShowDialog()
+        End Using
 
 
     End Sub
