@@ -281,7 +281,7 @@ Public Class ReportCheckFrm
         Dim parentNode As DevExpress.XtraTreeList.Nodes.TreeListNode = Nothing
         Dim dicGjID = New Dictionary(Of Integer, Integer)
         For Each item In classId
-            If m_dicUnMatchedQD.ContainsKey(item) Then
+            If item IsNot Nothing AndAlso m_dicUnMatchedQD.ContainsKey(item) Then
                 ListType = m_dicUnMatchedQD(item)
                 If ListType IsNot Nothing AndAlso ListType.Count > 0 Then
                     Dim listRes As ArrayList = New ArrayList
@@ -472,7 +472,7 @@ Public Class ReportCheckFrm
     End Sub
 
     Private Sub tlContent_DoubleClick(sender As Object, e As EventArgs) Handles tlContent.DoubleClick
-        If tlContent.Selection Is Nothing Then
+        If tlContent.Selection Is Nothing OrElse tlContent.Selection.Count = 0 Then
             Return
         End If
         Dim row As DevExpress.XtraTreeList.Nodes.TreeListNode = tlContent.Selection(0)
