@@ -101,13 +101,13 @@ Public Class SetGuiZeForm
         End If
     End Sub
     ''' <summary>
-    ''' The target is emptied first and refilled keyed by value text, so each checked value must be
-    ''' distinct or Add throws.
+    ''' The target is emptied first and refilled keyed by value text; a checked value that repeats
+    ''' is added only once.
     ''' </summary>
     Private Sub AddCheckedListBoxItem(chkBox As DevExpress.XtraEditors.CheckedComboBoxEdit, ByRef col As Collection)
         col.Clear()
         For Each item As CheckedListBoxItem In chkBox.Properties.Items
-            If item.CheckState = CheckState.Checked Then
+            If item.CheckState = CheckState.Checked AndAlso Not col.Contains(CStr(item.Value)) Then
                 col.Add(item.Value, CStr(item.Value))
             End If
         Next
@@ -175,7 +175,7 @@ Public Class SetGuiZeForm
                 specCol.Add(tmpSpec, row.SpecName)
             End If
             If tmpSpec.Nodes.IndexOfKey(row.CPTType) = -1 Then
-                tmpSpec.Nodes.Add(row.CPTType)
+                tmpSpec.Nodes.Add(row.CPTType, row.CPTType)
             End If
         Next
         tvClassname.CollapseAll()
@@ -371,8 +371,8 @@ Public Class SetGuiZeForm
 
     End Sub
     ''' <summary>
-    ''' Builds SpecName to ("Spec|Type" to one "Spec|Type" entry per row). Rows (A,B), (A,B), (A,C)
-    ''' give "A" to {"A|B": "A|B", "A|B"; "A|C": "A|C"}.
+    ''' Builds CPTType to ("Spec|Type" to one RuleName entry per row). Rows (A,B,r1), (A,B,r2),
+    ''' (X,B,r3) give "B" to {"A|B": r1, r2; "X|B": r3}.
     ''' </summary>
     Private Sub InitCategoryData(ByRef colCategoryItem As Collection)
         Dim dic As Dictionary(Of String, Collection) = Nothing
@@ -380,11 +380,11 @@ Public Class SetGuiZeForm
         For Each row As ReportCommonLib.RuleModelData In RuleData
             Dim tmp = String.Format("{0}|{1}", row.SpecName, row.CPTType)
 
-            If colCategoryItem.Contains(row.SpecName) Then
-                dic = CType(colCategoryItem(row.SpecName), Dictionary(Of String, Collection))
+            If colCategoryItem.Contains(row.CPTType) Then
+                dic = CType(colCategoryItem(row.CPTType), Dictionary(Of String, Collection))
             Else
                 dic = New Dictionary(Of String, Collection)
-                colCategoryItem.Add(dic, row.SpecName)
+                colCategoryItem.Add(dic, row.CPTType)
             End If
 
             If dic.ContainsKey(tmp) Then
@@ -393,7 +393,7 @@ Public Class SetGuiZeForm
                 col = New Collection
                 dic.Add(tmp, col)
             End If
-            col.Add(tmp)
+            col.Add(row.RuleName)
         Next
     End Sub
     Private Sub InitCountItem(ByRef chkCbItem As DevExpress.XtraEditors.CheckedComboBoxEdit)
@@ -406,21 +406,20 @@ Public Class SetGuiZeForm
 
     End Sub
     ''' <summary>
-    ''' Keyed by "Spec|TypeRule". Each entry wraps a one-entry dictionary with the same key, whose
-    ''' collection lists the Unit of every matching row. Spec A, type B, rule C with unit U gives
-    ''' "A|BC" to {"A|BC": [U]}.
+    ''' Keyed by Unit. Each entry maps "Spec|Type" to the RuleName of every row with that unit.
+    ''' Spec A, type B, rule C with unit U gives "U" to {"A|B": [C]}.
     ''' </summary>
     Private Sub InitCountItemData(ByRef colUnitItem As Collection)
         Dim dic As Dictionary(Of String, Collection) = Nothing
         Dim col As Collection = Nothing
         For Each row As ReportCommonLib.RuleModelData In RuleData
-            Dim tmp = String.Format("{0}|{1}{2}", row.SpecName, row.CPTType, row.RuleName)
+            Dim tmp = String.Format("{0}|{1}", row.SpecName, row.CPTType)
 
-            If colUnitItem.Contains(tmp) Then
-                dic = CType(colUnitItem(tmp), Dictionary(Of String, Collection))
+            If colUnitItem.Contains(row.Unit) Then
+                dic = CType(colUnitItem(row.Unit), Dictionary(Of String, Collection))
             Else
                 dic = New Dictionary(Of String, Collection)
-                colUnitItem.Add(dic, tmp)
+                colUnitItem.Add(dic, row.Unit)
             End If
 
             If dic.ContainsKey(tmp) Then
@@ -429,7 +428,7 @@ Public Class SetGuiZeForm
                 col = New Collection
                 dic.Add(tmp, col)
             End If
-            col.Add(row.Unit)
+            col.Add(row.RuleName)
         Next
     End Sub
 
@@ -901,7 +900,7 @@ Public Class SetGuiZeForm
         m_isAuto = True
         ''更新右侧下级树中选择项
         If tvClassname.SelectedNode IsNot Nothing AndAlso tvClassname.SelectedNode.Level = 1 Then
-            Dim pText = tvClassname.SelectedNode.Text
+            Dim pText = String.Format("{0}|{1}", tvClassname.SelectedNode.Parent.Text, tvClassname.SelectedNode.Text)
             For Each cptNode As TreeNode In tvCountItem.Nodes
                 If m_dicAllCategoryItem.ContainsKey(pText + cptNode.Text) Then
                     If m_dicAllUnitItem.Count = 0 Then
@@ -1089,7 +1088,7 @@ Public Class SetGuiZeForm
         m_isAuto = True
         ''更新右侧下级树中选择项
         If tvClassname.SelectedNode IsNot Nothing AndAlso tvClassname.SelectedNode.Level = 1 Then
-            Dim pText = tvClassname.SelectedNode.Text
+            Dim pText = String.Format("{0}|{1}", tvClassname.SelectedNode.Parent.Text, tvClassname.SelectedNode.Text)
             For Each cptNode As TreeNode In tvCountItem.Nodes
                 If m_dicAllCategoryItem.ContainsKey(pText + cptNode.Text) Then
                     If m_dicAllUnitItem.ContainsKey(pText + cptNode.Text) Then
