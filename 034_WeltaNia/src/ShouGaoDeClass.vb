@@ -356,7 +356,7 @@ Partial Public Class ShouGaoDeClass
 						If cur.floorfrom <> cur.floorto Then
 							Dim floorsum As Integer
 							If cur.floorfrom = -100 Or cur.floorto = -100 Then
-								floorsum = Math.Abs(cur.floorto - RevitFloorClass.GetMinLay(PubModule.m_doc) + 1)
+								floorsum = Math.Abs(cur.floorto - RevitFloorClass.GetMinLay(PubModule.m_doc)) + 1
 							Else
 								floorsum = Math.Abs(cur.floorto - cur.floorfrom)
 							End If
@@ -610,6 +610,7 @@ Partial Public Class ShouGaoDeClass
 				ChuLiStr(dr1.formula)
 				str = dr1.formula
 				ms = dr1.position
+				If ms Is Nothing Then ms = ""
 			Else
 				dr1 = dr2
 				isjia = GetFloors(dr1.floorfrom, dr1.floorto)
@@ -680,6 +681,7 @@ Partial Public Class ShouGaoDeClass
 
 					Else
 						Dim tempstr As String = "[" + tims
+						Dim startI As Integer = i
 						For j As Integer = i + 1 To str.Length - 1
 							Dim str2 As String = str.Substring(j, 1)
 							' A text run ends at an operator, a bracket or a digit. That character
@@ -700,6 +702,10 @@ Partial Public Class ShouGaoDeClass
 								End If
 							End If
 						Next
+						If i = startI Then
+							duigouxx += tempstr + "]"
+							i = str.Length - 1
+						End If
 					End If
 				Else
 					duigouxx += tims
@@ -709,8 +715,8 @@ Partial Public Class ShouGaoDeClass
 		str = duigouxx
 	End Sub
 	''' <summary>
-	''' Display width counts each non-ASCII character twice. The shorter string gets |cha| + 1
-	''' spaces. Example: "1.2+3" (5) against "柱A" (2 + 1 = 3) gives cha = 2, so 3 spaces are added
+	''' Display width counts each non-ASCII character twice. The shorter string gets |cha|
+	''' spaces. Example: "1.2+3" (5) against "柱A" (2 + 1 = 3) gives cha = 2, so 2 spaces are added
 	''' to msStr.
 	''' </summary>
 	Private Sub GetTwoLenString(ByRef formulaStr As String, ByRef msStr As String)
@@ -718,11 +724,11 @@ Partial Public Class ShouGaoDeClass
 		Dim len2 As Integer = StrLength(msStr)
 		Dim cha As Integer = formulaStr.Length + len1 - (len2 + msStr.Length)
 		If cha < 0 Then
-			For i As Integer = 0 To Math.Abs(cha)
+			For i As Integer = 1 To Math.Abs(cha)
 				formulaStr += " "
 			Next
 		ElseIf cha > 0 Then
-			For i As Integer = 0 To cha
+			For i As Integer = 1 To cha
 				msStr += " "
 			Next
 		End If
