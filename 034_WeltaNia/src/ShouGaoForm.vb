@@ -607,8 +607,8 @@ Public Class ShouGaoForm
             If CheckListgcl.GetItemChecked(1) Then
                 '措施定额
                 AddCol(CsdeResultCol, nebn, zerobn, iscombine, list)
-                AddCol(sgCsdeResultCol, True, True, False, list)
-                AddCol(unionCsdeResultCol, True, True, False, list)
+                AddCol(sgCsdeResultCol, True, zerobn, False, list)
+                AddCol(unionCsdeResultCol, True, zerobn, False, list)
             End If
         End If
     End Sub
