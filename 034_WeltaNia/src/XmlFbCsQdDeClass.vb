@@ -454,7 +454,7 @@ Public Class XmlFbCsQdDeClass : Inherits XmlOutBaseClass
                         If Result.parent_no <> currQdno Then
                             currQdno = Result.parent_no
                             subqdelem = xmlDoc.CreateElement("", "qd", "")
-                            Add_xmlemel(subqdelem, subNewqdnoType, Result.Parent_name, "", 0, isdwhs)
+                            Add_xmlemel(subqdelem, Result.parent_no, Result.Parent_name, "", 0, isdwhs)
                             subelem1.AppendChild(subqdelem)
                             subelem3 = xmlDoc.CreateElement("", "dexm", "")
                             subqdelem.AppendChild(subelem3)
@@ -800,6 +800,7 @@ Public Class XmlFbCsQdDeClass : Inherits XmlOutBaseClass
         Dim col = New Collection
         PubJssClass.GetTZValue(result.TQD, col)
         Dim col1 = New Collection
+        PubJssClass.ReadPrjParam(result.fid, col1)
         If result.result <> 0 Then
             Dim subitem As XmlElement = Nothing
             TQDValue = ""
@@ -884,6 +885,7 @@ Public Class XmlFbCsQdDeClass : Inherits XmlOutBaseClass
                         Continue For
                     End If
                     TQDValue = ds.Tables(0).Rows(iii)(0)
+                    TextValue = ""
                     If Not IsDBNull(ds.Tables(0).Rows(iii)(1)) Then
                         TextValue = ds.Tables(0).Rows(iii)(1)
                     End If
@@ -949,6 +951,7 @@ Public Class XmlFbCsQdDeClass : Inherits XmlOutBaseClass
                     Continue For
                 End If
                 TQDValue = ds.Tables(0).Rows(iii)(0)
+                TextValue = ""
                 If Not IsDBNull(ds.Tables(0).Rows(iii)(1)) Then
                     TextValue = ds.Tables(0).Rows(iii)(1)
                 End If
@@ -994,6 +997,7 @@ Public Class XmlFbCsQdDeClass : Inherits XmlOutBaseClass
                     iindex = iindex + 1
                     subitem.SetAttribute("mc", "", "自定义特征" + iindex.ToString)
                     subitem.SetAttribute("nr", "", items(ii))
+                    index = index + 1
                 Next
             End If
         End If
