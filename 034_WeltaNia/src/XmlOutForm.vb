@@ -58,12 +58,17 @@ Public Class XmlOutForm
         If mysavedialog.ShowDialog() = Windows.Forms.DialogResult.Cancel Then
             Exit Sub
         End If
-        If mode = 0 Then
-            SaveFbCsQd(mysavedialog.FileName, m_dicNotShowResultClassname)
-        Else
-            '定额计价
-            SaveFbCsQdByDejj(mysavedialog.FileName, m_dicNotShowResultClassname)
-        End If
+        Try
+            If mode = 0 Then
+                SaveFbCsQd(mysavedialog.FileName, m_dicNotShowResultClassname)
+            Else
+                '定额计价
+                SaveFbCsQdByDejj(mysavedialog.FileName, m_dicNotShowResultClassname)
+            End If
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Information, "导出XML文件")
+            Exit Sub
+        End Try
 
         MsgBox("导出完成！", MsgBoxStyle.Information, "算量")
     End Sub
@@ -119,14 +124,9 @@ Public Class XmlOutForm
             Dim fbXmlClass As New XmlFbCsQdDeClass
             fbXmlClass.init(listtjxx)
             fbXmlClass.AddNodes(listtjxx, Nothing, dwgcxml, rbtnLater.Checked, chkChange.Checked)
-            ' Any failure while writing is reported as the file being open; the export data is not
+            ' Any failure while writing is passed on to the caller; the export data is not
             ' kept for a retry.
-            Try
-
-                qdxXmlDoc.Save(filename) '保存文档
-            Catch ex As Exception
-                MsgBox("此文件已打开，请关闭后在导出", MsgBoxStyle.Information, "导出XML文件")
-            End Try
+            qdxXmlDoc.Save(filename) '保存文档
 
         Finally
             pLoadingProgress.EndProgress()
@@ -207,11 +207,7 @@ Public Class XmlOutForm
             Dim fbXmlClass As New DejjXmlOutClass
             fbXmlClass.init(listtjxx)
             fbXmlClass.AddNodes(listtjxx, Nothing, dwgcxml, rbtnLater.Checked, chkChange.Checked)
-            Try
-                qdxXmlDoc.Save(filename) '保存文档
-            Catch ex As Exception
-                MsgBox("此文件已打开，请关闭后在导出", MsgBoxStyle.Information, "导出XML文件")
-            End Try
+            qdxXmlDoc.Save(filename) '保存文档
 
         Finally
             pLoadingProgress.EndProgress()
@@ -247,7 +243,7 @@ Public Class XmlOutForm
                             qianzhui = qianzhui & y(indexxx)
                         End If
                     Next
-                    houzhui = houzhui.Substring(2)
+                    houzhui = houzhui.Substring(Math.Min(2, houzhui.Length))
                     billyear = qianzhui & houzhui & "清单"
 
                 End If
