@@ -61,7 +61,7 @@ Public Class ZbOutForm
 
         Dim filepath As String = fileDig.FileName
 
-        Dim objfilewrite As StreamWriter   '写入按列表文件
+        Dim objfilewrite As StreamWriter = Nothing   '写入按列表文件
         Try
             ' False overwrites any existing file rather than appending.
             objfilewrite = My.Computer.FileSystem.OpenTextFileWriter(filepath, False, System.Text.Encoding.UTF8)
@@ -82,6 +82,12 @@ Public Class ZbOutForm
             MsgBox("导出成功", MsgBoxStyle.OkOnly, "信息")
         Catch ex As IOException
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "信息")
+        Finally
+            If objfilewrite IsNot Nothing Then
+                objfilewrite.Close()
+                objfilewrite.Dispose()
+                objfilewrite = Nothing
+            End If
         End Try
 
 
