@@ -82,8 +82,8 @@ Public Class ZbView
                 fid = ds.Tables(0).Rows(i)("fid")
                 floorfrom = ds.Tables(0).Rows(i)("floorfrom")
             End If
-            If procountitemcol.Contains(ds.Tables(0).Rows(i)(0)) Then
-                in_item = CType(procountitemcol.Item(ds.Tables(0).Rows(i)(0)), ZbView.countitem)
+            If procountitemcol.Contains(CStr(ds.Tables(0).Rows(i)(0))) Then
+                in_item = CType(procountitemcol.Item(CStr(ds.Tables(0).Rows(i)(0))), ZbView.countitem)
                 '清单项目有对应指标
             Else
                 '没有对应指标跳过
@@ -266,9 +266,10 @@ Public Class ZbView
 
         For i = 0 To zbresult.Keys.Count - 1
             Dim key As String = zbresult.Keys(i)
-            ' Keys are floor-name, and key1 is everything after the first "-". Each indicator name
-            ' gets one parent row, whatever the floor.
-            Dim key1 As String = key.Substring(key.IndexOf("-") + 1)
+            ' Keys are floor-name, and key1 is everything after the first "-" past the floor's first
+            ' character, so a basement floor's minus stays with the floor. Each indicator name gets
+            ' one parent row, whatever the floor.
+            Dim key1 As String = key.Substring(key.IndexOf("-", 1) + 1)
             If FloorNums.Contains(key1) Then
                 Continue For
             End If
@@ -282,7 +283,8 @@ Public Class ZbView
                     zbmaxminval = minMaxCol(key1)
                 End If
             End If
-            If IsDBNull(zbmaxminval) Then '如果没有参与汇总的指标项目 指标编号一样
+            If minMaxCol Is Nothing OrElse Not minMaxCol.Contains(key1) Then '如果没有参与汇总的指标项目 指标编号一样
+                sbh -= 1
                 Continue For
             End If
             Dim results As Double = 0.0 '某层相同编号的结果之和
@@ -417,9 +419,10 @@ Public Class ZbView
          " from ins_compute_zdy_result a ,sys_cpt_zdy_detail b,pub_cpt_class c where a.pid=b.id and c.id=b.pid"
         Dim ds As DataSet = Nothing
         g_db.SqlParameters.Clear()
-        g_db.QueryInterfacePara(sql, ds, "")
+        If Not g_db.QueryInterfacePara(sql, ds, "") Then ds = Nothing
         resultCol = New Collection
         floorCol = New Collection
+        If ds Is Nothing Then Exit Sub
         Dim typename As String
         Dim cptCategory As String
         Dim value As Double
@@ -458,8 +461,9 @@ Public Class ZbView
         Dim ds As DataSet = Nothing
         db.SqlParameters.Clear()
         db.SqlParameters.Add(pid)
-        db.QueryInterfacePara(sql, ds, "")
+        If Not db.QueryInterfacePara(sql, ds, "") Then ds = Nothing
         Col = New Dictionary(Of String, Dictionary(Of String, Dictionary(Of String, String)))
+        If ds Is Nothing Then Exit Sub
         For i = 0 To ds.Tables(0).Rows.Count - 1
             Dim zbname As String = ds.Tables(0).Rows(i)("name")
             Dim cnt As String = ds.Tables(0).Rows(i)("countitem")

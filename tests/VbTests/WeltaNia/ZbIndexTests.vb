@@ -57,4 +57,44 @@ Public Class ZbIndexTests
                         [Is].EqualTo({"1.1 1 m 40 0.8", "1.2 2 m 60 1.2"}))
         End Using
     End Sub
+
+    ''' <summary>A basement floor's number starts with a minus: its results still count for the index.</summary>
+    <Test>
+    Public Sub IndexSummaryShowsBasementFloors()
+        Using project As New ReportCommonProject(
+                "create table pub_cpt_class (id int, typename nvarchar(50))",
+                "create table sys_cpt_zdy_detail (id int, pid int, countitem nvarchar(50), qd_dw nvarchar(10))",
+                "create table ins_compute_zdy_result (pid int, floorfrom int, result float)",
+                "create table pub_zb_pro_type (pid int)",
+                "create table pub_zb_name (id int, pid int, name nvarchar(50), min_value nvarchar(20), max_value nvarchar(20))",
+                "create table pub_zb_countitem (pid int, zb_pid int, countitem nvarchar(50), gjname nvarchar(50))",
+                "insert into pub_cpt_class values (1, '给水管')",
+                "insert into sys_cpt_zdy_detail values (10, 1, '长度', 'm')",
+                "insert into ins_compute_zdy_result values (10, -2, 40)",
+                "insert into ins_compute_zdy_result values (10, -1, 60)",
+                "insert into pub_zb_pro_type values (1)",
+                "insert into pub_zb_name values (5, 1, '管道长度', '0.1', '0.5')",
+                "insert into pub_zb_countitem values (1, 5, '长度', '给水管')")
+            Dim model = Path.Combine(project.Folder, "Tower.rvt")
+            Call <Model version="2019"/>.Save(model)
+            Dim app As New Autodesk.Revit.ApplicationServices.Application("2019")
+            app.OpenDocumentFile(model)
+            Dim projectDb As New RaldaZa.Az3D.Base.SdfDB()
+            Assert.That(projectDb.Open(Path.Combine(project.Folder, "MainDB.sdf"), ""), [Is].True)
+            Dim init As New WeltaNia.Init()
+            init.ExeInit(New Autodesk.Revit.UI.UIApplication(app), projectDb, projectDb, project.Folder)
+            init.ac(project.Db, project.Folder, Nothing)
+
+            Dim tl As New TreeList()
+            Dim view As New WeltaNia.ZbView()
+            view.floorjzmj = New Collection From {{50.0, "-2"}, {50.0, "-1"}}
+            view.init(project.Db, project.Db, tl, 100)
+            view.Initdata()
+            view.AddTreeListView1()
+
+            Assert.That(tl.Nodes.Count, [Is].EqualTo(1))
+            Assert.That(tl.Nodes(0).Nodes.Cast(Of TreeListNode).Select(Function(n) String.Join(" ", Enumerable.Range(0, 5).Select(Function(i) CStr(n(i))))),
+                        [Is].EqualTo({"1.1 -2 m 40 0.8", "1.2 -1 m 60 1.2"}))
+        End Using
+    End Sub
 End Class
