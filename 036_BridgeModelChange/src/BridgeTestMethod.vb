@@ -292,10 +292,10 @@ Public Class GenerateCurveComm
         Dim offsetY As Double = centerY + offsetLength * Math.Sin(perpendicularAngle)
 
         ' 根据圆心角计算圆弧上的点坐标
-        Dim pointX As Double = offsetX + radius * Math.Cos(perpendicularAngle + (4 * Math.Atan(bulge)) / 2)
+        Dim pointX As Double = centerX + Math.Abs(bulge) * (chordLength / 2) * Math.Cos(perpendicularAngle)
         ' 4·Atan(bulge) is the included angle θ, and radius = chord / (2·sin(θ/2)). Bulge 1 gives
         ' θ = π, a radius of half the chord and offset 0.
-        Dim pointY As Double = offsetY + radius * Math.Sin(perpendicularAngle + (4 * Math.Atan(bulge)) / 2)
+        Dim pointY As Double = centerY + Math.Abs(bulge) * (chordLength / 2) * Math.Sin(perpendicularAngle)
 
         Return New Vector2(pointX, pointY)
     End Function
@@ -340,8 +340,8 @@ Public Class GenerateCurveComm
         Dim offsetY As Double = centerY + offset * Math.Sin(perpendicularAngle)
 
         ' 根据偏移量计算圆弧中点坐标
-        Dim midpointX As Double = offsetX + radius * Math.Cos(perpendicularAngle + theta)
-        Dim midpointY As Double = offsetY + radius * Math.Sin(perpendicularAngle + theta)
+        Dim midpointX As Double = centerX + Math.Abs(bulge) * (chordLength / 2) * Math.Cos(perpendicularAngle)
+        Dim midpointY As Double = centerY + Math.Abs(bulge) * (chordLength / 2) * Math.Sin(perpendicularAngle)
 
         Return New Vector2(midpointX, midpointY)
     End Function
@@ -355,10 +355,9 @@ Public Class GenerateCurveComm
         Dim endStation As Double = threeCurveData2.Station
         Dim sumLen As Double = endStation - startStation
         Dim intevalNum As Integer = 20
-        ' The step is rounded to a whole number using banker's rounding. A span of 50 gives 2.5,
-        ' which becomes 2, so interior stations stop at start + 38 and the last gap to the end
-        ' record is 12.
-        Dim intevalLen As Integer = sumLen / intevalNum
+        ' The step is the span divided evenly. A span of 50 gives 2.5, so interior stations stop
+        ' at start + 47.5 and the last gap to the end record is 2.5.
+        Dim intevalLen As Double = sumLen / intevalNum
         Dim clothoidPointList As New List(Of XYZ)
         For i As Integer = 0 To intevalNum
             If i = 0 Then
