@@ -41,9 +41,9 @@ Public Class BrivaLinFailureHandler
 					Dim str1 As String = fma.GetDefaultResolutionCaption
 					failuresAccessor.DeleteWarning(fma)
 				Else
-					' The match is on the description text, so it depends on the language of
-					' the failure message.
-					If ErrorMessage.Contains("线太短") Then
+					' The match is on the failure definition id, with the description text
+					' kept as an additional check.
+					If Ferrortype.Equals(BuiltInFailures.CurveFailures.LineTooShortError) OrElse ErrorMessage.Contains("线太短") Then
 						' Returns on the first matching error; messages after it in the list
 						' are not visited.
 						fma.SetCurrentResolutionType(FailureResolutionType.DeleteElements)

@@ -15,6 +15,15 @@ namespace Autodesk.Revit.DB
         public Guid Guid { get; }
     }
 
+    /// <summary>Ids of the failures that this program names; the Guid is this stand-in's own.</summary>
+    public static partial class BuiltInFailures
+    {
+        public static class CurveFailures
+        {
+            public static FailureDefinitionId LineTooShortError { get; } = new FailureDefinitionId(new Guid("5b0c7f0e-3a6d-4b1e-9c52-2f8e7d1a4c60"));
+        }
+    }
+
     public partial interface IFailuresPreprocessor
     {
         FailureProcessingResult PreprocessFailures(FailuresAccessor failuresAccessor);
