@@ -200,8 +200,13 @@ Public Class CreateSolidClass
             tSolid.Start()
 
             Dim refArr As New ReferenceArray
-            refArr.Append(hermiteCurve.Reference)
-            Dim crv As Curve = hermiteCurve
+            Dim pathPts As New ReferencePointArray
+            For Each pathPt As XYZ In newCurves
+                pathPts.Append(familyDoc.FamilyCreate.NewReferencePoint(pathPt))
+            Next
+            Dim pathCurve As CurveByPoints = familyDoc.FamilyCreate.NewCurveByPoints(pathPts)
+            refArr.Append(pathCurve.GeometryCurve.Reference)
+            Dim crv As Curve = pathCurve.GeometryCurve
             ' Tangent at the normalized start of the path; the profile plane is built at the start
             ' point with this tangent as its normal.
             Dim der As XYZ = crv.ComputeDerivatives(0, True).BasisX.Normalize '获取参考点切线方向'
