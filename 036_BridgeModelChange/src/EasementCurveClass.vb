@@ -87,6 +87,8 @@ Public Class EasementCurveClass
             ' D holds full decimal degrees for angles built from radians, so this is the
             ' deflection in degrees. A negative value sets mod = -1.
             Dim a As Angle = New Angle(ToRad(SteeringAngle(a2.D, a1.D)))
+            If a.m_ad > 180.0 Then a = New Angle(ToRad(a.m_ad - 360.0))
+            If a.m_ad < -180.0 Then a = New Angle(ToRad(a.m_ad + 360.0))
             If a.m_ad < 0.0 Then Me.mod = -1
             ' Once the turn side is held in mod, only the magnitude of the deflection feeds the
             ' geometry.
@@ -132,8 +134,8 @@ Public Class EasementCurveClass
                     Dim a2 As Angle = New Angle(a / Me.R)
                     p_2(0, 0) = Me.R * a2.sin
                     p_2(1, 0) = Me.R * (1.0 - (a2.cos))
-                    result.X = Me.p_ZY.X - (p_2(0, 0) * Me.a1.cos) - (Me.mod * p_2(1, 0) * Me.a1.sin)
-                    result.Y = Me.p_ZY.Y - (p_2(0, 0) * Me.a1.sin) + (Me.mod * p_2(1, 0) * Me.a1.cos)
+                    result.X = Me.p_ZY.X + (p_2(0, 0) * Me.a1.cos) - (Me.mod * p_2(1, 0) * Me.a1.sin)
+                    result.Y = Me.p_ZY.Y + (p_2(0, 0) * Me.a1.sin) + (Me.mod * p_2(1, 0) * Me.a1.cos)
                 Else
                     Dim dd As Double = Math.Abs((Me.qd - dq).A)
                     result.X = Me.p_ZD1.X + (dd * Me.a1.cos)
@@ -148,8 +150,8 @@ Public Class EasementCurveClass
                     ' Walking back from YZ reverses left and right, so the offset is negated to
                     ' stay on the curve's side.
                     p_2(1, 0) *= -1.0
-                    result.X = Me.p_YZ.X - (p_2(0, 0) * Me.a2.cos) - (Me.mod * p_2(1, 0) * Me.a2.sin)
-                    result.Y = Me.p_YZ.Y - (p_2(0, 0) * Me.a2.sin) + (Me.mod * p_2(1, 0) * Me.a2.cos)
+                    result.X = Me.p_YZ.X - (p_2(0, 0) * Me.a2.cos) + (Me.mod * p_2(1, 0) * Me.a2.sin)
+                    result.Y = Me.p_YZ.Y - (p_2(0, 0) * Me.a2.sin) - (Me.mod * p_2(1, 0) * Me.a2.cos)
                 Else
                     ' Past YZ the point continues along the outgoing tangent from p_YZ.
                     Dim dd As Double = Math.Abs((Me.YZ - dq).A)
@@ -174,6 +176,8 @@ Public Class EasementCurveClass
             Me.a1 = New Angle(Azimuth(YZD(0), YZD(1)))
             Me.a2 = New Angle(Azimuth(YZD(1), YZD(2)))
             Dim a As Angle = New Angle(ToRad(SteeringAngle(a2.D, a1.D)))
+            If a.m_ad > 180.0 Then a = New Angle(ToRad(a.m_ad - 360.0))
+            If a.m_ad < -180.0 Then a = New Angle(ToRad(a.m_ad + 360.0))
             If a.m_ad < 0.0 Then Me.mod = -1
             a = New Angle(Math.Abs(a.m_rad))
 
@@ -208,7 +212,7 @@ Public Class EasementCurveClass
             ' The chainages run ZH < HY < YH < HZ when the circular part is positive.
             ZH = JD - D1
             HY = ZH + Ls1
-            QZ = ZH + LS * 0.5
+            QZ = ZH + L * 0.5
             YH = HY + LS
             HZ = YH + Ls2
 
@@ -219,8 +223,8 @@ Public Class EasementCurveClass
             ' ZH lies D1 back from the intersection along the incoming direction.
             Me.p_ZH.X = Me.p_JD.X - (D1 * Me.a1.cos)
             Me.p_ZH.Y = Me.p_JD.Y - (D1 * Me.a1.sin)
-            Me.p_HZ.X = Me.p_JD.X + (D1 * Me.a2.cos)
-            Me.p_HZ.Y = Me.p_JD.Y + (D1 * Me.a2.sin)
+            Me.p_HZ.X = Me.p_JD.X + (D2 * Me.a2.cos)
+            Me.p_HZ.Y = Me.p_JD.Y + (D2 * Me.a2.sin)
             Me._R = (-Me.a1).R2
             Me._R1 = (-Me.a2).R2
 
@@ -286,8 +290,8 @@ Public Class EasementCurveClass
                     ' subtracted and the offset sign flips to stay on the same side as the entry
                     ' half.
                     p_2(1, 0) = -p_2(1, 0)
-                    result.X = Me.p_HZ.X - (p_2(0, 0) * Me.a2.cos) - (Me.mod * p_2(1, 0) * Me.a2.sin)
-                    result.Y = Me.p_HZ.Y - (p_2(0, 0) * Me.a2.sin) + (Me.mod * p_2(1, 0) * Me.a2.cos)
+                    result.X = Me.p_HZ.X - (p_2(0, 0) * Me.a2.cos) + (Me.mod * p_2(1, 0) * Me.a2.sin)
+                    result.Y = Me.p_HZ.Y - (p_2(0, 0) * Me.a2.sin) - (Me.mod * p_2(1, 0) * Me.a2.cos)
                 End If
             End If
             Return result
@@ -327,7 +331,7 @@ Public Class EasementCurveClass
             ElseIf dx < 0 AndAlso dy < 0 Then
                 Return Math.PI + Math.Atan(Math.Abs(dy / dx))
             Else
-                Return 2 * Math.PI - Math.Atan(Math.Abs(dy / dx))
+                Return arctan(dx, dy)
             End If
         End Function
 
@@ -503,7 +507,7 @@ Public Class EasementCurveClass
         End Sub
 
         Public Sub New(str As String)
-            Dim arry As String() = str.Split(New String() {" ", ",", ".", "°", "′", "'", """", "″"}, StringSplitOptions.RemoveEmptyEntries)
+            Dim arry As String() = str.Split(New String() {" ", ",", "°", "′", "'", """", "″"}, StringSplitOptions.RemoveEmptyEntries)
             Dim s As String() = {" ", ",", ".", "°", "′", "'", """", "″"}
             m_d = Integer.Parse(arry(0))
             m_f = Integer.Parse(arry(1))
@@ -759,7 +763,7 @@ Public Class EasementCurveClass
         Public Sub New(a As Double)
             Me.A = a
             ' Z and D are recomputed from the total whenever a chainage is built from a number.
-            Me.Z = CInt(a / 1000)
+            Me.Z = Math.Truncate(a / 1000)
             Me.D = a Mod 1000
         End Sub
 
