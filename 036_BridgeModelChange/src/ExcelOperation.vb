@@ -96,9 +96,9 @@ Public Class ExcelOperation
         Dim filePath As [String] = ofd.FileName
         Using fs = New FileStream(filePath, FileMode.Open, FileAccess.Read)
             If Path.GetExtension(filePath).ToLower() = ".xls" Then
-                workbook = New XSSFWorkbook(fs)
+                workbook = WorkbookFactory.Create(fs)
             Else
-                workbook = New HSSFWorkbook(fs)
+                workbook = New XSSFWorkbook(fs)
             End If
 
             ' Only the first sheet is read.
@@ -234,7 +234,7 @@ Public Class ExcelOperation
             Dim sheetNumbers As Integer = workbook.NumberOfSheets
 
             For i As Integer = 0 To sheetNumbers - 1
-                Dim sheet As HSSFSheet = workbook.GetSheetAt(i)
+                Dim sheet As ISheet = workbook.GetSheetAt(i)
 
                 Dim rowCount As Integer = sheet.LastRowNum
                 ' Row 0 of each sheet is a header and is skipped.

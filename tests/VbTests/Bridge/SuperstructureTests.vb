@@ -2,6 +2,7 @@ Imports System.IO
 Imports System.Threading
 Imports Autodesk.Revit.DB
 Imports BridgeModelChange
+Imports NPOI.HSSF.UserModel
 Imports NPOI.SS.UserModel
 Imports NPOI.XSSF.UserModel
 Imports NUnit.Framework
@@ -35,9 +36,9 @@ Public Class SuperstructureTests
     End Sub
 
     ''' <summary>The section table as the window exports it (an OOXML workbook under .xls), both-section rows.</summary>
-    Private Shared Function SectionTable(rows As String()()) As String
+    Private Shared Function SectionTable(rows As String()(), Optional book As IWorkbook = Nothing) As String
         Dim file As String = Path.Combine(Path.GetTempPath(), "bridge-sections-" & Guid.NewGuid().ToString("N") & ".xls")
-        Dim book As New XSSFWorkbook()
+        If book Is Nothing Then book = New XSSFWorkbook()
         Dim sheet As ISheet = book.CreateSheet("SectionData")
         Dim header = {"选择", "编号", "名称", "起点桩号", "起点轮廓", "终点桩号", "终点轮廓", "轮廓偏距(m)", "注释"}
         Dim all = {header}.Concat(rows).ToList()
@@ -91,6 +92,31 @@ Public Class SuperstructureTests
             Dim box = body.GetBoundingBox()
             RouteCurveTests.AssertPoint(box.Min, New XYZ(10 * M, -1 * M, 0))
             RouteCurveTests.AssertPoint(box.Max, New XYZ(90 * M, 1 * M, 1 * M))
+        End Using
+    End Sub
+
+    ''' <summary>A section table that Excel saved as a binary .xls workbook imports as the window's own export does.</summary>
+    <Test>
+    Public Sub Superstructure_SectionTableFromABinaryXlsWorkbookImports()
+        Using project As New BridgeProject(<Model version="2019"><Level id="2" name="F1" elevation="0"/></Model>)
+            project.WriteTemplate()
+            PublicModule.doc = project.Doc
+            PublicModule.commandData = project.CommandData
+            LoadSectionFamily(project)
+            Dim table = SectionTable({New String() {"True", "1", "主梁", "K0+010", "T1", "K0+090", "T1", "0", ""}}, New HSSFWorkbook())
+            Try
+                Using boxes As New MessageBoxWatcher()
+                    Dim form As New SuperStructureChangeFrm()
+                    form.Show()
+                    Using New FileDialogDriver(table)
+                        form.btnImportData.PerformClick()
+                    End Using
+                    Assert.That(boxes.Texts, [Is].Empty)
+                    Assert.That(CType(form.gcSectionDatas.DataSource, List(Of SectionSettingDataClass)).Single().Name, [Is].EqualTo("主梁"))
+                End Using
+            Finally
+                File.Delete(table)
+            End Try
         End Using
     End Sub
 End Class
