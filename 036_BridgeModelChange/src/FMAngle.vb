@@ -197,9 +197,9 @@ Public Class FMAngle
     ''' 构造函数，参数为符合GJB-1336-89的字串
     ''' </summary>
     Public Sub New(ByVal str As String)
-        ' "." is a separator, so for 36.5 seconds only 36 is read. Fewer than three parts throws
+        ' "." is not a separator, so seconds such as 36.5 keep their decimal part. Fewer than three parts throws
         ' IndexOutOfRangeException.
-        Dim FMSplitStr() As String = str.Split(New String() {" ", ",", ".", "°", "′", "'", """", "″"}, StringSplitOptions.RemoveEmptyEntries)
+        Dim FMSplitStr() As String = str.Split(New String() {" ", ",", "°", "′", "'", """", "″"}, StringSplitOptions.RemoveEmptyEntries)
         m_d = Integer.Parse(FMSplitStr(0))
         m_f = Integer.Parse(FMSplitStr(1))
         m_m = Double.Parse(FMSplitStr(2))
@@ -257,11 +257,23 @@ Public Class FMAngle
     ''' 转换为字符串
     ''' </summary>
     Public Overloads Function ToString(Optional ByVal sDelim As String = Nothing) As String
+        Dim dd As Double = m_d
+        Dim ff As Integer = m_f
+        Dim ss As Double = Math.Round(m_m, 1)
+        Dim sg As Integer = Math.Sign(m_m)
+        If Math.Abs(ss) >= 60 Then
+            ss = 0
+            ff += sg
+            If Math.Abs(ff) = 60 Then
+                ff = 0
+                dd += sg
+            End If
+        End If
         If sDelim Is Nothing Then
             ' Seconds are rounded to one decimal only in the text; m_m keeps full precision.
-            Return m_d.ToString() & "°" & m_f.ToString() & "'" & Math.Round(m_m, 1).ToString() & """"
+            Return dd.ToString() & "°" & ff.ToString() & "'" & ss.ToString() & """"
         Else
-            Return (m_d.ToString() & sDelim & m_f.ToString()) & sDelim & Math.Round(m_m, 1).ToString()
+            Return (dd.ToString() & sDelim & ff.ToString()) & sDelim & ss.ToString()
         End If
     End Function
 
