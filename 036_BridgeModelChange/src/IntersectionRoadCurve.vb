@@ -107,14 +107,14 @@ Public Class IntersectionRoadCurve
     ''' </summary>
     Class Algorithm
         ''' <summary>
-        ''' Needs at least two curves; with one, curves(i + 1) is out of range. Neighbours are
+        ''' With one curve, its neighbours are the start and end points. Neighbours are
         ''' linked by reference, so later changes to a JD show through rearJD and frontJD.
         ''' </summary>
         Public Shared Sub PreProcess(ByRef curves As List(Of RCurve), start As RoadPoint, [end] As RoadPoint)
             For i = 0 To curves.Count - 1
                 If i = 0 Then
                     curves(i).rearJD = start
-                    curves(i).frontJD = curves(i + 1).JD
+                    curves(i).frontJD = If(curves.Count = 1, [end], curves(i + 1).JD)
                 ElseIf i = curves.Count - 1 Then
                     curves(i).rearJD = curves(i - 1).JD
                     curves(i).frontJD = [end]
@@ -356,8 +356,8 @@ Public Class IntersectionRoadCurve
 
                         If push = False Then
                             ' QZ goes in just before the first stake at or past its chainage,
-                            ' keeping chainage order. If no stake falls between QZ and HZ, QZ is
-                            ' not added.
+                            ' keeping chainage order. If no stake falls between QZ and HZ, QZ
+                            ' goes in just before HZ.
                             If tmpStation.LC_dobule >= curve.QZ.LC_dobule Then
                                 totalPoints.Add(curve.QZ)
                                 segmentPoints.Add(curve.QZ)
@@ -373,6 +373,10 @@ Public Class IntersectionRoadCurve
                         currentStaLC = currentStaLC + [step]
                         stationNumber = stationNumber + 1
                     End While
+                    If push = False Then
+                        totalPoints.Add(curve.QZ)
+                        segmentPoints.Add(curve.QZ)
+                    End If
                     totalPoints.Add(curve.HZ)
                     segmentPoints.Add(curve.HZ)
                     RoadCurvePointList.Add(segmentPoints)
@@ -446,6 +450,10 @@ Public Class IntersectionRoadCurve
                         currentStaLC = currentStaLC + [step]
                         stationNumber = stationNumber + 1
                     End While
+                    If flag = False Then
+                        totalPoints.Add(curve.QZ)
+                        segmentPoints.Add(curve.QZ)
+                    End If
                     totalPoints.Add(curve.YH)
                     segmentPoints.Add(curve.YH)
                     RoadCurvePointList.Add(segmentPoints)
