@@ -72,7 +72,7 @@ Public Class MarkerLineModelFrm
             '计算需要放置的点的数量
             Dim pointCount As Integer = CType(totalLength / distance, Integer) + 1
             '在曲线上按距离分配点
-            For index = 1 To pointCount
+            For index = 0 To pointCount
                 Dim xyz As XYZ = Nothing
                 Dim dir As XYZ = Nothing
                 Dim line As Line = Nothing
@@ -121,6 +121,7 @@ Public Class MarkerLineModelFrm
             Next
         Catch ex As Exception
             MessageBox.Show(ex.Message.ToString(), "提示")
+            Exit Sub
         End Try
         MessageBox.Show("生成成功", "提示")
     End Sub
@@ -317,7 +318,8 @@ Public Class MarkerLineModelFrm
             ' Picking anything other than a curve or polyline abandons the whole pick. ChangeModel
             ' treats the returned Nothing as a cancel.
             If Not TypeOf geometryObj Is Curve AndAlso TryCast(geometryObj, PolyLine) Is Nothing Then
-                Return Nothing
+                xyzlist.Clear()
+                Exit Do
             End If
             If preCurve Is Nothing Then
                 If TypeOf geometryObj Is Curve Then
@@ -344,12 +346,12 @@ Public Class MarkerLineModelFrm
                 If TypeOf geometryObj Is Curve Then
                     Dim newCurve = CType(geometryObj, Curve).CreateTransformed(transfrom)
                     ' The running curve is rebuilt from all accepted points before each test. A
-                    ' pick is accepted only when Intersect returns Subset; any other result shows
+                    ' pick is accepted only when Intersect returns Subset or Overlap; any other result shows
                     ' the message and discards that pick.
                     preCurve = CreateCurve(xyzlist)
 
                     Dim interResultArray = preCurve.Intersect(newCurve)
-                    If interResultArray = SetComparisonResult.Subset Then
+                    If interResultArray = SetComparisonResult.Subset OrElse interResultArray = SetComparisonResult.Overlap Then
                         Dim lst = RevitCommonClass.DrawRevisionCloud(newCurve, Nothing, 500)
                         If Not lst Is Nothing Then modelCurves.AddRange(lst)
                         Dim newTessList = CType(newCurve, Curve).Tessellate()
@@ -365,7 +367,7 @@ Public Class MarkerLineModelFrm
                     Dim newCurve = CreateCurve(xyzLi)
                     preCurve = CreateCurve(xyzlist)
                     Dim interResultArray = preCurve.Intersect(newCurve)
-                    If interResultArray = SetComparisonResult.Subset Then
+                    If interResultArray = SetComparisonResult.Subset OrElse interResultArray = SetComparisonResult.Overlap Then
                         Dim lst = RevitCommonClass.DrawRevisionCloud(newCurve, Nothing, 500)
                         If Not lst Is Nothing Then modelCurves.AddRange(lst)
                         xyzlist = AddXYZs(xyzlist, xyzLi)
@@ -433,8 +435,8 @@ Public Class MarkerLineModelFrm
     Private Shared Function CreateCurve(xyzlist As List(Of XYZ)) As Curve
         Dim spline As Curve = Nothing
         If xyzlist.Count > 0 Then
-            For Each xyz In xyzlist
-                xyz = New XYZ(xyz.X, xyz.Y, 0)
+            For i As Integer = 0 To xyzlist.Count - 1
+                xyzlist(i) = New XYZ(xyzlist(i).X, xyzlist(i).Y, 0)
             Next
             Dim [step] As Double = 1000 '移动的步长
 

@@ -14,7 +14,7 @@ Public Class MarkerLineTests
 
     ''' <summary>
     ''' 虚线标线 every 5000 mm along a 20 m line of the drawing, over a road surface 22 m long: a dash (the parking-category
-    ''' family) at 5, 10, 15 and 20 m on the surface's top face, hosted by it and turned along the line; the next point,
+    ''' family) at 0, 5, 10, 15 and 20 m on the surface's top face, hosted by it and turned along the line; the next point,
     ''' 5 m past the line's end, lies off the surface and gets none.
     ''' </summary>
     <Test>
@@ -46,9 +46,9 @@ Public Class MarkerLineTests
             End Using
 
             Dim dashes = project.InstancesOf("车道虚线").OrderBy(Function(i) CType(i.Location, LocationPoint).Point.X).ToList()
-            Assert.That(dashes.Count, [Is].EqualTo(4))
-            For k As Integer = 0 To 3
-                RouteCurveTests.AssertPoint(CType(dashes(k).Location, LocationPoint).Point, New XYZ((k + 1) * 5 * M, 0, 0))
+            Assert.That(dashes.Count, [Is].EqualTo(5))
+            For k As Integer = 0 To 4
+                RouteCurveTests.AssertPoint(CType(dashes(k).Location, LocationPoint).Point, New XYZ(k * 5 * M, 0, 0))
                 Assert.That(dashes(k).Host.Id.IntegerValue, [Is].EqualTo(4))
                 Dim turn = CType(dashes(k).Location, LocationPoint).Rotation
                 Assert.That(Math.Abs(Math.Sin(turn)), [Is].LessThan(0.000001))
