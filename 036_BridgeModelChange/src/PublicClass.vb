@@ -212,23 +212,26 @@ Public Class StructureCreate
     Public Controldata As GridControl
     Public Paradata As GridControl
     Public subme As SubstructureForm
+    Private qlDone As Boolean
     Sub New()
 
     End Sub
     Public Sub Execute(app As UIApplication) Implements IExternalEventHandler.Execute
         If gn = "QL" Then
             Call QL()
-            MsgBox("生成成功", vbInformation, "提示")
+            If qlDone Then
+                MsgBox("生成成功", vbInformation, "提示")
+            End If
         Else
             Exit Sub
         End If
 
     End Sub
     Private Sub QL()
+        qlDone = False
         Dim familylist = New FilteredElementCollector(Doc).OfCategory(BuiltInCategory.OST_GenericModel).OfClass(GetType(FamilySymbol)).ToList
-        ' This needs at least one generic-model family type in the document. The line runs before
-        ' the Try, so an empty list throws out of Execute.
-        Dim familysymbol As FamilySymbol = familylist(0)
+        ' An empty list gives Nothing here; each row looks up its own type inside the Try.
+        Dim familysymbol As FamilySymbol = familylist.ElementAtOrDefault(0)
         Dim tran1 As New Transaction(Doc, "ts")
         Try
             Dim listtype() As String = {"台帽", "背墙", "挡块（桥台）", "垫石", "耳墙"}
@@ -338,8 +341,14 @@ Public Class StructureCreate
             tran1.Start("del")
             Doc.Delete(allnow)
             tran1.Commit()
+            qlDone = True
         Catch ex As Exception
             MsgBox(ex.Message)
+            If tran1.GetStatus() = TransactionStatus.Started Then
+                tran1.RollBack()
+            End If
+        Finally
+            tran1.Dispose()
         End Try
     End Sub
     Public Function GetName() As String Implements IExternalEventHandler.GetName

@@ -134,6 +134,22 @@ Public Class SubstructureTests
         End Using
     End Sub
 
+    ''' <summary>A row whose part type the project lacks ends the run with its error alone, no success message, and
+    ''' the run's placing is rolled back.</summary>
+    <Test>
+    Public Sub Substructure_UnknownPartTypeReportsNoSuccess()
+        Using project = OpenBridge()
+            Using boxes As New MessageBoxWatcher()
+                Dim form = OpenAndImportPierGroup(project)
+                CType(form.GridControl1.DataSource, List(Of PipeCapClass)).Last().Familytype = "无此构件"
+                form.applyBtn.PerformClick()
+                Assert.That(boxes.Texts.Count, [Is].EqualTo(1))
+                Assert.That(boxes.Texts.Single(), [Is].Not.EqualTo("生成成功"))
+            End Using
+            Assert.That(project.InstancesOf("典型桩"), [Is].Empty)
+        End Using
+    End Sub
+
     ''' <summary>Plan coordinates are kept to 3 decimals of a foot.</summary>
     Private Shared Sub AssertNear(p As XYZ, x As Double, y As Double, z As Double)
         Assert.That(p.DistanceTo(New XYZ(x, y, z)), [Is].LessThan(0.001), p.ToString())
