@@ -89,6 +89,12 @@ Public Class RevitCommonClass
                                                                Line.CreateBound(New XYZ(pt.X + distance, pt.Y + distance, pt.Z), New XYZ(pt.X + distance * 2, pt.Y, pt.Z)),
                                                                Line.CreateBound(New XYZ(pt.X + distance * 2, pt.Y, pt.Z), New XYZ(pt.X + distance, pt.Y - distance, pt.Z)),
                                                                Line.CreateBound(New XYZ(pt.X + distance, pt.Y - distance, pt.Z), New XYZ(pt.X, pt.Y, pt.Z))})
+            If cloudE IsNot Nothing AndAlso Not String.IsNullOrEmpty(errName) Then
+                Dim commentParam As Parameter = cloudE.Parameter(BuiltInParameter.ALL_MODEL_INSTANCE_COMMENTS)
+                If commentParam IsNot Nothing AndAlso Not commentParam.IsReadOnly Then
+                    commentParam.Set(errName)
+                End If
+            End If
 
 
             tan.Commit()
