@@ -73,7 +73,8 @@ Public Class RoadChangeFrm
             ' the same keys.
             Dim objnode As TreeListNode = obj
             Dim nodeText As String = objnode.GetDisplayText(0)
-            Dim selFamily As Family = familyNameDic(nodeText)
+            Dim selFamily As Family = Nothing
+            familyNameDic.TryGetValue(nodeText, selFamily)
         End If
     End Sub
 
@@ -207,7 +208,7 @@ Public Class RoadChangeFrm
     ''' before any parsing.
     ''' </summary>
     Private Sub TableDataTurnLine(ByVal PathName As String)
-        Dim fs As FileStream = New FileStream(PathName, FileMode.Open, FileAccess.Read)
+        Using fs As FileStream = New FileStream(PathName, FileMode.Open, FileAccess.Read)
         If fs.Length = 0 Then Return
         Dim roadCurveList As New List(Of SimpsonRoadCurve)
 
@@ -409,7 +410,7 @@ Public Class RoadChangeFrm
                             turn = RoadTurn.None
                         ElseIf CInt(r0) < 0 OrElse CInt(r1) < 0 Then
                             turn = RoadTurn.Left
-                        ElseIf CInt(r0) > 0 Then
+                        ElseIf CInt(r0) > 0 OrElse CInt(r1) > 0 Then
                             turn = RoadTurn.Right
                         End If
                         Dim startRadius As Double
@@ -553,6 +554,7 @@ Public Class RoadChangeFrm
         Next
 
         Me.CreateThreeLine(finalPointList)     '创建三维族
+        End Using
     End Sub
 
     Public Function CreateModelCurve(document As Document, geomPlane As Plane, geomArc As Curve) As ModelCurve

@@ -89,6 +89,32 @@ Public Class RouteCurveTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' 道路识别 from a 桥梁表格: one transition of 100 m from the straight (start radius 0) into a right-hand curve of
+    ''' 200 m, heading 0°. It bends to the right, so its end lies L² / 6R less the series' next term (8.296 m) to the
+    ''' side; the family exchanges X and Y and puts that end first.
+    ''' </summary>
+    <Test>
+    Public Sub RoadCurve_BridgeTransitionIntoARightCurveBendsRight()
+        Using project As New BridgeProject(<Model version="2019"><Level id="2" name="F1" elevation="0"/></Model>)
+            project.WriteTemplate()
+            Dim heading As String = "0°0'0"""
+            Dim xls = project.Workbook(
+                ("桥梁表格", {New Object() {"序号", "名称", "", "方位角", "Y", "X", "长度", "起点半径", "终点半径", "类型"},
+                             New Object() {"1", "A", "", heading, 0, 0, 100, 0, 200, "3"},
+                             New Object() {"2", "B", "", heading, 0, 0, 0, 0, 0, "1"}}))
+            Using New MessageBoxWatcher()
+                Call New RoadCurveChangeCmd().Execute(project.CommandData, "", New ElementSet())
+                Frm(Of RoadChangeFrm)().rbBridge.Checked = True
+                Using New FileDialogDriver(xls)
+                    Frm(Of RoadChangeFrm)().btnImportTable.PerformClick()
+                End Using
+            End Using
+            Dim pts = CType(BridgeProject.CurvesOf(project.InstancesOf("三维线").Single()).Single(), HermiteSpline).ControlPoints
+            Assert.That(pts.First().X, [Is].EqualTo(BridgeProject.Pt(8296, 0, 0).X).Within(BridgeProject.Pt(10, 0, 0).X))
+        End Using
+    End Sub
+
     ''' <summary>Running a route command again while its window is open brings that window to the top instead of
     ''' opening a second one; generating without a route name is refused and builds nothing.</summary>
     <Test>
