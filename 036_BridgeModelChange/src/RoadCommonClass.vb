@@ -170,6 +170,8 @@ Public Class RoadCommonClass
             File.Delete(fmlPath)
         Catch ex As Exception
 
+        Finally
+            If familyDoc IsNot Nothing AndAlso familyDoc.IsValidObject Then familyDoc.Close(False)
         End Try
         Return fmlInstance
     End Function
@@ -445,9 +447,10 @@ Public Class RoadCommonClass
     ''' <returns></returns>
     Public Shared Function FindProjectPara(projectDoc As Document, family As Family) As BridgeFamilyDataClass
         Dim bridgeFamilyDataClass = New BridgeFamilyDataClass
+        Dim familyDoc As Document = Nothing
         Try
             ' EditFamily cannot be called while a transaction is open on projectDoc.
-            Dim familyDoc = projectDoc.EditFamily(family)
+            familyDoc = projectDoc.EditFamily(family)
             If (familyDoc.IsFamilyDocument) Then
                 bridgeFamilyDataClass.FamilyName = family.Name
                 Dim familyManager = familyDoc.FamilyManager
@@ -483,7 +486,9 @@ Public Class RoadCommonClass
                 bridgeFamilyDataClass.ParameterizationDatas = datalist
             End If
         Catch ex As Exception
-
+            TaskDialog.Show("错误：", ex.Message)
+        Finally
+            If familyDoc IsNot Nothing AndAlso familyDoc.IsValidObject Then familyDoc.Close(False)
         End Try
         Return bridgeFamilyDataClass
     End Function
