@@ -27,9 +27,7 @@ Public Class RoadCurveChangeCmd
 		PublicModule.doc = commandData.Application.ActiveUIDocument.Document
 		' Revit's main window is used as owner, so the form is shown as its child rather than
 		' as a separate top-level window.
-		Dim hWndRevit As IntPtr = Diagnostics.Process.GetCurrentProcess.MainWindowHandle
-		Dim win32 As System.Windows.Forms.IWin32Window = System.Windows.Forms.Control.FromHandle(hWndRevit)
-		frmcurveChange.Show(win32)
+		frmcurveChange.Show(New PeltaTia.WindowsHandler)
 		Return Result.Succeeded
 	End Function
 End Class
@@ -48,9 +46,7 @@ Public Class MarkerLineModelChangeCmd
 		Dim uiapp = commandData.Application '获取应用程序
 		PublicModule.commandData = commandData
 		PublicModule.doc = commandData.Application.ActiveUIDocument.Document
-		Dim hWndRevit As IntPtr = Diagnostics.Process.GetCurrentProcess.MainWindowHandle
-		Dim win32 As System.Windows.Forms.IWin32Window = System.Windows.Forms.Control.FromHandle(hWndRevit)
-		frmcurveChange.Show(win32)
+		frmcurveChange.Show(New PeltaTia.WindowsHandler)
 		Return Result.Succeeded
 	End Function
 End Class
@@ -70,9 +66,7 @@ Public Class BridgeCurveChangeCmd
 		Dim uiapp = commandData.Application '获取应用程序
 		PublicModule.commandData = commandData
 		PublicModule.doc = commandData.Application.ActiveUIDocument.Document
-		Dim hWndRevit As IntPtr = Diagnostics.Process.GetCurrentProcess.MainWindowHandle
-		Dim win32 As System.Windows.Forms.IWin32Window = System.Windows.Forms.Control.FromHandle(hWndRevit)
-		frmcurveChange.Show(win32)
+		frmcurveChange.Show(New PeltaTia.WindowsHandler)
 		Return Result.Succeeded
 	End Function
 End Class
@@ -97,9 +91,7 @@ Public Class SuperstructureChangeCmd
 		Dim uiapp = commandData.Application '获取应用程序
 		PublicModule.commandData = commandData
 		PublicModule.doc = commandData.Application.ActiveUIDocument.Document
-		Dim hWndRevit As IntPtr = Diagnostics.Process.GetCurrentProcess.MainWindowHandle
-		Dim win32 As System.Windows.Forms.IWin32Window = System.Windows.Forms.Control.FromHandle(hWndRevit)
-		frmcurveChange.Show(win32)
+		frmcurveChange.Show(New PeltaTia.WindowsHandler)
 		Return Result.Succeeded
 	End Function
 End Class
@@ -120,9 +112,7 @@ Public Class SubStructureClass
 		PublicModule.commandData = commandData
 		PublicModule.doc = doc
 		Dim sf As SubstructureForm = New SubstructureForm
-		Dim hWndRevit As IntPtr = System.Diagnostics.Process.GetCurrentProcess.MainWindowHandle
-		Dim win32 As System.Windows.Forms.IWin32Window = System.Windows.Forms.Control.FromHandle(hWndRevit)
-		sf.Show(win32)
+		sf.Show(New PeltaTia.WindowsHandler)
 
 		Return Result.Succeeded
 	End Function
