@@ -54,7 +54,9 @@ Public Class SuperStructureChangeFrm
                 If bridgeFamilyDataClass IsNot Nothing Then
                     gcParameterrDatas.DataSource = bridgeFamilyDataClass.ParameterizationDatas
                 End If
+                RemoveHandler cbHollow.CheckedChanged, AddressOf cbHollow_CheckedChanged
                 cbHollow.Checked = False
+                AddHandler cbHollow.CheckedChanged, AddressOf cbHollow_CheckedChanged
             End If
 
             GridView2.RefreshData()
@@ -354,7 +356,7 @@ Public Class SuperStructureChangeFrm
                 If elem.LookupParameter(paraData.ParameterName).StorageType = StorageType.Double Then
                     elem.LookupParameter(paraData.ParameterName).Set(CDbl(paraData.ParameterValue) / 304.8)
                 Else
-                    elem.LookupParameter(paraData.ParameterName).Set(CDbl(paraData.ParameterValue) / 304.8)
+                    elem.LookupParameter(paraData.ParameterName).Set(CInt(paraData.ParameterValue))
                 End If
             End If
         Next
@@ -611,7 +613,10 @@ Public Class SuperStructureChangeFrm
         Dim bridgeFamilyDataClass As BridgeFamilyDataClass = Nothing
         Dim sectionEnumType As SectionEnumType = If(GridView1.FocusedColumn.FieldName = "StartSection", SectionEnumType.StartSection, SectionEnumType.EndSection)
         Dim bridgeFamilyDataComaringList As Dictionary(Of SectionEnumType, List(Of BridgeFamilyDataClass)) = sectionSetData.BridgeFamilyDatas
-        bridgeFamilyDataClass = bridgeFamilyDataComaringList(sectionEnumType).Find(Function(x) x.FamilyName = family.Name AndAlso x.FamilyTypeName = FamilySymbol)
+        Dim existingList As List(Of BridgeFamilyDataClass) = Nothing
+        If bridgeFamilyDataComaringList.TryGetValue(sectionEnumType, existingList) Then
+            bridgeFamilyDataClass = existingList.Find(Function(x) x.FamilyName = family.Name AndAlso x.FamilyTypeName = FamilySymbol)
+        End If
         If bridgeFamilyDataClass Is Nothing Then
             bridgeFamilyDataClass = RoadCommonClass.FindProjectPara(doc, family)
             If bridgeFamilyDataClass IsNot Nothing Then
@@ -1155,21 +1160,22 @@ Public Class SuperStructureChangeFrm
             batchAttributeValues(i) = If(paraList(i).Distinct.Count = 1, paraList(i).First, "不进行替换")
         Next
 
-        Dim batchFrm As New BatchFrm()
-        '给弹框赋值
-        batchFrm.Init(batchAttributeValues(0), batchAttributeValues(1))
-        If batchFrm.ShowDialog() = DialogResult.OK Then
-            For Each index As Integer In selectRows
-                Dim sectionData As SectionSettingDataClass = TryCast(GridView1.GetRow(index), SectionSettingDataClass)
-                ' A field left at the placeholder is not applied.
-                If Not batchFrm.tbOffset.Text = "不进行替换" Then
-                    sectionData.Offset = batchFrm.tbOffset.Text
-                End If
-                If Not batchFrm.tbComment.Text = "不进行替换" Then
-                    sectionData.Comment = batchFrm.tbComment.Text
-                End If
-            Next
-        End If
+        Using batchFrm As New BatchFrm()
+            '给弹框赋值
+            batchFrm.Init(batchAttributeValues(0), batchAttributeValues(1))
+            If batchFrm.ShowDialog() = DialogResult.OK Then
+                For Each index As Integer In selectRows
+                    Dim sectionData As SectionSettingDataClass = TryCast(GridView1.GetRow(index), SectionSettingDataClass)
+                    ' A field left at the placeholder is not applied.
+                    If Not batchFrm.tbOffset.Text = "不进行替换" Then
+                        sectionData.Offset = batchFrm.tbOffset.Text
+                    End If
+                    If Not batchFrm.tbComment.Text = "不进行替换" Then
+                        sectionData.Comment = batchFrm.tbComment.Text
+                    End If
+                Next
+            End If
+        End Using
         Dim sectionDatas As List(Of SectionSettingDataClass) = If(sweepType = SweepEnumType.BothSection, BothSectionDatas, MuchSectionDatas)
         gcSectionDatas.DataSource = sectionDatas
         GridView1.RefreshData()
