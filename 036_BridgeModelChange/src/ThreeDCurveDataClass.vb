@@ -164,7 +164,7 @@ Public Class ThreeDCurveDataClass
     End Function
 
     Public Function Clone() As Object Implements ICloneable.Clone
-        Return Me
+        Return Me.MemberwiseClone()
     End Function
 
 End Class
