@@ -221,6 +221,8 @@ Public Class VertiCurve
             End If
         ElseIf value < StationStart Then
             height1 = HeightStart + (value - StationStart) * i1
+        ElseIf value > StationEnd Then
+            height1 = HeightEnd + (value - StationEnd) * i2
         End If
         Return height1
     End Function
