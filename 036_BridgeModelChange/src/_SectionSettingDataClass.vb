@@ -88,6 +88,13 @@ Public Class SectionSettingDataClass
     End Sub
 
     Public Function Clone() As Object Implements ICloneable.Clone
-        Return Me
+        Dim copy As SectionSettingDataClass = DirectCast(Me.MemberwiseClone(), SectionSettingDataClass)
+        If Me.BridgeFamilyDatas IsNot Nothing Then
+            copy.BridgeFamilyDatas = New Dictionary(Of SectionEnumType, List(Of BridgeFamilyDataClass))
+            For Each kv In Me.BridgeFamilyDatas
+                copy.BridgeFamilyDatas.Add(kv.Key, If(kv.Value Is Nothing, Nothing, New List(Of BridgeFamilyDataClass)(kv.Value)))
+            Next
+        End If
+        Return copy
     End Function
 End Class
