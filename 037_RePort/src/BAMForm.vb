@@ -39,7 +39,7 @@ Public Class BAMForm
     ''' </summary>
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles ImportButton.Click
 
-        InitDB(SqlitePathTextBox.Text, "")
+        If Not InitDB(SqlitePathTextBox.Text, "") Then Exit Sub
         '打开MD连接
         db = New DbClass
         db.DbLogin(MdbPathTextBox.Text, "")
@@ -139,6 +139,7 @@ Public Class BAMForm
         If mdbSource = "" Then Return False
         Try
 
+            If conn IsNot Nothing Then conn.Dispose()
             conn = New SQLiteConnection
             Dim cnnStrBld As New SQLiteConnectionStringBuilder
             With cnnStrBld
@@ -238,7 +239,7 @@ Public Class BAMForm
         format.BorderBottom = BorderStyle.THIN
         format.BorderRight = BorderStyle.THIN
         format.BorderTop = BorderStyle.THIN
-        format.BorderBottom = BorderStyle.THIN
+        format.BorderLeft = BorderStyle.THIN
         format.WrapText = True
 
 
@@ -326,6 +327,7 @@ Public Class BAMForm
         db.SqlParameters.Clear()
         Dim vDatSetDuct As DataSet = Nothing
         db.QueryInterfacePara(sqlstr1, vDatSetDuct, "")
+        If vDatSetDuct Is Nothing Then Exit Sub
 
 
         ' Row 0 holds the header, so data starts at row 1.
@@ -340,45 +342,44 @@ Public Class BAMForm
             Dim cell As XSSFCell
 
             cell = headerRow.CreateCell(0)
-            ' Only column 0 is converted to a string. The other columns pass the raw value to
-            ' SetCellValue.
+            ' Every column is converted to a string before it is passed to SetCellValue.
             cell.SetCellValue(vDatSetDuct.Tables(0).Rows(j)(0).ToString)
 
 
             cell = headerRow.CreateCell(1)
-            cell.SetCellValue(vDatSetDuct.Tables(0).Rows(j)(1))
+            cell.SetCellValue(vDatSetDuct.Tables(0).Rows(j)(1).ToString)
 
 
             cell = headerRow.CreateCell(2)
-            cell.SetCellValue(vDatSetDuct.Tables(0).Rows(j)(2))
+            cell.SetCellValue(vDatSetDuct.Tables(0).Rows(j)(2).ToString)
 
             cell = headerRow.CreateCell(3)
-            cell.SetCellValue(vDatSetDuct.Tables(0).Rows(j)(3))
+            cell.SetCellValue(vDatSetDuct.Tables(0).Rows(j)(3).ToString)
 
             cell = headerRow.CreateCell(4)
-            cell.SetCellValue(vDatSetDuct.Tables(0).Rows(j)(4))
+            cell.SetCellValue(vDatSetDuct.Tables(0).Rows(j)(4).ToString)
             cell = headerRow.CreateCell(5)
-            cell.SetCellValue(vDatSetDuct.Tables(0).Rows(j)(5))
+            cell.SetCellValue(vDatSetDuct.Tables(0).Rows(j)(5).ToString)
             cell = headerRow.CreateCell(6)
-            cell.SetCellValue(vDatSetDuct.Tables(0).Rows(j)(6))
+            cell.SetCellValue(vDatSetDuct.Tables(0).Rows(j)(6).ToString)
 
             cell = headerRow.CreateCell(7)
-            cell.SetCellValue(vDatSetDuct.Tables(0).Rows(j)(7))
+            cell.SetCellValue(vDatSetDuct.Tables(0).Rows(j)(7).ToString)
 
             cell = headerRow.CreateCell(8)
-            cell.SetCellValue(vDatSetDuct.Tables(0).Rows(j)(8))
+            cell.SetCellValue(vDatSetDuct.Tables(0).Rows(j)(8).ToString)
 
 
             ' The check runs after the row is written, so the row that triggers it stays on the
             ' earlier sheet. For example, j = 65537 goes to the current sheet, and then the next
             ' sheet is created.
-            If j > 65536 Then
+            If vrow > 65538 Then
                 curSheet = workbook.CreateSheet("sheet" & CStr(NotNum))
                 SetDetailExcelHead(workbook, curSheet, "分段数据")
                 ' NotNum is incremented after it is used, so sheet names run sheet2, sheet3, and
                 ' so on.
                 NotNum += 1
-                vrow = 0
+                vrow = 1
             End If
         Next
         Try
@@ -386,8 +387,11 @@ Public Class BAMForm
             ' open elsewhere, shows a message and returns without the completion message. Other
             ' exceptions are not caught here.
             Dim files As IO.FileStream = New IO.FileStream(FilePath, IO.FileMode.Create)
-            workbook.Write(files)
-            files.Close()
+            Try
+                workbook.Write(files)
+            Finally
+                files.Close()
+            End Try
             files.Dispose()
             files = Nothing
 
