@@ -134,7 +134,13 @@ Public Class FirstRportClass
         ' truncated.
         If selectPath.Length = 0 Then Return
         ' FileMode.Create replaces any existing file of that name.
-        Dim fs As New System.IO.FileStream(selectPath, IO.FileMode.Create, IO.FileAccess.Write)
+        Dim fs As System.IO.FileStream = Nothing
+        Try
+            fs = New System.IO.FileStream(selectPath, IO.FileMode.Create, IO.FileAccess.Write)
+        Catch ex As Exception
+            MsgBox("导出失败,请检查是否在打开相同名称的文件", , "成功")
+            Return
+        End Try
 
         Dim workBook As NPOI.SS.UserModel.IWorkbook = New NPOI.XSSF.UserModel.XSSFWorkbook
         Dim workSheet As NPOI.SS.UserModel.ISheet
@@ -270,7 +276,7 @@ Public Class FirstRportClass
 
     Sub DrawExcelUnderLine(ByRef workSheet As NPOI.SS.UserModel.ISheet, ByRef newCell As NPOI.SS.UserModel.ICell, value As String, r As Integer)
         Dim patriArch As NPOI.XSSF.UserModel.XSSFDrawing = workSheet.CreateDrawingPatriarch
-        Dim clientAnchor As NPOI.XSSF.UserModel.XSSFClientAnchor = New NPOI.XSSF.UserModel.XSSFClientAnchor(0, 254, 1023, 254, 2, r, 2, r)
+        Dim clientAnchor As NPOI.XSSF.UserModel.XSSFClientAnchor = New NPOI.XSSF.UserModel.XSSFClientAnchor(0, 0, 0, 0, 2, r + 1, 3, r + 1)
         Dim shape As NPOI.XSSF.UserModel.XSSFSimpleShape = patriArch.CreateSimpleShape(clientAnchor)
         shape.ShapeType = 20
         shape.LineStyle = NPOI.SS.UserModel.LineStyle.Solid
@@ -282,10 +288,10 @@ Public Class FirstRportClass
     Sub DrawExcelBorderLine(ByRef workSheet As NPOI.SS.UserModel.ISheet, minCol As Integer, minRow As Integer, maxCol As Integer, maxRow As Integer)
         Dim patriArch As NPOI.XSSF.UserModel.XSSFDrawing = workSheet.CreateDrawingPatriarch
 
-        DrawLine(patriArch, 0, 0, 1023, 0, minCol, minRow, maxCol, minRow)  '上边
-        DrawLine(patriArch, 1023, 0, 1023, 254, maxCol, minRow, maxCol, maxRow) '右边
-        DrawLine(patriArch, 0, 254, 1023, 254, minCol, maxRow, maxCol, maxRow) '下边
-        DrawLine(patriArch, 0, 0, 0, 254, minCol, minRow, minCol, maxRow)  '左边
+        DrawLine(patriArch, 0, 0, 0, 0, minCol, minRow, maxCol + 1, minRow)  '上边
+        DrawLine(patriArch, 0, 0, 0, 0, maxCol + 1, minRow, maxCol + 1, maxRow + 1) '右边
+        DrawLine(patriArch, 0, 0, 0, 0, minCol, maxRow + 1, maxCol + 1, maxRow + 1) '下边
+        DrawLine(patriArch, 0, 0, 0, 0, minCol, minRow, minCol, maxRow + 1)  '左边
 
     End Sub
 
