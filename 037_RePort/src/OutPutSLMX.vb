@@ -122,8 +122,11 @@ Public Class OutPutSLMX
             ' FileMode.Create replaces any existing file at the chosen path. Until this point the
             ' workbook exists only in memory.
             Dim fs As New FileStream(AZPath, FileMode.Create)
-            workbook.Write(fs)
-            fs.Close()
+            Try
+                workbook.Write(fs)
+            Finally
+                fs.Close()
+            End Try
             fs.Dispose()
             fs = Nothing
         Catch ex As IOException
@@ -606,93 +609,93 @@ Public Class OutPutSLMX
         cellStyle2.BorderBottom = NPOI.SS.UserModel.BorderStyle.Thin
         cellStyle2.BorderRight = NPOI.SS.UserModel.BorderStyle.Thin
         cellStyle2.BorderTop = NPOI.SS.UserModel.BorderStyle.Thin
-        cellStyle2.BorderBottom = NPOI.SS.UserModel.BorderStyle.Thin
+        cellStyle2.BorderLeft = NPOI.SS.UserModel.BorderStyle.Thin
         cellStyle2.WrapText = True
 
         row = curSheet.CreateRow(0)
 
         cel = row.CreateCell(0)
-        cel.SetCellValue("序号")
-        cel.CellStyle = cellStyle2
-
-        cel = row.CreateCell(1)
-        cel.SetCellValue("设备名称")
-        cel.CellStyle = cellStyle2
-
-        cel = row.CreateCell(2)
-        cel.SetCellValue("设备类型")
-        cel.CellStyle = cellStyle2
-
-        cel = row.CreateCell(3)
-        cel.SetCellValue("规格型号")
-        cel.CellStyle = cellStyle2
-
-        cel = row.CreateCell(4)
-        cel.SetCellValue("设备编号")
-        cel.CellStyle = cellStyle2
-
-        cel = row.CreateCell(5)
         cel.SetCellValue("管线编号")
         cel.CellStyle = cellStyle2
 
+        cel = row.CreateCell(1)
+        cel.SetCellValue("名称")
+        cel.CellStyle = cellStyle2
+
+        cel = row.CreateCell(2)
+        cel.SetCellValue("限制频率")
+        cel.CellStyle = cellStyle2
+
+        cel = row.CreateCell(3)
+        cel.SetCellValue("所在城市")
+        cel.CellStyle = cellStyle2
+
+        cel = row.CreateCell(4)
+        cel.SetCellValue("街道名称")
+        cel.CellStyle = cellStyle2
+
+        cel = row.CreateCell(5)
+        cel.SetCellValue("地段单位")
+        cel.CellStyle = cellStyle2
+
         cel = row.CreateCell(6)
-        cel.SetCellValue("内过路标识")
+        cel.SetCellValue("所属道路")
         cel.CellStyle = cellStyle2
 
         cel = row.CreateCell(7)
-        cel.SetCellValue("安装位置")
+        cel.SetCellValue("所属片区")
         cel.CellStyle = cellStyle2
 
         cel = row.CreateCell(8)
-        cel.SetCellValue("安装日期")
+        cel.SetCellValue("所属部门")
         cel.CellStyle = cellStyle2
 
         cel = row.CreateCell(9)
-        cel.SetCellValue("生产厂家")
+        cel.SetCellValue("数据关联编号")
         cel.CellStyle = cellStyle2
 
         cel = row.CreateCell(10)
-        cel.SetCellValue("投运日期")
+        cel.SetCellValue("供电方式")
         cel.CellStyle = cellStyle2
 
         cel = row.CreateCell(11)
-        cel.SetCellValue("运行状态")
+        cel.SetCellValue("变电所名称")
         cel.CellStyle = cellStyle2
 
         cel = row.CreateCell(12)
-        cel.SetCellValue("内过路类型")
+        cel.SetCellValue("线路名称")
         cel.CellStyle = cellStyle2
 
         cel = row.CreateCell(13)
-        cel.SetCellValue("坐标X")
+        cel.SetCellValue("电源类型")
         cel.CellStyle = cellStyle2
 
         cel = row.CreateCell(14)
-        cel.SetCellValue("灯具数量")
+        cel.SetCellValue("光源功率")
         cel.CellStyle = cellStyle2
 
         cel = row.CreateCell(15)
-        cel.SetCellValue("灯具型号")
+        cel.SetCellValue("杆件规格")
         cel.CellStyle = cellStyle2
 
         cel = row.CreateCell(16)
-        cel.SetCellValue("灯杆高度")
+        cel.SetCellValue("杆臂长度")
         cel.CellStyle = cellStyle2
 
         cel = row.CreateCell(17)
-        cel.SetCellValue("维护单位")
+        cel.SetCellValue("安装方式")
         cel.CellStyle = cellStyle2
 
         cel = row.CreateCell(18)
-        cel.SetCellValue("养护等级")
+        cel.SetCellValue("内过路标识")
         cel.CellStyle = cellStyle2
 
         cel = row.CreateCell(19)
-        cel.SetCellValue("巡检周期")
+        cel.SetCellValue("内过路类型")
         cel.CellStyle = cellStyle2
 
         cel = row.CreateCell(20)
-        cel.SetCellValue("备注")
+        cel.SetCellValue("备注信息")
         cel.CellStyle = cellStyle2
 
         ' Landscape False means portrait. Print setup belongs to each sheet, so every split sheet
@@ -762,7 +765,7 @@ Public Class OutPutSLMX
         cellStyle2.BorderBottom = NPOI.SS.UserModel.BorderStyle.Thin
         cellStyle2.BorderRight = NPOI.SS.UserModel.BorderStyle.Thin
         cellStyle2.BorderTop = NPOI.SS.UserModel.BorderStyle.Thin
-        cellStyle2.BorderBottom = NPOI.SS.UserModel.BorderStyle.Thin
+        cellStyle2.BorderLeft = NPOI.SS.UserModel.BorderStyle.Thin
         cellStyle2.WrapText = True
 
         row = curSheet.CreateRow(0)
