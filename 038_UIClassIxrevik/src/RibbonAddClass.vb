@@ -102,9 +102,8 @@ Partial Public Class RibbonAddClass
     Public Sub InitSqlDb(doc As Document)
         Dim projectFile = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location)
         PubModule.SysPath = projectFile & "\data\dataDefault\"
-        ' SysName is the value left from the last project with only ".rvt" removed; it is not
-        ' taken from doc.
-        PubModule.SysName = GetFileName(PubModule.SysName)
+        ' SysName is the title of doc with a trailing ".rvt" removed.
+        PubModule.SysName = GetFileName(doc.Title)
         DbConnection(PubModule.SysPath, PubModule.SysName, doc)
     End Sub
     '初始化加载所有dll

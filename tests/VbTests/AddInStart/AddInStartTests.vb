@@ -132,6 +132,25 @@ Public Class AddInStartTests
         Assert.That(Page("土建建模").Enabled, [Is].False)
     End Sub
 
+    <Test>
+    Public Sub AProjectOpenedAfterTheNewOneIsLinkedToItsOwnDatabase()
+        Dim model = Path.Combine(Path.GetTempPath(), "AddInStart" & Guid.NewGuid().ToString("N"), "二号楼.rvt")
+        Directory.CreateDirectory(Path.GetDirectoryName(model))
+        Call <Model version="2019"><Level id="1" name="F1" elevation="0"/></Model>.Save(model)
+        Dim opened As Autodesk.Revit.DB.Document = Nothing
+        Try
+            Using watcher As New MessageBoxWatcher()
+                opened = host.Open(model)
+                GraphicsMathLib.PubModule.CadObj.Lock()
+            End Using
+            Assert.That(CADIntoLibIxreVik.PubModule.ProjectPath.Replace("\", "/"), Does.EndWith("/data/dataDefault//二号楼/"))
+        Finally
+            ' the new project is the active one again, linked as the 项目数据 click links it
+            opened?.Close(False)
+            Call New UIClassIxrevik.RibbonAddClass().InitSqlDb(host.ActiveDocument)
+        End Try
+    End Sub
+
     ''' <summary>尺寸标注 (068) 线性 then 角度, run by the host from the (locked) 图纸 tab's buttons: each posts its tool of
     ''' the host, which the host takes when the command returns, so the second post is taken too.</summary>
     <Test>
