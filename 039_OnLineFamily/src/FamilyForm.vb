@@ -69,7 +69,7 @@ Public Class FamilyForm
         If Not GetSysAPIObj(SysAPIObj) Then
             Return
         End If
-        DownLoadPath = Reflection.Assembly.GetExecutingAssembly.Location + "Family\Download"
+        DownLoadPath = IO.Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly.Location) + "\Family\Download"
         LoadDirectoryList(DireCol)
         ' The index is often already 0, so SelectedIndexChanged would not fire; the handler is
         ' called directly to build the first tab.
@@ -307,10 +307,28 @@ Public Class FamilyForm
 
     End Sub
     ''' <summary>
+    ''' Removes the thumbnail cards and releases them and their previews. The preview shown in the
+    ''' details panel is kept.
+    ''' </summary>
+    Private Sub ClearCards(ByVal pnl As System.Windows.Forms.TableLayoutPanel)
+        Dim olds(pnl.Controls.Count - 1) As Control
+        pnl.Controls.CopyTo(olds, 0)
+        pnl.Controls.Clear()
+        For Each c As Control In olds
+            Dim card As UserCtrlFamilyShow = TryCast(c, UserCtrlFamilyShow)
+            If card IsNot Nothing AndAlso card.PictureBox1.Image IsNot Nothing AndAlso card.PictureBox1.Image IsNot picbImg.Image Then
+                Dim img As Image = card.PictureBox1.Image
+                card.PictureBox1.Image = Nothing
+                img.Dispose()
+            End If
+            c.Dispose()
+        Next
+    End Sub
+    ''' <summary>
     ''' Redraws one page from the cached curBmpCol without asking the server again.
     ''' </summary>
     Private Sub LoadFileNofresh(ByVal direPath As String, ByVal curPage As Integer, ByRef TableLayoutPnl As System.Windows.Forms.TableLayoutPanel)
-        TableLayoutPnl.Controls.Clear()
+        ClearCards(TableLayoutPnl)
         If curBmpCol.Count > 0 Then
             ' Page p shows 1-based items (p-1)*10+1 through min(p*10, count). For example, page 3
             ' of 23 shows items 21 to 23. A start beyond the count draws nothing.
@@ -349,7 +367,7 @@ Public Class FamilyForm
     ''' listed. Extensions are compared exactly as ".JPG", ".rfa" and ".json".
     ''' </summary>
     Private Sub LoadFile(ByVal currNode As TreeNode, ByVal ParentId As String, ByVal direPath As String, ByVal curPage As Integer, ByRef TableLayoutPnl As System.Windows.Forms.TableLayoutPanel)
-        TableLayoutPnl.Controls.Clear()
+        ClearCards(TableLayoutPnl)
         Dim curFileLst = SysAPIObj.GetFileDirectoryList("", ParentId, 1, 500)
         curBmpCol = New Collection
         curFileCol = New Collection
@@ -398,7 +416,7 @@ Public Class FamilyForm
     ''' the tab, and the first file found for each base name wins.
     ''' </summary>
     Private Sub LoadselectFile(ByVal ParentId As String, ByVal direPath As String, ByVal curPage As Integer, ByVal keywoard As String, ByRef TableLayoutPnl As System.Windows.Forms.TableLayoutPanel)
-        TableLayoutPnl.Controls.Clear()
+        ClearCards(TableLayoutPnl)
         curBmpCol = New Collection
         curFileCol = New Collection
         curJsonFileCol = New Collection
@@ -484,7 +502,7 @@ Public Class FamilyForm
         Me.Size = New Size(splCenter.Size.Width + 16, Me.Size.Height)
         filename = filename.Replace(".JPG", "")
         lbFamilyName.Text = filename
-        lbTypePath.Text = userctl.CurrTreeNode.Text
+        lbTypePath.Text = If(userctl.CurrTreeNode IsNot Nothing, userctl.CurrTreeNode.Text, "")
         picbImg.Image = userctl.PictureBox1.Image
         ' Cleared first, so a family with no .json, or a failed download, shows an empty grid
         ' rather than the previous family's data.
@@ -492,7 +510,8 @@ Public Class FamilyForm
         If curJsonFileCol.Contains(filename) AndAlso IsPlainFileName(filename & ".json") Then
             Dim onefileinfo As FileAndDirectoryInfo = CType(curJsonFileCol(filename), FileAndDirectoryInfo)
             Dim downfileinfo As FileDetail = SysAPIObj.GetDownloadFileInfo(onefileinfo.FileID)
-            Dim filepath = DownLoadPath & filename & ".json"
+            If downfileinfo Is Nothing Then Return
+            Dim filepath = DownLoadPath & "\" & filename & ".json"
             Dim ret As HttpHelpers.RequestResult = HttpHelpers.HttpHelperClient.HttpHelperClientInstance.DowloadFile(downfileinfo.NewTempDownUrl(), filepath, Nothing)
             If Not ret.IsSuccess Then
                 MsgBox(ret.Message, , "下载失败")
@@ -519,8 +538,9 @@ Public Class FamilyForm
         If curFileCol.Contains(filename) AndAlso IsPlainFileName(filename & ".rfa") Then
             Dim onefileinfo As FileAndDirectoryInfo = CType(curFileCol(filename), FileAndDirectoryInfo)
             Dim downfileinfo As FileDetail = SysAPIObj.GetDownloadFileInfo(onefileinfo.FileID)
+            If downfileinfo Is Nothing Then Return
 
-            Dim ret As HttpHelpers.RequestResult = HttpHelpers.HttpHelperClient.HttpHelperClientInstance.DowloadFile(downfileinfo.NewTempDownUrl(), DownLoadPath & filename & ".rfa", Nothing)
+            Dim ret As HttpHelpers.RequestResult = HttpHelpers.HttpHelperClient.HttpHelperClientInstance.DowloadFile(downfileinfo.NewTempDownUrl(), IO.Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly.Location) + "\Family\" + filename + ".rfa", Nothing)
             If Not ret.IsSuccess Then
                 MsgBox(ret.Message, , "下载失败")
             Else
@@ -710,8 +730,10 @@ Public Class FamilyForm
         Dim txi As TextBox = CType(btn.Parent.Controls.Item(3), TextBox)
         Dim layoutPnl As TableLayoutPanel = CType(CType(btn.Parent.Parent.Parent, SplitContainer).Panel1.Controls.Item("TableLayoutPnl"), TableLayoutPanel)
 
-        If CInt(txi.Text) > CInt(txi.Name) Then MsgBox("不能超过最大页数", , "提示") : Return
-        LoadFileNofresh(curDirePath, CInt(txi.Text), layoutPnl)
+        Dim page As Integer
+        If Not Integer.TryParse(txi.Text, page) OrElse page < 1 Then Return
+        If page > CInt(txi.Name) Then MsgBox("不能超过最大页数", , "提示") : Return
+        LoadFileNofresh(curDirePath, page, layoutPnl)
     End Sub
     Private Sub Button5_Click(sender As System.Object, e As System.EventArgs) Handles Btn_Search.Click
         ' The keyword must start with a letter and contain only letters, digits and underscores.
@@ -723,7 +745,7 @@ Public Class FamilyForm
             Else
                 Dim sct As SplitContainer = CType(Me.TabControlType.SelectedTab.Controls.Item(0), SplitContainer)
                 Dim layoutPnl As TableLayoutPanel = CType(CType(sct.Panel2.Controls.Item(0), SplitContainer).Panel1.Controls.Item("TableLayoutPnl"), TableLayoutPanel)
-                layoutPnl.Controls.Clear()
+                ClearCards(layoutPnl)
                 LoadselectFile(curParentId, curDirePath, 1, txtseach.Text, layoutPnl)
                 Dim spCont As SplitContainer = CType(sct.Panel2.Controls.Item(0), SplitContainer)
                 Dim pnlpage As Panel = CType(spCont.Panel2.Controls.Item("panel1"), Panel)
