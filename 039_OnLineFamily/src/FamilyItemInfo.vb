@@ -34,7 +34,6 @@ Public Class FamilyItemInfo : Implements IFamilyParameterData
         For Each item In PropertyList
             text = String.Format("{0},{1}:{2}", text, item.AttributeName, item.AttributeValue)
         Next
-        text = text.Substring(0, text.LastIndexOf("|"))
         Return text
     End Function
 End Class
