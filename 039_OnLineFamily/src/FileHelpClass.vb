@@ -37,8 +37,8 @@ Public Class FileHelpClass
     Public Shared Function FileRead(ByVal path As String) As String
         Dim sb As StringBuilder = New StringBuilder()
         Using fs As StreamReader = New StreamReader(path, System.Text.Encoding.UTF8)
-            Dim str As String = fs.ReadLine()
-            ' ReadToEnd takes everything after the first line, so the loop appends at most twice.
+            Dim str As String = fs.ReadToEnd()
+            ' ReadToEnd takes the whole file, line breaks included, so the loop appends at most once.
             ' An empty file skips the loop and returns "".
             Do While Not String.IsNullOrEmpty(str) OrElse Not fs.EndOfStream
                 sb.Append(str)
@@ -103,10 +103,10 @@ Public Class FileHelpClass
     Public Shared Function IsFileType(ByVal path As String, ByVal fileType As String) As Boolean
         Dim isFile As Boolean = False
         If Not String.IsNullOrEmpty(path) Then
-            ' The type starts at the first dot of the whole path and keeps the dot.
-            ' "C:\lib\door.rfa" gives ".rfa", but "C:\v1.2\door.rfa" gives ".2\door.rfa". The
+            ' The type starts at the last dot of the whole path and keeps the dot.
+            ' "C:\lib\door.rfa" and "C:\v1.2\door.rfa" both give ".rfa". The
             ' comparison is case-sensitive. A non-empty path with no dot throws.
-            Dim type As String = path.Substring(path.IndexOf("."), path.Length - path.IndexOf("."))
+            Dim type As String = path.Substring(path.LastIndexOf("."), path.Length - path.LastIndexOf("."))
             If type = fileType Then
                 isFile = True
             End If
@@ -214,6 +214,7 @@ Public Class FileHelpClass
         For Each item As String In strs
             ' The type starts at the last dot and keeps it, so fileType must include the dot, as
             ' in ".rfa". Case and surrounding spaces are ignored.
+            If item.LastIndexOf(".") < 0 Then Continue For
             Dim type As String = item.Substring(item.LastIndexOf("."), item.Length - item.LastIndexOf("."))
             Dim name As String = item.Substring(item.LastIndexOf("\") + 1)
             If type.Trim().ToLower() = fileType.Trim().ToLower() Then
@@ -240,9 +241,9 @@ Public Class FileHelpClass
         End If
         Dim strs() As String = Directory.GetFiles(path)
         For Each item As String In strs
-            Dim type As String = item.Substring(item.LastIndexOf("."), item.Length - item.LastIndexOf("."))
+            Dim type As String = If(item.LastIndexOf(".") < 0, "", item.Substring(item.LastIndexOf(".")))
             Dim name As String = item.Substring(item.LastIndexOf("\") + 1)
-            If isShowType Then
+            If isShowType OrElse name.LastIndexOf(".") < 0 Then
                 listFile.Add(name)
             Else
                 listFile.Add(name.Substring(0, name.LastIndexOf(".")))
@@ -261,7 +262,7 @@ Public Class FileHelpClass
         End If
         Dim strs() As String = Directory.GetFiles(path)
         For Each item As String In strs
-            Dim type As String = item.Substring(item.LastIndexOf("."), item.Length - item.LastIndexOf("."))
+            Dim type As String = If(item.LastIndexOf(".") < 0, "", item.Substring(item.LastIndexOf(".")))
             Dim name As String = item.Substring(item.LastIndexOf("\") + 1)
             ' existFileName must include the extension. The match ignores case.
             If existFileName.ToLower() = name.ToLower() Then
