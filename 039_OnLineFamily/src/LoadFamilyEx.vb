@@ -18,30 +18,38 @@ Public Class LoadFamilyEx
     Public Sub Execute(app As UIApplication) Implements IExternalEventHandler.Execute
         doc = app.ActiveUIDocument.Document
         uiapp = app
-        Dim tran As Transaction = New Transaction(doc, "LoadFamily")
-        Dim ele As Element
-        ' Any funName other than "LoadFamily" or "Set" also does nothing.
-        If familyName <> "" Then
-            Select Case funName
-                Case "LoadFamily"
-                    tran.Start()
-                    ' GetFamily may load a family into the model, so it needs an open transaction.
-                    GetFamily()
-                    tran.Commit()
-                Case "Set"
-                    tran.Start()
-                    ele = GetElemType()
-                    tran.Commit()
-                    Try
-                        ' This runs after the commit, outside the transaction. If the family was
-                        ' not found or has no types, ele is Nothing, and the resulting exception
-                        ' shows the message below.
-                        uiapp.ActiveUIDocument.PostRequestForElementTypePlacement(ele)
-                    Catch ex As Exception
-                        MsgBox("此族参数不单一,不支持布置！", , "提示")
-                    End Try
-            End Select
-        End If
+        Using tran As Transaction = New Transaction(doc, "LoadFamily")
+            Dim ele As Element
+            ' Any funName other than "LoadFamily" or "Set" also does nothing.
+            If familyName <> "" Then
+                Try
+                    Select Case funName
+                        Case "LoadFamily"
+                            tran.Start()
+                            ' GetFamily may load a family into the model, so it needs an open transaction.
+                            GetFamily()
+                            tran.Commit()
+                        Case "Set"
+                            tran.Start()
+                            ele = GetElemType()
+                            tran.Commit()
+                            Try
+                                ' This runs after the commit, outside the transaction. If the family was
+                                ' not found or has no types, ele is Nothing, and the resulting exception
+                                ' shows the message below.
+                                uiapp.ActiveUIDocument.PostRequestForElementTypePlacement(ele)
+                            Catch ex As Exception
+                                MsgBox("此族参数不单一,不支持布置！", , "提示")
+                            End Try
+                    End Select
+                Catch ex As Exception
+                    If tran.HasStarted() AndAlso Not tran.HasEnded() Then
+                        tran.RollBack()
+                    End If
+                    TaskDialog.Show("提示", ex.Message)
+                End Try
+            End If
+        End Using
     End Sub
     Private Function GetElemType() As Element
         Dim mEle As Element = Nothing

@@ -87,6 +87,21 @@ Public Class OnLineFamilyLoginTests
     End Sub
 
     <Test>
+    Public Sub AFamilyFileThatFailsToLoadLeavesTheModelFreeForTheNextLoad()
+        Dim data = FamilyExportTests.Open(Path.GetTempPath())
+        Dim doc = data.Application.ActiveUIDocument.Document
+        Directory.CreateDirectory(familyDir)
+        Call <Model version="2019"/>.Save(Path.Combine(familyDir, "空族.rfa"))
+        FamilyExportTests.FamilyFile(familyDir, FamilyExportTests.Families()(0))
+        Using boxes As New MessageBoxWatcher()
+            Raise("LoadFamily", "空族")
+            Raise("LoadFamily", "单扇门")
+            Assert.That(boxes.Texts.Count, [Is].EqualTo(1))
+        End Using
+        Assert.That(New FilteredElementCollector(doc).OfClass(GetType(Family)).Cast(Of Family)().Single().Name, [Is].EqualTo("单扇门"))
+    End Sub
+
+    <Test>
     Public Sub PlacingAFamilyThatIsNeitherInTheModelNorDownloadedSaysSo()
         Dim data = FamilyExportTests.Open(Path.GetTempPath())
         Using boxes As New MessageBoxWatcher()
