@@ -39,32 +39,35 @@ Public Class OutFamilyDataJsonFrm
             ' from the model again.
             Dim tr2 As Transaction = New Transaction(m_Doc, "GetFamily")
             tr2.Start()
-            For Each f In mFileList
-                Dim famName As String = Path.GetFileNameWithoutExtension(f)
-                ' For example, "C:\a\Chair.rfa" gives "<folder>\Chair.json". An existing file is
-                ' overwritten, and files with the same name from different folders overwrite each
-                ' other.
-                Dim jsonPath = Path.Combine(folderPath, famName & ".json")
-                Dim fm As Family = Nothing
-                If GetFamily(fm, f) Then
-                    Dim familyIDs = fm.GetFamilySymbolIds()
-                    For Each id In familyIDs
-                        Dim sym As FamilySymbol = TryCast(m_Doc.GetElement(id), FamilySymbol)
-                        If Not sym Is Nothing Then
-                            Dim akList As List(Of PropertyData) = GetParameterGroup(sym, Nothing)
-                            ' Only the first FamilySymbol is written. A family with no types
-                            ' writes no file but is not reported as failed.
-                            Dim json As String = JsonConvert.SerializeObject(akList)
-                            IO.File.WriteAllText(jsonPath, json)
-                            Exit For
-                        End If
-                    Next
-                Else
-                    ' Failed files are listed by their full path.
-                    fInfos.Add(f)
-                End If
-            Next
-            tr2.RollBack()
+            Try
+                For Each f In mFileList
+                    Dim famName As String = Path.GetFileNameWithoutExtension(f)
+                    ' For example, "C:\a\Chair.rfa" gives "<folder>\Chair.json". An existing file is
+                    ' overwritten, and files with the same name from different folders overwrite each
+                    ' other.
+                    Dim jsonPath = Path.Combine(folderPath, famName & ".json")
+                    Dim fm As Family = Nothing
+                    If GetFamily(fm, f) Then
+                        Dim familyIDs = fm.GetFamilySymbolIds()
+                        For Each id In familyIDs
+                            Dim sym As FamilySymbol = TryCast(m_Doc.GetElement(id), FamilySymbol)
+                            If Not sym Is Nothing Then
+                                Dim akList As List(Of PropertyData) = GetParameterGroup(sym, Nothing)
+                                ' Only the first FamilySymbol is written. A family with no types
+                                ' writes no file but is not reported as failed.
+                                Dim json As String = JsonConvert.SerializeObject(akList)
+                                IO.File.WriteAllText(jsonPath, json)
+                                Exit For
+                            End If
+                        Next
+                    Else
+                        ' Failed files are listed by their full path.
+                        fInfos.Add(f)
+                    End If
+                Next
+            Finally
+                tr2.RollBack()
+            End Try
             If fInfos.Count = 0 Then
                 MsgBox("全部导出成功！", , "提示")
             Else
