@@ -54,7 +54,7 @@ Public Class AssemblyInstanceBLL
         Dim listIns As New List(Of AssemblyInstance)
         listIns.AddRange(listInstances)
 
-        For Each assemblyInstance In listIns
+        For Each assemblyInstance In listIns.GroupBy(Function(a) a.GetTypeId).Select(Function(g) g.First)
             ' Every selected type first gets the suffix, so the new names given below do not clash
             ' with names still held by other selected types.
             assemblyInstance.AssemblyTypeName &= temp

@@ -98,4 +98,25 @@ Public Class AssemblyTests
         End Using
         Assert.That(made.Select(Function(a) a.AssemblyTypeName), [Is].EqualTo({"构件 001", "构件 001"}))
     End Sub
+
+    <Test>
+    Public Sub TwoPickedOfATypeSharedWithOneNotPickedKeepItsName()
+        Dim p = Model()
+        Dim bll As New AssemblyInstanceBLL(p.Doc)
+        Dim made = CreateAssemblies(p, bll, 40, 41, 42)
+        Using t As New Transaction(p.Doc, "x")
+            t.Start()
+            made(1).AssemblyTypeName = made(0).AssemblyTypeName
+            made(2).AssemblyTypeName = made(0).AssemblyTypeName
+            t.Commit()
+        End Using
+        Dim sharedName As String = made(0).AssemblyTypeName
+        ' two of the three picked: the type is still shared, so it keeps its name
+        Using t As New Transaction(p.Doc, "x")
+            t.Start()
+            bll.RenameInstances({made(0), made(1)}.ToList(), "构件", 0)
+            t.Commit()
+        End Using
+        Assert.That(made.Select(Function(a) a.AssemblyTypeName), [Is].All.EqualTo(sharedName))
+    End Sub
 End Class
