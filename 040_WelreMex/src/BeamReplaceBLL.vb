@@ -540,7 +540,7 @@ Public Class BeamReplaceBLL
 
         Dim beamList = New FilteredElementCollector(doc, doc.ActiveView.Id).WherePasses(bbIntersectFilter).WherePasses(eFilterHandled).OfClass(GetType(FamilyInstance)).OfCategory(BuiltInCategory.OST_StructuralFraming).ToElements()
         Dim minPoint As Element = Nothing
-        Dim distance As Integer = 2
+        Dim distance As Double = 2
         For Each beam As Element In beamList
             Dim cv = CType(beam.Location, LocationCurve).Curve
             Dim direction As XYZ = cv.GetEndPoint(1) - cv.GetEndPoint(0)
@@ -562,7 +562,7 @@ Public Class BeamReplaceBLL
             ' chosen.
             Dim mdi = Math.Min(l2D.Distance(cn), Math.Min(l2D.Distance(bbSp), l2D.Distance(bbEp)))
             If mdi < distance Then
-                distance = CType(mdi, Integer)
+                distance = mdi
                 minPoint = beam
             End If
 
@@ -577,7 +577,7 @@ Public Class BeamReplaceBLL
     ''' <returns></returns>
     Private Function GetNextLineFormLine(ByVal line As DetailLine, ByVal listHandledIds As List(Of ElementId)) As DetailLine
         ' Returns the first unvisited detail line that has an endpoint within 0.05 ft of the
-        ' current line.
+        ' current line and meets it at 30°–150°.
         Dim box = line.BoundingBox(doc.ActiveView)
         Dim xyz = New XYZ(0.05, 0.05, 0.1)
         Dim outLine = New Outline(box.Min - xyz, box.Max + xyz)
@@ -596,7 +596,7 @@ Public Class BeamReplaceBLL
                     Dim linkLineDir = p2 - p1
                     Dim dir = line.GeometryCurve.GetEndPoint(1) - line.GeometryCurve.GetEndPoint(0)
                     Dim angle = linkLineDir.AngleTo(dir)
-                    If angle > Math.PI * 30 / 180 OrElse angle < Math.PI * 150 / 180 Then
+                    If angle > Math.PI * 30 / 180 AndAlso angle < Math.PI * 150 / 180 Then
                         Return dline
                     End If
 
@@ -656,8 +656,11 @@ Public Class BeamReplaceBLL
     ''' <param name="beamElem"></param>
     ''' <param name="item"></param>
     Private Sub FindSameNameBeam(ByVal beamElem As Element, ByVal item As BeamReplaceItem)
-        ' The beam location must be a straight line. A curved beam fails this cast.
-        Dim line = CType(CType(beamElem.Location, LocationCurve).Curve, Line)
+        ' A run grows only from a beam whose location is a straight line.
+        Dim line = TryCast(CType(beamElem.Location, LocationCurve).Curve, Line)
+        If line Is Nothing Then
+            Return
+        End If
         Dim direction As XYZ = line.Direction
         Dim boundingBoxXYZ As BoundingBoxXYZ = beamElem.BoundingBox(doc.ActiveView)
         ' Neighbours are searched within 3 ft of the beam box in plan, limited to unclaimed
@@ -676,7 +679,10 @@ Public Class BeamReplaceBLL
 
         Dim list As New List(Of Element)
         For Each elem As Element In elementIds
-            Dim line1 = CType(CType(elem.Location, LocationCurve).Curve, Line)
+            Dim line1 = TryCast(CType(elem.Location, LocationCurve).Curve, Line)
+            If line1 Is Nothing Then
+                Continue For
+            End If
             '' The Direction property returns the unit vector of the Line
             Dim otherLineDirection = line1.Direction
             Dim angle = direction.AngleTo(otherLineDirection)
@@ -708,7 +714,7 @@ Public Class BeamReplaceBLL
             offset = beamWidth / 2
         End If
 
-        Dim index = 3
+        Dim index As Double = 3
         Dim foundBeam As Element = Nothing
 
         For Each elem As Element In list
@@ -741,7 +747,7 @@ Public Class BeamReplaceBLL
                 ' Among the aligned beams, the one whose nearer end is closest to the point
                 ' wins, and it must be within 3 ft.
                 If tIndex < index Then
-                    index = CType(tIndex, Integer)
+                    index = tIndex
                     foundBeam = elem
                 End If
             End If
