@@ -24,9 +24,11 @@ Public Class BeamReplaceExecute : Implements IExternalCommand
             Return Autodesk.Revit.UI.Result.Succeeded
         End If
 
-        ' The document is saved on every run in a plan view, before the form opens, even when an
-        ' existing form is only reactivated.
-        doc.Save()
+        ' The document is saved on every run in a plan view when it already has a file path,
+        ' before the form opens, even when an existing form is only reactivated.
+        If Not String.IsNullOrEmpty(doc.PathName) Then
+            doc.Save()
+        End If
         Dim dialogy = New ElementReplaceForm()
         Dim forms = Application.OpenForms
         Dim checkform = forms(dialogy.Name)
