@@ -64,10 +64,13 @@ Public Class BeamReplaceForm
                 Next
                 If listId.Count > 0 Then
                     Using tTrans2 As Transaction = New Transaction(doc)
-                        tTrans.Start("unhide pick")
+                        tTrans2.Start("unhide pick")
                         doc.ActiveView.UnhideElements(listId)
-                        tTrans.Commit()
+                        tTrans2.Commit()
                     End Using
+                End If
+                If Not TypeOf ex Is Autodesk.Revit.Exceptions.OperationCanceledException Then
+                    TaskDialog.Show("错误", ex.Message)
                 End If
                 Exit Sub
             End Try
@@ -173,9 +176,9 @@ Public Class BeamReplaceForm
         uiDoc.Selection.SetElementIds(New List(Of ElementId))
         _beamReplaceBll = New BeamReplaceBLL(doc, _dicSelectedTag)
         Dim listItem As List(Of BeamReplaceItem) = _beamReplaceBll.Analyse()
-        ' The grid is rebound only when analysis returns rows.
-        _dgvBingList = New BindingList(Of BeamReplaceItem)(listItem)
-        If _dgvBingList IsNot Nothing AndAlso _dgvBingList.Count > 0 Then
+        ' The grid is rebound after every analysis, even when it returns no rows.
+        _dgvBingList = New BindingList(Of BeamReplaceItem)(If(listItem, New List(Of BeamReplaceItem)))
+        If _dgvBingList IsNot Nothing Then
             dgvNameResult.DataSource = _dgvBingList
         End If
     End Sub
@@ -208,6 +211,10 @@ Public Class BeamReplaceForm
     ''' btnExecuteAnly_Click.
     ''' </summary>
     Private Sub btnOk_Click(sender As Object, e As EventArgs) Handles btnOk.Click
+        If _beamReplaceBll Is Nothing Then
+            MessageBox.Show("请先执行分析")
+            Return
+        End If
         ExterEventHandler.Raise(Function(uiapp As UIApplication)
                                     Me.Close()
                                     _beamReplaceBll.ExecuteReplace()
