@@ -149,7 +149,7 @@ Public Class BranchPipeCuttingMaterialForm
             ' afterwards.
             Dim refe2 As Reference = uiDoc.Selection.PickObject(ObjectType.Element, "请选择管件")
             Dim ele As Element = PubModule.doc.GetElement(refe2)
-            If refe1 Is Nothing OrElse Not IsFitting(ele) Then
+            If refe1 Is Nothing OrElse Not IsFitting(ele) OrElse Not TypeOf PubModule.doc.GetElement(refe1) Is Pipe Then
                 MsgBox("请重新选择管道和管件！")
                 Exit Sub
             End If
@@ -328,10 +328,10 @@ Public Class BranchPipeCuttingMaterialForm
 
     Public Shared Function IsHorizontalPipe(pipe As Pipe) As Boolean
 
-        Dim direction As XYZ = DirectCast(pipe.Location, LocationCurve).Curve.ComputeDerivatives(0, True).BasisX
+        Dim direction As XYZ = DirectCast(pipe.Location, LocationCurve).Curve.ComputeDerivatives(0, True).BasisX.Normalize()
 
-        ' BasisX is not normalized here, unlike in GetPipeDirection, so the 0.01 limit applies to
-        ' the raw derivative.
+        ' BasisX is normalized here, as in GetPipeDirection, so the 0.01 limit applies to
+        ' the unit direction.
         Return Math.Abs(direction.Z) < 0.01
     End Function
 

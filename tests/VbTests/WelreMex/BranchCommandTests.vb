@@ -78,4 +78,11 @@ Public Class BranchCommandTests
         End Using
         Assert.That(CType(fitting.Location, LocationPoint).Point.X / P.Mm, [Is].EqualTo(2500).Within(0.001))
     End Sub
+
+    <Test>
+    Public Sub ALongPipeAtASlightSlopeCountsAsHorizontal()
+        ' 6000 long, falling 30 (0.5 %)
+        Dim p As New P(P.Pipe(10, "0,0,3030", "6000,0,3000"))
+        Assert.That(BranchPipeCuttingMaterialForm.IsHorizontalPipe(CType(p.Element(10), Pipe)))
+    End Sub
 End Class
