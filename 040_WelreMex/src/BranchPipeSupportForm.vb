@@ -37,7 +37,7 @@ Partial Public Class BranchPipeSupportForm
         collector.OfClass(GetType(RevitLinkInstance))
 
         ' The named link document is used only for the floor search in ChangeEndInstance. If no
-        ' link name matches, useDoc keeps its earlier value.
+        ' link name matches, useDoc keeps its earlier value, or falls back to the current document.
         If support.LinkModel Is Nothing OrElse support.LinkModel = "当前工程" Then
             useDoc = doc
         Else
@@ -47,6 +47,7 @@ Partial Public Class BranchPipeSupportForm
                 End If
             Next
         End If
+        If useDoc Is Nothing Then useDoc = doc
         ' These Text-to-Double conversions follow the Validating handler, which only runs when
         ' focus leaves a box.
         enddis = disBox.Text
@@ -112,7 +113,9 @@ Partial Public Class BranchPipeSupportForm
             End Using
             Progress.SingleProgress.Close()
         Catch ex As Exception
-
+            Progress.SingleProgress.Close()
+            MsgBox(ex.Message, MsgBoxStyle.Information, "提示")
+            Return False
         End Try
         MsgBox("生成成功", MsgBoxStyle.Information, "提示")
         Return True
@@ -176,10 +179,10 @@ Partial Public Class BranchPipeSupportForm
                     ' horizontal pipe inside a 100 mm box around it. For any other owner, the
                     ' search covers that owner's bounding box and ignores pipes and fittings wired
                     ' straight to it.
-                    For Each connector In refCon.AllRefs
-                        Dim refOwner As Element = connector.Owner
+                    For Each sysConnector As Connector In refCon.AllRefs
+                        Dim refOwner As Element = sysConnector.Owner
                         If TypeOf (refOwner) Is Pipe Then
-                            Dim origin = connector.Origin
+                            Dim origin = sysConnector.Origin
                             Dim box = CreateBoundingBoxFromPoint(origin)
                             Dim eles As List(Of Element) = RevitLibIxreVik.RevitIntersectClass.GetElementByBoxAndCategory(doc, BuiltInCategory.OST_PipeCurves, box)
                             For Each e In eles
@@ -237,7 +240,7 @@ Partial Public Class BranchPipeSupportForm
     End Function
 
     Private Shared Function IsHorizontalPipe(ByVal pipe As Pipe) As Boolean
-        Dim direction As XYZ = DirectCast(pipe.Location, LocationCurve).Curve.ComputeDerivatives(0, True).BasisX
+        Dim direction As XYZ = DirectCast(pipe.Location, LocationCurve).Curve.ComputeDerivatives(0, True).BasisX.Normalize()
         ' The unit tangent's Z under 0.01 allows a slope of up to about 0.57°.
         Return Math.Abs(direction.Z) < 0.01
     End Function
@@ -412,8 +415,8 @@ Partial Public Class BranchPipeSupportForm
     End Sub
     ''' <summary>
     ''' The symbol must be active before placing. AngleTo gives an unsigned 0..π angle from the Y
-    ''' axis, and π is added. A pipe along +X therefore turns by 3π/2. Any exception returns
-    ''' Nothing.
+    ''' axis, and π is added. A pipe along +X therefore turns by 3π/2. Any exception is passed
+    ''' on to the caller.
     ''' </summary>
     Private Function CreateInstance(ByVal doc As Document, ByVal point As XYZ, ByVal direction As XYZ, ByVal instanceType As FamilySymbol) As FamilyInstance
         Dim collector As New FilteredElementCollector(doc)
@@ -438,7 +441,7 @@ Partial Public Class BranchPipeSupportForm
                 Return newFamilyInstance
             End If
         Catch ex As Exception
-
+            Throw
         End Try
         Return Nothing
     End Function
