@@ -8,7 +8,7 @@ Public Class Class1
     Protected doc As Document
     Protected uiDoc As UIDocument
     Private Function fun() As Object
-        Using transaction As Transaction = New Transaction(doc)
+        Using transaction As TransactionGroup = New TransactionGroup(doc)
             transaction.Start("ddd")
             PickSingleObject()
             transaction.Commit()
