@@ -126,9 +126,9 @@ Public Class CreateViewBLL
             view.Scale = IIf(viewSetting.Scale > 0, viewSetting.Scale, view.Scale)
             view.DetailLevel = viewSetting.DetailLevel
             view.DisplayStyle = viewSetting.DisplayStyle
-            ' "当前视图" keeps the current view range; any other mode goes to SetViewRange.
-            If viewSetting.RangeMode.Equals("当前视图") = False Then
-                SetViewRange(view, viewSetting.RangeMode)
+            ' "当前视图" keeps the current view range; any other mode goes to SetViewRange for plan views.
+            If viewSetting.RangeMode.Equals("当前视图") = False AndAlso TypeOf view Is ViewPlan Then
+                SetViewRange(DirectCast(view, ViewPlan), viewSetting.RangeMode)
             End If
         End If
         ' The view is regenerated before the view-scoped collector runs, so the collector sees the
