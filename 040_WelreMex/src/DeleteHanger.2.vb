@@ -88,6 +88,7 @@ Public Class DeleteHangerEventHandler
                     tran.Commit()
                 Catch ex As Exception
                     tran.RollBack()
+                    TaskDialog.Show("Delete", "删除失败：" & ex.Message)
                 End Try
             ElseIf NewDeleteHangerMode = DeleteHangerMode.Pipeline Then
                 ' Only pipes, ducts and cable trays can be picked in this mode.
@@ -166,6 +167,7 @@ Public Class DeleteHangerEventHandler
                     tran.Commit()
                 Catch ex As Exception
                     tran.RollBack()
+                    TaskDialog.Show("Delete", "删除失败：" & ex.Message)
                 End Try
 
             End If
