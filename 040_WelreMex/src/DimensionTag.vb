@@ -21,6 +21,7 @@ Public Class DimensionTag
     ''' Must be set before tagging 侧壁立管支架; nothing in this class assigns it.
     ''' </summary>
     Public ViewCutPoint As XYZ
+    Private tickCurveIds As New List(Of ElementId)
     ''' <summary>
     ''' Deletes and creates elements, so the caller must have a transaction open on _doc. Every call
     ''' rebuilds all dimensions of the view from DimenZdjClass._dimemsionValue.
@@ -37,6 +38,9 @@ Public Class DimensionTag
         doc.Delete(otherDimension.Select(Function(e) e.Id).ToList)
         Dim otherGrid As List(Of Element) = New FilteredElementCollector(doc, preview.Id).OfCategory(BuiltInCategory.OST_Grids).ToElements
         doc.Delete(otherGrid.Select(Function(e) e.Id).ToList)
+        Dim oldTicks As List(Of ElementId) = tickCurveIds.Where(Function(id) doc.GetElement(id) IsNot Nothing AndAlso doc.GetElement(id).OwnerViewId = preview.Id).ToList
+        doc.Delete(oldTicks)
+        tickCurveIds.Clear()
 #End Region
         Dim DimenZdjEle = doc.GetElement(DimenZdjClass._eleid)
         Dim solidList = GetSolidFromEle(DimenZdjEle)
@@ -297,6 +301,8 @@ Public Class DimensionTag
             Dim newdownLine As Line = Line.CreateBound(newS, newSTop)
             Dim detailLine1 = doc.Create.NewDetailCurve(preview, newLine)
             Dim detailLine2 = doc.Create.NewDetailCurve(preview, newdownLine)
+            tickCurveIds.Add(detailLine1.Id)
+            tickCurveIds.Add(detailLine2.Id)
             Dim standardLine As Line = Line.CreateBound(CType(detailLine1.Location, LocationCurve).Curve.GetEndPoint(1), CType(detailLine2.Location, LocationCurve).Curve.GetEndPoint(1))
             referArray.Append(New Reference(detailLine1))
             referArray.Append(New Reference(detailLine2))
@@ -363,6 +369,8 @@ Public Class DimensionTag
         Dim referArray As New ReferenceArray
         Dim detailLine1 = doc.Create.NewDetailCurve(preview, newline)
         Dim detailLine2 = doc.Create.NewDetailCurve(preview, newdownline)
+        tickCurveIds.Add(detailLine1.Id)
+        tickCurveIds.Add(detailLine2.Id)
         referArray.Append(New Reference(detailLine1))
         referArray.Append(New Reference(detailLine2))
         Dim newDimen = doc.Create.NewDimension(preview, standardLine, referArray, dimensionTypeGrid)
