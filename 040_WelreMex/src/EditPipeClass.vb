@@ -32,6 +32,7 @@ Public Class EditPipeClass
 				Dim form As EditPipeForm
 				form = New EditPipeForm(listRef)
 				form.ShowDialog()
+				form.Dispose()
 			End If
 		End If
 
