@@ -215,6 +215,7 @@ Public Class DrawBitmapClass
         Dim gImg As Bitmap = New Bitmap(mLength, mWidth)
         Dim g As Graphics = Graphics.FromImage(gImg)
         DrawLineAndArc(g, Lineobjs, ArcObjs, rate, origPt, mLength, mWidth)  '绘制直线和圆弧
+        g.Dispose()
         Return gImg
     End Function
 
@@ -234,6 +235,7 @@ Public Class DrawBitmapClass
         Dim gImg As Bitmap = New Bitmap(mLength, mWidth)
         Dim g As Graphics = Graphics.FromImage(gImg)
         DrawLineAndArc(g, objs, rate, origPt, mLength, mWidth, shook, ehook)  '绘制直线和圆弧
+        g.Dispose()
         Return gImg
     End Function
 
@@ -467,8 +469,8 @@ Public Class DrawBitmapClass
         '得到其钢筋构成信息 
         If Not sys_rebar_graphyDic.ContainsKey(id.ToString) Then Return
         ' The array grows before geo_type is checked. A row of another type, or a segment that
-        ' cannot be constructed, therefore leaves a Nothing slot. GetRectArea and the drawing loop
-        ' skip such slots.
+        ' cannot be constructed, therefore leaves a Nothing slot. Such slots are removed after the
+        ' loop.
         objs = Nothing
         For Each row In sys_rebar_graphyDic(id.ToString)
             If objs Is Nothing Then
@@ -493,6 +495,9 @@ Public Class DrawBitmapClass
                 objs(objs.Length - 1) = LayerObjectClass.ConstructGraphy(line.Pt1, line.pt2)
             End If
         Next
+        If objs IsNot Nothing Then
+            objs = Array.FindAll(objs, Function(o) o IsNot Nothing)
+        End If
     End Sub
 #End Region
 
