@@ -787,7 +787,7 @@ Public Class DrawBitmapClass
 
     objs = Nothing
     ' Every row adds a slot, so a row whose isline is neither 0 nor 1, or whose shape can't be
-    ' built, leaves a Nothing entry. The drawing and box loops skip Nothing entries.
+    ' built, leaves a Nothing entry. Such entries are removed after the loop.
     For Each r In sys_rebar_graphyDic(id.ToString)
       If objs Is Nothing Then
         ReDim objs(0)
@@ -811,6 +811,9 @@ Public Class DrawBitmapClass
         objs(objs.Length - 1) = ConstructGraphy(line.Pt1, line.pt2)
       End If
     Next
+    If objs IsNot Nothing Then
+      objs = Array.FindAll(objs, Function(o) o IsNot Nothing)
+    End If
   End Sub
 
   ''' <summary> 加载库,并加载对应的钢筋名称 </summary>
