@@ -178,18 +178,18 @@ Partial Public Class ChaKanForm
         For i As Integer = 0 To treelist.Nodes.Count - 1
             Dim dealnode As DevExpress.XtraTreeList.Nodes.TreeListNode = treelist.Nodes(i)
             Dim firstSubString As String = ""
-            If dealnode(0) Is Nothing Then
+            If dealnode(0) Is Nothing OrElse IsDBNull(dealnode(0)) Then
                 firstSubString = ""
             Else
                 firstSubString = dealnode(0)
             End If
             Dim reItem As New TreeListViewItem(firstSubString)
-            If dealnode(1) Is Nothing Then : reItem.SubItems.Add("") : Else : reItem.SubItems.Add(dealnode(1)) : End If
-            If dealnode(2) Is Nothing Then : reItem.SubItems.Add("") : Else : reItem.SubItems.Add(dealnode(2)) : End If
-            If dealnode(3) Is Nothing Then : reItem.SubItems.Add("") : Else : reItem.SubItems.Add(dealnode(3)) : End If
-            If dealnode(4) Is Nothing Then : reItem.SubItems.Add("") : Else : reItem.SubItems.Add(dealnode(4)) : End If
-            If dealnode(5) Is Nothing Then : reItem.SubItems.Add("") : Else : reItem.SubItems.Add(dealnode(5)) : End If
-            If dealnode(6) Is Nothing Then : reItem.SubItems.Add("") : Else : reItem.SubItems.Add(dealnode(6)) : End If
+            If dealnode(1) Is Nothing OrElse IsDBNull(dealnode(1)) Then : reItem.SubItems.Add("") : Else : reItem.SubItems.Add(dealnode(1)) : End If
+            If dealnode(2) Is Nothing OrElse IsDBNull(dealnode(2)) Then : reItem.SubItems.Add("") : Else : reItem.SubItems.Add(dealnode(2)) : End If
+            If dealnode(3) Is Nothing OrElse IsDBNull(dealnode(3)) Then : reItem.SubItems.Add("") : Else : reItem.SubItems.Add(dealnode(3)) : End If
+            If dealnode(4) Is Nothing OrElse IsDBNull(dealnode(4)) Then : reItem.SubItems.Add("") : Else : reItem.SubItems.Add(dealnode(4)) : End If
+            If dealnode(5) Is Nothing OrElse IsDBNull(dealnode(5)) Then : reItem.SubItems.Add("") : Else : reItem.SubItems.Add(dealnode(5)) : End If
+            If dealnode(6) Is Nothing OrElse IsDBNull(dealnode(6)) Then : reItem.SubItems.Add("") : Else : reItem.SubItems.Add(dealnode(6)) : End If
             tree.Items.Add(reItem)
             For j As Integer = 0 To dealnode.Nodes.Count - 1
                 NodeTransTreeListViewItem(dealnode.Nodes(j), reItem)

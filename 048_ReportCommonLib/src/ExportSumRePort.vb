@@ -169,8 +169,8 @@ Public Class ExportSumRePort
         If node.TreeList.Columns.Count > 1 Then
             For j As Integer = 1 To node.TreeList.Columns.Count - 1
                 If Not node.TreeList.Columns(j).Visible Then Continue For
-                ' Unlike top-level rows, only Nothing becomes empty text here.
-                If node((j)) Is Nothing Then
+                ' As in top-level rows, Nothing and DBNull cells become empty text.
+                If node((j)) Is Nothing OrElse IsDBNull(node((j))) Then
                     chilTlvItem.SubItems.Add("")
                 Else
                     chilTlvItem.SubItems.Add(node((j)))
