@@ -113,7 +113,13 @@ Public Class FirstRportClass
         ' An empty path means no file was chosen; nothing is created.
         If selPath.Length = 0 Then Return
         ' FileMode.Create overwrites any existing file at the chosen path.
-        Dim fs As New FileStream(selPath, FileMode.Create, FileAccess.Write)
+        Dim fs As FileStream = Nothing
+        Try
+            fs = New FileStream(selPath, FileMode.Create, FileAccess.Write)
+        Catch ex As Exception
+            MsgBox("导出失败", vbOKOnly, "提示")
+            Return
+        End Try
         ' HSSFWorkbook always writes the binary .xls format, whatever extension was picked.
         Dim workBook As IWorkbook = New HSSFWorkbook
         Dim workSheet As ISheet = workBook.CreateSheet("工程量计算书-封面")
