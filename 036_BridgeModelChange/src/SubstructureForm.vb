@@ -87,6 +87,7 @@ Public Class SubstructureForm
                     classlist.Add(New ParaClass(para.Definition.Name, doc1.FamilyManager.CurrentType.AsValueString(para)))
                 End If
             Next
+            doc1.Close(False)
             ' Symbols are keyed by name, and the first symbol with a given name wins.
             If Not paradata.ContainsKey(symbo.Name) Then
                 paradata.Add(symbo.Name, classlist)
