@@ -122,13 +122,13 @@ Public Class AZAutoQDDEApplication
                             End If
 
                             If Not String.IsNullOrWhiteSpace(caclRemark) Then
-                                ' The remark is "key∈value∑key∈value∑". Every non-blank segment
-                                ' must contain a "∈". The key is the text before the first "∈" and
+                                ' The remark is "key∈value∑key∈value∑". Segments without a "∈"
+                                ' are skipped. The key is the text before the first "∈" and
                                 ' the value is everything after it, so a value may itself contain
                                 ' "∈". The first occurrence of a key wins.
                                 Dim calcRemarkArr As String() = caclRemark.Split("∑")
                                 For Each remark As String In calcRemarkArr
-                                    If String.IsNullOrWhiteSpace(remark) Then Continue For
+                                    If String.IsNullOrWhiteSpace(remark) OrElse remark.IndexOf("∈") < 0 Then Continue For
                                     Dim key As String = remark.Substring(0, remark.IndexOf("∈"))
                                     Dim value As String = remark.Substring(remark.IndexOf("∈") + 1)
                                     If Not dicCalcRemark.ContainsKey(key) Then
