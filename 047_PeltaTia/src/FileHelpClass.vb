@@ -28,10 +28,9 @@ Public Class FileHelpClass
     Public Shared Function FileRead(path As String) As String
         Dim sbText As New StringBuilder()
         Using read As New StreamReader(path, Encoding.UTF8)
-            ' ReadLine consumes the first line break and ReadToEnd keeps the rest, so only that
-            ' one break is lost: "a", "b", "c" on three lines give "ab", a break, then "c". An
-            ' empty file gives "".
-            Dim info As String = read.ReadLine()
+            ' ReadToEnd keeps every line break: "a", "b", "c" on three lines come back as they
+            ' are. An empty file gives "".
+            Dim info As String = read.ReadToEnd()
             While Not String.IsNullOrEmpty(info) OrElse Not read.EndOfStream
                 sbText.Append(info)
                 info = read.ReadToEnd()
@@ -84,10 +83,10 @@ Public Class FileHelpClass
     Public Shared Function IsFileType(path As String, fileType As String) As Boolean
         Dim isThis As Boolean = False
         If Not String.IsNullOrEmpty(path) Then
-            ' The extension runs from the first dot in the whole path, dot included:
-            ' "C:\v1.2\a.txt" gives ".2\a.txt". A path with no dot throws. fileType must carry the
+            ' The extension runs from the last dot in the whole path, dot included:
+            ' "C:\v1.2\a.txt" gives ".txt". A path with no dot throws. fileType must carry the
             ' leading dot.
-            Dim lstrType As String = path.Substring(path.IndexOf("."), path.Length - path.IndexOf("."))
+            Dim lstrType As String = path.Substring(path.LastIndexOf("."), path.Length - path.LastIndexOf("."))
             If lstrType = fileType Then
                 isThis = True
             End If
@@ -166,9 +165,10 @@ Public Class FileHelpClass
             Return listFile
         End If
         For Each add As String In Directory.GetFiles(path)
-            ' The extension comes from the last dot in the full path, so every file path in the
-            ' folder needs a dot. The comparison ignores case and surrounding spaces, and fileType
-            ' includes the dot, as in ".rfa".
+            ' The extension comes from the last dot in the full path; a file path with no dot is
+            ' skipped. The comparison ignores case and surrounding spaces, and fileType includes the
+            ' dot, as in ".rfa".
+            If add.LastIndexOf(".") < 0 Then Continue For
             Dim type As String = add.Substring(add.LastIndexOf("."), add.Length - add.LastIndexOf("."))
             Dim str As String = add.Substring(add.LastIndexOf("\") + 1)
             If type.Trim().ToLower() = fileType.Trim().ToLower() Then
@@ -194,11 +194,10 @@ Public Class FileHelpClass
             Return listFile
         End If
         For Each add As String In Directory.GetFiles(path)
-            ' Every file path in the folder needs a dot here as well. All files are listed
-            ' whatever their extension.
-            Dim type As String = add.Substring(add.LastIndexOf("."), add.Length - add.LastIndexOf("."))
+            ' All files are listed whatever their extension; a name with no dot stays whole.
+            Dim type As String = If(add.LastIndexOf(".") < 0, "", add.Substring(add.LastIndexOf(".")))
             Dim str As String = add.Substring(add.LastIndexOf("\") + 1)
-            If isShowType = True Then
+            If isShowType = True OrElse str.LastIndexOf(".") < 0 Then
                 listFile.Add(str)
             Else
                 listFile.Add(str.Substring(0, str.LastIndexOf(".")))
@@ -214,7 +213,7 @@ Public Class FileHelpClass
             Return False
         End If
         For Each add As String In Directory.GetFiles(path)
-            Dim type As String = add.Substring(add.LastIndexOf("."), add.Length - add.LastIndexOf("."))
+            Dim type As String = If(add.LastIndexOf(".") < 0, "", add.Substring(add.LastIndexOf(".")))
             Dim str As String = add.Substring(add.LastIndexOf("\") + 1)
             ' The match includes the extension and ignores case. Subfolders are not searched.
             If existFileName.ToLower() = str.ToLower Then
