@@ -1,7 +1,7 @@
 Imports System.Collections
 ''' <summary>
-''' Orders report rows by fb_orderid, is_cs, de_orderid, trimmed pro, TQD for volume items, remark,
-''' floorfrom, Gj_name, then ps_orderid. The first key that differs decides.
+''' Orders report rows by fb_orderid, is_cs, de_orderid, trimmed pro, volume items first, TQD for
+''' volume items, remark, floorfrom, Gj_name, then ps_orderid. The first key that differs decides.
 ''' </summary>
 Public Class GJdeReverserClass
     Implements IComparer
@@ -44,8 +44,15 @@ Public Class GJdeReverserClass
             End If
         End If
 
-        ' TQD only breaks ties when both rows are volume items, so a mixed pair goes straight on
-        ' to remark. A Nothing countitem throws.
+        ' Volume items sort before the others. TQD only breaks ties when both rows are volume
+        ' items. A Nothing countitem throws.
+        If x1.countitem.Contains("体积") <> y1.countitem.Contains("体积") Then
+            If x1.countitem.Contains("体积") Then
+                Return -1
+            Else
+                Return 1
+            End If
+        End If
         If x1.countitem.Contains("体积") AndAlso y1.countitem.Contains("体积") Then
             If Trim(x1.TQD) <> Trim(y1.TQD) Then
                 If Trim(x1.TQD) < Trim(y1.TQD) Then

@@ -537,8 +537,8 @@ Public Class XmlCsJJReverserClass
         Dim xx As DataResluts = CType(x, DataResluts)
         Dim yy As DataResluts = CType(y, DataResluts)
 
-        ' Keys compare in a fixed order: fb_orderid, is_cs, de_orderid, pro, TQD, remark,
-        ' floorfrom, Gj_name, ps_orderid. Items equal on all of these compare as 0.
+        ' Keys compare in a fixed order: fb_orderid, is_cs, de_orderid, pro, volume items first,
+        ' TQD, remark, floorfrom, Gj_name, ps_orderid. Items equal on all of these compare as 0.
         If xx.fb_orderid <> yy.fb_orderid Then '先按分部排序
             If xx.fb_orderid < yy.fb_orderid Then
                 Return -1
@@ -559,6 +559,12 @@ Public Class XmlCsJJReverserClass
             End If
         ElseIf Trim(xx.pro) <> Trim(yy.pro) Then '再按清单排序
             If Trim(xx.pro) < Trim(yy.pro) Then
+                Return -1
+            Else
+                Return 1
+            End If
+        ElseIf xx.countitem.Contains("体积") <> yy.countitem.Contains("体积") Then
+            If xx.countitem.Contains("体积") Then
                 Return -1
             Else
                 Return 1
