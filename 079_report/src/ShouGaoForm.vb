@@ -457,7 +457,7 @@ Public Class ShouGaoForm
 
             If CheckListgcl.GetItemChecked(1) Then
                 AddCol(CsdeResultCol, nebn, zerobn, iscombine, list)
-                AddCol(sgCsdeResultCol, True, True, False, list)
+                AddCol(sgCsdeResultCol, True, zerobn, False, list)
             End If
         End If
     End Sub
