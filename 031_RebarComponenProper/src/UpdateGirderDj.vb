@@ -71,19 +71,19 @@ Public Class UpdateGirderDj
                         ZTEle = m_doc.GetElement(New ElementId(ParentJDId))
                     End If
                     If ZTEle IsNot Nothing Then
-                    Try
-                        Dim ztconid As String = GetPropertyValue(ZTEle, "conid", m_doc)
-                        Dim strBx As String = ztconid '主体下肋信息
-                        Dim strBx1 As String = (TypeMark + "&" + girderGroup.Id.ToString)
-                        ' Remove every entry equal to it and join the rest with "||". Example:
-                        ' conid "5&101||7&102" with TypeMark 5 and node
-                        ' 101 becomes "7&102".
-                        Dim parts As New List(Of String)(strBx.Split(New String() {"||"}, StringSplitOptions.None))
-                        parts.RemoveAll(Function(p) p = strBx1)
-                        strBx = String.Join("||", parts)
-                        SetPropertyValue(ZTEle, "conid", strBx, doc)
-                    Finally
-                    End Try
+                        Try
+                            Dim ztconid As String = GetPropertyValue(ZTEle, "conid", m_doc)
+                            Dim strBx As String = ztconid '主体下肋信息
+                            Dim strBx1 As String = (TypeMark + "&" + girderGroup.Id.ToString)
+                            ' Remove every entry equal to it and join the rest with "||". Example:
+                            ' conid "5&101||7&102" with TypeMark 5 and node
+                            ' 101 becomes "7&102".
+                            Dim parts As New List(Of String)(strBx.Split(New String() {"||"}, StringSplitOptions.None))
+                            parts.RemoveAll(Function(p) p = strBx1)
+                            strBx = String.Join("||", parts)
+                            SetPropertyValue(ZTEle, "conid", strBx, doc)
+                        Finally
+                        End Try
                     End If
                     Editlist.Add(girderGroup.Id)
                 End If

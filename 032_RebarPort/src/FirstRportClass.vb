@@ -112,14 +112,9 @@ Partial Public Class FirstRportClass
             Try
                 ' FileMode.Create overwrites an existing file; a file held open elsewhere raises
                 ' the IOException below.
-                Dim fs As New FileStream(filename, FileMode.Create)
-                Try
+                Using fs As New FileStream(filename, FileMode.Create)
                     workbook.Write(fs)
-                Finally
-                    fs.Close()
-                    fs.Dispose()
-                End Try
-                fs = Nothing
+                End Using
                 ShowMessageBox("计算书另存为文件完成！", "保存成功", "", MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1, MessageBoxOptions.ServiceNotification)
             Catch ex As System.IO.IOException
                 ShowMessageBox("保存文件失败！" & vbCrLf & "可能是文件正在使用中，如果有，请关闭它再重试.", "保存错误", "", MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1, MessageBoxOptions.ServiceNotification)
@@ -160,14 +155,9 @@ Partial Public Class FirstRportClass
         Dim rows As Integer = 0
 
         Try
-            Dim fs As New FileStream(filename, FileMode.Create)
-            Try
+            Using fs As New FileStream(filename, FileMode.Create)
                 workbook.Write(fs)
-            Finally
-                fs.Close()
-                fs.Dispose()
-            End Try
-            fs = Nothing
+            End Using
             ShowMessageBox("计算书另存为文件完成！", "保存成功", "", MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1, MessageBoxOptions.ServiceNotification)
         Catch ex As System.IO.IOException
             ShowMessageBox("保存文件失败！" & vbCrLf & "可能是文件正在使用中，如果有，请关闭它再重试.", "保存错误", "", MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1, MessageBoxOptions.ServiceNotification)

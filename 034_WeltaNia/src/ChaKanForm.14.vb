@@ -280,11 +280,9 @@ Partial Public Class ChaKanForm
 
                                                 Zhbview.DataInsert(s_isShowNegative, s_isShowZero, True, s_isUnionGirderFormula)
 
-                                                ' Characteristics are always shown on this sheet. A
-                                                ' local carries that, so the field s_isShowCharacter
-                                                ' keeps its setting for later sheets and the form.
-                                                Dim showCharacter As Boolean = True
-                                                Zhbview.AddDORLETORTree(Zhbview.list, showCharacter, False, s_isAfterArrangement, s_isUnitTransform, False, "sys_qd_xmtz2_Az", False, False)
+                                                ' Characteristics are always shown on this sheet; the
+                                                ' field s_isShowCharacter keeps its setting.
+                                                Zhbview.AddDORLETORTree(Zhbview.list, True, False, s_isAfterArrangement, s_isUnitTransform, False, "sys_qd_xmtz2_Az", False, False)
                                             Finally
                                                 w.EndProgress()
                                             End Try
@@ -302,8 +300,7 @@ Partial Public Class ChaKanForm
 
                                                 Zhbview.DataInsert(s_isShowNegative, s_isShowZero, True, s_isUnionGirderFormula)
 
-                                                Dim showCharacter As Boolean = True
-                                                Zhbview.AddDORLETORTree(Zhbview.list, showCharacter, s_isAfterArrangement, s_isUnitTransform, False, "sys_qd_xmtz2_Az", False, False)
+                                                Zhbview.AddDORLETORTree(Zhbview.list, True, s_isAfterArrangement, s_isUnitTransform, False, "sys_qd_xmtz2_Az", False, False)
                                             Finally
                                                 w.EndProgress()
                                             End Try

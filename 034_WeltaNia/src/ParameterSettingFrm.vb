@@ -147,11 +147,14 @@ Public Class ParameterSettingFrm
             Exit Sub
         End If
 
-        ' The candidate is the editor's current text with the new key in place of the selection.
-        Dim paramValue As String = Me.dgvParameterData.SelectedCells(0).Value.ToString() & e.KeyChar
+        ' The candidate is the editor's current text with the new key in place of the selection,
+        ' or, for the grid's own KeyPress, the cell's stored value with the key appended.
+        Dim paramValue As String
         Dim editBox As TextBox = TryCast(sender, TextBox)
         If editBox IsNot Nothing Then
             paramValue = editBox.Text.Remove(editBox.SelectionStart, editBox.SelectionLength).Insert(editBox.SelectionStart, e.KeyChar)
+        Else
+            paramValue = Me.dgvParameterData.SelectedCells(0).Value.ToString() & e.KeyChar
         End If
 
         ' 正则表达式：只匹配数字或小数

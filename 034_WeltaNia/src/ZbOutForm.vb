@@ -85,8 +85,6 @@ Public Class ZbOutForm
         Finally
             If objfilewrite IsNot Nothing Then
                 objfilewrite.Close()
-                objfilewrite.Dispose()
-                objfilewrite = Nothing
             End If
         End Try
 

@@ -291,7 +291,7 @@ Public Class GenerateCurveComm
         Dim offsetX As Double = centerX + offsetLength * Math.Cos(perpendicularAngle)
         Dim offsetY As Double = centerY + offsetLength * Math.Sin(perpendicularAngle)
 
-        ' 根据圆心角计算圆弧上的点坐标
+        ' The arc's middle point lies |bulge|·chord/2 (the sagitta) from the chord's middle, across it.
         Dim pointX As Double = centerX + Math.Abs(bulge) * (chordLength / 2) * Math.Cos(perpendicularAngle)
         ' 4·Atan(bulge) is the included angle θ, and radius = chord / (2·sin(θ/2)). Bulge 1 gives
         ' θ = π, a radius of half the chord and offset 0.

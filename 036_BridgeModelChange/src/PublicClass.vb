@@ -230,8 +230,8 @@ Public Class StructureCreate
     Private Sub QL()
         qlDone = False
         Dim familylist = New FilteredElementCollector(Doc).OfCategory(BuiltInCategory.OST_GenericModel).OfClass(GetType(FamilySymbol)).ToList
-        ' An empty list gives Nothing here; each row looks up its own type inside the Try.
-        Dim familysymbol As FamilySymbol = familylist.ElementAtOrDefault(0)
+        ' Each row looks up its own type inside the Try.
+        Dim familysymbol As FamilySymbol = Nothing
         Dim tran1 As New Transaction(Doc, "ts")
         Try
             Dim listtype() As String = {"台帽", "背墙", "挡块（桥台）", "垫石", "耳墙"}

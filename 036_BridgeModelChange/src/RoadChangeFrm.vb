@@ -410,7 +410,7 @@ Public Class RoadChangeFrm
                             turn = RoadTurn.None
                         ElseIf CInt(r0) < 0 OrElse CInt(r1) < 0 Then
                             turn = RoadTurn.Left
-                        ElseIf CInt(r0) > 0 OrElse CInt(r1) > 0 Then
+                        Else
                             turn = RoadTurn.Right
                         End If
                         Dim startRadius As Double

@@ -386,14 +386,9 @@ Public Class BAMForm
             ' FileMode.Create overwrites an existing file. An IOException, such as the file being
             ' open elsewhere, shows a message and returns without the completion message. Other
             ' exceptions are not caught here.
-            Dim files As IO.FileStream = New IO.FileStream(FilePath, IO.FileMode.Create)
-            Try
+            Using files As IO.FileStream = New IO.FileStream(FilePath, IO.FileMode.Create)
                 workbook.Write(files)
-            Finally
-                files.Close()
-            End Try
-            files.Dispose()
-            files = Nothing
+            End Using
 
         Catch ex As IO.IOException
             MsgBox("文件被占用，写入失败！", MsgBoxStyle.Information, "提示")

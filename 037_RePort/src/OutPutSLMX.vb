@@ -121,14 +121,9 @@ Public Class OutPutSLMX
         Try
             ' FileMode.Create replaces any existing file at the chosen path. Until this point the
             ' workbook exists only in memory.
-            Dim fs As New FileStream(AZPath, FileMode.Create)
-            Try
+            Using fs As New FileStream(AZPath, FileMode.Create)
                 workbook.Write(fs)
-            Finally
-                fs.Close()
-            End Try
-            fs.Dispose()
-            fs = Nothing
+            End Using
         Catch ex As IOException
 
             ' Only IOException is caught here, and in that case the success message is skipped.

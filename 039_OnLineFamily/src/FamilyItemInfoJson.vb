@@ -42,12 +42,11 @@ Public Class FamilyItemInfoJson
     Public Function TransformationString() As String Implements IFamilyParameterData.TransformationString
         ' Output format: GroupName=<category>&FamilyName=<name>, then one &P=<name>;<value> part
         ' per property.
-        Dim mainStr As String = String.Format("GroupName={0}&FamilyName={1}&P=", FamilyCategoryName, FamilyName)
+        Dim mainStr As String = String.Format("GroupName={0}&FamilyName={1}", FamilyCategoryName, FamilyName)
         ' PropertyList is Nothing until AddData has been called, so AddData must run first.
         For Each p In PropertyList
-            mainStr = String.Format("{0}{1};{2}&P=", mainStr, p.AttributeName, p.AttributeValue)
+            mainStr = String.Format("{0}&P={1};{2}", mainStr, p.AttributeName, p.AttributeValue)
         Next
-        mainStr = mainStr.Substring(0, mainStr.LastIndexOf("&P="))
         Return mainStr
     End Function
 End Class

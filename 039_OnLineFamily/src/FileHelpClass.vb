@@ -37,13 +37,8 @@ Public Class FileHelpClass
     Public Shared Function FileRead(ByVal path As String) As String
         Dim sb As StringBuilder = New StringBuilder()
         Using fs As StreamReader = New StreamReader(path, System.Text.Encoding.UTF8)
-            Dim str As String = fs.ReadToEnd()
-            ' ReadToEnd takes the whole file, line breaks included, so the loop appends at most once.
-            ' An empty file skips the loop and returns "".
-            Do While Not String.IsNullOrEmpty(str) OrElse Not fs.EndOfStream
-                sb.Append(str)
-                str = fs.ReadToEnd()
-            Loop
+            ' ReadToEnd takes the whole file, line breaks included. An empty file gives "".
+            sb.Append(fs.ReadToEnd())
             fs.Close()
             fs.Dispose()
         End Using

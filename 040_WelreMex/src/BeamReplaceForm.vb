@@ -178,9 +178,7 @@ Public Class BeamReplaceForm
         Dim listItem As List(Of BeamReplaceItem) = _beamReplaceBll.Analyse()
         ' The grid is rebound after every analysis, even when it returns no rows.
         _dgvBingList = New BindingList(Of BeamReplaceItem)(If(listItem, New List(Of BeamReplaceItem)))
-        If _dgvBingList IsNot Nothing Then
-            dgvNameResult.DataSource = _dgvBingList
-        End If
+        dgvNameResult.DataSource = _dgvBingList
     End Sub
 
     Private Sub dgvNameResult_CellClick(sender As Object, e As DataGridViewCellEventArgs) Handles dgvNameResult.CellClick

@@ -30,11 +30,7 @@ Public Class FileHelpClass
         Using read As New StreamReader(path, Encoding.UTF8)
             ' ReadToEnd keeps every line break: "a", "b", "c" on three lines come back as they
             ' are. An empty file gives "".
-            Dim info As String = read.ReadToEnd()
-            While Not String.IsNullOrEmpty(info) OrElse Not read.EndOfStream
-                sbText.Append(info)
-                info = read.ReadToEnd()
-            End While
+            sbText.Append(read.ReadToEnd())
             read.Close()
             read.Dispose()
         End Using

@@ -35,7 +35,8 @@ Public Class SuperstructureTests
         family.LoadFamily(project.Doc, New ProjectFamLoadOption())
     End Sub
 
-    ''' <summary>The section table as the window exports it (an OOXML workbook under .xls), both-section rows.</summary>
+    ''' <summary>The section table under .xls, both-section rows: an OOXML workbook, as the window exports it, unless book
+    ''' gives another (a binary HSSFWorkbook).</summary>
     Private Shared Function SectionTable(rows As String()(), Optional book As IWorkbook = Nothing) As String
         Dim file As String = Path.Combine(Path.GetTempPath(), "bridge-sections-" & Guid.NewGuid().ToString("N") & ".xls")
         If book Is Nothing Then book = New XSSFWorkbook()
