@@ -280,22 +280,15 @@ Public Class BAMForm
 
 
         '写工作表到文件中
-        Dim fs As FileStream = Nothing
         Try
             ' FileMode.Create overwrites an existing file. An IOException, such as the file being
             ' open elsewhere, ends the export with a message and nothing is written.
-            fs = New FileStream(filePath, FileMode.Create)
-            workbook.Write(fs)
-            fs.Close()
-            fs.Dispose()
-            fs = Nothing
+            Using fs As New FileStream(filePath, FileMode.Create)
+                workbook.Write(fs)
+            End Using
         Catch ex As IO.IOException
             MsgBox("此文件已打开，请关闭后在导出", MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "导出EXECl文件")
             Exit Sub
-        Finally
-            If fs IsNot Nothing Then
-                fs.Close()
-            End If
         End Try
         workbook = Nothing
         curSheet = Nothing

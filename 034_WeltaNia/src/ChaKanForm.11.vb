@@ -340,24 +340,13 @@ Partial Public Class ChaKanForm
 
         End If
 
-        Dim fs As FileStream = Nothing
         Try
-            fs = New FileStream(sFileName, FileMode.Create)
-
-            workBook.Write(fs)
-
-            fs.Close()
-
-            fs.Dispose()
-
-            fs = Nothing
+            Using fs As New FileStream(sFileName, FileMode.Create)
+                workBook.Write(fs)
+            End Using
         Catch ex As IOException
             MsgBox("此文件已打开，请关闭后在导出", MsgBoxStyle.Information, "导出EXECl文件")
             Return
-        Finally
-            If fs IsNot Nothing Then
-                fs.Close()
-            End If
         End Try
 
         MsgBox("导出报表成功", MsgBoxStyle.OkOnly, "提示")

@@ -151,7 +151,7 @@ Partial Public Class BranchPipeSupportForm
                     Dim pipe As Pipe = CType(owner, Pipe)
 
                     ' 检查管道是否为水平管道
-                    If IsHorizontalPipe(pipe) Then
+                    If BranchPipeCuttingMaterialForm.IsHorizontalPipe(pipe) Then
                         Return True
                     End If
 
@@ -186,7 +186,7 @@ Partial Public Class BranchPipeSupportForm
                             Dim box = CreateBoundingBoxFromPoint(origin)
                             Dim eles As List(Of Element) = RevitLibIxreVik.RevitIntersectClass.GetElementByBoxAndCategory(doc, BuiltInCategory.OST_PipeCurves, box)
                             For Each e In eles
-                                If IsHorizontalPipe(e) AndAlso e.Id.IntegerValue <> refOwner.Id.IntegerValue Then
+                                If BranchPipeCuttingMaterialForm.IsHorizontalPipe(e) AndAlso e.Id.IntegerValue <> refOwner.Id.IntegerValue Then
                                     Return True
                                 End If
                             Next
@@ -208,7 +208,7 @@ Partial Public Class BranchPipeSupportForm
                             Next
                             For Each r In collector
                                 If topIds.Contains(r.Id) Then Continue For
-                                If IsHorizontalPipe(r) Then
+                                If BranchPipeCuttingMaterialForm.IsHorizontalPipe(r) Then
                                     Return True
                                 End If
 
@@ -239,11 +239,6 @@ Partial Public Class BranchPipeSupportForm
         Return boundingBox
     End Function
 
-    Private Shared Function IsHorizontalPipe(ByVal pipe As Pipe) As Boolean
-        Dim direction As XYZ = DirectCast(pipe.Location, LocationCurve).Curve.ComputeDerivatives(0, True).BasisX.Normalize()
-        ' The unit tangent's Z under 0.01 allows a slope of up to about 0.57°.
-        Return Math.Abs(direction.Z) < 0.01
-    End Function
     Private Shared Function IsFitting(ByVal element As Element) As Boolean
         Return element.Category.Id.IntegerValue = BuiltInCategory.OST_PipeFitting
     End Function
