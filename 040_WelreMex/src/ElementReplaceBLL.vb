@@ -924,7 +924,7 @@ Public Class ElementReplaceBLL
         Dim firstDtl As CurveElement = nearLines.Where(Function(dtl As CurveElement)
                                                            If lineList.Exists(Function(c) c.Id = dtl.Id) Then
                                                                Dim angleValue = (dtl.GeometryCurve.GetEndPoint(1) - dtl.GeometryCurve.GetEndPoint(0)).AngleTo(dirVector)
-                                                               If angleValue < Math.PI / 36 OrElse angleValue > Math.PI * 35 / 36 OrElse angleValue > Math.PI * 17 / 36 OrElse angleValue < Math.PI * 19 / 36 Then
+                                                               If angleValue < Math.PI / 36 OrElse angleValue > Math.PI * 35 / 36 OrElse (angleValue > Math.PI * 17 / 36 AndAlso angleValue < Math.PI * 19 / 36) Then
                                                                    Return True
                                                                End If
                                                            End If
@@ -999,7 +999,7 @@ Public Class ElementReplaceBLL
         ' point, then by how close their midpoint is to the text box centre.
         Dim firstCurve As Curve = _cadCurveList.Where(Function(crv)
                                                           Dim angleValue = (crv.GetEndPoint(1) - crv.GetEndPoint(0)).AngleTo(dirVector)
-                                                          If angleValue < Math.PI / 36 OrElse angleValue > Math.PI * 35 / 36 OrElse angleValue > Math.PI * 17 / 36 OrElse angleValue < Math.PI * 19 / 36 Then
+                                                          If angleValue < Math.PI / 36 OrElse angleValue > Math.PI * 35 / 36 OrElse (angleValue > Math.PI * 17 / 36 AndAlso angleValue < Math.PI * 19 / 36) Then
                                                               Return True
                                                           Else
                                                               Return False
@@ -1143,7 +1143,7 @@ Public Class ElementReplaceBLL
                     Dim nextLineVect = endPt1 - endPt0
                     Dim lineVect = line.GetEndPoint(1) - line.GetEndPoint(0)
                     Dim degreeValue = nextLineVect.AngleTo(lineVect)
-                    If degreeValue > Math.PI / 6 OrElse degreeValue < Math.PI * 5 / 6 Then
+                    If degreeValue > Math.PI / 6 AndAlso degreeValue < Math.PI * 5 / 6 Then
                         Return nextLine
                     End If
                 End If
@@ -1372,7 +1372,7 @@ Public Class ElementReplaceBLL
 
         Dim poleList = New FilteredElementCollector(doc, doc.ActiveView.Id).WherePasses(setBoxTextFilter).WherePasses(exFilter).OfClass(GetType(FamilyInstance)).WherePasses(New ElementMulticategoryFilter({BuiltInCategory.OST_StructuralColumns, BuiltInCategory.OST_Columns})).ToElements()
         Dim nearElem As Element = Nothing
-        Dim nearDistance = 3
+        Dim nearDistance As Double = 3
         For Each elem In poleList
             Dim loc = CType(elem.Location, LocationPoint).Point
             Dim ptA As XYZ = New XYZ(loc.X, loc.Y, 0)
@@ -1401,7 +1401,7 @@ Public Class ElementReplaceBLL
         Dim setBoxTextFilter As BoundingBoxIntersectsFilter = New BoundingBoxIntersectsFilter(outlineText)
         Dim wallList = New FilteredElementCollector(doc, doc.ActiveView.Id).WherePasses(setBoxTextFilter).WherePasses(exFilter).OfClass(GetType(Wall)).OfCategory(BuiltInCategory.OST_Walls).ToElements()
         Dim nearWall As Element = Nothing
-        Dim nearDistance = 2
+        Dim nearDistance As Double = 2
         For Each elem As Element In wallList
             Dim wallCurve = CType(elem.Location, LocationCurve).Curve
             Dim wallVector = wallCurve.GetEndPoint(1) - wallCurve.GetEndPoint(0)
@@ -1436,7 +1436,7 @@ Public Class ElementReplaceBLL
         Dim setBoxTextFilter As BoundingBoxIntersectsFilter = New BoundingBoxIntersectsFilter(outlineText)
         Dim beamList = New FilteredElementCollector(doc, doc.ActiveView.Id).WherePasses(setBoxTextFilter).WherePasses(exFilter).OfClass(GetType(FamilyInstance)).OfCategory(BuiltInCategory.OST_StructuralFraming).ToElements()
         Dim nearBeam As Element = Nothing
-        Dim nearDistance = 2
+        Dim nearDistance As Double = 2
         For Each elem As Element In beamList
             Dim beamCurve = CType(elem.Location, LocationCurve).Curve
             Dim beamVector = beamCurve.GetEndPoint(1) - beamCurve.GetEndPoint(0)
@@ -1496,7 +1496,7 @@ Public Class ElementReplaceBLL
 
         Dim drwinList = New FilteredElementCollector(doc, doc.ActiveView.Id).WherePasses(setBoxTextFilter).WherePasses(exFilter).OfClass(GetType(FamilyInstance)).WherePasses(New ElementMulticategoryFilter({BuiltInCategory.OST_Windows, BuiltInCategory.OST_Doors})).ToElements()
         Dim nearDrWin As Element = Nothing
-        Dim nearDistance = 3
+        Dim nearDistance As Double = 3
         For Each elem As Element In drwinList
             If isWindow AndAlso Not elem.Category.Id.IntegerValue = BuiltInCategory.OST_Windows Then
                 Continue For
@@ -1536,7 +1536,7 @@ Public Class ElementReplaceBLL
 
         Dim poleList = New FilteredElementCollector(doc, doc.ActiveView.Id).WherePasses(setBoxTextFilter).WherePasses(exFilter).OfClass(GetType(FamilyInstance)).WherePasses(New ElementMulticategoryFilter({BuiltInCategory.OST_StructuralColumns, BuiltInCategory.OST_Columns})).ToElements()
         Dim nearElem As Element = Nothing
-        Dim nearDistance = 3
+        Dim nearDistance As Double = 3
         For Each elem In poleList
             Dim loc = CType(elem.Location, LocationPoint).Point
             Dim ptA As XYZ = New XYZ(loc.X, loc.Y, 0)
@@ -1568,7 +1568,7 @@ Public Class ElementReplaceBLL
         Dim wallList = New FilteredElementCollector(doc, doc.ActiveView.Id).WherePasses(setBoxTextFilter).WherePasses(exFilter).OfClass(GetType(Wall)).OfCategory(BuiltInCategory.OST_Walls).ToElements()
         Dim nearWall As Element = Nothing
         Dim nearDistance = 2
-        Dim cIntDistance = 10
+        Dim cIntDistance As Double = 10
         For Each elem As Element In wallList
             Dim wallBox = elem.get_BoundingBox(doc.ActiveView)
             Dim wallCurve = CType(elem.Location, LocationCurve).Curve
@@ -1589,10 +1589,8 @@ Public Class ElementReplaceBLL
                 Dim ptOriDirect As XYZ = wallCurve.Project((wallBox.Min + wallBox.Max) / 2).XYZPoint
                 Dim ptWallLoc As XYZ = New XYZ(ptOriDirect.X, ptOriDirect.Y, 0)
                 Dim longLength As Double = ptWallLoc.DistanceTo(ptTextCenter)
-                ' The best score is stored after rounding with CInt. For example, 4.6 is stored as
-                ' 5, so a later wall scoring 4.8 still replaces it.
                 If lDistance < nearDistance AndAlso (longLength + lDistance < cIntDistance) Then
-                    cIntDistance = CInt(longLength + lDistance)
+                    cIntDistance = longLength + lDistance
                     nearWall = elem
                 End If
             End If
@@ -1614,7 +1612,7 @@ Public Class ElementReplaceBLL
         Dim beamList = New FilteredElementCollector(doc, doc.ActiveView.Id).WherePasses(setBoxTextFilter).WherePasses(exFilter).OfClass(GetType(FamilyInstance)).OfCategory(BuiltInCategory.OST_StructuralFraming).ToElements()
         Dim nearBeam As Element = Nothing
         Dim nearDistance = 2
-        Dim cIntDistance = 10
+        Dim cIntDistance As Double = 10
         For Each elem As Element In beamList
             Dim beamBox = elem.get_BoundingBox(doc.ActiveView)
             Dim beamCurve = CType(elem.Location, LocationCurve).Curve
@@ -1635,7 +1633,7 @@ Public Class ElementReplaceBLL
                 Dim ptWallLoc As XYZ = New XYZ(ptOriDirect.X, ptOriDirect.Y, 0)
                 Dim longLength As Double = ptWallLoc.DistanceTo(ptTextCenter)
                 If lDistance < nearDistance AndAlso longLength + lDistance < cIntDistance Then
-                    cIntDistance = CInt(longLength + lDistance)
+                    cIntDistance = longLength + lDistance
                     nearBeam = elem
                 End If
             End If
@@ -1664,7 +1662,7 @@ Public Class ElementReplaceBLL
         Dim drwinList = New FilteredElementCollector(doc, doc.ActiveView.Id).WherePasses(setBoxTextFilter).WherePasses(exFilter).OfClass(GetType(FamilyInstance)).WherePasses(New ElementMulticategoryFilter({BuiltInCategory.OST_Windows, BuiltInCategory.OST_Doors})).ToElements()
         Dim nearDrWin As Element = Nothing
         Dim nearDistance = 3
-        Dim cIntDistance = 6
+        Dim cIntDistance As Double = 6
         For Each elem As Element In drwinList
             If isWindow AndAlso Not elem.Category.Id.IntegerValue = BuiltInCategory.OST_Windows Then
                 Continue For
@@ -1687,7 +1685,7 @@ Public Class ElementReplaceBLL
                 Dim drwLoc As XYZ = New XYZ(ptOriDirect.X, ptOriDirect.Y, 0)
                 Dim longLength As Double = drwLoc.DistanceTo(ptTextCenter)
                 If minL < nearDistance AndAlso longLength + minL < cIntDistance Then
-                    cIntDistance = CInt(longLength + minL)
+                    cIntDistance = longLength + minL
                     nearDrWin = elem
                 End If
             End If
@@ -1736,7 +1734,7 @@ Public Class ElementReplaceBLL
                     Dim nextVect = endPt1 - startPt0
                     Dim sourceVect = line.GeometryCurve.GetEndPoint(1) - line.GeometryCurve.GetEndPoint(0)
                     Dim degreeValue = nextVect.AngleTo(sourceVect)
-                    If degreeValue > Math.PI / 6 OrElse degreeValue < Math.PI * 5 / 6 Then
+                    If degreeValue > Math.PI / 6 AndAlso degreeValue < Math.PI * 5 / 6 Then
                         Return linkLine
                     End If
                 End If
@@ -1909,7 +1907,7 @@ Public Class ElementReplaceBLL
         If Not oriWidth = 0 Then
             defaultDis = oriWidth / 2
         End If
-        Dim lDistance = 3
+        Dim lDistance As Double = 3
         For Each beam As Element In list
             Dim oneCurve = CType(beam.Location, LocationCurve).Curve
             Dim rangeD As Double
@@ -1928,7 +1926,7 @@ Public Class ElementReplaceBLL
             If portPt.XYZPoint.DistanceTo(pt) < rangeD Then
                 Dim currentD = Math.Min(pt.DistanceTo(New XYZ(bstart.X, bstart.Y, 0)), pt.DistanceTo(New XYZ(bend.X, bend.Y, 0)))
                 If currentD < lDistance Then
-                    lDistance = CInt(currentD)
+                    lDistance = currentD
                     nearBeam = beam
                 End If
             End If
