@@ -59,7 +59,7 @@ Public Class ElementReplaceForm
             Sub(uiapp)
                 Me.Hide()
                 PickSingleObject(False)
-                Me.Show()
+                If Not Me.IsDisposed Then Me.Show()
             End Sub
         )
     End Sub
@@ -218,6 +218,7 @@ TryAgain:
             Catch ex As Exception
                 Autodesk.Revit.UI.TaskDialog.Show("提示", "CAD信息读取失败！请重新载入CAD图纸并保存后重试功能")
                 Me.Close()
+                Throw
 
             End Try
 
@@ -249,7 +250,15 @@ TryAgain:
             If (selVal.ID = -1) Then
                 RevitDwgClass.ZFCol.Remove(selVal.Text)
             End If
-            RefreshListBox()
+            ExterEventHandler.Raise(
+                Sub(uiapp)
+                    Using tran As New Transaction(doc)
+                        tran.Start("refresh marks")
+                        RefreshListBox()
+                        tran.Commit()
+                    End Using
+                End Sub
+            )
         End If
     End Sub
 
@@ -316,6 +325,8 @@ TryAgain:
             cateList.Add(Category.GetCategory(doc, BuiltInCategory.OST_Windows))
             sf.AddType(GetType(FamilyInstance), cateList)
         End If
+        ExterEventHandler.Raise(
+            Sub(uiapp)
         Try
 
 
@@ -331,6 +342,8 @@ TryAgain:
             End If
         Catch ex As Exception
         End Try
+            End Sub
+        )
     End Sub
 
     Private Sub ExecuteAnly(Optional listSelectedIds As List(Of ElementId) = Nothing)

@@ -60,6 +60,65 @@ Public Class ReplaceCommandTests
         End Try
     End Sub
 
+    ''' <summary>Deleting one of two picked label groups from the list keeps the other listed and shown in the view.</summary>
+    <Test>
+    Public Sub DeletingAPickedLabelGroupKeepsTheOtherListed()
+        Dim p As New P(<ViewPlan id="20" name="F1" level="2"/>, <TextNoteType id="21" name="3.5mm"/>, <TextNoteType id="22" name="5mm"/>,
+                       <TextNote id="50" view="20" type="21" at="300,300,0" rotation="0" text="KZ1"/>,
+                       <TextNote id="52" view="20" type="22" at="12300,300,0" rotation="0" text="KZ3"/>)
+        Assert.That(New BeamReplaceExecute().Execute(p.CommandData, "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
+        Dim form = OpenFormsNow().OfType(Of ElementReplaceForm)().Single()
+        p.UIApp.ActiveUIDocument.Selection.QueuePicks(New ElementId(50), New ElementId(52))
+        Click(form, "btnPickRvt")
+        Dim list = CType(form.Controls.Find("ListBoxMark", True).Single(), ListBox)
+        Assert.That(list.Items.Count, [Is].EqualTo(2))
+        list.SelectedIndex = 0
+        Using w As New MessageBoxWatcher()
+            Click(form, "btnDelete")
+            Assert.That(w.Texts, [Is].Empty)
+        End Using
+        Assert.That(list.Items.Count, [Is].EqualTo(1))
+        Assert.That(p.Element(52).IsHidden(p.Doc.ActiveView), [Is].False)
+    End Sub
+
+    ''' <summary>查看报告 reopens the stored report after a column it lists as unchanged was deleted from the model.</summary>
+    <Test>
+    Public Sub TheStoredReportOpensAfterAnUnchangedColumnIsDeleted()
+        Dim p As New P(<ViewPlan id="20" name="F1" level="2"/>, <TextNoteType id="21" name="3.5mm"/>,
+                       <Family id="30" name="混凝土柱" category="OST_StructuralColumns"><Symbol id="31" name="500x500"><Param name="b" type="Length" value="500"/><Param name="h" type="Length" value="500"/></Symbol></Family>,
+                       <Column id="40" symbol="31" at="0,0,0" rotation="0" baseLevel="2" baseOffset="0" topLevel="3" topOffset="0"/>,
+                       <Column id="42" symbol="31" at="12000,0,0" rotation="0" baseLevel="2" baseOffset="0" topLevel="3" topOffset="0"/>,
+                       <TextNote id="50" view="20" type="21" at="300,300,0" rotation="0" text="KZ1"/>)
+        Dim savedTo As String = Nothing
+        Try
+            Assert.That(New BeamReplaceExecute().Execute(p.CommandData, "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
+            savedTo = p.Doc.PathName
+            Dim form = OpenFormsNow().OfType(Of ElementReplaceForm)().Single()
+            CType(form.Controls.Find("rdoPole", True).Single(), RadioButton).Checked = True
+            p.UIApp.ActiveUIDocument.Selection.QueuePicks(New ElementId(50))
+            Click(form, "btnPickRvt")
+            Using New MessageBoxWatcher()
+                Click(form, "btnExecuteAnly")
+            End Using
+            For Each f In OpenFormsNow()
+                f.Close()
+            Next
+            Using t As New Transaction(p.Doc, "delete")
+                t.Start()
+                p.Doc.Delete(New ElementId(42))
+                t.Commit()
+            End Using
+            Assert.That(New BeamReplaceExecute().Execute(p.CommandData, "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
+            Using w As New MessageBoxWatcher()
+                Click(OpenFormsNow().OfType(Of ElementReplaceForm)().Single(), "btnCheckReport")
+                Assert.That(w.Texts, [Is].Empty)
+            End Using
+            Assert.That(OpenFormsNow().OfType(Of ElementReplaceReportForm)().Single().Visible)
+        Finally
+            If savedTo IsNot Nothing Then File.Delete(savedTo)
+        End Try
+    End Sub
+
     ''' <summary>Type parameter 型号 and instance parameter 编号, joined by "-": KL-1 for both beams numbered 1.</summary>
     <Test>
     Public Sub RenameByParametersNamesThePickedBeamsFromTheChosenParameters()
