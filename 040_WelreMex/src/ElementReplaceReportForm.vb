@@ -74,7 +74,7 @@ Public Class ElementReplaceReportForm
         For Each treeNode In _treeListData
             ' Collects the elements under the 未修改 root (ParentID -2). They are painted in the
             ' active view with the same red as their grid rows.
-            If treeNode.ParentID = -2 Then changedElemIds.Add((doc.GetElement(New ElementId(treeNode.ID))).Id)
+            If treeNode.ParentID = -2 AndAlso doc.GetElement(New ElementId(treeNode.ID)) IsNot Nothing Then changedElemIds.Add(New ElementId(treeNode.ID))
         Next
         If changedElemIds.Count > 0 Then
             _elemViewSettingBll = New ElementViewSettingBLL(doc, changedElemIds, doc.ActiveView)
