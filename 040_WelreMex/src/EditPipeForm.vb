@@ -787,9 +787,12 @@ Public Class EditPipeForm
         Dim typeEditRow As BaseRow = _listSymbolPropertys(1).ChildRows.FirstOrDefault(Function(p) p.Properties.Caption = currentEditRow.Properties.Caption.Replace("规格", "类型"))
         If Not typeEditRow Is Nothing Then
             Dim sizes = GetSizeData(_xmlSize, typeEditRow.Properties.Value)
+            If sizes.sizeNameList Is Nothing Then
+                Return Nothing
+            End If
             Dim sizeObj = sizes.sizeNameList.FirstOrDefault(Function(s) s.sizeName.Equals(sizeName))
             '特殊处理等边角钢
-            If typeEditRow.Properties.Value.Equals("等边角钢") Then
+            If sizeObj IsNot Nothing AndAlso typeEditRow.Properties.Value.Equals("等边角钢") Then
                 sizeObj.height = sizeObj.width
             End If
             Return sizeObj

@@ -118,10 +118,11 @@ Partial Public Class LayoutElemSupportForm
                 symbolItem.DisplayName = subEle.Attribute("name").Value
                 symbolItem.Name = subEle.Attribute("rfaName").Value
                 symbolItem.TypeName = parentEle.Attribute("name").Value
-                ' Image.FromFile keeps the file open while the image lives. A missing file or a
-                ' missing name, rfaName or imgName attribute throws.
-                Dim symbolImage As Image = Image.FromFile(Path.Combine(_imgDirectory, subEle.Attribute("imgName").Value))
-                symbolItem.ImageData = symbolImage
+                ' The image is copied to a bitmap and the loaded file is released at once. A
+                ' missing file or a missing name, rfaName or imgName attribute throws.
+                Using symbolImage As Image = Image.FromFile(Path.Combine(_imgDirectory, subEle.Attribute("imgName").Value))
+                    symbolItem.ImageData = New Bitmap(symbolImage)
+                End Using
                 _listSymbolItems.Add(symbolItem)
             Next
         End If
@@ -229,9 +230,12 @@ Partial Public Class LayoutElemSupportForm
         Dim sizeEditRow = _listSymbolPropertys(1).ChildRows.FirstOrDefault(Function(p) p.Properties.Caption = currentEditRow.Properties.Caption.Replace("规格", "类型"))
         If Not sizeEditRow Is Nothing Then
             Dim sizeData = GetSizeData(_xmlSize, sizeEditRow.Properties.Value)
+            If sizeData.Item2 Is Nothing Then
+                Return Nothing
+            End If
             Dim newSize = sizeData.Item2.FirstOrDefault(Function(s) s.sizeName.Equals(sizeName))
             ' For 等边角钢, height is forced to equal width.
-            If sizeEditRow.Properties.Value.Equals("等边角钢") Then
+            If newSize IsNot Nothing AndAlso sizeEditRow.Properties.Value.Equals("等边角钢") Then
                 newSize.height = newSize.width
             End If
             Return newSize
@@ -806,6 +810,10 @@ Partial Public Class LayoutElemSupportForm
             doc.Delete(_supportBll.PreView.Id)
             _supportBll.Ts.Commit()
         Catch ex As Exception
+            If _supportBll.Ts.GetStatus = TransactionStatus.Started Then
+                _supportBll.Ts.RollBack()
+            End If
+            MsgBox(ex.Message)
 
         End Try
     End Sub
