@@ -6,6 +6,7 @@ Imports RevitDevHelper
 Public Class LayoutElemSupportForm_old
     Private doc As Document
     Private targetView As Autodesk.Revit.DB.View
+    Private picturesTrimmed As Boolean
     Public Sub New(doc As Document, preview As Autodesk.Revit.DB.View)
 
         ' 此调用是设计器所必需的。
@@ -51,10 +52,12 @@ Public Class LayoutElemSupportForm_old
         ' A control has only one parent, so this moves the single list view onto the selected tab
         ' page instead of copying it.
         ListViewPictures.Parent = TabControl1.TabPages(TabControl1.SelectedIndex)
-        ' Indices shift after the first removal, so the second call drops what was originally the
-        ' third item; with fewer than two items left it throws ArgumentOutOfRangeException.
-        ListViewPictures.Items.RemoveAt(0)
-        ListViewPictures.Items.RemoveAt(1)
+        ' The first two items are removed once, the higher index first so the lower one does not shift.
+        If Not picturesTrimmed AndAlso ListViewPictures.Items.Count >= 2 Then
+            picturesTrimmed = True
+            ListViewPictures.Items.RemoveAt(1)
+            ListViewPictures.Items.RemoveAt(0)
+        End If
     End Sub
     Private Sub LayoutElemSupportForm_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         ' The transaction is started inside the raised handler rather than here, so the model is
