@@ -52,7 +52,7 @@ Public Class AssemblyInstanceExecute
             frmview.Location = New Drawing.Point(upRect.Left + 310, upRect.Top + 175)
             ' Shown modeless with Revit's main window as owner, so the command returns while
             ' the window stays open.
-            frmview.Show(System.Windows.Forms.Control.FromHandle(parentHwnd))
+            frmview.Show(New PeltaTia.WindowsHandler())
         End If
 
 
@@ -98,7 +98,7 @@ Public Class AssemblyRenameExecute
             expectedform.Activate()
             frmview = expectedform
         Else
-            frmview.Show(System.Windows.Forms.Control.FromHandle(parentHwnd))
+            frmview.Show(New PeltaTia.WindowsHandler())
         End If
 
         Return Result.Succeeded

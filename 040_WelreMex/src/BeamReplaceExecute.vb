@@ -36,8 +36,7 @@ Public Class BeamReplaceExecute : Implements IExternalCommand
             dialogy.Close()
             checkform.Activate()
         Else
-            Dim screenPtr = Process.GetCurrentProcess.MainWindowHandle
-            dialogy.Show(System.Windows.Forms.Control.FromHandle(screenPtr))
+            dialogy.Show(New PeltaTia.WindowsHandler())
         End If
         Return Result.Succeeded
     End Function

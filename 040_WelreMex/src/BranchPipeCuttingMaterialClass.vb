@@ -18,12 +18,11 @@ Public Class BranchPipeCuttingMaterialClass : Implements IExternalCommand
         uiDoc = commandData.Application.ActiveUIDocument
         RevitData.Revit.InitData(commandData)
         ExterEventHandler.Register()
-        Dim main As IntPtr = System.Diagnostics.Process.GetCurrentProcess().MainWindowHandle
         Dim dia As BranchPipeCuttingMaterialForm = New BranchPipeCuttingMaterialForm(uiDoc)
         ' Forms are matched by Name only, and an already open one is brought to the top instead of
         ' a second being shown.
         If Not MethodClass.IsFormOpen(dia) Then
-            dia.Show(System.Windows.Forms.Control.FromHandle(main))
+            dia.Show(New PeltaTia.WindowsHandler())
         End If
         Return Result.Succeeded
     End Function

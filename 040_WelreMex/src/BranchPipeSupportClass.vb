@@ -46,7 +46,7 @@ Imports System.Windows.Forms
             ' Places the form 310 px right of and 175 px below the top-left corner of the Revit
             ' main window.
             dialogy.Location = New System.Drawing.Point(windowRect.Left + 310, windowRect.Top + 175)
-            dialogy.Show(System.Windows.Forms.Control.FromHandle(screenPtr))
+            dialogy.Show(New PeltaTia.WindowsHandler())
         End If
         Dim StConfig As New SupportConfig
         StConfig.HorizontalDistance = 500

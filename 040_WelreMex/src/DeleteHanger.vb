@@ -28,8 +28,7 @@ Public Class DeleteHanger
         m_Form.m_Handler.NewForm = m_Form
         m_Form.m_ExEvent = ExternalEvent.Create(m_Form.m_Handler)
 
-        Dim parentHwnd = System.Diagnostics.Process.GetCurrentProcess().MainWindowHandle
-        m_Form.Show(System.Windows.Forms.Control.FromHandle(parentHwnd))
+        m_Form.Show(New PeltaTia.WindowsHandler())
 
         Return Result.Succeeded
 

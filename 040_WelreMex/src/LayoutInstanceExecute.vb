@@ -39,7 +39,7 @@ Imports AnalogButton.AnalogButton
 				' Places the window 310 px right and 175 px down from the main window's top-left
 				' corner.
 				newForm.Location = New System.Drawing.Point(RectOut.Left + 310, RectOut.Top + 175)
-				newForm.Show(System.Windows.Forms.Control.FromHandle(intptr))
+				newForm.Show(New PeltaTia.WindowsHandler())
 			End If
 			Return Result.Succeeded
 		End Function

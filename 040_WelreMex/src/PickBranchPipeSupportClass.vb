@@ -38,7 +38,7 @@ Imports System.Windows.Forms
             dialogy.StartPosition = FormStartPosition.Manual
             dialogy.Location = New System.Drawing.Point(windowRect.Left + 310, windowRect.Top + 175)
 
-            dialogy.Show(System.Windows.Forms.Control.FromHandle(screenPtr))
+            dialogy.Show(New PeltaTia.WindowsHandler())
         End If
         Dim StConfig As New SupportConfig
         StConfig.HorizontalDistance = 500

@@ -41,8 +41,7 @@ Public Class PolesSplitExecute : Implements IExternalCommand
             ' Only a newly shown form is stored; an existing form found by name is just activated.
             FuncIxreVik.PubModule.m_Handler.m_Form = dialogy
 
-            Dim screenPtr = Process.GetCurrentProcess.MainWindowHandle
-            dialogy.Show(System.Windows.Forms.Control.FromHandle(screenPtr))
+            dialogy.Show(New PeltaTia.WindowsHandler())
             dialogy.Activate()
         End If
 

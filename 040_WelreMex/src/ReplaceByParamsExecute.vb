@@ -30,8 +30,7 @@ Public Class ReplaceByParamsExecute : Implements IExternalCommand
             dialogy.Close()
             checkform.Activate()
         Else
-            Dim screenPtr = Process.GetCurrentProcess.MainWindowHandle
-            dialogy.Show(System.Windows.Forms.Control.FromHandle(screenPtr))
+            dialogy.Show(New PeltaTia.WindowsHandler())
         End If
 
 
