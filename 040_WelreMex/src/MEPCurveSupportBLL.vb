@@ -535,8 +535,9 @@ Public Class MEPCurveSupportBLL
                 If tempBeam.Count > 0 Then
                     Dim tempBeamElem = tempBeam(0)
                     Dim rayIntersector = New ReferenceIntersector(targetFilter, FindReferenceTarget.Face, tempView3D)
+                    doc.Delete(tempViewId)
                     Dim finalDis As Double = 0
-                    finalDis = tempBeamElem.BoundingBox(doc.ActiveView)?.Min.Z - rayOriginPt.Z
+                    finalDis = If(tempBeamElem.BoundingBox(doc.ActiveView), tempBeamElem.BoundingBox(Nothing)).Min.Z - rayOriginPt.Z
                     ' A point 20 mm above the element's bounding-box bottom, used to measure the
                     ' distance to its side face.
                     Dim beamTopZ = rayOriginPt + (XYZ.BasisZ * (finalDis + PublicBLL.ConvertMmToFeet(20)))
@@ -594,6 +595,7 @@ Public Class MEPCurveSupportBLL
                     End If
                     Return (beamDis, Nothing, 0, 0)
                 Else
+                    doc.Delete(tempViewId)
                     Dim distance = GetNearestLevelDis(rayOriginPt, rayDirector)
                     Return (distance, Nothing, 0, 0)
                 End If
@@ -707,6 +709,7 @@ Public Class MEPCurveSupportBLL
         Dim minDir = rayDirector
         Dim minPoint As XYZ = Nothing
         Dim minElem As Element = Nothing
+        Dim minElemWasHidden As Boolean = False
         If view IsNot Nothing Then
             Dim rayIntersector = New ReferenceIntersector(targetFilter, FindReferenceTarget.Face, CType(view, View3D))
 
@@ -724,6 +727,7 @@ Public Class MEPCurveSupportBLL
                     Dim reference = nearestBeamRef.GetReference
                     minPoint = reference.GlobalPoint
                     minElem = doc.GetElement(reference)
+                    minElemWasHidden = minElem.IsHidden(PreView)
                     PreView.UnhideElements({minElem.Id})
                 End If
             End If
@@ -734,7 +738,7 @@ Public Class MEPCurveSupportBLL
                     minDir = rayDirector
                     Dim reference = reverseNearestBeamRef.GetReference
                     minPoint = reference.GlobalPoint
-                    If minElem IsNot Nothing AndAlso minElem.IsHidden(PreView) Then
+                    If minElem IsNot Nothing AndAlso minElemWasHidden Then
                         PreView.HideElements({minElem.Id})
                     End If
                     minElem = doc.GetElement(reference)
@@ -2106,6 +2110,7 @@ Public Class MEPCurveSupportBLL
             If (editorRow IsNot Nothing) Then
                 action(editorRow)  '更改第一个instance的参数
             End If
+            firstFittings = _listPipeFittings.ToList()
 
 
             nextValueStart += separator
