@@ -274,6 +274,7 @@ Partial Class MEPCurveSupportConfigFrom
         Me.btnCancel.TabIndex = 4
         Me.btnCancel.Text = "取消"
         Me.btnCancel.UseVisualStyleBackColor = True
+        Me.btnCancel.CausesValidation = False
         '
         'GroupBox4
         '

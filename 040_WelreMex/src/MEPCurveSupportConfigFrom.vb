@@ -45,7 +45,7 @@ Public Class MEPCurveSupportConfigFrom
     ''' <summary>
     ''' Cancelling keeps focus in the box until its text parses as an Integer.
     ''' </summary>
-    Private Sub txtSplitDistance_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles txtSplitDistance.Validating, txtHorizontalDistance.Validating
+    Private Sub txtSplitDistance_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles txtSplitDistance.Validating, txtHorizontalDistance.Validating, txtVerticalDistance.Validating, txtPercentHeight.Validating, txtRealHeight.Validating
         If Not IsNumber(CType(sender, TextBox).Text) Then
             e.Cancel = True
             MsgBox("输入格式错误，仅支持整数值")
