@@ -81,6 +81,10 @@ Public Class MtarialEventHandler
                     revitTrans.Commit()
                 Next
             Catch ex As Exception
+                If revitTrans.GetStatus() = TransactionStatus.Started Then
+                    revitTrans.RollBack()
+                End If
+                revitTrans.Dispose()
                 MsgBox(ex.Message)
             End Try
 
