@@ -41,7 +41,7 @@ Public Class LayoutElemSupportExecute
             ' Offsets the picker 310 by 175 pixels from the Revit main window's corner. With the
             ' window at (100, 50), the picker opens at (410, 225).
             frm.Location = New System.Drawing.Point(rec.Left + 310, rec.Top + 175)
-            frm.Show(Control.FromHandle(m_Handle))
+            frm.Show(New PeltaTia.WindowsHandler())
         End If
         ' Pick and dialog repeat until the pick returns nothing or the layout dialog closes with
         ' anything other than OK.
@@ -53,12 +53,13 @@ Public Class LayoutElemSupportExecute
             ' The picker stays hidden while the modal dialog is open. Only an OK result makes it
             ' visible again.
             frm.Hide()
-            Dim form = New LayoutElemSupportForm(New MEPCurveSupportBLL(doc, list, Nothing))
-            If form.ShowDialog(frm) = DialogResult.OK Then
-                frm.Visible = True
-            Else
-                Exit While
-            End If
+            Using form As New LayoutElemSupportForm(New MEPCurveSupportBLL(doc, list, Nothing))
+                If form.ShowDialog(frm) = DialogResult.OK Then
+                    frm.Visible = True
+                Else
+                    Exit While
+                End If
+            End Using
         End While
         frm.Close()
         Return Result.Succeeded

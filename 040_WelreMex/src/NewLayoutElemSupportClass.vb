@@ -32,7 +32,7 @@ Public Class NewLayoutElemSupportClass
 						MsgBox("请选择合适的管道")
 						Return Result.Failed
 					End If
-					Dim form2 = New NewLayoutElemSupportForm(New MEPCurveSupportBLL(doc, listRef, Nothing))
+					Using form2 As New NewLayoutElemSupportForm(New MEPCurveSupportBLL(doc, listRef, Nothing))
 					' The form can also end up with no supports for the picked curves, and
 					' that case gets the same message.
 					If form2._supportList.Count = 0 Then
@@ -42,6 +42,7 @@ Public Class NewLayoutElemSupportClass
 					If form2.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then
 						Exit While
 					End If
+					End Using
 				Else
 
 					Exit While
@@ -99,7 +100,7 @@ Public Class NewLayoutElemSupportClass
 				Listrefe2 = PickPointOnElement()
 			End If
 
-		Catch ex As Exception
+		Catch ex As Autodesk.Revit.Exceptions.OperationCanceledException
 			Return Nothing
 		End Try
 		Return Listrefe2
