@@ -69,14 +69,14 @@ Public Class NewLayoutElemSupportForm
                 Dim symbolItem = New SupportSymbolItem
 
                 ' Each family node needs name, rfaName and imgName, and its parent needs a name.
-                ' Image.FromFile keeps the image file locked while the image lives.
                 symbolItem.DisplayName = node.Attribute("name").Value
 
                 symbolItem.Name = node.Attribute("rfaName").Value
                 symbolItem.TypeName = categoryEl.Attribute("name").Value
 
-                Dim img As Image = Image.FromFile(IO.Path.Combine(_imgDirectory, node.Attribute("imgName").Value))
-                symbolItem.ImageData = img
+                Using img As Image = Image.FromFile(IO.Path.Combine(_imgDirectory, node.Attribute("imgName").Value))
+                    symbolItem.ImageData = New Bitmap(img)
+                End Using
                 _listSymbolItems.Add(symbolItem)
             Next
         End If
@@ -121,6 +121,9 @@ Public Class NewLayoutElemSupportForm
         Dim cre = JudgePipeType()
         '生成吊架示例
         CreateSupport(default_symbol_name)
+        If _supportBll.OriginFamilyInstance Is Nothing Then
+            Return
+        End If
         '根据规格读取属性
         GetPropertysSymbol("U型吊架")
         '赋参
@@ -714,9 +717,12 @@ Public Class NewLayoutElemSupportForm
 
         If rowTypeFind IsNot Nothing Then
             Dim sizeData = GetSizeData(_xmlSize, rowTypeFind.Properties.Value)
+            If sizeData.Item2 Is Nothing Then
+                Return Nothing
+            End If
             Dim itemFind = sizeData.Item2.FirstOrDefault(Function(s) s.sizeName.Equals(sizeName))
             ' Equal angles use their width as their height too.
-            If rowTypeFind.Properties.Value.Equals("等边角钢") Then
+            If itemFind IsNot Nothing AndAlso rowTypeFind.Properties.Value.Equals("等边角钢") Then
                 itemFind.height = itemFind.width
             End If
             Return itemFind
@@ -875,7 +881,8 @@ Public Class NewLayoutElemSupportForm
     ''' <summary>
     ''' Counts for the same DN are summed first. For each group, the counts of all diameters inside
     ''' its DN range are added. The result is False as soon as one group has fewer than its
-    ''' MinQuantity. Example: DN100(2) and DN150(1) against "DN40~DN150(1~3)" sum to 3 and pass.
+    ''' MinQuantity or more than its MaxQuantity, or when a diameter falls outside every group.
+    ''' Example: DN100(2) and DN150(1) against "DN40~DN150(1~3)" sum to 3 and pass.
     ''' </summary>
     Public Function ArePipeSpecsInRange(ByVal pipeSpecs As List(Of String), ByVal groups As List(Of PipeGroup)) As Boolean
         Dim specCounts As New Dictionary(Of String, Integer)
@@ -903,6 +910,7 @@ Public Class NewLayoutElemSupportForm
         Next
 
         ' 遍历管道规格组列表，检查每个规格的数量是否在指定范围内
+        Dim covered As New HashSet(Of String)
         For Each grp As PipeGroup In groups
             ' Substring(2) strips the "DN" prefix, so every diameter string must start with DN
             ' followed by digits.
@@ -917,14 +925,19 @@ Public Class NewLayoutElemSupportForm
 
                 If diameter >= minDiameter AndAlso diameter <= maxDiameter Then
                     count += diameterCount.Value
+                    covered.Add(diameterCount.Key)
                 End If
             Next
 
             ' 检查符合直径范围的管道规格数量是否在指定范围内
-            If count < grp.MinQuantity Then
+            If count < grp.MinQuantity OrElse count > grp.MaxQuantity Then
                 Return False
             End If
         Next
+
+        If covered.Count < specCounts.Count Then
+            Return False
+        End If
 
         Return True
     End Function
@@ -932,8 +945,8 @@ Public Class NewLayoutElemSupportForm
     Private Sub NewLayoutElemSupportForm_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
         Try
             ' A transaction still open on Ts is committed first, because Ts is reused to delete
-            ' the markers and save the XML. Any failure here is ignored, so the form always
-            ' closes.
+            ' the markers and save the XML. A failure is rolled back and shown; the form closes
+            ' either way.
             Dim isActivate = _supportBll.Ts.GetStatus = TransactionStatus.Started
 
             If isActivate Then
@@ -948,6 +961,10 @@ Public Class NewLayoutElemSupportForm
             _xmlDoc.Save(_xmlPath)
             _supportBll.Ts.Commit()
         Catch ex As Exception
+            If _supportBll.Ts.GetStatus = TransactionStatus.Started Then
+                _supportBll.Ts.RollBack()
+            End If
+            MsgBox(ex.Message)
         End Try
     End Sub
 
