@@ -53,7 +53,7 @@ Public Class ParametersSelectForm
             Dim elemType As Element = doc.GetElement(elem.GetTypeId)
 
             '类型参数
-            For Each objParam As Parameter In elemType.Parameters
+            For Each objParam As Parameter In If(elemType IsNot Nothing, elemType.Parameters, New ParameterSet())
                 If objParam.StorageType <> StorageType.String Then
                     Continue For
                 End If
