@@ -64,7 +64,9 @@ Public Class ParamsReportForm
             ' active view that CustomDrawNodeCell paints in the grid.
             If node.ParentID = -2 Then
                 Dim elem As Element = doc.GetElement(New ElementId(node.ID))
-                listId.Add(elem.Id)
+                If elem IsNot Nothing Then
+                    listId.Add(elem.Id)
+                End If
             End If
         Next
         If listId.Count > 0 Then
@@ -343,6 +345,10 @@ Public Class ParamsReportForm
                             ' for form close.
                             If row("ParentID") = -2 AndAlso elemType.Name.Equals(row("Tag1")) Then
                                 row("ParentID") = -1
+                                Dim changedItem = _treeListData.FirstOrDefault(Function(n) n.ID = elem.Id.IntegerValue)
+                                If changedItem IsNot Nothing Then
+                                    changedItem.ParentID = -1
+                                End If
                                 treeReport.RefreshDataSource()
 
                                 If _elemViewSettingBll IsNot Nothing Then
