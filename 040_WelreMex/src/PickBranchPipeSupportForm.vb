@@ -40,7 +40,10 @@ Public Class PickBranchPipeSupportForm
         doc = doc
         supportconfig = support
         Dim pickedElem As Element = doc.GetElement(list)
-        Dim curPipe As Plumbing.Pipe = pickedElem
+        Dim curPipe As Plumbing.Pipe = TryCast(pickedElem, Plumbing.Pipe)
+        If curPipe Is Nothing Then
+            Return True
+        End If
         selpipe = curPipe
         Dim sym As String = symboltxt.Text
         _centersymbol = centersymbol
@@ -78,21 +81,24 @@ Public Class PickBranchPipeSupportForm
 
         Dim collector = New FilteredElementCollector(doc)
         Dim somesymol = usesymbol
+        Dim somestance As FamilyInstance = Nothing
         Try
             If somesymol IsNot Nothing Then
                 ' A symbol must be active before NewFamilyInstance can place it.
                 If Not somesymol.IsActive Then somesymol.Activate()
-                Dim somestance As FamilyInstance = doc.Create.NewFamilyInstance(midPoint, somesymol, Autodesk.Revit.DB.Structure.StructuralType.NonStructural)
+                somestance = doc.Create.NewFamilyInstance(midPoint, somesymol, Autodesk.Revit.DB.Structure.StructuralType.NonStructural)
                 Dim standV As XYZ = XYZ.BasisY
-                ' AngleTo is unsigned, from 0 to π. The instance turns about a vertical axis
-                ' through the point by that angle plus π.
-                Dim angle As Double = direction.AngleTo(standV)
+                ' AngleOnPlaneTo turns Y onto the direction about the vertical axis, from 0 to 2π. The
+                ' instance turns about a vertical axis through the point by that angle plus π.
+                Dim angle As Double = standV.AngleOnPlaneTo(direction, XYZ.BasisZ)
                 Dim rotateAxis As Line = Line.CreateUnbound(midPoint, XYZ.BasisZ)
                 ElementTransformUtils.RotateElement(doc, somestance.Id, rotateAxis, angle + (Math.PI))
 
                 Return somestance
             End If
         Catch ex As Exception
+            If somestance IsNot Nothing AndAlso somestance.IsValidObject Then doc.Delete(somestance.Id)
+            MsgBox(ex.Message)
         End Try
         Return Nothing
     End Function
@@ -151,16 +157,16 @@ Public Class ViewEventHandler
                 trans.Start("change")
                 ' The current support is deleted and recreated at the mirrored parameter in the
                 ' same transaction.
-                PubModule.doc.Delete(pickform.originalins.Id)
-                pickform.originalins = Nothing
-
                 Dim pipeCurve As Curve = CType(CType(pickform.selpipe, Element).Location, LocationCurve).Curve
                 Dim placeDistance As Double = TransTXT(pickform.TextEdit1.Text, pipeCurve)
                 If placeDistance > 1 Then
                     MsgBox("输入长度超出！", vbInformation, "提示")
+                    pickform.isRightDirection = Not pickform.isRightDirection
                     trans.Commit()
                     Return
                 End If
+                PubModule.doc.Delete(pickform.originalins.Id)
+                pickform.originalins = Nothing
                 If pickform.isRightDirection Then
                     ' Mirrors the position to measure from the run's end. For example, 0.3 becomes
                     ' 0.7.

@@ -32,4 +32,20 @@ Public Class BranchSupportTests
         Assert.That(New PickBranchPipeSupportClass().Execute(p.CommandData, message, New ElementSet()), [Is].EqualTo(Result.Succeeded))
         Assert.That(New FilteredElementCollector(p.Doc).OfClass(GetType(Family)).Count(), [Is].EqualTo(2))
     End Sub
+
+    ''' <summary>On a pipe running at 45° the support lies along the pipe, as on one along an axis.</summary>
+    <Test>
+    Public Sub TheSupportLiesAlongADiagonalPipe()
+        Dim p As New P(P.Pipe(10, "0,0,3000", "3000,3000,3000"), P.GenericFamily(30, "侧抱支架", "侧抱支架"))
+        Dim form As New PickBranchPipeSupportForm()
+        form.usesymbol = CType(p.Element(31), FamilySymbol)
+        Dim direction = CType(CType(p.Element(10).Location, LocationCurve).Curve, Line).Direction
+        Dim ins As FamilyInstance
+        Using t As New Transaction(p.Doc, "place")
+            t.Start()
+            ins = form.CreateInstance(p.Doc, New XYZ(5, 5, 10), direction, CType(p.Element(10), Plumbing.Pipe))
+            t.Commit()
+        End Using
+        Assert.That(ins.FacingOrientation.CrossProduct(direction).GetLength(), [Is].LessThan(0.000001))
+    End Sub
 End Class
