@@ -27,7 +27,7 @@ Public Class PickPointExecute : Implements IExternalCommand
                 point = uiDoc.Selection.PickPoint(ObjectSnapTypes.Nearest, str)
                 te.Commit()
             End Using
-        Catch ex As Exception
+        Catch ex As Autodesk.Revit.Exceptions.OperationCanceledException
             Return
         End Try
         ' Each picked point's X,Y,Z, in Revit internal feet, becomes the prompt for the next pick,
