@@ -20,6 +20,8 @@ Public Class PolesSplitForm
     Private categoryList As New List(Of Category)
     ''所选的构件ID组合
     Private selectedPoleIds As New List(Of ElementId)
+    ''拆分失败的次数
+    Private failedCount As Integer = 0
 
     Public Sub New()
         InitializeComponent()
@@ -168,6 +170,7 @@ Public Class PolesSplitForm
         If Me.Visible Then Me.Hide()
         Dim waitForm = New WaitingForm
         waitForm.Show(Me)
+        failedCount = 0
 
         Try
             Dim eleIds = selectedPoleIds
@@ -225,6 +228,7 @@ Public Class PolesSplitForm
                     Dim num1 As Integer = 0
                     For Each lvl As Level In selectedLevels
                         If lvl.Elevation > (bL.Elevation + bOP.AsDouble) AndAlso lvl.Elevation < (tL.Elevation + tOP.AsDouble) Then
+                            Dim failedBefore As Integer = failedCount
                             If num1 = 0 Then
                                 CopyPole(ts, ele, bL, lvl, bOP.AsDouble, 0, True)
                             Else
@@ -235,8 +239,10 @@ Public Class PolesSplitForm
                                     CopyPole(ts, ele, bottomLevel, lvl, 0, 0, True)
                                 End If
                             End If
-                            num1 += 1
-                            bottomLevel = lvl
+                            If failedCount = failedBefore Then
+                                num1 += 1
+                                bottomLevel = lvl
+                            End If
                         End If
                     Next
                     ' No checked level falls inside the column, so it is left untouched.
@@ -260,12 +266,12 @@ Public Class PolesSplitForm
                         Dim topOffsetP As Parameter = ele.LookupParameter("顶部偏移")
                         Dim top As Double = 0
                         ' A read-only unconnected height means the top is bound to a level.
-                        ' Otherwise the top is taken as the base level elevation plus the
-                        ' unconnected height.
+                        ' Otherwise the top is taken as the base level elevation plus the base
+                        ' offset plus the unconnected height.
                         If unconnectP.IsReadOnly Then
                             top = topL.Elevation + topOffsetP.AsDouble
                         Else
-                            top = bottomL.Elevation + unconnectP.AsDouble
+                            top = bottomL.Elevation + bottomOffsetP.AsDouble + unconnectP.AsDouble
                         End If
 
                         Dim bottomLevel As Level = bottomL
@@ -310,6 +316,7 @@ Public Class PolesSplitForm
                         ts.Commit()
                     Catch ex As Exception
                         ts.RollBack()
+                        failedCount += 1
                     End Try
                 End If
                 ''设置进度条
@@ -320,7 +327,11 @@ Public Class PolesSplitForm
             Next
             ResetJCOffset(JcDic)
             waitForm.Close()
-            TaskDialog.Show("提示", "拆分成功")
+            If failedCount > 0 Then
+                TaskDialog.Show("提示", "部分构件拆分失败")
+            Else
+                TaskDialog.Show("提示", "拆分成功")
+            End If
 
         Catch ex As Exception
             waitForm.Close()
@@ -433,6 +444,7 @@ Public Class PolesSplitForm
             ts.Commit()
         Catch ex As Exception
             ts.RollBack()
+            failedCount += 1
         End Try
 
     End Sub
