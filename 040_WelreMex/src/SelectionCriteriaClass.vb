@@ -53,8 +53,9 @@ Imports RevitDevHelper
 
 				Using sr As New StringReader(xmldoc.InnerXml)
 					Dim xmlSerializer As New XmlSerializer(xmlList.GetType)
-					xmlList = DirectCast(xmlSerializer.Deserialize(sr), List(Of SelectionCriteriaGrdClass))
-					steeldatalist = TransDataList(xmlList(0)._datalist)
+					Dim loadedList = DirectCast(xmlSerializer.Deserialize(sr), List(Of SelectionCriteriaGrdClass))
+					steeldatalist = TransDataList(loadedList(0)._datalist)
+					xmlList = loadedList
 				End Using
 
 

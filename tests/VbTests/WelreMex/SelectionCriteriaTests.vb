@@ -69,6 +69,19 @@ Public Class SelectionCriteriaTests
     End Sub
 
     <Test>
+    Public Sub ARulesFileWithoutSteelSizesGivesTheDefaultRulesAlone()
+        WriteDefaultRules()
+        Dim own As New List(Of SelectionCriteriaGrdClass) From {New SelectionCriteriaGrdClass With {.SequenceNumber = 1, .PipeDiameterModel = "DN20~DN25(1)", .SupportType = "单管吊架"}}
+        Using w As New StreamWriter(Path.Combine(ConfigDir, "HangersTypeSelectModify.xml"))
+            Call New Xml.Serialization.XmlSerializer(own.GetType()).Serialize(w, own)
+        End Using
+        Dim rules As New List(Of SelectionCriteriaGrdClass)
+        Dim steel As New List(Of String)
+        SelectionCriteriaClass.GetXMLData(rules, RevitDevHelper.App.RootPath & "\PropertyConfig\HangersTypeSelectModify.xml", steel)
+        Assert.That(rules.Select(Function(r) r.SupportType), [Is].EqualTo({"门型吊架", "龙门吊架"}))
+    End Sub
+
+    <Test>
     Public Sub TheCommandOpensOnTheShippedFiles()
         Dim p As New P()
         Dim shown As Integer = -1
