@@ -47,9 +47,9 @@ Public Class SelectionCriteriaForm
     Private Sub newBtn_Click(sender As Object, e As EventArgs) Handles newBtn.Click
         Dim data As New SelectionCriteriaGrdClass
         Dim dataList As List(Of SelectionCriteriaGrdClass) = Me.GridControl1.DataSource
-        ' A new row gets Count + 1, e.g. 4 when three rows exist, so it sorts last under the
-        ' ascending sort.
-        data.SequenceNumber = dataList.Count() + 1
+        ' A new row gets the highest sequence number + 1 (1 when the list is empty), so it sorts
+        ' last under the ascending sort.
+        data.SequenceNumber = If(dataList.Count() = 0, 0, dataList.Max(Function(d) d.SequenceNumber)) + 1
         dataList.Add(data)
         GridControl1.RefreshDataSource()
     End Sub
@@ -70,7 +70,7 @@ Public Class SelectionCriteriaForm
         End If
         Dim dataList As List(Of SelectionCriteriaGrdClass) = Me.GridControl1.DataSource
         Dim data As SelectionCriteriaGrdClass = SelectionCriteriaGrd.GetRow(rows(0))
-        Dim data2 As SelectionCriteriaGrdClass = New SelectionCriteriaGrdClass(dataList.Count(), data.PipeDiameterModel, data.SupportType, data.SupportSpecification, data.SupportPipeEdgeDistance)
+        Dim data2 As SelectionCriteriaGrdClass = New SelectionCriteriaGrdClass(dataList.Max(Function(d) d.SequenceNumber) + 1, data.PipeDiameterModel, data.SupportType, data.SupportSpecification, data.SupportPipeEdgeDistance)
         dataList.Add(data2)
         GridControl1.RefreshDataSource()
     End Sub
@@ -149,7 +149,7 @@ Public Class SelectionCriteriaForm
             System.IO.File.WriteAllText(_savePath, result)
             MsgBox("应用成功", MsgBoxStyle.Information, "提示")
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "提示")
         End Try
 
     End Sub
@@ -179,6 +179,7 @@ Public Class SelectionCriteriaForm
         Else
             dia_type_form.Close()
         End If
+        dia_type_form.Dispose()
     End Sub
 
     Public Function PipeGroupsToString(ByVal groups As List(Of PipeGroup)) As String
@@ -204,6 +205,7 @@ Public Class SelectionCriteriaForm
             ' The row stores the chosen item's sizeName as its specification.
             data.SupportSpecification = FormItem.FocusRowObj.sizeName
         End If
+        FormItem.Dispose()
         GridControl1.RefreshDataSource()
     End Sub
 
