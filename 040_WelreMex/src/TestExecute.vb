@@ -19,9 +19,10 @@ Public Class TestExecute
         Return Result.Succeeded
     End Function
     Private Sub copyTest()
-        ' Only the first link instance the collector returns is used. With no links, the TryCast
-        ' calls that follow fail.
+        ' Only the first link instance the collector returns is used. With no links or no walls,
+        ' nothing is done.
         Dim ele As Element = (From item As Element In New FilteredElementCollector(doc).OfClass(GetType(RevitLinkInstance))).FirstOrDefault()
+        If ele Is Nothing OrElse New FilteredElementCollector(doc).OfClass(GetType(Wall)).FirstElement() Is Nothing Then Return
         Dim de As Document = TryCast(ele, RevitLinkInstance).GetLinkDocument
         Dim filepath As String = de.PathName
         Dim rellink As RevitLinkType = TryCast(doc.GetElement(TryCast(ele, RevitLinkInstance).GetTypeId), RevitLinkType)
@@ -36,20 +37,22 @@ Public Class TestExecute
         End Using
 
         de = doc.Application.OpenDocumentFile(filepath)
-
-        ' This transaction must belong to the target document, because CopyElements writes into
-        ' de.
-        Using ac = New Transaction(de)
-            ac.Start("d")
-            ' The wall comes from the host document. Only the first wall found is copied.
-            Dim ele2 As Element = (From item As Element In New FilteredElementCollector(doc).OfClass(GetType(Wall))).FirstOrDefault()
-            ' The identity transform keeps the copied wall at the same coordinates in the target
-            ' file.
-            Dim ids As ICollection(Of ElementId) = ElementTransformUtils.CopyElements(doc, {ele2.Id}, de, Transform.Identity, New CopyPasteOptions())
-            ac.Commit()
-        End Using
-        de.Save()
-        de.Close()
+        Try
+            ' This transaction must belong to the target document, because CopyElements writes into
+            ' de.
+            Using ac = New Transaction(de)
+                ac.Start("d")
+                ' The wall comes from the host document. Only the first wall found is copied.
+                Dim ele2 As Element = (From item As Element In New FilteredElementCollector(doc).OfClass(GetType(Wall))).FirstOrDefault()
+                ' The identity transform keeps the copied wall at the same coordinates in the target
+                ' file.
+                Dim ids As ICollection(Of ElementId) = ElementTransformUtils.CopyElements(doc, {ele2.Id}, de, Transform.Identity, New CopyPasteOptions())
+                ac.Commit()
+            End Using
+            de.Save()
+        Finally
+            de.Close(False)
+        End Try
 
         Using ac = New Transaction(doc)
 

@@ -41,6 +41,7 @@ namespace Autodesk.Revit.DB
 
         public IList<Element> ToElements() => Run().ToList();
         public ICollection<ElementId> ToElementIds() => Run().Select(e => e.Id).ToList();
+        public Element FirstElement() => Run().FirstOrDefault();
         public ElementId FirstElementId() => Run().FirstOrDefault()?.Id ?? ElementId.InvalidElementId;
         public int GetElementCount() => Run().Count();
         public FilteredElementIterator GetElementIterator() => new FilteredElementIterator(Run().ToList());

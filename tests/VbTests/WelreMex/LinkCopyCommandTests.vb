@@ -34,4 +34,19 @@ Public Class LinkCopyCommandTests
             File.Delete(linked)
         End Try
     End Sub
+
+    <Test>
+    Public Sub AModelWithoutWallsKeepsItsLink()
+        Dim linked As String = Path.Combine(Path.GetTempPath(), "welremex-link-" & Guid.NewGuid().ToString("N") & ".xml")
+        Call <Model version="2019"><Level id="7" name="F1" elevation="0"/></Model>.Save(linked)
+        Try
+            Dim p As New P(<RevitLinkType id="20" name="linked" path=<%= linked %>/>,
+                           <RevitLinkInstance id="21" type="20"/>)
+            Assert.That(New TestExecute().Execute(p.CommandData, "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
+            Dim links = New FilteredElementCollector(p.Doc).OfClass(GetType(RevitLinkInstance)).ToElementIds()
+            Assert.That(links.Select(Function(i) i.IntegerValue), [Is].EqualTo({21}))
+        Finally
+            File.Delete(linked)
+        End Try
+    End Sub
 End Class
