@@ -11,18 +11,20 @@ Public Class TestForm
         frm = New WaitingForm
         frm.Show(Nothing)
         Threading.Thread.Sleep(100)
-        ' The lambda captures frm and reads it when it runs. A second click that replaces frm
-        ' before then redirects these progress calls to the new form.
+        ' The lambda captures this click's form, so a second click that replaces frm
+        ' does not redirect these progress calls to the new form.
+        Dim waitFrm = frm
         ExterEventHandler.Raise(Function(uiapp As UIApplication)
-                                    frm.SetProgress(30)
+                                    waitFrm.SetProgress(30)
                                     ' The three waits total 7000 ms, and progress moves 30, 40,
                                     ' then 50.
                                     Threading.Thread.Sleep(3000)
-                                    frm.SetProgress(40)
+                                    waitFrm.SetProgress(40)
                                     Threading.Thread.Sleep(2000)
-                                    frm.SetProgress(50)
+                                    waitFrm.SetProgress(50)
                                     Threading.Thread.Sleep(2000)
                                     isExit = True
+                                    waitFrm.Invoke(New Action(AddressOf waitFrm.Close))
                                 End Function)
 
     End Sub
