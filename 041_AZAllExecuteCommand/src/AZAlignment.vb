@@ -33,8 +33,7 @@ Public Class AZAlignment
         If Not FunCommClass.IsFromOpen(m1) Then
             m1.AligFrmInit(uiApp)
             m1.eventHandler = _exEvent
-            Dim mainWindowHandle As IntPtr = System.Diagnostics.Process.GetCurrentProcess().MainWindowHandle
-            m1.Show(System.Windows.Forms.Control.FromHandle(mainWindowHandle))
+            m1.Show(New PeltaTia.WindowsHandler())
         End If
 
         Return Result.Succeeded

@@ -41,10 +41,9 @@ Public Class AZDrawStandPipe
             Return Autodesk.Revit.UI.Result.Succeeded
         End If
 
-        ' The form is shown modeless, owned by the process main window, then activated so it takes
+        ' The form is shown modeless, owned by the host's main window, then activated so it takes
         ' focus.
-        Dim mainWindowHandle As IntPtr = System.Diagnostics.Process.GetCurrentProcess().MainWindowHandle
-        m11.Show(System.Windows.Forms.Control.FromHandle(mainWindowHandle))
+        m11.Show(New PeltaTia.WindowsHandler())
         m11.Activate()
         Return Autodesk.Revit.UI.Result.Succeeded
     End Function
