@@ -26,10 +26,11 @@ Public Class AZWYClass
             Return Result.Succeeded
         End If
         Dim m11 As New AZCommTools.WYSBFrm(uiApp)
-        m11.Show(New PeltaTia.WindowsHandler())
-        If Not IsFromOpen(m11) Then
-            m11.Show(New PeltaTia.WindowsHandler())
+        If IsFromOpen(m11) Then
+            m11.Dispose()
+            Return Result.Succeeded
         End If
+        m11.Show(New PeltaTia.WindowsHandler())
         ' Execute does not return until the form sets IsStop; each pass calls OperationElement, so
         ' the command stays active for as long as the form runs.
         While (True)
