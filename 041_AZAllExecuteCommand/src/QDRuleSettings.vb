@@ -62,10 +62,9 @@ Public Class QDRuleSettings
         Dim Dlg As New CommonLib.ZdytemplateFrm
         Dlg.allTextProperty = KeyName
         Dlg.IsAz = True
-        ' The template dialog gets a fresh connection on the project database file.
-        Dlg.g_db = GetDB(CommInit.GetProjetDB())
         If CommonClass.IsFromOpen(Dlg) = False Then
-
+            ' The template dialog gets a fresh connection on the project database file.
+            Dlg.g_db = GetDB(CommInit.GetProjetDB())
             Call Dlg.Show(New WindowsHandler)
         End If
         Return Result.Succeeded
