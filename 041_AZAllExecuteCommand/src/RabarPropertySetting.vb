@@ -52,7 +52,7 @@ Public Class RabarPropertySetting
             Dim groupDefinitionsStr() As String = {"绘制方式", "楼层开放", "地下标记", "基点标记", "楼板标记", "基坑", "残疾坡道", "初绘状态", "外部分栋", "设置分栋"}
             For Each groupDefinitionStr As String In groupDefinitionsStr
                 ts.Start()
-                Dim defOpts As ExternalDefinitionCreationOptions = RevitVersionClass.ExternalDefinitionCreationOptions("为分栋专用")
+                Dim defOpts As ExternalDefinitionCreationOptions = RevitVersionClass.ExternalDefinitionCreationOptions(groupDefinitionStr)
                 Dim paraDefinition As Definition = Nothing
                 Try
                     ' Create throws when a definition with that name already exists in the
@@ -69,7 +69,9 @@ Public Class RabarPropertySetting
         Catch ex As Exception
             ' Any failure rolls back only the open transaction. Earlier loop passes stay
             ' committed, and the form below still opens.
-            ts.RollBack()
+            If ts.GetStatus() = TransactionStatus.Started Then
+                ts.RollBack()
+            End If
         End Try
 
         '设置标记

@@ -6,7 +6,7 @@ Imports AZCommInit
 Imports RaldaZa.Az3D.Base
 
 ''' <summary>
-''' 041's 钢筋属性设置 (RabarPropertySetting): binds the shared parameter it creates (through the version layer's
+''' 041's 钢筋属性设置 (RabarPropertySetting): binds the ten shared parameters it creates (through the version layer's
 ''' ExternalDefinitionCreationOptions) in the host's shared parameter file to rebar and fabric, then lets the user pick
 ''' rebar until cancelled. 041's 设置计算规则 (SetCalcRule): sets up the installation project, then edits its
 ''' calculation rules in CompuationRulesFrm (shown modally). Neither has a licence check.
@@ -36,7 +36,7 @@ Public Class AzRuleCommandTests
         While it.MoveNext()
             bound.Add(Tuple.Create(it.Key, CType(it.Current, Binding)))
         End While
-        Assert.That(bound.Select(Function(b) b.Item1.Name), [Is].EqualTo({"为分栋专用"}))
+        Assert.That(bound.Select(Function(b) b.Item1.Name), [Is].EqualTo({"绘制方式", "楼层开放", "地下标记", "基点标记", "楼板标记", "基坑", "残疾坡道", "初绘状态", "外部分栋", "设置分栋"}))
         Assert.That(CType(bound(0).Item1, ExternalDefinition).ParameterType, [Is].EqualTo(ParameterType.Text))
         Dim categories = CType(bound(0).Item2, InstanceBinding).Categories
         For Each c In {BuiltInCategory.OST_Rebar, BuiltInCategory.OST_FabricAreas, BuiltInCategory.OST_FabricReinforcement}
