@@ -150,6 +150,7 @@ Public Class AZAutoQDDEApplication
                                     ' already added under an earlier rule is the same object and
                                     ' sees this clearing.
                                     calcResult.dynamicProperty = ""
+                                    boolIsHaveUnit = False
                                     Dim arrRuleValues As String()
                                     ' A rule value is a "∑"-separated list of
                                     ' "parameter∈operator∈value" entries. All entries must pass
@@ -675,7 +676,7 @@ Public Class AZAutoQDDEApplication
                                                                     boolIsMatch = False
                                                                     Exit For
                                                                 End If
-                                                            ElseIf compareValueResult.Contains(compareValue) Then
+                                                            ElseIf compareValueResult = compareValue Then
                                                                 boolIsMatch = False
                                                                 Exit For
                                                             End If
@@ -741,8 +742,8 @@ Public Class AZAutoQDDEApplication
                                                 ' remark unchanged.
                                                 calcResult.remark = calcResult.dynamicProperty.Clone
                                             End If
-                                            ' boolIsHaveUnit is reset only per result and after a
-                                            ' match, not per rule.
+                                            ' boolIsHaveUnit is reset per result, per rule and
+                                            ' after a match.
                                             If boolIsHaveUnit Then '添加一个复合结果
                                                 ' A rewritten piecedc condition saves a deep copy
                                                 ' whose result is the remembered value. This keeps
@@ -1058,7 +1059,7 @@ values (?,?,?,?,?,?,?,?,?,?,?,
                 defaultValue = ""
                 dicCur.TryGetValue(row(0), defaultValue)
 
-                dicFx.Add(row(0), defaultValue)
+                dicFx(row(0)) = defaultValue
             Else
                 '循环判断所有的结构是否配置清单方向，未配置则使用托压梁的默认方向，同时清单方向关联系统选择时末进行界面配置，则使用结果里面的默认方向
                 If dicFx.ContainsKey(row(0)) Then
