@@ -14,7 +14,7 @@ Public Class DORLETORReverserClass
                 Return 1
             End If
         End If
-        If o1.qd_no <> o2.qd_no Then
+        If Trim(o1.qd_no) <> Trim(o2.qd_no) Then
             If Trim(o1.qd_no) < Trim(o2.qd_no) Then
                 Return -1
             Else

@@ -81,7 +81,7 @@ Public Class OrderDataRemark
         Next
 
         ' Rows that tie on every property fall back to bill item number, then the whole remark.
-        If o1.qd_no <> o2.qd_no Then
+        If Trim(o1.qd_no) <> Trim(o2.qd_no) Then
             If Trim(o1.qd_no) < Trim(o2.qd_no) Then
                 Return -1
             Else
