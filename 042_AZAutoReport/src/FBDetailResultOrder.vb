@@ -14,7 +14,7 @@ Public Class FBDetailResultOrder
                 Return 1
             End If
         Else
-            If o1.Gj_name <> o2.Gj_name Then
+            If Trim(o1.Gj_name) <> Trim(o2.Gj_name) Then
                 If Trim(o1.Gj_name) < Trim(o2.Gj_name) Then
                     Return -1
                 Else
