@@ -320,7 +320,7 @@ Public Class FbQdView
     Public Sub AddFurnitureDORLETORTree(grouplist As ArrayList, tzbn As Boolean, isswl As Boolean, isbmcp As Boolean, isdwhs As Boolean, isContainRemark As Boolean)
         treelist.BeginInit()
         treelist.Nodes.Clear()
-        If grouplist Is Nothing OrElse grouplist.Count = 0 Then Return
+        If grouplist Is Nothing OrElse grouplist.Count = 0 Then treelist.EndInit() : Return
         Dim reverser As New DORLETORReverserClass
         grouplist.Sort(reverser)
 
@@ -370,7 +370,7 @@ Public Class FbQdView
             Else
                 Continue For
             End If
-            If grouplist Is Nothing OrElse grouplist.Count = 0 Then Return
+            If grouplist Is Nothing OrElse grouplist.Count = 0 Then Continue For
             Dim reverser As New DORLETORReverserClass
             ' Sorts the list held in allCol itself, not a copy.
             grouplist.Sort(reverser)
@@ -422,7 +422,7 @@ Public Class FbQdView
             Else
                 Continue For
             End If
-            If grouplist Is Nothing OrElse grouplist.Count = 0 Then Return
+            If grouplist Is Nothing OrElse grouplist.Count = 0 Then Continue For
             '添加基坑功能
             Dim grouplist1 As New ArrayList
             ' Iteration runs over a shallow clone so that items can be removed from grouplist
@@ -536,11 +536,11 @@ Public Class FbQdView
                 If row(2) = 1 Then '表示是右面的value文本框中为空则用自定义的，需要初始化
                     Dim str0 As String = ""
                     dicRemark.TryGetValue(row(0), str0)
-                    lisZ.Add(row(0), str0)
+                    If Not lisZ.ContainsKey(row(0)) Then lisZ.Add(row(0), str0)
                 Else
                     If lisZ.ContainsKey(row(0)) Then ''消除重复的key值
                         Continue For
-                    ElseIf row(1) Is Nothing Then '表示右边Value为空
+                    ElseIf row(1) Is Nothing OrElse IsDBNull(row(1)) Then '表示右边Value为空
                         lisZ.Add(row(0), "")
                     Else
                         lisZ.Add(row(0), row(1)) '表示内置的项目名称
@@ -573,7 +573,7 @@ Public Class FbQdView
                 ' the new remarks.
                 ReplaceRemark(lisCharacter, "_备注", grouplist(i))
             Next
-            If grouplist Is Nothing OrElse grouplist.Count = 0 Then Return
+            If grouplist Is Nothing OrElse grouplist.Count = 0 Then Continue For
             Dim reverser As New OrderDataRemark(dicCharacter)
             grouplist.Sort(reverser)
             Dim copyGCQDlist As New ArrayList
@@ -626,7 +626,7 @@ Public Class FbQdView
             Else
                 Continue For
             End If
-            If grouplist Is Nothing OrElse grouplist.Count = 0 Then Return
+            If grouplist Is Nothing OrElse grouplist.Count = 0 Then Continue For
             Dim reverser As New OrderDataRemark(dicCharacter)
             grouplist.Sort(reverser)
             Dim copyGCQDlist As New ArrayList
@@ -679,7 +679,7 @@ Public Class FbQdView
             Else
                 Continue For
             End If
-            If grouplist Is Nothing OrElse grouplist.Count = 0 Then Return
+            If grouplist Is Nothing OrElse grouplist.Count = 0 Then Continue For
             Dim reverser As New DORLETORReverserClass
             grouplist.Sort(reverser)
 
@@ -996,7 +996,7 @@ Public Class FbQdView
             End If
             row(13) = ""
             Dim node As TreeListNode = praNode.Nodes.Add(row)
-            node.Tag = row(6)
+            node.Tag = row(5)
         Next
     End Sub
 
