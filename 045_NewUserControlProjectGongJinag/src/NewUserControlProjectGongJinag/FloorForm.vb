@@ -28,8 +28,13 @@ Public Class FloorForm
         NewFloorSetUserCtrl.existingFloorlevels = existingFloorlevels
         NewFloorSetUserCtrl.existinglevels = existinglevels
         '保存楼层设置
-        NewFloorSetUserCtrl.SavePrj_Floor(levels)
-        CreateLevels(doc, levels)
+        Try
+            NewFloorSetUserCtrl.SavePrj_Floor(levels)
+            CreateLevels(doc, levels)
+        Catch
+            tranxx1.RollBack()
+            Throw
+        End Try
         tranxx1.Commit()
         ' Property writing runs in a second transaction after the levels are committed, because
         ' GetFLevelValue looks up every entry by the mElementId that CreateLevels assigns to new
