@@ -198,6 +198,7 @@ Public Class GirderRule
         ' Width - 1 and Height - 1 keep the right and bottom lines inside the control; a grid 200
         ' px wide draws its right edge at x = 199.
         e.Graphics.DrawRectangle(p, New System.Drawing.Rectangle(0, 0, d.Width - 1, d.Height - 1))
+        p.Dispose()
     End Sub
     Public Shared Sub SetVGridControlAppearance(ByRef VGridControl1 As DevExpress.XtraVerticalGrid.VGridControl)
         VGridControl1.OptionsBehavior.ResizeRowHeaders = False

@@ -1351,6 +1351,7 @@ Public Class MainForm
     Private Sub GC1_Paint(sender As Object, e As PaintEventArgs) Handles GC1.Paint
         Dim Pn As Pen = New Pen(System.Drawing.Color.FromArgb(206, 206, 206))
         e.Graphics.DrawRectangle(Pn, New System.Drawing.Rectangle(0, 0, GC1.Width - 1, GC1.Height - 1))
+        Pn.Dispose()
     End Sub
 End Class
 End Namespace
