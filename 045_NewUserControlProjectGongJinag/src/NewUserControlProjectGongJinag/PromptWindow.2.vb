@@ -100,6 +100,7 @@ Partial Public Class PromptWindow
                     If levelNum IsNot Nothing Then
                         existinglevels.RemoveAt(n)
                         existinglevels.Add(existinglevel)
+                        ID += 1
                         Exit For
                     Else
                         ID += 1
@@ -154,7 +155,9 @@ Partial Public Class PromptWindow
         fm.SplitContainer1.Panel1.Controls.Add(newfloor)
 
 
-        If fm.ShowDialog = DialogResult.OK Then
+        Dim dlgResult = fm.ShowDialog
+        fm.Dispose()
+        If dlgResult = DialogResult.OK Then
 
             Return True
         Else

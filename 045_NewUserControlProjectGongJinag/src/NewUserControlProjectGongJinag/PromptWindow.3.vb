@@ -13,6 +13,7 @@ Partial Public Class PromptWindow
         Dim fm As New SelectFloorForm
         fm.init(uiapp)
         fm.ShowDialog()
+        fm.Dispose()
     End Sub
 End Class
 End Namespace
