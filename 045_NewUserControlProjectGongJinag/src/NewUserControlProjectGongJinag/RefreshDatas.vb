@@ -90,10 +90,10 @@ Public Class RefreshDatas
         Dim list As List(Of Element) = RevitLibIxreVik.GetRevitElementClass.GetElementType(doc, "墙体材质类型")
         If list Is Nothing OrElse list.Count = 0 Then
             textelm = DataGeting.NewTextNoteType(doc, "WallMaterial", -1, 0, False, 0.004938)
-            RevitDBOClass.AddProperty(ChangeElemTypeFrm.WallMaterial, RevitDBOClass.GetEntity("墙体材质类型", doc, Nothing, ""))
-            RevitDBOClass.SetPropertyValue(ChangeElemTypeFrm.WallMaterial, "砼墙材质", "混凝土", doc)
-            RevitDBOClass.SetPropertyValue(ChangeElemTypeFrm.WallMaterial, "砌体墙材质", "普通砖,加气砼", doc)
-            RevitDBOClass.SetPropertyValue(ChangeElemTypeFrm.WallMaterial, "栏板材质", "混凝土,砖", doc)
+            RevitDBOClass.AddProperty(textelm, RevitDBOClass.GetEntity("墙体材质类型", doc, Nothing, ""))
+            RevitDBOClass.SetPropertyValue(textelm, "砼墙材质", "混凝土", doc)
+            RevitDBOClass.SetPropertyValue(textelm, "砌体墙材质", "普通砖,加气砼", doc)
+            RevitDBOClass.SetPropertyValue(textelm, "栏板材质", "混凝土,砖", doc)
         Else
             textelm = list(0)
             RevitDBOClass.SetPropertyValue(textelm, "砼墙材质", TQStr, doc)
@@ -126,7 +126,7 @@ Public Class RefreshDatas
         ' keyed by the full path.
         Dim tname() As String = doc.PathName.Split("\")
         Dim filetitle As String = tname(tname.Count - 1)
-        Dim trans As New Transaction(doc, "Add Property")
+        Using trans As New Transaction(doc, "Add Property")
         trans.Start()
         Dim mydic As New Dictionary(Of String, List(Of Element))
         ' m_DataList is a VB Collection of Collections and is 1-based.
@@ -169,7 +169,7 @@ Public Class RefreshDatas
                             If CType(m_AllElems(doc.PathName), Collection).Contains(data.ElemId.ToString) Then
                                 For Each elemid As ElementId In elems
                                     Dim elemm As Element = doc.GetElement(elemid)
-                                    If elemm.IsValidObject = False Then
+                                    If elemm Is Nothing OrElse elemm.IsValidObject = False Then
                                         Continue For
                                     End If
                                     RevitDBOClass.ClearProperty(elemm)
@@ -181,14 +181,15 @@ Public Class RefreshDatas
                             ' Under "轨道交通" the caption is mapped to an entity name through the
                             ' database. Otherwise it is used as is.
                             Dim entityname = getEntity(data.ClassName)
-                            Dim newentity = RevitLibIxreVik.RevitDBOClass.GetEntity(getEntity(data.ClassName), doc, Nothing, "")
+                            If entityname Is Nothing Then Continue For
+                            Dim newentity = RevitLibIxreVik.RevitDBOClass.GetEntity(entityname, doc, Nothing, "")
                             RevitDBOClass.AddProperty(elem, newentity)
                             RevitDBOClass.SetPropertyValue(elem, "显示类型", data.ClassName, doc)
                             Call DBOperationClass.GetPub_cpt_ItemId(elem.Id.IntegerValue, elem.Name, entityname)
                             If CType(m_AllElems(doc.PathName), Collection).Contains(data.ElemId.ToString) Then
                                 For Each elemid As ElementId In elems
                                     Dim elemm As Element = doc.GetElement(elemid)
-                                    If elemm.IsValidObject = False Then
+                                    If elemm Is Nothing OrElse elemm.IsValidObject = False Then
                                         Continue For
                                     End If
                                     RevitDBOClass.ClearProperty(elemm)
@@ -200,7 +201,9 @@ Public Class RefreshDatas
                     Else
                         ' When the class is unchanged, the element itself is left alone. Only
                         ' members not already of that class are reset.
-                        Dim newentity = RevitLibIxreVik.RevitDBOClass.GetEntity(getEntity(data.ClassName), doc, Nothing, "")
+                        Dim entityname = getEntity(data.ClassName)
+                        If entityname Is Nothing Then Continue For
+                        Dim newentity = RevitLibIxreVik.RevitDBOClass.GetEntity(entityname, doc, Nothing, "")
                         If CType(m_AllElems(doc.PathName), Collection).Contains(data.ElemId.ToString) Then
                             Dim types = RevitLibIxreVik.GetRevitElementClass.GetElementIdByClassName(doc, data.ClassName)
                             For Each elemid As ElementId In elems
@@ -208,7 +211,7 @@ Public Class RefreshDatas
                                     Continue For
                                 End If
                                 Dim elemm As Element = doc.GetElement(elemid)
-                                If elemm.IsValidObject = False Then
+                                If elemm Is Nothing OrElse elemm.IsValidObject = False Then
                                     Continue For
                                 End If
                                 RevitDBOClass.ClearProperty(elemm)
@@ -237,7 +240,7 @@ Public Class RefreshDatas
                         If CType(m_AllElems(doc.PathName), Collection).Contains(data.ElemId.ToString) Then
                             For Each elemid As ElementId In elems
                                 Dim elemm As Element = doc.GetElement(elemid)
-                                If elemm.IsValidObject = False Then
+                                If elemm Is Nothing OrElse elemm.IsValidObject = False Then
                                     Continue For
                                 End If
                                 RevitDBOClass.SetPropertyValue(elemm, "墙体材质", qianzui & data.WallMaterial, doc)
@@ -272,7 +275,7 @@ Public Class RefreshDatas
                         Dim elems = CType(CType(m_AllElems(doc.PathName), Collection)(elemid.ToString), Collection)
                         For Each elemid1 As ElementId In elems
                             Dim elemme As Element = doc.GetElement(elemid1)
-                            If elemme.IsValidObject = False Then
+                            If elemme Is Nothing OrElse elemme.IsValidObject = False Then
                                 Continue For
                             End If
                             RevitDBOClass.ClearProperty(elemme)
@@ -283,6 +286,7 @@ Public Class RefreshDatas
             End If
         Next
         trans.Commit()
+        End Using
     End Sub
     ''' <summary>
     ''' Each link is unloaded, its file is opened on its own, refreshed, then closed with its
@@ -310,8 +314,13 @@ Public Class RefreshDatas
                     Rvtlinktype.Unload(New DefaultLoad())
 
                     Dim newdoc As Document = app.OpenDocumentFile(filename)
-                    Call RefreshAllData(newdoc)
-                    newdoc.Close(True)
+                    Try
+                        Call RefreshAllData(newdoc)
+                        newdoc.Close(True)
+                    Catch
+                        newdoc.Close(False)
+                        Throw
+                    End Try
 
                 Catch ex As Exception
                 End Try
@@ -332,6 +341,7 @@ Public Class RefreshDatas
             SqlPublicModule.g_db.SqlParameters.Clear()
             SqlPublicModule.g_db.SqlParameters.Add(classname, Nothing, Nothing, Nothing)
             If SqlPublicModule.g_db.QueryInterfacePara(Sqlstr, da, "查询构件类型表不成功！") <> True Then Return Nothing
+            If da.Tables(0).Rows.Count = 0 Then Return Nothing
             Return da.Tables(0).Rows(0).Item(0).ToString
         Else
             Return classname
