@@ -34,7 +34,7 @@ Public Class WallMaterialForm
         Dim lbstr As String = RevitLibIxreVik.RevitDBOClass.GetPropertyValue(Me.WallMaterial, "栏板材质", m_activeDoc)
 
         ' Split always returns at least one element, so every grid gets at least one row even for
-        ' an empty value; the confirm handler reads row 0 unconditionally.
+        ' an empty value.
         Dim tqarr() As String = tqstr.Split(",")
         Dim qtqarr() As String = qtqstr.Split(",")
         Dim lbarr() As String = lbstr.Split(",")
@@ -94,9 +94,9 @@ Public Class WallMaterialForm
     Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click
         ' Row 0 always starts the list; later rows are appended only when non-blank. Rows A,
         ' blank, B give "A,B".
-        TQStr = dgvTQ.Rows(0).Cells(1).Value.ToString
-        QTQStr = dgvQTQ.Rows(0).Cells(1).Value.ToString
-        LBstr = dgvLB.Rows(0).Cells(1).Value.ToString
+        TQStr = If(dgvTQ.RowCount > 0, Convert.ToString(dgvTQ.Rows(0).Cells(1).Value), "")
+        QTQStr = If(dgvQTQ.RowCount > 0, Convert.ToString(dgvQTQ.Rows(0).Cells(1).Value), "")
+        LBstr = If(dgvLB.RowCount > 0, Convert.ToString(dgvLB.Rows(0).Cells(1).Value), "")
 
         If dgvTQ.RowCount > 0 Then
             If dgvTQ.RowCount > 1 Then
@@ -137,7 +137,7 @@ Public Class WallMaterialForm
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
         If dgvTQ.SelectedRows.Count <> 0 Then
             ' This is the same default name that SetDGV makes read-only.
-            If dgvTQ.SelectedRows(0).Cells(1).Value.ToString = "混凝土" Then
+            If Convert.ToString(dgvTQ.SelectedRows(0).Cells(1).Value) = "混凝土" Then
                 MsgBox("默认材质不可删除！", MsgBoxStyle.OkOnly, "提示")
             Else
                 dgvTQ.Rows.Remove(dgvTQ.SelectedRows(0))
@@ -165,7 +165,7 @@ Public Class WallMaterialForm
     Private Sub Button7_Click(sender As Object, e As EventArgs) Handles Button7.Click
         If dgvLB.SelectedRows.Count <> 0 Then
             ' These are the same two defaults that SetDGV makes read-only for parapets.
-            If dgvLB.SelectedRows(0).Cells(1).Value.ToString = "混凝土" OrElse dgvLB.SelectedRows(0).Cells(1).Value.ToString = "砖" Then
+            If Convert.ToString(dgvLB.SelectedRows(0).Cells(1).Value) = "混凝土" OrElse Convert.ToString(dgvLB.SelectedRows(0).Cells(1).Value) = "砖" Then
                 MsgBox("默认材质不可删除！", MsgBoxStyle.OkOnly, "提示")
             Else
                 dgvLB.Rows.Remove(dgvLB.SelectedRows(0))
@@ -182,7 +182,7 @@ Public Class WallMaterialForm
     Private Sub Button5_Click(sender As Object, e As EventArgs) Handles Button5.Click
         If dgvQTQ.SelectedRows.Count <> 0 Then
             ' These are the same two defaults that SetDGV makes read-only for masonry walls.
-            If dgvQTQ.SelectedRows(0).Cells(1).Value.ToString = "普通砖" OrElse dgvQTQ.SelectedRows(0).Cells(1).Value.ToString = "加气砼" Then
+            If Convert.ToString(dgvQTQ.SelectedRows(0).Cells(1).Value) = "普通砖" OrElse Convert.ToString(dgvQTQ.SelectedRows(0).Cells(1).Value) = "加气砼" Then
                 MsgBox("默认材质不可删除！", MsgBoxStyle.OkOnly, "提示")
             Else
                 dgvQTQ.Rows.Remove(dgvQTQ.SelectedRows(0))
