@@ -91,10 +91,10 @@ Public Sub init(m_doc As Document, elemValue As Element, typevalue As ElementTyp
         End If
 
         Dim MaterialName As String = RevitDBOClass.GetPropertyValue(elem, "CPT_FRAME_WALL_MATERIAL", m_activeDoc)
-        Dim MaterialNames As String() = MaterialName.Split("-")
         ' The stored material is split on "-" and its second part is preselected, so "X-Y" selects
         ' "Y".
-        If MaterialName IsNot Nothing And Not MaterialName = "" Then
+        If MaterialName IsNot Nothing AndAlso Not MaterialName = "" Then
+            Dim MaterialNames As String() = MaterialName.Split("-")
             Me.ComboBox3.SelectedItem = MaterialNames(1)
         Else
             Me.ComboBox3.Items.Clear()
@@ -171,10 +171,12 @@ Public Sub init(m_doc As Document, elemValue As Element, typevalue As ElementTyp
         ' empty class.
         m_TypeName = Me.ComboBox1.SelectedItem
         m_ClassName = Me.ComboBox2.SelectedItem
-        ' m_WallMaterial is shared and only overwritten when a material list is active. Otherwise
-        ' it keeps the value from an earlier use of the dialog.
+        ' m_WallMaterial is shared. It is taken from an active material list, and cleared otherwise
+        ' so the class default is used.
         If Me.ComboBox3.Enabled = True Then
             m_WallMaterial = CType(Me.ComboBox3.SelectedItem, String)
+        Else
+            m_WallMaterial = Nothing
         End If
         Dim elemTypeNew As ElementType = m_activeDoc.GetElement(elem.GetTypeId)
         ' Raise only queues the handler, and Revit runs it after this click returns. The shared
@@ -226,8 +228,8 @@ Public Sub init(m_doc As Document, elemValue As Element, typevalue As ElementTyp
                     GetCombobox1(text2)
                     GetCombobox2(elemName)
                     Dim MaterialName As String = RevitDBOClass.GetPropertyValue(elem, "CPT_FRAME_WALL_MATERIAL", m_activeDoc)
-                    Dim MaterialNames As String() = MaterialName.Split("-")
-                    If MaterialName IsNot Nothing And Not MaterialName = "" Then
+                    If MaterialName IsNot Nothing AndAlso Not MaterialName = "" Then
+                        Dim MaterialNames As String() = MaterialName.Split("-")
                         Me.ComboBox3.SelectedItem = MaterialNames(1)
                     Else
                         Me.ComboBox3.Items.Clear()

@@ -35,8 +35,8 @@ Public Class ChangeElemTypeFrm
     Public Shared elemtype As ElementType
     Public Shared obj As Reference
     ''' <summary>
-    ''' Overwritten only when ComboBox3 is enabled at Apply. Otherwise it keeps the value from the
-    ''' previous Apply.
+    ''' Taken from ComboBox3 at Apply when it is enabled. Otherwise it is cleared, so the class
+    ''' default is used.
     ''' </summary>
     Public Shared m_WallMaterial As String = Nothing
     ''' <summary>
@@ -95,11 +95,11 @@ Public Class ChangeElemTypeFrm
         End If
         GetCombobox2(value)
         Dim Value1 As String = RevitDBOClass.GetPropertyValue(elem, "墙体材质", m_activeDoc)
-        Dim values As String() = Value1.Split("-")
-        If Value1 IsNot Nothing And Value1 <> "" Then
+        If Value1 IsNot Nothing AndAlso Value1 <> "" Then
+            Dim values As String() = Value1.Split("-")
             ' The stored value is "prefix-material", as written by RefreshAllData. For example,
             ' "砌体墙-普通砖" gives "普通砖".
-            ComboBox3.SelectedItem = values(1)
+            ComboBox3.SelectedItem = values(values.Length - 1)
         Else
             ComboBox3.Items.Clear()
             ComboBox3.Enabled = False
@@ -126,7 +126,7 @@ Public Class ChangeElemTypeFrm
 
     ''' <summary>
     ''' Only the five wall classes get a material list. Any other class disables ComboBox3, so Apply
-    ''' then leaves m_WallMaterial unchanged.
+    ''' then clears m_WallMaterial.
     ''' </summary>
     Private Sub ComboBox2_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBox2.SelectedIndexChanged
         ComboBox3.Items.Clear()
@@ -175,7 +175,7 @@ Public Class ChangeElemTypeFrm
 
         m_TypeName = ComboBox1.SelectedItem
         m_ClassName = ComboBox2.SelectedItem
-        If ComboBox3.Enabled = True Then m_WallMaterial = ComboBox3.SelectedItem
+        If ComboBox3.Enabled = True Then m_WallMaterial = ComboBox3.SelectedItem Else m_WallMaterial = Nothing
         m_ExEvent.Raise()
         Label5.ForeColor = System.Drawing.Color.Red
 
@@ -219,9 +219,9 @@ Public Class ChangeElemTypeFrm
                     GetCombobox1(funName)
                     GetCombobox2(funValue)
                     Dim Value1 As String = RevitDBOClass.GetPropertyValue(elem, "墙体材质", m_activeDoc)
-                    Dim values As String() = Value1.Split("-")
-                    If Value1 IsNot Nothing And Value1 <> "" Then
-                        ComboBox3.SelectedItem = values(1)
+                    If Value1 IsNot Nothing AndAlso Value1 <> "" Then
+                        Dim values As String() = Value1.Split("-")
+                        ComboBox3.SelectedItem = values(values.Length - 1)
                     Else
                         ComboBox3.Items.Clear()
                         ComboBox3.Enabled = False
@@ -398,9 +398,9 @@ Public Class ChangeElemTypeFrm
                             GetCombobox1(funName)
                             GetCombobox2(funValue)
                             Dim Value1 As String = RevitDBOClass.GetPropertyValue(elem, "墙体材质", m_activeDoc)
-                            Dim values As String() = Value1.Split("-")
-                            If Value1 IsNot Nothing And Value1 <> "" Then
-                                ComboBox3.SelectedItem = values(1)
+                            If Value1 IsNot Nothing AndAlso Value1 <> "" Then
+                                Dim values As String() = Value1.Split("-")
+                                ComboBox3.SelectedItem = values(values.Length - 1)
                             Else
                                 ComboBox3.Items.Clear()
                                 ComboBox3.Enabled = False

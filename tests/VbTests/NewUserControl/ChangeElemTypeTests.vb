@@ -114,6 +114,48 @@ Public Class ChangeElemTypeTests
     End Sub
 
     ''' <summary>
+    ''' A wall without a stored material is shown without a material list: 应用 stores its class's default, not the
+    ''' material chosen for another wall earlier in the session.
+    ''' </summary>
+    <Test>
+    Public Sub AWallWithoutMaterial_TakesTheClassDefaultNotTheLastChosenMaterial()
+        Dim doc As Document = RevitModels.Open(
+            <Model version="2019">
+                <Level id="2" name="F1" elevation="0"/><Level id="3" name="F2" elevation="3000"/>
+                <WallType id="7" name="200" width="200"/><WallType id="17" name="100" width="100"/>
+                <Wall id="8" type="7" baseLevel="2" topLevel="3" from="0,0,0" to="6000,0,0"/>
+                <Wall id="18" type="17" baseLevel="2" topLevel="3" from="0,4000,0" to="6000,4000,0"/>
+                <TextNoteType id="21" name="明细表默认">
+                    <Param builtIn="TEXT_SIZE" type="Length" value="3.5"/>
+                    <Param builtIn="TEXT_FONT" type="Text" value="仿宋"/>
+                    <Param builtIn="TEXT_BOX_VISIBILITY" type="Integer" value="0"/>
+                    <Param builtIn="TEXT_STYLE_ITALIC" type="Integer" value="0"/>
+                    <Param builtIn="TEXT_WIDTH_SCALE" type="Number" value="1"/>
+                </TextNoteType>
+            </Model>)
+        RevitModels.ShippedPropertyClasses(doc)
+        Dim ui As New UIApplication(doc.Application)
+        Dim parapet As Element = doc.GetElement(New ElementId(18))
+        Using boxes As New MessageBoxWatcher()
+            Using form As New ChangeElemTypeFrm()
+                form.init("墙,栏板(杆)", doc, "", doc.GetElement(New ElementId(8)), New Collection(), Nothing, New ExternalCommandData(ui), DirectCast(doc.GetElement(New ElementId(7)), ElementType), ui)
+                form.Show()
+                form.ComboBox2.SelectedItem = "砌体内墙"
+                form.ComboBox3.SelectedItem = "加气砼"
+                form.Button1.PerformClick()
+            End Using
+            Using form As New ChangeElemTypeFrm()
+                form.init("墙,栏板(杆)", doc, "栏板", parapet, New Collection(), Nothing, New ExternalCommandData(ui), DirectCast(doc.GetElement(New ElementId(17)), ElementType), ui)
+                form.Show()
+                Assert.That(form.ComboBox3.Enabled, [Is].False)
+                form.Button1.PerformClick()
+            End Using
+            Assert.That(RevitDBOClass.GetPropertyValue(parapet, "墙体材质", doc), [Is].EqualTo("栏板-栏板"))
+            Assert.That(boxes.Texts, [Is].Empty)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' The classification window (what PromptWindow.ComponentTip opens when the calculation commands meet unclassified
     ''' components): its tree holds the groups and classes of the project database, classified types are listed under
     ''' their group and the rest wait in the project's unclassified list, where 未分类构件 gives them a class.
