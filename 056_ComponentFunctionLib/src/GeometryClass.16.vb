@@ -61,7 +61,7 @@ Partial Public Class GeometryClass
             txtType.Parameter(BuiltInParameter.TEXT_WIDTH_SCALAR).[Set](1)
             ' -1 leaves the color parameter untouched.
             If textColor <> -1 Then
-                txtType.Parameter(BuiltInParameter.LINE_COLOR).[Set](0)
+                txtType.Parameter(BuiltInParameter.LINE_COLOR).[Set](textColor)
             End If
             txtType.Parameter(BuiltInParameter.TEXT_STYLE_ITALIC).[Set](isItalic)
             txtType.Parameter(BuiltInParameter.LEADER_OFFSET_SHEET).[Set](0)

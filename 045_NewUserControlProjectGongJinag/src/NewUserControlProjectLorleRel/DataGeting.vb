@@ -542,7 +542,7 @@ Public Class DataGeting
             newType.Parameter(BuiltInParameter.TEXT_FONT).Set("宋体")
             newType.Parameter(BuiltInParameter.TEXT_BOX_VISIBILITY).Set(1)
             If Not textColor = -1 Then
-                newType.Parameter(BuiltInParameter.LINE_COLOR).Set(0)
+                newType.Parameter(BuiltInParameter.LINE_COLOR).Set(textColor)
             End If
             newType.Parameter(BuiltInParameter.TEXT_STYLE_ITALIC).Set(isItalic)
             newType.Parameter(BuiltInParameter.TEXT_WIDTH_SCALE).Set(0)
