@@ -459,11 +459,12 @@ Namespace NewUserControlProjectLorleRel
 
         Private Shared Sub GridView_Paint(sender As Object, e As PaintEventArgs)
             ' The border uses the same grey, 206,206,206, as the grid lines.
-            Dim pen As New Pen(System.Drawing.Color.FromArgb(206, 206, 206))
+            Using pen As New Pen(System.Drawing.Color.FromArgb(206, 206, 206))
             Dim tempGridView As DataGridView = DirectCast(sender, DataGridView)
             ' DrawRectangle covers Width+1 by Height+1 pixels, so subtracting 1 keeps the right
             ' and bottom edges visible. A 300×200 grid gets a rectangle from (0,0) to (299,199).
             e.Graphics.DrawRectangle(pen, New Rectangle(0, 0, tempGridView.Width - 1, tempGridView.Height - 1))
+            End Using
         End Sub
 #End Region
 
