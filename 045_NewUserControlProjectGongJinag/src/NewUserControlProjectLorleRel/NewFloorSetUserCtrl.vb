@@ -153,7 +153,7 @@ Public Class NewFloorSetUserCtrl
 
                 LevelGrid.Rows(0).Cells(7).Value = existinglevels(l).mElementId
                 LevelGrid.Rows(0).Cells(8).Value = existinglevels(l).mName
-                If LevelGrid.Rows(0).Cells(0).Value Is "1" Then
+                If LevelGrid.Rows(0).Cells(0).Value.ToString = "1" Then
                     LevelGrid.Rows(0).Cells(6).Value = True '勾选0层为首层
                 End If
 
@@ -458,7 +458,8 @@ Public Class NewFloorSetUserCtrl
 
     ''' <summary>
     ''' bol True makes room for an inserted floor by raising every Number above the given one by 1.
-    ''' False closes the gap after a removal by lowering them by 1. Either way, a value that lands
+    ''' False closes the gap after a removal by lowering them by 1, or, when the given one is below
+    ''' 0, by raising every Number below it by 1. Either way, a value that lands
     ''' on 0 moves one step further. Example: removing 1 from -1, 1, 2, 3 leaves -1, 1, 2.
     ''' </summary>
     Public Sub FloorListOrderby(ByVal Number As Integer, ByVal bol As Boolean)
@@ -475,7 +476,11 @@ Public Class NewFloorSetUserCtrl
         Else
             Dim s As Integer = 1
             For n As Integer = 0 To existingFloorlevels.Count - 1
-                If existingFloorlevels(n).Number > Number Then
+                If Number < 0 Then
+                    If existingFloorlevels(n).Number < Number Then
+                        existingFloorlevels(n).Number = existingFloorlevels(n).Number + s
+                    End If
+                ElseIf existingFloorlevels(n).Number > Number Then
                     existingFloorlevels(n).Number = existingFloorlevels(n).Number - s
                     If existingFloorlevels(n).Number = 0 Then
                         ' 1 - 1 would give 0, so it becomes -1 instead.
@@ -716,6 +721,7 @@ Public Class NewFloorSetUserCtrl
             End If
 
             If LevelGrid.Rows(e.RowIndex).Cells(2).Value.ToString = PreValue Then
+                isUpdateHeight = False
                 Exit Sub
             End If
             Dim s As Integer = -1
@@ -730,6 +736,7 @@ Public Class NewFloorSetUserCtrl
             If s < 0 Then
                 LevelGrid.CurrentCell.Value = PreValue
                 MsgBox("请先选择首层！", vbOKOnly + MsgBoxStyle.Information, "提示")
+                isUpdateHeight = False
                 Exit Sub
             End If
 
@@ -765,7 +772,7 @@ Public Class NewFloorSetUserCtrl
         End If
         If LevelGrid.CurrentCell.ColumnIndex = 0 Then
 
-            If CInt(LevelGrid.CurrentCell.Value) = 0 Then
+            If Not IsNumeric(LevelGrid.CurrentCell.Value) OrElse CInt(LevelGrid.CurrentCell.Value) = 0 Then
                 MsgBox("输入不合法", vbOKOnly + MsgBoxStyle.Information, "提示")
                 LevelGrid.CurrentCell.Value = PreValue
                 isUpdateHeight = False
