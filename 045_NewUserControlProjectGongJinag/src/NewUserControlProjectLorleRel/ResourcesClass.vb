@@ -12,6 +12,7 @@ Namespace NewUserControlProjectLorleRel
 			Dim memoryStream As MemoryStream = New MemoryStream()
 			' RawFormat re-encodes the image in the bitmap's own format.
 			bitmap.Save(memoryStream, bitmap.RawFormat)
+			memoryStream.Position = 0
 			bitmapImage.BeginInit()
 			bitmapImage.StreamSource = memoryStream
 			' OnLoad reads the stream during EndInit, and Freeze lets other threads use the image.
