@@ -83,10 +83,9 @@ Public Class TypeRuleForm
             ' children carry name and tag attributes. A non-element child fails the XmlElement
             ' cast.
             Dim rootNode As Xml.XmlElement = xmlDoc.DocumentElement
-            ' Clear runs before parsing. If a later step throws (a duplicate name in
-            ' Dictionary.Add, a failed cast), the rules are left partly filled while the grid and
-            ' tree still show the old ones.
-            m_dicXmlKeyRule.Clear()
+            ' The file is parsed into a new dictionary first. If a step throws (a duplicate name in
+            ' Dictionary.Add, a failed cast), the rules, grid and tree keep the old ones.
+            Dim newRules As New Dictionary(Of String, Dictionary(Of String, String))
             For Each node As Xml.XmlElement In rootNode.ChildNodes
                 Dim name As String = node.GetAttribute("name")
                 Dim newDict As New Dictionary(Of String, String)
@@ -95,7 +94,11 @@ Public Class TypeRuleForm
                     Dim value As String = snode.GetAttribute("tag")
                     newDict.Add(key, value)
                 Next
-                m_dicXmlKeyRule.Add(name, newDict)
+                newRules.Add(name, newDict)
+            Next
+            m_dicXmlKeyRule.Clear()
+            For Each newPair As KeyValuePair(Of String, Dictionary(Of String, String)) In newRules
+                m_dicXmlKeyRule.Add(newPair.Key, newPair.Value)
             Next
             ' Pending edits refer to the replaced rules, so they are dropped.
             UpdateCol.Clear()
@@ -219,6 +222,7 @@ ForeachDic:
         CategoryFrom.Owner = Me
         CategoryFrom.Inti(TypeRuleName, CurrentIndex, TypeRuleKeyWord)
         CategoryFrom.ShowDialog()
+        CategoryFrom.Dispose()
 
         ' The new keyword is read back from the grid cell after the child dialog closes. An
         ' unchanged cell records nothing.
@@ -397,7 +401,7 @@ ForeachDic:
         DGVMappingFrom.Rows.Clear()
         ' Restore scope follows the tree selection: the root rebuilds everything, level 1 one
         ' category, level 2 one element. Only TypeRuleDatas, UpdateCol and the grid change, and
-        ' m_dicXmlKeyRule keeps its values.
+        ' m_dicXmlKeyRule keeps its values until OK; a restore names each restored element in UpdateCol.
         If tvwComponentType.SelectedNode Is Nothing OrElse tvwComponentType.SelectedNode.Level = 0 Then
             TypeRuleDatas.Clear()
             UpdateCol.Clear()
@@ -420,6 +424,7 @@ ForeachDic:
                     TypeRuleData.KeyWords = value.Value
                     TypeRuleData.ID = CStr(i)
                     TypeRuleDatas.Add(TypeRuleData)
+                    If Not UpdateCol.Contains(value.Key) Then UpdateCol.Add(value.Key, value.Key)
                 Next
             Next
         ElseIf tvwComponentType.SelectedNode.Level = 1 Then
@@ -441,7 +446,7 @@ ForeachDic:
                             ' Removing from TypeRuleDatas inside this For Each only works because
                             ' Exit For follows at once. Restored entries are appended at the end,
                             ' so the full list then shows them last.
-                            If UpdateCol.Contains(value.Key) Then UpdateCol.Remove(value.Key)
+                            If Not UpdateCol.Contains(value.Key) Then UpdateCol.Add(value.Key, value.Key)
                             If data.ElemName.Equals(value.Key) Then
                                 TypeRuleDatas.Remove(data)
                                 Dim typeRuleData As New TypeRuleData
@@ -486,8 +491,8 @@ ForeachDic:
                         DGVMappingFrom.Rows.Item(0).Cells(1).Value = value.Key
                         DGVMappingFrom.Rows.Item(0).Cells(2).Value = value.Value
                         DGVMappingFrom.Rows.Item(0).Cells(3).Value = 0
-                        If UpdateCol.Contains(value.Key) Then
-                            UpdateCol.Remove(value.Key)
+                        If Not UpdateCol.Contains(value.Key) Then
+                            UpdateCol.Add(value.Key, value.Key)
                         End If
                         Exit For
                     Next
