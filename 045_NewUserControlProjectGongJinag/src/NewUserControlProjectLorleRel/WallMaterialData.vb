@@ -27,6 +27,7 @@ Namespace NewUserControlProjectLorleRel
                 ' one found is reused and no defaults are written.
                 If tempList Is Nothing OrElse tempList.Count = 0 Then
                     ChangeElemTypeFrm.WallMaterial = DataGeting.NewTextNoteType(app.ActiveUIDocument.Document, "WallMaterial", -1, 0, False, 0.004938)
+                    WallMaterial = ChangeElemTypeFrm.WallMaterial
                     '给墙体材质原型添加属性规则
                     RevitDBOClass.AddProperty(ChangeElemTypeFrm.WallMaterial, RevitDBOClass.GetEntity("墙体材质类型", doc, Nothing, ""))
                     '设置属性规则中的属性默认值
@@ -39,9 +40,12 @@ Namespace NewUserControlProjectLorleRel
                 WallMaterialTran.Commit()
             Else
                 ' WallMaterial must already hold the stored type before this branch runs.
+                Dim ChangeWallMaterialTran As New Transaction(app.ActiveUIDocument.Document, "ChangeWallMaterial")
+                ChangeWallMaterialTran.Start()
                 RevitDBOClass.SetPropertyValue(WallMaterial, "砼墙材质", TQStr, app.ActiveUIDocument.Document)
                 RevitDBOClass.SetPropertyValue(WallMaterial, "砌体墙材质", QTQStr, app.ActiveUIDocument.Document)
                 RevitDBOClass.SetPropertyValue(WallMaterial, "栏板材质", LBstr, app.ActiveUIDocument.Document)
+                ChangeWallMaterialTran.Commit()
             End If
         End Sub
 
