@@ -7,6 +7,7 @@ Public Class BuiltInCategorySelectionFilter
     Public Property CategoryList As New List(Of BuiltInCategory)
 
     Public Function AllowElement(elem As Element) As Boolean Implements ISelectionFilter.AllowElement
+        If elem Is Nothing OrElse elem.Category Is Nothing Then Return False
         Return CategoryList.Any(Function(x) x = elem.Category.Id.IntegerValue)
     End Function
 
