@@ -5,6 +5,12 @@ Public Class CommonClass
 #Region "DeepCopy"
     '深度拷贝
     Public Shared Function DeepCopy(Of T)(obj As T) As T
+        Return CType(DeepCopy(obj, New System.Runtime.CompilerServices.ConditionalWeakTable(Of Object, Object)()), T)
+    End Function
+
+    ' visited maps each source object already copied to its copy, so shared and circular
+    ' references keep pointing to one copy.
+    Private Shared Function DeepCopy(obj As Object, visited As System.Runtime.CompilerServices.ConditionalWeakTable(Of Object, Object)) As Object
         ' Strings are immutable, so they are shared rather than copied, and Nothing has
         ' nothing to copy.
         If obj Is Nothing OrElse TypeOf obj Is String Then Return obj
@@ -12,21 +18,36 @@ Public Class CommonClass
 
         ' A value type is already copied by value when returned; its fields are not walked.
         If objType.IsValueType Then Return obj '如果对象是值类型
+        Dim done As Object = Nothing
+        If visited.TryGetValue(obj, done) Then Return done
+        If objType.IsArray Then
+            ' Elements of a one-dimensional array are copied by recursion; other ranks keep
+            ' the elements of the shallow clone.
+            Dim arr = CType(CType(obj, Array).Clone(), Array)
+            visited.Add(obj, arr)
+            If arr.Rank = 1 Then
+                For i = arr.GetLowerBound(0) To arr.GetUpperBound(0)
+                    arr.SetValue(DeepCopy(arr.GetValue(i), visited), i)
+                Next
+            End If
+            Return arr
+        End If
         ' Needs a parameterless constructor on the runtime type, or Activator throws and the
         ' whole copy fails.
         Dim copy As Object = Activator.CreateInstance(obj.GetType())
-        Dim fields = obj.GetType().GetFields(Reflection.BindingFlags.[Public] Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.[Static])
+        visited.Add(obj, copy)
+        Dim fields = obj.GetType().GetFields(Reflection.BindingFlags.[Public] Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
 
         For Each field In fields
             Try
                 ' Each field is copied by recursion. A field that cannot be read or set is
                 ' skipped and keeps the value the constructor gave it.
-                field.SetValue(copy, DeepCopy(field.GetValue(obj)))
+                field.SetValue(copy, DeepCopy(field.GetValue(obj), visited))
             Catch ex As System.Exception
             End Try
         Next
 
-        Return CType(copy, T)
+        Return copy
     End Function
 #End Region
 
