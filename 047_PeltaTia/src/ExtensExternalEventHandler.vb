@@ -35,6 +35,7 @@ Public Class ExtensExternalEventHandler
         ExtensExternalEventHandlerObj.ExecuteHandler = exeDeleg
         _exEvent.Raise()
         _exEvent.Dispose()
+        _exEvent = Nothing
 
     End Sub
     ''' <summary>
@@ -43,6 +44,7 @@ Public Class ExtensExternalEventHandler
     Public Shared Sub Dispose()
         If _exEvent IsNot Nothing Then
             _exEvent.Dispose()
+            _exEvent = Nothing
         End If
         If _exeHandler IsNot Nothing Then
             _exeHandler = Nothing
