@@ -162,7 +162,7 @@ Public Class FailureProcessorComplexObject
                     _hasError = True
                     ' The first type in the sequence that the failure supports is chosen. If
                     ' none matches, ResolveFailure runs with the failure's own current
-                    ' resolution, and the record keeps its Default value.
+                    ' resolution when the failure has any, and the record keeps its Default value.
                     For Each resolveType As String In defaultResolutionTypeSequence
                         If failure.HasResolutionOfType(CType(resolveType, FailureResolutionType)) Then
                             failure.SetCurrentResolutionType(CType(resolveType, FailureResolutionType))
@@ -170,7 +170,9 @@ Public Class FailureProcessorComplexObject
                             Exit For
                         End If
                     Next
-                    failuresAccessor.ResolveFailure(failure)
+                    If failure.HasResolutions() Then
+                        failuresAccessor.ResolveFailure(failure)
+                    End If
             End Select
             ' There is no Case Else, so failures of other severities are recorded but neither
             ' deleted nor resolved. The list is never cleared, so records pile up across
@@ -222,7 +224,9 @@ Public Class FailureProcessorSimplenessObject
                     failuresAccessor.DeleteWarning(failure)
                 Case FailureSeverity.Error
                     _hasError = True
-                    failuresAccessor.ResolveFailure(failure)
+                    If failure.HasResolutions() Then
+                        failuresAccessor.ResolveFailure(failure)
+                    End If
             End Select
         Next
 

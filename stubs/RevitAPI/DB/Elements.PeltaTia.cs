@@ -127,6 +127,7 @@ namespace Autodesk.Revit.DB
         /// <summary>False once the failure has been resolved or deleted.</summary>
         public bool IsValidObject => !Resolved;
         public bool HasResolutionOfType(FailureResolutionType type) => Resolutions.Contains(type);
+        public bool HasResolutions() => Resolutions.Count > 0;
         public FailureResolutionType GetCurrentResolutionType() => _current;
         public void SetCurrentResolutionType(FailureResolutionType type)
         {
