@@ -206,8 +206,15 @@ Public Class FamilyClass
             t.Start()
             Dim ops As OverwriteFamilyLoadOptions = New OverwriteFamilyLoadOptions()
             Dim loadedFamily As Family = Nothing
-            Dim isLoaded = doc.LoadFamily(pathFelie, loadedFamily) '返回值
-            t.Commit()
+            Try
+                Dim isLoaded = doc.LoadFamily(pathFelie, loadedFamily) '返回值
+                t.Commit()
+            Catch
+                If t.GetStatus() = TransactionStatus.Started Then t.RollBack()
+                Throw
+            Finally
+                t.Dispose()
+            End Try
             Try
                 Dim familyItems As List(Of Element) = GetFamilySymbols(loadedFamily)
                 ' A loaded family with no symbols returns Nothing here and skips the lookup by
