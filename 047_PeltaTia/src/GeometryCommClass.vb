@@ -116,7 +116,9 @@ Public Class GeometryCommClass
                     Exit For
                 End If
             Next
+            If TargetConnector Is Nothing OrElse TargetSameConnector Is Nothing Then Return ptop
             Dim lst2 As List(Of Connector) = lst.Where(Function(x) x.Owner.Id <> TargetConnector.Owner.Id AndAlso x.Owner.Id <> TargetSameConnector.Owner.Id).ToList
+            If lst2.Count = 0 Then Return ptop
             If lst2.Count > 1 Then
                 ' When several connectors remain, the one whose owner has the highest integer Id
                 ' is projected.
