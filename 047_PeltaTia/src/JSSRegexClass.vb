@@ -9,7 +9,7 @@ Public Class JSSRegexClass
     ''' <param name="IsSucceed">是否成功</param>
     Public Shared Function LoadRegex(jss As String, ByRef IsSucceed As Boolean) As Double
         Dim dt As New DataTable
-        Dim jsgs As String = GetRepBracket(jss)
+        Dim jsgs As String = jss
         Dim result = Nothing
         IsSucceed = True
         Try
@@ -48,12 +48,12 @@ Public Class JSSRegexClass
         If jsgs Is Nothing Then
             Return 0
         End If
-        Dim jsgss As String = GetRepBracket(jsgs)
+        Dim jsgss As String = jsgs
         Dim result = Nothing
         Try
             result = dt.Compute(jsgss, "")
         Catch ex As Exception
-            result = 0
+            result = Double.NaN
         End Try
         dt.Dispose()
         Return result
@@ -84,13 +84,12 @@ Public Class JSSRegexClass
         If jsgs Is Nothing Then
             Return 0
         End If
-        Dim jsgss As String = GetRepBracket(jsgs)
+        Dim jsgss As String = jsgs
         Dim result = Nothing
         Try
             result = dt.Compute(jsgss, "")
         Catch ex As Exception
-            ' No failure flag here, so 0 may mean an error.
-            result = 0
+            result = Double.NaN
         End Try
         Return result
     End Function
