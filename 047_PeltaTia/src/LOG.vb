@@ -36,7 +36,7 @@ Public Class LOG
     End Sub
 
     Public Shared Sub log(ByVal p As Object, ByVal level As Integer)
-        log(p.ToString(), level)
+        log(If(p Is Nothing, DirectCast(Nothing, String), p.ToString()), level)
     End Sub
 
     Public Shared Sub log(ByVal str As Object)
