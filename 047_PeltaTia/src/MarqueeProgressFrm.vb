@@ -55,12 +55,12 @@ Public Class MarqueeProgressFrm
         '' d2г?d1ж„Ҹе‘ізқҖд»Җд№Ҳдј д»Җд№Ҳ
         Dim t4 As TimeSpan = d2.Subtract(BeforDT)
 
-        ' Each figure is the whole span in its own unit, not a part of it. For 90 seconds this
-        ' shows 0.025 hours, 1.5 minutes, 90 seconds and 90000 milliseconds.
-        Dim h As Double = t4.TotalHours '' зӣёе·®зҡ„е°Ҹж—¶ж•°
-        Dim m As Double = t4.TotalMinutes '' зӣёе·®зҡ„еҲҶй’ҹж•?
-        Dim s As Double = t4.TotalSeconds '' зӣёе·®зҡ„з§’ж•?
-        Dim ms As Double = t4.TotalMilliseconds '' зӣёе·®зҡ„жҜ«з§’ж•°
+        ' Hours are the whole hours of the span; minutes, seconds and milliseconds are the
+        ' remainder. For 90 seconds this shows 0 hours, 1 minute, 30 seconds and 0 milliseconds.
+        Dim h As Double = Math.Floor(t4.TotalHours) '' зӣёе·®зҡ„е°Ҹж—¶ж•°
+        Dim m As Double = t4.Minutes '' зӣёе·®зҡ„еҲҶй’ҹж•?
+        Dim s As Double = t4.Seconds '' зӣёе·®зҡ„з§’ж•?
+        Dim ms As Double = t4.Milliseconds '' зӣёе·®зҡ„жҜ«з§’ж•°
 
         Dim infoTime As String = String.Format("жҖ»и®Ў: {0} е°Ҹж—¶, {1}еҲҶ, {2}з§? {3} жҜ«з§’", h, m, s, ms)
 
