@@ -1247,10 +1247,9 @@ Public Class PipeElemCommonClass
             Dim connectors As ConnectorSetIterator = mep.MEPModel.ConnectorManager.Connectors.ForwardIterator()
             While connectors.MoveNext
                 Dim conn As Connector = TryCast(connectors.Current, Connector)
-                ' The scan ends at the first connector whose ConnectorType is 32, so
-                ' connectors enumerated after it are never read.
+                ' Connectors whose ConnectorType is 32 are skipped and the scan goes on.
                 If conn.ConnectorType = 32 Then
-                    Exit While
+                    Continue While
                 End If
                 Dim result As Boolean = False
                 ' An exception from IsConnected counts as "not connected" and does not abort
@@ -1778,6 +1777,7 @@ Public Class PipeElemCommonClass
         Dim elemList As List(Of Connector) = New List(Of Connector)
         Dim mep As Autodesk.Revit.DB.FamilyInstance = TryCast(ele, Autodesk.Revit.DB.FamilyInstance)
         If Not mep Is Nothing Then
+            If mep.MEPModel.ConnectorManager Is Nothing Then Return elemList
             Dim connectors As ConnectorSetIterator = mep.MEPModel.ConnectorManager.Connectors.ForwardIterator()
             While connectors.MoveNext
                 Dim conn As Connector = TryCast(connectors.Current, Connector)
@@ -1959,9 +1959,9 @@ Public Class PipeElemCommonClass
         ElseIf Math.Abs(newAngle) < 1 / 2 * Math.PI And Math.Abs(newAngle) > 1 / 4 * Math.PI Then
             newAngle = Math.Abs(newAngle - 1 / 2 * Math.PI)
         End If
-        ' A right angle within 0.0001 rad gives twice the radius; 0 or π gives the radius
+        ' A right angle within 0.001 rad gives twice the radius; 0 or π gives the radius
         ' itself.
-        If Math.Abs(newAngle - 1 / 2 * Math.PI) < 0.0001 Then
+        If Math.Abs(newAngle - 1 / 2 * Math.PI) < 0.001 Then
             length = r * 2
         ElseIf Math.Abs(newAngle - 0) < 0.0001 Or Math.Abs(newAngle - Math.PI) < 0.0001 Then
             length = r
@@ -2614,7 +2614,9 @@ Public Class PipeElemCommonClass
             ' Fewer than two flattened lines leave the result Nothing.
             If newlineList.Count > 1 Then
                 Dim focalXyz As XYZ = XYZFocalPointLine(newlineList)
-                If axis.X = 1 OrElse axis.X = -1 Then
+                If focalXyz Is Nothing Then
+                    myXYZ = Nothing
+                ElseIf axis.X = 1 OrElse axis.X = -1 Then
                     myXYZ = New XYZ(orPt, focalXyz.Y, focalXyz.Z)
                 ElseIf axis.Y = 1 OrElse axis.Y = -1 Then
                     myXYZ = New XYZ(focalXyz.X, orPt, focalXyz.Z)
@@ -2690,7 +2692,7 @@ Public Class PipeElemCommonClass
             Next
             myXYZ = XYZFocalPointLine(newlineList)
 
-            If Not String.IsNullOrEmpty(axisStr) Then
+            If Not String.IsNullOrEmpty(axisStr) AndAlso Not myXYZ Is Nothing Then
                 Select Case axisStr
                     Case "x", "X"
                         myXYZ = New XYZ(pt1.X, myXYZ.Y, myXYZ.Z)
