@@ -15,8 +15,8 @@ Public Class ProgressBarClass
     Dim IsExec As Boolean = False
     Dim upProgVal As Integer = 0
     Dim downProgVal As Integer = 0
-    Dim upProgTxt As Integer = 0
-    Dim downProgTxt As Integer = 0
+    Dim upProgTxt As String = "0"
+    Dim downProgTxt As String = "0"
 
     ''' <summary>
     ''' 启动进度条
@@ -51,7 +51,7 @@ Public Class ProgressBarClass
             mpfrm.ProgBarAfterTime()
 
             ' The loop also ends when the form clears its own flag.
-            IsExec = mpfrm.IsExec
+            If Not mpfrm.IsExec Then IsExec = False
 
             Thread.Sleep(100)
         Loop
@@ -74,7 +74,7 @@ Public Class ProgressBarClass
     ''' <param name="txt">进度条右侧的文本  一般是填入处理的内容说明或进度条次数，如1/1000</param>
     Public Sub SetUpProg(val As Integer, txt As String)
         upProgVal = val
-        ' txt must be numeric text, because it is stored in an Integer field.
+        ' txt is stored as given, so it may be any text such as 1/1000.
         upProgTxt = txt
     End Sub
     ''' <summary>
