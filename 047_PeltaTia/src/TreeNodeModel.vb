@@ -17,7 +17,7 @@ Public Class TreeNodeModel
 
     End Sub
 
-    Public Function ToString() As String
+    Public Overrides Function ToString() As String
         Return TxtName
     End Function
 End Class
