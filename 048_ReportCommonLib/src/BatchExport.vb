@@ -538,7 +538,7 @@ Public Class BatchExport
                     ' On a sheet change the open group is closed on the old sheet. Its label goes
                     ' into its first row and column 1 is merged down to the last written row,
                     ' unless that row is the group's only one there.
-                    If startRow = rowIdx - 1 Then
+                    If startRow = rowIdx - 1 OrElse settime = 0 OrElse settime > l1bh Then
                     Else
 
                         FileHeight = New CellRangeAddress(startRow, rowIdx - 1, 1, 1)
@@ -1163,6 +1163,14 @@ Public Class BatchExport
                 End If
                 If rowIsEnd Then Exit Do
                 If rowIdx > 65535 Then
+                    If settime > 0 AndAlso settime <= l1bh Then
+                        sheet.GetRow(startRow).GetCell(1).SetCellValue(levetwostr)
+                        If settime > 1 Then
+                            sheet.AddMergedRegion(New CellRangeAddress(startRow, rowIdx - 1, 1, 1))
+                        End If
+                        l1bh -= settime
+                        settime = 0
+                    End If
                     sheet = workbook.CreateSheet(tableName & "-" & sheetnum)
                     SetDetailExcelHead(workbook, sheet, tableName)
                     sheetnum += 1
