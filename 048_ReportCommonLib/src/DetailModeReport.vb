@@ -421,7 +421,7 @@ Public Class DetailModeReport
             Next
         End If
         '先右边线(1个像素)
-        gdi.DrawLine(Pens.Black, curX + fields(0).width, curY - 2, curX + fields(0).width, curY + actualHeight)
+        If needPrint Then gdi.DrawLine(Pens.Black, curX + fields(0).width, curY - 2, curX + fields(0).width, curY + actualHeight)
 
         '再下边线
         curY += actualHeight
@@ -492,7 +492,7 @@ Public Class DetailModeReport
             Next
         End If
         '先右边线(1个像素)
-        gdi.DrawLine(Pens.Black, curX + fields(0).width, curY - 2, curX + fields(0).width, curY + actualHeight)
+        If needPrint Then gdi.DrawLine(Pens.Black, curX + fields(0).width, curY - 2, curX + fields(0).width, curY + actualHeight)
 
         '再下边线
         curY += actualHeight
@@ -975,6 +975,13 @@ Public Class DetailModeReport
                     Exit Do
                 End If
                 If recordrow3 > 65535 Then
+                    If curnumlevel3 > 0 AndAlso curnumlevel3 <= recordlevel3num Then
+                        curSheet.GetRow(recordrow1).GetCell(1).SetCellValue(levetwostr)
+                        If curnumlevel3 > 1 Then
+                            curSheet.AddMergedRegion(New NPOI.SS.Util.CellRangeAddress(recordrow1, recordrow3 - 1, 1, 1))
+                        End If
+                        recordlevel3num -= curnumlevel3
+                    End If
 
                     curSheet = workbook.CreateSheet("列表" & curSheetMergeNum)
                     SetDetailExcelHead(workbook, curSheet, m_titleName)
@@ -1136,7 +1143,7 @@ Public Class DetailModeReport
     Private Sub ExpLevel4_FBFXCSQDDEDetail(ByRef row As XSSFRow)
         '序号高度计算（根据项名计算高度）
 
-        grd = Graphics.FromImage(b)
+        If grd Is Nothing Then grd = Graphics.FromImage(b)
         Dim cell As XSSFCell    '表格对象
         '设置单元格样式
         Dim iii As Integer
@@ -1359,7 +1366,7 @@ Public Class DetailModeReport
             Next
         End If
         ' Here the column-0 border sits 2 units right of the column edge.
-        gdi.DrawLine(Pens.Black, curX + fields(0).width + 2, curY, curX + fields(0).width + 2, curY + actualHeight)
+        If needPrint Then gdi.DrawLine(Pens.Black, curX + fields(0).width + 2, curY, curX + fields(0).width + 2, curY + actualHeight)
         '再下边线
         curY += actualHeight
         If needPrint Then
@@ -1780,7 +1787,7 @@ Public Class DetailModeReport
                 End If
             Next
         End If
-        gdi.DrawLine(Pens.Black, curX + fields(0).width + 2, curY, curX + fields(0).width + 2, curY + actualHeight)
+        If needPrint Then gdi.DrawLine(Pens.Black, curX + fields(0).width + 2, curY, curX + fields(0).width + 2, curY + actualHeight)
         '再下边线
         curY += actualHeight
         If needPrint Then
@@ -2250,7 +2257,7 @@ Public Class DetailModeReport
                 ' labelled and merged here, so the label appears on both sheets. isFirstRow
                 ' records how many of the group's rows stayed behind.
                 If recordrow3 > 65535 Then
-                    If recordrow1 <> recordrow3 - 1 Then
+                    If recordrow1 <> recordrow3 - 1 AndAlso cellnum > 0 AndAlso cellnum <= recordlevel3num Then
                         levetwo = New NPOI.SS.Util.CellRangeAddress(recordrow1, recordrow3 - 1, 1, 1)
                         cell = curSheet.GetRow(recordrow1).GetCell(1)
                         cell.CellStyle = style2
@@ -2429,7 +2436,7 @@ Public Class DetailModeReport
     Private Sub ExpLevel3_GjDetail(ByRef row As XSSFRow)
         '序号高度计算（根据项名计算高度）
 
-        grd = Graphics.FromImage(b)
+        If grd Is Nothing Then grd = Graphics.FromImage(b)
         Dim cell As XSSFCell    '表格对象
         '设置单元格样式
         Dim iii As Integer
@@ -2473,7 +2480,7 @@ Public Class DetailModeReport
     Private Sub ExpLevel3_GjDetail(ByRef row As XSSFRow, xh As Integer, ByRef xh1 As Integer)
         '序号高度计算（根据项名计算高度）
 
-        grd = Graphics.FromImage(b)
+        If grd Is Nothing Then grd = Graphics.FromImage(b)
         Dim cell As XSSFCell    '表格对象
         '设置单元格样式
         Dim iii As Integer
