@@ -329,6 +329,7 @@ Public Class ReportBaseClass
         fontHead.Dispose()
         fontTail.Dispose()
         fontData.Dispose()
+        fbFont.Dispose()
         boldPen.Dispose()
         Return
     End Sub
@@ -652,7 +653,7 @@ Public Class ReportBaseClass
             Dim fieldIndex2 As Integer = -1
             pgzd = CalcAllPagesZdyDataHeight(dataItem, marginSize, gdi, fieldIndex2, strContentStartIndex, len, isEnd, formerFieldIndex, formerTreelistViewItem)   '获取实际占用的高度
             If pgzd Then '不能分页
-                ally += actualHeight + 1
+                If dataItem.Level <= Me.level Then ally += actualHeight + 1
             Else '分页
                 '到头了，算一页 
                 print.pages += 1
@@ -993,7 +994,9 @@ Public Class ReportBaseClass
         End If
 
         fmt.FormatFlags = StringFormatFlags.LineLimit    '不折行
-        actualSize = gdi.MeasureString(str, New Font("宋体", 9), measureSize, fmt)
+        Using measureFont As New Font("宋体", 9)
+            actualSize = gdi.MeasureString(str, measureFont, measureSize, fmt)
+        End Using
 
         If Height = 0 Then
             If maxh < actualSize.Height Then   '这里计算该项目占多少行,因为是折行显示，可能占多行//多个
@@ -1025,7 +1028,7 @@ Public Class ReportBaseClass
                 ' and so on, so subitems 6 and 7 are not measured here.
                 If Not fields(i).AutoWrap OrElse curItem.SubItems.Count <= i OrElse curItem.SubItems(i).Text = "" Then Continue For
             Else
-                If Not fields(i).AutoWrap OrElse curItem.SubItems.Count <= i OrElse curItem.SubItems(i + 2).Text = "" Then Continue For
+                If Not fields(i).AutoWrap OrElse curItem.SubItems.Count <= i + 2 OrElse curItem.SubItems(i + 2).Text = "" Then Continue For
             End If
 
             fmt.Alignment = fields(i).Alignment
@@ -1166,11 +1169,12 @@ Public Class ReportBaseClass
             measureSize.Width = fields(i).width  '一行实际占用的高度
             actualSize = gdi.MeasureString(item.SubItems(i).Text, fontData, measureSize, fmt)
             If ally + actualSize.Height + 1 > iTailY Then
-                ' ally still equals the fresh-page start the mode overload of GetAllpages sets, so
-                ' no row is on this page yet. The row is accepted even though it overflows.
+                ' ally still equals the fresh-page start the overload of GetAllpages without a mode
+                ' sets, so no row is on this page yet. The row is accepted even though it overflows.
                 ' Otherwise the caller would break and meet the same row again on every new page.
-                If ally = curY + iCaption + iTitle + iHead + 1 Then
+                If ally = curY + (iCaption + CalcTitle(gdi, ally) + iHead + 1) Then
                     '一个cell都容不下，可以分页吗？
+                    actualHeight = actualSize.Height
                     ally += actualHeight + 1
                     Return True
                 Else
@@ -1222,6 +1226,7 @@ Public Class ReportBaseClass
             If ally + actualSize.Height + 1 > iTailY Then
                 If ally = curY + iCaption + iTitle + iHead + 1 Then
                     '一个cell都容不下，可以分页吗？
+                    actualHeight = actualSize.Height
                     ally += actualHeight + 1
                     Return True
                 Else
@@ -1833,9 +1838,8 @@ Public Class ReportBaseClass
     End Sub
     ''' <summary>
     ''' Header for a sheet that mirrors the tree's columns. Returns without touching the sheet when
-    ''' there are no columns. Widths are first set by collection index. In adaptive mode header
-    ''' cells follow VisibleIndex order from column 0, and configured widths are applied again at
-    ''' those positions.
+    ''' there are no columns. In adaptive mode header cells follow VisibleIndex order from column 0,
+    ''' and widths are set at those positions; otherwise both follow the collection index.
     ''' </summary>
     Protected Sub SetAdaptiveExcelHead(workbook As HSSFWorkbook, curSheet As HSSFSheet, headstr As String, tlCol As TreeListColumnCollection, adaptiveColumnPosition As Boolean, isColumnWidthConfiguration As Boolean, dicColumnData As Dictionary(Of String, ReportColumnSettingData))
         If tlCol Is Nothing OrElse tlCol.Count = 0 Then Exit Sub
@@ -1895,21 +1899,22 @@ Public Class ReportBaseClass
 
         For i As Integer = 0 To tlCol.Count - 1
             If Not tlCol(i).Visible Then Continue For
+            Dim sheetCol As Integer = If(adaptiveColumnPosition, GetPackedColumnIndex(tlCol, tlCol(i)), i)
             ' "计算式子" gets 50 characters and "内容" 30, even when a configured width exists for them.
             If tlCol(i).GetTextCaption = "计算式子" Then
-                curSheet.SetColumnWidth(i, 256 * 50)
+                curSheet.SetColumnWidth(sheetCol, 256 * 50)
             ElseIf tlCol(i).GetTextCaption = "内容" Then
-                curSheet.SetColumnWidth(i, 256 * 30)
+                curSheet.SetColumnWidth(sheetCol, 256 * 30)
             Else
                 If isColumnWidthConfiguration AndAlso (Not dicColumnData Is Nothing) AndAlso dicColumnData.ContainsKey(tlCol(i).GetTextCaption()) Then
-                    curSheet.SetColumnWidth(i, 256 * dicColumnData(tlCol(i).GetTextCaption()).ColumnWidth)
+                    curSheet.SetColumnWidth(sheetCol, 256 * dicColumnData(tlCol(i).GetTextCaption()).ColumnWidth)
                 Else
                     ' Short captions get 5 characters of width per caption character. "单位" gets 10
                     ' characters (2560) and "工程量" 15. Captions longer than 6 characters get 30.
                     If (tlCol(i).GetTextCaption().Length <= 6) Then
-                        curSheet.SetColumnWidth(i, 256 * (tlCol(i).GetTextCaption().Length * 5))
+                        curSheet.SetColumnWidth(sheetCol, 256 * (tlCol(i).GetTextCaption().Length * 5))
                     Else
-                        curSheet.SetColumnWidth(i, 256 * 30)
+                        curSheet.SetColumnWidth(sheetCol, 256 * 30)
                     End If
                 End If
 
@@ -1931,8 +1936,7 @@ Public Class ReportBaseClass
         allStyle.WrapText = True
         curRow = curSheet.CreateRow(2)
 
-        ' Header positions are packed 0, 1, 2… in VisibleIndex order. The widths set above used
-        ' collection indexes, so only configured widths here follow the packed positions.
+        ' Header positions are packed 0, 1, 2… in VisibleIndex order, as the widths set above.
         If adaptiveColumnPosition Then
             Dim columnNameList As New ArrayList()
             For Each col As TreeListColumn In tlCol
@@ -2034,18 +2038,19 @@ Public Class ReportBaseClass
 
         For i As Integer = 0 To tlCol.Count - 1
             If Not tlCol(i).Visible Then Continue For
+            Dim sheetCol As Integer = If(adaptiveColumnPosition, GetPackedColumnIndex(tlCol, tlCol(i)), i)
             If tlCol(i).GetTextCaption = "计算式子" Then
-                curSheet.SetColumnWidth(i, 256 * 50)
+                curSheet.SetColumnWidth(sheetCol, 256 * 50)
             ElseIf tlCol(i).GetTextCaption = "内容" Then
-                curSheet.SetColumnWidth(i, 256 * 30)
+                curSheet.SetColumnWidth(sheetCol, 256 * 30)
             Else
                 If isColumnWidthConfiguration AndAlso (Not dicColumnData Is Nothing) AndAlso dicColumnData.ContainsKey(tlCol(i).GetTextCaption()) Then
-                    curSheet.SetColumnWidth(i, 256 * dicColumnData(tlCol(i).GetTextCaption()).ColumnWidth)
+                    curSheet.SetColumnWidth(sheetCol, 256 * dicColumnData(tlCol(i).GetTextCaption()).ColumnWidth)
                 Else
                     If (tlCol(i).GetTextCaption().Length <= 6) Then
-                        curSheet.SetColumnWidth(i, 256 * (tlCol(i).GetTextCaption().Length * 5))
+                        curSheet.SetColumnWidth(sheetCol, 256 * (tlCol(i).GetTextCaption().Length * 5))
                     Else
-                        curSheet.SetColumnWidth(i, 256 * 30)
+                        curSheet.SetColumnWidth(sheetCol, 256 * 30)
                     End If
                 End If
             End If
@@ -3507,5 +3512,16 @@ Public Class ReportBaseClass
 
     Protected Function isStudy() As Boolean
         Return False
+    End Function
+
+    ''' <summary>
+    ''' Sheet column of a visible column when header cells are packed in VisibleIndex order.
+    ''' </summary>
+    Private Function GetPackedColumnIndex(tlCol As TreeListColumnCollection, column As TreeListColumn) As Integer
+        Dim position As Integer = 0
+        For Each col As TreeListColumn In tlCol
+            If col.Visible AndAlso col.VisibleIndex < column.VisibleIndex Then position += 1
+        Next
+        Return position
     End Function
 End Class

@@ -379,6 +379,7 @@ Public Class ReportBaseClass
                     If ally = curY + iCaption + iTitle + iHead + 1 Then
                         ' The row is forced onto the empty page and the cursor still moves down,
                         ' so the next item starts a new page.
+                        actualHeight = actualSize.Height
                         ally = ally + actualHeight + 1
                         Return True
                     Else
@@ -420,6 +421,7 @@ Public Class ReportBaseClass
                 actualSize = gdi.MeasureString(item.SubItems(i).Text, fontData, measureSize, fmt)
                 If ally + actualSize.Height + 1 > iTailY Then
                     If ally = curY + iCaption + iTitle + iHead + 1 Then
+                        actualHeight = actualSize.Height
                         ally = ally + actualHeight + 1
                         Return True
                     Else
