@@ -94,6 +94,7 @@ Public Class SumModeReport
         RemoveHandler print.docPrint.PrintPage, AddressOf PrintPage
         RemoveHandler print.docPrint.QueryPageSettings, AddressOf QueryPageSettings
         RemoveHandler print.btnExpExcel.Click, AddressOf ExpExcel
+        RemoveHandler print.btnExpExcel.Click, AddressOf ExpExcelData
     End Sub
 
     Protected Shadows Sub PrintPage(sender As Object, e As System.Drawing.Printing.PrintPageEventArgs)
