@@ -2008,8 +2008,7 @@ Public Class FurnitureBatchExport
         End If
 
         If Not dicColumnData Is Nothing AndAlso dicColumnData.Count > 0 Then
-            ' margin is a floor for the per-row height of merged runs. It starts at 30, is only
-            ' ever raised, and is not reset between runs or columns.
+            ' margin is the per-row height of a merged run, at least 30.
             Dim margin As Integer = 30
 
             For Each item In dicColumnData.Values()
@@ -2021,8 +2020,8 @@ Public Class FurnitureBatchExport
                 Dim visibleIndex As Integer = -1
 
                 ' The setting is matched to a tree column by caption, and that column's
-                ' VisibleIndex is used as the sheet column. Every setting with IsMerge must name a
-                ' caption present in tlColumnCol.
+                ' VisibleIndex is used as the sheet column. A setting that names no caption, or a
+                ' hidden column, is skipped.
                 For Each tlColumn In tlColumnCol
                     If tlColumn.GetTextCaption = item.ColumnName Then
                         visibleIndex = tlColumn.VisibleIndex
@@ -2030,6 +2029,7 @@ Public Class FurnitureBatchExport
                         Exit For
                     End If
                 Next
+                If visibleIndex < 0 Then Continue For
 
                 ' Cells is the row's list of created cells, read by position. Position equals the
                 ' column number here because every row's cells are created from column 0 upward
@@ -2071,9 +2071,9 @@ Public Class FurnitureBatchExport
                                 sheet.AddMergedRegion(New CellRangeAddress(startIndex, endIndex, visibleIndex, visibleIndex))
                                 sheet.GetRow(endIndex).HeightInPoints = maxHeight
                                 ' The merged height is spread over the run: each row gets
-                                ' maxHeight divided by the row count, but never less than margin.
+                                ' maxHeight divided by the row count, but never less than 30.
                                 ' For maxHeight 90 over 3 rows, each row gets 30.
-                                margin = Math.Max(maxHeight / rowSpan, margin)
+                                margin = Math.Max(maxHeight / rowSpan, 30)
                                 For i1 = startIndex To endIndex
                                     sheet.GetRow(i1).HeightInPoints = margin
                                 Next
@@ -2084,7 +2084,7 @@ Public Class FurnitureBatchExport
                             sheet.AddMergedRegion(New CellRangeAddress(startIndex, endIndex, visibleIndex, visibleIndex))
 
                             sheet.GetRow(endIndex).HeightInPoints = maxHeight
-                            margin = Math.Max(maxHeight / rowSpan, margin)
+                            margin = Math.Max(maxHeight / rowSpan, 30)
                             For i1 = startIndex To endIndex
                                 sheet.GetRow(i1).HeightInPoints = margin
                             Next
@@ -2100,8 +2100,8 @@ Public Class FurnitureBatchExport
             Next
             ' Second pass from row 3. A row under 30 points is checked against an estimate of 20 ×
             ' (characters / 60 + 1) over its first dicColumnData.Count cells, and is raised to 30
-            ' only when that estimate is also under 30. A longest cell of 40 characters gives
-            ' about 33, so that row keeps its height. Each row must have at least
+            ' when that estimate is also under 30, else to the estimate. A longest cell of 40
+            ' characters gives about 33, which that row gets. Each row must have at least
             ' dicColumnData.Count cells.
             For j As Integer = 3 To maxRowIndex
                 '行高要自适应
@@ -2122,6 +2122,8 @@ Public Class FurnitureBatchExport
                     Next
                     If ilength < 30 Then
                         sheet.GetRow(j).HeightInPoints = 30
+                    Else
+                        sheet.GetRow(j).HeightInPoints = CSng(ilength)
                     End If
                 End If
             Next

@@ -580,6 +580,7 @@ Public Class ZdyhzReport
                     End If
                 Next
 
+                If columnIndex < 0 Then Continue For
                 Dim startVal As String = sheet.GetRow(3).Cells(columnIndex).ToString() '开始值
                 Dim startRowIndex As Integer = 3 '开始行
                 Dim endRowIndex As Integer = 3 '结束行
@@ -600,7 +601,7 @@ Public Class ZdyhzReport
                         Dim bytes As Integer = Encoding.UTF8.GetBytes(startVal).Length
                         ' VB's / is floating-point division. For example, 120 UTF-8 bytes gives 20
                         ' * (2 + 3) = 100 points, and a four-row run then gets max(100 / 4,
-                        ' rowheight) per row.
+                        ' 30) per row.
                         maxheightr = Math.Max(20 * (bytes / 60 + 3), maxheightr)
 
                         sameNumber += 1
@@ -612,7 +613,7 @@ Public Class ZdyhzReport
                             If (sameNumber > 1) Then
                                 sheet.AddMergedRegion(New NPOI.SS.Util.CellRangeAddress(startRowIndex, endRowIndex, columnIndex, columnIndex))
                                 sheet.GetRow(endRowIndex).HeightInPoints = maxheightr
-                                rowheight = Math.Max(maxheightr / sameNumber, rowheight)
+                                rowheight = Math.Max(maxheightr / sameNumber, 30)
 
                                 For j = startRowIndex To endRowIndex
                                     sheet.GetRow(j).HeightInPoints = rowheight
@@ -623,7 +624,7 @@ Public Class ZdyhzReport
                         If (sameNumber > 1) Then
                             sheet.AddMergedRegion(New NPOI.SS.Util.CellRangeAddress(startRowIndex, endRowIndex, columnIndex, columnIndex))
                             sheet.GetRow(endRowIndex).HeightInPoints = maxheightr
-                            rowheight = Math.Max(maxheightr / sameNumber, rowheight)
+                            rowheight = Math.Max(maxheightr / sameNumber, 30)
 
                             For j = startRowIndex To endRowIndex
                                 sheet.GetRow(j).HeightInPoints = rowheight
@@ -657,11 +658,13 @@ Public Class ZdyhzReport
                         ' Each visible cell is estimated at 20 * (characters / 60 + 1) points.
                         ' Rows whose estimate stays under 30 are raised to 30. For example, 15
                         ' characters gives 25, which is raised, while 45 characters gives 35,
-                        ' which is left as is.
+                        ' which is used as the row height.
                         maxheight = Math.Max(maxheight, 20 * ((sheet.GetRow(i).Cells(j).ToString.Length / 60) + 1))
                     Next
                     If (maxheight < 30) Then
                         sheet.GetRow(i).HeightInPoints = 30
+                    Else
+                        sheet.GetRow(i).HeightInPoints = CSng(maxheight)
                     End If
                 End If
             Next
