@@ -318,7 +318,7 @@ Public Class ZdyhzView
                 '利用查询语句，查找该 classname 的所有数据
                 Dim strDORLETOR_excel_RevitQdResult As String = "ins_compute_zdy_qd_result"
                 If Not isQDRule Then
-                    strDORLETOR_excel_RevitQdResult = "ins_compute_zdy_qd_result"
+                    strDORLETOR_excel_RevitQdResult = "ins_compute_zdy_result"
                 End If
                 ' pid values 1 to 6 map to fixed count-item names; any other pid shows 未知.
                 strSql = String.Format("select (case when  pid= 1 then '长度'
@@ -389,7 +389,7 @@ Public Class ZdyhzView
             '获取砼类型和砼强度的内容
 
             '添加砼强度的列标题
-            Dim strTQD As String = dr("砼强度")
+            Dim strTQD As String = dr("砼强度").ToString()
             If IsDBNull(strTQD) OrElse String.IsNullOrWhiteSpace(strTQD) Then
             Else
                 Dim tqdArray As String() = strTQD.Split(";")
@@ -435,7 +435,7 @@ Public Class ZdyhzView
                         Dim tzArray As String() = tz.Split("∑")
                         If tzArray.Length <> 0 Then
                             For Each tzInstance As String In tzArray
-                                If tzInstance.Contains(strcolumnName) Then
+                                If tzInstance.Contains("∈") AndAlso tzInstance.Substring(0, tzInstance.IndexOf("∈")) = strcolumnName Then
                                     flag = True
                                     dtrow(strcolumnName) = tzInstance.Substring(tzInstance.IndexOf("∈") + 1)
                                 End If
@@ -462,7 +462,7 @@ Public Class ZdyhzView
                 End If
 
                 '添加砼强度的列标题
-                Dim strTQD As String = dr("砼强度")
+                Dim strTQD As String = dr("砼强度").ToString()
                 If IsDBNull(strTQD) OrElse String.IsNullOrWhiteSpace(strTQD) Then
                 Else
                     Dim tqdArray As String() = strTQD.Split(";")
@@ -712,7 +712,7 @@ Public Class ZdyhzView
             Dim strGgg As String = dr("计算项目")
             Dim strTQD As String = Nothing
             ' Rows whose count item is 数量 skip the 砼强度 value.
-            If strGgg <> "数量" Then
+            If strGgg <> "数量" AndAlso Not IsDBNull(dr("砼强度")) Then
                 strTQD = dr("砼强度")
             End If
             '添加砼强度的列标题
@@ -729,10 +729,9 @@ Public Class ZdyhzView
                         If Not coltemp.Contains("砼强度等级") Then
                             dTable.Columns.Add("砼强度等级", GetType(String))
                             coltemp.Add("砼强度等级", "砼强度等级")
-
-                            If Not dicTitleAndValue.ContainsKey("砼强度等级") Then
-                                dicTitleAndValue.Add("砼强度等级", strTqdLevel)
-                            End If
+                        End If
+                        If Not dicTitleAndValue.ContainsKey("砼强度等级") Then
+                            dicTitleAndValue.Add("砼强度等级", strTqdLevel)
                         End If
                     End If
 
@@ -740,10 +739,9 @@ Public Class ZdyhzView
                         If Not coltemp.Contains("砼类型") Then
                             dTable.Columns.Add("砼类型", GetType(String))
                             coltemp.Add("砼类型", "砼类型")
-
-                            If Not dicTitleAndValue.ContainsKey("砼类型") Then
-                                dicTitleAndValue.Add("砼类型", strTqdType)
-                            End If
+                        End If
+                        If Not dicTitleAndValue.ContainsKey("砼类型") Then
+                            dicTitleAndValue.Add("砼类型", strTqdType)
                         End If
                     End If
                     ' 砼强度 is registered without a column, so the raw 砼强度 column is treated as
@@ -863,7 +861,7 @@ Public Class ZdyhzView
 
                     '添加砼强度的列标题
                     Dim strTQD As String = Nothing
-                    If strGgg <> "数量" Then
+                    If strGgg <> "数量" AndAlso Not IsDBNull(dr("砼强度")) Then
                         strTQD = dr("砼强度")
                     End If
                     '不区分【前后】添加的不同预制件
@@ -1063,7 +1061,7 @@ Public Class ZdyhzView
 
             Dim strGgg As String = dr("计算项目")
             Dim strTQD As String = Nothing
-            If strGgg <> "数量" Then
+            If strGgg <> "数量" AndAlso Not IsDBNull(dr("砼强度")) Then
                 strTQD = dr("砼强度")
             End If
             '添加砼强度的列标题
@@ -1077,10 +1075,9 @@ Public Class ZdyhzView
                         If Not coltemp.Contains("砼强度等级") Then
                             dTable.Columns.Add("砼强度等级", GetType(String))
                             coltemp.Add("砼强度等级", "砼强度等级")
-
-                            If Not dicFeature.ContainsKey("砼强度等级") Then
-                                dicFeature.Add("砼强度等级", strTqdLevel)
-                            End If
+                        End If
+                        If Not dicFeature.ContainsKey("砼强度等级") Then
+                            dicFeature.Add("砼强度等级", strTqdLevel)
                         End If
                     End If
 
@@ -1088,10 +1085,9 @@ Public Class ZdyhzView
                         If Not coltemp.Contains("砼类型") Then
                             dTable.Columns.Add("砼类型", GetType(String))
                             coltemp.Add("砼类型", "砼类型")
-
-                            If Not dicFeature.ContainsKey("砼类型") Then
-                                dicFeature.Add("砼类型", strTqdType)
-                            End If
+                        End If
+                        If Not dicFeature.ContainsKey("砼类型") Then
+                            dicFeature.Add("砼类型", strTqdType)
                         End If
                     End If
                     If Not coltemp.Contains("砼强度") Then
@@ -1105,26 +1101,26 @@ Public Class ZdyhzView
                 If Not coltemp.Contains(strGgg) Then
                     dTable.Columns.Add(strGgg, GetType(String))
                     coltemp.Add(strGgg, strGgg)
+                End If
 
-                    If dicCount.ContainsKey(iid) Then
-                        dicCountItem = dicCount(iid)
-                    Else
-                        dicCountItem = New Dictionary(Of String, String)
-                        dicCount.Add(iid, dicCountItem)
-                    End If
-                    If Not dicCountItem.ContainsKey(strGgg) Then
-                        Dim strGggContent As String = "0"
-                        If Not IsDBNull(dr("计算结果")) Then
-                            If Not String.IsNullOrWhiteSpace(dr("计算结果")) Then
-                                strGggContent = dr("计算结果")
-                                Dim dGggContent As Double = 0
-                                If Double.TryParse(strGggContent, dGggContent) Then
-                                    strGggContent = Math.Round(dGggContent, 3)
-                                End If
+                If dicCount.ContainsKey(iid) Then
+                    dicCountItem = dicCount(iid)
+                Else
+                    dicCountItem = New Dictionary(Of String, String)
+                    dicCount.Add(iid, dicCountItem)
+                End If
+                If Not dicCountItem.ContainsKey(strGgg) Then
+                    Dim strGggContent As String = "0"
+                    If Not IsDBNull(dr("计算结果")) Then
+                        If Not String.IsNullOrWhiteSpace(dr("计算结果")) Then
+                            strGggContent = dr("计算结果")
+                            Dim dGggContent As Double = 0
+                            If Double.TryParse(strGggContent, dGggContent) Then
+                                strGggContent = Math.Round(dGggContent, 3)
                             End If
                         End If
-                        dicCountItem.Add(strGgg, strGggContent)
                     End If
+                    dicCountItem.Add(strGgg, strGggContent)
                 End If
             End If
         Next
@@ -1318,7 +1314,7 @@ Public Class ZdyhzView
             End If
 
             Dim strTQD As String = Nothing
-            If ggg <> "数量" Then
+            If ggg <> "数量" AndAlso Not IsDBNull(dr("砼强度")) Then
                 strTQD = dr("砼强度")
             End If
             '添加砼强度的列标题
@@ -1417,7 +1413,7 @@ Public Class ZdyhzView
 
                 '添加砼强度的列标题
                 Dim strTQD As String = Nothing
-                If strGgg <> "数量" Then
+                If strGgg <> "数量" AndAlso Not IsDBNull(dr("砼强度")) Then
                     strTQD = dr("砼强度")
                 End If
                 '不区分【前后】添加的不同预制件
@@ -1580,7 +1576,7 @@ Public Class ZdyhzView
 
             '添加砼强度的列标题
             Dim strTQD As String = Nothing
-            If strProjectName <> "数量" Then
+            If strProjectName <> "数量" AndAlso Not IsDBNull(dr("砼强度")) Then
                 strTQD = dr("砼强度")
             End If
             If Not IsDBNull(strTQD) AndAlso Not String.IsNullOrWhiteSpace(strTQD) Then
@@ -1692,7 +1688,7 @@ Public Class ZdyhzView
 
                 '添加砼强度的内容
                 Dim strTQD As String = Nothing
-                If strGgg <> "数量" Then
+                If strGgg <> "数量" AndAlso Not IsDBNull(dr("砼强度")) Then
                     strTQD = dr("砼强度")
                 End If
                 If Not IsDBNull(strTQD) AndAlso Not String.IsNullOrWhiteSpace(strTQD) Then
@@ -2410,13 +2406,13 @@ Public Class ZdyhzView
                         If param Is Nothing OrElse param.Length = 0 Then
                             Continue For
                         End If
-                        ' A full-width comma followed by a space is turned into ", " before the
-                        ' split.
-                        param = param.Replace("， ", ", ")
+                        ' Full-width commas are turned into "," before the split, and each entry
+                        ' is trimmed.
+                        param = param.Replace("，", ",")
                         ' Each entry is one symbol character followed by a number, for example
                         ' ">300". Only >, = and < are acted on; any other leading character leaves
                         ' the cell unchanged.
-                        Dim params As String() = param.Split(",")
+                        Dim params As String() = param.Split(",").Select(Function(s) s.Trim()).ToArray()
                         If Not params Is Nothing AndAlso params.Length > 0 Then
                             For Each rowThis As DataRow In dt.Rows
                                 If Not rowThis.Item(character.characterName) Is Nothing AndAlso Not IsDBNull(rowThis.Item(character.characterName)) Then
@@ -3242,7 +3238,8 @@ Public Class ZdyhzView
 
         Dim arrCharacter As ArrayList = dicCharacter(classname)
         arrCharacter.Sort(New CharacterOrder)
-        Dim arrCountItem As ArrayList = dicCountItem(classname)
+        Dim arrCountItem As ArrayList = Nothing
+        dicCountItem.TryGetValue(classname, arrCountItem)
 
         Dim colColumnHeader As Microsoft.VisualBasic.Collection = TransformCharacterArraylistToCollection(arrCharacter)
         Dim colCountItem As Microsoft.VisualBasic.Collection = TransformCountItemArraylistToCollection(arrCountItem)
@@ -3367,7 +3364,7 @@ Public Class ZdyhzView
             '获取砼类型和砼强度的内容
 
             '添加砼强度的列标题
-            Dim strTQD As String = dr("砼强度")
+            Dim strTQD As String = dr("砼强度").ToString()
             If Not IsDBNull(strTQD) AndAlso Not String.IsNullOrWhiteSpace(strTQD) Then
                 Dim tqdArr As String() = strTQD.Split(";")
                 If tqdArr IsNot Nothing AndAlso tqdArr.Length = 3 Then
@@ -3412,7 +3409,7 @@ Public Class ZdyhzView
                         Dim tzArr As String() = strFeature.Split(",")
                         If tzArr.Length <> 0 Then
                             For Each tempTz As String In tzArr
-                                If tempTz.Equals(strcolumnName) Then
+                                If tempTz.Contains(":") AndAlso tempTz.Substring(0, tempTz.IndexOf(":")).Equals(strcolumnName) Then
                                     flag = True
                                     dtRow(strcolumnName) = tempTz.Substring(tempTz.IndexOf(":") + 1)
                                 End If
@@ -3432,7 +3429,7 @@ Public Class ZdyhzView
                         End If
                     End If
 
-                    Dim strTQD As String = dr("砼强度")
+                    Dim strTQD As String = dr("砼强度").ToString()
                     If Not IsDBNull(strTQD) AndAlso Not String.IsNullOrWhiteSpace(strTQD) Then
                         Dim tqdArr As String() = strTQD.Split(";")
                         If tqdArr IsNot Nothing AndAlso tqdArr.Length = 3 Then

@@ -158,4 +158,19 @@ Public Class ReportCommonViewTests
             ViewClass.dicGjName = Nothing
         End Try
     End Sub
+    <Test>
+    Public Sub CustomSummaryGivesEachComponentItsOwnCountValue()
+        ' 自定义汇总 (ZdyhzView) of an installation class: two pipes, each with a length of its own
+        Dim data As New DataTable()
+        For Each c In {"计算项目", "楼层归属", "砼强度", "特征", "计算式", "计算结果", "构件id", "构件类型", "专业名称"}
+            data.Columns.Add(c)
+        Next
+        data.Rows.Add("长度", "1", "", "", "3+2", "5", "101", "管道", "给排水")
+        data.Rows.Add("长度", "2", "", "", "7", "7", "102", "管道", "给排水")
+        Dim headers As New Collection(), counts As New Collection()
+        headers.Add("楼层归属", "楼层归属") : headers.Add("长度", "长度") : counts.Add("长度", "长度")
+        Dim table = New ZdyhzView().GetZdyhzDatatable3(New Dictionary(Of String, ArrayList), headers, counts, "管道", False,
+                                                       CalculationMode.AZ, data, "给排水")
+        Assert.That(table.Rows.Cast(Of DataRow).Select(Function(r) r("楼层归属") & " " & r("长度")), [Is].EqualTo({"1 5", "2 7"}))
+    End Sub
 End Class
