@@ -27,7 +27,7 @@ Namespace AzData
             Dim version3D As Double = 0
             ' A missing or non-numeric Version3D attribute leaves version3D at 0.
             Double.TryParse(xmlEleRoot.GetAttribute("Version3D"), version3D)
-            If version3D = 0 AndAlso Math.Round(version3D, 1) > 1 Then
+            If version3D = 0 OrElse Math.Round(version3D, 1) > 1 Then
                 Return False
             End If
 
