@@ -262,9 +262,11 @@ Partial Public Class ProjectDocument3D
 		Dim handComputation_Single As HandComputation_Single
 		For Each handCalcuSingle As HandComputation_Single In list
 			nodeHandCalculaModel = _nodeHandCalcuList.FirstOrDefault(Function(x) x.CptName = handCalcuSingle.CptName AndAlso x.FloorNumber = handCalcuSingle.FloorNumber AndAlso x.Speciality = handCalcuSingle.Speciality AndAlso x.TypeName = handCalcuSingle.TypeName)
-			' The group is created before the IsDele check, so a delete for an Id the list does
-			' not hold still leaves an empty group behind.
+			' A delete that matches no group is skipped, so no empty group is created for it.
 			If nodeHandCalculaModel Is Nothing Then
+				If handCalcuSingle.IsDele Then
+					Continue For
+				End If
 				nodeHandCalculaModel = New NodeHandCalculaModel()
 				_nodeHandCalcuList.Add(nodeHandCalculaModel)
 			End If
