@@ -257,10 +257,10 @@ Partial Public Class ProjectDocument3D
             End If
 
             ' Duplicate key: QdCode, a space, then FloorFrom, Fid, PropertyHashId and CalcuItem
-            ' joined with no separators. For example, QdCode "030801001", FloorFrom 2, Fid 15
-            ' gives "030801001 215" followed by the hash and item. Only the first row with a given
+            ' separated by "|". For example, QdCode "030801001", FloorFrom 2, Fid 15
+            ' gives "030801001 2|15|" followed by the hash, "|" and item. Only the first row with a given
             ' key is kept.
-            optString = $"{excelmodel.QdCode} {excelmodel.FloorFrom}{excelmodel.Fid}{excelmodel.PropertyHashId}{excelmodel.CalcuItem}"
+            optString = $"{excelmodel.QdCode} {excelmodel.FloorFrom}|{excelmodel.Fid}|{excelmodel.PropertyHashId}|{excelmodel.CalcuItem}"
 
 
             ' Collection keys are compared case-insensitively. A skipped row is dropped before
@@ -287,12 +287,12 @@ Partial Public Class ProjectDocument3D
                     deindexkey = CStr(1)
                 End If
             Else
-                ' A sub-item reads the first entry recorded under its parent_id and uses that
-                ' entry's QdOrder with DeOrder + 1. A first entry of (1, 0) gives "1.1". A
+                ' A sub-item reads the last entry recorded under its parent_id and uses that
+                ' entry's QdOrder with DeOrder + 1. A last entry of (1, 0) gives "1.1". A
                 ' parent_id with no entry yet starts a new group at "1.1".
                 If (dicHands.ContainsKey(qd_parentId)) Then
                     Dim lst = dicHands(qd_parentId)
-                    Dim index = lst.FirstOrDefault()
+                    Dim index = lst.LastOrDefault()
                     lst.Add(New QDDEOrdeInfo(index.QdOrder, index.DeOrder + 1, CStr(excelmodel.Fid)))
                     deindexkey = $"{index.QdOrder}.{index.DeOrder + 1}"
                 Else

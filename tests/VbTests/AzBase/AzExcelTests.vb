@@ -75,6 +75,27 @@ Public Class AzExcelTests
     End Sub
 
     <Test>
+    Public Sub QuotaItemsUnderOneBillAreNumberedOneAfterAnother()
+        AzProjects.UseShippedFiles()
+        Dim doc = AzProjects.OpenModel(<Model version="2019"><Level id="2" name="F1" elevation="0"/></Model>, "Order")
+        CommInit.InitProperty(doc)
+        Assert.That(CommInit.ProjectDocment3DManager, [Is].Not.Null)
+        ' a bill item with one result, and two quota items under it (parent_id 1), each with a result
+        AzProjects.Execute(doc.PathName.Replace("\", "/").Replace(".rvt", ".sdf"),
+            "insert into pub_cpt_item_detail_auto (id, PID, parent_id, qd_no, qd_name, qd_dw, property, calcrule) values (1, 7, '0', '031001001', '镀锌钢管', 'm', '清单', '长度')",
+            "insert into pub_cpt_item_detail_auto (id, PID, parent_id, qd_no, qd_name, qd_dw, property, calcrule) values (2, 7, '1', '10-1-1', '管道安装', 'm', '定额', '长度')",
+            "insert into pub_cpt_item_detail_auto (id, PID, parent_id, qd_no, qd_name, qd_dw, property, calcrule) values (3, 7, '1', '10-1-2', '管道刷油', 'm', '定额', '长度')",
+            "insert into ins_compute_result_auto (id, pid, floorfrom, floorto, cptclass, fid, name, position, formula, result, TQD) values (1, 1, 1, 1, '给排水|管道', 101, 'DN50', 'F1', '3+2', '5', '11')",
+            "insert into ins_compute_result_auto (id, pid, floorfrom, floorto, cptclass, fid, name, position, formula, result, TQD) values (2, 2, 1, 1, '给排水|管道', 101, 'DN50', 'F1', '3+2', '5', '11')",
+            "insert into ins_compute_result_auto (id, pid, floorfrom, floorto, cptclass, fid, name, position, formula, result, TQD) values (3, 3, 1, 1, '给排水|管道', 101, 'DN50', 'F1', '3+2', '5', '11')")
+        Dim file As String = Path.Combine(Path.GetTempPath(), "az-order-" & Guid.NewGuid().ToString("N") & ".xlsx")
+        Assert.That(CommInit.ProjectDocment3DManager.ExcelOut(file, ExcelOutType.dalletix), [Is].True)
+        Dim sheetName As String = Nothing
+        Assert.That(ReadBack(file, sheetName).Select(Function(r) r("计算结果序号")), [Is].EqualTo({"1", "1.1", "1.2"}))
+        CommInit.ProjecDBDispose(doc)
+    End Sub
+
+    <Test>
     Public Sub WithNoPathTheWorkbookGoesBesideTheProjectDatabase()
         Dim doc = OpenProject("Beside")
         Dim expected As String = doc.PathName.Replace("\", "/").Replace(".rvt", ".xlsx")
