@@ -288,7 +288,7 @@ Public Class AzXmlConfig3D
         If specialty IsNot Nothing Then
             ' The result is empty when the speciality is not found, but Nothing when the
             ' speciality exists and has no component of that name, since ?. yields Nothing.
-            ruleId = specialty.ClassificationItemList.FirstOrDefault(Function(x) x.Name = cptName)?.RuleId
+            ruleId = specialty.ClassificationItemList?.FirstOrDefault(Function(x) x.Name = cptName)?.RuleId
         End If
         Return ruleId
     End Function
@@ -593,7 +593,7 @@ Public Class AzXmlConfig3D
     Public Function GetCPTTypeListBySpecialityName(specName As String) As List(Of String)
         Dim retList As List(Of String) = New List(Of String)()
         Dim spe As SpecialtyItem = SpecialtysByCptTypeList.FirstOrDefault(Function(x) x.Name = specName)
-        If spe IsNot Nothing Then
+        If spe IsNot Nothing AndAlso spe.ClassificationItemList IsNot Nothing Then
             ' The result is an empty list when the speciality is unknown.
             retList = spe.ClassificationItemList.Select(Function(x) x.Name).ToList()
         End If
@@ -616,7 +616,7 @@ Public Class AzXmlConfig3D
         If project IsNot Nothing Then
             Dim specList As List(Of String) = project.SpecialityList.Select(Function(x) x.Name).ToList()
             Dim specialtlist As List(Of String) = Nothing
-            For Each spe As SpecialtyItem In SpecialtysByCptTypeList.Where(Function(x) specList.Contains(x.Name))
+            For Each spe As SpecialtyItem In SpecialtysByCptTypeList.Where(Function(x) specList.Contains(x.Name) AndAlso x.ClassificationItemList IsNot Nothing)
                 retList.AddRange(spe.ClassificationItemList.Select(Function(x) x.Name))
             Next
         End If
@@ -637,14 +637,14 @@ Public Class AzXmlConfig3D
         If project IsNot Nothing Then
             Dim specExcludeList As List(Of String) = project.SpecialityList.Select(Function(x) x.Name).ToList()
             Dim excludeNameList As List(Of String) = New List(Of String)()
-            For Each spe As SpecialtyItem In SpecialtysByCptTypeList.Where(Function(x) specExcludeList.Contains(x.Name))
+            For Each spe As SpecialtyItem In SpecialtysByCptTypeList.Where(Function(x) specExcludeList.Contains(x.Name) AndAlso x.ClassificationItemList IsNot Nothing)
                 excludeNameList.AddRange(spe.ClassificationItemList.Select(Function(x) x.Name))
             Next
             Dim tempList As List(Of String) = Nothing
             For Each cptName As String In specExcludeList
                 tempList = Me.CptTypeModel.ParamTypeList.Where(Function(x) x.IsType = "1" AndAlso Not excludeNameList.Contains(x.Name)).Select(Function(x) x.Name).ToList()
                 If tempList.Count > 0 Then
-                    retList.AddRange(tempList)
+                    retList = tempList
                 End If
             Next
         End If
@@ -685,7 +685,13 @@ Public Class AzXmlConfig3D
             Else
                 ' Keeps the text after the first "|", so "A|B" gives the component name "B".
                 ruleId = ruleId.Substring(ruleId.IndexOfAny("|") + 1)
-                Dim ct = m.ParamTypeList.FirstOrDefault(Function(x) x.Name = ruleId)
+                Dim ct = If(m.ParamTypeList Is Nothing, Nothing, m.ParamTypeList.FirstOrDefault(Function(x) x.Name = ruleId))
+                If ct Is Nothing Then
+                    Continue For
+                End If
+                If ct.ParamPropertyList Is Nothing Then
+                    ct.ParamPropertyList = New List(Of Base.ParamProperty)()
+                End If
                 For Each Sub_ParamPropertyNode As Xml.XmlElement In cptNode.ChildNodes
 
                     ' Only child elements with a non-empty ParameterName are merged. Other
