@@ -268,6 +268,8 @@ Public Class ParamProperty
         ' compared against the name the parameter was created with.
         If String.IsNullOrEmpty(newOldName) Then
             _oldName = newName
+        Else
+            _oldName = newOldName
         End If
     End Sub
     ''' <summary>
