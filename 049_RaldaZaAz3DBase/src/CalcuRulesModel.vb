@@ -82,7 +82,7 @@ Public Class CalcuRulesModel
 
     Public Function CopyModel() As CalcuRulesModel
         Dim model = New CalcuRulesModel
-        model.SpecialtyData = Me.SpecialtyData
+        model.SpecialtyData = New SpecialtyItem
         model.SpecialtyData.Name = Me.SpecialtyData.Name
         model.SpecialtyData.OrderId = Me.SpecialtyData.OrderId
         model.CptName = Me.CptName
@@ -148,9 +148,11 @@ Public Class CalcuRulesModel
         ' Clearing a value that was set counts as a change.
         If String.IsNullOrEmpty(Me.ChangeValue) Then
             Return True
+        ElseIf String.IsNullOrEmpty(Me.OriginalValue) Then
+            ' Setting a value where none was set counts as a change.
+            Return True
         Else
-            ' OriginalValue must be non-empty here; otherwise the parse returns Nothing and
-            ' OrderBy throws.
+            ' OriginalValue is non-empty here, so neither parse returns Nothing.
             Dim oldList = ToIncreaseAndDecreaseStringList(Me.OriginalValue).OrderBy(Function(x) x).ToList
             Dim newList = ToIncreaseAndDecreaseStringList(Me.ChangeValue).OrderBy(Function(x) x).ToList
             If oldList.Count <> newList.Count Then
