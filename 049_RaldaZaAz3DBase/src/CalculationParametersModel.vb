@@ -120,7 +120,7 @@ Public Class CalculationParametersModel
 
     Public Function CopyModel() As CalculationParametersModel
         Dim model = New CalculationParametersModel
-        model.SpecialtyData = Me.SpecialtyData
+        model.SpecialtyData = New SpecialtyItem
         model.SpecialtyData.Name = Me.SpecialtyData.Name
         model.SpecialtyData.OrderId = Me.SpecialtyData.OrderId
         model.CptName = Me.CptName
@@ -132,10 +132,10 @@ Public Class CalculationParametersModel
         model.OriginalValue = Me.OriginalValue
         model.RulesAttributeName = Me.RulesAttributeName
         model.RulesAttributeValue = Me.RulesAttributeValue
-        ' Must come before ChangeValue, whose setter reads it to choose the pattern.
+        ' The ChangeValue setter reads it to choose the pattern.
         model.RulesClassificationName = Me.RulesClassificationName
-        ' Goes through validation, so copying a model whose ChangeValue was never set throws.
-        model.ChangeValue = Me.ChangeValue
+        ' Copies the stored value directly, so a model whose ChangeValue was never set copies as Nothing.
+        model._changeValue = Me._changeValue
         model.IncreaseAndDecreaseValue = Me.IncreaseAndDecreaseValue
         Return model
     End Function
