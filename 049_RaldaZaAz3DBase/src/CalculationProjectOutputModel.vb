@@ -101,9 +101,11 @@ Public Class CalculationProjectOutputModel
     ''' </summary>
     Public Function CopyModel() As CalculationProjectOutputModel
         Dim m As New CalculationProjectOutputModel(ProjectCode)
-        m.SpecialtyData = SpecialtyData
-        m.SpecialtyData.Name = SpecialtyData.Name
-        m.SpecialtyData.OrderId = SpecialtyData.OrderId
+        If SpecialtyData IsNot Nothing Then
+            m.SpecialtyData = New SpecialtyItem
+            m.SpecialtyData.Name = SpecialtyData.Name
+            m.SpecialtyData.OrderId = SpecialtyData.OrderId
+        End If
         m.CptName = CptName
         m.CalcuItem = CalcuItem
         m.ProjectName = ProjectName
