@@ -106,10 +106,12 @@ Namespace Common
         Public Shared Function IsFileType(ByVal path As String, ByVal fileType As String) As Boolean
             Dim buff As Boolean = False
             If Not String.IsNullOrEmpty(path) Then
-                ' The type is taken from the first dot, including the dot, and compared
-                ' case-sensitively. "a.b.txt" gives ".b.txt". A path with no dot makes Substring
-                ' throw.
-                Dim fType As String = path.Substring(path.IndexOf("."), path.Length - path.IndexOf("."))
+                ' The type is taken from the first dot of the name after the last "\", including
+                ' the dot, and compared case-sensitively. "a.b.txt" gives ".b.txt". A path with no
+                ' dot makes Substring throw.
+                Dim dot As Integer = path.IndexOf(".", path.LastIndexOf("\") + 1)
+                If dot < 0 Then dot = path.IndexOf(".")
+                Dim fType As String = path.Substring(dot)
                 If fType = fileType Then
                     buff = True
                 End If
