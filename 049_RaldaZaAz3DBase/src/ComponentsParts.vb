@@ -112,8 +112,7 @@ Public Class ComponentsParts
 
     ''' <summary>
     ''' Copies the formula and region only when graphic id, property id and system id all match.
-    ''' It writes _formula directly, so the setter's evaluation does not run and Quantity keeps
-    ''' its current value.
+    ''' It writes _formula and _quantity directly, so the setter's evaluation does not run.
     ''' </summary>
     Public Sub Update(otherQuantity As ComponentsParts)
         ' This class does not override Equals, so this only skips updating an instance from
@@ -122,6 +121,7 @@ Public Class ComponentsParts
         If Me._propertyId <> otherQuantity._propertyId OrElse Me._systemId <> otherQuantity._systemId Then Return
         If Me.GraphicId <> otherQuantity.GraphicId Then Return
         Me._formula = otherQuantity._formula
+        Me._quantity = otherQuantity._quantity
         _regionId = otherQuantity.RegionId
     End Sub
 
@@ -144,6 +144,7 @@ Public Class ComponentsParts
             ' "2*3+1" gives 7.
             calcValue = CDbl(dt.Compute(str, ""))
             result = True
+        Catch
         Finally
         End Try
         Return result
