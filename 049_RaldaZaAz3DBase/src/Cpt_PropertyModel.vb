@@ -15,9 +15,9 @@ Public Class Cpt_PropertyModel
     Public ReadOnly Property PropertyHashId As Integer Implements IPropertyModel.PropertyHashId
         Get
 
-            ' Formatting the dictionary inserts its type name, not its entries. The hash
-            ' therefore varies only with CptTypeHasdId and cptTypeId.
-            Return String.Format("{0}{1}{2}", CptTypeHasdId, CptInstancePropertyDic, cptTypeId).GetHashCode()
+            ' The dictionary contributes a hash of its entries, so the hash varies with
+            ' CptTypeHasdId, the instance parameter values and cptTypeId.
+            Return String.Format("{0}{1}{2}", CptTypeHasdId, If(CptInstancePropertyDic Is Nothing, Nothing, GetDicToStringHasdCode(CptInstancePropertyDic)), cptTypeId).GetHashCode()
         End Get
     End Property
     ''' <summary>
