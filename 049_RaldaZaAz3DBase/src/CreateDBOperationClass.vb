@@ -27,9 +27,9 @@ Public Class CreateDBOperationClass
         ' Temp file and database size are both capped at 1024 MB. pwd is inserted as is, so a ';'
         ' in it would split the connection string. CreateDatabase throws if the file already
         ' exists.
-        Dim engine As New SqlCeEngine(String.Format("Data Source={0};password={1};Temp File Max Size = 1024;Max Database Size=1024; ", path, pwd))
-        engine.CreateDatabase()
-        engine.Dispose()
+        Using engine As New SqlCeEngine(String.Format("Data Source={0};password={1};Temp File Max Size = 1024;Max Database Size=1024; ", path, pwd))
+            engine.CreateDatabase()
+        End Using
         ' The result reflects opening the new file through mDb.
         Return DBLogin(path, pwd)
     End Function
