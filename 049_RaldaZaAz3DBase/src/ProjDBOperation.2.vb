@@ -107,8 +107,8 @@ Partial Public Class ProjDBOperation
                         "insert into [Proj_AllCalc_Bill_Result]([Id], [Floorfrom], [Floorto], [SpecialtyName], [CptClass], [Fid], [ProjectName], [CalcuItem], [CptName], [Position], [Formula], [Result], [PropertyHashId], [OrderId], [IsHandAdd], [Remark],[UniqueId],[RevitDocName],[IsRevitLineDoc],IndividualName)
                                         values({0},{1},{2},'{3}','{4}',{5},'{6}','{7}','{8}','{9}','{10}','{11}',{12},{13},'{14}','{15}','{16}','{17}','{18}','{19}')",
                         d.Id, d.FloorFrom, d.FloorTo, EscapeSqlText(d.SpecialtyName), EscapeSqlText(d.CptClass), d.Fid, EscapeSqlText(d.ProjectName), EscapeSqlText(d.CalcuItem),
-                        d.CptName.Replace("'", "''"),
-                        EscapeSqlText(d.Position), d.Formula.Replace("'", "''"), d.Result, d.PropertyHashId, d.OrderId, d.IsHandAdd,
+                        EscapeSqlText(d.CptName),
+                        EscapeSqlText(d.Position), EscapeSqlText(d.Formula), d.Result, d.PropertyHashId, d.OrderId, d.IsHandAdd,
                         EscapeSqlText(d.Remark), EscapeSqlText(d.UniqueId), EscapeSqlText(d.RevitDocName), d.IsRevitLineDoc, EscapeSqlText(d.IndividualName))
             sqlList.Add(strSql)
         Next
@@ -129,8 +129,8 @@ Partial Public Class ProjDBOperation
                         "insert into [Proj_AllCalc_Quota_Result]([Id], [Floorfrom], [Floorto], [SpecialtyName], [CptClass], [Fid], [ProjectName], [CalcuItem], [CptName], [Position], [Formula], [Result], [PropertyHashId], [OrderId], [IsHandAdd], [Remark],[UniqueId],[RevitDocName],[IsRevitLineDoc],IndividualName)
                                         values({0},{1},{2},'{3}','{4}',{5},'{6}','{7}','{8}','{9}','{10}','{11}',{12},{13},'{14}','{15}','{16}','{17}','{18}','{19}')",
                         d.Id, d.FloorFrom, d.FloorTo, EscapeSqlText(d.SpecialtyName), EscapeSqlText(d.CptClass), d.Fid, EscapeSqlText(d.ProjectName), EscapeSqlText(d.CalcuItem),
-                        d.CptName.Replace("'", "''"),
-                        EscapeSqlText(d.Position), d.Formula.Replace("'", "''"), d.Result, d.PropertyHashId, d.OrderId, d.IsHandAdd,
+                        EscapeSqlText(d.CptName),
+                        EscapeSqlText(d.Position), EscapeSqlText(d.Formula), d.Result, d.PropertyHashId, d.OrderId, d.IsHandAdd,
                         EscapeSqlText(d.Remark), EscapeSqlText(d.UniqueId), EscapeSqlText(d.RevitDocName), d.IsRevitLineDoc, EscapeSqlText(d.IndividualName))
             sqlList.Add(strSql)
         Next
@@ -145,6 +145,7 @@ Partial Public Class ProjDBOperation
     Public Function AddProj_AllCalc_ResultList(ByVal list As List(Of Proj_AllCalc_Result)) As Boolean
         Dim tableName = String.Empty
         Dim sqlList = New List(Of String)
+        Dim nextIds = New Dictionary(Of String, Integer)
         For Each d In list
             ' Each row picks its own table from its IsQd flag, so a single list can mix bill and
             ' quota results. All of them are still written in one transaction.
@@ -154,19 +155,23 @@ Partial Public Class ProjDBOperation
                 tableName = "Proj_AllCalc_Quota_Result"
             End If
             ' The id is fetched here, but the batch's inserts all run together only at the end. A
-            ' row added earlier in this same list is therefore not yet in the table when a later
-            ' row's id is taken.
+            ' row added earlier in this same list is therefore not yet in the table, so later rows
+            ' continue counting from the first id taken for their table.
             If d.Id = 0 Then
-                Dim id As Integer = GetTableNextID(tableName)
+                Dim id As Integer
+                If Not nextIds.TryGetValue(tableName, id) Then
+                    id = GetTableNextID(tableName)
+                End If
                 d.Id = id
+                nextIds(tableName) = id + 1
             End If
             Dim strSql As String =
                     String.Format(
                         "insert into [{0}]([Id], [Floorfrom], [Floorto], [SpecialtyName], [CptClass], [Fid], [ProjectName], [CalcuItem], [CptName], [Position], [Formula], [Result], [PropertyHashId], [OrderId], [IsHandAdd], [Remark],[UniqueId],[RevitDocName],[IsRevitLineDoc])
                                         values({1},{2},{3},'{4}','{5}',{6},'{7}','{8}','{9}','{10}','{11}','{12}',{13},{14},'{15}','{16}','{17}','{18}','{19}')",
                         tableName, d.Id, d.FloorFrom, d.FloorTo, EscapeSqlText(d.SpecialtyName), EscapeSqlText(d.CptClass), d.Fid, EscapeSqlText(d.ProjectName),
-                        EscapeSqlText(d.CalcuItem), d.CptName.Replace("'", "''"),
-                        EscapeSqlText(d.Position), d.Formula.Replace("'", "''"), d.Result, d.PropertyHashId, d.OrderId, d.IsHandAdd,
+                        EscapeSqlText(d.CalcuItem), EscapeSqlText(d.CptName),
+                        EscapeSqlText(d.Position), EscapeSqlText(d.Formula), d.Result, d.PropertyHashId, d.OrderId, d.IsHandAdd,
                         EscapeSqlText(d.Remark), EscapeSqlText(d.UniqueId), EscapeSqlText(d.RevitDocName), d.IsRevitLineDoc)
             sqlList.Add(strSql)
         Next
