@@ -338,20 +338,20 @@ Partial Public Class ProjDBOperation
 		'导入清单项目信息
 		Dim qdxmData As DataTable = qdDb.ExecuteQuerySQL("select * from QD_XM")
 		If SqlCEClass.TransactionSql(Me.ProjDB, SqlXM(qdxmData, bIsClearData)) = False Then
-			sFailTables += "QD_XM"
+			sFailTables += If(String.IsNullOrEmpty(sFailTables), "", ",") & "QD_XM"
 		End If
 
 		'导入清单项目特征信息
 		Dim xmtzData As DataTable = qdDb.ExecuteQuerySQL("select [XMBH],[XH],[XMTZ],[DICT_ID],a.[TZNR] from QD_XMTZ a, [QD_XM] b where a.ID=b.ID")
 		If SqlCEClass.TransactionSql(Me.ProjDB, SqlXMTZQD(xmtzData, bIsClearData)) = False Then
-			sFailTables += "QD_XMTZ"
+			sFailTables += If(String.IsNullOrEmpty(sFailTables), "", ",") & "QD_XMTZ"
 		End If
 
 		'导入计算的标准说明数据 ---团标才有
 		If qdDb.IsTableName("Proj_Calc_QD_CalcDescription") Then
 			Dim calcDescriptionData As DataTable = qdDb.ExecuteQuerySQL("select * from Proj_Calc_QD_CalcDescription")
 			If SqlCEClass.TransactionSql(Me.ProjDB, SqlCalc_QD_CalcDescription(calcDescriptionData, bIsClearData)) = False Then
-				sFailTables += "Proj_Calc_QD_CalcDescription"
+				sFailTables += If(String.IsNullOrEmpty(sFailTables), "", ",") & "Proj_Calc_QD_CalcDescription"
 			End If
 		End If
 
@@ -359,7 +359,7 @@ Partial Public Class ProjDBOperation
 		If qdDb.IsTableName("Proj_Calc_QD_CalcMode") Then
 			Dim Proj_Calc_QD_CalcModeData As DataTable = qdDb.ExecuteQuerySQL("select * from Proj_Calc_QD_CalcMode")
 			If SqlCEClass.TransactionSql(Me.ProjDB, SqlProj_Calc_QD_CalcMode(Proj_Calc_QD_CalcModeData, bIsClearData)) = False Then
-				sFailTables += "Proj_Calc_QD_CalcMode"
+				sFailTables += If(String.IsNullOrEmpty(sFailTables), "", ",") & "Proj_Calc_QD_CalcMode"
 			End If
 		End If
 
