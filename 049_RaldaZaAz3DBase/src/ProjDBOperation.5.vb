@@ -173,7 +173,9 @@ Partial Public Class ProjDBOperation
         ' All 123 inserts are handed over as one list to a single TransactionSql call on
         ' ProjDB.
         If SqlCEClass.TransactionSql(ProjDB, sqls) = False Then
+            Return False
         End If
+        Return True
     End Function
 
     ''' <summary>
