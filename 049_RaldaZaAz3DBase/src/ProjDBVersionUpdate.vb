@@ -260,8 +260,8 @@ Public Class ProjDBVersionUpdate
         cmdList.Add("insert ins_userdefine_report_countitem values('147','给排水','管道','套管','7','1');")
         cmdList.Add("insert ins_userdefine_report_countitem values('148','给排水','管道','防水套管','8','1');")
         cmdList.Add("insert ins_userdefine_report_countitem values('149','给排水','管道','挖沟槽土石方','9','1');")
-        cmdList.Add("insert ins_userdefine_report_countitem values('149','给排水','管道','回填土石方','10','1');")
-        cmdList.Add("insert ins_userdefine_report_countitem values('149','给排水','管道','余方弃置','11','1');")
+        cmdList.Add("insert ins_userdefine_report_countitem values('150','给排水','管道','回填土石方','10','1');")
+        cmdList.Add("insert ins_userdefine_report_countitem values('151','给排水','管道','余方弃置','11','1');")
 
         If SqlCEClass.TransactionSql(mDb, cmdList) Then
             Return True
@@ -626,6 +626,9 @@ VALUES('{1}','{2}','{3}','{4}','{5}','{6}','{7}','{8}','{9}','{10}','{11}','{12}
     ''' main database.
     ''' </summary>
     Private Function UpdateTable_2111() As Boolean
+        If mMainDB Is Nothing Then
+            Return False
+        End If
         Dim cmdList As New List(Of String)
         If Not IsTableName("Az_CalculationProjectOutput_Bill") Then
             cmdList.Add(SQLCreateCalculProjectOutputTable("Az_CalculationProjectOutput_Bill"))
@@ -684,6 +687,9 @@ VALUES('{1}','{2}','{3}','{4}','{5}','{6}','{7}','{8}','{9}','{10}','{11}','{12}
     End Function
 
     Private Function UpdateTable_2120() As Boolean
+        If mMainDB Is Nothing Then
+            Return False
+        End If
         Dim cmdList As New List(Of String)
         If Not IsTableName("ins_userdefine_report_character") Then
             cmdList.Add(SQLCreateReport_character("ins_userdefine_report_character"))
