@@ -71,12 +71,14 @@ Partial Public Class SQLiteDB : Implements ISqlDB, IDisposable
         If dbCommand.Transaction Is Nothing Then Return
         If _readOnly Then Throw New Exception("当前数据库以只读方式连接，无法执行事务提交！")
         dbCommand.Transaction.Commit()
+        dbCommand.Transaction = Nothing
     End Sub
 
     Public Sub RollbackTransaction() Implements ISqlDB.RollbackTransaction
         If dbCommand.Transaction Is Nothing Then Return
         If _readOnly Then Throw New Exception("当前数据库以只读方式连接，无法执行事务回滚！")
         dbCommand.Transaction.Rollback()
+        dbCommand.Transaction = Nothing
     End Sub
 
     Public Function ExecuteQueryCount(sqlQuery As String, ParamArray parameters() As Object) As Integer
@@ -150,7 +152,7 @@ Partial Public Class SQLiteDB : Implements ISqlDB, IDisposable
             Return i
         Catch ex As Exception
             Me.RollbackTransaction()
-            Return 0
+            Throw
         Finally
             dbCommand.Parameters.Clear()
         End Try
@@ -185,10 +187,15 @@ Partial Public Class SQLiteDB : Implements ISqlDB, IDisposable
         ' All steps share one transaction; every statement inside passes commit False, so
         ' nothing is committed before CommitTransaction.
         Me.BeginTransaction()
-        MergeCondition(otherDB, True)
-        MergeCondition(otherDB, False)
-        MergeQuotaItemNameFormat(otherDB)
-        Me.CommitTransaction()
+        Try
+            MergeCondition(otherDB, True)
+            MergeCondition(otherDB, False)
+            MergeQuotaItemNameFormat(otherDB)
+            Me.CommitTransaction()
+        Catch
+            Me.RollbackTransaction()
+            Throw
+        End Try
     End Sub
 
 
@@ -252,7 +259,7 @@ Partial Public Class SQLiteDB : Implements ISqlDB, IDisposable
             Dim tblName As String = row("name").ToString
             Dim sql2 As String = $"Update {tblName} Set ReplaceFormat=?,RgxID=? Where BH=?"
             Dim tblOther As DataTable =
-                    Me.ExecuteQuerySQL(
+                    otherDB.ExecuteQuerySQL(
                         $"Select BH,ReplaceFormat,RgxID From {tblName} Where ReplaceFormat Not Null Or RgxID Not Null")
             For Each rowOther As DataRow In tblOther.Rows
                 Me.ExecuteNonQuerySQL(sql2, False, rowOther("ReplaceFormat"), rowOther("RgxID"), rowOther("BH"))
