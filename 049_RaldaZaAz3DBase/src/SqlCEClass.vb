@@ -31,9 +31,10 @@ Public Class SqlCEClass
         Dim rst As Boolean = True
         Try
             For Each sqlStr As String In sqlList
-                Dim appCommand = New System.Data.SqlServerCe.SqlCeCommand(sqlStr, mDb.Connection)
-                appCommand.CommandText = sqlStr
-                appCommand.ExecuteNonQuery()
+                Using appCommand = New System.Data.SqlServerCe.SqlCeCommand(sqlStr, mDb.Connection)
+                    appCommand.CommandText = sqlStr
+                    appCommand.ExecuteNonQuery()
+                End Using
             Next
             mDb.CommitTransaction()
             ResultMsg = "执行成功"
@@ -54,9 +55,10 @@ Public Class SqlCEClass
         Dim rst As Boolean = True
         Try
             For Each sqlStr As String In sqlList
-                Dim appCommand = New System.Data.SqlServerCe.SqlCeCommand(sqlStr, db.Connection)
-                appCommand.CommandText = sqlStr
-                appCommand.ExecuteNonQuery()
+                Using appCommand = New System.Data.SqlServerCe.SqlCeCommand(sqlStr, db.Connection)
+                    appCommand.CommandText = sqlStr
+                    appCommand.ExecuteNonQuery()
+                End Using
             Next
             db.CommitTransaction()
             sqlList.Clear()
@@ -81,11 +83,12 @@ Public Class SqlCEClass
         Dim rst As Boolean = True
         Try
             For Each model As SqlParamModel In sqlParamList
-                Dim appCommand = New System.Data.SqlServerCe.SqlCeCommand(model.SqlStr, mDb.Connection)
-                For Each keyValue As SqlKeyValueModel In model.SqlParamList
-                    appCommand.Parameters.Add(New System.Data.SqlServerCe.SqlCeParameter(keyValue.ParamKey, keyValue.ParamValue))
-                Next
-                appCommand.ExecuteNonQuery()
+                Using appCommand = New System.Data.SqlServerCe.SqlCeCommand(model.SqlStr, mDb.Connection)
+                    For Each keyValue As SqlKeyValueModel In model.SqlParamList
+                        appCommand.Parameters.Add(New System.Data.SqlServerCe.SqlCeParameter(keyValue.ParamKey, keyValue.ParamValue))
+                    Next
+                    appCommand.ExecuteNonQuery()
+                End Using
             Next
             mDb.CommitTransaction()
             ResultMsg = "执行成功"
@@ -113,12 +116,13 @@ Public Class SqlCEClass
         Dim rst As Boolean = True
         Try
             For Each model As SqlParamModel In sqlParamList
-                Dim appCommand = New System.Data.SqlServerCe.SqlCeCommand(model.SqlStr, db.Connection)
-                appCommand.CommandText = model.SqlStr
-                For Each keyValue As SqlKeyValueModel In model.SqlParamList
-                    appCommand.Parameters.Add(New System.Data.SqlServerCe.SqlCeParameter(keyValue.ParamKey, keyValue.ParamValue))
-                Next
-                appCommand.ExecuteNonQuery()
+                Using appCommand = New System.Data.SqlServerCe.SqlCeCommand(model.SqlStr, db.Connection)
+                    appCommand.CommandText = model.SqlStr
+                    For Each keyValue As SqlKeyValueModel In model.SqlParamList
+                        appCommand.Parameters.Add(New System.Data.SqlServerCe.SqlCeParameter(keyValue.ParamKey, keyValue.ParamValue))
+                    Next
+                    appCommand.ExecuteNonQuery()
+                End Using
             Next
             db.CommitTransaction()
             ResultMsg = "执行成功"
@@ -135,14 +139,15 @@ Public Class SqlCEClass
         ' GetResultMsg. Dictionary keys must match the parameter names in sqlTxt.
         mDb.BeginTransaction()
         Try
-            Dim appCommand As New System.Data.SqlServerCe.SqlCeCommand(sqlTxt, mDb.Connection)
+            Using appCommand As New System.Data.SqlServerCe.SqlCeCommand(sqlTxt, mDb.Connection)
 
-            appCommand.CommandText = sqlTxt
-            For Each keyValue As KeyValuePair(Of String, Object) In sqlParamList
-                appCommand.Parameters.Add(New System.Data.SqlServerCe.SqlCeParameter(keyValue.Key, keyValue.Value))
-            Next
+                appCommand.CommandText = sqlTxt
+                For Each keyValue As KeyValuePair(Of String, Object) In sqlParamList
+                    appCommand.Parameters.Add(New System.Data.SqlServerCe.SqlCeParameter(keyValue.Key, keyValue.Value))
+                Next
 
-            appCommand.ExecuteNonQuery()
+                appCommand.ExecuteNonQuery()
+            End Using
             mDb.CommitTransaction()
             ResultMsg = "执行成功"
         Catch ex As Exception
