@@ -113,7 +113,7 @@ Public Class CxLine
 				Dim varXYZIntersect As CxXYZ '
 				For Each k In listintersectY
 					varXYZIntersect = k
-					If (varArc2.IsOnCurve(varXYZIntersect, boundThis)) Then
+					If (varArc2.IsOnCurve(varXYZIntersect, boundOther)) Then
 						vartSeg.Add(varXYZIntersect) '
 					End If
 				Next

@@ -53,6 +53,17 @@ Namespace CXSolidTests
         End Sub
 
         <Test>
+        Public Sub ALineThroughAnArcsPlaneMeetsItsWholeCircleWhenTheArcIsUnbound()
+            Dim arc As New CxArc(500, 0, 180, New CxPlane(P(0, 0), CxXYZ.BasisZ))
+            ' The upright line passes the circle at (0, -500), in the half that the arc leaves out.
+            Dim upright As New CxLine(P(0, -500, -100), P(0, -500, 100))
+            Assert.That(upright.Intersect(arc), [Is].Empty)
+            Dim pts = upright.Intersect(arc, True, False)
+            Assert.That(pts.Count, [Is].EqualTo(1))
+            AssertAt(pts(0), 0, -500, 0)
+        End Sub
+
+        <Test>
         Public Sub ExtendingABarLengthensEachEndAlongIt()
             Dim bar As New CxLine(P(0, 0), P(1000, 0))
             Dim longer = bar.ExtendCurve(100, 200)
