@@ -56,9 +56,9 @@ Partial Public Class BaseProperty
     ''' <param name="proerDic"></param>
     ''' <returns></returns>
     Public Function FormatValDic(ByVal typeName As String, ByVal proerDic As Dictionary(Of String, String)) As Dictionary(Of String, String)
-        ' Each match keeps its brackets, and \w covers Chinese letters, so "[宽度]" matches while
+        ' Each match is the name inside the brackets, and \w covers Chinese letters, so "[宽度]" matches while
         ' "[高度#1]" does not, because "#" is not a word character.
-        Dim reg As Regex = New Regex("\[\w+\]") '正则表达式 用于截取字符
+        Dim reg As Regex = New Regex("(?<=\[)\w+(?=\])") '正则表达式 用于截取字符
         '寻找该 类型需要处理格式的属性
         '类族规则中，  全称@族类型  因为已经在前面添加  @配置
         Dim classFormat As RaldaZa.Az3D.Base.ClassProertyFormat =
