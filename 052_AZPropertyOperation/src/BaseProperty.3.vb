@@ -77,7 +77,7 @@ Partial Public Class BaseProperty
                     ' Looks up the nominal diameter in the project's conduit diameter table by
                     ' material and inner diameter. A result of -1 means no match, and the outer
                     ' diameter parameter is used instead.
-                    pipeNiuConvertStandards = ComponentMethod.GetPipeDiameterMapping(CType(mProjectDocment3D, RaldaZa.AzCommon3D.AzData.ProjectDocument).CalculateParameter.ConduitDiameter, pipeMaterials, CInt(CDbl(Diametre) * _millimeterFactor), False)
+                    pipeNiuConvertStandards = ComponentMethod.GetPipeDiameterMapping(CType(mProjectDocment3D, RaldaZa.AzCommon3D.AzData.ProjectDocument).CalculateParameter.ConduitDiameter, pipeMaterials, CInt(Val(Diametre) * _millimeterFactor), False)
 
                     If String.IsNullOrEmpty(CStr(pipeNiuConvertStandards)) OrElse pipeNiuConvertStandards = -1 Then
                         Dim n = CommonClass.ToExtractNumber(CStr(pipeDiameter1), AppConst.SpecialString.毫米)
@@ -150,13 +150,13 @@ Partial Public Class BaseProperty
                 mPropertyValueDictionary.Add(AppConst.PropertyEnum.尺寸.ToString(), 大小Width)
             Case "管道附件", "软管附件"
                 If res Then
-                    mPropertyValueDictionary.Add(AppConst.PropertyEnum.高度.ToString(), 大小Width)
-                    mPropertyValueDictionary.Add(AppConst.PropertyEnum.宽度.ToString(), 大小Height)
+                    mPropertyValueDictionary.Add(AppConst.PropertyEnum.宽度.ToString(), 大小Width)
+                    mPropertyValueDictionary.Add(AppConst.PropertyEnum.高度.ToString(), 大小Height)
                     mPropertyValueDictionary.Add(AppConst.PropertyEnum.断面积.ToString(), CStr(管径大 * 管径小))
                     mPropertyValueDictionary.Add(AppConst.PropertyEnum.断面形状.ToString(), "矩形")
                 Else
                     mPropertyValueDictionary.Add(AppConst.PropertyEnum.尺寸.ToString(), 大小Width)
-                    mPropertyValueDictionary.Add(AppConst.PropertyEnum.断面积.ToString(), CStr(管径小 * Math.PI))
+                    mPropertyValueDictionary.Add(AppConst.PropertyEnum.断面积.ToString(), CStr(管径小 / 2 * (管径小 / 2) * Math.PI))
                     mPropertyValueDictionary.Add(AppConst.PropertyEnum.断面形状.ToString(), "圆形")
                 End If
 
@@ -436,7 +436,7 @@ Partial Public Class BaseProperty
                     Dim conn As Connector = TryCast(connIter.Current, Connector)
                     Dim connRadius = conn.Radius
                     radius = CInt(connRadius * _millimeterFactor * 2)
-                    mPropertyValueDictionary.Add(AppConst.PropertyEnum.尺寸.ToString, radius)
+                    mPropertyValueDictionary(AppConst.PropertyEnum.尺寸.ToString) = radius
                 End While
             Case "喷头"
                 Dim radius = 0
@@ -446,7 +446,7 @@ Partial Public Class BaseProperty
                     Dim conn As Connector = TryCast(connIter.Current, Connector)
                     Dim connRadius = conn.Radius
                     radius = CInt(connRadius * _millimeterFactor * 2)
-                    mPropertyValueDictionary.Add(AppConst.PropertyEnum.尺寸.ToString, radius)
+                    mPropertyValueDictionary(AppConst.PropertyEnum.尺寸.ToString) = radius
                     ' Stops at the first connector whose converted diameter is not 0.
                     If radius <> 0 Then
                         Exit While
