@@ -86,7 +86,7 @@ Partial Public Class BaseProperty
                     ' Height plus insulation thickness, doubled, is used only when 是否续算 is not "是"
                     ' and both values are filled. Text that does not parse counts as 0, so 100 and
                     ' 20 give 240.
-                    If specAanalysis.Value <> "是" AndAlso Not String.IsNullOrEmpty(specConduit.Value) AndAlso Not String.IsNullOrEmpty(specChild.Value) Then
+                    If (specAanalysis Is Nothing OrElse specAanalysis.Value <> "是") AndAlso Not String.IsNullOrEmpty(specConduit.Value) AndAlso Not String.IsNullOrEmpty(specChild.Value) Then
                         Dim hightValue As Double = 0
                         Dim thickValue As Double = 0
                         Double.TryParse(specConduit.Value, hightValue)
