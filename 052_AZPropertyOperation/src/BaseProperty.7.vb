@@ -88,7 +88,7 @@ Partial Public Class BaseProperty
                 Dim sizeProperty = parType.ParamPropertyList.FirstOrDefault(AddressOf DelegateCache.Instance.MatchesPropertyNameTwo)
                 Dim systemType As AzSystemType = 0
                 ' A failed parse leaves systemType at 0.
-                [Enum].TryParse(systemProperty.Value, systemType)
+                If Not systemProperty Is Nothing Then [Enum].TryParse(systemProperty.Value, systemType)
                 ' The project connection table takes precedence. The material lookup below is used
                 ' only when the table gives an empty result.
                 If Not mProjectDocment3D.CalculateParameter.ConduitConnect Is Nothing AndAlso Not materialProperty Is Nothing Then
