@@ -144,9 +144,11 @@ Partial Public Class BaseProperty
 				mLevelDBModel.BottomElevationLevelId = mLevel.Id.IntegerValue
 				' The last floor has no level above it, so its TopElevation and StoryHeight keep
 				' their defaults.
-				If fisrtNumber + 1 < levList2.Count Then
-					mLevelDBModel.TopElevation = Math.Round(levList2(fisrtNumber + 1).Elevation * _millimeterFactor, 3)
-					mLevelDBModel.StoryHeight = Math.Abs(mLevelDBModel.BottomElevation - mLevelDBModel.TopElevation) * 1000
+				Dim mBottom As Double = mLevelDBModel.BottomElevation
+				Dim mNextLevel = levList2.Skip(fisrtNumber + 1).FirstOrDefault(Function(nl) Math.Round(nl.Elevation * _millimeterFactor, 3) > mBottom)
+				If mNextLevel IsNot Nothing Then
+					mLevelDBModel.TopElevation = Math.Round(mNextLevel.Elevation * _millimeterFactor, 3)
+					mLevelDBModel.StoryHeight = Math.Abs(mLevelDBModel.BottomElevation - mLevelDBModel.TopElevation)
 				End If
 				levelDBList.Add(mLevelDBModel)
 			End If
