@@ -406,7 +406,7 @@ Partial Public Class BaseProperty
         For Each pp In parType.ParamPropertyList.Where(Function(m) Not String.IsNullOrEmpty(m.ParameterName))
             If pp.GetElementMode = "" Then
                 pp.Value = DicExtension.GetValueByStr(Of String, String)(dicValue, pp.ParameterName)
-            ElseIf pp.GetElementMode = "" AndAlso String.IsNullOrEmpty(pp.Value) Then
+            ElseIf pp.GetElementMode <> "" AndAlso String.IsNullOrEmpty(pp.Value) Then
                 pp.Value = DicExtension.GetValueByStr(Of String, String)(dicValue, pp.ParameterName)
             End If
         Next
