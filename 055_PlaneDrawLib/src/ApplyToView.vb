@@ -236,7 +236,7 @@ Public Class ApplyToView
             ' Only empty category nodes are removed. The root stays even when every category is
             ' gone.
             If itemNode.Level = 1 AndAlso itemNode.Nodes.Count = 0 Then
-                Sheeted.Nodes.Remove(itemNode)
+                itemNode.ParentNode.Nodes.Remove(itemNode)
             Else
                 Continue For
             End If
@@ -308,6 +308,8 @@ Public Class ApplyToView
         ' With nothing checked, the dialog stays open and DialogResult is left unset.
         If Sheeted.GetAllCheckedNodes.Count = 0 Then
             MsgBox("请选择需要应用的视图", MsgBoxStyle.Information, "提示")
+        ElseIf ProSelect.SelectedItem Is Nothing Then
+            MsgBox("请选择方案", MsgBoxStyle.Information, "提示")
         Else
             ' The caller reads selelectedView after OK, keyed by the scheme shown in ProSelect.
             Me.DialogResult = DialogResult.OK
