@@ -57,6 +57,10 @@ Public Class ArrangeSet
 
     Private Sub Btn_Arrok_Click(sender As Object, e As EventArgs) Handles Btn_Arrok.Click
         ' FrMData is replaced only on OK; cancel leaves the object passed in.
+        If Not IsNumeric(TxtBox_Malposed.Text) Then
+            MsgBox("请输入数字", MsgBoxStyle.Information, "提示")
+            Exit Sub
+        End If
         Dim frm As New ppSetProperty
         frm.offset = CDbl(TxtBox_Offset.Text)
         frm.width = CDbl(TxtBox_Width.Text)
