@@ -7,12 +7,14 @@ Public Class BatchEdit
     Private Sub BatchEdit_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         linePatchName.EditValue = listo.LineHatchName
         PatchColor.EditValue = listo.PatchColor
+        linePatchName.Properties.Items.Clear()
         For Each i In ListLineHatchName
             If i Is Nothing Then Continue For
             linePatchName.Properties.Items.Add(i)
         Next
 
         FillName.EditValue = listo.FillHatch
+        FillName.Properties.Items.Clear()
         For Each i In ListFillPatch
             If i Is Nothing Then Continue For
             FillName.Properties.Items.Add(i)
