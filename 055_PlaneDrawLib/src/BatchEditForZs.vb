@@ -8,6 +8,7 @@ Public Class BatchEditForZs
         linePatchName.EditValue = listo.LineHatchName
         PatchColor.EditValue = listo.PatchColor
         major.EditValue = listo.Major
+        linePatchName.Properties.Items.Clear()
         For Each item In ListLineHatchName
             If item Is Nothing Then
                 Continue For
