@@ -138,8 +138,8 @@ Public Class OpenHoleClass
         ' The transaction only activates the symbol. It is committed before the placement
         ' request so that the type is active when placement begins.
         Dim t As New Transaction(PubModule.doc, "Create Family")
-        ' Only sheets are rejected here. Any other view type goes on to placement.
-        If TypeOf PubModule.doc.ActiveView Is ViewSheet Then
+        ' Sheets and views without a generating level are rejected here. Other views go on to placement.
+        If TypeOf PubModule.doc.ActiveView Is ViewSheet OrElse PubModule.doc.ActiveView.GenLevel Is Nothing Then
             MsgBox("请在相应的视图中进行绘制。", MsgBoxStyle.Information, "提示：")
             Return Result.Failed
         Else
@@ -163,7 +163,9 @@ Public Class OpenHoleClass
                 AddHandler m_uiapp.Idling, AddressOf IdlingHandler
                 AddHandler m_uiapp.Application.DocumentChanged, AddressOf DocumentChangedForSomething
             Catch ex As Exception
-                t.RollBack()
+                If t.GetStatus() = TransactionStatus.Started Then
+                    t.RollBack()
+                End If
                 MsgBox(ex.Message)
             End Try
             Return Result.Succeeded
