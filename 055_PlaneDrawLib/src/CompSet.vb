@@ -94,9 +94,8 @@ Public Class CompSet
             PicHost.DataSource = TransToNew(listofPicNameClass)
             CaseSelect.Items.Add("预设方案一")
             CaseSelect.SelectedIndex = 0
-            ' This list object is also the value in defaultPro, so an in-place change to it shows
-            ' up in both.
-            allProject.Add(CaseSelect.SelectedItem.ToString(), listofPicNameClass)
+            ' The scheme stores a copy, so edits never change the list held in defaultPro.
+            allProject.Add(CaseSelect.SelectedItem.ToString(), TransToOld(listofPicNameClass))
         End If
 
         RenamePro.Enabled = False
@@ -291,11 +290,10 @@ Public Class CompSet
             Else
                 CaseSelect.Items.Add(NameProject.newname)
                 CaseSelect.SelectedItem = NameProject.newname
-                ' Every scheme created here stores this same template list object.
-                Dim newPro As List(Of PicNameClass) = nullPicNameClass
-                PicHost.DataSource = TransToNew(nullPicNameClass)
-                PicHost.RefreshDataSource()
+                ' Every scheme created here stores its own copy of the template list.
+                Dim newPro As List(Of PicNameClass) = TransToOld(nullPicNameClass)
                 allProject.Add(NameProject.newname, newPro)
+                ViewFilter_SelectedIndexChanged(ViewFilter, EventArgs.Empty)
             End If
         End If
     End Sub
@@ -346,8 +344,8 @@ Public Class CompSet
                 ViewFilter.SelectedItem = "全部"
                 ViewFilter.Text = "全部"
                 CaseSelect.Items.Add(NameProject.newname)
-                ' The copy stores the source's list object, not a duplicate of it.
-                allProject.Add(NameProject.newname, allProject(NameProject.oldname))
+                ' The copy stores a duplicate of the source's list, not the list object itself.
+                allProject.Add(NameProject.newname, TransToOld(allProject(NameProject.oldname)))
                 Dim newPro As List(Of PicNameClass) = allProject(NameProject.newname)
 
                 PicHost.DataSource = TransToNew(newPro)
@@ -469,7 +467,7 @@ Public Class CompSet
         For Each it In allProject.Keys
             If Selectitem <> it Then Continue For
             Dim itemsource As List(Of PicNameClass) = allProject(it)
-            PicHost.DataSource = TransToNew(itemsource)
+            ViewFilter_SelectedIndexChanged(ViewFilter, EventArgs.Empty)
             PicHost.RefreshDataSource()
         Next
     End Sub
@@ -479,7 +477,7 @@ Public Class CompSet
     End Sub
     ''' <summary>
     ''' The data source is swapped to the full scheme so that rows hidden by the filter are exported
-    ''' too, then swapped back. If the export throws, the swap back is skipped.
+    ''' too, then swapped back, even when the export throws.
     ''' </summary>
     Public Sub GridControlToExcel(ByVal gc As DevExpress.XtraGrid.GridControl, ByVal FileName As String)
         Dim objDialog As New Windows.Forms.SaveFileDialog '保存对话框
@@ -494,8 +492,11 @@ Public Class CompSet
                 Dim source = gc.DataSource
                 gc.DataSource = TransToNew(itemSource)
 
-                gc.ExportToXls(objDialog.FileName, expOptions)
-                gc.DataSource = source
+                Try
+                    gc.ExportToXls(objDialog.FileName, expOptions)
+                Finally
+                    gc.DataSource = source
+                End Try
                 DevExpress.XtraEditors.XtraMessageBox.Show("导出成功！", "提示", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
             Catch ex As Exception
@@ -560,9 +561,9 @@ Public Class CompSet
                 item.StylePic = stylepic.Trim
                 item.StyleName = dtR.ItemArray(0)
                 item.FillColor = GetColor(dtR.ItemArray(1))
-                item.FillPic = dtR.ItemArray(2)
+                item.FillPic = dtR.ItemArray(2).ToString
                 item.LineColor = GetColor(dtR.ItemArray(3))
-                item.LineStyle = dtR.ItemArray(4)
+                item.LineStyle = dtR.ItemArray(4).ToString
 
                 itempackages.Add(item)
             End If
@@ -599,7 +600,7 @@ Public Class CompSet
     Public Function ImportExcel(strFileName As String) As DataTable
         Try
             Dim resultTextDT As DataTable = New DataTable
-            Dim fs As FileStream = New FileStream(strFileName, FileMode.Open, FileAccess.Read)
+            Using fs As FileStream = New FileStream(strFileName, FileMode.Open, FileAccess.Read)
             Dim workbook As HSSFWorkbook
             Dim sheet As ISheet = Nothing
             If strFileName.EndsWith(".xls") Then
@@ -628,6 +629,7 @@ Public Class CompSet
             Next
 
             Return resultTextDT
+            End Using
 
         Catch ex As Exception
             MessageBox.Show(ex.Message.ToString())
@@ -669,15 +671,15 @@ Public Class CompSet
     End Sub
 
     ''' <summary>
-    ''' Stores the defaultPro list object itself as the scheme.
+    ''' Stores a copy of the defaultPro list as the scheme.
     ''' </summary>
     Private Sub Recover_Click(sender As Object, e As EventArgs) Handles Recover.Click
         For Each item In defaultPro.Keys
             If Not (item = CaseSelect.SelectedItem) Then Continue For
             Dim selectitem As String = CaseSelect.SelectedItem
-            PicHost.DataSource = TransToNew(defaultPro(item))
             allProject.Remove(selectitem)
-            allProject.Add(selectitem, defaultPro(item))
+            allProject.Add(selectitem, TransToOld(defaultPro(item)))
+            ViewFilter_SelectedIndexChanged(ViewFilter, EventArgs.Empty)
             PicHost.RefreshDataSource()
         Next
     End Sub
@@ -700,10 +702,8 @@ Public Class CompSet
                     Dim values = "insert into pub_cpt_class_stteing values(?,?,?,?,?,?,?,?,?)"
                     Dim FillPic = packItem.FillPic
                     Dim LineStyle = packItem.LineStyle
-                    If (FillPic Is Nothing) Or (LineStyle Is Nothing) Then
-                        FillPic = ""
-                        LineStyle = ""
-                    End If
+                    If FillPic Is Nothing Then FillPic = ""
+                    If LineStyle Is Nothing Then LineStyle = ""
                     SqlPublicModule.g_db.SqlParameters.Clear()
                     SqlPublicModule.g_db.SqlParameters.Add(packItem.StyleName, Nothing, Nothing, Nothing)
                     ' Color.Empty.ToArgb() is 0, which LoadSqlData reads back as no colour.
