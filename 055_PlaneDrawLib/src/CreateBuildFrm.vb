@@ -310,10 +310,11 @@ Public Class CreateBuildFrm
     End Sub
 
     ''' <summary>
-    ''' Takes the first plan view with exactly that name. If none matches, needview keeps the value
-    ''' the caller passed.
+    ''' Takes the first plan view with that name, '~' read as '～'. If none matches, needview keeps
+    ''' the value the caller passed.
     ''' </summary>
     Public Shared Sub getNeedview(ByVal getStr As String, ByRef needview As ViewPlan, doc As Document)
+        getStr = getStr.Replace("~", "～")
         Dim views1 As IList(Of Element) = New FilteredElementCollector(doc).OfClass(GetType(ViewPlan)).ToElements()
         For Each item In views1
 
@@ -531,7 +532,7 @@ Public Class CreateBuildFrm
      scale As Integer, floorLevel As Level, isCover As Boolean, doc As Document) As ViewPlan
         Dim drawingViewName As String = drawingName
         ' Revit rejects '~' in element names, so it becomes the full-width '～'. getNeedview
-        ' compares names as given, without this replacement.
+        ' applies the same replacement before comparing names.
         If drawingViewName.Contains("~") Then
             drawingViewName = drawingViewName.Replace("~", "～")
         End If
@@ -617,10 +618,10 @@ Public Class CreateBuildFrm
                 singleFloor = nextLevel.Elevation - floorLevel.Elevation
             End If
             If drawingType.Equals(viewname.Ban) Then
-                ' 0.00328 ft is 1 mm. For a 3000 mm storey, the cut is 3001 mm and the top clip
-                ' 3000 mm above the level.
+                ' 0.00328 ft is 1 mm. For a 3000 mm storey, the cut and the top clip are both
+                ' 3001 mm above the level.
                 viewRange.SetOffset(PlanViewPlane.CutPlane, singleFloor + 0.0032808398950131233)
-                viewRange.SetOffset(PlanViewPlane.TopClipPlane, singleFloor)
+                viewRange.SetOffset(PlanViewPlane.TopClipPlane, singleFloor + 0.0032808398950131233)
             Else
                 viewRange.SetOffset(PlanViewPlane.CutPlane, singleFloor)
                 viewRange.SetOffset(PlanViewPlane.TopClipPlane, singleFloor)
@@ -955,7 +956,7 @@ Public Class CreateBuildFrm
                     End If
 
                     Dim gejinJ As List(Of ElementId) = GetBanJ(drawingViewPlan, nsrtr_array, False)
-                    If gejinJ.Count > 0 Then
+                    If gejinJ IsNot Nothing AndAlso gejinJ.Count > 0 Then
                         drawingViewPlan.UnhideElements(gejinJ)
                     End If
 
@@ -1272,7 +1273,9 @@ Public Class CreateBuildFrm
 
                 If Viewport.CanAddViewToSheet(doc, sheetElement.Id, targetView.Id) Then
 
-                    Dim titleBlockBoundingBox = titleBlock.BoundingBox(sheetElement)
+                    doc.Regenerate()
+                    Dim titleBlockInstance As Element = New FilteredElementCollector(doc, sheetElement.Id).OfCategory(BuiltInCategory.OST_TitleBlocks).WhereElementIsNotElementType().FirstOrDefault()
+                    Dim titleBlockBoundingBox = titleBlockInstance.BoundingBox(sheetElement)
                     Dim titleBlockCenter = (titleBlockBoundingBox.Max + titleBlockBoundingBox.Min) / 2
                     ' 0.18865 ft is 57.5 mm, so the view sits 57.5 mm left of the title block
                     ' centre.
@@ -1495,7 +1498,6 @@ Public Class CreateBuildFrm
     ''' </summary>
     Private Sub Btn_ok_Click(sender As Object, e As EventArgs) Handles Btn_ok.Click
 
-        isNeedDeL = False
         Dim hwnd As IntPtr = Autodesk.Windows.ComponentManager.ApplicationWindow
         SetActiveWindow(hwnd)
         For Each tre In DrawingS.GetAllCheckedNodes()
@@ -1508,6 +1510,7 @@ Public Class CreateBuildFrm
             MsgBox("未勾选视图", MsgBoxStyle.Information, "提示")
             Return
         End If
+        isNeedDeL = False
 
         ' CreateList becomes the same list object as listSeletcNode, so CreateList.Clear() at the
         ' end of EventWork also empties listSeletcNode.

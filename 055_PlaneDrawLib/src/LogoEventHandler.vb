@@ -316,11 +316,11 @@ Public Class LogoEventHandler
         ' The raft bar names pass True to GetBanJ and the slab bar names pass False.
         If gjFB.Contains(typeName) Then
 
-            needList = dataClass.GetBanJ(needview, New String() {typeName}, True)
+            needList = If(dataClass.GetBanJ(needview, New String() {typeName}, True), New List(Of ElementId))
         End If
         If gj.Contains(typeName) Then
 
-            needList = dataClass.GetBanJ(needview, New String() {typeName}, False)
+            needList = If(dataClass.GetBanJ(needview, New String() {typeName}, False), New List(Of ElementId))
         End If
 
 
