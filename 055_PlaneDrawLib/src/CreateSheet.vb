@@ -656,7 +656,7 @@ Public Class CreateSheet
         addViewForm.outSheetName = GvwCompentPic.GetFocusedRow.sheetName
         addViewForm.listSheetP = PicHost.DataSource
         If addViewForm.ShowDialog = Windows.Forms.DialogResult.OK Then
-            Dim sheet As SheetProperty = GvwCompentPic.GetRow(GvwCompentPic.GetSelectedRows(0))
+            Dim sheet As SheetProperty = GvwCompentPic.GetFocusedRow()
             sheet.ViewId = addViewForm.listviewID
             ' An empty list text leaves viewName as it was, while ViewId is replaced either way.
             If Not addViewForm.liststr = "" Then '保存点确定按钮了
