@@ -231,7 +231,7 @@ Partial Public Class CreateStairPlanfrm
                     Dim ViewFilter1 = New FilteredElementCollector(doc).OfClass(GetType(ViewPlan))
                     ' An existing floor plan of PlanType on the level is reused, so each level
                     ' gets only one plan and the callout is made on it.
-                    Dim ViewList As List(Of Element) = ViewFilter1.Where(Function(v) CType(v, ViewPlan).GenLevel.Id = RelevelId).Where(Function(v) v.GetTypeId() = PlanType.Id).ToList
+                    Dim ViewList As List(Of Element) = ViewFilter1.Where(Function(v) CType(v, ViewPlan).GenLevel IsNot Nothing AndAlso CType(v, ViewPlan).GenLevel.Id = RelevelId).Where(Function(v) v.GetTypeId() = PlanType.Id).ToList
                     Dim newview As ViewPlan = Nothing
                     If Not ViewList Is Nothing AndAlso ViewList.Count > 0 Then
                         newview = ViewList.First
@@ -266,7 +266,11 @@ Partial Public Class CreateStairPlanfrm
         Catch ex As Exception
             trs.RollBack()
             MsgBox(ex.Message & ex.StackTrace, MsgBoxStyle.Information, "提示")
+            moreView = Nothing
         End Try
+        If moreView Is Nothing Then
+            Return Nothing
+        End If
 
         SetList.AddRange(GetViewSet(moreView, ViewInfDic, ShowEleList))
         '画图开始'
