@@ -194,7 +194,7 @@ Partial Public Class CreateStairPlanfrm
                                    Where CType(wl, FamilyInstance).Host.Id.Equals(topwall.Id) Where wl.BoundingBox(tempView).Max.Y >= FirstY).ToList
             ' Columns count only when they start below that wall's top and lie fully between
             ' minPtX and maxPtX.
-            topColList = (From wl In ColList Where wl.BoundingBox(tempView).Max.Y >= FirstY Where wl.BoundingBox(tempView).Min.Y <= topwall.BoundingBox(tempView).Max.Y _
+            topColList = (From wl In ColList Where wl.BoundingBox(tempView) IsNot Nothing Where wl.BoundingBox(tempView).Max.Y >= FirstY Where wl.BoundingBox(tempView).Min.Y <= topwall.BoundingBox(tempView).Max.Y _
                                     Where wl.BoundingBox(tempView).Min.X >= minPtX And wl.BoundingBox(tempView).Max.X <= maxPtX).ToList
             ' Only the wall value gets the exp margin; door and column tops are used as they are.
             NumList.Add(topWallList.First.BoundingBox(tempView).Max.Y + exp)
@@ -206,7 +206,7 @@ Partial Public Class CreateStairPlanfrm
             topDoorList = (From wl In DoorList Where wl.BoundingBox(tempView) IsNot Nothing Where CType(wl, FamilyInstance).Host IsNot Nothing _
                                    Where GridClass.JudgeWallDirection(CType(wl, FamilyInstance).Host) Where wl.BoundingBox(tempView).Max.Y >= FirstY _
                                    Where wl.BoundingBox(tempView).Min.X >= minPtX And wl.BoundingBox(tempView).Max.X <= maxPtX).ToList
-            topColList = (From wl In ColList Where wl.BoundingBox(tempView).Max.Y >= FirstY Where wl.BoundingBox(tempView).Min.X >= minPtX _
+            topColList = (From wl In ColList Where wl.BoundingBox(tempView) IsNot Nothing Where wl.BoundingBox(tempView).Max.Y >= FirstY Where wl.BoundingBox(tempView).Min.X >= minPtX _
                                       Where wl.BoundingBox(tempView).Max.X <= maxPtX).ToList
             NumList.AddRange((From wl In topDoorList Select wl.BoundingBox(tempView).Max.Y).ToList)
             NumList.AddRange((From wl In topColList Select wl.BoundingBox(tempView).Max.Y).ToList)
