@@ -40,9 +40,9 @@ Partial Public Class CreateStairPlanfrm
         If YGrid.Count > 0 AndAlso XGrid.Count > 0 Then
             ' The 0.1 ft tolerance (about 30 mm) keeps walls that sit exactly on the end grids.
             lWallList = WallList.Where(Function(x) x.GetMEPCurveLocationCurve.GetEndPoint(0).X > XGrid.First.Curve.GetEndPoint(0).X - 0.1).Where(Function(x) GridClass.JudgeWallDirection(x) = False).Where(Function(x) x.GetMEPCurveLocationCurve.GetEndPoint(0).X < XGrid.Last.Curve.GetEndPoint(0).X + 0.1).ToList
-            ' A wall can pass both this filter and the one above and be added twice. Its faces
-            ' then repeat, and the key check before each Add skips them.
-            lWallList.AddRange(WallList.Where(Function(x) x.GetMEPCurveLocationCurve.GetEndPoint(0).Y > YGrid.First.Curve.GetEndPoint(0).Y - 0.1).Where(Function(x) GridClass.JudgeWallDirection(x) = False).Where(Function(x) x.GetMEPCurveLocationCurve.GetEndPoint(0).Y < YGrid.Last.Curve.GetEndPoint(0).Y + 0.1).ToList)
+            ' The walls kept above are narrowed to those whose start also lies within the Y grid
+            ' range, so only walls inside the grid box remain.
+            lWallList = lWallList.Where(Function(x) x.GetMEPCurveLocationCurve.GetEndPoint(0).Y > YGrid.First.Curve.GetEndPoint(0).Y - 0.1).Where(Function(x) GridClass.JudgeWallDirection(x) = False).Where(Function(x) x.GetMEPCurveLocationCurve.GetEndPoint(0).Y < YGrid.Last.Curve.GetEndPoint(0).Y + 0.1).ToList
         End If
 
         '修改20220517  先只取轴网孔洞范围的
@@ -133,11 +133,11 @@ Partial Public Class CreateStairPlanfrm
         ' Grid references are appended after the faces and are passed separately to DrawFaceTag1.
         Dim refArr As New ReferenceArray
         '轴线
-        If XGrid.Count > 1 Then
+        If YGrid.Count > 1 Then
             ' Count > 1 guarantees First and Last are different grids. A grid is added only when
             ' no collected face already lies at its Y.
-            If Not CreateStairsFrm.IsZContains(FaceDic.Keys.ToList, XGrid.First.Curve.GetEndPoint(0).Y, 1) Then refArr.Append(New Reference(XGrid.First))
-            If Not CreateStairsFrm.IsZContains(FaceDic.Keys.ToList, XGrid.Last.Curve.GetEndPoint(0).Y, 1) Then refArr.Append(New Reference(XGrid.Last))
+            If Not CreateStairsFrm.IsZContains(FaceDic.Keys.ToList, YGrid.First.Curve.GetEndPoint(0).Y, 1) Then refArr.Append(New Reference(YGrid.First))
+            If Not CreateStairsFrm.IsZContains(FaceDic.Keys.ToList, YGrid.Last.Curve.GetEndPoint(0).Y, 1) Then refArr.Append(New Reference(YGrid.Last))
         End If
 
         Dim lineLocation As Line
@@ -155,7 +155,7 @@ Partial Public Class CreateStairPlanfrm
         Dim lWallList As New List(Of Element)
         If YGrid.Count > 0 AndAlso XGrid.Count > 0 Then
             lWallList = WallList.Where(Function(x) x.GetMEPCurveLocationCurve.GetEndPoint(0).X > XGrid.First.Curve.GetEndPoint(0).X - 0.1).Where(Function(x) GridClass.JudgeWallDirection(x) = False).Where(Function(x) x.GetMEPCurveLocationCurve.GetEndPoint(0).X < XGrid.Last.Curve.GetEndPoint(0).X + 0.1).ToList
-            lWallList.AddRange(WallList.Where(Function(x) x.GetMEPCurveLocationCurve.GetEndPoint(0).Y > YGrid.First.Curve.GetEndPoint(0).Y - 0.1).Where(Function(x) GridClass.JudgeWallDirection(x) = False).Where(Function(x) x.GetMEPCurveLocationCurve.GetEndPoint(0).Y < YGrid.Last.Curve.GetEndPoint(0).Y + 0.1).ToList)
+            lWallList = lWallList.Where(Function(x) x.GetMEPCurveLocationCurve.GetEndPoint(0).Y > YGrid.First.Curve.GetEndPoint(0).Y - 0.1).Where(Function(x) GridClass.JudgeWallDirection(x) = False).Where(Function(x) x.GetMEPCurveLocationCurve.GetEndPoint(0).Y < YGrid.Last.Curve.GetEndPoint(0).Y + 0.1).ToList
         End If
 
         '修改20220517  先只取轴网孔洞范围的
@@ -236,10 +236,10 @@ Partial Public Class CreateStairPlanfrm
 
         Dim refArr As New ReferenceArray
         '轴线
-        If XGrid.Count > 1 Then
+        If YGrid.Count > 1 Then
             ' A grid is appended only when no collected face already lies at its Y.
-            If Not CreateStairsFrm.IsZContains(FaceDic.Keys.ToList, XGrid.First.Curve.GetEndPoint(0).Y, 1) Then refArr.Append(New Reference(XGrid.First))
-            If Not CreateStairsFrm.IsZContains(FaceDic.Keys.ToList, XGrid.Last.Curve.GetEndPoint(0).Y, 1) Then refArr.Append(New Reference(XGrid.Last))
+            If Not CreateStairsFrm.IsZContains(FaceDic.Keys.ToList, YGrid.First.Curve.GetEndPoint(0).Y, 1) Then refArr.Append(New Reference(YGrid.First))
+            If Not CreateStairsFrm.IsZContains(FaceDic.Keys.ToList, YGrid.Last.Curve.GetEndPoint(0).Y, 1) Then refArr.Append(New Reference(YGrid.Last))
         End If
 
         Dim lineLocation As Line
