@@ -239,9 +239,9 @@ Partial Public Class CreateStairPlanfrm
         Next
 
         Dim uplevels = (From a As Double In LevelList Where a > CType(doc.GetElement(levelId), Level).Elevation).ToList
-        ' Sorted descending, so First() is the highest level above the current one. For levels {0,
-        ' 3, 6, 9} and a current level of 3, it gives 9.
-        Dim ReflevelList As List(Of Double) = (From a As Double In uplevels Order By a Descending).ToList
+        ' Sorted ascending, so First() is the next level above the current one. For levels {0,
+        ' 3, 6, 9} and a current level of 3, it gives 6.
+        Dim ReflevelList As List(Of Double) = (From a As Double In uplevels Order By a Ascending).ToList
         For Each run In StairCasesList(index).CustomizeRuns
 
             If run.pRun.GetStairs().GetParameters("底部标高").Count > 0 Then
