@@ -53,8 +53,8 @@ Partial Public Class CreateStairsFrm
             Dim DirectionLine As New List(Of Curve)
             Dim pTransform As Transform = SearchDIrectionAndPath(doc, tempStairs, RunList, DirectionLine)
             Runs.AddRange(RunList)
-            RunList.OrderBy(Function(x) x.BaseElevation)
-            LandingList.OrderBy(Function(x) x.BaseElevation)
+            RunList = RunList.OrderBy(Function(x) x.BaseElevation).ToList()
+            LandingList = LandingList.OrderBy(Function(x) x.BaseElevation).ToList()
             For Each pRun As Architecture.StairsRun In RunList
 
                 Dim tempRun As New Run(doc, pRun, pTransform, LandingList)
@@ -92,8 +92,8 @@ Partial Public Class CreateStairsFrm
             Dim DirectionLine As New List(Of Curve)
             Dim pTransform As Transform = SearchDIrectionAndPath(doc, tempStairs, RunList, DirectionLine)
             Runs.AddRange(RunList)
-            RunList.OrderBy(Function(x) x.BaseElevation)
-            LandingList.OrderBy(Function(x) x.BaseElevation)
+            RunList = RunList.OrderBy(Function(x) x.BaseElevation).ToList()
+            LandingList = LandingList.OrderBy(Function(x) x.BaseElevation).ToList()
             For Each pRun As Architecture.StairsRun In RunList
                 Dim tempRun As New Run(doc, pRun, pTransform, LandingList)
                 If tempRun.HasLanding = False Then
