@@ -252,6 +252,7 @@ Partial Public Class CreateStairsFrm
                 Dim xMin As Double = 0
                 Dim yMax As Double = 0
                 Dim yMin As Double = 0
+                GetElementMinMax(doc, viewTransfrom, xMax, xMin, yMax, yMin)
                 tempBox.Min = New XYZ(xMin - exp, yMin - exp, GetLevelMInZ(doc, Me.Box.Min.Z) - exp)
                 tempBox.Max = New XYZ(xMax + exp, yMax + exp, GetLevelMaxZ() + exp)
                 Return tempBox
