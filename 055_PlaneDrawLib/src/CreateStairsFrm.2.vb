@@ -67,7 +67,7 @@ Partial Public Class CreateStairsFrm
         For i As Integer = 1 To levelcount
             Dim viewcount As Integer = StairCasesList(i - 1).DirectionDic.Count
             For j As Integer = 1 To viewcount
-                SelectDrawings.Add(DrawingS.AppendNode(New Object() {"楼梯剖图" & i & " " & j & "-" & j}, i + j - 2))
+                SelectDrawings.Add(DrawingS.AppendNode(New Object() {"楼梯剖图" & i & " " & j & "-" & j}, -1))
                 StairCasesList(i - 1).Name = "楼梯剖图" & i
             Next
         Next
