@@ -107,7 +107,9 @@ Partial Public Class CreateStairsFrm
                     ' False when the view is already placed on a sheet, so running this again does
                     ' not add a second viewport.
                     If Viewport.CanAddViewToSheet(doc, sheet.Id, view.Id) Then
-                        Dim boxviewcrop As BoundingBoxXYZ = titleBlock.get_BoundingBox(sheet)
+                        doc.Regenerate()
+                        Dim sheetTitleBlock As Element = New FilteredElementCollector(doc, sheet.Id).OfCategory(BuiltInCategory.OST_TitleBlocks).WhereElementIsNotElementType().FirstElement()
+                        Dim boxviewcrop As BoundingBoxXYZ = sheetTitleBlock.get_BoundingBox(sheet)
                         Dim viewcenter As XYZ = (boxviewcrop.Max + boxviewcrop.Min) / 2
                         ' Offsets are in feet, Revit's internal unit: 0.18864829396325458 ft is
                         ' 57.5 mm to the left of the title block centre.
@@ -187,6 +189,7 @@ Partial Public Class CreateStairsFrm
                 Dim topLeft = New XYZ(boxwi.Max.Y, boxwi.Max.Z, boxwi.Max.X)
                 Dim bottomRight = New XYZ(boxwi.Min.Y, boxwi.Min.Z, boxwi.Min.X)
                 Dim v As DimensionType = DimensionTypeSet(doc)
+                Dim previousView As View = stairView
                 Using t As New Transaction(doc)
                     Try
                         t.Start("生成楼梯剖面视图")
@@ -195,11 +198,13 @@ Partial Public Class CreateStairsFrm
                         ' The "临时" suffix is what the tree focus handler appends to find this
                         ' view.
                         stairView.Name = Stair.Name & " " & CStr(Floornum + 1) & "-" & CStr(Floornum + 1) & "临时"
-                        DrawingList.Add(Stair.Name & " " & CStr(Floornum + 1) & "-" & CStr(Floornum + 1) & "临时")
                         t.Commit()
+                        DrawingList.Add(Stair.Name & " " & CStr(Floornum + 1) & "-" & CStr(Floornum + 1) & "临时")
                     Catch ex As Exception
                         t.RollBack()
                         MsgBox(ex.Message & ex.StackTrace, MsgBoxStyle.Information, "提示")
+                        stairView = previousView
+                        Continue For
                     End Try
                     CurrentValue += valuePerTime / 10 * 2
                     Pro.SetProgressCPT("正在隐藏构件", CurrentValue)
