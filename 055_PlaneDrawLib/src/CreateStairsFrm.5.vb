@@ -57,6 +57,7 @@ Partial Public Class CreateStairsFrm
                         prform.Label1.Text = String.Concat(Viewpm.Name.Replace("临时", ""), "视图中缺少", LabelText, "构件。").Replace(" ", "")
                         prform.ShowDialog()
                     End If
+                    prform.Dispose()
                 End If
             End If
         Catch ex As Exception
@@ -285,7 +286,7 @@ Partial Public Class CreateStairsFrm
         If listGrids.Count > 1 Then
             ' Existing dimensions are collected before the new one is made, so the new dimension
             ' is not among those deleted.
-            Dim Qmidstam As List(Of Element) = (New FilteredElementCollector(doc, doc.ActiveView.Id)).OfCategory(BuiltInCategory.OST_Dimensions).ToElements.ToList
+            Dim Qmidstam As List(Of Element) = (New FilteredElementCollector(doc, Viewpm.Id)).OfCategory(BuiltInCategory.OST_Dimensions).ToElements.ToList
             If Qmidstam IsNot Nothing AndAlso Qmidstam.Count > 0 Then
                 Qmidstam = Qmidstam.Where(AddressOf IsArchitecture).ToList
             End If
