@@ -70,9 +70,11 @@ Partial Public Class CreateStairsFrm
         Catch ex As Exception
 
             ts.RollBack()
+            dimBuilding = Nothing
             MsgBox(ex.Message & ex.StackTrace)
         End Try
         If dimBuilding IsNot Nothing Then
+            dimList.Add(dimBuilding.Id)
             RevitLibIxreVik.RevitDBOClass.SetEntityValue(dimBuilding, "描述", "分", doc)
             RevitLibIxreVik.RevitDBOClass.SetEntityValue(dimBuilding, "所属功能", "标高标注", doc)
             RevitLibIxreVik.RevitDBOClass.SetEntityValue(dimBuilding, "所属id", "", doc)
@@ -104,9 +106,11 @@ Partial Public Class CreateStairsFrm
             Catch ex As Exception
 
                 ts.RollBack()
+                dimBuilding2 = Nothing
                 MsgBox(ex.Message & ex.StackTrace)
             End Try
             If dimBuilding2 IsNot Nothing Then
+                dimList.Add(dimBuilding2.Id)
                 RevitLibIxreVik.RevitDBOClass.SetEntityValue(dimBuilding2, "描述", "总", doc)
                 RevitLibIxreVik.RevitDBOClass.SetEntityValue(dimBuilding2, "所属功能", "标高标注", doc)
                 RevitLibIxreVik.RevitDBOClass.SetEntityValue(dimBuilding2, "所属id", "", doc)
@@ -313,6 +317,7 @@ Partial Public Class CreateStairsFrm
                 ' the view.
                 dim1 = DrawFaceTag1(doc, Viewpm, DimensionTypeGrid, dic.Values.ToList, Line1, ra)
                 If dim1 Is Nothing OrElse dim1.BoundingBox(doc.ActiveView) Is Nothing Then
+                    If dim1 IsNot Nothing Then doc.Delete(dim1.Id)
                     dim1 = DrawDetailline(doc, Viewpm, DimensionTypeGrid, dic.Values.ToList, Line1, ra, Viewpm.RightDirection / 304.8, pstr)
                     If dim1 Is Nothing OrElse dim1.BoundingBox(doc.ActiveView) Is Nothing Then
                         ' Committing with no usable dimension skips the run and leaves its older
