@@ -211,7 +211,7 @@ Partial Public Class CreateStairsFrm
         Next
 
         Try
-            plist.AddRange(lines.Select(Function(x) x.Id).ToList)
+            plist.AddRange(lines.Select(Function(x) x.Id).Where(Function(id) Not plist.Contains(id)).ToList)
         Catch
         End Try
 
