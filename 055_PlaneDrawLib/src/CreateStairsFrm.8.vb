@@ -47,13 +47,14 @@ Partial Public Class CreateStairsFrm
             MsgBox("未找到垂直于视图的楼梯梁!", MsgBoxStyle.Information, "提示")
             Exit Sub
         End If
+        Dim createdDimIds As New List(Of ElementId)
         For Each lv As Element In lvList
 
             '删除之前绘制的这个楼梯梁的尺寸标注(不论尺寸标注是手动标注还是程序绘制的 ,只要在楼梯梁上绘制的尺寸标注都删除)
             Dim dm As List(Of Element) = (New FilteredElementCollector(doc, doc.ActiveView.Id).OfCategory(BuiltInCategory.OST_Dimensions).ToElements()).ToList()
 
             If dm IsNot Nothing AndAlso dm.Count > 0 Then
-                dm = dm.Where(Function(x) x.Category.Id.IntegerValue = -2000260).ToList()
+                dm = dm.Where(Function(x) x.Category.Id.IntegerValue = -2000260 AndAlso Not createdDimIds.Contains(x.Id)).ToList()
             End If
 
 
@@ -105,7 +106,7 @@ Partial Public Class CreateStairsFrm
             Dim reArr As New ReferenceArray
             If nGrid IsNot Nothing Then
 
-                If Not IsZContains(dicpara.Keys.ToList, nGrid.Curve.GetEndPoint(0).X, 1) Then
+                If Not IsZContains(dicpara.Keys.ToList, ptransform.Inverse.OfPoint(nGrid.Curve.GetEndPoint(0)).X, 1) Then
                     reArr.Append(New Reference(nGrid))
                 End If
             End If
@@ -116,6 +117,7 @@ Partial Public Class CreateStairsFrm
                 newDim = DrawFaceTag1(doc, Viewpm, DimensionTypeGrid, dicpara.Values.ToList, EdgeOrPlane, reArr)
 
                 If newDim Is Nothing OrElse newDim.BoundingBox(doc.ActiveView) Is Nothing Then
+                    If newDim IsNot Nothing Then doc.Delete(newDim.Id)
                     newDim = DrawDetailline(doc, Viewpm, DimensionTypeGrid, dicpara.Values.ToList, EdgeOrPlane, reArr, Viewpm.UpDirection / 304.8, snoitstr)
                 End If
                 newDim.GetParameters("引线")(0).[Set](0)
@@ -128,6 +130,7 @@ Partial Public Class CreateStairsFrm
                 DeleDimsion(doc, dm, "")
 
                 ts.Commit()
+                createdDimIds.Add(newDim.Id)
             Catch ex As Exception
                 ' Rollback undoes only this beam's changes, and the loop continues with the next
                 ' beam.
@@ -303,7 +306,7 @@ Partial Public Class CreateStairsFrm
 
 
                         If dis < boundLineMinDis Then
-                            Dim tmpEdge As Edge = myEdgeList.Where(Function(x) x.AsCurve.IsCyclic = False).Where(Function(x) x.AsCurve.IsCyclic = False).FirstOrDefault()
+                            Dim tmpEdge As Edge = edg
                             If tmpEdge IsNot Nothing Then
                                 boundLineMinDis = dis
                                 boundLine = tmpEdge
@@ -361,6 +364,7 @@ Partial Public Class CreateStairsFrm
 
                         newDim = doc.Create.NewDimension(Viewpm, tempLine, tmprerr, DimensionTypeGrid)
                         If newDim.BoundingBox(doc.ActiveView) Is Nothing Then
+                            doc.Delete(newDim.Id)
                             newDim = DrawDetailline(doc, Viewpm, DimensionTypeGrid, listObj, tempLine, New ReferenceArray, tempLine.Direction.CrossProduct(Viewpm.ViewDirection).Normalize / 304.8, snoitstr)
 
                         End If
