@@ -206,7 +206,7 @@ Partial Public Class CreateStairsFrm
                     Continue For
                 Else
                     For Each c1 As Curve In loop1
-                        If Not loop2.Contains(c1) Then
+                        If loop2.Any(Function(c2) (IsSamePoint(c1.GetEndPoint(0), c2.GetEndPoint(0)) AndAlso IsSamePoint(c1.GetEndPoint(1), c2.GetEndPoint(1))) OrElse (IsSamePoint(c1.GetEndPoint(0), c2.GetEndPoint(1)) AndAlso IsSamePoint(c1.GetEndPoint(1), c2.GetEndPoint(0)))) Then
                             EqualCurveCount += 1
                         End If
                     Next
@@ -399,10 +399,9 @@ Partial Public Class CreateStairsFrm
                 index = 0
             ElseIf IsSamePoint(endPoint, c.GetEndPoint(1)) Then
                 endPoint = c.GetEndPoint(0)
-                ' A curve that meets the chain at its far end is rebuilt as a straight line
-                ' from its end back to its start, so only line segments keep their exact shape
-                ' when reversed.
-                Dim newCline = Line.CreateBound(c.GetEndPoint(1), c.GetEndPoint(0))
+                ' A curve that meets the chain at its far end is reversed, so it runs from its
+                ' end back to its start and keeps its exact shape.
+                Dim newCline = c.CreateReversed()
                 newCList.Add(newCline)
                 tempCList.Remove(c)
                 index = 0
