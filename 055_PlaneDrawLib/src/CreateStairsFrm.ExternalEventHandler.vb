@@ -63,7 +63,7 @@ Public Class LogoEventHandlerStairsProlife
                     End If
                     ts.Commit()
                 Catch ex As Exception
-                    ts.RollBack()
+                    If ts.GetStatus() = TransactionStatus.Started Then ts.RollBack()
                 End Try
 
                 Exit Select
@@ -88,6 +88,7 @@ Public Class LogoEventHandlerStairsProlife
                 Pro = New ProgressClass()
                 Pro.frm.proClass = Pro
                 Pro.StartProgress("开始生成，请稍等...")
+                Try
                 '批量生成图纸
                 Dim activeViewId = uidoc.ActiveView.Id
                 If OkClick Then
@@ -277,12 +278,14 @@ Public Class LogoEventHandlerStairsProlife
                         If is_TemporyView Is Nothing Then
                             '视图本身不存在
                             needview = dataClass.CreateView(doc, uidoc, GetView, Node) '创建视图
+                            If needview IsNot Nothing Then
                             SetViewStyle(ts, needview)
                             If dataClass.ElementHost1.Child IsNot Nothing Then
                                 CType(dataClass.ElementHost1.Child, PreviewControl).Dispose()
                                 dataClass.ElementHost1.Child = New PreviewControl(doc, needview.Id)
                             Else
                                 dataClass.ElementHost1.Child = New PreviewControl(doc, needview.Id)
+                            End If
                             End If
                         Else
                             needview = is_TemporyView
@@ -317,7 +320,9 @@ Public Class LogoEventHandlerStairsProlife
                         End If
                     Next
                 End If
-                Pro.EndProgress()
+                Finally
+                    Pro.EndProgress()
+                End Try
                 Exit Select
             Case 6
                 'ishide为false不隐藏
@@ -343,10 +348,11 @@ Public Class LogoEventHandlerStairsProlife
                     End If
 
                     ts.Commit()
+                    Pro.SetProgress("隐藏成功", 100)
                 Catch ex As Exception
                     ts.RollBack()
+                    MsgBox(ex.Message, MsgBoxStyle.Information, "提示")
                 End Try
-                Pro.SetProgress("隐藏成功", 100)
                 Pro.EndProgress()
             Case 7
                 '清除临时视图
