@@ -1056,9 +1056,9 @@ Public Class CreateTable
                 newColInfo = GetGridViewFilteredAndSortedData(BandedGridView1)
                 ' Each OrderBy re-sorts the whole list and keeps ties in order, so the last call
                 ' is the main key. Rows sort by bottom elevation, then top elevation, then the
-                ' mark before "(". CDbl needs both ends of Level, split on "～", to parse as
-                ' numbers.
-                newColInfo = newColInfo.OrderBy(Function(x) x.ColNum.Split("(").First).OrderBy(Function(x) CDbl(x.Level.Split("～").Last)).OrderBy(Function(x) CDbl(x.Level.Split("～").First)).ToList
+                ' mark before "(". Rows with an empty Level sort last. Otherwise CDbl needs both
+                ' ends of Level, split on "～", to parse as numbers.
+                newColInfo = newColInfo.OrderBy(Function(x) x.ColNum.Split("(").First).OrderBy(Function(x) If(x.Level = "", Double.MaxValue, CDbl(x.Level.Split("～").Last))).OrderBy(Function(x) If(x.Level = "", Double.MaxValue, CDbl(x.Level.Split("～").First))).ToList
                 GridControl1.DataSource = newColInfo
                 BandedGridView1.OptionsView.ShowGroupPanel = False
                 BandedGridView1.OptionsView.ShowBands = False
