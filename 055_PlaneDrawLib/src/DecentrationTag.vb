@@ -5,15 +5,17 @@ Imports RevitLibIxreVik
 
 Public Class DecentrationTag
     Public doc As Document
-    Public m_Handler As DecentTagventHandler
-    Public m_ExEvent As ExternalEvent
+    Public Shared m_Handler As DecentTagventHandler
+    Public Shared m_ExEvent As ExternalEvent
     ''' <summary>
-    ''' A new handler and external event are made on each click. The collected data is handed to the
+    ''' The handler and external event are made on the first run and shared by later runs, each of which makes a new form. The collected data is handed to the
     ''' handler, which runs when Revit processes the raised event.
     ''' </summary>
     Public Sub SimpleButton1_Click()
-        m_Handler = New DecentTagventHandler
-        m_ExEvent = ExternalEvent.Create(m_Handler)
+        If m_ExEvent Is Nothing Then
+            m_Handler = New DecentTagventHandler
+            m_ExEvent = ExternalEvent.Create(m_Handler)
+        End If
         If TryCast(doc.ActiveView, ViewPlan) Is Nothing Then
             MsgBox("当前视图无法生成标注，请先切换到平面视图", MsgBoxStyle.Information, "提示")
         Else
