@@ -89,12 +89,12 @@ Public Class ExportSumRePort
             swlBzName = "清单规则-" + swlBzName
             '插入汇总表
             ReportComm2.DataInsert(Me.s_isShowNegative, Me.s_isShowZero, False, Me.s_isUnionGirderFormula)
-            ' This sets the field itself, so after a non-TJ export the instance keeps hiding
-            ' feature text for later calls until a caller sets it back.
+            ' A non-TJ export hides feature text for this call only; the field keeps its value.
+            Dim isShowCharacter As Boolean = Me.s_isShowCharacter
             If Not isTJ Then
-                Me.s_isShowCharacter = False
+                isShowCharacter = False
             End If
-            ReportComm2.AddDORLETORTree(ReportComm2.list, Me.s_isShowCharacter, True, False, False, True, "sys_qd_xmtz2", False, isTJ) 'isTJ是指总表不显示列信息,暂不考虑列隐藏
+            ReportComm2.AddDORLETORTree(ReportComm2.list, isShowCharacter, True, False, False, True, "sys_qd_xmtz2", False, isTJ) 'isTJ是指总表不显示列信息,暂不考虑列隐藏
         Finally
             loadprogress.EndProgress()
         End Try
