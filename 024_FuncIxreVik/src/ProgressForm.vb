@@ -7,6 +7,7 @@ Public Class MarqueeProgressClass
     Private tipInfo As String
     Private run As Boolean = False
     Private IsHide As Boolean = False
+    Private tha As Thread
     ''' <summary>
     ''' The form belongs to this thread, which has no message loop, so DoEvents must keep pumping
     ''' it.
@@ -32,7 +33,7 @@ Public Class MarqueeProgressClass
     Public Sub StartProgress(ByVal tipInfo As String)
         Me.tipInfo = tipInfo
         run = True
-        Dim tha As New Thread(AddressOf ProgressThread)
+        tha = New Thread(AddressOf ProgressThread)
         tha.Start()
     End Sub
 
@@ -42,6 +43,7 @@ Public Class MarqueeProgressClass
 
     Public Sub EndProgress()
         run = False
+        If tha IsNot Nothing Then tha.Join()
     End Sub
     Public Sub StopProgress()
         IsHide = True

@@ -7,6 +7,7 @@ Public Class LoadingProgressClass
 
     Dim run As Boolean = False
     Dim IsHide As Boolean = False
+    Dim worker As Threading.Thread
     ''' <summary>
     ''' The window is made on this thread and only this loop touches it; callers steer it through
     ''' run, IsHide and TipInfo.
@@ -34,12 +35,12 @@ Public Class LoadingProgressClass
     Public Sub StartProgress(ByVal tipInfo As String)
         Me.TipInfo = tipInfo
         run = True
-        Dim progress As New Threading.Thread(AddressOf ProgressThread)
-        progress.Start()
+        worker = New Threading.Thread(AddressOf ProgressThread)
+        worker.Start()
     End Sub
     Public Sub EndProgress()
         run = False
-
+        If worker IsNot Nothing Then worker.Join()
     End Sub
     Public Sub StopProgress()
         IsHide = True

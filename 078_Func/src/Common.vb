@@ -7,6 +7,7 @@ Public Class MarqueeProgressClass
     Private tipInfo As String
     Private run As Boolean = False
     Private IsHide As Boolean = False
+    Private _thread As Threading.Thread
     ''' <summary>
     ''' Runs on its own thread, which has no message loop, so it creates and owns the form and pumps
     ''' messages itself; all access to _frm must stay on this thread.
@@ -32,18 +33,20 @@ Public Class MarqueeProgressClass
         _frm.Close()
     End Sub
     ''' <summary>
-    ''' Each call starts a new thread; calling it twice runs two loops that share the same flags.
+    ''' Each call starts a new thread; calling it twice without EndProgress runs two loops that
+    ''' share the same flags.
     ''' </summary>
     Public Sub StartProgress(ByVal tipInfo As String)
         Me.tipInfo = tipInfo
         run = True
-        Dim _thread As New Threading.Thread(New Threading.ThreadStart(AddressOf ProgressThread))
+        _thread = New Threading.Thread(New Threading.ThreadStart(AddressOf ProgressThread))
         _thread.Start()
     End Sub
     Public Sub EndProgress()
-        ' Only clears the flag; the loop leaves after its current sleep and the caller does not
-        ' wait for it.
+        ' Clears the flag and waits for the loop to leave after its current sleep, so a
+        ' following StartProgress cannot set the flag back before the old loop sees it.
         run = False
+        If _thread IsNot Nothing Then _thread.Join()
     End Sub
     Public Sub StopProgress()
         ' Hides the form without ending the thread; ContinProgress shows it again.
