@@ -789,9 +789,8 @@ Public Class AutoQDDEApplication
                                             ' none of them found a value on the item. If the rule
                                             ' also has ordinary conditions that passed, it still
                                             ' matches when nothing was found. The count is
-                                            ' compared with the raw segment count, and that count
-                                            ' includes the empty segment after a trailing ∑.
-                                            If lisDynamicProperty.Count <> 0 AndAlso lisDynamicProperty.Count = arrRuleValue.Length AndAlso String.IsNullOrEmpty(objData.dynamicProperty) Then
+                                            ' compared with the number of non-empty segments.
+                                            If lisDynamicProperty.Count <> 0 AndAlso lisDynamicProperty.Count = objRule.ruleValue.Split(New Char() {"∑"c}, StringSplitOptions.RemoveEmptyEntries).Length AndAlso String.IsNullOrEmpty(objData.dynamicProperty) Then
                                                 isMatched = False
                                             End If
                                         End If
@@ -937,6 +936,7 @@ Public Class AutoQDDEApplication
                 If dicQDDEResult.ContainsKey(objCalc.countitem) Then
                     '取到计算类型对应的具体定额数据
                     qddeData = dicQDDEResult(objCalc.countitem)
+                    Dim originalRemark As String = objCalc.remark
 
                     For Each eleQddeData As AutoQDDEData In qddeData
                         ' prop must equal the mode text exactly, 清单 or 定额, so that each pass
@@ -981,6 +981,7 @@ Public Class AutoQDDEApplication
 
                             '如果存在自定属性动态加载到备注后面则替换掉备注的属性
                             If (isAutoSort And AutoMode.Auto) = AutoMode.Auto Then
+                                objCalc.remark = originalRemark
                                 ReplaceRemark(eleQddeData.qd_no, objCalc, "sys_qd_xmtz2_tj")
                             End If
                             g_db.SqlParameters.Clear()

@@ -123,4 +123,16 @@ Public Class ReportCommonAutoBillTests
         Column(402, 1, "C3", 1)
         Assert.That(Matched()(1), [Is].EqualTo({401}))
     End Sub
+
+    <Test>
+    Public Sub AWaterRuleOfOnlyAutomaticPartsTakesOnlyResultsThatHaveThem()
+        ' a rule made only of an automatic part (自动分量), stored with the usual closing ∑
+        _project.Exec("delete from pub_calc_template")
+        Rule(1, "混凝土强度等级∈等于∈自动分量∑")
+        Column(501, 1, "C30", 1)
+        Column(502, 1, "", 1)
+        Dim unmatchedQD As Dictionary(Of Integer, List(Of DataResluts)) = Nothing
+        Call New AutoQDDEApplication().ApplyQDByZdyResult(Nothing, unmatchedQD, Nothing, AutoMode.Water)
+        Assert.That(_project.Rows("select fid from ins_compute_result_auto").Cast(Of DataRow).Select(Function(r) CInt(r("fid"))), [Is].EqualTo({501}))
+    End Sub
 End Class
