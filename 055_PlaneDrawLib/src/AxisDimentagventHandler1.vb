@@ -76,7 +76,7 @@ Public Class AxisDimentagventHandler1
 
         ' One transaction covers every view, so dimensions, detail lines and parameter changes
         ' for all views are committed together at the end.
-        Dim t As Transaction = New Transaction(doc, "AutoGrid")
+        Using t As Transaction = New Transaction(doc, "AutoGrid")
         t.Start()
         ' isDelete is handed to AxisDimensionTag as ignoreTip and stays True for the rest of
         ' the run once set.
@@ -96,8 +96,8 @@ Public Class AxisDimentagventHandler1
             Dim Bygrid As New List(Of Grid)
             Dim Xgrid As New List(Of Grid)
             Dim listGrid3 As New List(Of Grid)
-            Dim listGrid As List(Of Grid) = Xgrid.Union(Bygrid).ToList
             GetXYGrid(listGrides, Xgrid, Bygrid, listGrid3, doc)
+            Dim listGrid As List(Of Grid) = Xgrid.Union(Bygrid).ToList
             If Bygrid.Count < 2 AndAlso Xgrid.Count < 2 AndAlso listGrid3.Except(listGrid).ToList.Count < 2 Then
                 noGridView += 1
             End If
@@ -142,6 +142,7 @@ Public Class AxisDimentagventHandler1
             MsgBox("标注成功", vbInformation, "提示")
         End If
         t.Commit()
+        End Using
     End Sub
 
     ''' <summary>
@@ -221,8 +222,8 @@ Public Class AxisDimentagventHandler1
                     If Not IsNowin Then
                         MsgBox("外围无门窗构件", vbInformation, "提示")
                         IsNowin = True
-                        ' This Return also skips winGrid.Clear and the loose grid pass for
-                        ' this view.
+                        ' This Return also skips the loose grid pass for this view.
+                        winGrid.Clear()
                         Return
                     End If
                 End If
@@ -323,8 +324,8 @@ Public Class AxisDimentagventHandler1
                 GetLine(min, downLine, topLine, activeView, listDeUp, listDeDown, xlist, xOffset, yOffset)
             Else
                 yOffset = 0
-                GetLine(max, rightLine, leftLine, activeView, listDeRight, listDeLeft, xlist, xOffset, yOffset)
-                GetLine(min, rightLine, leftLine, activeView, listDeRight, listDeLeft, xlist, xOffset, yOffset)
+                GetLine(max, rightLine, leftLine, activeView, listDeLeft, listDeRight, xlist, xOffset, yOffset)
+                GetLine(min, rightLine, leftLine, activeView, listDeLeft, listDeRight, xlist, xOffset, yOffset)
             End If
         Next
         If listDeDown.Count > 0 And down_direc Then
