@@ -43,7 +43,7 @@ Public Class PickMEPCurveForm
         Else
             Dim supportForm As LayoutElemSupportForm = New LayoutElemSupportForm(mepbll)
             ' The layout form is owned by the Revit main window.
-            supportForm.Show(New OwnerWindow(RevitWindowPtr))
+            supportForm.Show(New PeltaTia.WindowsHandler())
             Me.Close()
         End If
     End Sub
@@ -55,17 +55,4 @@ Public Class PickMEPCurveForm
     Private Sub PickMEPCurveForm_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
         RevitDevHelper.RevitData.SendEscToRevit()
     End Sub
-
-    Private Class OwnerWindow
-        Implements IWin32Window
-        Private ReadOnly _hwnd As IntPtr
-        Public Sub New(hwnd As IntPtr)
-            _hwnd = hwnd
-        End Sub
-        Public ReadOnly Property Handle As IntPtr Implements IWin32Window.Handle
-            Get
-                Return _hwnd
-            End Get
-        End Property
-    End Class
 End Class

@@ -252,20 +252,11 @@ Namespace AzData
         ''' not reach this document. The items inside are still shared.
         ''' </summary>
         Public Sub New(ByVal docArgs As ProjectDocumentArgs, ByVal sysBillQuotaManager As BillQuotaManager, ByVal projeDb As NetExtension.Interface.ISqlDB, ByVal cptSingleDic As Dictionary(Of Integer, Cpt_CalcSingle), ByVal nodeCalcList As List(Of NodeHandCalculaModel))
-            MyBase.New(docArgs, sysBillQuotaManager)
-            _elecSystemManager = MyBase.ElectricSystemManger
-            _plumSystemManager = MyBase.PlumSystemManager
-            _hvacSystemManager = MyBase.HvacSystemManager
-            ProjectInfo.BillName = docArgs.BillTag
-            ProjectInfo.QuotaName = docArgs.QuotaTag
-            ProjectInfo.VentilAccept = docArgs.VentilationAccept
-            _projectDb = projeDb
-            _projecOperation = New ProjDBOperation(_projectDb)
+            Me.New(docArgs, sysBillQuotaManager, projeDb)
 
             If cptSingleDic IsNot Nothing Then
                 _cptCalcSingleDic = New Dictionary(Of Integer, Cpt_CalcSingle)(cptSingleDic)
-            Else
-                _cptCalcSingleDic = New Dictionary(Of Integer, Cpt_CalcSingle)
+
             End If
             If _billQuotaRulseDic Is Nothing Then
                 _billQuotaRulseDic = New Dictionary(Of String, BillQuotaRules)
@@ -273,13 +264,6 @@ Namespace AzData
 
             If nodeCalcList IsNot Nothing Then
                 _nodeHandCalcuList = New List(Of NodeHandCalculaModel)(nodeCalcList)
-            Else
-                _nodeHandCalcuList = New List(Of NodeHandCalculaModel)
-            End If
-            If _calcuRulesParametersData Is Nothing Then
-                _calcuRulesParametersData = InitialCalcuRulesParametersData(ProjectInfo.BillName, ProjectInfo.QuotaName)
-
-                SaveCompuationRulesByDataBase()
             End If
         End Sub
 
