@@ -164,6 +164,11 @@ Public Class RefreshDatas
                     ' When the class changed, the element and all its members are cleared. An
                     ' empty class leaves them unclassified.
                     If OldClassName <> data.ClassName Then
+                        ' Under "轨道交通" the caption is mapped to an entity name through the
+                        ' database. Otherwise it is used as is. A caption without a mapping
+                        ' leaves the element as it was.
+                        Dim entityname = getEntity(data.ClassName)
+                        If entityname Is Nothing AndAlso data.ClassName <> "" Then Continue For
                         RevitDBOClass.ClearProperty(elem)
                         If data.ClassName = "" OrElse data.ClassName Is Nothing Then
                             If CType(m_AllElems(doc.PathName), Collection).Contains(data.ElemId.ToString) Then
@@ -178,10 +183,6 @@ Public Class RefreshDatas
 
                         Else
 
-                            ' Under "轨道交通" the caption is mapped to an entity name through the
-                            ' database. Otherwise it is used as is.
-                            Dim entityname = getEntity(data.ClassName)
-                            If entityname Is Nothing Then Continue For
                             Dim newentity = RevitLibIxreVik.RevitDBOClass.GetEntity(entityname, doc, Nothing, "")
                             RevitDBOClass.AddProperty(elem, newentity)
                             RevitDBOClass.SetPropertyValue(elem, "显示类型", data.ClassName, doc)
