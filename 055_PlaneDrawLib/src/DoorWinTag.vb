@@ -164,6 +164,7 @@ Public Class DoorWinTag  '标注门窗 20211209
                 Dim holelist = GetRevitElementClass.GetElementByClassName(doc, "洞", doc.ActiveView).ToList
                 If winlist.Count = 0 AndAlso doorlist.Count = 0 AndAlso holelist.Count = 0 Then
                     MsgBox("当前视图无门窗", MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "提示")
+                    bDoorWin.RollBack()
                     Exit Sub
                 End If
                 Dim outWindowList = PlanDrawPublicClass.GetTheOutWin(doc, doc.Application, wallList, winlist, doc.ActiveView)
