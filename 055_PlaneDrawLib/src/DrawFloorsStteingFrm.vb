@@ -353,7 +353,7 @@ ce:
                     ' a result of 0 becomes "首". Example: floor -1 gives "首梁配筋平面图".
                     intstr = (CInt(selName) + 1).ToString()
                     Dim ch = intstr.ToArray()
-                    If CInt(selName) > 0 Then
+                    If CInt(intstr) > 0 Then
                         intstr = MethodPublicClass.ReturnStr(ch, False)
                     Else
                         If CInt(intstr) = 0 Then
@@ -446,11 +446,12 @@ ce:
     ''' </summary>
     Private Sub CreateAllFLoor_Click(sender As Object, e As EventArgs) Handles CreateAllFLoor.Click
         For Each item As TreeListNode In TreeList1.Nodes
-            For Each cItem As TreeListNode In item.Nodes
+            For Each cItem As TreeListNode In item.Nodes.Cast(Of TreeListNode)().ToList()
                 If Not cItem.Checked Then
                     Dim xdr As DrawNameClass = GridView1.GetFocusedRow()
                     If xdr.FloorStr <> "" Then
                         drawNameStteingDic(TabControl1.SelectedTab.Tag.ToString()).Add(New DrawNameClass())
+                        GridView1.RefreshData()
                         GridView1.FocusedRowHandle = GridView1.RowCount - 1
                     End If
                     CreateCorrName(cItem.Tag.ToString())
