@@ -99,6 +99,7 @@ Public Class DrawNameLogoClass
         Dim mtfamily2 As Family = Nothing
         '----如果项目不存在族，先加载族'----
         doc.LoadFamily(plptPath, mtfamily2)
+        If dtSymbol Is Nothing AndAlso mtfamily2 Is Nothing Then Return Nothing
         ' A symbol already in the project takes priority over the loaded file. If the loaded
         ' family has no types, it is deleted and rebuilt through GetFamily, and its first type
         ' is used.
@@ -410,11 +411,11 @@ Public Class DrawNameLogoClass
             '创建标记
             Dim indtag As IndependentTag = Nothing
             Try
-                ' If tag creation throws, the whole method returns, so later columns and all
-                ' walls get no tag.
+                ' If tag creation throws, this column is skipped and the rest are still
+                ' tagged.
                 indtag = RevitVersionClass.IndependentTagCreate(doc, newview, ele, pc)
             Catch ex As Exception
-                Return
+                Continue For
             End Try
             If ColTag IsNot Nothing And (indtag.GetTypeId() IsNot ColTag.Id) Then
                 indtag.ChangeTypeId(ColTag.Id)
@@ -483,7 +484,7 @@ Public Class DrawNameLogoClass
             Dim angle As Double
             Dim pmid As XYZ
             If TypeOf CType(ele.Location, LocationCurve).Curve Is Arc Then
-                angle = CType(CType(ele.Location, LocationCurve).Curve, Arc).Center.Y
+                angle = CType(CType(ele.Location, LocationCurve).Curve, Arc).ComputeDerivatives(0.5, True).BasisX.Normalize().Y
                 pmid = CType(CType(CType(ele.Location, LocationCurve).Curve, Arc), Curve).Evaluate(0.5, True)
             Else
                 angle = CType(CType(ele.Location, LocationCurve).Curve, Line).Direction.Y
@@ -528,6 +529,7 @@ Public Class DrawNameLogoClass
                 Try
                     instance = FuncIxreVik.PubModule.doc.Create.NewFamilyInstance(mline, HWallSymbol, newview)
                 Catch ex As Exception
+                    Continue For
                 End Try
                 CType(instance, Element).GetParameters("墙名称")(0).Set(FuncIxreVik.PubModule.doc.GetElement(ele.GetTypeId()).GetParameters("类型标记")(0).AsString())
             End If
@@ -550,7 +552,7 @@ Public Class DrawNameLogoClass
     Public Shared Sub CreateDimen(ByRef DimensionTypeEle As DimensionType, ByVal DimensionTypeList As List(Of Element), ByVal newEle As ElementType, ByVal dimenName As String, ByVal eletypeName As String, ByVal eletypeLen As Double, doc As Document)
         ' This starts its own transaction, so it must not be called while another transaction
         ' is open.
-        Dim dee As New Transaction(doc, "dimension")
+        Using dee As New Transaction(doc, "dimension")
         dee.Start()
 
         ' Same setup as SetDimensionTypeEle, but the type name and tick name and size come
@@ -638,6 +640,7 @@ Public Class DrawNameLogoClass
         ' This runs for a type passed in as well, so a reused type also gets the unit format.
         SetDimensionTypeUnitFormat(DimensionTypeEle)
         dee.Commit()
+        End Using
     End Sub
 
 
