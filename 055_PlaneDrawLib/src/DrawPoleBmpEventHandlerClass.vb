@@ -52,12 +52,19 @@ Public Class DrawPoleBmpEventHandlerClass
         CurrentValue = 0
         Dim trans1 As Transaction
         trans1 = New Transaction(doc, "eventhing")
-        trans1.Start()
-        '绘制平法大样
-        DrawPoleBmp(doc, app.Application, RowCount, SelectListObj, ptxyz, IsCheck)
-        trans1.Commit()
-        CurrentValue = 100
-        progressManage.EndProgress()
+        Try
+            trans1.Start()
+            '绘制平法大样
+            DrawPoleBmp(doc, app.Application, RowCount, SelectListObj, ptxyz, IsCheck)
+            trans1.Commit()
+            CurrentValue = 100
+        Finally
+            If trans1.HasStarted() AndAlso Not trans1.HasEnded() Then
+                trans1.RollBack()
+            End If
+            trans1.Dispose()
+            progressManage.EndProgress()
+        End Try
     End Sub
 
 
@@ -115,7 +122,7 @@ Public Class DrawPoleBmpEventHandlerClass
 
                 RevitVersionClass.FilledRegionTypeBackground(fillType, False)
                 Dim filltytpecolor = New Color(RevitVersionClass.GetFilledRegionTypeColor(fillType).Red, RevitVersionClass.GetFilledRegionTypeColor(fillType).Green, RevitVersionClass.GetFilledRegionTypeColor(fillType).Blue)
-                If filltytpecolor.Red <> System.Drawing.Color.Red.R And filltytpecolor.Green = System.Drawing.Color.Red.G And filltytpecolor.Blue = System.Drawing.Color.Red.B Then
+                If filltytpecolor.Red <> System.Drawing.Color.Red.R Or filltytpecolor.Green <> System.Drawing.Color.Red.G Or filltytpecolor.Blue <> System.Drawing.Color.Red.B Then
                     RevitVersionClass.FilledRegionTypeColor(fillType, New Color(System.Drawing.Color.Red.R, System.Drawing.Color.Red.G, System.Drawing.Color.Red.B))
                     RevitVersionClass.BackgroundPatternColor(fillType, New Color(System.Drawing.Color.Red.R, System.Drawing.Color.Red.G, System.Drawing.Color.Red.B))
                 End If
@@ -127,7 +134,7 @@ Public Class DrawPoleBmpEventHandlerClass
                 PlaneType = CType(listfillType(0), FilledRegionType).Duplicate("截面填充区域")
                 RevitVersionClass.FilledRegionTypeBackground(PlaneType, False)
                 Dim filltytpecolor = New Color(RevitVersionClass.GetFilledRegionTypeColor(PlaneType).Red, RevitVersionClass.GetFilledRegionTypeColor(PlaneType).Green, RevitVersionClass.GetFilledRegionTypeColor(PlaneType).Blue)
-                If filltytpecolor.Red <> System.Drawing.Color.White.R And filltytpecolor.Green = System.Drawing.Color.White.G And filltytpecolor.Blue = System.Drawing.Color.White.B Then
+                If filltytpecolor.Red <> System.Drawing.Color.White.R Or filltytpecolor.Green <> System.Drawing.Color.White.G Or filltytpecolor.Blue <> System.Drawing.Color.White.B Then
                     RevitVersionClass.FilledRegionTypeColor(PlaneType, New Color(System.Drawing.Color.White.R, System.Drawing.Color.White.G, System.Drawing.Color.White.B))
                     RevitVersionClass.BackgroundPatternColor(PlaneType, New Color(System.Drawing.Color.White.R, System.Drawing.Color.White.G, System.Drawing.Color.White.B))
                 End If
@@ -773,7 +780,7 @@ Public Class DrawPoleBmpEventHandlerClass
         End If
         '如果有左侧边缘的缺口
         If minX < -3.7729658792650915 Then
-            offsetValue = New XYZ(-3.7729658792650915 - minX, 0, 0)
+            offsetValue = New XYZ(-3.2808398950131235 - minX, 0, 0)
         End If
         If maxX + maxX / 4 > 3.7729658792650915 Then
             offsetValue = New XYZ(maxX + maxX / 4 - 2.952755905511811, 0, 0) * -1
