@@ -102,9 +102,11 @@ Public Class TestDrawLine
                 Dim commandId = RevitCommandId.LookupPostableCommandId(PostableCommand.Line)
                 uiapp.PostCommand(commandId)
             Catch ex As Exception
+                If trans.GetStatus() = TransactionStatus.Started Then trans.RollBack()
                 MsgBox(ex.Message)
             End Try
         Else
+            Try
             ' The face is picked before the transaction starts, so the user selects with no
             ' transaction open.
             faceRefer = uiapp.ActiveUIDocument.Selection.PickObject(ObjectType.Face)
@@ -121,6 +123,11 @@ Public Class TestDrawLine
                 Dim commandId = RevitCommandId.LookupPostableCommandId(PostableCommand.Line)
                 uiapp.PostCommand(commandId)
             End If
+            Catch ex As Autodesk.Revit.Exceptions.OperationCanceledException
+            Catch ex As Exception
+                If trans.GetStatus() = TransactionStatus.Started Then trans.RollBack()
+                MsgBox(ex.Message)
+            End Try
 
 
         End If
@@ -151,8 +158,8 @@ Public Class TestDrawLine
     Private Function JudgeIsVertFace(ByVal sketchP As SketchPlane) As Boolean
         Dim transF = sketchP.GetPlane
         Dim xyz = New Autodesk.Revit.DB.XYZ(0, 0, 1)
-        ' A plane whose Y vector equals global +Z is treated as vertical and rejected.
-        If GridClass.IsSameXYZPt(transF.YVec, xyz) Then
+        ' A plane whose normal is horizontal is treated as vertical and rejected.
+        If New Autodesk.Revit.DB.XYZ(transF.Normal.X, transF.Normal.Y, 0).IsAlmostEqualTo(transF.Normal) Then
             Return True
         Else
             Return False
