@@ -92,6 +92,9 @@ Public Class DrawTABLE
                             ddocWrap.Save()
                         End If
                     Catch ex As Exception
+                        If t_Wrap.GetStatus() = TransactionStatus.Started Then
+                            t_Wrap.RollBack()
+                        End If
                         MsgBox(ex.Message + ex.StackTrace)
                     End Try
                 Next
@@ -99,6 +102,7 @@ Public Class DrawTABLE
                 ' restored and the handler returns.
                 If nullNum = getInfo.Count Then
                     '都是空的
+                    ddocWrap.Close(False)
                     BatchCreateTable.RestoreFatherForms()
                     Exit Sub
                 End If
@@ -126,11 +130,15 @@ Public Class DrawTABLE
                         End If
 
                     Catch ex As Exception
+                        If t_Wrap.GetStatus() = TransactionStatus.Started Then
+                            t_Wrap.RollBack()
+                        End If
                         MsgBox(ex.Message + ex.StackTrace)
                     End Try
                 Next
                 If nullNum = getInfo1.Count Then
                     '都是空的
+                    ddocWrap.Close(False)
                     BatchCreateTable.RestoreFatherForms()
                     Exit Sub
                 End If
@@ -160,11 +168,15 @@ Public Class DrawTABLE
                         End If
 
                     Catch ex As Exception
+                        If t_Wrap.GetStatus() = TransactionStatus.Started Then
+                            t_Wrap.RollBack()
+                        End If
                         MsgBox(ex.Message + ex.StackTrace)
                     End Try
                 Next
                 If nullNum = getInfo2.Count Then
                     '都是空的
+                    ddocWrap.Close(False)
                     BatchCreateTable.RestoreFatherForms()
                     Exit Sub
                 End If
@@ -191,6 +203,9 @@ Public Class DrawTABLE
                         End If
 
                     Catch ex As Exception
+                        If t_Wrap.GetStatus() = TransactionStatus.Started Then
+                            t_Wrap.RollBack()
+                        End If
                         MsgBox(ex.Message + ex.StackTrace)
                     End Try
                 Next
@@ -216,6 +231,8 @@ Public Class DrawTABLE
         Catch ex As Exception
             t.RollBack()
             MsgBox(ex.Message + ex.StackTrace)
+            BatchCreateTable.RestoreFatherForms()
+            Exit Sub
         End Try
         ' This only posts the request. Placement starts after the handler returns, and the user
         ' then clicks to place the preview symbol.
@@ -641,7 +658,7 @@ Public Class DrawTABLE
             lengthList.Add(3.9370078740157477)
             lengthList.Add(colWidth + HBJLength)
             lengthList.Add(colWidth + VBJLength)
-            lengthList.Add(colWidth + VBJLength)
+            lengthList.Add(colWidth + LJsLength)
 
             Dim height As Double = 2.6246719160104988
             Dim Height1 As Double = 2.2965879265091864
@@ -779,7 +796,7 @@ Public Class DrawTABLE
             lengthList.Add(3.9370078740157477 / sleV)
             lengthList.Add(colWidth + HBJLength / 304.8 / sleV)
             lengthList.Add(colWidth + VBJLength / 304.8 / sleV)
-            lengthList.Add(colWidth + VBJLength / 304.8 / sleV)
+            lengthList.Add(colWidth + LJsLength / 304.8 / sleV)
 
             Dim height As Double = 2.6246719160104988 / sleV
             Dim Height1 As Double = 2.2965879265091864 / sleV
@@ -1161,7 +1178,7 @@ Public Class DrawTABLE
             ' The single group width for 门窗数量 is replaced by the individual sub-column widths. Row
             ' text then gets one width per cell: 4 fixed columns plus columnsCount − 4
             ' sub-columns.
-            lengthList.Remove(lengthList.Last)
+            lengthList.RemoveAt(lengthList.Count - 1)
             lengthList.AddRange(lengthList2)
             Dim textTypeOpts As New List(Of TextNoteOptions)
             For ii = 0 To lengthList.Count - 1
@@ -1200,16 +1217,16 @@ Public Class DrawTABLE
             Dim dkcc1Length As Integer = 0
             Dim beizhuLength As Integer = 0
             For Each ColData As DataRow In getInfo1.Rows
-                Dim texLength0 As Integer = Text.Encoding.Default.GetByteCount(ColData.Item(1).ToString)
+                Dim texLength0 As Integer = Text.Encoding.Default.GetByteCount(ColData.Item(2).ToString)
                 If texLength0 > codeLength Then
-                    codeString = ColData.Item(1).ToString
+                    codeString = ColData.Item(2).ToString
                     codeLength = texLength0
                 End If
-                Dim texLength1 As Integer = Text.Encoding.Default.GetByteCount(ColData.Item(2).ToString)
+                Dim texLength1 As Integer = Text.Encoding.Default.GetByteCount(ColData.Item(3).ToString)
                 If texLength1 > nameLength Then
                     nameLength = texLength1
                 End If
-                Dim texLength2 As Integer = Text.Encoding.Default.GetByteCount(ColData.Item(3).ToString)
+                Dim texLength2 As Integer = Text.Encoding.Default.GetByteCount(ColData.Item(4).ToString)
                 If texLength2 > dkcc1Length Then
                     dkcc1Length = texLength2
                 End If
