@@ -530,11 +530,11 @@ Public Class ExportSheet
         If TypeOf (vvv) Is ViewSheet Then
             shee = CType(vvv, ViewSheet).SheetNumber
             fileRoad = pathName & "\" & shee & "-" & v2 & ".dwg"
-            ' Sheet export errors are caught here. View export errors reach the caller's message
-            ' box.
+            ' Sheet export errors, like view export errors, reach the caller's message box.
             Try
                 doc.Export(Path.GetDirectoryName(fileRoad), Path.GetFileNameWithoutExtension(fileRoad), ListView, dwgOptions)
             Catch ex As Exception
+                Throw
             End Try
 
         Else
@@ -866,8 +866,7 @@ Public Class ExportSheet
                 If newNamesv <> "" Then
                     ' Hatches inside blocks never take rule colours. They restore the colour
                     ' recorded under "<layer>Hatch".
-                    isColor = False
-                    SetNameAndColor(ent2, c, isColor, newNamesv, dicBefore, la, db, listBlockName, True, False)
+                    SetNameAndColor(ent2, c, False, newNamesv, dicBefore, la, db, listBlockName, True, False)
                     bolIsArc = True
                 End If
             End If
@@ -1050,6 +1049,8 @@ Public Class ExportSheet
                         la = theName
                     ElseIf TypeOf ent Is MxDrawXLib.MxDrawMText Then
                         la = theName
+                    Else
+                        la = theName
                     End If
                     ' When no fill layer is named, everything uses the line layer.
                     If FatchName = "" Then la = theName
@@ -1164,14 +1165,15 @@ Public Class ExportSheet
         ' Runs after all entities are moved, so the erase list is complete.
         Dim layerTableIter As MxDrawXLib.MxDrawLayerTableIterator = db.GetLayerTable.NewIterator()
         layerTableIter.Start(True, True)
+        Dim usedLayers = GetUsedLayers(db)
         Do Until layerTableIter.Done()
             Dim pTblRcd As MxDrawXLib.MxDrawLayerTableRecord = layerTableIter.GetRecord()
             Dim bol = pTblRcd.HasExtensionDictionary
             Dim strLayerName As String = pTblRcd.Name
             ' Only layers recorded as source layers are erased, and a name also used as a target
-            ' inside a block is kept.
+            ' inside a block, or still used by an entity, is kept.
             If listName.Contains(strLayerName) Then
-                If listBlockName.Contains(strLayerName) Then
+                If listBlockName.Contains(strLayerName) OrElse usedLayers.Contains(strLayerName) Then
                 Else
                     Dim pLayerTblRcd As MxDrawXLib.MxDrawLayerTableRecord = db.GetLayerTable.GetAt(strLayerName, True)
                     pLayerTblRcd.Erase()
@@ -1180,6 +1182,23 @@ Public Class ExportSheet
             layerTableIter.Step(True, True)
         Loop
     End Sub
+
+    Private Function GetUsedLayers(ByVal db As MxDrawXLib.MxDrawDatabase) As List(Of String)
+        Dim used As New List(Of String)
+        Dim blkIter As MxDrawXLib.MxDrawBlockTableIterator = db.GetBlockTable.NewIterator
+        blkIter.Start(True, True)
+        Do Until blkIter.Done()
+            Dim recIter As MxDrawXLib.MxDrawBlockTableRecordIterator = blkIter.GetRecord().NewIterator
+            recIter.Start(True, True)
+            Do Until recIter.Done()
+                Dim lName As String = recIter.GetEntity().Layer
+                If Not used.Contains(lName) Then used.Add(lName)
+                recIter.Step(True, True)
+            Loop
+            blkIter.Step(True, True)
+        Loop
+        Return used
+    End Function
 
     ''' <summary>
     ''' 获取非建筑、结构
