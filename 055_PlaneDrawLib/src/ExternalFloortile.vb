@@ -72,6 +72,7 @@ Partial Public Class ExternalFloortile
                         Me.skech = SketchPlane.Create(doc, ref)
                         doc.ActiveView.SketchPlane = Me.skech
                     Catch
+                        trans.RollBack()
                         Exit Sub
                     End Try
                 Else
@@ -88,6 +89,7 @@ Partial Public Class ExternalFloortile
                         Catch ex As Exception
                             MsgBox(ex.Message)
                         End Try
+                        trans.RollBack()
                         Exit Sub
                     End If
                 End If
@@ -134,7 +136,7 @@ Partial Public Class ExternalFloortile
         For Each mat In allMats
             If mat.Name = dzname & "-" & index Then
                 index += 1
-                Getindex(allMats, dzname & "-" & index, index)
+                Getindex(allMats, dzname, index)
             End If
         Next
     End Sub
@@ -416,10 +418,10 @@ Partial Public Class ExternalFloortile
             End If
             If selectFace Then
                 Dim skectplan As Plane = CType(line, ModelCurve).SketchPlane.GetPlane()
-                ' In face mode, a line whose sketch plane has a different name but coincides with
-                ' the picked face is skipped. Coincidence means normal, X axis, Y axis and origin
-                ' all lie within 0.01 ft.
-                If modelLine.SketchPlane.Name <> Me.skech.Name AndAlso
+                ' In face mode, a line is skipped unless it lies on the current sketch plane or its
+                ' sketch plane coincides with the picked face. Coincidence means normal, X axis, Y
+                ' axis and origin all lie within 0.01 ft.
+                If modelLine.SketchPlane.Id.IntegerValue <> Me.skech.Id.IntegerValue AndAlso Not
                     (skectplan.Normal.DistanceTo(PlanarFace.FaceNormal) < 0.01 AndAlso
                     skectplan.XVec.DistanceTo(PlanarFace.XVector) < 0.01 AndAlso
                     skectplan.YVec.DistanceTo(PlanarFace.YVector) < 0.01 AndAlso
@@ -817,7 +819,7 @@ Partial Public Class ExternalFloortile
                         listroomgr = GetRoomGraphcs(ele)
                         Dim roomclosegra As New List(Of GraphicsBlock)
                         GetAllCloseBlock(roomclosegra, listroomgr.ToArray)
-                        If needblock IsNot Nothing Then
+                        If needblock IsNot Nothing AndAlso roomclosegra.Count > 0 Then
                             If OverlayClass.IsAreaOverArea(roomclosegra(0), needblock) Then
                                 ' A room whose area exactly equals the region is the region
                                 ' itself, so it is not cut out.
@@ -1115,10 +1117,11 @@ Partial Public Class ExternalFloortile
         Catch ex As Exception
         End Try
         ts.Commit()
-        ' copyView is replaced by the last View the collector returns, whatever the Duplicate
-        ' result was.
-        Dim ListView = (New FilteredElementCollector(doc).OfClass(GetType(View))).ToList
-        copyView = CType(ListView(ListView.Count - 1), View)
+        ' If Duplicate gave no view, copyView is taken as the last View the collector returns.
+        If copyView Is Nothing Then
+            Dim ListView = (New FilteredElementCollector(doc).OfClass(GetType(View))).ToList
+            copyView = CType(ListView(ListView.Count - 1), View)
+        End If
         ' The copy is activated only after the transaction has committed.
         uiapp.ActiveUIDocument.ActiveView = copyView
     End Sub
