@@ -374,9 +374,9 @@ Public Class FloorBanFill
 
         ' 根据升序或降序设定默认值
         If String.IsNullOrWhiteSpace(input) OrElse input.Equals("--") OrElse input.Equals("**") Then
-            ' Blank, "--" and "**" sort last in both directions. Ascending gives them 9999 and
-            ' descending gives -9999, so in ascending order 5, "", 10000 sorts as 5, "", 10000.
-            result = If(sortOrder = DevExpress.Data.ColumnSortOrder.Ascending, 9999, -9999)
+            ' Blank, "--" and "**" sort last in both directions. Ascending gives them the largest
+            ' Decimal and descending gives the smallest, so in ascending order 5, "", 10000 sorts as 5, 10000, "".
+            result = If(sortOrder = DevExpress.Data.ColumnSortOrder.Ascending, Decimal.MaxValue, Decimal.MinValue)
         Else
             ' Text that does not parse sorts as 0.
             Decimal.TryParse(input, result)
@@ -490,7 +490,7 @@ Public Class FloorBanFill
                     BanCon.DataSource = Nothing
                 End If
 
-                Me.BanView.Columns(0).Caption = "楼板偏移"
+                Me.BanView.Columns(0).Caption = "楼板偏移(mm)"
 
         End Select
     End Sub
