@@ -44,10 +44,12 @@ Public Class FloorFilleventHandler
                 Dim view As View = doc.GetElement(ele)
                 ' This commits on its own, so the display style stays even if the filter
                 ' transaction later rolls back.
-                Dim acttran As New Transaction(doc, "modify view color")
-                acttran.Start()
-                view.DisplayStyle = DisplayStyle.ShadingWithEdges
-                acttran.Commit()
+                If view.ViewType <> ViewType.ProjectBrowser AndAlso view.ViewType <> ViewType.SystemBrowser Then
+                    Dim acttran As New Transaction(doc, "modify view color")
+                    acttran.Start()
+                    view.DisplayStyle = DisplayStyle.ShadingWithEdges
+                    acttran.Commit()
+                End If
                 CreateSelectionFilter(view, DataSoure)
             Next
             ' CreateSelectionFilter clears isCreate for a browser view, which hides this message;
