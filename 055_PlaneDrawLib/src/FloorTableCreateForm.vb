@@ -74,7 +74,7 @@ Public Class FloorTableCreateForm
     Private Sub CreateLevelTable(uiapp As UIApplication)
         Try
             Dim uidoc As UIDocument = uiapp.ActiveUIDocument
-            ' PickPoint throws when the user cancels; the empty Catch ends the command quietly.
+            ' PickPoint throws when the user cancels; the Catch ends the command quietly.
             Dim pt As XYZ = uidoc.Selection.PickPoint("选取点位，放置层高表")
             If pt Is Nothing Then : Exit Sub : End If
 
@@ -82,7 +82,7 @@ Public Class FloorTableCreateForm
                 tr.Start("create level table")
                 '获取当前项目所有楼层信息，并按楼层编号降序排列
                 Dim listFloors As List(Of FloorDefinition) = RevitDBOClass.GetRevitFloor(_doc)
-                ' Integer.Parse throws on a non-numeric floor number. The empty Catch swallows it
+                ' Integer.Parse throws on a non-numeric floor number. The Catch reports it
                 ' and the uncommitted transaction is rolled back on dispose.
                 listFloors = listFloors.OrderByDescending(Function(f) Integer.Parse(f.Number)).ToList
 
@@ -99,7 +99,9 @@ Public Class FloorTableCreateForm
                 tr.Commit()
             End Using
         Catch ex As Exception
-
+            If TypeOf ex IsNot Autodesk.Revit.Exceptions.OperationCanceledException Then
+                MessageBox.Show(ex.Message, "提示")
+            End If
         Finally
             ' The form is shown again even after a cancel or an error.
             If (Visible = False) Then : Visible = True : End If
@@ -148,7 +150,9 @@ Public Class FloorTableCreateForm
                 tr.Commit()
             End Using
         Catch ex As Exception
-
+            If TypeOf ex IsNot Autodesk.Revit.Exceptions.OperationCanceledException Then
+                MessageBox.Show(ex.Message, "提示")
+            End If
         Finally
             If (Visible = False) Then : Visible = True : End If
         End Try
