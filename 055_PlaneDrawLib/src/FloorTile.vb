@@ -42,15 +42,16 @@ Public Class FloorTile
         CreateUpdater.m_ExEvent = m_ExEvent
         Call Init()
         ' ppSet starts as a fresh ppSetProperty, so a stand of 0 means defaults were never
-        ' applied. The cd of 250 is a quarter of the first dimension of the default 1000*1000*10
-        ' size.
+        ' applied. The cd is a quarter of the first dimension of the shown size, or 250 when
+        ' none can be read.
+        Dim firstDim As String = Regex.Match(ComBox_Size.Text, "^[0-9]+").Value
         If (ppSet.stand = 0) Then '默认值
             ppSet = New ppSetProperty
             ppSet.offset = 0
             ppSet.width = 0
             ppSet.stand = 5
             ppSet.vert = 5
-            ppSet.cd = 250
+            ppSet.cd = If(firstDim <> "", CInt(firstDim) * 0.25, 250)
         End If
     End Sub
     Private Sub Init()
@@ -121,9 +122,9 @@ Public Class FloorTile
     ''' 编辑尺寸
     ''' </summary>
     Private Sub ComBox_Size_Validating(sender As Object, e As CancelEventArgs) Handles ComBox_Size.Validating
-        ' This accepts three whole numbers joined by *, x or X. Any other text reverts to the
-        ' default size.
-        If Not Regex.IsMatch(ComBox_Size.Text, "[0-9]+[*xX][0-9]+[*xX][0-9]+") Then
+        ' This accepts three whole numbers joined by the same one of *, x or X. Any other text
+        ' reverts to the default size.
+        If Not Regex.IsMatch(ComBox_Size.Text, "^[0-9]+([*xX])[0-9]+\1[0-9]+$") Then
             MsgBox("请输入正确的尺寸规格", vbInformation + vbOKOnly, "提示")
             ComBox_Size.Text = "1000*1000*10"
         End If
