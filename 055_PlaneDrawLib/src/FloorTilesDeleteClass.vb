@@ -38,9 +38,9 @@ Public Class FloorTilesDeleteClass
 
                 For Each re In refl
                     Dim ele = doc.GetElement(re.ElementId)
-                    ' Only elements whose name contains "DZ" are grouped. The key is the first
+                    ' Only elements whose name contains "DZ" and a hyphen are grouped. The key is the first
                     ' two hyphen-separated parts, e.g. "DZ-600-1" gives "DZ-600".
-                    If ele.Name.Contains("DZ") Then
+                    If ele.Name.Contains("DZ") AndAlso ele.Name.Contains("-") Then
                         Dim typeeleName As String = ele.Name.Split("-"c)(0) & "-" & ele.Name.Split("-"c)(1)
                         If Not dic.ContainsKey(typeeleName) Then
                             dic.Add(typeeleName, New List(Of Element))

@@ -51,4 +51,27 @@ Public Class FloorTileDeleteTests
         ' the picked 600 tiles go; the 800 tile (unticked), the skirting (no tile) and the unpicked 600 tile stay
         Assert.That(left, [Is].EquivalentTo({43, 44, 45}))
     End Sub
+
+    <Test>
+    Public Sub APickedTypeWithoutHyphen_IsNoTileAndStays()
+        Dim doc = Open(<Model version="2019">
+                           <Level id="2" name="F1" elevation="0"/>
+                           <Family id="30" name="地砖" category="OST_GenericModel">
+                               <Symbol id="31" name="DZ-600-1"/>
+                               <Symbol id="32" name="DZ600"/>
+                           </Family>
+                           <FamilyInstance id="41" symbol="31" level="2" at="0,0,0"/>
+                           <FamilyInstance id="42" symbol="32" level="2" at="600,0,0"/>
+                       </Model>)
+        Dim ui As New UIApplication(doc.Application)
+        ui.ActiveUIDocument.Selection.QueuePicks({41, 42}.Select(Function(i) New ElementId(i)).ToArray())
+        Try
+            Assert.That(New FloorTilesDeleteClass().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
+        Finally
+            For Each f In OpenFormsNow().OfType(Of TileDelete)().ToList()
+                f.Close()
+            Next
+        End Try
+        Assert.That(New FilteredElementCollector(doc).OfClass(GetType(FamilyInstance)).Select(Function(e) e.Id.IntegerValue), [Is].EquivalentTo({42}))
+    End Sub
 End Class
