@@ -324,7 +324,7 @@ Public Class GridClass
             ElseIf TypeOf (wall) Is FamilyInstance Then
                 martX = CType(wall, FamilyInstance).FacingOrientation.X - CType(wall, FamilyInstance).FacingOrientation.Y
             End If
-            If Math.Abs(martX) - 1 < 0.001 OrElse Math.Abs(martX) - 0 < 0.001 Then
+            If Math.Abs(Math.Abs(martX) - 1) < 0.001 OrElse Math.Abs(Math.Abs(martX) - 0) < 0.001 Then
                 startPt = CType(wall.Location, LocationCurve).Curve.GetEndPoint(0)
             Else
                 startPt = wall.BoundingBox(drawingViewPlan).Min
