@@ -56,11 +56,11 @@ Public Class HeaderSet
         '文字大小
         If oldfontstyle IsNot Nothing Then
             If oldfontstyle.MaxRow <> Nothing Then
-                ' Saved text sizes are clamped to 0.25–396 before display.
+                ' Saved text sizes are clamped to 0.25–386 before display.
                 If oldfontstyle.textSize < 0.25 Then
                     oldfontstyle.textSize = 0.25
-                ElseIf oldfontstyle.textSize > 396 Then
-                    oldfontstyle.textSize = 396
+                ElseIf oldfontstyle.textSize > 386 Then
+                    oldfontstyle.textSize = 386
                 End If
                 TextSize.Text = oldfontstyle.textSize
                 MaxRow.Text = oldfontstyle.MaxRow
@@ -122,8 +122,10 @@ Public Class HeaderSet
     '新增
     Private Sub newBtn_Click(sender As Object, e As EventArgs) Handles newBtn.Click
         Dim dataList As List(Of HeaderClass) = GridView1.DataSource
-        ' The new row gets OrderId Count+1, width 1000 and ratio 0.7.
-        Dim header = New HeaderClass(dataList.Count + 1, "", "", 1000, 0.7)
+        ' The new row gets OrderId one above the largest in use (1 when empty), width 1000 and ratio 0.7.
+        Dim newId = 1
+        If dataList.Count > 0 Then newId = dataList(GetMajorMaxOrMin(False)).OrderId + 1
+        Dim header = New HeaderClass(newId, "", "", 1000, 0.7)
         dataList.Add(header)
         GridControl1.RefreshDataSource()
         Dim selectedRows = GridView1.GetSelectedRows()
@@ -313,11 +315,11 @@ Public Class HeaderSet
         If e.KeyCode = Keys.Enter Then
             Dim str = CType(sender, DevExpress.XtraEditors.TextEdit).Text
             If Not IsNumeric(str) Then
-                Tips(sender)
+                Tips(sender, 386)
                 Exit Sub
             End If
             If CDbl(str) < 0.2356 OrElse CDbl(str) > 385.974 Then
-                Tips(sender)
+                Tips(sender, 386)
             End If
         End If
     End Sub
@@ -382,11 +384,11 @@ Public Class HeaderSet
     Private Sub TextSize_Validating_1(sender As Object, e As CancelEventArgs) Handles TextSize.Validating
         Dim str = CType(sender, DevExpress.XtraEditors.TextEdit).Text
         If Not IsNumeric(str) Then
-            Tips(sender)
+            Tips(sender, 386)
             Exit Sub
         End If
         If (CDbl(str) < 0.2356 OrElse CDbl(str) > 385.974) Then
-            Tips(sender)
+            Tips(sender, 386)
         End If
     End Sub
 #End Region
