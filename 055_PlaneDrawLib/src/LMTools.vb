@@ -125,12 +125,12 @@ Public Class LMTools : Implements Autodesk.Revit.UI.IExternalCommand
             End If
         Next
         For i As Integer = 0 To oplist1.Count - 1
-            Dim fam As FamilyInstance = doc.GetElement(eledoor(i))
+            Dim fam As FamilyInstance = doc.GetElement(oplist1(i))
             If fam.Host Is Nothing Then
                 Continue For
             Else
                 If wallidlist.Contains(fam.Host.Id) Then
-                    oplist.Add(eledoor(i))
+                    oplist.Add(oplist1(i))
                 End If
             End If
         Next
@@ -201,6 +201,7 @@ Public Class LMTools : Implements Autodesk.Revit.UI.IExternalCommand
             t.Commit()
         Catch ex As Exception
             t.RollBack()
+            Throw
         End Try
         ' Grids and levels were added only so they survive the isolation. They are taken back out
         ' so the caller receives just the model elements.
@@ -506,10 +507,10 @@ Public Class LMTools : Implements Autodesk.Revit.UI.IExternalCommand
             Dim pView As ViewPlan = MethodPublicClass.GetViewPlane(doc, Nothing)
             ' The active view is switched while no transaction is open. The same Transaction
             ' object is started again for each later step.
-            uidoc.ActiveView = pView
             If pView Is Nothing Then
                 Return Nothing
             End If
+            uidoc.ActiveView = pView
             Dim newView1 As ViewSection = Nothing
             Try
                 sgt.Start()
@@ -556,6 +557,7 @@ Public Class LMTools : Implements Autodesk.Revit.UI.IExternalCommand
                 sgt.Commit()
             Catch ex As Exception
                 sgt.RollBack()
+                Return Nothing
             End Try
             uidoc.ActiveView = newView1
             Try
@@ -678,6 +680,10 @@ Public Class LMTools : Implements Autodesk.Revit.UI.IExternalCommand
                     Exit For
                 Next
             End If
+            If DimensionTypeEle Is Nothing Then
+                sgt.RollBack()
+                Return
+            End If
             For Each par As Parameter In DimensionTypeEle.Parameters
                 If par.Definition.Name = "记号" Then
                     Dim tickType As ElementType = FuncIxreVik.PubModule.doc.GetElement(par.AsElementId)
@@ -765,6 +771,7 @@ Public Class LMTools : Implements Autodesk.Revit.UI.IExternalCommand
 
         Next
         Dim eleid As String = ""
+        Try
         sgt.Start()
         For Each ele As ElementId In winlist1
             Dim win As Element = doc.GetElement(ele)
@@ -833,6 +840,14 @@ Public Class LMTools : Implements Autodesk.Revit.UI.IExternalCommand
         Next
 
         sgt.Commit()
+        Catch ex As Exception
+            If sgt.GetStatus() = TransactionStatus.Started Then
+                sgt.RollBack()
+            End If
+            Throw
+        Finally
+            sgt.Dispose()
+        End Try
 
     End Sub
     '创建标记
@@ -1004,7 +1019,7 @@ Public Class LMTools : Implements Autodesk.Revit.UI.IExternalCommand
     End Sub
     ''' <summary>
     ''' lowxyz becomes the origin of the lowest line in the grid's view geometry, and r the radius
-    ''' of the last arc found. With no line, lowxyz stays at Z 999999. Exceptions are swallowed.
+    ''' of the last arc found. With no line, lowxyz keeps its incoming value. Exceptions are swallowed.
     ''' </summary>
     Public Shared Sub GeTheAxisR(ByVal first As Grid, ByVal sv As ViewSection, ByRef lowxyz As XYZ, ByRef r As Double)
         Dim op1Function As Options = FuncIxreVik.PubModule.doc.Application.Create.NewGeometryOptions
@@ -1046,7 +1061,9 @@ Public Class LMTools : Implements Autodesk.Revit.UI.IExternalCommand
         Catch ex As Exception
 
         End Try
-        lowxyz = lowxyz1
+        If lowxyz1.Z < 999999 Then
+            lowxyz = lowxyz1
+        End If
 
     End Sub
     ''' <summary>
