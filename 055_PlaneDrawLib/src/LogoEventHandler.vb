@@ -75,6 +75,7 @@ Public Class LogoEventHandler
                 ElseIf typeName = "显示房间名称-带面积" Then
 
                     If needview Is Nothing Then
+                        tr.RollBack()
                         Return
                     End If
                     Dim rooms As List(Of Room) = MethodPublicClass.GetRooms(doc, needview.GenLevel)
@@ -94,6 +95,7 @@ Public Class LogoEventHandler
                     PlanDrawPublicClass.TagRoom(roomidlist, needview, doc, dataClass.roomtagList, "显示房间名称-带面积")
                 ElseIf typeName = "显示房间名称-不带面积" Then
                     If needview Is Nothing Then
+                        tr.RollBack()
                         Return
                     End If
                     Dim rooms As List(Of Room) = MethodPublicClass.GetRooms(doc, needview.GenLevel)
@@ -181,6 +183,7 @@ Public Class LogoEventHandler
                 ' removed before a failure stay removed.
                 For Each yy As String In isDel
                     CreateBuildFrm.getNeedview(yy, needview, doc)
+                    needpic = Nothing
                     GetPic(yy, needpic)
                     tr.Start()
                     ' The sheet with the same name goes first, then the plan view itself.
@@ -202,6 +205,7 @@ Public Class LogoEventHandler
                 uidoc.ActiveView = MethodPublicClass.GetViewPlane(doc, Nothing)
                 For Each yy As String In dataClass.DrawingList
                     CreateBuildFrm.getNeedview(yy, needview, doc)
+                    needpic = Nothing
                     GetPic(yy, needpic)
                     tr.Start()
                     If Not needpic Is Nothing Then
