@@ -54,11 +54,12 @@ Public Class LogoEventHandlerStairsPlan
                             needview.UnhideElements(elist)
                         End If
                         ts.Commit()
+                        Pro.SetProgress("显隐成功", 100)
                     Catch ex As Exception
                         ts.RollBack()
+                        MsgBox(ex.Message, vbInformation, "提示")
                     End Try
-                    ' The end state is reported even when the change was rolled back.
-                    Pro.SetProgress("显隐成功", 100)
+                    ' The progress window is closed whether or not the change was committed.
                     Pro.EndProgress()
                 End If
 
@@ -81,13 +82,15 @@ Public Class LogoEventHandlerStairsPlan
                 End Try
             Case 2
                 CreateBuildFrm.getNeedview(GetView, Me.needview, document)
+                Try
                 ts.Start()
-                ' This case has no Try. Any typeName other than the three handled values commits
+                ' Any failure is rolled back. Any typeName other than the three handled values commits
                 ' an empty transaction.
                 If typeName = "不显示房间名称" Then
                     needview.HideElements(New FilteredElementCollector(document, needview.Id).OfCategory(BuiltInCategory.OST_RoomTags).Select(Function(x) x.Id).ToList)
                 ElseIf typeName = "显示房间名称-带面积" Then
                     If needview Is Nothing Then
+                        ts.RollBack()
                         Exit Sub
                     End If
                     Dim listRooms As List(Of ElementId) = dataClass.ViewInfDic(needview.Name)("房间")
@@ -100,6 +103,7 @@ Public Class LogoEventHandlerStairsPlan
                     PlanDrawPublicClass.TagRoom(listRooms, needview, document, dataClass.ViewInfDic(needview.Name)("房间名称"), "显示房间名称-带面积")
                 ElseIf typeName = "显示房间名称-不带面积" Then
                     If needview Is Nothing Then
+                        ts.RollBack()
                         Exit Sub
                     End If
                     Dim listRooms As List(Of ElementId) = dataClass.ViewInfDic(needview.Name)("房间")
@@ -110,6 +114,9 @@ Public Class LogoEventHandlerStairsPlan
                     PlanDrawPublicClass.TagRoom(listRooms, needview, document, dataClass.ViewInfDic(needview.Name)("房间名称"), "显示房间名称-不带面积")
                 End If
                 ts.Commit()
+                Catch ex As Exception
+                    ts.RollBack()
+                End Try
             Case 4
                 CreateBuildFrm.getNeedview(GetView, Me.needview, document)
                 Try
@@ -165,6 +172,7 @@ Public Class LogoEventHandlerStairsPlan
                     ' would otherwise fail.
                     Dim piclist = New FilteredElementCollector(document).OfClass(GetType(ViewPlan)).OfCategory(BuiltInCategory.OST_Views).Where(Function(x) x.Name.Contains("临时") AndAlso x.Name.Contains("楼梯")).ToList
                     For Each item In piclist
+                        If dataClass.DrawingList.Contains(item.Name) Then Continue For
                         Dim view As ViewPlan = Nothing
                         Dim olepihure As ViewSheet = Nothing
                         Dim ObjStair As ViewSheet = Nothing
@@ -197,8 +205,8 @@ Public Class LogoEventHandlerStairsPlan
                         uidoc.ActiveView = CreateStairsFrm.GetViewPlane(document)
                         Dim olepihure As ViewSheet = Nothing
                         Dim view As ViewPlan = Nothing
-                        CreateBuildFrm.getNeedview(stairName.Replace("临时", ""), view, document)
-                        CreateStairsFrm.GetPic(document, view.Name, olepihure)
+                        CreateBuildFrm.getNeedview(stairName, view, document)
+                        CreateStairsFrm.GetPic(document, stairName, olepihure)
                         Try
                             ts.Start()
 
@@ -262,6 +270,10 @@ Public Class LogoEventHandlerStairsPlan
                         End If
                     Else
                         needview = dataClass.CreateView(document, uidoc, GetView, Node)
+                        If needview Is Nothing Then
+                            Pro.EndProgress()
+                            Exit Sub
+                        End If
                         SetViewStyle(ts, needview)
                         If dataClass.ElementHost1.Child IsNot Nothing Then
                             DirectCast(dataClass.ElementHost1.Child, PreviewControl).Dispose()
