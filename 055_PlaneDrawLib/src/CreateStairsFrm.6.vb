@@ -186,7 +186,7 @@ Partial Public Class CreateStairsFrm
     ''' <param name="ts"></param>
     ''' <param name="MoveLen"></param>
     ''' <param name="plist">尺寸标注id</param>
-    Public Shared Sub DrawVerticalTag(ByVal doc As Document, ByVal ptransform As Transform, ByVal sc As Staircases, ByVal p1 As XYZ, ByVal p2 As XYZ, ByVal Viewpm As Autodesk.Revit.DB.View, ByVal ts As Autodesk.Revit.DB.Transaction, ByVal DimensionTypeGrid As DimensionType, ByVal MoveLen As Integer, ByRef plist As List(Of ElementId))
+    Public Shared Sub DrawVerticalTag(ByVal doc As Document, ByVal ptransform As Transform, ByVal sc As Staircases, ByVal p1 As XYZ, ByVal p2 As XYZ, ByVal Viewpm As Autodesk.Revit.DB.View, ByVal ts As Autodesk.Revit.DB.Transaction, ByVal DimensionTypeGrid As DimensionType, ByVal MoveLen As Double, ByRef plist As List(Of ElementId))
         '获取所有尺寸标及其尺寸标注线
         Dim ListDimension = New List(Of Dimension)
         Dim Line1 As Line = Nothing

@@ -107,8 +107,8 @@ Public Class LogoEventHandlerStairsTag
                         dataClass.EleDic.Add(TagType.梯段垂直, TagList)
                         For Each sts As Staircases In dataClass.sc
                             Try
-                                ' CInt rounds the offset, so 2.2966 is passed as 2.
-                                PlaneDrawLib.CreateStairsFrm.DrawVerticalTag(doc, doc.ActiveView.CropBox.Transform, sts, doc.ActiveView.BoundingBox(doc.ActiveView).Max, doc.ActiveView.BoundingBox(doc.ActiveView).Min, doc.ActiveView, ts, dataClass.DimensionTypeGrid, CInt(Me.VerticalTagMoveLen), TagList)
+                                ' The offset is passed as is, so 2.2966 stays 2.2966.
+                                PlaneDrawLib.CreateStairsFrm.DrawVerticalTag(doc, doc.ActiveView.CropBox.Transform, sts, doc.ActiveView.BoundingBox(doc.ActiveView).Max, doc.ActiveView.BoundingBox(doc.ActiveView).Min, doc.ActiveView, ts, dataClass.DimensionTypeGrid, Me.VerticalTagMoveLen, TagList)
                             Catch ex As Exception
                                 MsgBox(ex.Message & ex.StackTrace, vbInformation, "提示")
                             End Try
