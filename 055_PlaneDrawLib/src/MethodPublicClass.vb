@@ -71,9 +71,15 @@ Public Class MethodPublicClass
                     If resultStr = 0 Then
                         resultStr = 1 * 10 ^ GetListNum(listSub, inputNum(index).ToString())
                     Else
-                        ' A unit right after another unit scales the whole total so far: "一百万"
-                        ' gives 100 × 10^4 = 1000000.
-                        resultStr = resultStr * 10 ^ GetListNum(listSub, inputNum(index).ToString())
+                        ' A unit larger than the total so far scales it: "一百万" gives
+                        ' 100 × 10^4 = 1000000. A smaller one adds one of that unit, so "一百十"
+                        ' gives 110 and "一千零十" gives 1010.
+                        Dim unitVal As Double = 10 ^ GetListNum(listSub, inputNum(index).ToString())
+                        If unitVal > resultStr Then
+                            resultStr = resultStr * unitVal
+                        Else
+                            resultStr = resultStr + unitVal
+                        End If
                     End If
                 Else
                     ' GetListNum returns the first match, so "十" always means 10 and never the
