@@ -22,8 +22,8 @@ Public Class Modify
         la.Text = v + ":"
         tex.Location = New Point(firTextboxLocation.X, firTextboxLocation.Y + index * 50)
         tex.Tag = la.Text.Replace(":", "")
-        ' Height grows by index*50-25 per added row, e.g. +25 for row 1 and +75 for row 2.
-        Me.Height += index * 50 - 25
+        ' Height grows by the 50-pixel row spacing for each added row.
+        Me.Height += 50
         Me.Controls.Add(tex)
         Me.Controls.Add(la)
     End Sub
