@@ -92,8 +92,8 @@ Partial Public Class ModifyExportSet
         ' The file's top element must be named root.
         Dim xmlnodelist As XmlNode = xmlDoc.SelectSingleNode("root")
         Dim Itemcollection As New Microsoft.VisualBasic.Collection
-        For Each xn As XmlElement In xmlnodelist.ChildNodes
-            AddXMLNode_Recursion(xn, 1, "", Itemcollection)
+        For Each xn As XmlNode In xmlnodelist.ChildNodes
+            If TypeOf xn Is XmlElement Then AddXMLNode_Recursion(CType(xn, XmlElement), 1, "", Itemcollection)
         Next
         ' Microsoft.VisualBasic.Collection is 1-based.
         For Index As Integer = 1 To Itemcollection.Count

@@ -25,8 +25,8 @@ Partial Public Class ModifyExportSet
         If (XmlDataCol Is Nothing) Then XmlDataCol = New Collection
         XmlDataCol.Add(objData, Pre)
         If xmlNode.ChildNodes.Count > 0 Then
-            For Each XmlNode2 As XmlElement In xmlNode.ChildNodes
-                AddXMLNode_Recursion(XmlNode2, Leve + 1, Pre, XmlDataCol)
+            For Each XmlNode2 As XmlNode In xmlNode.ChildNodes
+                If TypeOf XmlNode2 Is XmlElement Then AddXMLNode_Recursion(CType(XmlNode2, XmlElement), Leve + 1, Pre, XmlDataCol)
             Next
         End If
     End Sub
@@ -375,7 +375,7 @@ Partial Public Class ModifyExportSet
             ' handler binds nothing. The grids are bound explicitly below.
             TreeList1.FocusedNode = setnode
 
-            Dim sc As New SettingClass(listarc, liststruct, New List(Of DefinitionClass), listanno, listpre, 1, CadVerSion)
+            Dim sc As New SettingClass(listarc, liststruct, New List(Of DefinitionClass), listanno, listpre, 0, CadVerSion)
             ' Dictionary.Add throws if the name is already used.
             AllSetting.Add(NP.TextBox1.Text, sc)
 
@@ -487,6 +487,9 @@ Partial Public Class ModifyExportSet
     Private Sub RenamePro_Click(sender As Object, e As EventArgs) Handles RenamePro.Click
         Dim listtree As List(Of TreeListNode) = TreeList1.GetNodeList()
         Dim listname As New List(Of String)
+        For Each t As TreeListNode In listtree
+            If t IsNot TreeList1.FocusedNode Then listname.Add(t.GetDisplayText(0))
+        Next
         Dim NP As New RenamePro
         NP.Text = "重命名导出设置"
         NP.setName = listname
@@ -506,6 +509,12 @@ Partial Public Class ModifyExportSet
             ' error.
             AllSetting.Remove(tText)
             AllSetting.Add(NP.NewName_Re.Text, tSettingClass)
+            Definition.DataSource = tSettingClass._DefinitionClass
+            ArcControl.DataSource = tSettingClass._ArcClass
+            StructControl.DataSource = tSettingClass._StructClass
+            AnnotationCon.DataSource = tSettingClass._AnnotationClass
+            PrefixControl.DataSource = tSettingClass._PreClass
+            ExpandGroup()
 
         End If
 
@@ -517,6 +526,7 @@ Partial Public Class ModifyExportSet
     ''' renamed.
     ''' </summary>
     Private Sub TreeList1_FocusedNodeChanged(sender As Object, e As FocusedNodeChangedEventArgs) Handles TreeList1.FocusedNodeChanged
+        If TreeList1.FocusedNode Is Nothing Then Return
         Dim TypeText As String = TreeList1.FocusedNode.GetDisplayText(0)
         If TypeText Is Nothing Then
             Return

@@ -45,4 +45,28 @@ Public Class DrawingExportTests
             Next
         End Using
     End Sub
+
+    <Test>
+    Public Sub RenamingASettingToATakenName_IsRefusedAndKeepsBoth()
+        Dim form As New ModifyExportSet With {
+            .AllSetting = New Dictionary(Of String, SettingClass) From {
+                {"甲", New SettingClass(Rule("墙", 1, "A-WALL"), Rule("结构柱", 2, "S-COLU"), Nothing, Rule("文字注释", 3, "TEXT"), New List(Of DefinitionClass), 0, "AutoCAD 2010 DWG")},
+                {"乙", New SettingClass(Rule("墙", 1, "A-WALL"), Rule("结构柱", 2, "S-COLU"), Nothing, Rule("文字注释", 3, "TEXT"), New List(Of DefinitionClass), 0, "AutoCAD 2010 DWG")}},
+            .selectedNode = "乙"}
+        Try
+            form.Show()
+            Using boxes As New MessageBoxWatcher(), window As New ModalFormDriver(Of RenamePro)(
+                Sub(f)
+                    f.Controls.Find("NewName_Re", True).Single().Text = "甲"
+                    CType(f.Controls.Find("Rebtn_Re", True).Single(), Button).PerformClick()
+                End Sub)
+                CType(form.Controls.Find("RenamePro", True).Single(), Button).PerformClick()
+                Assert.That(window.Seen, [Is].True)
+                Assert.That(boxes.Texts, [Has].One.StartWith("所提供的名称已被使用"))
+            End Using
+            Assert.That(form.AllSetting.Keys, [Is].EquivalentTo({"甲", "乙"}))
+        Finally
+            form.Close()
+        End Try
+    End Sub
 End Class
