@@ -83,7 +83,7 @@ Partial Public Class ModifyExportSet
 
             If e.Info.Kind = DevExpress.Utils.Drawing.IndicatorKind.Header Then
                 Dim rect = e.Bounds
-                rect.Offset(New Point(e.Bounds.X + 25, e.Bounds.Y))
+                rect.Offset(25, 0)
                 e.Appearance.DrawString(e.Cache, "序号", rect)
                 e.Info.HeaderPosition = DevExpress.Utils.Drawing.HeaderPositionKind.Center
                 e.Handled = True
@@ -109,7 +109,7 @@ Partial Public Class ModifyExportSet
             defaultpackage = New Dictionary(Of String, List(Of DefinitionClass))
             LoadDataFromXml(defaultpackage)
             SetCadVersion()
-            Dim newSetting = New SettingClass(defaultpackage.Item("建筑"), defaultpackage.Item("结构"), Nothing, defaultpackage.Item("注释"), defaultpackage.Item("常规"), 1, CadVerSion)
+            Dim newSetting = New SettingClass(defaultpackage.Item("建筑"), defaultpackage.Item("结构"), Nothing, defaultpackage.Item("注释"), defaultpackage.Item("常规"), 0, CadVerSion)
             Definition.DataSource = Nothing
             PrefixControl.DataSource = newSetting._PreClass
             ArcControl.DataSource = newSetting._ArcClass
@@ -125,7 +125,7 @@ Partial Public Class ModifyExportSet
             Dim newPre As New List(Of DefinitionClass)
 
             GetTheNull(newArc, newStruct, newAnno, newPre)
-            Dim newSetting = New SettingClass(newArc, newStruct, New List(Of DefinitionClass), newAnno, newPre, 1, CadVerSion)
+            Dim newSetting = New SettingClass(newArc, newStruct, New List(Of DefinitionClass), newAnno, newPre, 0, CadVerSion)
             Definition.DataSource = newSetting._DefinitionClass
             ArcControl.DataSource = newSetting._ArcClass
             StructControl.DataSource = newSetting._StructClass
@@ -175,7 +175,10 @@ Partial Public Class ModifyExportSet
                 compositeLink.ExportToXls(sfd.FileName, i)
 
                 Dim fs As FileStream = File.Open(sfd.FileName, FileMode.OpenOrCreate, FileAccess.Read, FileShare.ReadWrite)
-                Dim myexcel As HSSFWorkbook = New NPOI.HSSF.UserModel.HSSFWorkbook(fs)
+                Dim myexcel As HSSFWorkbook
+                Using fs
+                    myexcel = New NPOI.HSSF.UserModel.HSSFWorkbook(fs)
+                End Using
                 Dim cellStyle As ICellStyle = myexcel.CreateCellStyle()
                 cellStyle.WrapText = True
                 cellStyle.VerticalAlignment = VerticalAlignment.Center
@@ -219,10 +222,11 @@ Partial Public Class ModifyExportSet
                     row.Height = 20 * 50
                 Next
 
-                Dim outFile As New FileStream(sfd.FileName, FileMode.OpenOrCreate)
-                myexcel.Write(outFile)
-                outFile.Close()
-                outFile.Dispose()
+                Using outFile As New FileStream(sfd.FileName, FileMode.OpenOrCreate)
+                    myexcel.Write(outFile)
+                    outFile.Close()
+                    outFile.Dispose()
+                End Using
                 Dim openfiledlg As New OpenFileDialog
                 Dim textmsg As MsgBoxResult = MsgBox("导出成功！是否打开文件", MsgBoxStyle.YesNo, "提示")
                 If textmsg = MsgBoxResult.Yes Then
@@ -268,12 +272,13 @@ Partial Public Class ModifyExportSet
         Arc = ImportExcel(directory, 0)
         Struc = ImportExcel(directory, 1)
         Anno = ImportExcel(directory, 2)
+        If Arc Is Nothing OrElse Struc Is Nothing OrElse Anno Is Nothing Then Return
         '初始化前缀
         Dim newPre As New List(Of DefinitionClass)
         GetPre(newPre)
         Dim ParentNode = TreeList1.AppendNode(New Object() {GetFileName}, -1, "默认")
         TreeList1.FocusedNode = ParentNode
-        Dim newSetting As SettingClass = New SettingClass(AnalysiExcel(Arc), AnalysiExcel(Struc), New List(Of DefinitionClass), AnalysiExcelZs(Anno), newPre, 1, CadVerSion)
+        Dim newSetting As SettingClass = New SettingClass(AnalysiExcel(Arc), AnalysiExcel(Struc), New List(Of DefinitionClass), AnalysiExcelZs(Anno), newPre, 0, CadVerSion)
         AllSetting.Add(GetFileName, newSetting)
         Definition.DataSource = newSetting._DefinitionClass
         ArcControl.DataSource = newSetting._ArcClass
@@ -308,7 +313,7 @@ Partial Public Class ModifyExportSet
             If row.ItemArray(0).ToString.Contains("类型:") Then
                 sv = row.ItemArray(0).ToString.Split(":")(1)
             ElseIf row.ItemArray(0).ToString <> "构件类型" Then
-                If row.ItemArray.Length < 3 Then
+                If row.ItemArray.Length < 5 Then
                     Continue For
                 End If
                 If row.ItemArray(3) = "图层颜色" Then Continue For
@@ -329,6 +334,7 @@ Partial Public Class ModifyExportSet
         Dim sv As String = ""
         Dim newMember As New List(Of DefinitionClass)
         For Each row As DataRow In dt.Rows
+            If row.ItemArray.Length < 5 Then Continue For
             If row.ItemArray(4) = "图层颜色" Then Continue For
             Dim newDefinition As New DefinitionClass
             ' The annotation sheet has no group rows. Columns are 0 number, 1 major, 2 annotation
@@ -367,11 +373,13 @@ Partial Public Class ModifyExportSet
             Dim myexcel As HSSFWorkbook
             Dim sheet As ISheet = Nothing
 
-            If strName.EndsWith(".xls") Then
-                myexcel = New HSSFWorkbook(fs)
-                sheet = myexcel.GetSheetAt(v) ' 取得第v个sheet表
+            Using fs
+                If strName.EndsWith(".xls", StringComparison.OrdinalIgnoreCase) Then
+                    myexcel = New HSSFWorkbook(fs)
+                    sheet = myexcel.GetSheetAt(v) ' 取得第v个sheet表
 
-            End If
+                End If
+            End Using
             Dim rows = sheet.GetRowEnumerator()
 
             ' Row 0 holds the note that export inserts above the grid, so column names come from
