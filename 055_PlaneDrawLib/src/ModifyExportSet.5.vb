@@ -129,6 +129,7 @@ Partial Public Class ModifyExportSet
         End If
         Dim m_DefControl As New DevExpress.XtraGrid.GridControl
         If Setting.SelectedTabPage Is Nothing Then Exit Sub
+        If TreeList1.FocusedNode Is Nothing Then Exit Sub
         Dim dataSource As New List(Of DefinitionClass)
         If Setting.SelectedTabPage.Name = "建筑" Then
             m_DefControl = ArcControl
@@ -204,7 +205,7 @@ Partial Public Class ModifyExportSet
         Dim DefClass As DefinitionClass = mv.GetRow(e.RowHandle)
         ' Returning early once the number is correct stops the refresh below from causing endless
         ' redraws.
-        If DefClass.Number = Index Then Exit Sub
+        If DefClass Is Nothing OrElse DefClass.Number = Index Then Exit Sub
         If DefClass Is Nothing Then
         Else
             DefClass.Number = Index
