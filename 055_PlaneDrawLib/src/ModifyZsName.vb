@@ -34,7 +34,7 @@ Public Class ModifyZsName
                 Return
             End If
         End If
-        Dim tran As New Transaction(doc, "whether")
+        Using tran As New Transaction(doc, "whether")
         tran.Start()
         If isModify = 0 Then
             For Each ele In listName.Keys
@@ -83,6 +83,7 @@ Public Class ModifyZsName
             gj.GetParameters("类型标记")(0).Set(name.NotesName)
         Next
         tran.Commit()
+        End Using
     End Sub
     Public Function GetName() As String Implements IExternalEventHandler.GetName
         Return "name"
