@@ -93,9 +93,9 @@ Public Class NewFrm
         If JudgeStr(Sheetnum_New.Text, PicHost.DataSource) = False Then
             Exit Sub
         End If
-        ' The name is checked against the existing sheet numbers too, so a name equal to any
-        ' current sheet number is refused as a duplicate.
-        If JudgeStr(Sheetname_New.Text, PicHost.DataSource) = False Then
+        ' The name gets only the empty and character checks; it may equal an existing sheet
+        ' number.
+        If JudgeStr(Sheetname_New.Text) = False Then
             Exit Sub
         End If
         Dim viewnameNew As String = View_New.Text
