@@ -367,14 +367,14 @@ Public Class PlotSettingFrm
             End If
         End If
         If isSimplifyBeam.Checked = True Then isChecked = 1 Else isChecked = 0
-        ' Every row of pub_cpt_class_select is deleted, including the row that holds
-        ' isSimplifyBeam. Each row inserted below therefore carries the current checkbox state,
-        ' and only the elements in this call keep a paraSelect entry.
-        Dim sqlstr_clear As String = "delete from pub_cpt_class_select"
+        ' Only the rows for the types in this call are deleted and inserted again. Each row
+        ' inserted below carries the current checkbox state.
+        Dim sqlstr_clear As String = "delete from pub_cpt_class_select where typeName= ?"
 
-        g_db.SqlParameters.Clear()
-        SqlPublicModule.g_db.ExecSQLPara(sqlstr_clear, True, "", CommandType.Text)
         For Each elem As Element In listInfor.Keys
+            g_db.SqlParameters.Clear()
+            g_db.SqlParameters.Add(elem.Name, Nothing, Nothing, Nothing)
+            SqlPublicModule.g_db.ExecSQLPara(sqlstr_clear, True, "", CommandType.Text)
             ' The values are positional, so the table's column order must be typeName, paraSelect,
             ' isSimplifyBeam.
             Dim sqlstr As String = "insert into pub_cpt_class_select values(?,?,?)"
@@ -435,15 +435,14 @@ Public Class PlotSettingFrm
     End Sub
 
     ''' <summary>
-    ''' MultiSelect is on, so the first selected row is sent, not necessarily e.Row.
+    ''' MultiSelect is on, but the edited row, e.Row, is the one sent.
     ''' </summary>
     Private Sub GridView1And2_RowUpdated(sender As Object, e As RowObjectEventArgs) Handles GvwColAndWall.RowUpdated
         Dim gv As GridView = CType(sender, GridView)
         Dim listStyle As Dictionary(Of Element, String) = New Dictionary(Of Element, String)
 
         If gv.Name = "GvwColAndWall" Then
-            Dim selectedRow As Integer = GvwColAndWall.GetSelectedRows()(0)
-            Dim nameClass As NameClass = CType(GvwColAndWall.GetRow(selectedRow), NameClass)
+            Dim nameClass As NameClass = CType(e.Row, NameClass)
             Dim listElement As List(Of Element) = New List(Of Element)
             Dim ele As Element = doc.GetElement(nameClass.Id)
             listStyle.Add(ele, nameClass.NotesName)
@@ -525,7 +524,7 @@ Public Class PlotSettingFrm
         getNeedName = AfterModify.Text
         Dim rowSelected As String = multipleModify
         ' A style name that itself contains a comma would be split here and fail to match.
-        Dim list As List(Of String) = rowSelected.Split(",").ToList()
+        Dim list As List(Of String) = rowSelected.Split(",").Distinct().ToList()
         For Each name As String In list
 
             If PlotSetting.SelectedTab.Name = "tabBan" Then
