@@ -31,7 +31,7 @@ Public Class PoleTableDataClass
         ' Shown only when IsFromOpen returns False. Otherwise nothing opens and Succeeded is still
         ' returned.
         If (IsFromOpen(frm)) = False Then
-            frm.Show(Control.FromHandle(mwHanle))
+            frm.Show(New PeltaTia.WindowsHandler())
         End If
 
         Return Result.Succeeded
