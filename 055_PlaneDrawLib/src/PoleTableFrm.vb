@@ -153,15 +153,20 @@ Public Class PoleTableFrm
         Dim out As New DrawBitmap()
         Dim tmpbmp = New Bitmap(200, 200)
         out.DrawBmp(tmpbmp, jmObj, pen)
+        For Each p In pen
+            If p IsNot Nothing Then p.Dispose()
+        Next
         Dim TotalBmp = New Bitmap(210, 230)
-        Dim grap3 = Graphics.FromImage(TotalBmp)
-        grap3.DrawImage(tmpbmp, New PointF(0, 0))
-        Dim diif1 = grap3.MeasureString(obj.CjValue, New Font("arial", 10))
-        Dim diff2 = grap3.MeasureString(obj.HoopValue, New Font("arial", 10))
-        ' Labels are centred on x = 105 of the 210-wide image. A caption 60 wide starts at 105 -
-        ' 30 = 75.
-        grap3.DrawString(obj.CjValue, New Font("arial", 10), Brushes.Yellow, 105 - diif1.Width / 2, 190)
-        grap3.DrawString(obj.HoopValue, New Font("arial", 10), Brushes.Yellow, 105 - diff2.Width / 2, 210)
+        Using grap3 = Graphics.FromImage(TotalBmp), fnt As New Font("arial", 10)
+            grap3.DrawImage(tmpbmp, New PointF(0, 0))
+            Dim diif1 = grap3.MeasureString(obj.CjValue, fnt)
+            Dim diff2 = grap3.MeasureString(obj.HoopValue, fnt)
+            ' Labels are centred on x = 105 of the 210-wide image. A caption 60 wide starts at 105 -
+            ' 30 = 75.
+            grap3.DrawString(obj.CjValue, fnt, Brushes.Yellow, 105 - diif1.Width / 2, 190)
+            grap3.DrawString(obj.HoopValue, fnt, Brushes.Yellow, 105 - diff2.Width / 2, 210)
+        End Using
+        tmpbmp.Dispose()
         obj.bmp = TotalBmp
     End Sub
     ''' <summary>
