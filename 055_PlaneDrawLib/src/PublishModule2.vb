@@ -36,9 +36,6 @@ Public Class LogoEventHandlerLM
         ' scale, 5 create or preview, 7 delete. Codes 1 and 2 do nothing.
         Select Case excute
             Case 0
-                ' This local hides the needview field. GetStyle sets the style on the field,
-                ' not on the view found here.
-                Dim needview As ViewSection = Nothing
                 SelectLM.getNeedview(GetView, needview, doc)
                 t.Start()
                 Me.GetStyle(typeName)
@@ -99,11 +96,18 @@ Public Class LogoEventHandlerLM
             Case 4
                 SelectLM.getNeedview(GetView, needview, doc)
                 t.Start()
-                Dim num As Parameter = needview.GetParameters("视图比例")(0)
-                ' typeName holds the scale as digits here. CInt throws on text that is not a
-                ' number.
-                num.Set(CInt(typeName))
-                t.Commit()
+                Try
+                    Dim num As Parameter = needview.GetParameters("视图比例")(0)
+                    ' typeName holds the scale as digits here. CInt throws on text that is not a
+                    ' number.
+                    num.Set(CInt(typeName))
+                    t.Commit()
+                Catch
+                    If t.GetStatus() = TransactionStatus.Started Then t.RollBack()
+                    Throw
+                Finally
+                    t.Dispose()
+                End Try
             Case 5
                 PublishModule.Pro = New ProgressClass
                 PublishModule.Pro.frm.proClass = PublishModule.Pro
@@ -155,6 +159,7 @@ Public Class LogoEventHandlerLM
 
                 For Each str As String In SelectLM.DrawingList
                     SelectLM.getNeedview(str, needview, doc)
+                    needpic = Nothing
                     Me.GetPic(str, needpic)
                     t.Start()
                     ' The sheet named like the view is deleted together with it, in one
