@@ -94,7 +94,9 @@ Public Class ResultPreview
                 '隐藏整砖族
                 Dim selectView As View = doc.GetElement(selectProject._view.Id)
                 selectView.HideElements(selectProject._HideList)
-                selectView.UnhideElements(selectProject._DzList)
+                If selectProject._DzList.Count > 0 Then
+                    selectView.UnhideElements(selectProject._DzList)
+                End If
                 '隐藏多余的
                 Dim collector As New FilteredElementCollector(doc)
                 collector.OfClass(GetType(FamilyInstance))   '过滤实例
@@ -126,7 +128,7 @@ Public Class ResultPreview
                         UnDZ.Add(del)
                     End If
                 Next
-                selectProject._view.HideElements(UnDZ)
+                If UnDZ.Count > 0 Then selectProject._view.HideElements(UnDZ)
 
                 tran.Commit()
                 ' Redraws the grid so the rows cleared above show unchecked.
