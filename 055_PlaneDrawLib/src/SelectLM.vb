@@ -472,7 +472,7 @@ Public Class SelectLM
 
         fs = DrawNameLogoClass.GetTitltFamilySymbol(doc)
         t.Commit()
-        If Not fs Is Nothing Then
+        If Not fs Is Nothing AndAlso listGrids.Count > 0 Then
             Dim left As XYZ = listGrids(0).get_BoundingBox(sv).Min
             Dim grids As New List(Of Grid)
             grids.Add(listGrids.First)
