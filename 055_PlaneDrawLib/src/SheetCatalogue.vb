@@ -139,7 +139,7 @@ Public Class SheetCatalogue
             For Each sheet As Element In listElement
                 Dim getIntsertView As Boolean = False
                 For Each item As DataRow In navTable.Rows
-                    If item(0).ToString = sheet.Id.ToString Then
+                    If item(1).ToString = sheet.Id.ToString Then
                         getIntsertView = True
                     End If
                 Next
@@ -154,6 +154,7 @@ Public Class SheetCatalogue
                 Dim titleByTheLeft1 As String = GetTitleByTheLeft1(sheet, viewTitleBlocksDic)
                 Dim titleByTheLeft2 As String = GetTitleByTheLeft2(sheet, viewTitleBlocksDic)
                 Dim vlist As New List(Of Object)
+                vlist.Add("True")
                 vlist.Add(EleId)
                 ' Without saved header settings there is no column layout to follow, so sheets
                 ' without stored properties are left out of the grid.

@@ -85,4 +85,41 @@ Public Class SheetCatalogueTests
         Assert.That(lines.Where(Function(c) Math.Abs(c.GeometryCurve.GetEndPoint(0).Y - c.GeometryCurve.GetEndPoint(1).Y) < 0.000001).Count(), [Is].EqualTo(3))
         Assert.That(lines.Count, [Is].EqualTo(12))
     End Sub
+
+    <Test>
+    Public Sub SheetWithoutACatalogueRow_JoinsTheListOnceUnderTheSavedColumns()
+        Dim doc = Open(<Model version="2019">
+                           <ViewSheet id="41" name="二层平面图" number="JS-02"><Param builtIn="SHEET_ISSUE_DATE" value="2024.06"/></ViewSheet>
+                           <ViewSheet id="40" name="一层平面图" number="JS-01"><Param builtIn="SHEET_ISSUE_DATE" value="2024.05"/></ViewSheet>
+                       </Model>, "2019", Autodesk.Revit.ApplicationServices.LanguageType.Chinese_Simplified)
+        ShippedPropertyClasses(doc)
+        ' the saved column layout, and the row an earlier catalogue kept on 一层平面图; 二层平面图 is new
+        Dim db = SqlDbOperating.SqlPublicModule.g_db
+        For Each h In {({1, "序号", ""}), ({2, "图纸名称", "图纸名称"})}
+            db.SqlParameters.Clear()
+            For Each v In {h(0), h(1), h(2), "1000", "0.7", "仿宋", "3.5", "1000", 20}
+                db.SqlParameters.Add(v, Nothing, Nothing, Nothing)
+            Next
+            Assert.That(db.ExecSQLPara("insert into pub_cpt_class_HeaderSetting values(?,?,?,?,?,?,?,?,?)", True, ""), [Is].True)
+        Next
+        Dim kept = doc.GetElement(New ElementId(40))
+        Change(doc, Sub()
+                        RevitDBOClass.AddProperty(kept, RevitDBOClass.GetEntity("图纸设置", doc))
+                        RevitDBOClass.SetPropertyValue(kept, "序号", "1", doc)
+                        RevitDBOClass.SetPropertyValue(kept, "图纸名称", "一层平面图", doc)
+                        RevitDBOClass.SetPropertyValue(kept, "排序", "序号∷图纸名称∷", doc)
+                    End Sub)
+        Dim ui As New UIApplication(doc.Application)
+
+        Assert.That(New CreateDrawingCatalogue().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
+        Dim frm = OpenFormsNow().OfType(Of SheetCatalogue)().Single()
+        Try
+            Dim grid = CType(CType(frm.Controls.Find("GridControl1", True).Single(), DevExpress.XtraGrid.GridControl).MainView, DevExpress.XtraGrid.Views.Grid.GridView)
+            ' ticked, then the sheet's id, then the saved columns
+            Assert.That(Enumerable.Range(0, grid.RowCount).Select(Function(i) String.Join(" ", CType(grid.GetRow(i), DataRowView).Row.ItemArray)),
+                        [Is].EqualTo({"True 40 1 一层平面图", "True 41 2 二层平面图"}))
+        Finally
+            frm.Close()
+        End Try
+    End Sub
 End Class
