@@ -121,7 +121,7 @@ Public Class CkgClass
             res = False
         Else
             ' The accepted range is 1 to 9999. Failure shows the prompt and returns False.
-            If 0 < CInt(value) And CInt(value) < 10000 Then
+            If 0 < Int(CDbl(value)) And Int(CDbl(value)) < 10000 Then
                 res = True
             Else
                 res = False
