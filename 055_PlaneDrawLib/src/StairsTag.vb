@@ -121,10 +121,10 @@ Public Class StairsTag
         m_ExEvent = Autodesk.Revit.UI.ExternalEvent.Create(m_Handler)
         '查找轴网标注
         DimensionTypeGrid = CreateStairsFrm.DimensionTypeSet(doc)
-        loading()
-        ' Subscribed after the first loading(), so the first reload comes from the user actually
-        ' switching views.
+        ' Subscribed before the first loading(), so a close inside loading() also unsubscribes it.
+        ' The first reload still comes from the user actually switching views.
         AddHandler uiDoc.Application.ViewActivated, AddressOf ViewActived
+        loading()
     End Sub
 
     Public Sub loading()
@@ -140,6 +140,7 @@ Public Class StairsTag
         If stc.Count = 0 Then
             MsgBox("此视图未找到楼梯!", MsgBoxStyle.Information, "提示")
             Me.Close()
+            Return
         End If
         '汇总分组
         sc = CreateStairsFrm.GroupingAllStairs(doc, stc)
@@ -286,6 +287,7 @@ Public Class StairsTag
     ''' Runs for every way of closing the form, including the close box, and raises code 8.
     ''' </summary>
     Private Sub StairsTag_Closing(sender As Object, e As CancelEventArgs) Handles MyBase.Closing
+        RemoveHandler uiDoc.Application.ViewActivated, AddressOf ViewActived
         m_Handler.excute = 8
         m_ExEvent.Raise()
     End Sub
