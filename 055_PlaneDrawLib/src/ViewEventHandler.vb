@@ -35,7 +35,7 @@ Partial Public Class ViewEventHandler
     ''' <summary>
     ''' Runs in Revit's API context when the external event is raised. If any sheets are queued
     ''' for deletion, it only deletes them. Otherwise it applies the queued viewport removals
-    ''' and rebuilds every sheet from the grid. An exception ends the run with no message.
+    ''' and rebuilds every sheet from the grid. An exception rolls back the open transaction and shows its message.
     ''' </summary>
     Public Sub Execute(app As UIApplication) Implements IExternalEventHandler.Execute
 
@@ -164,6 +164,10 @@ Partial Public Class ViewEventHandler
             doc.Delete(newType.Id)
             tr.Commit()
         Catch ex As Exception
+            If tr.GetStatus() = TransactionStatus.Started Then
+                tr.RollBack()
+            End If
+            MsgBox(ex.Message, vbOKOnly + vbExclamation, "提示")
         End Try
 
     End Sub
@@ -217,6 +221,7 @@ Partial Public Class ViewEventHandler
             End If
         Next
         Dim viewSheet As ViewSheet = Autodesk.Revit.DB.ViewSheet.Create(doc, ElementId.InvalidElementId)
+        Dim createdSheet As ViewSheet = viewSheet
 
         Dim listPicId As List(Of ElementId) = New List(Of ElementId)
         listPicId = sheetP.ViewId
@@ -237,11 +242,17 @@ Partial Public Class ViewEventHandler
         Next
 
 
+        If viewSheet.Id <> createdSheet.Id Then
+            doc.Delete(createdSheet.Id)
+        End If
         viewSheet.Name = sheetP.sheetName
         viewSheet.SheetNumber = sheetP.sheetNumber
         Dim titlePt As XYZ = New XYZ(0, 0, 0)
         Dim titPtt As XYZ = New XYZ(0, 0, 0)
-        If Not FaSe Is Nothing Then
+        If Not FaSe Is Nothing AndAlso viewSheet.Id = createdSheet.Id Then
+            If Not FaSe.IsActive Then
+                FaSe.Activate()
+            End If
             listFaIn.Add(doc.Create.NewFamilyInstance(titlePt, FaSe, viewSheet))
             Dim bbtitle As BoundingBoxXYZ = listFaIn(0).get_BoundingBox(viewSheet)
             ' With no bounding box, placement falls back to the origin.
