@@ -29,7 +29,7 @@ Public Class ViewSelect
                 Continue For
             End If
             Dim vw As View = CType(x, View)
-            If vw.ViewType.ToString = "DraftingView" Then Continue For
+            If vw.IsTemplate OrElse vw.ViewType.ToString = "DraftingView" Then Continue For
             ' These view types are not offered for switching.
             If vw.ViewType.ToString = "ProjectBrowser" OrElse vw.ViewType.ToString = "SystemBrowser" OrElse vw.ViewType.ToString = "DrawingSheet" OrElse vw.ViewType.ToString = "Schedule" OrElse vw.ViewType.ToString = "ThreeD" OrElse vw.ViewType.ToString = "Legend" OrElse vw.ViewType.ToString = "Walkthrough" Then
                 Continue For
@@ -65,9 +65,9 @@ Public Class ViewSelect
     End Sub
 
     Private Sub treeListView_MouseDoubleClick(sender As Object, e As MouseEventArgs) Handles treeListView.MouseDoubleClick
-        Dim node As DevExpress.XtraTreeList.Nodes.TreeListNode = treeListView.FocusedNode
+        Dim node As DevExpress.XtraTreeList.Nodes.TreeListNode = treeListView.CalcHitInfo(e.Location).Node
         ' Only a view node switches views. Double-clicking a group header does nothing.
-        If node.Level <> 1 Then
+        If node Is Nothing OrElse node.Level <> 1 Then
             Exit Sub
         End If
         uiDoc.ActiveView = doc.GetElement(node.Tag)
