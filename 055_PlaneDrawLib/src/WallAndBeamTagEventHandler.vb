@@ -80,6 +80,7 @@ Public Class WallAndBeamTagEventHandler
                 ' The empty-list check runs only in this branch.
                 If ListRebar.Count = 0 Then
                     MsgBox("视图不存在可标记的构件", vbInformation, "提示")
+                    trans.RollBack()
                     Return
                 End If
 

@@ -63,4 +63,30 @@ Public Class WallPositionDimensionTests
         ' face to face across the first wall: its two long edges
         Assert.That(thickness.References.Cast(Of Reference)().Select(Function(r) r.ElementId.IntegerValue), [Is].EqualTo({5, 5}))
     End Sub
+
+    <Test>
+    Public Sub PositionsAsked_InAPlanWithoutWalls_LeaveTheModelOpenToChanges()
+        Dim doc = Open(<Model version="2019">
+                           <Level id="11" name="F1" elevation="0"/>
+                           <ViewPlan id="21" name="F1" level="11"/>
+                       </Model>)
+        ShippedPropertyClasses(doc)
+        Dim ui As New UIApplication(doc.Application)
+
+        Assert.That(New WallAndBeamTagClass().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
+        Dim window = OpenFormsNow().OfType(Of WallAndBeamTag)().Single()
+        Try
+            CType(window.Controls.Find("CheckEdit1", True).Single(), CheckEdit).Checked = True
+            CType(window.Controls.Find("CheckEdit2", True).Single(), CheckEdit).Checked = False
+            Using boxes As New MessageBoxWatcher()
+                CType(window.Controls.Find("SimpleButton1", True).Single(), SimpleButton).PerformClick()
+                Assert.That(boxes.Texts, [Is].EqualTo({"视图不存在可标记的构件"}))
+            End Using
+        Finally
+            window.Close()
+        End Try
+        ' no transaction is left open: the next change can start
+        Assert.That(Sub() Change(doc, Sub()
+                                      End Sub), Throws.Nothing)
+    End Sub
 End Class
