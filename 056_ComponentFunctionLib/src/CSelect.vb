@@ -382,7 +382,7 @@ Public Class ClassNameOrTypeSelectFilter
         ' Validate element
         If SelectNames.Contains(RevitLibIxreVik.RevitDBOClass.GetPropertyValue(elem, "构件类型", FilDoc)) Then
             Return True
-        ElseIf elem.Category.Id.IntegerValue = BuiltInCategory.OST_StructuralFraming OrElse TypeOf elem Is Wall Then
+        ElseIf (elem.Category IsNot Nothing AndAlso elem.Category.Id.IntegerValue = BuiltInCategory.OST_StructuralFraming) OrElse TypeOf elem Is Wall Then
             Return True
         End If
         Return False
@@ -400,11 +400,11 @@ Public Class ClassNameOrTypeSelectFilter2
     ''' </summary>
     Public rule() As String
     ''' <summary>
-    ''' And does not short-circuit, so elem.Category is read even when rule lacks the keyword.
+    ''' elem.Category is read only when rule has the keyword and the element has a category.
     ''' </summary>
     Public Function AllowElement(ByVal elem As Element) As Boolean Implements ISelectionFilter.AllowElement
         ' Validate element
-        If rule.Contains("梁族") And elem.Category.Id.IntegerValue = BuiltInCategory.OST_StructuralFraming Then
+        If rule.Contains("梁族") AndAlso elem.Category IsNot Nothing AndAlso elem.Category.Id.IntegerValue = BuiltInCategory.OST_StructuralFraming Then
             Return True
         End If
         If rule.Contains("墙族") And TypeOf elem Is Wall Then
@@ -428,13 +428,13 @@ Public Class ClassNameOrTypeSelectFilter3
     Public rule() As String
     Public Function AllowElement(ByVal elem As Element) As Boolean Implements ISelectionFilter.AllowElement
         ' Validate element
-        If rule.Contains("梁族") And elem.Category.Id.IntegerValue = BuiltInCategory.OST_StructuralFraming Then
+        If rule.Contains("梁族") AndAlso elem.Category IsNot Nothing AndAlso elem.Category.Id.IntegerValue = BuiltInCategory.OST_StructuralFraming Then
             Return True
         End If
         If rule.Contains("墙族") And TypeOf elem Is Wall Then
             Return True
         End If
-        If rule.Contains("独立基础(桩承台)") And elem.Category.Id.IntegerValue = BuiltInCategory.OST_StructuralFoundation Then
+        If rule.Contains("独立基础(桩承台)") AndAlso elem.Category IsNot Nothing AndAlso elem.Category.Id.IntegerValue = BuiltInCategory.OST_StructuralFoundation Then
             Return True
         End If
 
