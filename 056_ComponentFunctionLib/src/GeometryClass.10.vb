@@ -106,7 +106,7 @@ Partial Public Class GeometryClass
             Dim tmpmark As TextNote = Nothing
             For Each tID As ElementId In tmpG1.GetMemberIds
                 Dim tmp As Autodesk.Revit.DB.Element = doc.GetElement(tID)
-                If tmp.GetType = GetType(DetailCurve) Then
+                If TypeOf tmp Is DetailCurve Then
                     tmpcurves.Add(tmp)
                 End If
                 If tmp.GetType = GetType(TextNote) Then
@@ -355,7 +355,17 @@ Partial Public Class GeometryClass
 
     '封边使用
     Public Shared Sub SetMaterial(doc As Document, type As HostObjAttributes, MatName As String)
+        Dim bm = True
+        Dim tm As New Transaction(doc, "Everything")
+        Try
+            tm.Start()
+        Catch ex As Exception
+            bm = False
+        End Try
         NewMaterial(doc)
+        If bm = True Then
+            tm.Commit()
+        End If
         Dim ls As IList(Of Element) = (New FilteredElementCollector(doc)).OfClass(GetType(Material)).ToElements()
         Dim existeMat = From Mat As Element In ls
                         Where Mat.Name.Equals(MatName)
