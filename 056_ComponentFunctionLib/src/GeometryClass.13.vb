@@ -43,10 +43,14 @@ Partial Public Class GeometryClass
                 ' The seed type gets the suffix "1", the same 1 passed to ElementTypeDuplicate
                 ' below.
                 If bAddSuffix Then NewFamType = NewFamType & "1"
+                Dim tFam As New Transaction(FamDoc, "Everything")
+                tFam.Start()
                 Dim typ = familyManager.NewType(NewFamType)
+                tFam.Commit()
                 '将族载入到项目中来
                 Dim opt As New MeFamilyLoadOptions
                 Fam = FamDoc.LoadFamily(doc, opt)
+                FamSymbols = RevitLibIxreVik.RevitVersionClass.GetFamilySymbols(Fam)
             End If
             FamDoc.Close(False)
         End If
@@ -102,10 +106,14 @@ Partial Public Class GeometryClass
             Dim FamDoc As Document = doc.EditFamily(Fam)
             If Not FamDoc Is Nothing Then
                 Dim familyManager As FamilyManager = FamDoc.FamilyManager
+                Dim tFam As New Transaction(FamDoc, "Everything")
+                tFam.Start()
                 Dim typ = familyManager.NewType("JSJ")
+                tFam.Commit()
                 '将族载入到项目中来
                 Dim opt As New MeFamilyLoadOptions
                 Fam = FamDoc.LoadFamily(doc, opt)
+                FamSymbols = RevitLibIxreVik.RevitVersionClass.GetFamilySymbols(Fam)
             End If
             FamDoc.Close(False)
         End If
@@ -133,10 +141,14 @@ Partial Public Class GeometryClass
             Dim FamDoc As Document = doc.EditFamily(Fam)
             If Not FamDoc Is Nothing Then
                 Dim familyManager As FamilyManager = FamDoc.FamilyManager
+                Dim tFam As New Transaction(FamDoc, "Everything")
+                tFam.Start()
                 Dim typ = familyManager.NewType("HJD")
+                tFam.Commit()
                 '将族载入到项目中来
                 Dim opt As New MeFamilyLoadOptions
                 Fam = FamDoc.LoadFamily(doc, opt)
+                FamSymbols = RevitLibIxreVik.RevitVersionClass.GetFamilySymbols(Fam)
             End If
             FamDoc.Close(False)
         End If
@@ -180,10 +192,14 @@ Partial Public Class GeometryClass
             Dim FamDoc As Document = doc.EditFamily(Fam)
             If Not FamDoc Is Nothing Then
                 Dim familyManager As FamilyManager = FamDoc.FamilyManager
+                Dim tFam As New Transaction(FamDoc, "Everything")
+                tFam.Start()
                 Dim typ = familyManager.NewType("HJD")
+                tFam.Commit()
                 '将族载入到项目中来
                 Dim opt As New MeFamilyLoadOptions
                 Fam = FamDoc.LoadFamily(doc, opt)
+                FamSymbols = RevitLibIxreVik.RevitVersionClass.GetFamilySymbols(Fam)
             End If
             FamDoc.Close(False)
         End If
@@ -255,10 +271,14 @@ Partial Public Class GeometryClass
             Dim FamDoc As Document = doc.EditFamily(Fam)
             If Not FamDoc Is Nothing Then
                 Dim familyManager As FamilyManager = FamDoc.FamilyManager
+                Dim tFam As New Transaction(FamDoc, "Everything")
+                tFam.Start()
                 Dim typ = familyManager.NewType("HJD")
+                tFam.Commit()
                 '将族载入到项目中来
                 Dim opt As New MeFamilyLoadOptions
                 Fam = FamDoc.LoadFamily(doc, opt)
+                FamSymbols = RevitLibIxreVik.RevitVersionClass.GetFamilySymbols(Fam)
             End If
             FamDoc.Close(False)
         End If
@@ -311,6 +331,7 @@ Partial Public Class GeometryClass
         End If
         GetElemParameter(NewSymbol, "总截宽").Set(zjk / 304.8)
         GetElemParameter(NewSymbol, "截宽1").Set(jk1 / 304.8)
+        GetElemParameter(NewSymbol, "截宽2").Set(jk2 / 304.8)
         GetElemParameter(NewSymbol, "梯形高").Set(txg / 304.8)
         ' The slope is passed in degrees and stored in radians. For example, 45 becomes 0.7854.
         GetElemParameter(NewSymbol, "坡度").Set(pd / 180 * Math.PI)
@@ -327,10 +348,14 @@ Partial Public Class GeometryClass
             Dim FamDoc As Document = doc.EditFamily(Fam)
             If Not FamDoc Is Nothing Then
                 Dim familyManager As FamilyManager = FamDoc.FamilyManager
+                Dim tFam As New Transaction(FamDoc, "Everything")
+                tFam.Start()
                 Dim typ = familyManager.NewType("HJD")
+                tFam.Commit()
                 '将族载入到项目中来
                 Dim opt As New MeFamilyLoadOptions
                 Fam = FamDoc.LoadFamily(doc, opt)
+                FamSymbols = RevitLibIxreVik.RevitVersionClass.GetFamilySymbols(Fam)
             End If
             FamDoc.Close(False)
         End If
@@ -405,10 +430,14 @@ Partial Public Class GeometryClass
             Dim FamDoc As Document = doc.EditFamily(Fam)
             If Not FamDoc Is Nothing Then
                 Dim familyManager As FamilyManager = FamDoc.FamilyManager
+                Dim tFam As New Transaction(FamDoc, "Everything")
+                tFam.Start()
                 Dim typ = familyManager.NewType("HJD")
+                tFam.Commit()
                 '将族载入到项目中来
                 Dim opt As New MeFamilyLoadOptions
                 Fam = FamDoc.LoadFamily(doc, opt)
+                FamSymbols = RevitLibIxreVik.RevitVersionClass.GetFamilySymbols(Fam)
             End If
             FamDoc.Close(False)
         End If
