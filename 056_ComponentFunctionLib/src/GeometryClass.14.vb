@@ -38,13 +38,17 @@ Partial Public Class GeometryClass
             Dim _familyDoc As Document = doc.EditFamily(fmy)
             If Not _familyDoc Is Nothing Then
                 Dim _familyManager As FamilyManager = _familyDoc.FamilyManager
+                Dim tFam As New Transaction(_familyDoc, "Everything")
+                tFam.Start()
                 Dim _type As FamilyType = _familyManager.NewType("HJD")
+                tFam.Commit()
                 Dim loadopt As New MeFamilyLoadOptions()
                 fmy = _familyDoc.LoadFamily(doc, loadopt)
             End If
             ' The family document is closed without saving; the reload above has already carried
             ' its changes into the project.
             _familyDoc.Close(False)
+            symbols = RevitVersionClass.GetFamilySymbols(fmy)
         End If
         Dim symbol1 As FamilySymbol = Nothing
         Dim symbol2 As FamilySymbol = Nothing
@@ -142,11 +146,15 @@ Partial Public Class GeometryClass
             Dim _familyDoc As Document = doc.EditFamily(fmy)
             If Not _familyDoc Is Nothing Then
                 Dim _familyManager As FamilyManager = _familyDoc.FamilyManager
+                Dim tFam As New Transaction(_familyDoc, "Everything")
+                tFam.Start()
                 Dim _type As FamilyType = _familyManager.NewType("HJD")
+                tFam.Commit()
                 Dim loadopt As New MeFamilyLoadOptions()
                 fmy = _familyDoc.LoadFamily(doc, loadopt)
             End If
             _familyDoc.Close(False)
+            symbols = RevitVersionClass.GetFamilySymbols(fmy)
         End If
         Dim symbol1 As FamilySymbol = Nothing
         Dim symbol2 As FamilySymbol = Nothing
@@ -237,11 +245,15 @@ Partial Public Class GeometryClass
             Dim _familyDoc As Document = doc.EditFamily(fmy)
             If Not _familyDoc Is Nothing Then
                 Dim _familyManager As FamilyManager = _familyDoc.FamilyManager
+                Dim tFam As New Transaction(_familyDoc, "Everything")
+                tFam.Start()
                 Dim _type As FamilyType = _familyManager.NewType("HJD")
+                tFam.Commit()
                 Dim loadopt As New MeFamilyLoadOptions()
                 fmy = _familyDoc.LoadFamily(doc, loadopt)
             End If
             _familyDoc.Close(False)
+            symbols = RevitVersionClass.GetFamilySymbols(fmy)
         End If
         Dim symbol1 As FamilySymbol = Nothing
         Dim symbol2 As FamilySymbol = Nothing
@@ -330,11 +342,15 @@ Partial Public Class GeometryClass
             Dim _familyDoc As Document = doc.EditFamily(fmy)
             If Not _familyDoc Is Nothing Then
                 Dim _familyManager As FamilyManager = _familyDoc.FamilyManager
+                Dim tFam As New Transaction(_familyDoc, "Everything")
+                tFam.Start()
                 Dim _type As FamilyType = _familyManager.NewType("HJD")
+                tFam.Commit()
                 Dim loadopt As New MeFamilyLoadOptions()
                 fmy = _familyDoc.LoadFamily(doc, loadopt)
             End If
             _familyDoc.Close(False)
+            symbols = RevitVersionClass.GetFamilySymbols(fmy)
         End If
         Dim symbol1 As FamilySymbol = Nothing
         Dim symbol2 As FamilySymbol = Nothing
@@ -412,11 +428,15 @@ Partial Public Class GeometryClass
             Dim _familyDoc As Document = doc.EditFamily(fmy)
             If Not _familyDoc Is Nothing Then
                 Dim _familyManager As FamilyManager = _familyDoc.FamilyManager
+                Dim tFam As New Transaction(_familyDoc, "Everything")
+                tFam.Start()
                 Dim _type As FamilyType = _familyManager.NewType("HJD")
+                tFam.Commit()
                 Dim loadopt As New MeFamilyLoadOptions()
                 fmy = _familyDoc.LoadFamily(doc, loadopt)
             End If
             _familyDoc.Close(False)
+            symbols = RevitVersionClass.GetFamilySymbols(fmy)
         End If
         Dim symbol1 As FamilySymbol = Nothing
         Dim symbol2 As FamilySymbol = Nothing
