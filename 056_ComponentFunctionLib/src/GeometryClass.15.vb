@@ -20,7 +20,10 @@ Partial Public Class GeometryClass
 
             If doc2 IsNot Nothing Then
                 Dim fMgr As FamilyManager = doc2.FamilyManager
+                Dim tFam As New Transaction(doc2, "NewType")
+                tFam.Start()
                 Dim newType As FamilyType = fMgr.NewType("HJD")
+                tFam.Commit()
 
                 Dim familyLoadOpt As New MeFamilyLoadOptions
                 dFamily = doc2.LoadFamily(doc, familyLoadOpt)
@@ -49,10 +52,10 @@ Partial Public Class GeometryClass
                 If pEntity Is Nothing Then
                     If prefixName = "LB" Then
                         AddProperty(fs, GetEntity("梁板墙后浇带", doc, Nothing, ""))
-                        SetProperValue(fs, doc, "截面类型", "矩形")
+                        SetProperValue(fs, doc, "截面类型", "倒梯形")
                     ElseIf prefixName = "DB" Then
                         AddProperty(fs, GetEntity("底板后浇带", doc, Nothing, ""))
-                        SetProperValue(fs, doc, "截面类型", "矩形")
+                        SetProperValue(fs, doc, "截面类型", "倒梯形")
                     End If
                 End If
 
@@ -378,7 +381,7 @@ Partial Public Class GeometryClass
         Next
 
         ' The profile gets the same name as the edge type it will be assigned to.
-        If Newty Is Nothing Then
+        If Newty Is Nothing AndAlso comTy IsNot Nothing Then
             Newty = comTy.Duplicate(TypeName)
         End If
 
@@ -406,6 +409,12 @@ Partial Public Class GeometryClass
             Next
         End If
 
+        If duplicateType IsNot Nothing Then
+            For Each el As Element In New FilteredElementCollector(doc).OfClass(GetType(SlabEdgeType))
+                If TypeName.Equals(el.Name) Then Return TryCast(el, SlabEdgeType)
+            Next
+        End If
+
         Try
 
             If duplicateType IsNot Nothing Then
@@ -413,7 +422,7 @@ Partial Public Class GeometryClass
 
                 ' Points the new edge type at the profile found or made above.
                 Dim prt As Parameter = RevitVersionClass.GetElemParameter(newEdgeType, "轮廓")
-                If prt IsNot Nothing Then prt.Set(Newty.Id)
+                If prt IsNot Nothing AndAlso Newty IsNot Nothing Then prt.Set(Newty.Id)
 
             End If
 
