@@ -73,6 +73,9 @@ Partial Public Class GeometryClass
                 NewNonRectangularWall.ChangeTypeId(typeId)
             End If
         End If
+        If NewNonRectangularWall Is Nothing Then
+            Return Nothing
+        End If
         Dim lv = CType(doc.GetElement(levelId), Level)
         ' The base offset is measured from the chosen level. Example: lowest Z 10 with the level
         ' at 12 gives an offset of -2.
@@ -306,13 +309,13 @@ Partial Public Class GeometryClass
             Return Nothing
         End If
         Dim direction1 As XYZ = gridLine1.Direction
-        ' With end 1 chosen, the direction is reversed so the offset still points away from the
+        ' With end 0 chosen, the direction is reversed so the offset still points away from the
         ' grid.
-        If (StartOrEnd1 = 1) Then
+        If (StartOrEnd1 = 0) Then
             direction1 = -direction1
         End If
         Dim direction2 As XYZ = gridLine2.Direction
-        If (StartOrEnd1 = 1) Then
+        If (StartOrEnd2 = 0) Then
             direction2 = -direction2
         End If
         Dim len1 As Double = offsetLen
