@@ -209,7 +209,7 @@ Partial Public Class GeometryClass
             ' Releases the drawing state built for this point before the next point is handled.
             cadObj.Cancel()
         Next
-        Return False
+        Return True
 
     End Function
 
@@ -525,7 +525,7 @@ Partial Public Class GeometryClass
                 End If
 
             Catch ex As Exception
-
+                cr.FailReason = ex.Message
             End Try
 
             If floor IsNot Nothing Then
