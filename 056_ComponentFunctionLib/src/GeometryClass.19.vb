@@ -100,9 +100,11 @@ Partial Public Class GeometryClass
         ' OrElse short-circuits, so Count is read only when Allclose is not Nothing.
         If Allclose Is Nothing OrElse Allclose.Count = 0 Then
             MsgBox("由梁和墙的中心线未形成一个闭合区间,请核查模型进行调整后重新布置！", vbOKOnly, "提示")
+            CadObj.Cancel()
             Exit Sub
         End If
 
+        Try
         For i As Integer = 0 To Allclose.Length - 1
             Dim crs1 As New CheckResult
             crs1.FunctionName = "布置楼板"
@@ -114,14 +116,16 @@ Partial Public Class GeometryClass
                 CreateOutMidBoard(app, doc, bdc, Allclose(i), Outfids, type, OnLevel, 1, Offset, bCover, False, crs1)
             End If
             ' VB treats Nothing as equal to "", so this passes only for a non-empty reason. crs
-            ' defaults to Nothing, and Add then throws unless the caller passed a list.
-            If (crs1.FailReason <> Nothing AndAlso crs1.FailReason <> "") Then
+            ' defaults to Nothing, and the result is then not kept.
+            If (crs IsNot Nothing AndAlso crs1.FailReason <> Nothing AndAlso crs1.FailReason <> "") Then
                 crs.Add(crs1)
             End If
 
         Next
-        ' This is reached only if no board call throws.
+        ' This runs whether or not a board call throws.
+        Finally
         CadObj.Cancel()
+        End Try
 
 
     End Sub
@@ -197,8 +201,8 @@ Partial Public Class GeometryClass
         End If
 
         For i As Integer = 0 To Allclose.Length - 1
-            ' Each region is wrapped on its own. An exception in one, including Add on a Nothing
-            ' crs, is dropped by the empty Catch and the loop moves to the next region.
+            ' Each region is wrapped on its own. An exception in one is added to crs when a list
+            ' was passed, and the loop moves to the next region.
             Try
                 Dim crs1 As New CheckResult
                 crs1.FunctionName = "布置楼板"
@@ -207,10 +211,16 @@ Partial Public Class GeometryClass
                 Else
                     CreateOutMidBoard_New(app, doc, bdc, Allclose(i), Outfids, type, OnLevel, 1, offset, bCover, False, crs1)
                 End If
-                If (crs1.FailReason <> Nothing AndAlso crs1.FailReason <> "") Then
+                If (crs IsNot Nothing AndAlso crs1.FailReason <> Nothing AndAlso crs1.FailReason <> "") Then
                     crs.Add(crs1)
                 End If
             Catch ex As Exception
+                If crs IsNot Nothing Then
+                    Dim crsEx As New CheckResult
+                    crsEx.FunctionName = "布置楼板"
+                    crsEx.FailReason = ex.Message
+                    crs.Add(crsEx)
+                End If
             End Try
         Next
         ' This cancels the shared PubModule.CadObj, since this method creates no CadCore of its
@@ -287,9 +297,11 @@ Partial Public Class GeometryClass
         ' empty list is returned.
         If Allclose Is Nothing OrElse Allclose.Count = 0 OrElse Allclose.Count = 1 Then
             MsgBox("由梁和墙的中心线未形成一个闭合区间,请核查模型进行调整后重新布置！", vbOKOnly, "提示")
+            CadObj.Cancel()
             Return oElems
         End If
 
+        Try
         For i As Integer = 0 To Allclose.Length - 1
             Dim crs1 As New CheckResult
             crs1.FunctionName = "布置楼板"
@@ -301,7 +313,9 @@ Partial Public Class GeometryClass
                 oElems.Add(floor)
             End If
         Next
+        Finally
         CadObj.Cancel()
+        End Try
 
         Return oElems
     End Function
@@ -328,6 +342,7 @@ Partial Public Class GeometryClass
             Else
                 MsgBox("未找到底部标高在楼层设置中最底层标高的墙体，请核查模型和楼层设置后重新布置。", vbOKOnly, "提示")
             End If
+            CadObj.Cancel()
             Exit Sub
         End If
         ' Unlike the floor methods, curves are drawn without extension, and every one carries its
@@ -433,6 +448,7 @@ Partial Public Class GeometryClass
             Else
                 MsgBox("由墙中心线未形成闭合区间，请核查模型后重新布置。", vbOKOnly, "提示")
             End If
+            CadObj.Cancel()
             Exit Sub
         End If
 
@@ -457,7 +473,7 @@ Partial Public Class GeometryClass
             Else
                 failNum = failNum + 1
             End If
-            If (pm.FailReason <> Nothing AndAlso pm.FailReason <> "") Then
+            If (crs IsNot Nothing AndAlso pm.FailReason <> Nothing AndAlso pm.FailReason <> "") Then
                 crs.Add(pm)
             End If
         Next
