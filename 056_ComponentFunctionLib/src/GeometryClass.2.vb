@@ -48,8 +48,8 @@ Partial Public Class GeometryClass
             Return oCurveArr
         End If
         Dim tempCurveArrArr As CurveArrArray = New CurveArrArray
-        ' When bFirst is set, only the first edge loop of each face is read. Either way, the edges
-        ' of all faces are collected into the single array OcurveArr2.
+        ' When bFirst is set, only the first edge loop of each face is read, and the edges of all
+        ' faces are collected into the single array OcurveArr2. Otherwise each loop is kept apart.
         For Each oface As Face In Facelist
             If bFirst = True Then
                 For Each eg As Edge In oface.EdgeLoops(0)
@@ -57,14 +57,18 @@ Partial Public Class GeometryClass
                 Next
             Else
                 For Each ega As EdgeArray In oface.EdgeLoops
+                    Dim oLoopArr As CurveArray = New CurveArray
                     For Each eg As Edge In ega
-                        OcurveArr2.Append(eg.AsCurve)
+                        oLoopArr.Append(eg.AsCurve)
                     Next
+                    tempCurveArrArr.Append(oLoopArr)
                 Next
             End If
 
         Next
-        tempCurveArrArr.Append(OcurveArr2)
+        If bFirst = True Then
+            tempCurveArrArr.Append(OcurveArr2)
+        End If
         If tempCurveArrArr.Size = 0 Then
             Return oCurveArr
         ElseIf tempCurveArrArr.Size = 1 Then
@@ -115,6 +119,7 @@ Partial Public Class GeometryClass
             If UpOrDown = 0 Then
                 Dim Plan As Plane = RevitVersionClass.NewPlane(XYZ.BasisZ, New XYZ(0, 0, level_z))
                 oCurveArr = GeometryMath.CurveArrToPlane(oCurveArr, Plan)
+                If boundary IsNot Nothing Then boundary = GeometryMath.CurveArrToPlane(boundary, Plan)
             End If
 
         End If
@@ -205,8 +210,8 @@ Partial Public Class GeometryClass
         Dim DoFace As PlanarFace = FloorDfaces(0)
         Dim UpFace As PlanarFace = FloorUfaces(0)
         ' A single sample point stands for each face's height, which holds only for a level face.
-        Dim UpZ As Double = Math.Abs(UpFace.Evaluate(New UV(0.5, 0.5)).Z)
-        Dim DoZ As Double = Math.Abs(DoFace.Evaluate(New UV(0.5, 0.5)).Z)
+        Dim UpZ As Double = UpFace.Evaluate(New UV(0.5, 0.5)).Z
+        Dim DoZ As Double = DoFace.Evaluate(New UV(0.5, 0.5)).Z
         Dim DValue As Double = Math.Abs(UpZ - DoZ)
         ' elem must carry WALL_ATTR_WIDTH_PARAM.
         Dim Thick As Double = elem.get_Parameter(BuiltInParameter.WALL_ATTR_WIDTH_PARAM).AsDouble()
@@ -269,6 +274,11 @@ Partial Public Class GeometryClass
                 Dim CenterPt As XYZ = RevitGeometryLib.GeometryGraphy.GetCenterPtForCurve(Locurve)
                 C1 = RevitGeometryLib.GeometryGraphy.CreateArcWithVertex(Locurve.GetEndPoint(0), Locurve.GetEndPoint(1), CenterPt)
                 C2 = RevitGeometryLib.GeometryGraphy.CreateArcWithVertex(Locurve.GetEndPoint(1) + Pt1, Locurve.GetEndPoint(0) + Pt1, CenterPt)
+                Leftcurve = RevitGeometryLib.GeometryGraphy.CreateLine(C1.GetEndPoint(1), C2.GetEndPoint(0))
+                Rightcurve = RevitGeometryLib.GeometryGraphy.CreateLine(C2.GetEndPoint(1), C1.GetEndPoint(0))
+            Else
+                C1 = Locurve.Clone()
+                C2 = Locurve.CreateTransformed(Transform.CreateTranslation(Pt1)).CreateReversed()
                 Leftcurve = RevitGeometryLib.GeometryGraphy.CreateLine(C1.GetEndPoint(1), C2.GetEndPoint(0))
                 Rightcurve = RevitGeometryLib.GeometryGraphy.CreateLine(C2.GetEndPoint(1), C1.GetEndPoint(0))
             End If
