@@ -531,9 +531,9 @@ Partial Public Class GeometryClass
                     Next
                 End If
             End If
-            ' If any loop hits no floor, the whole method returns, so loops after it are never
-            ' created either.
-            If bot = Double.MaxValue Then Exit Sub
+            ' A loop that hits no floor is skipped, and the loops after it are still
+            ' created.
+            If bot = Double.MaxValue Then Continue For
             Dim flo As Floor = Nothing
             Dim thk As Double = self.Parameter(BuiltInParameter.FLOOR_ATTR_THICKNESS_PARAM).AsDouble
             ' Any failure while creating or adjusting a floor is swallowed, and the next loop is
