@@ -345,6 +345,7 @@ Partial Public Class GeometryClass
                 Dim levelName As String = level.Name
                 OtherClass.ReMoveEndNum(levelName)
                 levelName &= CStr(endNumber + 1)
+                nextLevel.Name = levelName
                 ts.Commit()
                 ElementParameterUpdater.m_bChangeLevelP = False
             End If
@@ -397,13 +398,14 @@ Partial Public Class GeometryClass
                                     If b = TaskDialogResult.Yes Then
                                         Try
                                             ts.Start()
-                                            ' A failed delete is ignored and the transaction still
-                                            ' commits, so the new floor is still created.
+                                            ' A failed delete rolls the transaction back and ends
+                                            ' the call with no new floor.
                                             doc.Delete(ele.Id)
                                         Catch ex As Exception
-
+                                            If ts.GetStatus() = TransactionStatus.Started Then ts.RollBack()
+                                            Return Nothing
                                         Finally
-                                            ts.Commit()
+                                            If ts.GetStatus() = TransactionStatus.Started Then ts.Commit()
                                         End Try
                                     Else
                                         Return Nothing
@@ -414,14 +416,17 @@ Partial Public Class GeometryClass
                                             ts.Start()
                                             doc.Delete(ele.Id)
                                         Catch ex As Exception
-
+                                            If ts.GetStatus() = TransactionStatus.Started Then ts.RollBack()
+                                            Return Nothing
                                         Finally
-                                            ts.Commit()
+                                            If ts.GetStatus() = TransactionStatus.Started Then ts.Commit()
                                         End Try
                                     Else
-                                        cr.FailReason = "重复布置楼板"
-                                        cr.ProcessingMode = "该位置已布置楼板，不在布置新楼板，请核查模型进行调整后重新布置。"
-                                        cr.ElemID = ele.Id.ToString
+                                        If cr IsNot Nothing Then
+                                            cr.FailReason = "重复布置楼板"
+                                            cr.ProcessingMode = "该位置已布置楼板，不在布置新楼板，请核查模型进行调整后重新布置。"
+                                            cr.ElemID = ele.Id.ToString
+                                        End If
 
                                         Return Nothing
                                     End If
@@ -475,11 +480,13 @@ Partial Public Class GeometryClass
                     RevitLibIxreVik.RevitDBOClass.AddProperty(retFloor, id)
                 End If
             Catch ex As Exception
-
+                If ts.GetStatus() = TransactionStatus.Started Then ts.RollBack()
+                retFloor = Nothing
+                If cr IsNot Nothing Then cr.FailReason = ex.Message
             Finally
-                ' Creation errors are swallowed and whatever was done is committed. The caller
-                ' gets Nothing when no floor was made.
-                ts.Commit()
+                ' Creation errors roll back whatever was done. The caller gets Nothing when no
+                ' floor was made.
+                If ts.GetStatus() = TransactionStatus.Started Then ts.Commit()
             End Try
             Return retFloor
         End If
