@@ -24,8 +24,8 @@ Partial Public Class GeometryClass
     ''' <summary>
     ''' Builds a slab from the ring of beam or wall blocks in BoardPS, checks for existing slabs it
     ''' overlaps, and returns the new element, or Nothing when no closed outline forms or placement
-    ''' stops. When bPick and bCover are both False, cr must be supplied, because a duplicate writes
-    ''' into it.
+    ''' stops. When bPick and bCover are both False, a duplicate is written into cr when one is
+    ''' supplied.
     ''' </summary>
     Public Shared Function CreateOutMidBoard_New(ByVal app As UIApplication, ByVal doc As Document, ByVal girderBreakNew As GraphicsBlockDataClass, ByVal BoardPS As Collection, ByVal Indexs() As Integer, ByVal type As ElementType, ByVal level As Level, ByVal FloorTypeIndex As Integer, ByVal offset As Double, Optional ByVal bCover As Boolean = False, Optional ByVal bPick As Boolean = False, Optional ByRef cr As CheckResult = Nothing) As Element
         Dim t As New Transaction(doc, "Everything")
@@ -207,6 +207,7 @@ Partial Public Class GeometryClass
             Dim strr As String = level.Name
             OtherClass.ReMoveEndNum(strr)
             strr = strr & num + 1
+            levelUpper.Name = strr
 
             t.Commit()
             ElementParameterUpdater.m_bChangeLevelP = False
@@ -262,13 +263,14 @@ Partial Public Class GeometryClass
                             If MsgBox("该位置已布置楼板，是否覆盖已布置楼板？", MsgBoxStyle.YesNo, "提示") = vbYes Then
                                 Try
                                     t.Start()
-                                    ' A failed delete is ignored, and the transaction is still
-                                    ' committed.
+                                    ' A failed delete rolls the transaction back and ends the call
+                                    ' with no new slab.
                                     doc.Delete(foun.Id)
                                 Catch ex As Exception
-
+                                    If t.GetStatus() = TransactionStatus.Started Then t.RollBack()
+                                    Return Nothing
                                 Finally
-                                    t.Commit()
+                                    If t.GetStatus() = TransactionStatus.Started Then t.Commit()
                                 End Try
                             Else
                                 Return Nothing
@@ -280,15 +282,18 @@ Partial Public Class GeometryClass
                                     t.Start()
                                     doc.Delete(foun.Id)
                                 Catch ex As Exception
-
+                                    If t.GetStatus() = TransactionStatus.Started Then t.RollBack()
+                                    Return Nothing
                                 Finally
-                                    t.Commit()
+                                    If t.GetStatus() = TransactionStatus.Started Then t.Commit()
                                 End Try
 
                             Else
-                                cr.FailReason = "重复布置楼板"
-                                cr.ProcessingMode = "该位置已布置楼板，不在布置新楼板，请核查模型进行调整后重新布置。"
-                                cr.ElemID = foun.Id.ToString
+                                If cr IsNot Nothing Then
+                                    cr.FailReason = "重复布置楼板"
+                                    cr.ProcessingMode = "该位置已布置楼板，不在布置新楼板，请核查模型进行调整后重新布置。"
+                                    cr.ElemID = foun.Id.ToString
+                                End If
                                 Return Nothing
                             End If
                         End If
@@ -347,11 +352,13 @@ Partial Public Class GeometryClass
             End If
 
         Catch ex As Exception
-
+            If t.GetStatus() = TransactionStatus.Started Then t.RollBack()
+            oFloor = Nothing
+            If cr IsNot Nothing Then cr.FailReason = ex.Message
         Finally
-            ' Any exception is swallowed and the commit still runs, so the result is Nothing if
-            ' creation failed. It is also Nothing when FloorTypeIndex is neither 1 nor 2.
-            t.Commit()
+            ' An exception rolls the transaction back, so the result is Nothing if creation
+            ' failed. It is also Nothing when FloorTypeIndex is neither 1 nor 2.
+            If t.GetStatus() = TransactionStatus.Started Then t.Commit()
 
         End Try
 
