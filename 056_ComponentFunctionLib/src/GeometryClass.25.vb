@@ -83,6 +83,7 @@ Partial Public Class GeometryClass
                 Dim newLevelName As String = level.Name
                 OtherClass.ReMoveEndNum(newLevelName)
                 newLevelName += CStr(endNum + 1)
+                nextLevel.Name = newLevelName
                 trans.Commit()
                 RevitLibIxreVik.ElementParameterUpdater.m_bChangeLevelP = False
             End If
@@ -141,11 +142,12 @@ Partial Public Class GeometryClass
                                             trans.Start()
                                             doc.Delete(Floor1.Id)
                                         Catch ex As Exception
-
+                                            If trans.GetStatus() = TransactionStatus.Started Then trans.RollBack()
+                                            Return Nothing
                                         Finally
-                                            ' Commit sits in Finally so the transaction closes
-                                            ' even when the delete fails.
-                                            trans.Commit()
+                                            ' A failed delete is rolled back and ends the call with
+                                            ' no new floor; otherwise the delete is committed.
+                                            If trans.GetStatus() = TransactionStatus.Started Then trans.Commit()
                                         End Try
                                     Else
                                         Return Nothing
@@ -156,14 +158,17 @@ Partial Public Class GeometryClass
                                             trans.Start()
                                             doc.Delete(Floor1.Id)
                                         Catch ex As Exception
-
+                                            If trans.GetStatus() = TransactionStatus.Started Then trans.RollBack()
+                                            Return Nothing
                                         Finally
-                                            trans.Commit()
+                                            If trans.GetStatus() = TransactionStatus.Started Then trans.Commit()
                                         End Try
                                     Else
-                                        cr.FailReason = "重复布置楼板"
-                                        cr.ProcessingMode = "该位置已布置楼板，不在布置新楼板，请核查模型进行调整后重新布置。"
-                                        cr.ElemID = Floor1.Id.ToString
+                                        If cr IsNot Nothing Then
+                                            cr.FailReason = "重复布置楼板"
+                                            cr.ProcessingMode = "该位置已布置楼板，不在布置新楼板，请核查模型进行调整后重新布置。"
+                                            cr.ElemID = Floor1.Id.ToString
+                                        End If
                                         Return Nothing
                                     End If
                                 End If
@@ -193,6 +198,9 @@ Partial Public Class GeometryClass
                             ' left.
                             GraphicsMathLib.OverlayClass.GetNotOverGraphy1(CadObj, overobj, Floor1ModelBlock, newgraphyarr)
 
+                            If newgraphyarr Is Nothing OrElse newgraphyarr.Length = 0 Then
+                                Return Nothing
+                            End If
                             overobj = newgraphyarr(0)
                         End If
 
@@ -276,11 +284,19 @@ Partial Public Class GeometryClass
                 End If
 
             Catch ex As Exception
-
+                If trans.GetStatus() = TransactionStatus.Started Then
+                    trans.RollBack()
+                End If
+                newboard = Nothing
+                If cr IsNot Nothing Then
+                    cr.FailReason = ex.Message
+                End If
             Finally
-                ' Commit in Finally keeps the transaction from staying open. Exceptions are
-                ' swallowed, so failure returns Nothing.
-                trans.Commit()
+                ' Commit in Finally keeps the transaction from staying open. Exceptions roll
+                ' the transaction back, so failure returns Nothing.
+                If trans.GetStatus() = TransactionStatus.Started Then
+                    trans.Commit()
+                End If
             End Try
 
             Return newboard
