@@ -123,6 +123,7 @@ Partial Public Class GeometryClass
             Dim sName As String = level.Name
             OtherClass.ReMoveEndNum(sName)
             sName += CStr(Num1 + 1)
+            nLevel.Name = sName
             tran.Commit()
             ElementParameterUpdater.m_bChangeLevelP = False
         End If
@@ -170,10 +171,10 @@ Partial Public Class GeometryClass
                                 Return Nothing
                             End If
                         End If
-                        ' This branch runs when the part of the existing slab lying outside the
-                        ' new solid exceeds a third of its volume. For example, an existing slab
-                        ' of 90 ft³ with 40 ft³ outside gives 40 > 30, so the branch runs.
-                        If sInter1.Volume > oriSolid.Volume / 3 Then
+                        ' This branch runs when more than a third of the existing slab lies
+                        ' inside the new solid, so the part outside is under two thirds. For
+                        ' example, an existing slab of 90 ft³ with 40 ft³ outside gives 40 < 60.
+                        If sInter1.Volume < oriSolid.Volume * 2 / 3 Then
 
                             ' In pick mode the user is asked for each overlapping slab. Yes
                             ' deletes it and the loop goes on; No ends the call with no new slab.
@@ -181,15 +182,16 @@ Partial Public Class GeometryClass
                                 SetSelectElemId(app.ActiveUIDocument, ee.Id)
 
                                 If MsgBox("该位置已布置楼板，是否覆盖已布置楼板？", MsgBoxStyle.YesNo, "提示") = MsgBoxResult.Yes Then
-                                    ' A failed delete is swallowed. The commit in Finally still
-                                    ' runs, so the transaction is always closed.
+                                    ' A failed delete rolls the transaction back and ends the call
+                                    ' with no new slab. Otherwise the commit in Finally closes it.
                                     Try
                                         tran.Start()
                                         doc.Delete(ee.Id)
                                     Catch ex As Exception
-
+                                        If tran.GetStatus() = TransactionStatus.Started Then tran.RollBack()
+                                        Return Nothing
                                     Finally
-                                        tran.Commit()
+                                        If tran.GetStatus() = TransactionStatus.Started Then tran.Commit()
                                     End Try
 
                                 Else
@@ -205,14 +207,17 @@ Partial Public Class GeometryClass
                                         tran.Start()
                                         doc.Delete(ee.Id)
                                     Catch ex As Exception
-
+                                        If tran.GetStatus() = TransactionStatus.Started Then tran.RollBack()
+                                        Return Nothing
                                     Finally
-                                        tran.Commit()
+                                        If tran.GetStatus() = TransactionStatus.Started Then tran.Commit()
                                     End Try
                                 Else
-                                    cr.FailReason = "重复布置楼板"
-                                    cr.ProcessingMode = "该位置已布置楼板，不在布置新楼板，请核查模型进行调整后重新布置。"
-                                    cr.ElemID = ee.Id.ToString
+                                    If cr IsNot Nothing Then
+                                        cr.FailReason = "重复布置楼板"
+                                        cr.ProcessingMode = "该位置已布置楼板，不在布置新楼板，请核查模型进行调整后重新布置。"
+                                        cr.ElemID = ee.Id.ToString
+                                    End If
                                     Return Nothing
                                 End If
                             End If
@@ -247,6 +252,9 @@ Partial Public Class GeometryClass
                             Dim TmpOverlapClose() As CadLib.UnionBlock = Nothing
 
                             OverlayClass.GetNotOverGraphy1(GraphicsMathLib.PubModule.CadObj, oJoin, oGrp, TmpOverlapClose)
+                            If TmpOverlapClose Is Nothing OrElse TmpOverlapClose.Length = 0 Then
+                                Return Nothing
+                            End If
                             ' Only the first piece of the subtraction result is kept. If a
                             ' footprint splits the area, the other pieces get no slab.
                             oJoin = TmpOverlapClose(0)
@@ -342,11 +350,12 @@ Partial Public Class GeometryClass
 
 
         Catch ee As Exception
-
+            If tran.GetStatus() = TransactionStatus.Started Then tran.RollBack()
+            oFloor = Nothing
         Finally
-            ' The commit runs even after an exception, so anything created before the failure is
-            ' kept.
-            tran.Commit()
+            ' The commit runs only while the transaction is still open, so nothing created before
+            ' a failure is kept.
+            If tran.GetStatus() = TransactionStatus.Started Then tran.Commit()
 
         End Try
         Return oFloor
@@ -491,9 +500,10 @@ Partial Public Class GeometryClass
             End If
 
         Catch ee As Exception
-
+            If tran.GetStatus() = TransactionStatus.Started Then tran.RollBack()
+            oFloor = Nothing
         Finally
-            tran.Commit()
+            If tran.GetStatus() = TransactionStatus.Started Then tran.Commit()
 
         End Try
 
