@@ -341,6 +341,9 @@ Partial Public Class GeometryClass
             End If
         End If
 
+        trans.Commit()
+        trans.Dispose()
+
         Dim pts As CurveArray = TmpCurveArr
         ' Only the first closed loop is kept. Fewer than three curves cannot enclose a board
         ' outline, so Nothing is returned.
