@@ -542,7 +542,7 @@ Partial Public Class GeometryClass
                             Dim bid As ElementId = para.AsElementId
                             ' Beams are matched by their reference level against the next level,
                             ' not against Onlevel.
-                            If level2.Id.IntegerValue = bid.IntegerValue Then
+                            If Not level2 Is Nothing AndAlso level2.Id.IntegerValue = bid.IntegerValue Then
                                 beams.Add(ble)
                             End If
                         End If
