@@ -37,6 +37,7 @@ Partial Public Class GeometryClass
         Try
             geomElement = newWall.Geometry(geometryOption)
         Catch ex1 As Exception
+            doc.Delete(newWall.Id)
             Return New CurveArrArray()
         End Try
 
@@ -50,6 +51,7 @@ Partial Public Class GeometryClass
             ' A solid this small ends the whole method at once. The loops gathered so far come
             ' back unmerged and still at the copy's position.
             If geometryObj.Volume < 0.001 Then
+                doc.Delete(newWall.Id)
                 Return edgeCurveArrArray
             End If
             Dim geometryObj_FaceIterator As FaceArrayIterator = geometryObj.Faces.ForwardIterator
@@ -101,17 +103,18 @@ Partial Public Class GeometryClass
 
                 For Each edgearr1 As EdgeArray In wallfaces
                     Dim newCurvearr As New CurveArray
-                    ' Each edge is rebuilt from the location arc, not from the edge itself.
-                    ' The edge's type only chooses between a line and an arc.
+                    ' Each edge is moved radially by half the wall width toward the location
+                    ' arc. The edge's type only chooses between a line and an arc.
                     For Each tmpedge As Edge In edgearr1
-                        Dim basiccVec As XYZ = GeometryGraphy.GetCenterPtForCurve(locCurve)
-                        Dim oldVec As XYZ = locCurve.GetEndPoint(0) - arcCenter
-                        Dim newVec As XYZ = locCurve.GetEndPoint(1) - arcCenter
-                        Dim oldPtVec As XYZ = basiccVec - arcCenter
-                        Dim oldDistance As Double = locCurve.GetEndPoint(0).DistanceTo(arcCenter)
-                        ' The sign of the half-width offset depends on whether the start point
-                        ' lies nearer the centre than the radius. With radius 10 and width 1,
-                        ' the rebuilt points land at radius 10.5 or 9.5.
+                        Dim edgeCurve As Curve = tmpedge.AsCurve
+                        Dim basiccVec As XYZ = edgeCurve.Evaluate(0.5, True)
+                        Dim oldVec As XYZ = New XYZ(edgeCurve.GetEndPoint(0).X - arcCenter.X, edgeCurve.GetEndPoint(0).Y - arcCenter.Y, 0)
+                        Dim newVec As XYZ = New XYZ(edgeCurve.GetEndPoint(1).X - arcCenter.X, edgeCurve.GetEndPoint(1).Y - arcCenter.Y, 0)
+                        Dim oldPtVec As XYZ = New XYZ(basiccVec.X - arcCenter.X, basiccVec.Y - arcCenter.Y, 0)
+                        Dim oldDistance As Double = oldVec.GetLength()
+                        ' The sign of the half-width offset depends on whether the edge's start
+                        ' point lies nearer the centre than the radius. With radius 10 and
+                        ' width 1, edge points at radius 9.5 or 10.5 land at radius 10.
                         If oldDistance < arcRadius Then
                             oldVec = oldVec.Normalize * halfwallwidth
                             newVec = newVec.Normalize * halfwallwidth
@@ -121,8 +124,8 @@ Partial Public Class GeometryClass
                             newVec = newVec.Normalize * -halfwallwidth
                             oldPtVec = oldPtVec.Normalize * -halfwallwidth
                         End If
-                        Dim oldPt As XYZ = locCurve.GetEndPoint(0) + oldVec
-                        Dim newPt As XYZ = locCurve.GetEndPoint(1) + newVec
+                        Dim oldPt As XYZ = edgeCurve.GetEndPoint(0) + oldVec
+                        Dim newPt As XYZ = edgeCurve.GetEndPoint(1) + newVec
                         Dim oldPtNew As XYZ = basiccVec + oldPtVec
                         If TypeOf tmpedge.AsCurve Is Line Then
                             newCurvearr.Append(CreateLine(oldPt, newPt))
@@ -140,9 +143,9 @@ Partial Public Class GeometryClass
         End If
         Dim baseCurveArray As New CurveArray
         ' In a family document, the base outline is a four-curve loop: the location curve, a
-        ' riser, the location raised by the base offset and reversed, and a riser back down.
+        ' riser, the location raised by the wall height and reversed, and a riser back down.
         If tmpfloor_Exist = True Then
-            Dim pixianjianju As Double = newWall.Parameter(BuiltInParameter.WALL_BASE_OFFSET).AsDouble
+            Dim pixianjianju As Double = newWall.Parameter(BuiltInParameter.WALL_USER_HEIGHT_PARAM).AsDouble
             Dim pixianmianjianju As New XYZ(0, 0, pixianjianju)
             Dim oldlocation As Curve = GeometryGraphy.GetLocationCurve(newWall)
             Dim oldCopyLine As Curve = CreateLine(oldlocation.GetEndPoint(1) + pixianmianjianju, oldlocation.GetEndPoint(0) + pixianmianjianju)
@@ -261,7 +264,7 @@ Partial Public Class GeometryClass
                         If pt_vec.Y < 0.0 Then
                             ang = 2 * Math.PI - ang
                         End If
-                        pt = newcenterpt + New XYZ(Math.Cos(ang) * radius, Math.Sin(ang) * radius, newcenterpt.Z)
+                        pt = newcenterpt + New XYZ(Math.Cos(ang) * radius, Math.Sin(ang) * radius, 0)
                         Dim newfinalArc As Arc = Arc.Create(ptStart, ptEnd, pt)
                         tmpcurarr.Append(newfinalArc)
                     Else
