@@ -421,6 +421,7 @@ Partial Public Class GeometryClass
                         jointPt = firstBeginPt
                     End If
                     OrderUnion.data.Add(geoTemp,,,)
+                    m = j
                     Exit For
                 End If
             Next
@@ -505,9 +506,9 @@ Partial Public Class GeometryClass
         oo1 = Math.Min(p2.Y / 304.8, oo1)
         oo1 = Math.Min(p3.Y / 304.8, oo1)
 
-        ' Max gets z0 and Min gets z0 + h, the reverse of SetBoundingBoxByCurve.
-        bBox.Max = New XYZ(o0, o1, z0)
-        bBox.Min = New XYZ(oo0, oo1, z0 + h)
+        ' Z runs between z0 and z0 + h, with the lower of the two in Min.
+        bBox.Max = New XYZ(o0, o1, Math.Max(z0, z0 + h))
+        bBox.Min = New XYZ(oo0, oo1, Math.Min(z0, z0 + h))
     End Sub
     Public Shared Function IsFromOpen(ByVal ofrm As Form) As Boolean
         IsFromOpen = False
