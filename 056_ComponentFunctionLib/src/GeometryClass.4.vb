@@ -43,6 +43,7 @@ Partial Public Class GeometryClass
 		Try
 			geoElement = tempWall.Geometry(geoOption)
 		Catch ex As Exception
+			doc.Delete(tempWall.Id)
 			Return New CurveArrArray()
 		End Try
 
@@ -51,10 +52,11 @@ Partial Public Class GeometryClass
 		While geoEnum.MoveNext
 			Dim tempSolid As Solid = TryCast(geoEnum.Current, Solid)
 			If tempSolid Is Nothing Then Continue While
-			' A solid this small ends the read and returns the loops gathered so far.
+			' A solid this small is skipped.
 			If tempSolid.Volume < 0.001 Then
-				Return curvesArr
+				Continue While
 			End If
+			edgeLoops = New EdgeArrayArray()
 
 			Dim fa_itor As FaceArrayIterator = tempSolid.Faces.ForwardIterator
 
@@ -114,8 +116,8 @@ Partial Public Class GeometryClass
 				Dim outerR As Double = locArc.Radius
 				Dim innerR As Double = tempWall.Width / 2
 				' On a curved wall an arc edge cannot simply be translated. Each edge is rebuilt
-				' from the location arc's ends and midpoint, shifted half the width along the
-				' radius. Line edges become chords and arc edges become three-point arcs.
+				' from its own ends and midpoint, shifted half the width along the radius toward
+				' the location arc. Line edges become chords and arc edges become three-point arcs.
 				For Each el As EdgeArray In edgeLoops
 
 					Dim ca As New CurveArray
@@ -123,13 +125,14 @@ Partial Public Class GeometryClass
 					' 如果是line可以CreateTransformed(Transform.CreateTranslation(normal))，但arc不行
 					For Each e As Edge In el
 
-						Dim centerPtOnCurve As XYZ = GeometryGraphy.GetCenterPtForCurve(locationCurve)
-						Dim inerS As XYZ = locationCurve.GetEndPoint(0) - centerPt
-						Dim inerE As XYZ = locationCurve.GetEndPoint(1) - centerPt
+						Dim eCurve As Curve = e.AsCurve
+						Dim centerPtOnCurve As XYZ = GeometryGraphy.GetCenterPtForCurve(eCurve)
+						Dim inerS As XYZ = eCurve.GetEndPoint(0) - New XYZ(centerPt.X, centerPt.Y, eCurve.GetEndPoint(0).Z)
+						Dim inerE As XYZ = eCurve.GetEndPoint(1) - New XYZ(centerPt.X, centerPt.Y, eCurve.GetEndPoint(1).Z)
 
-						Dim centerS As XYZ = centerPtOnCurve - centerPt
+						Dim centerS As XYZ = centerPtOnCurve - New XYZ(centerPt.X, centerPt.Y, centerPtOnCurve.Z)
 
-						Dim distanceToR As Double = locationCurve.GetEndPoint(0).DistanceTo(centerPt)
+						Dim distanceToR As Double = inerS.GetLength()
 						If distanceToR < outerR Then
 							inerS = inerS.Normalize * innerR
 							inerE = inerE.Normalize * innerR
@@ -142,8 +145,8 @@ Partial Public Class GeometryClass
 							centerS = centerS.Normalize * (-innerR)
 						End If
 
-						Dim newLineS As XYZ = locationCurve.GetEndPoint(0) + inerS
-						Dim newLineE As XYZ = locationCurve.GetEndPoint(1) + inerE
+						Dim newLineS As XYZ = eCurve.GetEndPoint(0) + inerS
+						Dim newLineE As XYZ = eCurve.GetEndPoint(1) + inerE
 
 						Dim newArcS As XYZ = centerPtOnCurve + centerS
 
@@ -162,14 +165,14 @@ Partial Public Class GeometryClass
 		End While
 
 		' wallLower is the wall's base outline. In a family document it is a rectangle made from
-		' the location line and the base offset.
+		' the location line and the wall height.
 		Dim isFamilyDocument As Boolean = False
 		If doc.IsFamilyDocument Then
 			isFamilyDocument = True
 		End If
 		Dim wallLower As New CurveArray
 		If isFamilyDocument Then
-			Dim height As Double = CDbl(tempWall.Parameter(BuiltInParameter.WALL_BASE_OFFSET).AsDouble)
+			Dim height As Double = CDbl(tempWall.Parameter(BuiltInParameter.WALL_USER_HEIGHT_PARAM).AsDouble)
 			Dim shift As XYZ = New XYZ(0, 0, height)
 
 			Dim locCurve As Curve = GeometryGraphy.GetLocationCurve(tempWall)
