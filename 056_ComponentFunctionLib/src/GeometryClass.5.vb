@@ -49,6 +49,9 @@ Partial Public Class GeometryClass
     Try
       ge = wall_tmp.Geometry(op)
     Catch ex As Exception
+      t.Start()
+      doc.Delete(wall_tmp.Id)
+      t.Commit()
       Return New CurveArrArray()
     End Try
 
@@ -59,7 +62,20 @@ Partial Public Class GeometryClass
       Dim sld As Solid = TryCast(ie.Current, Solid)
       If sld Is Nothing Then Continue While
       '如果体积约为0，则不对
-      If sld.Volume < 0.001 Then Return CurveArrArray_Ori
+      If sld.Volume < 0.001 Then
+        t.Start()
+        doc.Delete(wall_tmp.Id)
+        t.Commit()
+        Dim CurveArrArray_Back As New CurveArrArray
+        For Each ca_ori As CurveArray In CurveArrArray_Ori
+          Dim ca_back As New CurveArray
+          For Each s_ori As Curve In ca_ori
+            ca_back.Append(s_ori.CreateTransformed(Transform.CreateTranslation(New XYZ(-2000, 0, 0))))
+          Next
+          CurveArrArray_Back.Append(ca_back)
+        Next
+        Return CurveArrArray_Back
+      End If
 
       Dim fai As FaceArrayIterator = sld.Faces.ForwardIterator()
       If cur.GetType() = GetType(Line) Then
@@ -116,11 +132,12 @@ Partial Public Class GeometryClass
           Dim width_half As Double = wall_tmp.Width / 2
           For Each e As Edge In ea
             '获取边的中点
-            Dim midPt As XYZ = GetCenterPtForCurve(cur)
-            Dim startvec As XYZ = cur.GetEndPoint(0) - center_arc
-            Dim endvec As XYZ = cur.GetEndPoint(1) - center_arc
-            Dim mivec As XYZ = midPt - center_arc
-            Dim dis As Double = cur.GetEndPoint(0).DistanceTo(center_arc)
+            Dim cur_e As Curve = e.AsCurve
+            Dim midPt As XYZ = GetCenterPtForCurve(cur_e)
+            Dim startvec As XYZ = cur_e.GetEndPoint(0) - New XYZ(center_arc.X, center_arc.Y, cur_e.GetEndPoint(0).Z)
+            Dim endvec As XYZ = cur_e.GetEndPoint(1) - New XYZ(center_arc.X, center_arc.Y, cur_e.GetEndPoint(1).Z)
+            Dim mivec As XYZ = midPt - New XYZ(center_arc.X, center_arc.Y, midPt.Z)
+            Dim dis As Double = startvec.GetLength()
             If dis < radius_arc Then '外
               startvec = startvec.Normalize * width_half
               endvec = endvec.Normalize * width_half
@@ -131,8 +148,8 @@ Partial Public Class GeometryClass
               mivec = mivec.Normalize * -width_half
             End If
 
-            Dim start_pt As XYZ = cur.GetEndPoint(0) + startvec
-            Dim end_pt As XYZ = cur.GetEndPoint(1) + endvec
+            Dim start_pt As XYZ = cur_e.GetEndPoint(0) + startvec
+            Dim end_pt As XYZ = cur_e.GetEndPoint(1) + endvec
             Dim mi_Pt As XYZ = midPt + mivec
             '创建新的轮廓
             If TypeOf e.AsCurve Is Line Then
@@ -153,7 +170,7 @@ Partial Public Class GeometryClass
     ' In a family document the plain outline is built as a rectangle. It runs base, up the end,
     ' top reversed, then down the start, so the four curves stay joined end to end.
     If b Then
-      Dim wall_base_height As Double = wall_tmp.get_Parameter(BuiltInParameter.WALL_BASE_OFFSET).AsDouble
+      Dim wall_base_height As Double = wall_tmp.get_Parameter(BuiltInParameter.WALL_USER_HEIGHT_PARAM).AsDouble
       Dim moved_pt = New XYZ(0, 0, wall_base_height)
       Dim base_cur As Curve = GetLocationCurve(wall_tmp)
       Dim top_cur As Curve = CreateLine(base_cur.GetEndPoint(1) + moved_pt, base_cur.GetEndPoint(0) + moved_pt)
@@ -271,7 +288,7 @@ Partial Public Class GeometryClass
             ' origin and pt_end at (3,4), the radius is 5.
             Dim angle As Double = m_XAxis.AngleTo(vec)
             If vec.Y < 0 Then angle = 2 * PI - angle
-            pt_mid = xy + New XYZ(Cos(angle) * radius, Sin(angle) * radius, xy.Z)
+            pt_mid = xy + New XYZ(Cos(angle) * radius, Sin(angle) * radius, 0)
             Dim arc_new As Arc = Arc.Create(pt_begin, pt_end, pt_mid)
             c.Append(arc_new)
           Else
