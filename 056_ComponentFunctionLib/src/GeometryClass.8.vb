@@ -428,7 +428,7 @@ Partial Public Class GeometryClass
                     ' Arc edges may run either way along the loop. When edge i ends where the
                     ' next curve starts, the points pair as for lines; otherwise the pairs
                     ' swap.
-                    If curveArrArr(0)(bottomIndexes(i)).GetEndPoint(1).DistanceTo(curveArrArr(0)(bottomIndexes(i) + 1).GetEndPoint(0)) < 0.0001 Then
+                    If curveArrArr(0)(bottomIndexes(i)).GetEndPoint(1).DistanceTo(curveArrArr(0)((bottomIndexes(i) + 1) Mod curveArrArr(0).Size).GetEndPoint(0)) < 0.0001 Then
                         innerDist = p2.DistanceTo(p3)
                         outerDist = p1.DistanceTo(p4)
                     Else
@@ -467,12 +467,12 @@ Partial Public Class GeometryClass
                     Dim center As New XYZ(locArc.Center.X, locArc.Center.Y, startPt.Z)
                     Dim startVec As XYZ = startPt - center
                     Dim endVec As XYZ = endPt - center
-                    Dim startAngle As Double = m_XAxis.AngleTo(startVec)
-                    ' AngleTo gives 0 to pi, so a negative Y moves the angle into pi to 2pi to
-                    ' give a full-turn angle.
-                    If startVec.Y < 0 Then startAngle = 2 * Math.PI - startAngle
-                    Dim endAngle As Double = m_XAxis.AngleTo(endVec)
-                    If endVec.Y < 0 Then endAngle = 2 * Math.PI - endAngle
+                    Dim startAngle As Double = locArc.XDirection.AngleTo(startVec)
+                    ' AngleTo gives 0 to pi, so a clockwise turn from the arc's X direction moves
+                    ' the angle into pi to 2pi to give a full-turn angle.
+                    If locArc.XDirection.CrossProduct(startVec).Z < 0 Then startAngle = 2 * Math.PI - startAngle
+                    Dim endAngle As Double = locArc.XDirection.AngleTo(endVec)
+                    If locArc.XDirection.CrossProduct(endVec).Z < 0 Then endAngle = 2 * Math.PI - endAngle
                     ' dirSign is the Z of the arc's X cross Y, which is +1 or -1 for a level
                     ' arc, so the angles follow the arc's own turning sense.
                     Dim dirSign As Double = locArc.XDirection.CrossProduct(locArc.YDirection).Z
