@@ -71,14 +71,14 @@ Partial Public Class GeometryClass
                     Dim oC As New XYZ(wAc.Center.X, wAc.Center.Y, edP0.Z)
                     Dim dv1 = edP0 - oC
                     Dim dv2 = edP1 - oC
-                    ' AngleTo only returns 0 to pi; flipping when Y is negative gives a full 0 to
-                    ' 2*pi angle. Example: (0,-1,0) gives pi/2, which becomes 3*pi/2.
-                    Dim ag1 = m_XAxis.AngleTo(dv1)
-                    If dv1.Y < 0 Then
+                    ' AngleTo only returns 0 to pi; flipping on a clockwise turn from the arc's X
+                    ' direction gives a full 0 to 2*pi angle in the arc's own axes.
+                    Dim ag1 = wAc.XDirection.AngleTo(dv1)
+                    If wAc.XDirection.CrossProduct(dv1).Z < 0 Then
                         ag1 = Math.PI * 2 - ag1
                     End If
-                    Dim ag2 = m_XAxis.AngleTo(dv2)
-                    If dv2.Y < 0 Then
+                    Dim ag2 = wAc.XDirection.AngleTo(dv2)
+                    If wAc.XDirection.CrossProduct(dv2).Z < 0 Then
                         ag2 = Math.PI * 2 - ag2
                     End If
                     ' For a horizontal arc this is +1 or -1 depending on its turning sense, and it
@@ -109,8 +109,8 @@ Partial Public Class GeometryClass
                 Dim ZMinTemp As Double = 99999
                 For Each aLine As Curve In curveArr
                     iColor += 1
-                    ' This is the lower end of the current curve only, not a running minimum.
-                    ZMinTemp = Math.Min(aLine.GetEndPoint(0).Z, aLine.GetEndPoint(1).Z)
+                    ' This is a running minimum of the lower ends of the curves seen so far.
+                    ZMinTemp = Math.Min(ZMinTemp, Math.Min(aLine.GetEndPoint(0).Z, aLine.GetEndPoint(1).Z))
                     ' A horizontal edge is a bottom candidate; the lowest one wins and ties keep
                     ' the first.
                     If GeometryMath.double_equals(aLine.GetEndPoint(0).Z, aLine.GetEndPoint(1).Z) Then '底边
@@ -124,7 +124,7 @@ Partial Public Class GeometryClass
                     End If
                     If Not dLine Is Nothing Then
                         ' The chosen bottom edge is moved to the height of ZMinTemp, so after the
-                        ' loop it sits at the last curve's lower end.
+                        ' loop it sits at the loop's lowest height.
                         If (Not GeometryMath.double_equals(dLine.GetEndPoint(0).Z, ZMinTemp)) Then
                             dLine = CreateLine(New XYZ(dLine.GetEndPoint(0).X, dLine.GetEndPoint(0).Y, ZMinTemp), New XYZ(dLine.GetEndPoint(1).X, dLine.GetEndPoint(1).Y, ZMinTemp))
                         End If
