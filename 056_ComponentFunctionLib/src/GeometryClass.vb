@@ -310,6 +310,7 @@ Partial Public Class GeometryClass
         Dim pmEdgeArrArr As EdgeArrayArray = GeometryClass.GetPmEdgeArrArrFromInstance(doc, app, elem, UpOrDown)
         Dim lstEdge As List(Of Edge) = GeometryClass.GetEdgesFromInstance(doc, app, elem)
         Dim pmEdgeArr As New EdgeArray
+        If pmEdgeArrArr Is Nothing Then Return pmEdgeArr
         ' Keeps the element's edges that lie on any loop of the chosen face. Exit For adds each
         ' edge at most once, in the order GetEdgesFromInstance returns them.
         For Each edgeItem As Edge In lstEdge
@@ -376,6 +377,9 @@ Partial Public Class GeometryClass
         End If
 
         Dim pmEdgeArrArr As EdgeArrayArray = GeometryClass.GetPmEdgeArrArrFromInstance(doc, app, elem, UpOrDown)
+        If pmEdgeArrArr Is Nothing Then
+            Return crrArr
+        End If
         ' Sentinels in feet, beyond any real beam height.
         Dim zMin As Double = 9999
         Dim zMAX As Double = -9999
