@@ -336,10 +336,13 @@ Public Class GeometryMath
                                         Dim a12 As Arc = curve1
                                         Dim ptc As XYZ = a11.Center
                                         ' The merged arc spans from the previous arc's start
-                                        ' parameter to the new arc's end parameter, swapped into
-                                        ' ascending order. It is built with BasisX and BasisY as
-                                        ' its axes.
-                                        Dim s0 As Double = a12.GetEndParameter(0)
+                                        ' to the new arc's end parameter, swapped into ascending
+                                        ' order. Both are measured in the new arc's own axes,
+                                        ' which the merged arc is built with.
+                                        Dim v0 As XYZ = a12.GetEndPoint(0) - ptc
+                                        Dim s0 As Double = Math.Atan2(v0.DotProduct(a11.YDirection), v0.DotProduct(a11.XDirection))
+                                        If s0 > a11.GetEndParameter(0) Then s0 -= 2 * Math.PI
+                                        If s0 <= a11.GetEndParameter(0) - 2 * Math.PI Then s0 += 2 * Math.PI
                                         Dim s1 As Double = a11.GetEndParameter(1)
                                         Dim rdius As Double
                                         If s0 > s1 Then
@@ -349,7 +352,7 @@ Public Class GeometryMath
                                             s1 = bs
                                         End If
                                         rdius = a11.Radius
-                                        Dim newArc As Arc = Arc.Create(ptc, rdius, s0, s1, XYZ.BasisX, XYZ.BasisY)
+                                        Dim newArc As Arc = Arc.Create(ptc, rdius, s0, s1, a11.XDirection, a11.YDirection)
                                         listCurve.Item(listCurve.Size - 1) = newArc
                                     End If
 
@@ -615,6 +618,9 @@ Public Class GeometryMath
             End If
         Next
 
+        If newcurveArr21.Size = 0 Then
+            Return False
+        End If
         Dim brk As Boolean = False
         Dim iiii = 0
         ' The loop runs one step past the last piece, with _curve1 left as Nothing. That extra
@@ -1399,9 +1405,9 @@ Public Class GeometryMath
 
         Dim centerPt As XYZ = New XYZ((xmin + xmax) / 2, (ymin + ymax) / 2, (zmin + zmax) / 2)
 
-        Dim l1 As Curve = Line.CreateBound(centerPt + New XYZ(-5, 0, centerPt.Z), centerPt + New XYZ(5, 0, centerPt.Z))
+        Dim l1 As Curve = Line.CreateBound(centerPt + New XYZ(-5, 0, 0), centerPt + New XYZ(5, 0, 0))
         Dim c1 As Curve = GetCurveInFloor(doc, l1, hostElem)
-        Dim l2 As Curve = Line.CreateBound(centerPt + New XYZ(0, -5, centerPt.Z), centerPt + New XYZ(0, 5, centerPt.Z))
+        Dim l2 As Curve = Line.CreateBound(centerPt + New XYZ(0, -5, 0), centerPt + New XYZ(0, 5, 0))
         Dim c2 As Curve = GetCurveInFloor(doc, l2, hostElem)
         If c1 Is Nothing AndAlso c2 IsNot Nothing Then
             centerPt = c2.Evaluate(0.5, True)
@@ -1521,7 +1527,8 @@ Public Class GeometryMath
             If accAng * 2 > 2 * Math.PI - (arc1.GetEndParameter(1) - arc1.GetEndParameter(0)) Then
                 accAng = (2 * Math.PI - (arc1.GetEndParameter(1) - arc1.GetEndParameter(0))) / 2
             End If
-            ' The extended arc is always built with its center at height Z.
+            ' The extended arc is built with its center at height Z; Z = -9999 keeps the arc's own height.
+            If Z = -9999 Then Z = arc1.Center.Z
             Dim ptCenter As XYZ = New XYZ(arc1.Center.X, arc1.Center.Y, Z)
             Dim ang1 As Double = 0
             Dim ang2 As Double = 0
@@ -2231,7 +2238,7 @@ Public Class GeometryMath
                 fullContainVerticeCount += 1
             End If
         Next
-        If fullContainVerticeCount >= 2 Then
+        If fullContainVerticeCount = verticeHt.Count Then
             Return True
         End If
         Return False
@@ -2965,7 +2972,8 @@ Public Class GeometryMath
 
     ''' <summary>
     ''' Takes Z from the plan distances to the curve's ends, with the ends flattened to 0, so Pt is
-    ''' expected at Z 0. The formula is exact for points on the line beyond either end. For example,
+    ''' expected at Z 0. A point between the ends takes the height in proportion to its distances,
+    ''' and the other formula is exact for points on the line beyond either end. For example,
     ''' ends at heights 0 and 10, 10 apart, and Pt 15 from the first end and 5 from the second, give
     ''' (15*10 - 5*0)/10 = 15. Equal distances give the average height.
     ''' </summary>
@@ -2979,6 +2987,8 @@ Public Class GeometryMath
         Dim z As Double
         If GeometryMath.double_equals(dis0 - dis1, 0) Then
             z = (z0 + z1) / 2
+        ElseIf GeometryMath.double_equals(dis0 + dis1, pt0.DistanceTo(pt1)) Then
+            z = (dis1 * z0 + dis0 * z1) / (dis0 + dis1)
         Else
             z = (dis0 * z1 - dis1 * z0) / (dis0 - dis1)
         End If
