@@ -1014,7 +1014,7 @@ Public Class PDataBase
         End Set
     End Property
     Protected _HTTopLevel As String = "0"
-    <DisplayName("回填顶标高m"), Category("属性"), TypeConverter(GetType(ValueConverter_TQDDJ)), [ReadOnly](False), Browsable(False)>
+    <DisplayName("回填顶标高m"), Category("属性"), [ReadOnly](False), Browsable(False)>
     Public Property HTTopLevel As String
         Get
             Return _HTTopLevel
