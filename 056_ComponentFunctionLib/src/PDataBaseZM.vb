@@ -48,7 +48,7 @@ Public Class PDataDLZM
                 _BeiZhu = GetKeyAndProperValue(elem, "备注", doc)
                 _SSLC = GetKeyAndProperValue(elem, "所属楼层", doc)
                 _BYXWall = GetKeyAndProperValue(elem, "是否为轮廓编辑", doc)
-                Me._WallHD = GetKeyAndProperValue(elem, "厚度", doc)
+                Me._WallHD = GetKeyAndProperValue(doc.GetElement(elem.GetTypeId), "厚度", doc)
                 index += 1
                 Continue For
             End If
@@ -162,12 +162,12 @@ Public Class PDataQBW
                 _TopHeight = GetKeyAndProperValue(elem, "顶高度mm", doc)
                 _BotHeight = GetKeyAndProperValue(elem, "底高度mm", doc)
                 _BWCMaterial = GetKeyAndProperValue(elem, "保温层材料", doc)
-                _PMPosition = GetKeyAndProperValue(elem, "平面位置s", doc)
+                _PMPosition = GetKeyAndProperValue(elem, "平面位置", doc)
                 _LCPosition = GetKeyAndProperValue(elem, "楼层位置", doc)
                 _BeiZhu = GetKeyAndProperValue(elem, "备注", doc)
                 _SSLC = GetKeyAndProperValue(elem, "所属楼层", doc)
                 _BYXWall = GetKeyAndProperValue(elem, "是否为轮廓编辑", doc)
-                Me._WallHD = GetKeyAndProperValue(elem, "厚度", doc)
+                Me._WallHD = GetKeyAndProperValue(doc.GetElement(elem.GetTypeId), "厚度", doc)
                 index += 1
                 Continue For
             End If
