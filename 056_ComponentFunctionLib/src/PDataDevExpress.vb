@@ -133,10 +133,13 @@ Public Class PDataTGJ
         Dim bDiffTQDGrade = False
         Dim nCount = 0
 
-        ' There is no first-pass seeding here. Every element, the first included, is compared
-        ' against the value _TQDGrade already holds.
+        ' The first element seeds _TQDGrade, and each later element is compared against that
+        ' seeded value.
         For Each oneElem In elems
-            If Not bDiffTQDGrade Then  '强度
+            If nCount = 0 Then
+                _TQDGrade = PDataBase.GetKeyAndProperValue(oneElem, "强度", doc)
+                nCount += 1
+            ElseIf Not bDiffTQDGrade Then  '强度
                 If _TQDGrade <> PDataBase.GetKeyAndProperValue(oneElem, "强度", doc) Then
                     bDiffTQDGrade = True
                     _TQDGrade = ""
@@ -299,10 +302,9 @@ Public Class PDataPZCD
                 nCount += 1
             Else '这第一次的时候没有
                 If Not bMjZj Then   '所有需要对面积操作的都得弄这个
-                    ' Val(_MJZJ) is a Double, so the parameter text is converted to a number
-                    ' for the comparison. "0.50" and "0.5" count as equal, and text that is
-                    ' not a number fails the conversion.
-                    If Val(_MJZJ) <> PDataBase.GetKeyAndProperValue(oneElem, "面积增减", doc) Then
+                    ' Both texts are read as numbers with Val for the comparison. "0.50" and
+                    ' "0.5" count as equal, and text that is not a number reads as 0.
+                    If Val(_MJZJ) <> Val(PDataBase.GetKeyAndProperValue(oneElem, "面积增减", doc)) Then
                         bMjZj = True
                         ' A mixed area change is marked with "-9999" instead of a blank.
                         ' Val("") is 0, and 0 is one of the choices offered in EnumData.MJZJ,
