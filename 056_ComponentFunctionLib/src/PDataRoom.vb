@@ -22,6 +22,7 @@ Public Class PDataRoom
             If ind = 0 Then
                 _ClassName = GetKeyAndProperValue(elem, "构件类型", doc)
                 _FamilyName = GetKeyAndProperValue(elem, "构件名称", doc)
+                _BeiZhu = GetKeyAndProperValue(elem, "备注", doc)
                 _SSLC = GetKeyAndProperValue(elem, "所属楼层", doc)
                 _IsOutLDM = GetKeyAndProperValue(elem, "是否输出楼地面", doc)
                 _IsOutTP = GetKeyAndProperValue(elem, "是否输出天棚", doc)
