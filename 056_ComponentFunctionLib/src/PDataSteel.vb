@@ -15,6 +15,9 @@ Public Class PDataSteel
                 _FamilyName = GetKeyAndProperValue(elem, "构件名称", doc)
                 _FamilyType = GetKeyAndProperValue(elem, "族类型", doc)
                 _ZLHSXS = GetKeyAndProperValue(elem, "每延米重量系数", doc)
+                _BeiZhu = GetKeyAndProperValue(elem, "备注", doc)
+            Else
+                If _ZLHSXS <> GetKeyAndProperValue(elem, "每延米重量系数", doc) Then _ZLHSXS = ""
                 If Not bzReadly Then
                     If _BeiZhu <> GetKeyAndProperValue(elem, "备注", doc) Then
                         bzReadly = True
@@ -22,6 +25,7 @@ Public Class PDataSteel
                     End If
                 End If
             End If
+            ind += 1
         Next
         Dim AllNames As String() = m_AllPNames
 
