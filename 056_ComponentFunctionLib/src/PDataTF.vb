@@ -44,9 +44,9 @@ Public Class PDataTF
                 _JCGZMK = Val(GetKeyAndProperValue(bl, "基础工作面宽", doc))
                 _TFFPXS = GetKeyAndProperValue(bl, "土方放坡系数", doc)
                 _FPQD = Val(GetKeyAndProperValue(bl, "放坡起点", doc))
-                _WTTopLevel = GetKeyAndProperValue(bl, "挖土顶标高", doc)
-                _WTBotLevel = GetKeyAndProperValue(bl, "挖土底标高", doc)
-                _HTTopLevel = GetKeyAndProperValue(bl, "回填顶标高", doc)
+                _WTTopLevel = CStr(Val(GetKeyAndProperValue(bl, "挖土顶标高", doc)) / 1000)
+                _WTBotLevel = CStr(Val(GetKeyAndProperValue(bl, "挖土底标高", doc)) / 1000)
+                _HTTopLevel = CStr(Val(GetKeyAndProperValue(bl, "回填顶标高", doc)) / 1000)
                 _BeiZhu = GetKeyAndProperValue(bl, "备注", doc)
                 _SSLC = GetKeyAndProperValue(bl, "所属楼层", doc)
                 ' 所属构件 holds an element id as text, and CInt throws if it is not a whole
