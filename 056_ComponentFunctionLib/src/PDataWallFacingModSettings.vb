@@ -224,7 +224,7 @@ Public Class PDataTJLine
                 Me._BeiZhu = PDataBase.GetKeyAndProperValue(e, "备注", doc)
                 Me._SSLC = PDataBase.GetKeyAndProperValue(e, "所属楼层", doc)
                 Me._BYXWall = PDataBase.GetKeyAndProperValue(e, "是否为轮廓编辑", doc)
-                Me._WallHD = PDataBase.GetKeyAndProperValue(e, "厚度", doc)
+                Me._WallHD = PDataBase.GetKeyAndProperValue(doc.GetElement(e.GetTypeId), "厚度", doc)
 
                 dataIndex += 1
             Else
@@ -564,7 +564,7 @@ Public Class PDataDecorateWall
                 Me._BeiZhu = PDataBase.GetKeyAndProperValue(e, "备注", doc)
                 Me._SSLC = PDataBase.GetKeyAndProperValue(e, "所属楼层", doc)
                 Me._BYXWall = PDataBase.GetKeyAndProperValue(e, "是否为轮廓编辑", doc)
-                Me._WallHD = PDataBase.GetKeyAndProperValue(e, "厚度", doc)
+                Me._WallHD = PDataBase.GetKeyAndProperValue(doc.GetElement(e.GetTypeId), "厚度", doc)
                 dataIndex += 1
             Else
                 If Not m_YFQTMaterialSame Then
