@@ -43,8 +43,8 @@ Public Class PDataZLBW
                 _BeiZhu = GetKeyAndProperValue(ps, "备注", doc)
                 _SSLC = GetKeyAndProperValue(ps, "所属楼层", doc)
                 _BYXWall = GetKeyAndProperValue(ps, "是否为轮廓编辑", doc)
-                ' The first element's 厚度 is read from the element itself.
-                _WallHD = GetKeyAndProperValue(ps, "厚度", doc)
+                ' 厚度 is read from the type, where the property handler writes it.
+                _WallHD = GetKeyAndProperValue(doc.GetElement(ps.GetTypeId()), "厚度", doc)
 
                 index += 1
                 Continue For
