@@ -30,11 +30,11 @@ Public Class PropertyChangeHandler
             ' through to a direct write on the instance.
             Select Case m_ParamName
                 Case "顶高度", "底高度", "顶标高", "底标高", "起点顶高度", "终点顶高度", "起点顶标高", "终点顶标高"
-                    ' A plain number is taken as millimetres. Val reads the leading number and
+                    ' A plain number is taken as millimetres. CDbl reads the number and
                     ' CInt rounds it, so "1200.6" becomes 1201.
                     If IsNumeric(m_valueAfter) Then
                         For Each elem1 As Element In m_Elems
-                            RevitElemParamClass.SetElemHeightValue(doc, elem1, m_ParamName, CInt(Val(m_valueAfter)))
+                            RevitElemParamClass.SetElemHeightValue(doc, elem1, m_ParamName, CInt(CDbl(m_valueAfter)))
                         Next
                     ElseIf m_valueAfter = "同板顶" OrElse m_valueAfter = "随板顶" Then
                         '设定为同板顶的时候，按照如下逻辑来进行
@@ -79,6 +79,7 @@ Public Class PropertyChangeHandler
                             '使用Filter过滤来进行
                             '获取包围盒，检验是否在包围盒中
                             Dim eleBox1 As BoundingBoxXYZ = elem2.BoundingBox(doc.GetElement(elem2.OwnerViewId))
+                            If level1 Is Nothing OrElse eleBox1 Is Nothing Then Continue For
                             ' The search box covers the element's plan extents and ±6.5616798
                             ' ft (2000 mm) around its level's elevation, so only slabs near
                             ' this floor are found.
@@ -200,20 +201,24 @@ Public Class PropertyChangeHandler
                     End If
                 ' Only walls take this value; other selected elements are ignored.
                 Case "高度"
-                    For Each elem1 As Element In m_Elems
-                        Dim wall1 As Wall = TryCast(elem1, Wall)
-                        If wall1 IsNot Nothing Then
-                            RevitElemParamClass.SetWallHeight(wall1, CInt(Val(m_valueAfter)))
-                        End If
-                    Next
+                    If IsNumeric(m_valueAfter) Then
+                        For Each elem1 As Element In m_Elems
+                            Dim wall1 As Wall = TryCast(elem1, Wall)
+                            If wall1 IsNot Nothing Then
+                                RevitElemParamClass.SetWallHeight(wall1, CInt(CDbl(m_valueAfter)))
+                            End If
+                        Next
+                    End If
                 ' Only floors take this value; other selected elements are ignored.
                 Case "面高度"
-                    For Each elem1 As Element In m_Elems
-                        Dim floor1 As Floor = TryCast(elem1, Floor)
-                        If floor1 IsNot Nothing Then
-                            RevitElemParamClass.SetDecorateFloorMHeight(doc, floor1, CInt(Val(m_valueAfter)))
-                        End If
-                    Next
+                    If IsNumeric(m_valueAfter) Then
+                        For Each elem1 As Element In m_Elems
+                            Dim floor1 As Floor = TryCast(elem1, Floor)
+                            If floor1 IsNot Nothing Then
+                                RevitElemParamClass.SetDecorateFloorMHeight(doc, floor1, CInt(CDbl(m_valueAfter)))
+                            End If
+                        Next
+                    End If
                 Case "厚度", "框厚"
                     ' Negative or non-numeric input changes nothing. Valid input is rounded to
                     ' a whole number before it is written as text.
@@ -301,11 +306,13 @@ Public Class PropertyChangeHandler
                     Next
             End Select
         Catch ex As Exception
+            If tran.GetStatus() = TransactionStatus.Started Then tran.RollBack()
+            TaskDialog.Show(GetName(), ex.Message)
         Finally
             ' Cleared after every run, so each raise must set the property name again.
             m_ParamName = ""
-            ' The commit sits in Finally, so edits made before an exception are still kept.
-            tran.Commit()
+            ' The commit sits in Finally and runs only when the batch was not rolled back.
+            If tran.GetStatus() = TransactionStatus.Started Then tran.Commit()
         End Try
 
     End Sub
