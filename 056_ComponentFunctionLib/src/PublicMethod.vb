@@ -53,7 +53,7 @@ Public Class PublicMethod
             oRight = GraphicsMathLib.ComponentMath.GetOriginPtByMbr(obj.DblMbr)
         End If
 
-        Return DrawRevisionCloud(oRight, Nothing)
+        Return DrawRevisionCloud(oRight, errName, size)
     End Function
 
     ''' <summary>
