@@ -9,8 +9,14 @@ Public Class RevitCPUClass
     ''' </summary>
     Public Shared Function GetFamily(ByVal FileName As String, ByVal familyName As String) As Family
         Dim family1 As Autodesk.Revit.DB.Family = Nothing
+        For Each f As Autodesk.Revit.DB.Family In New FilteredElementCollector(doc).OfClass(GetType(Autodesk.Revit.DB.Family))
+            If f.Name = familyName Then
+                family1 = f
+                Exit For
+            End If
+        Next
 
-        ' family1 is still Nothing here, so loading is always attempted.
+        ' family1 is still Nothing here only when no family of that name is loaded.
         If family1 Is Nothing Then
             Dim familyfilename1 As String = ""
             If FileName = "" Then
@@ -35,19 +41,7 @@ Public Class RevitCPUClass
     Public Shared Function CheckViewPlan(uiapp As Autodesk.Revit.UI.UIApplication, m_doc As Autodesk.Revit.DB.Document) As Boolean
         Dim _viewPlan As Autodesk.Revit.DB.ViewPlan = TryCast(m_doc.ActiveView, Autodesk.Revit.DB.ViewPlan)
         If _viewPlan Is Nothing Then
-            Dim frm As New FuncIxreVik.SelectFloorForm
-            frm.init(uiapp)
-            frm.ShowDialog()
-            If frm.DialogResult = System.Windows.Forms.DialogResult.OK Then
-                Return True
-            Else
-                Return False
-            End If
-        Else
-            Dim _vfType As Autodesk.Revit.DB.ViewFamilyType = TryCast(m_doc.GetElement(_viewPlan.GetTypeId()), Autodesk.Revit.DB.ViewFamilyType)
-            ' The view family is compared by its enum name.
-            If _vfType.ViewFamily.ToString <> "FloorPlan" AndAlso _vfType.ViewFamily.ToString <> "StructuralPlan" Then
-                Dim frm As New FuncIxreVik.SelectFloorForm
+            Using frm As New FuncIxreVik.SelectFloorForm
                 frm.init(uiapp)
                 frm.ShowDialog()
                 If frm.DialogResult = System.Windows.Forms.DialogResult.OK Then
@@ -55,6 +49,20 @@ Public Class RevitCPUClass
                 Else
                     Return False
                 End If
+            End Using
+        Else
+            Dim _vfType As Autodesk.Revit.DB.ViewFamilyType = TryCast(m_doc.GetElement(_viewPlan.GetTypeId()), Autodesk.Revit.DB.ViewFamilyType)
+            ' The view family is compared by its enum name.
+            If _vfType.ViewFamily.ToString <> "FloorPlan" AndAlso _vfType.ViewFamily.ToString <> "StructuralPlan" Then
+                Using frm As New FuncIxreVik.SelectFloorForm
+                    frm.init(uiapp)
+                    frm.ShowDialog()
+                    If frm.DialogResult = System.Windows.Forms.DialogResult.OK Then
+                        Return True
+                    Else
+                        Return False
+                    End If
+                End Using
             End If
             Return True
         End If
