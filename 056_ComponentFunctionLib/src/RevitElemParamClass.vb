@@ -136,6 +136,7 @@ Partial Public Class RevitElemParamClass
             If bSt Then
                 Dim wallType = TryCast(doc.GetElement(elem.GetTypeId()), WallType)
                 Dim compoundStructure = wallType.GetCompoundStructure()
+                If compoundStructure Is Nothing Then Return 0
                 Dim layers = compoundStructure.GetLayers()
                 For Each item In layers
                     If item.Function = MaterialFunctionAssignment.Structure Then
@@ -334,7 +335,7 @@ Partial Public Class RevitElemParamClass
             elem.Category.Id.IntegerValue = BuiltInCategory.OST_StructuralFoundation Then
             h = elem.Parameter(BuiltInParameter.FLOOR_ATTR_THICKNESS_PARAM)
         ElseIf elem.Category.Id.IntegerValue = BuiltInCategory.OST_Roofs Then
-            h = elem.Parameter(BuiltInParameter.STAIRS_ATTR_TREAD_DEPTH)
+            h = elem.Parameter(BuiltInParameter.ROOF_ATTR_THICKNESS_PARAM)
         End If
         Dim dh As Double = 0
         If h IsNot Nothing Then
@@ -347,9 +348,9 @@ Partial Public Class RevitElemParamClass
         Dim h As Parameter = Nothing
         If elem.Category.Id.IntegerValue = BuiltInCategory.OST_Floors OrElse
             elem.Category.Id.IntegerValue = BuiltInCategory.OST_StructuralFoundation Then
-            h = elem.Parameter(BuiltInParameter.FLOOR_PARAM_IS_STRUCTURAL)
+            h = doc.GetElement(elem.GetTypeId()).Parameter(BuiltInParameter.FLOOR_ATTR_DEFAULT_THICKNESS_PARAM)
         ElseIf elem.Category.Id.IntegerValue = BuiltInCategory.OST_Roofs Then
-            h = elem.Parameter(BuiltInParameter.FLOOR_PARAM_IS_STRUCTURAL)
+            h = doc.GetElement(elem.GetTypeId()).Parameter(BuiltInParameter.ROOF_ATTR_DEFAULT_THICKNESS_PARAM)
         End If
         Dim dh As Double = 0
         If h IsNot Nothing Then
@@ -644,11 +645,11 @@ Partial Public Class RevitElemParamClass
                     End Select
                 ElseIf TypeOf elem Is Wall Then
                     ' An invalid top constraint id (-1) marks an unconnected wall, and its
-                    ' unconnected height is set to value less the base offset. Example: value
-                    ' 3000 mm and base offset 0.5 ft give 9.8425 - 0.5 = 9.3425 ft. Otherwise
-                    ' the top offset is shifted.
+                    ' unconnected height is set to value less the base level elevation and the
+                    ' base offset. Example: value 3000 mm, base level at 0 ft and base offset
+                    ' 0.5 ft give 9.8425 - 0.5 = 9.3425 ft. Otherwise the top offset is shifted.
                     If levelUp.AsElementId.IntegerValue = -1 Then
-                        elem.Parameter(BuiltInParameter.WALL_USER_HEIGHT_PARAM).Set((value / 304.8) - botOffset)
+                        elem.Parameter(BuiltInParameter.WALL_USER_HEIGHT_PARAM).Set((value / 304.8) - botOffset - TryCast(doc.GetElement(elem.Parameter(BuiltInParameter.WALL_BASE_CONSTRAINT).AsElementId), Level).Elevation)
                     Else
                         elem.Parameter(BuiltInParameter.WALL_TOP_OFFSET).Set(topOffset + (value - elemHeight) / 304.8)
                     End If
@@ -1282,7 +1283,11 @@ Partial Public Class RevitElemParamClass
                         valueQD = "砼墙砼强度等级"
                         valueLX = "砼墙砼类型"
                         valueMSX = "砼墙密实性"
-                    Case "现浇板", "楼梯", "柱帽", "梯段"
+                    Case "现浇板"
+                        valueQD = "板砼强度等级"
+                        valueLX = "板砼类型"
+                        valueMSX = "板密实性"
+                    Case "楼梯", "柱帽", "梯段"
                         valueQD = "板楼梯砼强度等级"
                         valueLX = "板楼梯砼类型"
                         valueMSX = "板楼梯密实性"
