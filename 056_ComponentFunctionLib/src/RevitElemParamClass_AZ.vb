@@ -53,8 +53,8 @@ Public Class RevitElemParamClass_AZ
     ''' <returns>返回构件底标高与所在楼层标高之差；无法获取时返回 0</returns>
     Public Shared Function GetAZHeight(ByVal doc As Document, ByVal elem As Element) As Double
         Dim levelAZ As Double = GetAZLevel(doc, elem)
-        ' -9999 is returned unconverted by GetAZLevel when the element has no location.
-        If levelAZ < -9990 Then Return 0
+        ' -9999 is returned unconverted by GetAZLevel when the element has no location, so that case is tested directly.
+        If GeometryGraphy.GetLocationPoint(elem) Is Nothing AndAlso GeometryGraphy.GetLocationCurve(elem) Is Nothing Then Return 0
         Dim floorLevel As Level = RevitElemParamClass.GetElemFloorLevel(doc, elem)
         If floorLevel Is Nothing Then Return 0
         ' Level elevation is in feet and is converted first. A bottom at 3500 mm on a level at
