@@ -918,7 +918,7 @@ Public Class StreerLampChangeMainForm
         Dim _family As Family = RevitCPUClass.GetFamily(Nothing, Name)
 
         If _family IsNot Nothing Then
-            FamilySymbolList.Add(doc.GetElement(_family.GetTypeId))
+            FamilySymbolList.AddRange(_family.GetFamilySymbolIds().Select(Function(id) doc.GetElement(id)))
         End If
     End Sub
 

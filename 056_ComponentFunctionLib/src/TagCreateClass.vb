@@ -53,7 +53,12 @@ Public Class TagCreateClass
 
                     tagType = GetTagType(tagCat, tagName)
 
-                    For Each elem As Element In tagElemList                    '依次创建Tag
+                    Dim typeElemList As List(Of Element) = tagElemList
+                    If elems Is Nothing OrElse elems.Count = 0 Then
+                        typeElemList = New List(Of Element)
+                        GetTagTypeAndIntance(New List(Of String) From {tagTypeName}, typeElemList)
+                    End If
+                    For Each elem As Element In typeElemList                    '依次创建Tag
                         ' Each id is added only once, so repeated runs do not duplicate
                         ' entries.
                         If Not createElemNameList Is Nothing AndAlso Not createElemNameList.Contains(elem.Id) Then createElemNameList.Add(elem.Id)
@@ -168,7 +173,8 @@ Public Class TagCreateClass
         If tagType Is Nothing Then
             Dim cycf As Family = RevitCPUClass.GetFamily(Nothing, tagName)
             If Not cycf Is Nothing Then
-                tagType = doc.GetElement(cycf.GetTypeId)
+                Dim symIds As ISet(Of ElementId) = cycf.GetFamilySymbolIds()
+                If symIds.Count > 0 Then tagType = doc.GetElement(symIds.First)
             End If
         End If
         Return tagType

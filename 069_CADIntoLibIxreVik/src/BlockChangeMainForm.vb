@@ -847,7 +847,7 @@ Public Class BlockChangeMainForm
     Public Sub AddFamilySymbol(ByRef FamilySymbolList As List(Of Element), ByVal Name As String)
         Dim getFamily As Family = RevitCPUClass.GetFamily(Nothing, Name)
         If getFamily IsNot Nothing Then
-            FamilySymbolList.Add(CType(m_doc.GetElement(getFamily.GetTypeId()), FamilySymbol))
+            FamilySymbolList.AddRange(getFamily.GetFamilySymbolIds().Select(Function(id) m_doc.GetElement(id)))
         End If
     End Sub
     ''' <summary>
