@@ -157,10 +157,10 @@ Public Class ViewClass
             End If
             t.Commit()
         Catch ex As Exception
-            MsgBox(hidelmts(0).ToString)
+            MsgBox(ex.Message)
         Finally
-            If t.HasStarted Then
-                t.Commit()
+            If t.HasStarted AndAlso Not t.HasEnded Then
+                t.RollBack()
             End If
         End Try
     End Sub
@@ -183,6 +183,7 @@ Public Class ViewClass
         If g.GetMemberIds.Count > 0 Then
             For i = 0 To g.GetMemberIds.Count - 1
                 If TypeOf (doc.GetElement(g.GetMemberIds.Item(i))) Is Group = False Then
+                    hideIds.Add(g.GetMemberIds.Item(i))
                     Continue For
                 End If
                 addIds(doc.GetElement(g.GetMemberIds.Item(i)), hideIds, doc)
@@ -266,7 +267,7 @@ Public Class ViewClass
             t.Commit()
         Catch ex As Exception
         Finally
-            If t.HasStarted Then t.Commit()
+            If t.HasStarted AndAlso Not t.HasEnded Then t.RollBack()
         End Try
     End Sub
     ''' <summary>
