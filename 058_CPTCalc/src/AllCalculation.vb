@@ -92,9 +92,9 @@ Public Class AllCalculation
                 Getpovale()
                 Pro.StartProgress("正在分析模型...")
                 ' Each pass handles floor i + 1 and looks it up in ColLeveId by that number,
-                ' so floor numbers are expected to run 1..n. Any exception ends the loop. The
-                ' Finally block then clears memory and closes the progress form, and the
-                ' results are read again below either way.
+                ' so floor numbers are expected to run 1..n. Any exception ends the loop and
+                ' is reported. The Finally block then clears memory and closes the progress
+                ' form, and nothing is exported.
                 For i As Integer = 0 To floorNum.Count - 1
                     ' Closing the progress form stops the remaining floors.
                     If Pro.IsDisposed Then
@@ -160,6 +160,8 @@ Public Class AllCalculation
                     calcEnterpriseResult = Nothing
                 Next
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "语句工程量计算")
+                Exit Sub
             Finally
                 initObj.ClearMemoryProper()
                 initObj.ClearData()
@@ -179,10 +181,16 @@ Public Class AllCalculation
         saveFileDial.Title = "选择导出文件路径"
         saveFileDial.FileName = "语句工程量"
         Dim Path2 As String
-        ' The export file is the project path with every ".rubdt" replaced by "-", so
-        ' "tower.rubdt" becomes "tower-".
-        Path2 = BIMBaseCS.ApplicationService.BPApplication.singleton().getCurOpenProjectFullPathName().Replace(".rubdt", "-")
+        ' The export file is the path chosen in the save dialog. Cancelling the dialog
+        ' exports nothing.
+        If saveFileDial.ShowDialog() <> DialogResult.OK Then
+            Exit Sub
+        End If
+        Path2 = saveFileDial.FileName
         Dim exported As Boolean = ExpExcel(Path2, swlResultcol)
+        If Not exported Then
+            MessageBox.Show("导出失败：" & Path2, "语句工程量计算")
+        End If
     End Sub
     ''' <summary>
     ''' Waits interbal milliseconds while pumping window messages so the progress form stays
@@ -198,8 +206,7 @@ Public Class AllCalculation
         End While
     End Sub
     ''' <summary>
-    ''' Returns False only for an empty path. An IOException while writing is caught, and True
-    ''' is still returned.
+    ''' Returns False for an empty path or when the file cannot be written.
     ''' </summary>
     Private Function ExpExcel(ByVal savePath As String, ByVal swlResultcol As Collection) As Boolean
         If savePath = String.Empty Then
@@ -261,13 +268,13 @@ Public Class AllCalculation
         Next
         Try
             ' FileMode.Create overwrites an existing file of the same name.
-            Dim fs As New FileStream(FilePath, FileMode.Create)
-            workbook.Write(fs)
-            fs.Close()
-            fs.Dispose()
-            fs = Nothing
+            Using fs As New FileStream(FilePath, FileMode.Create)
+                workbook.Write(fs)
+            End Using
         Catch ex As IOException
-
+            Return False
+        Catch ex As UnauthorizedAccessException
+            Return False
         End Try
         Return True
     End Function
@@ -384,11 +391,14 @@ Public Class AllCalculation
         str = "select * from ins_compute_result2"
 
         Dim test As DataSet = Nothing
-        Dim sqlz As String = "select DISTINCT ins_compute_result2.fid,ins_compute_result2.detailid,ins_compute_result2.formula, ins_compute_result2.result  from (" & str
+        Dim sqlz As String = "select DISTINCT ins_compute_result2.fid,ins_compute_result2.detailid,ins_compute_result2.formula, ins_compute_result2.result  from (" & str & ") AS ins_compute_result2"
         SqlDbOperating.SqlPublicModule.g_db.SqlParameters.Clear()
-        SqlDbOperating.SqlPublicModule.g_db.QueryInterfacePara(sqlz, test, "")
+        Dim queried As Boolean = SqlDbOperating.SqlPublicModule.g_db.QueryInterfacePara(sqlz, test, "")
         ' A new Collection replaces the caller's, so earlier contents are not kept.
         resultCol = New Collection
+        If Not queried Then
+            Exit Sub
+        End If
         If test.Tables(0).Rows.Count > 0 Then
             For i As Integer = 0 To test.Tables(0).Rows.Count - 1
                 Dim Records As New ReportCommonLib.ins_compute_result2
@@ -666,9 +676,8 @@ Public Class AllCalculation
         For Each dataKey As BIMBaseCS.BPDataKey In BIMBaseCS.Data.BPGraphicElementUtil.getAllGraphicElements(BimBaseLib.PublishModule.doc)
 
             ' Elements on the storeys collected by InStb are left out. The key is objectId
-            ' followed by classId with no separator, the same form InStb builds, so objectId
-            ' 12 with classId 3 and objectId 1 with classId 23 both give "123".
-            If InstbDataKeyList.Contains(dataKey.objectId.ToString + dataKey.classId.ToString) Then
+            ' and classId joined by "_", the same form InStb builds.
+            If InstbDataKeyList.Contains(dataKey.objectId.ToString + "_" + dataKey.classId.ToString) Then
                 Continue For
             End If
             Dim ele As BPObject = BPObjectUtil.getObjFromData(BimBaseLib.PublishModule.doc, dataKey)
@@ -735,11 +744,11 @@ Public Class AllCalculation
             ' GetStructBPStorey.
             Dim bpStorey As BIMCore.BPStorey = If(StrOrAru = True, BimBaseFloorClass.GetBPStorey(ilevel), BimBaseFloorClass.GetStructBPStorey(ilevel))
             If bpStorey Is Nothing Then
-                ' When no storey is found, a number above floorNum.Count - 1 is lowered to
+                ' When no storey is found, a number above floorNum.Count is lowered to
                 ' that value and the structural storey is used. With 5 floors, level 7 becomes
-                ' 4.
-                If ilevel > floorNum.Count - 1 Then
-                    ilevel = floorNum.Count - 1
+                ' 5.
+                If ilevel > floorNum.Count Then
+                    ilevel = floorNum.Count
                     bpStorey = BimBaseFloorClass.GetStructBPStorey(ilevel)
                 Else
                     If ilevel < 0 Then
@@ -748,6 +757,9 @@ Public Class AllCalculation
                     End If
                 End If
 
+            End If
+            If bpStorey Is Nothing Then
+                Continue For
             End If
 
             '将所有的构件数据根据楼层、类型存入字典表
@@ -788,7 +800,7 @@ Public Class AllCalculation
             For Each storey As BIMBaseCS.BIMCore.BPStorey In standard2storeyList.GetStoreys()
                 For Each dataKey As BIMBaseCS.BPDataKey In BIMBaseCS.Struct.SturctPublicFunc.getKeysOfStorey(storey)
                     ' Keep this key in the same form as the check in GetAllElementAndLevel.
-                    InStbDataKeyList.Add(dataKey.objectId.ToString + dataKey.classId.ToString)
+                    InStbDataKeyList.Add(dataKey.objectId.ToString + "_" + dataKey.classId.ToString)
                 Next
             Next
         End If
