@@ -24,7 +24,7 @@ Public Class AutoConnection
                                               As Autodesk.Revit.UI.Result Implements Autodesk.Revit.UI.IExternalCommand.Execute
 
 
-        Dim ofrm As New AutoConnectionForm
+        Using ofrm As New AutoConnectionForm
         PubModule.m_doc = commandData.Application.ActiveUIDocument.Document
         PubModule.m_app = commandData.Application.Application
         PubModule.m_commandData = commandData
@@ -36,6 +36,7 @@ Public Class AutoConnection
         If (Not IsFromOpen(ofrm)) Then
             ofrm.ShowDialog()
         End If
+        End Using
 
     End Function
 
