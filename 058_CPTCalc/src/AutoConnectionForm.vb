@@ -30,7 +30,7 @@ Public Class AutoConnectionForm
         g_db.SqlParameters.Clear()
         Dim Node As TreeNode
 
-        If g_db.QueryInterfacePara("select distinct SystemClassify from TempCaption", Reader, "temp") Then
+        If g_db.QueryInterfacePara("select distinct SystemClassify,PID from TempCaption", Reader, "temp") Then
 
             Dim c As New Collection
             Dim row As DataRow
@@ -62,8 +62,8 @@ Public Class AutoConnectionForm
             Dim node As TreeNode
             Dim i As Integer
             Try
-                ' With a single floor no floor nodes are added, so IsFloorSelecte can never pass.
-                If listFloor.Count > 1 Then
+                ' Every floor, including a single one, gets a node so it can be selected.
+                If listFloor.Count > 0 Then
                     CollNode = New List(Of TreeNode)
                     For i = 1 To listFloor.Count
 
@@ -220,6 +220,7 @@ Public Class AutoConnectionForm
 
         Catch ex As Exception
             trans.RollBack()
+            System.Windows.Forms.MessageBox.Show("连接失败：" & ex.Message, "软件提示", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
         End Try
         ' This runs after both commit and rollback, so the progress window always closes.
         Pro.Close()
