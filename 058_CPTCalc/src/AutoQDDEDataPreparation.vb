@@ -252,7 +252,7 @@ Public Class AutoQDDEDataPreparation
                 ' as "3".
                 If Not IsDBNull(row("qy")) Then floorfrom = GetValue(row("qy"))
                 Dim floorto As String = ""
-                If Not IsDBNull(row("qy")) Then floorto = GetValue(row("qy"))
+                If Not IsDBNull(row("ch")) Then floorto = GetValue(row("ch"))
                 Dim gj_id As Integer = -1
                 If Not IsDBNull(row("gj_id")) Then gj_id = row("gj_id")
                 Dim gj_name As String = ""
