@@ -127,8 +127,7 @@ Partial Public Class BaoWenClass
         SubBayWindows(curEle, colBayWindow, sglBayWindowLen, strBayWindowLen)
         ' With equal precisions the parameters are gathered once, and the QD variables are pointed
         ' at the same arrays and collections, so a write through either name shows in both.
-        ' colZMCMExQD is not set in this branch and stays Nothing, so the QD calls that take it
-        ' receive Nothing in this case.
+        ' colZMCMExQD is pointed at colZMCMEx in this branch as well.
         If DedMcmPRECISION = DedMcmPRECISIONQD Then
             GetZBWCParam(extendObj, refWallList, zmcmzy, perimeter, qtHeight, arcR, arydblDataInfo, InWindowArea, InWindowAreaTimes, qtInWindowDoor, qtCircleAreaTimes, qtInWindowDoorAreaTimes, qtTiaoFengArea, qtInWindowDoorArea, qtCircleWallArea, qtBayBWArea, qtZMCMZYEX, qtZMCMZYExBb, strCZMCMFormulaLBK, strCZMCMFormulaWindow, strCZMCMFormulaTiaoFeng, strCZMCMFormulaLine, strCZMMFormulaTJ, colZMCM, colZMCMEx)
             zmcmzyQD = zmcmzy
@@ -153,6 +152,7 @@ Partial Public Class BaoWenClass
             strCZMCMFormulaLineQD = strCZMCMFormulaLine
             strCZMMFormulaTJQD = strCZMMFormulaTJ
             colZMCMQD = colZMCM
+            colZMCMExQD = colZMCMEx
         Else
             GetZBWCParam(extendObj, refWallList, zmcmzy, perimeter, qtHeight, arcR, arydblDataInfo, InWindowArea, InWindowAreaTimes, qtInWindowDoor, qtCircleAreaTimes, qtInWindowDoorAreaTimes, qtTiaoFengArea, qtInWindowDoorArea, qtCircleWallArea, qtBayBWArea, qtZMCMZYEX, qtZMCMZYExBb, strCZMCMFormulaLBK, strCZMCMFormulaWindow, strCZMCMFormulaTiaoFeng, strCZMCMFormulaLine, strCZMMFormulaTJ, colZMCM, colZMCMEx)
             GetZBWCParam(extendObjQD, refWallListQD, zmcmzyQD, perimeterQD, qtHeightQD, arcRQD, arydblDataInfoQD, InWindowAreaQD, InWindowAreaTimesQD, qtInWindowDoorQD, qtCircleAreaTimesQD, qtInWindowDoorAreaTimesQD, qtTiaoFengAreaQD, qtInWindowDoorAreaQD, qtCircleWallAreaQD, qtBayBWAreaQD, qtZMCMZYEXQD, qtZMCMZYExBbQD, strCZMCMFormulaLBKQD, strCZMCMFormulaWindowQD, strCZMCMFormulaTiaoFengQD, strCZMCMFormulaLineQD, strCZMMFormulaTJQD, colZMCMQD, colZMCMExQD)
