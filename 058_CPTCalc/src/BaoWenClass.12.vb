@@ -109,7 +109,7 @@ Partial Public Class BaoWenClass
                 Next
                 colPart.Add(calObj)
                 If calObj Is Nothing Then
-                    len(i) = baowenGraphy.CalcArea()
+                    len(i) = baowenGraphy.CalcLen()
                     boardPly(i) = GetBoardPly1(curEle, colFloor, Nothing, False, baowenGraphy, QM3DCheckIdClass)
                     polePartLen(i) = GetPoleLengthWithoutWall(curEle, colPole, baowenGraphy, QM3DCheckIdClass)
                     GirderHeights(i) = 0
@@ -156,10 +156,10 @@ Partial Public Class BaoWenClass
                 girderArea(i) = GetGirderArea(colGirder, calcObj, wall, PoleLen(i), outWallPoleInfo, girderOutFormula, girderAreaWithoutPole(i), girderOutFormulaWithoutPole)
                 Dim girderHeight As Double = 0
                 GirderHeights(i) = girderHeight
-                ' The key is the wall Id, so a wall listed twice in wallList makes Collection.Add
-                ' throw.
-                colWallParam.Add(colPart, CStr(wall.Id.IntegerValue))
             End If
+            ' The key is the wall Id, so a wall listed twice in wallList makes Collection.Add
+            ' throw.
+            colWallParam.Add(colPart, CStr(wall.Id.IntegerValue))
         Next i
     End Sub
 #End Region
