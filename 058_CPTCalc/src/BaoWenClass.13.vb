@@ -892,7 +892,7 @@ Partial Public Class BaoWenClass
                         If Not colDoorWind2num Is Nothing Then
 
                             For k As Integer = 1 To colDoorWind2num.Count Step 5
-                                oResult.result += CInt(colDoorWind2num(k + 3)) / 1000 * (CInt(colDoorWind2num(k + 1)) / 1000 - CInt(colWindowsOpen(k + 4)) / 1000)
+                                oResult.result += CInt(colDoorWind2num(k + 3)) / 1000 * (CInt(colDoorWind2num(k + 1)) / 1000 - CInt(colDoorWind2num(k + 4)) / 1000)
 
                             Next
 
@@ -997,7 +997,7 @@ Partial Public Class BaoWenClass
                         If Not colValue3 Is Nothing Then
 
                             For k As Integer = 1 To colValue3.Count Step 5
-                                oResult_QD.result += CInt(colValue3(k + 3)) / 1000 * (CInt(colValue3(k + 1)) / 1000 - CInt(colWindowsOpen(k + 4)) / 1000)
+                                oResult_QD.result += CInt(colValue3(k + 3)) / 1000 * (CInt(colValue3(k + 1)) / 1000 - CInt(colValue3(k + 4)) / 1000)
 
                             Next
 
