@@ -222,7 +222,7 @@ Partial Public Class BaoWenClass
                                     , ByVal wall As Autodesk.Revit.DB.Element, condition As Double,
                                     ByRef WindowsParam As Collection, ByRef windowAreaFormula As String, ByRef QM3DCheckIdClass As QM3DCheckIdClass, Optional ByRef winCBFormula As String = "") As Double
 
-        windowAreaFormula = ""
+        Dim priorWindowAreaFormula As String = windowAreaFormula
         Dim windowArea As Double = 0
         Dim WindowPartLenRecord() As GraphicsBlock = Nothing
         Dim WindowHeightRecord() As Double = Nothing
@@ -417,7 +417,7 @@ Partial Public Class BaoWenClass
             ' loop skips them. Three 1500 by 1200 pieces become one term with "*3" at the end.
             ' Each piece is compared only with the first piece of its group.
             If WindowPartLenRecord IsNot Nothing Then
-                windowAreaFormula = ""
+                windowAreaFormula = priorWindowAreaFormula
                 Dim sameWinNum As Integer = 1
                 For i = 0 To WindowPartLenRecord.Length - 1
                     If WindowPartLenRecord(i) IsNot Nothing Then
