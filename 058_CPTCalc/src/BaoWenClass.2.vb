@@ -174,10 +174,13 @@ Partial Public Class BaoWenClass
                                                           baowen_Requirelay, colInterElemInclude, overObjId)
             calcResult.formula &= "(" & CTDbl(baowenLen / 1000) & "-½Ě┐ă" & CTDbl(qHouseCommonLen / 1000) & "-Ęż╬┐│ÔłÁ" & CTDbl(baowen_LenT / 1000) & "-╝Ç╔│¸╢│" & CTDbl(baowen_LenQ / 1000) & _
                ")*(" & CTDbl(baowenHeight / 1000) & baowen_Requirelay & "-ÁŁČ░Á«│┘Ěë├╗ĚĹ╗╔ąË┐ťŽŞ├ÄŃč┬ĆóąăÂ╬┐ĹóąăÁ╠Ď│ÄŮ˛╝│├╗╠ÁŇ╬ĽŮÁôĆ»" & CTDbl(decTotalArea / 1000 / 1000) & _
-               "-Ęż╬┐│ÔłÁ" & CTDbl(decTotalAreaTWall / 1000 / 1000) & "-╝Ç╔│¸╢│" & CTDbl(decTotalAreaQWall / 1000 / 1000)
+               "-Ęż╬┐│ÔłÁ" & CTDbl(decTotalAreaTWall / 1000 / 1000) & "-╝Ç╔│¸╢│" & CTDbl(decTotalAreaQWall / 1000 / 1000) & "-"
 
             calcResult.result += ((baowenLen - qHouseCommonLen - baowen_LenT - baowen_LenQ) * (baowenHeight - baowen_WallLayPly) / 1000 / 1000 _
                                  - decTotalArea / 1000 / 1000 - decTotalAreaTWall / 1000 / 1000 - decTotalAreaQWall / 1000 / 1000)
+            If includeMCD Then
+                calcResult.result -= bayWindowArea / 1000 / 1000
+            End If
         End If
         If Not String.IsNullOrEmpty(doorWindowAreaFormulaMCD) AndAlso doorWindowAreaFormulaMCD.Length > 0 Then
             calcResult.formula &= doorWindowAreaFormulaMCD & "-"
@@ -413,14 +416,13 @@ Partial Public Class BaoWenClass
                                                           qHouseGirder, qHouseBoard, Me.colPole, _
                                                           Me.colWall, Me.lineDecoUpheight, Me.lineDecoDownheight, _
                                                           baowen_Requirelay, colInterElemInclude, overObjId)
-            ' This branch writes to calcResult rather than to the result and formula
-            ' parameters, so on this path those parameters change only through the trimming
-            ' and polygon steps below.
-            calcResult.formula &= "(" & CTDbl(baowenLen / 1000) & "-½Ě┐ă" & CTDbl(qHouseCommonLen / 1000) & "-Ęż╬┐│ÔłÁ" & CTDbl(baowen_LenT / 1000) & "-╝Ç╔│¸╢│" & CTDbl(baowen_LenQ / 1000) & _
-                ")*(" & CTDbl(baowenHeight / 1000) & baowen_Requirelay & "-ÁŁČ░Á«│┘Ěë├╗ĚĹ╗╔ąË┐ťŽŞ├ÄŃč┬ĆóąăÂ╬┐ĹóąăÁ╠Ď│ÄŮ˛╝│├╗╠ÁŇ╬ĽŮÁôĆ»" & CTDbl(decTotalAreaTWall / 1000 / 1000) & _
-                "-╝Ç╔│¸╢│" & CTDbl(decTotalAreaQWall / 1000 / 1000)
+            ' This branch writes to the result and formula parameters, like the per-wall
+            ' branch above.
+            formula &= "(" & CTDbl(baowenLen / 1000) & "-½Ě┐ă" & CTDbl(qHouseCommonLen / 1000) & "-Ęż╬┐│ÔłÁ" & CTDbl(baowen_LenT / 1000) & "-╝Ç╔│¸╢│" & CTDbl(baowen_LenQ / 1000) & _
+                ")*(" & CTDbl(baowenHeight / 1000) & baowen_Requirelay & "-ÁŁČ░Á«│┘Ěë├╗ĚĹ╗╔ąË┐ťŽŞ├ÄŃč┬ĆóąăÂ╬┐ĹóąăÁ╠Ď│ÄŮ˛╝│├╗╠ÁŇ╬ĽŮÁôĆ»" & CTDbl(decTotalArea / 1000 / 1000) & _
+                "-Ęż╬┐│ÔłÁ" & CTDbl(decTotalAreaTWall / 1000 / 1000) & "-╝Ç╔│¸╢│" & CTDbl(decTotalAreaQWall / 1000 / 1000) & "-"
 
-            calcResult.result += ((baowenLen - qHouseCommonLen - baowen_LenT - baowen_LenQ) * (baowenHeight - baowen_WallLayPly) / 1000 / 1000 _
+            result += ((baowenLen - qHouseCommonLen - baowen_LenT - baowen_LenQ) * (baowenHeight - baowen_WallLayPly) / 1000 / 1000 _
                                  - decTotalArea / 1000 / 1000 - decTotalAreaTWall / 1000 / 1000 - decTotalAreaQWall / 1000 / 1000)
         End If
         If Not String.IsNullOrEmpty(doorWindowAreaFormulaMCD) AndAlso doorWindowAreaFormulaMCD.Length > 0 Then
