@@ -384,8 +384,8 @@ Partial Public Class BaoWenClass
                     Dim overObj = New OverObjClass()
                     overObj.obj = bwObj
                     overObj.id = aWall.Id.IntegerValue
-                    overObj.upHeight = UpHeight1
-                    overObj.downHeight = DownHeight1
+                    overObj.upHeight = bwUpHeight
+                    overObj.downHeight = bwDownHeight
                     overObj.priority = 1
                     poleOverObjs.Add(overObj)
                     If Not col3DCheckId.Contains(aWall.Id.IntegerValue.ToString()) Then
