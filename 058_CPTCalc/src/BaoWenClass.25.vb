@@ -458,7 +458,11 @@ Partial Public Class BaoWenClass
 
                 Next
                 If len <= 0 Then Continue For
-                crossTwallLen = crossTwallLen + len
+                If bodyDepth >= girderBWHeight OrElse Abs(bodyDepth - girderBWHeight) < 2 Then
+                    crossTwallLen = crossTwallLen + len
+                Else
+                    crossTwallArea = crossTwallArea + len * bodyDepth
+                End If
             End If
         Next
     End Sub
