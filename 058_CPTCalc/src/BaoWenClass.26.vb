@@ -62,7 +62,6 @@ Partial Public Class BaoWenClass
                                 ' colWallLB can therefore share an element.
                                 colWall.Add(curelem)
                                 colWallLB.Add(curelem)
-                                colTwall.Add(curelem)
                             Case "Qiang", "ZiDingYi", "QiangC"
                                 colWall.Add(curelem)
                                 colWallLB.Add(curelem)
