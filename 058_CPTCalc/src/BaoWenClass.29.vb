@@ -167,7 +167,7 @@ Partial Public Class BaoWenClass
         Dim colAcceptGCZBottom As New Collection : colAcceptGCZBottom.Add("STR_4468", "STR_4468") : colAcceptGCZBottom.Add("STR_4478", "STR_4478")
         Dim colAcceptElem2 As New Collection : colAcceptElem2.Add("STR_3206", "STR_3206") : colAcceptElem2.Add("STR_6780", "STR_6780") : colAcceptElem2.Add("STR_6788", "STR_6788") : colAcceptElem2.Add("STR_6798", "STR_6798")
         Dim colAcceptElem3 As New Collection : colAcceptElem3.Add("STR_3796", "STR_3796")
-        Dim colAcceptElem4 As New Collection : colAcceptElem3.Add("STR_4488", "STR_4488") : colAcceptElem3.Add("STR_4500", "STR_4500")
+        Dim colAcceptElem4 As New Collection : colAcceptElem4.Add("STR_4488", "STR_4488") : colAcceptElem4.Add("STR_4500", "STR_4500")
         ' Segments are grouped by elevation, and each group is passed through
         ' GetOrderObjParamWithoutRepeat so overlapping segments at the same level are counted
         ' once.
