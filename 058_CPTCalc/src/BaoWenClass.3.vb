@@ -168,7 +168,7 @@ Partial Public Class BaoWenClass
 
             ' Lengths are held in mm, and dividing by 1000 writes them in metres in the formula.
             ' For example, 12500 becomes 12.5.
-            calcResult.formula += "(" & CTDbl(baowenLen / 1000) & "-" & CTDbl(tPoleArea / 1000) & "-" & CTDbl(TWalldec / 1000) & "-" & CTDbl(QWalldec / 1000) & ")*(" & _
+            calcResult.formula += "(" & CTDbl(baowenLen / 1000) & "+" & CTDbl(tPoleArea / 1000) & "-" & CTDbl(TWalldec / 1000) & "-" & CTDbl(QWalldec / 1000) & ")*(" & _
                                     CTDbl(baowenHeight / 1000) & girderTotal & ")"
 
             calcResult.result += (CLng(baowenLen + tPoleArea - TWalldec - QWalldec) * CLng(baowenHeight - girderPly)) / 1000 / 1000 - McmArea / 1000 / 1000
@@ -195,11 +195,13 @@ Partial Public Class BaoWenClass
                     interElem.ColInterPole, colWall,
                 lineDecoUpheight, lineDecoDownheight, girdecArea1, mcqm3DRuleIds, partList)
             calcResult.formula += "(" & CTDbl(baowenLen / 1000) & "-" & CTDbl(polewidth / 1000) & "-" & CTDbl(tWall / 1000) & "-" & CTDbl(QWall / 1000) & ")*(" & _
-                                CTDbl(baowenHeight / 1000) & girdecArea1 & ")-" & CTDbl(tWalldecArea / 1000 / 1000) & _
+                                CTDbl(baowenHeight / 1000) & girdecArea1 & ")-" & CTDbl(poleDedArea / 1000 / 1000) & "-" & CTDbl(tWalldecArea / 1000 / 1000) & _
                                 "-Q墙" & CTDbl(qWallDecArea / 1000 / 1000)
 
             calcResult.result += ((baowenLen - polewidth - tWall - QWall) * (baowenHeight - girderPly) / 1000 / 1000 - _
                                      poleDedArea / 1000 / 1000 - tWalldecArea / 1000 / 1000 - qWallDecArea / 1000 / 1000)
+            doorWindowFormulaStr = String.Empty
+            bayWindowFormulaStr = String.Empty
         End If
 
         ' This is only non-empty when the opening-area rule copied the door and window formula
@@ -294,7 +296,7 @@ Partial Public Class BaoWenClass
                         singleRpuDoorArea = 0
                     End If
                     Dim j As Integer = CInt(mlcParam(i + 3))
-                    calcResult.formula += "+" + ReturnFixLenStr(mlcParam(i + 2) / 1000) + ")" + "*" + CTDbl(CInt(singleRpuDoorArea) / 1000) & "-"
+                    calcResult.formula += "+" + ReturnFixLenStr(mlcParam(i + 2) / 1000) + "*" + CTDbl(CInt(singleRpuDoorArea) / 1000)
                     calcResult.result += ((mlcParam(i + 2) / 1000) * singleRpuDoorArea) / 1000
                 Next
             End If

@@ -271,6 +271,8 @@ Namespace Global.WeltaTec
                     "[s5252]" & CTDbl(interTWallArea / 1000 / 1000) & "[s4888]" & CTDbl(interQWallArea / 1000 / 1000)
                 ' Unlike the wall branch, nothing is rounded before multiplying.
                 calcResult.result += (baowenLen - interPoleLen - interTWallLen - interQWallLen) * (baowenHeight - avgPly) / 1000 / 1000 - interPoleArea / 1000 / 1000 - interTWallArea / 1000 / 1000 - interQWallArea / 1000 / 1000
+                doorWindowFormula2 = String.Empty
+                bayWindowFormula2 = String.Empty
             End If
             If IsNothing(doorWindowFormula2) = False AndAlso doorWindowFormula2.Length > 0 Then
                 calcResult.formula &= doorWindowFormula2 & "[s4908]"
