@@ -330,9 +330,9 @@ Partial Public Class BaoWenClass
 
         '格式化输出
         If Not calcResult.formula.Length = 0 Then
-            ' Each segment starts with " + ", so dropping the first character removes only the
-            ' leading space and the text still begins with "+".
-            calcResult.formula = calcResult.formula.Substring(1, calcResult.formula.Length - 1)
+            ' Each segment starts with " + ", so dropping the first three characters removes the
+            ' whole leading separator.
+            calcResult.formula = calcResult.formula.Substring(3, calcResult.formula.Length - 3)
         End If
 
 
@@ -620,9 +620,9 @@ Partial Public Class BaoWenClass
 
         '格式化输出
         If Not calcResult.formula.Length = 0 Then
-            ' This strip must run before the wrap below. Otherwise it would cut the first
-            ' character of strPolyLine instead of the leading space.
-            calcResult.formula = calcResult.formula.Substring(1, calcResult.formula.Length - 1)
+            ' This strip must run before the wrap below. Otherwise it would cut the start of
+            ' strPolyLine instead of the leading " + " separator.
+            calcResult.formula = calcResult.formula.Substring(3, calcResult.formula.Length - 3)
         End If
 
         '格式化输出
