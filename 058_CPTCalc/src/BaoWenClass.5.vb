@@ -39,6 +39,7 @@ Partial Public Class BaoWenClass
         Dim girderArea1 As Double = 0
         Dim girderOutFormula1 As String = String.Empty
         Dim bayWindowFormula1 As String = String.Empty
+        Dim bayWindowArea1 As Double = 0
 
         Dim QWallLen1 As Double = 0
         Dim TWallLen1 As Double = 0
@@ -75,6 +76,7 @@ Partial Public Class BaoWenClass
                 DoorArea1 = DoorArea
                 DoorAreaFormula1 = DoorAreaFormula
                 bayWindowFormula1 = bayWindowFormula
+                bayWindowArea1 = bayWindowArea
                 For Each id As Integer In QM3DCheckIdClass.colMCD
                     If Not WallPosition.Contains(id) Then
                         WallPosition.Add(id, id.ToString)
@@ -141,7 +143,7 @@ Partial Public Class BaoWenClass
             ' millimetres squared become square metres. For example len 3000, width 0,
             ' WallHeight 2800 and floorArea1 120 give 3000 * 2680 = 8,040,000, which is 8.04.
             ' Door area is subtracted, while girder and bay window areas are added.
-            calcResult.result = (CLng(len + width - QWallLen1 - TWallLen1) * CLng(WallHeight - floorArea1) - DoorArea1 + girderArea1 + bayWindowArea) / 1000 / 1000
+            calcResult.result = (CLng(len + width - QWallLen1 - TWallLen1) * CLng(WallHeight - floorArea1) - DoorArea1 + girderArea1 + bayWindowArea1) / 1000 / 1000
             ' Rules 113 and 118 add reveal areas for doors, windows and mlcParam openings on
             ' top of the rectangle result.
             If hswitch = True Then
@@ -222,7 +224,7 @@ Partial Public Class BaoWenClass
                             tmpTeWin = 0
                         End If
                         Dim tmpint As Integer = CInt(mlcParam.Item(index + 3))
-                        calcResult.formula += "º¬Ãŵæ¿Û£¨" + CTDbl(mlcParam.Item(index + 2) / 1000) + ")" + "/" + CTDbl(CInt(tmpTeWin) / 1000) & "£©"
+                        calcResult.formula += "º¬Ãŵæ¿Û£¨" + CTDbl(mlcParam.Item(index + 2) / 1000) + ")" + "*" + CTDbl(CInt(tmpTeWin) / 1000) & "£©"
 
                         ' Adds the third value times the half difference. For example 2000 and
                         ' 150 give 2.0 * 150 / 1000 = 0.3.
@@ -233,8 +235,8 @@ Partial Public Class BaoWenClass
 
                 ' Removes one trailing closing marker of the kind each mlcParam entry appends,
                 ' so the last entry does not end with it.
-                If Not calcResult.formula Is Nothing AndAlso calcResult.formula.Length > 0 AndAlso calcResult.formula.Substring(calcResult.formula.Length - 1, 1) = "£©" Then
-                    calcResult.formula = calcResult.formula.Substring(0, calcResult.formula.Length - 1)
+                If Not calcResult.formula Is Nothing AndAlso calcResult.formula.Length > 1 AndAlso calcResult.formula.Substring(calcResult.formula.Length - 2, 2) = "£©" Then
+                    calcResult.formula = calcResult.formula.Substring(0, calcResult.formula.Length - 2)
                 End If
             End If
 
