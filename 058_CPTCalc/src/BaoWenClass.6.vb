@@ -47,6 +47,7 @@ Partial Public Class BaoWenClass
         Dim girderArea2 As Double = 0
         Dim girderOutFormula2 As String = String.Empty
         Dim bayWindowFormula2 As String = String.Empty
+        Dim bayWindowArea2 As Double = 0
         Dim QWallLen2 As Double = 0
         Dim TWallLen2 As Double = 0
         Dim IsCalcBayWindow As Boolean = False
@@ -77,6 +78,7 @@ Partial Public Class BaoWenClass
                 doorArea2 = DoorArea
                 DoorAreaFormula2 = DoorAreaFormula
                 bayWindowFormula2 = bayWindowFormula
+                bayWindowArea2 = bayWindowArea
                 For Each ID1 As Integer In QM3DCheckIdClass.colMCD
                     If Not colQM3DContent.Contains(ID1) Then colQM3DContent.Add(ID1, ID1.ToString())
                 Next
@@ -121,19 +123,19 @@ Partial Public Class BaoWenClass
             colQM3DContent = New Microsoft.VisualBasic.Collection
             Dim decinterArea As decSubAreaInfo = GetWQMSubArea(curEle, decSolid, face, deductElem, colQM3DContent, countItem)
             '墙 柱 门窗等获取出来
-            calcResult.formula = "-" + CTDbl(polygonTQBWArea) + "-" + CTDbl(decinterArea.InterPoleArea) + "-" + CTDbl(decinterArea.InterTWallArea) + "-" + CTDbl(decinterArea.InterQWallArea) + "-" + CTDbl(decinterArea.InterBoardArea) + "-" + CTDbl(decinterArea.InterMcdArea) + "-" + CTDbl(decinterArea.InterGirderArea) + "-" + CTDbl(decinterArea.InterQQArea) + "-" + CTDbl(decinterArea.InterTJXArea) + "-" + CTDbl(decinterArea.InterStairArea) + "-" + CTDbl(decinterArea.InterStepArea) + "-" + CTDbl(decinterArea.InterRampwayArea) + "-" + CTDbl(decinterArea.InterTYTGArea) + "-" + CTDbl(decinterArea.InterYXArea) + "-" + CTDbl(decinterArea.InterYPArea) + "-" + CTDbl(decinterArea.InterCTArea) + "-" + CTDbl(decinterArea.InterGLArea) + "-" + CTDbl(decinterArea.InterKTBArea)
+            calcResult.formula = "(" + CTDbl(polygonTQBWArea) + "-" + CTDbl(decinterArea.InterPoleArea) + "-" + CTDbl(decinterArea.InterTWallArea) + "-" + CTDbl(decinterArea.InterQWallArea) + "-" + CTDbl(decinterArea.InterBoardArea) + "-" + CTDbl(decinterArea.InterMcdArea) + "-" + CTDbl(decinterArea.InterGirderArea) + "-" + CTDbl(decinterArea.InterQQArea) + "-" + CTDbl(decinterArea.InterTJXArea) + "-" + CTDbl(decinterArea.InterStairArea) + "-" + CTDbl(decinterArea.InterStepArea) + "-" + CTDbl(decinterArea.InterRampwayArea) + "-" + CTDbl(decinterArea.InterTYTGArea) + "-" + CTDbl(decinterArea.InterYXArea) + "-" + CTDbl(decinterArea.InterYPArea) + "-" + CTDbl(decinterArea.InterCTArea) + "-" + CTDbl(decinterArea.InterGLArea) + "-" + CTDbl(decinterArea.InterKTBArea)
 
             calcResult.result = polygonTQBWArea - decinterArea.InterPoleArea - decinterArea.InterTWallArea - decinterArea.InterQWallArea - decinterArea.InterBoardArea _
                 - decinterArea.InterMcdArea - decinterArea.InterGirderArea - decinterArea.InterQQArea - decinterArea.InterTJXArea - decinterArea.InterStairArea - decinterArea.InterStepArea - decinterArea.InterRampwayArea _
                 - decinterArea.InterTYTGArea - decinterArea.InterYXArea - decinterArea.InterYPArea - decinterArea.InterCTArea - decinterArea.InterGLArea - decinterArea.InterKTBArea
         Else
-            calcResult.formula = "(" + CTDbl(len / 1000) + "-" + CTDbl(PolePartLen2 / 1000) + "-" + CTDbl(TWallLen2 / 1000) + "-" + CTDbl(QWallLen2 / 1000) + ")*(" + CTDbl(WallHeight / 1000) + "-" + CTDbl(boardPly2 / 1000) + ")-" + DoorAreaFormula2 + bayWindowFormula2 + girderOutFormula2
+            calcResult.formula = "(" + CTDbl(len / 1000) + "+" + CTDbl(PolePartLen2 / 1000) + "-" + CTDbl(TWallLen2 / 1000) + "-" + CTDbl(QWallLen2 / 1000) + ")*(" + CTDbl(WallHeight / 1000) + "-" + CTDbl(boardPly2 / 1000) + ")-" + DoorAreaFormula2 + bayWindowFormula2 + girderOutFormula2
 
             ' Lengths are in millimetres. CLng rounds each factor to a whole number before
             ' multiplying, and the two divisions turn mm² into m². With len 3000, WallHeight
             ' 2800, boardPly2 100 and no other terms, 3000 × 2700 = 8,100,000 mm², which gives
             ' 8.1.
-            calcResult.result = ((CLng(len + PolePartLen2 - TWallLen2 - QWallLen2) * CLng(WallHeight - boardPly2)) - doorArea2 + girderArea2 + bayWindowArea) / 1000 / 1000
+            calcResult.result = ((CLng(len + PolePartLen2 - TWallLen2 - QWallLen2) * CLng(WallHeight - boardPly2)) - doorArea2 + girderArea2 + bayWindowArea2) / 1000 / 1000
 
             If IsCalcBayWindow Then '需要计算凸窗
                 Dim baywindowHight As Double = 0
