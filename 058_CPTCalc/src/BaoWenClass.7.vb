@@ -301,7 +301,7 @@ Partial Public Class BaoWenClass : Inherits BaoWenDecorateBase
                 Next
             End If
             ' Which wall length is deducted depends on whether the column rule is on. The ids
-            ' added here come from colPole.
+            ' added here come from colWall.
             If arrRule.Contains(multi_language.ResStr(LanguageKeywordsClass.Ko7t7mVa.Item(6))) OrElse
                arrRule.Contains(multi_language.ResStr(LanguageKeywordsClass.Ko7t7mVa.Item(26))) Then
                 If HasPole Then
@@ -309,7 +309,7 @@ Partial Public Class BaoWenClass : Inherits BaoWenDecorateBase
                 Else
                     TWallExtend = TwallLenWithoutPole
                 End If
-                For Each ID As Integer In QM3DCheckIdClass.colPole
+                For Each ID As Integer In QM3DCheckIdClass.colWall
                     If Not item.Contains(ID.ToString) Then
                         item.Add(ID, ID.ToString)
                     End If
