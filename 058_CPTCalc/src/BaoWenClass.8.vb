@@ -67,7 +67,7 @@ Partial Public Class BaoWenClass
 				Else
 					curTWallLen = TwallLenWithoutPole
 				End If
-				For Each curId As Integer In QM3DCheckIdClass.colPole
+				For Each curId As Integer In QM3DCheckIdClass.colWall
 					If Not colGirderCheckId.Contains(curId) Then
 						colGirderCheckId.Add(curId, curId.ToString)
 					End If
@@ -292,6 +292,7 @@ Partial Public Class BaoWenClass
 				CalcSidePoleWallGirderArea(curEle, CurGraphy, colPole, colTwall, colGirder, colBoard, interPoleArea, interTwallArea, interGirderArea, interBoardArea, colGirderCheckId)
 			End If
 			calcResult.formula = LDHD66 & CTDbl(girderBWHeight / 1000) & LCD71 & CTDbl(len / 1000) & JCBW84 & CTDbl(outToWallArea / 1000 / 1000) & JZMJ60 & CTDbl(interPoleArea / 1000 / 1000) & QMMJ70 & CTDbl(interTwallArea / 1000 / 1000) & GLMJ19 & CTDbl(interGirderArea / 1000 / 1000) & LBMJ25 & CTDbl(interBoardArea / 1000 / 1000)
+			calcResult.result = (girderBWHeight * len + outToWallArea - interPoleArea - interTwallArea - interGirderArea - interBoardArea) / 1000 / 1000
 		End If
 		' Runs for both branches, so checked ids are always recorded.
 		GetDedectionsCheckContent(curEle, colGirderCheckId, ElevationLib.MemoryProperDataClass.CurType, countItem, calcResult)
