@@ -183,6 +183,7 @@ Partial Public Class BaoWenClass
                   CTDbl(len / 1000) & sysULSet(13) & CTDbl(girderQWall / 1000 / 1000) & sysULSet(33) & CTDbl(interPoleLenArea / 1000 / 1000) & _
                   sysULSet(34) & CTDbl(intertWallArea / 1000 / 1000) & sysULSet(37) & CTDbl(interGrider / 1000 / 1000) & _
                   sysULSet(1) & CTDbl(interBoardArea / 1000 / 1000)
+            result = (girderBWHeight * len - girderQWall - interPoleLenArea - intertWallArea - interGrider - interBoardArea) / 1000 / 1000
         End If
         GetDedectionsCheckContent(curEle, colOpenId, ElevationLib.MemoryProperDataClass.CurType, countItem, calcResult)
     End Sub
