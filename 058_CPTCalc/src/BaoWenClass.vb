@@ -226,6 +226,8 @@ Partial Public Class BaoWenClass
          ' When there is no wall list, nothing is deducted for shrink or for doors and windows,
          ' and no rounding is applied.
          calcResult.result += ((baowenLen - poleLen1 - twallLen1 - wallLen1) * (baowenHeight - averDecorateBoardPly) - addembedLen - addTwallTlen - addWallTLen) / 1000 / 1000
+         doorWindowAreaF = String.Empty
+         bayWindowF = String.Empty
       End If
 
       If Not doorWindowAreaF Is Nothing AndAlso doorWindowAreaF.Length > 0 Then
