@@ -117,7 +117,7 @@ Partial Public Class BaoWenClass
             If DoorAreaFormula1.Length > 0 Then
                 ' Drops the last character of the formula before closing it with the
                 ' separator, so "a+b+" becomes "a+b".
-                DoorAreaFormula = "线性洞口减去门口及窗台进入计算式=" + DoorAreaFormula1.Substring(0, DoorAreaFormula1.Length - 1) + "\\"
+                DoorAreaFormula = DoorAreaFormula & "线性洞口减去门口及窗台进入计算式=" + DoorAreaFormula1.Substring(0, DoorAreaFormula1.Length - 1) + "\\"
             End If
 
             DoorAreaFormula1 = ""
