@@ -1555,9 +1555,8 @@ Partial Public Class BaoWenDecorateBase
 				End If
 			Else
 				If isAllInDec Then
-					' Unlike the other branches, this one returns False without setting
-					' isExit. GetPoleLenWMQJ then goes on to its second tracing loop instead
-					' of returning 0.
+					' As in the other branches, isExit is set, so GetPoleLenWMQJ returns 0.
+					isExit = True
 					Return False
 				Else
 					For Each item As OverObjClass In cross
