@@ -38,7 +38,10 @@ Partial Public Class GeometryClass
                 If bAddSuffix Then
                     ItemName = ItemName & "1"
                 End If
+                Dim t1 As New Transaction(famDoc, "Everything")
+                t1.Start()
                 Dim newType As FamilyType = familyMgr.NewType(ItemName)
+                t1.Commit()
                 Dim familyOption As New MeFamilyLoadOptions()
                 biProject = famDoc.LoadFamily(doc, familyOption)
             End If
@@ -46,6 +49,7 @@ Partial Public Class GeometryClass
             ' The family document is closed without saving; the reload has already carried the
             ' new type into doc.
             famDoc.Close(False)
+            familyList = GetFamilySymbols(biProject)
         End If
 
         '名称重复
@@ -126,12 +130,16 @@ Partial Public Class GeometryClass
                 If bAddSuffix Then
                     ItemName = ItemName & "1"
                 End If
+                Dim t1 As New Transaction(famDoc, "Everything")
+                t1.Start()
                 Dim newType As FamilyType = familyMgr.NewType(ItemName)
+                t1.Commit()
                 Dim familyOption As New MeFamilyLoadOptions()
                 biProject = famDoc.LoadFamily(doc, familyOption)
             End If
 
             famDoc.Close(False)
+            familyList = GetFamilySymbols(biProject)
         End If
 
         '名称重复
@@ -218,12 +226,16 @@ Partial Public Class GeometryClass
                 If bAddSuffix Then
                     ItemName = ItemName & "1"
                 End If
+                Dim t1 As New Transaction(famDoc, "Everything")
+                t1.Start()
                 Dim newType As FamilyType = familyMgr.NewType(ItemName)
+                t1.Commit()
                 Dim familyOption As New MeFamilyLoadOptions()
                 biProject = famDoc.LoadFamily(doc, familyOption)
             End If
 
             famDoc.Close(False)
+            familyList = GetFamilySymbols(biProject)
         End If
 
         '名称重复
@@ -450,12 +462,16 @@ Partial Public Class GeometryClass
                 Dim nT As FamilyType = f_doc.FamilyManager.NewType(typeName)
                 Dim faceList As List(Of PlanarFace) = GetUFaceFromInstance(f_doc, app, extrusion)
                 If faceList Is Nothing OrElse faceList.Count = 0 Then
+                    tran.RollBack()
+                    f_doc.Close(False)
                     Return Nothing
                 End If
 
                 Dim face As PlanarFace = faceList(0)
                 Dim viewList As IList(Of Element) = New FilteredElementCollector(f_doc).OfClass(GetType(ViewSection)).ToElements()
                 If viewList Is Nothing OrElse viewList.Count = 0 Then
+                    tran.RollBack()
+                    f_doc.Close(False)
                     Return Nothing
                 End If
 
@@ -556,11 +572,15 @@ Partial Public Class GeometryClass
                 If bAddSuffix Then
                     ItemName = ItemName & "1"
                 End If
+                Dim t1 As New Transaction(famDoc, "Everything")
+                t1.Start()
                 Dim newType As FamilyType = familyMgr.NewType(ItemName)
+                t1.Commit()
                 Dim familyOption As New MeFamilyLoadOptions()
                 baseModel = famDoc.LoadFamily(doc, familyOption)
             End If
             famDoc.Close(False)
+            familyList = GetFamilySymbols(baseModel)
         End If
 
         Dim Uniquelist As New Collection

@@ -129,6 +129,15 @@ namespace Autodesk.Revit.DB
                 var inUse = targetDocument.Elements.Values.OfType<FamilyInstance>().Any(i => i.Symbol?.FamilyId == family.Id);
                 if (familyLoadOptions == null || !familyLoadOptions.OnFamilyFound(inUse, out _)) return family;
                 family.Definition = definition;
+                // the family's types that the project lacks come in with it
+                var known = targetDocument.Elements.Values.OfType<FamilySymbol>().Where(p => p.FamilyId == family.Id).Select(p => p.Name).ToList();
+                foreach (var t in Elements.Values.OfType<FamilySymbol>().Where(t => !known.Contains(t.Name)).ToList())
+                {
+                    var s = (FamilySymbol)t.CloneShallow();
+                    s.CopyStateFrom(t);
+                    s.FamilyId = family.Id;
+                    targetDocument.Place(s, targetDocument.NextId);
+                }
             }
             else
             {

@@ -85,6 +85,37 @@ Public Class ComponentFunctionLibTests
         Assert.That(GeometryMath.ExtendCurve(l, -2).Length, [Is].EqualTo(6.0).Within(0.000001))
     End Sub
 
+    <Test>
+    Public Sub ArcsAreLengthenedAtTheirOwnHeight()
+        ' no height given, as ScaleCurves and CurveIntersect call it
+        Dim a As Arc = Arc.Create(New XYZ(0, 0, 3), 5, 0, Math.PI / 2, XYZ.BasisX, XYZ.BasisY)
+        Dim longer As Curve = GeometryMath.ExtendCurve(a, 1)
+        Assert.That(longer.GetEndPoint(0).Z, [Is].EqualTo(3.0).Within(0.000001))
+        Assert.That(longer.Length, [Is].EqualTo(a.Length + 2).Within(0.000001))
+    End Sub
+
+    <Test>
+    Public Sub HeightsOnASlopedLineFollowTheLine()
+        Dim slope As Line = Line.CreateBound(New XYZ(0, 0, 0), New XYZ(10, 0, 10))
+        Assert.That(GeometryMath.ChangePtOnCurve(Pt(2, 0), slope).Z, [Is].EqualTo(2.0).Within(0.000001))
+        Assert.That(GeometryMath.ChangePtOnCurve(Pt(15, 0), slope).Z, [Is].EqualTo(15.0).Within(0.000001))
+    End Sub
+
+    <Test>
+    Public Sub OnlyHolesWhollyInsideTheOutlineAreContained()
+        Dim rect = Function(x0 As Double, x1 As Double)
+                       Dim r As New CurveArray
+                       r.Append(Line.CreateBound(Pt(x0, 2), Pt(x1, 2)))
+                       r.Append(Line.CreateBound(Pt(x1, 2), Pt(x1, 8)))
+                       r.Append(Line.CreateBound(Pt(x1, 8), Pt(x0, 8)))
+                       r.Append(Line.CreateBound(Pt(x0, 8), Pt(x0, 2)))
+                       Return r
+                   End Function
+        Assert.That(GeometryMath.IsCurveArrayFullContain(Square(), rect(2, 8)), [Is].True)
+        ' two of its corners inside, two outside
+        Assert.That(GeometryMath.IsCurveArrayFullContain(Square(), rect(5, 15)), [Is].False)
+    End Sub
+
     Private Shared Function OpenModel() As Document
         Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "componentfunctionlib-" & Guid.NewGuid().ToString("N") & ".xml")
         Call <Model version="2019">
@@ -95,6 +126,7 @@ Public Class ComponentFunctionLibTests
                  <Family id="6" name="矩形柱" category="OST_StructuralColumns">
                      <Symbol id="7" name="400x400"><Param name="b" type="Length" value="400"/><Param name="h" type="Length" value="400"/></Symbol>
                  </Family>
+                 <Family id="8" name="CX圆柱" category="OST_StructuralColumns"/>
                  <Wall id="10" type="4" baseLevel="2" baseOffset="0" topLevel="3" topOffset="0" height="3000"><Line from="0,0,0" to="6000,0,0"/></Wall>
                  <Floor id="11" type="5" level="3" offset="0">
                      <Line from="0,0,3000" to="6000,0,3000"/><Line from="6000,0,3000" to="6000,6000,3000"/>
@@ -104,6 +136,9 @@ Public Class ComponentFunctionLibTests
                      <Line from="20000,0,3000" to="26000,0,3000"/><Line from="26000,0,3000" to="26000,6000,3000"/>
                      <Line from="26000,6000,3000" to="20000,6000,3000"/><Line from="20000,6000,3000" to="20000,0,3000"/>
                  </Floor>
+                 <Grid id="14" name="1" from="0,0,0" to="0,6000,0" bottom="0" top="3000"/>
+                 <Grid id="15" name="2" from="3000,0,0" to="3000,6000,0" bottom="0" top="3000"/>
+                 <ViewPlan id="16" name="F1" level="2"/>
                  <Column id="13" symbol="7" at="0,0,0" rotation="0" baseLevel="2" baseOffset="0" topLevel="3" topOffset="0"/>
              </Model>.Save(file)
         Return New Application("2019").OpenDocumentFile(file)
@@ -121,6 +156,48 @@ Public Class ComponentFunctionLibTests
         Dim box As New BoundingBoxXYZ With {.Min = New XYZ(1, 1, 9), .Max = New XYZ(5, 5, 11)}
         Assert.That(GetElementClass.GetElementListByBox(GetElementClass.ElementType.楼板, box).Select(Function(e) e.Id.IntegerValue), [Is].EquivalentTo({11}))
         Assert.That(GetElementClass.GetElementIdListByBox(GetElementClass.ElementType.墙, box), [Is].Empty)
+    End Sub
+
+    <Test>
+    Public Sub AColumnTypeIsMadeInAFamilyWithoutTypes()
+        ' the family has no type yet: a first one is made in the family document and the family loaded back
+        Dim doc As Document = OpenModel()
+        Dim sym As FamilySymbol = GeometryClass.NewColumnType_R(doc, "CX圆柱", "Z1", 1)
+        Assert.That(sym.Name, [Is].EqualTo("Z1"))
+        Assert.That(sym.Family.Name, [Is].EqualTo("CX圆柱"))
+    End Sub
+
+    <Test>
+    Public Sub GridDimensionLiesBeyondTheChosenEnds()
+        Dim doc As Document = OpenModel()
+        Dim t As New Transaction(doc, "dim")
+        t.Start()
+        ' both grids run up from y 0: from their start ends the line lies 5 ft below them, not inside
+        Dim id As ElementId = GeometryClass.NewGridDim(doc, doc.GetElement(New ElementId(14)), doc.GetElement(New ElementId(15)), 0, 0)
+        t.Commit()
+        Dim ln As Curve = CType(doc.GetElement(id), Dimension).Curve
+        Assert.That(ln.GetEndPoint(0).IsAlmostEqualTo(Pt(0, -5)) AndAlso ln.GetEndPoint(1).IsAlmostEqualTo(Pt(3000 / 304.8, -5)), ln.GetEndPoint(0).ToString())
+    End Sub
+
+    <Test>
+    Public Sub DeletingAnIdWithNoElementLeavesNoTransactionOpen()
+        ' as 015's type deletes do with the group id of a note in no group
+        Dim doc As Document = OpenModel()
+        GeometryClass.DeleteElement(doc, ElementId.InvalidElementId)
+        GeometryClass.DeleteElement(doc, New ElementId(10))
+        Assert.That(doc.GetElement(New ElementId(10)), [Is].Null)
+    End Sub
+
+    <Test>
+    Public Sub AnUnconnectedWallTopIsSetAboveItsBaseLevel()
+        Dim doc As Document = OpenModel()
+        Dim t As New Transaction(doc, "wall")
+        t.Start()
+        ' on F2 (3000) with its top unconnected; its top set to 5000 leaves it 2000 high
+        Dim w As Wall = Wall.Create(doc, Line.CreateBound(Pt(0, 30), Pt(20, 30)), New ElementId(4), New ElementId(3), 10, 0, False, False)
+        RevitElemParamClass.SetElemHeightValue(doc, w, "顶标高", 5000)
+        t.Commit()
+        Assert.That(w.Parameter(BuiltInParameter.WALL_USER_HEIGHT_PARAM).AsDouble() * 304.8, [Is].EqualTo(2000.0).Within(0.01))
     End Sub
 
     <Test>
