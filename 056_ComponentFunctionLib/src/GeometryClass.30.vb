@@ -44,6 +44,9 @@ Partial Public Class GeometryClass
         csly.Function = MaterialFunctionAssignment.Structure
         list.Add(csly)
         ' Like walls, every existing layer is replaced by a single structural layer.
+        If cs Is Nothing Then
+            Return
+        End If
         cs.SetLayers(list)
         cs.StructuralMaterialIndex = 0
         type.SetCompoundStructure(cs)
@@ -109,11 +112,9 @@ Partial Public Class GeometryClass
     Public Shared Function CurveZ_Up(ByVal CurveArr As CurveArray, ByVal height As Double) As CurveArray
         Dim CurveArray_1 As CurveArray = New CurveArray()
         For i As Integer = 0 To CurveArr.Size - 1
-            ' Only the end points are raised and joined by CreateLine, so an arc comes out as
-            ' its chord. For example, (0,0,0)-(10,0,0) raised by 3 gives (0,0,3)-(10,0,3).
-            Dim XYZ_1 As XYZ = New XYZ(CurveArr.Item(i).GetEndPoint(0).X, CurveArr.Item(i).GetEndPoint(0).Y, CurveArr.Item(i).GetEndPoint(0).Z + height)
-            Dim XYZ_2 As XYZ = New XYZ(CurveArr.Item(i).GetEndPoint(1).X, CurveArr.Item(i).GetEndPoint(1).Y, CurveArr.Item(i).GetEndPoint(1).Z + height)
-            CurveArray_1.Append(CreateLine(XYZ_1, XYZ_2))
+            ' Each curve is translated up by height, so an arc keeps its shape. For example,
+            ' (0,0,0)-(10,0,0) raised by 3 gives (0,0,3)-(10,0,3).
+            CurveArray_1.Append(CurveArr.Item(i).CreateTransformed(Transform.CreateTranslation(New XYZ(0, 0, height))))
         Next
         Return CurveArray_1
     End Function
@@ -228,6 +229,8 @@ Partial Public Class GeometryClass
                     transDel.Commit()
                 End If
             End Try
+        ElseIf transDel.HasStarted Then
+            transDel.RollBack()
         End If
     End Sub
     Public Shared Sub DeleteElement(doc As Document, ByVal Id As Integer, Optional ByVal bInStart As Boolean = False)
@@ -306,7 +309,7 @@ Partial Public Class GeometryClass
             Dim tempindex = 0
             Dim isExit = False
             Dim isInsert = False
-            For Each ip2 In ips
+            For Each ip2 In uips
                 Dim temlen = p1.DistanceTo(ip2)
                 If GeometryMath.double_equals(temlen, tlen) Then
                     isExit = True
@@ -324,8 +327,9 @@ Partial Public Class GeometryClass
             End If
             If isInsert Then
                 uips.Insert(tempindex, ip)
+            Else
+                uips.Add(ip)
             End If
-            uips.Add(ip)
         Next
 
         ' Segments are made only between consecutive points in uips and only for straight
