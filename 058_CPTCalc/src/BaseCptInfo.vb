@@ -371,16 +371,18 @@ Public MustInherit Class BaseCptInfo
         For i = 0 To graphic.size - 1
             If graphic.getType(i) = BPGraphics.Type.TypeSolid Then
                 Dim esolid As IGeSolidBase = graphic.getAsSolid(i)
-                If elem.className.ToLower = "PKM_PILEWALL".ToLower AndAlso TransformCxAndFenbevo.FenbevoSolidToCxSolid(esolid).Volume / 1000000000.0 < 0.01 Then
+                Dim cxEsolid As CxSolid = TransformCxAndFenbevo.FenbevoSolidToCxSolid(esolid)
+                If elem.className.ToLower = "PKM_PILEWALL".ToLower AndAlso cxEsolid IsNot Nothing AndAlso cxEsolid.Volume / 1000000000.0 < 0.01 Then
                     Continue For
                 End If
-                solids.Add(TransformCxAndFenbevo.FenbevoSolidToCxSolid(esolid))
+                solids.Add(cxEsolid)
             ElseIf graphic.getType(i) = BPGraphics.Type.TypePFaceHandle Then
                 Dim Eface As PolyfaceHandle = graphic.getAsPolyface(i)
-                If elem.className.ToLower = "PKM_PILEWALL".ToLower AndAlso TransformCxAndFenbevo.FenbevoSolidToCxSolid(Eface).Volume / 1000000000.0 < 0.01 Then
+                Dim cxEface As CxSolid = TransformCxAndFenbevo.FenbevoSolidToCxSolid(Eface)
+                If elem.className.ToLower = "PKM_PILEWALL".ToLower AndAlso cxEface IsNot Nothing AndAlso cxEface.Volume / 1000000000.0 < 0.01 Then
                     Continue For
                 End If
-                solids.Add(TransformCxAndFenbevo.FenbevoSolidToCxSolid(Eface))
+                solids.Add(cxEface)
             End If
         Next
         Return PubModule.CxBoolUtility.GetUnionSolid(solids.Where(Function(x) x Is Nothing = False).ToList, "")
@@ -586,7 +588,11 @@ Public MustInherit Class BaseCptInfo
                             ''没有字母起码是用数字表示的情况  如 1-10,5到10号桩
                         End If
                     Next
-                    TQD = numStr
+                    If numStr = String.Empty Then
+                        TQD = -1
+                    Else
+                        TQD = numStr
+                    End If
                 End If
             Else
                 TQD = -1
@@ -626,7 +632,11 @@ Public MustInherit Class BaseCptInfo
                             ''没有字母起码是用数字表示的情况  如 1-10,5到10号桩  
                         End If
                     Next
-                    KSDJ = numStr
+                    If numStr = String.Empty Then
+                        KSDJ = -1
+                    Else
+                        KSDJ = numStr
+                    End If
                 End If
             Else
                 KSDJ = -1
