@@ -31,6 +31,7 @@ Partial Public Class BaseGraphy
         If formula Is Nothing Then Return formula
         If formula.Length <= 2 Then Return formula
         Dim idx As Integer = formula.LastIndexOf("×"c)
+        If idx < 0 Then Return formula
         Dim num As String = formula.Substring(idx + 1, formula.Length - idx - 1)
         If IsNumeric(num) Then
             If Math.Abs(CDbl(num) - 1) < 0.0001 Then
