@@ -58,9 +58,9 @@ Partial Public Class BaseGraphy
             If System.Math.Abs(polyLineObj1.CalcLen - leth) < 0.1 Then
                 If Math.Abs(leth - radius) < 0.1 Then
                     Area = UnionObj.CalcArea
-                    ' Example: radius 2000 and a 90 degree span give "2*2*3.14159...*90" once
+                    ' Example: radius 2000 and a 90 degree span give "2*2*3.14159...*90/360" once
                     ' CTDbl has formatted each factor.
-                    Formula = CTDbl(radius / 1000) & "*" & CTDbl(radius / 1000) & "*" & CTDbl(Math.PI) & "*" & CTDbl(startang - endang)
+                    Formula = CTDbl(radius / 1000) & "*" & CTDbl(radius / 1000) & "*" & CTDbl(Math.PI) & "*" & CTDbl(startang - endang) & "/360"
                 Else
                     Area = UnionObj.CalcArea
                     ' Dividing by 1000 twice turns the drawing-unit area into the squared unit
@@ -264,12 +264,10 @@ Partial Public Class BaseGraphy
                             Else
                                 Dim kl As Integer = 0
                                 For kl = 0 To pbegpts.Length - 1
-                                    Dim bret As Boolean = IsCrossMax(ltouchbeg, ltouchend, lpbegpt, lpendpt, ltouchbeg, ltouchend)
+                                    Dim bret As Boolean = IsCrossMax(pbegpts(kl), pendpts(kl), lpbegpt, lpendpt, ltouchbeg, ltouchend)
                                     If (bret = True) Then
-                                        ReDim Preserve pbegpts(pbegpts.Length - 1 + 1)
-                                        ReDim Preserve pendpts(pendpts.Length - 1 + 1)
-                                        pbegpts(pbegpts.Length - 1) = ltouchbeg
-                                        pendpts(pendpts.Length - 1) = ltouchend
+                                        pbegpts(kl) = ltouchbeg
+                                        pendpts(kl) = ltouchend
                                         Exit For
                                     End If
                                 Next
@@ -290,12 +288,10 @@ Partial Public Class BaseGraphy
                             Else
                                 Dim kl As Integer = 0
                                 For kl = 0 To pbegpts.Length - 1
-                                    Dim bret As Boolean = IsCrossMax(ltouchbeg, ltouchend, lpbegpt, lpendpt, ltouchbeg, ltouchend)
+                                    Dim bret As Boolean = IsCrossMax(pbegpts(kl), pendpts(kl), lpbegpt, lpendpt, ltouchbeg, ltouchend)
                                     If (bret = True) Then
-                                        ReDim Preserve pbegpts(pbegpts.Length - 1 + 1)
-                                        ReDim Preserve pendpts(pendpts.Length - 1 + 1)
-                                        pbegpts(pbegpts.Length - 1) = ltouchbeg
-                                        pendpts(pendpts.Length - 1) = ltouchend
+                                        pbegpts(kl) = ltouchbeg
+                                        pendpts(kl) = ltouchend
                                         Exit For
                                     End If
                                 Next
