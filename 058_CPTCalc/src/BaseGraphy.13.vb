@@ -22,9 +22,8 @@ Partial Public Class BaseGraphy
                                              elem As Element) As CurveArrArray
         Dim resFace As Face = Nothing
 
-        ' This starts as an empty array, not Nothing. So for the four host types the check below
-        ' always passes and the method returns there. A missing bottom face gives an empty result
-        ' and never reaches the solid search.
+        ' This starts as an empty array, not Nothing. For the four host types the check below
+        ' returns only when the host bottom face gave loops; otherwise the solid search runs.
         Dim edgeLoop As EdgeArrayArray = New EdgeArrayArray()
         Dim returnEdgeArray As CurveArrArray = New CurveArrArray()
         If TypeOf elem Is DBDOC.Floor OrElse
@@ -38,7 +37,7 @@ Partial Public Class BaseGraphy
                 edgeLoop = resFace.EdgeLoops
             End If
 
-            If Not (edgeLoop Is Nothing) Then
+            If edgeLoop.Size > 0 Then
                 For Each crvLoop As EdgeArray In edgeLoop
                     Dim returnCurveArr As CurveArray = New CurveArray()
                     For i As Integer = 0 To crvLoop.Size - 1
@@ -88,9 +87,11 @@ Partial Public Class BaseGraphy
                             Exit For
                         End If
                     Next
-                    ' The search stops at the first solid that has faces, even if none of its
-                    ' faces faced down. Solids with no faces are passed over.
-                    Exit For
+                    ' The search stops at the first solid that gives downward loops. Solids with no
+                    ' faces are passed over.
+                    If edgeLoop.Size > 0 Then
+                        Exit For
+                    End If
                 End If
             ElseIf TypeOf geoObj Is GeometryInstance Then
                 Dim geoIns As GeometryInstance = CType(geoObj, GeometryInstance)
@@ -128,9 +129,10 @@ Partial Public Class BaseGraphy
                 Exit For
 
             Else
-                ' Any other geometry object ends the search. This includes one that comes before a
-                ' solid.
-                Exit For
+                ' Any other geometry object is passed over unless loops were already found.
+                If edgeLoop.Size > 0 Then
+                    Exit For
+                End If
             End If
         Next
 
@@ -243,9 +245,9 @@ Partial Public Class BaseGraphy
                 edgeLoop1 = resFace.EdgeLoops
             End If
 
-            ' Same as the bottom search: the array is never Nothing here, so the four host types
-            ' always return at this point.
-            If Not (edgeLoop1 Is Nothing) Then
+            ' Same as the bottom search: the four host types return at this point only when the
+            ' host top face gave loops.
+            If edgeLoop1.Size > 0 Then
                 For Each crvLoop1 As EdgeArray In edgeLoop1
                     Dim returnCurveArr As CurveArray = New CurveArray()
                     For i As Integer = 0 To crvLoop1.Size - 1
@@ -274,9 +276,8 @@ Partial Public Class BaseGraphy
                         Dim face1 As PlanarFace = CType(f1, PlanarFace)
 
                         For Each crvLoop1 As EdgeArray In face1.EdgeLoops
-                            ' There is no PRECISION tolerance in this search. Any face whose
-                            ' normal Z is above zero counts as a top face.
-                            If Not crvLoop1 Is Nothing And face1.ComputeNormal(New UV(0.5, 0.5)).Z > 0 Then
+                            ' Any face whose normal Z is above PRECISION counts as a top face.
+                            If Not crvLoop1 Is Nothing And face1.ComputeNormal(New UV(0.5, 0.5)).Z > PRECISION Then
                                 edgeLoop1.Append(crvLoop1)
                             End If
                         Next
@@ -298,7 +299,7 @@ Partial Public Class BaseGraphy
                                 Dim face1 As PlanarFace = CType(f1, PlanarFace)
 
                                 For Each crvLoop1 As EdgeArray In face1.EdgeLoops
-                                    If Not crvLoop1 Is Nothing And face1.ComputeNormal(New UV(0.5, 0.5)).Z > 0 Then
+                                    If Not crvLoop1 Is Nothing And face1.ComputeNormal(New UV(0.5, 0.5)).Z > PRECISION Then
                                         edgeLoop1.Append(crvLoop1)
                                     End If
                                 Next

@@ -188,9 +188,8 @@ Partial Public Class BoardClass
                         End If
 
                     Next
-                    ' Only the first solid in the geometry is examined, even when it gives no
-                    ' loops.
-                    Exit For
+                    ' The search stops at the first solid that gives loops.
+                    If edgearr.Size > 0 Then Exit For
                 End If
             ElseIf TypeOf geomObj Is GeometryInstance Then
                 Dim geomInst As GeometryInstance = geomObj
@@ -230,9 +229,6 @@ Partial Public Class BoardClass
 
                 Next
                 ' Only the first geometry instance is examined.
-                Exit For
-            Else
-                ' The first object that is neither a solid nor an instance ends the search.
                 Exit For
             End If
         Next

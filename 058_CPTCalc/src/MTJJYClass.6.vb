@@ -210,9 +210,7 @@ Partial Public Class MTJJYClass
                             GoTo Label
                         End If
                     Next
-                    ' Only the first solid with faces is examined, whether or not it gave any
-                    ' loops.
-                    GoTo Label
+                    ' A solid that gave no loops is passed over.
                 End If
             ElseIf TypeOf item Is GeometryInstance Then
                 Dim tempGeo As GeometryElement = DirectCast(item, GeometryInstance).GetInstanceGeometry()
@@ -247,9 +245,6 @@ Partial Public Class MTJJYClass
 
                 Next
                 GoTo Label
-            Else
-                ' Any item that is neither a solid nor an instance ends the scan.
-                Exit For
             End If
         Next
 Label:
