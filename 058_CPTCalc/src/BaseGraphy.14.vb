@@ -148,7 +148,15 @@ Partial Public Class BaseGraphy
                     End If
                 ElseIf TypeOf doc.GetElement(ffd) Is FamilyInstance Then
                     Dim bem As Element = GetHjdElemInGroup(doc, elm)
-                    GetUEdgeFromInstance(doc, app, bem)
+                    ' The HJD member's edges are added once, when the loop reaches that member.
+                    If bem IsNot Nothing AndAlso bem.Id.IntegerValue = ffd.IntegerValue Then
+                        Dim bemEdges As Collection = GetUEdgeFromInstance(doc, app, bem)
+                        If bemEdges IsNot Nothing Then
+                            For Each bc As Object In bemEdges
+                                tads.Add(bc)
+                            Next
+                        End If
+                    End If
                 End If
             Next
 
@@ -337,7 +345,7 @@ Partial Public Class BaseGraphy
                 Dim fedges = CType(gobe, Solid).Faces.ForwardIterator
                 While fedges.MoveNext
                     If fedges.Current Is Nothing OrElse Not TypeOf fedges.Current Is PlanarFace Then
-                        Exit While
+                        Continue While
                     Else
                         Dim planFace As PlanarFace = TryCast(fedges.Current, PlanarFace)
                         ' Either test accepts the face: Z near 1 is an upper face, Z near -1 a
@@ -369,7 +377,7 @@ Partial Public Class BaseGraphy
                         Dim fedges = oSolid.Faces.ForwardIterator
                         While fedges.MoveNext
                             If fedges.Current Is Nothing OrElse Not TypeOf fedges.Current Is PlanarFace Then
-                                Exit While
+                                Continue While
                             Else
                                 Dim planFace As PlanarFace = TryCast(fedges.Current, PlanarFace)
                                 If Abs(planFace.ComputeNormal(New UV(0.5, 0.5)).Z - 1) < PRECISION OrElse Abs(planFace.ComputeNormal(New UV(0.5, 0.5)).Z + 1) < PRECISION Then
