@@ -267,6 +267,12 @@ Partial Public Class BaseGraphy
                 If Not (tempColl Is Nothing) AndAlso tempColl.Count > 0 Then
                     For ii As Integer = 1 To tempColl.Count
                         If TypeOf (tempColl(ii)) Is CadLib.ArcBlock Then
+                            If arcs Is Nothing Then
+                                ReDim arcs(0)
+                            Else
+                                ReDim Preserve arcs(arcs.Length)
+                            End If
+                            arcs(arcs.Length - 1) = CType(tempColl(ii), ArcBlock)
                             Continue For
                         End If
                         ' Here i holds the index of the last item absorbed into a run, so the test

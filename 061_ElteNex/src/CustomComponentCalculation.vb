@@ -527,8 +527,17 @@ Partial Public Class CustomComponentCalculation
                 If colObj IsNot Nothing AndAlso colObj.Count > 0 Then
                     For i As Integer = 1 To colObj.Count
 
-                        ' Arcs never start a run, and a run also ends when it reaches an arc.
-                        If TypeOf colObj.Item(i) Is ArcBlock Then Continue For
+                        ' Arcs never start a run, and a run also ends when it reaches an arc. Each arc
+                        ' is kept as it is for the rebuilt outline.
+                        If TypeOf colObj.Item(i) Is ArcBlock Then
+                            If arrArc Is Nothing Then
+                                ReDim arrArc(0)
+                            Else
+                                ReDim Preserve arrArc(arrArc.Length)
+                            End If
+                            arrArc(arrArc.Length - 1) = colObj.Item(i)
+                            Continue For
+                        End If
 
                         ' Members up to sInd were absorbed by a previous run.
                         If sInd <> 0 Then If i <= sInd Then Continue For
