@@ -80,10 +80,15 @@ Partial Public Class BaseGraphy
         If TypeOf elm.Location Is LocationCurve Then
             If TypeOf elm Is Wall Then
                 ' Walls use their location line, shifted for unequal surface layers.
-                Graphics2D.GetGraphyByObjCol(GetDEdgeFromInstanceLocatioin(doc, app, elm), Obj)
+                Dim edgeCol As Collection = GetDEdgeFromInstanceLocatioin(doc, app, elm)
+                If edgeCol Is Nothing Then
+                    Return False
+                End If
+                Graphics2D.GetGraphyByObjCol(edgeCol, Obj)
                 Return True
             Else
                 Obj = Graphics2D.GetLocationGraphy(m_doc, m_app, elm)
+                Return Obj IsNot Nothing
             End If
         Else '如果没有location信息，建立临时location
             Dim graphyObj As CadLib.GraphicsBlock = Nothing
