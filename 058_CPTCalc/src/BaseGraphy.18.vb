@@ -338,7 +338,7 @@ Partial Public Class BaseGraphy
         If colCrossWall IsNot Nothing AndAlso colCrossWall.Count > 0 Then
             For Each wall1 As Element In colCrossWall
                 ' The host wall and elements that are not walls are skipped.
-                If wall1.Id.IntegerValue <> wall.Id.IntegerValue AndAlso judge.IsWall(m_doc, wall1) Then
+                If (wall Is Nothing OrElse wall1.Id.IntegerValue <> wall.Id.IntegerValue) AndAlso judge.IsWall(m_doc, wall1) Then
                     Dim wall1UH As Integer = 0
                     Dim wall1DH As Integer = 0
                     If TypeOf wall1 Is Wall Then
