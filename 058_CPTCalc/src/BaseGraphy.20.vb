@@ -275,10 +275,10 @@ Partial Public Class BaseGraphy
         End If
 
         For Each ele As Element In listofAll
-            Dim Ins As FamilyInstance = ele
+            Dim Ins As FamilyInstance = TryCast(ele, FamilyInstance)
             ' Only elements whose Host is this very element are placed. Intersecting elements
             ' hosted elsewhere are dropped.
-            If Ins.Host IsNot Nothing AndAlso Ins.Host.Id.IntegerValue = wall.Id.IntegerValue Then
+            If Ins IsNot Nothing AndAlso Ins.Host IsNot Nothing AndAlso Ins.Host.Id.IntegerValue = wall.Id.IntegerValue Then
                 '处理这个构件
                 Dim FamilyPt As XYZ = CType(ele.Location, LocationPoint).Point
                 ' This uses the location point, while ConstructDoorWindowLocation uses a bounding
@@ -352,8 +352,8 @@ Partial Public Class BaseGraphy
             End If
         ElseIf TypeOf (girderLineObj) Is ArcBlock AndAlso TypeOf (wallobj) Is ArcBlock Then
             '圆弧肯定是平行的，只要判断两个圆弧之间的距离小于墙厚度的半径就行
-            If Abs(ComponentMath.GetRadiusByMbr(CType(girderLineObj, ArcBlock).DblMbr) - ComponentMath.GetRadiusByMbr(CType(wallobj, ArcBlock).DblMbr)) < 0.1 Then
-                If ComponentMath.CalcDistance(ComponentMath.GetOriginPtByMbr(girderLineObj.DblMbr), ComponentMath.GetOriginPtByMbr(wallobj.DblMbr)) < (wallPly / 2) Then
+            If Abs(ComponentMath.GetRadiusByMbr(CType(girderLineObj, ArcBlock).DblMbr) - ComponentMath.GetRadiusByMbr(CType(wallobj, ArcBlock).DblMbr)) < (wallPly / 2) Then
+                If ComponentMath.CalcDistance(ComponentMath.GetOriginPtByMbr(girderLineObj.DblMbr), ComponentMath.GetOriginPtByMbr(wallobj.DblMbr)) < 0.1 Then
                     If (griderWidth <= wallPly) Then
                         Return True
                     Else
@@ -438,14 +438,14 @@ Partial Public Class BaseGraphy
             Next
             If DoorNumSame = 1 Then
                 If doorWidthTemp <> 0 Then
-                    ' A single door adds "w+h+" in metres and a group adds "+w+h*n+". Widths 900,
+                    ' A single door adds "w*h+" in metres and a group adds "+w*h*n+". Widths 900,
                     ' 900, 1200 with heights 2100 give the group 0.9/2.1 times 2, then 1.2/2.1
                     ' alone.
-                    Result += CTDbl(doorWidthTemp / 1000) + "+" + CTDbl(doorHeightsTemp / 1000) + "+"
+                    Result += CTDbl(doorWidthTemp / 1000) + "*" + CTDbl(doorHeightsTemp / 1000) + "+"
                 End If
             Else
                 If doorWidthTemp <> 0 Then
-                    Result += "+" + CTDbl(doorWidthTemp / 1000) + "+" + CTDbl(doorHeightsTemp / 1000) + "*" + CStr(DoorNumSame) + "+"
+                    Result += "+" + CTDbl(doorWidthTemp / 1000) + "*" + CTDbl(doorHeightsTemp / 1000) + "*" + CStr(DoorNumSame) + "+"
                 End If
             End If
             DoorNumSame = 1
@@ -483,11 +483,11 @@ Partial Public Class BaseGraphy
             If DoorNumSame = 1 Then
                 If doorWidthTemp <> 0 Then
                     ' Unlike ReturnFormula, single doors here carry an explicit "*1".
-                    Result += CTDbl(doorWidthTemp / 1000) + "+" + CTDbl(doorHeightsTemp / 1000) + "*1+"
+                    Result += CTDbl(doorWidthTemp / 1000) + "*" + CTDbl(doorHeightsTemp / 1000) + "*1+"
                 End If
             Else
                 If doorWidthTemp <> 0 Then
-                    Result += "+" + CTDbl(doorWidthTemp / 1000) + "+" + CTDbl(doorHeightsTemp / 1000) + "*" + CStr(DoorNumSame) + "+"
+                    Result += "+" + CTDbl(doorWidthTemp / 1000) + "*" + CTDbl(doorHeightsTemp / 1000) + "*" + CStr(DoorNumSame) + "+"
                 End If
             End If
             DoorNumSame = 1

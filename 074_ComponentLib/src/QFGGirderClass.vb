@@ -178,9 +178,9 @@ Partial Public Class QFGGirderClass
             ElseIf TypeOf Lgb Is ArcBlock AndAlso TypeOf gbn Is ArcBlock Then
                 Dim R1 As Double = GetRadiusByMbr(CType(Lgb, ArcBlock).DblMbr)
                 Dim R2 As Double = GetRadiusByMbr(CType(gbn, ArcBlock).DblMbr)
-                ' Two arcs count as the same run when their radii agree within 0.1 and their
-                ' centres are closer than half the wall thickness.
-                If Math.Abs(R1 - R2) < 0.1 AndAlso CalcDistance(GetOriginPtByMbr(Lgb.DblMbr), GetOriginPtByMbr(gbn.DblMbr)) < AreaNum / 2 Then
+                ' Two arcs count as the same run when their radii agree within half the wall
+                ' thickness and their centres within 0.1.
+                If Math.Abs(R1 - R2) < AreaNum / 2 AndAlso CalcDistance(GetOriginPtByMbr(Lgb.DblMbr), GetOriginPtByMbr(gbn.DblMbr)) < 0.1 Then
                     GetBegEndPt(Lgb, lps1, lps2)
                     GetBegEndPt(gbn, lps3, lps4)
                     Dim ptn As PointDouble = GetOriginPtByMbr(Lgb.DblMbr)

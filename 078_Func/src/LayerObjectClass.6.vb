@@ -269,10 +269,10 @@ Partial Public Class LayerObjectClass
                 Return False
             End If
         ElseIf TypeOf girderLineObj Is CadLib.ArcBlock AndAlso TypeOf wallobj Is CadLib.ArcBlock Then
-            ' For arcs, radii must be within 0.1 and centres closer than half the wall thickness.
+            ' For arcs, radii must be within half the wall thickness and centres within 0.1.
             ' Then only a girder wider than the wall counts; for example, wallPly 240 and
             ' griderWidth 250 gives True.
-            If Math.Abs(GetRadiusByMbr(CType(girderLineObj, CadLib.ArcBlock).DblMbr) - GetRadiusByMbr(CType(wallobj, CadLib.ArcBlock).DblMbr)) < 0.1 AndAlso CalcDistance(GetOriginPtByMbr(girderLineObj.DblMbr), GetOriginPtByMbr(wallobj.DblMbr)) < wallPly / 2 Then
+            If Math.Abs(GetRadiusByMbr(CType(girderLineObj, CadLib.ArcBlock).DblMbr) - GetRadiusByMbr(CType(wallobj, CadLib.ArcBlock).DblMbr)) < wallPly / 2 AndAlso CalcDistance(GetOriginPtByMbr(girderLineObj.DblMbr), GetOriginPtByMbr(wallobj.DblMbr)) < 0.1 Then
                 If griderWidth <= wallPly Then
                     Return False
                 Else
@@ -313,7 +313,7 @@ Partial Public Class LayerObjectClass
                 Return False
             End If
         ElseIf TypeOf girderLineObj Is CadLib.ArcBlock AndAlso TypeOf wallobj Is CadLib.ArcBlock Then
-            If Math.Abs(GetRadiusByMbr(CType(girderLineObj, CadLib.ArcBlock).DblMbr) - GetRadiusByMbr(CType(wallobj, CadLib.ArcBlock).DblMbr)) < 0.1 AndAlso CalcDistance(GetOriginPtByMbr(girderLineObj.DblMbr), GetOriginPtByMbr(wallobj.DblMbr)) < wallPly / 2 Then
+            If Math.Abs(GetRadiusByMbr(CType(girderLineObj, CadLib.ArcBlock).DblMbr) - GetRadiusByMbr(CType(wallobj, CadLib.ArcBlock).DblMbr)) < wallPly / 2 AndAlso CalcDistance(GetOriginPtByMbr(girderLineObj.DblMbr), GetOriginPtByMbr(wallobj.DblMbr)) < 0.1 Then
                 If griderWidth <= wallPly Then
                     Return False
                 Else
@@ -388,7 +388,7 @@ Partial Public Class LayerObjectClass
             End If
         ElseIf TypeOf girderLineObj Is CadLib.ArcBlock AndAlso TypeOf wallobj Is CadLib.ArcBlock Then
             ' The arc branch has no width check and goes straight to the span test.
-            If Math.Abs(GetRadiusByMbr(CType(girderLineObj, CadLib.ArcBlock).DblMbr) - GetRadiusByMbr(CType(wallobj, CadLib.ArcBlock).DblMbr)) < 0.1 AndAlso CalcDistance(GetOriginPtByMbr(girderLineObj.DblMbr), GetOriginPtByMbr(wallobj.DblMbr)) < wallPly / 2 Then
+            If Math.Abs(GetRadiusByMbr(CType(girderLineObj, CadLib.ArcBlock).DblMbr) - GetRadiusByMbr(CType(wallobj, CadLib.ArcBlock).DblMbr)) < wallPly / 2 AndAlso CalcDistance(GetOriginPtByMbr(girderLineObj.DblMbr), GetOriginPtByMbr(wallobj.DblMbr)) < 0.1 Then
                 Dim bGirder, bWall, eGirder, eWall As CadLib.PointDouble
                 Call GetBegEndPt(girderLineObj, bGirder, eGirder)
                 Call GetBegEndPt(wallobj, bWall, eWall)
