@@ -200,9 +200,11 @@ Partial Public Class BaseGraphy
                 Dim center As PointDouble = ComponentMath.GetOriginPtByMbr(obj1.DblMbr)
                 Dim rad As Double = ComponentMath.GetRadiusByMbr(obj1.DblMbr)
                 Dim rad1 As Double = ComponentMath.GetRadiusByMbr(obj2.DblMbr)
-                ' Only radii are compared, within 5 drawing units. obj2's center is not read, and
-                ' obj1's center is used for both arcs.
+                Dim center1 As PointDouble = ComponentMath.GetOriginPtByMbr(obj2.DblMbr)
+                ' Radii are compared within 5 drawing units and the centers must coincide; obj1's
+                ' center is then used for both arcs.
                 If Math.Abs(rad - rad1) > 5 Then Return Nothing
+                If Not ComponentMath.IsSamePoint(center, center1) Then Return Nothing
 
                 ' Start and end are mirrored and swapped, so an arc from 30 to 90 is compared as
                 ' 270 to 330.
@@ -220,8 +222,8 @@ Partial Public Class BaseGraphy
                 Dim ang1 As Double = ComponentMath.GetTowLinesAngle(st, st1, center)
                 Dim ang2 As Double = ComponentMath.GetTowLinesAngle(st, ed1, center)
 
-                ' This test runs before the angle cases, so arcs where neither contains the other
-                ' return Nothing.
+                ' IsArcContainArc holds as soon as an end or the midpoint of one arc lies inside the
+                ' other, so this returns Nothing only for arcs that do not overlap.
                 If Not ComponentMath.IsArcContainArc(center, rad1, startAng1, endAng1, center, rad, startAng, endAng) _
                     AndAlso Not ComponentMath.IsArcContainArc(center, rad, startAng, endAng, center, rad1, startAng1, endAng1) Then Return Nothing
 
