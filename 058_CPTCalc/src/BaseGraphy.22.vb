@@ -140,7 +140,7 @@ Partial Public Class BaseGraphy
                             For Each elem As Element In colObj
                                 Dim block2 As GraphicsBlock = MemoryProperDataClass.GetComponentLineGraphy(PubModule.m_doc, PubModule.m_app, elem)
                                 '只判断平行的构件
-                                If block1 Is Nothing OrElse block2 Is Nothing OrElse LayerObjectClass.IsParallelObj(block1, block2) Then
+                                If block2 IsNot Nothing AndAlso (block1 Is Nothing OrElse LayerObjectClass.IsParallelObj(block1, block2)) Then
                                     Dim ptStart As New PointDouble
                                     Dim ptEnd As New PointDouble
                                     block2.GetBegEndPoint(ptStart, ptEnd)
