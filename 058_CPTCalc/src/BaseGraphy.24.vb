@@ -187,10 +187,12 @@ Partial Public Class BaseGraphy
                     curValue.remark = ""
 
                     ' VB string comparison treats Nothing as "", so a parameter with no value
-                    ' text skips the formula and result assignment.
+                    ' text clears the formula and result.
+                    curValue.formula = ""
+                    curValue.result = 0
                     If para.Value <> "" Then
                         curValue.formula = para.Value
-                        curValue.result = CDbl(para.Value)
+                        If IsNumeric(para.Value) Then curValue.result = CDbl(para.Value)
                     End If
 
                     ' The characteristic starts with CRLF and ends with a comma, so key
@@ -207,10 +209,12 @@ Partial Public Class BaseGraphy
             For Each para In GetParameterGroup(curEle, BuiltInParameterGroup.PG_GENERAL)
                 curValue.TQD = ""
                 curValue.remark = ""
+                curValue.formula = ""
+                curValue.result = 0
 
                 If para.Value <> "" Then
                     curValue.formula = para.Value
-                    curValue.result = CDbl(para.Value)
+                    If IsNumeric(para.Value) Then curValue.result = CDbl(para.Value)
                 End If
 
                 curValue.characteristic = vbCrLf & "参数名称:" & para.Key & ","
