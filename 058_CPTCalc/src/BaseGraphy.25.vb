@@ -432,10 +432,9 @@ Partial Public Class BaseGraphy
                             Exit For
                         End If
                     Next
-                    ' The test reads the whole ByRef remark, so text the caller passed in makes
-                    ' this return True even when no pair matched, and the above-last-threshold
-                    ' fallback is then skipped.
-                    If remark <> "" Then
+                    ' The test reads bIsFind, so text the caller passed in does not decide
+                    ' whether the above-last-threshold fallback runs.
+                    If bIsFind Then
                         Return True
                     Else
                         If ang > strCalcConditionArray(strCalcConditionArray.GetUpperBound(0)) Then
