@@ -166,9 +166,9 @@ Partial Public Class BaseGraphy
                     End If
                 Next
 
-                ' The "greater than" fallback only runs while remark is still empty, so any text
-                ' the caller passed in suppresses it.
-                If remark = "" Then
+                ' The "greater than" fallback only runs when no band matched, whatever text
+                ' the caller passed in.
+                If Not isFind Then
                     If ang > CDbl(ss(ss.GetUpperBound(0))) Then
                         remark &= "大于" & ss(ss.GetUpperBound(0)) & "米；"
                     End If
@@ -240,7 +240,7 @@ Partial Public Class BaseGraphy
                     End If
                 Next
 
-                If remarkQD = "" Then
+                If Not isFind Then
                     If ang > CDbl(ssQD(ssQD.GetUpperBound(0))) Then
                         remarkQD &= "大于" & ssQD(ssQD.GetUpperBound(0)) & "米；"
                         Return
