@@ -299,7 +299,11 @@ Partial Public Class BaseGraphy
                     ' then colClassname2, then the widest crossing values.
                     Dim layerName As String = RevitDBOClass.GetProperValue(m_doc.GetElement(New ElementId(CType(SameObjParam(idx + 3), Integer))), PubModule.m_doc, "Mark")
                     If (layerName.Length > 0 AndAlso colClassname1 IsNot Nothing AndAlso colClassname1.Count > 0 AndAlso colClassname1.Contains(layerName)) Then
-                        reObjParam.Add(ConstructGraphy(orderPts(i), orderPts(i + 1)))
+                        Dim tmpBegAng As Double = 0.0
+                        Dim tmpEndAng As Double = 0.0
+
+                        GetBegEndPtAngle(orderPts(i), orderPts(i + 1), GraphyObj, tmpBegAng, tmpEndAng)
+                        reObjParam.Add(ConstructGraphy(CurGraphy2DCenterPt, CurGraphy2DR, tmpBegAng, tmpEndAng))
                         reObjParam.Add(breakVertexX)
                         reObjParam.Add(breakVertexY)
                         reObjParam.Add(curClassType)
