@@ -262,7 +262,8 @@ Partial Public Class BaseGraphy
                         Continue For
                     End If
                     '是否有优先级为2的图元
-                    For p As Integer = 1 To TempObjParam.Length - 1 Step (1)
+                    Dim maxPriority As Integer = Integer.MaxValue
+                    For p As Integer = 0 To TempObjParam.Length - 1 Step (1)
                         XHmm = TempObjParam(p)
                         Dim tempGeo As GraphicsBlock = CType(ccObjParam(XHmm), GraphicsBlock)
                         pt3 = ccObjParam(XHmm + 1)
@@ -278,15 +279,17 @@ Partial Public Class BaseGraphy
                                 TmpPt4 = ccObjParam(XHmm + 2)
                                 passCount = ccObjParam(XHmm + 3)
                                 Exit For
-                            ElseIf colClassname2 IsNot Nothing AndAlso colClassname2.Count > 0 AndAlso colClassname2.Contains(Temp1) = True Then
+                            ElseIf colClassname2 IsNot Nothing AndAlso colClassname2.Count > 0 AndAlso colClassname2.Contains(Temp1) = True AndAlso maxPriority > 2 Then
                                 TmpPt3 = ccObjParam(XHmm + 1)
                                 TmpPt4 = ccObjParam(XHmm + 2)
                                 passCount = ccObjParam(XHmm + 3)
+                                maxPriority = 2
                                 Continue For
-                            ElseIf colClassname3 IsNot Nothing AndAlso colClassname3.Count > 0 AndAlso colClassname3.Contains(Temp1) = True Then
+                            ElseIf colClassname3 IsNot Nothing AndAlso colClassname3.Count > 0 AndAlso colClassname3.Contains(Temp1) = True AndAlso maxPriority > 3 Then
                                 TmpPt3 = ccObjParam(XHmm + 1)
                                 TmpPt4 = ccObjParam(XHmm + 2)
                                 passCount = ccObjParam(XHmm + 3)
+                                maxPriority = 3
                                 Continue For
                             End If
                         End If
