@@ -296,7 +296,7 @@ Partial Public Class BaseGraphy
         If CurRec.type = 0 Then
             Dim hjd As Element = GetHjdElemInGroup(m_doc, curEle)
             Dim hjdClassName As String = ElevationLib.MemoryProperDataClass.GetComponentClassName(curEle, m_doc, "")
-            If judge.IsHJD(hjdClassName) Then
+            If hjd IsNot Nothing AndAlso judge.IsHJD(hjdClassName) Then
                 CurRec.type = SqlDbOperating.DBOperationClass.GetPub_cpt_ItemId(hjd.GetTypeId().IntegerValue, hjd.Name, hjdClassName)
             End If
         End If
