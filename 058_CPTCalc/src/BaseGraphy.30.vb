@@ -285,7 +285,10 @@ Partial Public Class BaseGraphy
                     Dim tmpname As String = GetProperValue(m_doc.GetElement(New ElementId(CInt(colObj.Item(tmpn + 3)))), m_doc)
                     If tmpname.Length > 0 Then
                         If Not colClassname1 Is Nothing AndAlso colClassname1.Count > 0 AndAlso colClassname1.Contains(tmpname) Then
-                            reObjParam.Add(ConstructGraphy(Ptarr(i), Ptarr(i + 1)))
+                            Dim fBegAng As Double = 0
+                            Dim fEndAng As Double = 0
+                            Call LayerObjectClass.GetBegEndPtAngle(Ptarr(i), Ptarr(i + 1), GraphyObj, fBegAng, fEndAng)
+                            reObjParam.Add(ConstructGraphy(Tmppst, Tmpr, fBegAng, fEndAng))
                             reObjParam.Add(tm1)
                             reObjParam.Add(tm2)
                             reObjParam.Add(j3)
@@ -323,6 +326,12 @@ Partial Public Class BaseGraphy
                                 Continue For
                             End If
                             If Not colClassname4 Is Nothing AndAlso colClassname4.Count > 0 AndAlso colClassname4.Contains(tmpname) Then
+                                tm1 = colObj.Item(tmpn + 1)
+                                tm2 = colObj.Item(tmpn + 2)
+                                j3 = colObj.Item(tmpn + 3)
+                                Continue For
+                            End If
+                            If Not colClassname5 Is Nothing AndAlso colClassname5.Count > 0 AndAlso colClassname5.Contains(tmpname) Then
                                 tm1 = colObj.Item(tmpn + 1)
                                 tm2 = colObj.Item(tmpn + 2)
                                 j3 = colObj.Item(tmpn + 3)
