@@ -402,11 +402,12 @@ Partial Public Class BaseGraphy
                         '添加根据标高范围自动匹配水泥地面
                         For myIndex As Integer = 0 To myOverObjclass.Length - 1
                             Dim reov As OverObjClass = myOverObjclass(myIndex)
-                            ' Priority 1 is taken at once and ends the scan. Its heights are
-                            ' merged with bounds already set by earlier, worse picks rather than
-                            ' replacing them.
+                            ' Priority 1 is taken at once and ends the scan. Its heights
+                            ' replace bounds set by earlier, worse picks.
                             If reov.priority = 1 Then
                                 minPriority = 1
+                                maxupHeight = Integer.MinValue
+                                maxdownHeight = Integer.MaxValue
                                 myid = reov.id
                                 If reov.upHeight > maxupHeight Then
                                     maxupHeight = reov.upHeight
@@ -419,6 +420,8 @@ Partial Public Class BaseGraphy
                                 Exit For
                             ElseIf reov.priority < minPriority Then
                                 minPriority = reov.priority
+                                maxupHeight = Integer.MinValue
+                                maxdownHeight = Integer.MaxValue
                                 myid = reov.id
                                 If reov.upHeight > maxupHeight Then
                                     maxupHeight = reov.upHeight
@@ -513,10 +516,12 @@ Partial Public Class BaseGraphy
                         '添加根据标高范围自动匹配水泥地面
                         For myIndex As Integer = 0 To myOverObjclass.Length - 1
                             Dim reov As OverObjClass = myOverObjclass(myIndex)
-                            ' Priority 1 ends the scan but widens, not replaces, bounds set by
-                            ' earlier picks.
+                            ' Priority 1 ends the scan and replaces bounds set by earlier
+                            ' picks.
                             If reov.priority = 1 Then
                                 minPriority = 1
+                                maxupHeight = Integer.MinValue
+                                maxdownHeight = Integer.MaxValue
                                 myid = reov.id
                                 If reov.upHeight > maxupHeight Then
                                     maxupHeight = reov.upHeight
@@ -529,6 +534,8 @@ Partial Public Class BaseGraphy
                                 Exit For
                             ElseIf reov.priority < minPriority Then
                                 minPriority = reov.priority
+                                maxupHeight = Integer.MinValue
+                                maxdownHeight = Integer.MaxValue
                                 myid = reov.id
                                 If reov.upHeight > maxupHeight Then
                                     maxupHeight = reov.upHeight
