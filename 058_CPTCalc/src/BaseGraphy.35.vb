@@ -124,7 +124,7 @@ Partial Public Class BaseGraphy
                 For k As Integer = 0 To overRoom.Length - 1
                     Dim roomobj = overRoom(k)
                     Dim iCrossHeight As Double = 0.0
-                    If IsCross(iUpHeight, iDownHeight, roomobj.upHeight, roomobj.upHeight, iCrossHeight) AndAlso iCrossHeight > 0 Then
+                    If IsCross(iUpHeight, iDownHeight, roomobj.upHeight, roomobj.downHeight, iCrossHeight) AndAlso iCrossHeight > 0 Then
                         Cross = True
                         Dim ratype As String = RevitDBOClass.GetProperValue(m_doc.GetElement(New ElementId(roomobj.id)), m_doc, BuiltInParameter.ROOM_NAME)
 
@@ -157,10 +157,14 @@ Partial Public Class BaseGraphy
                             ubkID = roomobj.id
                             valueindex = k
                         End If
+                        If valueindex = -1 Then
+                            ubkID = roomobj.id
+                            valueindex = k
+                        End If
                     End If
                 Next
-                ' When rooms cross the band but none was picked, valueindex stays -1, and the
-                ' band is stored under that key with whatever ubkID last held in this region.
+                ' When rooms cross the band, a room has always been picked, and the band is
+                ' stored under that room's key with its ubkID.
                 If Cross Then
                     ' Entries are keyed by the room's position in overRoom, not by its element
                     ' ID.
@@ -363,8 +367,8 @@ Partial Public Class BaseGraphy
                         End If
                     End If
                 Next
-                ' Unlike the two-list overloads, a band where no room was picked is dropped
-                ' here rather than stored under key -1.
+                ' A band where no room was picked is dropped here rather than stored under
+                ' key -1.
                 If Cross AndAlso valueindex <> -1 Then
                     If HouseToClassName.ContainsKey(valueindex) Then
                         ''同一个Id的高程自动合并掉
@@ -583,7 +587,7 @@ Partial Public Class BaseGraphy
                 For k As Integer = 0 To overRoom.Length - 1
                     Dim roomobj = overRoom(k)
                     Dim iCrossHeight As Double = 0.0
-                    If IsCross(iUpHeight, iDownHeight, roomobj.upHeight, roomobj.upHeight, iCrossHeight) AndAlso iCrossHeight > 0 Then
+                    If IsCross(iUpHeight, iDownHeight, roomobj.upHeight, roomobj.downHeight, iCrossHeight) AndAlso iCrossHeight > 0 Then
                         Cross = True
                         Dim ratype As String = RevitDBOClass.GetProperValue(m_doc.GetElement(New ElementId(roomobj.id)), m_doc, BuiltInParameter.ROOM_NAME)
 
@@ -608,6 +612,10 @@ Partial Public Class BaseGraphy
                             valueindex = k
                         End If
                         If roomobj.downHeight < iDownHeight Then
+                            ubkID = roomobj.id
+                            valueindex = k
+                        End If
+                        If valueindex = -1 Then
                             ubkID = roomobj.id
                             valueindex = k
                         End If
