@@ -80,6 +80,7 @@ Partial Public Class BaseGraphy
                         Dim flag As Boolean = False
                         Dim miniIndex As Integer = Integer.MaxValue
                         Dim curSelIndex As Integer = -1
+                        curElemId = 0
                         For m = 0 To ParamGraphy.Length - 1
                             Dim x1 As OverObjClass = ParamGraphy(m)
 
