@@ -152,7 +152,7 @@ Partial Public Class BaseGraphy
             characteristic += "类型注释为" & propValue & "，"
         End If
 
-        propValue = RevitDBOClass.GetPropertyValue(m_doc.GetElement(curEle.GetTypeId()), "类型标记", m_doc)
+        propValue = RevitDBOClass.GetPropertyValue(m_doc.GetElement(elem.GetTypeId()), "类型标记", m_doc)
         If propValue <> "" Then
             characteristic += "类型标记为" & propValue & "，"
         End If
@@ -483,6 +483,7 @@ Partial Public Class BaseGraphy
             curValue.formula = ""
             curValue.result = 0
             curValue.TQD = ""
+            curValue.prop = ""
             curValue.col3DCheckDedContent = Nothing
             curValue.col3DCheckAddContent = Nothing
             curValue.checkHost = Nothing
