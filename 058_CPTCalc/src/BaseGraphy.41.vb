@@ -34,6 +34,7 @@ Partial Public Class BaseGraphy
                 ' changed.
                 interSolid = Intersect.GetIntersectSolidNotTry(diffSolid, solid1)  '第一道相交主要是筛选
                 If interSolid Is Nothing Then '有交集，不为空返回值，
+                    solid1?.Dispose()
                     Continue For
                 End If
                 ' diffSolid is ByRef, so after the loop the caller holds the target with every
@@ -81,6 +82,7 @@ Partial Public Class BaseGraphy
                 Dim interSolid As Solid
                 interSolid = Intersect.GetIntersectSolidNotTry(diffSolid, solid1)  '第一道相交主要是筛选
                 If interSolid Is Nothing Then '有交集，不为空返回值，
+                    solid1?.Dispose()
                     Continue For
                 End If
                 Dim diffSolid1 As Solid = Intersect.GetDifferenceSolidNotTry(diffSolid, solid1)
@@ -115,6 +117,7 @@ Partial Public Class BaseGraphy
                 Dim interSolid As Solid
                 interSolid = Intersect.GetIntersectSolidNotTry(diffSolid, solid1)  '第一道相交主要是筛选
                 If interSolid Is Nothing Then '有交集，不为空返回值，
+                    solid1?.Dispose()
                     Continue For
                 End If
                 Dim diffSolid1 As Solid = Intersect.GetDifferenceSolidNotTry(diffSolid, solid1)
@@ -148,6 +151,7 @@ Partial Public Class BaseGraphy
                 Dim interSolid As Solid
                 interSolid = Intersect.GetIntersectSolidNotTry(diffSolid, solid1)  '第一道相交主要是筛选
                 If interSolid Is Nothing Then '有交集，不为空返回值，
+                    solid1?.Dispose()
                     Continue For
                 End If
                 Dim diffSolid1 As Solid = Intersect.GetDifferenceSolidNotTry(diffSolid, solid1)
@@ -182,38 +186,37 @@ Partial Public Class BaseGraphy
             Try
                 Dim interSolid As Solid
                 interSolid = Intersect.GetIntersectSolidNotTry(diffSolid, solid1)  '第一道相交主要是筛选
-                ' With no overlap on the first solid, Continue For also skips the solid_MQ pass
-                ' for this element.
-                If interSolid Is Nothing Then '有交集，不为空返回值，
-                    Continue For
+                ' With no overlap on the first solid, the element still goes on to the solid_MQ
+                ' pass.
+                If interSolid IsNot Nothing Then '有交集，不为空返回值，
+                    Dim diffSolid1 As Solid = Intersect.GetDifferenceSolidNotTry(diffSolid, solid1)
+                    diffSolid = diffSolid1
+                    backSolidList.Add(New SolidInfo(curElem.Id.IntegerValue, interSolid))
                 End If
-                Dim diffSolid1 As Solid = Intersect.GetDifferenceSolidNotTry(diffSolid, solid1)
-                diffSolid = diffSolid1
-                backSolidList.Add(New SolidInfo(curElem.Id.IntegerValue, interSolid))
             Catch ex As Exception
 
                 CalcLogClass.CptSubErrorlog(curElem, colErrorCpt)
                 isError = True
             End Try
-            solid1.Dispose()
+            solid1?.Dispose()
 
             ' Runs against diffSolid as already reduced by the first pass, so the two pieces kept
             ' for one element do not share volume.
             Try
                 Dim interSolid As Solid
                 interSolid = Intersect.GetIntersectSolidNotTry(diffSolid, solid_MQ)  '第一道相交主要是筛选
-                If interSolid Is Nothing Then '有交集，不为空返回值，
-                    Continue For
+                If interSolid IsNot Nothing Then '有交集，不为空返回值，
+                    Dim diffSolid1 As Solid = Intersect.GetDifferenceSolidNotTry(diffSolid, solid_MQ)
+                    diffSolid = diffSolid1
+                    backSolidList.Add(New SolidInfo(curElem.Id.IntegerValue, interSolid))
                 End If
-                Dim diffSolid1 As Solid = Intersect.GetDifferenceSolidNotTry(diffSolid, solid_MQ)
-                diffSolid = diffSolid1
-                backSolidList.Add(New SolidInfo(curElem.Id.IntegerValue, interSolid))
             Catch ex As Exception
 
                 CalcLogClass.CptSubErrorlog(curElem, colErrorCpt)
                 isError = True
             End Try
-            solid1.Dispose()
+            solid_MQ?.Dispose()
+            solidOther?.Dispose()
         Next
         Return backSolidList
 
@@ -236,6 +239,7 @@ Partial Public Class BaseGraphy
                 Dim interSolid As Solid
                 interSolid = Intersect.GetIntersectSolidNotTry(diffSolid, solid1)  '第一道相交主要是筛选
                 If interSolid Is Nothing Then '有交集，不为空返回值，
+                    solid1?.Dispose()
                     Continue For
                 End If
                 Dim diffSolid1 As Solid = Intersect.GetDifferenceSolidNotTry(diffSolid, solid1)
@@ -269,6 +273,7 @@ Partial Public Class BaseGraphy
                 Dim interSolid As Solid
                 interSolid = Intersect.GetIntersectSolidNotTry(diffSolid, solid1)  '第一道相交主要是筛选
                 If interSolid Is Nothing Then '有交集，不为空返回值，
+                    solid1?.Dispose()
                     Continue For
                 End If
                 Dim diffSolid1 As Solid = Intersect.GetDifferenceSolidNotTry(diffSolid, solid1)
@@ -301,6 +306,7 @@ Partial Public Class BaseGraphy
                 Dim interSolid As Solid
                 interSolid = Intersect.GetIntersectSolidNotTry(diffSolid, solid1)  '第一道相交主要是筛选
                 If interSolid Is Nothing Then '有交集，不为空返回值，
+                    solid1?.Dispose()
                     Continue For
                 End If
                 Dim diffSolid1 As Solid = Intersect.GetDifferenceSolidNotTry(diffSolid, solid1)
@@ -335,6 +341,7 @@ Partial Public Class BaseGraphy
                 Dim interSolid As Solid
                 interSolid = Intersect.GetIntersectSolidNotTry(diffSolid, solid1)  '第一道相交主要是筛选
                 If interSolid Is Nothing Then '有交集，不为空返回值，
+                    solid1?.Dispose()
                     Continue For
                 End If
                 Dim diffSolid1 As Solid = Intersect.GetDifferenceSolidNotTry(diffSolid, solid1)
