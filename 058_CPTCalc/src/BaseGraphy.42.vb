@@ -280,7 +280,7 @@ nextfid:
                 Dim pr = vf.Project(pointcenter)
                 If pr IsNot Nothing AndAlso pr.Distance < PRECISION Then
                     Dim nInter = vf.ComputeNormal(pr.UVPoint)
-                    Dim nOur = face.ComputeNormal(pr.UVPoint)
+                    Dim nOur = face.ComputeNormal((bb.Max + bb.Min) / 2)
                     Dim ag = nOur.AngleTo(nInter)
                     ' Both 0 and π are accepted, so same-facing and opposite-facing faces
                     ' count alike.
