@@ -76,7 +76,10 @@ Partial Public Class BaseGraphy
             Try
                 '获取交集
                 Dim interSolid = Intersect.GetIntersectSolidNotTry(diffSolid, solid)
-                If interSolid Is Nothing Then Continue For
+                If interSolid Is Nothing Then
+                    If solid IsNot Nothing Then solid.Dispose()
+                    Continue For
+                End If
                 '获取差集
                 Dim newSolid = Intersect.GetDifferenceSolidNotTry(diffSolid, solid)
                 '交集体积与前一个求的交集体积求和
@@ -315,19 +318,20 @@ Partial Public Class BaseGraphy
                     Dim solid As Solid = Intersect.GetUnionSolid(实体_非混凝土构件(1), 实体_非混凝土构件)
                     '获取交集
                     Dim interSolid = Intersect.GetIntersectSolidNotTry(diffSolid, solid)
-                    ' With no overlap here, the loop moves on to the next element, so this
-                    ' element's concrete solids are not tested.
-                    If interSolid Is Nothing Then Continue For
-                    '获取差集
-                    Dim newSolid = Intersect.GetDifferenceSolidNotTry(diffSolid, solid)
-                    '交集体积与前一个求的交集体积求和
-                    sumVolume += interSolid.Volume * 304.8 * 304.8 * 304.8
-                    If newSolid IsNot Nothing Then
-                        diffSolid = newSolid
-                    Else
-                        ' A Nothing difference stops the whole loop. diffSolid keeps the last
-                        ' non-Nothing remainder, and later elements are not deducted.
-                        Exit For
+                    ' With no overlap here, nothing is deducted, and this element's concrete
+                    ' solids are still tested below.
+                    If interSolid IsNot Nothing Then
+                        '获取差集
+                        Dim newSolid = Intersect.GetDifferenceSolidNotTry(diffSolid, solid)
+                        '交集体积与前一个求的交集体积求和
+                        sumVolume += interSolid.Volume * 304.8 * 304.8 * 304.8
+                        If newSolid IsNot Nothing Then
+                            diffSolid = newSolid
+                        Else
+                            ' A Nothing difference stops the whole loop. diffSolid keeps the last
+                            ' non-Nothing remainder, and later elements are not deducted.
+                            Exit For
+                        End If
                     End If
                 Catch ex As Exception
                     ' The element is recorded, and isError set, only during a full calculation and
