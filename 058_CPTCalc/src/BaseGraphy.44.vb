@@ -153,6 +153,7 @@ Partial Public Class BaseGraphy
 			Try
 				Dim getIsSolid As Solid = Intersect.GetIntersectSolidNotTry(diffSolid, getSolid)
 				If getIsSolid Is Nothing Then
+					If getSolid IsNot Nothing Then getSolid.Dispose()
 					Continue For
 				End If
 				Dim getVolumeSolid As Solid = Intersect.GetDifferenceSolidNotTry(diffSolid, getSolid)
@@ -180,6 +181,7 @@ Partial Public Class BaseGraphy
 			Try
 				Dim getIsSolid As Solid = Intersect.GetIntersectSolidNotTry(diffSolid, getSolid)
 				If getIsSolid Is Nothing Then
+					If getSolid IsNot Nothing Then getSolid.Dispose()
 					Continue For
 				End If
 				Dim getVolumeSolid As Solid = Intersect.GetDifferenceSolidNotTry(diffSolid, getSolid)
@@ -207,6 +209,7 @@ Partial Public Class BaseGraphy
 			Try
 				Dim getIsSolid As Solid = Intersect.GetIntersectSolidNotTry(diffSolid, getSolid)
 				If getIsSolid Is Nothing Then
+					If getSolid IsNot Nothing Then getSolid.Dispose()
 					Continue For
 				End If
 				Dim getVolumeSolid As Solid = Intersect.GetDifferenceSolidNotTry(diffSolid, getSolid)
@@ -231,6 +234,7 @@ Partial Public Class BaseGraphy
 			Try
 				Dim getIsSolid As Solid = Intersect.GetIntersectSolidNotTry(diffSolid, getSolid)
 				If getIsSolid Is Nothing Then
+					If getSolid IsNot Nothing Then getSolid.Dispose()
 					Continue For
 				End If
 				Dim getVolumeSolid As Solid = Intersect.GetDifferenceSolidNotTry(diffSolid, getSolid)
@@ -255,6 +259,7 @@ Partial Public Class BaseGraphy
 			Try
 				Dim getIsSolid As Solid = Intersect.GetIntersectSolidNotTry(diffSolid, getSolid)
 				If getIsSolid Is Nothing Then
+					If getSolid IsNot Nothing Then getSolid.Dispose()
 					Continue For
 				End If
 				Dim getVolumeSolid As Solid = Intersect.GetDifferenceSolidNotTry(diffSolid, getSolid)
