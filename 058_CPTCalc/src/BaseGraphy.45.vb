@@ -170,8 +170,8 @@ Partial Public Class BaseGraphy
                 Next
             Else
                 Dim EL As EdgeArray = curFace.EdgeLoops(0)
-                ' Each pair i<j is visited once. The last edge is never added to listEdge2D.
-                For eli1 As Integer = 0 To EL.Size - 2
+                ' Each pair i<j is visited once. Every edge is added to listEdge2D.
+                For eli1 As Integer = 0 To EL.Size - 1
                     Dim c1 As Curve = EL(eli1).AsCurve()
                     listEdge2D.Add(EL(eli1))
                     For eli2 As Integer = eli1 + 1 To EL.Size - 1
@@ -209,7 +209,7 @@ Partial Public Class BaseGraphy
 
             ' The width shared by the most edge pairs wins. On a tie, the smaller width wins, so a
             ' thin member's two long sides beat its wider end-to-end pairings.
-            Dim maxList As List(Of TrenchInfo) = Nothing
+            Dim maxList As List(Of TrenchInfo) = New List(Of TrenchInfo)
             Dim w As Integer = Integer.MaxValue
             Dim maxCount As Integer = Integer.MinValue
             For Each kvp As KeyValuePair(Of Integer, List(Of TrenchInfo)) In dic
