@@ -210,7 +210,7 @@ Partial Public Class BaseGraphy
         Next
 
         '如果中线的数量不等于构件数量的一半，说明有不平行的地方，那么该孔洞为不规则地块
-        If listMidLine.Count > (colData.Count / 2.0 - 1) Then
+        If listMidLine.Count <> (colData.Count / 2.0 - 1) Then
             listMidLine = New List(Of Curve)
             listDTPoint = New List(Of Curve)
             width = 0
@@ -481,6 +481,7 @@ Partial Public Class BaseGraphy
         '如果中线的数量不等于构件数量，说明有不平行的地方，那么该孔洞为不规则地块
         If listMidLine.Count <> colData.Count Then
             listMidLine = New List(Of Curve)
+            listDTPoint = New List(Of Curve)
             width = 0
         End If
         Return listMidLine
