@@ -203,9 +203,8 @@ Partial Public Class BaseGraphy
             '获取构件的最低标高
             Dim downHeight As Double = elem.BoundingBox(m_doc.GetElement(elem.OwnerViewId)).Min.Z
             Dim solids() As Solid = CalcGeometry3D.GetSolids(elem, False, ViewDetailLevel.Fine)
-            ' If any element yields no solid, the whole method returns Nothing and discards
-            ' results already gathered.
-            If solids Is Nothing OrElse solids.Length = 0 Then Return Nothing
+            ' Elements that yield no solid are skipped.
+            If solids Is Nothing OrElse solids.Length = 0 Then Continue For
             '遍历solid体获取所有高度的水平投影面信息
             For Each tmpSolid As Solid In solids
                 Dim listOtherInfo As New List(Of OtherInfo)
@@ -261,7 +260,7 @@ Partial Public Class BaseGraphy
                             End If
                         Next
                         If isCmp Then
-                            Exit For
+                            Continue For
                         End If
                         upObjList.Add(upObj)
                     Next
