@@ -171,7 +171,7 @@ Partial Public Class BaseGraphy
             ' selects index 0.
             For i As Integer = 0 To CGConditions.Length - 2
                 For j As Integer = i + 1 To CGConditions.Length - 1
-                    If height > CGConditions(i) AndAlso height <= CGConditions(j) Then
+                    If height > CGConditions(i) AndAlso height <= CGConditions(i + 1) Then
                         index = i
                         Exit For
                     ElseIf j = CGConditions.Length - 1 Then
@@ -179,6 +179,7 @@ Partial Public Class BaseGraphy
                         Exit For
                     End If
                 Next
+                If height <= CGConditions(i + 1) Then Exit For
             Next
             CGCondition = CGConditions(index)
             ' CGZJCConditions is read at the same index, so it needs as many entries as
@@ -321,6 +322,7 @@ Partial Public Class BaseGraphy
         Try
             If name.Contains("t") Then
                 Dim intPos1 As Double = Integer.MaxValue, intPos2 As Double = Integer.MaxValue
+                Dim intShift As Integer = 0
                 For i As Integer = 0 To name.Length - 1
                     ' Each t and * is dropped from newName and put back only when a t is later
                     ' followed by a *. A pair ends at that *, and both positions then start over.
@@ -340,11 +342,12 @@ Partial Public Class BaseGraphy
                         Dim subStr As String = name.Substring(intPos1 + 1, intPos2 - intPos1 - 1)
                         If subStr IsNot Nothing AndAlso subStr.Length > 0 Then
                             If IsNumeric(subStr) Then
-                                newName = newName.Insert(intPos1, "t")
-                                newName = newName.Insert(intPos2, "H＝")
+                                newName = newName.Insert(intPos1 + intShift, "t")
+                                newName = newName.Insert(intPos2 + intShift, "H＝")
+                                intShift += 1
                             Else
-                                newName = newName.Insert(intPos1, "t")
-                                newName = newName.Insert(intPos2, "*")
+                                newName = newName.Insert(intPos1 + intShift, "t")
+                                newName = newName.Insert(intPos2 + intShift, "*")
                             End If
                         End If
                         intPos1 = Integer.MaxValue
@@ -405,7 +408,7 @@ Partial Public Class BaseGraphy
                         Next
                         ' The collected digits are assigned even when the scan ran to the end of
                         ' the text.
-                        TQD = itemStr
+                        TQD = If(IsNumeric(itemStr), CInt(itemStr), -1)
                     End If
                 Else
                     TQD = -1
@@ -444,7 +447,7 @@ Partial Public Class BaseGraphy
                                 End If
                             End If
                         Next
-                        KSDJ = itemKSDJStr
+                        KSDJ = If(IsNumeric(itemKSDJStr), CInt(itemKSDJStr), -1)
                     End If
                 Else
                     KSDJ = -1
