@@ -224,7 +224,7 @@ Partial Public Class BaseGraphy
                     Onepodu_400 = RevitLib.RevitVersionClass.GetElemParameter(PubModule.m_doc.GetElement(curEle.GetTypeId), "厚度:")
                     If Onepodu_400 Is Nothing Then Exit For
 
-                    hight = CInt(Onepodu_400.AsDouble() * 304.8)
+                    hight = Onepodu_400.AsDouble()
                 End If
                 Exit For
             End If
@@ -302,7 +302,7 @@ Partial Public Class BaseGraphy
                     Dim Onepodu_400 As Parameter = RevitLib.RevitVersionClass.GetElemParameter(PubModule.m_doc.GetElement(curEle.GetTypeId), "厚度:")
                     If Onepodu_400 Is Nothing Then Exit For
 
-                    hight = CInt(Onepodu_400.AsDouble() * 304.8)
+                    hight = Onepodu_400.AsDouble()
                 End If
                 Exit For
             End If
