@@ -380,7 +380,7 @@ Partial Public Class BaseGraphy
         girder.dtLine(1).GetBegEndPoint(p21, p22)
         centerPoint2.X = (p21.X + p22.X) / 2
         centerPoint2.Y = (p21.Y + p22.Y) / 2
-        girder.lineObj = GraphicsMathLib.LayerObjectClass.ConstructGraphy(p1, p2)
+        girder.lineObj = GraphicsMathLib.LayerObjectClass.ConstructGraphy(centerPoint, centerPoint2)
 
         Return girder
     End Function
