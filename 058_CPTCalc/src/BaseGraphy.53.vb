@@ -187,11 +187,11 @@ Partial Public Class BaseGraphy
                 If iCount = 1 Then
                     If dArea <> 0 Then
                         ' A face with no match is written as "(a*(b))".
-                        sReturn &= "(" & CTDbl(dArea / 1000) & "*(" & CTDbl(dAreaWithHole / 1000) & "))"
+                        sReturn &= "+(" & CTDbl(dArea / 1000) & "*(" & CTDbl(dAreaWithHole / 1000) & "))"
                     End If
                 Else
                     If dArea <> 0 Then
-                        sReturn &= "(" & temp & ")*" & CTDbl(dArea / 1000)
+                        sReturn &= "+(" & temp & ")*" & CTDbl(dArea / 1000)
                     End If
 
                 End If
