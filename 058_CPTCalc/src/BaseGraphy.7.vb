@@ -138,7 +138,7 @@ Partial Public Class BaseGraphy
 
                     Dim newboardHeight As Integer = 0 '板顶标高
                     Dim newboardDowmheight As Integer = 0 '板底标高
-                    GetBoardAbsoluteUDHeight(m_doc, boardNew, newboardHeight, newboardDowmheight)
+                    GetBoardAbsoluteUDHeight(m_doc, boardNewAgin, newboardHeight, newboardDowmheight)
                     Dim newboardType As Double = 0
                     If IsCross(boardHeight, boardDowmheight, newboardHeight, newboardDowmheight, newboardType) Then
                         Dim newColBoardObj As GraphicsBlock = GetBoardBottomAreaObj(boardNewAgin)
@@ -383,7 +383,10 @@ Partial Public Class BaseGraphy
                 ptend = ObjParam.Item(pointtool + 2)
                 brknPlineExtendID = ObjParam.Item(pointtool + 3)
                 If IsPole(m_doc.GetElement(New ElementId(CInt(ObjParam.Item(pointtool + 3))))) OrElse IsLBQHJD(m_doc.GetElement(New ElementId(CInt(ObjParam.Item(pointtool + 3))))) Then
-                    reObjParam.Add(LayerObjectClass.ConstructGraphy(sideAry(i), sideAry(i + 1)))
+                    Dim startangle3 As Double = 0
+                    Dim endangle3 As Double = 0
+                    GetBegEndPtAngle(sideAry(i), sideAry(i + 1), GraphyObj, startangle3, endangle3)
+                    reObjParam.Add(LayerObjectClass.ConstructGraphy(origin, radius, startangle3, endangle3))
 
                     reObjParam.Add(ptbeg)
                     reObjParam.Add(ptend)
