@@ -176,15 +176,15 @@ Partial Public Class BasicClass
                     Dim boolIsStd As Boolean = IsStander(originSol, originVol)
                     If Not boolIsStd Then
                         Dim topPlanarFace As PlanarFace = Nothing
-                        ' minPointNum is never lowered, so every planar face passes this test. The
-                        ' face kept is the last horizontal one met in face order, whether it faces
-                        ' up or down.
+                        ' minPointNum is lowered to each horizontal face kept, so the face kept is
+                        ' the lowest horizontal one, whether it faces up or down.
                         Dim minPointNum As Double = Integer.MaxValue
                         For Each fac As Face In originSol.Faces
                             If TypeOf fac Is PlanarFace AndAlso CType(fac, PlanarFace).Origin.Z < minPointNum Then
                                 Dim curPlanarFace As PlanarFace = CType(fac, PlanarFace)
                                 If (Abs(curPlanarFace.FaceNormal.AngleTo(XYZ.BasisZ)) < 0.00001) OrElse (Abs(curPlanarFace.FaceNormal.AngleTo(XYZ.BasisZ) - Math.PI) < 0.00001) Then
                                     topPlanarFace = curPlanarFace
+                                    minPointNum = curPlanarFace.Origin.Z
                                 End If
                             End If
                         Next
@@ -210,6 +210,7 @@ Partial Public Class BasicClass
                             Dim curPlanarFace As PlanarFace = CType(fac, PlanarFace)
                             If (Abs(curPlanarFace.FaceNormal.AngleTo(XYZ.BasisZ)) < 0.00001) OrElse (Abs(curPlanarFace.FaceNormal.AngleTo(XYZ.BasisZ) - Math.PI) < 0.00001) Then
                                 topPlanarFace = curPlanarFace
+                                minPointNum = curPlanarFace.Origin.Z
                             End If
                         End If
                     Next
