@@ -15,7 +15,7 @@ Partial Public Class BasicClass
     ''' <param name="calcResult">计算数据对象</param>
     Protected Sub CalcTFWY(tfVol As Double, httVol As Double, hsxs As Double, ByRef calcResult As CalcResult)
         calcResult.formula = "（" & CTDbl(tfVol) & "-" & CTDbl(httVol) & "）/ " & CTDbl(hsxs)
-        calcResult.result = tfVol - httVol / hsxs
+        calcResult.result = (tfVol - httVol) / hsxs
     End Sub
 
     ''' <summary>
