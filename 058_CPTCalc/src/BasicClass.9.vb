@@ -192,9 +192,9 @@ Partial Public Class BasicClass
                                 GetAreaGraphyParam(gra3D, curface, bSameParamFace, diffXJBSolidList, interXJBSolidList, moduleAxisInfo, 15, calModuleOverObjCol)
                                 GetAreaGraphyParam(gra3D, curface, bSameParamFace, diffDGSolidList, interDGSolidList, moduleAxisInfo, 16, calModuleOverObjCol)
                                 GetAreaGraphyParam(gra3D, curface, bSameParamFace, diffDC1SolidList, interDC1SolidList, moduleAxisInfo, 17, calModuleOverObjCol)
-                                ' DC2 passes only its difference list and reuses priority 17, so
+                                ' DC2 passes both of its lists and reuses priority 17, so
                                 ' its merged area goes into interDcModule alongside DC1.
-                                GetAreaGraphyParam(gra3D, curface, bSameParamFace, diffDC2SolidList, moduleAxisInfo, 17, calModuleOverObjCol)
+                                GetAreaGraphyParam(gra3D, curface, bSameParamFace, diffDC2SolidList, interDC2SolidList, moduleAxisInfo, 17, calModuleOverObjCol)
                                 GetAreaGraphyParam(gra3D, curface, bSameParamFace, diffZMSolidList, interZMSolidList, moduleAxisInfo, 18, calModuleOverObjCol)
                                 '获取有效的重叠实体信息 
                                 If calModuleOverObjCol Is Nothing OrElse calModuleOverObjCol.Count = 0 Then Continue For

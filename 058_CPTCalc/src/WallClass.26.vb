@@ -471,7 +471,7 @@ Partial Public Class WallClass
                 GetAreaGraphyParam(gh, fa, isSecBd, diffPDataGirder, interPDataGirder, curAxisInfo, 3, colParam)
                 GetAreaGraphyParam(gh, fa, isSecBd, diffPDataBoard, interPDataBoard, curAxisInfo, 4, colParam)
                 GetAreaGraphyParam(gh, fa, isSecBd, diffPDataLB1, interPDataLB1, curAxisInfo, 5, colParam)
-                GetAreaGraphyParam(gh, fa, isSecBd, diffPDataLB2, curAxisInfo, 5, colParam)
+                GetAreaGraphyParam(gh, fa, isSecBd, diffPDataLB2, interPDataLB2, curAxisInfo, 5, colParam)
                 GetAreaGraphyParam(gh, fa, isSecBd, diffPDataQFG, interPDataQFG, curAxisInfo, 6, colParam)
 
 
