@@ -223,6 +223,7 @@ Partial Public Class BasicClass
                 count += 1
             Next
         Next
+        Return count
     End Function
 
     ''' <summary>
