@@ -415,7 +415,7 @@ Partial Public Class BoardClass
                     calcResult.result += holeSideArea
                 End If
 
-                ' The formula text and the subtraction on the next line must list the same 24
+                ' The formula text and the subtraction on the next line must list the same 25
                 ' module terms; a new member type has to be added to both.
                 calcResult.formula += "-" + CTDbl(calcModule.interYZZModule) + "-" + CTDbl(calcModule.interYZLModule) +
                         "-" + CTDbl(calcModule.interYZQModule) + "-" + CTDbl(calcModule.interYZNEQModule) + "-" + CTDbl(calcModule.interYZBModule) + "-" + CTDbl(calcModule.interYZYTBModule) + "-" + CTDbl(calcModule.interYZKTBModule) + "-" + CTDbl(calcModule.interYZLTModule) + "-" + CTDbl(calcModule.interZMModule) + "-" + CTDbl(calcModule.interPoleModule) +
@@ -423,7 +423,7 @@ Partial Public Class BoardClass
                 calcResult.result -= (calcModule.interYZZModule + calcModule.interYZLModule + calcModule.interYZQModule + calcModule.interYZNEQModule + calcModule.interYZBModule + calcModule.interYZYTBModule + calcModule.interYZKTBModule + calcModule.interYZLTModule + calcModule.interZMModule + calcModule.interPoleModule +
                                       calcModule.interTXJCModule + calcModule.interSBJCModule + calcModule.interJCLModule + calcModule.interZDModule +
                                       calcModule.interMTJModule + calcModule.interDLJCModule + calcModule.interHJDModule + calcModule.interTWallModule + calcModule.interGirderModule + calcModule.interJSJModule +
-                                      calcModule.interDGModule + calcModule.interLJYModule + calcModule.interBoardModule + calcModule.interHoleModule)
+                                      calcModule.interDGModule + calcModule.interLJYModule + calcModule.interSlabEdgeModule + calcModule.interBoardModule + calcModule.interHoleModule)
             End If
             ' The slab-edge part is added after either path, using slabSolid and its faces. Side
             ' faces are included again only when the 悬挑板板底 rule is on.
