@@ -349,7 +349,7 @@ Partial Public Class BoardClass
             ' The member volumes are subtracted without xs, so the factor scales only the gross
             ' standard volume and never the deductions.
             calcResult.result -= (subVol.interXGVol + subVol.interSBJCVol + subVol.interTXJCVol + subVol.interJCLVol + subVol.interZDVol +
-                subVol.interDLJCVol + subVol.interMTJVol + subVol.interZMVol + subVol.interPoleVol + subVol.interTWallVol + subVol.interHJDVol +
+                subVol.interDLJCVol + subVol.interMTJVol + subVol.interZMVol + subVol.interPoleVol + subVol.interTWallVol + subVol.interHJDVol + subVol.interBJYVol +
                 subVol.interGirderVol + subVol.interBoardVol + subVol.interJSJVol + subVol.interDGVol + subVol.interHoleVol) / 1000 / 1000 / 1000
 
         End If
