@@ -375,7 +375,7 @@ Partial Public Class BoardClass
             ' threshold.
             calcResult.result -= (interSolid.interZMModule + interSolid.interPoleModule + interSolid.interTXJCModule + interSolid.interSBJCModule +
                 interSolid.interJCLModule + interSolid.interZDModule + interSolid.interMTJModule + interSolid.interDLJCModule + interSolid.interHJDModule +
-                interSolid.interTWallModule + interSolid.interGirderModule + interSolid.interJSJModule + interSolid.interDGModule + interSolid.interLJYModule + interSolid.interBoardModule + interSolid.interHoleModule)
+                interSolid.interTWallModule + interSolid.interGirderModule + interSolid.interJSJModule + interSolid.interDGModule + interSolid.interLJYModule + interSolid.interSlabEdgeModule + interSolid.interBoardModule + interSolid.interHoleModule)
         End If
 
         '复杂形体自检声明
