@@ -300,7 +300,7 @@ Partial Public Class BoardClass
                                 ' The class name picks the total. Classes not listed here add
                                 ' no volume, but their id is still recorded below.
                                 Select Case MemoryProperDataClass.GetComponentClassName(m_doc.GetElement(New ElementId(c.id)), m_doc, Extension_Attachment)
-                                    Case LZ_BeamPlate, Z_Amplification, Z_BeamPlate, Z_DiaphragmPouch
+                                    Case LZ_BeamPlate, Z_Amplification, Z_BeamPlate, Z_DiaphragmPouch, LZ_DiaphragmPouch
                                         GirderVol += c.obj.CalcArea * crossPly
                                     Case Ribbon, LRibbon
                                         TWallVol += c.obj.CalcArea * crossPly
