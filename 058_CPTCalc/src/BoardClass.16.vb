@@ -774,9 +774,12 @@ Partial Public Class BoardClass
                             For Each jsjv As CptLib.OverObjClass In lowJsjColl
                                 If LayerObjectClass.IsFullContain(jsjv.obj, comv.obj) Then
                                     Dim jsjdJc As Double = 0
-                                    ' Here the crossing thickness is used as it is returned,
-                                    ' without the Ply cap that the summing loop applies.
+                                    ' Here the crossing thickness is capped at Ply, as in the
+                                    ' summing loop.
                                     BaseGraphy.IsCross(upHeight, downHeight, comv.upHeight, comv.downHeight, jsjdJc)
+                                    If jsjdJc > Me.Ply Then
+                                        jsjdJc = Me.Ply
+                                    End If
                                     JSJVol = JSJVol - comv.obj.CalcArea * jsjdJc
                                 End If
                             Next
