@@ -86,6 +86,10 @@ Partial Public Class BoardClass
         JSJArea = 0
         DGArea = 0
         SlabEdgeArea = 0
+        yzqarea = 0
+        yzbArea = 0
+        yzneqArea = 0
+        yzzArea = 0
         ' When every input collection is Nothing or empty, the method returns with the cleared
         ' totals and GirderAndTWallObjParam exactly as passed in. objPoleParam is not part of this
         ' test.
