@@ -216,7 +216,7 @@ Partial Public Class BoardClass
             tempZDVol = 0
             tempJCLVol = 0
             tempMTJVol = 0
-            tempTXJCVol = 1
+            tempTXJCVol = 0
             tempDLJCVol = 0
             tempSBJCVol = 0
 
