@@ -778,7 +778,7 @@ Partial Public Class BoardClass
                                     xzXuanZhu.Add(curResult.Copy(), zmLXDgTsJs2(index + 1))
                                 Else
                                     Dim m As Double = zmLXDgTsJs2(index) * 1000
-                                    If zcHeightQD > PubModule.CGCondition AndAlso zcHeightQD <= waistSupportZLow AndAlso methodValue.mode <> "不计算" Then
+                                    If zcHeightQD > PubModule.CGCondition AndAlso zcHeightQD <= waistSupportZLow AndAlso methodValueQD.mode <> "不计算" Then
                                         Me.CalcBoardCGModule(boardSolid, otherSolid, curEle, slabEdgeSolid, boardXS, length, perimeter, areaStr, bottomFaces, bottomArea, sideFaces, sideArea, holeSideFaces, holeSideArea, slabEdgeArea1, slabEdgeFaces1, slabEdgeArea2, slabEdgeFaces2, isCross, isStandard, upDowModeQD, high2, gzHigh, PubModule.CGCondition, m, zcHeightQD, isBigger, methodValueCgQD.mode, methodValueMbQD.mode, CurType, colGirderEndCross, jsjParam, jsjHoles, dgParam, curResult, sCommon)
                                     End If
                                     xzXuanZhu.Add(curResult.Copy(), zmLXDgTsJs2(index + 1))
@@ -1169,7 +1169,7 @@ Partial Public Class BoardClass
                                 curResult.result += holeSideArea
                             End If
                             curResult.formula &= "-砖模" & CTDbl(moduleInfo.interZMModule) & "-柱模" & CTDbl(moduleInfo.interPoleModule) & "-后浇带模" & CTDbl(moduleInfo.interHJDModule) & "-墙模" & CTDbl(moduleInfo.interTWallModule) & "-梁" & CTDbl(moduleInfo.interGirderModule) & "-集水井" & CTDbl(moduleInfo.interJSJModule) & "-电梯井" & CTDbl(moduleInfo.interDGModule) & "-栏板" & CTDbl(moduleInfo.interLJYModule) & "-板边" & CTDbl(moduleInfo.interSlabEdgeModule) & "-板" & CTDbl(moduleInfo.interBoardModule)
-                            curResult.result -= (moduleInfo.interZMModule + moduleInfo.interPoleModule + moduleInfo.interHJDModule + moduleInfo.interTWallModule + moduleInfo.interGirderModule + moduleInfo.interJSJModule + moduleInfo.interDGModule + moduleInfo.interLJYModule + moduleInfo.interBoardModule)
+                            curResult.result -= (moduleInfo.interZMModule + moduleInfo.interPoleModule + moduleInfo.interHJDModule + moduleInfo.interTWallModule + moduleInfo.interGirderModule + moduleInfo.interJSJModule + moduleInfo.interDGModule + moduleInfo.interLJYModule + moduleInfo.interSlabEdgeModule + moduleInfo.interBoardModule)
                         End If
                         Dim checkFaces As New List(Of Face)
                         checkFaces.AddRange(bottomFaces)
@@ -1562,7 +1562,7 @@ Partial Public Class BoardClass
                             ' Equal waistSupportZ and wallUnderPile values on this path mean it
                             ' makes no difference that the shared call passes waistSupportZLow and
                             ' wallUnderPileHigh.
-                            If GetUserDefineRule(CurProClass, CurType, conditionResult1, conditionResult2) = True AndAlso high1 = high2 AndAlso waistSupportZHigh = waistSupportZLow AndAlso wallUnderPileLow = wallUnderPileHigh Then
+                            If GetUserDefineRule(CurProClass, CurType, conditionResult1, conditionResult2) = True AndAlso zcHeight = zcHeightQD AndAlso high1 = high2 AndAlso gzLow = gzHigh AndAlso methodValue.mode = methodValueQD.mode AndAlso waistSupportZHigh = waistSupportZLow AndAlso wallUnderPileLow = wallUnderPileHigh Then
                                 CalcBoardGDMBZC(boardSolid, otherSolid, perimeter, areaStr, length, isStandard, boardXS, isCross, bottomArea, bottomFaces, sideArea, sideFaces, holeSideArea, holeSideFaces, slabEdgeSolid, slabEdgeArea1, slabEdgeFaces1, slabEdgeArea2, slabEdgeFaces2, zcHeight, conditionResult1, colGirderEndCross, jsjParam, jsjHoles, dgParam, high1, gzLow, waistSupportZLow, wallUnderPileHigh, methodValue, curResult, CurType)
 
                                 ' The same curResult object is added to both collections, so the
