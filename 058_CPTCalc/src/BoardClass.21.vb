@@ -302,10 +302,11 @@ Partial Public Class BoardClass
 
             Dim bottomFace As Face = Nothing
             ' maxBottom ends at the highest up-facing planar face. maxGraphy moves to a lower face
-            ' only when that face is the first found or larger than the face held. If no face
-            ' points up, both sentinels stay and dHeightArea is -4294967295.
+            ' only when that face is the first found or larger than the face held. The board
+            ' height itself comes from the solid's bounding box.
             Dim maxBottom As Double = -2147483648 '定义为最小的整数
             Dim maxGraphy As Double = 2147483647 '定义为最大的整数
+            Dim dDownA As Double = 0
 
             For Each boardFace As Face In boardSolid.Faces
                 If TypeOf boardFace Is PlanarFace Then
@@ -330,9 +331,9 @@ Partial Public Class BoardClass
                         End If
                     ElseIf Abs(boardFace.ComputeNormal(New UV(0.5, 0.5)).Z + 1) < PRECISION Then
                         faceArray.Append(boardFace)
-                        ' dReA is overwritten on every append, so it keeps the area of the last
-                        ' face added. 304.8² turns ft² into mm², so 1 ft² becomes 92,903.04 mm².
-                        dReA = boardFace.Area * 304.8 * 304.8 '空心板上下底面面积
+                        ' dDownA sums the down-facing planar faces and dReA takes that sum after the
+                        ' loop. 304.8² turns ft² into mm², so 1 ft² becomes 92,903.04 mm².
+                        dDownA += boardFace.Area * 304.8 * 304.8 '空心板上下底面面积
                     Else
                         'AngleTo使用
                         If Not (boardFace.ComputeNormal(New UV(0.5, 0.5)).AngleTo(XYZ.BasisZ) < Math.PI / 2) OrElse _
@@ -348,7 +349,9 @@ Partial Public Class BoardClass
                 End If
             Next
 
-            dHeightArea = maxBottom - maxGraphy '求取板的高度
+            dReA = dDownA
+            Dim hBox As BoundingBoxXYZ = boardSolid.GetBoundingBox()
+            dHeightArea = (hBox.Max.Z - hBox.Min.Z) * 304.8 '求取板的高度
         End If
 
 
@@ -403,7 +406,7 @@ Partial Public Class BoardClass
                     colQD.Add(CalEle, sTemp)
 
                 Case "G4.5.7.3"
-                    ' The gap between the chosen up-facing faces, in millimetres, shown in metres.
+                    ' The board height from the solid's bounding box, in millimetres, shown in metres.
                     CalEle.formula = "   " & CTDbl(dHeightArea / 1000)
                     CalEle.result = dHeightArea / 1000
                     colYZB.Add(CalEle, sTemp)
