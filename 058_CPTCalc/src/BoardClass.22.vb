@@ -307,7 +307,7 @@ Partial Public Class BoardClass
                     GetItemAddValue(ElevationLib.MemoryProperDataClass.CurType, itemname1, kgbOBx7BanbFa22Hp9.ol99ukmDA(10018), colValue, colValueQD)
                     Dim formula1 As ArrayList = Nothing
                     Dim result1 As ArrayList = Nothing
-                    If GetUserDefineRule(ItemName, itemname1, formula1, result1) AndAlso zcHeight = zcHeightQD AndAlso jljyMethod.mode = jljyMethodQD.mode AndAlso cghmethod.mode = cghmethodQD.mode Then   '要求没有定额量才取定额中量
+                    If GetUserDefineRule(ItemName, itemname1, formula1, result1) AndAlso zcHeight = zcHeightQD AndAlso jljyMethod.mode = jljyMethodQD.mode AndAlso cghmethod.mode = cghmethodQD.mode AndAlso MinHH2 = MaxHH2 Then   '要求没有定额量才取定额中量
                         Dim mt As New Collection
                         If colValue.Count > 0 Then
                             ' colValue is a flat 1-based list of pairs: element ii is a height,
@@ -330,6 +330,7 @@ Partial Public Class BoardClass
                                     height1 = CDbl(colValue(ii) * 1000)
                                     ' A height is only calculated when the floor height is above
                                     ' it and not above MinHH2.
+                                    calcresQD = New CalcResult With {.characteristic = characteristic, .remark = GetRemark(curEle, curValue.cptClass, itemname1)}
                                     If zcHeight > height1 AndAlso zcHeight <= MinHH2 Then
                                         CalcBoardCGModule(solidboard, sb, curEle, Nothing, bongon, len1, area, method, boardAreaFace1, boardArea1, boardAreaFace2, boardArea2, boardAreaFace3, boardArea3, 0, Nothing, 0, Nothing, isMultiDraw, standerboard, True, hh1, hw1, height1, MinHH2, zcHeight, formula1, jljyMethod.mode, cghmethod.mode, itemname1, jlClass, jsjParam, lo, dgParam, calcresQD, characteristic)
                                     End If
@@ -350,6 +351,7 @@ Partial Public Class BoardClass
                                     tmpcolQD.Add(calcres.Copy, colValueQD(ii + 1))
                                 Else
                                     height1 = CDbl(colValueQD(ii) * 1000)
+                                    calcres = New CalcResult With {.characteristic = characteristic, .remark = GetRemark(curEle, curValue.cptClass, itemname1)}
                                     If zcHeight > height1 AndAlso zcHeight <= MaxHH2 Then
                                         CalcBoardCGModule(solidboard, sb, curEle, Nothing, bongon, len1, area, method, boardAreaFace1, boardArea1, boardAreaFace2, boardArea2, boardAreaFace3, boardArea3, 0, Nothing, 0, Nothing, isMultiDraw, standerboard, True, hh2, hw2, height1, MaxHH2, zcHeightQD, result1, jljyMethod.mode, cghmethod.mode, itemname1, jlClass, jsjParam, lo, dgParam, calcres, characteristic)
                                     End If
@@ -372,6 +374,7 @@ Partial Public Class BoardClass
                                     tmpcol.Add(calcresQD.Copy, colValue(ii + 1))
                                 Else
                                     height1 = CDbl(colValue(ii) * 1000)
+                                    calcresQD = New CalcResult With {.characteristic = characteristic, .remark = GetRemark(curEle, curValue.cptClass, itemname1)}
                                     If zcHeight > height1 AndAlso zcHeight <= MinHH2 Then
                                         ' Unlike the shared branch, zcHeight itself is passed
                                         ' where MinHH2 was.
@@ -396,8 +399,9 @@ Partial Public Class BoardClass
                                     tmpcolQD.Add(calcres.Copy, colValueQD(ii + 1))
                                 Else
                                     height2 = CDbl(colValueQD(ii) * 1000)
+                                    calcres = New CalcResult With {.characteristic = characteristic, .remark = GetRemark(curEle, curValue.cptClass, itemname1)}
                                     If zcHeightQD > height2 AndAlso zcHeightQD <= MaxHH2 Then
-                                        CalcBoardCGModule(solidboard, sb, curEle, Nothing, bongon, len1, area, method, boardAreaFace1, boardArea1, boardAreaFace2, boardArea2, boardAreaFace3, boardArea3, 0, Nothing, 0, Nothing, isMultiDraw, standerboard, True, hh2, hw2, height2, zcHeightQD, zcHeightQD, result1, jljyMethod.mode, cghmethod.mode, itemname1, jlClass, jsjParam, lo, dgParam, calcres, characteristic)
+                                        CalcBoardCGModule(solidboard, sb, curEle, Nothing, bongon, len1, area, method, boardAreaFace1, boardArea1, boardAreaFace2, boardArea2, boardAreaFace3, boardArea3, 0, Nothing, 0, Nothing, isMultiDraw, standerboard, True, hh2, hw2, height2, zcHeightQD, zcHeightQD, result1, jljyMethodQD.mode, cghmethodQD.mode, itemname1, jlClass, jsjParam, lo, dgParam, calcres, characteristic)
                                     End If
                                     tmpcolQD.Add(calcres.Copy, colValueQD(ii + 1))
                                     mt1.Add(calcres.Copy, colValueQD(ii))
