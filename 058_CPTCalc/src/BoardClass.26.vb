@@ -232,13 +232,13 @@ line_1:
                     Dim down4 As Double = 0
                     ' A FilledRegion takes the board's own heights, so its height check always
                     ' passes. Any other backfill element counts only when its m_SM1 value is
-                    ' the integer id of this board. A non-numeric value makes CInt throw here.
+                    ' the integer id of this board. A non-numeric value is skipped.
                     If TypeOf elemHjd Is FilledRegion Then
                         up4 = up
                         down4 = down
                     Else
                         Dim value As String = RevitLib.RevitDBOClass.GetProperValue(elemHjd, m_doc, Cpt.NameResource.m_SM1)
-                        If value Is Nothing OrElse value.Length = 0 OrElse Not CInt(value) = board.Id.IntegerValue Then
+                        If value Is Nothing OrElse value.Length = 0 OrElse Not IsNumeric(value) OrElse Not CInt(value) = board.Id.IntegerValue Then
                             Continue For
                         Else
                             MemoryProperDataClass.GetComponentElevation(m_doc, elemHjd, up4, down4)
@@ -368,7 +368,7 @@ line_1:
         ' the backfill, wall, girder, floor and slab edge areas are summed after the minus
         ' sign. The returned Len is not converted.
         boardSideDedArea = "(" & CTDbl(fourthPoleSideDedArea / 1000 / 1000) & ")" + "-(" & CTDbl(fifthHjdSideDedArea / 1000 / 1000) + "+" & CTDbl(sixthTwallSideDedArea / 1000 / 1000) + "+" &
-            CTDbl(firstGirderSideDedArea / 1000 / 1000) + "+" & CTDbl(thirdFloorSideDedArea / 1000 / 1000) + "+" & CTDbl(thirdBoardSideArea / 1000 / 1000)
+            CTDbl(firstGirderSideDedArea / 1000 / 1000) + "+" & CTDbl(thirdFloorSideDedArea / 1000 / 1000) + "+" & CTDbl(thirdBoardSideArea / 1000 / 1000) & ")"
         Return Len '应该计算的
     End Function
 
