@@ -177,7 +177,7 @@ Partial Public Class BoardClass
                     Dim overCol As Collection = New Collection()
 
                     '传入的柱子在模板底下，不用计算与底下柱子重合的面积
-                    For Each curColInGraphy As LevelAreaGraphy In allCol
+                    For Each curColInGraphy As LevelAreaGraphy In If(allCol, New Collection())
                         Dim curColArea As OverObjClass = New OverObjClass()
                         curColArea.obj = curColInGraphy.areaGraphy
                         curColArea.upHeight = curColInGraphy.upheight
@@ -359,7 +359,7 @@ Partial Public Class BoardClass
                     Dim overCol As Collection = New Collection()
 
                     '传入的柱子在模板底下，不用计算与底下柱子重合的面积
-                    For Each curColInGraphy As LevelAreaGraphy In allCol
+                    For Each curColInGraphy As LevelAreaGraphy In If(allCol, New Collection())
                         Dim curColArea As OverObjClass = New OverObjClass()
                         curColArea.obj = curColInGraphy.areaGraphy
                         curColArea.upHeight = curColInGraphy.upheight
