@@ -402,7 +402,7 @@ ByRef calcResult As CalcResult, ByVal countItem As String, ByVal characteristic 
             calcResult.remark += GetAddfloor(zcHeight, CGCondition, ZJCCondition, CGAddFloorMethod.mode, addFilff) & btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(4626)
             calcResult.characteristic = characteristic & btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(11392) & CStr(addFilff) & btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(4646)
         End If
-        If CGSplitMethod.mode = btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(7274) Then
+        If ZJCCondition > 0 AndAlso CGSplitMethod.mode = btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(7274) Then
             ' The whole formula is wrapped so the printed text shows the same factor that
             ' multiplies the result.
             calcResult.formula = btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(8052) & calcResult.formula & btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(11406) & CStr(addFilff)

@@ -384,7 +384,7 @@ Partial Public Class CivilAirDefenseWallClass : Inherits BaseGraphy
             leftArea += calcPoleCGArea(leftPoleInfo, interElem, hasInter, mbGirderCondition, cgCondition, isCGCalc, colGirderAndJCL, colLJY, holeSolid, wallSideFace, leftFormula, col3DCheckId, countItem)
             ' In split mode the single-layer area is scaled by the added-layer count, e.g. 3.2
             ' with addNum 2 gives 6.4, and the formula ends with that count.
-            If cgSplitMethod.mode = "" Then
+            If PubModule.ZJCCondition > 0 AndAlso cgSplitMethod.mode = "" Then
                 leftFormula = "" & leftFormula & "" & addNum
                 leftArea *= addNum
             End If
@@ -393,7 +393,7 @@ Partial Public Class CivilAirDefenseWallClass : Inherits BaseGraphy
         Dim rightArea As Double = 0
         If rightPoleInfo.height > PubModule.CGCondition Then
             rightArea += calcPoleCGArea(rightPoleInfo, interElem, hasInter, mbGirderCondition, cgCondition, isCGCalc, colGirderAndJCL, colLJY, holeSolid, wallSideFace, rightFormula, col3DCheckId, countItem)
-            If cgSplitMethod.mode = "" Then
+            If PubModule.ZJCCondition > 0 AndAlso cgSplitMethod.mode = "" Then
                 rightFormula = "" & rightFormula & "" & addNum
                 rightArea *= addNum
             End If

@@ -207,8 +207,8 @@ Partial Public Class CivilAirDefenseWallClass
             End If
         End If
 
-        ' addNum is zeroed first. When ZJCCondition is not positive, GetAddfloor is skipped, and 0
-        ' is the count the 分段计算 branch multiplies by and the caller receives.
+        ' addNum is zeroed first. When ZJCCondition is not positive, GetAddfloor is skipped, the
+        ' 分段计算 branch doesn't scale, and the caller receives 0.
         addNum = 0
         ' CGCondition and ZJCCondition are taken from the left pole's upHeight only, and the right
         ' pole is tested against the same threshold. CalcRfqGirderCGVol reads CGCondition without
@@ -227,7 +227,7 @@ Partial Public Class CivilAirDefenseWallClass
         '计算左边柱
         If leftPoleInfo.height > CGCondition Then
             tmpLeftVol += calcPoleCGVol(leftPoleInfo, poleInterParam, cgVolMethod, isIntersectBeam, tmpLeftFormula, col3DCheckId, countItem)
-            If cgSplitMethod.mode = "分段计算" Then
+            If ZJCCondition > 0 AndAlso cgSplitMethod.mode = "分段计算" Then
                 ' The volume and its formula are scaled together so the text matches the number,
                 ' e.g. 0.36 m3 with addNum 2 gives 0.72 m3.
                 tmpLeftFormula = "(" & tmpLeftFormula & "×" & addNum
@@ -241,7 +241,7 @@ Partial Public Class CivilAirDefenseWallClass
         '计算右边柱
         If rightPoleInfo.height > CGCondition Then
             tmpRightVol += calcPoleCGVol(rightPoleInfo, poleInterParam, cgVolMethod, isIntersectBeam, tmpRightFormula, col3DCheckId, countItem)
-            If cgSplitMethod.mode = "分段计算" Then
+            If ZJCCondition > 0 AndAlso cgSplitMethod.mode = "分段计算" Then
                 tmpRightFormula = "(" & tmpRightFormula & "×" & addNum
                 tmpRightVol *= addNum
             End If
@@ -510,7 +510,7 @@ Partial Public Class CivilAirDefenseWallClass
             ' Under 分段计算 only the top girder's volume and formula are scaled by addNum. The bottom
             ' girder's over-height volume below is counted once. addNum is passed by value, so
             ' this method cannot change the caller's count.
-            If CGSplitMethod.mode = "分段计算" Then
+            If ZJCCondition > 0 AndAlso CGSplitMethod.mode = "分段计算" Then
                 tmpTopFormula = "(" & tmpTopFormula & "×" & addNum
                 tmpTopVol *= addNum
             End If

@@ -634,10 +634,9 @@ Partial Public Class WallClass
                 End If
             End If
 
-            ' When CGSplitmode is "展开面积", the whole formula and result are multiplied by
-            ' ZjcbTimes. If ZJCCondition was not above zero, ZjcbTimes stayed 0, and the
-            ' result becomes 0.
-            If CGSplitmode = "展开面积" Then
+            ' When CGSplitmode is "展开面积" and ZJCCondition is above zero, the whole formula and
+            ' result are multiplied by ZjcbTimes.
+            If ZJCCondition > 0 AndAlso CGSplitmode = "展开面积" Then
 
                 calcResult.formula = "(" & calcResult.formula & ")×" & ZjcbTimes
                 calcResult.result *= ZjcbTimes
