@@ -363,6 +363,7 @@ Partial Public Class BoardClass
             z.interYZZModule = x.interYZZModule + y.interYZZModule
             z.interYZLModule = x.interYZLModule + y.interYZLModule
             z.interYZQModule = x.interYZQModule + y.interYZQModule
+            z.interYZNEQModule = x.interYZNEQModule + y.interYZNEQModule
             z.interYZBModule = x.interYZBModule + y.interYZBModule
             z.interYZYTBModule = x.interYZYTBModule + y.interYZYTBModule
             z.interYZKTBModule = x.interYZKTBModule + y.interYZKTBModule
