@@ -362,7 +362,7 @@ Partial Public Class BoardClass
 
 
             ' Module values are already in m², the same unit as the starting result.
-            calcResult.result -= (resultModuleInfo.interYZZModule + resultModuleInfo.interYZLModule + resultModuleInfo.interYZQModule + resultModuleInfo.interYZNEQModule + resultModuleInfo.interYZBModule + resultModuleInfo.interYZYTBModule + resultModuleInfo.interYZKTBModule + resultModuleInfo.interYZLTModule + resultModuleInfo.interZMModule + resultModuleInfo.interPoleModule + resultModuleInfo.interHJDModule + resultModuleInfo.interTWallModule + resultModuleInfo.interGirderModule + resultModuleInfo.interJSJModule + resultModuleInfo.interDGModule + resultModuleInfo.interLJYModule + resultModuleInfo.interBoardModule + resultModuleInfo.interHoleModule)
+            calcResult.result -= (resultModuleInfo.interYZZModule + resultModuleInfo.interYZLModule + resultModuleInfo.interYZQModule + resultModuleInfo.interYZNEQModule + resultModuleInfo.interYZBModule + resultModuleInfo.interYZYTBModule + resultModuleInfo.interYZKTBModule + resultModuleInfo.interYZLTModule + resultModuleInfo.interZMModule + resultModuleInfo.interPoleModule + resultModuleInfo.interHJDModule + resultModuleInfo.interTWallModule + resultModuleInfo.interGirderModule + resultModuleInfo.interJSJModule + resultModuleInfo.interDGModule + resultModuleInfo.interLJYModule + resultModuleInfo.interSlabEdgeModule + resultModuleInfo.interBoardModule + resultModuleInfo.interHoleModule)
 
         End If
 
