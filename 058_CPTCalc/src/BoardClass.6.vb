@@ -340,7 +340,7 @@ Partial Public Class BoardClass
                 Dim isGoOn As Boolean = False
                 If zcHeight <= zcHeightCondition AndAlso zcHeight > CGCondition Then
                     ' cgQty stays 0 unless GetAddfloor sets it. With a "切割" split and ZJCCondition
-                    ' not positive, the result at the end is multiplied by 0.
+                    ' not positive, the split at the end is skipped.
                     Dim cgQty As Integer = 0
                     If ZJCCondition > 0 Then
                         calcResult.remark &= GetAddfloor(zcHeight, CGCondition, ZJCCondition, cgAddFloorMethod.mode, cgQty) & vbCrLf
@@ -453,11 +453,11 @@ Partial Public Class BoardClass
                             myCrossSlabBoard.interPoleModule + myCrossSlabBoard.interHJDModule + myCrossSlabBoard.interTWallModule + myCrossSlabBoard.interGirderModule + myCrossSlabBoard.interJSJModule + _
                          myCrossSlabBoard.interDGModule + myCrossSlabBoard.interLJYModule + myCrossSlabBoard.interBoardModule + myCrossSlabBoard.interSlabEdgeModule)
 
-                        calcResult.formula &= "-" & slabAreaStr & "]"
+                        calcResult.formula &= "+" & slabAreaStr & "]"
                     End If
 
                     '''切割
-                    If cgSplitMethod.mode = "切割" Then
+                    If cgSplitMethod.mode = "切割" AndAlso ZJCCondition > 0 Then
                         ' The split runs last, so it multiplies the slab terms as well.
                         calcResult.formula = "[" & calcResult.formula & "]×" & cgQty
                         calcResult.result *= cgQty
@@ -469,8 +469,8 @@ Partial Public Class BoardClass
                 ' element intersects. Its deductions come from face intersections instead of the
                 ' area totals.
                 Call GetJLCGZJCCondition(JLCGConditions, JLZJCConditions, zcHeight, CGCondition, ZJCCondition)
-                ' cgQty stays 0 unless ZJCCondition is positive. In that case a "切割" split at the
-                ' end makes the result 0.
+                ' cgQty stays 0 unless ZJCCondition is positive. When it is not, the "切割" split
+                ' at the end is skipped.
                 Dim cgQty As Integer = 0
                 If ZJCCondition > 0 Then
                     calcResult.remark &= GetAddfloor(zcHeight, CGCondition, ZJCCondition, cgAddFloorMethod.mode, cgQty) & vbCrLf
@@ -570,7 +570,7 @@ Partial Public Class BoardClass
                         z_interExtraSolid.interYZBModule + z_interExtraSolid.interYZYTBModule + z_interExtraSolid.interYZKTBModule + z_interExtraSolid.interYZLTModule + z_interExtraSolid.interZMModule + z_interExtraSolid.interPoleModule _
                         + z_interExtraSolid.interTXJCModule + z_interExtraSolid.interSBJCModule + z_interExtraSolid.interJCLModule + z_interExtraSolid.interZDModule + z_interExtraSolid.interMTJModule + z_interExtraSolid.interDLJCModule + z_interExtraSolid.interHJDModule +
                         z_interExtraSolid.interTWallModule + z_interExtraSolid.interGirderModule + z_interExtraSolid.interJSJModule + z_interExtraSolid.interDGModule +
-                        z_interExtraSolid.interLJYModule + z_interExtraSolid.interBoardModule + z_interExtraSolid.interHoleModule)
+                        z_interExtraSolid.interLJYModule + z_interExtraSolid.interSlabEdgeModule + z_interExtraSolid.interBoardModule + z_interExtraSolid.interHoleModule)
                 Else
                     ' Without a cut, the given bottom faces, plus side faces for "扣除砖墙构造柱马牙槎", are
                     ' intersected with no height limit.
@@ -627,7 +627,7 @@ Partial Public Class BoardClass
                                 z_interExtraSolid.interYZBModule + z_interExtraSolid.interYZYTBModule + z_interExtraSolid.interYZKTBModule + z_interExtraSolid.interYZLTModule + z_interExtraSolid.interZMModule + z_interExtraSolid.interPoleModule _
                                 + z_interExtraSolid.interTXJCModule + z_interExtraSolid.interSBJCModule + z_interExtraSolid.interJCLModule + z_interExtraSolid.interZDModule + z_interExtraSolid.interMTJModule + z_interExtraSolid.interDLJCModule + z_interExtraSolid.interHJDModule +
                                 z_interExtraSolid.interTWallModule + z_interExtraSolid.interGirderModule + z_interExtraSolid.interJSJModule + z_interExtraSolid.interDGModule +
-                                z_interExtraSolid.interLJYModule + z_interExtraSolid.interBoardModule + z_interExtraSolid.interHoleModule)
+                                z_interExtraSolid.interLJYModule + z_interExtraSolid.interSlabEdgeModule + z_interExtraSolid.interBoardModule + z_interExtraSolid.interHoleModule)
                 End If
                 ''如果有Slab
                 If isSlabSide Then
@@ -666,10 +666,10 @@ Partial Public Class BoardClass
                         myCrossSlabBoard.interTWallModule + myCrossSlabBoard.interGirderModule + myCrossSlabBoard.interJSJModule + myCrossSlabBoard.interDGModule +
                         myCrossSlabBoard.interLJYModule + myCrossSlabBoard.interBoardModule + myCrossSlabBoard.interSlabEdgeModule)
 
-                    calcResult.formula &= "-" & slabAreaStr & "]"
+                    calcResult.formula &= "+" & slabAreaStr & "]"
                 End If
                 '''切割
-                If cgSplitMethod.mode = "切割" Then
+                If cgSplitMethod.mode = "切割" AndAlso ZJCCondition > 0 Then
                     ' The split is applied after the slab terms, so the whole result is multiplied
                     ' by cgQty.
                     calcResult.formula = "[" & calcResult.formula & "]×" & cgQty
