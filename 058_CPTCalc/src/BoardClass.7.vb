@@ -437,7 +437,7 @@ Partial Public Class BoardClass
                                            & "-扣人防门框" & CTDbl(interJSJModule / 1000 / 1000) _
                                            & "-扣独立柱" & CTDbl(interDGModule / 1000 / 1000) _
                                            & "-扣连接域" & CTDbl(interLJYModule / 1000 / 1000) _
-                                           & "+进入配筋的墙" & CTDbl(interSlabEdgeModule / 1000 / 1000) _
+                                           & "-进入配筋的墙" & CTDbl(interSlabEdgeModule / 1000 / 1000) _
                                            & sideFormula _
                                            & holeFormula _
                                            & ")"
@@ -456,7 +456,7 @@ Partial Public Class BoardClass
                                            & "-扣人防门框" & CTDbl(interJSJModule / 1000 / 1000) _
                                            & "-扣独立柱" & CTDbl(interDGModule / 1000 / 1000) _
                                            & "-扣连接域" & CTDbl(interLJYModule / 1000 / 1000) _
-                                           & "+进入配筋的墙" & CTDbl(interSlabEdgeModule / 1000 / 1000) _
+                                           & "-进入配筋的墙" & CTDbl(interSlabEdgeModule / 1000 / 1000) _
                                            & holeFormula _
                                            & ")*系数=" & CTDbl(xs) & ZongjiaPobaotr
                     End If
@@ -482,7 +482,7 @@ Partial Public Class BoardClass
                                 & "-扣人防门框" & CTDbl(interJSJModule / 1000 / 1000) _
                                            & "-扣独立柱" & CTDbl(interDGModule / 1000 / 1000) _
                                 & "-扣连接域" & CTDbl(interLJYModule / 1000 / 1000) _
-                                & "+进入配筋的墙" & CTDbl(interSlabEdgeModule / 1000 / 1000) _
+                                & "-进入配筋的墙" & CTDbl(interSlabEdgeModule / 1000 / 1000) _
                                 & sideFormula _
                                 & holeFormula _
                                 & ")"
@@ -501,7 +501,7 @@ Partial Public Class BoardClass
                                   & "-扣人防门框" & CTDbl(interJSJModule / 1000 / 1000) _
                                   & "-扣独立柱" & CTDbl(interDGModule / 1000 / 1000) _
                                   & "-扣连接域" & CTDbl(interLJYModule / 1000 / 1000) _
-                                & "+进入配筋的墙" & CTDbl(interSlabEdgeModule / 1000 / 1000) _
+                                & "-进入配筋的墙" & CTDbl(interSlabEdgeModule / 1000 / 1000) _
                                 & holeFormula _
                                   & ")*系数=" & CTDbl(xs) & ZongjiaPobaotr
 
@@ -619,6 +619,7 @@ Partial Public Class BoardClass
                                   + resultModule.interJSJModule _
                                   + resultModule.interDGModule _
                                   + resultModule.interLJYModule _
+                                  + resultModule.interSlabEdgeModule _
                                   + resultModule.interBoardModule _
                                   + resultModule.interHoleModule)
         End If
@@ -696,12 +697,12 @@ Partial Public Class BoardClass
                                            + resultModule.interLJYModule _
                                            + resultModule.interBoardModule _
                                            + resultModule.interSlabEdgeModule)
-            calcResult.formula &= "-" & resultStr & ")"
+            calcResult.formula &= "+(" & resultStr & ")"
         End If
 
         ' In whole mode the formula is wrapped in parentheses and the result is multiplied by the
         ' number of split floors.
-        If CGSplitmode = "整体" Then
+        If CGSplitmode = "整体" AndAlso ZJCCondition > 0 Then
             calcResult.formula = "(" & calcResult.formula & "*切板层数=" & CStr(addfloor)
             calcResult.result *= addfloor
         End If
