@@ -120,7 +120,7 @@ Partial Public Class BoardClass
                 If arrRule.Contains("填充墙") Then '填充墙
                     interElem.colInterTWall = colTwall
                 End If
-                If arrRule.Contains("柱") Then '梁
+                If arrRule.Contains("梁") Then '梁
                     colLGirder1 = colLGirder
                     hasBeam = True
                 End If
