@@ -323,9 +323,12 @@ Partial Public Class BoardClass
                         calcResult.formula = "屋面面积" & "=屋面体积" & "/板厚=" & CTDbl(tempResult)
                         calcResult.result = tempResult
                     Else
-                        ' SurfaceArea covers every face of the solid. Square feet become square
+                        ' Only the bottom faces are summed. Square feet become square
                         ' metres through 0.3048 squared.
-                        Dim tempSlabArea As Double = CalcGeometry3D.ExtraSolid(curEle).SurfaceArea * 0.3048 * 0.3048
+                        Dim tempSlabArea As Double = 0
+                        For Each bottomFace As Face In listBottomFace
+                            tempSlabArea += bottomFace.Area * 0.3048 * 0.3048
+                        Next
                         calcResult.formula = "底面面积" & "=" & CTDbl(tempSlabArea)
                         calcResult.result = tempSlabArea
                     End If
