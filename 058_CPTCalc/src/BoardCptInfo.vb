@@ -81,7 +81,7 @@ Public Class BoardCptInfo
             Else
                 XS = 1
             End If
-            If XS <> 1 Then
+            If XS <> 1 AndAlso Not Me.TopFace Is Nothing Then
                 ' For a sloped slab, Ply is the vertical gap between the top and bottom faces'
                 ' highest points, not the box height. This needs TopFace.
                 Ply = Math.Abs(Me.TopFace.Face.Box.Max.Z - Me.BottomFace.Face.Box.Max.Z)
