@@ -150,7 +150,7 @@ Public MustInherit Class BoolTool
     ''' 获取多个物体的并集
     ''' </summary>
     Public Function GetUnionSolid(solids() As CptSolid) As CptSolid
-        If (solids Is Nothing) Then Return Nothing
+        If (solids Is Nothing OrElse solids.Length = 0) Then Return Nothing
         Dim solid As CptSolid = solids(0)
         If Not solids Is Nothing AndAlso solids.Length > 0 Then
             ' Index 0 already seeds the result, so the loop starts at 1.
@@ -301,7 +301,7 @@ Public Class CxBoolTool
     End Function
 
     Public Overrides Function IsSameSolid(s1 As CptSolid, s2 As CptSolid) As Boolean
-        CalcGeometry3D.IsSameSolid(s1.Solid, s2.Solid)
+        Return CalcGeometry3D.IsSameSolid(s1.Solid, s2.Solid)
     End Function
     Public Overloads Function GetIntersectSolid1(hostSolid As CxSolid,
                          crossSolid As CxSolid) As CxSolid
