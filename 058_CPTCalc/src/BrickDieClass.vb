@@ -470,10 +470,10 @@ Public Class BrickDieClass
                 Dim interBoxXYZ As BoundingBoxXYZ = Nothing
                 GetElementBoundingBox(m_doc, interElem, V3D, interBoxXYZ)
 
-                ' Elements of a type GetZmFsFace does not handle, or with no side faces, are
-                ' skipped.
+                ' Elements of a type GetZmFsFace does not handle, or with fewer than two faces,
+                ' are skipped.
                 Dim tmpFace As List(Of Face) = GetZmFsFace(interElem)
-                If tmpFace Is Nothing OrElse tmpFace.Count = 0 Then Continue For
+                If tmpFace Is Nothing OrElse tmpFace.Count < 2 Then Continue For
                 ' Only elements whose face at index 1 has a normal Y within 0.01 of the reference
                 ' face's normal Y count as parallel. Both normals are sampled at parameter (0.5,
                 ' 0.5).
