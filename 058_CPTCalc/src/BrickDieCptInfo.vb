@@ -71,10 +71,12 @@ Public Class BrickDieCptInfo
             xeArea = TransformCx2DAnd3D.CxCurveToGraphicsBlock(va)
         End If
         Ply = GetBPValueDbl(elem, "Ply")
-        Me.Length = xeArea.CalcLen
-        ' The plan area is built from the curve with half the block thickness as offset. For
-        ' example, Ply 240 passes 120.
-        Me._areaGraphics = CalcGeometry2D.GetAreaObj(xeArea, Ply / 2)
+        If xeArea IsNot Nothing Then
+            Me.Length = xeArea.CalcLen
+            ' The plan area is built from the curve with half the block thickness as offset. For
+            ' example, Ply 240 passes 120.
+            Me._areaGraphics = CalcGeometry2D.GetAreaObj(xeArea, Ply / 2)
+        End If
         ' Heights come from the solid's bounding box, not from the Height parameter read
         ' above.
         _upHeight = Me.Box.Max.Z
@@ -91,7 +93,7 @@ Public Class BrickDieCptInfo
         wallFaces = New List(Of CptFace)
         ' For a straight mould, only the planar faces whose normal is parallel to the
         ' horizontal perpendicular of the line count as sides.
-        If Me.Curve.IsLine Then
+        If Me.Curve IsNot Nothing AndAlso Me.Curve.IsLine Then
             Dim zmCurve = CType(Me.Curve.Curve, CxLine)
             ' Direction crossed with Z gives the horizontal perpendicular of the mould line.
             Dim curveDir = zmCurve.Direction.CrossProduct(CxXYZ.BasisZ).Normalize()
