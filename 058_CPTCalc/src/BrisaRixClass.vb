@@ -183,20 +183,20 @@ Partial Public Class BrisaRixClass
                                     dadsk1 = gddy(i)(j)
                                     dadsk2 = qtgdzy(i)(j) + hah5(i)(j)
                                 End If
-                                formula = formula & " + " & CTDbl(girderWidth(i)(j) / 1000) &
-                                "×" & "(" & CTDbl(girderRoomBK / 1000) &
+                                formula = formula & " + " & "(" & CTDbl(girderWidth(i)(j) / 1000) &
+                                "+" & CTDbl(girderRoomBK / 1000) &
                                 "-" & CTDbl(girderBoardBK / 1000) & ")" ''因为梁闭环多加最下层
                                 formula = formula & "×" & "(" & CTDbl(L(i)(j) / 1000) &
                                 "-(" & CTDbl(hah5Coll / 1000) & ")" &
                                 "-(" & CTDbl(hah7 / 1000) & ")" &
                                 "-(" & CTDbl(dadsk1 / 1000) & ")" &
-                                "-(" & CTDbl(dadsk2 / 1000 / 1000)
+                                ")-(" & CTDbl(dadsk2 / 1000 / 1000) & ")"
                                 ' Area in m² from millimetre inputs, hence the two divisions
                                 ' by 1000. Example: width 200, height 500, board 100, L 3000
                                 ' and no deductions give (200 + 500 − 100) × 3000 / 1,000,000
                                 ' = 1.8.
                                 result += (girderWidth(i)(j) + girderRoomBK - girderBoardBK) *
-                                          (L(i)(j) - hah5Coll - hah7 - dadsk1) / 1000 / 1000
+                                          (L(i)(j) - hah5Coll - hah7 - dadsk1) / 1000 / 1000 - dadsk2 / 1000 / 1000
                             Next
                         End If
                     ElseIf heightTop IsNot Nothing AndAlso heightTop.Length > 0 AndAlso heightTop(i) IsNot Nothing Then
@@ -228,11 +228,11 @@ Partial Public Class BrisaRixClass
                             "-(" & CTDbl(hah5Coll / 1000) & ")" &
                             "-(" & CTDbl(hah7 / 1000) & ")" &
                             "-(" & CTDbl(dadsk1 / 1000) & ")" &
-                            "-(" & CTDbl(dadsk2 / 1000 / 1000)
+                            ")-(" & CTDbl(dadsk2 / 1000 / 1000) & ")"
                             ' Same as above without the width term. Example: height 3000,
                             ' board 120, L 4000, Lc 400 give 2880 × 3600 / 1,000,000 = 10.368.
                             result += (girderRoomBK - girderBoardBK) *
-                                      (L(i)(j) - hah5Coll - hah7 - dadsk1) / 1000 / 1000
+                                      (L(i)(j) - hah5Coll - hah7 - dadsk1) / 1000 / 1000 - dadsk2 / 1000 / 1000
                         Next
                     End If
                 Else '不加梁面积
@@ -265,11 +265,12 @@ Partial Public Class BrisaRixClass
                             "-(" & CTDbl(hah5Coll / 1000) & ")" &
                             "-(" & CTDbl(hah7 / 1000) & ")" &
                             "-(" & CTDbl(dadsk1 / 1000) & ")" &
-                            "-(" & CTDbl(dadsk2 / 1000 / 1000)
-                            ' Deductions reduce only the length factor. A deduction larger
-                            ' than L makes the term negative.
+                            ")-(" & CTDbl(dadsk2 / 1000 / 1000) & ")"
+                            ' The length deductions reduce only the length factor, and the
+                            ' area dadsk2 is taken off the product. A deduction larger than L
+                            ' makes the term negative.
                             result += (girderRoomBK - girderBoardBK) *
-                                      (L(i)(j) - hah5Coll - hah7 - dadsk1) / 1000 / 1000
+                                      (L(i)(j) - hah5Coll - hah7 - dadsk1) / 1000 / 1000 - dadsk2 / 1000 / 1000
                         Next
                     End If
                 End If
