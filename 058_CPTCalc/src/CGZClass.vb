@@ -248,7 +248,7 @@ Public Class CGZClass
                                 result.formula = PropName.GZCGD & CTDbl(lmk_len / 1000) & "*" & PropName.GZCMJ & "(" & CTDbl(lmk_width / 1000) & ")*" & PropName.GZCHD & "(" & CTDbl(ltzThick / 1000) & ")" & PropName.JechuGJTQD & CTDbl(vclmj2)
                                 result.result = lmk_len / 1000 * lmk_width / 1000 * ltzThick / 1000 - vclmj2
                             Else
-                                result.formula = PropName.GZCMJ & "(" & CTDbl(lmk_area / 1000 / 1000) & ")*" & PropName.GZCHD & "(" & CTDbl(ltzThick / 1000) & ")" & PropName.JechuGZCKTQD & CTDbl(vclmj2)
+                                result.formula = PropName.GZCMJ & "(" & CTDbl(lmk_area / 1000 / 1000) & ")*" & PropName.GZCHD & "(" & CTDbl(ltzThick / 1000) & ")" & PropName.JechuGJTQD & CTDbl(vclmj2)
                                 result.result = lmk_area / 1000 / 1000 * ltzThick / 1000 - vclmj2
                             End If
 
