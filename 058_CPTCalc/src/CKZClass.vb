@@ -281,6 +281,7 @@ Public Class CKZClass
                     End If
                     '体积等于起始计算体积减去扣除体积
                     Dim eleVol_Often As Double = GetIntersectVolume(removeItems_Often, allSubtract, col, colFinal, False) / 1000 / 1000 / 1000
+                    allSubtract = unionSolid
                     Dim eleVol_Uncertain As Double = GetIntersectVolume(removeItems_Uncertain, allSubtract, col, colFinal, False) / 1000 / 1000 / 1000
                     If IsUserDefineRule Then
                         ' With several solids and no in-between solids, the measured volume is
@@ -317,10 +318,10 @@ Public Class CKZClass
                                 result.formula = ""
                                 result.result = 0
                                 If YZL_THick <> 0 AndAlso YZL_Length > 0 Then
-                                    result.formula = cptSysPath.SysPath.KJKD & CTDbl(YZL_THick / 1000) & cptSysPath.SysPath.KJCD & CTDbl(YZL_Length / 1000) & cptSysPath.SysPath.KZD & CTDbl(TDthick / 1000) & cptSysPath.SysPath.AddNum & CTDbl(MzVolume / 1000) & cptSysPath.SysPath.MUL & CTDbl(eleVol_Uncertain)
+                                    result.formula = cptSysPath.SysPath.KJKD & CTDbl(YZL_THick / 1000) & cptSysPath.SysPath.KJCD & CTDbl(YZL_Length / 1000) & cptSysPath.SysPath.KZD & CTDbl(TDthick / 1000) & cptSysPath.SysPath.AddNum & CTDbl(MzVolume / 1000) & cptSysPath.SysPath.Subtract & CTDbl(eleVol_Uncertain)
                                     result.result = YZL_THick / 1000 * YZL_Length / 1000 * (TDthick / 1000 + MzVolume / 1000) - eleVol_Uncertain
                                 Else
-                                    result.formula = cptSysPath.SysPath.WORPAREA & CTDbl(YZL_WorpArea / 1000 / 1000) & cptSysPath.SysPath.KZD & CTDbl(TDthick / 1000) & cptSysPath.SysPath.AddNum & CTDbl(MzVolume / 1000) & cptSysPath.SysPath.MUL & CTDbl(eleVol_Uncertain)
+                                    result.formula = cptSysPath.SysPath.WORPAREA & CTDbl(YZL_WorpArea / 1000 / 1000) & cptSysPath.SysPath.KZD & CTDbl(TDthick / 1000) & cptSysPath.SysPath.AddNum & CTDbl(MzVolume / 1000) & cptSysPath.SysPath.Subtract & CTDbl(eleVol_Uncertain)
                                     result.result = YZL_WorpArea / 1000 / 1000 * (TDthick / 1000 + MzVolume / 1000) - eleVol_Uncertain
                                 End If
                                 resDic_Mz.Add(result.Copy, colMzVolume.Item(num + 1))
@@ -340,10 +341,10 @@ Public Class CKZClass
                                 result_VolZero.formula = ""
                                 result_VolZero.result = 0
                                 If YZL_THick <> 0 AndAlso YZL_Length > 0 Then
-                                    result_VolZero.formula = cptSysPath.SysPath.KJKD & CTDbl(YZL_THick / 1000) & cptSysPath.SysPath.KJCD & CTDbl(YZL_Length / 1000) & cptSysPath.SysPath.KZD & CTDbl(TDthick / 1000) & cptSysPath.SysPath.AddNum & CTDbl(TdVolume / 1000) & cptSysPath.SysPath.MUL & CTDbl(eleVol_Often)
+                                    result_VolZero.formula = cptSysPath.SysPath.KJKD & CTDbl(YZL_THick / 1000) & cptSysPath.SysPath.KJCD & CTDbl(YZL_Length / 1000) & cptSysPath.SysPath.KZD & CTDbl(TDthick / 1000) & cptSysPath.SysPath.AddNum & CTDbl(TdVolume / 1000) & cptSysPath.SysPath.Subtract & CTDbl(eleVol_Often)
                                     result_VolZero.result = YZL_THick / 1000 * YZL_Length / 1000 * (TDthick / 1000 + TdVolume / 1000) - eleVol_Often
                                 Else
-                                    result_VolZero.formula = cptSysPath.SysPath.WORPAREA & CTDbl(YZL_WorpArea / 1000 / 1000) & cptSysPath.SysPath.KZD & CTDbl(TDthick / 1000) & cptSysPath.SysPath.AddNum & CTDbl(TdVolume / 1000) & cptSysPath.SysPath.MUL & CTDbl(eleVol_Often)
+                                    result_VolZero.formula = cptSysPath.SysPath.WORPAREA & CTDbl(YZL_WorpArea / 1000 / 1000) & cptSysPath.SysPath.KZD & CTDbl(TDthick / 1000) & cptSysPath.SysPath.AddNum & CTDbl(TdVolume / 1000) & cptSysPath.SysPath.Subtract & CTDbl(eleVol_Often)
                                     result_VolZero.result = YZL_WorpArea / 1000 / 1000 * (TDthick / 1000 + TdVolume / 1000) - eleVol_Often
                                 End If
                                 resDic_TD.Add(result_VolZero.Copy, colTdVolume.Item(num + 1))
@@ -485,10 +486,10 @@ Public Class CKZClass
           clName = cptClassName.CPT_CGMB_NAME OrElse
          clName = cptClassName.CPT_JSDMB_NAME OrElse
         clName = cptClassName.CPT_CKZ_NAME Then
-                ' Only items with a smaller id than the current element are kept. When two of
+                ' Only recesses with a smaller id than the current element are kept. When two of
                 ' these recesses overlap, only the one with the larger id deducts the other, so
                 ' the overlap is not counted in both.
-                If ele.Id.IntegerValue > curEle.Id.IntegerValue Then Continue For
+                If clName = cptClassName.CPT_CKZ_NAME AndAlso ele.Id.IntegerValue > curEle.Id.IntegerValue Then Continue For
                 colZJ.Add(ele)
             End If
         Next
