@@ -256,7 +256,7 @@ Public Class CableClass : Inherits BaseGraphy
                         If collength.Count > 0 Then
                             For i1 As Integer = 1 To collength.Count Step 2
                                 If colDN100.Contains(collength(i1)) Then
-                                    calcResultPQ = colDN100(collength(i1))
+                                    calcResultPQ = colDN100(collength(i1)).Copy
                                     colItemData1.Add(calcResultPQ.Copy, collength(i1 + 1))
                                 Else
                                     Dim ilen1 As Double = collength(i1)
@@ -280,7 +280,7 @@ Public Class CableClass : Inherits BaseGraphy
                         If colshili.Count > 0 Then
                             For i1 As Integer = 1 To colshili.Count Step 2
                                 If colDN100.Contains(colshili(i1)) Then
-                                    calcResultZDY = colDN100(colshili(i1))
+                                    calcResultZDY = colDN100(colshili(i1)).Copy
                                     colItemData.Add(calcResultZDY.Copy, colshili(i1 + 1))
                                 Else
                                     Dim ilen1 As Double = colshili(i1)
@@ -323,7 +323,7 @@ Public Class CableClass : Inherits BaseGraphy
                         If collength.Count > 0 Then
                             For i1 As Integer = 1 To collength.Count Step 2
                                 If colDN150.Contains(collength(i1)) Then
-                                    calcResultPQ = colDN150(collength(i1))
+                                    calcResultPQ = colDN150(collength(i1)).Copy
                                     colItemData1.Add(calcResultPQ.Copy, collength(i1 + 1))
                                 Else
                                     Dim ilen1 As Double = collength(i1)
@@ -345,7 +345,7 @@ Public Class CableClass : Inherits BaseGraphy
                         If colshili.Count > 0 Then
                             For i1 As Integer = 1 To colshili.Count Step 2
                                 If colDN150.Contains(colshili(i1)) Then
-                                    calcResultZDY = colDN150(colshili(i1))
+                                    calcResultZDY = colDN150(colshili(i1)).Copy
                                     colItemData.Add(calcResultZDY.Copy, colshili(i1 + 1))
                                 Else
                                     Dim ilen1 As Double = colshili(i1)
@@ -392,7 +392,7 @@ Public Class CableClass : Inherits BaseGraphy
                         If collength.Count > 0 Then
                             For i1 As Integer = 1 To collength.Count Step 2
                                 If colDN150.Contains(collength(i1)) Then
-                                    calcResultPQ = colDN150(collength(i1))
+                                    calcResultPQ = colDN150(collength(i1)).Copy
                                     colItemData1.Add(calcResultPQ.Copy, collength(i1 + 1))
                                 Else
                                     Dim ilen1 As Double = collength(i1)
@@ -414,7 +414,7 @@ Public Class CableClass : Inherits BaseGraphy
                         If colshili.Count > 0 Then
                             For i1 As Integer = 1 To colshili.Count Step 2
                                 If colDN150.Contains(colshili(i1)) Then
-                                    calcResultZDY = colDN150(colshili(i1))
+                                    calcResultZDY = colDN150(colshili(i1)).Copy
                                     colItemData.Add(calcResultZDY.Copy, colshili(i1 + 1))
                                 Else
                                     Dim ilen1 As Double = colshili(i1)
@@ -619,7 +619,7 @@ Public Class CableClass : Inherits BaseGraphy
 
                 End If
                 retVal.interTXJCModule += GetNeedSubArea(curFace, listTXJCIdentical, True)
-                retVal.interDlctModule += GetNeedSubArea(curFace, listDGIdentical, True)
+                retVal.interDGModule += GetNeedSubArea(curFace, listDGIdentical, True)
 
             End If
 
@@ -687,7 +687,7 @@ Public Class CableClass : Inherits BaseGraphy
 
             ' An axis parallel to Z skips everything below, leaving all face lists empty and all
             ' areas at zero.
-            If (pt1 - pt2).CrossProduct(XYZ.BasisZ).GetLength >= PRECISION Then
+            If bodySolid IsNot Nothing AndAlso (pt1 - pt2).CrossProduct(XYZ.BasisZ).GetLength >= PRECISION Then
                 For Each bodyFace As Face In bodySolid.Faces
                     If TypeOf bodyFace Is PlanarFace Then
                         ' End faces are planar faces whose normal is parallel or opposite to the

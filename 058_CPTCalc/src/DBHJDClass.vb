@@ -789,7 +789,7 @@ Public Class DBHJDClass
                             ' 0.5/C, only 0.5 and 1 are computed, and C gets a copy of A's result.
                             For i As Integer = 1 To extRetResultWithKey1.Count Step 2
                                 If tempExtRetResultWithKey.Contains(extRetResultWithKey1(i)) Then
-                                    quotaResult = tempExtRetResultWithKey(extRetResultWithKey1(i))
+                                    quotaResult = tempExtRetResultWithKey(extRetResultWithKey1(i)).Copy
                                     ' A copy is stored because quotaResult is passed ByRef and is
                                     ' rewritten by the next calculation.
                                     colAdditionDefineRetResultWithKey.Add(quotaResult.Copy, extRetResultWithKey1(i + 1))
@@ -806,7 +806,7 @@ Public Class DBHJDClass
                         If extRetResultWithKey2.Count > 0 Then
                             For i As Integer = 1 To extRetResultWithKey2.Count Step 2
                                 If tempExtRetResultWithKey.Contains(extRetResultWithKey2(i)) Then
-                                    tempRet = tempExtRetResultWithKey(extRetResultWithKey2(i))
+                                    tempRet = tempExtRetResultWithKey(extRetResultWithKey2(i)).Copy
                                     colBasicDefineRetResultWithKey.Add(tempRet.Copy, extRetResultWithKey2(i + 1))
                                 Else
                                     Dim temparea As Double = extRetResultWithKey2(i)
@@ -825,7 +825,7 @@ Public Class DBHJDClass
                         If extRetResultWithKey1.Count > 0 Then
                             For i As Integer = 1 To extRetResultWithKey1.Count Step 2
                                 If tempAddRetResultWithKey.Contains(extRetResultWithKey1(i)) Then
-                                    quotaResult = tempAddRetResultWithKey(extRetResultWithKey1(i))
+                                    quotaResult = tempAddRetResultWithKey(extRetResultWithKey1(i)).Copy
                                     colAdditionDefineRetResultWithKey.Add(quotaResult.Copy, extRetResultWithKey1(i + 1))
                                 Else
                                     Dim temparea As Double = extRetResultWithKey1(i)
@@ -840,7 +840,7 @@ Public Class DBHJDClass
                         If extRetResultWithKey2.Count > 0 Then
                             For i As Integer = 1 To extRetResultWithKey2.Count Step 2
                                 If tempBasicRetResultWithKey.Contains(extRetResultWithKey2(i)) Then
-                                    tempRet = tempBasicRetResultWithKey(extRetResultWithKey2(i))
+                                    tempRet = tempBasicRetResultWithKey(extRetResultWithKey2(i)).Copy
                                     colBasicDefineRetResultWithKey.Add(tempRet.Copy, extRetResultWithKey2(i + 1))
                                 Else
                                     Dim temparea As Double = extRetResultWithKey2(i)
@@ -927,7 +927,7 @@ Public Class DBHJDClass
                         If extRetResultWithKey1.Count > 0 Then
                             For i As Integer = 1 To extRetResultWithKey1.Count Step 2
                                 If tempExtRetResultWithKey.Contains(extRetResultWithKey1(i)) Then
-                                    quotaResult = tempExtRetResultWithKey(extRetResultWithKey1(i))
+                                    quotaResult = tempExtRetResultWithKey(extRetResultWithKey1(i)).Copy
                                     colAdditionDefineRetResultWithKey.Add(quotaResult.Copy, extRetResultWithKey1(i + 1))
                                 Else
                                     Dim temparea As Double = extRetResultWithKey1(i)
@@ -940,7 +940,7 @@ Public Class DBHJDClass
                         If extRetResultWithKey2.Count > 0 Then
                             For i As Integer = 1 To extRetResultWithKey2.Count Step 2
                                 If tempExtRetResultWithKey.Contains(extRetResultWithKey2(i)) Then
-                                    tempRet = tempExtRetResultWithKey(extRetResultWithKey2(i))
+                                    tempRet = tempExtRetResultWithKey(extRetResultWithKey2(i)).Copy
                                     colBasicDefineRetResultWithKey.Add(tempRet.Copy, extRetResultWithKey2(i + 1))
                                 Else
                                     Dim temparea As Double = extRetResultWithKey2(i)
@@ -957,7 +957,7 @@ Public Class DBHJDClass
                         If extRetResultWithKey1.Count > 0 Then
                             For i As Integer = 1 To extRetResultWithKey1.Count Step 2
                                 If tempAddRetResultWithKey.Contains(extRetResultWithKey1(i)) Then
-                                    quotaResult = tempAddRetResultWithKey(extRetResultWithKey1(i))
+                                    quotaResult = tempAddRetResultWithKey(extRetResultWithKey1(i)).Copy
                                     colAdditionDefineRetResultWithKey.Add(quotaResult.Copy, extRetResultWithKey1(i + 1))
                                 Else
                                     Dim temparea As Double = extRetResultWithKey1(i)
@@ -972,7 +972,7 @@ Public Class DBHJDClass
                         If extRetResultWithKey2.Count > 0 Then
                             For i As Integer = 1 To extRetResultWithKey2.Count Step 2
                                 If tempBasicRetResultWithKey.Contains(extRetResultWithKey2(i)) Then
-                                    tempRet = tempBasicRetResultWithKey(extRetResultWithKey2(i))
+                                    tempRet = tempBasicRetResultWithKey(extRetResultWithKey2(i)).Copy
                                     colBasicDefineRetResultWithKey.Add(tempRet.Copy, extRetResultWithKey2(i + 1))
                                 Else
                                     Dim temparea As Double = extRetResultWithKey2(i)

@@ -293,7 +293,7 @@ Partial Public Class DecorateClass : Inherits BaoWenDecorateBase
                                 Do While n <= m
                                     If colTemp.Contains(CStr(listDe(n))) Then
 
-                                        colResult_qd = colTemp(listDe(n))
+                                        colResult_qd = colTemp(listDe(n)).Copy()
                                         midResultQd.Add(colResult_qd.Copy(), CStr(listDe(n + 1)))
                                     Else
 
@@ -314,7 +314,7 @@ Partial Public Class DecorateClass : Inherits BaoWenDecorateBase
                                 Dim n As Integer = 1
                                 Do While n <= m
                                     If colTemp.Contains(CStr(listQd(n))) Then
-                                        colResult = colTemp(listQd(n))
+                                        colResult = colTemp(listQd(n)).Copy()
                                         midResultDe.Add(colResult.Copy(), CStr(listQd(n + 1)))
                                     Else
                                         Dim dblResult As Double = CDbl(listQd(n))
@@ -342,7 +342,7 @@ Partial Public Class DecorateClass : Inherits BaoWenDecorateBase
                                 Dim n As Integer = 1
                                 Do While n <= m
                                     If colTempDe.Contains(CStr(listDe(n))) Then
-                                        colResult_qd = colTempDe(listDe(n))
+                                        colResult_qd = colTempDe(listDe(n)).Copy()
                                         midResultQd.Add(colResult_qd.Copy(), CStr(listDe(n + 1)))
                                     Else
                                         Dim dblResult As Double = CDbl(listDe(n))
@@ -361,7 +361,7 @@ Partial Public Class DecorateClass : Inherits BaoWenDecorateBase
                                 Dim n As Integer = 1
                                 Do While n <= m
                                     If colTempQd.Contains(CStr(listQd(n))) Then
-                                        colResult = colTempQd(listQd(n))
+                                        colResult = colTempQd(listQd(n)).Copy()
                                         midResultDe.Add(colResult.Copy(), CStr(listQd(n + 1)))
                                     Else
                                         Dim dblResult As Double = CDbl(listQd(n))

@@ -745,7 +745,7 @@ Partial Public Class GriderClass
                                             ' zdyResultList. On the qd side result is the working
                                             ' object, and its copies go to gbWidthResult, which
                                             ' ends up in qdyResultList.
-                                            resultQD = ColResultList(iniModeItemValue(ij))
+                                            resultQD = ColResultList(iniModeItemValue(ij)).Copy
                                             gzWidthResult.Add(resultQD.Copy, CType(iniModeItemValue(ij + 1), String))
                                         Else
 
@@ -774,7 +774,7 @@ Partial Public Class GriderClass
                                 If qdModeItemValue.Count > 0 Then
                                     For ij As Integer = 1 To qdModeItemValue.Count Step 2
                                         If ColResultList.Contains(CType(qdModeItemValue(ij), String)) Then
-                                            result = ColResultList(qdModeItemValue(ij))
+                                            result = ColResultList(qdModeItemValue(ij)).Copy
                                             gbWidthResult.Add(result.Copy, CType(qdModeItemValue(ij + 1), String))
                                         Else
 
@@ -802,7 +802,7 @@ Partial Public Class GriderClass
                                 If iniModeItemValue.Count > 0 Then
                                     For ij As Integer = 1 To iniModeItemValue.Count Step 2
                                         If ColResultList.Contains(CType(iniModeItemValue(ij), String)) Then
-                                            resultQD = ColResultList(iniModeItemValue(ij))
+                                            resultQD = ColResultList(iniModeItemValue(ij)).Copy
                                             gzWidthResult.Add(resultQD.Copy, CType(iniModeItemValue(ij + 1), String))
                                         Else
 
@@ -828,7 +828,7 @@ Partial Public Class GriderClass
                                 If qdModeItemValue.Count > 0 Then
                                     For ij As Integer = 1 To qdModeItemValue.Count Step 2
                                         If ColResultList2.Contains(CType(qdModeItemValue(ij), String)) Then
-                                            result = ColResultList2(qdModeItemValue(ij))
+                                            result = ColResultList2(qdModeItemValue(ij)).Copy
                                             gbWidthResult.Add(result.Copy, CType(qdModeItemValue(ij + 1), String))
                                         Else
                                             Dim highValue As Double = qdModeItemValue(ij) * 1000
@@ -872,7 +872,7 @@ Partial Public Class GriderClass
                                 If iniModeItemValue.Count > 0 Then
                                     For ij As Integer = 1 To iniModeItemValue.Count Step 2
                                         If ColResultList.Contains(CType(iniModeItemValue(ij), String)) Then
-                                            resultQD = ColResultList(iniModeItemValue(ij))
+                                            resultQD = ColResultList(iniModeItemValue(ij)).Copy
                                             gzWidthResult.Add(resultQD.Copy, CType(iniModeItemValue(ij + 1), String))
                                         Else
 
@@ -899,7 +899,7 @@ Partial Public Class GriderClass
                                 If qdModeItemValue.Count > 0 Then
                                     For ij As Integer = 1 To qdModeItemValue.Count Step 2
                                         If ColResultList.Contains(CType(qdModeItemValue(ij), String)) Then
-                                            result = ColResultList(qdModeItemValue(ij))
+                                            result = ColResultList(qdModeItemValue(ij)).Copy
                                             gbWidthResult.Add(result.Copy, CType(qdModeItemValue(ij + 1), String))
                                         Else
                                             Dim highValue As Double = qdModeItemValue(ij) * 1000
@@ -923,7 +923,7 @@ Partial Public Class GriderClass
                                 If iniModeItemValue.Count > 0 Then
                                     For ij As Integer = 1 To iniModeItemValue.Count Step 2
                                         If ColResultList.Contains(CType(iniModeItemValue(ij), String)) Then
-                                            resultQD = ColResultList(iniModeItemValue(ij))
+                                            resultQD = ColResultList(iniModeItemValue(ij)).Copy
                                             gzWidthResult.Add(resultQD.Copy, CType(iniModeItemValue(ij + 1), String))
                                         Else
 
@@ -944,7 +944,7 @@ Partial Public Class GriderClass
                                 If qdModeItemValue.Count > 0 Then
                                     For ij As Integer = 1 To qdModeItemValue.Count Step 2
                                         If ColResultList2.Contains(CType(qdModeItemValue(ij), String)) Then
-                                            result = ColResultList2(qdModeItemValue(ij))
+                                            result = ColResultList2(qdModeItemValue(ij)).Copy
                                             gbWidthResult.Add(result.Copy, CType(qdModeItemValue(ij + 1), String))
                                         Else
                                             Dim highValue As Double = qdModeItemValue(ij) * 1000

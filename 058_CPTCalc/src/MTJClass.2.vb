@@ -743,7 +743,7 @@ Partial Public Class MTJClass
                             ' change entries already added.
                             For I = 1 To FirstAddResults2.Count Step 2
                                 If col1.Contains(CStr(FirstAddResults2(I))) Then
-                                    tmpCalRes2 = col1(FirstAddResults2(I))
+                                    tmpCalRes2 = col1(FirstAddResults2(I)).Copy
                                     col2.Add(tmpCalRes2.Copy, CStr(FirstAddResults2(I + 1)))
                                 Else
                                     Dim nAddValue As Double = FirstAddResults2(I)
@@ -761,7 +761,7 @@ Partial Public Class MTJClass
                             ' list.
                             For I = 1 To FirstAddResults.Count Step 2
                                 If col_1.Contains(CStr(FirstAddResults(I))) Then
-                                    tmpCalRes = col_1(FirstAddResults(I))
+                                    tmpCalRes = col_1(FirstAddResults(I)).Copy
                                     col.Add(tmpCalRes.Copy, CStr(FirstAddResults(I + 1)))
                                 Else
                                     Dim nAddValue As Double = FirstAddResults(I)
@@ -815,7 +815,7 @@ Partial Public Class MTJClass
                             ' stfVolume and stfHj from the first rule list.
                             For I = 1 To FirstAddResults2.Count Step 2
                                 If col1.Contains(CStr(FirstAddResults2(I))) Then
-                                    tmpCalRes2 = col1(FirstAddResults2(I))
+                                    tmpCalRes2 = col1(FirstAddResults2(I)).Copy
                                     col2.Add(tmpCalRes2.Copy, CStr(FirstAddResults2(I + 1)))
                                 Else
                                     Dim nAddValue As Double = FirstAddResults2(I)
@@ -832,7 +832,7 @@ Partial Public Class MTJClass
                             ' the second rule list.
                             For I = 1 To FirstAddResults.Count Step 2
                                 If col_1.Contains(CStr(FirstAddResults(I))) Then
-                                    tmpCalRes = col_1(FirstAddResults(I))
+                                    tmpCalRes = col_1(FirstAddResults(I)).Copy
                                     col.Add(tmpCalRes.Copy, CStr(FirstAddResults(I + 1)))
                                 Else
                                     Dim nAddValue As Double = FirstAddResults(I)

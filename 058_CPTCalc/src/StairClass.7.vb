@@ -860,7 +860,7 @@ Partial Public Class StairClass
                                 ' cbVolResult2, which is stored in areaResult1.
                                 For i As Integer = 1 To allCBLXVolItemsCollection.Count Step 2
                                     If calcedResults.Contains(allCBLXVolItemsCollection(i)) Then
-                                        itemRemark2 = calcedResults(allCBLXVolItemsCollection(i))
+                                        itemRemark2 = calcedResults(allCBLXVolItemsCollection(i)).Copy()
                                         cbVolResult2.Add(itemRemark2.Copy(), allCBLXVolItemsCollection(i + 1))
                                     Else
                                         Dim fsValue As Double = allCBLXVolItemsCollection(i)
@@ -875,7 +875,7 @@ Partial Public Class StairClass
                             If allCBLXVolItemsCollection2.Count > 0 Then
                                 For i As Integer = 1 To allCBLXVolItemsCollection2.Count Step 2
                                     If calcedResults.Contains(allCBLXVolItemsCollection2(i)) Then
-                                        itemRemark1 = calcedResults(allCBLXVolItemsCollection2(i))
+                                        itemRemark1 = calcedResults(allCBLXVolItemsCollection2(i)).Copy()
                                         cbVolResult.Add(itemRemark1.Copy(), allCBLXVolItemsCollection2(i + 1))
                                     Else
                                         Dim fsValue As Double = allCBLXVolItemsCollection2(i)
@@ -892,7 +892,7 @@ Partial Public Class StairClass
                             If allCBLXVolItemsCollection.Count > 0 Then
                                 For i As Integer = 1 To allCBLXVolItemsCollection.Count Step 2
                                     If calcedResults.Contains(allCBLXVolItemsCollection(i)) Then
-                                        itemRemark2 = calcedResults(allCBLXVolItemsCollection(i))
+                                        itemRemark2 = calcedResults(allCBLXVolItemsCollection(i)).Copy()
                                         cbVolResult2.Add(itemRemark2.Copy(), allCBLXVolItemsCollection(i + 1))
                                     Else
                                         Dim fsValue As Double = allCBLXVolItemsCollection(i)
@@ -906,7 +906,7 @@ Partial Public Class StairClass
                             If allCBLXVolItemsCollection2.Count > 0 Then
                                 For i As Integer = 1 To allCBLXVolItemsCollection2.Count Step 2
                                     If calcedResults2.Contains(allCBLXVolItemsCollection2(i)) Then
-                                        itemRemark1 = calcedResults2(allCBLXVolItemsCollection2(i))
+                                        itemRemark1 = calcedResults2(allCBLXVolItemsCollection2(i)).Copy()
                                         cbVolResult.Add(itemRemark1.Copy(), allCBLXVolItemsCollection2(i + 1))
                                     Else
                                         Dim fsValue As Double = allCBLXVolItemsCollection2(i)

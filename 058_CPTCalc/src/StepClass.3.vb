@@ -422,7 +422,7 @@ Partial Public Class StepClass
                                 For i = 1 To QDStr.Count Step 2
 
                                     If qdAddRes.Contains(QDStr(i)) Then
-                                        res2 = qdAddRes(QDStr(i))
+                                        res2 = qdAddRes(QDStr(i)).Copy()
 
                                         ' The output collection is keyed by the pair's second
                                         ' element, so those keys must be unique within each
@@ -445,7 +445,7 @@ Partial Public Class StepClass
                             If qdeStr.Count > 0 Then
                                 For i = 1 To qdeStr.Count Step 2
                                     If qdAddRes.Contains(qdeStr(i)) Then
-                                        res1 = qdAddRes(qdeStr(i))
+                                        res1 = qdAddRes(qdeStr(i)).Copy()
 
                                         colValueOpen.Add(res1.Copy(), qdeStr(i + 1))
 
@@ -470,7 +470,7 @@ Partial Public Class StepClass
 
                                 For i = 1 To QDStr.Count Step 2
                                     If qdAddRes.Contains(QDStr(i)) Then
-                                        res2 = qdAddRes(QDStr(i))
+                                        res2 = qdAddRes(QDStr(i)).Copy()
                                         colDefaultOpen.Add(res2.Copy(), QDStr(i + 1))
                                     Else
                                         Dim height = CDbl(QDStr(i))
@@ -491,7 +491,7 @@ Partial Public Class StepClass
 
                                 For i = 1 To qdeStr.Count Step 2
                                     If colValueRes.Contains(qdeStr(i)) Then
-                                        res1 = colValueRes(qdeStr(i))
+                                        res1 = colValueRes(qdeStr(i)).Copy()
                                         colValueOpen.Add(res1.Copy(), qdeStr(i + 1))
                                     Else
                                         Dim height = CDbl(qdeStr(i))
@@ -1156,7 +1156,7 @@ Partial Public Class StepClass
                             For i = 1 To qdaddStr.Count Step 2
 
                                 If qdAddRes.Contains(qdaddStr(i)) Then
-                                    res2 = qdAddRes(qdaddStr(i))
+                                    res2 = qdAddRes(qdaddStr(i)).Copy()
                                     colDefaultOpen.Add(res2.Copy(), qdaddStr(i + 1))
                                 Else
                                     Dim height = CDbl(qdaddStr(i))
@@ -1192,7 +1192,7 @@ Partial Public Class StepClass
                             For i = 1 To qdeaddStr.Count Step 2
 
                                 If qdAddRes.Contains(qdeaddStr(i)) Then
-                                    res1 = qdAddRes(qdeaddStr(i))
+                                    res1 = qdAddRes(qdeaddStr(i)).Copy()
                                     colValueOpen.Add(res1.Copy(), qdeaddStr(i + 1))
                                 Else
                                     Dim height = CDbl(qdeaddStr(i))
@@ -1328,7 +1328,7 @@ Partial Public Class StepClass
                             For i = 1 To qdAddStr.Count Step 2
 
                                 If qdAddRes.Contains(qdAddStr(i)) Then
-                                    res2 = qdAddRes(qdAddStr(i))
+                                    res2 = qdAddRes(qdAddStr(i)).Copy()
                                     colDefaultOpen.Add(res2.Copy(), qdAddStr(i + 1))
                                 Else
                                     Dim nPerArea = CDbl(qdAddStr(i))
@@ -1364,7 +1364,7 @@ Partial Public Class StepClass
                             For i = 1 To qdeAddStr.Count Step 2
 
                                 If qdAddRes.Contains(qdeAddStr(i)) Then
-                                    res1 = qdAddRes(qdeAddStr(i))
+                                    res1 = qdAddRes(qdeAddStr(i)).Copy()
                                     colValueOpen.Add(res1.Copy(), qdeAddStr(i + 1))
                                 Else
                                     Dim nPerArea = CDbl(qdeAddStr(i))
@@ -1500,7 +1500,7 @@ Partial Public Class StepClass
                             For i = 1 To qdaddStr.Count Step 2
 
                                 If qdAddRes.Contains(qdaddStr(i)) Then
-                                    res2 = qdAddRes(qdaddStr(i))
+                                    res2 = qdAddRes(qdaddStr(i)).Copy()
                                     colDefaultOpen.Add(res2.Copy(), qdaddStr(i + 1))
                                 Else
                                     Dim height = CDbl(qdaddStr(i))
@@ -1536,7 +1536,7 @@ Partial Public Class StepClass
                             For i = 1 To qdeaddStr.Count Step 2
 
                                 If qdAddRes.Contains(qdeaddStr(i)) Then
-                                    res1 = qdAddRes(qdeaddStr(i))
+                                    res1 = qdAddRes(qdeaddStr(i)).Copy()
                                     colValueOpen.Add(res1.Copy(), qdeaddStr(i + 1))
                                 Else
                                     Dim height = CDbl(qdeaddStr(i))

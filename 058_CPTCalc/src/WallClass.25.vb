@@ -1029,7 +1029,7 @@ Partial Public Class WallClass
                                 If jiaojiaoUpVal.Count > 0 Then
                                     For i As Integer = 1 To jiaojiaoUpVal.Count Step 2
                                         If colTotal.Contains(CStr(jiaojiaoUpVal(i))) Then
-                                            planZXTBSideResult = colTotal(jiaojiaoUpVal(i))
+                                            planZXTBSideResult = colTotal(jiaojiaoUpVal(i)).Copy
                                             colPlanDownwall.Add(planZXTBSideResult.Copy, CStr(jiaojiaoUpVal(i + 1)))
                                         Else
                                             ' The height is converted from metres to millimetres
@@ -1057,7 +1057,7 @@ Partial Public Class WallClass
                                 If jiaojiaoDownVal.Count > 0 Then
                                     For i As Integer = 1 To jiaojiaoDownVal.Count Step 2
                                         If colTotal.Contains(CStr(jiaojiaoDownVal(i))) Then
-                                            planZCSideResult = colTotal(jiaojiaoDownVal(i))
+                                            planZCSideResult = colTotal(jiaojiaoDownVal(i)).Copy
                                             colPlanUpwall.Add(planZCSideResult.Copy, CStr(jiaojiaoDownVal(i + 1)))
                                         Else
                                             Dim gc1 As Double = CDbl(jiaojiaoDownVal(i) * 1000)
@@ -1089,7 +1089,7 @@ Partial Public Class WallClass
                                 If jiaojiaoUpVal.Count > 0 Then
                                     For i As Integer = 1 To jiaojiaoUpVal.Count Step 2
                                         If colTotalCg.Contains(CStr(jiaojiaoUpVal(i))) Then
-                                            planZXTBSideResult = colTotalCg(jiaojiaoUpVal(i))
+                                            planZXTBSideResult = colTotalCg(jiaojiaoUpVal(i)).Copy
                                             colPlanDownwall.Add(planZXTBSideResult.Copy, CStr(jiaojiaoUpVal(i + 1)))
                                         Else
                                             Dim gc1 As Double = CDbl(jiaojiaoUpVal(i) * 1000)
@@ -1106,7 +1106,7 @@ Partial Public Class WallClass
                                 If jiaojiaoDownVal.Count > 0 Then
                                     For i As Integer = 1 To jiaojiaoDownVal.Count Step 2
                                         If colTotalCgXt.Contains(CStr(jiaojiaoDownVal(i))) Then
-                                            planZCSideResult = colTotalCgXt(jiaojiaoDownVal(i))
+                                            planZCSideResult = colTotalCgXt(jiaojiaoDownVal(i)).Copy
                                             colPlanUpwall.Add(planZCSideResult.Copy, CStr(jiaojiaoDownVal(i + 1)))
                                         Else
                                             Dim gc1 As Double = CDbl(jiaojiaoDownVal(i) * 1000)
@@ -1153,7 +1153,7 @@ Partial Public Class WallClass
                                 If jiaojiaoUpVal.Count > 0 Then
                                     For i As Integer = 1 To jiaojiaoUpVal.Count Step 2
                                         If colTotal.Contains(CStr(jiaojiaoUpVal(i))) Then
-                                            planZXTBSideResult = colTotal(jiaojiaoUpVal(i))
+                                            planZXTBSideResult = colTotal(jiaojiaoUpVal(i)).Copy
                                             colPlanDownwall.Add(planZXTBSideResult.Copy, CStr(jiaojiaoUpVal(i + 1)))
                                         Else
                                             Dim gc1 As Double = CDbl(jiaojiaoUpVal(i) * 1000)
@@ -1171,7 +1171,7 @@ Partial Public Class WallClass
                                 If jiaojiaoDownVal.Count > 0 Then
                                     For i As Integer = 1 To jiaojiaoDownVal.Count Step 2
                                         If colTotal.Contains(CStr(jiaojiaoDownVal(i))) Then
-                                            planZCSideResult = colTotal(jiaojiaoDownVal(i))
+                                            planZCSideResult = colTotal(jiaojiaoDownVal(i)).Copy
                                             colPlanUpwall.Add(planZCSideResult.Copy, CStr(jiaojiaoDownVal(i + 1)))
                                         Else
                                             Dim gc1 As Double = CDbl(jiaojiaoDownVal(i) * 1000)
@@ -1192,7 +1192,7 @@ Partial Public Class WallClass
                                 If jiaojiaoUpVal.Count > 0 Then
                                     For i As Integer = 1 To jiaojiaoUpVal.Count Step 2
                                         If colTotalCg.Contains(CStr(jiaojiaoUpVal(i))) Then
-                                            planZXTBSideResult = colTotalCg(jiaojiaoUpVal(i))
+                                            planZXTBSideResult = colTotalCg(jiaojiaoUpVal(i)).Copy
                                             colPlanDownwall.Add(planZXTBSideResult.Copy, CStr(jiaojiaoUpVal(i + 1)))
                                         Else
                                             Dim gc1 As Double = CDbl(jiaojiaoUpVal(i) * 1000)
@@ -1209,7 +1209,7 @@ Partial Public Class WallClass
                                 If jiaojiaoDownVal.Count > 0 Then
                                     For i As Integer = 1 To jiaojiaoDownVal.Count Step 2
                                         If colTotalCgXt.Contains(CStr(jiaojiaoDownVal(i))) Then
-                                            planZCSideResult = colTotalCgXt(jiaojiaoDownVal(i))
+                                            planZCSideResult = colTotalCgXt(jiaojiaoDownVal(i)).Copy
                                             colPlanUpwall.Add(planZCSideResult.Copy, CStr(jiaojiaoDownVal(i + 1)))
                                         Else
                                             Dim gc1 As Double = CDbl(jiaojiaoDownVal(i) * 1000)
