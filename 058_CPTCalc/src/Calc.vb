@@ -294,7 +294,7 @@ Public Class Calc
                 End If
             Next
         End If
-        extendGraphy = LayerObjectClass.ConstructAreaGraphy(tempArray, Nothing)
+        extendGraphy = LayerObjectClass.ConstructAreaGraphy(tempArray, cadArc)
         Return extendGraphy
     End Function
 
