@@ -54,7 +54,7 @@ Partial Public Class CalcClass
         Dim maxId As Integer = 0
         If g_db.QueryInterfacePara(strSql, dataSet) Then
             If dataSet Is Nothing OrElse dataSet.Tables(0).Rows.Count = 0 Then
-                dataSet.Dispose()
+                If dataSet IsNot Nothing Then dataSet.Dispose()
                 dataSet = Nothing
             Else
                 For Each row As DataRow In dataSet.Tables(0).Rows
@@ -107,7 +107,7 @@ Partial Public Class CalcClass
         g_db.SqlParameters.Clear()
         If g_db.QueryInterfacePara(strSql, dataSet) Then
             If dataSet Is Nothing OrElse dataSet.Tables(0).Rows.Count = 0 Then
-                dataSet.Dispose()
+                If dataSet IsNot Nothing Then dataSet.Dispose()
                 dataSet = Nothing
             Else
                 For Each row As DataRow In dataSet.Tables(0).Rows
@@ -148,7 +148,7 @@ Partial Public Class CalcClass
                     If calcCount.addStr = "" AndAlso Not coll.Contains(calcCount.countItem + calcCount.addStr) Then
                         maxId += 1
                         calcCount.id = maxId
-                        coll.Add(calcCount)
+                        coll.Add(calcCount, calcCount.countItem + calcCount.addStr)
                     End If
                 Next
             End If
@@ -180,7 +180,7 @@ Partial Public Class CalcClass
         g_db.SqlParameters.Clear()
         If g_db.QueryInterfacePara(strSql, dataSet) Then
             If dataSet Is Nothing OrElse dataSet.Tables(0).Rows.Count = 0 Then
-                dataSet.Dispose()
+                If dataSet IsNot Nothing Then dataSet.Dispose()
                 dataSet = Nothing
                 Exit Sub
             Else
@@ -233,7 +233,7 @@ Partial Public Class CalcClass
         g_db.SqlParameters.Clear()
         If g_db.QueryInterfacePara(strSql, dataSet) Then
             If dataSet Is Nothing OrElse dataSet.Tables(0).Rows.Count = 0 Then
-                dataSet.Dispose()
+                If dataSet IsNot Nothing Then dataSet.Dispose()
                 dataSet = Nothing
                 Exit Sub
             Else
