@@ -25,7 +25,7 @@ Partial Public Class CalcClass
         ' If the query fails, nothing is loaded and no error is reported here.
         If g_db.QueryInterfacePara(condi, ds) Then
             If ds Is Nothing OrElse ds.Tables(0).Rows.Count = 0 Then
-                ds.Dispose()
+                If ds IsNot Nothing Then ds.Dispose()
                 ds = Nothing
                 Return
             End If
@@ -96,7 +96,7 @@ Partial Public Class CalcClass
         g_db.SqlParameters.Clear()
         If g_db.QueryInterfacePara(condi, ds) Then
             If ds Is Nothing OrElse ds.Tables(0).Rows.Count = 0 Then
-                ds.Dispose()
+                If ds IsNot Nothing Then ds.Dispose()
                 ds = Nothing
                 Return
             End If
@@ -117,10 +117,9 @@ Partial Public Class CalcClass
                     cc.conditionDesc = dr("conditionDesc")
                     Dim replaceString As String = ""
                     ' The full-width bar and "==" both act as the separator. For "A｜B" or
-                    ' "A==B", tmp becomes "A". A description with neither gives IndexOf -1, so
-                    ' Substring throws and the rest of the load stops.
+                    ' "A==B", tmp becomes "A". A description with neither is used whole.
                     replaceString = dr("conditionDesc").ToString.Replace("｜", "==")
-                    tmp = replaceString.Substring(0, replaceString.IndexOf("=="))
+                    tmp = replaceString.Substring(0, If(replaceString.IndexOf("==") >= 0, replaceString.IndexOf("=="), replaceString.Length))
                 End If
                 If dr("value") IsNot Nothing AndAlso Not IsDBNull(dr("value")) Then
                     cc.value = dr("value")
@@ -157,7 +156,7 @@ Partial Public Class CalcClass
         g_db.SqlParameters.Clear()
         If g_db.QueryInterfacePara(condi, ds) Then
             If ds Is Nothing OrElse ds.Tables(0).Rows.Count = 0 Then
-                ds.Dispose()
+                If ds IsNot Nothing Then ds.Dispose()
                 ds = Nothing
                 Return
             End If
@@ -179,7 +178,7 @@ Partial Public Class CalcClass
                     replaceString = dr("conditionDesc").ToString.Replace("｜", "==")
                     ' Same split as in GetCalcCondition: the text before the first full-width
                     ' bar or "==" becomes part of the key.
-                    tmp = replaceString.Substring(0, replaceString.IndexOf("=="))
+                    tmp = replaceString.Substring(0, If(replaceString.IndexOf("==") >= 0, replaceString.IndexOf("=="), replaceString.Length))
                 End If
                 If dr("value") IsNot Nothing AndAlso Not IsDBNull(dr("value")) Then
                     cc.value = dr("value")
@@ -216,7 +215,7 @@ Partial Public Class CalcClass
         g_db.SqlParameters.Clear()
         If g_db.QueryInterfacePara(condi, ds) Then
             If ds Is Nothing OrElse ds.Tables(0).Rows.Count = 0 Then
-                ds.Dispose()
+                If ds IsNot Nothing Then ds.Dispose()
                 ds = Nothing
                 Return
             End If
