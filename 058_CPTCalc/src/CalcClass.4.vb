@@ -27,7 +27,7 @@ Partial Public Class CalcClass
         If g_db.QueryInterfacePara(strSql, ds, "") Then
             ' An empty result leaves colCalcMethodQD unchanged.
             If ds Is Nothing OrElse ds.Tables(0).Rows.Count = 0 Then
-                ds.Dispose()
+                If ds IsNot Nothing Then ds.Dispose()
                 ds = Nothing
                 Return
             End If
@@ -78,13 +78,13 @@ Partial Public Class CalcClass
         g_db.SqlParameters.Clear()
         If g_db.QueryInterfacePara(strSql, ds, "") Then
             If ds Is Nothing OrElse ds.Tables(0).Rows.Count = 0 Then
-                ds.Dispose()
+                If ds IsNot Nothing Then ds.Dispose()
                 ds = Nothing
                 Return
             End If
             For Each dr As DataRow In ds.Tables(0).Rows
                 ' Rows with an empty typename add nothing, not even an empty group.
-                If dr("typename") IsNot Nothing AndAlso CStr(dr("typename")).Length <> 0 Then
+                If dr("typename") IsNot Nothing AndAlso Not IsDBNull(dr("typename")) AndAlso CStr(dr("typename")).Length <> 0 Then
                     Dim collItem As Collection
                     If floorParam.calcItem.Contains(CStr(dr("typename"))) Then
                         collItem = floorParam.calcItem(CStr(dr("typename")))
@@ -131,14 +131,14 @@ Partial Public Class CalcClass
                 For Each dr As DataRow In ds.Tables(0).Rows
                     ' A row is used only if typename, pid, classname and itemname are all
                     ' non-empty. Otherwise it adds nothing.
-                    If dr("typename") IsNot Nothing AndAlso CStr(dr("typename")).Length <> 0 AndAlso dr("pid") IsNot Nothing AndAlso CStr(dr("pid")).Length <> 0 Then
+                    If dr("typename") IsNot Nothing AndAlso Not IsDBNull(dr("typename")) AndAlso CStr(dr("typename")).Length <> 0 AndAlso dr("pid") IsNot Nothing AndAlso Not IsDBNull(dr("pid")) AndAlso CStr(dr("pid")).Length <> 0 Then
                         pid = CLng(dr("pid"))
                         classname_filed = CStr(dr("typename"))
-                        If dr("classname") IsNot Nothing AndAlso CStr(dr("classname")).Length <> 0 Then
+                        If dr("classname") IsNot Nothing AndAlso Not IsDBNull(dr("classname")) AndAlso CStr(dr("classname")).Length <> 0 Then
                             plantypepath_filed = CStr(dr("classname"))
-                            If dr("itemname") IsNot Nothing AndAlso CStr(dr("itemname")).Length <> 0 Then
+                            If dr("itemname") IsNot Nothing AndAlso Not IsDBNull(dr("itemname")) AndAlso CStr(dr("itemname")).Length <> 0 Then
                                 itemname_filed = CStr(dr("itemname"))
-                                If dr("roomname") IsNot Nothing Then
+                                If dr("roomname") IsNot Nothing AndAlso Not IsDBNull(dr("roomname")) Then
                                     secname = CStr(dr("roomname"))
                                 End If
                                 If floorParam.ItemAddCol.Contains(classname_filed & "_" & plantypepath_filed & "_" & itemname_filed) Then
@@ -185,14 +185,14 @@ Partial Public Class CalcClass
                 Dim pid As Integer = 0
                 Dim secname As String = "墙上地暖"
                 For Each dr As DataRow In ds.Tables(0).Rows
-                    If dr("typename") IsNot Nothing AndAlso CStr(dr("typename")).Length <> 0 AndAlso dr("pid") IsNot Nothing AndAlso CStr(dr("pid")).Length <> 0 Then
+                    If dr("typename") IsNot Nothing AndAlso Not IsDBNull(dr("typename")) AndAlso CStr(dr("typename")).Length <> 0 AndAlso dr("pid") IsNot Nothing AndAlso Not IsDBNull(dr("pid")) AndAlso CStr(dr("pid")).Length <> 0 Then
                         pid = CLng(dr("pid"))
                         classname_filed = CStr(dr("typename"))
-                        If dr("classname") IsNot Nothing AndAlso CStr(dr("classname")).Length <> 0 Then
+                        If dr("classname") IsNot Nothing AndAlso Not IsDBNull(dr("classname")) AndAlso CStr(dr("classname")).Length <> 0 Then
                             plantypepath_filed = CStr(dr("classname"))
-                            If dr("itemname") IsNot Nothing AndAlso CStr(dr("itemname")).Length <> 0 Then
+                            If dr("itemname") IsNot Nothing AndAlso Not IsDBNull(dr("itemname")) AndAlso CStr(dr("itemname")).Length <> 0 Then
                                 itemname_filed = CStr(dr("itemname"))
-                                If dr("roomname") IsNot Nothing Then
+                                If dr("roomname") IsNot Nothing AndAlso Not IsDBNull(dr("roomname")) Then
                                     secname = CStr(dr("roomname"))
                                 End If
                                 If floorParam.ItemAddColQD.Contains(classname_filed & "_" & plantypepath_filed & "_" & itemname_filed) Then
@@ -230,15 +230,15 @@ Partial Public Class CalcClass
                 For Each dr As DataRow In ds.Tables(0).Rows
                     ' pid is tested before typename here. The rows accepted are the same as in
                     ' the other blocks.
-                    If dr("pid") IsNot Nothing AndAlso CStr(dr("pid")).Length <> 0 Then
+                    If dr("pid") IsNot Nothing AndAlso Not IsDBNull(dr("pid")) AndAlso CStr(dr("pid")).Length <> 0 Then
                         pid = CLng(dr("pid"))
-                        If dr("typename") IsNot Nothing AndAlso CStr(dr("typename")).Length <> 0 Then
+                        If dr("typename") IsNot Nothing AndAlso Not IsDBNull(dr("typename")) AndAlso CStr(dr("typename")).Length <> 0 Then
                             classname_filed = CStr(dr("typename"))
-                            If dr("classname") IsNot Nothing AndAlso CStr(dr("classname")).Length <> 0 Then
+                            If dr("classname") IsNot Nothing AndAlso Not IsDBNull(dr("classname")) AndAlso CStr(dr("classname")).Length <> 0 Then
                                 plantypepath_filed = CStr(dr("classname"))
-                                If dr("itemname") IsNot Nothing AndAlso CStr(dr("itemname")).Length <> 0 Then
+                                If dr("itemname") IsNot Nothing AndAlso Not IsDBNull(dr("itemname")) AndAlso CStr(dr("itemname")).Length <> 0 Then
                                     itemname_filed = CStr(dr("itemname"))
-                                    If dr("roomname") IsNot Nothing Then
+                                    If dr("roomname") IsNot Nothing AndAlso Not IsDBNull(dr("roomname")) Then
                                         secname = CStr(dr("roomname"))
                                     End If
                                     If floorParam.QDAddCol.Contains(classname_filed & "_" & plantypepath_filed & "_" & itemname_filed) Then
@@ -274,14 +274,14 @@ Partial Public Class CalcClass
                 Dim pid As Integer = 0
                 Dim secname As String = "墙上地暖"
                 For Each dr As DataRow In ds.Tables(0).Rows
-                    If dr("typename") IsNot Nothing AndAlso CStr(dr("typename")).Length <> 0 AndAlso dr("pid") IsNot Nothing AndAlso CStr(dr("pid")).Length <> 0 Then
+                    If dr("typename") IsNot Nothing AndAlso Not IsDBNull(dr("typename")) AndAlso CStr(dr("typename")).Length <> 0 AndAlso dr("pid") IsNot Nothing AndAlso Not IsDBNull(dr("pid")) AndAlso CStr(dr("pid")).Length <> 0 Then
                         pid = CLng(dr("pid"))
                         classname_filed = CStr(dr("typename"))
-                        If dr("classname") IsNot Nothing AndAlso CStr(dr("classname")).Length <> 0 Then
+                        If dr("classname") IsNot Nothing AndAlso Not IsDBNull(dr("classname")) AndAlso CStr(dr("classname")).Length <> 0 Then
                             plantypepath_filed = CStr(dr("classname"))
-                            If dr("itemname") IsNot Nothing AndAlso CStr(dr("itemname")).Length <> 0 Then
+                            If dr("itemname") IsNot Nothing AndAlso Not IsDBNull(dr("itemname")) AndAlso CStr(dr("itemname")).Length <> 0 Then
                                 itemname_filed = CStr(dr("itemname"))
-                                If dr("roomname") IsNot Nothing Then
+                                If dr("roomname") IsNot Nothing AndAlso Not IsDBNull(dr("roomname")) Then
                                     secname = CStr(dr("roomname"))
                                 End If
                                 If floorParam.enterpriseAddCol.Contains(classname_filed & "_" & plantypepath_filed & "_" & itemname_filed) Then
