@@ -58,7 +58,7 @@ Partial Public Class CalcClass
         g_db.SqlParameters.Clear()
         If g_db.QueryInterfacePara(strSql, ds, cCountItem_String) Then
             If ds Is Nothing OrElse ds.Tables(0).Rows.Count = 0 Then
-                ds.Dispose()
+                If ds IsNot Nothing Then ds.Dispose()
                 ds = Nothing
                 Return
             Else
@@ -193,7 +193,7 @@ Partial Public Class CalcClass
         Dim col As Collection
         If g_db.QueryInterfacePara(strSql, ds, cCountItem_String) Then
             If ds Is Nothing OrElse ds.Tables(0).Rows.Count = 0 Then
-                ds.Dispose()
+                If ds IsNot Nothing Then ds.Dispose()
                 ds = Nothing
                 Return
             Else
@@ -266,7 +266,7 @@ Partial Public Class CalcClass
         g_db.SqlParameters.Clear()
         If g_db.QueryInterfacePara(strSql, ds, cCountItem_String) Then
             If ds Is Nothing OrElse ds.Tables(0).Rows.Count = 0 Then
-                ds.Dispose()
+                If ds IsNot Nothing Then ds.Dispose()
                 ds = Nothing
                 Return
             Else
@@ -309,7 +309,7 @@ Partial Public Class CalcClass
         Dim strSql As String = ""
         strSql = PubQuery.cCalculationRuleById
         g_db.SqlParameters.Clear()
-        g_db.QueryInterfacePara(strSql, ds, "")
+        If g_db.QueryInterfacePara(strSql, ds, "") = False Then Return
         Dim pubItem As String = ""
         If ds.Tables(0).Rows.Count <> 0 Then
             pubItem = ""
@@ -336,8 +336,7 @@ Partial Public Class CalcClass
                                 ' takes its absolute value and the item id takes its negation, so
                                 ' a key parsing to -7 queries 7 and stores id 7.
                                 g_db.SqlParameters.Add(Math.Abs(CInt(pubItem)))
-                                g_db.QueryInterfacePara(strSql, ds1, "")
-                                If ds1.Tables(0).Rows.Count <> 0 Then
+                                If g_db.QueryInterfacePara(strSql, ds1, "") AndAlso ds1.Tables(0).Rows.Count <> 0 Then
                                     Dim col As New Collection
                                     For k As Integer = 0 To ds1.Tables(0).Rows.Count - 1
                                         Dim FloorCountItem As New CptLib.FloorCountItemClass
@@ -403,7 +402,7 @@ Partial Public Class CalcClass
         Dim strSql As String = ""
         strSql = PubQuery.cCptCountRuleVariable
         g_db.SqlParameters.Clear()
-        g_db.QueryInterfacePara(strSql, ds, "")
+        If g_db.QueryInterfacePara(strSql, ds, "") = False Then Return
         ' An empty default table returns here, so the adjustable variables below are never read in
         ' that case.
         If ds.Tables(0).Rows.Count = 0 Then
@@ -419,7 +418,7 @@ Partial Public Class CalcClass
         ds = Nothing
         strSql = PubQuery.cCptCountRuleAdjustableVariable
         g_db.SqlParameters.Clear()
-        g_db.QueryInterfacePara(strSql, ds, "")
+        If g_db.QueryInterfacePara(strSql, ds, "") = False Then Return
         If ds.Tables(0).Rows.Count = 0 Then
             Return
         End If
