@@ -440,9 +440,9 @@ Partial Public Class CalcClass
                 Else
 
                     If Not floorParam.layerData.Contains(curType.ToString) Then
-                        ' Exit For ends the whole loop, so every later element in fnos is left
-                        ' uncalculated, not only this one.
-                        Exit For
+                        ' Continue For skips only this element, so later elements in fnos are
+                        ' still calculated.
+                        Continue For
                     End If
 
                     objCalcData.ObjAxis = ObjAxis
