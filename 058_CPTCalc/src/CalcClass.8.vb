@@ -104,7 +104,7 @@ Partial Public Class CalcClass
     ''' </summary>
     Public Shared Function GetGroupByGuid(doc As Autodesk.Revit.DB.Document, levelID As Autodesk.Revit.DB.ElementId, ExtensibleStorageID As Guid, familyID As Autodesk.Revit.DB.ElementId) As List(Of Autodesk.Revit.DB.Element)
 
-        Dim viewColl As List(Of Autodesk.Revit.DB.ViewPlan) = Nothing
+        Dim viewColl As List(Of Autodesk.Revit.DB.ViewPlan) = CPTCalc.Viewer.GetFloorViews(doc)
         Dim curviewplan As Autodesk.Revit.DB.ViewPlan = Nothing
         For Each viewplan As Autodesk.Revit.DB.ViewPlan In viewColl
             If viewplan.GenLevel.Id = levelID Then
@@ -138,10 +138,10 @@ Partial Public Class CalcClass
 
         Dim CADPath As String = SqlDbOperating.SqlPublicModule.g_db.m_cn.ConnectionString
 
-        ' This keeps the text after the first "=" up to, but not including, the last "\". For
-        ' example, "Data Source=D:\Data\cpt.mdf" gives "D:\Data", and the standard file name is
+        ' This keeps the text after the first "=" up to and including the last "\". For
+        ' example, "Data Source=D:\Data\cpt.mdf" gives "D:\Data\", and the standard file name is
         ' appended directly to that. Substring throws if no "\" follows the "=".
-        CADPath = CADPath.Substring(CADPath.IndexOf("="c) + 1, CADPath.LastIndexOf("\"c) - CADPath.IndexOf("="c) - 1) & "cpt图层标准.shp"
+        CADPath = CADPath.Substring(CADPath.IndexOf("="c) + 1, CADPath.LastIndexOf("\"c) - CADPath.IndexOf("="c)) & "cpt图层标准.shp"
         Dim gLayer As New CADLib.GLayer
 
         ' On the first layer that fails it stops, and layers already added for earlier fnos stay
