@@ -76,8 +76,8 @@ Partial Public Class CalcClass
     Private Sub GetSomefloorParam(ByVal floornum As Integer)
 
 
-        ' If a loader throws, the loaders after it are skipped and nothing reaches the caller. The
-        ' collections keep whatever was loaded up to that point.
+        ' If a loader throws, the loaders after it are skipped and the exception reaches the caller.
+        ' The collections keep whatever was loaded up to that point.
         Try
             '设置单个计算标识
             IsSingleCalc = False
@@ -104,7 +104,7 @@ Partial Public Class CalcClass
             Call GetTQDMSXType()
             Call GetCheckFace()
         Catch ex As Exception
-
+            Throw
         End Try
 
 
@@ -162,7 +162,7 @@ Partial Public Class CalcClass
         ' Only the first table of the returned dataset is read.
         If g_db.QueryInterfacePara(sql, ds, "@datasetname=Element") Then
             If ds Is Nothing OrElse ds.Tables(0).Rows.Count = 0 Then
-                ds.Dispose()
+                If ds IsNot Nothing Then ds.Dispose()
                 ds = Nothing
                 Exit Sub
             Else
@@ -171,6 +171,7 @@ Partial Public Class CalcClass
                     ' An existing group is reused and never cleared. Calling this again on the
                     ' same instance appends each row a second time. VB Collection keys ignore
                     ' case, so "A" and "a" land in one group.
+                    If IsDBNull(row("classname")) Then Continue For
                     If floorParam.calcCount.Contains(CStr(row("classname"))) Then
                         col = CType(floorParam.calcCount.Item(CStr(row("classname"))), Collection)
                     Else
@@ -234,7 +235,7 @@ Partial Public Class CalcClass
         g_db.SqlParameters.Clear()
         If g_db.QueryInterfacePara(sql, ds, "@datasetname=Element") Then
             If ds Is Nothing OrElse ds.Tables(0).Rows.Count = 0 Then
-                ds.Dispose()
+                If ds IsNot Nothing Then ds.Dispose()
                 ds = Nothing
                 Exit Sub
             Else
@@ -242,6 +243,7 @@ Partial Public Class CalcClass
                     Dim col As Collection
                     ' Groups use the same classname key rule as calcCount, so both collections can
                     ' be looked up by the same component type.
+                    If IsDBNull(row("classname")) Then Continue For
                     If floorParam.calcCountQD.Contains(CStr(row("classname"))) Then
                         col = CType(floorParam.calcCountQD.Item(CStr(row("classname"))), Collection)
                     Else
