@@ -272,8 +272,8 @@ Partial Public Class BaseGraphy
             CurRec.type = DatabaseHelper.GetpubIdByRevitId(groupTypeId.IntegerValue)
         ElseIf judge.IsHJD(classname) Then
             If TypeOf curEle Is Group Then
-                Dim hjdTypeId As ElementId = GetHjdElemInGroup(m_doc, curEle).GetTypeId()
-                CurRec.type = DatabaseHelper.GetpubIdByRevitId(hjdTypeId.IntegerValue)
+                Dim hjdElem As Element = GetHjdElemInGroup(m_doc, curEle)
+                If hjdElem IsNot Nothing Then CurRec.type = DatabaseHelper.GetpubIdByRevitId(hjdElem.GetTypeId().IntegerValue)
             ElseIf curEle.GetTypeId().IntegerValue = -1 Then
                 CurRec.type = DatabaseHelper.GetpubIdByRevitId(curEle.Id.IntegerValue)
             Else

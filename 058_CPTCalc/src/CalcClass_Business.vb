@@ -40,7 +40,8 @@ Partial Public Class CalcClass
             '这个类别中获不到组的变量值时，可以获取组中的房间的变量值
             If TypeOf (elm) Is Group Then
 
-                typeId = GetpubIdByRevitId(GetHjdElemInGroup(m_doc, elm).GetTypeId().IntegerValue)
+                Dim hjdElem As Element = GetHjdElemInGroup(m_doc, elm)
+                If hjdElem IsNot Nothing Then typeId = GetpubIdByRevitId(hjdElem.GetTypeId().IntegerValue)
             Else
                 ' An element with no type (type id -1) is looked up by its own id instead.
                 If elm.GetTypeId().IntegerValue = -1 Then
