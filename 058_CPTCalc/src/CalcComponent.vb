@@ -330,7 +330,7 @@ Public Class CalcComponent
                     CCalcCPT.Val = 100 / Calcfloorcounts
                     ' The floor text is converted to Boolean. "0" is False, so floor 0 skips
                     ' CalcFloorCPT but still goes through UnionSameCpt below. Text that is not a
-                    ' number throws, and the empty Catch then ends the whole run.
+                    ' number throws, and the Catch then reports it and ends the whole run.
                     If tnf.Text Then
                         Dim LCurLStart As Integer = CInt(floorNum(tnf.Text))
                         If LCurLStart = -1 Then
@@ -365,7 +365,8 @@ Public Class CalcComponent
                 End If
             Next
         Catch ex As Exception
-
+            MessageBox.Show("计算未完成，已中断：" & ex.Message, "示例单位", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            Return False
         Finally
             ' Runs even after an exception: memory and data are cleared, the progress form is
             ' ended and V3D is released.
@@ -377,8 +378,7 @@ Public Class CalcComponent
             V3D = Nothing
 
         End Try
-        ' Returns True whenever at least one floor was checked, even if an exception ended the
-        ' loop.
+        ' Returns True when at least one floor was checked and no exception ended the loop.
         Calc = True
     End Function
 
