@@ -61,12 +61,12 @@ Public Class CalcGeometry2D
         Return boundary
     End Function
     ''' <summary>
-    ''' Expects at least one pair: items 1 and 2 are read before the loop, so an empty collection
-    ''' fails there. Both comparisons are strict, so on equal heights the earlier entry is kept.
+    ''' Nothing or an empty collection gives the default result; otherwise items 1 and 2 are read
+    ''' before the loop. Both comparisons are strict, so on equal heights the earlier entry is kept.
     ''' </summary>
     Public Shared Function RetriveBoundaryGraphyAndZValue(ByVal topBottomZValueGraphy As Collection) As BoundaryGraphyHeight
         Dim boundary As New BoundaryGraphyHeight
-        If topBottomZValueGraphy Is Nothing Then Return boundary
+        If topBottomZValueGraphy Is Nothing OrElse topBottomZValueGraphy.Count = 0 Then Return boundary
         boundary.topestGraphy = topBottomZValueGraphy(1)
         boundary.lowestGraphy = topBottomZValueGraphy(1)
         boundary.topestZvalue = topBottomZValueGraphy(2)
@@ -485,7 +485,15 @@ Public Class CalcGeometry2D
         Dim breakPolylineEndIndex As Integer = 0
         If areaObj.data Is Nothing OrElse areaObj.data.Count <= 0 Then Return
         For index As Integer = 1 To areaObj.data.Count
-            If TypeOf areaObj.data(index) Is ArcBlock Then Continue For
+            If TypeOf areaObj.data(index) Is ArcBlock Then
+                If arcs Is Nothing Then
+                    ReDim arcs(0 To 0)
+                Else
+                    ReDim Preserve arcs(0 To arcs.Length)
+                End If
+                arcs(arcs.Length - 1) = areaObj.data(index)
+                Continue For
+            End If
             ' Here breakPolylineEndIndex holds the last member already merged, hence the <= test.
             If breakPolylineEndIndex <> 0 AndAlso index <= breakPolylineEndIndex Then Continue For
             CType(areaObj.data(index), GraphicsBlock).GetBegEndPoint(linePt1, linePt2)
@@ -685,6 +693,7 @@ Public Class CalcGeometry2D
             If TypeOf obj Is PolyLineBlock Then
                 Dim line1s() As PointDouble = CType(obj, PolyLineBlock).ps
                 If line1s Is Nothing Then Return False
+                line1s = CType(line1s.Clone(), PointDouble())
                 For index As Integer = 0 To line1s.Length - 2
                     ' Snapping to pt1-pt2 before the on-segment test lets a vertex up to ply / 2
                     ' off the path still count as on it. The snapped point is written into line1s.
@@ -709,7 +718,7 @@ Public Class CalcGeometry2D
                 For index As Integer = 1 To CType(obj, UnionBlock).data.Count
                     linex = CType(obj, UnionBlock).data(index)
                     If TypeOf linex Is PolyLineBlock Then
-                        Dim line1s() As PointDouble = CType(linex, PolyLineBlock).ps
+                        Dim line1s() As PointDouble = CType(CType(linex, PolyLineBlock).ps.Clone(), PointDouble())
 
                         ' Only ps(0) and ps(1) are read, so each straight union member is treated
                         ' as one segment.
