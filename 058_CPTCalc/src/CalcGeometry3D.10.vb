@@ -491,10 +491,10 @@ Partial Public Class CalcGeometry3D
                 closeclass.SetData(eler.Tkeylist, eler.BlockInfoDic)
                 closeclass.GetMaxCloseArea(unionCol, noCol)
 
-                ' A CurveArray with no closed area ends the whole call with Nothing, and areas
-                ' already collected are not returned.
+                ' A CurveArray with no closed area adds nothing, and processing moves on to the
+                ' next CurveArray.
                 If unionCol Is Nothing Then
-                    Return Nothing
+                    Continue For
                 Else
                     Dim tempUnion As UnionBlock = Nothing
 
