@@ -403,9 +403,9 @@ Partial Public Class CalcGeometry3D
 
                 tmpclose.GetMaxCloseArea(nArr, maxArr)
 
-                ' A loop without any closed area ends the whole call with Nothing, discarding
-                ' profiles already gathered; the checks below skip only the current loop.
-                If nArr Is Nothing Then Return Nothing
+                ' A loop without any closed area is skipped, keeping profiles already
+                ' gathered; the checks below skip only the current loop.
+                If nArr Is Nothing Then Continue For
 
                 Dim newUnionBlock As UnionBlock = Nothing
                 tmpclose.UnionPsToUnion(nArr(0), newUnionBlock)
