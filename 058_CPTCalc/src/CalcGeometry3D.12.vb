@@ -147,10 +147,10 @@ Partial Public Class CalcGeometry3D
                 closeClassNew.SetData(blockDataClass.Tkeylist, blockDataClass.BlockInfoDic)
                 closeClassNew.GetMaxCloseArea(listCloseArea, listNoCloseArea) '可能将多个闭合区域下的所有对象串上 并集所有对象
 
-                ' If any loop yields no closed area, the whole call returns Nothing, and blocks
-                ' already gathered for earlier loops are discarded.
+                ' If a loop yields no closed area, that loop is skipped and contributes nothing;
+                ' blocks already gathered for earlier loops are kept.
                 If listCloseArea Is Nothing Then
-                    Return Nothing
+                    Continue For
                 Else '并集
                     Dim ub As UnionBlock = Nothing
                     ' Only the first closed area is unioned and returned for this loop.
@@ -338,9 +338,8 @@ Partial Public Class CalcGeometry3D
                     lowCurveDeltaZ = begPt_3D.Z
                     lowCurveIndex = curveIndex
                 End If
-                ' curveIndex advances only for line segments. Arcs appended to curveArray do not
-                ' count, so the index matches the array position only while no arc precedes the
-                ' lowest line.
+                ' curveIndex advances for every curve appended to curveArray, lines and arcs
+                ' alike, so the index matches the array position.
                 curveIndex += 1
                 curveArray.Append(line_3D)
             ElseIf TypeOf (block) Is ArcBlock Then '第二类 圆弧类的图形
@@ -373,6 +372,7 @@ Partial Public Class CalcGeometry3D
                 End If
 
                 Dim arc_3D As Arc = Arc.Create(begPt_3D, endPt_3D, middlePt_3D)
+                curveIndex += 1
                 curveArray.Append(arc_3D)
             End If
         Next

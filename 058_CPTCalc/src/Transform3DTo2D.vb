@@ -963,7 +963,8 @@ NextStep:
                 End If
                 Dim lineObj As Line = Line.CreateBound(startPt, endPt)
                 ' lowCurveIndex is written only here. When no line is exactly horizontal, the
-                ' caller's value comes back unchanged. Arcs never qualify.
+                ' caller's value comes back unchanged. Arcs never qualify, but they count in
+                ' curveIndex, so the index matches the position in curveArr.
                 If lineObj.Direction.Z = 0 AndAlso startPt.Z < lowZValue Then
                     lowZValue = startPt.Z : lowCurveIndex = curveIndex
                 End If
@@ -997,6 +998,7 @@ NextStep:
                     lastPoint = startPoint
                 End If
                 Dim arcCurve As Arc = Arc.Create(startPt, endPt, midPt)
+                curveIndex += 1
                 curveArr.Append(arcCurve)
             End If
         Next
