@@ -71,10 +71,10 @@ Partial Public Class CalcGeometry3D
             ElseIf TypeOf crv Is Arc Then
                 Dim arcCurve As Arc = crv
                 Dim cpt As XYZ = arcCurve.Center
-                ' This vector is not normalized, so the shift equals its length times extendLen.
+                ' This vector is normalized, so the shift equals extendLen.
                 ' The arc branch makes no inner-side test: expand always moves along this vector
                 ' and narrow always moves against it.
-                Dim vec As XYZ = (GeometryMath.GetCenterPtForCurve(arcCurve) - cpt) * extendLen
+                Dim vec As XYZ = (GeometryMath.GetCenterPtForCurve(arcCurve) - cpt).Normalize * extendLen
                 Dim trans As Transform = Transform.CreateTranslation(vec)
                 Dim line1 = GeometryMath.ExtendCurve(crv, extendLen, 2, -9999)
                 Dim line2 = GeometryMath.ExtendCurve(crv, -extendLen, 2, -9999)
@@ -100,7 +100,7 @@ Partial Public Class CalcGeometry3D
         f.Intersect(c, interResultArray)
         If interResultArray Is Nothing OrElse interResultArray.Size = 0 Then Return returnArray
         For Each ir As IntersectionResult In interResultArray
-            returnArray.Append(ir.EdgeObject.AsCurve)
+            If ir.EdgeObject IsNot Nothing Then returnArray.Append(ir.EdgeObject.AsCurve)
         Next
         Return returnArray
     End Function
@@ -154,14 +154,15 @@ Partial Public Class CalcGeometry3D
     ''' <param name="f"></param>
     ''' <returns></returns>
     Public Shared Function IsCurveFaceIntersect(ByVal c As Curve, ByVal f As Face) As Boolean
-        ' For a line and a planar face the hit is on the unbounded plane and the infinite line.
-        ' Any line not parallel to the face counts, wherever the hit lies.
+        ' For a line and a planar face the hit is first taken on the unbounded plane and the infinite line.
+        ' It counts only when that point lies on the bounded face and on the line itself.
         If TypeOf f Is PlanarFace AndAlso TypeOf c Is Line Then
             Dim tempP = GetLineIntersectionPlanarFace(c, f)
             If tempP Is Nothing Then
                 Return False
             Else
-                Return True
+                Dim proj = f.Project(tempP)
+                Return proj IsNot Nothing AndAlso proj.Distance <= GeometryMath.Precision2 AndAlso c.Distance(tempP) <= GeometryMath.Precision2
             End If
         End If
         Dim pts = GetCurveFaceIntersection(c, f)
@@ -308,10 +309,17 @@ Partial Public Class CalcGeometry3D
             Next
         End If
         Dim line1 As Line = Nothing
-        ' The line joins the first and last points found, in edge order, and needs at least two of
+        ' The line joins the two points found farthest apart, and needs at least two of
         ' them. Otherwise Nothing is returned.
         If Not pts Is Nothing AndAlso pts.Length > 1 Then
-            line1 = Line.CreateBound(pts(0), pts(pts.Length - 1))
+            Dim ptA As XYZ = pts(0)
+            Dim ptB As XYZ = pts(pts.Length - 1)
+            For Each p As XYZ In pts
+                For Each q As XYZ In pts
+                    If p.DistanceTo(q) > ptA.DistanceTo(ptB) Then ptA = p : ptB = q
+                Next
+            Next
+            line1 = Line.CreateBound(ptA, ptB)
         End If
         Return line1
     End Function
