@@ -89,7 +89,7 @@ Partial Public Class CalcGeometry3D
         ' The location curve is moved to the mid-height of the united solid so the unbound curve
         ' passes through the body's middle rather than at the location line's level, where an
         ' irregular steel section can give a distorted face.
-        Dim zz As Double = (boundXYZ.Max.Z + boundXYZ.Min.Z) / 2
+        Dim zz As Double = boundXYZ.Transform.OfPoint(boundXYZ.Min.Add(boundXYZ.Max).Divide(2)).Z
 
         Dim pt2 As XYZ = lineCurve.GetEndPoint(0)
         ' The normalized parameter 0.5 gives the curve midpoint, which becomes the third point
@@ -168,7 +168,7 @@ Partial Public Class CalcGeometry3D
         Dim face1 As Face = Nothing
         Dim retArea As Double = 0 '面积
         ' Only the face is wanted here; the edges are kept inside the call.
-        GetGeometryCurveArray(geoElem, XYZDirection.X, True, isStander, Nothing, face1)
+        GetGeometryCurveArray(geoElem, XYZDirection.X, False, isStander, Nothing, face1)
         If face1 IsNot Nothing Then
             ' Revit stores area in square feet, and one foot is 12 × 25.4 = 304.8 mm, so the
             ' factor is 304.8² = 92903.04; a 2 sq ft face gives 185806.08 mm².
