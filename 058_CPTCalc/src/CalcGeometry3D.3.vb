@@ -329,6 +329,9 @@ Partial Public Class CalcGeometry3D
                 ' family instance is in the same frame as the element.
                 Dim geomElemInstance As GeometryElement = geoInstance.GetInstanceGeometry()
                 GetAppointGeometry(geomElemInstance, normal, retriveCurveArr, retriveFace)
+                If retriveFace IsNot Nothing Then
+                    Exit Sub
+                End If
             End If
         Next
     End Sub
@@ -431,6 +434,9 @@ Partial Public Class CalcGeometry3D
             If retrive Is Nothing Then
                 For Each elemId As ElementId In CType(elem, Wall).GetStackedWallMemberIds
                     retrive = GetWallSideFace(PubModule.m_doc.GetElement(elemId))
+                    If retrive IsNot Nothing Then
+                        Exit For
+                    End If
                 Next
             End If
         End If
