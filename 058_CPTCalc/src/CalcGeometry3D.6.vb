@@ -11,6 +11,7 @@ Partial Public Class CalcGeometry3D
     ''' <remarks></remarks>
     Public Shared Function CalcArea3D(ByVal closeCurve As Collection) As Double
         Dim area As Double = 0.0
+        Dim sumX, sumY, sumZ As Double
         Dim arcArr As New CurveArray
         Dim i As Integer = 1
         Dim prexyz As XYZ = Nothing
@@ -41,11 +42,11 @@ Partial Public Class CalcGeometry3D
             y1 = (sp.Z * ep.X) - (sp.X * ep.Z)
             z1 = (sp.X * ep.Y) - (ep.X * sp.Y)
             prexyz = ep
-            area += (x1 + y1 + z1)
+            sumX += x1 : sumY += y1 : sumZ += z1
             i += 1
         Next
-        ' Abs removes the sign that comes from clockwise versus counter-clockwise order.
-        area = System.Math.Abs(area) / 2
+        ' The vector magnitude removes the sign that comes from clockwise versus counter-clockwise order.
+        area = System.Math.Sqrt(sumX * sumX + sumY * sumY + sumZ * sumZ) / 2
 
         For Each arcItem As Arc In arcArr
             Dim radius As Double = arcItem.Radius
@@ -112,7 +113,14 @@ Partial Public Class CalcGeometry3D
                 If (intersectResultArr Is Nothing OrElse intersectResultArr.Size = 0) Then Continue For
                 For Each intersectItem As IntersectionResult In intersectResultArr
                     Dim pt As XYZ = intersectItem.XYZPoint
-                    intersectArr.Add(pt)
+                    Dim isDup As Boolean = False
+                    For Each existPt As XYZ In intersectArr
+                        If existPt.IsAlmostEqualTo(pt) Then
+                            isDup = True
+                            Exit For
+                        End If
+                    Next
+                    If Not isDup Then intersectArr.Add(pt)
                 Next
             Next
 
