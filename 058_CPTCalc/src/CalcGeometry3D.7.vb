@@ -47,6 +47,7 @@ Partial Public Class CalcGeometry3D
             End If
         Next
 
+        If faceEdgesCurveArrList.Count = 0 OrElse faceEdgesCurveArrList(0) Is Nothing Then Return Nothing
         Dim sideFaceUv0Curve As Autodesk.Revit.DB.Curve = Nothing '当切片选择了沿line的方向的话 取第一个长度不为0的线
         For Each crv As Autodesk.Revit.DB.Curve In faceEdgesCurveArrList(0)
             ' Picks the first curve whose ends differ in X or Y; a curve that only changes in
@@ -56,6 +57,7 @@ Partial Public Class CalcGeometry3D
                 Exit For
             End If
         Next
+        If sideFaceUv0Curve Is Nothing Then Return Nothing
         Dim sideFaceLine As Autodesk.Revit.DB.Line = Autodesk.Revit.DB.Line.CreateBound(sideFaceUv0Curve.GetEndPoint(0), sideFaceUv0Curve.GetEndPoint(1)) '依次通过两个点确定一个Line 和一个法向量normal 获取该平面上的两个方向 面对我的方向是 x y分别表示 我定义的是边的方向为x 如果是 Z 法向量normal是 XYZ.BasisX
 
         ' Turning the x-axis edge 90° about the face normal at its start point gives the
