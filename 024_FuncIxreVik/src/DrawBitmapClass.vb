@@ -2225,8 +2225,8 @@ Public Class DrawBitmapClass
 
   ''' <summary>
   ''' Projection distances are unsigned, so each sign is restored by comparing the point with yRef
-  ''' and xRef. Example: with a horizontal X axis, a point 2 ft above it and 1 ft short of xRef in X
-  ''' gives (-304.8, 609.6).
+  ''' and xRef, or, when both axes are level, by the side of each axis. Example: with a horizontal X
+  ''' axis, a point 2 ft above it and 1 ft short of xRef in X gives (-304.8, 609.6).
   ''' </summary>
   Private Shared Function ConstructPointByXYZ(sourcePt As XYZ, axisX_3D As Line, axisY_3D As Line, yRef As Double, xRef As Double, xyzRef As String) As PointDouble
     Dim result As PointDouble = New PointDouble(0, 0)
@@ -2242,11 +2242,19 @@ Public Class DrawBitmapClass
     Dim projPt As XYZ = projResult.XYZPoint
     If projPt Is Nothing Then Return result
     y = projPt.DistanceTo(sourcePt) * 304.8
+    Dim offsetY As XYZ = sourcePt - projPt
     projResult = axisY_3D.Project(sourcePt)
     If projResult Is Nothing Then Return result
     projPt = projResult.XYZPoint
     If projPt Is Nothing Then Return result
     x = projPt.DistanceTo(sourcePt) * 304.8
+    ' When both axes are level, the signs come from the side of each axis, measured along the other
+    ' axis direction.
+    If Math.Abs(axisX_3D.Direction.Z) < tolerance AndAlso Math.Abs(axisY_3D.Direction.Z) < tolerance Then
+      If offsetY.DotProduct(axisY_3D.Direction) < -tolerance Then y = -y
+      If (sourcePt - projPt).DotProduct(axisX_3D.Direction) < -tolerance Then x = -x
+      Return New PointDouble(x, y)
+    End If
     ' Within 0.001 ft of the reference, a coordinate keeps its positive sign.
     If sourcePt.Z < yRef AndAlso Math.Abs(sourcePt.Z - yRef) > tolerance Then y = -y
     Select Case xyzRef

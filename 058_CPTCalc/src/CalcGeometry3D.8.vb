@@ -404,12 +404,27 @@ Partial Public Class CalcGeometry3D
         ' The distance is unsigned and in millimetres. A point 2 ft off the reference line gives
         ' 609.6.
         sourceVal1 = project_pt.DistanceTo(sourcePt) * 304.8
+        Dim offsetY As XYZ = sourcePt - project_pt
 
         projectDis = axisY_3D.Project(sourcePt)
         If projectDis Is Nothing Then Return dimPt
         project_pt = projectDis.XYZPoint
         If project_pt Is Nothing Then Return dimPt
         sourceVal = project_pt.DistanceTo(sourcePt) * 304.8
+        Dim offsetX As XYZ = sourcePt - project_pt
+
+        ' When both axes are level, the signs come from the side of each axis, measured along
+        ' the other axis direction.
+        If Math.Abs(axisX_3D.Direction.Z) < PRECISION AndAlso Math.Abs(axisY_3D.Direction.Z) < PRECISION Then
+            If offsetY.DotProduct(axisY_3D.Direction) < -PRECISION Then
+                sourceVal1 = -sourceVal1
+            End If
+            If offsetX.DotProduct(axisX_3D.Direction) < -PRECISION Then
+                sourceVal = -sourceVal
+            End If
+            dimPt = New PointDouble(sourceVal, sourceVal1)
+            Return dimPt
+        End If
 
         ' yRef is the reference start Z. A point more than PRECISION below it gets a negative Y.
         ' For example, 3 ft below on a vertical face with a horizontal reference line gives Y =
