@@ -79,12 +79,12 @@ Partial Public Class CalcGeometry3D
         Dim geomElems As GeometryElement = elem.Geometry(options)
         Dim BottomCA As New CurveArray
         For Each geomObj As GeometryObject In geomElems
-            Dim geomIns As GeometryInstance = CType(geomObj, GeometryInstance)
+            Dim geomIns As GeometryInstance = TryCast(geomObj, GeometryInstance)
             If geomIns IsNot Nothing Then
                 Dim symbolGeomElem As GeometryElement = geomIns.GetInstanceGeometry()
                 For Each symbolGeomObj As GeometryObject In symbolGeomElem
-                    Dim solid As Solid = CType(symbolGeomObj, Solid)
-                    If solid.Faces.Size > 0 Then
+                    Dim solid As Solid = TryCast(symbolGeomObj, Solid)
+                    If solid IsNot Nothing AndAlso solid.Faces.Size > 0 Then
                         For Each face As Face In solid.Faces
                             If TypeOf face Is PlanarFace Then
                                 Dim planar As PlanarFace = CType(face, PlanarFace)
@@ -111,15 +111,15 @@ Partial Public Class CalcGeometry3D
         Dim geomElems As GeometryElement = elem.Geometry(options)
         Dim BottomCA As New CurveArray
         For Each geomObj As GeometryObject In geomElems
-            Dim geomIns As GeometryInstance = CType(geomObj, GeometryInstance)
+            Dim geomIns As GeometryInstance = TryCast(geomObj, GeometryInstance)
             If geomIns IsNot Nothing Then
                 ' Symbol geometry is in family coordinates, so every edge is moved into
                 ' project coordinates by the instance transform. elem must be a
                 ' FamilyInstance.
                 Dim symbolGeomElem As GeometryElement = geomIns.GetSymbolGeometry()
                 For Each symbolGeomObj As GeometryObject In symbolGeomElem
-                    Dim solid As Solid = CType(symbolGeomObj, Solid)
-                    If solid.Faces.Size > 0 Then
+                    Dim solid As Solid = TryCast(symbolGeomObj, Solid)
+                    If solid IsNot Nothing AndAlso solid.Faces.Size > 0 Then
                         For Each face As Face In solid.Faces
                             If TypeOf face Is PlanarFace Then
                                 Dim planar As PlanarFace = CType(face, PlanarFace)
@@ -161,10 +161,9 @@ Partial Public Class CalcGeometry3D
             Dim edgeloop As CurveLoop = edgeloops(0)
             Try
                 If Not edgeloop Is Nothing Then
-                    ' Only the Z part of vec is scaled by moveDist, while X and Y are added as
-                    ' they are. For example, vec (0,0,1) with moveDist 2 lifts the loop by 2
-                    ' along Z before extruding by h along vec.
-                    Dim translate As Transform = Transform.CreateTranslation(New XYZ(vec.X, vec.Y, vec.Z * moveDist))
+                    ' The loop is moved by vec scaled by moveDist. For example, vec (0,0,1)
+                    ' with moveDist 2 lifts the loop by 2 along Z before extruding by h along vec.
+                    Dim translate As Transform = Transform.CreateTranslation(New XYZ(vec.X * moveDist, vec.Y * moveDist, vec.Z * moveDist))
                     ' This moves the loop obtained from the face before it is extruded.
                     edgeloop.Transform(translate)
                     Dim edgeloops2 As New List(Of CurveLoop)
