@@ -67,9 +67,9 @@ Partial Public Class CivilAirDefenseWallClass
         ' see hole segments from an earlier call.
         colFloorHoleLevelGraphy = New Collection
 
-        ' Returns early only when all five collections are empty. poleWallGirderLineParam is not
+        ' Returns early only when all six collections are empty. poleWallGirderLineParam is not
         ' checked here, so in that case its lines are not returned.
-        If colCrossFloor Is Nothing OrElse (colCrossFloor.Count = 0) Then
+        If (colCrossFloor Is Nothing OrElse (colCrossFloor.Count = 0)) AndAlso (colCrossRFQGirder Is Nothing OrElse (colCrossRFQGirder.Count = 0)) Then
             If colCrossGirder Is Nothing OrElse (colCrossGirder.Count = 0) Then
                 If colCrossStairs Is Nothing OrElse (colCrossStairs.Count = 0) Then
                     '柱错台
