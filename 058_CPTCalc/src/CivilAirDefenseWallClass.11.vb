@@ -439,10 +439,11 @@ Partial Public Class CivilAirDefenseWallClass
             Dim relationHei As Double = 0
 
             ' Heights are rounded to Integer before the comparison, and relationHei is passed as
-            ' 0. The OrElse also accepts any girder whose top is at or above this girder's bottom.
+            ' 0. The OrElse also accepts any girder whose top is at or above this girder's bottom
+            ' and whose bottom is at or below this girder's top.
             ' For example, downHeight 3000 and upHei 3500 pass even if IsCross is False.
             If IsCross(CInt(upHeight), CInt(downHeight), CInt(upHei), CInt(downHei), CInt(relationHei)) OrElse
-                downHeight <= upHei Then
+                (downHeight <= upHei AndAlso downHei <= upHeight) Then
                 Dim lineObj1 = ElevationLib.MemoryProperDataClass.GetComponentLineGraphy(m_doc, m_app, e)
                 If lineObj1 Is Nothing Then Continue For
                 Dim submitStartPt As New PointDouble
