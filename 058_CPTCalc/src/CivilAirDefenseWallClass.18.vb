@@ -160,16 +160,16 @@ Partial Public Class CivilAirDefenseWallClass
                             ' wall.
                             If isParallel Then
                                 '有转角的情况
-                                Dim tempLen = subGirderLen(endGirder0(1), poleObjs)
+                                Dim tempLen = subGirderLen(colGirder(1), poleObjs)
                                 ' Equal-height matches add to relater, not to subGirder0Length, so
                                 ' they never reach bigger or cornerBigger.
                                 relater = relater + tempLen
                                 If tempLen > 0 Then
-                                    GetCrossGirderParam(endGirder0(1), girderParam)
+                                    GetCrossGirderParam(colGirder(1), girderParam)
                                     '体素化
-                                    colGirderSolidElem.Add(endGirder0(1))
-                                    If Not col3DCheckId.Contains(endGirder0(1).Id.IntegerValue.ToString) Then
-                                        col3DCheckId.Add(endGirder0(1).Id.IntegerValue, endGirder0(1).Id.IntegerValue.ToString)
+                                    colGirderSolidElem.Add(colGirder(1))
+                                    If Not col3DCheckId.Contains(colGirder(1).Id.IntegerValue.ToString) Then
+                                        col3DCheckId.Add(colGirder(1).Id.IntegerValue, colGirder(1).Id.IntegerValue.ToString)
                                     End If
                                 End If
                             End If
@@ -320,14 +320,14 @@ Partial Public Class CivilAirDefenseWallClass
 
                             If isParallel Then
                                 '有转角的情况
-                                Dim tempLen = subGirderLen(endGirder1(1), poleObjs)
+                                Dim tempLen = subGirderLen(colGirder(1), poleObjs)
                                 relater = relater + tempLen
                                 If tempLen > 0 Then
-                                    GetCrossGirderParam(endGirder1(1), girderParam)
+                                    GetCrossGirderParam(colGirder(1), girderParam)
                                     '体素化
-                                    colGirderSolidElem.Add(endGirder1(1))
-                                    If Not col3DCheckId.Contains(endGirder1(1).Id.IntegerValue.ToString) Then
-                                        col3DCheckId.Add(endGirder1(1).Id.IntegerValue, endGirder1(1).Id.IntegerValue.ToString)
+                                    colGirderSolidElem.Add(colGirder(1))
+                                    If Not col3DCheckId.Contains(colGirder(1).Id.IntegerValue.ToString) Then
+                                        col3DCheckId.Add(colGirder(1).Id.IntegerValue, colGirder(1).Id.IntegerValue.ToString)
                                     End If
                                 End If
                             End If

@@ -118,13 +118,13 @@ Partial Public Class GriderClass
                                 End If
                             Next
                             If isParallel Then
-                                Dim len = subGirderLen(endGirder0(1), poleObjs)
+                                Dim len = subGirderLen(col2(1), poleObjs)
                                 relater = relater + len
                                 If len > 0 Then
-                                    GetCrossGirderParam(endGirder0(1), girderParam)
-                                    colGirderSolidElem.Add(endGirder0(1))
-                                    If Not col3DCheckId.Contains(endGirder0(1).Id.IntegerValue.ToString) Then
-                                        col3DCheckId.Add(endGirder0(1).Id.IntegerValue, endGirder0(1).Id.IntegerValue.ToString)
+                                    GetCrossGirderParam(col2(1), girderParam)
+                                    colGirderSolidElem.Add(col2(1))
+                                    If Not col3DCheckId.Contains(col2(1).Id.IntegerValue.ToString) Then
+                                        col3DCheckId.Add(col2(1).Id.IntegerValue, col2(1).Id.IntegerValue.ToString)
                                     End If
                                 End If
                             End If
@@ -246,13 +246,13 @@ Partial Public Class GriderClass
                                 End If
                             Next
                             If isParallel Then
-                                Dim len = subGirderLen(endGirder1(1), poleObjs)
+                                Dim len = subGirderLen(col2(1), poleObjs)
                                 relater = relater + len
                                 If len > 0 Then
-                                    GetCrossGirderParam(endGirder1(1), girderParam)
-                                    colGirderSolidElem.Add(endGirder1(1))
-                                    If Not col3DCheckId.Contains(endGirder1(1).Id.IntegerValue.ToString) Then
-                                        col3DCheckId.Add(endGirder1(1).Id.IntegerValue, endGirder1(1).Id.IntegerValue.ToString)
+                                    GetCrossGirderParam(col2(1), girderParam)
+                                    colGirderSolidElem.Add(col2(1))
+                                    If Not col3DCheckId.Contains(col2(1).Id.IntegerValue.ToString) Then
+                                        col3DCheckId.Add(col2(1).Id.IntegerValue, col2(1).Id.IntegerValue.ToString)
                                     End If
                                 End If
                             End If
