@@ -315,12 +315,8 @@ Partial Public Class CivilAirDefenseWallClass
         If GraphicsMathLib.LayerObjectClass.IsVisible(curGirderAreaObj, crossBpt) OrElse GraphicsMathLib.LayerObjectClass.IsVisible(curGirderAreaObj, crossEpt) Then
             isEptInner = True
         End If
-        If isBptInner OrElse isEptInner Then
-            ' With no side lines this returns Nothing at once and skips the fallback to
-            ' notCrossLineObj below.
-            If colGirderSideObj Is Nothing OrElse colGirderSideObj.Length = 0 Then
-                Return overGirderLocation
-            End If
+        ' With no side lines this goes straight to the fallback to notCrossLineObj below.
+        If (isBptInner OrElse isEptInner) AndAlso colGirderSideObj IsNot Nothing AndAlso colGirderSideObj.Length <> 0 Then
             Dim notCrossLineBpt As New CadLib.PointDouble
             Dim notCrossLineEpt As New CadLib.PointDouble
             notCrossLineObj.GetBegEndPoint(notCrossLineBpt, notCrossLineEpt)

@@ -399,10 +399,8 @@ Partial Public Class GriderClass
         If LayerObjectClass.IsVisible(curGirderAreaObj, crossBpt) OrElse LayerObjectClass.IsVisible(curGirderAreaObj, crossEpt) Then
             IsVisible = True
         End If
-        If IsOnPath OrElse IsVisible Then
-            ' This return skips the fallback at the end, so missing side lines give Nothing
-            ' even if notCrossLineObj overlaps.
-            If colGirderSideObj Is Nothing OrElse colGirderSideObj.Count = 0 Then Return retObj
+        ' With no side lines this goes straight to the fallback to notCrossLineObj below.
+        If (IsOnPath OrElse IsVisible) AndAlso colGirderSideObj IsNot Nothing AndAlso colGirderSideObj.Count > 0 Then
             Dim notCrossBpt As New PointDouble
             Dim notCrossEpt As New PointDouble
             notCrossLineObj.GetBegEndPoint(notCrossBpt, notCrossEpt)
