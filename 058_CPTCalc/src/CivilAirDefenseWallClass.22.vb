@@ -8,9 +8,9 @@ Partial Public Class CivilAirDefenseWallClass
     Inherits BaseGraphy
     Private Function GetLevelLineGraphy(girderinfo As GirderCalcInfo, isSpecial As Boolean, xs As Double, lineGraphy As GraphicsBlock, colParallelGirderParam As Collection, poleWallGirderAreaParam As Collection, colCrossFloor As Collection, colCrossStairs As Collection, colTYTGParam As Collection, colYXParam As Collection, colLJYParam As Collection, ByVal colCrossYP As Collection, ByRef colFloorHoleLevelGraphy As Collection, isLL As Boolean) As Collection
         Dim col As New Collection
-        ' Only these six sources are checked, so colCrossYP and poleWallGirderAreaParam alone
-        ' return an empty result unless isSpecial is True.
-        If isSpecial = False AndAlso (colCrossFloor Is Nothing OrElse colCrossFloor.Count = 0) AndAlso (colCrossStairs Is Nothing OrElse colCrossStairs.Count = 0) AndAlso (colTYTGParam Is Nothing OrElse colTYTGParam.Count = 0) AndAlso (colYXParam Is Nothing OrElse colYXParam.Count = 0) AndAlso (colParallelGirderParam Is Nothing OrElse colParallelGirderParam.Count = 0) AndAlso (colLJYParam Is Nothing OrElse colLJYParam.Count = 0) Then
+        ' All sources are checked; when every one is empty the result is empty unless
+        ' isSpecial is True.
+        If isSpecial = False AndAlso (colCrossFloor Is Nothing OrElse colCrossFloor.Count = 0) AndAlso (colCrossStairs Is Nothing OrElse colCrossStairs.Count = 0) AndAlso (colTYTGParam Is Nothing OrElse colTYTGParam.Count = 0) AndAlso (colYXParam Is Nothing OrElse colYXParam.Count = 0) AndAlso (colParallelGirderParam Is Nothing OrElse colParallelGirderParam.Count = 0) AndAlso (colLJYParam Is Nothing OrElse colLJYParam.Count = 0) AndAlso (colCrossYP Is Nothing OrElse colCrossYP.Count = 0) AndAlso (poleWallGirderAreaParam Is Nothing OrElse poleWallGirderAreaParam.Count = 0) Then
             Return col
         End If
 
