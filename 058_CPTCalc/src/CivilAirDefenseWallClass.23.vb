@@ -364,6 +364,7 @@ Partial Public Class CivilAirDefenseWallClass
                         inter_tytg_SolidArr = GetInterSolid(girderInterElem.colInterTYTG, girSolid, allCurInterErrorInfo, False)
                         inter_yx_SolidArr = GetInterSolid(girderInterElem.colInterYX, girSolid, allCurInterErrorInfo, False)
                         inter_yp_SolidArr = GetInterSolid(girderInterElem.colInterYP, girSolid, allCurInterErrorInfo, False)
+                        inter_ljy_SolidArr = GetInterSolid(girderInterElem.colInterLJY, girSolid, allCurInterErrorInfo, False)
                         inter_stairs_SolidArr = GetInterSolid(girderInterElem.colInterStairs, girSolid, allCurInterErrorInfo, False)
                         inter_stairslanding_SolidArr = GetInterSolid(girderInterElem.colInterStairsLanding, girSolid,
                                                                      allCurInterErrorInfo, False)
