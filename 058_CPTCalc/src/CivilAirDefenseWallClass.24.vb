@@ -195,9 +195,11 @@ Partial Public Class CivilAirDefenseWallClass
             Try
                 interSolid = Intersect.GetIntersectSolidNotTry(curSolid, lfqSolid)
             Catch ex As Exception
+                isError = True
+                Continue For
             End Try
-            ' A failed intersection is handled like no overlap, so the whole offset solid goes to
-            ' colDiffSolid.
+            ' A failed intersection sets isError and skips this offset solid. With no overlap, the
+            ' whole offset solid goes to colDiffSolid.
             If interSolid IsNot Nothing Then
                 colInterSolid.Add(interSolid)
             Else
