@@ -44,7 +44,7 @@ Partial Public Class CivilAirDefenseWallClass : Inherits BaseGraphy
                                   ByRef result As Double, ByRef formula As String, col3DCheckId As Collection, countItem As String)
 
         Dim IE As New GirderModuleInterElem
-        Dim opening As Boolean = True
+        Dim opening As Boolean = False
 
         '获取扣减体中的相交体信息
         Dim colInterYX As Collection = Nothing
@@ -229,7 +229,7 @@ Partial Public Class CivilAirDefenseWallClass : Inherits BaseGraphy
             ' with addNum 3 gives 7.5, and the text gains the prefix and "*3". The bottom part
             ' is never multiplied.
             If CGSplitMethod.mode = "分段计算" Then
-                topQuality = "分段计算(" & topQuality & "*" & addNum
+                topQuality = "分段计算(" & topQuality & "*" & addNum & ")"
                 topResult = topResult * addNum
             End If
 
