@@ -350,7 +350,7 @@ Partial Public Class CivilAirDefenseWallClass
                         Dim colRul1 As ArrayList = Nothing, colRul2 As ArrayList = Nothing
                         '立柱的工程量
                         If ((GetUserDefineRule(SuperiorDefineMemory.fsq, VolDefineMemory.depthVol & VolDefineMemory.Sum, colRul1, colRul2)) AndAlso _
-                           yxMethod.mode = yxQdMethod.mode AndAlso lrjclMethod.mode = lrjclqdMethod.mode _
+                           yxMethod.mode = yxQdMethod.mode AndAlso lrjdMethod.mode = lrjdqdMethod.mode AndAlso lrjclMethod.mode = lrjclqdMethod.mode _
                            AndAlso wholeGirderMethod.mode = wholeGirderQDMethod.mode) Then
                             '立柱的工程量-煤矸石、水泥砂浆、 
                             Dim volMGS As Double = 0
