@@ -41,6 +41,9 @@ Partial Public Class CivilAirDefenseWallClass
                 info.moduleFace.Add(face1)
             End If
         Next
+        If downFace Is Nothing Then
+            Return info
+        End If
         Dim facePtLoops = CType(downFace.GetEdgesAsCurveLoops, List(Of CurveLoop))
         ' If no loops come back, areaType stays unset, and both volume methods then return 0 with
         ' the "无法确定面积轮廓线" formula.
@@ -131,7 +134,7 @@ Partial Public Class CivilAirDefenseWallClass
                 "-过人洞/通风口/壁龛/空调机孔/灯槽内装饰体积(" & CTDbl(interXGVol.InterQLVol / 1000 / 1000 / 1000)
             ' Deductions are taken off the gross volume after it is computed. The result is not
             ' clamped, so it can go negative.
-            result -= (interXGVol.InterMTJVol + interXGVol.InterDLJCVol + interXGVol.InterZDVol + interXGVol.InterJSJVol + interXGVol.InterJCLVol + _
+            result -= (interXGVol.InterXGVol + interXGVol.InterMTJVol + interXGVol.InterDLJCVol + interXGVol.InterZDVol + interXGVol.InterJSJVol + interXGVol.InterJCLVol + _
                        interXGVol.InterTXJCVol + interXGVol.InterSBJCVol + interXGVol.InterZMVol + interXGVol.InterTWallVol + interXGVol.InterGirderVol + _
                        interXGVol.InterBoardVol + interXGVol.InterMCDVol + interXGVol.InterQLVol) / 1000 / 1000 / 1000
         Else
@@ -239,7 +242,7 @@ Partial Public Class CivilAirDefenseWallClass
                 "-右散水/防水反泛水/散水下面素土夯实体积(" & CTDbl(interXGVol.InterBoardVol / 1000 / 1000 / 1000) & "m³)" & _
                 "-消火栓/消防处理箱/灭火器内装饰体积(" & CTDbl(interXGVol.InterMCDVol / 1000 / 1000 / 1000) & "m³)" & _
                 "-过人洞/通风口/壁龛/空调机孔/灯槽内装饰体积(" & CTDbl(interXGVol.InterQLVol / 1000 / 1000 / 1000)
-            result -= (interXGVol.InterMTJVol + interXGVol.InterDLJCVol + interXGVol.InterZDVol + interXGVol.InterJSJVol + interXGVol.InterJCLVol + _
+            result -= (interXGVol.InterXGVol + interXGVol.InterMTJVol + interXGVol.InterDLJCVol + interXGVol.InterZDVol + interXGVol.InterJSJVol + interXGVol.InterJCLVol + _
                        interXGVol.InterTXJCVol + interXGVol.InterSBJCVol + interXGVol.InterZMVol + interXGVol.InterTWallVol + interXGVol.InterGirderVol + _
                        interXGVol.InterBoardVol + interXGVol.InterMCDVol + interXGVol.InterQLVol) / 1000 / 1000 / 1000
         Else
