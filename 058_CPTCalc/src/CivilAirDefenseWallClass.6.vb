@@ -298,9 +298,9 @@ Partial Public Class CivilAirDefenseWallClass
                         ' the column. They never use a type thickness.
                         girderVol = girderVol + calcWallinfo.obj.CalcArea * crossheight
                     ElseIf typename = ChangeStrToWord(4468) OrElse typename = ChangeStrToWord(4478) Then
-                        ' Each match replaces allboardArea rather than adding to it, so it
-                        ' holds the area of the last such overlap found.
-                        allboardArea = calcWallinfo.obj.CalcArea
+                        ' Each match adds to allboardArea, so it holds the summed area of
+                        ' all such overlaps found.
+                        allboardArea = allboardArea + calcWallinfo.obj.CalcArea
                     End If
                 Next
             Next
