@@ -174,21 +174,21 @@ Public MustInherit Class BaseGirderCptInfo
         If sectType > 0 Then
             If elem.className.ToLower = ConstCs.Con_Class_ArchitecturBeam.ToLower Then
                 ' The description is split at the full-width colon and then at "×". For
-                ' example, "矩形：300×600" sets IsRect and yields 300 from the first number. A
+                ' example, "矩形：300×600" sets IsRect, Width 300 and Height 600. A
                 ' description without the colon throws an index error, and non-numeric text
                 ' makes CDbl throw.
                 If Me.GetBPValueStr(elem, ConstCs.Con_Struct_SectDesc).Split("：")(0) = "矩形" Then
                     IsRect = True
                 End If
                 Me.Width = CDbl(Me.GetBPValueStr(elem, ConstCs.Con_Struct_SectDesc).Split("：")(1).Split("×")(0))
-                Me.Height = CDbl(Me.GetBPValueStr(elem, ConstCs.Con_Struct_SectDesc).Split("：")(1).Split("×")(0))
+                Me.Height = CDbl(Me.GetBPValueStr(elem, ConstCs.Con_Struct_SectDesc).Split("：")(1).Split("×").Last)
             Else
                 '实体构件截面形状参数 
                 sect = JsonHelper.JsonToT(Of  _
         GirderSectionInfo)(Me.GetBPValueStr(elem, ConstCs.Con_Struct_Section))
             End If
             ' Codes not listed here leave Width and Height unchanged.
-            Select Case sectType
+            Select Case If(sect Is Nothing, 0, sectType)
                 Case 1, 101, 102, 103, 104, 201
                     IsRect = True
                     Me.Width = CDbl(sect.B)
@@ -251,7 +251,7 @@ Public MustInherit Class BaseGirderCptInfo
                     IsRect = True
                 End If
                 Me.Width = CDbl(Me.GetBPValueStr(elem, ConstCs.Con_Struct_SectDesc).Split("：")(1).Split("×")(0))
-                Me.Height = CDbl(Me.GetBPValueStr(elem, ConstCs.Con_Struct_SectDesc).Split("：")(1).Split("×")(0))
+                Me.Height = CDbl(Me.GetBPValueStr(elem, ConstCs.Con_Struct_SectDesc).Split("：")(1).Split("×").Last)
             Else
                 'PKPM的构件截面
                 If elem.className.ToLower <> ConstCs.con_Class_StructBeam.ToLower Then
@@ -262,7 +262,7 @@ Public MustInherit Class BaseGirderCptInfo
             End If
             ' Only code -1 marks IsRect here. archSect is read only for classes other than
             ' architectural and structural beams.
-            Select Case sectType
+            Select Case If(archSect Is Nothing, 0, sectType)
                 Case -1 '单排柱子
                     IsRect = True
                     Me.Width = CDbl(archSect.colWidth)
