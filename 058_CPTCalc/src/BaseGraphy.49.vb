@@ -299,6 +299,7 @@ Partial Public Class BaseGraphy
             Next
         End If
         Dim solidList = CalcGeometry3D.GetSolids(elem, False, ViewDetailLevel.Fine)
+        If solidList Is Nothing Then Return Nothing
         For Each tmpSolid In solidList
             ' The largest solid is tracked only up to the first solid styled "1-混凝土", and that
             ' solid is returned instead. With no such style the largest solid wins, and an
@@ -338,6 +339,7 @@ Partial Public Class BaseGraphy
             Next
         End If
         Dim solidList = CalcGeometry3D.GetSolids(elem, False, ViewDetailLevel.Fine)
+        If solidList Is Nothing Then Return Nothing
         For Each tmpSolid In solidList
             If maxSolid Is Nothing OrElse maxSolid.Volume < tmpSolid.Volume Then
                 maxSolid = tmpSolid
@@ -377,6 +379,7 @@ Partial Public Class BaseGraphy
         Else
             Dim maxSolid As Solid = Nothing
             Dim solidList = CalcGeometry3D.GetSolids(elem, False, ViewDetailLevel.Fine)
+            If solidList Is Nothing Then Return Nothing
             For Each tmpSolid In solidList
                 If maxSolid Is Nothing OrElse maxSolid.Volume < tmpSolid.Volume Then
                     ' For non-family elements, wybSolid becomes the solid that was largest
@@ -446,22 +449,24 @@ Partial Public Class BaseGraphy
         End If
 
         Dim solidList = CalcGeometry3D.GetSolids(elem, False, ViewDetailLevel.Fine)
-        For Each tmpSolid In solidList
-            If maxSolid Is Nothing OrElse maxSolid.Volume < tmpSolid.Volume Then
-                ' wybSolid here is only the solid that was largest before the current one;
-                ' this form looks for no "保温墙" subcomponent.
-                wybSolid = maxSolid
-                maxSolid = tmpSolid
-            End If
+        If solidList IsNot Nothing Then
+            For Each tmpSolid In solidList
+                If maxSolid Is Nothing OrElse maxSolid.Volume < tmpSolid.Volume Then
+                    ' wybSolid here is only the solid that was largest before the current one;
+                    ' this form looks for no "保温墙" subcomponent.
+                    wybSolid = maxSolid
+                    maxSolid = tmpSolid
+                End If
 
-            Dim matId = tmpSolid.GraphicsStyleId
-            Dim gs = DirectCast(m_doc.GetElement(matId), GraphicsStyle)
-            If gs Is Nothing Then Continue For
-            If gs.Name = gsConcrete Then
-                findSolid = tmpSolid
-                Exit For
-            End If
-        Next
+                Dim matId = tmpSolid.GraphicsStyleId
+                Dim gs = DirectCast(m_doc.GetElement(matId), GraphicsStyle)
+                If gs Is Nothing Then Continue For
+                If gs.Name = gsConcrete Then
+                    findSolid = tmpSolid
+                    Exit For
+                End If
+            Next
+        End If
         If bwElem IsNot Nothing Then
             ' The finish solid is read at Medium detail, unlike the Fine detail used
             ' elsewhere.

@@ -27,6 +27,7 @@ Partial Public Class BaseGraphy
         End If
 
         Dim solids As Solid() = CalcGeometry3D.GetSolids(elem, False, ViewDetailLevel.Fine)
+        If solids Is Nothing Then Return Nothing
         For Each solid As Solid In solids
             ' ReturnSolid is the largest solid examined. It is used only when no solid has the
             ' "Tube Beam" style, and then every solid has been examined.
@@ -107,6 +108,7 @@ Partial Public Class BaseGraphy
         End If
 
         Dim solids As Solid() = CalcGeometry3D.GetSolids(elem, False, ViewDetailLevel.Fine)
+        If solids Is Nothing Then Return Nothing
         For Each solid As Solid In solids
             If ReturnSolid Is Nothing OrElse ReturnSolid.Volume < solid.Volume Then ReturnSolid = solid
             Dim gs As GraphicsStyle = PubModule.m_doc.GetElement(solid.GraphicsStyleId)
@@ -484,6 +486,7 @@ Partial Public Class BaseGraphy
                 holeFaceArr.Append(CType(itemPlanar, Face))
             End If
         Next
+        If collColl.Count = 0 Then Return Nothing
         ' Collection is 1-based, so item 1 is the first extruded solid.
         Return Global.Intersect.GetUnionSolid(CType(collColl(1), Solid), collColl)
     End Function
