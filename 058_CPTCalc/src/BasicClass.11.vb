@@ -446,7 +446,7 @@ Partial Public Class BasicClass
             ' square millimetres while the text shows metres.
             result += curLen * curWidth
         Next
-        Return "S底[" & resultStr & "]"
+        Return resultStr
     End Function
 
 End Class
