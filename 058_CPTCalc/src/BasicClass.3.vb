@@ -31,6 +31,7 @@ Partial Public Class BasicClass
 		Else
 			' This keeps the text after the first SEPARATOR_CROSS. With no separator, IndexOf is
 			' -1, so the whole trimmed text is used. The result must convert to Single.
+			tfxs = tfxs.Trim
 			tffpXs = tfxs.Substring(tfxs.Trim.IndexOf(SEPARATOR_CROSS) + 1, tfxs.Trim.Length - (tfxs.Trim.IndexOf(SEPARATOR_CROSS) + 1))
 		End If
 		If RevitDBOClass.GetProperValue(element, m_doc, ElementParameter.封板面积) IsNot Nothing _
