@@ -420,13 +420,16 @@ Partial Public Class CalcGeometry3D
                     Continue For
                 ElseIf p2.IsAlmostEqualTo(p4) OrElse p2.IsAlmostEqualTo(p3) Then
                     ' A curve met at its end is reversed. Lines are rebuilt with swapped ends, and
-                    ' arcs are rebuilt with swapped ends through a point taken from curve2.
+                    ' arcs are rebuilt with swapped ends through the midpoint of curve2. Any other
+                    ' curve is replaced by a straight Line between its swapped ends.
                     If Not p2.IsAlmostEqualTo(p3) Then
                         If TypeOf curve2 Is Line Then
                             resultColl.Add(Line.CreateBound(p4, p3))
                         ElseIf TypeOf curve2 Is Arc Then
-                            Dim midP As XYZ = curve2.Evaluate(0.5, False)
+                            Dim midP As XYZ = curve2.Evaluate(0.5, True)
                             resultColl.Add(Arc.Create(p4, p3, midP))
+                        Else
+                            resultColl.Add(Line.CreateBound(p4, p3))
                         End If
                         p1 = p4
                         p2 = p3
