@@ -50,7 +50,7 @@ Public Class CalculationModelSettingFrm
         If g_db.QueryInterfacePara(sqlStr, tempDs, "表") = True Then
 
             If (tempDs Is Nothing OrElse tempDs.Tables(0).Rows.Count = 0) Then
-                tempDs.Dispose()
+                If tempDs IsNot Nothing Then tempDs.Dispose()
                 tempDs = Nothing
                 Return
             End If
