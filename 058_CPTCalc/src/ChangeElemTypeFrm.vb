@@ -91,11 +91,10 @@ Public Sub init(m_doc As Document, elemValue As Element, typevalue As ElementTyp
         End If
 
         Dim MaterialName As String = RevitDBOClass.GetPropertyValue(elem, "CPT_FRAME_WALL_MATERIAL", m_activeDoc)
-        ' The stored material is split on "-" and its second part is preselected, so "X-Y" selects
-        ' "Y".
+        ' The stored material is the class prefix joined to the material, and the part after the
+        ' prefix is preselected, so "CPT-004-001砼" selects "砼".
         If MaterialName IsNot Nothing AndAlso Not MaterialName = "" Then
-            Dim MaterialNames As String() = MaterialName.Split("-")
-            Me.ComboBox3.SelectedItem = MaterialNames(1)
+            Me.ComboBox3.SelectedItem = GetStoredMaterial(MaterialName)
         Else
             Me.ComboBox3.Items.Clear()
             Me.ComboBox3.Enabled = False
@@ -114,6 +113,14 @@ Public Sub init(m_doc As Document, elemValue As Element, typevalue As ElementTyp
     Public Sub GetCombobox2(value As String)
         Me.ComboBox2.SelectedItem = value
     End Sub
+
+    Private Shared Function GetStoredMaterial(value As String) As String
+        If value Is Nothing Then Return Nothing
+        For Each prefix In New String() {"CPT-004-001", "CPT-004-002", "CPT-005-001"}
+            If value.StartsWith(prefix, StringComparison.Ordinal) Then Return value.Substring(prefix.Length)
+        Next
+        Return value
+    End Function
 
     '大类选择对应改变
     Private Sub ComboBox1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBox1.SelectedIndexChanged
@@ -136,7 +143,7 @@ Public Sub init(m_doc As Document, elemValue As Element, typevalue As ElementTyp
                     Me.ComboBox3.Items.Add(strs(i))
                 Next
                 Me.ComboBox3.Enabled = True
-                Me.ComboBox3.SelectedItem = WallMaterial
+                Me.ComboBox3.SelectedItem = GetStoredMaterial(RevitDBOClass.GetPropertyValue(elem, "CPT_FRAME_WALL_MATERIAL", m_activeDoc))
             ElseIf Me.ComboBox2.SelectedItem.ToString = "CPT-004-002-011" OrElse
             Me.ComboBox2.SelectedItem.ToString = "CPT-004-002-012" Then
                 Dim strs As String() = RevitDBOClass.GetPropertyValue(WallMaterial, "CPT_FRAME_CORE_WALL_SELECT_CLASS2", m_activeDoc).Split(",")
@@ -144,14 +151,14 @@ Public Sub init(m_doc As Document, elemValue As Element, typevalue As ElementTyp
                     Me.ComboBox3.Items.Add(strs(i))
                 Next
                 Me.ComboBox3.Enabled = True
-                Me.ComboBox3.SelectedItem = WallMaterial
+                Me.ComboBox3.SelectedItem = GetStoredMaterial(RevitDBOClass.GetPropertyValue(elem, "CPT_FRAME_WALL_MATERIAL", m_activeDoc))
             ElseIf Me.ComboBox2.SelectedItem.ToString = "CPT-005-001-003" Then
                 Dim strs As String() = RevitDBOClass.GetPropertyValue(WallMaterial, "CPT_CURTAIN_SELECT_CLASS", m_activeDoc).Split(",")
                 For i = 0 To strs.Count - 1
                     Me.ComboBox3.Items.Add(strs(i))
                 Next
                 Me.ComboBox3.Enabled = True
-                Me.ComboBox3.SelectedItem = WallMaterial
+                Me.ComboBox3.SelectedItem = GetStoredMaterial(RevitDBOClass.GetPropertyValue(elem, "CPT_FRAME_WALL_MATERIAL", m_activeDoc))
 
             Else
                 Me.ComboBox3.Enabled = False
@@ -229,8 +236,7 @@ Public Sub init(m_doc As Document, elemValue As Element, typevalue As ElementTyp
                     GetCombobox2(elemName)
                     Dim MaterialName As String = RevitDBOClass.GetPropertyValue(elem, "CPT_FRAME_WALL_MATERIAL", m_activeDoc)
                     If MaterialName IsNot Nothing AndAlso Not MaterialName = "" Then
-                        Dim MaterialNames As String() = MaterialName.Split("-")
-                        Me.ComboBox3.SelectedItem = MaterialNames(1)
+                        Me.ComboBox3.SelectedItem = GetStoredMaterial(MaterialName)
                     Else
                         Me.ComboBox3.Items.Clear()
                         Me.ComboBox3.Enabled = False
