@@ -385,7 +385,6 @@ Partial Public Class CivilAirDefenseWallClass
                    PoleThickInfo.明揭暴露部分墙面积公式6 & CTDbl(moduleInfo.InterPoleModule) &
                    PoleThickInfo.明揭暴露部分墙面积公式7 & CTDbl(moduleInfo.InterTWallModule) &
                    PoleThickInfo.明揭暴露部分墙面积公式8 & CTDbl(moduleInfo.InterGirderModule) &
-                   PoleThickInfo.明揭暴露部分墙面积公式5 & CTDbl(moduleInfo.InterJCLModule) &
                    PoleThickInfo.明揭暴露部分墙面积公式14 & CTDbl(moduleInfo.InterBoardModule) &
                    PoleThickInfo.明揭暴露部分墙面积公式20 & CTDbl(moduleInfo.InterStairsLandingModule) &
                    PoleThickInfo.明揭暴露部分墙面积公式21 & CTDbl(moduleInfo.InterMCDModule) &
@@ -395,7 +394,7 @@ Partial Public Class CivilAirDefenseWallClass
                         moduleInfo.InterZDModule + moduleInfo.InterJSJModule + moduleInfo.InterJCLModule +
                         moduleInfo.InterTXJCModule + moduleInfo.InterSBJCModule + moduleInfo.InterZMModule +
                         moduleInfo.InterPoleModule + moduleInfo.InterTWallModule +
-                        moduleInfo.InterGirderModule + moduleInfo.InterJCLModule + moduleInfo.InterBoardModule +
+                        moduleInfo.InterGirderModule + moduleInfo.InterBoardModule +
                         moduleInfo.InterStairsLandingModule + moduleInfo.InterMCDModule + moduleInfo.InterLJYModule
         Else
             ' tempColFace is passed ByRef to both deduction calls, so the second call receives
