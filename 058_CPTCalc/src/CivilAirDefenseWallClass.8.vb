@@ -33,13 +33,13 @@ Partial Public Class CivilAirDefenseWallClass
                 formula = ld00119TranPublicModule.m_strLengthKey + CTDbl(poleLenghth / 1000) + ld00119TranPublicModule.m_strWidthKey + CTDbl(polewide / 1000) _
                         + ld00119TranPublicModule.m_strHeight + CTDbl(poleInfo.height / 1000) _
                         + ld00119TranPublicModule.m_strDimension + CTDbl(usCGCondition / 1000) + "mm"
-                totaArea = poleLenghth * polewide * poleInfo.height / 1000 / 1000
+                totaArea = (poleLenghth + polewide) * 2 * poleInfo.height / 1000 / 1000
 
             Case cstrRoundPole
                 ' The radius is recovered from the section area. For example, an area of 785398
                 ' mm² gives a radius of 500.
                 Dim radius As Double = Abs(Sqrt(poleInfo.areaObj.CalcArea / PI))
-                formula = ld00119TranPublicModule.m_strDiameterKey + CTDbl(radius / 1000) _
+                formula = ld00119TranPublicModule.m_strDiameterKey + CTDbl(radius * 2 / 1000) _
                     + ld00119TranPublicModule.m_strHeight + CTDbl(poleInfo.height / 1000) _
                     + ld00119TranPublicModule.m_strDimension + CTDbl(usCGCondition / 1000) + "mm"
                 ' Perimeter times height in millimetres, divided down to square metres. For
@@ -73,7 +73,7 @@ Partial Public Class CivilAirDefenseWallClass
                 vec = GetPoleMoudle(solid)
             End If
 
-            Dim poleModuleInfo As PoleModuleInfo = GetPoleSubArea(poleInfo.solid, vec, poleInterElem, holeSolid, wallSideFace, col3DCheckId, calcItem)
+            Dim poleModuleInfo As PoleModuleInfo = GetPoleSubArea(solid, vec, poleInterElem, holeSolid, wallSideFace, col3DCheckId, calcItem)
             formula += ld00119TranPublicModule.m_strPoleMT + CTDbl(poleModuleInfo.InterMTJModule) _
                     + ld00119TranPublicModule.m_strPoleDL + CTDbl(poleModuleInfo.InterDLJCModule) _
                     + ld00119TranPublicModule.m_strPoleZD + CTDbl(poleModuleInfo.InterZDModule) _
@@ -85,7 +85,6 @@ Partial Public Class CivilAirDefenseWallClass
                     + ld00119TranPublicModule.m_strPole + CTDbl(poleModuleInfo.InterPoleModule) _
                     + frmReportForm.m_strTWallAreaKey + CTDbl(poleModuleInfo.InterTWallModule) _
                     + ld00119TranPublicModule.m_strGirder + CTDbl(poleModuleInfo.InterGirderModule) _
-                    + ld00119TranPublicModule.m_strPoleJCL + CTDbl(poleModuleInfo.InterJCLModule) _
                     + ld00119TranPublicModule.m_strBoardModule + CTDbl(poleModuleInfo.InterBoardModule) _
                     + ld00119TranPublicModule.m_strStairsLandingKey + CTDbl(poleModuleInfo.InterStairsLandingModule) _
                     + EWDrawConversionLib.STBMCXConversionClass.m_strMCD + CTDbl(poleModuleInfo.InterMCDModule) _
@@ -95,8 +94,8 @@ Partial Public Class CivilAirDefenseWallClass
                 ' GetPoleSubArea.
                 totaArea = poleModuleInfo.InterMTJModule + poleModuleInfo.InterDLJCModule + poleModuleInfo.InterZDModule _
                             + poleModuleInfo.InterJSJModule + poleModuleInfo.InterJCLModule + poleModuleInfo.InterTXJCModule _
-                            + poleModuleInfo.InterSBJCModule + poleModuleInfo.InterZMModule + poleModuleInfo.InterZMModule _
-                            + poleModuleInfo.InterPoleModule + poleModuleInfo.InterTWallModule + poleModuleInfo.InterGirderModule + poleModuleInfo.InterJCLModule _
+                            + poleModuleInfo.InterSBJCModule + poleModuleInfo.InterZMModule _
+                            + poleModuleInfo.InterPoleModule + poleModuleInfo.InterTWallModule + poleModuleInfo.InterGirderModule _
                             + poleModuleInfo.InterBoardModule + poleModuleInfo.InterStairsLandingModule + poleModuleInfo.InterMCDModule + poleModuleInfo.InterLJYModule
             Else
 
