@@ -284,7 +284,7 @@ Partial Public Class CivilAirDefenseWallClass
                         GetOrderObjParamWithoutRepeat(lineObj, colLevel, colParam)
                         If colParam IsNot Nothing AndAlso colParam.Count > 0 Then
                             For j As Integer = 1 To colParam.Count
-                                Dim overObj As New CptLib.OverObjClass
+                                Dim overObj As CptLib.OverObjClass = CType(colParam(j), CptLib.OverObjClass)
                                 If overObj.id <> 0 Then
                                     Dim crossHeight As Integer = 0
                                     If IsCross(upHeight, downHeight, overObj.upHeight, overObj.downHeight, crossHeight) Then
@@ -320,7 +320,7 @@ Partial Public Class CivilAirDefenseWallClass
                         GetOrderObjParamWithoutRepeat(lineObj, wallNames, otherNames, colLevel, colParam)
                         If colParam IsNot Nothing AndAlso colParam.Count > 0 Then
                             For k As Integer = 1 To colParam.Count
-                                Dim overObj As New CptLib.OverObjClass
+                                Dim overObj As CptLib.OverObjClass = CType(colParam(k), CptLib.OverObjClass)
                                 If overObj.id <> 0 AndAlso overObj.priority = 2 Then
                                     Dim crossHeight As Integer = 0
                                     If IsCross(upHeight, downHeight, overObj.upHeight, overObj.downHeight, crossHeight) Then
