@@ -225,9 +225,9 @@ Partial Public Class CivilAirDefenseWallClass : Inherits BaseGraphy
         If topGirderInfo.zcheight > CGCondition Then
             topResult += calcGirderArea(topGirderInfo, bKKT2NotCalcInBoard, bKKT2NotCalcInWall, bKKT2NotCalcInColumn, bKKT2NotCalcInLJY, IE, holeSolid, wallSideFace, opening, b3ModuleWall, bCGNotCalcFY, bKKT4LeftInGirder, colInterTYTG, colInterYX, colInterLJY, topQuality, col3DCheckId)
 
-            ' Only the top part is multiplied in segment mode. For example, a top area of 2.5
-            ' with addNum 3 gives 7.5, and the text gains the prefix and "*3". The bottom part
-            ' is never multiplied.
+            ' Both parts are multiplied in segment mode, the bottom one when ZJCCondition is positive,
+            ' as in the volume. For example, a top area of 2.5 with addNum 3 gives 7.5, and the text
+            ' gains the prefix and "*3".
             If CGSplitMethod.mode = "分段计算" Then
                 topQuality = "分段计算(" & topQuality & "*" & addNum & ")"
                 topResult = topResult * addNum
@@ -239,6 +239,10 @@ Partial Public Class CivilAirDefenseWallClass : Inherits BaseGraphy
         Dim bottomResult As Double = 0.0
         If bottomGirderInfo.zcheight > CGCondition Then
             bottomResult += calcGirderArea(bottomGirderInfo, bKKT2NotCalcInBoard, bKKT2NotCalcInWall, bKKT2NotCalcInColumn, bKKT2NotCalcInLJY, IE, holeSolid, wallSideFace, opening, b3ModuleWall, bCGNotCalcFY, bKKT4LeftInGirder, colInterTYTG, colInterYX, colInterLJY, bottomQuality, col3DCheckId)
+            If ZJCCondition > 0 AndAlso CGSplitMethod.mode = "分段计算" Then
+                bottomQuality = "分段计算(" & bottomQuality & "*" & addNum & ")"
+                bottomResult = bottomResult * addNum
+            End If
         End If
 
         result = topResult + bottomResult

@@ -507,8 +507,8 @@ Partial Public Class CivilAirDefenseWallClass
             ' Over-height girder volume uses the same calcGirderVol as the ordinary volume. The
             ' zcheight test above decides whether it counts at all.
             tmpTopVol += calcGirderVol(topGirderInfo, GirderInterParam, isIntersectBeam, isIntersectRfqPole, colStrTYTG, tmpTopFormula, isIntersectWall, isIntersectWall2, isIntersectWall3, col3DCheckId, countItem)
-            ' Under 分段计算 only the top girder's volume and formula are scaled by addNum. The bottom
-            ' girder's over-height volume below is counted once. addNum is passed by value, so
+            ' Under 分段计算 the top and bottom girders' volumes and formulas are scaled by addNum.
+            ' addNum is passed by value, so
             ' this method cannot change the caller's count.
             If ZJCCondition > 0 AndAlso CGSplitMethod.mode = "分段计算" Then
                 tmpTopFormula = "(" & tmpTopFormula & "×" & addNum
@@ -522,6 +522,10 @@ Partial Public Class CivilAirDefenseWallClass
         '计算下圈梁
         If bottomGirderInfo.zcheight > CGCondition Then
             tmpBottomVol += calcGirderVol(bottomGirderInfo, GirderInterParam, isIntersectBeam, isIntersectRfqPole, colStrTYTG, tmpBottomFormula, isIntersectWall, isIntersectWall2, isIntersectWall3, col3DCheckId, countItem)
+            If ZJCCondition > 0 AndAlso CGSplitMethod.mode = "分段计算" Then
+                tmpBottomFormula = "(" & tmpBottomFormula & "×" & addNum
+                tmpBottomVol *= addNum
+            End If
         End If
 
         ' Assigned, not accumulated: a girder below the threshold contributes 0 and an empty
