@@ -37,15 +37,15 @@ Public Class ComparePointByLine
             Dim xVec As XYZ = x - arc.Center
             Dim yVec As XYZ = y - arc.Center
             ' The angle is measured from the arc's start direction. When the cross product does
-            ' not point along the arc normal (within 0.001 rad), the angle is replaced by π minus
+            ' not point along the arc normal (within 0.001 rad), the angle is replaced by 2π minus
             ' the angle.
             Dim xRadian As Double = originVec.AngleTo(xVec)
             If originVec.CrossProduct(xVec).AngleTo(arc.Normal) > 0.001 Then
-                xRadian = Math.PI - xRadian
+                xRadian = 2 * Math.PI - xRadian
             End If
             Dim yRadian As Double = originVec.AngleTo(yVec)
             If originVec.CrossProduct(yVec).AngleTo(arc.Normal) > 0.001 Then
-                yRadian = Math.PI - yRadian
+                yRadian = 2 * Math.PI - yRadian
             End If
             Return xRadian.CompareTo(yRadian)
         End If
