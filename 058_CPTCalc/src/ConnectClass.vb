@@ -178,7 +178,7 @@ Public Class ConnectClass
     ''' </summary>
     Private Sub GetConnectItem()
         Dim NPOIFilePath As String = RevitLib.SysPath & "Resources\连接项与过滤构件链表.xlsx"
-        Dim fs = New FileStream(NPOIFilePath, FileMode.Open)
+        Using fs = New FileStream(NPOIFilePath, FileMode.Open)
 
         Dim workBook As IWorkbook = New XSSFWorkbook(fs)
         Dim sheet = workBook.GetSheet("对照表")
@@ -192,6 +192,7 @@ Public Class ConnectClass
                 dirConnectItem.Add(myKey, myValue)
             End If
         Next
+        End Using
 
     End Sub
 
@@ -202,7 +203,7 @@ Public Class ConnectClass
     Private Sub GetReduceCptType()
 
         Dim NPOIFilePath As String = RevitLib.SysPath & "Resources\配筋项与过滤构件链表.xls"
-        Dim fs = New FileStream(NPOIFilePath, FileMode.Open)
+        Using fs = New FileStream(NPOIFilePath, FileMode.Open)
 
         Dim workBook As IWorkbook = New HSSFWorkbook(fs)
         Dim sheet = workBook.GetSheet("对照表")
@@ -216,6 +217,7 @@ Public Class ConnectClass
                 dirReduceCptType.Add(myKey, myValue)
             End If
         Next
+        End Using
 
     End Sub
 
@@ -528,8 +530,8 @@ Public Class ConnectClass
         If Not (lst.Contains(firstElement.Category.Id.IntegerValue) Or lst.Contains(secondElement.Category.Id.IntegerValue)) Then
             Try
                 ' Both ends of both walls are blocked from auto-joining while the geometry join is
-                ' made, and they are allowed again below. If a later step throws, the catch only
-                ' logs, and the ends stay blocked.
+                ' made, and they are allowed again in the Finally block, also when a later step
+                ' throws.
                 If firstElement.Category.Id.IntegerValue = BuiltInCategory.OST_Walls AndAlso secondElement.Category.Id.IntegerValue = BuiltInCategory.OST_Walls Then
                     WallUtils.DisallowWallJoinAtEnd(CType(firstElement, Wall), 1)
                     WallUtils.DisallowWallJoinAtEnd(CType(secondElement, Wall), 1)
@@ -539,8 +541,7 @@ Public Class ConnectClass
                 If JoinGeometryUtils.AreElementsJoined(m_doc, firstElement, secondElement) = False Then
                     JoinGeometryUtils.JoinGeometry(m_doc, firstElement, secondElement)
                 End If
-                ' With isOutWall the method returns here, so the join order is not switched and
-                ' the wall ends stay disallowed.
+                ' With isOutWall the method returns here, so the join order is not switched.
                 If isOutWall Then Exit Sub
                 ' Leaves firstElement as the cutting element of the pair.
                 If JoinGeometryUtils.IsCuttingElementInJoin(m_doc, firstElement, secondElement) = False Then
@@ -552,16 +553,22 @@ Public Class ConnectClass
                     StructuralFramingUtils.AllowJoinAtEnd(CType(firstElement, FamilyInstance), 0)
                     StructuralFramingUtils.AllowJoinAtEnd(CType(secondElement, FamilyInstance), 0)
                 End If
-                If firstElement.Category.Id.IntegerValue = BuiltInCategory.OST_Walls AndAlso secondElement.Category.Id.IntegerValue = BuiltInCategory.OST_Walls Then
-                    WallUtils.AllowWallJoinAtEnd(CType(firstElement, Wall), 1)
-                    WallUtils.AllowWallJoinAtEnd(CType(secondElement, Wall), 1)
-                    WallUtils.AllowWallJoinAtEnd(CType(firstElement, Wall), 0)
-                    WallUtils.AllowWallJoinAtEnd(CType(secondElement, Wall), 0)
-                End If
             Catch ex As Exception
                 CalcLogClass.ErrorLog(firstElement)
                 CalcLogClass.ErrorLog(secondElement)
 
+            Finally
+                If firstElement.Category.Id.IntegerValue = BuiltInCategory.OST_Walls AndAlso secondElement.Category.Id.IntegerValue = BuiltInCategory.OST_Walls Then
+                    Try
+                        WallUtils.AllowWallJoinAtEnd(CType(firstElement, Wall), 1)
+                        WallUtils.AllowWallJoinAtEnd(CType(secondElement, Wall), 1)
+                        WallUtils.AllowWallJoinAtEnd(CType(firstElement, Wall), 0)
+                        WallUtils.AllowWallJoinAtEnd(CType(secondElement, Wall), 0)
+                    Catch ex As Exception
+                        CalcLogClass.ErrorLog(firstElement)
+                        CalcLogClass.ErrorLog(secondElement)
+                    End Try
+                End If
             End Try
         End If
     End Sub
