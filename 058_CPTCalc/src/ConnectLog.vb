@@ -80,7 +80,7 @@ Public Class ConnectLog
         '            组件：受力钢筋:201	    ID:  1029
         '            组件：受力钢筋:201	    ID:  1029
         Dim id As String = ""
-        Dim _match1 As System.Text.RegularExpressions.Match = System.Text.RegularExpressions.Regex.Match(strItemText, "ID:  ")
+        Dim _match1 As System.Text.RegularExpressions.Match = System.Text.RegularExpressions.Regex.Match(strItemText, "ID:  (-?\d+)")
         If _match1.Success Then
             id = _match1.Groups("1").Value
         End If
