@@ -84,6 +84,7 @@ Partial Public Class DecorateClass
                 End If
             Next
             If maxAreaFace IsNot Nothing Then
+                If equalAppointSizeFaces Is Nothing Then equalAppointSizeFaces = New Collection
                 equalAppointSizeFaces.Add(maxAreaFace)
             End If
         Else
