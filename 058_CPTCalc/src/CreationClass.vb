@@ -120,11 +120,13 @@ NextOne:        If Not floorholearray.floor Is Nothing Then
                 Dim lvlid As ElementId = elem.LevelId
                 ' Created with offset 0 and the user height; constraints and offsets are applied
                 ' afterwards through parameters.
-                newelem = Wall.Create(doc, curve, typeid, lvlid, thi, 0, False, bj)
+                newelem = Wall.Create(doc, curve, typeid, lvlid, thi, 0, False, False)
                 Dim bottype As Parameter = newelem.Parameter(BuiltInParameter.WALL_BASE_CONSTRAINT)
                 Dim toptype As Parameter = newelem.Parameter(BuiltInParameter.WALL_HEIGHT_TYPE)
                 Dim bottomOffset As Parameter = newelem.Parameter(BuiltInParameter.WALL_BASE_OFFSET)
                 Dim topOffsetPara As Parameter = newelem.Parameter(BuiltInParameter.WALL_TOP_OFFSET)
+                Dim roomBounding As Parameter = newelem.Parameter(BuiltInParameter.WALL_ATTR_ROOM_BOUNDING)
+                If Not roomBounding Is Nothing Then roomBounding.Set(jcxyz)
                 If Not toptype Is Nothing Then
                     toptype.Set(toplvlid)
                 End If
@@ -142,7 +144,7 @@ NextOne:        If Not floorholearray.floor Is Nothing Then
                 ' On any failure the transaction is rolled back and the original wall stays in
                 ' place.
                 trans.RollBack()
-                Return newelem
+                Return CType(elem, Wall)
             End Try
             trans.Commit()
         End Using
@@ -159,7 +161,7 @@ NextOne:        If Not floorholearray.floor Is Nothing Then
         ElevationLib.MemoryProperDataClass.colComponentAreaGraphy = New Collection
         Dim isholedrawfirst As Boolean = False
         Dim idInsertLst As List(Of ElementId) = CType(CType(elem, CeilingAndFloor).FindInserts(True, True, True, True), List(Of ElementId))
-        Dim intance2Location As New Dictionary(Of FamilySymbol, XYZ)
+        Dim intance2Location As New List(Of KeyValuePair(Of FamilySymbol, XYZ))
         Dim propertyentity As Autodesk.Revit.DB.ExtensibleStorage.Entity = GetPropertyEntity(elem)
         If idInsertLst.Count > 0 Then
             Dim bTrue As Boolean = False
@@ -183,7 +185,7 @@ NextOne:        If Not floorholearray.floor Is Nothing Then
                     End Try
                     Dim pt As XYZ = New XYZ(lp.Point.X, lp.Point.Y, lp.Point.Z)
                     Dim fs As FamilySymbol = fi.Symbol
-                    intance2Location.Add(fs, pt)
+                    intance2Location.Add(New KeyValuePair(Of FamilySymbol, XYZ)(fs, pt))
                 End If
             Next
             If bTrue Then Return Nothing
@@ -219,6 +221,8 @@ NextOne:        If Not floorholearray.floor Is Nothing Then
             boolval = True
         End If
         Dim dictnumb2Covertfloor As New Dictionary(Of Integer, CurveArrArray)
+        Dim boardEdgeColl As Collection = BoardClass.GetBoardEdgeColl(doc, app, elem)
+        Dim listFloorCount As Integer = If(listFloor Is Nothing, 0, listFloor.Count)
         trans.Start()
         Try
             Dim familyname As String = typeelem.Name
@@ -257,6 +261,7 @@ NextOne:        If Not floorholearray.floor Is Nothing Then
                 ' element, which is then not deleted.
                 If currentfloor Is Nothing Then
                     trans.RollBack()
+                    If Not listFloor Is Nothing Then listFloor.RemoveRange(listFloorCount, listFloor.Count - listFloorCount)
                     Return elem
                 Else
                     ' The first floor created is the return value, and every new floor goes into
@@ -294,27 +299,34 @@ NextOne:        If Not floorholearray.floor Is Nothing Then
             ' The original is deleted only after every replacement floor exists.
             doc.Delete(elem.Id)
         Catch ex As Exception
-
+            trans.RollBack()
+            If Not listFloor Is Nothing Then listFloor.RemoveRange(listFloorCount, listFloor.Count - listFloorCount)
+            Return elem
         End Try
-        ' Exceptions above are swallowed and the transaction is still committed, so whatever was
-        ' created before a failure is kept. Placing instances and cutting openings run in their
-        ' own transactions, so a failure there does not undo the floors.
+        ' Exceptions above roll back the transaction and return the original element. Placing
+        ' instances and cutting openings run in their own transactions, so a failure there does
+        ' not undo the floors.
         trans.Commit()
         Dim dictKeysNumb As Dictionary(Of Integer, CurveArrArray).KeyCollection = dictnumb2Covertfloor.Keys
-        Dim dictKey2Location As Dictionary(Of FamilySymbol, XYZ).KeyCollection = intance2Location.Keys
+        Dim dictKey2Location As List(Of KeyValuePair(Of FamilySymbol, XYZ)) = intance2Location
         trans.Start()
         Try
             For Each numb As Integer In dictKeysNumb
                 Dim e1 As Autodesk.Revit.DB.Element = doc.GetElement(New ElementId(numb))
                 Dim bottomgraphy As GraphicsBlock = BaseGraphy.GetBoardBottomAreaObj(e1)
-                For Each fs As FamilySymbol In dictKey2Location
+                For Each kvfs As KeyValuePair(Of FamilySymbol, XYZ) In dictKey2Location
+                    Dim fs As FamilySymbol = kvfs.Key
                     ' Feet are multiplied by 304.8 to compare in millimetres with the floor
                     ' outline, e.g. X = 10 ft becomes 3048 mm. Z is not checked.
-                    Dim pt As PointDouble = New PointDouble(intance2Location(fs).X * 304.8, intance2Location(fs).Y * 304.8)
+                    Dim pt As PointDouble = New PointDouble(kvfs.Value.X * 304.8, kvfs.Value.Y * 304.8)
                     ' An instance is placed on every new floor whose bottom outline contains its
                     ' plan point, so it can appear on more than one floor.
                     If LayerObjectClass.IsVisible(bottomgraphy, pt) Then
-                        Dim fi As FamilyInstance = doc.Create.NewFamilyInstance(intance2Location(fs), fs, e1, Autodesk.Revit.DB.Structure.StructuralType.NonStructural)
+                        Try
+                            Dim fi As FamilyInstance = doc.Create.NewFamilyInstance(kvfs.Value, fs, e1, Autodesk.Revit.DB.Structure.StructuralType.NonStructural)
+                        Catch exPlace As Exception
+                            CalcLogClass.ErrorLog(e1)
+                        End Try
                     End If
                 Next
             Next
@@ -332,7 +344,7 @@ NextOne:        If Not floorholearray.floor Is Nothing Then
                 For Each kv As KeyValuePair(Of Integer, Autodesk.Revit.DB.CurveArrArray) In dictnumb2Covertfloor
                     transfloor = CType(doc.GetElement(New ElementId(kv.Key)), Floor)
                     holeCurveArea = kv.Value
-                    Dim colPos As Collection = BoardClass.GetBoardEdgeColl(doc, app, elem)
+                    Dim colPos As Collection = boardEdgeColl
                     Dim colObj As New Collection
                     If Not colPos Is Nothing Then
                         For Each objCol As Object In colPos
@@ -359,7 +371,11 @@ NextOne:        If Not floorholearray.floor Is Nothing Then
                                 End If
                             Next
                             If isOver = True Then Continue For
-                            doc.Create.NewOpening(transfloor, ca, True)
+                            Try
+                                doc.Create.NewOpening(transfloor, ca, True)
+                            Catch exHole As Exception
+                                CalcLogClass.ErrorLog(transfloor)
+                            End Try
                         Next
                     End If
                 Next
@@ -636,7 +652,7 @@ NextOne:        If Not floorholearray.floor Is Nothing Then
                         curvelp.Append(cvl)
                     End If
                 Next
-                GeometryCreationUtilities.CreateExtrusionGeometry(New List(Of CurveLoop)({curvelp}), norm, bothgsh)
+                Return GeometryCreationUtilities.CreateExtrusionGeometry(New List(Of CurveLoop)({curvelp}), norm, bothgsh)
             End If
         End If
         Return Intersect.GetUnionSolid(CalcGeometry3D.GetSolids(elem, False, ViewDetailLevel.Fine))
@@ -648,7 +664,7 @@ NextOne:        If Not floorholearray.floor Is Nothing Then
         Dim pt1 As XYZ = New XYZ(Ori.X, Ori.Y, Ori.Z)
         Dim pt2 As XYZ = GetExpentXYZ(pt1, xver, xlen)
         Dim pt3 As XYZ = GetExpentXYZ(pt2, yver, ylen)
-        Dim pt4 As XYZ = GetExpentXYZ(pt3, -xver, ylen)
+        Dim pt4 As XYZ = GetExpentXYZ(pt3, -xver, xlen)
         Dim cvl As CurveLoop = New CurveLoop
         Dim line As Line = Line.CreateBound(pt1, pt2)
         cvl.Append(line)
@@ -765,7 +781,7 @@ NextOne:        If Not floorholearray.floor Is Nothing Then
         Dim maxx As Double = box.Max.X + box.Transform.Origin.X + offset
         Dim maxy As Double = box.Max.Y + box.Transform.Origin.Y + offset
         Dim maxz As Double = box.Max.Z + box.Transform.Origin.Z + offset
-        Dim sz As Double = (minz + maxz) / 2
+        Dim sz As Double = minz
         Dim line1 As Line = Line.CreateBound(New XYZ(minx, miny, sz), New XYZ(minx, maxy, sz))
         Dim line2 As Line = Line.CreateBound(New XYZ(minx, maxy, sz), New XYZ(maxx, maxy, sz))
         Dim line3 As Line = Line.CreateBound(New XYZ(maxx, maxy, sz), New XYZ(maxx, miny, sz))
@@ -775,7 +791,7 @@ NextOne:        If Not floorholearray.floor Is Nothing Then
         cvl.Append(line2)
         cvl.Append(line3)
         cvl.Append(line4)
-        Dim thickns As Double = (maxz - minz) / 2
+        Dim thickns As Double = maxz - minz
         Dim slimit As Solid = GeometryCreationUtilities.CreateExtrusionGeometry(New List(Of CurveLoop)({cvl}), XYZ.BasisZ, thickns)
         Return slimit
     End Function
