@@ -59,11 +59,11 @@ Public Module CxCurveExtensions
         If curve.IsOnCurve(ptInCurve, True) = True Then
             Return ptInCurve.CalcDistance(pt)
         Else
-            ' Off the curve, distance is measured from the projected point, not from pt, to
-            ' the nearer end. If line (0,0)-(10,0) projects (15,3) to (15,0), the result is 5,
-            ' not about 5.83.
-            Dim d1 = ptInCurve.CalcDistance(curve.Starxyz)
-            Dim d2 = ptInCurve.CalcDistance(curve.Endxyz)
+            ' Off the curve, distance is measured from pt to the nearer end. If line
+            ' (0,0)-(10,0) projects (15,3) to (15,0), the result is about 5.83,
+            ' not 5.
+            Dim d1 = pt.CalcDistance(curve.Starxyz)
+            Dim d2 = pt.CalcDistance(curve.Endxyz)
             Return If(d1 < d2, d1, d2)
         End If
 
