@@ -96,7 +96,7 @@ Public Class DBHJDClass
                         calcResult.result += (vol / 1000 / 1000 / 1000)
                     Next
 
-                    If calcResult.formula.Length > 0 AndAlso calcResult.formula.Substring(0, 1) = "+" Then
+                    If calcResult.formula.Length > 0 AndAlso calcResult.formula.Substring(0, 1) = "＋" Then
                         calcResult.formula = calcResult.formula.Substring(1, calcResult.formula.Length - 1)
                     End If
                 End If
@@ -177,7 +177,7 @@ Public Class DBHJDClass
                         calcResult.result += ((jslObj.interJCLVol - jslObj.interMtjVol - jslObj.interTXJCVol))
                     Next
 
-                    If calcResult.formula.Length > 0 AndAlso calcResult.formula.Substring(0, 1) = "+" Then
+                    If calcResult.formula.Length > 0 AndAlso calcResult.formula.Substring(0, 1) = "＋" Then
                         calcResult.formula = calcResult.formula.Substring(1, calcResult.formula.Length - 1)
                     End If
                 End If
@@ -267,7 +267,7 @@ Public Class DBHJDClass
                         hjdIntersectModule += 等面积 - hjdSelfValue.interMtjModule - hjdSelfValue.interJCLModule - hjdSelfValue.interTXJCModule
                     Next
 
-                    If hjdSelfModule.Length > 0 AndAlso hjdSelfModule.Substring(0, 1) = "+" Then
+                    If hjdSelfModule.Length > 0 AndAlso hjdSelfModule.Substring(0, 1) = "＋" Then
                         hjdSelfModule = hjdSelfModule.Substring(1, hjdSelfModule.Length - 1)
                     End If
                 End If
@@ -352,7 +352,7 @@ Public Class DBHJDClass
                         mtjhjdIntersectModule += (等面积 - hjdSelfValue.interMtjModule - hjdSelfValue.interJCLModule)
                     Next
 
-                    If mtjhjdSelfModule.Length > 0 AndAlso mtjhjdSelfModule.Substring(0, 1) = "+" Then
+                    If mtjhjdSelfModule.Length > 0 AndAlso mtjhjdSelfModule.Substring(0, 1) = "＋" Then
                         mtjhjdSelfModule = mtjhjdSelfModule.Substring(1, mtjhjdSelfModule.Length - 1)
                     End If
                 End If
