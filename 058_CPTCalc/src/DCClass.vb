@@ -78,10 +78,11 @@ Public Class DCClass
         Dim bottomFaceArea As Double = CalcGeometry3D.GetHostObjectBottomFace(curEle).Area * 304.8 * 304.8
 
         '获取洞口或地沟的洞口的厚度
+        dcPly = 0
         For Each para As Parameter In curEle.Parameters
             ' The first parameter with this built-in id wins. Its value is in feet and becomes
-            ' whole millimetres, so 0.65617 ft gives 200. If no parameter matches, dcPly keeps the
-            ' value it already had.
+            ' whole millimetres, so 0.65617 ft gives 200. If no parameter matches, dcPly stays
+            ' 0.
             If CType(para.Definition, InternalDefinition).BuiltInParameter = -1001900 Then
                 dcPly = CInt(para.AsDouble * 304.8)
                 Exit For
