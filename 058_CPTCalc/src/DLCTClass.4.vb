@@ -522,7 +522,10 @@ Partial Public Class DLCTClass
                         DEResult.Add(QDCalcResult, item)
                         Continue For
                     End If
-                    Dim CTSideLen As Double = CurGraphy.CalcLen
+                    Dim CTSideLen As Double = 0
+                    If CurGraphy IsNot Nothing Then
+                        CTSideLen = CurGraphy.CalcLen
+                    End If
                     If isQDDERule Then
                         Dim QDRuleList As ArrayList = Nothing, DERuleList As ArrayList = Nothing
                         '获取当前构件的规则
@@ -691,7 +694,7 @@ Partial Public Class DLCTClass
                                 For i As Integer = 1 To CInt(ZOnlyValueList.Count) Step 2
                                     '已经计算
                                     If QDHasCalc.Contains(ZOnlyValueList.Item(i)) Then
-                                        DECalcResult = QDHasCalc.Item(ZOnlyValueList.Item(i))
+                                        DECalcResult = CType(QDHasCalc.Item(ZOnlyValueList.Item(i)), CptLib.CalcResult).Copy
                                         '累加特征
                                         QDFJJSResultList.Add(DECalcResult.Copy, ZOnlyValueList.Item(i + 1))
                                         '未计算
@@ -714,7 +717,7 @@ Partial Public Class DLCTClass
                                 For i As Integer = 1 To CInt(ZAddValueList.Count) Step 2
                                     '已经计算
                                     If QDHasCalc.Contains(ZAddValueList.Item(i)) Then
-                                        QDCalcResult = QDHasCalc.Item(ZAddValueList.Item(i))
+                                        QDCalcResult = CType(QDHasCalc.Item(ZAddValueList.Item(i)), CptLib.CalcResult).Copy
                                         '累加特征
                                         DEFJJSResultList.Add(QDCalcResult.Copy, ZAddValueList.Item(i + 1))
                                         '未计算
@@ -741,7 +744,7 @@ Partial Public Class DLCTClass
                                 For i As Integer = 1 To CInt(ZOnlyValueList.Count) Step 2
                                     '已经计算
                                     If ZHasCalc.Contains(ZOnlyValueList.Item(i)) Then
-                                        DECalcResult = ZHasCalc.Item(ZOnlyValueList.Item(i))
+                                        DECalcResult = CType(ZHasCalc.Item(ZOnlyValueList.Item(i)), CptLib.CalcResult).Copy
                                         '累加特征
                                         QDFJJSResultList.Add(DECalcResult.Copy, ZOnlyValueList.Item(i + 1))
                                         '未计算
@@ -763,7 +766,7 @@ Partial Public Class DLCTClass
                                 For i As Integer = 1 To CInt(ZAddValueList.Count) Step 2
                                     '已经计算
                                     If ZAddHasCalc.Contains(ZAddValueList.Item(i)) Then
-                                        QDCalcResult = ZAddHasCalc.Item(ZAddValueList.Item(i))
+                                        QDCalcResult = CType(ZAddHasCalc.Item(ZAddValueList.Item(i)), CptLib.CalcResult).Copy
                                         '累加特征
                                         DEFJJSResultList.Add(QDCalcResult.Copy, ZAddValueList.Item(i + 1))
                                         '未计算
@@ -1187,7 +1190,7 @@ Partial Public Class DLCTClass
                             For i As Integer = 1 To CInt(ZOnlyValueList.Count) Step 2
                                 '已经计算
                                 If QDHasCalc.Contains(ZOnlyValueList.Item(i)) Then
-                                    DECalcResult = QDHasCalc.Item(ZOnlyValueList.Item(i))
+                                    DECalcResult = CType(QDHasCalc.Item(ZOnlyValueList.Item(i)), CptLib.CalcResult).Copy
                                     '累加特征
                                     QDResultList.Add(DECalcResult.Copy, ZOnlyValueList.Item(i + 1))
                                 Else
@@ -1210,7 +1213,7 @@ Partial Public Class DLCTClass
                             For i As Integer = 1 To CInt(ZAddValueList.Count) Step 2
                                 '已经计算
                                 If DEHasCalc.Contains(ZAddValueList.Item(i)) Then
-                                    QDCalcResult = DEHasCalc.Item(ZAddValueList.Item(i))
+                                    QDCalcResult = CType(DEHasCalc.Item(ZAddValueList.Item(i)), CptLib.CalcResult).Copy
                                     '累加特征
                                     DEResultList.Add(QDCalcResult.Copy, ZAddValueList.Item(i + 1))
                                 Else
@@ -1270,7 +1273,7 @@ Partial Public Class DLCTClass
                             For i As Integer = 1 To CInt(ZOnlyValueList.Count) Step 2
                                 '已经计算
                                 If QDHasCalc.Contains(ZOnlyValueList.Item(i)) Then
-                                    DECalcResult = QDHasCalc.Item(ZOnlyValueList.Item(i))
+                                    DECalcResult = CType(QDHasCalc.Item(ZOnlyValueList.Item(i)), CptLib.CalcResult).Copy
                                     '累加特征
                                     QDFJJSResultList.Add(DECalcResult.Copy, ZOnlyValueList.Item(i + 1))
                                 Else
@@ -1293,7 +1296,7 @@ Partial Public Class DLCTClass
                             For i As Integer = 1 To CInt(ZAddValueList.Count) Step 2
                                 '已经计算
                                 If DEHasCalc.Contains(ZAddValueList.Item(i)) Then
-                                    QDCalcResult = DEHasCalc.Item(ZAddValueList.Item(i))
+                                    QDCalcResult = CType(DEHasCalc.Item(ZAddValueList.Item(i)), CptLib.CalcResult).Copy
                                     '累加特征
                                     DEFJJSResultList.Add(QDCalcResult.Copy, ZAddValueList.Item(i + 1))
                                 Else
@@ -1328,11 +1331,11 @@ Partial Public Class DLCTClass
         '整理自定义规则计算结果
         If isQDDERule Then
             '将累加值添加到结果集合中
-            Call GetItemResult(QDResult, BaseGraphy.Mode.ZDYDE)
+            Call GetItemResult(QDResult, BaseGraphy.Mode.ZDYQD)
             ' Post-processing runs only under isQDDERule and in this order. GetItemResult runs
             ' on each collection, then GetQDResult across both, then GetEnterpriseResult on
             ' DEResult. Each step works on the collections exactly as the loop left them.
-            Call GetItemResult(DEResult, BaseGraphy.Mode.ZDYQD)
+            Call GetItemResult(DEResult, BaseGraphy.Mode.ZDYDE)
 
             '整理清单、定额计算结果
             GetQDResult(QDResult, DEResult)
