@@ -264,14 +264,14 @@ Partial Public Class DLCTClass
                         sideDown += addHeight
                     End If
                     ' The beam's area outline is tested against the element's area. The stored
-                    ' heights are this element's own range.
+                    ' heights are the beam's computed range.
                     Dim crossObj As CadLib.GraphicsBlock = BaseGraphy.ConstructGirderAreaObj(crossJclObj)
                     If crossObj IsNot Nothing Then
                         If OverlayClass.IsOverGraphy(dljcAreaGraphy, crossObj) Then
                             Dim xsObj As New CptLib.OverObjClass
                             xsObj.obj = crossObj
-                            xsObj.upHeight = dcUp
-                            xsObj.downHeight = dcDown
+                            xsObj.upHeight = sideUp
+                            xsObj.downHeight = sideDown
                             xsObj.id = crossJclObj.Id.IntegerValue
                             colMtjTemp.Add(xsObj)
                         End If
