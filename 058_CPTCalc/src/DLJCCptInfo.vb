@@ -49,6 +49,7 @@ Public Class DLJCCptInfo
             ' QDTFSolid is Nothing when GetTF finds no TF for this element.
             QDTFSolid = TFCptInfo.Solid
         End If
+        If elemSolid Is Nothing Then Exit Sub
         For Each face As CxFace In elemSolid.Faces
             If TypeOf face Is CxPlanarFace Then
                 ' Planar faces with normal Z near -1 are bottoms, and faces with Z near +1 are
