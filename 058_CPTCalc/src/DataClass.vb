@@ -51,9 +51,9 @@ Public Class GirderInfo
     Public xs As Double '混凝土等级
     '侧面模板
     Public leftPf As PlanarFace
-    Public leftSideArea As Integer
+    Public leftSideArea As Double
     Public rightPf As PlanarFace
-    Public rightSideArea As Integer
+    Public rightSideArea As Double
     Public DTFace As List(Of Face)
     Public DtArea As Double
     Public IsCantilevelred As Boolean '是否是挑梁的
