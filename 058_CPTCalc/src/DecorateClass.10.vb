@@ -85,7 +85,7 @@ Partial Public Class DecorateClass
                     '扣除孔洞
                     calcResult.result +=
                             ((CInt(griderParam1(i).len) - CInt(bigger) - CInt(relater)) * (CInt(griderParam1(i).height) - griderParam1(i).boardPly) / 1000 / 1000 +
-                            CLng(bottomItemArea) / 1000 / 1000) * griderParam1(i).griderxs - crossPoleArea / 1000 / 1000 - CInt(poleArea / 1000 / 1000)
+                            CLng(bottomItemArea) / 1000 / 1000) * griderParam1(i).griderxs - crossPoleArea / 1000 / 1000 - poleArea / 1000 / 1000
                 Next
 
                 ' Same as the loop above, but the side term is multiplied by 2. With the numbers
