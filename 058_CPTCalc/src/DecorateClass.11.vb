@@ -192,11 +192,11 @@ Partial Public Class DecorateClass
             ' and d1 = 0.5.
             Dim d As Double = Math.Truncate((boardDownheight - zcdHeight - mtjsjRefHeight - MTJCondition) / MTJZJCCondition)
             Dim d1 As Double = (boardDownheight - zcdHeight - mtjsjRefHeight - MTJCondition) / MTJZJCCondition - d
-            ' With d = 2 and d1 = 0.5, "舍1入0.5", "四舍五入" and "四舍五入(0.6)" give 3, while "四舍五入(0.5)"
-            ' and "四舍五入(0.4)" give 2. A mode not listed leaves the count at 0.
+            ' With d = 2 and d1 = 0.5, "向上取整", "舍1入0.5", "四舍五入" and "四舍五入(0.6)" give 3,
+            ' while "四舍五入(0.5)" and "四舍五入(0.4)" give 2. A mode not listed leaves the count at 0.
             Select Case CGSplitMethod.mode
                 Case "向上取整"
-                    intZJCount = d
+                    intZJCount = If(d1 > 0, d + 1, d)
                 Case "舍1入0.5"
                     If d1 > 0 Then
                         intZJCount = d + 1
@@ -215,6 +215,8 @@ Partial Public Class DecorateClass
                     Else
                         If d1 > 0 Then
                             intZJCount = d + 0.5
+                        Else
+                            intZJCount = d
                         End If
                     End If
                 Case "四舍五入(0.5)"
