@@ -479,7 +479,7 @@ Partial Public Class DecorateClass
                                         - subarea.InterTYTGArea - subarea.InterYXArea - subarea.InterYPArea - subarea.InterCTArea - subarea.InterGLArea - subarea.InterYDArea - subarea.InterKTBArea
         Else
             calcResult.formula += StringTable.sWQM_08 & CTDbl(poleMcmLen / 1000) & StringTable.sWQM_11 & CTDbl(poleMcmWidth / 1000) & StringTable.sWQM_15 & CTDbl(mcmHeight / 1000) & bottomHoleFormula & StringTable.slx14 & ctFormula & StringTable.slx14 & glFormula _
-             & StringTable.sWQM_19 & CTDbl(ktbArea / 1000 / 1000) _
+             & StringTable.sWQM_12 & CTDbl(ktbArea / 1000 / 1000) _
              & StringTable.sJY & StringTable.sWQM_02 & CTDbl(boardArea / 1000 / 1000) & StringTable.sJY & StringTable.sWQM_01 & CTDbl(girderArea / 1000 / 1000) & StringTable.sJY & StringTable.sWQM_18 & CTDbl(tytgArea / 1000 / 1000) & StringTable.sJY & StringTable.sWQM_20 & CTDbl(ypArea / 1000 / 1000) _
              & StringTable.sJY & StringTable.sWQM_19 & CTDbl(yxArea / 1000 / 1000) _
              & StringTable.sJY & StringTable.sWQM_16 & CTDbl(stepArea / 1000 / 1000) _
