@@ -411,6 +411,9 @@ Partial Public Class DecorateClass
             glArea = 0
             Total_angleA = btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(13518)
         End If
+        If arrRule Is Nothing OrElse Not arrRule.Contains(btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(15650)) Then
+            ydArea = 0
+        End If
 
         ' The summed segment length and height are replaced by the outline length and the
         ' element's own height. This must run before GetOutWallQQAndTJX, which receives wallLen.
@@ -555,7 +558,7 @@ Partial Public Class DecorateClass
                                 windowFormula = windowFormula & btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(15120) & CTDbl(CInt(colWindow(k + 1)) / 1000) & _
                                         btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(15136) & CTDbl(CInt(colWindow(k + 4)) / 1000) & btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(15038) & CTDbl(windowQQLen / 1000) & _
                                         btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(15150) & CTDbl(CInt(halfWidth) / 1000) & btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(4908)
-                                calcResult.result += CInt(halfWidth) / 1000 * (CInt(colWindow(k + 1)) / 1000 - CInt(colWindow(k + 4) - windowQQLen) / 1000)
+                                calcResult.result += CInt(halfWidth) / 1000 * (CInt(colWindow(k + 1)) / 1000 - CInt(colWindow(k + 4)) / 1000 - windowQQLen / 1000)
                             Next
                         End If
                     End If
