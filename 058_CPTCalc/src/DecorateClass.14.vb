@@ -130,7 +130,7 @@ Partial Public Class DecorateClass
                     End If
 
                     formulaMcdBottomFace += "+底面积MCD边-" & CTDbl(CInt(EachSignLowFaceEdg.Item(j + 1)) / 1000) & "*" & CTDbl(CInt(EachSignLowFaceEdg.Item(j + 4)) / 1000) & "-" & CTDbl(calcSubData / 1000) & "*-" & CTDbl(CInt(dedectionMCDSideArea) / 1000) & "+"
-                    calcResult.result += CInt(dedectionMCDSideArea) / 1000 * (CInt(EachSignLowFaceEdg.Item(j + 1)) / 1000 - CInt(EachSignLowFaceEdg.Item(j + 4) - calcSubData) / 1000)
+                    calcResult.result += CInt(dedectionMCDSideArea) / 1000 * (CInt(EachSignLowFaceEdg.Item(j + 1)) / 1000 - CInt(EachSignLowFaceEdg.Item(j + 4)) / 1000 - calcSubData / 1000)
                 Next
             End If
         Next
@@ -159,18 +159,18 @@ Partial Public Class DecorateClass
         End If
 
 
-        ' Each group is built as a run of "+term+" pieces. This drops the trailing "+" and
-        ' wraps the group in parentheses.
+        ' Each group is built as a run of "+term+" pieces. This drops the leading and trailing
+        ' "+" and wraps the group in parentheses, preceded by "+".
         If formulaMcdBottomFace.Length > 0 Then
-            formulaMcdBottomFace = "(" & formulaMcdBottomFace.Substring(0, formulaMcdBottomFace.Length - 1) & ")"
+            formulaMcdBottomFace = "+(" & formulaMcdBottomFace.Substring(1, formulaMcdBottomFace.Length - 2) & ")"
         End If
 
         If formulaMcdSite.Length > 0 Then
-            formulaMcdSite = "(" & formulaMcdSite.Substring(0, formulaMcdSite.Length - 1) & ")"
+            formulaMcdSite = "+(" & formulaMcdSite.Substring(1, formulaMcdSite.Length - 2) & ")"
         End If
 
         If formulaMcdPlanFace.Length > 0 Then
-            formulaMcdPlanFace = "(" & formulaMcdPlanFace.Substring(0, formulaMcdPlanFace.Length - 1) & ")"
+            formulaMcdPlanFace = "+(" & formulaMcdPlanFace.Substring(1, formulaMcdPlanFace.Length - 2) & ")"
         End If
 
         strFormu = formulaMcdBottomFace + formulaMcdSite + formulaMcdPlanFace
@@ -278,9 +278,9 @@ Partial Public Class DecorateClass
         GetWMQJParam(colWMQJ, colPole, bCalcHole, False, bCalcSidsArea, DedMcmPRECISION, CurGraphy, nicheBottomCollection, poleCollection, curEle, collCadUniqueId, collSideFace, True, fsHeight, FSHeightCondition)
 
         If Math.Abs(xs - 1) < 0.00001 Then
-            calcResult.formula = "禁区面面积" & formuArea + holeAreaFormula + ")"
+            calcResult.formula = "禁区面面积" & formuArea + holeAreaFormula
         Else
-            calcResult.formula = "禁区面面积" & formuArea + holeAreaFormula + "×" & CTDbl(xs)
+            calcResult.formula = "(禁区面面积" & formuArea + holeAreaFormula + ")×" & CTDbl(xs)
         End If
         calcResult.result = area / 1000 / 1000 * xs - holeAreaSub / 1000 / 1000 * xs
         ' When every niche has the same height, the niches are merged into one term. That term
@@ -323,9 +323,9 @@ Partial Public Class DecorateClass
             For mmm As Integer = 1 To nicheBottomCollection.Count Step 8
                 standHighdata = nicheBottomCollection(mmm + 5)
                 If nicheBottomCollection(mmm + 2) > 0 Then
-                    calcResult.formula &= "-" & "(" & CTDbl(CInt(nicheBottomCollection(mmm)) / 1000) & "+" & CTDbl(CInt(nicheBottomCollection(mmm + 2)) / 1000) & "-" & CTDbl(CDbl(nicheBottomCollection(mmm + 4)) / 1000) & ")×" & CTDbl(CInt(nicheBottomCollection(mmm + 1)) / 1000) & standHighdata
+                    calcResult.formula &= "-" & "(" & CTDbl(CInt(nicheBottomCollection(mmm)) / 1000) & "+" & CTDbl(CInt(nicheBottomCollection(mmm + 2)) / 1000) & "-" & CTDbl(CDbl(nicheBottomCollection(mmm + 4)) / 1000) & ")×" & CTDbl(CInt(nicheBottomCollection(mmm + 1)) / 1000) & "×" & CTDbl(xs) & standHighdata
                 Else
-                    calcResult.formula &= "-" & "(" & CTDbl(CInt(nicheBottomCollection(mmm)) / 1000) & "+" & CTDbl(Math.Abs(CInt(nicheBottomCollection(mmm + 2)) / 1000)) & "-" & CTDbl(CDbl(nicheBottomCollection(mmm + 4)) / 1000) & ")×" & CTDbl(CInt(nicheBottomCollection(mmm + 1)) / 1000) & standHighdata
+                    calcResult.formula &= "-" & "(" & CTDbl(CInt(nicheBottomCollection(mmm)) / 1000) & "+" & CTDbl(Math.Abs(CInt(nicheBottomCollection(mmm + 2)) / 1000)) & "-" & CTDbl(CDbl(nicheBottomCollection(mmm + 4)) / 1000) & ")×" & CTDbl(CInt(nicheBottomCollection(mmm + 1)) / 1000) & "×" & CTDbl(xs) & standHighdata
                 End If
 
                 calcResult.result += ((CInt(nicheBottomCollection(mmm)) + CInt(nicheBottomCollection(mmm + 2)) - CDbl(nicheBottomCollection(mmm + 4))) * CInt(nicheBottomCollection(mmm + 1)) / 1000 / 1000 * xs - CDbl(nicheBottomCollection(mmm + 3) / 1000 / 1000))
@@ -338,7 +338,7 @@ Partial Public Class DecorateClass
             ' skipped.
             For j As Integer = 1 To poleCollection.Count Step 2
                 If Not poleCollection(j) < PRECISION Then
-                    calcResult.formula &= "-" & LenTransToM(poleCollection(j)) & "×" & LenTransToM(poleCollection(j + 1) / 1000 / 1000) & ")"
+                    calcResult.formula &= "+" & CTDbl(poleCollection(j) / 1000 / 1000) & "-" & CTDbl(poleCollection(j + 1) / 1000 / 1000)
                     calcResult.result += (poleCollection(j) / 1000 / 1000) - (poleCollection(j + 1) / 1000 / 1000)
                 End If
             Next
