@@ -91,12 +91,12 @@ Partial Public Class DecorateClass
                 ' the entries at i+4 and i+6 keep their fractions.
                 If colJHeight(i + 2) > 0 Then
                     calcResult.formula &= "(" & CTDbl(CInt(colJHeight(i)) / 1000) & "+" & CTDbl(CInt(colJHeight(i + 2)) / 1000) &
-                        "-" & CTDbl(CDbl(colJHeight(i + 4)) / 1000) & ")*" & CTDbl(CInt(colJHeight(i + 1)) / 1000) &
+                        "-" & CTDbl(CDbl(colJHeight(i + 4)) / 1000) & ")*" & CTDbl(CInt(colJHeight(i + 1)) / 1000) & "*" & CTDbl(xs) &
                         "+" & tmpCalcStr & ")" & tmpStrJQHeight
 
                 Else
                     calcResult.formula &= "(" & CTDbl(CInt(colJHeight(i)) / 1000) & "-" & CTDbl(Math.Abs(CInt(colJHeight(i + 2)) / 1000)) &
-                        "-" & CTDbl(CDbl(colJHeight(i + 4)) / 1000) & ")*" & CTDbl(CInt(colJHeight(i + 1)) / 1000) &
+                        "-" & CTDbl(CDbl(colJHeight(i + 4)) / 1000) & ")*" & CTDbl(CInt(colJHeight(i + 1)) / 1000) & "*" & CTDbl(xs) &
                         "+" & tmpCalcStr & ")" & tmpStrJQHeight
                 End If
                 calcResult.result += (CInt(colJHeight(i)) + CInt(colJHeight(i + 2)) - CDbl(colJHeight(i + 4))) * CInt(colJHeight(i + 1)) / 1000 / 1000 * xs + CDbl(colJHeight(i + 6) / 1000 / 1000) - CDbl(colJHeight(i + 3) / 1000 / 1000)
@@ -107,7 +107,7 @@ Partial Public Class DecorateClass
         If colJPer.Count > 0 Then
             For i As Integer = 1 To colJPer.Count Step 2
                 If Not colJPer(i) < PRECISION Then
-                    calcResult.formula &= "+" & "(铁件云测线长度" & Me.CTDbl(colJPer(i)) & "-铁件云测线长度" & Me.CTDbl(colJPer(i + 1) / 1000 / 1000) & ")"
+                    calcResult.formula &= "+" & "(铁件云测线长度" & Me.CTDbl(colJPer(i) / 1000 / 1000) & "-铁件云测线长度" & Me.CTDbl(colJPer(i + 1) / 1000 / 1000) & ")"
                     calcResult.result += (colJPer(i) / 1000 / 1000) - (colJPer(i + 1) / 1000 / 1000)
                 End If
             Next
