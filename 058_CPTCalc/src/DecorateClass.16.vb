@@ -344,7 +344,7 @@ Partial Public Class DecorateClass
                 ' entry of each group is used, as an area in square millimetres. For example,
                 ' with ten entries, items 2 and 7 are used.
                 For i As Integer = 1 To lcOverGriderOuterHoleLen.Count Step 5
-                    strReduceHeight += CTDbl(lcOverGriderOuterHoleLen(i + 1) / 1000 / 1000) & "*"
+                    strReduceHeight += CTDbl(lcOverGriderOuterHoleLen(i + 1) / 1000 / 1000) & "+"
                     tolReduceHeightArea += lcOverGriderOuterHoleLen(i + 1) / 1000 / 1000
                 Next
                 ' The trailing separator is removed and the list is wrapped as "-( … )". With
