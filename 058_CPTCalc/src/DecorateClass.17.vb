@@ -446,7 +446,7 @@ Partial Public Class DecorateClass
 
             ' len times decorateHeight gives the gross face. Dividing by 1000×1000 and scaling by
             ' xs turns it into the reported area.
-            calcResult.result = (len * decorateHeight / 1000 / 1000 * xs) - ((girder_Down - wall_Left - girder_Top - startArea) / 1000 / 1000)
+            calcResult.result = (len * decorateHeight / 1000 / 1000 * xs) - ((girder_Down + wall_Left + girder_Top + startArea) / 1000 / 1000)
         Else
             ' polygonLCArea is printed and used as it stands, while the stair area is divided by
             ' 1000×1000, so the caller must pass it already in the reported unit.
@@ -543,7 +543,7 @@ Partial Public Class DecorateClass
 
             ' One height plus one width per unit length; no face is doubled here. Example: len
             ' 6000, height 500, width 250, xs 1 gives 6000×750/1e6 = 4.5 before deductions.
-            calcResult.result = len * (girderHeight + girderWidth) / 1000 / 1000 * xs - ((girder_Down - wall_Left - girder_Top - startArea) / 1000 / 1000)
+            calcResult.result = len * (girderHeight + girderWidth) / 1000 / 1000 * xs - ((girder_Down + wall_Left + girder_Top + startArea) / 1000 / 1000)
         End If
 
         '检测查改
