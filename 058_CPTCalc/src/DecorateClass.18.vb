@@ -68,7 +68,7 @@ Partial Public Class DecorateClass
         End If
 
         Dim s1 As Double = 0 '需要减去的面积
-        Dim s2 As Double = 0 '需要加上的面积
+        Dim s2 As Double = 0
         Dim s3 As Double = 0
         ' All three calls share s1, s2, s3 and colDedection, so the face graphics together give
         ' one set of deductions and one list of deducted elements.
@@ -80,7 +80,7 @@ Partial Public Class DecorateClass
         ' 6000*(500+2*250)/1e6 = 6 m².
         If isRect Then '算式 = 梁长度*(梁高+2倍梁宽)*系数(梁的根数)
             calcResult.formula = "L" & ColonSymbol & CTDbl(len / 1000) & ClipSymbol5 & girderHeight / 1000 & "+2×" & CTDbl(girderWidth / 1000) & ClipSymbol5 & CTDbl(xs) & "-" & CTDbl(s1 / 1000 / 1000) & "-" & CTDbl(s2 / 1000 / 1000) & "-" & CTDbl(s3 / 1000 / 1000) & "-" & CTDbl(stAreaS / 1000 / 1000)
-            calcResult.result = len * (girderHeight + girderWidth * 2) / 1000 / 1000 * xs - (s1 - s2 - s3 - stAreaS) / 1000 / 1000
+            calcResult.result = len * (girderHeight + girderWidth * 2) / 1000 / 1000 * xs - (s1 + s2 + s3 + stAreaS) / 1000 / 1000
         Else
             ' Only rectangular sections get a formula. Any other section yields an empty formula
             ' and a result of 0, but the deduction list is still recorded below.
@@ -137,7 +137,7 @@ Partial Public Class DecorateClass
         End If
 
         Dim s1 As Double = 0 '需要减去的面积
-        Dim s2 As Double = 0 '需要加上的面积
+        Dim s2 As Double = 0
         Dim s3 As Double = 0
         ' Two side faces are visible, so the gross area uses twice the height. With len 6000,
         ' height 500 and xs 1, this is 6000*1000/1e6 = 6 m².
@@ -146,7 +146,7 @@ Partial Public Class DecorateClass
         Call CalcPoleWallGirderArea(girderElem, girderLineGraphy2, colPole, colWall, colGir, s1, s2, s3, colDedection)
         If isRect Then
             calcResult.formula = "L" & ColonSymbol & CTDbl(len / 1000) & ClipSymbol1 & GirderHeight / 1000 & ClipSymbol6 & CTDbl(xs) & "-" & CTDbl(s1 / 1000 / 1000) & "-" & CTDbl(s2 / 1000 / 1000) & "-" & CTDbl(s3 / 1000 / 1000) & "-" & CTDbl(stAreaS / 1000 / 1000)
-            calcResult.result = len * GirderHeight * 2 / 1000 / 1000 * xs - (s1 - s2 - s3 - stAreaS) / 1000 / 1000
+            calcResult.result = len * GirderHeight * 2 / 1000 / 1000 * xs - (s1 + s2 + s3 + stAreaS) / 1000 / 1000
         Else
             calcResult.formula = ""
             calcResult.result = 0
@@ -200,7 +200,7 @@ Partial Public Class DecorateClass
         End If
 
         Dim s1 As Double = 0 '需要减去的面积
-        Dim s2 As Double = 0 '需要加上的面积
+        Dim s2 As Double = 0
         Dim s3 As Double = 0
         ' This covers three faces, two sides and the top, so the gross area is
         ' len*(2*height+width). With 6000, 500 and 250, this is 6000*1250/1e6 = 7.5 m².
@@ -211,7 +211,7 @@ Partial Public Class DecorateClass
         Call CalcPoleWallGirderArea(girderElem, girderAreaGraphy, True, colPole, colWall, colGir, s1, s2, s3, colDedection)
         If isRect Then
             calcResult.formula = "L" & ColonSymbol & CTDbl(len / 1000) & ClipSymbol5 & GirderHeight / 1000 & "+" & CTDbl(GirderWidth / 1000) & ClipSymbol6 & CTDbl(xs) & "-" & CTDbl(s1 / 1000 / 1000) & "-" & CTDbl(s2 / 1000 / 1000) & "-" & CTDbl(s3 / 1000 / 1000) & "-" & CTDbl(stAreaS / 1000 / 1000)
-            calcResult.result = len * (GirderHeight * 2 + GirderWidth) / 1000 / 1000 * xs - (s1 - s2 - s3 - stAreaS) / 1000 / 1000
+            calcResult.result = len * (GirderHeight * 2 + GirderWidth) / 1000 / 1000 * xs - (s1 + s2 + s3 + stAreaS) / 1000 / 1000
         Else
             calcResult.formula = ""
             calcResult.result = 0
@@ -264,7 +264,7 @@ Partial Public Class DecorateClass
         End If
 
         Dim s1 As Double = 0 '需要减去的面积
-        Dim s2 As Double = 0 '需要加上的面积
+        Dim s2 As Double = 0
         Dim s3 As Double = 0
         ' This covers all four faces, so the gross area is len*(2*height+2*width). With 6000, 500
         ' and 250, this is 6000*1500/1e6 = 9 m².
@@ -274,7 +274,7 @@ Partial Public Class DecorateClass
         Call CalcPoleWallGirderArea(girderElem, girderAreaGraphy, False, colPole, colWall, colGir, s1, s2, s3, colDedection)
         If isRect Then
             calcResult.formula = "L" & ColonSymbol & CTDbl(len / 1000) & ClipSymbol1 & GirderHeight / 1000 & "+" & CTDbl(GirderWidth / 1000) & ClipSymbol5 & CTDbl(xs) & "-" & CTDbl(s1 / 1000 / 1000) & "-" & CTDbl(s2 / 1000 / 1000) & "-" & CTDbl(s3 / 1000 / 1000) & "-" & CTDbl(stAreaS / 1000 / 1000)
-            calcResult.result = len * (GirderHeight * 2 + GirderWidth * 2) / 1000 / 1000 * xs - (s1 - s2 - s3 - stAreaS) / 1000 / 1000
+            calcResult.result = len * (GirderHeight * 2 + GirderWidth * 2) / 1000 / 1000 * xs - (s1 + s2 + s3 + stAreaS) / 1000 / 1000
         Else
             calcResult.formula = ""
             calcResult.result = 0
@@ -334,7 +334,7 @@ Partial Public Class DecorateClass
         End If
 
         Dim s1 As Double = 0 '需要减去的面积
-        Dim s2 As Double = 0 '需要加上的面积
+        Dim s2 As Double = 0
         Dim s3 As Double = 0
         Dim elevation As Double = 0
         Dim decorateBtm As Double = 0
@@ -367,7 +367,7 @@ Partial Public Class DecorateClass
         Call CalcPoleWallGirderArea(glist, elevation, decorateBtm, girderLineGraphy1, colPole, colWall, colGir, s1, s2, s3, colDedection)
         If isRect Then
             calcResult.formula = "L" & ColonSymbol & CTDbl(len / 1000) & ClipSymbol5 & decorateHeight / 1000 & ClipSymbol6 & CTDbl(xs) & "-" & CTDbl(s1 / 1000 / 1000) & "-" & CTDbl(s2 / 1000 / 1000) & "-" & CTDbl(s3 / 1000 / 1000) & "-" & CTDbl(stAreaS / 1000 / 1000)
-            calcResult.result = (len * decorateHeight / 1000 / 1000 * xs - (s1 - s2 - s3 - stAreaS) / 1000 / 1000)
+            calcResult.result = (len * decorateHeight / 1000 / 1000 * xs - (s1 + s2 + s3 + stAreaS) / 1000 / 1000)
         Else
             ' polygonLCArea is used as already in square metres, since it is not divided. Only the
             ' stair area is deducted here, and s1, s2 and s3 are left out.
