@@ -79,7 +79,7 @@ Partial Public Class DecorateClass
         If isRect Then
             calcResult.formula = "L=" & CTDbl(colLen / 1000) &
                             "+" & CTDbl(x_PoleSide / 1000) & "+" & CTDbl(x_MCM / 1000)
-            calcResult.result = (colLen + x_PoleSide - x_MCM) / 1000
+            calcResult.result = (colLen + x_PoleSide + x_MCM) / 1000
         Else
             If curEle.Location IsNot Nothing AndAlso TypeOf curEle.Location Is LocationCurve Then
                 ' Revit reports feet; 304.8 gives millimetres and /1000 metres, so 10 ft is 3048
