@@ -109,16 +109,10 @@ Partial Public Class DecorateClass
         ' With no side strip parameters, calcResult keeps whatever formula and result it held
         ' before, and no check content is produced.
         If Not qjParam Is Nothing AndAlso qjParam.Count > 0 Then
-            ' xs is compared with a tolerance because it is a Double; a factor of 1 is left out of
-            ' the formula.
-            If Math.Abs(xs - 1) < 0.00001 Then
-                calcResult.formula = strLdmAreaFormula & holeFormula1 & poleFormula1 & "-" & CTDbl(jsjArea1 / 1000 / 1000) & "-" & CTDbl(trenchArea1 / 1000 / 1000)
-            Else
-                calcResult.formula = strLdmAreaFormula & holeFormula1 & poleFormula1 & "-" & CTDbl(jsjArea1 / 1000 / 1000) & "-" & CTDbl(trenchArea1 / 1000 / 1000) & "×" & CTDbl(xs)
-            End If
+            calcResult.formula = strLdmAreaFormula & holeFormula1 & poleFormula1 & "-" & CTDbl(jsjArea1 / 1000 / 1000) & "-" & CTDbl(trenchArea1 / 1000 / 1000)
             ' Areas arrive in mm², so dividing by 1000 twice gives m², e.g. 2,000,000 mm² becomes
-            ' 2 m². The floor part already carries the factor xs here.
-            calcResult.result = (area - subArea1 - poleArea1 - jsjArea1 - trenchArea1) * xs / 1000 / 1000
+            ' 2 m². The factor xs is applied once, to the whole result, below.
+            calcResult.result = (area - subArea1 - poleArea1 - jsjArea1 - trenchArea1) / 1000 / 1000
             Dim mcdSideArea As Double
             For Each singelQJ As LDMQJParam In qjParam
                 ' Strip height is in millimetres and fsHeightCondition in metres, so the limit is
@@ -157,7 +151,7 @@ Partial Public Class DecorateClass
                         mcdSideArea = singelQJ.McdSideArea
                     End If
                     ' Lengths and height are in millimetres and are shown in metres.
-                    calcResult.formula = calcResult.formula & "(" & CTDbl(singelQJ.Len / 1000) & "+" & CTDbl(colPOLEArea / 1000) & "-" & CTDbl(mcdLen / 1000) & ")×" & CTDbl(singelQJ.Height / 1000) & "-" & mcdSideFormula & "-" & CTDbl(mcdArea / 1000 / 1000)
+                    calcResult.formula = calcResult.formula & "+(" & CTDbl(singelQJ.Len / 1000) & "+" & CTDbl(colPOLEArea / 1000) & "-" & CTDbl(mcdLen / 1000) & ")×" & CTDbl(singelQJ.Height / 1000) & "+" & mcdSideFormula & "-" & CTDbl(mcdArea / 1000 / 1000)
                     ' Side strip area is (length + column sides − opening length) × height, in mm²
                     ' converted to m², e.g. (5000 + 400 − 900) × 300 = 1,350,000 mm² = 1.35 m²,
                     ' then opening area is taken off and McdSideArea is added.
@@ -289,7 +283,7 @@ Partial Public Class DecorateClass
         End If
         Dim areaFormula As String = ""
         Call GetLDMAreaFormula(holeCollection, length, width, area, areaFormula, BoardClass.GetBoardXS(m_doc, m_app, curEle, False), MCCondition * 1000 * 1000)
-        formula = areaFormula & holeFormula1 & poleFormula1 & "-" & CTDbl(jsjArea1 / 1000 / 1000) & "+" & CTDbl(doorArea1 / 1000 / 1000) & "-" & CTDbl(sbjcArea1 / 1000 / 1000) & "-" & CTDbl(trenchArea1 / 1000 / 1000) & "+" & CTDbl(jbqArea1 / 1000 / 1000)
+        formula = areaFormula & holeFormula1 & poleFormula1 & "-" & CTDbl(jsjArea1 / 1000 / 1000) & "+" & CTDbl(doorArea1 / 1000 / 1000) & "-" & CTDbl(sbjcArea1 / 1000 / 1000) & "-" & CTDbl(trenchArea1 / 1000 / 1000) & "-" & CTDbl(jbqArea1 / 1000 / 1000)
         ' Example: area 10,000,000 less 500,000 of holes plus 200,000 of openings gives
         ' (10,000,000 − 500,000 + 200,000) / 1,000,000 = 9.7 m².
         result = (area - subArea1 - poleArea1 - jsjArea1 + doorArea1 - sbjcArea1 - trenchArea1 - jbqArea1) / 1000 / 1000
@@ -394,7 +388,7 @@ Partial Public Class DecorateClass
         End If
         Dim holeAreaFormula As String = ""
         Call GetLDMAreaFormula(holeCollection, length, width, area, holeAreaFormula, xs, MCCondition * 1000 * 1000)
-        formula = holeAreaFormula & holeFormula1 & poleFormula1 & "-" & CTDbl(jsjArea1 / 1000 / 1000) & "-" & CTDbl(trenchArea1 / 1000 / 1000) & "-" & CTDbl(sbjcArea1 / 1000 / 1000) & "+" & CTDbl(jbqArea1 / 1000 / 1000)
+        formula = holeAreaFormula & holeFormula1 & poleFormula1 & "-" & CTDbl(jsjArea1 / 1000 / 1000) & "-" & CTDbl(trenchArea1 / 1000 / 1000) & "-" & CTDbl(sbjcArea1 / 1000 / 1000) & "-" & CTDbl(jbqArea1 / 1000 / 1000)
         ' The result is in m² and is not multiplied by xs.
         result = (area - subArea1 - poleArea1 - jsjArea1 - trenchArea1 - sbjcArea1 - jbqArea1) / 1000 / 1000
         Call GetDedectionsCheckContent(curEle, colCheckId, ElevationLib.MemoryProperDataClass.CurType, countItem, calcResult)
