@@ -47,8 +47,10 @@ Partial Public Class DecorateClass
             End If
             If arrRule.Contains(ReadString(16294)) Then
                 calOutDownHeight = True
+                isCalOutDownHeight = True
             End If
             If arrRule.Contains(ReadString(5272)) Then
+                isCalPole = True
                 polePartArea = polePartLen
                 For Each mcdId As Integer In QM3DCheckIdClass.colPoleSide
                     If Not colCheckIds.Contains(CStr(mcdId)) Then
@@ -130,6 +132,11 @@ Partial Public Class DecorateClass
             Dim sbTjxBZX As String = ReadString(13518)
             Dim strCLOSE = String.Empty
             For i As Integer = 1 To TJXParam.Count Step 10
+                sbTjxdmLeft = String.Empty
+                sbTjxdmRight = String.Empty
+                sbTjxdmHeight = String.Empty
+                sbTjxBZX = ReadString(13518)
+                strCLOSE = String.Empty
                 Dim tjxBackHeight As Double = CDbl(TJXParam(i + 5))
                 Dim colTjxSide As Collection = TJXParam(i + 4)
                 strCLOSE = strCLOSE + TJXParam(i + 9)
@@ -175,8 +182,8 @@ Partial Public Class DecorateClass
                                 calcResult.result += (colTjxSide(j + 2) + mcdHalfWidth * 2) * gap / 1000 / 1000
                             End If
                         ElseIf colTjxSide(j + 4) = ReadString(6724) Then
-                            ' The area is added once for every wall in the list, so an empty list
-                            ' adds nothing for this piece type.
+                            ' The area is added once, using the first wall in the list, so an empty
+                            ' list adds nothing for this piece type.
                             For Each decHostElem As Wall In wlist
                                 Dim wallBottomHeight = 0.0
                                 ElevationLib.MemoryProperDataClass.GetWallAbsoluteUDHeight(decHostElem.Document, decHostElem, 0, wallBottomHeight)
@@ -201,6 +208,7 @@ Partial Public Class DecorateClass
                                         calcResult.result += mcdHalfWidth * 2 * gap / 1000 / 1000
                                     End If
                                 End If
+                                Exit For
                             Next
                         End If
                     End If
@@ -222,8 +230,8 @@ Partial Public Class DecorateClass
         ' conversion, so both must already be in the unit of the result.
         If Not isRect Then
             ' The check list is rebuilt here, so ids gathered from the rule checks above are
-            ' dropped and only what GetWQMSubArea records is reported. Both flags passed here are
-            ' always False.
+            ' dropped and only what GetWQMSubArea records is reported. Both flags passed here follow
+            ' the rules above.
             colCheckIds = New Collection
             Dim subArea = GetWQMSubArea(curEle, decSolid, face, CurGraphy, isCalOutDownHeight, isCalPole, objInterElem, colCheckIds, countItem, 0, 0)
             calcResult.formula = ReadString(4952) & CTDbl(polygonTJXArea) & ReadString(4980) & subArea.InterMcdArea
