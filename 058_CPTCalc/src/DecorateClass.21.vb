@@ -37,7 +37,13 @@ Partial Public Class DecorateClass
             interSumMcmLen += CDbl(interSecAreaColl(i + 1))
             widthcols += CInt(interSecAreaColl(i + 2))
             heightcols = interSecAreaColl(i + 3)
-            colMcmAreaColl = interSecAreaColl(i + 7)
+            Dim grpMcmColl As Collection = interSecAreaColl(i + 7)
+            If grpMcmColl IsNot Nothing Then
+                If colMcmAreaColl Is Nothing Then colMcmAreaColl = New Collection
+                For Each mcmItem As Object In grpMcmColl
+                    colMcmAreaColl.Add(mcmItem)
+                Next
+            End If
             dblMcmMcmArea = interSecAreaColl(i + 8)
             mcmPotStrs = interSecAreaColl(i + 9)
         Next
@@ -87,7 +93,7 @@ Partial Public Class DecorateClass
         heightcols = GetWallHeight(m_doc, curEle)
         Dim qmstrs As String = String.Empty
         Dim resultarea As Double = 0.0
-        qmstrs = "墙面:" & CTDbl(interSecArea / 1000) & "*" & CTDbl(lenjk / 1000) & "*" & CTDbl(heightcols / 1000) & dedMcmPotStrs
+        qmstrs = "墙面:(" & CTDbl(interSecArea / 1000) & "+" & CTDbl(lenjk / 1000) & ")*" & CTDbl(heightcols / 1000) & dedMcmPotStrs
         ' Lengths are in millimetres and the result is in m2. For example, length 3000, column
         ' sides 600 and height 2800 give 3600*2800/1e6 = 10.08, minus dedMcmArea/1e6.
         resultarea = (interSecArea + lenjk) * heightcols / 1000 / 1000 - dedMcmArea / 1000 / 1000
@@ -140,8 +146,8 @@ Partial Public Class DecorateClass
                         End If
 
                     Next
-                    potstrs = ReturnFormula(colpurx, colDrx)
-                    potstrsZS = ReturnFormula(colDpurx, colDdrx)
+                    potstrs &= ReturnFormula(colpurx, colDrx)
+                    potstrsZS &= ReturnFormula(colDpurx, colDdrx)
                 End If
 
 
