@@ -286,9 +286,9 @@ Partial Public Class DecorateClass
 
 
                     ' ReturnFormula pairs each stored height with the width at the same index.
-                    qqCkFml2 = ReturnFormula(ckheightArrK2, ckwidthArrK2)
-                    qqCkFml1 = ReturnFormula(ckheightArr, ckwidthArr)
-                    qqCkFml3 = ReturnFormula(ckheightArrK1, ckwidthArrK1)
+                    qqCkFml2 &= ReturnFormula(ckheightArrK2, ckwidthArrK2)
+                    qqCkFml1 &= ReturnFormula(ckheightArr, ckwidthArr)
+                    qqCkFml3 &= ReturnFormula(ckheightArrK1, ckwidthArrK1)
                 End If
             Next
             If qqCkFml2.Length > 0 Then
@@ -433,22 +433,23 @@ Partial Public Class DecorateClass
 
                     End If
                 Next
-
-
-                If tmpStrWall.Length > 0 Then
-                    tmpStrLowerLast &= KDddm & tmpStrWall.Substring(0, tmpStrWall.Length - 1) & DedEquatTBFrml
-                End If
-
-                If tmpStrSquare.Length > 0 Then
-                    tmpStrLowerLast &= DeductQQPowerFrml & tmpStrSquare.Substring(0, tmpStrSquare.Length - 1) & DedEquatTBFrml
-                End If
-
-                If tmpStrStep.Length > 0 Then
-                    tmpStrLowerLast &= DeductQQStepFrml & tmpStrStep.Substring(0, tmpStrStep.Length - 1) & DedEquatTBFrml
-                End If
-
-                calcResult.formula = calcResult.formula & DedTyQqTJXFrml & tmpStrLowerLast & commitStr & DedEquatTBFrml
             Next
+
+            If tmpStrWall.Length > 0 Then
+                tmpStrLowerLast &= KDddm & tmpStrWall.Substring(0, tmpStrWall.Length - 1) & DedEquatTBFrml
+            End If
+
+            If tmpStrSquare.Length > 0 Then
+                tmpStrLowerLast &= DeductQQPowerFrml & tmpStrSquare.Substring(0, tmpStrSquare.Length - 1) & DedEquatTBFrml
+            End If
+
+            If tmpStrStep.Length > 0 Then
+                tmpStrLowerLast &= DeductQQStepFrml & tmpStrStep.Substring(0, tmpStrStep.Length - 1) & DedEquatTBFrml
+            End If
+
+            If qqParamTuple.Count > 0 Then
+                calcResult.formula = calcResult.formula & DedTyQqTJXFrml & tmpStrLowerLast & commitStr & DedEquatTBFrml
+            End If
         End If
 
 
