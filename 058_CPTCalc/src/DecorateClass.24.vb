@@ -213,6 +213,7 @@ Partial Public Class DecorateClass
             ' overlaps.
             Dim lowestgirder As Double = 0
             Dim lowestgirder1 As Double = 0
+            Dim girderStartArea As Double = wallgirderArea
             '获取桩与实体交集
             If IsSolidIntersect(curEle, eGirder, True) Then
                 '获取与桩相交柱体
@@ -353,12 +354,11 @@ Partial Public Class DecorateClass
                                         End If
                                     Next
                                     If lowestgirder1 > 0 AndAlso lowestgirder > 0 Then
-                                        ' Example: with wallgirderArea at 6.0, 3000 of wall
+                                        ' Example: with this girder's area at 6.0, 3000 of wall
                                         ' overlap and a 12000 girder length, this adds 6.0 × 3000
-                                        ' / 12000 = 1.5. wallgirderArea is the running total, so
-                                        ' it includes earlier girders and any value the caller
-                                        ' passed in.
-                                        nowallgirderArea += wallgirderArea * (lowestgirder / lowestgirder1)
+                                        ' / 12000 = 1.5. Only the area this girder added to
+                                        ' wallgirderArea is used.
+                                        nowallgirderArea += (wallgirderArea - girderStartArea) * (lowestgirder / lowestgirder1)
                                     End If
                                 End If
                             End If
