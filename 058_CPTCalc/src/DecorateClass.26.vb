@@ -239,13 +239,15 @@ Partial Public Class DecorateClass
         Dim calcQJResultKDAC As New Collection
         Dim calcQJResultJBAC As New Collection
         ' Exact comparison here, not PRECISION. When both the special-column heights and the
-        ' two precision values differ, only the lower side is measured and the upper variable
-        ' points at that same result; calcQJResultKDAC and calcQJResultJBAC then stay empty.
+        ' two precision values are equal, only the lower side is measured and the upper
+        ' variables point at those same results.
         ' In every other case both sides are measured. Unlike the calls above, the height is
         ' scaled by 1000 only, e.g. 0.3 becomes 300.
-        If Not Math.Abs(txzGd - txzGu) = 0 AndAlso Not Math.Abs(DedMcmPRECISION - DedMcmPRECISIONQD) = 0 Then
+        If Math.Abs(txzGd - txzGu) = 0 AndAlso Math.Abs(DedMcmPRECISION - DedMcmPRECISIONQD) = 0 Then
             calcQJHJKD = GetLDMQJParam(m_doc, curEle, colWall, colPole, colLDMQJ, txzGd * 1000, DedMcmPRECISION, calcQJResultKD, calcQJResultJB)
             calcQJHJKDAC = calcQJHJKD
+            calcQJResultKDAC = calcQJResultKD
+            calcQJResultJBAC = calcQJResultJB
         Else
             calcQJHJKD = GetLDMQJParam(m_doc, curEle, colWall, colPole, colLDMQJ, txzGd * 1000, DedMcmPRECISION, calcQJResultKD, calcQJResultJB)
             calcQJHJKDAC = GetLDMQJParam(m_doc, curEle, colWall, colPole, colLDMQJ, txzGu * 1000, DedMcmPRECISIONQD, calcQJResultKDAC, calcQJResultJBAC)
@@ -400,7 +402,7 @@ Partial Public Class DecorateClass
                                 xxBackClassnameResultQD.Add(calcResultgd, itm)
                             Else
                                 Call CalcLdmKlArea(spzGdckBase, spzGuckBase, spzGdckBaseDH, ldmXS, i1, ldmHoleLst, wqdckK1, wqdckM, jbqCQK1, jbqCQM, polelstCQK1, mcdK1, lstMcd, jsjArea, ldmJsjLstidarea, jpjK1, lstJpj, xCjK1, lstXCJ, lbqJBQK1, lbqJBQLst1, wqzGd, calcResultgd, itm)
-                                Call CalcLdmKlArea(spzGdckBase, spzGuckBase, spzGdckBaseDH, ldmXS, j1, ldmHoleLst, wqdkcK2, wqcurM, jbqCQK2, jbqCQMAC, polelstCQK2, mcdK1, lstMcd, jsjArea, ldmJsjLstidarea, jpjK1, lstJpj, xCjK1, lstXCJ, lbqJBQK2, lbqJBQLst2, wqzGu, calcResultQD, itm)
+                                Call CalcLdmKlArea(spzGdckBase, spzGuckBase, spzGdckBaseDH, ldmXS, j1, ldmHoleLst, wqdkcK2, wqcurM, jbqCQK2, jbqCQMAC, polelstCQK2, mcdK1, lstMcd, jsjArea, ldmJsjLstidarea, jpjK2, lstJpjAC, xCjK1, lstXCJ, lbqJBQK2, lbqJBQLst2, wqzGu, calcResultQD, itm)
                                 xxBackClassnameResultgd.Add(calcResultgd, itm)
                                 xxBackClassnameResultQD.Add(calcResultQD, itm)
                             End If
@@ -430,7 +432,7 @@ Partial Public Class DecorateClass
                                 xxBackClassnameResultQD.Add(calcResultgd, itm)
                             Else
                                 Call CalcLdmFsArea(spzGdckBase, spzGuckBase, spzGdckBaseDH, calcQJHJKD, calcQJResultJB, ldmXS, i1, ldmHoleLst, spzGdckK1, spzGdckM, jbqK1, jbqM, polejbqK1, jsjArea, ldmJsjLstidarea, jpjK1, lstJpj, xCjK1, lstXCJ, spzGd, txzGd, calcResultgd, itm)
-                                Call CalcLdmFsArea(spzGdckBase, spzGuckBase, spzGdckBaseDH, calcQJHJKDAC, calcQJResultJBAC, ldmXS, j1, ldmHoleLst, spzGdkcK2, spzGuckM, jbqK2, jbqMAC, polejbqK2, jsjArea, ldmJsjLstidarea, jpjK1, lstJpj, xCjK1, lstXCJ, spzGu, txzGu, calcResultQD, itm)
+                                Call CalcLdmFsArea(spzGdckBase, spzGuckBase, spzGdckBaseDH, calcQJHJKDAC, calcQJResultJBAC, ldmXS, j1, ldmHoleLst, spzGdkcK2, spzGuckM, jbqK2, jbqMAC, polejbqK2, jsjArea, ldmJsjLstidarea, jpjK2, lstJpjAC, xCjK1, lstXCJ, spzGu, txzGu, calcResultQD, itm)
                                 xxBackClassnameResultgd.Add(calcResultgd, itm)
                                 xxBackClassnameResultQD.Add(calcResultQD, itm)
                             End If
@@ -481,8 +483,8 @@ Partial Public Class DecorateClass
                                         ' entries with the same width therefore always share
                                         ' one result.
                                         If doneLst.Contains(CStr(addValues1(idx))) Then
-                                            calcResultQD = DirectCast(doneLst(addValues1(idx)), CalcResult)
-                                            itmMm2.Add(calcResultQD.Copy(), CStr(addValues1(idx + 1)))
+                                            Dim cachedResult As CalcResult = DirectCast(doneLst(addValues1(idx)), CalcResult)
+                                            itmMm2.Add(cachedResult.Copy(), CStr(addValues1(idx + 1)))
                                         Else
                                             Dim widthValue As Double = CDbl(addValues1(idx))
                                             If Not usenot Then
@@ -505,8 +507,8 @@ Partial Public Class DecorateClass
                                 If addValues2.Count > 0 Then
                                     For idx As Integer = 1 To addValues2.Count Step 2
                                         If doneLst.Contains(CStr(addValues2(idx))) Then
-                                            calcResultgd = DirectCast(doneLst(addValues2(idx)), CalcResult)
-                                            itmMm1.Add(calcResultgd.Copy(), CStr(addValues2(idx + 1)))
+                                            Dim cachedResult As CalcResult = DirectCast(doneLst(addValues2(idx)), CalcResult)
+                                            itmMm1.Add(cachedResult.Copy(), CStr(addValues2(idx + 1)))
                                         Else
                                             Dim widthValue As Double = CDbl(addValues2(idx))
                                             If Not usenot Then
@@ -536,8 +538,8 @@ Partial Public Class DecorateClass
                                     Call CalcLdmDcVol(spzGdckBase, spzGuckBase, spzGdckBaseDH, i1, ldmHoleLst, spzGdckK1, spzGdckM, jbqK1, jbqM, polejbqK1, mcdK1, lstMcd, jsjArea, ldmJsjLstidarea, jpjK1, lstJpj, xCjK1, lstXCJ, lbqJBQK1, lbqJBQLst1, spzGd, calcResultgd, volume1, volumeFormula1, itm)
                                     For idx As Integer = 1 To addValues1.Count Step 2
                                         If doneLst1.Contains(CStr(addValues1(idx))) Then
-                                            calcResultQD = DirectCast(doneLst1(addValues1(idx)), CalcResult)
-                                            itmMm2.Add(calcResultQD.Copy(), CStr(addValues1(idx + 1)))
+                                            Dim cachedResult As CalcResult = DirectCast(doneLst1(addValues1(idx)), CalcResult)
+                                            itmMm2.Add(cachedResult.Copy(), CStr(addValues1(idx + 1)))
                                         Else
                                             Dim widthValue As Double = CDbl(addValues1(idx))
                                             If Not usenot Then
@@ -561,11 +563,11 @@ Partial Public Class DecorateClass
                                     ' The upper-height volume is written through calcResultgd;
                                     ' the loop below then overwrites its formula and result
                                     ' for each width.
-                                    Call CalcLdmDcVol(spzGdckBase, spzGuckBase, spzGdckBaseDH, j1, ldmHoleLst, spzGdkcK2, spzGuckM, jbqK2, jbqMAC, polejbqK2, mcdK1, lstMcd, jsjArea, ldmJsjLstidarea, jpjK1, lstJpj, xCjK1, lstXCJ, lbqJBQK2, lbqJBQLst2, spzGu, calcResultgd, volume2, volumeFormula2, itm)
+                                    Call CalcLdmDcVol(spzGdckBase, spzGuckBase, spzGdckBaseDH, j1, ldmHoleLst, spzGdkcK2, spzGuckM, jbqK2, jbqMAC, polejbqK2, mcdK1, lstMcd, jsjArea, ldmJsjLstidarea, jpjK2, lstJpjAC, xCjK1, lstXCJ, lbqJBQK2, lbqJBQLst2, spzGu, calcResultgd, volume2, volumeFormula2, itm)
                                     For idx As Integer = 1 To addValues2.Count Step 2
                                         If doneLst2.Contains(CStr(addValues2(idx))) Then
-                                            calcResultgd = DirectCast(doneLst2(addValues2(idx)), CalcResult)
-                                            itmMm1.Add(calcResultgd.Copy(), CStr(addValues2(idx + 1)))
+                                            Dim cachedResult As CalcResult = DirectCast(doneLst2(addValues2(idx)), CalcResult)
+                                            itmMm1.Add(cachedResult.Copy(), CStr(addValues2(idx + 1)))
                                         Else
                                             Dim widthValue As Double = CDbl(addValues2(idx))
                                             If Not usenot Then
@@ -623,8 +625,8 @@ Partial Public Class DecorateClass
                                 If addValues1.Count > 0 Then
                                     For idx As Integer = 1 To addValues1.Count Step 2
                                         If doneLst.Contains(CStr(addValues1(idx))) Then
-                                            calcResultQD = DirectCast(doneLst(addValues1(idx)), CalcResult)
-                                            itmMm2.Add(calcResultQD.Copy(), CStr(addValues1(idx + 1)))
+                                            Dim cachedResult As CalcResult = DirectCast(doneLst(addValues1(idx)), CalcResult)
+                                            itmMm2.Add(cachedResult.Copy(), CStr(addValues1(idx + 1)))
                                         Else
                                             Dim widthValue As Double = CDbl(addValues1(idx))
                                             If Not usenot Then
@@ -644,8 +646,8 @@ Partial Public Class DecorateClass
                                 If addValues2.Count > 0 Then
                                     For idx As Integer = 1 To addValues2.Count Step 2
                                         If doneLst.Contains(CStr(addValues2(idx))) Then
-                                            calcResultgd = DirectCast(doneLst(addValues2(idx)), CalcResult)
-                                            itmMm1.Add(calcResultgd.Copy(), CStr(addValues2(idx + 1)))
+                                            Dim cachedResult As CalcResult = DirectCast(doneLst(addValues2(idx)), CalcResult)
+                                            itmMm1.Add(cachedResult.Copy(), CStr(addValues2(idx + 1)))
                                         Else
                                             Dim widthValue As Double = CDbl(addValues2(idx))
                                             If Not usenot Then
@@ -672,8 +674,8 @@ Partial Public Class DecorateClass
                                     Call CalcLdmHttVol(spzGdckBase, spzGuckBase, spzGdckBaseDH, ldmXS, i1, ldmHoleLst, spzGdckK1, spzGdckM, jbqK1, jbqM, polejbqK1, mcdK1, lstMcd, jsjArea, ldmJsjLstidarea, jpjK1, lstJpj, xCjK1, lstXCJ, lbqJBQK1, lbqJBQLst1, spzGd, calcResultgd, volume1, volumeFormula1, itm)
                                     For idx As Integer = 1 To addValues1.Count Step 2
                                         If doneLst1.Contains(CStr(addValues1(idx))) Then
-                                            calcResultQD = DirectCast(doneLst1(addValues1(idx)), CalcResult)
-                                            itmMm2.Add(calcResultQD.Copy(), CStr(addValues1(idx + 1)))
+                                            Dim cachedResult As CalcResult = DirectCast(doneLst1(addValues1(idx)), CalcResult)
+                                            itmMm2.Add(cachedResult.Copy(), CStr(addValues1(idx + 1)))
                                         Else
                                             Dim widthValue As Double = CDbl(addValues1(idx))
                                             If Not usenot Then
@@ -694,11 +696,11 @@ Partial Public Class DecorateClass
                                 If addValues2.Count > 0 Then
                                     Dim volume2 As Double = 0
                                     Dim volumeFormula2 As String = ""
-                                    Call CalcLdmHttVol(spzGdckBase, spzGuckBase, spzGdckBaseDH, ldmXS, j1, ldmHoleLst, spzGdkcK2, spzGuckM, jbqK2, jbqMAC, polejbqK2, mcdK1, lstMcd, jsjArea, ldmJsjLstidarea, jpjK1, lstJpj, xCjK1, lstXCJ, lbqJBQK2, lbqJBQLst2, spzGu, calcResultgd, volume2, volumeFormula2, itm)
+                                    Call CalcLdmHttVol(spzGdckBase, spzGuckBase, spzGdckBaseDH, ldmXS, j1, ldmHoleLst, spzGdkcK2, spzGuckM, jbqK2, jbqMAC, polejbqK2, mcdK1, lstMcd, jsjArea, ldmJsjLstidarea, jpjK2, lstJpjAC, xCjK1, lstXCJ, lbqJBQK2, lbqJBQLst2, spzGu, calcResultgd, volume2, volumeFormula2, itm)
                                     For idx As Integer = 1 To addValues2.Count Step 2
                                         If doneLst2.Contains(CStr(addValues2(idx))) Then
-                                            calcResultgd = DirectCast(doneLst2(addValues2(idx)), CalcResult)
-                                            itmMm1.Add(calcResultgd.Copy(), CStr(addValues2(idx + 1)))
+                                            Dim cachedResult As CalcResult = DirectCast(doneLst2(addValues2(idx)), CalcResult)
+                                            itmMm1.Add(cachedResult.Copy(), CStr(addValues2(idx + 1)))
                                         Else
                                             Dim widthValue As Double = CDbl(addValues2(idx))
                                             If Not usenot Then
