@@ -300,7 +300,7 @@ Partial Public Class DecorateClass
                 Next
                 area -= totaKJArea
                 formula = formula & "(" & CTDbl(length / 1000) & "*" & CTDbl(width / 1000) & "-(" &
-                    sigleKJAreaFormula & ")"
+                    sigleKJAreaFormula & "))"
             Else
                 formula = formula & "(" & CTDbl(length / 1000) & "*" & CTDbl(width / 1000) & ")"
             End If
