@@ -214,7 +214,7 @@ Partial Public Class DecorateClass
                         Dim arcCut3DCrossGraphies As CADLib.GraphicsBlock() = Nothing
                         ' Door edges are projected only for walls whose location is a straight
                         ' line.
-                        If TypeOf CType(qjElem.Location, LocationCurve).Curve Is Autodesk.Revit.DB.Line Then
+                        If TypeOf CType(qjElem.Location, LocationCurve).Curve Is Autodesk.Revit.DB.Line AndAlso Not doorEdgeCurveLoops.IsEmpty Then
                             ' Only the first loop is projected; for a curtain wall this is the
                             ' first collected cell.
                             Dim doorFramingCurves As Autodesk.Revit.DB.CurveArray = doorEdgeCurveLoops.Item(0)
