@@ -116,9 +116,9 @@ Partial Public Class DecorateClass
                     Mcd3DSide = qjcs.mcdSideFormula
                     mcdSideAvgArea = qjcs.mcdSideArea
                 End If
-                ' Every entry ends its text with "-". Only the final trailing one is trimmed
-                ' after the loop.
-                calcResult.formula += "+" & CTDbl(qjcs.len / 1000) & "+" & CTDbl(kneedSideLen / 1000) & "-" & CTDbl(mcdLen / 1000) & "*" & CTDbl(qjcs.height / 1000) & "+" & Mcd3DSide & "-" & CTDbl(mcdArea / 1000 / 1000) & "-"
+                ' Every entry starts its text with "+" and brackets its length sum, so each
+                ' entry reads as added. A trailing "-" is still trimmed after the loop.
+                calcResult.formula += "+(" & CTDbl(qjcs.len / 1000) & "+" & CTDbl(kneedSideLen / 1000) & "-" & CTDbl(mcdLen / 1000) & ")*" & CTDbl(qjcs.height / 1000) & "+" & Mcd3DSide & "-" & CTDbl(mcdArea / 1000 / 1000)
                 ' Area is (len + kneedSideLen - mcdLen) x height in mm², converted to m²,
                 ' minus mcdArea, plus mcdSideAvgArea. mcdSideAvgArea is added without
                 ' conversion. Example: len 4000, kneedSideLen 300, mcdLen 900, height 100
@@ -343,10 +343,11 @@ Partial Public Class DecorateClass
                 Dim QQStairArea As Double = GetTJQOrQQDedStairArea(face, decSolid, colQQAvgLenA, colStairA)
                 Dim TjxStairArea As Double = GetTJQOrQQDedStairArea(face, decSolid, colTjxAvgLenA, colStairA)
                 colTjxDedAreaA -= TjxStairArea
-                ' A record adds to kneedSideArea only when its QQ part exceeds its TJX part,
+                ' A record adds to kneedSideArea only when its QQ part, after its stair
+                ' deduction, exceeds its TJX part,
                 ' so a negative difference contributes nothing. The TJX part, after the stair
                 ' deduction, is always added to mcdSideArea.
-                If ColQQDedAreaA - colTjxDedAreaA > 0 Then
+                If ColQQDedAreaA - QQStairArea - colTjxDedAreaA > 0 Then
                     kneedSideArea += ColQQDedAreaA - QQStairArea - colTjxDedAreaA
                 End If
                 mcdSideArea += colTjxDedAreaA
