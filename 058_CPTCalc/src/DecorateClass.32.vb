@@ -247,7 +247,7 @@ Partial Public Class DecorateClass : Inherits BaoWenDecorateBase
                     Dim tmpObj() As GraphicsBlock = Nothing
                     ' Side area is worked only when qjElem's location curve is a straight line,
                     ' and only the first loop of curLoop is used.
-                    If TypeOf (CType(qjElem.Location, LocationCurve).Curve) Is Line Then
+                    If qjElem IsNot Nothing AndAlso curLoop.Size > 0 AndAlso TypeOf (CType(qjElem.Location, LocationCurve).Curve) Is Line Then
                         Dim tmpCurLoop = curLoop.Item(0)
                         '得到点到平面的法向量(两个法向量)
                         Dim dis As Double = CalcPointToFaceDistance(tmpCurLoop.Item(0).GetEndPoint(0), qjwallSide)
