@@ -184,8 +184,8 @@ Partial Public Class DecorateClass
                 ' pointing down.
                 If Math.Abs(eface.ComputeNormal(New UV(0.5, 0.5)).Z + 1) < PRECISION Then
                     listBottomFace.Add(eface)
-                    ' 0.3048 metres per foot gives square metres here.
-                    bottonArea += eface.Area * 0.3048 * 0.3048
+                    ' 304.8 mm per foot gives square millimetres here.
+                    bottonArea += eface.Area * 304.8 * 304.8
                 ElseIf Math.Abs(eface.ComputeNormal(New UV(0.5, 0.5)).Z - 1) < PRECISION Then
                 End If
             Next
