@@ -485,10 +485,10 @@ Partial Public Class DecorateClass : Inherits BaoWenDecorateBase
             End If
             vArr(UBound(vArr)) = param(i + 1)
         Next
-        ' No records returns True. A single record returns False, because no pair is ever
+        ' No records returns True. A single record also returns True, because no pair is ever
         ' compared.
         If vArr Is Nothing Then Return True
-        Dim bResult As Boolean = False
+        Dim bResult As Boolean = True
         For j = 0 To UBound(vArr)
             If j + 1 <= UBound(vArr) Then
                 If vArr(j) = vArr(j + 1) Then
