@@ -728,10 +728,10 @@ Partial Public Class DecorateClass
                                             ")-扣减面积(" & CTDbl(AreaAddAll1 / 1000 / 1000)
                             ' This is one face of girderHeight plus top and bottom strips,
                             ' hence FurringHeight × 2. Example: 5200 × 300 / 10^6 = 1.56, plus
-                            ' (6000 − 400 − 200 − 300) × 200 / 10^6 = 1.02, giving 2.58 before
+                            ' (6000 − 400 − 300) × 200 / 10^6 = 1.06, giving 2.62 before
                             ' deductions.
                             _curCalcResult.result = (wallLen - colKZOverLen - TotalWallLCLength) * girderHeight /
-                                           1000 / 1000 * GirderXS + (wallLen - colKZOverLen - qLen - CountGirderheight) *
+                                           1000 / 1000 * GirderXS + (wallLen - colKZOverLen - CountGirderheight) *
                                            (FurringHeight * 2) / 1000 / 1000 *
                                            GirderXS - AreaAddAll1 / 1000 / 1000
                         End If
