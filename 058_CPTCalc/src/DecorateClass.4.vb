@@ -241,9 +241,9 @@ Partial Public Class DecorateClass
                 ' against net skirting.
                 deducTJXArea -= TJXDedStairArea
 
-                ' Tile area counts only when it exceeds the skirting area. The stair share of the
-                ' tiles is removed only here.
-                If deducQQArea - deducTJXArea > 0 Then
+                ' Tile area counts only when, less its stair share, it exceeds the skirting area. The
+                ' stair share of the tiles is removed only here.
+                If deducQQArea - QQDedStairArea - deducTJXArea > 0 Then
                     totalCrossQQArea += (deducQQArea - QQDedStairArea - deducTJXArea)
                 End If
 
@@ -271,7 +271,7 @@ Partial Public Class DecorateClass
                              QQDedStairArea2, deducDoorArea, deducOpenArea, deducPoleArea, stairDedPlasterBoardArea,
                              TJXDedStairArea2, deducRulerList)
 
-        calcResult.formula = "(" & CTDbl(polygonNQMArea) & PunctuationMark.CHA_SIGN_REDUCING & CTDbl(deducBoardArea) & PunctuationMark.CHA_SIGN_REDUCING & CTDbl(deducDoorArea) & PunctuationMark.CHA_SIGN_REDUCING & CTDbl(deducOpenArea) & PunctuationMark.CHA_SIGN_REDUCING & CTDbl(deducPoleArea) & PunctuationMark.CHA_SIGN_REDUCING & CTDbl(stairDedPlasterBoardArea) & PunctuationMark.CHA_SIGN_REDUCING & CTDbl(QQDedStairArea2) & PunctuationMark.CHA_SIGN_REDUCING & CTDbl(TJXDedStairArea2) & PunctuationMark.CHA_SIGN_REDUCING & CTDbl(deducLen * WallHeight / 1000 / 1000)
+        calcResult.formula = "(" & CTDbl(polygonNQMArea) & PunctuationMark.CHA_SIGN_REDUCING & CTDbl(deducBoardArea) & PunctuationMark.CHA_SIGN_REDUCING & CTDbl(deducDoorArea) & PunctuationMark.CHA_SIGN_REDUCING & CTDbl(deducOpenArea) & PunctuationMark.CHA_SIGN_REDUCING & CTDbl(deducPoleArea) & PunctuationMark.CHA_SIGN_REDUCING & CTDbl(stairDedPlasterBoardArea) & PunctuationMark.CHA_SIGN_REDUCING & CTDbl(QQDedStairArea2) & PunctuationMark.CHA_SIGN_REDUCING & CTDbl(TJXDedStairArea2) & PunctuationMark.PLUS_SIGN & CTDbl(deducLen * WallHeight / 1000 / 1000)
         ' Lengths are in millimetres and areas in m². The pillar term is pillar length × wall
         ' height, for example 300 × 2800 / 1000 / 1000 = 0.84 m².
         calcResult.result = (polygonNQMArea - deducBoardArea - deducDoorArea - deducOpenArea - deducPoleArea - stairDedPlasterBoardArea -
@@ -282,14 +282,14 @@ Partial Public Class DecorateClass
             ' A girder value within PRECISION of zero counts as none, so the floor thickness form
             ' below is used instead.
             If Math.Abs(girderDecoArea - 0) > PRECISION Then
-                calcResult.formula = "(" & CTDbl((len) / 1000) & PunctuationMark.MUTI_SIGN & CTDbl(deducLen / 1000) & PunctuationMark.PLUS_SIGN & CTDbl(WallHeight / 1000) & PunctuationMark.SUB_SIGN & CTDbl((girderDecoBoardArea) / 1000) & PunctuationMark.SUB_SIGN & CTDbl((girderDecoArea - girderDecoBoardArea) / 1000) & PunctuationMark.SUB_SIGN & DoorBaywindowFormula & PunctuationMark.SUB_SIGN & CTDbl(totalCrossQQArea / 1000 / 1000) & PunctuationMark.SUB_SIGN & CTDbl(totalCrossTJXArea / 1000 / 1000) & PunctuationMark.SUB_SIGN & CTDbl(TJXDedStairArea2)
+                calcResult.formula = "(" & CTDbl((len) / 1000) & PunctuationMark.PLUS_SIGN & CTDbl(deducLen / 1000) & PunctuationMark.RIGHT_BRACKETS & PunctuationMark.MUTI_SIGN & PunctuationMark.LEFT_BRACKETS & CTDbl(WallHeight / 1000) & PunctuationMark.SUB_SIGN & CTDbl((girderDecoBoardArea) / 1000) & PunctuationMark.SUB_SIGN & CTDbl((girderDecoArea - girderDecoBoardArea) / 1000) & PunctuationMark.RIGHT_BRACKETS & PunctuationMark.SUB_SIGN & DoorBaywindowFormula & PunctuationMark.SUB_SIGN & CTDbl(totalCrossQQArea / 1000 / 1000) & PunctuationMark.SUB_SIGN & CTDbl(totalCrossTJXArea / 1000 / 1000) & PunctuationMark.SUB_SIGN & CTDbl(TJXDedStairArea2)
                 ' CLng rounds each factor to whole millimetres before the product. Door and window
                 ' area is subtracted in mm², but the stair skirting term is subtracted after
                 ' conversion, so it is in m². For example, (4000 + 200) × (3000 − 500) =
                 ' 10,500,000 mm², which is 10.5 m² before other deductions.
                 calcResult.result = (CLng(len + deducLen) * CLng(WallHeight - girderDecoArea) - DoorBaywindowArea - totalCrossQQArea - totalCrossTJXArea) / 1000 / 1000 - TJXDedStairArea2
             Else
-                calcResult.formula = "(" & CTDbl((len) / 1000) & PunctuationMark.MUTI_SIGN & CTDbl(deducLen / 1000) & PunctuationMark.PLUS_SIGN & CTDbl(WallHeight / 1000) & PunctuationMark.SUB_SIGN & CTDbl(boardotherPly / 1000) & PunctuationMark.SUB_SIGN & DoorBaywindowFormula & PunctuationMark.SUB_SIGN & CTDbl(totalCrossQQArea / 1000 / 1000) & PunctuationMark.SUB_SIGN & CTDbl(totalCrossTJXArea / 1000 / 1000) & PunctuationMark.SUB_SIGN & CTDbl(TJXDedStairArea2)
+                calcResult.formula = "(" & CTDbl((len) / 1000) & PunctuationMark.PLUS_SIGN & CTDbl(deducLen / 1000) & PunctuationMark.RIGHT_BRACKETS & PunctuationMark.MUTI_SIGN & PunctuationMark.LEFT_BRACKETS & CTDbl(WallHeight / 1000) & PunctuationMark.SUB_SIGN & CTDbl(boardotherPly / 1000) & PunctuationMark.RIGHT_BRACKETS & PunctuationMark.SUB_SIGN & DoorBaywindowFormula & PunctuationMark.SUB_SIGN & CTDbl(totalCrossQQArea / 1000 / 1000) & PunctuationMark.SUB_SIGN & CTDbl(totalCrossTJXArea / 1000 / 1000) & PunctuationMark.SUB_SIGN & CTDbl(TJXDedStairArea2)
                 ' boardotherPly stays 0 unless the floor or skirting rule is on. Without those
                 ' rules the full wall height is used.
                 calcResult.result = (CLng(len + deducLen) * CLng(WallHeight - boardotherPly) - DoorBaywindowArea - totalCrossQQArea - totalCrossTJXArea) / 1000 / 1000 - TJXDedStairArea2
@@ -376,12 +376,12 @@ Partial Public Class DecorateClass
                 If bolHandleQQ AndAlso dicMCDSideSubLen.ContainsKey(intIndex) Then
                     subSideQQLen = dicMCDSideSubLen(intIndex)
                 End If
-                windowsPapramF += PunctuationMark.PLUS_SIGN & CTDbl(CInt(windowsPapram.Item(windowsIdex + 1)) / 1000) & PunctuationMark.LEFT_BRACKETS &
-                    CTDbl(CInt(windowsPapram.Item(windowsIdex + 4)) / 1000) & PunctuationMark.SUB_SIGN & CTDbl(subSideQQLen / 1000) & PunctuationMark.MUTI_SIGN &
+                windowsPapramF += PunctuationMark.PLUS_SIGN & PunctuationMark.LEFT_BRACKETS & CTDbl(CInt(windowsPapram.Item(windowsIdex + 1)) / 1000) & PunctuationMark.SUB_SIGN &
+                    CTDbl(CInt(windowsPapram.Item(windowsIdex + 4)) / 1000) & PunctuationMark.SUB_SIGN & CTDbl(subSideQQLen / 1000) & PunctuationMark.RIGHT_BRACKETS & PunctuationMark.MUTI_SIGN &
                                 CTDbl(CInt(sideFLen) / 1000) & PunctuationMark.PLUS_SIGN
-                ' The side is multiplied by item 1 less (item 4 − tile length). For example, 0.07
-                ' × (1500 − 900) / 1000 = 0.042 m².
-                calcResult.result += (CInt(sideFLen) / 1000) * (CInt(windowsPapram.Item(windowsIdex + 1)) / 1000 - CInt(windowsPapram.Item(windowsIdex + 4) - subSideQQLen) / 1000)
+                ' The side is multiplied by item 1 less item 4 and less the tile length. For
+                ' example, 0.07 × (1500 − 900) / 1000 = 0.042 m².
+                calcResult.result += (CInt(sideFLen) / 1000) * (CInt(windowsPapram.Item(windowsIdex + 1)) / 1000 - CInt(windowsPapram.Item(windowsIdex + 4)) / 1000 - subSideQQLen / 1000)
             Next
         End If
 
@@ -404,17 +404,17 @@ Partial Public Class DecorateClass
         End If
 
         If windowsPapramF.Length > 0 Then
-            ' Every term ends with a plus sign. The last one is cut off before the group is put in
-            ' brackets.
-            windowsPapramF = PunctuationMark.LEFT_BRACKETS & windowsPapramF.Substring(0, windowsPapramF.Length - 1) & PunctuationMark.RIGHT_BRACKETS
+            ' Every term ends with a plus sign, and window and opening terms also start with one.
+            ' Those are cut off and the group is put in brackets, preceded by a plus sign.
+            windowsPapramF = PunctuationMark.PLUS_SIGN & PunctuationMark.LEFT_BRACKETS & windowsPapramF.Substring(1, windowsPapramF.Length - 2) & PunctuationMark.RIGHT_BRACKETS
         End If
 
         If doorParamF.Length > 0 Then
-            doorParamF = PunctuationMark.LEFT_BRACKETS & doorParamF.Substring(0, doorParamF.Length - 1) & PunctuationMark.RIGHT_BRACKETS
+            doorParamF = PunctuationMark.PLUS_SIGN & PunctuationMark.LEFT_BRACKETS & doorParamF.Substring(0, doorParamF.Length - 1) & PunctuationMark.RIGHT_BRACKETS
         End If
 
         If mlcParamF.Length > 0 Then
-            mlcParamF = PunctuationMark.LEFT_BRACKETS & mlcParamF.Substring(0, mlcParamF.Length - 1) & PunctuationMark.RIGHT_BRACKETS
+            mlcParamF = PunctuationMark.PLUS_SIGN & PunctuationMark.LEFT_BRACKETS & mlcParamF.Substring(1, mlcParamF.Length - 2) & PunctuationMark.RIGHT_BRACKETS
         End If
 
         formula = windowsPapramF & doorParamF & mlcParamF
