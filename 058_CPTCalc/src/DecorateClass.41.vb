@@ -383,6 +383,12 @@ Partial Public Class DecorateClass : Inherits BaoWenDecorateBase
                                         Dim wallCurDoor As CadLib.GraphicsBlock = BaseGraphy.ConstructWallAreaObj(oneSlave)
                                         Dim overResult1 As CadLib.GraphicsBlock() = Nothing
                                         OverlayClass.GetOverObj1Graphy(CadObj, curWallSideLine1, wallCurDoor, overResult1)
+                                        If Not overResult1 Is Nothing Then
+                                            For Each gc As GraphicsBlock In overResult1
+                                                totalLen -= gc.CalcLen()
+                                            Next
+                                        End If
+                                        overResult1 = Nothing
                                         OverlayClass.GetOverObj1Graphy(CadObj, curWallSideLine2, wallCurDoor, overResult1)
 
                                         If Not overResult1 Is Nothing Then
