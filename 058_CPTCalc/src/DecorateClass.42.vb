@@ -61,38 +61,40 @@ Partial Public Class DecorateClass
                                 ' ones count and are marked for 3D checking.
                                 If oneArea > PoleArea Then
                                     CalcTPPoleArea += oneArea
-                                    Dim McrossArea As Double = 0
-                                    Dim McrossLen As Double = 0
-                                    ' Only the first overlap piece is measured for length, while
-                                    ' oneArea adds up every piece. A positive area sends the pole
-                                    ' to the area-and-length arrays. Otherwise oneArea goes to the
-                                    ' plain pole-area array.
-                                    CalcArea(unionGraphyArray(0), McrossArea, McrossLen, 0)
-                                    If McrossArea > 0 Then
-                                        If subDKTAreaArray Is Nothing Then
-                                            ReDim subDKTAreaArray(0)
-                                        Else
-                                            ' Each growth adds exactly one slot. For example,
-                                            ' length 2 becomes indices 0 to 2, and the new value
-                                            ' fills index 2.
-                                            ReDim Preserve subDKTAreaArray(0 To subDKTAreaArray.Length)
-                                        End If
-                                        subDKTAreaArray(subDKTAreaArray.Length - 1) = McrossArea
-                                        If subDKTLenArray Is Nothing Then
-                                            ReDim subDKTLenArray(0)
-                                        Else
-                                            ReDim Preserve subDKTLenArray(0 To subDKTLenArray.Length)
-                                        End If
-                                        subDKTLenArray(subDKTLenArray.Length - 1) = McrossLen
+                                    For Each piece As GraphicsBlock In unionGraphyArray
+                                        Dim McrossArea As Double = 0
+                                        Dim McrossLen As Double = 0
+                                        ' Every overlap piece is measured for length, and oneArea
+                                        ' adds up every piece. A positive area sends the piece
+                                        ' to the area-and-length arrays. Otherwise the piece's area goes to the
+                                        ' plain pole-area array.
+                                        CalcArea(piece, McrossArea, McrossLen, 0)
+                                        If McrossArea > 0 Then
+                                            If subDKTAreaArray Is Nothing Then
+                                                ReDim subDKTAreaArray(0)
+                                            Else
+                                                ' Each growth adds exactly one slot. For example,
+                                                ' length 2 becomes indices 0 to 2, and the new value
+                                                ' fills index 2.
+                                                ReDim Preserve subDKTAreaArray(0 To subDKTAreaArray.Length)
+                                            End If
+                                            subDKTAreaArray(subDKTAreaArray.Length - 1) = McrossArea
+                                            If subDKTLenArray Is Nothing Then
+                                                ReDim subDKTLenArray(0)
+                                            Else
+                                                ReDim Preserve subDKTLenArray(0 To subDKTLenArray.Length)
+                                            End If
+                                            subDKTLenArray(subDKTLenArray.Length - 1) = McrossLen
 
-                                    Else
-                                        If subPoleAreaArray Is Nothing Then
-                                            ReDim subPoleAreaArray(0)
                                         Else
-                                            ReDim Preserve subPoleAreaArray(0 To subPoleAreaArray.Length)
+                                            If subPoleAreaArray Is Nothing Then
+                                                ReDim subPoleAreaArray(0)
+                                            Else
+                                                ReDim Preserve subPoleAreaArray(0 To subPoleAreaArray.Length)
+                                            End If
+                                            subPoleAreaArray(subPoleAreaArray.Length - 1) = piece.CalcArea
                                         End If
-                                        subPoleAreaArray(subPoleAreaArray.Length - 1) = oneArea
-                                    End If
+                                    Next
                                     ' The collection is keyed by the id text, so this check stops
                                     ' Add from throwing on a duplicate key when several boards
                                     ' share a pole.
