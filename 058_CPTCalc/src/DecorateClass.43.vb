@@ -880,8 +880,8 @@ Partial Public Class DecorateClass
                                 If areaAddValues.Count > 0 Then
                                     For i As Integer = 1 To areaAddValues.Count Step 2
                                         If calcedList.Contains(CStr(areaAddValues(i))) Then
-                                            resultArea1 = CType(calcedList(areaAddValues(i)), CalcResult)
-                                            areaAddResult.Add(resultArea1.Copy, CStr(areaAddValues(i + 1)))
+                                            Dim cachedResult As CalcResult = CType(calcedList(areaAddValues(i)), CalcResult)
+                                            areaAddResult.Add(cachedResult.Copy, CStr(areaAddValues(i + 1)))
                                         Else
                                             ' JIANJU spacings are used as stored, not scaled by
                                             ' 1000 as the add values of the wash-room cards are.
@@ -895,11 +895,11 @@ Partial Public Class DecorateClass
                                 If deAreaAddValues.Count > 0 Then
                                     For i As Integer = 1 To deAreaAddValues.Count Step 2
                                         If calcedList.Contains(CStr(deAreaAddValues(i))) Then
-                                            resultArea = CType(calcedList(deAreaAddValues(i)), CalcResult)
-                                            deAreaAddResult.Add(resultArea.Copy, CStr(deAreaAddValues(i + 1)))
+                                            Dim cachedResult As CalcResult = CType(calcedList(deAreaAddValues(i)), CalcResult)
+                                            deAreaAddResult.Add(cachedResult.Copy, CStr(deAreaAddValues(i + 1)))
                                         Else
                                             Dim spacing As Double = CDbl(deAreaAddValues(i))
-                                            CalcTpXFArea(xfLen, spacing, xfLenList, formulaJS, resultArea, CardName)
+                                            CalcTpXFArea(xfLen, spacing, xfLenList, formulaJS1, resultArea, CardName)
                                             deAreaAddResult.Add(resultArea.Copy, CStr(deAreaAddValues(i + 1)))
                                             calcedList.Add(resultArea.Copy, CStr(deAreaAddValues(i)))
                                         End If
@@ -912,8 +912,8 @@ Partial Public Class DecorateClass
                                 If areaAddValues.Count > 0 Then
                                     For i As Integer = 1 To areaAddValues.Count Step 2
                                         If calcedList1.Contains(CStr(areaAddValues(i))) Then
-                                            resultArea1 = CType(calcedList1(areaAddValues(i)), CalcResult)
-                                            areaAddResult.Add(resultArea1.Copy, CStr(areaAddValues(i + 1)))
+                                            Dim cachedResult As CalcResult = CType(calcedList1(areaAddValues(i)), CalcResult)
+                                            areaAddResult.Add(cachedResult.Copy, CStr(areaAddValues(i + 1)))
                                         Else
                                             Dim spacing As Double = CDbl(areaAddValues(i))
                                             CalcTpXFArea(xfLen, spacing, xfLenList, formulaJS1, resultArea1, CardName)
@@ -926,13 +926,13 @@ Partial Public Class DecorateClass
                                 If deAreaAddValues.Count > 0 Then
                                     For i As Integer = 1 To deAreaAddValues.Count Step 2
                                         If calcedList2.Contains(CStr(deAreaAddValues(i))) Then
-                                            resultArea = CType(calcedList2(deAreaAddValues(i)), CalcResult)
-                                            deAreaAddResult.Add(resultArea.Copy, CStr(deAreaAddValues(i + 1)))
+                                            Dim cachedResult As CalcResult = CType(calcedList2(deAreaAddValues(i)), CalcResult)
+                                            deAreaAddResult.Add(cachedResult.Copy, CStr(deAreaAddValues(i + 1)))
                                         Else
                                             Dim spacing As Double = CDbl(deAreaAddValues(i))
                                             CalcTpXFArea(xfLen, spacing, xfLenList, formulaJS, resultArea, CardName)
                                             deAreaAddResult.Add(resultArea.Copy, CStr(deAreaAddValues(i + 1)))
-                                            calcedList2.Add(resultArea, CStr(deAreaAddValues(i)))
+                                            calcedList2.Add(resultArea.Copy, CStr(deAreaAddValues(i)))
                                         End If
                                     Next
                                 End If
