@@ -107,7 +107,7 @@ Partial Public Class DecorateClass
                     ' the stored millimetres.
                     wallSkirtAreaFormula = "+(" & CTDbl((IntLineLen) / 1000) & "+" & CTDbl((EngLineLen) / 1000) & ")" & "*" & CTDbl(Height / 1000)
                 Else
-                    wallSkirtAreaFormula = wallSkirtAreaFormula & "(" & CTDbl((IntLineLen) / 1000) & "+" & CTDbl((EngLineLen) / 1000) & ")" & "*" & CTDbl(Height / 1000)
+                    wallSkirtAreaFormula = wallSkirtAreaFormula & "+(" & CTDbl((IntLineLen) / 1000) & "+" & CTDbl((EngLineLen) / 1000) & ")" & "*" & CTDbl(Height / 1000)
                 End If
 
                 If isDedMCD = True AndAlso colDM IsNot Nothing AndAlso colDM.Count >= 1 Then
