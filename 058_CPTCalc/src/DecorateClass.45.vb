@@ -380,9 +380,9 @@ Partial Public Class DecorateClass
                 girderArea += Me.getGirderArea(Me.colGirder, tmpMovedGraphy, curWall, tpGLParam, colMCDGL)
                 If Not (tpGLParam Is Nothing) AndAlso tpGLParam.Length > 0 Then
                     If girderOutFormula = "" Then
-                        girderOutFormula = "[" & tpGLParam.Substring(0, tpGLParam.Length - 1) & ")*" & 1
+                        girderOutFormula = "(" & tpGLParam.Substring(0, tpGLParam.Length - 1) & ")*" & 1
                     Else
-                        girderOutFormula = girderOutFormula & "[" & tpGLParam.Substring(0, tpGLParam.Length - 1) & ")*" & 1
+                        girderOutFormula = girderOutFormula & "+" & "(" & tpGLParam.Substring(0, tpGLParam.Length - 1) & ")*" & 1
                     End If
                 End If
 
