@@ -359,7 +359,7 @@ Partial Public Class DecorateClass
                                             backArea = llBackSideArea(backKey)
                                         End If
                                         subFormula = subFormula & btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(15120) & CTDbl(CInt(llwqmSubColl(lk + 1)) / 1000) & btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(15136) & CTDbl(CInt(llwqmSubColl(lk + 4)) / 1000) & btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(15038) & CTDbl(backArea / 1000) & btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(15150) & CTDbl(CInt(halfLen) / 1000) & btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(4908)
-                                        clllresult.result += CInt(halfLen) / 1000 * (CInt(llwqmSubColl(lk + 1)) / 1000 - CInt(llwqmSubColl(lk + 4) - backArea) / 1000)
+                                        clllresult.result += CInt(halfLen) / 1000 * (CInt(llwqmSubColl(lk + 1)) / 1000 - CInt(llwqmSubColl(lk + 4)) / 1000 - backArea / 1000)
                                     Next
                                 End If
                             End If
@@ -418,15 +418,14 @@ Partial Public Class DecorateClass
                 Case btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(18224), btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(18236) '面材柱帽、柱脚装饰层粉刷/硅镁吸音板包覆、硬包包覆（胶水粘结类型）、柔性软包包覆
                     Dim llUserDefinezdy As ArrayList = Nothing
                     Dim llUserDefineqd As ArrayList = Nothing
-                    ' The column cap lengths take user-defined rules for each side, but both calls
-                    ' pass DedMcmPRECISION.
+                    ' The column cap lengths take user-defined rules and a precision for each side.
                     If GetUserDefineRule(type, itemstr, llUserDefinezdy, llUserDefineqd) AndAlso Me.DedMcmPRECISION = Me.DedMcmPRECISIONQD Then
                         CalcNqmMCDLenght(llwallsolid, llwallside, Me.DedMcmPRECISION, llUserDefinezdy, clllresult, itemstr)
                         colllresult.Add(clllresult, itemstr)
                         colrrresult.Add(clllresult, itemstr)
                     Else
                         CalcNqmMCDLenght(llwallsolid, llwallside, Me.DedMcmPRECISION, llUserDefinezdy, clllresult, itemstr)
-                        CalcNqmMCDLenght(llwallsolid, llwallside, Me.DedMcmPRECISION, llUserDefineqd, crrlresult, itemstr)
+                        CalcNqmMCDLenght(llwallsolid, llwallside, Me.DedMcmPRECISIONQD, llUserDefineqd, crrlresult, itemstr)
                         colllresult.Add(clllresult, itemstr)
                         colrrresult.Add(crrlresult, itemstr)
                     End If
