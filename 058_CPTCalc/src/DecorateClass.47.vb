@@ -31,7 +31,7 @@ Partial Public Class DecorateClass
                                 cutObj As CadLib.GraphicsBlock, colCrossStep As Collection, colCrossRampway As Collection, _
                                 colCrossYD As Collection, ByRef stepArea As Double, _
                                 ByRef rampwayArea As Double, ByRef ydArea As Double, ByRef QM3DCheckIdClass As QM3DCheckIdClass)
-        If (colCrossStep Is Nothing OrElse colCrossStep.Count = 0) AndAlso (colCrossRampway Is Nothing OrElse colCrossRampway.Count = 0 AndAlso (colCrossYD Is Nothing OrElse colCrossYD.Count = 0)) Then
+        If (colCrossStep Is Nothing OrElse colCrossStep.Count = 0) AndAlso (colCrossRampway Is Nothing OrElse colCrossRampway.Count = 0) AndAlso (colCrossYD Is Nothing OrElse colCrossYD.Count = 0) Then
             Exit Sub
         End If
 
@@ -164,7 +164,7 @@ Partial Public Class DecorateClass
                                         QM3DCheckIdClass.colRampway.Add(overObj.id, overObj.id.ToString)
                                     End If
                                 Else
-                                    ydArea = ydArea + overObj.obj.CalcArea
+                                    ydAreaCpt = ydAreaCpt + overObj.obj.CalcArea
 
                                     If QM3DCheckIdClass.colRampway.Contains(overObj.id.ToString) = False Then
                                         QM3DCheckIdClass.colRampway.Add(overObj.id, overObj.id.ToString)
@@ -200,9 +200,9 @@ Partial Public Class DecorateClass
                 ydAreaCpt = GetNeedSubArea(objFace, colYDAreaSolidInfo, False) * 1000 * 1000
             End If
 
-            ' Results are published only when the step or rampway area is non-zero. Otherwise the
-            ' caller's values are left as they were.
-            If lyzArea <> 0 OrElse djArea <> 0 Then
+            ' Results are published only when the step, rampway or rain-grate area is non-zero.
+            ' Otherwise the caller's values are left as they were.
+            If lyzArea <> 0 OrElse djArea <> 0 OrElse ydAreaCpt <> 0 Then
                 stepArea = djArea
                 rampwayArea = lyzArea
                 ydArea = ydAreaCpt
@@ -233,7 +233,7 @@ NextSolid:
     Private Sub GetQQArea(wqmDeco As Element, _
                                colCrossStep As Collection, colCrossRampway As Collection, colCrossYD As Collection, _
                                ByRef stepArea As Double, ByRef rampwayArea As Double, ByRef ydArea As Double, ByRef QM3DCheckIdClass As QM3DCheckIdClass)
-        If (colCrossStep Is Nothing OrElse colCrossStep.Count = 0) AndAlso (colCrossRampway Is Nothing OrElse colCrossRampway.Count = 0 AndAlso (colCrossYD Is Nothing OrElse colCrossYD.Count = 0)) Then
+        If (colCrossStep Is Nothing OrElse colCrossStep.Count = 0) AndAlso (colCrossRampway Is Nothing OrElse colCrossRampway.Count = 0) AndAlso (colCrossYD Is Nothing OrElse colCrossYD.Count = 0) Then
             Exit Sub
         End If
 
@@ -286,8 +286,8 @@ NextSolid:
 
         Dim isCpt = True
 
-        ' The per-face totals start again at 0 for each face. The first face with a non-zero step
-        ' or rampway area sets the outputs and ends the method.
+        ' The per-face totals start again at 0 for each face. The first face with a non-zero step,
+        ' rampway or rain-grate area sets the outputs and ends the method.
         For Each decPart As Reference In lstFaceRef
             Dim djAreaCptPt As Double = 0 ' DecObj垫层部分面积
             Dim lyzAreaCptPt As Double = 0 ' DecObj路沿装饰条面积
@@ -363,7 +363,7 @@ NextSolid:
                                             QM3DCheckIdClass.colRampway.Add(overObj.id, overObj.id.ToString)
                                         End If
                                     Else
-                                        ydArea = ydArea + overObj.obj.CalcArea
+                                        ydAreaCptPt = ydAreaCptPt + overObj.obj.CalcArea
 
                                         If QM3DCheckIdClass.colRampway.Contains(overObj.id.ToString) = False Then
                                             QM3DCheckIdClass.colRampway.Add(overObj.id, overObj.id.ToString)
@@ -400,7 +400,7 @@ NextSolid:
                     ydAreaCptPt = GetNeedSubArea(objFace, nYDAreaSolidInfo_CommonCpt, False) * 1000 * 1000
                 End If
 
-                If lyzAreaCptPt <> 0 OrElse djAreaCptPt <> 0 Then
+                If lyzAreaCptPt <> 0 OrElse djAreaCptPt <> 0 OrElse ydAreaCptPt <> 0 Then
                     stepArea = djAreaCptPt
                     rampwayArea = lyzAreaCptPt
                     ydArea = ydAreaCptPt
