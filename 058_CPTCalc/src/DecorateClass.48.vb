@@ -78,7 +78,7 @@ Partial Public Class DecorateClass
                         GetAreaGraphyParam(areaGra, curFace, isZFace, deoDedQQ, deoAddQQ, axis3D, 5, basicObjOverCol)
                         GetAreaGraphyParam(areaGra, curFace, isZFace, deoDedTJX, deoAddTJX, axis3D, 6, basicObjOverCol)
                         GetAreaGraphyParam(areaGra, curFace, isZFace, deoDedStair, deoAddStair, axis3D, 7, basicObjOverCol)
-                        If basicObjOverCol Is Nothing OrElse basicObjOverCol.Count = 0 Then Exit For
+                        If basicObjOverCol Is Nothing OrElse basicObjOverCol.Count = 0 Then Continue For
                         Dim moduleOB As New BasicOverObjClass1 '墙体
                         ' Priority 0 marks the face itself, so it cannot collide with the
                         ' element codes 1 to 7.
@@ -86,7 +86,7 @@ Partial Public Class DecorateClass
                         moduleOB.obj = areaGra
                         Dim lastBasicBObj As List(Of BasicOverObjClass) = Nothing
                         GetModuleOverObj(moduleOB, basicObjOverCol, lastBasicBObj)
-                        If lastBasicBObj Is Nothing OrElse lastBasicBObj.Count = 0 Then Exit For
+                        If lastBasicBObj Is Nothing OrElse lastBasicBObj.Count = 0 Then Continue For
                         '保存到属性上
                         For Each basicObjF In lastBasicBObj
                             ' CalcArea is divided by 1,000,000, so for example 2,500,000
