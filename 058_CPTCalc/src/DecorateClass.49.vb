@@ -415,6 +415,7 @@ Partial Public Class DecorateClass
             End If
 
             Dim TJXFoot As Element = Nothing
+            tjxw = 0
             '如果竖墙砖，无梯架线顶
             If MemoryProperDataClass.GetComponentClassName(qwall, PubModule.m_doc, "族名") <> "竖墙砖" Then
                 TJXFoot = GetTJXbyNWQ(colLineDecorate, PubModule.m_doc, curEle)
@@ -422,8 +423,8 @@ Partial Public Class DecorateClass
                 If TJXFoot IsNot Nothing Then
                     Dim temlineDecoDownHeight0 = 0R, temlineDecoUpHeight0 = 0R
                     MemoryProperDataClass.GetWallAbsoluteUDHeight(PubModule.m_doc, TJXFoot, temlineDecoUpHeight0, temlineDecoDownHeight0)
-                    ' tjxw is declared outside the loop, so a wall with no trim line keeps the
-                    ' width found for an earlier wall.
+                    ' tjxw is reset for each wall, so a wall with no trim line uses a width
+                    ' of 0.
                     tjxw = temlineDecoUpHeight0 - temlineDecoDownHeight0
                     If Not QM3DCheckIdClass.colTJX.Contains(TJXFoot.Id.IntegerValue.ToString) Then
                         QM3DCheckIdClass.colTJX.Add(TJXFoot.Id.IntegerValue, TJXFoot.Id.IntegerValue.ToString)
