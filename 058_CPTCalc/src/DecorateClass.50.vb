@@ -413,7 +413,7 @@ Partial Public Class DecorateClass
                                     If heiAddValue.Count > 0 Then
                                         For k = 1 To heiAddValue.Count Step 2
                                             If colNotesHighQD.Contains(CStr(heiAddValue(k))) Then
-                                                zdresult = CType(colNotesHighQD(heiAddValue(k)), CalcResult)
+                                                zdresult = CType(colNotesHighQD(heiAddValue(k)), CalcResult).Copy()
                                                 ' Entries are stored through Copy() rather than as
                                                 ' the working zdresult, which is passed to the next
                                                 ' CalcNqmToCeilingArea call again.
@@ -430,7 +430,7 @@ Partial Public Class DecorateClass
                                     If heiSubValue.Count > 0 Then
                                         For k = 1 To heiSubValue.Count Step 2
                                             If colNotesHighQD.Contains(CStr(heiSubValue(k))) Then
-                                                qdresult = CType(colNotesHighQD(heiSubValue(k)), CalcResult)
+                                                qdresult = CType(colNotesHighQD(heiSubValue(k)), CalcResult).Copy()
                                                 collNotesZD0.Add(qdresult.Copy(), heiSubValue(k + 1), Nothing, Nothing)
                                             Else
                                                 Dim tmdd As Double = CDbl(heiSubValue(k))
@@ -450,7 +450,7 @@ Partial Public Class DecorateClass
                                     If heiAddValue.Count > 0 Then
                                         For k = 1 To heiAddValue.Count Step 2
                                             If qdnotes1.Contains(CStr(heiAddValue(k))) Then
-                                                zdresult = CType(qdnotes1(heiAddValue(k)), CalcResult)
+                                                zdresult = CType(qdnotes1(heiAddValue(k)), CalcResult).Copy()
                                                 collNotesQD0.Add(zdresult.Copy(), heiAddValue(k + 1), Nothing, Nothing)
                                             Else
                                                 Dim tmdd As Double = CDbl(heiAddValue(k))
@@ -464,7 +464,7 @@ Partial Public Class DecorateClass
                                     If heiSubValue.Count > 0 Then
                                         For k = 1 To heiSubValue.Count Step 2
                                             If qdnotesHigh.Contains(CStr(heiSubValue(k))) Then
-                                                qdresult = CType(qdnotesHigh(heiSubValue(k)), CalcResult)
+                                                qdresult = CType(qdnotesHigh(heiSubValue(k)), CalcResult).Copy()
                                                 collNotesZD0.Add(qdresult.Copy(), heiSubValue(k + 1), Nothing, Nothing)
                                             Else
                                                 Dim tmdd As Double = CDbl(heiSubValue(k))
@@ -661,7 +661,7 @@ Partial Public Class DecorateClass
                                     zdyqdCalcAreaResult.Add(qdresult, className)
                                 Else
                                     CalcNqmJsjArea(srcSideSolid, srcSideFace, relationWalls, height, sumNum, eleheight, isRectWall, robtmrqqrule, maxgirderheight, colqqqd, qdresult, className)
-                                    CalcNqmJsjArea(srcSideSolid, srcSideFace, relationWalls, height, sumNum, eleheightQD, isRectWall, robtmzdyrule, maxgirderheightQD, colqqqdQD, zdresult, className)
+                                    CalcNqmJsjArea(srcSideSolid, srcSideFace, relationWallsQD, height, sumNum, eleheightQD, isRectWall, robtmzdyrule, maxgirderheightQD, colqqqdQD, zdresult, className)
                                     colqdCalcAreaResult.Add(qdresult, className)
                                     zdyqdCalcAreaResult.Add(zdresult, className)
                                 End If
@@ -792,7 +792,7 @@ Partial Public Class DecorateClass
                                 zdyqdCalcAreaResult.Add(qdresult, className)
                             Else
                                 CalcNqmMCDLenght(srcSideSolid, srcSideFace, DedMcmPRECISION, mcczqd, qdresult, className)
-                                CalcNqmMCDLenght(srcSideSolid, srcSideFace, DedMcmPRECISION, mccczd, zdresult, className)
+                                CalcNqmMCDLenght(srcSideSolid, srcSideFace, DedMcmPRECISIONQD, mccczd, zdresult, className)
                                 colqdCalcAreaResult.Add(qdresult, className)
                                 zdyqdCalcAreaResult.Add(zdresult, className)
                             End If
