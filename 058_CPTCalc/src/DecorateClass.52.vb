@@ -206,7 +206,7 @@ Partial Public Class DecorateClass
                             collResult.Add(csQD, itemName)
                         Else
                             CalcTjxLen(calclenTJX, isRect, conMulti, decimalNum, allLen, setTJX, csQD, itemName)
-                            CalcTjxLen(calclenTJX, isRect, addMinus, decimalNumTJX, allLenQD, setTJX, cs, itemName)
+                            CalcTjxLen(calclenTJX, isRect, addMinus, decimalNumTJX, allLenQD, setTJXQD, cs, itemName)
                             collResultQD.Add(csQD, itemName)
                             collResult.Add(cs, itemName)
                         End If
