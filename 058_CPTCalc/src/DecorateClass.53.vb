@@ -216,7 +216,7 @@ Partial Public Class DecorateClass
                                     ' an even count.
                                     For i As Integer = 1 To jiAddValue.Count Step 2
                                         If calcedCol.Contains(CStr(jiAddValue(i))) Then
-                                            mx_gei = CType(calcedCol(jiAddValue(i)), CalcResult)
+                                            mx_gei = CType(calcedCol(jiAddValue(i)), CalcResult).Copy
                                             mx_geiCol.Add(mx_gei.Copy, CStr(jiAddValue(i + 1)))
                                         Else
                                             ' The added height is used in place of the band width
@@ -231,7 +231,7 @@ Partial Public Class DecorateClass
                                 If geiAddValue.Count > 0 Then
                                     For i As Integer = 1 To geiAddValue.Count Step 2
                                         If calcedCol.Contains(CStr(geiAddValue(i))) Then
-                                            mx_ji = CType(calcedCol(geiAddValue(i)), CalcResult)
+                                            mx_ji = CType(calcedCol(geiAddValue(i)), CalcResult).Copy
                                             mx_jiCol.Add(mx_ji.Copy, CStr(geiAddValue(i + 1)))
                                         Else
                                             Dim addHeight As Double = CDbl(geiAddValue(i))
@@ -254,7 +254,7 @@ Partial Public Class DecorateClass
                                 If jiAddValue.Count > 0 Then
                                     For i As Integer = 1 To jiAddValue.Count Step 2
                                         If jiCalcedCol.Contains(CStr(jiAddValue(i))) Then
-                                            mx_gei = CType(jiCalcedCol(jiAddValue(i)), CalcResult)
+                                            mx_gei = CType(jiCalcedCol(jiAddValue(i)), CalcResult).Copy
                                             mx_geiCol.Add(mx_gei.Copy, CStr(jiAddValue(i + 1)))
                                         Else
                                             Dim addHeight As Double = CDbl(jiAddValue(i))
@@ -268,7 +268,7 @@ Partial Public Class DecorateClass
                                 If geiAddValue.Count > 0 Then
                                     For i As Integer = 1 To geiAddValue.Count Step 2
                                         If geiCalcedCol.Contains(CStr(geiAddValue(i))) Then
-                                            mx_ji = CType(geiCalcedCol(geiAddValue(i)), CalcResult)
+                                            mx_ji = CType(geiCalcedCol(geiAddValue(i)), CalcResult).Copy
                                             mx_jiCol.Add(mx_ji.Copy, CStr(geiAddValue(i + 1)))
                                         Else
                                             Dim addHeight As Double = CDbl(geiAddValue(i))
@@ -349,8 +349,10 @@ Partial Public Class DecorateClass
                     Case "QqkdCl"
                         If TypeOf CurGraphy Is PolyLineBlock Then
                             mx_ji.remark = mx_ji.remark & "Ordinary"
+                            mx_gei.remark = mx_gei.remark & "Ordinary"
                         ElseIf TypeOf CurGraphy Is ArcBlock Then
                             mx_ji.remark = mx_ji.remark & "Arc"
+                            mx_gei.remark = mx_gei.remark & "Arc"
                         End If
                         Dim DlLen As Double = CurGraphy.CalcLen
                         If PubModule.isQDDERule Then
