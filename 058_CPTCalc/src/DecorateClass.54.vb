@@ -128,9 +128,8 @@ Partial Public Class DecorateClass
     ''' </summary>
     Public Function GetZQTJXHeight(ByVal dlzm As Element) As Double
         Dim str As String = RevitDBOClass.GetProperValue(dlzm, m_doc, PubProperty.GirderProperty.ZQTJXHeight)
-        If Not str Is Nothing AndAlso str.Length > 0 Then
-            ' There is no IsNumeric check here, so the property text must be numeric; otherwise
-            ' CInt throws InvalidCastException. Missing or empty text returns 0.
+        If Not str Is Nothing AndAlso str.Length > 0 AndAlso IsNumeric(str) Then
+            ' Missing, empty or non-numeric text returns 0.
             Return CInt(str)
         Else
             Return 0
@@ -231,9 +230,8 @@ Partial Public Class DecorateClass
                             colCross_Girder = colCrossGirder
                             colCross_Wall = colCrossWall
                             Dim colsGirder As Collection = Nothing '同一类的梁的集合
-                            ' This is an If/ElseIf pair, so only one group runs. If any special
-                            ' piece exists, the one-line pieces of the same girder are not handled
-                            ' in this method.
+                            ' The special and one-line tests are separate Ifs, so a girder with
+                            ' both kinds of piece fills both sets of lists.
                             If colCalcGirders.Contains(PubProperty.GirderProperty.TP_GirderType.Special) Then '该梁为特殊体类
                                 colsGirder = CType(colCalcGirders.Item(PubProperty.GirderProperty.TP_GirderType.Special), Collection)
                                 Dim firstSpecialBeamGraphy As GraphicsBlock = Nothing
@@ -274,7 +272,8 @@ Partial Public Class DecorateClass
                                         End If
                                     End If
                                 Next
-                            ElseIf colCalcGirders.Contains(PubProperty.GirderProperty.TP_GirderType.OneLine) Then   '该梁为单线类
+                            End If
+                            If colCalcGirders.Contains(PubProperty.GirderProperty.TP_GirderType.OneLine) Then   '该梁为单线类
                                 colsGirder = CType(colCalcGirders.Item(PubProperty.GirderProperty.TP_GirderType.OneLine), Collection)
                                 Dim oneLineBeamGraphy As GraphicsBlock = Nothing
                                 For kcg As Integer = 1 To colsGirder.Count '整体框架--梁，必须使用下面map梁集合
