@@ -129,9 +129,9 @@ Partial Public Class DecorateClass
                                 ReDim Preserve CalcGriders(CalcGriders.Length)
                             End If
                             CalcGriders(CalcGriders.Length - 1) = girderArcobj(i)
-                            ' The offset is added once per accepted arc, so two accepted arcs with
-                            ' minusWidth 200 give toWallPly 400.
-                            toWallPly = toWallPly + minusWidth
+                            ' Each accepted arc sets the offset to minusWidth, so two accepted arcs
+                            ' with minusWidth 200 give toWallPly 200.
+                            toWallPly = minusWidth
                         Next
                         ' Leaves after the arc case; if the area does not hold exactly two arcs,
                         ' no girder is returned.
