@@ -232,8 +232,7 @@ Partial Public Class DecorateClass
     End Sub
     ''' <summary>
     ''' Same steps as the overload above, with these differences: it takes the side-line graphics,
-    ''' passes griderCalcObjT to CalcModulePoleArea as well, records upHeight and downHeight, and
-    ''' checks the remainder by its absolute value.
+    ''' passes griderCalcObjT to CalcModulePoleArea as well, and records upHeight and downHeight.
     ''' </summary>
     Private Sub GetGriderParam(colCrossPole As Collection, colCrossGirder As Collection, boardElem As Element, girderSideLineGraphys() As GraphicsBlock,
 girderElem As Element, calcAreaObj As GraphicsBlock, griderCalcObj As GraphicsBlock, oriGirderGraphy As GraphicsBlock, ByRef listGriderParam As List(Of griderParam1), ByRef sngLineCol As Collection, Optional sngSide As Boolean = False)
@@ -369,8 +368,8 @@ girderElem As Element, calcAreaObj As GraphicsBlock, griderCalcObj As GraphicsBl
             End If
         End If
 
-        ' With Abs, a remainder of −10 or less also passes.
-        If Abs(len - girderPoleLen - relater - girderParam2) >= 10 Then
+        ' Beams with less than 10 left after columns, overlaps and girderParam2 are skipped.
+        If len - girderPoleLen - relater - girderParam2 >= 10 Then
             If boardAbsGirder >= 0 Then
                 grider2.len = len
                 grider2.poleLen = girderPoleLen
