@@ -124,7 +124,7 @@ Partial Public Class DecorateClass
 
                             '墙体线与传入构件线求交点
                             Dim result As Integer = ComponentMath.LineArea(tcurve, Poleobjs(poleData), tSaveAreatemp)
-                            If result Then
+                            If result > 0 Then
                                 existData = existData + MathClass.CalcDistance(tSaveAreatemp(1), tSaveAreatemp(2), tSaveAreatemp(3), tSaveAreatemp(4))
                             End If
                         Next
@@ -308,7 +308,7 @@ Partial Public Class DecorateClass
 
                                 '墙体线与传入构件线求交点
                                 Dim result As Integer = ComponentMath.LineArea(tcurve, Poleobjs(poleData), tSaveAreatemp)
-                                If result Then
+                                If result > 0 Then
                                     existData = existData + MathClass.CalcDistance(tSaveAreatemp(1), tSaveAreatemp(2), tSaveAreatemp(3), tSaveAreatemp(4))
                                 End If
                             Next
