@@ -305,7 +305,7 @@ Partial Public Class DecorateClass
                 ' Only a positive excess of the QQ deduction over the TJX deduction goes into the
                 ' sum, while the TJX deduction is always added to dedTJXSum. This keeps the
                 ' overlap from being counted twice.
-                If dedQQHeight - dedTJXHeight > 0 Then
+                If dedQQHeight - dedQQStairArea - dedTJXHeight > 0 Then
                     dedgirderBoardHeightSum += dedQQHeight - dedQQStairArea - dedTJXHeight
                 End If
                 dedTJXSum += dedTJXHeight
@@ -424,9 +424,9 @@ Partial Public Class DecorateClass
                         End If
                     End If
                     dedLTDrs1 +=
-                              "扣" + CTDbl(CInt(boaradAddObj1.Item(k + 1)) / 1000) + "*" + CTDbl(CInt(boaradAddObj1.Item(k + 4)) / 1000) + "-" + CTDbl(dedQQ / 1000) + "*" + CTDbl(CInt(minH) / 1000) & "+"
+                              "扣(" + CTDbl(CInt(boaradAddObj1.Item(k + 1)) / 1000) + "-" + CTDbl(CInt(boaradAddObj1.Item(k + 4)) / 1000) + "-" + CTDbl(dedQQ / 1000) + ")*" + CTDbl(CInt(minH) / 1000) & "+"
 
-                    calcResult.result += CInt(minH) / 1000 * (CInt(boaradAddObj1.Item(k + 1)) / 1000 - CInt(boaradAddObj1.Item(k + 4) - dedQQ) / 1000)
+                    calcResult.result += CInt(minH) / 1000 * (CInt(boaradAddObj1.Item(k + 1)) / 1000 - CInt(boaradAddObj1.Item(k + 4)) / 1000 - dedQQ / 1000)
                 Next k
             End If
             If Not boaradAddObj2 Is Nothing Then
