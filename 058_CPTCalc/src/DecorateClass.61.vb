@@ -33,6 +33,9 @@ Partial Public Class DecorateClass
         Dim lineNextToObjs() As GraphicsBlock = Nothing
         If (colCrossWall Is Nothing OrElse colCrossWall.Count = 0) Then
             haveWall = False
+            ReDim reCalcObjs(0)
+            reCalcObjs(0) = griderCalcObj
+            Return False
         End If
         Dim absoluteBottomNum As Double = 0
         Dim relativeBottomNum As Double = 0
@@ -161,6 +164,9 @@ Partial Public Class DecorateClass
         Dim lineNextToObjs() As GraphicsBlock = Nothing
         If (colCrossWall Is Nothing OrElse colCrossWall.Count = 0) Then
             haveWall = False
+            ReDim reCalcObjs(0)
+            reCalcObjs(0) = griderCalcObj
+            Return False
         End If
         Dim absoluteBottomNum As Double = 0
         Dim relativeBottomNum As Double = 0
@@ -278,6 +284,9 @@ Partial Public Class DecorateClass
         Dim lineNextToObjs() As GraphicsBlock = Nothing
         If (colCrossWall Is Nothing OrElse colCrossWall.Count = 0) Then
             haveWall = False
+            ReDim reCalcObjs(0)
+            reCalcObjs(0) = griderCalcObj
+            Return False
         End If
         Dim absoluteBottomNum As Double = 0
         Dim relativeBottomNum As Double = 0
@@ -386,6 +395,7 @@ Partial Public Class DecorateClass
         Dim lineNextToObjs() As GraphicsBlock = Nothing
         If (colCrossWall Is Nothing OrElse colCrossWall.Count = 0) Then
             haveWall = False
+            Return False
         End If
         Dim absoluteBottomNum As Double = 0
         Dim relativeBottomNum As Double = 0
