@@ -526,7 +526,7 @@ Partial Public Class DecorateClass : Inherits BaoWenDecorateBase
             End If
         Next
         If windowAreaFormula.Length > 0 Then
-            windowAreaFormula = windowAreaFormula.Substring(0, windowAreaFormula.Length - 1)
+            windowAreaFormula = windowAreaFormula.Substring(0, windowAreaFormula.Length - 3)
         Else
             windowAreaFormula = String.Empty
         End If
