@@ -42,7 +42,7 @@ Partial Public Class DecorateClass
             If TypeOf colCrossMCD(i) Is FamilyInstance Then
                 hostWall = DirectCast(colCrossMCD(i), FamilyInstance).Host
             ElseIf TypeOf colCrossMCD(i) Is Opening Then
-                hostWall = DirectCast(colCrossMCD(i), Opening)
+                hostWall = DirectCast(colCrossMCD(i), Opening).Host
             End If
             Dim down As Integer = 0
             Dim up As Integer = 0
