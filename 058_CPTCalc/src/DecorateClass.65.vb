@@ -111,11 +111,11 @@ Partial Public Class DecorateClass
             End If
             Dim areaQQ As Double = 0
             Dim gFaceQQ() As GraphicsBlock = Nothing
-            ' On a straight wall only the first loop is used, and only the first point of its
+            ' On a straight wall every loop is used, with only the first point of its
             ' first curve. The loop is shifted by its distance from the face in both normal
             ' directions, because the side it lies on is not known.
             If TypeOf DirectCast(tjxQQ.Location, LocationCurve).Curve Is Line Then
-                Dim qqlst = outline.Item(0)
+                For Each qqlst As CurveArray In outline
                 Dim dis = CalcPointToFaceDistance(DirectCast(qqlst.Item(0), Curve).GetEndPoint(0), fcWall)
                 Dim lineQQVector = fcWall.ComputeNormal(New UV(0.5, 0.5)) * dis
                 Dim lineQQVectorNegate = lineQQVector.Negate
@@ -145,6 +145,7 @@ Partial Public Class DecorateClass
                         Next '段的循环
                     End If
                 End If
+                Next '环的循环
             Else
                 ' On a curved wall every loop is projected, and the overlaps of all loops add
                 ' into one area for this element.
@@ -284,7 +285,9 @@ Partial Public Class DecorateClass
             ' On a straight wall, area and reveal length are only counted when the overlap
             ' step returns blocks.
             If TypeOf DirectCast(tjxQQ.Location, LocationCurve).Curve Is Line Then
-                Dim qqlst = outline.Item(0)
+                For Each qqlst As CurveArray In outline
+                areaQQ = 0
+                lenSide = 0
                 Dim dis = CalcPointToFaceDistance(DirectCast(qqlst.Item(0), Curve).GetEndPoint(0), fcWall)
                 Dim lineQQVector = fcWall.ComputeNormal(New UV(0.5, 0.5)) * dis
                 Dim lineQQVectorNegate = lineQQVector.Negate
@@ -350,6 +353,7 @@ Partial Public Class DecorateClass
                         End If '有侧垂面
                     End If
                 End If
+                Next '环的循环
             Else
                 Dim lstFqq = CalcGeometry3D.Transform3DTo2DGraphy(outline, edgeStart, edgeEnd, Xdir, area, length)
                 If lstFqq Is Nothing OrElse lstFqq.Count = 0 Then Continue For
