@@ -87,11 +87,6 @@ Partial Public Class DecorateClass
 
             mcdType = MemoryProperDataClass.GetComponentClassName(tMCD, m_doc, "")
 
-            ' Only elements classed as 壁柱 go on; every other class is skipped here.
-            If mcdType <> "壁柱" Then
-                Continue For
-            End If
-
             Dim mcdMinUD As Integer = 0
             Dim mcdMaxUD As Integer = 0
             Call MemoryProperDataClass.GetMCDRealUDHeight(m_doc, tMCD, mcdMaxUD, mcdMinUD)
