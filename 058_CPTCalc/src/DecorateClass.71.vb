@@ -233,6 +233,7 @@ Partial Public Class DecorateClass
                                     Dim bz_holeObj As CadLib.GraphicsBlock
                                     For Each bz_holeObj In bz_holeGraphyCol
 
+                                        bz_lineGraphyGroup = Nothing
                                         Call GetOverObj1Graphy(CadObj, lineGraphy, bz_holeObj, bz_lineGraphyGroup)
 
                                         '{.计入 .获取相交的标高线(要求标高线有墙作为支座,如果不是柱子,也不是墙,不参与标高线的获取)
