@@ -278,7 +278,7 @@ Partial Public Class DecorateClass
     Private Function GetPoleOverLineGraphy(ByVal nqmDecorate As Element, ByVal nqmLineGraphy As GraphicsBlock, ByVal nqmUpheight As Double, nqmDownheight As Double, ByVal colCrossPole As Collection, ByRef poleLen As Double) As Collection
         If colCrossPole Is Nothing OrElse colCrossPole.Count = 0 Then Return Nothing
         Dim colOverLineGraphy As New Collection
-        Dim wallHeight As Double = GetWallHeight(m_doc, nqmDecorate)
+        Dim wallHeight As Double = nqmUpheight - nqmDownheight
         Dim poleDownHeight As Double = 0
         Dim poleUpHeight As Double = 0
         Dim poleAreaGraphy As GraphicsBlock = Nothing
@@ -288,7 +288,7 @@ Partial Public Class DecorateClass
             Dim cross As Double = 0
             Dim isCross As Boolean = BaseGraphy.IsCross(nqmUpheight, nqmDownheight, poleDownHeight, poleUpHeight, cross)
             ' A pole only counts when its height overlap with the decoration is at least half the
-            ' wall height. Shorter poles leave the line length untouched.
+            ' decoration band height. Shorter poles leave the line length untouched.
             If isCross = False OrElse cross < wallHeight / 2 Then Continue For
             Call ElevationLib.MemoryProperDataClass.GetComponentAreaGraphy(m_doc, m_app, elem, poleAreaGraphy)
             If poleAreaGraphy Is Nothing Then Continue For
