@@ -43,13 +43,12 @@ Partial Public Class DecorateClass
             Dim colHole As Collection = GetHoleObj(m_doc, m_app, board, Nothing)
             If Not colHole Is Nothing AndAlso colHole.Count > 0 Then
                 For Each hole As GraphicsBlock In colHole
-                    ' The test compares the floor outline, not the hole, with each JSJ block,
-                    ' so when the floor overlaps any of them every hole on every board is left
-                    ' out.
+                    ' The test compares each hole with each JSJ block, so a hole that
+                    ' overlaps any of them is left out.
                     If Not colJSJobj Is Nothing AndAlso colJSJobj.Count <> 0 Then
                         Dim alsIsUnionWithJSJ As Boolean = False
                         For Each jsjObj As GraphicsBlock In colJSJobj
-                            If OverlayClass.IsOverGraphy1(ldmAreaGraphy, jsjObj) Then
+                            If OverlayClass.IsOverGraphy1(hole, jsjObj) Then
                                 alsIsUnionWithJSJ = True
                                 Exit For
                             End If
@@ -121,9 +120,9 @@ Partial Public Class DecorateClass
                             End If
                             holeFormula += CTDbl(holeLength / 1000) + "*" + CTDbl(holeWidth / 1000)
                         Else
-                            ' Otherwise the area from CalcArea is added as given, while the
-                            ' formula shows it divided by 1000 twice.
-                            totalArea += holeArea
+                            ' Otherwise the area from CalcArea is added divided by 1000
+                            ' twice, as the formula shows it.
+                            totalArea += holeArea / 1000 / 1000
                             If Not holeFormula = "" Then
                                 holeFormula += chr10
                             End If
