@@ -48,7 +48,8 @@ Partial Public Class DecorateClass
         Dim colHeight As Double = 0
 
 
-        ' Each dimension is read from the window's type, not the instance. Values are
+        ' Each dimension is read from the window's type, not the instance, except the total
+        ' length, which is read from the instance when the length flag is 1. Values are
         ' converted from Revit's internal feet to millimetres (×304.8) and rounded by CInt to
         ' whole millimetres. For example, 0.5 ft becomes 152.4 and then 152. A missing
         ' parameter leaves its value at 0.
@@ -63,6 +64,9 @@ Partial Public Class DecorateClass
         Dim pQKHW As Parameter = RevitLib.RevitVersionClass.GetElemParameter(m_doc.GetElement(bayWindow.GetTypeId), btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(7156)) '有窗台板
         Dim pQKZD As Parameter = RevitLib.RevitVersionClass.GetElemParameter(m_doc.GetElement(bayWindow.GetTypeId), btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(7166)) '有窗帘
         Dim pQKZDHD As Parameter = RevitLib.RevitVersionClass.GetElemParameter(m_doc.GetElement(bayWindow.GetTypeId), btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(7176)) '有挂点
+        If Not pLenType Is Nothing AndAlso pLenType.AsInteger = 1 Then
+            pLenght = RevitLib.RevitVersionClass.GetElemParameter(bayWindow, btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(7072)) '总长
+        End If
         If Not pLenght Is Nothing Then
             lpPanel = CInt(pLenght.AsDouble * 304.8)
         End If
