@@ -238,7 +238,7 @@ Partial Public Class DecorateClass
                         ' The outline measurement runs only when this wall's location is a
                         ' straight line. Only the first loop in curveArrArr is used.
                         Dim J As Curve = DirectCast(elem.Location, LocationCurve).Curve
-                        If TypeOf J Is Line Then
+                        If TypeOf J Is Line AndAlso Not curveArrArr.IsEmpty Then
                             Dim curArr1 As CurveArray = curveArrArr.Item(0)
                             ' The outline can lie on either side of the side face. It is
                             ' shifted by the normal times its distance both ways, and
