@@ -100,10 +100,10 @@ Partial Public Class DecorateClass
             End If
         Next
         If isMzb Or isgrider Then
-            ' When any beam or the skirting itself carries a coefficient above 1, beam area is
-            ' measured from geometry through GetGriderElement instead of the precomputed
-            ' griderParam lists.
-            If hasGrideType Or tpXS > 1 Or tpXS > 1 Then
+            ' When the Private14 rule is on and any beam or the skirting itself carries a
+            ' coefficient above 1, beam area is measured from geometry through GetGriderElement
+            ' instead of the precomputed griderParam lists.
+            If isMzb AndAlso (hasGrideType Or tpXS > 1 Or tpXS > 1) Then
                 '扣除梁实体
                 Dim gColl As Collection = Nothing
                 Dim wColl As Collection = Nothing
@@ -296,9 +296,8 @@ Partial Public Class DecorateClass
             End If
         Next
 
-        ' With no bottom-board items at all, the method returns here. griderParam6 is then not
-        ' deducted, even when it is non-empty.
-        If griderParam33.Count = 0 AndAlso griderParam44.Count = 0 Then
+        ' With no bottom-board items and no beam-side items at all, the method returns here.
+        If griderParam33.Count = 0 AndAlso griderParam44.Count = 0 AndAlso griderParam6.Count = 0 Then
 
             ' Runs before the early return so that the column ids already collected still reach
             ' the check.
