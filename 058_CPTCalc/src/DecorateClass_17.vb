@@ -319,7 +319,7 @@ Partial Public Class DecorateClass
                 Dim inrtGirderArea As Double = 0.0#
                 Dim inrtZhuanQiangArea As Double = 0.0#
                 Dim inrtFLArea As Double = 0.0#
-                Call GetPoleDecorateModuleOverWallLBQLArea(curEle, decoPole, Nothing, 0.0#, colWalls, colGirder, colFL, colLB, colQw, False, True, zqHeight, Nothing, Nothing, inrtFLArea, inrtLbArea, inrtDbArea, inrtGirderArea, inrtZhuanQiangArea, colAllInter)
+                Call GetPoleDecorateModuleOverWallLBQLArea(curEle, decoPole, Nothing, 0.0#, colGirder, colWalls, colFL, colLB, colQw, False, True, zqHeight, Nothing, Nothing, inrtFLArea, inrtLbArea, inrtDbArea, inrtGirderArea, inrtZhuanQiangArea, colAllInter)
                 area1 = len * zqHeight - inrtLbArea - inrtDbArea - inrtGirderArea - inrtZhuanQiangArea - inrtFLArea
             End If
 
@@ -402,6 +402,8 @@ Partial Public Class DecorateClass
             calcResult.formula = "（矩形洞口的宽" & CTDbl(len / 1000) & "x矩形洞口的高" & CTDbl(ddHeight / 1000) & "-与墙相交的面积" & CTDbl(area1 / 1000 / 1000) & "-与楼板扣减的面积" & CTDbl(area2 / 1000 / 1000) & "-与砖墙相交扣减的面积" & CTDbl(dnjYmLbArea / 1000 / 1000) & "-与楼梯相交扣减的面积" & CTDbl(dnjYmGirderArea1 / 1000 / 1000) & "-与老砖墙相交扣减的面积" & CTDbl(dnjYmQwArea / 1000 / 1000) & "-与其他砖墙相交扣减的面积" & CTDbl(dnjYmFlArea / 1000 / 1000) & "-与梁相交扣减的面积" & CTDbl(dnjYmGirderArea / 1000 / 1000) & "-与楼板相交扣减的面积" & CTDbl(dnjYmDb / 1000 / 1000)
             calcResult.result = len * ddHeight / 1000 / 1000 - area1 / 1000 / 1000 - area2 / 1000 / 1000 - dnjYmLbArea / 1000 / 1000 - dnjYmGirderArea1 / 1000 / 1000 - dnjYmQwArea / 1000 / 1000 - dnjYmFlArea / 1000 / 1000 - dnjYmGirderArea / 1000 / 1000 - dnjYmDb / 1000 / 1000
         End If
+        '设置构件扣减检查内容
+        Call GetDedectionsCheckContent(curEle, colAllInter, MemoryProperDataClass.CurType, countItem, calcResult)
 
     End Sub
 End Class
