@@ -238,7 +238,7 @@ Partial Public Class DecorateClass
         calcResult.formula = calcResult.formula & btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(15038) & CTDbl(qqDedArea / 1000 / 1000) & btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(15014) & CTDbl(tjxTotalArea / 1000 / 1000) & btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(14438) & CTDbl(dedArea7) & btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(15052) & CTDbl(girderEndArea / 1000 / 1000)
         ' dedArea7 is used without scaling, so it is already in m² as GetDECSubArea returns it.
         ' The other three terms are in mm².
-        calcResult.result -= (qqDedArea - tjxTotalArea - girderEndArea) / 1000 / 1000 - dedArea7
+        calcResult.result -= (qqDedArea + tjxTotalArea + girderEndArea) / 1000 / 1000 + dedArea7
         ' For a wall that is not rectangular, the whole length × height result and formula are
         ' replaced. The polygon area less the GetDECSubArea terms is used instead, so the QQ, TJX,
         ' door/window and girder-end terms above are not used.
