@@ -34,8 +34,9 @@ Public Class DimensionSize
             GetHeightAndElevation(pfNormal, wallLocation, upElev, upheight)
             GetHeightAndElevation(pfTop, wallLocation, downElev, downheight)
             ' This leaves upheight as the larger of the two mm values.
-            upheight = Math.Max(downheight, upheight)
+            Dim maxHeight As Integer = Math.Max(downheight, upheight)
             downheight = Math.Min(downheight, upheight)
+            upheight = maxHeight
             ' The feet difference is converted to mm: faces at 10 ft and 0 ft give 3048.
             Return Math.Abs(CInt((upElev - downElev) * 304.8))
         Else
@@ -91,7 +92,7 @@ Public Class DimensionSize
             Dim ss As EdgeArray = it.Current
             If ss Is Nothing Then Continue While
 
-            Dim ifFound As Boolean = True
+            Dim ifFound As Boolean = False
             For Each curEdge As Edge In ss
 
                 Dim curveCol As Collection = CalcTransform.TransformEdgeToLineArcCollection(curEdge)
