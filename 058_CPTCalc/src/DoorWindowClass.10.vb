@@ -411,7 +411,7 @@ Partial Public Class DoorWindowClass
                        & CTDbl(HoleOffSet / 1000) & ReadXmlGiveItem.exxxybTd60RZp92(21088) _
                        & CTDbl(dz_rscm / 1000) & ReadXmlGiveItem.exxxybTd60RZp92(16246) _
                        & CTDbl(dz_jqhd / 1000) & ReadXmlGiveItem.exxxybTd60RZp92(21070) _
-                       & CTDbl(HoleOffSet / 1000) & ReadXmlGiveItem.exxxybTd60RZp92(5344)
+                       & CTDbl(HoleWidth / 1000) & ReadXmlGiveItem.exxxybTd60RZp92(5344)
 
                     PCResult.result += ((dz_lvcm1 + 2 * dz_mdcm) * HoleOffSet + (dz_rscm + 2 * dz_jqhd) * HoleWidth) / 1000 / 1000 '计算结果
                     GetDedectionsCheckContent(Me.curEle, lstCheck, MemoryProperDataClass.CurType, pcre, PCResult)
