@@ -224,7 +224,7 @@ Partial Public Class DoorWindowClass
             Select Case itemName
                 Case StringTable.GetText(20422)
                     ruleResult.formula = StringTable.GetText(20928) & CTDbl(arcLength / 1000) & StringTable.GetText(20268) & CTDbl(height / 1000)
-                    ruleResult.result = depth * 2 * height / 1000 / 1000
+                    ruleResult.result = arcLength * height / 1000 / 1000
                     GetDedectionsCheckContent(curEle, deductions, CurType, itemName, ruleResult)
                     ' Each item name is the key in both collections, so a repeated item name would
                     ' fail on the second Add.
