@@ -81,6 +81,7 @@ Partial Public Class DoorWindowClass
                            ByRef listAllFace As List(Of Face)) As Solid
         '得到云梯 包含云茶及梯子
         Dim allSolid() As Solid = CalcGeometry3D.GetSolids(elem, False, ViewDetailLevel.Fine)
+        If allSolid Is Nothing Then Return Nothing
         Dim solidYD As Solid = Nothing
         For Each sol As Solid In allSolid
             Dim gicoStyle As GraphicsStyle = m_doc.GetElement(sol.GraphicsStyleId)
@@ -354,11 +355,11 @@ Partial Public Class DoorWindowClass
                 ' Pi is rounded to 3.142 here. E.g. height 2000, width 1000, radius 500 mm:
                 ' 2,000,000 + 3.142×250,000 = 2,785,500 mm² → 2.7855 m².
                 doorWindowArea = (doorHeight * doorLen + Math.Round(Math.PI, 3) * doorRadius * doorRadius) / 1000 / 1000
-                doorWindowFormula = "A1=" + CTDbl(doorHeight / 1000) + "*" + CTDbl(doorLen / 1000) + "+" + CTDbl(doorRadius / 1000) + "*" + CTDbl(doorRadius / 1000) + "*" + CTDbl(3.14)
+                doorWindowFormula = "A1=" + CTDbl(doorHeight / 1000) + "*" + CTDbl(doorLen / 1000) + "+" + CTDbl(doorRadius / 1000) + "*" + CTDbl(doorRadius / 1000) + "*" + CTDbl(Math.Round(Math.PI, 3))
                 doorArea = doorHeight * doorLen / 1000 / 1000
                 doorFormula = "A1=" + CTDbl(doorHeight / 1000) + "*" + CTDbl(doorLen / 1000)
                 windowArea = Math.Round(Math.PI, 3) * doorRadius * doorRadius / 1000 / 1000
-                windowFormula = "A1=" + CTDbl(doorRadius / 1000) + "*" + CTDbl(doorRadius / 1000) + "*" + CTDbl(3.14)
+                windowFormula = "A1=" + CTDbl(doorRadius / 1000) + "*" + CTDbl(doorRadius / 1000) + "*" + CTDbl(Math.Round(Math.PI, 3))
             Case CommonConstStrC.c_circularHole     '圆形洞
                 Dim doorWidth As Double = 0
                 If RevitDBOClass.GetProperValue(eleType, m_doc, CommonConstStrC.c_onceDoorWidth) IsNot Nothing AndAlso RevitDBOClass.GetProperValue(eleType, m_doc, CommonConstStrC.c_onceDoorWidth).Length > 0 Then
