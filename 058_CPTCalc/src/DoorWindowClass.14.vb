@@ -60,11 +60,13 @@ Partial Public Class DoorWindowClass
                 host = CType(hole, FamilyInstance).Host
             Else
                 isRaiseException = True
+                host = hole
             End If
         Catch ex As Exception
 
         End Try
-        ' Only an opening hosted by a wall gets an area. Any other host, or none, returns 0.
+        ' Only an opening hosted by a wall, or a curtain wall itself, gets an area. Any other host,
+        ' or none, returns 0.
         If TypeOf host Is Wall Then
             Dim curCloseCurve As New CurveArrArray
             If isRaiseException Then
@@ -170,7 +172,7 @@ Public Class ElectricApplianceClass
         AddCharacteristic(CalcModel_PM_propertyTypeName.箱体尺寸, promode, tePrp)
         '安装方式
         Dim instype As String = GetElemParameterString(curEle, CalcModel_PM_propertyTypeName.安装方式)
-        AddCharacteristic(CalcModel_PM_propertyTypeName.安装形式, instype, tePrp)
+        AddCharacteristic(CalcModel_PM_propertyTypeName.安装方式, instype, tePrp)
         '进出线方式
         Dim curenter As String = GetElemParameterString(curEle, CalcModel_PM_propertyTypeName.进出线方式)
         AddCharacteristic(CalcModel_PM_propertyTypeName.进出线方式, curenter, tePrp)
