@@ -158,7 +158,7 @@ Partial Public Class DoorWindowClass
         If isHaveTop = True Then
             If isHaveTopVol = True Then
                 With calcResult
-                    .formula = (CTDbl(toplenght1 / 1000) & "×" & CTDbl(topwidth / 1000) & "×" & CTDbl(topheight / 1000)) & "*"
+                    .formula = (CTDbl(toplenght1 / 1000) & "×" & CTDbl(topwidth / 1000) & "÷2×" & CTDbl(topheight / 1000)) & "*"
                     .result = ((toplenght1 * topwidth / 2) * topheight) / 1000 / 1000 / 1000
                 End With
             End If
@@ -166,7 +166,7 @@ Partial Public Class DoorWindowClass
 
         If isHaveBottomVol = True Then
             With calcResult
-                .formula += (CTDbl(bottomlenght1 / 1000) & "×" & CTDbl(bottomwidth / 1000) & "×" & CTDbl(bottomheight / 1000)) & "*"
+                .formula += (CTDbl(bottomlenght1 / 1000) & "×" & CTDbl(bottomwidth / 1000) & "÷2×" & CTDbl(bottomheight / 1000)) & "*"
                 .result += ((bottomlenght1 * bottomwidth / 2) * bottomheight) / 1000 / 1000 / 1000
             End With
         End If
