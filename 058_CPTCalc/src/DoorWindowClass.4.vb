@@ -85,8 +85,8 @@ Partial Public Class DoorWindowClass
             If arrRule.Contains("坡屋面-上面积") Then 'D2面积计算
                 isCalcTop = True
             End If
-            ' The bottom volume part is switched on by the masonry-wall rule key.
-            If arrRule.Contains("墙面积-洞口面积(砌体墙)") Then
+            ' The bottom volume part is switched on by the lower-area rule key.
+            If arrRule.Contains("坡屋面-下面积") Then
                 isCalcDw = True
             End If
             If arrRule.Contains("坡屋面-侧壁面积") Then
