@@ -217,6 +217,7 @@ Partial Public Class DoorWindowClass
                         Case dic("IronBarrier")
                             Dim pList0 As Collection = New Collection
                             Dim pList1 As Collection = New Collection
+                            Dim wwidth As Double = width
 
                             If isByGz Then
                                 Dim WinHost As Element = Nothing
@@ -234,13 +235,13 @@ Partial Public Class DoorWindowClass
 
                                 If max IsNot Nothing AndAlso min IsNot Nothing AndAlso wallWidth > 0 Then
                                     If Math.Abs(Math.Abs(max.X - min.X) - wallWidth) < PRECISION Then
-                                        Dim wwidth = Math.Abs(max.Y - min.Y)
+                                        wwidth = Math.Abs(max.Y - min.Y) * 304.8
                                     Else
-                                        Dim wwidth = Math.Abs(max.X - min.X)
+                                        wwidth = Math.Abs(max.X - min.X) * 304.8
                                     End If
                                 End If
                             Else
-                                Dim wwidth As Double = width
+                                wwidth = width
                             End If
 
                             If IsUserDefineRule Then
@@ -265,8 +266,8 @@ Partial Public Class DoorWindowClass
                                         ' Length is the width plus the amount on both sides. For
                                         ' example, width 1200 and amount 100 give 1.2 + 0.1 × 2 =
                                         ' 1.4.
-                                        pZDYCalcResult.formula = CTDbl(width / 1000) & dic("Mutil") & CTDbl(nDeduct / 1000) & dic("Mutil2")
-                                        pZDYCalcResult.result = width / 1000 + nDeduct / 1000 * 2
+                                        pZDYCalcResult.formula = CTDbl(wwidth / 1000) & dic("Mutil") & CTDbl(nDeduct / 1000) & dic("Mutil2")
+                                        pZDYCalcResult.result = wwidth / 1000 + nDeduct / 1000 * 2
 
                                         ' The same result object is rewritten on every pass, so a
                                         ' copy is stored. Keys repeated in the list would throw
@@ -282,10 +283,10 @@ Partial Public Class DoorWindowClass
                                         pZDECalcResult.formula = ""
                                         pZDECalcResult.result = 0
 
-                                        pZDECalcResult.formula = CTDbl(width / 1000) & dic("Mutil") & CTDbl(nExtend / 1000) & dic("Mutil2")
+                                        pZDECalcResult.formula = CTDbl(wwidth / 1000) & dic("Mutil") & CTDbl(nExtend / 1000) & dic("Mutil2")
                                         ' This uses the same rule as the deduct list, with the
                                         ' extend amount added on both sides.
-                                        pZDECalcResult.result = width / 1000 + nExtend / 1000 * 2
+                                        pZDECalcResult.result = wwidth / 1000 + nExtend / 1000 * 2
 
                                         pList1.Add(pZDECalcResult.Copy, extendlst(i + 1))
                                     Next
