@@ -483,8 +483,8 @@ Partial Public Class DoorWindowClass
                     End If
                     If flag2 Then
                         If flagddsx Then
-                            temp.formula = "底轨上滑左：（（" & CTDbl(min / 1000.0) & "x2+" & CTDbl(cjs / 1000.0) & "）x" & CTDbl(ds / 1000.0) & "）+"
-                            temp.result = (min * 2.0 + cjs) * ds / 1000.0 / 1000.0
+                            temp.formula &= "底轨上滑左：（（" & CTDbl(min / 1000.0) & "x2+" & CTDbl(cjs / 1000.0) & "）x" & CTDbl(ds / 1000.0) & "）+"
+                            temp.result += (min * 2.0 + cjs) * ds / 1000.0 / 1000.0
                         End If
                     End If
                     If flag1 Then
