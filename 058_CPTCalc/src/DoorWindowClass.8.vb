@@ -411,14 +411,14 @@ Partial Public Class DoorWindowClass
                     allcptdeclist.Add(newvalue1, cptname, Nothing, Nothing)
                 Case "刨槽宽X刨槽长(正放洞垂直高度最大不超过当前层高)+刨槽宽X刨槽长(覆盖后竖向洞垂直高度最大不超过当前层高)"
                     If 计算开启 Then
-                        newvalue1.formula = "((" & CTDbl(正放大洞中心间距 / 1000) & "+" & CTDbl(正放小洞中心间距 / 1000) & ")×" & CTDbl(正放横向偏移距离 / 1000) & "/2-(" & CTDbl(若 / 1000) & "+" & CTDbl(若8 / 1000) & ")×" & CTDbl(洞直径2 / 1000) & "/2"
+                        newvalue1.formula = "((" & CTDbl(正放大洞中心间距 / 1000) & "+" & CTDbl(正放小洞中心间距 / 1000) & ")×" & CTDbl(正放横向偏移距离 / 1000) & "/2-(" & CTDbl(若 / 1000) & "+" & CTDbl(若8 / 1000) & ")×" & CTDbl(洞直径2 / 1000) & "/2)"
                         newvalue1.result = ((正放大洞中心间距 + 正放小洞中心间距) * 正放横向偏移距离 / 2 - (若 + 若8) * 洞直径2 / 2) / 1000 / 1000
                     End If
                     GetDedectionsCheckContent(curEle, eleinfo, MemoryProperDataClass.CurType, cptname, newvalue1)
                     cptdeclist.Add(newvalue1, cptname, Nothing, Nothing)
                     allcptdeclist.Add(newvalue1, cptname, Nothing, Nothing)
                 Case "混凝土孔洞内刨槽长X过孔体积(横放洞垂直高度最大不超过当前层高)+混凝土孔洞内刨槽长X过孔体积(覆盖后竖向洞垂直高度最大不超过当前层高)+混凝土梅花孔长度+混凝土孔洞内刨槽长X过孔体积(横放洞垂直高度最大不超过当前层高)"
-                    newvalue1.formula = "((" & CTDbl(正放大洞偏转距离 / 1000) & "+" & CTDbl(正放中洞中心间距 / 1000) & ")×" & CTDbl(正放中洞偏转距离 / 1000) & "/2-(" & CTDbl(若 / 1000) & "+" & CTDbl(若8 / 1000) & ")×" & CTDbl(洞直径2 / 1000) & "/2"
+                    newvalue1.formula = "((" & CTDbl(正放大洞偏转距离 / 1000) & "+" & CTDbl(正放中洞中心间距 / 1000) & ")×" & CTDbl(正放中洞偏转距离 / 1000) & "/2-(" & CTDbl(若 / 1000) & "+" & CTDbl(若8 / 1000) & ")×" & CTDbl(洞直径2 / 1000) & "/2)"
                     newvalue1.result = ((正放大洞偏转距离 + 正放中洞中心间距) * 正放中洞偏转距离 / 2 - (若 + 若8) * 洞直径2 / 2) / 1000 / 1000
                     GetDedectionsCheckContent(curEle, eleinfo, MemoryProperDataClass.CurType, cptname, newvalue1)
                     cptdeclist.Add(newvalue1, cptname, Nothing, Nothing)
