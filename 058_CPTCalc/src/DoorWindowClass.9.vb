@@ -152,9 +152,12 @@ Partial Public Class DoorWindowClass
         dXB2 = Math.Sqrt((dW2 / 2) ^ 2 + dH2 ^ 2)
         ' dYBJ is used as an angle in radians, and the frame thickness is projected onto the
         ' horizontal and the vertical. With houzhi 30 and dYBJ = π/6: dHzX = 30 / 0.5 = 60 and
-        ' dHzY = 30 / 0.866 ≈ 34.6. With dYBJ at 0, Sin is 0, so dHzX is infinite, or NaN when
-        ' houzhi is also 0.
-        Dim dHzX As Double = houzhi / Math.Sin(dYBJ)
+        ' dHzY = 30 / 0.866 ≈ 34.6. With dYBJ at 0, Sin is 0, so dHzX stays 0, like a missing
+        ' parameter.
+        Dim dHzX As Double = 0
+        If Math.Sin(dYBJ) <> 0 Then
+            dHzX = houzhi / Math.Sin(dYBJ)
+        End If
         Dim dHzY As Double = houzhi / Math.Cos(dYBJ)
         dBX = dD15 - dHzX
         ' The same slant length, on a width and height reduced by the projected frame thickness.
