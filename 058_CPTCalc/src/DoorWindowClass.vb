@@ -318,10 +318,10 @@ Partial Public Class DoorWindowClass
             '左侧皮
             If leftS Then
 
-                calcResult.formula = "左侧皮(侧皮长L+侧皮长L+侧皮宽B）*侧皮高H=（" & CTDbl(sideLenght / 1000) & "+" & CTDbl(leftwidth / 1000) & "）*" & CTDbl(topBottomHeight / 1000) & "--"
+                calcResult.formula &= "左侧皮(侧皮长L+侧皮长L+侧皮宽B）*侧皮高H=（" & CTDbl(sideLenght / 1000) & "+" & CTDbl(leftwidth / 1000) & "）*" & CTDbl(topBottomHeight / 1000) & "--"
                 ' Side area counts the side length twice plus the width, times the height.
                 ' Example: (2*900+240)*2100 = 4,284,000 mm², which is 4.284 m².
-                calcResult.result = (sideLenght * 2 + leftwidth) * topBottomHeight / 1000 / 1000
+                calcResult.result += (sideLenght * 2 + leftwidth) * topBottomHeight / 1000 / 1000
 
             End If
         End If
