@@ -10,6 +10,7 @@ Public Class ErrorReport
 
 
         Dim errorCount As Double = 0
+        Dim fs As System.IO.FileStream = Nothing
         Try
             Dim errorElems As New Collection
 
@@ -18,7 +19,7 @@ Public Class ErrorReport
             ' The log file must sit in the same folder as this assembly.
             sFilePath = sFilePath.Substring(0, sFilePath.LastIndexOfAny({"\"c, "/"c})) & "\发生错误的构件.txt"
 
-            Dim fs As New System.IO.FileStream(sFilePath, System.IO.FileMode.Open, System.IO.FileAccess.Read)
+            fs = New System.IO.FileStream(sFilePath, System.IO.FileMode.Open, System.IO.FileAccess.Read)
             ' The file is read with the system ANSI code page, so it must be written in that
             ' encoding.
             Dim sr As New System.IO.StreamReader(fs, System.Text.Encoding.Default)
@@ -41,7 +42,7 @@ Public Class ErrorReport
                     ' only elements with a 类名 value are counted.
                     If (GetProperValue(m_doc.GetElement(New ElementId(CType(s, Integer))), m_doc, "类名") <> String.Empty) Then
                         listErrElem.Items.Add("类名：" & m_doc.GetElement(New ElementId(CType(s, Integer))).Name.ToString & " 构件ID：" & s.ToString)
-                        errorElems.Add(s)
+                        errorElems.Add(s, s)
                         errorCount += 1
                     End If
                 Catch ex As Exception
@@ -55,7 +56,7 @@ Public Class ErrorReport
                     ' Lines without an id are still listed; the keyed collection counts each id
                     ' only once.
                     Dim id As String = Regex.Match(lineStr, "构件Id[:：](?<value>\d+)").Groups("value").Value
-                    If errorElems.Contains(id) = False Then
+                    If id <> "" AndAlso errorElems.Contains(id) = False Then
                         errorElems.Add(id, id)
                         errorCount += 1
 
@@ -72,8 +73,10 @@ Public Class ErrorReport
         Catch exp As Exception
             Dim sFilePath As String = System.Reflection.Assembly.GetExecutingAssembly().Location
             sFilePath = sFilePath.Substring(0, sFilePath.LastIndexOfAny({"\"c, "/"c})) & "\发生错误的构件.txt"
-            ' A missing file is created here, and an existing one is truncated.
-            System.IO.File.Create(sFilePath).Close()
+            ' A missing file is created here; an existing one is kept.
+            If Not System.IO.File.Exists(sFilePath) Then System.IO.File.Create(sFilePath).Close()
+        Finally
+            If fs IsNot Nothing Then fs.Close()
         End Try
 
         If errorCount > 0 Then

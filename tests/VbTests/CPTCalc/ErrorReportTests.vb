@@ -56,4 +56,31 @@ Public Class ErrorReportTests
             File.Delete(list)
         End Try
     End Sub
+
+    <Test>
+    Public Sub AnIdOfTheFirstLineThatFailsAgainAndALineWithoutAnIdAddNoCount()
+        Dim doc As Document = Open(
+            <Model version="2019">
+                <Schema guid=<%= OldGuid %> name="CXProperty"><Field name="数据集合" container="Map" key="System.String" type="System.String"/></Schema>
+                <Level id="2" name="F1" elevation="0"/>
+                <WallType id="3" name="200" width="200"/>
+                <Wall id="5" type="3" baseLevel="2" height="3000"><Line from="0,0,0" to="4000,0,0"/>
+                    <Entity schema=<%= OldGuid %>><Item field="数据集合" key="构件类型">墙</Item><Item field="数据集合" key="类名">墙</Item></Entity></Wall>
+            </Model>)
+        RevitDBOClass.NewInitProPerties(doc, PropertyFile("墙", OldGuid, NewGuid, "构件类型", "类名"))
+        Dim list As String = Path.Combine(Path.GetDirectoryName(GetType(ErrorReport).Assembly.Location), "发生错误的构件.txt")
+        File.WriteAllText(list, "5" & vbCrLf & "构件Id:5 墙计算不成功" & vbCrLf & "墙扣减不成功" & vbCrLf, Text.Encoding.Default)
+        Dim ui As New UIApplication(doc.Application)
+        PubModule.m_doc = doc
+        PubModule.m_commandData = New ExternalCommandData(ui)
+        PubModule.m_uiApp = ui
+        Dim report As New ErrorReport()
+        Try
+            report.Show()
+            Assert.That(report.Text, [Is].EqualTo("图纸构件错误率: 1个异常构件"))
+        Finally
+            report.Close()
+            File.Delete(list)
+        End Try
+    End Sub
 End Class
