@@ -103,7 +103,7 @@ Public Class ExportRoomCalcExcel
                 MsgBox("请先计算房间楼面!", MsgBoxStyle.Information, "提示")
                 Exit Sub
             End If
-            If sumObj.Init(Me.TreeGJFormula, print, 5, "工程量数量表", TreezdyFormula.Columns, _
+            If sumObj.Init(Me.TreeGJFormula, print, 5, "工程量数量表", TreeGJFormula.Columns, _
             False, False, -1, ReportCommonLib.SumModeReport.ReportMode.aogment) = True Then
                 sumObj.PreviewPrint()
             End If
