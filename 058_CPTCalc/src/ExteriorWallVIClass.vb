@@ -96,10 +96,10 @@ Public Class ExteriorWallVIClass
             Dim Solid As Solid = Nothing
             Solid = GetUnionSolid(CalcGeometry3D.GetSolids(curEle, False, ViewDetailLevel.Fine))
             ' Column height is the Z extent of the unioned solid's bounding box, shifted by its
-            ' transform origin and converted from feet to metres by 0.3048.
+            ' transform origin and converted from feet to millimetres by 304.8.
             Dim hmax As Double = Solid.GetBoundingBox.Max.Z + Solid.GetBoundingBox.Transform.Origin.Z
             Dim hmin As Double = Solid.GetBoundingBox.Min.Z + Solid.GetBoundingBox.Transform.Origin.Z
-            len = (hmax - hmin) * 0.3048
+            len = (hmax - hmin) * 304.8
         Else
             Dim Solid As Solid = Nothing
             Solid = GetUnionSolid(CalcGeometry3D.GetSolids(curEle, False, ViewDetailLevel.Fine))
