@@ -37,7 +37,7 @@ Public Class ExtinguisherClass
         AddCharacteristic(curEle, curCharacteristic)
         Dim lbtype As String = GetElemParameterString(curEle, Tbxx.LBBM)
         AddCharacteristic(Tbxx.LBBM, lbtype, curCharacteristic)
-        Dim lbtype2 As String = GetElemParameterString(curEle, Tbxx.LBBM)
+        Dim lbtype2 As String = GetElemParameterString(curEle, Tbxx.PB)
         AddCharacteristic(Tbxx.PB, lbtype2, curCharacteristic)
 
         AddAnnotation(curEle, curCharacteristic)
