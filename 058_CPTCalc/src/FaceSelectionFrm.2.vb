@@ -24,6 +24,7 @@ Partial Public Class FaceSelectionFrm
     ''' Each call creates a new handler and external event and reloads all data.
     ''' </summary>
     Public Sub Init()
+        If m_event IsNot Nothing Then m_event.Dispose()
         m_handler = New ViewControlHandler()
         m_event = ExternalEvent.Create(m_handler)
 
@@ -341,7 +342,8 @@ Partial Public Class FaceSelectionFrm
         If faceStr IsNot Nothing AndAlso faceStr.Length > 0 Then
             Dim faceArr() As String = faceStr.Split(";"c)
             If faceArr IsNot Nothing AndAlso faceArr.Length > 0 Then
-                For Each face As String In faceArr
+                For i As Integer = 0 To faceArr.Length - 2 Step 2
+                    Dim face As String = faceArr(i) & ";" & faceArr(i + 1)
                     ' Same rule as in CalcFaceCount: a repeated entry in faceStr makes Add throw.
                     colFaces.Add(face, face)
                 Next
@@ -388,7 +390,8 @@ Partial Public Class FaceSelectionFrm
         If faceStr IsNot Nothing AndAlso faceStr.Length > 0 Then
             Dim faceArr() As String = faceStr.Split(";"c)
             If faceArr IsNot Nothing AndAlso faceArr.Length > 0 Then
-                For Each face As String In faceArr
+                For i As Integer = 0 To faceArr.Length - 2 Step 2
+                    Dim face As String = faceArr(i) & ";" & faceArr(i + 1)
                     ' Collection.Add throws on a key it already holds. A face string that repeats
                     ' an entry raises here instead of being counted once.
                     colFaces.Add(face, face)
