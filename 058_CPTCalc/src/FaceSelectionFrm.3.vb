@@ -64,9 +64,9 @@ Partial Public Class FaceSelectionFrm
                 ElseIf TypeOf f Is CylindricalFace Then
                     ' A cylindrical face is built only from a 3- or 4-edge loop. Any other edge
                     ' count leaves the ID at 0.
-                    If rInt.Count = 3 Then
+                    If bufferSize = 3 Then
                         intId = ewdraw.Edge3Surface(ewdraw.GetIDBuffer(0), ewdraw.GetIDBuffer(1), ewdraw.GetIDBuffer(2))
-                    ElseIf rInt.Count = 4 Then
+                    ElseIf bufferSize = 4 Then
                         intId = ewdraw.Edge4Surface(ewdraw.GetIDBuffer(0), ewdraw.GetIDBuffer(1), ewdraw.GetIDBuffer(2), ewdraw.GetIDBuffer(3))
                     End If
                 End If
@@ -112,9 +112,9 @@ Partial Public Class FaceSelectionFrm
                         End If
                         id = ewdraw.EntToFace(wl, False)
                     ElseIf TypeOf f Is CylindricalFace Then
-                        If rInts(rN).Count = 3 Then
+                        If bufferSize1 = 3 Then
                             id = ewdraw.Edge3Surface(ewdraw.GetIDBuffer(0), ewdraw.GetIDBuffer(1), ewdraw.GetIDBuffer(2))
-                        ElseIf rInts(rN).Count = 4 Then
+                        ElseIf bufferSize1 = 4 Then
                             id = ewdraw.Edge4Surface(ewdraw.GetIDBuffer(0), ewdraw.GetIDBuffer(1), ewdraw.GetIDBuffer(2), ewdraw.GetIDBuffer(3))
                         End If
                     End If
@@ -277,8 +277,8 @@ Partial Public Class FaceSelectionFrm
         If MessageBox.Show("您将点击图面选择图元。当选中的图元不是同一类型时，属性栏信息将卡在第一个选中类别。如此时需要切换图元时，请在首次选中相同图元后，在图元上再点击相同图元一次，属性栏即切换到最后选中的类别。", "提示") = System.Windows.Forms.DialogResult.OK Then
             Try
 #Region "选择图元"
-                ' PickObject throws when the user cancels. The empty Catch below then ends the
-                ' method quietly.
+                ' PickObject throws OperationCanceledException when the user cancels. The empty
+                ' Catch for it below then ends the method quietly.
                 Dim ref As Reference = m_uiApp.ActiveUIDocument.Selection.PickObject(ObjectType.Element)
                 If Not ref Is Nothing Then
                     m_elem = m_doc.GetElement(ref.ElementId)
@@ -318,7 +318,9 @@ Partial Public Class FaceSelectionFrm
                 BindData(m_doc, m_elem)
 
 #End Region
+            Catch ex As Autodesk.Revit.Exceptions.OperationCanceledException
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "提示")
             End Try
         End If
     End Sub
