@@ -236,7 +236,7 @@ Partial Public Class FaceSelectionFrm
                             If ave = 0 Then
                                 Dim elemText As String = cboxElem.Text
                                 If elemText <> "全选" AndAlso elemText.Substring(0, 3).Contains("族类型") Then
-                                    elemText = elemText.Substring(3)
+                                    elemText = elemText.Substring(4)
                                     ResetComboBoxText(cboxElem, cboxElem.Text, elemText)
                                 End If
                             End If
@@ -326,7 +326,9 @@ Partial Public Class FaceSelectionFrm
 
                         If header.Text <> "" Then
                             '文本
-                            e.Graphics.DrawString(header.Text, e.CellStyle.Font, New SolidBrush(e.CellStyle.ForeColor), cellLeft + dx, cellTop + dy, StringFormat.GenericDefault)
+                            Using textBrush As New SolidBrush(e.CellStyle.ForeColor)
+                                e.Graphics.DrawString(header.Text, e.CellStyle.Font, textBrush, cellLeft + dx, cellTop + dy, StringFormat.GenericDefault)
+                            End Using
                         End If
 
                         spanWidth = 0
@@ -458,6 +460,7 @@ Partial Public Class FaceSelectionFrm
             ' Picks whose element is missing or has an empty representation are skipped before
             ' this point, so only resolved elements reach the category search.
             Dim catagory As BuiltInCategory = CType(elem.Category.Id.IntegerValue, BuiltInCategory)
+            filterCollector = New FilteredElementCollector(doc)
 
             Dim listTemp As List(Of Element) = filterCollector.OfCategory(catagory).WhereElementIsNotElementType().ToElements()
 
