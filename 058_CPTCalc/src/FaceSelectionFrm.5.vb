@@ -150,13 +150,12 @@ Partial Public Class FaceSelectionFrm
             ' with type 2 so that it can act in Revit's API context.
             If Not m_doc.ActiveView.IsTemporaryHideIsolateActive() Then
                 Dim pick As Reference = m_uiApp.ActiveUIDocument.Selection.PickObject(Autodesk.Revit.UI.Selection.ObjectType.Element)
+                Dim pickElem As Element = m_elem
                 If pick IsNot Nothing Then
-                    m_elem = m_doc.GetElement(pick.ElementId)
-                    Me.AxEWdraw1.DeleteAll()
+                    pickElem = m_doc.GetElement(pick.ElementId)
                 End If
-                m_handler.m_elem = m_elem
 
-                Dim strName As String = RevitDBOClass.GetProperValue(m_elem, m_doc, "族与类型")
+                Dim strName As String = RevitDBOClass.GetProperValue(pickElem, m_doc, "族与类型")
                 Dim strMessageDlg As String = ""
                 For Each classnameData As String In s_selClassnameArr
                     strMessageDlg = strMessageDlg + classnameData + ","
@@ -167,6 +166,11 @@ Partial Public Class FaceSelectionFrm
                     MessageBox.Show("[" + strName + "]构件不符合规则,只能选择[" + strMessageDlg + "]构件", "提示")
                     Return
                 End If
+                If pick IsNot Nothing Then
+                    m_elem = pickElem
+                    Me.AxEWdraw1.DeleteAll()
+                End If
+                m_handler.m_elem = m_elem
                 ' The 3D view is activated before the data is prepared and bound for the new
                 ' element.
                 SetActiveView3D()
@@ -177,7 +181,9 @@ Partial Public Class FaceSelectionFrm
                 m_event.Raise()
                 m_elem = Nothing
             End If
+        Catch ex As Autodesk.Revit.Exceptions.OperationCanceledException
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "提示")
         End Try
     End Sub
 
@@ -316,8 +322,9 @@ Partial Public Class FaceSelectionFrm
                 End If
             Next
         End If
-        addfrmdata.ShowDialog()
-        If addfrmdata.DialogResult <> Windows.Forms.DialogResult.OK Then
+        Dim dlgResult As DialogResult = addfrmdata.ShowDialog()
+        addfrmdata.Dispose()
+        If dlgResult <> Windows.Forms.DialogResult.OK Then
             Return
         End If
         Dim rowdata As DataGridViewRow = Me.dgvInfo.CurrentRow
