@@ -33,8 +33,8 @@ Partial Public Class FaceSelectionFrm
                 CountItemNewId -= 1
                 sqlstr = "insert into CountItem(CountItemNewId,ParentId,Number,FirstItem,SecondItem,Vali,CalcNo,ItemLevel) values(@countitemnewid,@parentid,@number,0,'0',1,N'',4)"
                 SqlDbOperating.g_db.SqlParameters.Clear()
-                SqlDbOperating.g_db.SqlParameters.Add(pid, Nothing, Nothing, Nothing)
                 SqlDbOperating.g_db.SqlParameters.Add(CountItemNewId, Nothing, Nothing, Nothing)
+                SqlDbOperating.g_db.SqlParameters.Add(pid, Nothing, Nothing, Nothing)
                 SqlDbOperating.g_db.SqlParameters.Add(addstr, Nothing, Nothing, Nothing)
                 If Not SqlDbOperating.g_db.ExecSQLPara(sqlstr, True, "", CommandType.Text) Then
                     Continue For
@@ -79,12 +79,12 @@ Partial Public Class FaceSelectionFrm
                 End If
                 zdyitemid += 1
                 Dim NO As String = GetZdyItemDENo(pid)
-                sqlstr = String.Format("insert into FormulaItemDefine(DeId,TypeId,ModelFormulaNewId,DE_No,DE_Controltext,DE_Tiptext,DE_Value,DE_EqType,DE_Equation,DE_Step,DE_Unitlist,DE_Upperlmt,DE_Lowerlmt,DE_DefaultValue,DE_Ifinput,DE_Remark) values({0},{1},'{2}',N'{3}',N'{4}',N'{5}',N'{6}',N'{7}',N'{8}',N'{9}',N'{10}',N'{11}',N'{12}',N'{13}',N'{14}',N'{15}',N'{16}')", zdyitemid, pid, "", NO, typenamestr + addstr, DefaultTipText, addstr, "", "", "", "", zdyitemid, "")
+                sqlstr = String.Format("insert into FormulaItemDefine(DeId,TypeId,ModelFormulaNewId,DE_No,DE_Controltext,DE_Tiptext,DE_Value,DE_EqType,DE_Equation,DE_Step,DE_Unitlist,DE_Upperlmt,DE_Lowerlmt,DE_DefaultValue,DE_Ifinput,DE_Remark) values({0},{1},'{2}',N'{3}',N'{4}',N'{5}',N'{6}',N'{7}',N'{8}',N'{9}',N'{10}',N'{11}',N'{12}',N'{13}',N'{14}',N'{15}',N'{16}')", zdyitemid, pid, "", NO, (typenamestr + addstr).Replace("'", "''"), DefaultTipText, addstr.Replace("'", "''"), "", "", "", "", zdyitemid, "")
                 SqlDbOperating.g_db.SqlParameters.Clear()
                 If SqlDbOperating.g_db.ExecSQLPara(sqlstr, True, "", CommandType.Text) Then
                     zdyqditemid += 1
                     Dim qdno As String = GetZdyItemQDNo(pid)
-                    sqlstr = String.Format("insert into QdItemDefine(DeId,TypeId,ModelFormulaNewId,DE_No,DE_Controltext,DE_Tiptext,DE_Value,DE_EqType,DE_Equation,DE_Step,DE_Unitlist,DE_Upperlmt,DE_Lowerlmt,DE_DefaultValue,DE_Ifinput,DE_Remark) values({0},{1},'{2}',N'{3}',N'{4}',N'{5}',N'{6}',N'{7}',N'{8}',N'{9}',N'{10}',N'{11}',N'{12}',N'{13}',N'{14}',N'{15}',N'{16}')", zdyqditemid, pid, "", qdno, typenamestr + addstr, DefaultTipText, addstr, "", "", "", "", zdyqditemid, "")
+                    sqlstr = String.Format("insert into QdItemDefine(DeId,TypeId,ModelFormulaNewId,DE_No,DE_Controltext,DE_Tiptext,DE_Value,DE_EqType,DE_Equation,DE_Step,DE_Unitlist,DE_Upperlmt,DE_Lowerlmt,DE_DefaultValue,DE_Ifinput,DE_Remark) values({0},{1},'{2}',N'{3}',N'{4}',N'{5}',N'{6}',N'{7}',N'{8}',N'{9}',N'{10}',N'{11}',N'{12}',N'{13}',N'{14}',N'{15}',N'{16}')", zdyqditemid, pid, "", qdno, (typenamestr + addstr).Replace("'", "''"), DefaultTipText, addstr.Replace("'", "''"), "", "", "", "", zdyqditemid, "")
                     SqlDbOperating.g_db.SqlParameters.Clear()
                     SqlDbOperating.g_db.ExecSQLPara(sqlstr, True, "", CommandType.Text)
                 End If
@@ -102,24 +102,26 @@ Partial Public Class FaceSelectionFrm
                 SqlDbOperating.g_db.SqlParameters.Add(typenamestr, Nothing, Nothing, Nothing)
                 SqlDbOperating.g_db.SqlParameters.Add(delstr, Nothing, Nothing, Nothing)
                 SqlDbOperating.g_db.ExecSQLPara(sqlstr, True, "", CommandType.Text)
-                sqlstr = "delete from FormulaItemDefine where DE_Controltext=@item and DE_Value=@item2"
-                SqlDbOperating.g_db.SqlParameters.Clear()
-                SqlDbOperating.g_db.SqlParameters.Add(typenamestr, Nothing, Nothing, Nothing)
-                SqlDbOperating.g_db.SqlParameters.Add(delstr, Nothing, Nothing, Nothing)
-                SqlDbOperating.g_db.ExecSQLPara(sqlstr, True, "", CommandType.Text)
-                sqlstr = "delete from QdItemDefine where DE_Controltext=@item and DE_Value=@item2"
-                SqlDbOperating.g_db.SqlParameters.Clear()
-                SqlDbOperating.g_db.SqlParameters.Add(typenamestr, Nothing, Nothing, Nothing)
-                SqlDbOperating.g_db.SqlParameters.Add(delstr, Nothing, Nothing, Nothing)
-                SqlDbOperating.g_db.ExecSQLPara(sqlstr, True, "", CommandType.Text)
                 sqlstr = "delete from FormulaItemValue where PID=@pid and DEID in (select DeId from FormulaItemDefine where DE_Controltext=@item and DE_Value=@item2)"
                 SqlDbOperating.g_db.SqlParameters.Clear()
                 SqlDbOperating.g_db.SqlParameters.Add(pid, Nothing, Nothing, Nothing)
+                SqlDbOperating.g_db.SqlParameters.Add(typenamestr + delstr, Nothing, Nothing, Nothing)
                 SqlDbOperating.g_db.SqlParameters.Add(delstr, Nothing, Nothing, Nothing)
                 SqlDbOperating.g_db.ExecSQLPara(sqlstr, True, "", CommandType.Text)
                 sqlstr = "delete from QdItemValue where PID=@pid and DEID in (select DeId from QdItemDefine where DE_Controltext=@item and DE_Value=@item2)"
                 SqlDbOperating.g_db.SqlParameters.Clear()
                 SqlDbOperating.g_db.SqlParameters.Add(pid, Nothing, Nothing, Nothing)
+                SqlDbOperating.g_db.SqlParameters.Add(typenamestr + delstr, Nothing, Nothing, Nothing)
+                SqlDbOperating.g_db.SqlParameters.Add(delstr, Nothing, Nothing, Nothing)
+                SqlDbOperating.g_db.ExecSQLPara(sqlstr, True, "", CommandType.Text)
+                sqlstr = "delete from FormulaItemDefine where DE_Controltext=@item and DE_Value=@item2"
+                SqlDbOperating.g_db.SqlParameters.Clear()
+                SqlDbOperating.g_db.SqlParameters.Add(typenamestr + delstr, Nothing, Nothing, Nothing)
+                SqlDbOperating.g_db.SqlParameters.Add(delstr, Nothing, Nothing, Nothing)
+                SqlDbOperating.g_db.ExecSQLPara(sqlstr, True, "", CommandType.Text)
+                sqlstr = "delete from QdItemDefine where DE_Controltext=@item and DE_Value=@item2"
+                SqlDbOperating.g_db.SqlParameters.Clear()
+                SqlDbOperating.g_db.SqlParameters.Add(typenamestr + delstr, Nothing, Nothing, Nothing)
                 SqlDbOperating.g_db.SqlParameters.Add(delstr, Nothing, Nothing, Nothing)
                 SqlDbOperating.g_db.ExecSQLPara(sqlstr, True, "", CommandType.Text)
             Next
@@ -174,8 +176,8 @@ Partial Public Class FaceSelectionFrm
                 CountItemNewId = CountItemNewId - 1
                 sqlstr = "insert into CountItem(CountItemNewId,ParentId,Number,FirstItem,SecondItem,Vali,CalcNo,ItemLevel) values(@countitemnewid,@parentid,@number,0,'0',1,N'',4)"
                 SqlDbOperating.g_db.SqlParameters.Clear()
-                SqlDbOperating.g_db.SqlParameters.Add(pid, Nothing, Nothing, Nothing)
                 SqlDbOperating.g_db.SqlParameters.Add(CountItemNewId, Nothing, Nothing, Nothing)
+                SqlDbOperating.g_db.SqlParameters.Add(pid, Nothing, Nothing, Nothing)
                 SqlDbOperating.g_db.SqlParameters.Add(addstr, Nothing, Nothing, Nothing)
                 If Not SqlDbOperating.g_db.ExecSQLPara(sqlstr, True, "", CommandType.Text) Then
                     Continue For
@@ -220,12 +222,12 @@ Partial Public Class FaceSelectionFrm
                 End If
                 zdyitemid += 1
                 Dim NO As String = GetZdyItemDENo(pid)
-                sqlstr = String.Format("insert into FormulaItemDefine(DeId,TypeId,ModelFormulaNewId,DE_No,DE_Controltext,DE_Tiptext,DE_Value,DE_EqType,DE_Equation,DE_Step,DE_Unitlist,DE_Upperlmt,DE_Lowerlmt,DE_DefaultValue,DE_Ifinput,DE_Remark) values({0},{1},'{2}',N'{3}',N'{4}',N'{5}',N'{6}',N'{7}',N'{8}',N'{9}',N'{10}',N'{11}',N'{12}',N'{13}',N'{14}',N'{15}',N'{16}')", zdyitemid, pid, "", NO, typenamestr + addstr, DefaultTipText, addstr, "", "", "", "", zdyitemid, "")
+                sqlstr = String.Format("insert into FormulaItemDefine(DeId,TypeId,ModelFormulaNewId,DE_No,DE_Controltext,DE_Tiptext,DE_Value,DE_EqType,DE_Equation,DE_Step,DE_Unitlist,DE_Upperlmt,DE_Lowerlmt,DE_DefaultValue,DE_Ifinput,DE_Remark) values({0},{1},'{2}',N'{3}',N'{4}',N'{5}',N'{6}',N'{7}',N'{8}',N'{9}',N'{10}',N'{11}',N'{12}',N'{13}',N'{14}',N'{15}',N'{16}')", zdyitemid, pid, "", NO, (typenamestr + addstr).Replace("'", "''"), DefaultTipText, addstr.Replace("'", "''"), "", "", "", "", zdyitemid, "")
                 SqlDbOperating.g_db.SqlParameters.Clear()
                 If SqlDbOperating.g_db.ExecSQLPara(sqlstr, True, "", CommandType.Text) Then
                     zdyqditemid += 1
                     Dim qdno As String = GetZdyItemQDNo(pid)
-                    sqlstr = String.Format("insert into QdItemDefine(DeId,TypeId,ModelFormulaNewId,DE_No,DE_Controltext,DE_Tiptext,DE_Value,DE_EqType,DE_Equation,DE_Step,DE_Unitlist,DE_Upperlmt,DE_Lowerlmt,DE_DefaultValue,DE_Ifinput,DE_Remark) values({0},{1},'{2}',N'{3}',N'{4}',N'{5}',N'{6}',N'{7}',N'{8}',N'{9}',N'{10}',N'{11}',N'{12}',N'{13}',N'{14}',N'{15}',N'{16}')", zdyqditemid, pid, "", qdno, typenamestr + addstr, DefaultTipText, addstr, "", "", "", "", zdyqditemid, "")
+                    sqlstr = String.Format("insert into QdItemDefine(DeId,TypeId,ModelFormulaNewId,DE_No,DE_Controltext,DE_Tiptext,DE_Value,DE_EqType,DE_Equation,DE_Step,DE_Unitlist,DE_Upperlmt,DE_Lowerlmt,DE_DefaultValue,DE_Ifinput,DE_Remark) values({0},{1},'{2}',N'{3}',N'{4}',N'{5}',N'{6}',N'{7}',N'{8}',N'{9}',N'{10}',N'{11}',N'{12}',N'{13}',N'{14}',N'{15}',N'{16}')", zdyqditemid, pid, "", qdno, (typenamestr + addstr).Replace("'", "''"), DefaultTipText, addstr.Replace("'", "''"), "", "", "", "", zdyqditemid, "")
                     SqlDbOperating.g_db.SqlParameters.Clear()
                     SqlDbOperating.g_db.ExecSQLPara(sqlstr, True, "", CommandType.Text)
                 End If
@@ -243,24 +245,26 @@ Partial Public Class FaceSelectionFrm
                 SqlDbOperating.g_db.SqlParameters.Add(typenamestr, Nothing, Nothing, Nothing)
                 SqlDbOperating.g_db.SqlParameters.Add(delstr, Nothing, Nothing, Nothing)
                 SqlDbOperating.g_db.ExecSQLPara(sqlstr, True, "", CommandType.Text)
-                sqlstr = "delete from FormulaItemDefine where DE_Controltext=@item and DE_Value=@item2"
-                SqlDbOperating.g_db.SqlParameters.Clear()
-                SqlDbOperating.g_db.SqlParameters.Add(typenamestr, Nothing, Nothing, Nothing)
-                SqlDbOperating.g_db.SqlParameters.Add(delstr, Nothing, Nothing, Nothing)
-                SqlDbOperating.g_db.ExecSQLPara(sqlstr, True, "", CommandType.Text)
-                sqlstr = "delete from QdItemDefine where DE_Controltext=@item and DE_Value=@item2"
-                SqlDbOperating.g_db.SqlParameters.Clear()
-                SqlDbOperating.g_db.SqlParameters.Add(typenamestr, Nothing, Nothing, Nothing)
-                SqlDbOperating.g_db.SqlParameters.Add(delstr, Nothing, Nothing, Nothing)
-                SqlDbOperating.g_db.ExecSQLPara(sqlstr, True, "", CommandType.Text)
                 sqlstr = "delete from FormulaItemValue where PID=@pid and DEID in (select DeId from FormulaItemDefine where DE_Controltext=@item and DE_Value=@item2)"
                 SqlDbOperating.g_db.SqlParameters.Clear()
                 SqlDbOperating.g_db.SqlParameters.Add(pid, Nothing, Nothing, Nothing)
+                SqlDbOperating.g_db.SqlParameters.Add(typenamestr + delstr, Nothing, Nothing, Nothing)
                 SqlDbOperating.g_db.SqlParameters.Add(delstr, Nothing, Nothing, Nothing)
                 SqlDbOperating.g_db.ExecSQLPara(sqlstr, True, "", CommandType.Text)
                 sqlstr = "delete from QdItemValue where PID=@pid and DEID in (select DeId from QdItemDefine where DE_Controltext=@item and DE_Value=@item2)"
                 SqlDbOperating.g_db.SqlParameters.Clear()
                 SqlDbOperating.g_db.SqlParameters.Add(pid, Nothing, Nothing, Nothing)
+                SqlDbOperating.g_db.SqlParameters.Add(typenamestr + delstr, Nothing, Nothing, Nothing)
+                SqlDbOperating.g_db.SqlParameters.Add(delstr, Nothing, Nothing, Nothing)
+                SqlDbOperating.g_db.ExecSQLPara(sqlstr, True, "", CommandType.Text)
+                sqlstr = "delete from FormulaItemDefine where DE_Controltext=@item and DE_Value=@item2"
+                SqlDbOperating.g_db.SqlParameters.Clear()
+                SqlDbOperating.g_db.SqlParameters.Add(typenamestr + delstr, Nothing, Nothing, Nothing)
+                SqlDbOperating.g_db.SqlParameters.Add(delstr, Nothing, Nothing, Nothing)
+                SqlDbOperating.g_db.ExecSQLPara(sqlstr, True, "", CommandType.Text)
+                sqlstr = "delete from QdItemDefine where DE_Controltext=@item and DE_Value=@item2"
+                SqlDbOperating.g_db.SqlParameters.Clear()
+                SqlDbOperating.g_db.SqlParameters.Add(typenamestr + delstr, Nothing, Nothing, Nothing)
                 SqlDbOperating.g_db.SqlParameters.Add(delstr, Nothing, Nothing, Nothing)
                 SqlDbOperating.g_db.ExecSQLPara(sqlstr, True, "", CommandType.Text)
             Next
