@@ -142,7 +142,9 @@ Partial Public Class FaceSelectionFrm
 
 
         '修改m_formerCountName到currentName，addTemp加currentName,delTemp加m_formerCountName
-        m_colTempAdd.Add(currentName, currentName)
+        If Not m_colTempAdd.Contains(currentName) Then
+            m_colTempAdd.Add(currentName, currentName)
+        End If
         If Not cfi Is Nothing AndAlso Not m_colTempCalcFace.Contains(labelCTName & currentName) Then
             '加同名面计算信息
             Dim cfinew As New ComputeFaceInfo
@@ -156,7 +158,9 @@ Partial Public Class FaceSelectionFrm
 
         End If
 
-        m_colTempDel.Add(m_formerCountName, m_formerCountName)
+        If Not m_colTempDel.Contains(m_formerCountName) Then
+            m_colTempDel.Add(m_formerCountName, m_formerCountName)
+        End If
 
     End Sub
     ''' <summary>
@@ -242,7 +246,7 @@ Partial Public Class FaceSelectionFrm
                             For Each valueAdd As String In m_colTempAdd
 
                                 countMaxId = countMaxId - 1
-                                sql = String.Format(InsertCountItemSql, typeId, countMaxId, valueAdd, 0, "1")
+                                sql = String.Format(InsertCountItemSql, typeId, countMaxId, valueAdd.Replace("'", "''"), 0, "1")
                                 g_db.SqlParameters.Clear()
                                 If g_db.ExecSQLPara(sql, True) Then
                                     ruleMaxId = ruleMaxId + 1
@@ -256,7 +260,7 @@ Partial Public Class FaceSelectionFrm
                                         countRule = m_colDedFormula(className)
                                     End If
                                     If Not countRule Is Nothing Then
-                                        sql = String.Format(InsertDedRuleSql, ruleMaxId, countMaxId, countRule.formula, countRule.description, className, valueAdd, countRule.method)
+                                        sql = String.Format(InsertDedRuleSql, ruleMaxId, countMaxId, countRule.formula, countRule.description, className, valueAdd.Replace("'", "''"), countRule.method)
 
                                     End If
 
@@ -267,7 +271,7 @@ Partial Public Class FaceSelectionFrm
                                         End If
                                     End If
                                     If Not countRule Is Nothing Then
-                                        sql = String.Format(InsertDedRuleSql2, ruleMaxId, countMaxId, countRule.formula, countRule.description, className, valueAdd, countRule.method)
+                                        sql = String.Format(InsertDedRuleSql2, ruleMaxId, countMaxId, countRule.formula, countRule.description, className, valueAdd.Replace("'", "''"), countRule.method)
                                     End If
 
                                     If sql <> "" Then
@@ -282,13 +286,13 @@ Partial Public Class FaceSelectionFrm
                                     '添加自定义计量项扣减
                                     zdyMaxId = zdyMaxId + 1
                                     Dim DENO As String = Me.GetZdyItemDENo(typeId)
-                                    sql = String.Format(InsertZdyItemDESql, zdyMaxId, typeId, "", DENO, className & valueAdd, "1", valueAdd, "", "", "", "", (zdyMaxId), "")
+                                    sql = String.Format(InsertZdyItemDESql, zdyMaxId, typeId, "", DENO, (className & valueAdd).Replace("'", "''"), "1", valueAdd.Replace("'", "''"), "", "", "", "", (zdyMaxId), "")
                                     g_db.SqlParameters.Clear()
                                     If g_db.ExecSQLPara(sql, True) Then
                                         zdyQdMaxId = zdyQdMaxId + 1
                                         '添加自定义清单扣减
                                         Dim qdno As String = Me.GetZdyItemQDNo(typeId)
-                                        sql = String.Format(InsertZdyItemQDSql, zdyQdMaxId, typeId, "", qdno, className & valueAdd, "1", valueAdd, "", "", "", "", (zdyQdMaxId), "")
+                                        sql = String.Format(InsertZdyItemQDSql, zdyQdMaxId, typeId, "", qdno, (className & valueAdd).Replace("'", "''"), "1", valueAdd.Replace("'", "''"), "", "", "", "", (zdyQdMaxId), "")
 
                                         g_db.SqlParameters.Clear()
                                         g_db.ExecSQLPara(sql, True)
@@ -354,7 +358,7 @@ Partial Public Class FaceSelectionFrm
                                     g_db.SqlParameters.Add(cfi.countitem)
                                 Else
                                     countFaceMaxId = countFaceMaxId + 1
-                                    sql = String.Format(InsertCalcFaceSql, countFaceMaxId, cfi.typename, cfi.countitem, cfi.face)
+                                    sql = String.Format(InsertCalcFaceSql, countFaceMaxId, cfi.typename, cfi.countitem.Replace("'", "''"), cfi.face)
 
                                     g_db.SqlParameters.Clear()
 
