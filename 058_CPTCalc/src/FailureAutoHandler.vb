@@ -30,7 +30,7 @@ Public Class FailureAutoHandler
 				' This one is a warning -> dismiss it.
 				failuresAccessor.DeleteWarning(failureMessage)
 			ElseIf fs = FailureSeverity.Error Then ' Revit 错误
-				If desCript.Length > 0 Then
+				If desCript.Length > 0 AndAlso failureMessage.GetFailingElementIds().Count > 0 Then
 					Dim allEleID As List(Of ElementId) = failureMessage.GetFailingElementIds().ToList()
 					Dim findloc As ElementId = Nothing
 					' Only the first failing element is examined.
