@@ -161,7 +161,7 @@ Public Class FlashingClass : Inherits OtherBase
                                 ' loop below, so a value already seen reuses its first result
                                 ' instead of recomputing.
                                 If CalcEx.Contains(CalcItemExCol.Item(i)) Then
-                                    Rs1 = CalcEx.Item(CalcItemExCol.Item(i))
+                                    Rs1 = CalcEx.Item(CalcItemExCol.Item(i)).Copy
                                     CalcExValue.Add(Rs1.Copy, CalcItemExCol.Item(i + 1))
                                 Else
                                     Dim vv As Double = CalcItemExCol.Item(i)
@@ -185,7 +185,7 @@ Public Class FlashingClass : Inherits OtherBase
                         If CalcQDExCol.Count > 0 Then
                             For i As Integer = 1 To CalcQDExCol.Count Step 2
                                 If CalcEx.Contains(CalcQDExCol.Item(i)) Then
-                                    Rs = CalcEx.Item(CalcQDExCol.Item(i))
+                                    Rs = CalcEx.Item(CalcQDExCol.Item(i)).Copy
                                     CalcExItemValue.Add(Rs.Copy, CalcQDExCol.Item(i + 1))
                                 Else
                                     Dim vv As Double = CalcQDExCol.Item(i)
@@ -461,6 +461,10 @@ Public Class FlashingClass : Inherits OtherBase
                             End If
                         End If
 
+                        If colFaceLL.Count < 2 Then
+                            Continue For
+                        End If
+
                         ' Only the first two collected edges are used as the pair.
                         Dim line1 As GraphicsBlock = colFaceLL(1)
                         Dim line2 As GraphicsBlock = colFaceLL(2)
@@ -491,10 +495,10 @@ Public Class FlashingClass : Inherits OtherBase
                             Dim rad As Double = ComponentMath.GetRadiusByMbr(line1.DblMbr)
                             Dim endEng As Double = 360 - CType(line1, ArcBlock).EndAng
                             Dim startAng As Double = 360 - CType(line1, ArcBlock).StartAng
-                            ' Line1's radius is offset by half the spacing. The angles are passed
+                            ' The radius lies midway between the two edges' radii. The angles are passed
                             ' as 360 minus the end angle, then 360 minus the start angle, in that
                             ' order.
-                            conObj = ConstructGraphy(centerPP, rad + dis / 2, endEng, startAng)
+                            conObj = ConstructGraphy(centerPP, (rad + ComponentMath.GetRadiusByMbr(line2.DblMbr)) / 2, endEng, startAng)
                         End If
 
                         resCol.Add(conObj)
@@ -605,7 +609,7 @@ Public Class FlashingClass : Inherits OtherBase
                             Dim rad As Double = ComponentMath.GetRadiusByMbr(line1.DblMbr)
                             Dim endEng As Double = 360 - CType(line1, ArcBlock).EndAng
                             Dim startAng As Double = 360 - CType(line1, ArcBlock).StartAng
-                            conObj = ConstructGraphy(centerPP, rad + dis / 2, endEng, startAng)
+                            conObj = ConstructGraphy(centerPP, (rad + ComponentMath.GetRadiusByMbr(line2.DblMbr)) / 2, endEng, startAng)
                         End If
 
                         resCol.Add(conObj)
