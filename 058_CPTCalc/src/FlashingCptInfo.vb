@@ -170,16 +170,13 @@ Public Class FlashingCptInfo
             If TypeOf (roundFace) Is CxPlanarFace AndAlso (Math.Abs(DirectCast(roundFace, CxPlanarFace).Plane.Normal.Z - 1) < 0.1 OrElse Math.Abs(DirectCast(roundFace, CxPlanarFace).Plane.Normal.Z + 1) < 0.1) Then
                 colPlanarFace.Add(roundFace)
             End If
-
-            ' The lowest set is recomputed after each face and appended on every pass once any
-            ' horizontal face exists. A face can therefore sit in several groups.
-            Dim resultFaces = GetLowestFaces(colPlanarFace)
-            If resultFaces Is Nothing OrElse resultFaces.Count = 0 Then
-                Continue For
-            Else
-                bottomFaceList.Add(resultFaces)
-            End If
         Next
+
+        ' The lowest set is computed once from all horizontal faces and appended a single time.
+        Dim resultFaces = GetLowestFaces(colPlanarFace)
+        If resultFaces IsNot Nothing AndAlso resultFaces.Count > 0 Then
+            bottomFaceList.Add(resultFaces)
+        End If
 
         Return bottomFaceList
     End Function
