@@ -7,6 +7,7 @@ Public Class FormulaClass
         m_FormulaForm.path = path
         m_FormulaForm.Cadobj = cadobj
         m_FormulaForm.ShowDialog()
+        m_FormulaForm.Dispose()
 
     End Sub
 

@@ -8,5 +8,6 @@ Public Class FormulaClass
         properdlg.path = path
         properdlg.Cadobj = cadobj
         properdlg.ShowDialog()
+        properdlg.Dispose()
     End Sub
 End Class
