@@ -36,7 +36,7 @@ Public Class FormulaCopy
         If OutPath Is Nothing Then
             MsgBox("请选择正确的路径")
         Else
-            path = OutPath.Substring(0, OutPath.LastIndexOf("\") + 4)
+            path = OutPath
             g_dbOut.DbLogin(OutPath, "<DB_PASSWORD>")
             TextBox1.Text = path
         End If
@@ -269,6 +269,7 @@ Public Class FormulaCopy
                                 qdnoStr = tmpsg.qd_no
                             End If
                             Insertpub_qdk_QD(tmpsg.qd_no, qdnoStr)
+                            InsertPub_dek_QD(tmpsg.qd_no, qdnoStr)
                             ' The map is keyed by the source bill number and holds the number used
                             ' in the target. A later formula row with the same source number, even
                             ' in another project of this run, then takes the branch above and adds
@@ -311,10 +312,13 @@ Public Class FormulaCopy
 
                                 End If
                             Else '不包含父项
-                                ' The parent bill is missing in the target, so it is copied under
+                                ' The parent bill is missing in the target, so it is copied once under
                                 ' its source number before its quota entry. The quota entry refers
                                 ' to that bill through parent_no.
-                                Call Insertpub_qdk_QD(tmpsg.parent_qd_no, tmpsg.parent_qd_no)
+                                If Not IsExistNoByCol(tmpsg.parent_qd_no) Then
+                                    Call Insertpub_qdk_QD(tmpsg.parent_qd_no, tmpsg.parent_qd_no)
+                                    qdChanglecol.Add(tmpsg.parent_qd_no, tmpsg.parent_qd_no)
+                                End If
                                 Call InsertPub_dek_CS(tmpsg.parent_qd_no, tmpsg.qd_no, tmpsg.parent_qd_no)
                                 Call insert_pub_cpt_formula_qd(tmpsg, curid, tmpid)
                             End If
@@ -381,7 +385,7 @@ Public Class FormulaCopy
         ' The id is max(id)+1 read right before the insert. Two calls with no insert between them
         ' return the same id, so each call must be followed by its own insert.
         id = GetNextFormalid()
-        ' The order is one past the highest orderid among rows with Pro_gj 'cpt' under this pid,
+        ' The order is one past the highest orderid among rows other than de rows under this pid,
         ' or 1 if there are none.
         Dim cur_id As Integer = GetNextFormal_orderid(pid)
         Dim tmpquerystr As String = "insert into pub_cpt_formula(id,pid,qd_no,qd_name,qd_dw,result,formula,Pro_gj,is_cs,parent_id,parent_qd_no,orderid) values(@,@,@,@,@,@,@,@,@,@,@,@)"
@@ -447,7 +451,7 @@ Public Class FormulaCopy
 
     Private Function GetNextFormal_orderid(ByVal pid As Integer) As Integer
         Dim tmpds As DataSet = Nothing
-        Dim querystr As String = "select max(orderid) from pub_cpt_formula where Pro_gj='cpt' and  pid=@"
+        Dim querystr As String = "select max(orderid) from pub_cpt_formula where Pro_gj<>'de' and  pid=@"
         g_db.SqlParameters.Clear()
         g_db.SqlParameters.Add(pid)
         g_db.QueryInterfacePara(querystr, tmpds, "getnextformulaid")
@@ -823,7 +827,7 @@ Public Class FormulaCopy
     ''' <remarks></remarks>
     Private Function GetPub_qdkqdnoByqdno(ByVal qdno As String) As String
         Dim tmpDs As DataSet = Nothing
-        Dim querystr As String = "select * from pub_qdk where parent_no=@"
+        Dim querystr As String = "select * from pub_qdk where qd_no=@"
         g_dbOut.SqlParameters.Clear()
         g_dbOut.SqlParameters.Add(qdno)
         If Not g_dbOut.QueryInterfacePara(querystr, tmpDs) Then Return ""
@@ -911,7 +915,7 @@ Public Class FormulaCopy
         tmpMax = tmpMax + 1
         If tmpMax < 10 Then
             Return "00" & tmpMax
-        ElseIf tmpMax < 99 Then
+        ElseIf tmpMax < 100 Then
             Return "0" & tmpMax
         Else
             Return tmpMax
