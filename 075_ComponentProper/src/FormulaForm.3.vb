@@ -246,6 +246,8 @@ Partial Public Class FormulaForm
                     If mydatset Is Nothing Then Exit Sub
                     If mydatset.Tables(0).Rows.Count = 0 Then Exit Sub
                     For Each mydr In mydatset.Tables(0).Rows
+                        ' Rows whose parent is a QD row are listed under that parent instead.
+                        If mydatset.Tables(0).Select("ID = " & CStr(mydr("parentid")) & " AND Remarks = 'QD'").Length > 0 Then Continue For
                         j = j + 1
                         Dim Js_typeText As String = ""
                         If Not IsDBNull(mydr("js_type")) Then
@@ -330,7 +332,7 @@ Partial Public Class FormulaForm
         mysql = "insert into Pub_Cpt_FormulaDe (ID,fb_id,orderid) values(@ID,@fb_id,@orderid)"
         g_db.SqlParameters.Clear()
         g_db.SqlParameters.Add(oederid)
-        g_db.SqlParameters.Add("fb_id")
+        g_db.SqlParameters.Add(ComboZDY.SelectedIndex + 1)
         g_db.SqlParameters.Add(PreID)
         g_db.ExecSQLPara(mysql, True, "计算模式", CommandType.Text)
         ' The resource grid is reloaded after the insert, and the cursor moves to the second

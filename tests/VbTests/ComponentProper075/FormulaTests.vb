@@ -233,6 +233,20 @@ Namespace ComponentProper075Tests
             End Using
         End Sub
 
+        ''' <summary>A bill row with a quota row under it: the quota row is listed once, under its bill row.</summary>
+        <Test>
+        Public Sub AQuotaRowIsListedOnceUnderItsBillRow()
+            Using p = NewGroups("insert into pub_cpt_gj values (1, '柱', 1, 0)",
+                                Row(1, 1, "Q01", "QD", 0, "", 1), Row(2, 1, "D01", "de", 1, "Q01", 2))
+                Dim listed As List(Of String) = Nothing
+                InFormula(p, Sub(f)
+                                 Choose(f, "GrdGjName", 0, 1)
+                                 listed = Cells(Find(Of DataGridView)(f, "grdQdDe"), 2, 3)
+                             End Sub)
+                Assert.That(listed, [Is].EqualTo({"1|Q01", "1.1|D01"}))
+            End Using
+        End Sub
+
         ''' <summary>上移 and 下移 trade the order of the chosen group and its neighbour.</summary>
         <Test>
         Public Sub UpAndDownMoveTheChosenGroup()
