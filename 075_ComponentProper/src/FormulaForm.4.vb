@@ -229,7 +229,7 @@ Partial Public Class FormulaForm
         g_db.SqlParameters.Clear()
         g_db.SqlParameters.Add(is_cs)
         ds = Nothing
-        If g_db.QueryInterfacePara(sql, ds) = False OrElse ds.Tables.Count <= 0 Then Return ""
+        If g_db.QueryInterfacePara(sql, ds) = False OrElse ds.Tables.Count <= 0 OrElse ds.Tables(0).Rows.Count = 0 Then Return ""
 
         Return CStr(ds.Tables(0).Rows(0)("EWrqwSFwxPJ112O"))
     End Function
@@ -280,6 +280,7 @@ Partial Public Class FormulaForm
         If CStr(grdQdDe.CurrentCell.Value) Is Nothing OrElse CStr(grdQdDe.CurrentCell.Value) = "" Then
             grdQdDe.CurrentCell.Value = text
         Else
+            begin = Math.Min(begin, CStr(grdQdDe.CurrentCell.Value).Length)
             grdQdDe.CurrentCell.Value = CStr(grdQdDe.CurrentCell.Value).Insert(begin, text)
         End If
 
@@ -346,7 +347,7 @@ Partial Public Class FormulaForm
 
                 g_db.SqlParameters.Clear()
                 g_db.SqlParameters.Add(ds.Tables(0).Rows(0)("is_cs"))
-                If g_db.QueryInterfacePara(sql, ds, "CptFormulaResult") = False Then Exit Sub
+                If g_db.QueryInterfacePara(sql, ds, "CptFormulaResult") = False OrElse ds.Tables(0).Rows.Count = 0 Then Exit Sub
 
                 grdQdDe.CurrentCell.Value = Button15.Text
 
