@@ -75,7 +75,7 @@ Partial Public Class FormulaForm
                 If dr IsNot Nothing AndAlso dr("qd_no") IsNot Nothing Then
                     Dim strNo As String = CStr(dr("qd_no"))
                     If Not String.IsNullOrWhiteSpace(strNo) AndAlso strNo.Contains("Q") Then
-                        currentNum = CInt(strNo.Substring(2))
+                        currentNum = CInt(strNo.Substring(1))
                         If IsNumeric(currentNum) AndAlso currentNum > maxNum Then
                             maxNum = currentNum
                         End If
@@ -425,15 +425,19 @@ Partial Public Class FormulaForm
             Return
         End If
 
-        Dim strSql As String = "update pub_cpt_formula set orderid=0 where id=?"
+        Dim rowMoveToId As Integer = CInt(grdQdDe.Rows(rowMoveToIndex).Cells(0).Value)
+        Dim fromOrderid As Integer = GetCurrentFormal_orderid(rowMoveFromId)
+        Dim toOrderid As Integer = GetCurrentFormal_orderid(rowMoveToId)
+        Dim strSql As String = "update pub_cpt_formula set orderid=? where id=?"
         g_db.SqlParameters.Clear()
+        g_db.SqlParameters.Add(toOrderid, Nothing, Nothing, Nothing)
         g_db.SqlParameters.Add(rowMoveFromId, Nothing, Nothing, Nothing)
-        ' The move writes orderid 0 to the moved row and 1 to the target row, so the moved row
+        ' The move swaps the orderids of the moved row and the target row, so the moved row
         ' sorts ahead of the target. The second update runs only if the first succeeded.
         If g_db.ExecSQLPara(strSql, True, Me.Name, CommandType.Text) Then
-            strSql = "update pub_cpt_formula set orderid=1 where id=?"
             g_db.SqlParameters.Clear()
-            g_db.SqlParameters.Add(CInt(grdQdDe.Rows(rowMoveToIndex).Cells(0).Value), Nothing, Nothing, Nothing)
+            g_db.SqlParameters.Add(fromOrderid, Nothing, Nothing, Nothing)
+            g_db.SqlParameters.Add(rowMoveToId, Nothing, Nothing, Nothing)
             If g_db.ExecSQLPara(strSql, True, Me.Name, CommandType.Text) Then
                 load_pub_cpt_formula()
 

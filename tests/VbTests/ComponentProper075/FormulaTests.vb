@@ -247,6 +247,32 @@ Namespace ComponentProper075Tests
             End Using
         End Sub
 
+        ''' <summary>添加父节点 after bill row Q12: the new bill row is Q13.</summary>
+        <Test>
+        Public Sub AddParentNumbersAfterATwoDigitBillNumber()
+            Using p = NewGroups("insert into pub_cpt_gj values (1, '柱', 1, 0)", Row(1, 1, "Q12", "QD", 0, "", 1))
+                InFormula(p, Sub(f)
+                                 Choose(f, "GrdGjName", 0, 1)
+                                 Find(Of Button)(f, "btnAddParent").PerformClick()
+                             End Sub)
+                Assert.That(p.Rows("select qd_no from pub_cpt_formula where id=2"), [Is].EqualTo({"Q13"}))
+            End Using
+        End Sub
+
+        ''' <summary>上移 on the third of three formula rows: it trades its order with the second.</summary>
+        <Test>
+        Public Sub ForUpMovesTheThirdRowAboveTheSecond()
+            Using p = NewGroups("insert into pub_cpt_gj values (1, '柱', 1, 0)",
+                                Row(1, 1, "D01", "de", 0, "", 1), Row(2, 1, "D02", "de", 0, "", 2), Row(3, 1, "D03", "de", 0, "", 3))
+                InFormula(p, Sub(f)
+                                 Choose(f, "GrdGjName", 0, 1)
+                                 Choose(f, "grdQdDe", 2, 3)
+                                 Find(Of Button)(f, "ForUp").PerformClick()
+                             End Sub)
+                Assert.That(p.Rows("select qd_no, orderid from pub_cpt_formula order by orderid"), [Is].EqualTo({"D01|1", "D03|2", "D02|3"}))
+            End Using
+        End Sub
+
         ''' <summary>上移 and 下移 trade the order of the chosen group and its neighbour.</summary>
         <Test>
         Public Sub UpAndDownMoveTheChosenGroup()
