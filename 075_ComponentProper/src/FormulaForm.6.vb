@@ -61,16 +61,28 @@ Partial Public Class FormulaForm
             Return
         End If
         Dim tempStr As String
-        ' Two-step swap. Rows holding this porder are first parked at -10000, which UpdateOrder
-        ' never assigns because it numbers from 1. Then the target row takes the freed value.
-        tempStr = " update pub_cpt_formula set porder=-10000 where porder=?"
+        Dim sPorderH As Integer
+        Dim sPorderL As Integer
+        If GetFormulaOrder(sOrderH, sPorderH) = False OrElse GetFormulaOrder(CInt(grdQdDe.Rows(sOrderL).Cells(0).Value), sPorderL) = False Then
+            Return
+        End If
+        ' Three-step swap. The group's rows holding this porder are first parked at -10000, which
+        ' UpdateOrder never assigns because it numbers from 1. Then the target row takes the freed
+        ' value and the parked rows take the target's old value.
+        tempStr = " update pub_cpt_formula set porder=-10000 where porder=? and gj_id=?"
         g_db.SqlParameters.Clear()
-        g_db.SqlParameters.Add(sOrderH)
+        g_db.SqlParameters.Add(sPorderH)
+        g_db.SqlParameters.Add(CInt(grdQdDe.CurrentRow.Cells(1).Value))
         If g_db.ExecSQLPara(tempStr, True, "向下 移动", CommandType.Text) Then
-            tempStr = " update pub_cpt_formula set porder=" & sOrderH & " where id=?"
+            tempStr = " update pub_cpt_formula set porder=" & sPorderH & " where id=?"
             g_db.SqlParameters.Clear()
             g_db.SqlParameters.Add(CInt(grdQdDe.Rows(sOrderL).Cells(0).Value))
             If g_db.ExecSQLPara(tempStr, True, "向下 移动", CommandType.Text) Then
+                tempStr = " update pub_cpt_formula set porder=? where porder=-10000 and gj_id=?"
+                g_db.SqlParameters.Clear()
+                g_db.SqlParameters.Add(sPorderL)
+                g_db.SqlParameters.Add(CInt(grdQdDe.CurrentRow.Cells(1).Value))
+                g_db.ExecSQLPara(tempStr, True, "向下 移动", CommandType.Text)
                 ' After the reload, the row with the saved column-0 value is reselected in the
                 ' same column. UpdateOrder runs only when no reloaded row has that value.
                 Call load_pub_cpt_formula()
@@ -86,6 +98,19 @@ Partial Public Class FormulaForm
             End If
         End If
     End Sub
+    Private Function GetFormulaOrder(ByVal id As Integer, ByRef porder As Integer) As Boolean
+        Dim ds As New DataSet
+        g_db.SqlParameters.Clear()
+        g_db.SqlParameters.Add(id)
+        If g_db.QueryInterfacePara(" select porder from pub_cpt_formula where id=?", ds, "查询 顺序") = False Then
+            Return False
+        End If
+        If ds.Tables(0).Rows.Count = 0 OrElse IsDBNull(ds.Tables(0).Rows(0).Item(0)) Then
+            Return False
+        End If
+        porder = ds.Tables(0).Rows(0).Item(0)
+        Return True
+    End Function
     ''' <summary>
     ''' Returns -1 when the query fails or Pro_Info has no rows. Otherwise it returns the first
     ''' row's CaleMode.
@@ -150,8 +175,8 @@ Partial Public Class FormulaForm
             LeftStr = str.Substring(0, icnt)
             stringSize = graphy.MeasureString(LeftStr, Me.Font)
             If (stringSize.Width > width) Then
-                outstr = outstr & str.Substring(0, icnt - 1) & vbCrLf
-                RightStr = str.Substring(icnt - 1)
+                outstr = outstr & str.Substring(0, Max(icnt - 1, 1)) & vbCrLf
+                RightStr = str.Substring(Max(icnt - 1, 1))
                 Call splitstring(RightStr, width, outstr)
                 Return
             End If
@@ -192,7 +217,7 @@ Partial Public Class FormulaForm
             Return
         ElseIf grdQdDe.CurrentRow Is Nothing Then
             Return
-        ElseIf grdQdDe.CurrentRow.Cells(10).Value <> 1 Then
+        ElseIf IsDBNull(grdQdDe.CurrentRow.Cells(10).Value) OrElse grdQdDe.CurrentRow.Cells(10).Value <> 1 Then
             Return
         End If
         grdQdDe.CurrentCell.Value = cboxDw.SelectedItem
@@ -206,7 +231,7 @@ Partial Public Class FormulaForm
             Return
         ElseIf grdQdDe.CurrentRow Is Nothing Then
             Return
-        ElseIf grdQdDe.CurrentRow.Cells(10).Value <> 1 Then
+        ElseIf IsDBNull(grdQdDe.CurrentRow.Cells(10).Value) OrElse grdQdDe.CurrentRow.Cells(10).Value <> 1 Then
             Return
         End If
         grdQdDe.CurrentCell.Value = cboxCS.SelectedItem
@@ -228,7 +253,7 @@ Partial Public Class FormulaForm
         ElseIf grdQdDe.CurrentCell.ColumnIndex = 6 OrElse grdQdDe.CurrentCell.ColumnIndex = 7 Then
             If grdQdDe.CurrentRow Is Nothing Then
                 Return
-            ElseIf grdQdDe.CurrentRow.Cells(10).Value <> 1 Then
+            ElseIf IsDBNull(grdQdDe.CurrentRow.Cells(10).Value) OrElse grdQdDe.CurrentRow.Cells(10).Value <> 1 Then
                 Return
             End If
             Dim currRow As Integer = grdQdDe.CurrentCell.RowIndex

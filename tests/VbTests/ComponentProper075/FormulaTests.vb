@@ -273,6 +273,21 @@ Namespace ComponentProper075Tests
             End Using
         End Sub
 
+        ''' <summary>下移 on the first of three formula rows: it trades its display order (porder) with the second; another group's rows keep theirs.</summary>
+        <Test>
+        Public Sub ForDownMovesTheFirstRowBelowTheSecond()
+            Using p = NewGroups("insert into pub_cpt_gj values (1, '柱', 1, 0)", "insert into pub_cpt_gj values (2, '梁', 2, 0)",
+                                Row(11, 1, "D01", "de", 0, "", 1), Row(12, 1, "D02", "de", 0, "", 2), Row(13, 1, "D03", "de", 0, "", 3), Row(21, 2, "L01", "de", 0, "", 1),
+                                "alter table pub_cpt_formula add porder int", "update pub_cpt_formula set porder=orderid")
+                InFormula(p, Sub(f)
+                                 Choose(f, "GrdGjName", 0, 1)
+                                 Choose(f, "grdQdDe", 0, 3)
+                                 Find(Of Button)(f, "ForDown").PerformClick()
+                             End Sub)
+                Assert.That(p.Rows("select qd_no, porder from pub_cpt_formula order by gj_id, porder"), [Is].EqualTo({"D02|1", "D01|2", "D03|3", "L01|1"}))
+            End Using
+        End Sub
+
         ''' <summary>上移 and 下移 trade the order of the chosen group and its neighbour.</summary>
         <Test>
         Public Sub UpAndDownMoveTheChosenGroup()
