@@ -92,10 +92,9 @@ Public Class FurnitureProjectCalc
             trg.Assimilate()
         End Using
 
-        ' Assimilate merges the view change and the probe transactions into one undo entry. The
-        ' probes roll themselves back, so only the 3D view change remains in it.
+        ' The group starts after the check and save, as a document can't be saved while a group is
+        ' open. Assimilate merges the 3D view change into one undo entry.
         Using tran As New TransactionGroup(SingleCaclDoc, "保存模型")
-            tran.Start()
             ' 如果模型核查后，模型有改动，需要重新转移几何图形
             ' 如果模型核查后，模型无改动，不需要重新转移几何
             ' 如果没有模型核查，需要转移几何图形
@@ -122,6 +121,7 @@ Public Class FurnitureProjectCalc
                 End Try
             End If
 
+            tran.Start()
             ' 创建默认的三维视图并设置其属性
             Call GetViewParam(SingleCaclDoc)
 
