@@ -287,7 +287,7 @@ Public Class GLClass
     ''' separately.
     ''' </summary>
     Public Shared Function GetUnionSolid(solids() As Solid) As Double
-        If solids Is Nothing Then Return 0
+        If solids Is Nothing OrElse solids.Length = 0 Then Return 0
         Dim join As Solid = solids(0)
         Dim joinVolume As Double = 0
         If solids IsNot Nothing AndAlso solids.Length > 0 Then
