@@ -40,7 +40,9 @@ Public Class GPClass
         Dim muiArea = 0.0
         Dim mmuiArea = 0.0
 
-        CaseOutsideSurface(uniSolid, muiArea, mmuiArea)
+        If uniSolid IsNot Nothing Then
+            CaseOutsideSurface(uniSolid, muiArea, mmuiArea)
+        End If
 
         ' Revit areas are in square feet; times 0.3048² gives m², rounded to 3 places. For
         ' example, 10 ft² gives 0.929 m².
@@ -49,15 +51,17 @@ Public Class GPClass
 
         ' Side area in m² is the sum of faces whose normal at UV (0.5, 0.5) is not straight up or
         ' down.
-        For Each curFace As Autodesk.Revit.DB.Face In uniSolid.Faces
-            If Math.Abs(curFace.ComputeNormal(New UV(0.5, 0.5)).Z - 1) < PRECISION Then
-                Continue For
-            End If
-            If Math.Abs(curFace.ComputeNormal(New UV(0.5, 0.5)).Z - -1) < PRECISION Then
-                Continue For
-            End If
-            fourArea += curFace.Area * 0.3048 * 0.3048
-        Next
+        If uniSolid IsNot Nothing Then
+            For Each curFace As Autodesk.Revit.DB.Face In uniSolid.Faces
+                If Math.Abs(curFace.ComputeNormal(New UV(0.5, 0.5)).Z - 1) < PRECISION Then
+                    Continue For
+                End If
+                If Math.Abs(curFace.ComputeNormal(New UV(0.5, 0.5)).Z - -1) < PRECISION Then
+                    Continue For
+                End If
+                fourArea += curFace.Area * 0.3048 * 0.3048
+            Next
+        End If
 
         Dim sChar As String = String.Empty
         sChar = ""
