@@ -311,7 +311,7 @@ Public Class GStairsClass
 
     Public Shared Function GetUnionSolid(ByVal solids() As Solid) As Double
         ' Nothing returns 0. The result is in mm³, not m³.
-        If solids Is Nothing Then Return 0
+        If solids Is Nothing OrElse solids.Length = 0 Then Return 0
         ' First extract one solid to work with
         Dim uSolid As Solid = solids(0)
         Dim noneIntersectVolume As Double = 0
