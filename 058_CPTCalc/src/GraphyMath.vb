@@ -118,7 +118,7 @@ Public Class GraphyMath
 
             graphy.GetBegEndPoint(startPoint, endPoint)
 
-            If Math.Abs(startPoint.X - endPoint.X) < 2 OrElse Math.Abs(startPoint.X - endPoint.X) < 2 Then
+            If Math.Abs(startPoint.X - endPoint.X) < 2 AndAlso Math.Abs(startPoint.Y - endPoint.Y) < 2 Then
 
                 ' Failures here return an empty PointDouble, not Nothing. Nothing is returned only
                 ' for a Nothing argument, so callers must check for both.
@@ -126,10 +126,11 @@ Public Class GraphyMath
 
             End If
 
-            Dim midPoint = New PointDouble((startPoint.X + endPoint.X) / 2, (startPoint.Y + endPoint.Y) / 2)
-
             Dim originPoint As PointDouble = GetOriginPtByMbr(CType(graphy, ArcBlock).DblMbr)
             Dim radius As Double = GetRadiusByMbr(CType(graphy, ArcBlock).DblMbr)
+            ' The centre moved by the chord turned a quarter, so the line through it and the centre
+            ' is square to the chord, also for a half circle, whose chord midpoint is the centre.
+            Dim midPoint = New PointDouble(originPoint.X + startPoint.Y - endPoint.Y, originPoint.Y + endPoint.X - startPoint.X)
 
             Dim EndAng As Double = 360 - CType(graphy, ArcBlock).EndAng
             Dim startAng As Double = 360 - CType(graphy, ArcBlock).StartAng
@@ -140,9 +141,8 @@ Public Class GraphyMath
 
             Dim pts() As PointDouble = Nothing
 
-            ' A line through the chord midpoint and the centre meets the circle at the arc's
-            ' midpoint and at the opposite point. The angles go in as 360 minus the stored values,
-            ' with end before start.
+            ' That line meets the circle at the arc's midpoint and at the opposite point. The angles
+            ' go in as 360 minus the stored values, with end before start.
             GetArcLineIntersectPt(midPoint, originPoint, originPoint, radius, EndAng, startAng, pts)
 
             If pts Is Nothing Then
@@ -176,7 +176,7 @@ Public Class GraphyMath
 
         If curve Is Nothing Then Return Nothing
 
-        Return curve.Evaluate(0.5, False)
+        Return curve.Evaluate(0.5, True)
 
 
     End Function
@@ -369,6 +369,7 @@ Public Class GraphyMath
             End If
             tmpblocks(tmpblocks.Length - 1) = tmpobj
         Next
+        If tmpblocks Is Nothing Then Return
         Dim InputData As New GraphicsMathLib.GraphicsBlockDataClass
 
         For Each tmpobj As GraphicsBlock In tmpblocks
@@ -471,6 +472,7 @@ Public Class GraphyMath
             End If
             tmpblocks(tmpblocks.Length - 1) = tmpobj
         Next
+        If tmpblocks Is Nothing Then Exit Sub
         Dim sumpath1 As Drawing2D.GraphicsPath = Nothing
 
         GraphyTransPath(Obj1, sumpath1)
@@ -504,6 +506,7 @@ Public Class GraphyMath
         Dim layerMbr3 As MBRDoubleVar
         Dim tmpcol3 As Collection = Nothing
         For Each tmpobj As GraphicsBlock In tmpblocks
+            If Not objpath Is Nothing Then objpath.Dispose() : objpath = Nothing
             GraphyTransPath(tmpobj, objpath)
 
 
