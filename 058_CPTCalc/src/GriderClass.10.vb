@@ -211,7 +211,7 @@ Partial Public Class GriderClass
                 ' The perimeter is the bottom plus two sides, times the length left after the
                 ' deductions. Example: width 300, height 600, length 6000, no deductions gives
                 ' (0.3 + 0.6 * 2) * 6 = 9 m².
-                calcResult.result = ((width + height * 2) * (length - girderDT - hjdSubArea) + areadtjzl + crossBottomArea - girderDtTotalArea - singleSideWallArea - subPoleArea) / 1000 / 1000
+                calcResult.result = ((width + height * 2) * (length - girderDT - hjdSubArea) + areadtjzl + crossBottomArea - girderDtTotalArea - singleSideWallArea - subPoleArea - hyArea - hyg) / 1000 / 1000
             End If
         Else
 
