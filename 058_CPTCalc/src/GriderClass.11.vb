@@ -427,7 +427,7 @@ Partial Public Class GriderClass
                     calcResult.result *= addFloorCount
                 End If
             End If
-        ElseIf Not isAnGirder AndAlso zcHeight > PubModule.CGCondition AndAlso zcHeight <= zcHeightCondition AndAlso width * height <= crossCondition Then
+        ElseIf Not isAnGirder AndAlso zcHeight > PubModule.CGCondition AndAlso zcHeight <= zcHeightCondition AndAlso width * height <= crossCondition AndAlso Not sizeCondition Then
             If PubModule.ZJCCondition > 0 Then
                 calcResult.remark &= GetAddfloor(CInt(zcHeight), CInt(PubModule.CGCondition), PubModule.ZJCCondition, cgAddFloorMethod.mode, addFloorCount) & ""
                 calcResult.characteristic = characteristic & "" & addFloorCount & ""
