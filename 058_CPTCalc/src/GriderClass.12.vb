@@ -273,7 +273,9 @@ Partial Public Class GriderClass
                 Exit Sub
             Else
                 If isGirderAmountByHeight Then
-                    calcResult.remark += "实际高度" & CTDbl(zcHeight) & "m,大于3.2m,计算时最小按有梁"
+                    If zcHeight > PubModule.CGCondition Then
+                        calcResult.remark += "实际高度" & CTDbl(zcHeight) & "m,大于3.2m,计算时最小按有梁"
+                    End If
                 End If
             End If
             Dim halfGirderside() As GraphicsBlock = Nothing
