@@ -380,10 +380,10 @@ Partial Public Class GriderClass
                 calcResult.remark &= GetAddfloor(zcHeight, zccgHeightCondition, PubModule.ZJCCondition, cgAddFloorMethod.mode, zjcCount) & "层，"
                 calcResult.characteristic = characteristic & ",增加." & zjcCount & ",层"
                 If zcHeight > zcHeightCondition OrElse plyHor2 > plyCondition OrElse (width * height > crossCondition) OrElse sizeCondition Then
-                    calcResult.formula = "((" & CTDbl(width / 1000) & "+" & CTDbl(height / 1000) & "*2)*(" & CTDbl(length / 1000) & "-" & CTDbl(girderLength / 1000) & ")+" & CTDbl(singleGirderMouldArea / 1000 / 1000) & "-" &
+                    calcResult.formula = "((" & CTDbl(width / 1000) & "+" & CTDbl(height / 1000) & "*2)*(" & CTDbl(length / 1000) & "-" & CTDbl(girderLength / 1000) & ")+" & CTDbl(girderArea / 1000 / 1000) & "-" &
                         CTDbl(girderSideArea / 1000 / 1000) & "-" & CTDbl(areaIntersectLZ7 / 1000 / 1000) & "-" & CTDbl(areaIntersectLZ / 1000 / 1000) & "-" & CTDbl(areaIntersectLZ2 / 1000 / 1000) & "-" & CTDbl(areaIntersectLZ6 / 1000 / 1000) & "-" &
                         CTDbl(areaIntersectLZ5 / 1000 / 1000) & "-" & CTDbl(areaIntersectLZ3 / 1000 / 1000) & "-" & CTDbl(areaIntersectLZ4 / 1000 / 1000) & "-" & CTDbl(girderSideMouldArea / 1000 / 1000) & "-" & CTDbl(girderBtmSize / 1000 / 1000) & "-" &
-                        CTDbl(girderSideOtherArea / 1000 / 1000) & "-" & CTDbl(girderBottomArea / 1000 / 1000) & "-" & CTDbl(girderArea / 1000 / 1000) & ")/1000/1000+" & CTDbl(polygonMouldArea / 1000 / 1000)
+                        CTDbl(girderSideOtherArea / 1000 / 1000) & "-" & CTDbl(girderBottomArea / 1000 / 1000) & "-" & CTDbl(singleGirderMouldArea / 1000 / 1000) & ")/1000/1000+" & CTDbl(polygonMouldArea / 1000 / 1000)
 
                     ' All terms are in mm² and the division by 1000 twice converts to m². The
                     ' girder length taken by parallel girders is removed from the run before the
