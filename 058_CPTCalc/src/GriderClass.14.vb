@@ -33,10 +33,10 @@ Partial Public Class GriderClass
         Dim isTieGirder As Boolean = False
         Dim isInterDT As Boolean = False
         '实心墙上不挖洞变量为true
-        Dim isInterRealTwall As Boolean = True
-        Dim isInterParallelGirder_PD As Boolean = True ' 与 墙垛 平行相交
-        Dim isInterParallelGirder_LC As Boolean = True ' 与 梁槽 平行相交
-        Dim isInterParallelGirder_GDT As Boolean = True ' 与 构造条 平行相交
+        Dim isInterRealTwall As Boolean = False
+        Dim isInterParallelGirder_PD As Boolean = False ' 与 墙垛 平行相交
+        Dim isInterParallelGirder_LC As Boolean = False ' 与 梁槽 平行相交
+        Dim isInterParallelGirder_GDT As Boolean = False ' 与 构造条 平行相交
 
         ' A null or empty rule list leaves every intersection collection Nothing and
         ' haveIntersection False, so the full calculation runs with nothing selected to
