@@ -324,8 +324,8 @@ Partial Public Class GriderClass
                 ' of 300 and a length of 6000 show in the formula as 0.3×6.
                 If isCrossGirder Then
                     If Not isAnGirder Then
-                        calcResult.formula = "(" + CTDbl(width / 1000) + "×" + CTDbl(length / 1000) + "-" + CTDbl(girderSideLen / 1000) +
-                            ")-" + CTDbl(girderAreaTotal / 1000 / 1000) +
+                        calcResult.formula = "(" + CTDbl(width / 1000) + "×(" + CTDbl(length / 1000) + "-" + CTDbl(girderSideLen / 1000) +
+                            "))-" + CTDbl(girderAreaTotal / 1000 / 1000) +
                             "-" + CTDbl(bottomAreaTotal / 1000 / 1000) +
                             "-" + CTDbl(girderArea / 1000 / 1000) +
                             "-" + CTDbl(cageAreaTotal / 1000 / 1000) +
@@ -351,9 +351,9 @@ Partial Public Class GriderClass
                     ' The same layout as the cross branch, but the lengths cagjLen and ZCLenTotal
                     ' are taken off instead of girderSideLen, and there is no crossGirderArea.
                     If Not isAnGirder Then
-                        calcResult.formula = "(" + CTDbl(width / 1000) + "×" + CTDbl(length / 1000) + "-" + CTDbl(cagjLen / 1000) +
+                        calcResult.formula = "(" + CTDbl(width / 1000) + "×(" + CTDbl(length / 1000) + "-" + CTDbl(cagjLen / 1000) +
                             "-" + CTDbl(ZCLenTotal / 1000) +
-                            ")-" + CTDbl(bottomAreaTotal / 1000 / 1000) +
+                            "))-" + CTDbl(bottomAreaTotal / 1000 / 1000) +
                             "-" + CTDbl(girderArea / 1000 / 1000) +
                             "-" + CTDbl(cageAreaTotal / 1000 / 1000) +
                             "-" + CTDbl(sideAreaTotal / 1000 / 1000) +
