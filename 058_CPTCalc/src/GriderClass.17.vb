@@ -138,6 +138,7 @@ Partial Public Class GriderClass
             End If
             If arrRule.Contains(ProjectXmlAndImge.ImgeMethod.GetName(4272)) Then
                 subTYTG = True
+                colTYTGParam1 = colTYTGParam
             End If
             If arrRule.Contains(ProjectXmlAndImge.ImgeMethod.GetName(4318)) Then
                 girderVolInterElem.colInterYZZ = colYZZ
