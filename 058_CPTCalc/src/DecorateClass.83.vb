@@ -228,7 +228,7 @@ Partial Public Class DecorateClass
             Dim CrossEd As Double = 0
             ElevationLib.MemoryProperDataClass.GetBoardAbsoluteUDHeight(m_doc, curEle, CrossBg, CrossEd)
             CrossBg = CrossBg - 2
-            CrossEd = CrossBg - AddHeight
+            CrossEd = CrossBg + AddHeight
             For Each onceXFGraphy As GraphicsBlock In colXfLine
                 Dim curCrossMCDArr As CurveArray = Nothing
                 ' Only a polyline exit line gets the vertical rectangle. For other graphics,
@@ -270,7 +270,7 @@ Partial Public Class DecorateClass
                     Dim winEquHeight As Integer = 0
                     ' Heights are rounded to whole numbers for the overlap test, which returns the
                     ' shared height in winEquHeight.
-                    If GraphicsMathLib.BaseGraphy.IsCross(CType(CrossBg, Integer), CType(CrossEd, Integer), _
+                    If GraphicsMathLib.BaseGraphy.IsCross(CType(CrossEd, Integer), CType(CrossBg, Integer), _
                                                           CType(ElementBottom, Integer), CType(ElementTop, Integer), winEquHeight) Then
                         ' Only hosted elements or walls go on; anything else is skipped.
                         If Not mdbase Is Nothing OrElse TypeOf colCrossMCD.Item(onceindex) Is Wall Then
