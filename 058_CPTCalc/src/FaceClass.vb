@@ -413,8 +413,9 @@ Public Class FaceClass
                     bottomArea += unionn.CalcArea()
                 End If
             Next
-            ' faceLen comes from the last union built, not a sum over all polygon groups.
-            faceLen = unionn.CalcLen()
+            ' faceLen comes from the last polygon group's union, not a sum over all polygon
+            ' groups; it keeps its incoming value when that union is not built.
+            If unionn IsNot Nothing Then faceLen = unionn.CalcLen()
         End If
 
 

@@ -815,7 +815,7 @@ Public Class SSClass
             Dim max As CadLib.UnionBlock = Nothing
             ' Only colArea(0) is measured, so the result is the area of that one closed region,
             ' not the sum of all faces. It is 0 when no union is built.
-            openClass.UnionPsToUnion(colArea(0), max)
+            If Not (colArea Is Nothing) Then openClass.UnionPsToUnion(colArea(0), max)
             If Not (max Is Nothing) Then       '获取面积大的区域
                 bottomArea = max.CalcArea
             End If
@@ -1037,7 +1037,7 @@ Public Class SSClass
             openClass.SetData(graphicsBlockData.Tkeylist, graphicsBlockData.BlockInfoDic)
             openClass.GetMaxCloseArea(colArea, colOpne)
             Dim max As CadLib.UnionBlock = Nothing
-            openClass.UnionPsToUnion(colArea(0), max)
+            If Not (colArea Is Nothing) Then openClass.UnionPsToUnion(colArea(0), max)
             If Not (max Is Nothing) Then       '获取面积大的区域
                 colBottomFaces.Add(max)
             End If
