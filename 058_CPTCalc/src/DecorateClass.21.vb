@@ -37,13 +37,7 @@ Partial Public Class DecorateClass
             interSumMcmLen += CDbl(interSecAreaColl(i + 1))
             widthcols += CInt(interSecAreaColl(i + 2))
             heightcols = interSecAreaColl(i + 3)
-            Dim grpMcmColl As Collection = interSecAreaColl(i + 7)
-            If grpMcmColl IsNot Nothing Then
-                If colMcmAreaColl Is Nothing Then colMcmAreaColl = New Collection
-                For Each mcmItem As Object In grpMcmColl
-                    colMcmAreaColl.Add(mcmItem)
-                Next
-            End If
+            Call AddTwoCollection(Nothing, interSecAreaColl(i + 7), colMcmAreaColl)
             dblMcmMcmArea = interSecAreaColl(i + 8)
             mcmPotStrs = interSecAreaColl(i + 9)
         Next
