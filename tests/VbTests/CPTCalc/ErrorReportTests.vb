@@ -17,6 +17,18 @@ Imports VbTests.RevitModels
 Public Class ErrorReportTests
     Private Const OldGuid As String = "d1f2e3d4-0000-0000-0000-000000000058"
     Private Const NewGuid As String = "d1f2e3d4-0000-0000-0000-000000000059"
+    Private Shared ReadOnly ListFile As String = Path.Combine(Path.GetDirectoryName(GetType(ErrorReport).Assembly.Location), "发生错误的构件.txt")
+
+    ''' <summary>The session as ErrorReportCmd leaves it (document and command data in PubModule), with the error list failures; the window is not shown yet.</summary>
+    Private Shared Function NewReport(doc As Document, failures As String) As ErrorReport
+        RevitDBOClass.NewInitProPerties(doc, PropertyFile("墙", OldGuid, NewGuid, "构件类型", "类名"))
+        File.WriteAllText(ListFile, failures, Text.Encoding.Default)
+        Dim ui As New UIApplication(doc.Application)
+        PubModule.m_doc = doc
+        PubModule.m_commandData = New ExternalCommandData(ui)
+        PubModule.m_uiApp = ui
+        Return New ErrorReport()
+    End Function
 
     <Test>
     Public Sub TheReportCountsEachFailedElementOnceAndLocatesAListedOne()
@@ -31,15 +43,8 @@ Public Class ErrorReportTests
                 <Wall id="6" type="3" baseLevel="2" height="3000"><Line from="0,2000,0" to="4000,2000,0"/></Wall>
                 <Wall id="7" type="3" baseLevel="2" height="3000"><Line from="0,4000,0" to="4000,4000,0"/></Wall>
             </Model>)
-        RevitDBOClass.NewInitProPerties(doc, PropertyFile("墙", OldGuid, NewGuid, "构件类型", "类名"))
-        Dim list As String = Path.Combine(Path.GetDirectoryName(GetType(ErrorReport).Assembly.Location), "发生错误的构件.txt")
         ' wall 6 has no class name, so its id on the first line is not counted; wall 7 fails twice
-        File.WriteAllText(list, "5" & vbTab & "6" & vbCrLf & "构件Id:7 墙计算不成功" & vbCrLf & "构件Id：7 墙扣减不成功" & vbCrLf, Text.Encoding.Default)
-        Dim ui As New UIApplication(doc.Application)
-        PubModule.m_doc = doc
-        PubModule.m_commandData = New ExternalCommandData(ui)
-        PubModule.m_uiApp = ui
-        Dim report As New ErrorReport()
+        Dim report As ErrorReport = NewReport(doc, "5" & vbTab & "6" & vbCrLf & "构件Id:7 墙计算不成功" & vbCrLf & "构件Id：7 墙扣减不成功" & vbCrLf)
         Try
             report.Show()
             Assert.That(report.Text, [Is].EqualTo("图纸构件错误率: 2个异常构件"))
@@ -50,10 +55,10 @@ Public Class ErrorReportTests
             lines.SelectedIndex = 3
             GetType(Control).GetMethod("OnMouseDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(
                 lines, {New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0)})
-            Assert.That(ui.ActiveUIDocument.Selection.GetElementIds().Select(Function(i) i.IntegerValue), [Is].EqualTo({7}))
+            Assert.That(PubModule.m_uiApp.ActiveUIDocument.Selection.GetElementIds().Select(Function(i) i.IntegerValue), [Is].EqualTo({7}))
         Finally
             report.Close()
-            File.Delete(list)
+            File.Delete(ListFile)
         End Try
     End Sub
 
@@ -67,20 +72,13 @@ Public Class ErrorReportTests
                 <Wall id="5" type="3" baseLevel="2" height="3000"><Line from="0,0,0" to="4000,0,0"/>
                     <Entity schema=<%= OldGuid %>><Item field="数据集合" key="构件类型">墙</Item><Item field="数据集合" key="类名">墙</Item></Entity></Wall>
             </Model>)
-        RevitDBOClass.NewInitProPerties(doc, PropertyFile("墙", OldGuid, NewGuid, "构件类型", "类名"))
-        Dim list As String = Path.Combine(Path.GetDirectoryName(GetType(ErrorReport).Assembly.Location), "发生错误的构件.txt")
-        File.WriteAllText(list, "5" & vbCrLf & "构件Id:5 墙计算不成功" & vbCrLf & "墙扣减不成功" & vbCrLf, Text.Encoding.Default)
-        Dim ui As New UIApplication(doc.Application)
-        PubModule.m_doc = doc
-        PubModule.m_commandData = New ExternalCommandData(ui)
-        PubModule.m_uiApp = ui
-        Dim report As New ErrorReport()
+        Dim report As ErrorReport = NewReport(doc, "5" & vbCrLf & "构件Id:5 墙计算不成功" & vbCrLf & "墙扣减不成功" & vbCrLf)
         Try
             report.Show()
             Assert.That(report.Text, [Is].EqualTo("图纸构件错误率: 1个异常构件"))
         Finally
             report.Close()
-            File.Delete(list)
+            File.Delete(ListFile)
         End Try
     End Sub
 End Class
