@@ -14,39 +14,39 @@ namespace DxfTextConvertLibrary
         /// <summary>
         /// Tries to convert a string that represents a number to a valid Int32. Doesn't throw exceptions
         /// </summary>
-        /// <param name="text1">The string</param>
-        /// <param name="num1">The default value</param>
+        /// <param name="text">The string</param>
+        /// <param name="defaultValue">The default value</param>
         /// <returns>An integer</returns>
-        internal static int XTrim(string text1, int num1)
+        internal static int ParseInt(string text, int defaultValue)
         {
-            text1 = text1.Trim();
+            text = text.Trim();
 
             try
             {
                 // Blank input, or input that Convert.ToInt32 cannot parse as a decimal Int32,
-                // returns the default value num1.
-                if (text1 == "") { return num1; }
+                // returns defaultValue.
+                if (text == "") { return defaultValue; }
 
-                return Convert.ToInt32(text1);
+                return Convert.ToInt32(text);
             }
             catch
             {
-                return num1;
+                return defaultValue;
             }
         }
 
         /// <summary>
         /// Returns the string decoded from the passed byte array using the given code page.
         /// </summary>
-        /// <param name="buffer1">byte array with the bytes of the string</param>
-        /// <param name="num1">Code page</param>
+        /// <param name="bytes">byte array with the bytes of the string</param>
+        /// <param name="codePage">Code page</param>
         /// <returns>The decoded text</returns>
-        public static string N3(byte[] buffer1, int num1)
+        public static string DecodeString(byte[] bytes, int codePage)
         {
-            Encoding encoding = Encoding.GetEncoding(num1);
+            Encoding encoding = Encoding.GetEncoding(codePage);
             // The buffer is sized by GetCharCount, so GetChars fills it exactly.
-            char[] chars = new char[encoding.GetCharCount(buffer1)];
-            encoding.GetChars(buffer1, 0, buffer1.Length, chars, 0);
+            char[] chars = new char[encoding.GetCharCount(bytes)];
+            encoding.GetChars(bytes, 0, bytes.Length, chars, 0);
 
             return new string(chars);
         }
@@ -54,14 +54,14 @@ namespace DxfTextConvertLibrary
         /// <summary>
         /// Converts octet bytes to a character
         /// </summary>
-        /// <param name="num3">First byte of the character</param>
-        /// <param name="num4">Second byte of the character</param>
-        /// <param name="num1">Id of the Codepage</param>
+        /// <param name="highByte">First byte of the character</param>
+        /// <param name="lowByte">Second byte of the character</param>
+        /// <param name="codePageId">Id of the Codepage</param>
         /// <returns>character decoded</returns>
-        internal static char N2(byte num3, byte num4, int num1)
+        internal static char DecodeChar(byte highByte, byte lowByte, int codePageId)
         {
             int codePage;
-            switch (num1)
+            switch (codePageId)
             {
                 case 1:
                     codePage = 932;
@@ -82,10 +82,10 @@ namespace DxfTextConvertLibrary
                     break;
             }
             string str;
-            byte[] buffer1 = new byte[2];
-            buffer1[0] = num3;
-            buffer1[1] = num4;
-            str = N3(buffer1, codePage);
+            byte[] bytes = new byte[2];
+            bytes[0] = highByte;
+            bytes[1] = lowByte;
+            str = DecodeString(bytes, codePage);
             if (str != "")
             {
                 return str[0];
@@ -98,58 +98,58 @@ namespace DxfTextConvertLibrary
         /// <summary>
         /// Function that returns one character from octet's Bytes
         /// </summary>
-        /// <param name="num1">Octet's first byte</param>
-        /// <param name="num2">Octet's second byte</param>
-        /// <param name="num3">Code Page Number</param>
-        /// <param name="flag1">Status of Unic</param>
-        /// <param name="flag2">Flag to Test</param>
-        /// <param name="flag3">Injected flag</param>
+        /// <param name="highByte">Octet's first byte</param>
+        /// <param name="lowByte">Octet's second byte</param>
+        /// <param name="codePageId">Code Page Number</param>
+        /// <param name="isUnicode">True for a \U+ marker</param>
+        /// <param name="byCodePage">ConvertIt's byCodePage</param>
+        /// <param name="joinBytes">ConvertIt's joinBytes</param>
         /// <returns>The Octed decoding</returns>
-        internal static char N1(byte num1, byte num2, int num3, bool flag1, bool flag2, bool flag3)
+        internal static char BytesToChar(byte highByte, byte lowByte, int codePageId, bool isUnicode, bool byCodePage, bool joinBytes)
         {
-            // For \U+ markers, flag1 is true, so the two bytes always form one UTF-16 code unit:
+            // For \U+ markers, isUnicode is true, so the two bytes always form one UTF-16 code unit:
             // high byte shifted left by 8, OR the low byte. For \M+ markers, the bytes are also
-            // read this way when flag2 is false and flag3 is true. Otherwise they are decoded with
+            // read this way when byCodePage is false and joinBytes is true. Otherwise they are decoded with
             // the marker's code page.
-            if (flag1 || (!flag2 && flag3))
+            if (isUnicode || (!byCodePage && joinBytes))
             {
-                return Convert.ToChar((int)num1 << 8 | num2);
+                return Convert.ToChar((int)highByte << 8 | lowByte);
             }
-            return N2(num1, num2, num3);
+            return DecodeChar(highByte, lowByte, codePageId);
         }
 
 
         /// <summary>
         /// Converts a string representing a hex number to a native UInt64
         /// </summary>
-        /// <param name="text1">The string with a Hex Number</param>
+        /// <param name="text">The string with a Hex Number</param>
         /// <returns>The number value without exceptions</returns>
 
-        internal static UInt64 Trim2(string text1)
+        internal static UInt64 ParseHex(string text)
         {
-            if (text1 == null)
+            if (text == null)
             {
                 return 0;
             }
 
-            text1 = text1.Trim();
+            text = text.Trim();
 
             try
             {
-                if (text1 == "")
+                if (text == "")
                 {
                     return 0;
                 }
 
                 // The literal "VDDIM_DEFAULT" maps to 1 and is not parsed as hex.
-                if (text1 == "VDDIM_DEFAULT")
+                if (text == "VDDIM_DEFAULT")
                 {
                     return 1;
                 }
 
                 // AllowHexSpecifier accepts bare hex digits only. A "0x" prefix, overflow or any
                 // other parse error makes the method return 0.
-                return UInt64.Parse(text1, System.Globalization.NumberStyles.AllowHexSpecifier);
+                return UInt64.Parse(text, System.Globalization.NumberStyles.AllowHexSpecifier);
             }
             catch
             {
@@ -161,142 +161,142 @@ namespace DxfTextConvertLibrary
         /// <summary>
         /// Converts Unicode codes and code page Number
         /// </summary>
-        /// <param name="text1">The String to parse</param>
-        /// <param name="flag1">Status of Code Page</param>
-        /// <param name="flag2">Invert the result</param>
+        /// <param name="text">The String to parse</param>
+        /// <param name="byCodePage">True: a \M+ marker is always decoded through its code page</param>
+        /// <param name="joinBytes">When byCodePage is false, true joins a \M+ marker's bytes into one UTF-16 unit and false decodes them through the code page</param>
         /// <returns>The string in native coding.</returns>
-        public static string ConvertIt(string text1, bool flag1, bool flag2)
+        public static string ConvertIt(string text, bool byCodePage, bool joinBytes)
         {
 
 
-            int index_Of_UNICODE;
+            int escapeIndex;
 
-            string text2 = string.Empty;
-            string text3 = text1;
-            bool replaced_Once = false;
-            char val1_char = '\0';
+            string result = string.Empty;
+            string rest = text;
+            bool replacedOnce = false;
+            char decoded = '\0';
 
-            int index_of_CODEPAGE, num6, num8, num9, num10;
-            string text5;
-            int num11, num12;
-            bool flag3;
+            int codePageIndex, escapeEnd, escapeLength, codePageId, charsLeft, digitCount;
+            string digits;
+            int i, code;
+            bool noCode;
 
             while (true)
             {
-                index_Of_UNICODE = text3.IndexOf(@"\U+");
-                index_of_CODEPAGE = text3.IndexOf(@"\M+");
-                int num5 = -1;
-                num6 = 0;
+                escapeIndex = rest.IndexOf(@"\U+");
+                codePageIndex = rest.IndexOf(@"\M+");
+                int unusedIndex = -1;
+                escapeLength = 0;
 
-                if (((num5 > -1) &&
-                    ((num5 < index_Of_UNICODE) && (index_Of_UNICODE > -1) || (index_Of_UNICODE == -1))) &&
-                        ((num5 < index_of_CODEPAGE) && (index_of_CODEPAGE > -1) || (index_of_CODEPAGE == -1)))
+                if (((unusedIndex > -1) &&
+                    ((unusedIndex < escapeIndex) && (escapeIndex > -1) || (escapeIndex == -1))) &&
+                        ((unusedIndex < codePageIndex) && (codePageIndex > -1) || (codePageIndex == -1)))
                 {
-                    index_Of_UNICODE = num5;
+                    escapeIndex = unusedIndex;
                 }
-                else if ((index_Of_UNICODE != -1) || (index_of_CODEPAGE != -1))
+                else if ((escapeIndex != -1) || (codePageIndex != -1))
                 {
-                    num6 = 5;
-                    if ((index_of_CODEPAGE > -1) && ((index_of_CODEPAGE < index_Of_UNICODE) && (index_Of_UNICODE > -1) || (index_Of_UNICODE == -1)))
+                    escapeLength = 5;
+                    if ((codePageIndex > -1) && ((codePageIndex < escapeIndex) && (escapeIndex > -1) || (escapeIndex == -1)))
                     {
-                        index_Of_UNICODE = index_of_CODEPAGE;
-                        num6 = 6;
+                        escapeIndex = codePageIndex;
+                        escapeLength = 6;
                     }
                 }
-                // A marker needs 2 + num6 characters after its backslash: 7 for \U+XXXX and 8 for
+                // A marker needs 2 + escapeLength characters after its backslash: 7 for \U+XXXX and 8 for
                 // \M+nXXYY. A marker too close to the end stops the scan, so the trailing text is
                 // left as it is.
-                if ((index_Of_UNICODE == -1) || (index_Of_UNICODE >= (text3.Length - ((2 + num6) - 1))))
+                if ((escapeIndex == -1) || (escapeIndex >= (rest.Length - ((2 + escapeLength) - 1))))
                 {
                     // The remaining tail is appended only if an earlier marker was replaced.
-                    // Otherwise text2 stays empty and the original string is returned at the end.
-                    if (replaced_Once)
+                    // Otherwise result stays empty and the original string is returned at the end.
+                    if (replacedOnce)
                     {
-                        text2 = text2 + text3;
+                        result = result + rest;
                     }
                     break;
                 }
-                if (num6 > 0) // found CODEPAGE
+                if (escapeLength > 0) // found CODEPAGE
                 {
-                    if (num6 == 6)
+                    if (escapeLength == 6)
                     {
-                        // The single digit right after "\M+" selects the code page through N2,
+                        // The single digit right after "\M+" selects the code page through DecodeChar,
                         // where 1, 2, 3 and 5 are the valid ids.
-                        num8 = XTrim(text3.Substring((index_Of_UNICODE + num6) - 3, 1), 0);
+                        codePageId = ParseInt(rest.Substring((escapeIndex + escapeLength) - 3, 1), 0);
                     }
                     else
                     {
-                        num8 = 0;
+                        codePageId = 0;
                     }
-                    // With num6 = 5, as in \U+00E9, the bytes are read at offsets 3 and 5, giving
-                    // 0x00 and 0xE9, which combine to 'é'. With num6 = 6, as in \M+1XXYY, they are
+                    // With escapeLength = 5, as in \U+00E9, the bytes are read at offsets 3 and 5, giving
+                    // 0x00 and 0xE9, which combine to 'é'. With escapeLength = 6, as in \M+1XXYY, they are
                     // read at offsets 4 and 6. Hex that does not parse becomes byte 0.
-                    val1_char = N1((byte)Trim2(text3.Substring((index_Of_UNICODE + num6) - 2, 2)), (byte)Trim2(text3.Substring(index_Of_UNICODE + num6, 2)), num8, num6 != 6, flag1, flag2);
+                    decoded = BytesToChar((byte)ParseHex(rest.Substring((escapeIndex + escapeLength) - 2, 2)), (byte)ParseHex(rest.Substring(escapeIndex + escapeLength, 2)), codePageId, escapeLength != 6, byCodePage, joinBytes);
                 }
                 else // found UNICODE
                 {
-                    num9 = (text3.Length - index_Of_UNICODE) - 2;
-                    if (num9 < 3)
+                    charsLeft = (rest.Length - escapeIndex) - 2;
+                    if (charsLeft < 3)
                     {
-                        text5 = text3.Substring(index_Of_UNICODE + 2, num9);
+                        digits = rest.Substring(escapeIndex + 2, charsLeft);
                     }
                     else
                     {
-                        text5 = text3.Substring(index_Of_UNICODE + 2, 3);
+                        digits = rest.Substring(escapeIndex + 2, 3);
                     }
-                    num10 = text5.Length;
-                    num11 = 1;
-                    while (num11 < num10)
+                    digitCount = digits.Length;
+                    i = 1;
+                    while (i < digitCount)
                     {
-                        if ((text5[num11] < '0') || (text5[num11] > '9'))
+                        if ((digits[i] < '0') || (digits[i] > '9'))
                         {
-                            text5.ToCharArray()[num11] = '\0';
+                            digits.ToCharArray()[i] = '\0';
                             break;
                         }
-                        num11++;
+                        i++;
                     }
-                    if (text5.Length == 3)
+                    if (digits.Length == 3)
                     {
-                        num12 = XTrim(text5, Convert.ToInt32('?'));
+                        code = ParseInt(digits, Convert.ToInt32('?'));
                     }
                     else
                     {
-                        num12 = Convert.ToInt32('?');
+                        code = Convert.ToInt32('?');
                     }
-                    num6 = (Convert.ToInt32((num12 > 0)) + Convert.ToInt32((num12 > 9))) + Convert.ToInt32((num12 > 99));
-                    flag3 = (text5.Length > 2) && ((num6 == 0) || (text5 == string.Empty) || (text5[1] == '\0'));
-                    if (flag3)
+                    escapeLength = (Convert.ToInt32((code > 0)) + Convert.ToInt32((code > 9))) + Convert.ToInt32((code > 99));
+                    noCode = (digits.Length > 2) && ((escapeLength == 0) || (digits == string.Empty) || (digits[1] == '\0'));
+                    if (noCode)
                     {
-                        text2 = text2 + text3.Substring(0, index_Of_UNICODE - 1);
-                        index_of_CODEPAGE = index_Of_UNICODE + 2;
-                        text3 = text3.Substring(index_of_CODEPAGE, text3.Length - index_of_CODEPAGE);
-                        replaced_Once = true;
+                        result = result + rest.Substring(0, escapeIndex - 1);
+                        escapeEnd = escapeIndex + 2;
+                        rest = rest.Substring(escapeEnd, rest.Length - escapeEnd);
+                        replacedOnce = true;
                         continue;
                     }
-                    val1_char = Convert.ToChar(num12);
+                    decoded = Convert.ToChar(code);
                 }
-                text2 = text2 + text3.Substring(0, index_Of_UNICODE) + val1_char;
+                result = result + rest.Substring(0, escapeIndex) + decoded;
                 // This skips the backslash, the letter and the payload, 7 or 8 characters in all,
                 // so the next search starts after the consumed marker.
-                index_of_CODEPAGE = (index_Of_UNICODE + 2) + num6;
+                escapeEnd = (escapeIndex + 2) + escapeLength;
 
-                if ((text3.Length - index_of_CODEPAGE) < 0)
+                if ((rest.Length - escapeEnd) < 0)
                 {
                     break;
                 }
 
-                text3 = text3.Substring(index_of_CODEPAGE, text3.Length - index_of_CODEPAGE);
-                replaced_Once = true;
+                rest = rest.Substring(escapeEnd, rest.Length - escapeEnd);
+                replacedOnce = true;
             }
 
             // If the result is empty or only whitespace, the input is returned unchanged. This
             // also covers input that contains no markers at all.
-            if ((text2.Trim() == string.Empty))
+            if ((result.Trim() == string.Empty))
             {
-                return text1;
+                return text;
             }
 
-            return text2;
+            return result;
         }
     }
 }

@@ -12,148 +12,147 @@ Public Class DxfTextConvert
     '文字转换函数
     '输入：传入一个需要转换的字符串
     '输出：转换完成的字符串
-    Public Shared Function ConvertIt(ByVal text1 As String, ByVal flag1 As Boolean, ByVal flag2 As Boolean) As String
+    Public Shared Function ConvertIt(ByVal text As String, ByVal byCodePage As Boolean, ByVal joinBytes As Boolean) As String
 
-        Dim char1 As Char
-        Dim text2 As String = String.Empty
-        Dim text3 As String = text1
-        Dim boolean1 As Boolean = False
-        char1 = Chr(0)
+        Dim decoded As Char
+        Dim result As String = String.Empty
+        Dim rest As String = text
+        Dim replacedOnce As Boolean = False
+        decoded = Chr(0)
         While True
-            Dim num4 As Integer = text3.IndexOf("\U+")
-            Dim num2 As Integer = text3.IndexOf("\M+")
-            Dim num5 As Integer = -1
-            Dim num3 As Integer = 0
-            ' num5 stays -1, so this branch never runs. Whichever of \U+ and \M+ comes first is
+            Dim escapeIndex As Integer = rest.IndexOf("\U+")
+            Dim codePageIndex As Integer = rest.IndexOf("\M+")
+            Dim unusedIndex As Integer = -1
+            Dim escapeLength As Integer = 0
+            ' unusedIndex stays -1, so this branch never runs. Whichever of \U+ and \M+ comes first is
             ' decoded next.
-            If num5 > -1 AndAlso (num5 < num4 AndAlso num4 > -1 OrElse num4 = -1) AndAlso (num5 < num2 AndAlso num2 > -1 OrElse num2 = -1) Then
-                num4 = num5
-            ElseIf num4 <> -1 OrElse num2 <> -1 Then
-                num3 = 5
-                If num2 > -1 AndAlso (num2 < num4 AndAlso num4 > -1 OrElse num4 = -1) Then
-                    num4 = num2
-                    num3 = 6
+            If unusedIndex > -1 AndAlso (unusedIndex < escapeIndex AndAlso escapeIndex > -1 OrElse escapeIndex = -1) AndAlso (unusedIndex < codePageIndex AndAlso codePageIndex > -1 OrElse codePageIndex = -1) Then
+                escapeIndex = unusedIndex
+            ElseIf escapeIndex <> -1 OrElse codePageIndex <> -1 Then
+                escapeLength = 5
+                If codePageIndex > -1 AndAlso (codePageIndex < escapeIndex AndAlso escapeIndex > -1 OrElse escapeIndex = -1) Then
+                    escapeIndex = codePageIndex
+                    escapeLength = 6
                 End If
             End If
             ' Stops when no escape is left or the nearest one is cut short by the end of the text.
-            ' A \U+ escape needs num4 + 7 <= Length, so "\U+0041" at index 0 (length 7) is
+            ' A \U+ escape needs escapeIndex + 7 <= Length, so "\U+0041" at index 0 (length 7) is
             ' decoded.
-            If num4 = -1 OrElse num4 >= text3.Length - (2 + num3 - 1) Then
-                If boolean1 Then
-                    text2 = text2 & text3
+            If escapeIndex = -1 OrElse escapeIndex >= rest.Length - (2 + escapeLength - 1) Then
+                If replacedOnce Then
+                    result = result & rest
                 End If
                 Exit While
             End If
-            If num3 > 0 Then
-                Dim num7 As Integer
-                If num3 = 6 Then
+            If escapeLength > 0 Then
+                Dim codePageId As Integer
+                If escapeLength = 6 Then
                     ' For \M+ the single digit right after the plus sign picks the code page. A
                     ' blank or non-numeric digit gives 0.
-                    num7 = CInt(XTrim(text3.Substring(num4 + num3 - 3, 1), 0))
+                    codePageId = ParseInt(rest.Substring(escapeIndex + escapeLength - 3, 1), 0)
                 Else
-                    num7 = 0
+                    codePageId = 0
                 End If
                 ' The escape length after the backslash and letter (5 for \U+, 6 for \M+) locates
-                ' the two hex byte pairs. "\U+4E2D" gives 0x4E and 0x2D, which N1 joins into code
+                ' the two hex byte pairs. "\U+4E2D" gives 0x4E and 0x2D, which BytesToChar joins into code
                 ' unit 0x4E2D.
-                char1 = CChar(N1(CByte(Trim2(text3.Substring(num4 + num3 - 2, 2))), CByte(Trim2(text3.Substring(num4 + num3, 2))), num7, num3 <> 6, flag1, flag2))
+                decoded = BytesToChar(CByte(ParseHex(rest.Substring(escapeIndex + escapeLength - 2, 2))), CByte(ParseHex(rest.Substring(escapeIndex + escapeLength, 2))), codePageId, escapeLength <> 6, byCodePage, joinBytes)
             Else
-                Dim num6 As Integer
-                Dim num10 As Integer = text3.Length - num4 - 2
-                Dim num9, num8 As Integer
-                Dim text4 As String
-                If num10 < 3 Then
-                    text4 = text3.Substring(num4 + 2, num10)
+                Dim code As Integer
+                Dim charsLeft As Integer = rest.Length - escapeIndex - 2
+                Dim i, length As Integer
+                Dim digits As String
+                If charsLeft < 3 Then
+                    digits = rest.Substring(escapeIndex + 2, charsLeft)
                 Else
-                    text4 = text3.Substring(num4 + 2, 3)
+                    digits = rest.Substring(escapeIndex + 2, 3)
                 End If
-                num8 = text4.Length
-                Dim num11 As Integer = 1
-                For num9 = num11 To num8 - 1
-                    If text4.Chars(num9) < "0"c OrElse text4.Chars(num9) > "9"c Then
-                        text4 = text4 & "" & Chr(0)
+                length = digits.Length
+                For i = 1 To length - 1
+                    If digits.Chars(i) < "0"c OrElse digits.Chars(i) > "9"c Then
+                        digits = digits & Chr(0)
                         Exit For
                     End If
                 Next
-                If text4.Length = 3 Then
-                    num6 = CInt(XTrim(text4, Asc("?")))
+                If digits.Length = 3 Then
+                    code = ParseInt(digits, Asc("?"))
                 Else
-                    num6 = CInt(Asc("?"))
+                    code = Asc("?")
                 End If
-                num3 = Convert.ToInt32(num6 > 0) + Convert.ToInt32(num6 > 9) + Convert.ToInt32(num6 > 99)
-                If text4.Length <= 2 OrElse (num3 <> 0 AndAlso text4 <> String.Empty AndAlso text4.Chars(1) <> Chr(0)) Then
-                    char1 = Convert.ToChar(num6)
+                escapeLength = Convert.ToInt32(code > 0) + Convert.ToInt32(code > 9) + Convert.ToInt32(code > 99)
+                If digits.Length <= 2 OrElse (escapeLength <> 0 AndAlso digits <> String.Empty AndAlso digits.Chars(1) <> Chr(0)) Then
+                    decoded = Convert.ToChar(code)
                 Else
-                    text2 = text2 & text3.Substring(0, num4 - 1)
-                    Dim num12 As Integer = num4 + 2
-                    text3 = text3.Substring(num12, text3.Length - num12)
-                    boolean1 = True
+                    result = result & rest.Substring(0, escapeIndex - 1)
+                    Dim afterLetter As Integer = escapeIndex + 2
+                    rest = rest.Substring(afterLetter, rest.Length - afterLetter)
+                    replacedOnce = True
                     Continue While
                 End If
             End If
             ' Keeps the text before the escape, adds the decoded character, and drops the whole
-            ' escape of 2 + num3 characters.
-            text2 = text2 & text3.Substring(0, num4) & char1
-            Dim num13 As Integer = num4 + 2 + num3
-            If text3.Length - num13 < 0 Then
+            ' escape of 2 + escapeLength characters.
+            result = result & rest.Substring(0, escapeIndex) & decoded
+            Dim escapeEnd As Integer = escapeIndex + 2 + escapeLength
+            If rest.Length - escapeEnd < 0 Then
                 Exit While
             End If
-            text3 = text3.Substring(num13, text3.Length - num13)
-            boolean1 = True
+            rest = rest.Substring(escapeEnd, rest.Length - escapeEnd)
+            replacedOnce = True
         End While
         ' A result that is empty or only whitespace returns the original text, so input without
         ' escapes comes back unchanged.
-        If text2.Trim = String.Empty Then
-            ConvertIt = text1
+        If result.Trim = String.Empty Then
+            ConvertIt = text
         Else
-            ConvertIt = text2
+            ConvertIt = result
         End If
 
     End Function
 
-    Friend Shared Function N1(ByVal num1 As Byte, ByVal num2 As Byte, ByVal num3 As Integer, ByVal flag1 As Boolean, ByVal flag2 As Boolean, ByVal flag3 As Boolean) As Char
+    Friend Shared Function BytesToChar(ByVal highByte As Byte, ByVal lowByte As Byte, ByVal codePageId As Integer, ByVal isUnicode As Boolean, ByVal byCodePage As Boolean, ByVal joinBytes As Boolean) As Char
         ' Unicode escapes are always joined directly. \M+ escapes go through a code page when
-        ' ConvertIt's flag1 is True or its flag2 is False.
-        If Not (flag1 OrElse Not (flag2 OrElse Not flag3)) Then
-            Return N2(num1, num2, num3)
+        ' ConvertIt's byCodePage is True or its joinBytes is False.
+        If Not (isUnicode OrElse Not (byCodePage OrElse Not joinBytes)) Then
+            Return DecodeChar(highByte, lowByte, codePageId)
         End If
-        Return Convert.ToChar((CInt(num1) << 8) Or CInt(num2))
+        Return Convert.ToChar((CInt(highByte) << 8) Or lowByte)
     End Function
 
     ''' <summary>
     ''' Code page digits outside 1, 2, 3 and 5 use 0, which Encoding.GetEncoding maps to the system
     ''' default code page. If nothing decodes, ChrW(0) is returned.
     ''' </summary>
-    Friend Shared Function N2(ByVal num3 As Byte, ByVal num4 As Byte, ByVal num1 As Integer) As Char
-        Dim charEncoding As Integer
-        Select Case num1
+    Friend Shared Function DecodeChar(ByVal highByte As Byte, ByVal lowByte As Byte, ByVal codePageId As Integer) As Char
+        Dim codePage As Integer
+        Select Case codePageId
             Case 1
-                charEncoding = 932
+                codePage = 932
             Case 2
-                charEncoding = 950   '  Big 5
+                codePage = 950   '  Big 5
             Case 3
-                charEncoding = 949
+                codePage = 949
             Case 5
-                charEncoding = 936
+                codePage = 936
             Case Else
-                charEncoding = 0
+                codePage = 0
         End Select
-        Dim text1 As String = N3(New Byte() {num3, num4}, charEncoding)
-        If text1 <> String.Empty Then
-            Return text1.Chars(0)
+        Dim text As String = DecodeString(New Byte() {highByte, lowByte}, codePage)
+        If text <> String.Empty Then
+            Return text.Chars(0)
         Else
             Return ChrW(0)
         End If
     End Function
 
-    Public Shared Function N3(ByVal buffer1 As Byte(), ByVal num1 As Integer) As String
+    Public Shared Function DecodeString(ByVal bytes As Byte(), ByVal codePage As Integer) As String
         Dim textEncoding As Encoding
         Dim chars() As Char
-        textEncoding = Encoding.GetEncoding(num1)
+        textEncoding = Encoding.GetEncoding(codePage)
         ' Sizes the array to the exact decoded count. An unsupported code page throws from
         ' GetEncoding, and ConvertIt does not catch it.
-        ReDim chars(textEncoding.GetCharCount(buffer1) - 1)
-        textEncoding.GetChars(buffer1, 0, buffer1.Length(), chars, 0)
+        ReDim chars(textEncoding.GetCharCount(bytes) - 1)
+        textEncoding.GetChars(bytes, 0, bytes.Length(), chars, 0)
         Return New String(chars)
     End Function
 
@@ -161,37 +160,37 @@ Public Class DxfTextConvert
     ''' Parses hex. Nothing, blank or unparsable text gives 0. Because callers pass at most two hex
     ''' digits, CByte cannot overflow.
     ''' </summary>
-    Friend Shared Function Trim2(ByVal text1 As String) As ULong
-        If text1 Is Nothing Then
+    Friend Shared Function ParseHex(ByVal text As String) As ULong
+        If text Is Nothing Then
             Return 0UL
         End If
-        text1 = text1.Trim
+        text = text.Trim
         Try
-            If text1 = String.Empty Then
+            If text = String.Empty Then
                 Return 0UL
             End If
-            If text1 = "VDDIM_DEFAULT" Then
+            If text = "VDDIM_DEFAULT" Then
                 Return 1UL
             End If
-            Return ULong.Parse(text1, NumberStyles.AllowHexSpecifier)
+            Return ULong.Parse(text, NumberStyles.AllowHexSpecifier)
         Catch ex As Exception
             Return 0UL
         End Try
     End Function
 
     ''' <summary>
-    ''' text1 must not be Nothing, because Trim runs before the Try. Blank or non-decimal text
-    ''' returns num1.
+    ''' text must not be Nothing, because Trim runs before the Try. Blank or non-decimal text
+    ''' returns defaultValue.
     ''' </summary>
-    Friend Shared Function XTrim(ByVal text1 As String, ByVal num1 As Integer) As Integer
-        text1 = text1.Trim
+    Friend Shared Function ParseInt(ByVal text As String, ByVal defaultValue As Integer) As Integer
+        text = text.Trim
         Try
-            If text1 = String.Empty Then
-                Return num1
+            If text = String.Empty Then
+                Return defaultValue
             End If
-            Return Convert.ToInt32(text1)
+            Return Convert.ToInt32(text)
         Catch ex As Exception
-            Return num1
+            Return defaultValue
         End Try
     End Function
 
