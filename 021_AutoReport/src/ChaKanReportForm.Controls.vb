@@ -1,4 +1,4 @@
-' The expand/collapse buttons of the bill detail panels that ChaKanReportForm.7.vb handles and that this version of
+' The expand/collapse buttons of the bill detail panels that ChaKanReportForm.LoadGCLQDDEDetailsAndPrice.vb handles and that this version of
 ' the designer half (ChaKanReportForm.Designer.vb) does not declare; it sets up btnCollapseCsqdmx only. Declared here
 ' so that the window builds; no designer half of this version creates them, so they are not shown.
 Partial Class ChaKanReportForm
