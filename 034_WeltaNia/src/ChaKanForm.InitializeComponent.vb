@@ -1,5 +1,5 @@
 ' The designer half of the report window (InitializeComponent), written for 034 from what its code uses: the
-' controls that ChaKanForm.designer.vb to ChaKanForm.5.Designer.vb and ChaKanForm.3.vb declare, each named after its
+' controls that ChaKanForm.designer.vb to ChaKanForm.FbfxAndCsQddeTabs.Designer.vb and ChaKanForm.LoadAndZdyResultTables.vb declare, each named after its
 ' field (the window finds its tabs by name: "qddegj", "zdyhzb", ...), laid out as in the other version of this
 ' designer half that stands in 021 (ChaKanForm*.Designer.vb there: its names and texts are hidden strings, and it
 ' sets up the automatic bill/quota tabs, which this version lacks). The captions are not in the tree and stay empty.
