@@ -4,7 +4,7 @@ Imports RaldaZa.Az3D.Base.AzData
 ''' <summary>
 ''' The installation (安装) results loader of the report window (ChaKanForm): it reads the results tables (ins_compute_*)
 ''' of the project database through this library's GetDataClass, bound to the installation project document and its
-''' configuration. Written from its callers (ChaKanForm.3: New(project document, configuration), BillQuotaRulseDic,
+''' configuration. Written from its callers (ChaKanForm.LoadAndZdyResultTables: New(project document, configuration), BillQuotaRulseDic,
 ''' CalcuMode, GetDataResluts_AutoQDDE, GetZDYDataReslutsAZ, GetRuleData, GetFloorData).
 ''' </summary>
 Public Class AZGetDataClass
