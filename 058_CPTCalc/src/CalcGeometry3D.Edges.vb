@@ -1,7 +1,7 @@
 Imports Autodesk.Revit.DB
 
 ' CalcGeometry3D's members that CalcGeometry2D (GetLowestTopestAreaGraphy, ConstructUserDefinedAreaGraphy ...) uses, and
-' what they use, moved whole from CalcGeometry3D.2.vb, .3, .5 and .12 (left out with the rest of the group).
+' what they use, moved whole from CalcGeometry3D.TopFaceAndCurveArrays.vb, .SolidAndWallFaces, .AppointFaceAndLineArc and .Transform2DTo3DGraphyAndExtendSolid (left out with the rest of the group).
 Partial Public Class CalcGeometry3D
     Public Shared Function GetAllTopBottomEdgeColCol(ByVal doc As Document, ByVal s As Solid) As Collection
         Dim eGeo As New Collection

@@ -1,7 +1,7 @@
 ﻿Imports Autodesk.Revit.DB
 
-' CalcGeometry3D's members that the solid boolean operations (Intersect.6/.7) use, and what they use, moved whole
-' from CalcGeometry3D.vb, .2, .4 and .14 (left out with the rest of the group).
+' CalcGeometry3D's members that the solid boolean operations (Intersect.IntersectAndUnionSolid/.DifferenceSolidAndCustomBox) use, and what they use, moved whole
+' from CalcGeometry3D.vb, .TopFaceAndCurveArrays, .CurveOnCurveAndXYZDirection and .VolumeAndGetSolid (left out with the rest of the group).
 Partial Public Class CalcGeometry3D
     '误差
     Public Const PRECISION As Double = 0.001

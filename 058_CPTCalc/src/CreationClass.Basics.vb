@@ -1,6 +1,6 @@
 ﻿Imports Autodesk.Revit.DB
 
-' CreationClass's shift of a solid that the solid boolean operations (Intersect.6/.7) retry with, moved whole from
+' CreationClass's shift of a solid that the solid boolean operations (Intersect.IntersectAndUnionSolid/.DifferenceSolidAndCustomBox) retry with, moved whole from
 ' CreationClass.vb (left out with the rest of the group).
 Partial Public Class CreationClass
     ''' <summary>

@@ -1,6 +1,6 @@
 ﻿Imports Autodesk.Revit.DB
 
-' Intersect's fields that the solid union, intersection and difference (Intersect.6/.7) read, moved whole from
+' Intersect's fields that the solid union, intersection and difference (Intersect.IntersectAndUnionSolid/.DifferenceSolidAndCustomBox) read, moved whole from
 ' Intersect.vb (left out with the rest of the group).
 Partial Public Class Intersect
 
