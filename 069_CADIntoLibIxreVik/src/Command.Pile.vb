@@ -37,7 +37,7 @@ Public Class ZJChangeCmd
         Call LogTextClass.WriteLogText("桩基转化")
         RevitDwgClass.InitData(commandData)
         Dim Form As New ZJForm
-        ' Each conversion passes its own cache key. The three area commands (Command.2.vb) share the
+        ' Each conversion passes its own cache key. The three area commands (Command.WallTableInspectLaneAreaRoomCmds.vb) share the
         ' key 区域.
         Cache.SetCacheData("桩基")
         Form.Init(RevitDwgClass.ZFCol, RevitDwgClass.ZLCol, RevitDwgClass.AllLayerCol)
