@@ -4,7 +4,7 @@
 ''' <summary>
 ''' Record types with a meaning of their own. PT_客户定制 marks a wall line that has no type of its own (a
 ''' centre or custom line), the value that ComponentLib's wall searches test as -1 (CKCPTProperClass,
-''' DecorateClass.4) where BaseGraphy.GetDecoWalll tests this name.
+''' DecorateClass.RoomPopertyAndIntWall) where BaseGraphy.GetDecoWalll tests this name.
 ''' </summary>
 Public Enum PFType
     PT_客户定制 = -1
