@@ -1,5 +1,5 @@
 ' The designer's declarations of the controls that InitializeComponent (ChaKanForm.Designer.vb) makes and lays out,
-' absent from the first commit beside the halves in ChaKanForm.2.Designer.vb, .3.vb and .4.vb.
+' absent from the first commit beside the halves in ChaKanForm.TabSelectAndTreeExpand.Designer.vb, .ReportSelectAndTreeHover.vb and .JzmjAndProType.vb.
 Partial Class ChaKanForm
     Inherits System.Windows.Forms.Form
 
