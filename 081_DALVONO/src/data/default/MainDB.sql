@@ -352,7 +352,7 @@ insert into prj_layer_brush (fno, id, brushpattern, brushforecolorr, brushforeco
 insert into prj_layer_brush (fno, id, brushpattern, brushforecolorr, brushforecolorg, brushforecolorb, brushbackcolorr, brushbackcolorg, brushbackcolorb) values (810, 5, 2, 192, 192, 192, 0, 0, 0);
 -- SJ0240to0241 (ProjectSJClass.vb:727): pub_cpt_graphy, shape 100 随墙厚 of class 36; shapes of a class (pid = class id); read by 074/078 shape lists, 078 DBOperationClass.vb:1641
 insert into pub_cpt_graphy (pid, id, name, path) values (36, 100, '随墙厚', '');
--- SJ0240to0241 (ProjectSJClass.vb:727): pub_cpt_graphy_param; shape default sizes (pid = pub_cpt_graphy.id); read by 078 LibGraphyClass.4.vb:19
+-- SJ0240to0241 (ProjectSJClass.vb:727): pub_cpt_graphy_param; shape default sizes (pid = pub_cpt_graphy.id); read by 078 LibGraphyClass.MenchuangFangjianQiang.vb:19
 insert into pub_cpt_graphy_param (pid, id, x, y, value) values (100, 1, 0, 0, 150);
 -- SJ0240to0241 (ProjectSJClass.vb:727): pub_cpt_count; count items per shape (pid = pub_cpt_graphy.id); read by 079 ZBForm.vb:73, 010 BillRuleSetData.vb:350
 insert into pub_cpt_count (pid, id, name, condition) values (100, 668, '砼体积', 0);
@@ -399,7 +399,7 @@ insert into pub_cpt_property (pid, id, name, value, typedictid, checkneed, ispub
 insert into pub_cpt_property (pid, id, name, value, typedictid, checkneed, ispublic) values (10, 189, '砼强度', '', 21, 1, 0);
 insert into pub_cpt_property (pid, id, name, value, typedictid, checkneed, ispublic) values (62, 190, '砼强度', '', 21, 1, 0);
 insert into pub_cpt_property (pid, id, name, value, typedictid, checkneed, ispublic) values (36, 191, '砼强度', '', 21, 1, 0);
--- SJ0246to0247 (ProjectSJClass.vb:1225): prj_cpt_TQD2, default grades; default concrete grade per class name; read by 081 FormProj.2.vb:417 (工程设置)
+-- SJ0246to0247 (ProjectSJClass.vb:1225): prj_cpt_TQD2, default grades; default concrete grade per class name; read by 081 FormProj.LoadPrjAndSetItemsVal.vb:417 (工程设置)
 insert into prj_cpt_TQD2 (cptclass, tqd, remark) values ('基础梁', 'C30', '');
 insert into prj_cpt_TQD2 (cptclass, tqd, remark) values ('独立基础(承台)', 'C30', '');
 insert into prj_cpt_TQD2 (cptclass, tqd, remark) values ('条形基础(桩承台)', 'C30', '');
@@ -439,7 +439,7 @@ insert into pub_cpt_class (pid, id, typename, prename, descript) values (10, 65,
 insert into pub_cpt_property (pid, id, name, value, typedictid, checkneed, ispublic) values (65, 166, '楼层 顶标高(mm)', '取层高', 0, 1, 0);
 -- SJ0252to0253 (ProjectSJClass.vb:1607): pub_cpt_graphy; shapes of a class (pid = class id); read by 074/078 shape lists, 078 DBOperationClass.vb:1641
 insert into pub_cpt_graphy (pid, id, name, path) values (65, 101, '矩形', '');
--- SJ0252to0253 (ProjectSJClass.vb:1607): pub_cpt_graphy_param; shape default sizes (pid = pub_cpt_graphy.id); read by 078 LibGraphyClass.4.vb:19
+-- SJ0252to0253 (ProjectSJClass.vb:1607): pub_cpt_graphy_param; shape default sizes (pid = pub_cpt_graphy.id); read by 078 LibGraphyClass.MenchuangFangjianQiang.vb:19
 insert into pub_cpt_graphy_param (pid, id, x, y, value) values (101, 1, 0, 0, 200);
 insert into pub_cpt_graphy_param (pid, id, x, y, value) values (101, 2, 0, 0, 100);
 -- SJ0252to0253 (ProjectSJClass.vb:1607): pub_class_DeFinedCount; custom-shape count items per class (pid = class id); read by 078 DBOperationClass.vb:1641, CPTInduct.vb:874
@@ -450,7 +450,7 @@ insert into pub_class_DeFinedCount (pid, id, name, condition) values (65, 1075, 
 insert into pub_cpt_count (pid, id, name, condition) values (101, 677, '腰线体积', 0);
 insert into pub_cpt_count (pid, id, name, condition) values (101, 678, '腰线模板', 0);
 insert into pub_cpt_count (pid, id, name, condition) values (101, 679, '腰线粉刷', 0);
--- SJ0252to0253 (ProjectSJClass.vb:1607): pub_class_fno; class -> drawing layer numbers; read by 078 LayerObjectClass.7.vb:71, 074 BaseComponet.vb:1922
+-- SJ0252to0253 (ProjectSJClass.vb:1607): pub_class_fno; class -> drawing layer numbers; read by 078 LayerObjectClass.FnoAndGraphyTransPath.vb:71, 074 BaseComponet.vb:1922
 insert into pub_class_fno (pid, fno) values (65, 832);
 insert into pub_class_fno (pid, fno) values (65, 833);
 insert into pub_class_fno (pid, fno) values (65, 834);
@@ -565,7 +565,7 @@ insert into prj_layer_pen (fno, id, penwidth, pencolorr, pencolorg, pencolorb) v
 insert into prj_layer_pen (fno, id, penwidth, pencolorr, pencolorg, pencolorb) values (404, 2, 1, 0, 0, 255);
 insert into prj_layer_pen (fno, id, penwidth, pencolorr, pencolorg, pencolorb) values (405, 1, 1, 0, 255, 255);
 insert into prj_layer_pen (fno, id, penwidth, pencolorr, pencolorg, pencolorb) values (405, 2, 1, 0, 0, 255);
--- SJ0257to0258 (ProjectSJClass.vb:1923): pub_class_fno; class -> drawing layer numbers; read by 078 LayerObjectClass.7.vb:71, 074 BaseComponet.vb:1922
+-- SJ0257to0258 (ProjectSJClass.vb:1923): pub_class_fno; class -> drawing layer numbers; read by 078 LayerObjectClass.FnoAndGraphyTransPath.vb:71, 074 BaseComponet.vb:1922
 insert into pub_class_fno (pid, fno) values (18, 404);
 insert into pub_class_fno (pid, fno) values (18, 405);
 -- SJ0257to0258 (ProjectSJClass.vb:1923): prj_paper_fno; layers per paper type (pid = prj_paper.pid); read by 078 PaperClass.vb:628
@@ -580,7 +580,7 @@ insert into prj_type_dict (id, type_no, type_value) values (127, 22, '取满堂�
 -- SJ0260to0261 (ProjectSJClass.vb:2133): pub_cpt_graphy, rectangle shapes of classes 14 圈梁 and 16 过梁; shapes of a class (pid = class id); read by 074/078 shape lists, 078 DBOperationClass.vb:1641
 insert into pub_cpt_graphy (pid, id, name, path) values (14, 121, '矩形', '');
 insert into pub_cpt_graphy (pid, id, name, path) values (16, 122, '矩形', '');
--- SJ0260to0261 (ProjectSJClass.vb:2133): pub_cpt_graphy_param; shape default sizes (pid = pub_cpt_graphy.id); read by 078 LibGraphyClass.4.vb:19
+-- SJ0260to0261 (ProjectSJClass.vb:2133): pub_cpt_graphy_param; shape default sizes (pid = pub_cpt_graphy.id); read by 078 LibGraphyClass.MenchuangFangjianQiang.vb:19
 insert into pub_cpt_graphy_param (pid, id, x, y, value) values (121, 1, 0, 0, 200);
 insert into pub_cpt_graphy_param (pid, id, x, y, value) values (121, 2, 0, 0, 200);
 insert into pub_cpt_graphy_param (pid, id, x, y, value) values (122, 1, 0, 0, 200);
@@ -607,7 +607,7 @@ insert into pub_cpt_property (pid, id, name, value, typedictid, checkneed, ispub
 -- SJ0263to0264 (ProjectSJClass.vb:2185): pub_cpt_graphy; shapes of a class (pid = class id); read by 074/078 shape lists, 078 DBOperationClass.vb:1641
 insert into pub_cpt_graphy (pid, id, name, path) values (66, 123, '单边联窗', '');
 insert into pub_cpt_graphy (pid, id, name, path) values (66, 124, '双边联窗', '');
--- SJ0263to0264 (ProjectSJClass.vb:2185): pub_cpt_graphy_param; shape default sizes (pid = pub_cpt_graphy.id); read by 078 LibGraphyClass.4.vb:19
+-- SJ0263to0264 (ProjectSJClass.vb:2185): pub_cpt_graphy_param; shape default sizes (pid = pub_cpt_graphy.id); read by 078 LibGraphyClass.MenchuangFangjianQiang.vb:19
 insert into pub_cpt_graphy_param (pid, id, x, y, value) values (123, 1, 0, 0, 1600);
 insert into pub_cpt_graphy_param (pid, id, x, y, value) values (123, 2, 0, 0, 800);
 insert into pub_cpt_graphy_param (pid, id, x, y, value) values (123, 3, 0, 0, 1000);
@@ -639,7 +639,7 @@ insert into prj_layer_pen (fno, id, penwidth, pencolorr, pencolorg, pencolorb) v
 insert into prj_layer_pen (fno, id, penwidth, pencolorr, pencolorg, pencolorb) values (502, 12, 1, 0, 0, 255);
 insert into prj_layer_pen (fno, id, penwidth, pencolorr, pencolorg, pencolorb) values (503, 11, 1, 0, 255, 0);
 insert into prj_layer_pen (fno, id, penwidth, pencolorr, pencolorg, pencolorb) values (503, 12, 1, 0, 0, 255);
--- SJ0263to0264 (ProjectSJClass.vb:2185): pub_class_fno, class 66 -> fno 501-503, the door layers whose pens the step makes; class -> drawing layer numbers; read by 078 LayerObjectClass.7.vb:71, 074 BaseComponet.vb:1922
+-- SJ0263to0264 (ProjectSJClass.vb:2185): pub_class_fno, class 66 -> fno 501-503, the door layers whose pens the step makes; class -> drawing layer numbers; read by 078 LayerObjectClass.FnoAndGraphyTransPath.vb:71, 074 BaseComponet.vb:1922
 insert into pub_class_fno (pid, fno) values (66, 501);
 insert into pub_class_fno (pid, fno) values (66, 502);
 insert into pub_class_fno (pid, fno) values (66, 503);
