@@ -4,7 +4,7 @@ Imports NUnit.Framework
 Namespace ComponentProper075Tests
 
     ''' <summary>
-    ''' S1 (DALVONO) 公式 (MainForm.5: FormulaClass.ShowProperDlg with the system path and the project database) opens
+    ''' S1 (DALVONO) 公式 (MainForm.Report3DAndCadConvert: FormulaClass.ShowProperDlg with the system path and the project database) opens
     ''' the formula window FormulaForm; its 清单编辑 opens the bill and quota library editor ListEidt. The window lists
     ''' the groups (pub_cpt_gj) of the project's calculation mode (their flag), and a group's formula rows
     ''' (pub_cpt_formula). The project database holds the library section 土石方 with bill 010101001 and its quota 1-1.
