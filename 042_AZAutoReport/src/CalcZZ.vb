@@ -1,3 +1,0 @@
-Partial Class Calc
-
-End Class

@@ -1,3 +1,0 @@
-Partial Public Class DBOP
-
-End Class

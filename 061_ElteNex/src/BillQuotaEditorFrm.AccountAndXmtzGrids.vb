@@ -1,4 +1,0 @@
-Partial Public Class BillQuotaEditorFrm
-    Inherits System.Windows.Forms.Form
-
-End Class
