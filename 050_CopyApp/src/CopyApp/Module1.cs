@@ -23,27 +23,27 @@ namespace CopyApp
         [STAThread]
         public static void Main()
         {
-            List<string> list = new List<string>();
+            List<string> versions = new List<string>();
             if (My.MyProject.Application.CommandLineArgs.Count > 0)
             {
                 // The first argument is one comma-separated list of versions, such as
                 // "Revit2018,Revit2019"; later arguments are ignored, and with no arguments the
                 // per-version loop does not run.
-                list = My.MyProject.Application.CommandLineArgs[0].ToString().Split(new char[]
+                versions = My.MyProject.Application.CommandLineArgs[0].ToString().Split(new char[]
                 {
                     ','
                 }).ToList<string>();
                 // Distinct returns a new sequence and the result is discarded, so the list is
                 // unchanged and a repeated version is processed once per occurrence.
-                list.Distinct<string>();
+                versions.Distinct<string>();
             }
             string directoryName = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location);
-            IEnumerator<string> enumerator = list.GetEnumerator();
+            IEnumerator<string> enumerator = versions.GetEnumerator();
             while (enumerator.MoveNext())
             {
-                string text = enumerator.Current;
-                Module1.copyRevitModle(text, directoryName);
-                string startupPath = Module1.GetStartupPath(text);
+                string version = enumerator.Current;
+                Module1.copyRevitModle(version, directoryName);
+                string startupPath = Module1.GetStartupPath(version);
                 // An empty startup path means the version is not found in the registry, so the
                 // ini copy is skipped for it.
                 if (!string.IsNullOrEmpty(startupPath))
@@ -70,8 +70,7 @@ namespace CopyApp
             // The path is joined from an object with the VB concatenation operator, so dirpath
             // must convert to a string; the old manifest name is removed before the new one is
             // written.
-            bool flag = File.Exists(Conversions.ToString(Operators.ConcatenateObject(dirpath, "\\RevitWELSAVIO(Ixrevik).addin")));
-            if (flag)
+            if (File.Exists(Conversions.ToString(Operators.ConcatenateObject(dirpath, "\\RevitWELSAVIO(Ixrevik).addin"))))
             {
                 File.Delete(Conversions.ToString(Operators.ConcatenateObject(dirpath, "\\RevitWELSAVIO(Ixrevik).addin")));
             }
@@ -106,16 +105,16 @@ namespace CopyApp
             // Appending "\.." to the executable path yields its folder once Windows normalizes the
             // path, for example "C:\App\CopyApp.exe\..\Welcome.exe" resolves to
             // "C:\App\Welcome.exe".
-            string str = Assembly.GetExecutingAssembly().Location + "\\..";
-            IWshRuntimeLibrary.WshShell windows = (IWshRuntimeLibrary.WshShell)Activator.CreateInstance(Marshal.GetTypeFromCLSID(new Guid("72C24DD5-D70A-438B-8A42-98424B88AFB8")));
+            string appFolder = Assembly.GetExecutingAssembly().Location + "\\..";
+            IWshRuntimeLibrary.WshShell shell = (IWshRuntimeLibrary.WshShell)Activator.CreateInstance(Marshal.GetTypeFromCLSID(new Guid("72C24DD5-D70A-438B-8A42-98424B88AFB8")));
             // Windows accepts the forward slashes here as a path separator.
-            IWshRuntimeLibrary.IWshShortcut shortcut = (IWshRuntimeLibrary.IWshShortcut)windows.CreateShortcut(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory) + "//星源BIM算量.lnk");
-            shortcut.TargetPath = str + "\\Welcome.exe";
+            IWshRuntimeLibrary.IWshShortcut shortcut = (IWshRuntimeLibrary.IWshShortcut)shell.CreateShortcut(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory) + "//星源BIM算量.lnk");
+            shortcut.TargetPath = appFolder + "\\Welcome.exe";
             shortcut.WorkingDirectory = Environment.CurrentDirectory;
             // A value of 1 opens a normal, focused window.
             shortcut.WindowStyle = 1;
             shortcut.Description = "星源BIM算量";
-            shortcut.IconLocation = str + "\\Welcome.exe";
+            shortcut.IconLocation = appFolder + "\\Welcome.exe";
             shortcut.Save();
         }
 
@@ -125,8 +124,7 @@ namespace CopyApp
         private static void CopyThreeControl()
         {
             string porgramFiles = Module1.GetPorgramFiles();
-            bool flag = !Directory.Exists(porgramFiles);
-            if (flag)
+            if (!Directory.Exists(porgramFiles))
             {
                 Directory.CreateDirectory(porgramFiles);
             }
@@ -144,14 +142,13 @@ namespace CopyApp
         /// <param name="path"></param>
         private static void Reg(string path)
         {
-            string text = "注册梦想CAD.bat";
-            bool flag = !File.Exists(text);
-            if (flag)
+            string batchFile = "注册梦想CAD.bat";
+            if (!File.Exists(batchFile))
             {
                 // The file is created in the current working directory, not beside the executable.
-                File.CreateText(text).Dispose();
+                File.CreateText(batchFile).Dispose();
             }
-            File.WriteAllLines(text, new string[]
+            File.WriteAllLines(batchFile, new string[]
             {
                 "regsvr32 " + path
             });
@@ -188,14 +185,12 @@ namespace CopyApp
             // source such as "PelviNia\Sub" maps to "dirpath\PelviNia\Sub".
             Module1.CopyFiles(dirpath + "\\" + dire, dire, isover);
             string[] directories = Directory.GetDirectories(dire);
-            bool flag = directories != null;
-            if (flag)
+            if (directories != null)
             {
                 // The recursion passes each subdirectory path returned by GetDirectories, which
                 // keeps the parent prefix, so the target tree mirrors the source tree.
-                int num = unchecked((int)directories.Length - 1);
-                int num2 = num;
-                for (int i = 0; i <= num2; i = checked(i + 1))
+                int lastIndex = unchecked(directories.Length - 1);
+                for (int i = 0; i <= lastIndex; i = checked(i + 1))
                 {
                     Module1.CopyDireFiles(dirpath, directories[i], isover);
                 }
@@ -209,37 +204,34 @@ namespace CopyApp
         /// <param name="isover"></param>
         private static void CopyFiles(string dirpath, string dire, bool isover)
         {
-            bool flag = !Directory.Exists(dirpath);
-            if (flag)
+            if (!Directory.Exists(dirpath))
             {
                 Directory.CreateDirectory(dirpath);
             }
             string[] files = Directory.GetFiles(dire);
-            bool flag2 = files != null;
-            if (flag2)
+            if (files != null)
             {
-                int num = unchecked((int)files.Length - 1);
-                int num2 = 0;
-                while (num2 <= num)
+                int lastIndex = unchecked(files.Length - 1);
+                int index = 0;
+                while (index <= lastIndex)
                 {
                     // This takes the part after the last backslash; a path with no backslash gives
                     // -1 + 1 = 0, so the whole string is used.
-                    string text = files[num2].Substring(checked(files[num2].LastIndexOf("\\") + 1));
+                    string fileName = files[index].Substring(checked(files[index].LastIndexOf("\\") + 1));
                     // When isover is false, existing target files are left untouched instead of
                     // being overwritten.
                     if (isover)
                     {
-                        File.Copy(files[num2], dirpath + "\\" + text, isover);
+                        File.Copy(files[index], dirpath + "\\" + fileName, isover);
                     }
                     else
                     {
-                        bool flag3 = File.Exists(dirpath + "\\" + text);
-                        if (!flag3)
+                        if (!File.Exists(dirpath + "\\" + fileName))
                         {
-                            File.Copy(files[num2], dirpath + "\\" + text, isover);
+                            File.Copy(files[index], dirpath + "\\" + fileName, isover);
                         }
                     }
-                    num2 = checked(num2 + 1);
+                    index = checked(index + 1);
                 }
             }
         }
@@ -280,8 +272,7 @@ namespace CopyApp
             string name = "SOFTWARE\\Microsoft\\Windows\\CurrentVersion";
             RegistryKey registryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(name, false);
             string result;
-            bool flag = registryKey == null;
-            if (flag)
+            if (registryKey == null)
             {
                 result = "";
             }
@@ -289,9 +280,9 @@ namespace CopyApp
             {
                 // Only the drive prefix is kept, for example "C:\Program Files (x86)" becomes
                 // "C:"; a missing value throws on ToString.
-                string text = registryKey.GetValue("ProgramFilesDir (x86)").ToString();
+                string programFilesDir = registryKey.GetValue("ProgramFilesDir (x86)").ToString();
                 registryKey.Close();
-                result = text.Substring(0, 2);
+                result = programFilesDir.Substring(0, 2);
             }
             return result;
         }
@@ -304,22 +295,20 @@ namespace CopyApp
         {
             // The version number is found by stripping "Revit", for example "Revit2019" gives
             // "2019", which is used in both the source and target folder names.
-            string text = revitbb.Replace("Revit", "");
-            string str = path + "\\Revit" + text + "\\星源样板.rte";
+            string version = revitbb.Replace("Revit", "");
+            string sourceTemplate = path + "\\Revit" + version + "\\星源样板.rte";
             string appData = Module1.GetAppData();
-            string str2 = appData + "\\Autodesk\\RVT " + text + "\\Templates\\China";
-            bool flag = !Directory.Exists(str2);
-            if (flag)
+            string templateFolder = appData + "\\Autodesk\\RVT " + version + "\\Templates\\China";
+            if (!Directory.Exists(templateFolder))
             {
-                Directory.CreateDirectory(str2);
+                Directory.CreateDirectory(templateFolder);
             }
-            string text2 = str2 + "\\星源样板.rte";
-            bool flag2 = File.Exists(str);
-            if (flag2)
+            string targetTemplate = templateFolder + "\\星源样板.rte";
+            if (File.Exists(sourceTemplate))
             {
                 // The copy is skipped silently when this version has no bundled template, while
                 // the target folder has still been created.
-                File.Copy(str, text2, true);
+                File.Copy(sourceTemplate, targetTemplate, true);
             }
         }
         /// <summary>
@@ -330,31 +319,29 @@ namespace CopyApp
 
         private static string GetStartupPath(string revitbb)
         {
-            string text = revitbb.Replace("Revit", "");
+            string version = revitbb.Replace("Revit", "");
             // The key name includes a fixed product and locale suffix, so other installs of this
             // version are not found and yield "".
-            string name = "SOFTWARE\\Autodesk\\Revit\\" + text + "\\REVIT-05:0804";
+            string name = "SOFTWARE\\Autodesk\\Revit\\" + version + "\\REVIT-05:0804";
             RegistryKey registryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(name, false);
-            bool flag = registryKey == null;
             string result;
-            if (flag)
+            if (registryKey == null)
             {
                 result = "";
             }
             else
             {
-                bool flag2 = registryKey.GetValue("InstallationLocation") == null;
-                if (flag2)
+                if (registryKey.GetValue("InstallationLocation") == null)
                 {
                     result = "";
                 }
                 else
                 {
-                    string text2 = registryKey.GetValue("InstallationLocation").ToString();
+                    string installationLocation = registryKey.GetValue("InstallationLocation").ToString();
                     // The key is closed only on this branch; the other branches return without
                     // closing it.
                     registryKey.Close();
-                    result = text2;
+                    result = installationLocation;
                 }
             }
             return result;
@@ -366,14 +353,13 @@ namespace CopyApp
         /// <param name="path"></param>
         private static void copyclicfg(string revitpath, string path)
         {
-            string str = path + "\\e4ncli.ini";
-            string str2 = revitpath + "\\e4ncli.ini";
+            string sourceIni = path + "\\e4ncli.ini";
+            string targetIni = revitpath + "\\e4ncli.ini";
             // The copy overwrites any existing file and only runs when an ini file sits beside
             // this executable.
-            bool flag = File.Exists(str);
-            if (flag)
+            if (File.Exists(sourceIni))
             {
-                File.Copy(str, str2, true);
+                File.Copy(sourceIni, targetIni, true);
             }
         }
 
@@ -388,8 +374,8 @@ namespace CopyApp
             {
                 return;
             }
-            int num = unchecked((int)files.Length - 1);
-            for (int i = 0; i <= num; i = checked(i + 1))
+            int lastIndex = unchecked(files.Length - 1);
+            for (int i = 0; i <= lastIndex; i = checked(i + 1))
             {
                 string file = files[i];
                 // A file name with no dot makes LastIndexOf return -1 and Substring throw.
