@@ -164,8 +164,8 @@ namespace AxEWDRAWLib
             if (this.ocx == null) {
                 throw new AxHost.InvalidActiveXStateException(btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(14810), AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool flag = this.ocx.PolarOnPlane(pt, angle, length, vecNormalize, ref x, ref y, ref z);
-            return flag;
+            bool returnValue = this.ocx.PolarOnPlane(pt, angle, length, vecNormalize, ref x, ref y, ref z);
+            return returnValue;
         }
 
         [MethodImpl(MethodImplOptions.NoInlining)]
@@ -294,8 +294,8 @@ namespace AxEWDRAWLib
             if (this.ocx == null) {
                 throw new AxHost.InvalidActiveXStateException(btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(15188), AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool flag = this.ocx.AddOrRemoveSelect(ent);
-            return flag;
+            bool returnValue = this.ocx.AddOrRemoveSelect(ent);
+            return returnValue;
         }
 
         [MethodImpl(MethodImplOptions.NoInlining)]
@@ -304,8 +304,8 @@ namespace AxEWDRAWLib
             if (this.ocx == null) {
                 throw new AxHost.InvalidActiveXStateException(btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(15226), AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool flag = this.ocx.IsSelected(ent);
-            return flag;
+            bool returnValue = this.ocx.IsSelected(ent);
+            return returnValue;
         }
 
         [MethodImpl(MethodImplOptions.NoInlining)]
@@ -504,8 +504,8 @@ namespace AxEWDRAWLib
             if (this.ocx == null) {
                 throw new AxHost.InvalidActiveXStateException(btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(15834), AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int num = this.ocx.InsertBlock(blockname, insertpt, xscale, yscale, zscale, angle, axis);
-            return num;
+            int returnValue = this.ocx.InsertBlock(blockname, insertpt, xscale, yscale, zscale, angle, axis);
+            return returnValue;
         }
 
         [MethodImpl(MethodImplOptions.NoInlining)]
@@ -536,8 +536,8 @@ namespace AxEWDRAWLib
             if (this.ocx == null) {
                 throw new AxHost.InvalidActiveXStateException(btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(15902), AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool flag = this.ocx.SaveViewToBMP(filename, width, height, colorindex);
-            return flag;
+            bool returnValue = this.ocx.SaveViewToBMP(filename, width, height, colorindex);
+            return returnValue;
         }
 
     }

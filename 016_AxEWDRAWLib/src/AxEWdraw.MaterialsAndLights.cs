@@ -27,8 +27,8 @@ namespace AxEWDRAWLib
             // cx and cy are passed by reference and filled by the control; the caller's values are
             // only meaningful afterwards when the returned flag is true, because the wrapper
             // doesn't reset them on failure.
-            bool flag = this.ocx.Cal2DEllipseCenter(x1, y1, x2, y2, rad1, rad2, phi, isclockwise, ref cx, ref cy);
-            return flag;
+            bool returnValue = this.ocx.Cal2DEllipseCenter(x1, y1, x2, y2, rad1, rad2, phi, isclockwise, ref cx, ref cy);
+            return returnValue;
         }
 
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
@@ -40,8 +40,8 @@ namespace AxEWDRAWLib
             }
             // The int result is passed back unchanged and is the value the control returns for the
             // new entity; callers that keep it should check it before using it as an entity id.
-            int num = this.ocx.Make2DEllipseByTwoPt(cx, cy, x1, y1, x2, y2, rad1, rad2, phi, isclockwise);
-            return num;
+            int returnValue = this.ocx.Make2DEllipseByTwoPt(cx, cy, x1, y1, x2, y2, rad1, rad2, phi, isclockwise);
+            return returnValue;
         }
 
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
@@ -51,8 +51,8 @@ namespace AxEWDRAWLib
             {
                 throw new AxHost.InvalidActiveXStateException(EncodedStrings.StringDecoder.Decode(2366), AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool flag = this.ocx.Make3DSolidPureColor(isOn, r, g, b);
-            return flag;
+            bool returnValue = this.ocx.Make3DSolidPureColor(isOn, r, g, b);
+            return returnValue;
         }
 
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
@@ -72,8 +72,8 @@ namespace AxEWDRAWLib
             {
                 throw new AxHost.InvalidActiveXStateException(EncodedStrings.StringDecoder.Decode(2456), AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool flag = this.ocx.Is3DSolid(ent);
-            return flag;
+            bool returnValue = this.ocx.Is3DSolid(ent);
+            return returnValue;
         }
 
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
@@ -86,8 +86,8 @@ namespace AxEWDRAWLib
             // Gradient stops build up in the control between calls; ClearGradientColor empties
             // them, so the calls go AddGradientColor several times, then MakeGradientColorFace,
             // then clear before the next gradient.
-            bool flag = this.ocx.AddGradientColor(percent, r, g, b);
-            return flag;
+            bool returnValue = this.ocx.AddGradientColor(percent, r, g, b);
+            return returnValue;
         }
 
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
@@ -99,8 +99,8 @@ namespace AxEWDRAWLib
             }
             // type is passed through unchanged to choose the gradient style; the wrapper adds no
             // validation, so an invalid value is reported only by the control's bool result.
-            bool flag = this.ocx.MakeGradientColorFace(ent, type);
-            return flag;
+            bool returnValue = this.ocx.MakeGradientColorFace(ent, type);
+            return returnValue;
         }
 
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
@@ -140,8 +140,8 @@ namespace AxEWDRAWLib
             {
                 throw new AxHost.InvalidActiveXStateException(EncodedStrings.StringDecoder.Decode(2664), AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool flag = this.ocx.SetFlatText(tID, text);
-            return flag;
+            bool returnValue = this.ocx.SetFlatText(tID, text);
+            return returnValue;
         }
 
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
@@ -153,8 +153,8 @@ namespace AxEWDRAWLib
             }
             // r, g and b are outputs filled by the control; check the returned flag before using
             // them, because on failure they keep whatever the caller passed in.
-            bool flag = this.ocx.GetRGBColor(ent, ref r, ref g, ref b);
-            return flag;
+            bool returnValue = this.ocx.GetRGBColor(ent, ref r, ref g, ref b);
+            return returnValue;
         }
 
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
@@ -174,8 +174,8 @@ namespace AxEWDRAWLib
             {
                 throw new AxHost.InvalidActiveXStateException(EncodedStrings.StringDecoder.Decode(2754), AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int num = this.ocx.GetCurrentEnt();
-            return num;
+            int returnValue = this.ocx.GetCurrentEnt();
+            return returnValue;
         }
 
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
@@ -205,8 +205,8 @@ namespace AxEWDRAWLib
             {
                 throw new AxHost.InvalidActiveXStateException(EncodedStrings.StringDecoder.Decode(2870), AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool flag = this.ocx.IsPointInFace(ent, x, y, z);
-            return flag;
+            bool returnValue = this.ocx.IsPointInFace(ent, x, y, z);
+            return returnValue;
         }
 
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
@@ -216,8 +216,8 @@ namespace AxEWDRAWLib
             {
                 throw new AxHost.InvalidActiveXStateException(EncodedStrings.StringDecoder.Decode(2900), AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int num = this.ocx.CreateFlatTextByPt(str, font, pt, fontsize, tR, tG, tB);
-            return num;
+            int returnValue = this.ocx.CreateFlatTextByPt(str, font, pt, fontsize, tR, tG, tB);
+            return returnValue;
         }
 
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
@@ -239,8 +239,8 @@ namespace AxEWDRAWLib
             }
             // The order of ent1 and ent2 is kept as given, and the int result from the split is
             // returned without checking.
-            int num = this.ocx.Split3DSolidBySolid(ent1, ent2);
-            return num;
+            int returnValue = this.ocx.Split3DSolidBySolid(ent1, ent2);
+            return returnValue;
         }
 
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
@@ -270,8 +270,8 @@ namespace AxEWDRAWLib
             {
                 throw new AxHost.InvalidActiveXStateException(EncodedStrings.StringDecoder.Decode(3084), AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool flag = this.ocx.SetTexLibPath(path);
-            return flag;
+            bool returnValue = this.ocx.SetTexLibPath(path);
+            return returnValue;
         }
 
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
@@ -341,8 +341,8 @@ namespace AxEWDRAWLib
             {
                 throw new AxHost.InvalidActiveXStateException(EncodedStrings.StringDecoder.Decode(3290), AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool flag = this.ocx.LoadMaterialLib(libnam);
-            return flag;
+            bool returnValue = this.ocx.LoadMaterialLib(libnam);
+            return returnValue;
         }
 
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
@@ -352,8 +352,8 @@ namespace AxEWDRAWLib
             {
                 throw new AxHost.InvalidActiveXStateException(EncodedStrings.StringDecoder.Decode(3324), AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool flag = this.ocx.AddMaterial(material);
-            return flag;
+            bool returnValue = this.ocx.AddMaterial(material);
+            return returnValue;
         }
 
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
@@ -363,8 +363,8 @@ namespace AxEWDRAWLib
             {
                 throw new AxHost.InvalidActiveXStateException(EncodedStrings.StringDecoder.Decode(3350), AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool flag = this.ocx.DeleteMaterial(material);
-            return flag;
+            bool returnValue = this.ocx.DeleteMaterial(material);
+            return returnValue;
         }
 
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
@@ -374,8 +374,8 @@ namespace AxEWDRAWLib
             {
                 throw new AxHost.InvalidActiveXStateException(EncodedStrings.StringDecoder.Decode(3382), AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool flag = this.ocx.SetDiffuseOfMaterial(material, diffuseCoef, r, g, b, isOn);
-            return flag;
+            bool returnValue = this.ocx.SetDiffuseOfMaterial(material, diffuseCoef, r, g, b, isOn);
+            return returnValue;
         }
 
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
@@ -385,8 +385,8 @@ namespace AxEWDRAWLib
             {
                 throw new AxHost.InvalidActiveXStateException(EncodedStrings.StringDecoder.Decode(3426), AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool flag = this.ocx.SetAmbientOfMaterial(material, ambientCoef, r, g, b, isOn);
-            return flag;
+            bool returnValue = this.ocx.SetAmbientOfMaterial(material, ambientCoef, r, g, b, isOn);
+            return returnValue;
         }
 
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
@@ -396,8 +396,8 @@ namespace AxEWDRAWLib
             {
                 throw new AxHost.InvalidActiveXStateException(EncodedStrings.StringDecoder.Decode(3470), AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool flag = this.ocx.SetSpecularOfMaterial(material, specularCoef, r, g, b, isOn);
-            return flag;
+            bool returnValue = this.ocx.SetSpecularOfMaterial(material, specularCoef, r, g, b, isOn);
+            return returnValue;
         }
 
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
@@ -407,8 +407,8 @@ namespace AxEWDRAWLib
             {
                 throw new AxHost.InvalidActiveXStateException(EncodedStrings.StringDecoder.Decode(3516), AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool flag = this.ocx.SetEmissiveOfMaterial(material, emissiveCoef, r, g, b, isOn);
-            return flag;
+            bool returnValue = this.ocx.SetEmissiveOfMaterial(material, emissiveCoef, r, g, b, isOn);
+            return returnValue;
         }
 
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
@@ -418,8 +418,8 @@ namespace AxEWDRAWLib
             {
                 throw new AxHost.InvalidActiveXStateException(EncodedStrings.StringDecoder.Decode(3562), AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool flag = this.ocx.SetShininessOfMaterial(material, shininessCoef);
-            return flag;
+            bool returnValue = this.ocx.SetShininessOfMaterial(material, shininessCoef);
+            return returnValue;
         }
 
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
@@ -429,8 +429,8 @@ namespace AxEWDRAWLib
             {
                 throw new AxHost.InvalidActiveXStateException(EncodedStrings.StringDecoder.Decode(3610), AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool flag = this.ocx.SetEnvReflexionOfMaterial(material, envreflexionCoef);
-            return flag;
+            bool returnValue = this.ocx.SetEnvReflexionOfMaterial(material, envreflexionCoef);
+            return returnValue;
         }
 
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
@@ -442,8 +442,8 @@ namespace AxEWDRAWLib
             }
             // Every argument after material is an output written by the control; use them only
             // when the call returns true.
-            bool flag = this.ocx.GetDiffuseOfMaterial(material, ref diffuseCoef, ref r, ref g, ref b, ref isOn);
-            return flag;
+            bool returnValue = this.ocx.GetDiffuseOfMaterial(material, ref diffuseCoef, ref r, ref g, ref b, ref isOn);
+            return returnValue;
         }
 
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
@@ -453,8 +453,8 @@ namespace AxEWDRAWLib
             {
                 throw new AxHost.InvalidActiveXStateException(EncodedStrings.StringDecoder.Decode(3708), AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool flag = this.ocx.GetAmbientOfMaterial(material, ref ambientCoef, ref r, ref g, ref b, ref isOn);
-            return flag;
+            bool returnValue = this.ocx.GetAmbientOfMaterial(material, ref ambientCoef, ref r, ref g, ref b, ref isOn);
+            return returnValue;
         }
 
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
@@ -464,8 +464,8 @@ namespace AxEWDRAWLib
             {
                 throw new AxHost.InvalidActiveXStateException(EncodedStrings.StringDecoder.Decode(3752), AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool flag = this.ocx.GetSpecularOfMaterial(material, ref specularCoef, ref r, ref g, ref b, ref isOn);
-            return flag;
+            bool returnValue = this.ocx.GetSpecularOfMaterial(material, ref specularCoef, ref r, ref g, ref b, ref isOn);
+            return returnValue;
         }
 
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
@@ -475,8 +475,8 @@ namespace AxEWDRAWLib
             {
                 throw new AxHost.InvalidActiveXStateException(EncodedStrings.StringDecoder.Decode(3798), AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool flag = this.ocx.GetEmissiveOfMaterial(material, ref emissiveCoef, ref r, ref g, ref b, ref isOn);
-            return flag;
+            bool returnValue = this.ocx.GetEmissiveOfMaterial(material, ref emissiveCoef, ref r, ref g, ref b, ref isOn);
+            return returnValue;
         }
 
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
@@ -486,8 +486,8 @@ namespace AxEWDRAWLib
             {
                 throw new AxHost.InvalidActiveXStateException(EncodedStrings.StringDecoder.Decode(3844), AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool flag = this.ocx.GetShininessOfMaterial(material, ref shininessCoef);
-            return flag;
+            bool returnValue = this.ocx.GetShininessOfMaterial(material, ref shininessCoef);
+            return returnValue;
         }
 
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
@@ -497,8 +497,8 @@ namespace AxEWDRAWLib
             {
                 throw new AxHost.InvalidActiveXStateException(EncodedStrings.StringDecoder.Decode(3892), AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool flag = this.ocx.GetEnvReflexionOfMaterial(material, ref envreflexionCoef);
-            return flag;
+            bool returnValue = this.ocx.GetEnvReflexionOfMaterial(material, ref envreflexionCoef);
+            return returnValue;
         }
 
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
@@ -508,8 +508,8 @@ namespace AxEWDRAWLib
             {
                 throw new AxHost.InvalidActiveXStateException(EncodedStrings.StringDecoder.Decode(3946), AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool flag = this.ocx.SetMaterialType(material, type);
-            return flag;
+            bool returnValue = this.ocx.SetMaterialType(material, type);
+            return returnValue;
         }
 
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
@@ -519,8 +519,8 @@ namespace AxEWDRAWLib
             {
                 throw new AxHost.InvalidActiveXStateException(EncodedStrings.StringDecoder.Decode(3980), AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool flag = this.ocx.GetMaterialType(material, ref type);
-            return flag;
+            bool returnValue = this.ocx.GetMaterialType(material, ref type);
+            return returnValue;
         }
 
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
@@ -530,8 +530,8 @@ namespace AxEWDRAWLib
             {
                 throw new AxHost.InvalidActiveXStateException(EncodedStrings.StringDecoder.Decode(4014), AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool flag = this.ocx.AddDirectionalLight(name, r, g, b, dir);
-            return flag;
+            bool returnValue = this.ocx.AddDirectionalLight(name, r, g, b, dir);
+            return returnValue;
         }
 
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
@@ -541,8 +541,8 @@ namespace AxEWDRAWLib
             {
                 throw new AxHost.InvalidActiveXStateException(EncodedStrings.StringDecoder.Decode(4056), AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool flag = this.ocx.SetLightOn(name, isOn);
-            return flag;
+            bool returnValue = this.ocx.SetLightOn(name, isOn);
+            return returnValue;
         }
 
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
@@ -552,8 +552,8 @@ namespace AxEWDRAWLib
             {
                 throw new AxHost.InvalidActiveXStateException(EncodedStrings.StringDecoder.Decode(4080), AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool flag = this.ocx.DeleteLight(name);
-            return flag;
+            bool returnValue = this.ocx.DeleteLight(name);
+            return returnValue;
         }
 
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
@@ -563,8 +563,8 @@ namespace AxEWDRAWLib
             {
                 throw new AxHost.InvalidActiveXStateException(EncodedStrings.StringDecoder.Decode(4106), AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool flag = this.ocx.AddPositionalLight(name, r, g, b, pos, fact1, fact2);
-            return flag;
+            bool returnValue = this.ocx.AddPositionalLight(name, r, g, b, pos, fact1, fact2);
+            return returnValue;
         }
 
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
@@ -574,8 +574,8 @@ namespace AxEWDRAWLib
             {
                 throw new AxHost.InvalidActiveXStateException(EncodedStrings.StringDecoder.Decode(4146), AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool flag = this.ocx.AddSpotLight(name, r, g, b, pos, dir, ang, fact1, fact2, cn);
-            return flag;
+            bool returnValue = this.ocx.AddSpotLight(name, r, g, b, pos, dir, ang, fact1, fact2, cn);
+            return returnValue;
         }
     }
 }

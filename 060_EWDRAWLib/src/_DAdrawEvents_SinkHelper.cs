@@ -79,51 +79,51 @@ namespace EWDRAWLib
     /// declare the same parameter order and types.
     /// </summary>
     [MethodImpl(MethodImplOptions.NoInlining)]
-    public void MouseMove(short b, short g, int o, int r, double u, double v, double x)
+    public void MouseMove(short button, short shift, int xWin, int yWin, double xCoordinate, double yCoordinate, double zCoordinate)
     {
       if (m_MouseMoveDelegate != null)
       {
-        m_MouseMoveDelegate(b, g, o, r, u, v, x);
+        m_MouseMoveDelegate(button, shift, xWin, yWin, xCoordinate, yCoordinate, zCoordinate);
         return;
       }
     }
 
     [MethodImpl(MethodImplOptions.NoInlining)]
-    public void MouseDown(short b, short g, int o, int r, double u, double v, double x)
+    public void MouseDown(short button, short shift, int xWin, int yWin, double xCoordinate, double yCoordinate, double zCoordinate)
     {
       if (m_MouseDownDelegate != null)
       {
-        m_MouseDownDelegate(b, g, o, r, u, v, x);
+        m_MouseDownDelegate(button, shift, xWin, yWin, xCoordinate, yCoordinate, zCoordinate);
         return;
       }
     }
 
     [MethodImpl(MethodImplOptions.NoInlining)]
-    public void MouseUp(short b, short g, int o, int r, double u, double v, double x)
+    public void MouseUp(short button, short shift, int xWin, int yWin, double xCoordinate, double yCoordinate, double zCoordinate)
     {
       if (m_MouseUpDelegate != null)
       {
-        m_MouseUpDelegate(b, g, o, r, u, v, x);
+        m_MouseUpDelegate(button, shift, xWin, yWin, xCoordinate, yCoordinate, zCoordinate);
         return;
       }
     }
 
     [MethodImpl(MethodImplOptions.NoInlining)]
-    public void KeyDown(short b, short g, short o)
+    public void KeyDown(short keyCode, short nRep, short shift)
     {
       if (m_KeyDownDelegate != null)
       {
-        m_KeyDownDelegate(b, g, o);
+        m_KeyDownDelegate(keyCode, nRep, shift);
         return;
       }
     }
 
     [MethodImpl(MethodImplOptions.NoInlining)]
-    public void KeyUp(short b, short g, short o)
+    public void KeyUp(short keyCode, short nRep, short shift)
     {
       if (m_KeyUpDelegate != null)
       {
-        m_KeyUpDelegate(b, g, o);
+        m_KeyUpDelegate(keyCode, nRep, shift);
         return;
       }
     }
@@ -133,41 +133,41 @@ namespace EWDRAWLib
     /// not returned to the caller.
     /// </summary>
     [MethodImpl(MethodImplOptions.NoInlining)]
-    public void GetProcInfo(string b, bool g, bool o, bool r, bool u)
+    public void GetProcInfo(string info, bool isGetPoint, bool isGetAngle, bool isGetValue, bool isGetEnt)
     {
       if (m_GetProcInfoDelegate != null)
       {
-        m_GetProcInfoDelegate(b, g, o, r, u);
+        m_GetProcInfoDelegate(info, isGetPoint, isGetAngle, isGetValue, isGetEnt);
         return;
       }
     }
 
     [MethodImpl(MethodImplOptions.NoInlining)]
-    public void ViewMouseMove(short b, short g, int o, int r, double u, double v, double x)
+    public void ViewMouseMove(short button, short shift, int xWin, int yWin, double xCoordinate, double yCoordinate, double zCoordinate)
     {
       if (m_ViewMouseMoveDelegate != null)
       {
-        m_ViewMouseMoveDelegate(b, g, o, r, u, v, x);
+        m_ViewMouseMoveDelegate(button, shift, xWin, yWin, xCoordinate, yCoordinate, zCoordinate);
         return;
       }
     }
 
     [MethodImpl(MethodImplOptions.NoInlining)]
-    public void ViewMouseDown(short b, short g, int o, int r, double u, double v, double x)
+    public void ViewMouseDown(short button, short shift, int xWin, int yWin, double xCoordinate, double yCoordinate, double zCoordinate)
     {
       if (m_ViewMouseDownDelegate != null)
       {
-        m_ViewMouseDownDelegate(b, g, o, r, u, v, x);
+        m_ViewMouseDownDelegate(button, shift, xWin, yWin, xCoordinate, yCoordinate, zCoordinate);
         return;
       }
     }
 
     [MethodImpl(MethodImplOptions.NoInlining)]
-    public void ViewMouseUp(short b, short g, int o, int r, double u, double v, double x)
+    public void ViewMouseUp(short button, short shift, int xWin, int yWin, double xCoordinate, double yCoordinate, double zCoordinate)
     {
       if (m_ViewMouseUpDelegate != null)
       {
-        m_ViewMouseUpDelegate(b, g, o, r, u, v, x);
+        m_ViewMouseUpDelegate(button, shift, xWin, yWin, xCoordinate, yCoordinate, zCoordinate);
         return;
       }
     }
@@ -187,21 +187,21 @@ namespace EWDRAWLib
     /// families are not interchangeable.
     /// </summary>
     [MethodImpl(MethodImplOptions.NoInlining)]
-    public void ViewKeyUp(uint b, uint g, uint o)
+    public void ViewKeyUp(uint keyCode, uint nRep, uint nFlags)
     {
       if (m_ViewKeyUpDelegate != null)
       {
-        m_ViewKeyUpDelegate(b, g, o);
+        m_ViewKeyUpDelegate(keyCode, nRep, nFlags);
         return;
       }
     }
 
     [MethodImpl(MethodImplOptions.NoInlining)]
-    public void ViewKeyDown(uint b, uint g, uint o)
+    public void ViewKeyDown(uint keyCode, uint nRep, uint nFlags)
     {
       if (m_ViewKeyDownDelegate != null)
       {
-        m_ViewKeyDownDelegate(b, g, o);
+        m_ViewKeyDownDelegate(keyCode, nRep, nFlags);
         return;
       }
     }
@@ -211,11 +211,11 @@ namespace EWDRAWLib
     /// mouse events.
     /// </summary>
     [MethodImpl(MethodImplOptions.NoInlining)]
-    public void MouseDownOver(short b, short g, short o, int r, int u, double v, double x, double y)
+    public void MouseDownOver(short iType, short button, short shift, int xWin, int yWin, double xCoordinate, double yCoordinate, double zCoordinate)
     {
       if (m_MouseDownOverDelegate != null)
       {
-        m_MouseDownOverDelegate(b, g, o, r, u, v, x, y);
+        m_MouseDownOverDelegate(iType, button, shift, xWin, yWin, xCoordinate, yCoordinate, zCoordinate);
         return;
       }
     }
