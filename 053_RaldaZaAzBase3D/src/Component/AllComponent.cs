@@ -310,8 +310,7 @@ namespace RaldaZa.AzBase3D.Component
         /// <returns></returns>
         public override Dictionary<string, string> GetComponentProperty()
         {
-            Dictionary<string, string> dicProperty = base.GetComponentProperty();
-            return dicProperty;
+            return base.GetComponentProperty();
         }
 
         /// <summary>
@@ -525,8 +524,7 @@ namespace RaldaZa.AzBase3D.Component
         /// <returns></returns>
         public override Dictionary<string, string> GetComponentProperty()
         {
-            Dictionary<string, string> dicProperty = base.GetComponentProperty();
-            return dicProperty;
+            return base.GetComponentProperty();
         }
 
         /// <summary>
@@ -578,8 +576,7 @@ namespace RaldaZa.AzBase3D.Component
         /// <returns></returns>
         public override Dictionary<string, string> GetComponentProperty()
         {
-            Dictionary<string, string> dicProperty = base.GetComponentProperty();
-            return dicProperty;
+            return base.GetComponentProperty();
         }
 
         /// <summary>
@@ -775,8 +772,7 @@ namespace RaldaZa.AzBase3D.Component
         /// <returns></returns>
         public override Dictionary<string, string> GetComponentProperty()
         {
-            Dictionary<string, string> dicProperty = base.GetComponentProperty();
-            return dicProperty;
+            return base.GetComponentProperty();
         }
 
         /// <summary>

@@ -39,8 +39,7 @@ namespace RaldaZa.AzBase3D.Component
 
         public override Dictionary<string, string> GetComponentProperty()
         {
-            Dictionary<string, string> dicProperty = base.GetComponentProperty();
-            return dicProperty;
+            return base.GetComponentProperty();
         }
 
         public override void InitComponentProperty(Dictionary<string, string> dicProperty)

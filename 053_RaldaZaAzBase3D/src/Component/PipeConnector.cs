@@ -105,9 +105,9 @@ namespace RaldaZa.AzBase3D.Component
             if (ComponentType == other.ComponentType)
             {
                 Regex rx = new Regex(@"\d+(\.\d+)?([xX×*]\d+(\.\d+)?)*");
-                var str1 = rx.Replace(Name, "");
-                var str2 = rx.Replace(other.Name, "");
-                var intResult = str1.CompareTo(str2);
+                var baseName = rx.Replace(Name, "");
+                var otherBaseName = rx.Replace(other.Name, "");
+                var intResult = baseName.CompareTo(otherBaseName);
                 if (intResult != 0)
                 {
                     return intResult;
@@ -121,8 +121,8 @@ namespace RaldaZa.AzBase3D.Component
                 // returned.
                 if (dia1.Length > 0 && dia2.Length > 0)
                 {
-                    var num = Math.Min(dia1.Length, dia2.Length);
-                    for (int i = 0; i < num; i++)
+                    var count = Math.Min(dia1.Length, dia2.Length);
+                    for (int i = 0; i < count; i++)
                     {
                         intResult = dia1[i].CompareTo(dia2[i]);
                         if (intResult != 0)

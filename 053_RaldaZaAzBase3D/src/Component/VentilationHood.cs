@@ -47,8 +47,7 @@ namespace RaldaZa.AzBase3D.Component
         /// <returns>构件属性字符串。</returns>
         public override Dictionary<string, string> GetComponentProperty()
         {
-            Dictionary<string, string> dictionary = base.GetComponentProperty();
-            return dictionary;
+            return base.GetComponentProperty();
         }
 
         /// <summary>

@@ -975,14 +975,14 @@ namespace RaldaZa.AzBase3D.Document
             Dictionary<BillQuotaMatch, int> idSerial = new Dictionary<BillQuotaMatch, int>();
             foreach (BillQuotaMatchView viewData in viewDatas)
             {
-                int num;
-                if (!idSerial.TryGetValue(viewData.BillQuotaMatch, out num))
+                int serial;
+                if (!idSerial.TryGetValue(viewData.BillQuotaMatch, out serial))
                 {
                     value++;
-                    num = value;
+                    serial = value;
                     idSerial.Add(viewData.BillQuotaMatch, value);
                 }
-                viewData.SerialNum = num;
+                viewData.SerialNum = serial;
             }
         }
         #endregion ### 私有方法区结束 ###

@@ -40,8 +40,7 @@ namespace RaldaZa.AzBase3D.Document
                 {
                     // Every match of the pattern in the name is replaced by the format wrapped in
                     // <b> tags. Regex substitutions such as $1 in the format are expanded.
-                    string text = Regex.Replace(this.ItemName, _regexItemName, string.Format("<b>{0}</b>", _replaceFormat));
-                    return text;
+                    return Regex.Replace(this.ItemName, _regexItemName, string.Format("<b>{0}</b>", _replaceFormat));
                 }
                 else
                 {

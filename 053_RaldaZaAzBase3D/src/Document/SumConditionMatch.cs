@@ -132,7 +132,7 @@ namespace RaldaZa.AzBase3D.Document
 					string leftOperand = condition.LeftOperand.Replace("[", "").Replace("]", "");
 					if (matchPropName != leftOperand) continue;
 					isFind = true;
-					formatItemName = formatItemName.Replace(item.Value, ((object)condition).ToString().Replace("[", "").Replace("]", ""));
+					formatItemName = formatItemName.Replace(item.Value, condition.ToString().Replace("[", "").Replace("]", ""));
 					break;
 				}
 				if (!isFind) formatItemName = formatItemName.Replace(item.Value, "");
@@ -186,7 +186,7 @@ namespace RaldaZa.AzBase3D.Document
 			lisCondition.Sort();
 			foreach (LogicExpression item in lisCondition)
 			{
-				exp += "\r\n" + idx.ToString() + "、" + ((object)item).ToString();
+				exp += "\r\n" + idx.ToString() + "、" + item.ToString();
 				idx++;
 			}
 			// With no conditions, exp stays empty and an empty text is returned.
