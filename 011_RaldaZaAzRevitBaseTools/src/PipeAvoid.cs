@@ -296,8 +296,8 @@ namespace RaldaZa.AzRevitBase.Tools {
 			Line newChildTwo = Line.CreateBound(origin, childOne.GetEndPoint(1));
 			// This is the safety distance as a fraction of each half's length, both in
 			// millimetres. For example, 300 mm over 2 ft (609.6 mm) gives about 0.49.
-			double distanceOne = leveValue / (double)(newChildOne.Length * TOMETER);
-			double distanceTwo = leveValue / (double)(newChildTwo.Length * TOMETER);
+			double distanceOne = leveValue / (newChildOne.Length * TOMETER);
+			double distanceTwo = leveValue / (newChildTwo.Length * TOMETER);
 
 			// A point is produced only when both fractions are under half. Each point is
 			// then measured from the intersection point toward its end.

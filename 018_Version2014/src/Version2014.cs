@@ -76,8 +76,7 @@ namespace Version2014
 			// The API keeps coordinates in decimal feet, and 304.8 converts them to millimetres.
 			// For example, a Coord.X of 10 ft becomes 3048 mm. The returned XYZ is therefore in
 			// millimetres, not internal units.
-			var P = new XYZ(elemP.Coord.X * 304.8, elemP.Coord.Y * 304.8, elemP.Coord.Z * 304.8);
-			return P;
+			return new XYZ(elemP.Coord.X * 304.8, elemP.Coord.Y * 304.8, elemP.Coord.Z * 304.8);
 		}
 		public static Grid NewGrid(Document doc, Curve curve, bool bMax = true, double btm = 0, double top = 100)
 		{
@@ -127,8 +126,7 @@ namespace Version2014
 		}
 		public static Level NewLevel(Document doc, double elevation)
 		{
-			Level level = doc.Create.NewLevel(elevation);
-			return level;
+			return doc.Create.NewLevel(elevation);
 		}
 		public static Type GetType_WallFoundationType()
 		{
@@ -180,14 +178,12 @@ namespace Version2014
 		}
 		public static Plane NewPlane(XYZ normal, XYZ origin)
 		{
-			var plane = new Plane(normal, origin);
-			return plane;
+			return new Plane(normal, origin);
 		}
 		public static Plane NewPlane(Document doc, CurveArray curveloop)
 		{
 			// The plane is derived from the curve loop, so the curves must lie in a single plane.
-			var plane = doc.Application.Create.NewPlane(curveloop);
-			return plane;
+			return doc.Application.Create.NewPlane(curveloop);
 		}
 		public static IList<Curve> GetCenterlineCurves(Rebar rebar, bool adjustForSelfIntersection, bool suppressHooks, bool suppressBendRadius, MultiplanarOption multiplanarOption, int barPositionIndex)
 		{
@@ -246,14 +242,12 @@ namespace Version2014
 		public static Parameter GetWallFoundation_STRUCTURAL_ELEVATION_AT_BOTTOM(Element elem)
 		{
 			var f = (ContFooting)elem;
-			var param = f.get_Parameter(BuiltInParameter.STRUCTURAL_ELEVATION_AT_BOTTOM);
-			return param;
+			return f.get_Parameter(BuiltInParameter.STRUCTURAL_ELEVATION_AT_BOTTOM);
 		}
 		public static Parameter GetWallFoundationType_STRUCTURAL_FOUNDATION_THICKNESS(Element elem)
 		{
 			var f = (ContFootingType)elem;
-			var param = f.get_Parameter(BuiltInParameter.STRUCTURAL_FOUNDATION_THICKNESS);
-			return param;
+			return f.get_Parameter(BuiltInParameter.STRUCTURAL_FOUNDATION_THICKNESS);
 		}
 		public static ElementQuickFilter NewExtensibleStorageFilter(Guid guid)
 		{
@@ -316,8 +310,7 @@ namespace Version2014
 		{
 			// The tag is created with a leader, by category, and with horizontal orientation at
 			// point poi.
-			var indTag = doc.Create.NewTag(view, reabr, true, TagMode.TM_ADDBY_CATEGORY, TagOrientation.Horizontal, poi);
-			return indTag;
+			return doc.Create.NewTag(view, reabr, true, TagMode.TM_ADDBY_CATEGORY, TagOrientation.Horizontal, poi);
 		}
 		// The Reference form that 030's RevitVersionClass.IndependentTagCreate hands on to: tags the referenced element.
 		public static IndependentTag IndependentTagCreate(Document document, ElementId ownerDBViewId, Reference referenceToTag, bool addLeader, TagMode tagMode, TagOrientation tagOrientation, XYZ pnt)

@@ -343,11 +343,11 @@ namespace SqlDbOperating
                     // Every occurrence of the prefix is removed, not only the leading one, and
                     // LIKE matching may be case-insensitive. A name that matched LIKE but leaves a
                     // non-numeric remainder is skipped rather than counted.
-                    string num = Conversions.ToString(row["ItemName"]).Replace(pre, "");
+                    string suffix = Conversions.ToString(row["ItemName"]).Replace(pre, "");
                     // Information.IsNumeric accepts forms such as "2.5" or " 3", which ToInteger
                     // then rounds or trims. Such names can therefore still contribute a suffix.
-                    if (Information.IsNumeric(num))
-                        n = Conversions.ToInteger(num);
+                    if (Information.IsNumeric(suffix))
+                        n = Conversions.ToInteger(suffix);
                     else
                     {
                         continue;
@@ -539,8 +539,7 @@ namespace SqlDbOperating
                 return 0;
             if (ds.Tables[0].Rows.Count > 0)
             {
-                int floor_num = Conversions.ToInteger(ds.Tables[0].Rows[0][0]);
-                return floor_num;
+                return Conversions.ToInteger(ds.Tables[0].Rows[0][0]);
             }
 
             return 0;

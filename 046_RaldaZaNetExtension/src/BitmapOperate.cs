@@ -48,20 +48,20 @@ namespace RaldaZa.NetExtension
         public static double CalcSimilarityByAHash(Bitmap bitmap1, Bitmap bitmap2)
         {
             // Both hashes come from the same fixed 16x16 size, so their lengths always match.
-            string str1 = CalcAverageHash(bitmap1);
-            string str2 = CalcAverageHash(bitmap2);
+            string hash1 = CalcAverageHash(bitmap1);
+            string hash2 = CalcAverageHash(bitmap2);
 
             double number = 0;
-            for (int i = 0; i < str1.Length; i++)
+            for (int i = 0; i < hash1.Length; i++)
             {
-                if (str1[i] != str2[i])
+                if (hash1[i] != hash2[i])
                 {
                     number++;
                 }
             }
             // Returns the fraction of matching bits in 0..1. Example: 16 of 256 bits differ gives
             // (256 - 16) / 256 = 0.9375.
-            return (str1.Length - number) / str1.Length;
+            return (hash1.Length - number) / hash1.Length;
         }
 
         /// <summary>

@@ -1086,8 +1086,7 @@ namespace HttpHelpers
         /// </summary>
         public Task<RequestResult> DowloadFile_Task(string url, string filePath) => Task.Factory.StartNew<RequestResult>(() =>
         {
-            RequestResult result = DowloadFile(url, filePath);
-            return result;
+            return DowloadFile(url, filePath);
         });
         #endregion
 
@@ -1422,12 +1421,12 @@ namespace HttpHelpers
         {
             // An anonymous object used only to reach Environment.NewLine as exp.NewLine.
             var exp = new { Environment.NewLine, Type = "请求失败" };
-            var flag = "";
+            var logMessage = "";
 
             //网络连接失败
             if (!IsConnectedInternet())
             {
-                flag = "网络连接失败";
+                logMessage = "网络连接失败";
                 result = new RequestResult() { IsSuccess = false, Result = null, Message = "请检查网络连接情况" };
             }
             else
@@ -1435,21 +1434,21 @@ namespace HttpHelpers
                 //判定代理网络是否正常
                 if (WebRequest.GetSystemWebProxy().IsBypassed(new Uri("http://www.baidu.com")))
                 {
-                    flag = "网络代理连接失败";
+                    logMessage = "网络代理连接失败";
                     result = new RequestResult() { IsSuccess = false, Result = null, Message = "代理网络连接失败" };
                 }
                 else
                 {
                     // Both branches give the caller the same Message. The exception text goes only
-                    // into the log flag.
+                    // into the log message.
                     if (ex == null)
                     {
-                        flag = $"网络状况良好,请求异常";
+                        logMessage = $"网络状况良好,请求异常";
                         result = new RequestResult() { IsSuccess = false, Result = null, Message = "请求异常" };
                     }
                     else
                     {
-                        flag = $"网络状况良好,请求异常{exp.NewLine}异常原因:{ex}";
+                        logMessage = $"网络状况良好,请求异常{exp.NewLine}异常原因:{ex}";
                         result = new RequestResult() { IsSuccess = false, Result = null, Message = "请求异常" };
                     }
                 }
@@ -1457,7 +1456,7 @@ namespace HttpHelpers
 
             // Every path above assigns result, so callers always get a non-null failure object
             // from this method.
-            WriterLog(url, method, flag, ex);
+            WriterLog(url, method, logMessage, ex);
         }
         #endregion
         #region 失败日志

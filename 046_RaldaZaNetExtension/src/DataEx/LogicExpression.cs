@@ -512,8 +512,8 @@ namespace RaldaZa.NetExtension.DataEx
                 // or MIN.
                 if (leftOperand.Length > 3)
                 {
-                    string str3 = leftOperand.Substring(0, 3).ToUpper();
-                    if (str3 == "MAX" || str3 == "MIN")
+                    string prefix = leftOperand.Substring(0, 3).ToUpper();
+                    if (prefix == "MAX" || prefix == "MIN")
                     {//最大最小特征极值公式
                         leftOperand = CalculateExtremalFormula(leftOperand).ToString();
                     }
