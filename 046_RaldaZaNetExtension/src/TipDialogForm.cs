@@ -144,7 +144,7 @@ namespace RaldaZa.NetExtension
             // bottom edge. For example, a height of 250 gives Y = 195 and a height of 150 gives Y
             // = 95. Size.Height includes the border and title bar, so callers must set Size before
             // calling this method.
-            int buttonsLocationY = this.Size.Height - 55;
+            int buttonsLocationY = this.Size.Height - TipDialogForm.YOffsetValue;
 
 
             // Each case sets the visibility of all eight result buttons, because a reused form may

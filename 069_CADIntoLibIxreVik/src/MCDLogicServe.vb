@@ -49,7 +49,7 @@ Public Class MCDLogicServe
         ' after the next pass.
         mIndexList.Clear()
         '第二步：获取疑似中心线，已排除造型线，洞口线
-        FilterMcdLine(mcdCol, 500)    '进行长度小于500的筛选
+        FilterMcdLine(mcdCol, MIN_LINE_LENTH)    '进行长度小于500的筛选
         GetTLMCenterLine(mcdCol)   '不考虑疑似梁
         For Each index In mIndexList
             mcdCol.Remove(index)

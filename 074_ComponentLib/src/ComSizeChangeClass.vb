@@ -238,7 +238,7 @@ Public Class ComSizeChangeClass
     '=============
     Public Overrides Sub KeyPress(ByVal key As Integer)
         Dim tempPt1 As PointDouble, tempPt2 As PointDouble
-        If key = 13 Then
+        If key = VK_RETURN Then
             Dim graphy As GraphicsBlock
             CadObj.GetSelectedObj()
             graphy = CadObj.GetObjValue(curFno, curFid)

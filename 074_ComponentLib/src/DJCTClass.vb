@@ -192,7 +192,7 @@ Public Class DJCTClass
     Public Overrides Sub KeyPress(ByVal key As Integer)
         ' Key 13 (Enter) advances the insertion vertex, and any other key ends placing through
         ' ResetState.
-        If key = 13 Then
+        If key = VK_RETURN Then
             Dim origPt As PointDouble = CadObj.TraceReal(0)
             Dim curtype As String = GetCurType()
             If colEnterCount.Contains(curtype) Then

@@ -41,7 +41,7 @@ Public Class DrawZClass
 
         ' A type not yet counted is registered with 0; mouse moves usually register it first, so
         ' Enter then moves to 1. Any other key, Esc included, cancels.
-        If key = 13 Then
+        If key = VK_RETURN Then
             '回车，切换插入点
             Dim pt As PointDouble = CadObj.TraceReal(0)
             Dim name As String = GetCurType()

@@ -142,7 +142,7 @@ Public Class SetTipGirderClass
     End Sub
 
     Public Overrides Sub KeyPress(ByVal key As Integer)
-        If key = 13 Then
+        If key = VK_RETURN Then
             ' LockFno is 0 until a beam is picked, so Enter does nothing before a pick.
             If LockFno = 0 Then Exit Sub
             If CTGZFlag = False Then

@@ -145,7 +145,7 @@ Public Class GirderSizeClass
     Public Overrides Sub KeyPress(ByVal key As Integer)
         ' Enter (13) accepts the default shown in the tip. It follows the same path as
         ' TextEnter but takes the value from tWidth or theight.
-        If key = 13 Then
+        If key = VK_RETURN Then
             If stepcount = 1 Then
                 Width = tWidth
                 CadObj.SetTipInfo(CadLib.TipType.EditTip, "梁高", theight)

@@ -139,7 +139,7 @@ Public Class JCLSizeClass
     Public Overrides Sub KeyPress(ByVal key As Integer)
         ' Enter accepts the value shown in the tip, which is the picked beam's current size,
         ' without any typing. Any other key resets the tool.
-        If key = 13 Then
+        If key = VK_RETURN Then
             If stepcount = 1 Then
                 Width = CInt(tWidth)
                 CadObj.SetTipInfo(TipType.AUXInfo, "梁高", theight)

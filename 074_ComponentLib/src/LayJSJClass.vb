@@ -117,7 +117,7 @@ Public Class LayJSJClass
     End Sub
     Public Overrides Sub KeyPress(ByVal key As Integer)
         ' Enter (13) advances the insertion corner. Any other key leaves the tool.
-        If key = 13 Then
+        If key = VK_RETURN Then
             Dim aPt As CadLib.PointDouble = CadObj.TraceReal(0)
             Dim name As String = GetCurType()
             If colEnterCount.Contains(name) Then

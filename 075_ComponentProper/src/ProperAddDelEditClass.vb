@@ -1467,7 +1467,7 @@ TagLoadDekLocation:
             grdqd.CurrentRow.Cells(4).Value = ""
         End If
         coli = grdqd.CurrentCell.ColumnIndex
-        Dim qdid As Integer = 10000
+        Dim qdid As Integer = CumQdId
         Dim qdna As String = ""
         Dim dw As String = ""
         Dim dataname As String
@@ -2172,7 +2172,7 @@ TagLoadDekLocation:
         Dim deno As String
         Dim destype As Integer
         Dim sqlstr As String = "insert into pub_dek values(?,?,?,?,?,?,?,?,?,?,?,?,?,?)"
-        destype = 10000
+        destype = CumDeId
         ' CumDeNo.Substring(0, 1) is "B", so custom norms get B001, B002 and so on, counted across
         ' all items.
         deno = CustomNextde_no(CumDeNo.Substring(0, 1))
