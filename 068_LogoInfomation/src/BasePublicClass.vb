@@ -1288,12 +1288,12 @@ Public Class BasePublicClass
     End Sub
 
     Public Shared Function IsParallelLine(ByVal curve1 As Curve, ByVal curve2 As Curve) As Boolean
-        Dim char1 = curve1.GetType.ToString
-        Dim char2 = curve2.GetType.ToString
+        Dim typeName1 = curve1.GetType.ToString
+        Dim typeName2 = curve2.GetType.ToString
         ' Curves of different runtime types are never parallel. Lines pointing in opposite
         ' directions count as parallel, and arcs count as parallel whenever they share a centre,
         ' whatever their radius.
-        If char1 <> char2 Then
+        If typeName1 <> typeName2 Then
             Return False
         Else
             If TypeOf curve1 Is Line Then
@@ -1438,12 +1438,12 @@ Public Class BasePublicClass
         Dim maxref As Line = Line.CreateBound(xyz0 + doc.ActiveView.UpDirection, xyz0 - doc.ActiveView.UpDirection)
         maxref.MakeUnbound()
         Dim pt As XYZ = maxref.Project(xyz1).XYZPoint
-        Dim line1 As Line = Line.CreateBound(xyz0, xyz1)
+        Dim segment As Line = Line.CreateBound(xyz0, xyz1)
         Dim linenew As Line = Line.CreateBound(xyz0 + doc.ActiveView.RightDirection, xyz0 - doc.ActiveView.RightDirection)
         ' When the bar segment is horizontal in the view, numup is 0 if the segment points along
         ' RightDirection. Otherwise it is 1 when xyz1 lies above xyz0. numdown is always the
         ' opposite of numup.
-        If (IsParallelLine(line1, linenew)) Then
+        If (IsParallelLine(segment, linenew)) Then
             If (DrawDimensionsProlife.IsSameXyz(xyz1.Subtract(xyz0).Normalize, doc.ActiveView.RightDirection, 0.001)) Then
                 numup = 0
                 numdown = 1

@@ -205,22 +205,22 @@ Public Class logoViewClass
             Next
 
             If (listnohaverebar.Count <> 0) Then
-                Dim text1 As String = Nothing
+                Dim hostsText As String = Nothing
                 Dim lf = New logoisHaveRebar()
                 Dim ci As Int32 = 0
                 For Each elem In listnohaverebar
                     ' Entries read "name(id)、". After every second entry the trailing 、 is cut and
                     ' a line feed added, e.g. "A(1)、B(2)" + line feed + "C(3)、".
-                    text1 = text1 + elem.Name + "(" + elem.Id.ToString() + ")、"
+                    hostsText = hostsText + elem.Name + "(" + elem.Id.ToString() + ")、"
                     ci += 1
                     If ci = 2 Then
                         ci = 0
-                        text1 = Left(text1, text1.Count() - 1)
-                        text1 = text1 + vbLf
+                        hostsText = Left(hostsText, hostsText.Count() - 1)
+                        hostsText = hostsText + vbLf
                     End If
                 Next
 
-                lf.text1 = text1
+                lf.hostsText = hostsText
                 Dim result = lf.ShowDialog()
                 If result = DialogResult.Cancel Then
                     Return False
@@ -300,11 +300,11 @@ Public Class logoViewClass
         ' Curves parallel to the view's right direction get UpDirection. Any other curve must be a
         ' Line because it is cast to Line below. An Arc never counts as parallel to a line here.
         If Not IsParallelLine(cur, Line.CreateBound(doc.ActiveView.RightDirection, (doc.ActiveView.RightDirection * -1))) Then
-            Dim line2 = DirectCast(cur.CreateTransformed(Transform.CreateTranslation(doc.ActiveView.RightDirection)), Line)
+            Dim shiftedLine = DirectCast(cur.CreateTransformed(Transform.CreateTranslation(doc.ActiveView.RightDirection)), Line)
             ' The midpoint minus its projection onto a copy shifted by RightDirection gives a unit
             ' normal pointing away from the shift. For example, a curve along the view's up axis
             ' with RightDirection (1,0,0) yields (-1,0,0).
-            Return cur.[Evaluate](0.5, True).Subtract(line2.Project(cur.Evaluate(0.5, True)).XYZPoint).Normalize()
+            Return cur.[Evaluate](0.5, True).Subtract(shiftedLine.Project(cur.Evaluate(0.5, True)).XYZPoint).Normalize()
         Else
             Return doc.ActiveView.UpDirection
         End If

@@ -1,5 +1,5 @@
 Public Class logoisHaveRebar
-    Public text1 As String
+    Public hostsText As String
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         Me.DialogResult = DialogResult.Cancel
     End Sub
@@ -10,9 +10,9 @@ Public Class logoisHaveRebar
     End Sub
 
     ''' <summary>
-    ''' text1 must be set before the form is shown, since Load copies it into Label2.
+    ''' hostsText must be set before the form is shown, since Load copies it into Label2.
     ''' </summary>
     Private Sub logoisHaveRebar_Load(sender As Object, e As EventArgs) Handles Me.Load
-        Me.Label2.Text = text1
+        Me.Label2.Text = hostsText
     End Sub
 End Class
