@@ -165,25 +165,24 @@ Public Class DuctChangeForm
                     ' must also be within 30 of a width. This is looser than the first test in
                     ' AnalyseZL.
                     For Each Item In LineDic
-                        Dim num As Integer = 1
-                        Dim num1 As Integer = 1
+                        Dim groupIndex As Integer = 1
+                        Dim otherIndex As Integer = 1
                         ''同方向线遍历
-                        While num <= Item.Value.Count
-                            Dim zfLinecol As Collection = Item.Value(num)
+                        While groupIndex <= Item.Value.Count
+                            Dim zfLinecol As Collection = Item.Value(groupIndex)
                             ''找到一个线
                             If zfLinecol.Count = 1 Then
                                 Dim ductLine As DuctLineShape = zfLinecol(1)
                                 ComponentMath.OrderLine(ductLine.pt1, ductLine.pt2)
                                 Dim isOver As Boolean = False
-                                num1 = 1
-                                While num1 <= Item.Value.Count
-                                    Dim zfLinecol2 As Collection = Item.Value(num1)
+                                otherIndex = 1
+                                While otherIndex <= Item.Value.Count
+                                    Dim zfLinecol2 As Collection = Item.Value(otherIndex)
                                     ' A group is never compared with itself.
-                                    If num1 = num Then
-                                        num1 += 1
+                                    If otherIndex = groupIndex Then
+                                        otherIndex += 1
                                     Else
-                                        Dim num2 As Integer = zfLinecol2.Count
-                                        For kk As Integer = 1 To num2
+                                        For kk As Integer = 1 To zfLinecol2.Count
                                             Dim pt1 As New PointDouble
                                             Dim pt2 As New PointDouble
                                             pt1 = CType(zfLinecol2(kk), DuctLineShape).pt1
@@ -207,21 +206,21 @@ Public Class DuctChangeForm
                                             End If
                                         Next
                                         If isOver = True Then
-                                            CType(Item.Value(num1), Collection).Add(ductLine, Nothing, Nothing, Nothing)
-                                            ' Removing group num shifts the later groups down, so
-                                            ' the outer loop goes on at the same num without
+                                            CType(Item.Value(otherIndex), Collection).Add(ductLine, Nothing, Nothing, Nothing)
+                                            ' Removing the group at groupIndex shifts the later groups down, so
+                                            ' the outer loop goes on at the same groupIndex without
                                             ' incrementing.
-                                            Item.Value.Remove(num)
+                                            Item.Value.Remove(groupIndex)
                                             Exit While
                                         Else
                                             ''不是同一方向，遍历下一个
-                                            num1 += 1
+                                            otherIndex += 1
                                         End If
                                     End If
                                 End While
                                 If isOver = True Then Continue While
                             End If
-                            num += 1
+                            groupIndex += 1
                         End While
                     Next
                 Catch ex As Exception
@@ -498,8 +497,7 @@ StartCheck:
                     ' items down by one, so the k-th index is reduced by k. Example: indexes 3 and
                     ' 7 remove item 3, then item 6.
                     For k As Integer = 0 To idList.Count - 1
-                        Dim num As Integer = idList.Item(k)
-                        bzTextCol.Remove(num - k)
+                        bzTextCol.Remove(idList.Item(k) - k)
                     Next
                     ' Removing items shifts every index in bzTextCol, so the scan starts again
                     ' from the first text.
@@ -513,8 +511,7 @@ StartCheck:
     ''' Walks backwards so that Remove(i) never shifts an item still to be visited.
     ''' </summary>
     Private Sub GetBzWideAndHegith()
-        Dim num As Integer = bzTextCol.Count
-        For i As Integer = num To 1 Step -1
+        For i As Integer = bzTextCol.Count To 1 Step -1
             Dim bzText As TextObjectBlock = bzTextCol.Item(i)
             If IsMathBZ(bzText.TextStr) Then
             Else : bzTextCol.Remove(i)
@@ -534,18 +531,18 @@ StartCheck:
         n = n.Replace("X", "x")
         n = n.Replace("×", "x")
         If n.Contains("x") Then
-            Dim num1 As Integer = n.IndexOf("x")
+            Dim xIndex As Integer = n.IndexOf("x")
             Dim a As String
-            If num1 - 5 > 0 Then
-                a = n.Substring(num1 - 5, 5)
+            If xIndex - 5 > 0 Then
+                a = n.Substring(xIndex - 5, 5)
             Else
-                a = n.Substring(0, num1)
+                a = n.Substring(0, xIndex)
             End If
             Dim b As String
-            If n.Length - 1 > num1 + 5 Then
-                b = n.Substring(num1 + 1, 5)
+            If n.Length - 1 > xIndex + 5 Then
+                b = n.Substring(xIndex + 1, 5)
             Else
-                b = n.Substring(num1 + 1)
+                b = n.Substring(xIndex + 1)
             End If
             a = System.Text.RegularExpressions.Regex.Replace(a, "[^0-9]+", "")
             b = System.Text.RegularExpressions.Regex.Replace(b, "[^0-9]+", "")
@@ -611,7 +608,7 @@ StartCheck:
         If ZLCol Is Nothing OrElse ZLCol.Count = 0 Then Exit Sub
         For i As Integer = 1 To ZLCol.Count
             Dim layerName As String = ZLCol.Item(i)
-            Dim obj0 As GraphicsBlock
+            Dim graphic As GraphicsBlock
             If Not bn Then
                 Dim layerCol As Collection = Nothing
                 If AllLayerCol.Count <> 0 Then
@@ -622,16 +619,16 @@ StartCheck:
                 End If
                 Dim lineList = New List(Of GraphicsBlock)
                 For j As Integer = 1 To layerCol.Count
-                    obj0 = CADConvertClass.GetGraphyByElem(layerCol.Item(j))
-                    If obj0 Is Nothing Then
+                    graphic = CADConvertClass.GetGraphyByElem(layerCol.Item(j))
+                    If graphic Is Nothing Then
                         Continue For
                     Else
-                        lineList.Add(obj0)
+                        lineList.Add(graphic)
                     End If
                 Next
                 For Each Item In lineList.OrderByDescending(Function(x) x.CalcLen).ToList
-                    obj0 = Item
-                    AnalyseZL(obj0, layerName)
+                    graphic = Item
+                    AnalyseZL(graphic, layerName)
                 Next
             Else
                 Dim layerCol As Collection = AllLayerCol.Item(layerName)
@@ -640,16 +637,16 @@ StartCheck:
                 End If
                 Dim lineList = New List(Of GraphicsBlock)
                 For j As Integer = 1 To layerCol.Count
-                    obj0 = CADConvertClass.GetGraphyByElem(layerCol.Item(j))
+                    graphic = CADConvertClass.GetGraphyByElem(layerCol.Item(j))
                     Dim line = Autodesk.Revit.DB.Line.CreateBound(PickedBox.Min, PickedBox.Max)
                     Dim dblmbr = CADConvertClass.GetGraphyByElem(line).DblMbr
-                    If GraphicsMathLib.OverlayClass.IsGraphyOverMbr(obj0, dblmbr) Then
-                        lineList.Add(obj0)
+                    If GraphicsMathLib.OverlayClass.IsGraphyOverMbr(graphic, dblmbr) Then
+                        lineList.Add(graphic)
                     End If
                 Next
                 For Each Item In lineList.OrderByDescending(Function(x) x.CalcLen).ToList
-                    obj0 = Item
-                    AnalyseZL(obj0, layerName)
+                    graphic = Item
+                    AnalyseZL(graphic, layerName)
                 Next
             End If
         Next
@@ -718,7 +715,7 @@ StartCheck:
                                                                                       pt1, pt2, 0.02, 5)
                         If isOnLine = True Then
                             Dim radius As Double = ComponentMath.GetTwoObjDist(CType(lineCol0(ductId), DuctLineShape).lineObj, ductLine.lineObj)
-                            Dim flag As Boolean = False
+                            Dim widthMatched As Boolean = False
                             ' When Widths is Nothing, any projecting line joins the group without
                             ' a distance check.
                             If Widths IsNot Nothing Then
@@ -726,11 +723,11 @@ StartCheck:
                                     ' The tolerance grows with the width. For width 120 it is
                                     ' about 1.55; for 800 it is sqrt(16) = 4.
                                     If Math.Abs(CDbl(wd) - radius) < Math.Sqrt(CInt(wd) / 50) Then
-                                        flag = True
+                                        widthMatched = True
                                         Exit For
                                     End If
                                 Next
-                                If flag = False Then
+                                If widthMatched = False Then
                                     ' Only this member is skipped; the remaining members of the
                                     ' group are still tested.
                                     Continue For
@@ -848,11 +845,11 @@ StartCheck:
                     Continue For
                 Else
                     For j As Integer = 1 To layerCol.Count
-                        Dim obj0 As GraphicsBlock = CADConvertClass.GetGraphyByElem(layerCol.Item(j))
-                        If obj0 Is Nothing Then
+                        Dim graphic As GraphicsBlock = CADConvertClass.GetGraphyByElem(layerCol.Item(j))
+                        If graphic Is Nothing Then
                             Continue For
                         Else
-                            AnalyseZF(obj0)
+                            AnalyseZF(graphic)
                         End If
                     Next
                 End If

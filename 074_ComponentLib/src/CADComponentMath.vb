@@ -4,7 +4,6 @@ Imports Func
 Partial Public Class CADComponentMath
     '文字与文字左下角之间的最小距离
    Public Shared Function GetTextToTextLen(ByVal text As ComText, ByVal text1 As ComText) As Double
-        Dim len As Double
         Dim gp As New System.Drawing.Drawing2D.GraphicsPath()
         Dim ff As New System.Drawing.FontFamily("arial")
         ' The width is measured from the Arial outline (style 2, italic) at the text's size, not
@@ -16,8 +15,7 @@ Partial Public Class CADComponentMath
         Dim textminpt As PointDouble = ComponentMath.GetExtendPt(text.pt, text.angle, r.Width)
         ' Distance from text1's insertion point to the baseline segment of text, which runs from
         ' text.pt along text.angle for the measured width.
-        len = ComponentMath.GetMinPtToLine(text1.pt, text.pt, textminpt)
-        Return len
+        Return ComponentMath.GetMinPtToLine(text1.pt, text.pt, textminpt)
    End Function
 
     '点到一个矩形文字与线条之间的距离，以与文字的最小距离计算

@@ -578,7 +578,7 @@ Public Class TableForm
         Dim mindistance As Double
         Dim templist As ArrayList, tempReversar As TableRowReverserClass, obj As TextObjectBlock
         Dim Rectan_Point As PointDouble, textmbr As MBRVar, minnum As Integer, maxmum As Double
-        Dim row1 As row, text1 As text, text2 As text, row11 As row, angel_1 As Double
+        Dim newRow As row, nameEntry As text, sizeEntry As text, gridRow As row, angel_1 As Double
         Dim N As Integer
         If sizecol Is Nothing Then Exit Sub
         If namecol.Count = 0 Then Exit Sub
@@ -589,22 +589,22 @@ Public Class TableForm
 
         '由于现在只有构件名称的方向与构件尺寸的方向相同，并且矩形尺寸的方向不与构件名称一样，所以确定构件名称的方向
         Do While mindex <= namecol.Count
-            text1 = namecol(mindex)
-            Call LayerObjectClass.GetMbrValue(text1.obj, textmbr)
+            nameEntry = namecol(mindex)
+            Call LayerObjectClass.GetMbrValue(nameEntry.obj, textmbr)
             Rectan_Point = New PointDouble((textmbr.XMax + textmbr.XMin) / 2, (textmbr.YMax + textmbr.YMin) / 2)
-            obj = CadObj.GetObjValue(text1.fno, text1.fid)
+            obj = CadObj.GetObjValue(nameEntry.fno, nameEntry.fid)
             angel_1 = 360 - obj.Angle
-            Dim flag As Boolean = False
+            Dim matched As Boolean = False
             ' The same-row size with the smallest reported distance wins, and on a tie the earlier
             ' index is kept. Names are matched in collection order, so an earlier name takes its
             ' nearest size even if a later name is nearer to it.
             For i = 1 To sizecol.Count
-                text2 = sizecol(i)
-                If SameRowTable(text1.obj, text2.obj, angel_1, mindistance) = True Then
-                    If flag = False Then
+                sizeEntry = sizecol(i)
+                If SameRowTable(nameEntry.obj, sizeEntry.obj, angel_1, mindistance) = True Then
+                    If matched = False Then
                         minnum = i
                         maxmum = mindistance
-                        flag = True
+                        matched = True
                     Else
                         If mindistance < maxmum Then
                             minnum = i
@@ -614,20 +614,20 @@ Public Class TableForm
                 End If
             Next
 
-            If flag = True Then '确定此构件是一对一的。
-                row1 = New row
-                row1.name = text1.tstr
-                row1.type = text1.type
-                row1.pts = Rectan_Point
-                text2 = sizecol(minnum)
-                row1.size = text2.tstr
+            If matched = True Then '确定此构件是一对一的。
+                newRow = New row
+                newRow.name = nameEntry.tstr
+                newRow.type = nameEntry.type
+                newRow.pts = Rectan_Point
+                sizeEntry = sizecol(minnum)
+                newRow.size = sizeEntry.tstr
 
                 ' The matched size leaves sizecol so no later name can take it. mindex stays put
                 ' because removing from a 1-based Collection shifts the next name into that slot.
                 ' Both collections belong to the caller and shrink in place.
                 sizecol.Remove(minnum)
                 namecol.Remove(mindex)
-                templist.Add(row1)
+                templist.Add(newRow)
             Else
                 ' Names with no same-row size are left in namecol and produce no grid row.
                 mindex += 1
@@ -640,8 +640,8 @@ Public Class TableForm
         templist.Sort(tempReversar)
 
         For N = 0 To templist.Count - 1
-            row11 = CType(templist.Item(N), row)
-            GridName.Rows.Add(row11.name, row11.size, row11.type)
+            gridRow = CType(templist.Item(N), row)
+            GridName.Rows.Add(gridRow.name, gridRow.size, gridRow.type)
         Next
 
     End Sub
@@ -652,7 +652,7 @@ Public Class TableForm
         Dim mindistance As Double, minnum As Integer, maxmum As Integer
         Dim templist As ArrayList, tempReversar As TableRowReverserClass, obj As TextObjectBlock
         Dim Rectan_Point As PointDouble, textmbr As MBRVar, minnum1 As Double, maxmum1 As Double
-        Dim row1 As row, text1 As text, text2 As text, row11 As row, angel_1 As Double, text_temp As text
+        Dim newRow As row, nameEntry As text, sizeEntry As text, gridRow As row, angel_1 As Double, text_temp As text
         Dim N As Integer
         Dim bool As Boolean, ifsame As Boolean
         If sizecol Is Nothing Then Exit Sub
@@ -664,18 +664,18 @@ Public Class TableForm
 
         '由于现在只有构件名称的方向与构件尺寸的方向相同，并且矩形尺寸的方向不与构件名称一样，所以确定构件名称的方向
         Do While mindex <= namecol.Count
-            text1 = namecol(mindex)
-            Call LayerObjectClass.GetMbrValue(text1.obj, textmbr)
+            nameEntry = namecol(mindex)
+            Call LayerObjectClass.GetMbrValue(nameEntry.obj, textmbr)
             Rectan_Point = New PointDouble((textmbr.XMax + textmbr.XMin) / 2, (textmbr.YMax + textmbr.YMin) / 2)
-            obj = CadObj.GetObjValue(text1.fno, text1.fid)
+            obj = CadObj.GetObjValue(nameEntry.fno, nameEntry.fid)
             angel_1 = 360 - obj.Angle
             bool = False
             ifsame = False
             ' Keeps the two same-row numbers with the smallest distances. minnum/minnum1 hold the
             ' nearest and maxmum/maxmum1 the runner-up.
             For i = 1 To sizecol.Count
-                text2 = sizecol(i)
-                If SameRowTable(text1.obj, text2.obj, angel_1, mindistance) = True Then
+                sizeEntry = sizecol(i)
+                If SameRowTable(nameEntry.obj, sizeEntry.obj, angel_1, mindistance) = True Then
                     If bool = False Then
                         minnum = i
                         minnum1 = mindistance
@@ -712,15 +712,15 @@ Public Class TableForm
             ' A name needs at least two same-row numbers. With one or none it stays in namecol and
             ' gets no row.
             If bool = True And ifsame = True Then '确定此构件是一对一的。
-                row1 = New row
-                row1.name = text1.tstr
-                row1.type = text1.type
-                row1.pts = Rectan_Point
+                newRow = New row
+                newRow.name = nameEntry.tstr
+                newRow.type = nameEntry.type
+                newRow.pts = Rectan_Point
                 text_temp = sizecol.Item(minnum)
-                text2 = sizecol(maxmum)
+                sizeEntry = sizecol(maxmum)
                 ' The nearest same-row number goes first and the next nearest second, so the order
                 ' follows distance, not position. Nearest "900" and next "2100" give "900×2100".
-                row1.size = text_temp.tstr & "×" & text2.tstr
+                newRow.size = text_temp.tstr & "×" & sizeEntry.tstr
 
                 ' The larger index is removed first so the smaller one still points at the same
                 ' item. For indices 2 and 5, removing 2 first would shift the second target to 4.
@@ -732,7 +732,7 @@ Public Class TableForm
                     sizecol.Remove(minnum)
                 End If
                 namecol.Remove(mindex)
-                templist.Add(row1)
+                templist.Add(newRow)
             Else
                 mindex += 1
             End If
@@ -742,8 +742,8 @@ Public Class TableForm
         templist.Sort(tempReversar)
 
         For N = 0 To templist.Count - 1
-            row11 = templist.Item(N)
-            GridName.Rows.Add(row11.name, row11.size, row11.type)
+            gridRow = templist.Item(N)
+            GridName.Rows.Add(gridRow.name, gridRow.size, gridRow.type)
         Next
 
     End Sub

@@ -235,39 +235,39 @@ Public Class CADChangeAxisClass2
 
         Dim grp As New ArrayList
         Dim grpcols As New Collection
-        Dim zlLine16 As New line
-        Dim line16 As New line
+        Dim seedLine As New line
+        Dim otherLine As New line
         Dim i As Integer = 1
 
         Dim noGroupLeList As New ArrayList
         Dim comp As New myReverserClass1
 
-        zlLine16 = New line
+        seedLine = New line
 
         ' This loop empties zlLineCol, which is the caller's own collection as stored by SetCols.
         ' A second DrawAxes on the same instance finds it empty and returns at the first check,
         ' unless SetCols is called again.
         Do While zlLineCol.Count <> 0
 
-            zlLine16 = New line
+            seedLine = New line
 
-            zlLine16 = zlLineCol.Item(1)
+            seedLine = zlLineCol.Item(1)
             zlLineCol.Remove(1)
 
             grp = New ArrayList
-            grp.Add(zlLine16)
+            grp.Add(seedLine)
 
             i = 1
             Do While i <= zlLineCol.Count
-                line16 = New line
-                line16 = zlLineCol.Item(i)
+                otherLine = New line
+                otherLine = zlLineCol.Item(i)
 
                 ' Lines are grouped only by being parallel to the seed line, the first line left,
                 ' within IsParallel's 3 degree tolerance. Two members of a group may therefore
                 ' differ from each other by up to about 6 degrees.
-                If IsParallel(zlLine16.linept0, zlLine16.linept1, line16.linept0, line16.linept1) = True Then
+                If IsParallel(seedLine.linept0, seedLine.linept1, otherLine.linept0, otherLine.linept1) = True Then
                     zlLineCol.Remove(i)
-                    grp.Add(line16)
+                    grp.Add(otherLine)
 
                 Else
                     i = i + 1
@@ -994,8 +994,8 @@ Public Class CADChangeAxisClass2
 
         Dim i1 As Integer
 
-        Dim line0 As line
-        Dim line1 As line
+        Dim chosenLine As line
+        Dim axisLine As line
         Dim linept0 As PointDouble
         Dim px1 As PointDouble
         Dim px2 As PointDouble
@@ -1021,18 +1021,18 @@ Public Class CADChangeAxisClass2
             linept0 = LeaveZF.origpt
 
             For i1 = 0 To llist.Count - 1
-                line1 = llist.Item(i1)
+                axisLine = llist.Item(i1)
 
 
                 ' The last segment runs from lines(Length-2) to lines(Length-1). When lines is
                 ' set, it needs at least two points here.
-                If ComponentMath.IsParallel(line1.linept0, line1.linept1, LeaveZF.lines(LeaveZF.lines.Length - 1), LeaveZF.lines(LeaveZF.lines.Length - 2)) = True Then
+                If ComponentMath.IsParallel(axisLine.linept0, axisLine.linept1, LeaveZF.lines(LeaveZF.lines.Length - 1), LeaveZF.lines(LeaveZF.lines.Length - 2)) = True Then
 
-                    If GetPtToLine(line1.linept0, line1.linept1, LeaveZF.lines(LeaveZF.lines.Length - 1)) < 10 Then
+                    If GetPtToLine(axisLine.linept0, axisLine.linept1, LeaveZF.lines(LeaveZF.lines.Length - 1)) < 10 Then
 
                         ' Among lines within tolerance, the one whose nearer endpoint is closest
                         ' to the last leader point wins.
-                        len = GetMinPtToLinePts(line1.linept0, line1.linept1, LeaveZF.lines(LeaveZF.lines.Length - 1))
+                        len = GetMinPtToLinePts(axisLine.linept0, axisLine.linept1, LeaveZF.lines(LeaveZF.lines.Length - 1))
 
                         If flag = False Then
                             BiggestLen = len
@@ -1051,16 +1051,16 @@ Public Class CADChangeAxisClass2
             Next
 
             If flag Then
-                line0 = llist.Item(mn)
+                chosenLine = llist.Item(mn)
 
                 'then   重新画zlist
-                If line0.zfsign Is Nothing OrElse line0.zfsign.Length = 0 Then
-                    ReDim line0.zfsign(0)
+                If chosenLine.zfsign Is Nothing OrElse chosenLine.zfsign.Length = 0 Then
+                    ReDim chosenLine.zfsign(0)
                 Else
-                    ReDim Preserve line0.zfsign(line0.zfsign.Length)
+                    ReDim Preserve chosenLine.zfsign(chosenLine.zfsign.Length)
                 End If
-                line0.zfsign(line0.zfsign.Length - 1) = LeaveZF
-                llist.Item(mn) = line0
+                chosenLine.zfsign(chosenLine.zfsign.Length - 1) = LeaveZF
+                llist.Item(mn) = chosenLine
 
                 zlist.RemoveAt(i)
 
@@ -1082,8 +1082,8 @@ Public Class CADChangeAxisClass2
     ''' leaders, the second uses the marker centre, and the rest go to zfLeaveCol.
     ''' </summary>
     Private Sub LeaveZFhandle(ByVal zlist As ArrayList, ByVal ids As Integer())
-        Dim line0 As line
-        Dim line1 As line
+        Dim chosenLine As line
+        Dim axisLine As line
         Dim linept0 As PointDouble
         Dim px1 As PointDouble
         Dim px2 As PointDouble
@@ -1130,13 +1130,13 @@ Public Class CADChangeAxisClass2
 
                 For i2 = 0 To linelist.Count - 1
 
-                    line1 = linelist.Item(i2)
+                    axisLine = linelist.Item(i2)
 
-                    If ComponentMath.IsParallel(line1.linept0, line1.linept1, LeaveZF.lines(LeaveZF.lines.Length - 1), LeaveZF.lines(LeaveZF.lines.Length - 2)) = True Then
+                    If ComponentMath.IsParallel(axisLine.linept0, axisLine.linept1, LeaveZF.lines(LeaveZF.lines.Length - 1), LeaveZF.lines(LeaveZF.lines.Length - 2)) = True Then
 
-                        If GetPtToLine(line1.linept0, line1.linept1, LeaveZF.lines(LeaveZF.lines.Length - 1)) < 10 Then
+                        If GetPtToLine(axisLine.linept0, axisLine.linept1, LeaveZF.lines(LeaveZF.lines.Length - 1)) < 10 Then
 
-                            len = GetMinPtToLinePts(line1.linept0, line1.linept1, LeaveZF.lines(LeaveZF.lines.Length - 1))
+                            len = GetMinPtToLinePts(axisLine.linept0, axisLine.linept1, LeaveZF.lines(LeaveZF.lines.Length - 1))
 
                             If flag = False Then
                                 BiggestLen = len
@@ -1157,16 +1157,16 @@ Public Class CADChangeAxisClass2
                 Next
             Next
             If flag Then
-                line0 = CType(zlLineGroupCol.Item(ids(mn)), ArrayList).Item(ij)
+                chosenLine = CType(zlLineGroupCol.Item(ids(mn)), ArrayList).Item(ij)
 
                 'then   重新画zlist
-                If line0.zfsign Is Nothing OrElse line0.zfsign.Length = 0 Then
-                    ReDim line0.zfsign(0)
+                If chosenLine.zfsign Is Nothing OrElse chosenLine.zfsign.Length = 0 Then
+                    ReDim chosenLine.zfsign(0)
                 Else
-                    ReDim Preserve line0.zfsign(line0.zfsign.Length)
+                    ReDim Preserve chosenLine.zfsign(chosenLine.zfsign.Length)
                 End If
-                line0.zfsign(line0.zfsign.Length - 1) = LeaveZF
-                CType(zlLineGroupCol.Item(ids(mn)), ArrayList).Item(ij) = line0
+                chosenLine.zfsign(chosenLine.zfsign.Length - 1) = LeaveZF
+                CType(zlLineGroupCol.Item(ids(mn)), ArrayList).Item(ij) = chosenLine
 
 
                 zlist.RemoveAt(i)
@@ -1195,12 +1195,12 @@ Public Class CADChangeAxisClass2
             For i1 = 0 To ids.Length - 1
                 linelist = zlLineGroupCol.Item(ids(i1))
                 For ij = 0 To linelist.Count - 1
-                    line1 = linelist.Item(ij)
+                    axisLine = linelist.Item(ij)
                     ' The position pass needs no leader. The centre must be within twice the
                     ' circle radius of the line. Example: r = 4 allows up to 8 units.
-                    If GetPtToLine(line1.linept0, line1.linept1, LeaveZF.origpt) <= LeaveZF.r * 2 Then
-                        pt = GetPtToLine(line1.linept0, line1.linept1, LeaveZF.origpt)
-                        inminlinept = GetMinPtToLinePts(line1.linept0, line1.linept1, LeaveZF.origpt)
+                    If GetPtToLine(axisLine.linept0, axisLine.linept1, LeaveZF.origpt) <= LeaveZF.r * 2 Then
+                        pt = GetPtToLine(axisLine.linept0, axisLine.linept1, LeaveZF.origpt)
+                        inminlinept = GetMinPtToLinePts(axisLine.linept0, axisLine.linept1, LeaveZF.origpt)
                         If flag = False Then
                             inr = ij
                             mn = i1
@@ -1233,16 +1233,16 @@ Public Class CADChangeAxisClass2
                 Next
             Next
             If flag Then
-                line1 = CType(zlLineGroupCol.Item(ids(mn)), ArrayList).Item(inr)
+                axisLine = CType(zlLineGroupCol.Item(ids(mn)), ArrayList).Item(inr)
 
                 'then   重新画zlist
-                If line1.zfsign Is Nothing OrElse line1.zfsign.Length = 0 Then
-                    ReDim line1.zfsign(0)
+                If axisLine.zfsign Is Nothing OrElse axisLine.zfsign.Length = 0 Then
+                    ReDim axisLine.zfsign(0)
                 Else
-                    ReDim Preserve line1.zfsign(line1.zfsign.Length)
+                    ReDim Preserve axisLine.zfsign(axisLine.zfsign.Length)
                 End If
-                line1.zfsign(line1.zfsign.Length - 1) = LeaveZF
-                CType(zlLineGroupCol.Item(ids(mn)), ArrayList).Item(inr) = line1
+                axisLine.zfsign(axisLine.zfsign.Length - 1) = LeaveZF
+                CType(zlLineGroupCol.Item(ids(mn)), ArrayList).Item(inr) = axisLine
                 zlist.RemoveAt(i)
                 Continue Do
             End If
@@ -1279,7 +1279,7 @@ Public Class CADChangeAxisClass2
 
         Dim i As Integer
         Dim j As Integer
-        Dim line0 As line
+        Dim axisLine As line
         Dim line1 As line
         Dim cpts() As PointDouble
         Dim px1 As PointDouble
@@ -1326,10 +1326,10 @@ Public Class CADChangeAxisClass2
                 linelist1 = zlLineGroupCol.Item(cpti)
                 For cpt_index0 = 0 To linelist1.Count - 1
 
-                    line0 = linelist1.Item(cpt_index0)
-                    If ComponentMath.IsParallel(line0.linept0, line0.linept1, zf.lines(zf.lines.Length - 1), zf.lines(zf.lines.Length - 2)) = True Then
-                        If GetPtToLine(line0.linept0, line0.linept1, zf.lines(zf.lines.Length - 1)) < 50 Then
-                            dintmin = GetMinPtToLinePts(line0.linept0, line0.linept1, zf.lines(zf.lines.Length - 1))
+                    axisLine = linelist1.Item(cpt_index0)
+                    If ComponentMath.IsParallel(axisLine.linept0, axisLine.linept1, zf.lines(zf.lines.Length - 1), zf.lines(zf.lines.Length - 2)) = True Then
+                        If GetPtToLine(axisLine.linept0, axisLine.linept1, zf.lines(zf.lines.Length - 1)) < 50 Then
+                            dintmin = GetMinPtToLinePts(axisLine.linept0, axisLine.linept1, zf.lines(zf.lines.Length - 1))
 
                             If flag = False Then
                                 dd = dintmin
@@ -1348,15 +1348,15 @@ Public Class CADChangeAxisClass2
                 Next
             Next
             If flag Then
-                line0 = CType(zlLineGroupCol.Item(inmin), ArrayList).Item(minj)
-                If line0.zfsign Is Nothing OrElse line0.zfsign.Length = 0 Then
-                    ReDim line0.zfsign(0)
+                axisLine = CType(zlLineGroupCol.Item(inmin), ArrayList).Item(minj)
+                If axisLine.zfsign Is Nothing OrElse axisLine.zfsign.Length = 0 Then
+                    ReDim axisLine.zfsign(0)
                 Else
-                    ReDim Preserve line0.zfsign(line0.zfsign.Length)
+                    ReDim Preserve axisLine.zfsign(axisLine.zfsign.Length)
                 End If
 
-                line0.zfsign(line0.zfsign.Length - 1) = zf
-                CType(zlLineGroupCol.Item(inmin), ArrayList).Item(minj) = line0
+                axisLine.zfsign(axisLine.zfsign.Length - 1) = zf
+                CType(zlLineGroupCol.Item(inmin), ArrayList).Item(minj) = axisLine
                 ' i is not advanced, because the next marker shifts into position i after Remove.
                 zfLeaveCol.Remove(i)
                 Continue Do
@@ -1377,10 +1377,10 @@ Public Class CADChangeAxisClass2
                 linelist = zlLineGroupCol.Item(cpti)
                 For cpt_index0 = 0 To linelist.Count - 1
 
-                    line0 = linelist.Item(cpt_index0)
-                    If GetPtToLine(line0.linept0, line0.linept1, zf.origpt) <= zf.r * 2 Then
-                        dintmin = GetPtToLine(line0.linept0, line0.linept1, zf.origpt)
-                        lensjx = GetMinPtToLinePts(line0.linept0, line0.linept1, zf.origpt)
+                    axisLine = linelist.Item(cpt_index0)
+                    If GetPtToLine(axisLine.linept0, axisLine.linept1, zf.origpt) <= zf.r * 2 Then
+                        dintmin = GetPtToLine(axisLine.linept0, axisLine.linept1, zf.origpt)
+                        lensjx = GetMinPtToLinePts(axisLine.linept0, axisLine.linept1, zf.origpt)
 
                         If flag = False Then
                             dd = dintmin
@@ -1411,16 +1411,16 @@ Public Class CADChangeAxisClass2
                 Next
             Next
             If flag Then
-                line0 = CType(zlLineGroupCol.Item(inmin), ArrayList).Item(minj)
+                axisLine = CType(zlLineGroupCol.Item(inmin), ArrayList).Item(minj)
 
                 'then   重新画zlist
-                If line0.zfsign Is Nothing OrElse line0.zfsign.Length = 0 Then
-                    ReDim line0.zfsign(0)
+                If axisLine.zfsign Is Nothing OrElse axisLine.zfsign.Length = 0 Then
+                    ReDim axisLine.zfsign(0)
                 Else
-                    ReDim Preserve line0.zfsign(line0.zfsign.Length)
+                    ReDim Preserve axisLine.zfsign(axisLine.zfsign.Length)
                 End If
-                line0.zfsign(line0.zfsign.Length - 1) = zf
-                CType(zlLineGroupCol.Item(inmin), ArrayList).Item(minj) = line0
+                axisLine.zfsign(axisLine.zfsign.Length - 1) = zf
+                CType(zlLineGroupCol.Item(inmin), ArrayList).Item(minj) = axisLine
                 zfLeaveCol.Remove(i)
                 Continue Do
             End If
@@ -1446,7 +1446,7 @@ Public Class CADChangeAxisClass2
 
         Dim i As Integer
         Dim j As Integer
-        Dim line0 As line
+        Dim axisLine As line
         Dim line1 As line
         Dim cpts() As PointDouble
         Dim len As Double
@@ -1491,10 +1491,10 @@ Public Class CADChangeAxisClass2
             End If
 
             For cpti = 0 To noGroupLeList.Count - 1
-                line0 = noGroupLeList.Item(cpti)
-                If ComponentMath.IsParallel(line0.linept0, line0.linept1, zf.lines(zf.lines.Length - 1), zf.lines(zf.lines.Length - 2)) = True Then
-                    If GetPtToLine(line0.linept0, line0.linept1, zf.lines(zf.lines.Length - 1)) < 50 Then
-                        dintmin = GetMinPtToLinePts(line0.linept0, line0.linept1, zf.lines(zf.lines.Length - 1))
+                axisLine = noGroupLeList.Item(cpti)
+                If ComponentMath.IsParallel(axisLine.linept0, axisLine.linept1, zf.lines(zf.lines.Length - 1), zf.lines(zf.lines.Length - 2)) = True Then
+                    If GetPtToLine(axisLine.linept0, axisLine.linept1, zf.lines(zf.lines.Length - 1)) < 50 Then
+                        dintmin = GetMinPtToLinePts(axisLine.linept0, axisLine.linept1, zf.lines(zf.lines.Length - 1))
 
                         If flag = False Then
                             dd = dintmin
@@ -1512,14 +1512,14 @@ Public Class CADChangeAxisClass2
             Next
 
             If flag Then
-                line0 = noGroupLeList.Item(inmin)
-                If line0.zfsign Is Nothing OrElse line0.zfsign.Length = 0 Then
-                    ReDim line0.zfsign(0)
+                axisLine = noGroupLeList.Item(inmin)
+                If axisLine.zfsign Is Nothing OrElse axisLine.zfsign.Length = 0 Then
+                    ReDim axisLine.zfsign(0)
                 Else
-                    ReDim Preserve line0.zfsign(line0.zfsign.Length)
+                    ReDim Preserve axisLine.zfsign(axisLine.zfsign.Length)
                 End If
-                line0.zfsign(line0.zfsign.Length - 1) = zf
-                noGroupLeList.Item(inmin) = line0
+                axisLine.zfsign(axisLine.zfsign.Length - 1) = zf
+                noGroupLeList.Item(inmin) = axisLine
                 zfLeaveCol.Remove(i)
                 Continue Do
             End If
@@ -1534,10 +1534,10 @@ Public Class CADChangeAxisClass2
             zf = zfLeaveCol.Item(i)
 
             For cpti = 0 To noGroupLeList.Count - 1
-                line0 = noGroupLeList.Item(cpti)
-                If GetPtToLine(line0.linept0, line0.linept1, zf.origpt) <= zf.r * 2 Then
-                    dintmin = GetPtToLine(line0.linept0, line0.linept1, zf.origpt)
-                    lensjx = GetMinPtToLinePts(line0.linept0, line0.linept1, zf.origpt)
+                axisLine = noGroupLeList.Item(cpti)
+                If GetPtToLine(axisLine.linept0, axisLine.linept1, zf.origpt) <= zf.r * 2 Then
+                    dintmin = GetPtToLine(axisLine.linept0, axisLine.linept1, zf.origpt)
+                    lensjx = GetMinPtToLinePts(axisLine.linept0, axisLine.linept1, zf.origpt)
                     If flag = False Then
                         inmin = cpti
                         dd = dintmin
@@ -1564,15 +1564,15 @@ Public Class CADChangeAxisClass2
             Next
 
             If flag Then
-                line0 = noGroupLeList.Item(inmin)
+                axisLine = noGroupLeList.Item(inmin)
 
-                If line0.zfsign Is Nothing OrElse line0.zfsign.Length = 0 Then
-                    ReDim line0.zfsign(0)
+                If axisLine.zfsign Is Nothing OrElse axisLine.zfsign.Length = 0 Then
+                    ReDim axisLine.zfsign(0)
                 Else
-                    ReDim Preserve line0.zfsign(line0.zfsign.Length)
+                    ReDim Preserve axisLine.zfsign(axisLine.zfsign.Length)
                 End If
-                line0.zfsign(line0.zfsign.Length - 1) = zf
-                noGroupLeList.Item(inmin) = line0
+                axisLine.zfsign(axisLine.zfsign.Length - 1) = zf
+                noGroupLeList.Item(inmin) = axisLine
                 zfLeaveCol.Remove(i)
                 Continue Do
             End If
