@@ -188,7 +188,7 @@ Partial Public Class GjdeView : Inherits report.ViewClass
         If allCol Is Nothing OrElse allCol.Count = 0 Then
             Exit Sub
         End If
-        Dim num As String
+        Dim deName As String
         Dim donuts, diffdonuts As DataResluts
         Dim itemFather, itemSon As Windows.Forms.TreeListViewItem
         Dim i, idx As Integer
@@ -222,13 +222,13 @@ Partial Public Class GjdeView : Inherits report.ViewClass
                 Dim colItems As New Collection 'ListViewItem集合
                 donuts = CType(sortDas(0), DataResluts)
                 carry = donuts.result
-                num = donuts.qd_na
-                GetDeNameDemode(num, donuts)
+                deName = donuts.qd_na
+                GetDeNameDemode(deName, donuts)
                 index += 1
                 ' Bill item row: number, then bill code and name on two lines, then unit. The
                 ' total and total formula are added once the item closes.
                 itemFather = New Windows.Forms.TreeListViewItem(index)
-                itemFather.SubItems.Add(donuts.qd_no & vbCrLf & num)
+                itemFather.SubItems.Add(donuts.qd_no & vbCrLf & deName)
                 itemFather.SubItems.Add(donuts.dw)
                 itemFather.Items.SortOrder = Windows.Forms.SortOrder.None
                 colItems.Add(itemFather)
@@ -241,10 +241,10 @@ Partial Public Class GjdeView : Inherits report.ViewClass
                 itemSon.SubItems.Add("")
                 itemSon.SubItems(1).Text = donuts.floorfrom
                 itemFather.Items.Add(itemSon)
-                ' num2 holds the per-floor quantity of the last floor row that was given component
+                ' lastDetailedValue holds the per-floor quantity of the last floor row that was given component
                 ' detail. The value -1 makes the first comparison differ for nonnegative
                 ' quantities.
-                Dim num2 As Double = -1
+                Dim lastDetailedValue As Double = -1
                 Dim n As Integer
                 Dim Str As String = ""
                 Dim allStr As String = "" '总计算式
@@ -328,10 +328,10 @@ goToFaltherAdd:
                         ' When this floor row's per-floor quantity is within 0.001 of the previous
                         ' detailed row, its component lines are left out and the formula refers to
                         ' the floors above instead.
-                        If Math.Abs(allvalue - num2) > 0.001 Then '前一项和后一项的工程量不等时
-                            ' num2 keeps the per-floor value, taken before it is multiplied by the
+                        If Math.Abs(allvalue - lastDetailedValue) > 0.001 Then '前一项和后一项的工程量不等时
+                            ' lastDetailedValue keeps the per-floor value, taken before it is multiplied by the
                             ' floor count.
-                            num2 = allvalue
+                            lastDetailedValue = allvalue
                             allvalue = allvalue * (n + 1)
 
                             itemSon.SubItems(1).Text = GetFloorStr(donuts.floorfrom) & "-" & GetFloorStr(donuts.floorto) & " 层"
@@ -353,8 +353,8 @@ goToFaltherAdd:
                             itemSon.SubItems.Add(donuts.dw)
                             Me.AddLayerData(sortDas, BeginNum, i - 1, itemSon)
                         Else
-                            If Math.Abs(allvalue - num2) > 0.001 Then '前一项和后一项的工程量不等时
-                                num2 = allvalue
+                            If Math.Abs(allvalue - lastDetailedValue) > 0.001 Then '前一项和后一项的工程量不等时
+                                lastDetailedValue = allvalue
                                 itemSon.SubItems.Add(donuts.dw)
                                 itemSon.SubItems.Add(CTDbl(allvalue))
                                 itemSon.SubItems(1).Text = GetFloorStr(itemSon.SubItems(1).Text) & "层"
@@ -379,9 +379,9 @@ goToFaltherAdd:
                     carry = donuts.result
                     index += 1
                     itemFather = New Windows.Forms.TreeListViewItem(index)
-                    num = donuts.qd_na
-                    GetDeNameDemode(num, donuts)
-                    itemFather.SubItems.Add(donuts.qd_no & vbCrLf & num)
+                    deName = donuts.qd_na
+                    GetDeNameDemode(deName, donuts)
+                    itemFather.SubItems.Add(donuts.qd_no & vbCrLf & deName)
                     itemFather.SubItems.Add(donuts.dw)
                     itemFather.Items.SortOrder = Windows.Forms.SortOrder.None
                     colItems.Add(itemFather)
@@ -392,7 +392,7 @@ goToFaltherAdd:
                     itemFather.Items.Add(itemSon)
                     allStr = ""
                     Str = ""
-                    num2 = -1
+                    lastDetailedValue = -1
                     GoTo goToLastItem
 goToSameDe:
                     ' Records on the same floor add into one floor row. The floorto used for the
@@ -410,8 +410,8 @@ goToSameDe:
                             End If
                             carry = carry + allvalue * n
                             Str = CTDbl(allvalue) & "×" & n + 1 & " 层"
-                            If Math.Abs(allvalue - num2) > 0.001 Then '前一项和后一项的工程量不等时
-                                num2 = allvalue
+                            If Math.Abs(allvalue - lastDetailedValue) > 0.001 Then '前一项和后一项的工程量不等时
+                                lastDetailedValue = allvalue
                                 allvalue = allvalue * (n + 1)
 
                                 itemSon.SubItems(1).Text = GetFloorStr(donuts.floorfrom) & "-" & GetFloorStr(donuts.floorto) & " 层"
@@ -433,8 +433,8 @@ goToSameDe:
                                 itemSon.SubItems.Add(donuts.dw)
                                 Me.AddLayerData(sortDas, BeginNum, i - 1, itemSon)
                             Else
-                                If Math.Abs(allvalue - num2) > 0.001 Then '前一项和后一项的工程量不等时
-                                    num2 = allvalue
+                                If Math.Abs(allvalue - lastDetailedValue) > 0.001 Then '前一项和后一项的工程量不等时
+                                    lastDetailedValue = allvalue
                                     itemSon.SubItems.Add(donuts.dw)
                                     itemSon.SubItems.Add(CTDbl(allvalue))
                                     itemSon.SubItems(1).Text = GetFloorStr(itemSon.SubItems(1).Text) & "层"
@@ -476,8 +476,8 @@ goToLastItem:
                             End If
                             carry = carry + allvalue * n
                             Str = CTDbl(allvalue) & "×" & n + 1 & " 层"
-                            If Math.Abs(allvalue - num2) > 0.001 Then '前一项和后一项的工程量不等时
-                                num2 = allvalue
+                            If Math.Abs(allvalue - lastDetailedValue) > 0.001 Then '前一项和后一项的工程量不等时
+                                lastDetailedValue = allvalue
                                 allvalue = allvalue * (n + 1)
 
                                 itemSon.SubItems(1).Text = GetFloorStr(donuts.floorfrom) & "-" & GetFloorStr(donuts.floorto) & " 层"
@@ -499,8 +499,8 @@ goToLastItem:
                                 itemSon.SubItems.Add(donuts.dw)
                                 Me.AddLayerData(sortDas, BeginNum, i, itemSon)
                             Else
-                                If Math.Abs(allvalue - num2) > 0.001 Then '前一项和后一项的工程量不等时
-                                    num2 = allvalue
+                                If Math.Abs(allvalue - lastDetailedValue) > 0.001 Then '前一项和后一项的工程量不等时
+                                    lastDetailedValue = allvalue
                                     itemSon.SubItems.Add(donuts.dw)
                                     itemSon.SubItems.Add(CTDbl(allvalue))
                                     itemSon.SubItems(1).Text = GetFloorStr(itemSon.SubItems(1).Text) & "层"
@@ -538,7 +538,7 @@ goToLastItem:
     ''' record is always shown, even when the range holds one record.
     ''' </summary>
     Private Sub AddLayerData(ByRef l As ArrayList, ByVal begIdx As Integer, ByVal endIdx As Integer, ByRef item As Windows.Forms.TreeListViewItem)
-        Dim num As Double = 0
+        Dim subtotal As Double = 0
         Dim donuts As DataResluts = CType(l.Item(begIdx), DataResluts)
         Dim ItemFather As Windows.Forms.TreeListViewItem
         Dim ItemSon As Windows.Forms.TreeListViewItem
@@ -556,7 +556,7 @@ goToLastItem:
         ItemSon.SubItems.Add(donuts.formula)
         ItemSon.SubItems.Add(donuts.fno)
         ItemSon.SubItems.Add(donuts.fid)
-        num += donuts.result
+        subtotal += donuts.result
         For i = begIdx + 1 To endIdx
             diffdonuts = CType(l.Item(i), DataResluts)
             ' A new component row starts whenever Gj_name differs from the previous record, so the
@@ -564,8 +564,8 @@ goToLastItem:
             If donuts.Gj_name <> diffdonuts.Gj_name Then
                 ' Each component row gets the subtotal of its position rows as its last column.
                 ' The final one is added after the loop.
-                ItemFather.SubItems.Add(CTDbl(num))
-                num = 0
+                ItemFather.SubItems.Add(CTDbl(subtotal))
+                subtotal = 0
                 donuts = diffdonuts
                 ItemFather = New Windows.Forms.TreeListViewItem("")
                 ItemFather.SubItems.Add(donuts.Gj_name)
@@ -579,7 +579,7 @@ goToLastItem:
                 ItemSon.SubItems.Add(donuts.formula)
                 ItemSon.SubItems.Add(donuts.fno)
                 ItemSon.SubItems.Add(donuts.fid)
-                num += donuts.result
+                subtotal += donuts.result
             Else
                 donuts = diffdonuts
                 ItemSon = New Windows.Forms.TreeListViewItem("")
@@ -590,10 +590,10 @@ goToLastItem:
                 ItemSon.SubItems.Add(donuts.formula)
                 ItemSon.SubItems.Add(donuts.fno)
                 ItemSon.SubItems.Add(donuts.fid)
-                num += donuts.result
+                subtotal += donuts.result
             End If
         Next
-        ItemFather.SubItems.Add(CTDbl(num))
+        ItemFather.SubItems.Add(CTDbl(subtotal))
     End Sub
   
 #End Region

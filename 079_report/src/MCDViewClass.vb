@@ -381,10 +381,10 @@ Public Class MCDViewClass
         Dim cpt_name As String
         Dim tmp_Name As String
         Dim mearesult As Double
-        Dim list1 As Collection
-        Dim mearesult1 As Double
+        Dim rootItems As Collection
+        Dim subtotalResult As Double
         Dim m, n As Integer
-        Dim num1 As Integer
+        Dim subtotalNum As Integer
 
         ' The tree is cleared before the argument checks, so an empty or Nothing className still
         ' leaves it empty.
@@ -408,7 +408,7 @@ Public Class MCDViewClass
         End If
 
         For i As Integer = 0 To className.Length - 1
-            list1 = New Collection
+            rootItems = New Collection
             If (Not col.Contains(className(i))) Then
                 Continue For
             End If
@@ -424,7 +424,7 @@ Public Class MCDViewClass
             End If
 
             newItem = New System.Windows.Forms.TreeListViewItem("")
-            list1.Add(newItem)
+            rootItems.Add(newItem)
             newItem.SubItems.Add(className(i))
 
             itemID = CType(arlist.Item(0), MCDtable).id
@@ -466,16 +466,16 @@ Public Class MCDViewClass
             End If
             newItem2.SubItems.Add(CStr(num))
             newItem2.SubItems.Add(PubJssClass.CTDbl(mearesult))
-            ' num1 and mearesult1 hold the running subtotal of the current component's floor rows.
-            num1 = num
-            mearesult1 = mearesult
+            ' subtotalNum and subtotalResult hold the running subtotal of the current component's floor rows.
+            subtotalNum = num
+            subtotalResult = mearesult
 
 
             ' With one entry the loop below does not run, so the subtotal is written here.
             If arlist.Count = 1 Then
 
-                newItem1.SubItems.Add(CStr(num1))
-                newItem1.SubItems.Add(PubJssClass.CTDbl(mearesult1))
+                newItem1.SubItems.Add(CStr(subtotalNum))
+                newItem1.SubItems.Add(PubJssClass.CTDbl(subtotalResult))
             End If
 
 
@@ -506,16 +506,16 @@ Public Class MCDViewClass
                     newItem2.SubItems.Add(CStr(num))
                     newItem2.SubItems.Add(PubJssClass.CTDbl(mearesult))
 
-                    num1 = num1 + num
-                    mearesult1 = mearesult1 + mearesult
+                    subtotalNum = subtotalNum + num
+                    subtotalResult = subtotalResult + mearesult
 
 
                 Else
 
                     ' Closes the previous component. Its subtotal fills the last two columns of
                     ' its row, lining up with the count and area columns of its floor rows.
-                    newItem1.SubItems.Add(CStr(num1))
-                    newItem1.SubItems.Add(PubJssClass.CTDbl(mearesult1))
+                    newItem1.SubItems.Add(CStr(subtotalNum))
+                    newItem1.SubItems.Add(PubJssClass.CTDbl(subtotalResult))
                     itemID = CType(arlist.Item(j), MCDtable).id
 
                     cpt_name = CType(arlist.Item(j), MCDtable).gj_name
@@ -549,25 +549,25 @@ Public Class MCDViewClass
                     newItem2.SubItems.Add(CStr(num))
                     newItem2.SubItems.Add(PubJssClass.CTDbl(mearesult))
 
-                    num1 = num
-                    mearesult1 = mearesult
+                    subtotalNum = num
+                    subtotalResult = mearesult
                 End If
                 ' The last component is never closed by an id change, so its subtotal is written
                 ' here.
                 If j = arlist.Count - 1 Then
-                    newItem1.SubItems.Add(CStr(num1))
-                    newItem1.SubItems.Add(PubJssClass.CTDbl(mearesult1))
+                    newItem1.SubItems.Add(CStr(subtotalNum))
+                    newItem1.SubItems.Add(PubJssClass.CTDbl(subtotalResult))
                 End If
 
             Next
             ' The root and all its children are added in one batched update.
             Tree.BeginUpdate()
 
-            For Each treeItem In list1
+            For Each treeItem In rootItems
                 Tree.Items.Add(treeItem)
             Next
             Tree.EndUpdate()
-            list1.Clear()
+            rootItems.Clear()
         Next
 
     End Sub

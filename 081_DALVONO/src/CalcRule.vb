@@ -863,9 +863,9 @@ Public Class CalcRule
             If IsNumeric(key) = True Then Continue For
             Return False
         Next
-        Dim num1 As Int32 = 0
-        Dim num2 As Int32 = 0
-        Dim num3 As Int32 = 0
+        Dim openBraces As Int32 = 0
+        Dim openBrackets As Int32 = 0
+        Dim openParens As Int32 = 0
         Dim temp As String = ""
         Dim item As String
         ' temp keeps the previous token. A closing bracket right after its opener, as in "()",
@@ -874,27 +874,27 @@ Public Class CalcRule
             item = ItemValues.Item(i)
             Select Case item
                 Case "{"
-                    num1 = num1 + 1
+                    openBraces = openBraces + 1
                     temp = item
                 Case "["
-                    num2 = num2 + 1
+                    openBrackets = openBrackets + 1
                     temp = item
                 Case "("
-                    num3 = num3 + 1
+                    openParens = openParens + 1
                     temp = item
                 Case "}"
-                    If num1 = 0 Then Return False
-                    num1 = num1 - 1
+                    If openBraces = 0 Then Return False
+                    openBraces = openBraces - 1
                     If temp = "{" Then Return False
                     temp = item
                 Case "]"
-                    If num2 = 0 Then Return False
-                    num2 = num2 - 1
+                    If openBrackets = 0 Then Return False
+                    openBrackets = openBrackets - 1
                     If temp = "[" Then Return False
                     temp = item
                 Case ")"
-                    If num3 = 0 Then Return False
-                    num3 = num3 - 1
+                    If openParens = 0 Then Return False
+                    openParens = openParens - 1
                     If temp = "(" Then Return False
                     temp = item
                 Case "平方根", "平方"
@@ -905,7 +905,7 @@ Public Class CalcRule
             End Select
         Next
         ' Any bracket left open fails.
-        If (num1 <> 0 Or num2 <> 0 Or num3 <> 0) Then
+        If (openBraces <> 0 Or openBrackets <> 0 Or openParens <> 0) Then
             Return False
         End If
         ' A formula may not end with an operator.
@@ -1385,9 +1385,9 @@ Public Class CalcRule
         If curProRuleName = "" Then
             Return (True)
         End If
-        Dim str As String = cmbRule.Text
-        str = str.Substring(str.LastIndexOf("\") + 1)
-        If str = curProRuleName Then
+        Dim ruleName As String = cmbRule.Text
+        ruleName = ruleName.Substring(ruleName.LastIndexOf("\") + 1)
+        If ruleName = curProRuleName Then
             Return (True)
         Else
             Return False
