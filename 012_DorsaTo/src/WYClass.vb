@@ -137,19 +137,19 @@ Public Class WYClass
                     Dim newPip2 = Pipe.Create(document, pip.GetTypeId(), pip.ReferenceLevel.Id, StartConn, nNearPt)
                     Dim pConn2 As Connector = Comm.Common.ConnectorByXYZ(newPip2, StartConn.Origin)
                     Dim elbow2 As FamilyInstance = document.Create.NewElbowFitting(StartConn, pConn2)
-                    Dim flag2 = aConh.MEPCurveElbow(newPip2, pip)
+                    Dim drainJoined = aConh.MEPCurveElbow(newPip2, pip)
                     ' If the elbow into the drain fails, a horizontal pipe runs from the foot of
                     ' the drop to the point under the fixture outlet and is elbowed into the
                     ' drain. If that also fails, the drain is split there and joined with a tee.
-                    If Not flag2 Then
+                    If Not drainJoined Then
                         Try
                             Dim newnearPt As New XYZ(nPt.X, nPt.Y, nearPt.Z)
                             Dim pConn3 As Connector = Comm.Common.ConnectorByNearbyXYZ(newPip2, nNearPt)
                             Dim newPip3 As Pipe = Pipe.Create(document, pip.GetTypeId(), pip.ReferenceLevel.Id, pConn3, newnearPt)
                             Dim pConn4 As Connector = Comm.Common.ConnectorByXYZ(newPip3, pConn3.Origin)
                             Dim elbow3 As FamilyInstance = document.Create.NewElbowFitting(pConn3, pConn4)
-                            Dim flag3 = aConh.MEPCurveElbow(pip, newPip3)
-                            If Not flag3 Then
+                            Dim runElbowed = aConh.MEPCurveElbow(pip, newPip3)
+                            If Not runElbowed Then
                                 ' Copying at zero offset gives a second drain with the same type
                                 ' and parameters. The original is cut back to run from its start
                                 ' to newnearPt, and the copy runs from newnearPt to the end, so
@@ -164,11 +164,11 @@ Public Class WYClass
                                 CType(newPip4.Location, LocationCurve).Curve = ocline2
                                 aConh.MEPCurveTee(pip, newPip4, newPip3)
                             End If
-                            flag2 = True
+                            drainJoined = True
                         Catch ex As Exception
                         End Try
                     End If
-                    If flag2 Then
+                    If drainJoined Then
                         ts.Commit()
                     Else
                         ts.RollBack()
@@ -360,8 +360,8 @@ Public Class WYClass
                                 Dim newPip3 As Pipe = Pipe.Create(document, pip.GetTypeId(), pip.ReferenceLevel.Id, pConn3, newnearPt2)
                                 Dim pConn4 As Connector = Comm.Common.ConnectorByXYZ(newPip3, pConn3.Origin)
                                 Dim elbow3 As FamilyInstance = document.Create.NewElbowFitting(pConn3, pConn4)
-                                Dim flag3 = conh.MEPCurveElbow(pip, newPip3)
-                                If Not flag3 Then
+                                Dim runElbowed = conh.MEPCurveElbow(pip, newPip3)
+                                If Not runElbowed Then
                                     Dim newPip4 As Pipe = CType(document.GetElement(ElementTransformUtils.CopyElement(document, pip.Id, New XYZ(0, 0, 0)).ElementAt(0)), Pipe)
                                     Dim ocurve = CType(pip.Location, LocationCurve).Curve
                                     Dim ocline = Line.CreateBound(ocurve.GetEndPoint(0), newnearPt2)
@@ -389,8 +389,8 @@ Public Class WYClass
                                 Dim newPip3 As Pipe = Pipe.Create(document, pip.GetTypeId(), pip.ReferenceLevel.Id, pConn3, newnearPt2)
                                 Dim pConn4 As Connector = Comm.Common.ConnectorByXYZ(newPip3, pConn3.Origin)
                                 Dim elbow3 As FamilyInstance = document.Create.NewElbowFitting(pConn3, pConn4)
-                                Dim flag3 = conh.MEPCurveElbow(pip, newPip3)
-                                If Not flag3 Then
+                                Dim runElbowed = conh.MEPCurveElbow(pip, newPip3)
+                                If Not runElbowed Then
                                     Dim newPip4 As Pipe = CType(document.GetElement(ElementTransformUtils.CopyElement(document, pip.Id, New XYZ(0, 0, 0)).ElementAt(0)), Pipe)
                                     Dim ocurve = CType(pip.Location, LocationCurve).Curve
                                     Dim ocline = Line.CreateBound(ocurve.GetEndPoint(0), newnearPt2)

@@ -175,13 +175,13 @@ Public Class AutoPLFLForm
                 Next
             End If
         Else
-            Dim num As Integer = 0
+            Dim checkedCount As Integer = 0
             For Each node As TreeNode In e.Node.Parent.Nodes
                 If node.Checked = True Then
-                    num += 1
+                    checkedCount += 1
                 End If
             Next
-            If num = e.Node.Parent.Nodes.Count Then
+            If checkedCount = e.Node.Parent.Nodes.Count Then
                 e.Node.Parent.Checked = True
             Else
                 e.Node.Parent.Checked = False
@@ -528,9 +528,8 @@ Public Class AutoPLFLForm
 
                     If locationCurve.GetType = GetType(Autodesk.Revit.DB.Line) Then
                         Dim direct1 As Autodesk.Revit.DB.XYZ = CType(locationCurve, Autodesk.Revit.DB.Line).Direction
-                        Dim line1 As Line = ComponentFunctionLib.GeometryClass.CreateLine(pt - direct1 * openwidth / 2,
+                        opencurve = ComponentFunctionLib.GeometryClass.CreateLine(pt - direct1 * openwidth / 2,
                                                                                   pt + direct1 * openwidth / 2)
-                        opencurve = line1
                     ElseIf locationCurve.GetType = GetType(Arc) Then
                         Dim direc1 As New XYZ(1, 0, 0)
                         Dim direc2 As New XYZ(0, 1, 0)
@@ -922,8 +921,8 @@ Public Class AutoPLFLForm
 
             Dim savedOldValue As String = m_oldValue
             For i As Integer = 0 To TypeGrid.Rows.Count - 1
-                Dim text1 As String = TypeGrid.Rows(i).Cells(1).Value.ToString()
-                If builtList.Contains(text1) Then
+                Dim rowName As String = TypeGrid.Rows(i).Cells(1).Value.ToString()
+                If builtList.Contains(rowName) Then
                     ' Each assignment raises CellValueChanged, so bulk text gets the same
                     ' validation. Invalid text reverts row by row, with one message per row.
                     If TypeGrid.Rows(i).Cells(2).Value Is Nothing Then

@@ -67,8 +67,8 @@ Partial Public Class BranchPipeSupportForm
                 GetConnectedPipesRecursive(pipe1, connectedPipes)
             Next
 
-            Dim num1 As Integer = 0
-            Dim num2 As Integer = 1
+            Dim pipeIdValue As Integer = 0
+            Dim pipeNumber As Integer = 1
             Using trans As New Transaction(doc, "Place Instances")
                 Try
                     trans.Start
@@ -76,12 +76,12 @@ Partial Public Class BranchPipeSupportForm
                     ' Using rolls back every support placed so far, and the function returns
                     ' False.
                     For Each element As ElementId In connectedPipes
-                        num1 = element.IntegerValue()
+                        pipeIdValue = element.IntegerValue()
                         Dim centerPipe As Pipe = TryCast(doc.GetElement(element), Pipe)
                         ' Percent is the count done over the total. For example, the 3rd of 12
                         ' pipes shows 25.
-                        Progress.SingleProgress.SetProgress("正在生成" + element.ToString() + vbCrLf & num2.ToString() + "/" & connectedPipes.Count.ToString(), num2 / connectedPipes.Count * 100)
-                        num2 += 1
+                        Progress.SingleProgress.SetProgress("正在生成" + element.ToString() + vbCrLf & pipeNumber.ToString() + "/" & connectedPipes.Count.ToString(), pipeNumber / connectedPipes.Count * 100)
+                        pipeNumber += 1
 
                         ' The diameter is in feet, and * 304.8 turns it into mm to compare with
                         ' the limit. For example, 0.25 ft = 76.2 mm > 65, so that pipe is skipped.

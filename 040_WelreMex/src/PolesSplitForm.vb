@@ -36,13 +36,13 @@ Public Class PolesSplitForm
             Handles MyBase.Load
         ''获取所选构件
         Dim selectedIds = uiDoc.Selection.GetElementIds()
-        Dim num As Integer = 0
+        Dim poleCount As Integer = 0
         For Each id In selectedIds
             Dim ele = doc.GetElement(id)
             ' Only column and structural column instances are kept from the pre-selection;
             ' preselected walls are ignored until the user box-selects.
             If TypeOf ele Is FamilyInstance AndAlso categoryList.Exists(Function(c) c.Id = ele.Category.Id) Then
-                num += 1
+                poleCount += 1
                 selectedPoleIds.Add(id)
             End If
         Next
@@ -131,12 +131,12 @@ Public Class PolesSplitForm
 
                 ' A new box selection replaces the previous one and may include walls.
                 selectedPoleIds.Clear()
-                Dim num As Integer = 0
+                Dim pickedCount As Integer = 0
                 Dim selectedIds As New List(Of ElementId)
                 For Each r In refs
                     selectedIds.Add(r.ElementId)
                     selectedPoleIds.Add(r.ElementId)
-                    num += 1
+                    pickedCount += 1
                 Next
                 SplitExecute(uiapp)
             Catch ex As Exception
@@ -188,7 +188,7 @@ Public Class PolesSplitForm
             divisor = eleIds.Count / 100
 
             ''初始化计数变量
-            Dim num As Integer = 0
+            Dim doneCount As Integer = 0
             ''获取选中的标高
             Dim selectedLevels = New List(Of Level)
             For Each node As TreeNode In treeLevel.Nodes
@@ -225,11 +225,11 @@ Public Class PolesSplitForm
                     Dim tL = CType(doc.GetElement(tLP.AsElementId()), Level)
                     Dim tOP = ele.LookupParameter("顶部偏移")
                     Dim bottomLevel As Level = bL
-                    Dim num1 As Integer = 0
+                    Dim cutCount As Integer = 0
                     For Each lvl As Level In selectedLevels
                         If lvl.Elevation > (bL.Elevation + bOP.AsDouble) AndAlso lvl.Elevation < (tL.Elevation + tOP.AsDouble) Then
                             Dim failedBefore As Integer = failedCount
-                            If num1 = 0 Then
+                            If cutCount = 0 Then
                                 CopyPole(ts, ele, bL, lvl, bOP.AsDouble, 0, True)
                             Else
                                 ' bottomLevel holds the previous cut. A second checked level at
@@ -240,13 +240,13 @@ Public Class PolesSplitForm
                                 End If
                             End If
                             If failedCount = failedBefore Then
-                                num1 += 1
+                                cutCount += 1
                                 bottomLevel = lvl
                             End If
                         End If
                     Next
                     ' No checked level falls inside the column, so it is left untouched.
-                    If num1 <> 0 Then
+                    If cutCount <> 0 Then
                         CopyPole(ts, ele, bottomLevel, tL, 0, tOP.AsDouble, False)
                     End If
                 ElseIf TypeOf ele Is Wall Then
@@ -275,10 +275,10 @@ Public Class PolesSplitForm
                         End If
 
                         Dim bottomLevel As Level = bottomL
-                        Dim num1 As Integer = 0
+                        Dim cutCount As Integer = 0
                         For Each lvl As Level In selectedLevels
                             If lvl.Elevation > (bottomL.Elevation + bottomOffsetP.AsDouble) AndAlso lvl.Elevation < top Then
-                                If num1 = 0 Then
+                                If cutCount = 0 Then
                                     Dim w1 As Element = CopyWall(ele, bottomL, lvl, bottomOffsetP.AsDouble, 0, True)
                                     elements.Add(w1)
                                 Else
@@ -287,11 +287,11 @@ Public Class PolesSplitForm
                                         elements.Add(w2)
                                     End If
                                 End If
-                                num1 += 1
+                                cutCount += 1
                                 bottomLevel = lvl
                             End If
                         Next
-                        If num1 <> 0 Then
+                        If cutCount <> 0 Then
                             ' The original wall becomes the top piece. Example: with a free top at
                             ' 12 ft and the last cut at 10 ft, it is bound to the 10 ft level with
                             ' a top offset of 2 ft, which CopyWall turns into an unconnected
@@ -320,10 +320,10 @@ Public Class PolesSplitForm
                     End Try
                 End If
                 ''设置进度条
-                If ((waitForm.CurrentValue * divisor) < num) Then
-                    waitForm.SetProgress(Math.Ceiling(num / divisor))
+                If ((waitForm.CurrentValue * divisor) < doneCount) Then
+                    waitForm.SetProgress(Math.Ceiling(doneCount / divisor))
                 End If
-                num += 1
+                doneCount += 1
             Next
             ResetJCOffset(JcDic)
             waitForm.Close()

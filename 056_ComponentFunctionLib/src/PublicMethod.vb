@@ -163,17 +163,16 @@ Public Class PublicMethod
                     ' Both semi-axes come from the same bounding-rectangle radius, so the curve
                     ' gets equal axes along X and Y.
                     Dim dRadius As Double = GraphicsMathLib.ComponentMath.GetRadiusByMbr(mbr)
-                    Dim num1 = dRadius / 304.8
-                    Dim num2 = dRadius / 304.8
+                    Dim xRadius = dRadius / 304.8
+                    Dim yRadius = dRadius / 304.8
                     Dim p_center As New XYZ(oPoint.X / 304.8, oPoint.Y / 304.8, Level.Elevation)
                     Dim p_norX As New XYZ(1, 0, 0)
                     Dim p_norY As New XYZ(0, 1, 0)
-                    Dim p_LP1 As New XYZ(num1, 0, Level.Elevation)
-                    Dim p_LP2 As New XYZ(0, num2, Level.Elevation)
+                    Dim p_LP1 As New XYZ(xRadius, 0, Level.Elevation)
+                    Dim p_LP2 As New XYZ(0, yRadius, Level.Elevation)
                     Dim p_Length As New XYZ(-10, 0, 0)
                     Dim line1 = Line.CreateBound(XYZ.Zero, p_Length)
-                    Dim testal As Curve = EllipseCreate(p_center, num1, num2, p_norX, p_norY)
-                    ltCurveary.Append(testal)
+                    ltCurveary.Append(EllipseCreate(p_center, xRadius, yRadius, p_norX, p_norY))
                 End If
             Next
         ElseIf TypeOf obj Is PolyLineBlock Then
@@ -191,17 +190,16 @@ Public Class PublicMethod
             Dim mbr As MBRDoubleVar = GraphicsMathLib.OverlayClass.GetMbrByAreaObj(ellipse1)
             Dim oPoint As PointDouble = GraphicsMathLib.ComponentMath.GetOriginPtByMbr(mbr)
             Dim dRadius As Double = GraphicsMathLib.ComponentMath.GetRadiusByMbr(mbr)
-            Dim num1 = dRadius / 304.8
-            Dim num2 = dRadius / 304.8
+            Dim xRadius = dRadius / 304.8
+            Dim yRadius = dRadius / 304.8
             Dim p_center As New XYZ(oPoint.X / 304.8, oPoint.Y / 304.8, Level.Elevation)
             Dim p_norX As New XYZ(1, 0, 0)
             Dim p_norY As New XYZ(0, 1, 0)
-            Dim p_LP1 As New XYZ(num1, 0, Level.Elevation)
-            Dim p_LP2 As New XYZ(0, num2, Level.Elevation)
+            Dim p_LP1 As New XYZ(xRadius, 0, Level.Elevation)
+            Dim p_LP2 As New XYZ(0, yRadius, Level.Elevation)
             Dim p_Length As New XYZ(-10, 0, 0)
             Dim line1 = Line.CreateBound(XYZ.Zero, p_Length)
-            Dim testal As Curve = EllipseCreate(p_center, num1, num2, p_norX, p_norY)
-            ltCurveary.Append(testal)
+            ltCurveary.Append(EllipseCreate(p_center, xRadius, yRadius, p_norX, p_norY))
         ElseIf TypeOf obj Is ArcBlock Then
             Dim arc1 As ArcBlock = CType(obj, ArcBlock)
             Dim mbr As MBRDoubleVar = GraphicsMathLib.OverlayClass.GetMbrByAreaObj(arc1)

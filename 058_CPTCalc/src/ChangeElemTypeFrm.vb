@@ -228,11 +228,11 @@ Public Sub init(m_doc As Document, elemValue As Element, typevalue As ElementTyp
                     Dim elemName As String = RevitDBOClass.GetProperValue(elem, m_activeDoc, "CPT_CADDescription")
                     elemtype = m_activeDoc.GetElement(elem.GetTypeId)
 
-                    Dim text2 As String = GetTypeName(elemName)
+                    Dim typeKey As String = GetTypeName(elemName)
                     Me.Label6.Text = elemtype.Name
                     ' ComboBox1 must be set first, because its change handler refills ComboBox2.
                     ' Only after that can GetCombobox2 find the class code in the list.
-                    GetCombobox1(text2)
+                    GetCombobox1(typeKey)
                     GetCombobox2(elemName)
                     Dim MaterialName As String = RevitDBOClass.GetPropertyValue(elem, "CPT_FRAME_WALL_MATERIAL", m_activeDoc)
                     If MaterialName IsNot Nothing AndAlso Not MaterialName = "" Then

@@ -61,18 +61,18 @@ Public Class QYSWClass
         Dim offsetXYZ = New XYZ(3, 3, 3)
         m_bBox.Min -= offsetXYZ
         m_bBox.Max += offsetXYZ
-        Dim filter = New BoundingBoxIntersectsFilter(New Outline(m_bBox.Min, m_bBox.Max))
-        Dim filter2 = New BoundingBoxIsInsideFilter(New Outline(m_bBox.Min, m_bBox.Max))
+        Dim intersectsFilter = New BoundingBoxIntersectsFilter(New Outline(m_bBox.Min, m_bBox.Max))
+        Dim insideFilter = New BoundingBoxIsInsideFilter(New Outline(m_bBox.Min, m_bBox.Max))
         ' Either intersecting or lying wholly inside the padded outline counts as nearby.
-        Dim logicalOrFilter = New LogicalOrFilter(filter, filter2)
+        Dim logicalOrFilter = New LogicalOrFilter(intersectsFilter, insideFilter)
         Dim collector = New FilteredElementCollector(m_activeDoc, m_view.Id).WherePasses(logicalOrFilter).Excluding(listId)
         Dim icollection = collector.ToElementIds()
         Dim rebarExists = False
-        Dim list3 = New List(Of ElementId)()
-        Dim collection31 = New FilteredElementCollector(m_activeDoc, m_view.Id).WherePasses(logicalOrFilter).OfClass(GetType(Autodesk.Revit.DB.Structure.Rebar)).ToElementIds()
-        If collection31.Count > 0 Then
+        Dim hostedRebarIds = New List(Of ElementId)()
+        Dim rebarIds = New FilteredElementCollector(m_activeDoc, m_view.Id).WherePasses(logicalOrFilter).OfClass(GetType(Autodesk.Revit.DB.Structure.Rebar)).ToElementIds()
+        If rebarIds.Count > 0 Then
             rebarExists = True
-            For Each elemId In collection31
+            For Each elemId In rebarIds
                 Dim tmpRebar = TryCast(m_activeDoc.GetElement(elemId), Autodesk.Revit.DB.Structure.Rebar)
                 If tmpRebar Is Nothing Then
                     Continue For
@@ -82,30 +82,30 @@ Public Class QYSWClass
                 ' Rebar hosted on a picked element is kept out of the hide list so it stays
                 ' visible with its host.
                 If listId.Contains(hostId) Then
-                    list3.Add(elemId)
+                    hostedRebarIds.Add(elemId)
                 End If
             Next
         End If
 
-        If list3.Count <> 0 Then
-            icollection = collector.Excluding(list3).ToElementIds()
+        If hostedRebarIds.Count <> 0 Then
+            icollection = collector.Excluding(hostedRebarIds).ToElementIds()
         End If
 
         ' Groups and cameras are never put in the hide list.
-        Dim collection = New ElementClassFilter(GetType(Group))
-        Dim filter4 = New ElementCategoryFilter(BuiltInCategory.OST_Cameras)
-        logicalOrFilter = New LogicalOrFilter(collection, filter4)
-        Dim icollection2 = New FilteredElementCollector(m_activeDoc, m_view.Id).WherePasses(logicalOrFilter).ToElementIds()
-        If icollection2.Count <> 0 Then
-            icollection = collector.Excluding(icollection2).ToElementIds()
+        Dim groupFilter = New ElementClassFilter(GetType(Group))
+        Dim cameraFilter = New ElementCategoryFilter(BuiltInCategory.OST_Cameras)
+        logicalOrFilter = New LogicalOrFilter(groupFilter, cameraFilter)
+        Dim groupAndCameraIds = New FilteredElementCollector(m_activeDoc, m_view.Id).WherePasses(logicalOrFilter).ToElementIds()
+        If groupAndCameraIds.Count <> 0 Then
+            icollection = collector.Excluding(groupAndCameraIds).ToElementIds()
         End If
 
-        Dim list4 = New List(Of ElementId)()
+        Dim hideIds = New List(Of ElementId)()
         For Each item In icollection
             Dim ele = m_activeDoc.GetElement(item)
             ' Only elements that can be hidden in this view go to HideElements.
             If ele.CanBeHidden(m_view) Then
-                list4.Add(item)
+                hideIds.Add(item)
             End If
         Next
 
@@ -113,8 +113,8 @@ Public Class QYSWClass
         ' document.
         Dim trans = New Transaction(m_activeDoc, "区域隐藏")
         trans.Start()
-        If list4.Count <> 0 Then
-            RevitLib.RevitClass.HideElements(m_activeDoc, m_view, list4)
+        If hideIds.Count <> 0 Then
+            RevitLib.RevitClass.HideElements(m_activeDoc, m_view, hideIds)
         End If
 
         ' With no rebar in the box, the padding is undone so the section box fits the selection.
@@ -141,14 +141,14 @@ Public Class QYSWClass
     ''' </summary>
     Public Function GetNewBoundingBox(bBox1 As BoundingBoxXYZ, bBox2 As BoundingBoxXYZ) As BoundingBoxXYZ
         Dim newBox = New BoundingBoxXYZ()
-        Dim num = Math.Min(bBox1.Min.X, bBox2.Min.X)
-        Dim num2 = Math.Min(bBox1.Min.Y, bBox2.Min.Y)
-        Dim num3 = Math.Min(bBox1.Min.Z, bBox2.Min.Z)
-        newBox.Min = New XYZ(num, num2, num3)
-        Dim num4 = Math.Max(bBox1.Max.X, bBox2.Max.X)
-        Dim num5 = Math.Max(bBox1.Max.Y, bBox2.Max.Y)
-        Dim num6 = Math.Max(bBox1.Max.Z, bBox2.Max.Z)
-        newBox.Max = New XYZ(num4, num5, num6)
+        Dim minX = Math.Min(bBox1.Min.X, bBox2.Min.X)
+        Dim minY = Math.Min(bBox1.Min.Y, bBox2.Min.Y)
+        Dim minZ = Math.Min(bBox1.Min.Z, bBox2.Min.Z)
+        newBox.Min = New XYZ(minX, minY, minZ)
+        Dim maxX = Math.Max(bBox1.Max.X, bBox2.Max.X)
+        Dim maxY = Math.Max(bBox1.Max.Y, bBox2.Max.Y)
+        Dim maxZ = Math.Max(bBox1.Max.Z, bBox2.Max.Z)
+        newBox.Max = New XYZ(maxX, maxY, maxZ)
         Return newBox
     End Function
 End Class
