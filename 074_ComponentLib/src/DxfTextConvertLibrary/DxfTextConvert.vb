@@ -8,7 +8,7 @@ Namespace DxfTextConvertLibrary
 Public Class DxfTextConvert
 
     ''' <summary>
-    ''' 转换text1中包括\M+或\U+替换\M代码。
+    ''' 转换text中包括\M+或\U+替换\M代码。
     ''' 如果汉字出现乱码，根据情况更改代码。
     ''' </summary>
     ''' <param name="text"></param>
@@ -105,7 +105,7 @@ Public Class DxfTextConvert
                 decoded = Convert.ToChar(code)
 
             End If
-            '将num1增加到text2中
+            '将decoded增加到result中
             result += rest.Substring(0, escapeIndex) + decoded
             ' Skip length is 2 plus escapeLength. For "\U+4E2D" that is 7.
             Dim escapeEnd As Integer = escapeIndex + 2 + escapeLength
