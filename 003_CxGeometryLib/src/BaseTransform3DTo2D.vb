@@ -703,6 +703,7 @@ Public Class BaseTransform3DTo2D
         If face Is Nothing Then Return Nothing
 
         Dim a2DTo3D As BaseTransform3DTo2D = CreateTransform3D(face)
+        If a2DTo3D Is Nothing Then Return Nothing
         Return a2DTo3D.Transform3DTo2DGraphy(face)
     End Function
     '通过CurveArr输出3d-2d转换
@@ -710,6 +711,7 @@ Public Class BaseTransform3DTo2D
         If curveArr Is Nothing OrElse curveArr.Count = 0 Then Return Nothing
 
         Dim a2DTo3D As BaseTransform3DTo2D = CreateTransform3D(curveArr)
+        If a2DTo3D Is Nothing Then Return Nothing
         Return a2DTo3D.TransformCxCurves3DTo2D(curveArr)
     End Function
     '通过CurveArrArr输出3d-2d转换
@@ -720,6 +722,7 @@ Public Class BaseTransform3DTo2D
 
         Dim firstArr = curveArrArr(0)
         Dim a2DTo3D As BaseTransform3DTo2D = CreateTransform3D(firstArr)
+        If a2DTo3D Is Nothing Then Return Nothing
         Dim retGraphyArr() As GraphicsBlock = Nothing
         For Each curveArr In curveArrArr
             Dim graphyArr = a2DTo3D.TransformCxCurves3DTo2D(curveArr)
@@ -739,6 +742,7 @@ Public Class BaseTransform3DTo2D
     '通过单个curve输出3d-2d转换,同时返回空间转平面的变换矩阵
     Public Shared Function TransformCurve3DTo2DGraphy(curve As CxCurve) As (GraphicsBlock, BaseTransform3DTo2D)
         Dim a3to2D As BaseTransform3DTo2D = CreateTransform3D(curve)
+        If a3to2D Is Nothing Then Return (Nothing, Nothing)
         Return (a3to2D.Transform3DTo2DGraphy(curve), a3to2D)
     End Function
     ''' <summary>

@@ -50,6 +50,16 @@ Public Class GeometryConversionTests
     End Sub
 
     <Test>
+    Public Sub AFaceBoundedByOneCircleGivesNoFlatFrameAndNoError()
+        ' a disc's only edge is closed: its ends give no axis, so there is no frame to draw it in
+        Dim circle As New CxArc(1000, 0, 360, New CxPlane(Xyz(0, 0, 300), CxXYZ.BasisZ))
+        Dim disc As CxPlanarFace = CxPlanarFace.Create(New List(Of CxCurve) From {circle}, Nothing, CxXYZ.BasisZ)
+        Assert.That(disc, [Is].Not.Null)
+        Assert.That(BaseTransform3DTo2D.TransformCurve3DTo2DGraphy(disc), [Is].Null)
+        Assert.That(BaseTransform3DTo2D.TransformCurve3DTo2DGraphy(disc.LoopList), [Is].Null)
+    End Sub
+
+    <Test>
     Public Sub CurvesOfAnOutlineMakeOneAreaInPlan()
         ' a 4000 x 3000 plan outline whose top edge is an arc rising 1000 above the corners
         Dim col As New Collection
