@@ -108,10 +108,13 @@ Public Class CustomRuleDbBLL
         '清空表数据
         Dim sql As String = "delete from " + tableName
         _currentDb.SqlParameters.Clear()
-        _currentDb.ExecSQLPara(sql, True, tableName + "清理失败", CommandType.Text)
+        _currentDb.ExecSQLPara(sql, False, tableName + "清理失败", CommandType.Text)
         sql = "select * from " + tableName
         Dim ds As New DataSet
-        _targetDb.QueryInterfacePara(sql, ds, tableName + "获取失败")
+        If Not _targetDb.QueryInterfacePara(sql, ds, tableName + "获取失败") Then
+            _currentDb.RollbackTransaction()
+            Return
+        End If
         If Not ds.Tables Is Nothing AndAlso ds.Tables.Count > 0 Then
             Dim sqlInsert As New Text.StringBuilder
             sqlInsert.Append("insert into " + tableName)
@@ -140,12 +143,13 @@ Public Class CustomRuleDbBLL
                         _currentDb.SqlParameters.Add(itemRow.ItemArray(x).ToString, Nothing, Nothing, Nothing)
                     End If
                 Next
-                ' A failed insert stops this table only. ImportData carries on with the next
-                ' table.
-                If Not _currentDb.ExecSQLPara(sqlInsert.ToString, True, tableName + "同步失败", CommandType.Text) Then
+                ' A failed insert rolls this table back to its rows before the import and stops it
+                ' only. ImportData carries on with the next table.
+                If Not _currentDb.ExecSQLPara(sqlInsert.ToString, False, tableName + "同步失败", CommandType.Text) Then
                     Return
                 End If
             Next
         End If
+        _currentDb.CommitTransaction()
     End Sub
 End Class

@@ -151,4 +151,17 @@ Public Class ZdytemplateTests
         Assert.That(Rules.Select(Function(r) r.Name), [Is].EqualTo({"规则1"}))
         Assert.That(_project.Query("select count(*) from pub_calc_template").Rows(0)(0), [Is].EqualTo(1))
     End Sub
+
+    ''' <summary>An import whose row the project's table refuses leaves that table as it was.</summary>
+    <Test>
+    Public Sub FailedImportKeepsTheTablesRows()
+        Dim file As String = Path.Combine(_project.Folder, "规则库.sdf")
+        _project.Execute("insert into pub_fb_tj values (90, '甲', 1)", "insert into pub_fb_tj values (90, '乙', 2)")
+        IO.File.Copy(_project.File, file)
+        _project.Execute("delete from pub_fb_tj", "insert into pub_fb_tj values (1, '土建', 1)", "create unique index fb_id on pub_fb_tj (id)")
+        Using dialogs As New FileDialogDriver(file), watcher As New MessageBoxWatcher(DialogResult.Yes)
+            _frm.btnImport.PerformClick()
+        End Using
+        Assert.That(_project.Query("select name from pub_fb_tj").Rows.Cast(Of DataRow)().Select(Function(r) r(0).ToString()), [Is].EqualTo({"土建"}))
+    End Sub
 End Class
