@@ -506,8 +506,8 @@ Public Class SystemListControl
         _activeSystem = tlSystemList.GetFocusedRow()
         ' The wait cursor covers the ActiveSystemChanged handlers.
         Me.Cursor = Cursors.WaitCursor
-        ' Items where IsBaseType is true are not shown in the property grid.
-        If _activeSystem.IsBaseType Then
+        ' An empty focus and items where IsBaseType is true are not shown in the property grid.
+        If _activeSystem Is Nothing OrElse _activeSystem.IsBaseType Then
             prgSystem.SelectedObject = Nothing
         Else
             prgSystem.SelectedObject = _activeSystem

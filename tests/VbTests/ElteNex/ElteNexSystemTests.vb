@@ -76,6 +76,28 @@ Public Class ElteNexSystemTests
         CommInit.ProjecDBDispose(doc)
     End Sub
 
+    ''' <summary>A system tree whose focus is emptied (as a cleared list leaves it) has no active system.</summary>
+    <Test>
+    Public Sub EmptiedFocusLeavesNoActiveSystem()
+        AzProjects.UseShippedFiles()
+        Dim doc = AzProjects.OpenModel(<Model version="2019"><Level id="2" name="F1" elevation="0"/></Model>, "NoFocus")
+        Using host = ElteNexWindows.HostWindow(), box As New MessageBoxWatcher()
+            Assert.That(New ElteNex.SpecialtySystemOperation().Execute(New ExternalCommandData(New UIApplication(doc.Application)), "", Nothing), [Is].EqualTo(Result.Succeeded))
+            Dim frm = OpenFormsNow().OfType(Of ElteNex.SpecialtySystemOperationFrm)().Single()
+            Named(Of TabControl)(frm, "tagContSet").SelectedTab = Named(Of TabPage)(frm, "tabPagPlumbing")
+            Dim plum = Find(Of ElteNex.PlumbingSystemEdit)(Named(Of TabPage)(frm, "tabPagPlumbing"))
+            Dim tree = Named(Of RaldaZa.AzCommon3D.SystemListControl)(plum, "treeSystem")
+            Dim group As New AzSystemBase(plum.SystemManager, "给排水系统", 0)
+            plum.SystemManager.AddChildData(group)
+            plum.RefreshTreeSystem()
+            tree.ActiveSystem = group
+            Named(Of DevExpress.XtraTreeList.TreeList)(tree, "tlSystemList").FocusedNode = Nothing
+            Assert.That(tree.ActiveSystem, [Is].Null)
+            frm.Close()
+        End Using
+        CommInit.ProjecDBDispose(doc)
+    End Sub
+
     ''' <summary>Picking the model's systems (PickRevitSystem): a Revit system's classification and type name give its
     ''' speciality and system type; the speciality gives the category that decides which tree it joins.</summary>
     <Test>
