@@ -1391,8 +1391,10 @@ here:
             Dim value As String = m_check1 & "," & m_check2 & "," & m_text1
 
             '将设置存入数据集
-            m_data.SetPropertyValue(key, value)
-            m_data.SetPropertyValue(key2, m_text2)
+            ' The handler writes them in the host's API context, inside a transaction.
+            m_Handler.RuleValues = {key, value, key2, m_text2}
+            m_Handler.funName = "SetRule"
+            m_ExEvent.Raise()
 
             '更新Grid
             Dim newlist As New List(Of String)

@@ -47,6 +47,11 @@ Public Class DecorateTransaction
     ''' </summary>
     Public ChangeRow As DecoratrRowClass = Nothing
     ''' <summary>
+    ''' The rules that SetRule stores: rule key, rule value, keyword key, keywords. The form sets them before raising
+    ''' SetRule.
+    ''' </summary>
+    Public RuleValues As String() = Nothing
+    ''' <summary>
     ''' Revit calls this after the form raises the event, so the form must set funName and any row
     ''' or cell data first. The document is read again on each call because the active document can
     ''' change between raises. An unknown funName does nothing.
@@ -70,7 +75,22 @@ Public Class DecorateTransaction
                 CreateZs()
             Case "PropertyValueChange"
                 PropertyValueChange()
+            Case "SetRule"
+                SetRule()
         End Select
+    End Sub
+    '保存规则
+    Public Sub SetRule()
+        Dim t As New Transaction(m_doc, "保存数据集")
+        Try
+            t.Start()
+            ZsForm.m_data.SetPropertyValue(RuleValues(0), RuleValues(1))
+            ZsForm.m_data.SetPropertyValue(RuleValues(2), RuleValues(3))
+            t.Commit()
+        Catch ex As Exception
+            t.RollBack()
+            MsgBox(ex.StackTrace + ex.Message)
+        End Try
     End Sub
     Public Sub PropertyValueChange()
     End Sub

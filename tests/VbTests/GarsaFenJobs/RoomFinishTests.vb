@@ -161,4 +161,31 @@ Public Class RoomFinishTests
             Assert.That(w.get_Parameter(BuiltInParameter.WALL_USER_HEIGHT_PARAM).AsDouble() / Mm, [Is].EqualTo(3000).Within(0.5))
         Next
     End Sub
+
+    ''' <summary>The window's 规则 link: rules confirmed with OK are stored in the data storage under the window's title.</summary>
+    <Test>
+    Public Sub LiftShaftLining_RulesConfirmedWithOKAreStored()
+        Dim doc = Model()
+        Dim ui As New UIApplication(doc.Application)
+        ui.ActiveUIDocument.ActiveView = CType(doc.GetElement(New ElementId(22)), View)
+        Using boxes As New MessageBoxWatcher(), driver As New ModalFormDriver(Of RuleSetting)(
+            Sub(rules)
+                rules.CheckBox1.Checked = True
+                rules.TextBox1.Text = "250"
+                rules.DialogResult = DialogResult.OK
+            End Sub)
+            Try
+                Assert.That(New DecorateDTJB().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
+                Dim form = OpenFormsNow().OfType(Of DecorateForm)().Single()
+                GetType(DecorateForm).GetMethod("LinkLabel1_LinkClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form, {Nothing, Nothing})
+                If driver.Failure IsNot Nothing Then Throw driver.Failure
+                Assert.That(form.m_data.GetProperValue(form.Text & "规则"), [Is].EqualTo("True,False,250"))
+            Finally
+                For Each f In OpenFormsNow()
+                    f.Close()
+                Next
+            End Try
+            Assert.That(boxes.Texts, [Is].Empty)
+        End Using
+    End Sub
 End Class
