@@ -306,7 +306,8 @@ Public Class InspectClass
     End Function
 
     ''' <summary>
-    ''' Returns an empty collection when the element has no entry or no intersecting elements.
+    ''' Returns the ids of the intersecting elements of the element's own category, as JoinGeometry takes them, or an
+    ''' empty collection when the element has no entry or no intersecting elements.
     ''' </summary>
     Public Function RetriveAppointClassElements(ByVal elemId As ElementId, ByVal colAllInterElems As Collection) As Collection
         Dim interColl As New Collection
@@ -320,12 +321,12 @@ Public Class InspectClass
             Return interColl
         End If
 
-        Dim str As String = CType(elemId.IntegerValue, BuiltInCategory).ToString
+        Dim str As String = CType(CType(coll(1), Element).Document.GetElement(elemId).Category.Id.IntegerValue, BuiltInCategory).ToString
 
         For Each elem As Element In coll
-            Dim str2 As String = CType(elem.Id.IntegerValue, BuiltInCategory).ToString
+            Dim str2 As String = CType(elem.Category.Id.IntegerValue, BuiltInCategory).ToString
             If str.Equals(str2) Then
-                interColl.Add(elem)
+                interColl.Add(elem.Id)
             End If
         Next
 

@@ -65,4 +65,24 @@ Public Class InspectDocumentTests
         ' 8 and 9 stand twice; 10 overlaps 8 and 9 by a quarter only
         Assert.That(found.Rows.Cast(Of DataRow)().Select(Function(r) r("ElemID1") & "-" & r("ElemID2")), [Is].EqualTo({"8-9"}))
     End Sub
+
+    ''' <summary>The check's 连接 (InspectClass.JoinAllGeometry, which 025's window runs): members of one category
+    ''' that meet are joined.</summary>
+    <Test>
+    Public Sub JoinAllGeometry_JoinsTwoSlabsThatMeet()
+        Dim doc As Document = Open(
+            <Model version="2019">
+                <Level id="2" name="F1" elevation="0"/>
+                <ViewFamilyType id="25" name="楼层平面" family="FloorPlan"/>
+                <ViewFamilyType id="26" name="三维视图" family="ThreeDimensional"/>
+                <ViewPlan id="22" name="F1" level="2" type="25"/>
+                <FloorType id="7" name="B-120" thickness="120"/>
+                <%= Slab(8, 0, 4000) %><%= Slab(10, 3000, 7000) %>
+            </Model>)
+        Dim ui As New UIApplication(doc.Application)
+        ui.ActiveUIDocument.ActiveView = CType(doc.GetElement(New ElementId(22)), View)
+        Dim inspect As New InspectClass()
+        inspect.JoinAllGeometry(doc, New List(Of Level) From {CType(doc.GetElement(New ElementId(2)), Level)})
+        Assert.That(JoinGeometryUtils.AreElementsJoined(doc, doc.GetElement(New ElementId(8)), doc.GetElement(New ElementId(10))), [Is].True)
+    End Sub
 End Class
