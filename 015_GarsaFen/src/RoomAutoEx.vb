@@ -181,7 +181,8 @@ Public Class RoomAutoEx
         Dim CellData As Collection = Nothing
         Dim CellDataT As Collection = Nothing
         ' Returned cells use 1-based RowIndex and ColumnIndex, so every grid access below
-        ' subtracts 1. Row 1 holds the table headers.
+        ' subtracts 1 from the column and 2 from the row. Row 1 holds the table headers, which
+        ' become the column headers and no grid row.
         Dim ChangeCol As List(Of RebarChange.Cell) = RebarChange.TableChange.GetTableChangeData(poly, tes, False, CellData, CellDataT)
         Dim RowCt As Integer = ChangeCol.Count
         Dim titCol As List(Of RebarChange.Cell) = New List(Of RebarChange.Cell)
@@ -200,7 +201,7 @@ Public Class RoomAutoEx
 
         Dim ZsTable As New ImportByCadForm()
         ' The grid is sized to the largest row and column indices found, so the largest 1-based
-        ' index fits after the -1 shift.
+        ' index fits after the shift. The row left over at the end stays empty and is removed below.
         ZsTable.DataGridView1.RowCount = rowIndexM
         ZsTable.DataGridView1.ColumnCount = columnIndexM
         For Each cell In titCol
@@ -242,8 +243,9 @@ Public Class RoomAutoEx
         ' filled and the dialog still opens.
         Try
             For Each cell In ChangeCol
+                If cell.RowIndex = 1 Then Continue For
                 Dim strValue As String = Replace(cell.Text, vbTab, "")
-                ZsTable.DataGridView1.Rows(cell.RowIndex - 1).Cells(cell.ColumnIndex - 1).Value = strValue
+                ZsTable.DataGridView1.Rows(cell.RowIndex - 2).Cells(cell.ColumnIndex - 1).Value = strValue
             Next
         Catch ex As Exception
 
