@@ -350,12 +350,13 @@ Public Class SBTGClass
                 End If
             Next
         End If
-        ' A single flat top whose height above its base equals the current top offset means
-        ' nothing would change, so the wall is left as it is.
+        ' A single flat top at the wall's present top (its top level plus top offset, or its base
+        ' plus its unconnected height) means nothing would change, so the wall is left as it is.
         If OutUpCurves.Count = 1 Then
             If ComponentFunctionLib.GeometryMath.double_equals(OutUpCurves(0).GetEndPoint(0).Z, OutUpCurves(0).GetEndPoint(1).Z) Then
                 Dim depth As Double = OutUpCurves(0).GetEndPoint(0).Z - OutCurves(0).GetEndPoint(0).Z
-                If ComponentFunctionLib.GeometryMath.double_equals(depth, OribaseOffset) Then
+                Dim oldTopZ As Double = If(level1 Is Nothing, level2.Elevation + oriTopOffset + elem.Parameter(BuiltInParameter.WALL_USER_HEIGHT_PARAM).AsDouble, level1.Elevation + OribaseOffset)
+                If ComponentFunctionLib.GeometryMath.double_equals(depth, oldTopZ - OutCurves(0).GetEndPoint(0).Z) Then
                     Return False
                 End If
             End If
@@ -541,6 +542,8 @@ Public Class SBTGClass
         ' is the top offset.
         oriTopOffset = elem.Parameter(BuiltInParameter.WALL_BASE_OFFSET).AsDouble
         OribaseOffset = elem.Parameter(BuiltInParameter.WALL_TOP_OFFSET).AsDouble
+        ' The wall's present top: its top level plus top offset, or its base plus its unconnected height.
+        Dim oldTopZ As Double = If(level1 Is Nothing, level2.Elevation + oriTopOffset + elem.Parameter(BuiltInParameter.WALL_USER_HEIGHT_PARAM).AsDouble, level1.Elevation + OribaseOffset)
 
         ' The search solid is the wall piece's footprint at wall width, extruded upward by the top
         ' offset plus 40.5 ft.
@@ -608,9 +611,9 @@ Public Class SBTGClass
         Next
 
         ' When no floor has an upward face, the piece keeps its present height and its top is the
-        ' base curve raised by the top offset.
+        ' base curve raised to the wall's present top.
         If tempFloors.Count = 0 Then
-            Dim newResetUCurve As Curve = InCurve.CreateTransformed(Transform.CreateTranslation(New XYZ(0, 0, OribaseOffset)))
+            Dim newResetUCurve As Curve = InCurve.CreateTransformed(Transform.CreateTranslation(New XYZ(0, 0, oldTopZ - InCurve.GetEndPoint(0).Z)))
             resetUCurves.Add(newResetUCurve)
             resetDCurves.Add(InCurve)
             Return
@@ -661,7 +664,7 @@ Public Class SBTGClass
         trans.Commit()
 
         If oFloor Is Nothing Then
-            Dim newResetUCurve As Curve = InCurve.CreateTransformed(Transform.CreateTranslation(New XYZ(0, 0, OribaseOffset)))
+            Dim newResetUCurve As Curve = InCurve.CreateTransformed(Transform.CreateTranslation(New XYZ(0, 0, oldTopZ - InCurve.GetEndPoint(0).Z)))
             resetUCurves.Add(newResetUCurve)
             resetDCurves.Add(InCurve)
             Return
@@ -703,11 +706,11 @@ Public Class SBTGClass
             End If
         Next
 
-        ' If either end misses the floor, both ends fall back to the unchanged top (curve Z plus
-        ' top offset), so one miss keeps the whole piece flat at its old height.
+        ' If either end misses the floor, both ends fall back to the wall's present top, so one
+        ' miss keeps the whole piece flat at its old height.
         If minZ < -9000 OrElse maxZ < -9000 Then
-            minZ = resetCurve.GetEndPoint(0).Z + OribaseOffset
-            maxZ = resetCurve.GetEndPoint(0).Z + OribaseOffset
+            minZ = oldTopZ
+            maxZ = oldTopZ
         End If
 
         Dim curvesO As Curve = Nothing

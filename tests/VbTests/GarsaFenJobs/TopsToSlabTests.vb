@@ -82,4 +82,33 @@ Public Class TopsToSlabTests
         Assert.That(topOffset(12), [Is].EqualTo(0).Within(0.001))
         Assert.That(results.Select(Function(r) r.ElemID & ":" & r.FailReason), [Is].EqualTo({"12:柱上方无板"}))
     End Sub
+
+    ''' <summary>Wall 5 of F1 to F2, 8 m long, whose first half lies under a slab 300 mm above F2 and whose second half
+    ''' under none: the tops that the command works out (in its own private method) raise the first half to the slab's
+    ''' top and keep the second at F2.</summary>
+    <Test>
+    Public Sub TopsToSlab_AWallHalfUnderTheSlabKeepsItsOtherHalf()
+        Dim doc As Document = Open(
+            <Model version="2019">
+                <Level id="2" name="F1" elevation="0"/>
+                <Level id="3" name="F2" elevation="3000"/>
+                <WallType id="4" name="200" width="200"/>
+                <Wall id="5" type="4" baseLevel="2" baseOffset="0" topLevel="3" topOffset="0"><Line from="0,0,0" to="8000,0,0"/></Wall>
+                <FloorType id="7" name="B-120" thickness="120"/>
+                <Floor id="8" type="7" level="3" offset="300">
+                    <Line from="-2000,-2000,0" to="4000,-2000,0"/><Line from="4000,-2000,0" to="4000,2000,0"/>
+                    <Line from="4000,2000,0" to="-2000,2000,0"/><Line from="-2000,2000,0" to="-2000,-2000,0"/>
+                </Floor>
+            </Model>)
+        Dim ui As New UIApplication(doc.Application)
+        Dim command As New SBTGClass()
+        Dim flags = BindingFlags.NonPublic Or BindingFlags.Instance
+        GetType(SBTGClass).GetField("m_app", flags).SetValue(command, ui.Application)
+        GetType(SBTGClass).GetField("m_activeDoc", flags).SetValue(command, doc)
+        Dim wall = doc.GetElement(New ElementId(5))
+        Dim tops As New List(Of Curve)
+        GetType(SBTGClass).GetMethod("GetTopOffsetWallCurves", flags).Invoke(command, {wall, True, New ComponentFunctionLib.CheckResult, CType(wall.Location, LocationCurve).Curve, New List(Of Curve), tops})
+        Assert.That(tops.Select(Function(c) Math.Round(c.GetEndPoint(0).X / Mm) & ":" & Math.Round(c.GetEndPoint(0).Z / Mm) & "-" & Math.Round(c.GetEndPoint(1).Z / Mm)).OrderBy(Function(s) s),
+                    [Is].EqualTo({"0:3300-3300", "4000:3000-3000"}))
+    End Sub
 End Class
