@@ -715,7 +715,7 @@ Public Class LayParamClass
         Return True
     End Function
 
-    Public Shared Function GetLayParam(obj As CadLib.GraphicsBlock, id As Integer, pt1 As CadLib.PointDouble, ByRef upheight1 As String, pt2 As CadLib.PointDouble, upheight2 As String, ByRef downheight As String, ByRef zcdHeight As String) As Boolean
+    Public Shared Function GetLayParam(obj As CadLib.GraphicsBlock, id As Integer, pt1 As CadLib.PointDouble, ByRef upheight1 As String, pt2 As CadLib.PointDouble, ByRef upheight2 As String, ByRef downheight As String, ByRef zcdHeight As String) As Boolean
         Dim cpt_itemId As Integer = 0
         Dim parample_ID As Integer = 0
         Dim itemId As Integer = id

@@ -1168,7 +1168,7 @@ Public Class LayParamClass
     End Function
 
     '根据图元点选的坐标求得上下标高层
-    Public Shared Function GetLayParam(ByVal obj As GraphicsBlock, ByVal id As Integer, ByVal pt1 As PointDouble, ByRef upheight1 As String, ByVal pt2 As PointDouble, ByVal upheight2 As String, ByRef downheight As String, ByRef zcdHeight As String) As Boolean
+    Public Shared Function GetLayParam(ByVal obj As GraphicsBlock, ByVal id As Integer, ByVal pt1 As PointDouble, ByRef upheight1 As String, ByVal pt2 As PointDouble, ByRef upheight2 As String, ByRef downheight As String, ByRef zcdHeight As String) As Boolean
 
 
         Dim id1 As Integer = 0

@@ -106,6 +106,20 @@ Public Class FuncDatabaseTests
     End Sub
 
     <Test>
+    Public Sub APointOnASlopedComponentGivesBothTopHeights()
+        ' LayParamClass.GetLayParam by block and item (024, and 078's as the wall and strip copies call it): a top
+        ' rising from 3000 to 4000 is 3500 halfway, and the far end keeps its stored 4000
+        Exec("insert into lay_cpt_property values (60, 100, 0, '3000', '4000', 1100, 0, '0', 0, '0')")
+        Exec("insert into lay_cpt_item values (51, 60, 0, 0, 0)")
+        Dim up1, up2, down, zcd As String
+        Assert.That(FuncIxreVik.LayParamClass.GetLayParam(New CadLib.PolyLineBlock, 51, New CadLib.PointDouble(600, 0), up1, New CadLib.PointDouble(1100, 0), up2, down, zcd), [Is].True)
+        Assert.That({up1, up2}, [Is].EqualTo({"3500", "4000"}))
+        up2 = ""
+        Assert.That(Func.LayParamClass.GetLayParam(New CadLib.PolyLineBlock, 51, New CadLib.PointDouble(600, 0), up1, New CadLib.PointDouble(1100, 0), up2, down, zcd), [Is].True)
+        Assert.That({up1, up2}, [Is].EqualTo({"3500", "4000"}))
+    End Sub
+
+    <Test>
     Public Sub GirderHeightFollowsTheShapeKind()
         ' beams keep the height second, columns (18, 19, 20) first, other shapes have none
         Assert.That(Func.GraphySizeClass.GetGirderHeightBytype(7), [Is].EqualTo(600))
