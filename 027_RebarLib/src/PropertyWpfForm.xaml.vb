@@ -55,9 +55,10 @@ Partial Public Class PropertyWpfForm
         If dialog1 IsNot Nothing AndAlso pp IsNot Nothing AndAlso pp.IsShown Then
             '判断是否更新构建属性表
             If RebarFunc.RebarDbClass.IsUpdatGirderProper AndAlso dialog1.InsElm IsNot Nothing Then
-                ' A pending update flag drops the current element and is then reset, so it affects
+                ' A pending update flag drops the current elements and is then reset, so it affects
                 ' a single refresh.
                 dialog1.InsElm = Nothing
+                dialog1.InsElmList = Nothing
                 RebarFunc.RebarDbClass.IsUpdatGirderProper = False
             End If
 
