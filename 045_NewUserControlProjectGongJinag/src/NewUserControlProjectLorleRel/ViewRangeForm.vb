@@ -110,30 +110,21 @@ Public Class ViewRangeForm
             Dim viewRange As String = RevitDBOClass.GetPropertyValue(viewPlan, "门窗范围", doc)
             Dim viewRange2 As String = RevitDBOClass.GetPropertyValue(viewPlan, "梁板范围", doc)
             Dim viewRange3 As String = RevitDBOClass.GetPropertyValue(viewPlan, "基础范围", doc)
-            ' One transaction object is reused. Each missing preset is written in its own
-            ' Start/Commit pair.
-            Dim mTran As New Transaction(doc, "Everything")
+            ' A missing preset takes the defaults above, and AddP stores them through the handler,
+            ' as MouseEnter also calls Init, outside the host's API context.
+            Dim bAddP As Boolean = viewRange = "" OrElse viewRange2 = "" OrElse viewRange3 = ""
             If viewRange = "" Then
-                mTran.Start()
                 ' The space before the depth field is tolerated because CInt accepts leading
                 ' blanks.
                 viewRange = m_Handler.top1.ToString & ";" & m_Handler.cut1.ToString() & ";" & m_Handler.btm1.ToString & "; " & m_Handler.det1.ToString()
-                RevitDBOClass.SetPropertyValue(viewPlan, "门窗范围", viewRange, doc)
-                mTran.Commit()
             End If
             If viewRange2 = "" Then
-                mTran.Start()
                 viewRange2 = m_Handler.top2.ToString & ";" & m_Handler.cut2.ToString() & ";" & m_Handler.btm2.ToString() & "; " & m_Handler.det2.ToString()
-                RevitDBOClass.SetPropertyValue(viewPlan, "梁板范围", viewRange2, doc)
-                mTran.Commit()
             End If
             If viewRange3 = "" Then
-                mTran.Start()
                 viewRange3 = m_Handler.top3.ToString & ";" & m_Handler.cut3.ToString() & ";" & m_Handler.btm3.ToString & "; " & m_Handler.det3.ToString
-                RevitDBOClass.SetPropertyValue(viewPlan, "基础范围", viewRange3, doc)
-                mTran.Commit()
             End If
-            ' The stored text is "top;cut;btm; det". Field 0 gives the top. A value with fewer
+            ' The stored text is "top;cut;btm;det". Field 0 gives the top. A value with fewer
             ' than four fields, or a non-integer field, makes this throw.
             m_Handler.top1 = CInt(viewRange.Split(";"c)(0))
             m_Handler.cut1 = CInt(viewRange.Split(";"c)(1))
@@ -149,7 +140,10 @@ Public Class ViewRangeForm
             m_Handler.cut3 = CInt(viewRange3.Split(";"c)(1))
             m_Handler.btm3 = CInt(viewRange3.Split(";"c)(2))
             m_Handler.det3 = CInt(viewRange3.Split(";"c)(3))
-
+            If bAddP Then
+                m_Handler.m_Event = EnumViewRangeEvent.AddP
+                m_ExEvent.Raise()
+            End If
 
         End If
 
