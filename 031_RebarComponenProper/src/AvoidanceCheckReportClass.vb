@@ -335,6 +335,8 @@ Public Class AvoidanceCheckReportClass
 
                     If AvoidanceCheckReportForm.IsOpen = False Then
                         f = New AvoidanceCheckReportForm()
+                    Else
+                        f = System.Windows.Forms.Application.OpenForms.OfType(Of AvoidanceCheckReportForm)().First()
                     End If
 
                     f.V3D = V3D
@@ -342,8 +344,9 @@ Public Class AvoidanceCheckReportClass
 
                     f.Init(ListCheckRebarClass)
 
-                    ' The report window is owned by the main window handle, so it stays above it.
-                    f.Show(System.Windows.Forms.Control.FromHandle(FuncIxreVik.PubModule.pub_handle))
+                    ' The report window is owned by the main window handle, so it stays above it. An open
+                    ' report window shows the new result in place.
+                    If AvoidanceCheckReportForm.IsOpen = False Then f.Show(System.Windows.Forms.Control.FromHandle(FuncIxreVik.PubModule.pub_handle))
                 Else
                     MsgBox("未查找到结果", MsgBoxStyle.OkOnly, "提示")
                 End If

@@ -73,6 +73,13 @@ Public Class AvoidanceCheckTests
         End Try
     End Sub
 
+    ''' <summary>A check run while the report window is still open shows its result in that window.</summary>
+    <Test>
+    Public Sub CheckingWithTheReportStillOpenFillsIt()
+        Call New AvoidanceCheckReportForm().Show()
+        PickedMemberReportsItsBarCrossingAnotherMembersBar()
+    End Sub
+
     ''' <summary>Tabbing through the gap field (间隙) with its default 0.00 keeps it, with no message.</summary>
     <Test>
     Public Sub LeavingTheGapFieldKeepsTheDefaultGap()
