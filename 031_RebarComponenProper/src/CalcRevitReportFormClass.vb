@@ -52,8 +52,8 @@ Public Class CalcRevitReportFormClass
 
     ''' <summary>
     ''' For each filled region, keyed by its id, builds a list: area in square metres, 構件編码
-    ''' value, 洞口后缀 value, and level elevation in millimetres. Regions without a 构件编码 value are
-    ''' left out.
+    ''' value, 洞口后缀 value, and level elevation in millimetres. Regions without a 构件编码 value, and
+    ''' repeats of an earlier region's four values, are left out.
     ''' </summary>
     Private Sub GetAreaInfo(cmd As RebarPort.Class1.EReportCmd, ByRef Reoib As Object)
         Dim list As List(Of Element) = New FilteredElementCollector(FuncIxreVik.PubModule.doc).OfClass(GetType(FilledRegion)).WhereElementIsNotElementType().ToElements().ToList()
@@ -74,12 +74,6 @@ Public Class CalcRevitReportFormClass
             If properValue Is Nothing Or properValue = "" Then
                 Continue For
             End If
-            ' Regions are de-duplicated by area text. After the first region with a given
-            ' area, later ones with the same area are skipped, even if their code differs.
-            If list3.Contains(text) Then
-                Continue For
-            End If
-            list3.Add(text)
             Dim text2 As String = RevitLib.RevitDBOClass.GetProperValue(item, FuncIxreVik.PubModule.doc, "洞口后缀")
             Dim s As String = ""
             Dim elemFloorLevel As Level = RevitLib.RevitFloorClass.GetElemFloorLevel(FuncIxreVik.PubModule.doc, item)
@@ -91,6 +85,12 @@ Public Class CalcRevitReportFormClass
             list4.Add(properValue)
             list4.Add(text2)
             list4.Add(s)
+            ' A region whose area, code, suffix and level all repeat an earlier region's is a
+            ' duplicate and is skipped.
+            If list3.Contains(String.Join("|", list4)) Then
+                Continue For
+            End If
+            list3.Add(String.Join("|", list4))
             ' Keys are element ids as text, one per region, so Add never meets a duplicate
             ' key.
             dictionary.Add(item.Id.ToString(), list4)

@@ -164,12 +164,6 @@ Public Class CalcReportFormClass
             If IsNothing(gc) Or gc = "" Then
                 Continue For
             End If
-            ' The duplicate test uses the area text. A region whose area equals that of an earlier
-            ' kept region is skipped.
-            If gcPh.Contains(m_Sum) Then
-                Continue For
-            End If
-            gcPh.Add(m_Sum)
             Dim gcId = RevitDBOClass.GetProperValue(ite, FuncIxreVik.PubModule.doc, "来源")
             Dim Level = ""
             Dim floor = RevitFloorClass.GetElemFloorLevel(FuncIxreVik.PubModule.doc, ite)
@@ -181,6 +175,12 @@ Public Class CalcReportFormClass
             list.Add(gc)
             list.Add(gcId)
             list.Add(Level)
+            ' A region whose area, 构件, 来源 and level all repeat an earlier region's is a duplicate
+            ' and is skipped.
+            If gcPh.Contains(String.Join("|", list)) Then
+                Continue For
+            End If
+            gcPh.Add(String.Join("|", list))
             dic.Add(ite.Id.ToString, list)
 
         Next
