@@ -552,10 +552,13 @@ Public Class AutoCTForm
         Dim t As New Transaction(doc, "保存数据集")
         Try
             t.Start()
+            ' Every stored rule is blanked first, so keys past the new count do not come back;
+            ' GetCTRule skips empty values.
+            For Each key In data.GetPropertyDic().Keys.ToList
+                If key.Contains("布置窗台") Then data.SetPropertyValue(key, "")
+            Next
             For iRule = 0 To BeamRuleList.Count - 1
                 Dim rule = BeamRuleList(iRule)
-                ' Only keys 0 to Count-1 are written here. Keys with a higher index keep whatever
-                ' they already held and are still read back by GetCTRule.
                 Dim key = "布置窗台" + iRule.ToString
                 Dim value = CStr(rule.OpeningMin) + "," +
                     CStr(rule.OpeningMax) + "," +

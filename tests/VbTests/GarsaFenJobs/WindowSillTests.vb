@@ -53,4 +53,19 @@ Public Class WindowSillTests
         Assert.That(xs, [Is].EqualTo({2300, 3700}))
         Assert.That(line.GetEndPoint(0).Z / Mm, [Is].EqualTo(900).Within(0.5))
     End Sub
+
+    ''' <summary>Sill rules set anew (数据导入), fewer than the project holds, are all that stay.</summary>
+    <Test>
+    Public Sub WindowSill_FewerRulesReplaceAllTheStoredOnes()
+        Dim doc As Document = Open(<Model version="2019"><Level id="2" name="F1" elevation="0"/></Model>)
+        ShippedPropertyClasses(doc)
+        Dim data As DataSaveInDataStorage = Nothing
+        Change(doc, Sub() data = New DataSaveInDataStorage(doc))
+        Dim rule = Function(min As Integer) New BeamCTRuleData With {.OpeningMin = min, .OpeningMax = min + 1000, .H = -1, .DTL = 250}
+        AutoCTForm.SetCTRule(doc, data, New List(Of BeamCTRuleData) From {rule(0), rule(1000)})
+        AutoCTForm.SetCTRule(doc, data, New List(Of BeamCTRuleData) From {rule(2000)})
+        Dim rules As New List(Of BeamCTRuleData)
+        AutoCTForm.GetCTRule(data, rules)
+        Assert.That(rules.Select(Function(r) r.OpeningMin), [Is].EqualTo({2000}))
+    End Sub
 End Class
