@@ -275,9 +275,9 @@ Public Class AutoQLForm
                 data.SetPropertyValue(s, str)
             Next
 
-            ' pdic must hold at least one entry. First throws on an empty dictionary, and the save
-            ' is then rolled back.
-            data.SetPropertyValue("圈梁规则", pdic.First.Value.First.Value)
+            ' pdic must hold the 圈梁规则 entry. Without it the lookup throws, and the save is then
+            ' rolled back.
+            data.SetPropertyValue("圈梁规则", pdic("圈梁规则").First.Value)
             t.Commit()
         Catch ex As Exception
             t.RollBack()

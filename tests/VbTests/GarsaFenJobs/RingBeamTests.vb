@@ -54,4 +54,24 @@ Public Class RingBeamTests
         Assert.That({line.GetEndPoint(0), line.GetEndPoint(1)}.Select(Function(p) Math.Round(p.X / Mm) & "," & Math.Round(p.Y / Mm) & "," & Math.Round(p.Z / Mm)),
                     [Is].EquivalentTo({"0,0,2250", "6000,0,2250"}))
     End Sub
+
+    ''' <summary>The rules as the data export reads them (GetRule's keyed form), set back: the window's settings
+    ''' stay the settings.</summary>
+    <Test>
+    Public Sub RingBeam_RulesSetBackKeepTheWindowSettings()
+        Dim doc As Document = Open(<Model version="2019"><Level id="2" name="F1" elevation="0"/></Model>)
+        ShippedPropertyClasses(doc)
+        Dim data As DataSaveInDataStorage = Nothing
+        Change(doc, Sub()
+                        data = New DataSaveInDataStorage(doc)
+                        data.SetPropertyValue("布置圈梁0", "0,200,-1,-1,200,1")
+                        data.SetPropertyValue("圈梁规则", "1,False,4,半高,200,4,3,200")
+                    End Sub)
+        Dim rules As List(Of BeamQLRuleData) = Nothing
+        Dim pdic As Dictionary(Of String, Dictionary(Of String, String)) = Nothing
+        AutoQLForm.GetRule(data, "", rules)
+        AutoQLForm.GetRule(data, pdic)
+        AutoQLForm.SetQlRule(doc, data, rules, pdic)
+        Assert.That(data.GetProperValue("圈梁规则"), [Is].EqualTo("1,False,4,半高,200,4,3,200"))
+    End Sub
 End Class
