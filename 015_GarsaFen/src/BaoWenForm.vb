@@ -198,6 +198,7 @@ Public Class BaoWenForm
         lst_ = GetZsType(Me.doc, tqbwClassid)
         If Not (lst_ Is Nothing OrElse lst_.Count = 0) Then
             For Each type As Element In lst_
+                If m_TypeIdColl_tq.Contains(type.Name) Then Continue For
                 Me.ComboBox1.Items.Add(type.Name)
                 m_TypeIdColl_tq.Add(type.Id, type.Name)
             Next
@@ -207,6 +208,7 @@ Public Class BaoWenForm
         lst_2 = GetZsType(Me.doc, zqbwClassid)
         If Not (lst_2 Is Nothing OrElse lst_2.Count = 0) Then
             For Each type As Element In lst_2
+                If m_TypeIdColl_zq.Contains(type.Name) Then Continue For
                 Me.ComboBox2.Items.Add(type.Name)
                 m_TypeIdColl_zq.Add(type.Id, type.Name)
             Next

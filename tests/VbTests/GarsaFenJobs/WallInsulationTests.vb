@@ -61,4 +61,34 @@ Public Class WallInsulationTests
         Dim ends = Function(w As Wall) String.Join(";", {CType(w.Location, LocationCurve).Curve.GetEndPoint(0), CType(w.Location, LocationCurve).Curve.GetEndPoint(1)}.Select(Function(p) Math.Round(p.X / Mm) & "," & Math.Round(p.Y / Mm)))
         Assert.That(made.Select(ends), [Is].EquivalentTo({"100,100;5900,100", "5900,100;5900,3900", "5900,3900;100,3900", "100,3900;100,100"}))
     End Sub
+
+    ''' <summary>Two insulation types whose names differ only in case: the window opens and reports the later one.</summary>
+    <Test>
+    Public Sub WallInsulation_TypeNamesDifferingOnlyInCaseAreReported()
+        Dim doc As Document = Open(
+            <Model version="2019">
+                <Level id="2" name="F1" elevation="0"/>
+                <ViewFamilyType id="25" name="楼层平面" family="FloorPlan"/>
+                <ViewPlan id="22" name="F1" level="2" type="25"/>
+                <WallType id="9" name="BW50" width="50"/>
+                <WallType id="10" name="bw50" width="50"/>
+            </Model>)
+        ShippedPropertyClasses(doc)
+        Change(doc, Sub()
+                        For Each id In {9, 10}
+                            Dim e = doc.GetElement(New ElementId(id))
+                            RevitDBOClass.AddProperty(e, RevitDBOClass.GetEntity("砼墙保温", doc))
+                            RevitDBOClass.SetPropertyValue(e, "构件类型", "砼墙保温", doc)
+                        Next
+                    End Sub)
+        Dim ui As New UIApplication(doc.Application)
+        ui.ActiveUIDocument.ActiveView = CType(doc.GetElement(New ElementId(22)), View)
+        Using boxes As New MessageBoxWatcher()
+            Assert.That(New DecorateQBW().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
+            Dim form = OpenFormsNow().OfType(Of BaoWenForm)().Single()
+            Assert.That(form.ComboBox1.Items.Cast(Of String)(), [Is].EqualTo({"BW50"}))
+            form.Close()
+            Assert.That(boxes.Texts, [Is].EqualTo({"构件类型名称重复(bw50)！"}))
+        End Using
+    End Sub
 End Class
