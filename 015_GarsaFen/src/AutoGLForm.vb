@@ -526,13 +526,18 @@ Public Class AutoGLForm
     End Sub
 
     ''' <summary>
-    ''' Uses the same key and value format as SetRule but clears no keys. If the list is shorter
-    ''' than what was stored before, the older entries past its end stay readable.
+    ''' Uses the same key and value format as SetRule. Every stored 布置过梁 key is blanked first,
+    ''' so only the new list is read back.
     ''' </summary>
     Public Shared Sub SetGLRule(doc As Document, data As DataSaveInDataStorage, BeamRuleList As List(Of BeamGLRuleData))
         Dim t As New Transaction(doc, "保存数据集")
         Try
             t.Start()
+            ' Every stored rule is blanked first, so keys past the new count do not come back;
+            ' the readers skip empty values.
+            For Each key In data.GetPropertyDic().Keys.ToList
+                If key.Contains("布置过梁") Then data.SetPropertyValue(key, "")
+            Next
             For i As Integer = 0 To BeamRuleList.Count - 1
                 Dim br As BeamGLRuleData = BeamRuleList(i)
                 Dim key As String = "布置过梁" & i.ToString()

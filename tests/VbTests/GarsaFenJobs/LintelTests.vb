@@ -53,4 +53,19 @@ Public Class LintelTests
         Assert.That(xs, [Is].EqualTo({2250, 3750}))
         Assert.That(line.GetEndPoint(0).Z / Mm, [Is].EqualTo(2520).Within(0.5))
     End Sub
+
+    ''' <summary>Lintel rules set anew (数据导入), fewer than the project holds, are all that stay.</summary>
+    <Test>
+    Public Sub Lintel_FewerRulesReplaceAllTheStoredOnes()
+        Dim doc As Document = Open(<Model version="2019"><Level id="2" name="F1" elevation="0"/></Model>)
+        ShippedPropertyClasses(doc)
+        Dim data As DataSaveInDataStorage = Nothing
+        Change(doc, Sub() data = New DataSaveInDataStorage(doc))
+        Dim rule = Function(min As Integer) New BeamGLRuleData With {.OpeningMin = min, .OpeningMax = min + 1000, .H = 120, .DTL = 250}
+        AutoGLForm.SetGLRule(doc, data, New List(Of BeamGLRuleData) From {rule(0), rule(1000)})
+        AutoGLForm.SetGLRule(doc, data, New List(Of BeamGLRuleData) From {rule(2000)})
+        Dim rules As New List(Of BeamGLRuleData)
+        AutoGLForm.GetGlRule(data, Nothing, rules)
+        Assert.That(rules.Select(Function(r) r.OpeningMin), [Is].EqualTo({2000}))
+    End Sub
 End Class
