@@ -124,8 +124,9 @@ Partial Public Class RebarInfoCopy
         Next
     End Sub
     ''' <summary>
-    ''' For each entry, the bar type templates with forderid -12 are written into the project from
-    ''' the temporary database under new Ids, together with their steel properties.
+    ''' The bar type templates with forderid -12 are written into the project from the temporary
+    ''' database under new Ids, together with their steel properties. They are the same for every
+    ''' entry, so they are written once when the dictionary holds any entry.
     ''' </summary>
     Private Sub CopyOther(ByVal eletypeListId As Dictionary(Of String, String))
         For Each eletypeitem In eletypeListId
@@ -207,6 +208,7 @@ Partial Public Class RebarInfoCopy
                     Id = Id + 1
                 Next
             End If
+            Exit For
         Next
     End Sub
     ''' <summary>
