@@ -141,6 +141,11 @@ Partial Public Class RebarInfoCopy
                     g_db.SqlParameters.Clear()
                     g_db.SqlParameters.Add(CInt(row("Id").ToString))
                     g_db.ExecSQLPara(strsql1, True)
+                    ' Its steel properties (forderid -Id) go with it.
+                    strsql1 = "delete from BD_GjSteelProperty where forderid=@0"
+                    g_db.SqlParameters.Clear()
+                    g_db.SqlParameters.Add(-1 * CInt(row("Id").ToString))
+                    g_db.ExecSQLPara(strsql1, True)
                 Next
             End If
             Dim theTableDataSet As New DataSet
