@@ -125,9 +125,10 @@ Partial Public Class RebarInfoCopy
                 ' is returned so later copies can renumber their section references.
                 Dim newPxID As Integer = DBOperationClass.GetTableNextID("cxTool_Px")
                 ' The two branches call different Add_CxTool_PX overloads; the first reads
-                ' only XzZ1 and XzZ2.
+                ' only XzZ1 and XzZ2 and stores the section as a plane view (isOverLook 1), the
+                ' only kind that overload serves, as the kind here is text.
                 If XzKind = "异形" Then
-                    RebarEngine.CxToolDBClass.Add_CxTool_PX(newPxID, CInt(ID), newPxName, CInt(XzKind), CDbl(XZ1), CDbl(XZ2))
+                    RebarEngine.CxToolDBClass.Add_CxTool_PX(newPxID, CInt(ID), newPxName, 1, CDbl(XZ1), CDbl(XZ2))
                 Else
                     Dim XZ3 As String = dr("XzZ3").ToString()
                     Dim XZ4 As String = dr("XzZ4").ToString()
