@@ -208,14 +208,14 @@ Public Class NewReport
                             ClassSubStr = ClassSubStr & " or ComponentTypeFirst like '%" & str1 & "%'"
                         End If
                     Next
-                    ClassSubStr = "(" & ClassSubStr & ")"
+                    ClassSubStr = "(1=0" & ClassSubStr & ")"
                     Dim numSql = ""
                     If (num = 1) Then
                         numSql = " and ComponentTypeFirst='' or Count = '" & num & "'"
                     End If
                     If value = "节点设置" Then
                     ElseIf value = "非钢筋" Then
-                        classStr = classStr & " and (ComponentTypeFirst = 'TR' or TypeAndSub = '杂')"
+                        classStr = classStr & " or (ComponentTypeFirst = 'TR' or TypeAndSub = '杂')"
                     ElseIf value = "Category" Then
                         classStr = classStr & " and ComponentTypeFirst in ('墙','门','窗')" & ClassSubStr & numSql & ")"
                     Else
@@ -232,7 +232,7 @@ Public Class NewReport
 
             If isRevitReport = False Then
                 sql = "SELECT DISTINCT FloorId,ComponentType,ComponentName,ComponentSplayerNumber, ComponentsEditionNum  from [dbo].[RebarPortCache] " &
-             " WHERE  FloorId in (" & FloorIdStr & ") AND ComponentType in (" & classStr & ")"
+             " WHERE  FloorId in (" & FloorIdStr & ") AND (1=0" & classStr
 
             Else
                 sql = "SELECT DISTINCT FloorId,ComponentType,ComponentName,ComponentSplayerNumber, ComponentsEditionNum  from [dbo].[Revit_RebarPortCache] " &
