@@ -12,7 +12,7 @@ Public Class FbQdView
     Inherits ViewClass
     ''' <summary>
     ''' Keys are fb_name and values are ArrayLists of DataResluts. Only DataInsert fills it. The
-    ''' builders sort these lists in place, and AddBKSWGCLTree and AddQHDSGCLTree also edit them, so
+    ''' builders sort these lists in place (AddQHDSGCLTree a copy), and AddBKSWGCLTree also edits them, so
     ''' those changes last until DataInsert runs again.
     ''' </summary>
     Public allCol As New Collection
@@ -563,14 +563,14 @@ Public Class FbQdView
         For k = 0 To fbfxName.Length - 1
             Dim grouplist As ArrayList = Nothing
             If allCol.Contains(fbfxName(k)) Then
-                grouplist = allCol(fbfxName(k))
+                grouplist = CType(allCol(fbfxName(k)), ArrayList).Clone
             Else
                 Continue For
             End If
             For i = 0 To grouplist.Count - 1
-                ' The element is passed ByRef, so VB writes the rewritten copy back into grouplist
-                ' and into allCol. This must happen before the sort, because OrderDataRemark sees
-                ' the new remarks.
+                ' The element is passed ByRef, so VB writes the rewritten copy back into grouplist,
+                ' a copy of the list in allCol, which keeps the "∈" remarks for the next call. This
+                ' must happen before the sort, because OrderDataRemark sees the new remarks.
                 ReplaceRemark(lisCharacter, "_备注", grouplist(i))
             Next
             If grouplist Is Nothing OrElse grouplist.Count = 0 Then Continue For
