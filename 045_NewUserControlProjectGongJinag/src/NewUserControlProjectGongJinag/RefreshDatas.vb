@@ -291,7 +291,7 @@ Public Class RefreshDatas
     End Sub
     ''' <summary>
     ''' Each link is unloaded, its file is opened on its own, refreshed, then closed with its
-    ''' changes saved. The links are not reloaded here.
+    ''' changes saved, and the link is loaded again.
     ''' </summary>
     Private Sub RefreshAllDataByLinkDocs(ByVal doc As Document, ByVal app As Autodesk.Revit.ApplicationServices.Application)
         Dim collector As FilteredElementCollector = New FilteredElementCollector(doc)
@@ -322,6 +322,7 @@ Public Class RefreshDatas
                         newdoc.Close(False)
                         Throw
                     End Try
+                    Rvtlinktype.Load()
 
                 Catch ex As Exception
                 End Try

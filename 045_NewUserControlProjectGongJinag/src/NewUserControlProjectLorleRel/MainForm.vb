@@ -68,6 +68,7 @@ Public Class MainForm
         txtKeyword.Text = "输入名称中关键字"
         txtKeyword.ForeColor = System.Drawing.Color.Gray
         m_doc = doc
+        m_app = doc.Application
         ' openDocName is the file-name part of PathName, for example "C:\a\b.rvt" gives "b.rvt".
         ' An unsaved document gives "". It is compared with ElemInfo.DocName to tell host rows
         ' from link rows.
@@ -299,6 +300,7 @@ Public Class MainForm
                     Dim doc2 As Document = app.OpenDocumentFile(doPath)    '打开
                     GetAllElemCol(doc2)
                     doc2.Close(False)
+                    rType.Load()
                 Catch ex As Exception
                     '有的项目插入的链接文件不是rvt文件解释为IFC,SAT,NWC等的时候访问doc就会异常
                 End Try

@@ -1,6 +1,6 @@
 // Stand-in for the Revit API (RevitAPI.dll), written from the calls this program makes; not the maker's code.
 // What 045 NewUserControlProjectGongJinag names: linked models (a link's instance and type; a model file names its
-// links as ModelFile.Links.cs says), the unload callback, a plan's view range, a list
+// links as ModelFile.Links.cs says), the unload callback, loading a link again, a plan's view range, a list
 // of filters joined by Or, and the types that its collectors name.
 namespace Autodesk.Revit.DB
 {
@@ -83,6 +83,16 @@ namespace Autodesk.Revit.DB
             if (Document == null) return;
             foreach (var e in Document.Elements.Values)
                 if (e is RevitLinkInstance li && li.GetTypeId() == Id) li.LinkDocument = null;
+        }
+
+        /// <summary>Loads the link again from its file: its instances show the file opened anew (inside no transaction).</summary>
+        public LinkLoadResult Load()
+        {
+            if (Document?.OpenTransaction != null) throw new Exceptions.InvalidOperationException("The document has an open transaction.");
+            if (Document != null)
+                foreach (var e in Document.Elements.Values)
+                    if (e is RevitLinkInstance li && li.GetTypeId() == Id) li.LinkDocument = OpenLink(Document.Application);
+            return new LinkLoadResult(Id);
         }
     }
 }

@@ -16,7 +16,7 @@ namespace Autodesk.Revit.DB
         public RevitLinkOptions(bool isRelative) { IsRelative = isRelative; }
     }
 
-    /// <summary>What <see cref="RevitLinkType.Create"/> made: the new link type.</summary>
+    /// <summary>What <see cref="RevitLinkType.Create"/> made, or <see cref="RevitLinkType.Load"/> loaded: the link type.</summary>
     public partial class LinkLoadResult
     {
         internal LinkLoadResult(ElementId id) { ElementId = id; }

@@ -206,4 +206,40 @@ Public Class ChangeElemTypeTests
                         [Is].EqualTo({"7框架梁"}))
         End Using
     End Sub
+
+    ''' <summary>
+    ''' On a host model with a loaded link the window also collects the link's components, from the link's file opened on
+    ''' its own while the link is unloaded; the link is loaded again afterwards, so it still shows its model and the window
+    ''' lists it among the linked models. 确定, which refreshes the data through the external event, leaves it loaded too.
+    ''' </summary>
+    <Test>
+    Public Sub ComponentTip_OnAModelWithALink_LeavesTheLinkLoaded()
+        IO.Directory.CreateDirectory(IO.Path.Combine(_folder, "PropertyConfig"))
+        Call <规则><Item name="柱"><Rule name="构造柱" tag=""/></Item></规则>.Save(IO.Path.Combine(_folder, "PropertyConfig", "GJXY.xml"))
+        For Each stmt In {"create table prj_project (qdkname nvarchar(50))", "insert into prj_project values ('国标清单')"}
+            _db.SqlParameters.Clear()
+            _db.ExecSQLPara(stmt, True, "")
+        Next
+        Dim linked As String = IO.Path.Combine(_folder, "linked.xml")
+        Call <Model version="2019"><Level id="2" name="F1" elevation="0"/><ViewFamilyType id="3" family="ThreeDimensional"/></Model>.Save(linked)
+        Dim doc As Document = RevitModels.Open(
+            <Model version="2019">
+                <Level id="2" name="F1" elevation="0"/>
+                <ViewFamilyType id="3" family="ThreeDimensional"/>
+                <RevitLinkType id="20" name="linked.xml" path=<%= linked %>/>
+                <RevitLinkInstance id="21" type="20"/>
+            </Model>)
+        Dim link = DirectCast(doc.GetElement(New ElementId(21)), RevitLinkInstance)
+        Using window As New MainForm()
+            window.TreeView1.BeginUpdate()
+            window.InitData(doc)
+            window.TreeView1.EndUpdate()
+            window.Show()
+            Assert.That(link.GetLinkDocument(), [Is].Not.Null)
+            Assert.That(window.ClassLinkDocs.Select(Function(l) l.linkDoc.PathName), [Is].EqualTo({link.GetLinkDocument().PathName}))
+            Assert.That(MainForm.m_AllElems.Contains(linked.Replace("/", "\")))
+            window.Button3.PerformClick()
+            Assert.That(link.GetLinkDocument(), [Is].Not.Null)
+        End Using
+    End Sub
 End Class
