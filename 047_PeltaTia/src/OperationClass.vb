@@ -186,7 +186,7 @@ Public Class OperationClass
         ' nValu compares as 0. A value of -1 on either side makes every numeric test false.
         Dim result As Boolean = False
         Select Case fh
-            Case "≤"
+            Case "≠"
                 '不等于
                 If IsNumeric(oValu) Then
                     Dim dblOldSize As Double = -1
@@ -203,7 +203,7 @@ Public Class OperationClass
                         result = True
                     End If
                 End If
-            Case "≥"
+            Case "≤"
                 '小于等于
                 If IsNumeric(oValu) Then
                     Dim dblOldSize As Double = -1
@@ -216,7 +216,7 @@ Public Class OperationClass
                         End If
                     End If
                 End If
-            Case "≠"
+            Case "≥"
                 '大于等于
                 If IsNumeric(oValu) Then
                     Dim dblOldSize As Double = -1
@@ -246,7 +246,7 @@ Public Class OperationClass
                 Else
                     result = ExistKeyStr(nValu, oValu)
                 End If
-            Case ">"
+            Case "<"
                 '小于
                 If IsNumeric(oValu) Then
                     Dim dblOldSize As Double = -1
@@ -259,7 +259,7 @@ Public Class OperationClass
                         End If
                     End If
                 End If
-            Case "<"
+            Case ">"
                 If IsNumeric(oValu) Then
                     Dim dblOldSize As Double = -1
                     Dim dblNewSize As Double = -1
