@@ -180,7 +180,7 @@ Partial Public Class ProjDBOperation
             Next
             Dim templateId = GetTableNextID("Proj_Calc_Template")
             Dim templateDetailId = GetTableNextID("Proj_Template_Detail")
-            Dim mlg = GetTableNextID("Proj_Template_Detail")
+            Dim mlg = GetTableNextID("Proj_Calc_QD_CalcDescription")
             '写入计算规则模板
             For Each dt As Proj_Calc_Template In azSysDbDbop.GetAllProj_Calc_TemplateList(ttable4, $"SpecialtyName='{specName?.Replace("'", "''")}' and pid={cptId} ")
 

@@ -107,4 +107,47 @@ Public Class AzProjectTests
         Assert.That(db.IsTableName("Proj_Calc_Template"), [Is].True)
         db.Dispose()
     End Sub
+
+    ''' <summary>A project database upgraded to the last version, open.</summary>
+    Private Shared Function UpgradedDatabase() As SdfDB
+        Dim file As String = Path.Combine(Path.GetTempPath(), "az-db-" & Guid.NewGuid().ToString("N") & ".sdf")
+        AzProjects.WriteDatabase(file, "1.0.0.0")
+        AzProjects.Execute(file, "create table Az_Calc_SingleCpt (ID int, CptName nvarchar(100), Formula nvarchar(1000))")
+        Dim db As New SdfDB()
+        Assert.That(db.Open(file, "<PROJECT_DB_PASSWORD>"), [Is].True)
+        Using box As New MessageBoxWatcher()
+            Call New ProjDBVersionUpdate(db, db).CheckUpdate()
+        End Using
+        Return db
+    End Function
+
+    <Test>
+    Public Sub RestoringOneComponentsRulesKeepsTheDescriptionsOfOtherBills()
+        Dim db = UpgradedDatabase()
+        ' the project holds no bill rows yet, but two descriptions of another bill
+        db.ExecuteNonQuerySQL("insert into Proj_Calc_QD_CalcDescription (ID,PID,fx_No,Nr,orderId) values (1,0,'030802001','按设计图示数量计算',1)", True)
+        db.ExecuteNonQuerySQL("insert into Proj_Calc_QD_CalcDescription (ID,PID,fx_No,Nr,orderId) values (2,0,'030802001','扣除阀门所占长度',2)", True)
+        ' the system database's rules of the province: one rule of the component, its bill and the bill's description
+        Dim sysFile As String = Path.Combine(Path.GetTempPath(), "az-sys-" & Guid.NewGuid().ToString("N") & ".sdf")
+        AzProjects.WriteDatabase(sysFile, "1.0.0.0")
+        AzProjects.Execute(sysFile,
+            "create table Province_List (Name nvarchar(20), Abbreviation nvarchar(10))",
+            "insert into Province_List values ('福建','FJ')",
+            "create table Rule_FJ_Proj_Calc_Template (ID int primary key, PID int, SpecialtyName nvarchar(10), Name nvarchar(500), RuleValue ntext, orderId int)",
+            "create table Rule_FJ_Proj_Template_Detail (calc_template_Id int, Classid int, ID int primary key, PID nvarchar(50), qd_no nvarchar(50), qd_name nvarchar(500), qd_dw nvarchar(50), countitem nvarchar(50), property nvarchar(10), addstr nvarchar(100), calcrule nvarchar(100), express nvarchar(50), fbName nvarchar(200))",
+            "create table Rule_FJ_Proj_Calc_QD_XMT (ID int primary key identity, PID int, fx_No nvarchar(50), tz_Na nvarchar(100), tz_Nr nvarchar(300), orderId int, islook int default(0))",
+            "create table Rule_FJ_Proj_Calc_QD_CalcDescription (ID int primary key, PID int, fx_No nvarchar(50), Nr nvarchar(300), orderId int)",
+            "insert into Rule_FJ_Proj_Calc_Template values (1,3,'给排水','管道','',1)",
+            "insert into Rule_FJ_Proj_Template_Detail values (1,0,1,'0','030801001','镀锌钢管','m','长度','','','','','给排水')",
+            "insert into Rule_FJ_Proj_Calc_QD_CalcDescription values (1,0,'030801001','按设计图示管道中心线以长度计算',1)")
+        Dim sysDb As New SdfDB()
+        Assert.That(sysDb.Open(sysFile, "<PROJECT_DB_PASSWORD>"), [Is].True)
+
+        Dim project As New ProjDBOperation(db)
+        Assert.That(project.ImputCalcRuleSysDbByDb(sysDb, "福建", "给排水", "3"), [Is].True)
+        Assert.That(project.GetAllProj_Calc_QD_CalcDescriptionList().Select(Function(d) d.ID & ":" & d.fx_No),
+                    [Is].EquivalentTo({"1:030802001", "2:030802001", "3:030801001"}))
+        sysDb.Dispose()
+        db.Dispose()
+    End Sub
 End Class
