@@ -26,9 +26,9 @@ Partial Public Class ProjDBOperation
         bFlag = mDb.ExecuteSQLCommand(strSql, True, "查询节点手算专业失败")
 
         If bFlag Then
-            ' The new row's ID is found again by Speciality, TypeName and CptName only, not by
-            ' HashID or ParentId. ParentId is also overwritten from whichever row top(1) returns.
-            strSql = String.Format("select top(1) * from Az_Node_HandComputation_Speciality where Speciality=? and TypeName=? and CptName=?")
+            ' The new row's ID is found again by Speciality, TypeName and CptName, newest first, so
+            ' an older row of the same names (under another parent) is not taken for it.
+            strSql = String.Format("select top(1) * from Az_Node_HandComputation_Speciality where Speciality=? and TypeName=? and CptName=? order by ID desc")
 
             mDb.SQLParameters.Clear()
             mDb.SQLParameters.Add(m.Speciality)

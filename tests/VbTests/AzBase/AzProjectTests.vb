@@ -150,4 +150,21 @@ Public Class AzProjectTests
         sysDb.Dispose()
         db.Dispose()
     End Sub
+
+    <Test>
+    Public Sub ANewHandCalculationComponentKeepsItsOwnIdAndParent()
+        Dim db = UpgradedDatabase()
+        ' the table numbers its rows, as the insert names no id
+        db.ExecuteNonQuerySQL("create table Az_Node_HandComputation_Speciality (ID int identity(1,1) primary key, ParentId int, Speciality nvarchar(50), TypeName nvarchar(50), CptName nvarchar(50), HashID int)", True)
+        Dim project As New ProjDBOperation(db)
+        Dim first As New Model.HandComputation_Speciality With {.ParentId = 5, .Speciality = "给排水", .TypeName = "管道", .CptName = "镀锌钢管", .HashID = 11}
+        project.AddCptNameAz_Node_HandComputation_Speciality(first)
+        ' the same names under another parent
+        Dim second As New Model.HandComputation_Speciality With {.ParentId = 8, .Speciality = "给排水", .TypeName = "管道", .CptName = "镀锌钢管", .HashID = 12}
+        project.AddCptNameAz_Node_HandComputation_Speciality(second)
+        Assert.That(first.ID, [Is].EqualTo(1))
+        Assert.That(second.ID, [Is].EqualTo(2))
+        Assert.That(second.ParentId, [Is].EqualTo(8))
+        db.Dispose()
+    End Sub
 End Class
