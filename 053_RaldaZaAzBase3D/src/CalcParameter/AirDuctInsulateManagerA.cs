@@ -56,10 +56,10 @@ namespace RaldaZa.AzBase3D.CalcParameter
             //计算值
             string propertyValue = "";
             //获取用于计算的公式字符串
-            string formulaParam = airDuctInsulateData.Formula.ToUpper().Replace("L", quantity.ToString());
-            // The letter L in the formula was already replaced by the base quantity, so symbol
-            // names are substituted afterwards; a symbol whose description has no matching
-            // property stays in the text and is left to the evaluator.
+            string formulaParam = airDuctInsulateData.Formula.ToUpper();
+            // Symbol names are substituted before the letter L takes the base quantity, so an L
+            // inside a symbol name is left to that symbol; a symbol whose description has no
+            // matching property stays in the text and is left to the evaluator.
             foreach (var symbol in airDuctInsulateData.SymbolItem)
             {
                 //尝试根据符号的描述获取相应的属性字符串,如果不能成功获取,就跳过替换符号字符
@@ -68,6 +68,7 @@ namespace RaldaZa.AzBase3D.CalcParameter
                 //使用获取到的属性值乘以系数后替换原来的符号字符串
                 formulaParam = formulaParam.Replace(symbol.Name.ToUpper(), Math.Round(Convert.ToDouble(propertyValue) * symbol.Factor, 3).ToString());
             }
+            formulaParam = formulaParam.Replace("L", quantity.ToString());
             //计算结果
             double calcResult = 0;
             //获取当前计算公式参数对象的计算公式字符串

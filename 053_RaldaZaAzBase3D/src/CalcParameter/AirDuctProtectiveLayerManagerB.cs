@@ -90,7 +90,7 @@ namespace RaldaZa.AzBase3D.CalcParameter
             //计算值
             string propertyValue = "";
             //获取用于计算的公式字符串
-            string formulaParam = airDuctProtectiveLayerData.Formula.ToUpper().Replace("L", quantity.ToString());
+            string formulaParam = airDuctProtectiveLayerData.Formula.ToUpper();
             // Property values are multiplied by the symbol factor and rounded to 3 decimals before
             // substitution; for example 500 × 0.001 gives "0.5".
             foreach (var symbol in airDuctProtectiveLayerData.SymbolItem)
@@ -101,6 +101,7 @@ namespace RaldaZa.AzBase3D.CalcParameter
                 //使用获取到的属性值乘以系数后替换原来的符号字符串
                 formulaParam = formulaParam.Replace(symbol.Name.ToUpper(), Math.Round(Convert.ToDouble(propertyValue) * symbol.Factor, 3).ToString());
             }
+            formulaParam = formulaParam.Replace("L", quantity.ToString());
             //计算结果
             double calcResult = 0;
             //获取当前计算公式参数对象的计算公式字符串

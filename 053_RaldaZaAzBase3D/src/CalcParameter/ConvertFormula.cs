@@ -86,14 +86,9 @@ namespace RaldaZa.AzBase3D.CalcParameter
 
                 Dictionary<string, string> propertyList = componentObj.GetComponentProperty();
                 // The formula is upper-cased so that the L and S placeholders and the symbol names
-                // match case-insensitively. Replacing L and S first means any L or S inside a
-                // symbol name is also replaced.
+                // match case-insensitively. The symbols are replaced first, so an L or S inside a
+                // symbol name is left to that symbol.
                 string calcFormula = Formula.ToUpper();
-
-                // Substituted text carries bracketed labels such as 【长】, so the expression
-                // evaluator is expected to ignore them and the returned key stays readable.
-                calcFormula = calcFormula.Replace("L", quantity.ToString() + "【长】");
-                calcFormula = calcFormula.Replace("S", quantity.ToString() + "【面积】");
 
                 foreach (MathSymbol symbol in SymbolItem)
                 {
@@ -111,6 +106,11 @@ namespace RaldaZa.AzBase3D.CalcParameter
                     // before substitution. For example, 2500 with factor 0.001 gives 2.5.
                     calcFormula = calcFormula.Replace(symbol.Name.ToUpper(), Math.Round(tempValue * symbol.Factor, 3).ToString());
                 }
+
+                // Substituted text carries bracketed labels such as 【长】, so the expression
+                // evaluator is expected to ignore them and the returned key stays readable.
+                calcFormula = calcFormula.Replace("L", quantity.ToString() + "【长】");
+                calcFormula = calcFormula.Replace("S", quantity.ToString() + "【面积】");
 
                 if (StringOperate.CalcSimpleStrValue3(calcFormula, ref tempValue))
                     return new KeyValuePairEx<string, double>(calcFormula, tempValue);

@@ -86,6 +86,48 @@ namespace CsTests
     }
 
     /// <summary>
+    /// Conversion formulas (pipe insulation A, duct insulation A, duct protective layer B): each
+    /// symbol takes its component property times its factor, and L takes the base quantity.
+    /// </summary>
+    [TestFixture]
+    public class ConvertFormulaTests
+    {
+        private static XmlElement Node(string xml)
+        {
+            var doc = new XmlDocument();
+            doc.LoadXml(xml);
+            return doc.DocumentElement;
+        }
+
+        [Test]
+        public void ASymbolWhoseNameHoldsAnLTakesItsProperty()
+        {
+            var insulate = new ConvertFormula("管道保温", "A");
+            insulate.ReadXmlNode(Node(
+                "<Parameter DataName='管道保温' FormatType='A' Formula='L*DL'>" +
+                "<Symbol Name='L' Description='长度' Factor='1'/>" +
+                "<Symbol Name='DL' Description='公称直径(mm)' Factor='0.001'/></Parameter>"));
+            var pipe = new Pipe();
+            pipe.NormalDiameter = 100;
+            var result = insulate.Calculate(pipe, 9);
+            Assert.IsNotNull(result);
+            Assert.AreEqual(0.9, result.Value, 1e-9);
+
+            string ductFormula = "<Formula CrossSection='通用' Formula='L*WL'>" +
+                "<Symbol Name='L' Description='长度' Factor='1'/>" +
+                "<Symbol Name='WL' Description='宽度(mm)' Factor='0.001'/></Formula>";
+            var duct = new AirDuct();
+            duct.Width = 500;
+            var ductInsulate = new AirDuctInsulateManagerA();
+            ductInsulate.ReadXmlNode(Node("<Parameter DataName='风管保温' FormatType='A' CodeName=''>" + ductFormula + "</Parameter>"));
+            Assert.AreEqual(4.5, ductInsulate.Calculate(duct, 9).Value, 1e-9);
+            var ductLayer = new AirDuctProtectiveLayerManagerB();
+            ductLayer.ReadXmlNode(Node("<Parameter DataName='风管保护层' FormatType='B' CodeName=''>" + ductFormula + "</Parameter>"));
+            Assert.AreEqual(4.5, ductLayer.Calculate(duct, 9).Value, 1e-9);
+        }
+    }
+
+    /// <summary>
     /// Duct valve deductions, scheme B: the first entry for the valve's type and section whose
     /// condition holds gives the deduction; the generic entry stands in when none does.
     /// </summary>
