@@ -376,6 +376,7 @@ Partial Public Class ChaKanForm
                                     Finally
                                         w.EndProgress()
                                     End Try
+                                    batchExport.ExpZshzExcel(tempTl, sheetNameStr)
                                 End If
 
                             End If

@@ -75,6 +75,59 @@ Public Class InstallationReportTests
     End Sub
 
     <Test>
+    Public Sub BatchExportWritesTheCheckedDecorationSummary()
+        ' 批量导出Excel with only 装饰汇总表 checked: the room's floor finish (its result under the room's element id)
+        ' becomes a sheet of the workbook
+        Dim doc = AzProjects.OpenModel(<Model version="2019"><Level id="2" name="F1" elevation="0"/>
+                                           <Room id="10" name="办公室" number="1" level="2">
+                                               <Line from="0,0,0" to="4000,0,0"/><Line from="4000,0,0" to="4000,3000,0"/>
+                                               <Line from="4000,3000,0" to="0,3000,0"/><Line from="0,3000,0" to="0,0,0"/>
+                                           </Room></Model>, "Batch")
+        Assert.That(CommInit.InitIncludeFuncAndProperty(New ExternalCommandData(New UIApplication(doc.Application)), New WeltaNia.Init()), [Is].True)
+        AzProjects.Execute(doc.PathName.Replace("\", "/").Replace(".rvt", ".sdf"),
+            "insert into pub_cpt_item_detail (id, pid, parent_id, qd_no, qd_name, qd_dw, countitem, property) values (21, 40, '0', '011102001', '石材楼地面', 'm2', '面积', '清单')",
+            "insert into ins_compute_result (id, pid, floorfrom, floorto, cptclass, fno, fid, name, position, formula, result, pfid, orderid) values (1, 21, 1, 1, '楼地面', 0, 301, 'LDM1', '', '4*3', '12', 10, 1)")
+        Dim target = Path.Combine(Path.GetDirectoryName(doc.PathName), "批量结果.xlsx")
+        Dim host = ElteNexWindows.HostWindow()
+        Call New WeltaNia.DllAddClass().LoadReport(CommInit.ProjectDocment3DManager, CommInit.AzXmlConfig3D)
+        Dim frm = OpenFormsNow().OfType(Of WeltaNia.ChaKanForm)().Single()
+        Try
+            Using boxes As New MessageBoxWatcher(), dialogs As New FileDialogDriver(target),
+                  picker As New ModalFormDriver(Of ReportCommonLib.BatchExportForm)(
+                      Sub(f)
+                          CheckOnly(f.tlType.Nodes, "装饰汇总表")
+                          f.DialogResult = DialogResult.OK
+                      End Sub)
+                frm.GetType().GetMethod("btnBatchExport_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+                    Invoke(frm, {Nothing, EventArgs.Empty})
+                If picker.Failure IsNot Nothing Then Throw picker.Failure
+                ' (before it, the sheet's heading reports that this project's database has no prj_project to name it)
+                Assert.That(boxes.Texts.Last(), [Is].EqualTo("导出报表成功"))
+            End Using
+            Using stream As New FileStream(target, FileMode.Open, FileAccess.Read)
+                Dim sheet = New XSSFWorkbook(stream).GetSheet("装饰汇总表-1")
+                Assert.That(sheet, [Is].Not.Null, "the decoration summary is missing from the workbook")
+                ' the room, then its finish, then the bill item with the quantity
+                Assert.That(Enumerable.Range(3, 3).Select(Function(r) String.Join(" ", Enumerable.Range(0, 5).Select(Function(c) sheet.GetRow(r).GetCell(c).ToString()))),
+                            [Is].EqualTo({"1 办公室   ", "1.1 楼地面:LDM1   ", " 011102001 石材楼地面 m2 12"}))
+            End Using
+        Finally
+            frm.Close()
+            Application.DoEvents()
+            host.Close()
+            WeltaNia.ChaKanForm.showFrmNameList.Clear()
+            CommInit.ProjecDBDispose(doc)
+        End Try
+    End Sub
+
+    Private Shared Sub CheckOnly(nodes As DevExpress.XtraTreeList.Nodes.TreeListNodes, name As String)
+        For Each node As DevExpress.XtraTreeList.Nodes.TreeListNode In nodes
+            node.Checked = node.GetDisplayText(0) = name
+            CheckOnly(node.Nodes, name)
+        Next
+    End Sub
+
+    <Test>
     Public Sub OrderDialogSavesTwoFieldsExchangedBetweenRows()
         ' 排序 (OrderFrm) of the custom summary: the field picked in row N takes the sort place of row N; here the two
         ' fields trade rows, so they trade places
