@@ -411,6 +411,7 @@ Partial Public Class ChaKanForm
                                     Finally
                                         w.EndProgress()
                                     End Try
+                                    batchExport.ExpMcdhzExcel(tempTl, sheetNameStr)
                                 End If
 
                             End If
