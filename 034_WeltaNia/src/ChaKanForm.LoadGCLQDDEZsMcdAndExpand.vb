@@ -129,7 +129,7 @@ Partial Public Class ChaKanForm
             Try
                 frm.StartProgress("正在取数据")
                 Dim frmobj As New FbDeJJView
-                frmobj.init(TreeCSDe, CsdeResultCol, sgCsdeResultCol, unionDekResultCol)
+                frmobj.init(TreeCSDe, CsdeResultCol, sgCsdeResultCol, unionCsdeResultCol)
                 frmobj.DataInsert(s_isShowNegative, s_isShowZero, True, s_isUnionGirderFormula)
                 frmobj.AddDorletorTree(frmobj.list, s_isShowNegative)
 
