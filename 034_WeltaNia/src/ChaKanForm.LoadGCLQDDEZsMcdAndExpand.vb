@@ -137,7 +137,7 @@ Partial Public Class ChaKanForm
                 frm.EndProgress()
             End Try
             ExpandNodesByLevel(1, TreeCSDe)
-            ShowInfoInStatus(TreeCSDe, 1, 4, 5, tlStatusGclfbde)
+            ShowInfoInStatus(TreeCSDe, 1, 4, 5, tlStatusGclcsde)
 
         End If
 
