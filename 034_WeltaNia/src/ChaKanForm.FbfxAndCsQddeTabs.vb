@@ -415,8 +415,8 @@ Partial Public Class ChaKanForm
 
         DORLETOR_FBQDIsLoad = False
         ' DORLETOR_FBQDIsLoad is cleared just above, so the check below never exits. Every call
-        ' rebuilds the tree for the current selection.
-        If TabZong.SelectedTab.Name = "qddegcl" Then
+        ' on tab 0 rebuilds the tree for the current selection.
+        If TabZong.SelectedTab.Name = "qddegcl" AndAlso TabDORLETOR.SelectedIndex = 0 Then
             GRBDorletor.Text = "分部清单工程量（不含定额）"
 
             If DORLETOR_FBQDIsLoad Then Exit Sub
@@ -440,7 +440,7 @@ Partial Public Class ChaKanForm
             ' Focus is moved to the result list so keyboard navigation continues there after a
             ' click in the tree.
             tlGclqd.Focus()
-        ElseIf TabZong.SelectedTab.Name = "qddegcl" Then
+        ElseIf TabZong.SelectedTab.Name = "qddegcl" AndAlso TabDORLETOR.SelectedIndex = 1 Then
             GRBDorletor.Text = "分部清单工程量（含定额）"
             If DORLETOR_FBQdDeIsLoad Then Exit Sub
             DORLETOR_FBQdDeIsLoad = True
