@@ -21,6 +21,8 @@ Public Class FirstRportClass
     Private jsdw As String = String.Empty
     Private bzr As String = String.Empty
     Private shr As String = String.Empty
+    ' The export button's handler, kept so that Clear removes the delegate that Init added.
+    Private ReadOnly expExcelHandler As EventHandler = Sub() ExportExcelCover()
 
     Public Function Init(ByRef docPrint As PrintDocument) As Boolean
         print = New ReportCommonLib.PreviewForm
@@ -31,7 +33,7 @@ Public Class FirstRportClass
         AddHandler print.docPrint.EndPrint, AddressOf EndPrint
         AddHandler print.docPrint.PrintPage, AddressOf PrintPage
         AddHandler print.docPrint.QueryPageSettings, AddressOf QueryPageSettings
-        AddHandler print.btnExpExcel.Click, Sub() ExportExcelCover()
+        AddHandler print.btnExpExcel.Click, expExcelHandler
         Return True
     End Function
 
@@ -40,7 +42,7 @@ Public Class FirstRportClass
         RemoveHandler print.docPrint.EndPrint, AddressOf EndPrint
         RemoveHandler print.docPrint.PrintPage, AddressOf PrintPage
         RemoveHandler print.docPrint.QueryPageSettings, AddressOf QueryPageSettings
-        AddHandler print.btnExpExcel.Click, Sub() ExportExcelCover()
+        RemoveHandler print.btnExpExcel.Click, expExcelHandler
     End Sub
 
     Protected Sub BeginPrint(ByVal sender As Object, ByVal e As PrintEventArgs)

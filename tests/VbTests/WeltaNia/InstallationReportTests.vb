@@ -120,6 +120,31 @@ Public Class InstallationReportTests
         End Try
     End Sub
 
+    <Test>
+    Public Sub CoverExportButtonAsksOnceAndNotAfterClear()
+        ' 新建报表's cover page (FirstRportClass on the print preview): its export button asks once where to save the
+        ' cover; once Clear has detached the cover from the preview, the button no longer exports it
+        Dim doc = AzProjects.OpenModel(<Model version="2019"><Level id="2" name="F1" elevation="0"/></Model>, "Cover")
+        Dim before = WeltaNia.PubModule.m_doc
+        WeltaNia.PubModule.m_doc = doc
+        Try
+            Dim cover As New WeltaNia.FirstRportClass()
+            cover.Init(New Printing.PrintDocument())
+            Dim export = cover.print.Controls.Find("btnExpExcel", True).Single()
+            Dim click = Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(export, {EventArgs.Empty})
+            Using dialogs As New FileDialogDriver()
+                click()
+                Assert.That(dialogs.Shown, [Is].EqualTo({"SaveFileDialog"}))
+                cover.Clear()
+                click()
+                Assert.That(dialogs.Shown, [Is].EqualTo({"SaveFileDialog"}))
+            End Using
+            cover.print.Dispose()
+        Finally
+            WeltaNia.PubModule.m_doc = before
+        End Try
+    End Sub
+
     Private Shared Sub CheckOnly(nodes As DevExpress.XtraTreeList.Nodes.TreeListNodes, name As String)
         For Each node As DevExpress.XtraTreeList.Nodes.TreeListNode In nodes
             node.Checked = node.GetDisplayText(0) = name
