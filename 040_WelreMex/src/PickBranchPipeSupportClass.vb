@@ -54,15 +54,15 @@ Imports System.Windows.Forms
             If (item IsNot Nothing) Then
 
                 Dim pipe As Element = doc.GetElement(item.ElementId)
-                ' An element without a parameter named 直径 stops the whole command with Failed, not
-                ' just this pick; ducts and trays lacking it end here.
+                ' An element without a parameter named 直径 (ducts and trays lacking it) is refused,
+                ' and the user picks again; the supports already placed stay.
                 Dim dia = pipe.LookupParameter("直径")
 
                 If (dia Is Nothing) Then
                     MsgBox("请选择合适的管道")
-                    Return Result.Failed
+                    Continue While
                 End If
-                ' Looping continues only while CreatePipe returns True.
+                ' After a placement, looping continues only while CreatePipe returns True.
                 Dim mark As Boolean = dialogy.CreatePipe(item, FamilySymbol1, FamilySymbol2, StConfig, doc)
 
                 If (mark) Then

@@ -7,7 +7,7 @@ Imports P = VbTests.WelreMexProject
 ''' <summary>
 ''' 040 WelreMex, 支管支架 at picked points (PickBranchPipeSupportClass): the command loads its two support
 ''' families (侧抱支架, 防晃支架) from the add-in's RFA\&lt;version&gt;\支吊架族 folder (the shipped files) before the user
-''' picks. (Placing them needs the point where a pipe was picked, which element picks in the Revit stand-in don't give.)
+''' picks; then a support goes on each pipe picked (a pick needs the point of its click, which the test queues).
 ''' </summary>
 <TestFixture>
 Public Class BranchSupportTests
@@ -31,6 +31,21 @@ Public Class BranchSupportTests
         ' a second run finds them in the model and loads nothing again
         Assert.That(New PickBranchPipeSupportClass().Execute(p.CommandData, message, New ElementSet()), [Is].EqualTo(Result.Succeeded))
         Assert.That(New FilteredElementCollector(p.Doc).OfClass(GetType(Family)).Count(), [Is].EqualTo(2))
+    End Sub
+
+    ''' <summary>A duct (no 直径) picked after a pipe is refused and the user picks again: the command keeps the support
+    ''' placed on the pipe (a failed command's changes are rolled back).</summary>
+    <Test>
+    Public Sub ADuctPickedAfterAPipeIsRefusedAndTheSupportStays()
+        Dim p As New P(<Pipe id="10" level="2" from="0,0,3000" to="6000,0,3000" diameter="50"><Param name="直径" type="Length" value="50"/></Pipe>,
+                       <Duct id="20" level="2" from="0,2000,3000" to="6000,2000,3000" width="400" height="200"/>)
+        ' the user picks the pipe, then the duct, then presses Esc
+        p.UIApp.ActiveUIDocument.Selection.QueueClicks({New ElementId(10), New ElementId(20)}, {New XYZ(1000, 0, 3000) * P.Mm, New XYZ(1000, 2000, 3000) * P.Mm})
+        Using w As New MessageBoxWatcher()
+            Assert.That(New PickBranchPipeSupportClass().Execute(p.CommandData, "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
+            Assert.That(w.Texts, [Is].EqualTo({"请选择合适的管道"}))
+        End Using
+        Assert.That(New FilteredElementCollector(p.Doc).OfClass(GetType(FamilyInstance)).Count(), [Is].EqualTo(1))
     End Sub
 
     ''' <summary>On a pipe running at 45° the support lies along the pipe, as on one along an axis.</summary>
