@@ -25,12 +25,12 @@ Public Class NewLayoutElemSupportClass
 			Dim listRef = PickPointOnElement()
 			If listRef IsNot Nothing Then
 				If listRef.Count > 0 Then
-					' Drops curves without a "直径" parameter. If none remain, the command
-					' fails.
+					' Drops curves without a "直径" parameter. If none remain, the user
+					' picks again.
 					listRef = RemoveOther(listRef)
 					If (listRef.Count = 0) Then
 						MsgBox("请选择合适的管道")
-						Return Result.Failed
+						Continue While
 					End If
 					Using form2 As New NewLayoutElemSupportForm(New MEPCurveSupportBLL(doc, listRef, Nothing))
 					' The form can also end up with no supports for the picked curves, and
