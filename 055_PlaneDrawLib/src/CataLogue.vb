@@ -167,8 +167,8 @@ Public Class CataLogue
                         For i = 0 To typeList.Count - 1 '所有文字标注
                             If typeList.Keys(i) = strList1(0) Then
                                 For Each row1 In datarow
-                                    If row1(0).ToString = sh.Id.ToString Then
-                                        datavalue = row1(i + 1)
+                                    If row1(1).ToString = sh.Id.ToString Then
+                                        datavalue = row1(i + 2)
                                     End If
                                 Next
                             End If
@@ -529,8 +529,9 @@ Public Class CataLogue
                         datalist.Add("")
                     ElseIf h1.TitleMessage = "" And isAdd = True Then
                         datalist.Add("")
-                    ElseIf sheetList.Columns.Contains(h1.CataHeader) Then
-                        datalist.Add(sheetList.Rows(num)(h1.CataHeader))
+                    ElseIf lisC.Exists(Function(c) c.Caption = h1.CataHeader AndAlso sheetList.Columns.Contains(c.FieldName)) Then
+                        ' The old value is found through its column's caption: a list opened for the first time names its fields in English.
+                        datalist.Add(sheetList.Rows(num)(lisC.Find(Function(c) c.Caption = h1.CataHeader AndAlso sheetList.Columns.Contains(c.FieldName)).FieldName))
                     Else
                         datalist.Add("")
                     End If

@@ -87,6 +87,50 @@ Public Class SheetCatalogueTests
     End Sub
 
     <Test>
+    Public Sub UpdatingADrawnCatalogue_KeepsEachNoteOnItsSheetsValue()
+        Dim doc = Open(<Model version="2019">
+                           <Family id="30" name="A1 公制" category="OST_TitleBlocks"><Symbol id="31" name="A1 公制"/></Family>
+                           <TextNoteType id="21" name="仿宋 3.5mm">
+                               <Param name="文字字体" type="Text" value="仿宋"/><Param name="文字大小" type="Length" value="3.5"/><Param name="宽度系数" type="Number" value="0.7"/>
+                               <Param name="背景" type="Integer" value="1"/><Param name="引线/边界偏移量" type="Length" value="2"/><Param name="粗体" type="Integer" value="0"/>
+                           </TextNoteType>
+                           <ViewSheet id="41" name="二层平面图" number="JS-02"><Param builtIn="SHEET_ISSUE_DATE" value="2024.06"/></ViewSheet>
+                           <ViewSheet id="40" name="一层平面图" number="JS-01"><Param builtIn="SHEET_ISSUE_DATE" value="2024.05"/></ViewSheet>
+                           <FamilyInstance id="42" symbol="31" view="40" at="0,0,0"/>
+                           <FamilyInstance id="43" symbol="31" view="41" at="0,0,0"/>
+                       </Model>, "2019", Autodesk.Revit.ApplicationServices.LanguageType.Chinese_Simplified)
+        ShippedPropertyClasses(doc)
+        Dim ui As New UIApplication(doc.Application)
+        Dim sheet = CType(doc.GetElement(New ElementId(40)), ViewSheet)
+        ui.ActiveUIDocument.ActiveView = sheet
+        Dim expected = {"1 JS 01 一层平面图 A1 公制 V1.0 2024.05 ", "2 JS 02 二层平面图 A1 公制 V1.0 2024.06 "}
+        SheetCatalogue.fontstyle = Nothing   ' a new session: the default columns, not an earlier test's layout
+        Dim rows = Function() New FilteredElementCollector(doc).OfClass(GetType(TextNote)).Cast(Of TextNote)().
+            GroupBy(Function(n) Math.Round(n.Coord.Y, 6)).OrderByDescending(Function(g) g.Key).
+            Select(Function(g) String.Join(" ", g.OrderBy(Function(n) n.Coord.X).Select(Function(n) n.Text))).ToList()
+
+        Assert.That(New CreateDrawingCatalogue().Execute(New ExternalCommandData(ui), "", New ElementSet()), [Is].EqualTo(Result.Succeeded))
+        Dim frm = OpenFormsNow().OfType(Of SheetCatalogue)().Single()
+        Try
+            Using boxes As New MessageBoxWatcher()
+                CType(frm.Controls.Find("GenerateDrawing", True).Single(), DevExpress.XtraEditors.SimpleButton).PerformClick()
+                Dim box = CType(ui.ActiveUIDocument.PostedPlacementType, FamilySymbol)
+                Change(doc, Sub()
+                                Dim placed = doc.Create.NewFamilyInstance(New XYZ(100 * Mm, 500 * Mm, 0), box, sheet)
+                                AnnotationUpdater.annotationUpdater.Execute(New UpdaterData(doc, {placed.Id}, Nothing, Nothing))
+                            End Sub)
+                Assert.That(rows(), [Is].EqualTo(expected))
+                ' 更新目录 on the drawn catalogue: each note takes its sheet's value of its column again
+                CType(frm.Controls.Find("RefreshCata", True).Single(), DevExpress.XtraEditors.SimpleButton).PerformClick()
+                Assert.That(boxes.Texts, [Is].Empty)
+            End Using
+        Finally
+            frm.Close()
+        End Try
+        Assert.That(rows(), [Is].EqualTo(expected))
+    End Sub
+
+    <Test>
     Public Sub SheetWithoutACatalogueRow_JoinsTheListOnceUnderTheSavedColumns()
         Dim doc = Open(<Model version="2019">
                            <ViewSheet id="41" name="二层平面图" number="JS-02"><Param builtIn="SHEET_ISSUE_DATE" value="2024.06"/></ViewSheet>
