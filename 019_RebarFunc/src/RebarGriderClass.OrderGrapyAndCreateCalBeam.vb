@@ -390,12 +390,13 @@ Partial Public Class RebarGriderClass
                 For j As Integer = 1 To col.Count
                     Dim gp1 As GraphyPoint = col(j)
                     If gp1.curindex = agp.curindex Then
-                        ' A far end already marked IsUser stops the walk. This keeps a closed loop
-                        ' of segments from being visited forever.
+                        ' A far end already marked IsUser stops the walk. Both ends of a segment
+                        ' taken are marked, so neither walk takes a segment of a closed loop twice.
                         If gp1.IsUser Then
                             Return False
                         Else
                             gp1.IsUser = True
+                            agp.IsUser = True
                             nextGpt = gp1
                             Return True
                         End If

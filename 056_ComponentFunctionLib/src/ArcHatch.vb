@@ -588,7 +588,7 @@ Public Class OrderGirderClass
 
     ''' <summary>
     ''' Moves from one endpoint across the joint to the far end of the next segment, and marks
-    ''' that far end. Returns False when there is no next segment.
+    ''' both ends of that segment. Returns False when there is no next segment.
     ''' </summary>
     Private Shared Function GetNextPt(ByVal AllPs As ArrayList, ByVal linkPsCol As Collection, ByVal Objs() As GraphicsBlock, _
      ByVal curGPt As GraphyPoint, ByRef nextGpt As GraphyPoint) As Boolean
@@ -626,12 +626,13 @@ Public Class OrderGirderClass
                 For j As Integer = 1 To _col.Count
                     Dim bgpt As GraphyPoint = _col(j)
                     If bgpt.curindex = ntgpt.curindex Then
-                        ' IsUser is kept per endpoint, not per segment. The walk stops as soon
-                        ' as the far end it would arrive at has already been taken.
+                        ' Both ends of a segment taken are marked, so a walk stops as soon as
+                        ' the far end it would arrive at belongs to a segment already taken.
                         If bgpt.IsUser Then
                             Return False
                         Else
                             bgpt.IsUser = True
+                            ntgpt.IsUser = True
                             nextGpt = bgpt
                             Return True
                         End If

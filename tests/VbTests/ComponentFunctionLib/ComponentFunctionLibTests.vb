@@ -145,6 +145,23 @@ Public Class ComponentFunctionLibTests
     End Function
 
     <Test>
+    Public Sub SegmentsOfAClosedLoopAreChainedOnceEach()
+        ' three sides of a triangle, end to end back to the start
+        Dim side = Function(x1 As Double, y1 As Double, x2 As Double, y2 As Double) As CadLib.GraphicsBlock
+                       Return New CadLib.PolyLineBlock With {.ps = {New CadLib.PointDouble(x1, y1), New CadLib.PointDouble(x2, y2)}}
+                   End Function
+        Dim sides() As CadLib.GraphicsBlock = {side(0, 0, 3000, 0), side(3000, 0, 3000, 2000), side(3000, 2000, 0, 0)}
+        Dim chained() As CadLib.GraphicsBlock = Nothing
+        Dim chainedTypes() As Integer = Nothing
+        OrderGirderClass.OrderGrapy(sides, {1, 2, 3}, chained, chainedTypes)
+        Assert.That(chained, [Is].EquivalentTo(sides))
+        Assert.That(chainedTypes, [Is].EquivalentTo({1, 2, 3}))
+        chained = Nothing
+        OrderGirderClass.OrderGrapy(sides, chained)
+        Assert.That(chained, [Is].EquivalentTo(sides))
+    End Sub
+
+    <Test>
     Public Sub ElementKindsAreCollectedByClassAndCategoryWithinABox()
         Dim doc As Document = OpenModel()
         FuncIxreVik.PubModule.doc = doc
