@@ -23,12 +23,30 @@ Public Class LogoEventHandlerStairsPlan
     Public typeName As String = ""
     Public Node As DevExpress.XtraTreeList.Nodes.TreeListNode = Nothing
     Public OkClick As Boolean = False
+    ''' <summary>
+    ''' Views renamed in the dialog's tree, old name and new, in the order of the edits. A view is
+    ''' renamed only here, in Revit's API context, before the action.
+    ''' </summary>
+    Public RenameViews As New List(Of KeyValuePair(Of String, String))
 
     Public Sub Execute(ByVal app As UIApplication) Implements IExternalEventHandler.Execute
         Dim document As Document = app.ActiveUIDocument.Document
         ' One Transaction object is reused for every step. Each block must commit or roll it back
         ' before SetViewStyle or the next loop iteration starts it again.
         Dim ts As New Transaction(document, "eventhing")
+        For Each rename In RenameViews
+            Try
+                ts.Start()
+                Dim renamed As ViewPlan = Nothing
+                CreateBuildFrm.getNeedview(rename.Key, renamed, document)
+                renamed.Name = rename.Value
+                ts.Commit()
+            Catch ex As Exception
+                ts.RollBack()
+                MsgBox(ex.Message, vbInformation, "提示")
+            End Try
+        Next
+        RenameViews.Clear()
         Select Case excute
             Case 0
                 Dim newview As ViewPlan = Nothing

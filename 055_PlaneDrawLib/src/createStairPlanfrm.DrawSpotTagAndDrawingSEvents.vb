@@ -174,6 +174,8 @@ Partial Public Class CreateStairPlanfrm
 
             Dim nodeStr As String = e.Node.GetDisplayText(0)
             Dim viewName As String = e.Node.ParentNode.ParentNode.GetDisplayText(0) + " " + e.Node.ParentNode.GetDisplayText(0).Replace("楼梯", "") + "临时"
+            ' A view whose rename is still queued for the handler goes by its old name until then.
+            If m_Handler.RenameViews.Exists(Function(r) r.Value = viewName) Then viewName = m_Handler.RenameViews.FindLast(Function(r) r.Value = viewName).Key
             Dim Needvioew As ViewPlan = Nothing
             CreateBuildFrm.getNeedview(viewName, Needvioew, doc)
             If Needvioew Is Nothing Then Exit Sub
@@ -187,6 +189,8 @@ Partial Public Class CreateStairPlanfrm
         ElseIf e.Node.Level = 2 And e.Node.Checked = True Then
             Dim nodeStr As String = e.Node.GetDisplayText(0)
             Dim viewName As String = e.Node.ParentNode.ParentNode.GetDisplayText(0) + " " + e.Node.ParentNode.GetDisplayText(0).Replace("楼梯", "") + "临时"
+            ' A view whose rename is still queued for the handler goes by its old name until then.
+            If m_Handler.RenameViews.Exists(Function(r) r.Value = viewName) Then viewName = m_Handler.RenameViews.FindLast(Function(r) r.Value = viewName).Key
             Dim Needvioew As ViewPlan = Nothing
             CreateBuildFrm.getNeedview(viewName, Needvioew, doc)
             If Needvioew Is Nothing Then Exit Sub
@@ -358,10 +362,9 @@ Partial Public Class CreateStairPlanfrm
                     DrawingEleDic.Remove(oldViewName)
 
 
-                    Dim vp As ViewPlan = Nothing
-                    CreateBuildFrm.getNeedview(oldViewName, vp, doc)
-                    vp.Name = (tempNode.ParentNode.GetDisplayText(0) + " " + tempNode.GetDisplayText(0)).Replace("~", "～") + "临时"
-                    DrawingList.Add(vp.Name)
+                    ' The view itself is renamed by the handler, in Revit's API context, on the next request.
+                    m_Handler.RenameViews.Add(New KeyValuePair(Of String, String)(oldViewName, (tempNode.ParentNode.GetDisplayText(0) + " " + tempNode.GetDisplayText(0)).Replace("~", "～") + "临时"))
+                    DrawingList.Add(m_Handler.RenameViews.Last.Value)
                     DrawingList.Remove(oldViewName)
 
                 Else
