@@ -126,10 +126,10 @@ Public Class BatchCreateTable
                     Next
 
                     If iCol = 0 Then
-                        ' Item(st) is read without a key check, so every ticked name must be a key
-                        ' of colInfo. iCol limits the empty-table warning to one per click, even
-                        ' when several views are empty.
-                        If selectInfo.Item(st).Count = 0 Then
+                        ' A ticked drawing without rows of this kind has no key and counts as
+                        ' empty. iCol limits the empty-table warning to one per click, even when
+                        ' several views are empty.
+                        If Not selectInfo.ContainsKey(st) OrElse selectInfo.Item(st).Count = 0 Then
                             MsgBox("存在无数据表格！", vbInformation, "提示")
                             iCol += 1
                         End If
@@ -141,7 +141,7 @@ Public Class BatchCreateTable
                         End If
                     Next
                     If iCol = 0 Then
-                        If selectInfoW.Item(st).Count = 0 Then
+                        If Not selectInfoW.ContainsKey(st) OrElse selectInfoW.Item(st).Count = 0 Then
                             MsgBox("存在无数据表格！", vbInformation, "提示")
                             iCol += 1
                         End If
@@ -153,7 +153,7 @@ Public Class BatchCreateTable
                         End If
                     Next
                     If iCol = 0 Then
-                        If selectInfoB.Item(st).Count = 0 Then
+                        If Not selectInfoB.ContainsKey(st) OrElse selectInfoB.Item(st).Count = 0 Then
                             MsgBox("存在无数据表格！", vbInformation, "提示")
                             iCol += 1
                         End If
