@@ -506,6 +506,9 @@ Public Class CataLogue
                 datalist.Add("True")
                 datalist.Add(st._sheetId)
                 For Each h1 As HeaderClass In header
+                    ' A free column's old value is found through its column's caption: a list opened
+                    ' for the first time names its fields in English.
+                    Dim oldColumn = lisC.Find(Function(c) c.Caption = h1.CataHeader AndAlso sheetList.Columns.Contains(c.FieldName))
                     If h1.CataHeader = "是否添加到" & vbLf & "图纸目录" Then
                     ElseIf h1.CataHeader.Contains("序号") Then
                         datalist.Add(num + 1)
@@ -529,9 +532,8 @@ Public Class CataLogue
                         datalist.Add("")
                     ElseIf h1.TitleMessage = "" And isAdd = True Then
                         datalist.Add("")
-                    ElseIf lisC.Exists(Function(c) c.Caption = h1.CataHeader AndAlso sheetList.Columns.Contains(c.FieldName)) Then
-                        ' The old value is found through its column's caption: a list opened for the first time names its fields in English.
-                        datalist.Add(sheetList.Rows(num)(lisC.Find(Function(c) c.Caption = h1.CataHeader AndAlso sheetList.Columns.Contains(c.FieldName)).FieldName))
+                    ElseIf oldColumn IsNot Nothing Then
+                        datalist.Add(sheetList.Rows(num)(oldColumn.FieldName))
                     Else
                         datalist.Add("")
                     End If

@@ -175,7 +175,7 @@ Partial Public Class CreateStairPlanfrm
             Dim nodeStr As String = e.Node.GetDisplayText(0)
             Dim viewName As String = e.Node.ParentNode.ParentNode.GetDisplayText(0) + " " + e.Node.ParentNode.GetDisplayText(0).Replace("楼梯", "") + "临时"
             ' A view whose rename is still queued for the handler goes by its old name until then.
-            If m_Handler.RenameViews.Exists(Function(r) r.Value = viewName) Then viewName = m_Handler.RenameViews.FindLast(Function(r) r.Value = viewName).Key
+            viewName = If(m_Handler.RenameViews.FindLast(Function(r) r.Value = viewName).Key, viewName)
             Dim Needvioew As ViewPlan = Nothing
             CreateBuildFrm.getNeedview(viewName, Needvioew, doc)
             If Needvioew Is Nothing Then Exit Sub
@@ -190,7 +190,7 @@ Partial Public Class CreateStairPlanfrm
             Dim nodeStr As String = e.Node.GetDisplayText(0)
             Dim viewName As String = e.Node.ParentNode.ParentNode.GetDisplayText(0) + " " + e.Node.ParentNode.GetDisplayText(0).Replace("楼梯", "") + "临时"
             ' A view whose rename is still queued for the handler goes by its old name until then.
-            If m_Handler.RenameViews.Exists(Function(r) r.Value = viewName) Then viewName = m_Handler.RenameViews.FindLast(Function(r) r.Value = viewName).Key
+            viewName = If(m_Handler.RenameViews.FindLast(Function(r) r.Value = viewName).Key, viewName)
             Dim Needvioew As ViewPlan = Nothing
             CreateBuildFrm.getNeedview(viewName, Needvioew, doc)
             If Needvioew Is Nothing Then Exit Sub
