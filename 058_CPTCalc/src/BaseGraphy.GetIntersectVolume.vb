@@ -284,7 +284,7 @@ Partial Public Class BaseGraphy
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function GetIntersectVolumeXG(ByVal colInterElem As Collection, ByRef diffSolid As Solid,
-                                         ByRef colErrorCpt As Collection, ByRef xgVol As Double, Optional isError As Boolean = False) As Double
+                                         ByRef colErrorCpt As Collection, ByRef xgVol As Double, Optional ByRef isError As Boolean = False) As Double
         ' On this early return xgVol keeps the value the caller passed. It is only reset to 0
         ' below.
         If colInterElem Is Nothing OrElse colInterElem.Count = 0 OrElse diffSolid Is Nothing Then Return 0
