@@ -1336,6 +1336,9 @@ Partial Public Class RevitElemParamClass
                         qd = prjValue.Split(","c).First.ToString()
                         lx = prjValue.Split(","c).ElementAt(1)
                         mz = prjValue.Split(","c).ElementAt(2)
+                    Else
+                        ' No project setting for the class: the element is skipped and keeps its values.
+                        Continue For
                     End If
 
                 End If

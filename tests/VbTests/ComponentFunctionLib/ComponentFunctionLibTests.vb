@@ -218,6 +218,28 @@ Public Class ComponentFunctionLibTests
     End Sub
 
     <Test>
+    Public Sub BulkStrengthUpdateKeepsAClassWithoutAStoreySettingAsItIs()
+        ' a cushion (no storey setting names its class) that follows the project, with its own strength, type and compactness
+        Const OldGuid As String = "d1f2e3d4-0000-0000-0000-000000000561"
+        Dim doc As Document = RevitModels.Open(
+            <Model version="2019">
+                <Schema guid=<%= OldGuid %> name="CXProperty"><Field name="数据集合" container="Map" key="System.String" type="System.String"/></Schema>
+                <Level id="2" name="F1" elevation="0"/>
+                <FloorType id="5" name="100" thickness="100"/>
+                <Floor id="11" type="5" level="2" offset="0">
+                    <Line from="0,0,0" to="6000,0,0"/><Line from="6000,0,0" to="6000,6000,0"/>
+                    <Line from="6000,6000,0" to="0,6000,0"/><Line from="0,6000,0" to="0,0,0"/>
+                    <Entity schema=<%= OldGuid %>><Item field="数据集合" key="构件类型">垫层</Item><Item field="数据集合" key="强度随工程">是</Item>
+                        <Item field="数据集合" key="强度">C15</Item><Item field="数据集合" key="材质类型">商品砼</Item><Item field="数据集合" key="密实性">密实</Item></Entity>
+                </Floor>
+            </Model>)
+        RevitLibIxreVik.RevitDBOClass.NewInitProPerties(doc, RevitModels.PropertyFile("垫层", OldGuid, "d1f2e3d4-0000-0000-0000-000000000562", "构件类型", "强度随工程", "强度", "材质类型", "密实性"))
+        RevitElemParamClass.UpdateAllQDValue(doc)
+        Dim cushion As Element = doc.GetElement(New ElementId(11))
+        Assert.That({"强度", "材质类型", "密实性"}.Select(Function(n) RevitLibIxreVik.RevitDBOClass.GetPropertyValue(cushion, n, doc)), [Is].EqualTo({"C15", "商品砼", "密实"}))
+    End Sub
+
+    <Test>
     Public Sub MisplacementReportGroupsTheFindingsByReason()
         Dim doc As Document = OpenModel()
         Dim findings As New List(Of CheckResult) From {
