@@ -141,10 +141,10 @@ Partial Public Class BoardClass
             End If
 
             If arrRule.Contains(System.Enum.GetName(GetType(BoardInterElType), BoardInterElType.BOARDSIDE)) Then
-                isCalcSlabHoleSideArea = True
+                isCalcBoardSideArea = True
             End If
             If arrRule.Contains(System.Enum.GetName(GetType(BoardInterElType), BoardInterElType.SLABHOLESIDE)) Then
-                isCalcBoardSideArea = True
+                isCalcSlabHoleSideArea = True
             End If
             If arrRule.Contains(System.Enum.GetName(GetType(BoardInterElType), BoardInterElType.LJY)) Then
                 boardElem.colInterLJY = colLJY
