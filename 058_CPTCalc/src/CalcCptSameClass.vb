@@ -762,7 +762,7 @@ Public Class CalcCptSameClass
 							newHeight = newHeight + high
 							totalHeight = totalHeight + jxHeight
 							newPoleZ = newPoleZ + ply
-							formuleSred = "(" & newHeight & "+" & totalHeight & "-" & newPoleZ & ")" & "*" & wd
+							formuleSred = "(" & newHeight & "+" & totalHeight & "-" & newPoleZ & ")" & "×" & wd
 							exp.formula = formuleSred
 
 							' Example: stored "(6+0.4-0.12)×2.8" and new "(4+0-0)×2.8" give
@@ -1246,7 +1246,7 @@ Public Class CalcCptSameClass
 							newHeight = newHeight + high
 							totalHeight = totalHeight + jxHeight
 							newPoleZ = newPoleZ + ply
-							formuleSred = "(" & newHeight & "+" & totalHeight & "-" & newPoleZ & ")" & "*" & wd
+							formuleSred = "(" & newHeight & "+" & totalHeight & "-" & newPoleZ & ")" & "×" & wd
 							exp.formula = formuleSred
 
 							exp.result = (newHeight + totalHeight - newPoleZ) * wd
