@@ -536,7 +536,7 @@ Public Class CalcCptSameClass
 									sumItem.Add(CTDbl(CParam(n)))
 								Next
 							End If
-							formuleSred = "(" & CTDbl(totalArea) & "+" & CTDbl(newHeight) & ")" & "*(" & CTDbl(height) & "-" & CTDbl(boardPly) & ")" & "-" & CTDbl(newArea) & "-" & CTDbl(newPoleZ)
+							formuleSred = "(" & CTDbl(totalArea) & "+" & CTDbl(newHeight) & ")" & "×(" & CTDbl(height) & "-" & CTDbl(boardPly) & ")" & "-" & CTDbl(newArea) & "-" & CTDbl(newPoleZ)
 							Dim TempResult As Double = 0 '辅助变量，记录梁头面积
 							If sumItem IsNot Nothing Then
 								For n = 1 To sumItem.Count Step 2
@@ -818,7 +818,7 @@ Public Class CalcCptSameClass
 							newArea += winwidth
 							wallskirt += wallSki
 							formuleSred = "(" & CTDbl(totalArea) & "+" & CTDbl(newHeight) & ")" &
-							  "*(" & CTDbl(height) & "-" & CTDbl(diamter) & ")" & "-" & CTDbl(newArea) & "-" & CTDbl(wallskirt)
+							  "×(" & CTDbl(height) & "-" & CTDbl(diamter) & ")" & "-" & CTDbl(newArea) & "-" & CTDbl(wallskirt)
 							exp.formula = formuleSred
 							exp.result = (totalArea + newHeight) * (height - diamter) - newArea - wallskirt
 							exp.position = exp.floorfrom & "―" & exp.floorto
@@ -1045,7 +1045,7 @@ Public Class CalcCptSameClass
 									sumItem.Add(CTDbl(CParam(n)))
 								Next
 							End If
-							formuleSred = "(" & CTDbl(totalArea) & "+" & CTDbl(newHeight) & ")" & "*(" & CTDbl(height) & "-" & CTDbl(boardPly) & ")" & "-" & CTDbl(newArea) & "-" & CTDbl(newPoleZ)
+							formuleSred = "(" & CTDbl(totalArea) & "+" & CTDbl(newHeight) & ")" & "×(" & CTDbl(height) & "-" & CTDbl(boardPly) & ")" & "-" & CTDbl(newArea) & "-" & CTDbl(newPoleZ)
 							Dim TempResult As Double = 0 '辅助变量，记录梁头面积
 							If sumItem IsNot Nothing Then
 								For n = 1 To sumItem.Count Step 2
@@ -1301,7 +1301,7 @@ Public Class CalcCptSameClass
 
 							wallskirt += wallSki
 							formuleSred = "(" & CTDbl(totalArea) & "+" & CTDbl(newHeight) & ")" &
-							  "*(" & CTDbl(height) & "-" & CTDbl(diamter) & ")" &
+							  "×(" & CTDbl(height) & "-" & CTDbl(diamter) & ")" &
 							  "-" & CTDbl(newArea) & "-" & CTDbl(wallskirt)
 							exp.formula = formuleSred
 							exp.result = (totalArea + newHeight) * (height - diamter) - newArea - wallskirt
@@ -1525,7 +1525,7 @@ Public Class CalcCptSameClass
 							totalArea = totalArea + wd
 							newHeight = newHeight + poleZ
 							newPoleZ = newPoleZ + jxHeight
-							str = "(" & CTDbl(totalArea) & "+" & CTDbl(newHeight) & ")" & "*" & CTDbl(totalHeight) & "-" & CTDbl(newPoleZ)
+							str = "(" & CTDbl(totalArea) & "+" & CTDbl(newHeight) & ")" & "×" & CTDbl(totalHeight) & "-" & CTDbl(newPoleZ)
 							' Example: stored "(8+0.6)×0.15-0.135" and new "(5+0)×0.15" give
 							' (13+0.6)*0.15-0.135 = 1.905.
 							exp.result = (totalArea + newHeight) * hgtheight - newPoleZ
