@@ -135,11 +135,11 @@ Public Class CalcTransform
                 Dim p2 As XYZ = DirectCast(orderCurveCol(index), Curve).GetEndPoint(1)
                 Dim nextLineNormal As New XYZ(p2.X - p1.X, p2.Y - p1.Y, p2.Z - p1.Z)
                 ' AngleTo only returns 0 to 180 degrees, so edges that fall in Z are moved into
-                ' the 180 to 360 range. A falling edge at 30 degrees to fn is stored as 210, and
+                ' the 180 to 360 range. A falling edge at 30 degrees to fn is stored as 330, and
                 ' one at 100 degrees as 260.
                 If Math.Abs(p2.Z - p1.Z) > PRECISION AndAlso p2.Z < p1.Z AndAlso fn.AngleTo(nextLineNormal) * 180.0 / Math.PI <= 90 Then
                     Dim subAngle As Double = fn.AngleTo(nextLineNormal) * 180.0 / Math.PI
-                    subLineList.Add(subAngle + 180)
+                    subLineList.Add(360 - subAngle)
                 ElseIf Math.Abs(p2.Z - p1.Z) > PRECISION AndAlso p2.Z < p1.Z AndAlso fn.AngleTo(nextLineNormal) * 180.0 / Math.PI > 90 Then
                     Dim subAngle As Double = fn.AngleTo(nextLineNormal) * 180.0 / Math.PI
                     subLineList.Add(360 - subAngle)
