@@ -42,8 +42,8 @@ Partial Public Class CivilAirDefenseWallClass
 			' being iterated.
 			Call CopyCollection(colCrossGirder, colTempCrossGirder)
 
-			Dim iBegX As Integer = 0
-			Dim iBegY As Integer = 0
+			Dim iBegX As Integer = CInt(girderinfo.upHeight)
+			Dim iBegY As Integer = CInt(girderinfo.downHeight)
 			Dim lineObj As GraphicsBlock = girderinfo.lineObj
 			Dim areaObj As GraphicsBlock = girderinfo.areaObj
 			Dim begPoint As New PointDouble
