@@ -380,9 +380,10 @@ Partial Public Class DecorateClass
             Dim paramArrayPoint3 As Double = IntOutParam.Item(i + 22)
 
             ' While mcmHeight is still zero, which holds for the first record and after any record
-            ' whose height slot is zero, every area slot is summed. Otherwise only length, width,
-            ' height, count and the offsets 10 and 15 values are summed, and the slab, beam, step,
-            ' ramp, YD, TYTG, YX and YP slots of that record are skipped.
+            ' whose height slot is zero, every area slot is summed. Otherwise the KTB, step, ramp
+            ' and YD slots, which GetWQMParam measures on the whole decoration again for each
+            ' wall, are skipped; the slab, beam, TYTG, YX and YP slots of each wall's own segment
+            ' are summed for every record.
             If (mcmHeight = 0) Then
                 poleMcmLen = poleMcmLen + param9
                 poleMcmWidth = poleMcmWidth + param10
@@ -406,6 +407,11 @@ Partial Public Class DecorateClass
                 mcmCount = mcmCount + param12
                 ctArea = ctArea + dedCount
                 glArea = glArea + paramQQArray2
+                boardArea = boardArea + param15
+                girderArea = girderArea + param16
+                tytgArea = tytgArea + paramQQArray3
+                yxArea = yxArea + paramQQArray4
+                ypArea = ypArea + paramQQArray5
             End If
 
         Next

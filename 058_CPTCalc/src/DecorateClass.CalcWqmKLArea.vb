@@ -355,8 +355,9 @@ Partial Public Class DecorateClass
             Dim segRampway As Double = CDbl(colParam(i + 19))
             Dim segYd As Double = CDbl(colParam(i + 22))
             ' wallHeight is still 0 only on the first segment, so only that segment adds the TGB,
-            ' board, girder, step, ramp, TYTG, YX, YP and YD areas. Every segment adds length,
-            ' column side, Mcd, CT and GL.
+            ' step, ramp and YD areas, which GetWQMParam measures on the whole decoration again for
+            ' each wall. Every segment adds length, column side, Mcd, CT, GL and its own board,
+            ' girder, TYTG, YX and YP areas.
             If wallHeight = 0 Then
                 wallLen += segLen
                 poleSideLen += segPoleLen
@@ -380,6 +381,11 @@ Partial Public Class DecorateClass
                 mcdArea += segMcd
                 ctArea += area
                 glArea += segGl
+                boardArea += segBoard
+                girderArea += segGirder
+                tytgArea += segTytg
+                yxArea += segYx
+                ypArea += segYp
             End If
         Next
 
