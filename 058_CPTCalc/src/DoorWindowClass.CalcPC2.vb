@@ -164,11 +164,11 @@ Partial Public Class DoorWindowClass
         半径2 = Math.Sqrt(Math.Pow(正放横向偏移距离, 2) + Math.Pow((正放小洞中心间距 - 正放大洞中心间距) / 2, 2))
         半径3 = Math.Sqrt(Math.Pow(正放中洞偏转距离, 2) + Math.Pow((正放中洞中心间距 - 正放大洞偏转距离) / 2, 2))
 
-        ' 偏移角度 must not be zero or a multiple of π. There Sin is zero and the Double division
-        ' yields Infinity or NaN, with no exception. Example: 洞个数 = 100 and 偏移角度 = π/6 give
+        ' With 偏移角度 at 0 (no M12, or M12 zero) Sin is 0, so both slant terms stay 0, like a
+        ' missing parameter. Example: 洞个数 = 100 and 偏移角度 = π/6 give
         ' 100/0.5 - 100/0.577 ≈ 26.8 here and 200 on the next line.
-        Dim 梯形斜边1 As Double = 洞个数 / (Math.Sin(偏移角度)) - 洞个数 / (Math.Tan(偏移角度))
-        Dim 梯形斜边2 As Double = 洞个数 / (Math.Sin(偏移角度))
+        Dim 梯形斜边1 As Double = If(Math.Sin(偏移角度) <> 0, 洞个数 / (Math.Sin(偏移角度)) - 洞个数 / (Math.Tan(偏移角度)), 0)
+        Dim 梯形斜边2 As Double = If(Math.Sin(偏移角度) <> 0, 洞个数 / (Math.Sin(偏移角度)), 0)
         正放小洞中心间距2 = 若 - 梯形斜边1
         正放中洞中心间距2 = 若8 - 梯形斜边2
         半径4 = Math.Sqrt(Math.Pow(洞直径2 - 洞个数 / 2, 2) + Math.Pow((正放中洞中心间距2 - 正放小洞中心间距2) / 2, 2))
