@@ -308,7 +308,7 @@ Partial Public Class Intersect
         If li Is Nothing OrElse li.Count = 0 Then Return liel
         Dim jumd As New Judgement
         For Each el In li
-            If jumd.IsQFGirder(doc, el) OrElse jumd.IsQFGirder(doc, el) Then
+            If jumd.IsQFGirder(doc, el) OrElse jumd.IsCT(doc, el) Then
                 liel.Add(el)
             End If
         Next
