@@ -201,6 +201,8 @@ Partial Public Class PoleClass
                                     girderArea += objParam.obj.CalcLen * flag
                                 ElseIf compClassName = ParameterNameEnum.ComponentClassNameEnum构件_砖.GetDescription Then
                                     jclArea += objParam.obj.CalcLen * flag
+                                ElseIf objParam.priority = ID_Priority.LJY Then
+                                    ljyArea += objParam.obj.CalcLen * flag
                                 ElseIf TypeOf (PubModule.m_doc.GetElement(New ElementId(objParam.id))) Is StairsLanding Then
                                     stairsArea += objParam.obj.CalcLen * flag
                                 ElseIf compClassName = ParameterNameEnum.构件_柱.GetDescription Then '上梁变柱的情况

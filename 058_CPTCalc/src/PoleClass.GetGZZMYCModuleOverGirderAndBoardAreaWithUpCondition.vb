@@ -265,6 +265,8 @@ Partial Public Class PoleClass
                                             girderArea = girderArea + temp.obj.CalcLen() * upDownCrossCount
                                         ElseIf classname = "构造柱" Then
                                             jclArea = jclArea + temp.obj.CalcLen() * upDownCrossCount
+                                        ElseIf temp.priority = ID_Priority.LJY Then
+                                            ljyArea = ljyArea + temp.obj.CalcLen() * upDownCrossCount
                                         ElseIf TypeOf m_doc.GetElement(New ElementId(temp.id)) Is StairsLanding Then
                                             stairsArea = stairsArea + temp.obj.CalcLen() * upDownCrossCount
                                         ElseIf classname = "钢柱" Then

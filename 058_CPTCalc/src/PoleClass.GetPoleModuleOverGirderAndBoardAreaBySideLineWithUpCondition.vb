@@ -128,6 +128,8 @@ Partial Public Class PoleClass
                                             girderArea = girderArea + ttt.obj.CalcLen * hs
                                         ElseIf tType = "构造柱" Then
                                             jclArea = jclArea + ttt.obj.CalcLen * hs
+                                        ElseIf ttt.priority = 7 Then
+                                            ljyArea = ljyArea + ttt.obj.CalcLen * hs
                                         ElseIf TypeOf m_doc.GetElement(New ElementId(ttt.id)) Is StairsLanding Then
                                             stairsArea = stairsArea + ttt.obj.CalcLen * hs
                                         ElseIf tType = "立管" Then
