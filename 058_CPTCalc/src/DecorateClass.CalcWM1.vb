@@ -533,7 +533,7 @@ Partial Public Class DecorateClass : Inherits BaoWenDecorateBase
         ' Boards are appended to the caller's collection itself, so they stay in it after this
         ' returns. Every candidate gets the current element's top and bottom heights from the
         ' lookup above, not each board's own.
-        If Not listBoard Is Nothing OrElse listBoard.Count > 0 Then
+        If Not listBoard Is Nothing Then
             Dim tmpCol As Collection = colHoleParam
 
             For Each boardTemp As Element In listBoard

@@ -233,7 +233,7 @@ Partial Public Class RoomDecorateClass
         End If
 
         Dim formula2 As String = ""
-        If Not listBoard Is Nothing OrElse listBoard.Count > 0 Then
+        If Not listBoard Is Nothing Then
             ' This is the caller's collection, so the board outlines added below also appear in
             ' colHoleParam.
             Dim colCalcInfo As Collection = colHoleParam
