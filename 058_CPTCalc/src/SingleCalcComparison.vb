@@ -90,7 +90,7 @@ Public Class SingleCalcComparison
 
     Function JudgePtOrientation(ByVal linePt0 As CadLib.PointDouble, ByVal linePt1 As CadLib.PointDouble, ByVal pt As CadLib.PointDouble) As String
         ' This is a cross-product sign. For a line from (0,0) to (1,0) and a point at (0,1), s
-        ' = 1, giving "右边".
+        ' = 1, giving "左边".
         Dim s As Double = (linePt0.Y - linePt1.Y) * pt.X + (linePt1.X - linePt0.X) * pt.Y + linePt0.X * linePt1.Y - linePt1.X * linePt0.Y
         Dim sPosition As String = String.Empty
 
@@ -99,9 +99,9 @@ Public Class SingleCalcComparison
         If Math.Abs(s) < 0.0001 Then
             sPosition = "共线"
         ElseIf s < 0 Then
-            sPosition = "左边"
-        ElseIf s > 0 Then
             sPosition = "右边"
+        ElseIf s > 0 Then
+            sPosition = "左边"
         End If
 
         Return sPosition

@@ -29,4 +29,11 @@ Public Class CalcGeometry2DTests
         Assert.That(outline.ps, [Is].EqualTo({New PointDouble(0, 0), New PointDouble(1000, 0), New PointDouble(1000, 1000)}),
                     "the corners of the tested outline were moved onto the path")
     End Sub
+
+    <Test>
+    Public Sub APointAboveALineRunningInPlusXLiesToItsLeft()
+        ' SingleCalcComparison's side test of a plan point against a line's direction.
+        Dim side As String = New SingleCalcComparison().JudgePtOrientation(New PointDouble(0, 0), New PointDouble(1000, 0), New PointDouble(500, 300))
+        Assert.That(side, [Is].EqualTo("左边"))
+    End Sub
 End Class
