@@ -240,20 +240,19 @@ Public Class TYTGClass
         Else
             Dim clothBrushArea As Double
             clothBrushArea = 0
-            ' In this branch, when topestFaces is Nothing, neither the formula nor the result is
-            ' set.
+            ' When topestFaces is Nothing, nothing is taken off and the full brush area counts.
             If Not topestFaces Is Nothing Then
                 For Each smFace As Face In topestFaces
                     ' Face.Area is in square feet, and 304.8² converts it to square millimeters,
                     ' e.g. 1 ft² is 92,903.04 mm².
                     clothBrushArea += smFace.Area * 304.8 * 304.8
                 Next
-                '表现的原始公式展示
-                calcResult.formula = CTDbl((brushArea - clothBrushArea) / 1000 / 1000) & ModQYZHSJ.FormulaOperate(10) & CTDbl(sideArea / 1000 / 1000) & CStr(ModQYZHSJ.FormulaOperate(0)) & CTDbl(interPoleArea / 1000 / 1000) _
-                   & CStr(ModQYZHSJ.FormulaOperate(2)) & CTDbl(interGirderArea / 1000 / 1000) & CStr(ModQYZHSJ.FormulaOperate(6)) & CTDbl(interWallArea / 1000 / 1000) _
-                   & CStr(ModQYZHSJ.FormulaOperate(5)) & CTDbl(interTYTGArea / 1000 / 1000)
-                calcResult.result = (brushArea - clothBrushArea + sideArea - interPoleArea - interGirderArea - interWallArea - interTYTGArea) / 1000 / 1000
             End If
+            '表现的原始公式展示
+            calcResult.formula = CTDbl((brushArea - clothBrushArea) / 1000 / 1000) & ModQYZHSJ.FormulaOperate(10) & CTDbl(sideArea / 1000 / 1000) & CStr(ModQYZHSJ.FormulaOperate(0)) & CTDbl(interPoleArea / 1000 / 1000) _
+               & CStr(ModQYZHSJ.FormulaOperate(2)) & CTDbl(interGirderArea / 1000 / 1000) & CStr(ModQYZHSJ.FormulaOperate(6)) & CTDbl(interWallArea / 1000 / 1000) _
+               & CStr(ModQYZHSJ.FormulaOperate(5)) & CTDbl(interTYTGArea / 1000 / 1000)
+            calcResult.result = (brushArea - clothBrushArea + sideArea - interPoleArea - interGirderArea - interWallArea - interTYTGArea) / 1000 / 1000
         End If
         '将刷子表面的圈从子图形面中减掉,例勒脚面的刷子，减掉下表面
         Dim faceArr As New FaceArray
