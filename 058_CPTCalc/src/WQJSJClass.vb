@@ -60,10 +60,6 @@ Public Class WQJSJClass
         Dim overFloor As Autodesk.Revit.DB.Element
         For Each overFloor In colCrossFloor
             Dim thk As Double = BoardClass.GetBoardXS(overFloor.Document, m_app, overFloor, False)
-            ' Slabs for which GetBoardXS returns 1 (within 0.0001) take no part in the deduction.
-            If System.Math.Abs(thk - 1) < 0.0001 Then
-                Continue For
-            End If
             Dim boardTopHeight As Integer = 0
             Dim boardBottomHeight As Integer = 0
             ''''利用顶层标高
