@@ -293,11 +293,7 @@ Partial Public Class WallClass
                 If IsNothing(crossLocation) = True Then Continue For
                 Dim caccategoryName As String = GetComponentClassName(CType(colCrossMCD.Item(m), Element), m_doc, "族与类型")
                 Dim relateGraphy As GraphicsBlock = Nothing
-                ' For "幕墙窗" and "推拉窗", relateGraphy is left Nothing, so the check below skips
-                ' them.
-                If caccategoryName <> "幕墙窗" AndAlso caccategoryName <> "推拉窗" Then
-                    relateGraphy = LayerObjectClass.GetCrossPartObj(crossLocation, cutObj)
-                End If
+                relateGraphy = LayerObjectClass.GetCrossPartObj(crossLocation, cutObj)
 
                 If IsNothing(relateGraphy) = True Then Continue For
                 Dim crw As Integer = 0
@@ -325,7 +321,7 @@ Partial Public Class WallClass
                     ' is added.
                     ddDoorwidth += (tH * relatePLLen / crossPLLen)
                 Else
-                    ddDoorwidth += CType(relateGraphy, PolyLineBlock).CalcLen
+                    ddDoorwidth += relateGraphy.CalcLen
                 End If
             End If
         Next
