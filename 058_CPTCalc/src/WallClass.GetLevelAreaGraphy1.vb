@@ -53,8 +53,10 @@ Partial Public Class WallClass
                 '确定垂直梁的相交线位置
                 retObj = gClass.GetExtendGirderLocation(retObj, elem, colCrossGirder)
                 If retObj Is Nothing Then Continue For
-                ' A beam is treated as unscaled when its factor is within 1e-7 of 1.
+                ' A beam is treated as unscaled when its factor is within 1e-7 of 1. Its absolute
+                ' top and bottom are read first; the probe below then replaces them.
                 If Math.Abs(GriderClass.GetGirderXS(retObj, elem) - 1) < 0.0000001 Then
+                    GetQFAbsoluteUDHeight(m_doc, m_app, elem, num2, num1)
                     Dim beamW As Double = 0
                     GetGriderHeight(m_doc, elem, beamW, 0, Nothing)
 
