@@ -368,7 +368,7 @@ Partial Public Class BillQuotaEditorFrm
             dic.Add(c.ID, idx)
             idx += 1
         Next
-        _projDB.EditProj_Calc_TemplateSort(dic)
+        _projDB.EditProj_Calc_QD_XMTSort(dic)
         RefreshCalc_QD_XMTData()
     End Sub
 End Class

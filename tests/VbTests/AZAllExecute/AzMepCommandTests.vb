@@ -167,4 +167,40 @@ Public Class AzMepCommandTests
         Assert.That(rules, [Is].EqualTo({"新建项规则1", "新建项规则2"}))
         CommInit.ProjecDBDispose(doc)
     End Sub
+
+    <Test>
+    Public Sub BillQuotaEditorRenumbersTheFeaturesLeftAfterADelete()
+        ' 清单定额规则: a bill item of the first of two rules has three features; 删除 of the first one numbers the
+        ' two left 1 and 2, and the rules keep their own order
+        Dim doc = AzProjects.OpenModel(<Model version="2019"><Level id="2" name="F1" elevation="0"/></Model>, "Features")
+        Dim features As List(Of String) = Nothing
+        Dim rules As List(Of String) = Nothing
+        RunModeless(Of ElteNex.BillQuotaEditorFrm)(New AZAllExecuteCommand.QDRuleSettings_YJ(), New ExternalCommandData(New UIApplication(doc.Application)),
+            Sub(frm)
+                frm.BtnAdd.PerformClick()
+                frm.BtnAdd.PerformClick()
+                Application.DoEvents()
+                frm.gvRule.FocusedRowHandle = 0
+                Dim manager As Object = frm.ProjectDocumentManager
+                Dim db As New RaldaZa.Az3D.Base.ProjDBOperation(manager.ProjectDB)
+                db.AddProj_Template_Detail(New RaldaZa.Az3D.Base.Proj_Template_Detail With {
+                    .calc_template_Id = CInt(ElteNexWindows.Prop(frm.gvRule.GetRow(0), "ID")), .ID = 1, .qd_no = "031001001", .qd_name = "管道"})
+                frm.RefreshQDAndQD_XMTZ()
+                frm.gvAccount.FocusedRowHandle = 0
+                For i = 1 To 3
+                    frm.btnAddQD_XMTZ.PerformClick()
+                Next
+                Application.DoEvents()
+                frm.gvXmtz.FocusedRowHandle = 0
+                frm.btnDeletQD_XMTZ.PerformClick()
+                Application.DoEvents()
+                features = Enumerable.Range(0, frm.gvXmtz.RowCount).Select(
+                    Function(i) CStr(ElteNexWindows.Prop(frm.gvXmtz.GetRow(i), "tz_Na")) & " " & CStr(ElteNexWindows.Prop(frm.gvXmtz.GetRow(i), "orderId"))).ToList()
+                rules = Enumerable.Range(0, frm.gvRule.RowCount).Select(
+                    Function(i) CStr(ElteNexWindows.Prop(frm.gvRule.GetRow(i), "Name")) & " " & CStr(ElteNexWindows.Prop(frm.gvRule.GetRow(i), "orderId"))).ToList()
+            End Sub)
+        Assert.That(features, [Is].EqualTo({"新建特征2 1", "新建特征3 2"}))
+        Assert.That(rules, [Is].EqualTo({"新建项规则1 1", "新建项规则2 2"}))
+        CommInit.ProjecDBDispose(doc)
+    End Sub
 End Class
