@@ -400,13 +400,16 @@ Public Class PropertyFrm
         Dim pL1 As Integer = 0
         Dim index As Integer = 0
         With rtxtAmount
-            While txt.IndexOf(p.Trim) > -1
+            While p <> "" AndAlso txt.IndexOf(p.Trim) > -1
                 index = txt.IndexOf(p.Trim)
-                If pL1 + pL < txtL Then
+                If pL1 + index + pL <= txtL Then
                     txt = txt.Substring(index + pL)
                     pL1 = pL1 + index
                     .Select(pL1, pL)
                     .SelectionColor = Color.Blue
+                    pL1 = pL1 + pL
+                Else
+                    Exit While
                 End If
             End While
 
