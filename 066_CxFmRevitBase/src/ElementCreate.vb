@@ -809,9 +809,9 @@ Public Class ElementCreate
         End If
 
         Dim m_classifyType = Nothing
-        ' Here HasClassifyType = True writes the fixed 独立基础(桩承台). Otherwise param.ClassifyType is
+        ' Without a classify type the footing takes the fixed 独立基础(桩承台). Otherwise param.ClassifyType is
         ' used as passed.
-        If param.HasClassifyType Then
+        If Not param.HasClassifyType Then
             m_classifyType = "独立基础(桩承台)"
         Else
             '20220819 增加回调

@@ -123,6 +123,25 @@ Public Class ElementCreateTests
     End Sub
 
     <Test>
+    Public Sub PadFootingsTakeTheClassGivenElseTheFootingClass()
+        Dim doc As Document = CxFmModels.Open(
+            <Model version="2019">
+                <Level id="2" name="F1" elevation="0"/>
+                <Family id="4" name="CX独立基础" category="OST_StructuralFoundation"><Symbol id="5" name="DJ1"/></Family>
+            </Model>)
+        CxFmModels.LoadClasses(doc, "独立基础(桩承台)", "桩承台")
+        Dim dj As FamilySymbol = New FilteredElementCollector(doc).OfClass(GetType(FamilySymbol)).Cast(Of FamilySymbol)().Single()
+        Dim given, plain As FamilyInstance
+        Change(doc, Sub()
+                        given = ElementCreate.DrawIF(New DrawParamIF With {.Doc = doc, .Symbol = dj, .InsertPt = XYZ.Zero, .BottomLevel = LevelNamed(doc, "F1"),
+                                                     .HasClassifyType = True, .ClassifyType = "桩承台"})
+                        plain = ElementCreate.DrawIF(New DrawParamIF With {.Doc = doc, .Symbol = dj, .InsertPt = New XYZ(3000 * Mm, 0, 0), .BottomLevel = LevelNamed(doc, "F1")})
+                    End Sub)
+        Assert.That(CxFmModels.ClassOf(doc, given), [Is].EqualTo("桩承台"))
+        Assert.That(CxFmModels.ClassOf(doc, plain), [Is].EqualTo("独立基础(桩承台)"))
+    End Sub
+
+    <Test>
     Public Sub FootingsOfAnyOutlineGetAFamilyOfTheirOwn()
         Dim here As String = IO.Path.GetDirectoryName(GetType(RevitLibIxreVik.CreateDetailElement).Assembly.Location)
         IO.Directory.CreateDirectory(IO.Path.Combine(here, "RFT", "2019"))
