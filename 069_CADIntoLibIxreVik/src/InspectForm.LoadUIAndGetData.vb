@@ -322,7 +322,7 @@ Partial Public Class InspectForm
                     If ComponentLib.CADComponentMath.IsSameAngle(EndAng, StartAng, 1) = False Then
                         Elem &= "Arc:" & Point.X & "/" & Point.Y & "," & EndAng & "," & StartAng & "," & Radiu & ";"
                     Else
-                        Elem &= "Ellipse:" & Point.X & "/" & Point.Y & "," & BegPoint.X & "/" & BegPoint.Y & "," & EndPoint.X & "/" & EndPoint.Y & "," & Radiu
+                        Elem &= "Ellipse:" & Point.X & "/" & Point.Y & "," & BegPoint.X & "/" & BegPoint.Y & "," & EndPoint.X & "/" & EndPoint.Y & "," & Radiu & ";"
                     End If
                 ElseIf TypeOf item Is EllipseBlock Then
                     Dim Circle As CadLib.EllipseBlock = item
@@ -330,7 +330,7 @@ Partial Public Class InspectForm
                     Dim Point As PointDouble = GraphicsMathLib.ComponentMath.GetOriginPtByMbr(item.DblMbr)
                     Dim BegPoint, EndPoint As PointDouble
                     item.GetBegEndPoint(BegPoint, EndPoint)
-                    Elem &= "Ellipse:" & Point.X & "/" & Point.Y & "," & BegPoint.X & "/" & BegPoint.Y & "," & EndPoint.X & "/" & EndPoint.Y & "," & Radiu
+                    Elem &= "Ellipse:" & Point.X & "/" & Point.Y & "," & BegPoint.X & "/" & BegPoint.Y & "," & EndPoint.X & "/" & EndPoint.Y & "," & Radiu & ";"
                 End If
             Next
         ElseIf TypeOf NoUseObj Is PolyLineBlock Then

@@ -33,6 +33,23 @@ Namespace CADIntoLibTests
             End Using
         End Sub
 
+        <Test>
+        Public Sub AnUnusedOutlineWithACircleListsEachOfItsParts()
+            Dim circle As New EllipseBlock
+            circle.DblMbr.XMin = 0 : circle.DblMbr.YMin = 0 : circle.DblMbr.XMax = 1000 : circle.DblMbr.YMax = 1000
+            Dim outline As New UnionBlock
+            outline.data.Add(circle)
+            outline.data.Add(New PolyLineBlock With {.ps = {New PointDouble(0, 0), New PointDouble(5000, 0)}})
+            Using form As New CADIntoLibIxreVik.InspectForm()
+                form.InspectType = "机场"
+                form.Init(New List(Of CADIntoLibIxreVik.InspectClass) From {CADIntoLibIxreVik.InspectClass.AddNonData(outline)}, "道面")
+                form.Show()
+                Dim grid = CType(form.Controls.Find("gvInspect", True)(0), DevExpress.XtraGrid.GridControl)
+                Dim row = CType(grid.DataSource, IEnumerable(Of CADIntoLibIxreVik.InspectForm.InspectRowClass)).Single()
+                Assert.That(row.Elem, Does.EndWith(";Line:0/0,5000/0;"))
+            End Using
+        End Sub
+
         ''' <summary>
         ''' 机场检查 (AirportInspectFormCmd, once its licence check has passed) opens the airport check list as the add-in's
         ''' open window, and the commands refuse to start while it is open; the user closes it, and they start again.
