@@ -213,6 +213,11 @@ Public Class ExportDWGEventHandlerClass
 
             If isNull Then
                 MsgBox("当前表格无数据！", , "提示")
+                tans.Start()
+                For Each onekey In newDicId
+                    doc.GetElement(onekey.Key).Name = onekey.Value
+                Next
+                tans.Commit()
                 Exit Sub
             End If
 
@@ -280,7 +285,9 @@ Public Class ExportDWGEventHandlerClass
             End If
             ' Temporary plan views are deleted whether or not the dialog was accepted. The drawing
             ' view from CreateDraw is not in listNewId.
+            tans.Start()
             doc.Delete(listNewId)
+            tans.Commit()
 
             '还要更改视图名称
             tans.Start()

@@ -58,8 +58,8 @@ Public Class LogoInfomationBarShapeCutListTests
     ''' <summary>The project as the add-in opens it: its database with the tables the tags and cut lists keep their
     ''' settings, numbers and sketches in, the rebar standard (16: 1.578 kg/m) in its system folder, and the add-in's
     ''' shared document.</summary>
-    Private Function OpenProject() As Document
-        Dim doc As Document = Open(Model)
+    Private Function OpenProject(Optional model As XElement = Nothing) As Document
+        Dim doc As Document = Open(If(model, LogoInfomationBarShapeCutListTests.Model))
         _folder = Path.Combine(Path.GetTempPath(), "logo-s6-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
         Directory.CreateDirectory(Path.Combine(_folder, "GjConfig"))
         File.WriteAllText(Path.Combine(_folder, "GjConfig", "钢筋比重.xml"),
@@ -222,6 +222,38 @@ Public Class LogoInfomationBarShapeCutListTests
         Dim table = New FilteredElementCollector(doc).OfClass(GetType(ViewPlan)).Cast(Of View)().Single(Function(v) v.Id.IntegerValue <> 22)
         Assert.That(Notes(doc, table), [Is].EqualTo({"钢筋明细表", "构件名称", "钢筋编号", "规格", "钢筋简图(mm)", "下料长度(mm)", "根数", "总重(Kg)",
                                                     "500x500", "1", "16", "2900", "2900", "8", "36.64"}))
+    End Sub
+
+    ''' <summary>下料表's 导出DWG (RebarTable → ExportDWGEventHandlerClass, enumDwg 2) of the walls on F1: their cut list
+    ''' is drawn on a plan view of its own, placed on a sheet and written into the chosen file's folder; then the plan
+    ''' view is removed and a view that already held such a name (F1墙下料表) gets its name back, as it does when the
+    ''' chosen level holds no such bars (F2) and nothing is exported.</summary>
+    <Test>
+    Public Sub CutListExportDwgRemovesItsViewsAndGivesBackTheNamesItMoved()
+        Dim withPlans As New XElement(Model)
+        withPlans.Add(<ViewFamilyType id="26" name="楼层平面" family="FloorPlan"/>, <TextNoteType id="27" name="2.5mm"/>,
+                      <TextNoteType id="28" name="7mm"/>, <ViewPlan id="23" name="F1墙下料表" level="2"/>)
+        Dim doc = OpenProject(withPlans)
+        Dim frm As New RebarTable With {.doc = doc, .uidoc = New UIApplication(doc.Application).ActiveUIDocument}
+        Using watcher As New MessageBoxWatcher()
+            frm.Show()
+        End Using
+        frm.m_Handler.enumDwg = 2
+        frm.m_Handler.titleList = New List(Of String) From {"构件名称", "钢筋编号", "规格", "下料长度(mm)", "根数", "总重(Kg)"}
+        frm.m_Handler.getStyeList = New Dictionary(Of String, List(Of String)) From {{"F2", New List(Of String) From {"墙"}}}
+        Using watcher As New MessageBoxWatcher()
+            frm.m_Handler.Execute(New UIApplication(doc.Application))
+            Assert.That(watcher.Texts, [Is].EqualTo({"当前表格无数据！"}))
+        End Using
+        Assert.That(doc.GetElement(New ElementId(23)).Name, [Is].EqualTo("F1墙下料表"), "no walls on F2: nothing to export")
+        frm.m_Handler.getStyeList = New Dictionary(Of String, List(Of String)) From {{"F1", New List(Of String) From {"墙"}}}
+        Dim target = Path.Combine(_folder, "图纸")
+        Using watcher As New MessageBoxWatcher(), dialogs As New FileDialogDriver(target)
+            frm.m_Handler.Execute(New UIApplication(doc.Application))
+            Assert.That(watcher.Texts, [Is].Empty)
+        End Using
+        Assert.That(Directory.GetFiles(target, "*.dwg"), Has.Length.EqualTo(1))
+        Assert.That(New FilteredElementCollector(doc).OfClass(GetType(ViewPlan)).Select(Function(v) v.Name), [Is].EquivalentTo({"一层结构平面", "F1墙下料表"}))
     End Sub
 
     ''' <summary>批量标注墙 (TagBathWallClass → BasePublicClass.BathLogo → LogoFrm; 批量标注柱/梁 take the same path with
